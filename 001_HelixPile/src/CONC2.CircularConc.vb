@@ -120,18 +120,18 @@ Friend Class ConcreteOctaSec
         If Me.hasSteelBeams Then
             Dim Es As Single = Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
-                Dim En As Single = Me.PositionedBeams(i - 1).BM.E
+                Dim En As Single = Me.PositionedBeams(i - 1).SteelSection.E
                 Dim Ib As Single, Ia As Single, Eta As Single, Aa As Single
-                Ib = Me.PositionedBeams(i - 1).BM.Ixx
-                Ia = Me.PositionedBeams(i - 1).BM.Iyy
+                Ib = Me.PositionedBeams(i - 1).SteelSection.Ixx
+                Ia = Me.PositionedBeams(i - 1).SteelSection.Iyy
                 ' Rotation is stored in degrees and Cos needs radians. For example, 90 becomes
                 ' π/2, so Cos(2·Eta) = −1 and the term reduces to Iyy.
-                Eta = Me.PositionedBeams(i - 1).BM.Rotation / 360 * PI * 2
-                Aa = Me.PositionedBeams(i - 1).BM.A
+                Eta = Me.PositionedBeams(i - 1).SteelSection.Rotation / 360 * PI * 2
+                Aa = Me.PositionedBeams(i - 1).SteelSection.A
                 ' Each beam adds its transformed inertia: the ratio En/Es, times Ixx rotated by
                 ' Eta with the Mohr relation, plus A·y² for its offset. Unlike getA, internal
                 ' beams are counted here too.
-                Me.Ieq = Me.Ieq + En / Es * ((Ib + Ia) / 2 + (Ib - Ia) / 2 * Cos(2 * Eta) + Aa * Me.PositionedBeams(i - 1).y ^ 2)
+                Me.Ieq = Me.Ieq + En / Es * ((Ib + Ia) / 2 + (Ib - Ia) / 2 * Cos(2 * Eta) + Aa * Me.PositionedBeams(i - 1).CentroidY ^ 2)
             Next
         End If
         Return Ieq
@@ -147,8 +147,8 @@ Friend Class ConcreteOctaSec
             Dim Es As Single = Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
                 If Me.PositionedBeams(i - 1).IsInternal = False Then
-                    Dim En As Single = Me.PositionedBeams(i - 1).BM.E
-                    Me.Aeq = Me.Aeq + En / Es * Me.PositionedBeams(i - 1).BM.A
+                    Dim En As Single = Me.PositionedBeams(i - 1).SteelSection.E
+                    Me.Aeq = Me.Aeq + En / Es * Me.PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -164,7 +164,7 @@ Friend Class ConcreteOctaSec
                 If Me.PositionedBeams(i - 1).IsInternal = False Then
                     ' The actual steel area of each external beam is added here, unscaled, unlike
                     ' in getA.
-                    Me.Aeq = Me.Aeq + Me.PositionedBeams(i - 1).BM.A
+                    Me.Aeq = Me.Aeq + Me.PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -209,8 +209,8 @@ Friend Class ConcreteOctaSec
             For i = 1 To Me.PositionedBeams.Count
                 ' Only external beams with a nonzero Type can widen the section; the result is the
                 ' larger of D and the beam depth.
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).BM.Type <> 0 Then
-                    d2 = Math.Max(d2, Me.PositionedBeams(i - 1).BM.D)
+                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                    d2 = Math.Max(d2, Me.PositionedBeams(i - 1).SteelSection.D)
                 End If
 
             Next
@@ -223,8 +223,8 @@ Friend Class ConcreteOctaSec
         Dim dside As Single = D
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).BM.Type <> 0 Then
-                    dside = Math.Max(dside, Me.PositionedBeams(i - 1).BM.D)
+                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                    dside = Math.Max(dside, Me.PositionedBeams(i - 1).SteelSection.D)
                 End If
 
             Next
@@ -238,8 +238,8 @@ Friend Class ConcreteOctaSec
         Dim p As Single = D / (Sqrt(2) + 1) * 8
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).BM.Type <> 0 Then
-                    p = Max(p, steelBeamPerimeter(Me.PositionedBeams(i - 1).BM))
+                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                    p = Max(p, steelBeamPerimeter(Me.PositionedBeams(i - 1).SteelSection))
 
                 End If
             Next
@@ -433,17 +433,17 @@ Friend Class ConcreteOctaSec
         ReDim Me.SectionConcreteSection.RStop(0)
         Me.SectionConcreteSection.RStop(0) = New ReinforcementSet
         ' Bar diameter comes from area as d = √(4A/π); for A = 3.14, d ≈ 2.0.
-        Me.SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RStop(0).Bar.Name = Me.nameLong
-        Me.SectionConcreteSection.RStop(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RStop(0).Bar.SteelArea = Me.Along
         Me.SectionConcreteSection.RStop(0).Position2 = Me.Nlong
         Me.SectionConcreteSection.RStop(0).CentreCoord = Me.hc
 
         ' Top and bottom sets get the same Nlong bars and cover, so the section is symmetric about
         ' its bending axis.
-        Me.SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RSbot(0).Bar.Name = Me.nameLong
-        Me.SectionConcreteSection.RSbot(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RSbot(0).Bar.SteelArea = Me.Along
         Me.SectionConcreteSection.RSbot(0).Position2 = Me.Nlong
         Me.SectionConcreteSection.RSbot(0).CentreCoord = Me.hc
 
@@ -484,7 +484,7 @@ Friend Class ConcreteOctaSec
         Me.Name = concretesection.Name
         Me.D = concretesection.Height
         Me.hc = concretesection.RStop(0).CentreCoord
-        Me.Along = concretesection.RStop(0).Bar.Ast
+        Me.Along = concretesection.RStop(0).Bar.SteelArea
         Me.Nlong = concretesection.RStop(0).Position2
         Me.nameLong = concretesection.RStop(0).Bar.Name
         Me.Atrans = concretesection.Rv.Ast
@@ -588,7 +588,7 @@ Friend Class ConcreteOctaSec
                 For i = 1 To Me.PositionedBeams.Count
 
 
-                    des += ", " + Me.PositionedBeams(i - 1).BM.DES
+                    des += ", " + Me.PositionedBeams(i - 1).SteelSection.DES
                 Next
                 Return "Composite Octagon Concrete"
             Else
@@ -612,7 +612,7 @@ Friend Class ConcreteOctaSec
             For i = 1 To Me.PositionedBeams.Count
 
 
-                des += ", " + Me.PositionedBeams(i - 1).BM.DES
+                des += ", " + Me.PositionedBeams(i - 1).SteelSection.DES
             Next
             sectionDescriptin(0, 1) = "Composite Octagon Concrete section with" + des
 
@@ -645,7 +645,7 @@ Friend Class ConcreteOctaSec
         Dim mc = (Math.PI * Me.D ^ 2 / 4) * Concrete(Me.ConcreteId).g
         If Me.hasSteelBeams Then
             For jj = 1 To Me.PositionedBeams.Count
-                mc += Steel(0).g * Me.PositionedBeams(jj - 1).BM.A
+                mc += Steel(0).g * Me.PositionedBeams(jj - 1).SteelSection.A
             Next
         End If
         Return mc / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
@@ -693,7 +693,7 @@ Friend Class ConcreteOctaSec
         Dim I33 As Double
         If Me.hasSteelBeams Then
             For jj = 1 To Me.PositionedBeams.Count
-                Dim steelBeam = Me.PositionedBeams(jj - 1).BM
+                Dim steelBeam = Me.PositionedBeams(jj - 1).SteelSection
                 Dim steel3a As New steel01
                 ' Beam materials take the ids after the rebar steel, starting at materialId + 3.
                 steel3a.id = materialId + 2 + jj

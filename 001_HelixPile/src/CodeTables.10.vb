@@ -46,10 +46,10 @@ Partial Module CodeTables
                             startOffset = topOffset * project.Span
                         End If
                     End If
-                    topX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).Li - startOffset) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10)) - axisStartX) * dirX * scaleX
-                    topY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).Li - startOffset) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
-                    bottomX = originX + (CoordX - Sections(segment - BinaryResources.GetInt(0)).Lf * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10)) - axisStartX) * dirX * scaleX
-                    bottomY = originY + (CoordZ - Sections(segment - BinaryResources.GetInt(0)).Lf * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
+                    topX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).LowerBound - startOffset) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10)) - axisStartX) * dirX * scaleX
+                    topY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).LowerBound - startOffset) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
+                    bottomX = originX + (CoordX - Sections(segment - BinaryResources.GetInt(0)).UpperBound * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10)) - axisStartX) * dirX * scaleX
+                    bottomY = originY + (CoordZ - Sections(segment - BinaryResources.GetInt(0)).UpperBound * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
                     sectionIndex = segment - BinaryResources.GetInt(0)
                     If Sections(sectionIndex).IsTampered = True Then
                         If useSectionList = True Then
@@ -72,14 +72,14 @@ Partial Module CodeTables
 
                     If segment = BinaryResources.GetInt(0) Then
                         profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = BinaryResources.GetDouble(8), .Y = topDiameter})
-                        profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex).Lf, .Y = bottomDiameter})
+                        profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex).UpperBound, .Y = bottomDiameter})
                     Else
                         If segment > BinaryResources.GetInt(0) Then
                             If Sections(sectionIndex).IsTampered = False Then
-                                profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex - BinaryResources.GetFloat(0)).Lf + BinaryResources.GetDouble(426), .Y = bottomDiameter})
+                                profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex - BinaryResources.GetFloat(0)).UpperBound + BinaryResources.GetDouble(426), .Y = bottomDiameter})
                             End If
                         End If
-                        profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex).Lf, .Y = bottomDiameter})
+                        profileNodes.Add(New SlabReinforcement.SlabPoint With {.X = Sections(sectionIndex).UpperBound, .Y = bottomDiameter})
                     End If
                     topLeft.X = topX - topWidth * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11)
                     topLeft.Y = topY - topWidth * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11) * Math.Cos(AnglePlan / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
@@ -182,12 +182,12 @@ Partial Module CodeTables
                 If UseBelledCaisson = True Then
                     segment = Sections.Count
                     Dim bellTopX, bellTopY As Double
-                    bellTopX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).Lf - BelledHeight) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
-                    bellTopY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).Lf - BelledHeight) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
-                    topX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).Lf - BelledTbase) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
-                    topY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).Lf - BelledTbase) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
-                    bottomX = originX + (CoordX - Sections(segment - BinaryResources.GetInt(0)).Lf * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
-                    bottomY = originY + (CoordZ - Sections(segment - BinaryResources.GetInt(0)).Lf * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
+                    bellTopX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).UpperBound - BelledHeight) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
+                    bellTopY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).UpperBound - BelledHeight) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
+                    topX = originX + (CoordX - (Sections(segment - BinaryResources.GetInt(0)).UpperBound - BelledTbase) * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
+                    topY = originY + (CoordZ - (Sections(segment - BinaryResources.GetInt(0)).UpperBound - BelledTbase) * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
+                    bottomX = originX + (CoordX - Sections(segment - BinaryResources.GetInt(0)).UpperBound * Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartX) * dirX * scaleX
+                    bottomY = originY + (CoordZ - Sections(segment - BinaryResources.GetInt(0)).UpperBound * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - axisStartY) * dirY * scaleY
                     Dim lastSectionIndex As Single = segment - BinaryResources.GetInt(0)
                     Dim bellShaftWidth As Single
                     bellShaftWidth = NewLateBinding.LateGet(Nothing, GetType(Math), TextDecoder.Decode("", 61195), New Object() {sectionObjects(Sections(lastSectionIndex).NonHelicalIndex).TubificationPileSoil() * project.Span * scaleX, BinaryResources.GetInt(3)}, Nothing, Nothing, Nothing)

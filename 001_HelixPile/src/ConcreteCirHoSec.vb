@@ -61,17 +61,17 @@ Friend Class ConcreteCirHoSec
             Dim Ec As Single = Concrete(ConcreteId).E
             Dim nBeams As Integer = PositionedBeams.Count
             For iBeam = 1 To nBeams
-                Ebeam = PositionedBeams(iBeam - 1).BM.E
-                ICbeamY = PositionedBeams(iBeam - 1).BM.Ixx
-                IC2beamY2 = PositionedBeams(iBeam - 1).BM.Iyy
+                Ebeam = PositionedBeams(iBeam - 1).SteelSection.E
+                ICbeamY = PositionedBeams(iBeam - 1).SteelSection.Ixx
+                IC2beamY2 = PositionedBeams(iBeam - 1).SteelSection.Iyy
                 ' Rotation is stored in degrees; 90 becomes π/2.
-                IrotBeam = PositionedBeams(iBeam - 1).BM.Rotation / 360 * Math.PI * 2.0
-                Ac = PositionedBeams(iBeam - 1).BM.A
+                IrotBeam = PositionedBeams(iBeam - 1).SteelSection.Rotation / 360 * Math.PI * 2.0
+                Ac = PositionedBeams(iBeam - 1).SteelSection.A
                 ' Beam stiffness is moved into concrete units by Ebeam/Ec. The bracket is the
                 ' beam's inertia about the bending axis when rotated by IrotBeam, plus the
                 ' parallel-axis term A·y². Example: Ixx=100, Iyy=40 at 90° gives 70 − 30 = 40
                 ' before the A·y² term.
-                Ieq = Ieq + (Ebeam / Ec * ((ICbeamY + IC2beamY2) / 2 + (ICbeamY - IC2beamY2) / 2 * Math.Cos(2 * IrotBeam) + Ac * (PositionedBeams(iBeam - 1).y ^ 2.0)))
+                Ieq = Ieq + (Ebeam / Ec * ((ICbeamY + IC2beamY2) / 2 + (ICbeamY - IC2beamY2) / 2 * Math.Cos(2 * IrotBeam) + Ac * (PositionedBeams(iBeam - 1).CentroidY ^ 2.0)))
             Next
         End If
         Return Ieq
@@ -86,8 +86,8 @@ Friend Class ConcreteCirHoSec
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
                 If PositionedBeams(ibeam - 1).IsInternal = False Then
-                    Ebeam = PositionedBeams(ibeam - 1).BM.E
-                    Aeq = Aeq + (Ebeam / Ec * PositionedBeams(ibeam - 1).BM.A)
+                    Ebeam = PositionedBeams(ibeam - 1).SteelSection.E
+                    Aeq = Aeq + (Ebeam / Ec * PositionedBeams(ibeam - 1).SteelSection.A)
                 End If
             Next
         End If
@@ -138,8 +138,8 @@ Friend Class ConcreteCirHoSec
             For ibeam = 1 To nBeams
                 ' Only external non-I-beam members can widen the section; I-beams and internal
                 ' members never change the width.
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).BM.Type <> SteelBeamType.IBeam Then
-                    Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).BM.D)
+                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
+                    Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).SteelSection.D)
                 End If
             Next
         End If
@@ -156,8 +156,8 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).BM.Type <> SteelBeamType.IBeam Then
-                    Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).BM.D)
+                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
+                    Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).SteelSection.D)
                 End If
             Next
         End If
@@ -168,10 +168,10 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).BM.Type <> SteelBeamType.IBeam Then
+                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
                     ' Takes the larger of the concrete circle and the beam's own perimeter;
                     ' perimeters are not summed.
-                    Answer = Math.Max(Answer, steelBeamPerimeter(PositionedBeams(ibeam - 1).BM))
+                    Answer = Math.Max(Answer, steelBeamPerimeter(PositionedBeams(ibeam - 1).SteelSection))
                 End If
             Next
         End If
@@ -319,18 +319,18 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.RStop(0).CentreCoord = hc
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt(4 * Along / Math.PI)
         SectionConcreteSection.RStop(0).Bar.Name = nameLong
-        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Bar.SteelArea = Along
         SectionConcreteSection.RStop(0).Position2 = Nlong
         SectionConcreteSection.RStop(0).CentreCoord = hc
         SectionConcreteSection.RStop(0).Cclear = hcClear
         SectionConcreteSection.ClearanceType = ClearanceType
 
         ' The bottom set repeats the top set, so the ring carries the same bars on both faces.
-        SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt(4 * Along / Math.PI)
         SectionConcreteSection.RSbot(0).Bar.Name = nameLong
-        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = Along
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = hc
 
@@ -367,7 +367,7 @@ Friend Class ConcreteCirHoSec
         D = concretesection.Height
         D0 = concretesection.Dinside
         hc = concretesection.RStop(0).CentreCoord
-        Along = concretesection.RStop(0).Bar.Ast
+        Along = concretesection.RStop(0).Bar.SteelArea
         Nlong = concretesection.RStop(0).Position2
         nameLong = concretesection.RStop(0).Bar.Name
         Atrans = concretesection.Rv.Ast
@@ -461,7 +461,7 @@ Friend Class ConcreteCirHoSec
             If hasSteelBeams And PositionedBeams.Count > 0 Then
                 Dim descSteel As String = ""
                 For iStl = 1 To PositionedBeams.Count
-                    descSteel = descSteel & ", " & PositionedBeams(iStl - 1).BM.DES
+                    descSteel = descSteel & ", " & PositionedBeams(iStl - 1).SteelSection.DES
                 Next
                 Summary = "Composite Hollow Circular Concrete"
             Else
@@ -488,7 +488,7 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams And PositionedBeams.Count > 0 Then
             Dim descSteel As String = ""
             For iStl = 1 To PositionedBeams.Count
-                descSteel = descSteel & ", " & PositionedBeams(iStl - 1).BM.DES
+                descSteel = descSteel & ", " & PositionedBeams(iStl - 1).SteelSection.DES
             Next
             Answer(0, 1) = "Composite Hollow Circular Concrete section with" & descSteel
         Else
@@ -740,7 +740,7 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For iBeam = 1 To nBeams
-                Answer = Answer + Steel(0).g * PositionedBeams(iBeam - 1).BM.A
+                Answer = Answer + Steel(0).g * PositionedBeams(iBeam - 1).SteelSection.A
             Next
         End If
         Return Answer / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
@@ -782,7 +782,7 @@ Friend Class ConcreteCirHoSec
 
         If hasSteelBeams Then
             For iSection = 1 To PositionedBeams.Count
-                Dim beam = PositionedBeams(iSection - 1).BM
+                Dim beam = PositionedBeams(iSection - 1).SteelSection
                 Dim matIBeam = New steel01
                 matIBeam.id = materialId + 2 + iSection
                 matIBeam.inputsteel(beam.Fy * conveC, beam.E * convE)

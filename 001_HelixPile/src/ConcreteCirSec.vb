@@ -109,17 +109,17 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             Dim FI As Single
             For i As Integer = 1 To n
-                Ej = PositionedBeams(i - 1).BM.E
-                Ix = PositionedBeams(i - 1).BM.Ixx
-                Iy = PositionedBeams(i - 1).BM.Iyy
+                Ej = PositionedBeams(i - 1).SteelSection.E
+                Ix = PositionedBeams(i - 1).SteelSection.Ixx
+                Iy = PositionedBeams(i - 1).SteelSection.Iyy
                 ' Rotation is taken in degrees and converted to radians. At 0° the rotated term
                 ' gives Ix. At 90°, cos(180°) = −1 and it gives Iy. At 45° it gives the mean
                 ' (Ix+Iy)/2.
-                FI = PositionedBeams(i - 1).BM.Rotation / 360 * Math.PI * 2
-                Aj = PositionedBeams(i - 1).BM.A
+                FI = PositionedBeams(i - 1).SteelSection.Rotation / 360 * Math.PI * 2
+                Aj = PositionedBeams(i - 1).SteelSection.A
 
                 Ieq = Ieq +
-                       (Ej / Ec * ((Ix + Iy) / 2 + (Ix - Iy) / 2 * Math.Cos(2 * FI) + Aj * PositionedBeams(i - 1).y ^ 2))
+                       (Ej / Ec * ((Ix + Iy) / 2 + (Ix - Iy) / 2 * Math.Cos(2 * FI) + Aj * PositionedBeams(i - 1).CentroidY ^ 2))
             Next
         End If
 
@@ -138,8 +138,8 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
-                    t = PositionedBeams(i - 1).BM.E
-                    Aeq = Aeq + t / Ec * PositionedBeams(i - 1).BM.A
+                    t = PositionedBeams(i - 1).SteelSection.E
+                    Aeq = Aeq + t / Ec * PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -163,7 +163,7 @@ Friend Class ConcreteCirSec
             'area of sub-beam
             NN = PositionedBeams.Count
             For i = 1 To NN
-                A = A + Steel(0).g * PositionedBeams(i - 1).BM.A
+                A = A + Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
         ' Project3D.DesignSections(0) must exist. If water unit weight times ConvG is zero, the
@@ -182,7 +182,7 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
-                    Aeq = Aeq + PositionedBeams(i - 1).BM.A
+                    Aeq = Aeq + PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -238,8 +238,8 @@ Friend Class ConcreteCirSec
 
                     ' Type 0 beams are skipped; GenerateSection builds type 0 as an I-beam. Only
                     ' external beams can raise the reported diameter above D.
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
-                        previous = Math.Max(previous, PositionedBeams(i - 1).BM.D)
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                        previous = Math.Max(previous, PositionedBeams(i - 1).SteelSection.D)
                     End If
 
                 End If
@@ -260,8 +260,8 @@ Friend Class ConcreteCirSec
 
                 If (Not (PositionedBeams(i - 1).IsInternal)) Then
 
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
-                        previous = Math.Max(previous, PositionedBeams(i - 1).BM.D)
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                        previous = Math.Max(previous, PositionedBeams(i - 1).SteelSection.D)
                     End If
                 End If
             Next
@@ -279,10 +279,10 @@ Friend Class ConcreteCirSec
             For i As Integer = 1 To n
 
                 If (Not (PositionedBeams(i - 1).IsInternal)) Then
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                         ' The result is the larger of πD and each external, non-type-0 beam
                         ' perimeter, not their sum. D=50 alone gives ≈157.1.
-                        previous = Math.Max(previous, steelBeamPerimeter(PositionedBeams(i - 1).BM))
+                        previous = Math.Max(previous, steelBeamPerimeter(PositionedBeams(i - 1).SteelSection))
                     End If
                 End If
             Next
@@ -534,9 +534,9 @@ Friend Class ConcreteCirSec
         ' in the new ConcreteSection.
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt((4 * Along) / Math.PI)
         SectionConcreteSection.RStop(0).Bar.Name = nameLong
-        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Bar.SteelArea = Along
         SectionConcreteSection.RStop(0).Position2 = Nlong
         SectionConcreteSection.RStop(0).CentreCoord = hc
 
@@ -545,9 +545,9 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.ClearanceType = ClearanceType
 
         ' The bar ring is given to the bottom set with the same values as the top set.
-        SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt((4 * Along) / Math.PI)
         SectionConcreteSection.RSbot(0).Bar.Name = nameLong
-        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = Along
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
@@ -591,7 +591,7 @@ Friend Class ConcreteCirSec
         D = concretesection.Height
         hc = concretesection.RStop(0).CentreCoord
 
-        Along = concretesection.RStop(0).Bar.Ast
+        Along = concretesection.RStop(0).Bar.SteelArea
         Nlong = concretesection.RStop(0).Position2
 
         nameLong = concretesection.RStop(0).Bar.Name
@@ -717,7 +717,7 @@ Friend Class ConcreteCirSec
         If SectionConcreteSection.SteelBMS.Count > 0 Then
             If SectionConcreteSection.HasSteelBeams Then
                 For Each SBM As PositionedSteelBeam In SectionConcreteSection.SteelBMS
-                    If SBM.BM.Type <> 1 And SBM.BM.Type <> 5 Then NSteels = False : Exit For
+                    If SBM.SteelSection.Type <> 1 And SBM.SteelSection.Type <> 5 Then NSteels = False : Exit For
                 Next
             End If
         End If
@@ -789,7 +789,7 @@ Friend Class ConcreteCirSec
         hasSteelBeams = True
         Dim bb As New PositionedSteelBeam
 
-        bb.BM = beam 'locazione della trave di acciaio
+        bb.SteelSection = beam 'locazione della trave di acciaio
         bb.IsInternal = internal
         PositionedBeams.Add(bb)
 
@@ -808,7 +808,7 @@ Friend Class ConcreteCirSec
                 Dim T As String = ""
                 Dim m As Integer = PositionedBeams.Count
                 For i As Integer = 1 To m
-                    T &= ", " & PositionedBeams(i - 1).BM.DES
+                    T &= ", " & PositionedBeams(i - 1).SteelSection.DES
                 Next
                 S = "Composite Circular Concrete"
             Else
@@ -838,7 +838,7 @@ Friend Class ConcreteCirSec
             Dim T As String = ""
             Dim m As Integer = PositionedBeams.Count
             For i As Integer = 1 To m
-                T &= ", " & PositionedBeams(i - 1).BM.DES
+                T &= ", " & PositionedBeams(i - 1).SteelSection.DES
             Next
 
             string1(0, 1) = "Composite Circular Concrete section with" & T
@@ -1204,7 +1204,7 @@ Friend Class ConcreteCirSec
             Dim nosb As Integer = PositionedBeams.Count
 
             For bten As Integer = 1 To nosb
-                Dim beam As SteelBeam = PositionedBeams(bten - 1).BM
+                Dim beam As SteelBeam = PositionedBeams(bten - 1).SteelSection
                 'steel 
                 Dim steelMatB As New steel01
                 steelMatB.id = materialId + 2 + bten

@@ -1167,7 +1167,7 @@ Module ConcreteCodeDefaults
                         spacing = Math.Min(spacing, limit)
                         limit = BinaryResources.GetDouble(901) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         spacing = Math.Min(spacing, limit)
-                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.D, section.RSbot(BinaryResources.GetInt(1)).Bar.D)
+                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.Diameter, section.RSbot(BinaryResources.GetInt(1)).Bar.Diameter)
                         spacing = Math.Min(spacing, limit)
                         barLimit = BinaryResources.GetDouble(111) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         barLimit = Math.Max(barLimit, section.ShearRebar.Diameter)
@@ -1183,7 +1183,7 @@ Module ConcreteCodeDefaults
                         spacing = Math.Min(spacing, limit)
                         limit = BinaryResources.GetDouble(494) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         spacing = Math.Min(spacing, limit)
-                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.D, section.RSbot(BinaryResources.GetInt(1)).Bar.D)
+                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.Diameter, section.RSbot(BinaryResources.GetInt(1)).Bar.Diameter)
                         spacing = Math.Min(spacing, limit)
                         barLimit = BinaryResources.GetDouble(111) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         barLimit = Math.Max(barLimit, section.ShearRebar.Diameter)
@@ -1298,11 +1298,11 @@ Module ConcreteCodeDefaults
                 If isTop Then
                     cover = section.RStop(BinaryResources.GetInt(1)).CentreCoord
                     barArea = section.RStop(BinaryResources.GetInt(1)).SteelArea
-                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.D
+                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.Diameter
                 Else
                     cover = section.RSbot(BinaryResources.GetInt(1)).CentreCoord
                     barArea = section.RSbot(BinaryResources.GetInt(1)).SteelArea
-                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.D
+                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.Diameter
                 End If
                 effectiveDepth = totalHeight - cover
                 sectionWidth *= project.Span
@@ -1415,11 +1415,11 @@ Module ConcreteCodeDefaults
                 If isTop Then
                     cover = section.RStop(BinaryResources.GetInt(1)).CentreCoord
                     barArea = section.RStop(BinaryResources.GetInt(1)).SteelArea
-                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.D
+                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.Diameter
                 Else
                     cover = section.RSbot(BinaryResources.GetInt(1)).CentreCoord
                     barArea = section.RSbot(BinaryResources.GetInt(1)).SteelArea
-                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.D
+                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.Diameter
                 End If
                 effectiveDepth = totalHeight - cover
                 sectionWidth *= project.Span

@@ -122,16 +122,16 @@ Friend Class ConcreteRecSec
             Dim Ixx, Iyy, Teta, A As Single
             Ec = Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
-                Em = PositionedBeams(i - 1).BM.E
-                Ixx = PositionedBeams(i - 1).BM.Ixx
-                Iyy = PositionedBeams(i - 1).BM.Iyy
-                Teta = PositionedBeams(i - 1).BM.Rotation / 360 * Pi * 2
-                A = PositionedBeams(i - 1).BM.A
+                Em = PositionedBeams(i - 1).SteelSection.E
+                Ixx = PositionedBeams(i - 1).SteelSection.Ixx
+                Iyy = PositionedBeams(i - 1).SteelSection.Iyy
+                Teta = PositionedBeams(i - 1).SteelSection.Rotation / 360 * Pi * 2
+                A = PositionedBeams(i - 1).SteelSection.A
                 ' Each beam is converted to concrete by the modular ratio Em/Ec. Its own inertia
                 ' is rotated by Teta, and A*y^2 shifts it to the section axis. For example, Em/Ec
                 ' = 200000/25000 = 8 turns a beam adding 10 into 80. At Rotation 0 the bracket
                 ' gives Ixx, and at 90 it gives Iyy, since cos(pi) = -1.
-                Ieq += Em / Ec * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * Teta) + A * PositionedBeams(i - 1).y ^ 2)
+                Ieq += Em / Ec * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * Teta) + A * PositionedBeams(i - 1).CentroidY ^ 2)
             Next
         End If
 
@@ -147,15 +147,15 @@ Friend Class ConcreteRecSec
             Dim Ixx, Iyy, Teta, A As Single
             Ec = Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
-                Em = PositionedBeams(i - 1).BM.E
-                Ixx = PositionedBeams(i - 1).BM.Ixx
-                Iyy = PositionedBeams(i - 1).BM.Iyy
+                Em = PositionedBeams(i - 1).SteelSection.E
+                Ixx = PositionedBeams(i - 1).SteelSection.Ixx
+                Iyy = PositionedBeams(i - 1).SteelSection.Iyy
                 ' The extra quarter turn gives the other principal axis, so at Rotation 0 the
                 ' bracket yields Iyy instead of Ixx.
-                Teta = Pi / 2 + PositionedBeams(i - 1).BM.Rotation / 360 * Pi * 2
-                A = PositionedBeams(i - 1).BM.A
+                Teta = Pi / 2 + PositionedBeams(i - 1).SteelSection.Rotation / 360 * Pi * 2
+                A = PositionedBeams(i - 1).SteelSection.A
 
-                Ieq += Em / Ec * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * Teta) + A * PositionedBeams(i - 1).y ^ 2)
+                Ieq += Em / Ec * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * Teta) + A * PositionedBeams(i - 1).CentroidY ^ 2)
 
             Next
         End If
@@ -177,8 +177,8 @@ Friend Class ConcreteRecSec
                 If PositionedBeams(i - 1).IsInternal = True Then
                     Continue For
                 End If
-                Em = PositionedBeams(i - 1).BM.E
-                Aeq += Em / Ec * PositionedBeams(i - 1).BM.A
+                Em = PositionedBeams(i - 1).SteelSection.E
+                Aeq += Em / Ec * PositionedBeams(i - 1).SteelSection.A
             Next
 
         End If
@@ -195,7 +195,7 @@ Friend Class ConcreteRecSec
                 End If
                 ' The bearing area adds raw steel area with no modular ratio, again skipping
                 ' internal beams.
-                Aeq += PositionedBeams(i - 1).BM.A
+                Aeq += PositionedBeams(i - 1).SteelSection.A
             Next
 
         End If
@@ -228,10 +228,10 @@ Friend Class ConcreteRecSec
                     Continue For
                 End If
                 ' Beams of null_Section type do not widen the outline.
-                If PositionedBeams(i - 1).BM.Type = Section_Type.null_Section Then
+                If PositionedBeams(i - 1).SteelSection.Type = Section_Type.null_Section Then
                     Continue For
                 End If
-                D_ = Math.Max(D_, PositionedBeams(i - 1).BM.D)
+                D_ = Math.Max(D_, PositionedBeams(i - 1).SteelSection.D)
             Next
         End If
         Return D_
@@ -245,10 +245,10 @@ Friend Class ConcreteRecSec
                 If PositionedBeams(i - 1).IsInternal = True Then
                     Continue For
                 End If
-                If PositionedBeams(i - 1).BM.Type = Section_Type.null_Section Then
+                If PositionedBeams(i - 1).SteelSection.Type = Section_Type.null_Section Then
                     Continue For
                 End If
-                D_ = Math.Max(D_, PositionedBeams(i - 1).BM.D)
+                D_ = Math.Max(D_, PositionedBeams(i - 1).SteelSection.D)
             Next
         End If
         Return D_
@@ -261,12 +261,12 @@ Friend Class ConcreteRecSec
                 If PositionedBeams(i - 1).IsInternal = True Then
                     Continue For
                 End If
-                If PositionedBeams(i - 1).BM.Type = Section_Type.null_Section Then
+                If PositionedBeams(i - 1).SteelSection.Type = Section_Type.null_Section Then
                     Continue For
                 End If
                 ' The result is the larger of the rectangle perimeter and any outer beam's
                 ' perimeter, not their sum.
-                P = Math.Max(P, InterfaceAdditionalFunctions.steelBeamPerimeter(PositionedBeams(i - 1).BM))
+                P = Math.Max(P, InterfaceAdditionalFunctions.steelBeamPerimeter(PositionedBeams(i - 1).SteelSection))
             Next
         End If
         Return P
@@ -519,19 +519,19 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.WebThickness = Me.W
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).Bar.D = Me.DlongTop
+        SectionConcreteSection.RStop(0).Bar.Diameter = Me.DlongTop
         SectionConcreteSection.RStop(0).Bar.Name = Me.NameLongTop
         ' Area from diameter, where D = 20 gives 314.16. The top and bottom sets both use hcH as
         ' cover.
-        SectionConcreteSection.RStop(0).Bar.Ast = (Me.DlongTop ^ 2) * Math.PI / 4
+        SectionConcreteSection.RStop(0).Bar.SteelArea = (Me.DlongTop ^ 2) * Math.PI / 4
         SectionConcreteSection.RStop(0).Position2 = Me.NlongTop
         SectionConcreteSection.RStop(0).CentreCoord = Me.hcH
 
         ReDim SectionConcreteSection.RSbot(0)
         SectionConcreteSection.RSbot(0) = New ReinforcementSet
-        SectionConcreteSection.RSbot(0).Bar.D = Me.DlongBottom
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Me.DlongBottom
         SectionConcreteSection.RSbot(0).Bar.Name = Me.NameLongBottom
-        SectionConcreteSection.RSbot(0).Bar.Ast = (Me.DlongBottom ^ 2) * Math.PI / 4
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = (Me.DlongBottom ^ 2) * Math.PI / 4
         SectionConcreteSection.RSbot(0).Position2 = Me.NlongBottom
         SectionConcreteSection.RSbot(0).CentreCoord = Me.hcH
 
@@ -580,19 +580,19 @@ Friend Class ConcreteRecSec
 
         ' Only the first top and bottom sets are read, so RStop and RSbot must each hold at least
         ' one entry. Cover and clear cover come from the top set.
-        Me.DlongTop = concretesection.RStop(0).Bar.D
+        Me.DlongTop = concretesection.RStop(0).Bar.Diameter
         Me.NameLongTop = concretesection.RStop(0).Bar.Name
         ' The diameter is recomputed from the bar area, so it overrides the R.D read two lines
         ' above. For example, Ast = 314.16 gives D = 20.
-        Me.DlongTop = Math.Sqrt(concretesection.RStop(0).Bar.Ast * 4 / System.Math.PI)
+        Me.DlongTop = Math.Sqrt(concretesection.RStop(0).Bar.SteelArea * 4 / System.Math.PI)
 
         Me.NlongTop = concretesection.RStop(0).Position2
         Me.hcH = concretesection.RStop(0).CentreCoord
 
-        Me.DlongBottom = concretesection.RSbot(0).Bar.D
+        Me.DlongBottom = concretesection.RSbot(0).Bar.Diameter
         Me.NameLongBottom = concretesection.RSbot(0).Bar.Name
         ' As for the top bars, the diameter comes from Ast rather than R.D.
-        Me.DlongBottom = Math.Sqrt(concretesection.RSbot(0).Bar.Ast * 4 / System.Math.PI)
+        Me.DlongBottom = Math.Sqrt(concretesection.RSbot(0).Bar.SteelArea * 4 / System.Math.PI)
         Me.NlongBottom = concretesection.RSbot(0).Position2
         Me.hcW = concretesection.RSbot(0).CentreCoord
 
@@ -739,7 +739,7 @@ Friend Class ConcreteRecSec
                 Dim Des As String
                 Des = ""
                 For i = 1 To PositionedBeams.Count
-                    Des &= ", " & PositionedBeams(i - 1).BM.DES
+                    Des &= ", " & PositionedBeams(i - 1).SteelSection.DES
                 Next
                 Return "Composite Rectangular Concrete"
             Else
@@ -770,7 +770,7 @@ Friend Class ConcreteRecSec
             Dim Des As String
             Des = ""
             For i = 1 To PositionedBeams.Count
-                Des &= ", " & PositionedBeams(i - 1).BM.DES
+                Des &= ", " & PositionedBeams(i - 1).SteelSection.DES
             Next
             DESs(0, 1) = "Composite Rectangu Concrete " & " with" & Des
         Else
@@ -970,7 +970,7 @@ Friend Class ConcreteRecSec
         Dim m As Double = W * H * Concrete(ConcreteId).g
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                m = m + Steel(0).g * PositionedBeams(i - 1).BM.A
+                m = m + Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
         ' Concrete weight uses the gross W*H, and every beam adds Steel(0).g times its area,
@@ -1023,7 +1023,7 @@ Friend Class ConcreteRecSec
 
         If Me.hasSteelBeams Then
             For ib = 1 To PositionedBeams.Count
-                Dim sB As SteelBeam = PositionedBeams(ib - 1).BM
+                Dim sB As SteelBeam = PositionedBeams(ib - 1).SteelSection
 
                 Dim ConfstDetailingsteel_ As New steel01
                 ' Beam materials start after the three fixed ids. A beam whose Type matches none

@@ -41,9 +41,9 @@ Public Class ConformingPolySurface
         mesh3d.ReadMesh(UnitConversions.ErrorMessage)
         For i = 0 To mesh3d.TriangleLinearElements.Count - 1
             Dim p1, p2, p3 As surfacePoint
-            p1 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).N1.x, mesh3d.TriangleLinearElements(i).N1.y, mesh3d.TriangleLinearElements(i).N1.z)
-            p2 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).N2.x, mesh3d.TriangleLinearElements(i).N2.y, mesh3d.TriangleLinearElements(i).N2.z)
-            p3 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).N3.x, mesh3d.TriangleLinearElements(i).N3.y, mesh3d.TriangleLinearElements(i).N3.z)
+            p1 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node1.x, mesh3d.TriangleLinearElements(i).Node1.y, mesh3d.TriangleLinearElements(i).Node1.z)
+            p2 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node2.x, mesh3d.TriangleLinearElements(i).Node2.y, mesh3d.TriangleLinearElements(i).Node2.z)
+            p3 = New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node3.x, mesh3d.TriangleLinearElements(i).Node3.y, mesh3d.TriangleLinearElements(i).Node3.z)
             meshTriangles.Add(New surfaceTriangle(0, p1, p2, p3))
         Next
     End Sub
@@ -78,17 +78,17 @@ Public Class ConformingPolySurface
         For i = 0 To mesh3d.TriangleLinearElements.Count - 1
             Dim p1, p2, p3 As surfacePoint
             p1 = New surfacePoint(0,
-                                   mesh3d.TriangleLinearElements(i).N1.x,
-                                   mesh3d.TriangleLinearElements(i).N1.y,
-                                   mesh3d.TriangleLinearElements(i).N1.z)
+                                   mesh3d.TriangleLinearElements(i).Node1.x,
+                                   mesh3d.TriangleLinearElements(i).Node1.y,
+                                   mesh3d.TriangleLinearElements(i).Node1.z)
             p2 = New surfacePoint(0,
-                                   mesh3d.TriangleLinearElements(i).N2.x,
-                                   mesh3d.TriangleLinearElements(i).N2.y,
-                                   mesh3d.TriangleLinearElements(i).N2.z)
+                                   mesh3d.TriangleLinearElements(i).Node2.x,
+                                   mesh3d.TriangleLinearElements(i).Node2.y,
+                                   mesh3d.TriangleLinearElements(i).Node2.z)
             p3 = New surfacePoint(0,
-                                   mesh3d.TriangleLinearElements(i).N3.x,
-                                   mesh3d.TriangleLinearElements(i).N3.y,
-                                   mesh3d.TriangleLinearElements(i).N3.z)
+                                   mesh3d.TriangleLinearElements(i).Node3.x,
+                                   mesh3d.TriangleLinearElements(i).Node3.y,
+                                   mesh3d.TriangleLinearElements(i).Node3.z)
             p1.Z = surface.SurfaceElevationAtHorPoint(p1.X, p1.Y, constractor_zuser)
             p2.Z = surface.SurfaceElevationAtHorPoint(p2.X, p2.Y, constractor_zuser)
             p3.Z = surface.SurfaceElevationAtHorPoint(p3.X, p3.Y, constractor_zuser)

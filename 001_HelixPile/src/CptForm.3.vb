@@ -12,14 +12,14 @@ Partial Public Class CptForm
             Case 0
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(236)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StartDepth)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StartDepth)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StartDepth = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StartDepth = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -28,14 +28,14 @@ Partial Public Class CptForm
             Case 1
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(236)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).EndDepth)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).EndDepth)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).EndDepth = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).EndDepth = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -44,14 +44,14 @@ Partial Public Class CptForm
             Case 2
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).Color)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).Color)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).Color = CInt(newValue)
+                        _cptRecords(boringIndex).LogPoints(rowIndex).Color = CInt(newValue)
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -60,14 +60,14 @@ Partial Public Class CptForm
             Case 3
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanQt)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanQt)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanQt = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanQt = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -76,14 +76,14 @@ Partial Public Class CptForm
             Case 4
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanFriction)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanFriction)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanFriction = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanFriction = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -92,14 +92,14 @@ Partial Public Class CptForm
             Case 5
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanPhi)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanPhi)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanPhi = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanPhi = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -108,14 +108,14 @@ Partial Public Class CptForm
             Case 6
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanSu)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanSu)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanSu = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanSu = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -124,14 +124,14 @@ Partial Public Class CptForm
             Case 7
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanGamma)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanGamma)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanGamma = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanGamma = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -140,14 +140,14 @@ Partial Public Class CptForm
             Case 8
                 minValue = NumericConstants.GetDouble(9)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanOCR)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanOCR)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanOCR = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanOCR = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -156,14 +156,14 @@ Partial Public Class CptForm
             Case 9
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanEs)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanEs)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanEs = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanEs = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -172,14 +172,14 @@ Partial Public Class CptForm
             Case 10
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanDr)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanDr)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanDr = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanDr = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -188,14 +188,14 @@ Partial Public Class CptForm
             Case 11
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanN60)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanN60)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanN60 = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanN60 = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -204,14 +204,14 @@ Partial Public Class CptForm
             Case 12
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanIc)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanIc)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanIc = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanIc = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -220,14 +220,14 @@ Partial Public Class CptForm
             Case 13
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanG0)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanG0)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanG0 = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanG0 = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -236,14 +236,14 @@ Partial Public Class CptForm
             Case 14
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanKsbt)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanKsbt)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanKsbt = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanKsbt = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -252,14 +252,14 @@ Partial Public Class CptForm
             Case 15
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanSuRatio)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanSuRatio)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanSuRatio = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanSuRatio = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -268,27 +268,27 @@ Partial Public Class CptForm
             Case 16
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).MeanM)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).MeanM)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).MeanM = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).MeanM = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
                     ResultsGrid(colIndex, rowIndex).Value = oldText
                 End Try
             Case 17
-                oldText = _cptRecords(boringIndex).Layers(rowIndex).SBTnDescription
+                oldText = _cptRecords(boringIndex).LogPoints(rowIndex).SBTnDescription
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newText = CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString()
-                    _cptRecords(boringIndex).Layers(rowIndex).SBTnDescription = newText
+                    _cptRecords(boringIndex).LogPoints(rowIndex).SBTnDescription = newText
                     ResultsGrid(colIndex, rowIndex).Value = newText
                 Catch ex As Exception
                     ResultsGrid(colIndex, rowIndex).Value = oldText
@@ -296,14 +296,14 @@ Partial Public Class CptForm
             Case 18
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).SBTn)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).SBTn)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).SBTn = CInt(newValue)
+                        _cptRecords(boringIndex).LogPoints(rowIndex).SBTn = CInt(newValue)
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -312,14 +312,14 @@ Partial Public Class CptForm
             Case 19
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevSu)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevSu)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevSu = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevSu = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -328,14 +328,14 @@ Partial Public Class CptForm
             Case 20
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevPhi)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevPhi)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevPhi = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevPhi = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -344,14 +344,14 @@ Partial Public Class CptForm
             Case 21
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevDr)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevDr)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevDr = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevDr = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -360,14 +360,14 @@ Partial Public Class CptForm
             Case 22
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevQt)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevQt)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevQt = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevQt = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -376,14 +376,14 @@ Partial Public Class CptForm
             Case 23
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevOCR)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevOCR)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevOCR = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevOCR = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -392,14 +392,14 @@ Partial Public Class CptForm
             Case 24
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevN60)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevN60)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevN60 = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevN60 = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -408,14 +408,14 @@ Partial Public Class CptForm
             Case 25
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevM)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevM)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevM = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevM = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -424,14 +424,14 @@ Partial Public Class CptForm
             Case 26
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevKsbt)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevKsbt)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevKsbt = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevKsbt = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -440,14 +440,14 @@ Partial Public Class CptForm
             Case 27
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevGamma)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevGamma)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevGamma = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevGamma = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -456,14 +456,14 @@ Partial Public Class CptForm
             Case 28
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevFriction)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevFriction)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevFriction = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevFriction = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -472,14 +472,14 @@ Partial Public Class CptForm
             Case 29
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevG0)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevG0)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevG0 = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevG0 = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -488,14 +488,14 @@ Partial Public Class CptForm
             Case 30
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevSuRatio)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevSuRatio)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevSuRatio = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevSuRatio = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception
@@ -504,14 +504,14 @@ Partial Public Class CptForm
             Case 31
                 minValue = NumericConstants.GetDouble(8)
                 maxValue = NumericConstants.GetDouble(246)
-                oldText = CStr(_cptRecords(boringIndex).Layers(rowIndex).StdDevEs)
+                oldText = CStr(_cptRecords(boringIndex).LogPoints(rowIndex).StdDevEs)
                 Try
                     Dim cellIndex As Object() = New Object(NumericConstants.GetInt(3) - 1) {}
                     cellIndex(NumericConstants.GetInt(1)) = colIndex
                     cellIndex(NumericConstants.GetInt(0)) = rowIndex
                     newValue = CDbl(CallByName(CallByName(sender, "Item", CallType.Get, cellIndex), "Value", CallType.Get, New Object(NumericConstants.GetInt(1) - 1) {}).ToString())
                     If (If(newValue >= minValue, 0, 1) = NumericConstants.GetInt(1)) And (If(newValue <= maxValue, 0, 1) = NumericConstants.GetInt(1)) Then
-                        _cptRecords(boringIndex).Layers(rowIndex).StdDevEs = newValue
+                        _cptRecords(boringIndex).LogPoints(rowIndex).StdDevEs = newValue
                         ResultsGrid(colIndex, rowIndex).Value = newValue
                     End If
                 Catch ex As Exception

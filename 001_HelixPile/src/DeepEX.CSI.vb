@@ -22,10 +22,10 @@ Partial Module ShearDesign
 
         Public Function ConcreteSection_Return_Number_of_placed_bars(ByRef concrete_section As SectionModule.ConcreteSection, ByRef Demand As SectionXmlHelper.ElementForces, ByRef one_As As Double, ByRef barname As String, ByRef needed_As As Double, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef report As FormulaFormatting.FractionBuilder, ByRef M3 As Boolean, ByRef Is_Component_Of_Column As Boolean, ByRef loading_combinations As ProjectInfoHelper.ProjectInfo2) As Integer
             If Not M3 Then
-                one_As = concrete_section.RSbot(BinaryResources.GetInt(1)).Bar.Ast
+                one_As = concrete_section.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea
                 barname = concrete_section.RSbot(BinaryResources.GetInt(1)).Bar.Name
             Else
-                one_As = concrete_section.RStop(BinaryResources.GetInt(1)).Bar.Ast
+                one_As = concrete_section.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                 barname = concrete_section.RStop(BinaryResources.GetInt(1)).Bar.Name
             End If
 
@@ -304,9 +304,9 @@ Partial Module ShearDesign
                             Dim final_As As Double
 
                             If M3 Then
-                                final_As = (trial_section.RStop(BinaryResources.GetInt(1)).Bar.Ast * min_N_bars)
+                                final_As = (trial_section.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * min_N_bars)
                             Else
-                                final_As = (trial_section.RSbot(BinaryResources.GetInt(1)).Bar.Ast * min_N_bars)
+                                final_As = (trial_section.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea * min_N_bars)
                             End If
 
                             As_req = final_As

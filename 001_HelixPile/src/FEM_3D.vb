@@ -77,9 +77,9 @@ Partial Public Class FEgenericExtrudedVolume3D
 
         'create triangles onsurface
         For i = 0 To mesh3d.TriangleLinearElements.Count - 1
-            meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, mesh3d.TriangleLinearElements(i).N1.x, mesh3d.TriangleLinearElements(i).N1.y, mesh3d.TriangleLinearElements(i).N1.z),
-                                                     New surfacePoint(0, mesh3d.TriangleLinearElements(i).N2.x, mesh3d.TriangleLinearElements(i).N2.y, mesh3d.TriangleLinearElements(i).N2.z),
-                                                     New surfacePoint(0, mesh3d.TriangleLinearElements(i).N3.x, mesh3d.TriangleLinearElements(i).N3.y, mesh3d.TriangleLinearElements(i).N3.z)))
+            meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node1.x, mesh3d.TriangleLinearElements(i).Node1.y, mesh3d.TriangleLinearElements(i).Node1.z),
+                                                     New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node2.x, mesh3d.TriangleLinearElements(i).Node2.y, mesh3d.TriangleLinearElements(i).Node2.z),
+                                                     New surfacePoint(0, mesh3d.TriangleLinearElements(i).Node3.x, mesh3d.TriangleLinearElements(i).Node3.y, mesh3d.TriangleLinearElements(i).Node3.z)))
         Next
     End Sub
 

@@ -162,18 +162,18 @@ Public Class FEfoundationslab3D
         For i = 0 To mesh3D.TriangleLinearElements.Count - 1
             ' An element belongs to the slab when its centroid lies within geotol of the slab
             ' level zc and inside the plan perimeter.
-            If mesh3D.TriangleLinearElements(i).zc <= zc + geotol And mesh3D.TriangleLinearElements(i).zc >= zc - geotol Then
-                If withinperimeter(mesh3D.TriangleLinearElements(i).xc, mesh3D.TriangleLinearElements(i).yc) Then
-                    slabElements.Add(New FElinearTriangle3D(mesh3D.TriangleLinearElements(i).N1.copyme, mesh3D.TriangleLinearElements(i).N2.copyme, mesh3D.TriangleLinearElements(i).N3.copyme))
+            If mesh3D.TriangleLinearElements(i).CentroidZ <= zc + geotol And mesh3D.TriangleLinearElements(i).CentroidZ >= zc - geotol Then
+                If withinperimeter(mesh3D.TriangleLinearElements(i).CentroidX, mesh3D.TriangleLinearElements(i).CentroidY) Then
+                    slabElements.Add(New FElinearTriangle3D(mesh3D.TriangleLinearElements(i).Node1.copyme, mesh3D.TriangleLinearElements(i).Node2.copyme, mesh3D.TriangleLinearElements(i).Node3.copyme))
                     ' Mesh element node ids are 1-based, hence the minus one into the map and
                     ' the plus one back to the FE id. Example: mesh node id 7 with stored
                     ' value 40 becomes slab node 41.
-                    slabElements.Last.N1.id = SlabMeshBinary(slabElements.Last.N1.id - 1) + 1
-                    slabElements.Last.N2.id = SlabMeshBinary(slabElements.Last.N2.id - 1) + 1
-                    slabElements.Last.N3.id = SlabMeshBinary(slabElements.Last.N3.id - 1) + 1
+                    slabElements.Last.Node1.id = SlabMeshBinary(slabElements.Last.Node1.id - 1) + 1
+                    slabElements.Last.Node2.id = SlabMeshBinary(slabElements.Last.Node2.id - 1) + 1
+                    slabElements.Last.Node3.id = SlabMeshBinary(slabElements.Last.Node3.id - 1) + 1
                     ' Element ids run consecutively from the incoming EleId plus one.
                     ' recordResultsOPENSEES and importOutputOPENSEES rely on that.
-                    slabElements.Last.eleId = EleId + 1
+                    slabElements.Last.ElementId = EleId + 1
                     EleId += 1
                 End If
             End If
@@ -440,9 +440,9 @@ Public Class FEfoundationslab3D
         For i = 0 To slabElements.Count - 1
             ' each node 1/3 of the area of the element
             Dim qweightTriangle As Double = (slabElements(i).area / 3) * g * h
-            PrintLine(1, "load " & slabElements(i).N1.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
-            PrintLine(1, "load " & slabElements(i).N2.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
-            PrintLine(1, "load " & slabElements(i).N3.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
+            PrintLine(1, "load " & slabElements(i).Node1.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
+            PrintLine(1, "load " & slabElements(i).Node2.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
+            PrintLine(1, "load " & slabElements(i).Node3.id & " " & 0 & " " & 0 & " " & -qweightTriangle & " " & 0 & " " & 0 & " " & 0)
         Next
     End Sub
     ''' <summary>
@@ -458,7 +458,7 @@ Public Class FEfoundationslab3D
         PrintLine(1, "}")
         PrintLine(1, "close $Disp")
         PrintLine(1, "set stress  [ open " & """" & tclsaveDir.Replace("\", "/") & "stressPilegroupFEM" & PilegroupId & "stg" & stgId & ".txt" & """" & " w+]")
-        PrintLine(1, "for {set i " & slabElements(0).eleId & "} {$i < " & slabElements.Last.eleId + 1 & "} {incr i} {")
+        PrintLine(1, "for {set i " & slabElements(0).ElementId & "} {$i < " & slabElements.Last.ElementId + 1 & "} {incr i} {")
         PrintLine(1, "puts $stress [eleResponse $i  stresses]")
         PrintLine(1, "}")
         PrintLine(1, "close $stress")
@@ -654,35 +654,35 @@ Public Class FEfoundationslab3D
         count = 0
         For i = 0 To slabElements.Count - 1
             'top
-            mesh3d.indices(count) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.indices(count + 1) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 2) = gidtomeshid(slabElements(i).N3.id)
+            mesh3d.indices(count) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.indices(count + 1) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 2) = gidtomeshid(slabElements(i).Node3.id)
             'bottom
-            mesh3d.indices(count + 3) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count 'anticlockwise orientation because in open3mod top render is not visible due to cull face 
-            mesh3d.indices(count + 4) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 5) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
+            mesh3d.indices(count + 3) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count 'anticlockwise orientation because in open3mod top render is not visible due to cull face 
+            mesh3d.indices(count + 4) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 5) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
             'sides
             'side 1-2
-            mesh3d.indices(count + 6) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 7) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 8) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 9) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 10) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 11) = gidtomeshid(slabElements(i).N1.id)
+            mesh3d.indices(count + 6) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 7) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 8) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 9) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 10) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 11) = gidtomeshid(slabElements(i).Node1.id)
             'side 1-3
-            mesh3d.indices(count + 12) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 13) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.indices(count + 14) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 15) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 16) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 17) = gidtomeshid(slabElements(i).N1.id)
+            mesh3d.indices(count + 12) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 13) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.indices(count + 14) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 15) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 16) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 17) = gidtomeshid(slabElements(i).Node1.id)
             'side 2-3
-            mesh3d.indices(count + 18) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 19) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.indices(count + 20) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 21) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 22) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 23) = gidtomeshid(slabElements(i).N2.id)
+            mesh3d.indices(count + 18) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 19) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.indices(count + 20) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 21) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 22) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 23) = gidtomeshid(slabElements(i).Node2.id)
             count = count + 24
         Next
         'wires
@@ -692,24 +692,24 @@ Public Class FEfoundationslab3D
         mesh3d.Wireindices = System.Array.CreateInstance(GetType(Integer), 2 * 3 * 3 * slabElements.Count)
         count = 0
         For i = 0 To slabElements.Count - 1
-            mesh3d.Wireindices(count) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 1) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 2) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 3) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 4) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 5) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 6) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 7) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 8) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 9) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 10) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 11) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 12) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 13) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 14) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 15) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 16) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 17) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
+            mesh3d.Wireindices(count) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 1) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 2) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 3) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 4) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 5) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 6) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 7) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 8) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 9) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 10) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 11) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 12) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 13) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 14) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 15) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 16) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 17) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
             count = count + 18
         Next
         graphicObject3D = mesh3d
@@ -813,35 +813,35 @@ Public Class FEfoundationslab3D
         count = 0
         For i = 0 To slabElements.Count - 1
             'top
-            mesh3d.indices(count) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.indices(count + 1) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 2) = gidtomeshid(slabElements(i).N3.id)
+            mesh3d.indices(count) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.indices(count + 1) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 2) = gidtomeshid(slabElements(i).Node3.id)
             'bottom
-            mesh3d.indices(count + 3) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count 'anticlockwise orientation because in open3mod top render is not visible due to cull face 
-            mesh3d.indices(count + 4) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 5) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
+            mesh3d.indices(count + 3) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count 'anticlockwise orientation because in open3mod top render is not visible due to cull face 
+            mesh3d.indices(count + 4) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 5) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
             'sides
             'side 1-2
-            mesh3d.indices(count + 6) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 7) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 8) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 9) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 10) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.indices(count + 11) = gidtomeshid(slabElements(i).N1.id)
+            mesh3d.indices(count + 6) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 7) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 8) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 9) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 10) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.indices(count + 11) = gidtomeshid(slabElements(i).Node1.id)
             'side 1-3
-            mesh3d.indices(count + 12) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 13) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.indices(count + 14) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 15) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.indices(count + 16) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 17) = gidtomeshid(slabElements(i).N1.id)
+            mesh3d.indices(count + 12) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 13) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.indices(count + 14) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 15) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.indices(count + 16) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 17) = gidtomeshid(slabElements(i).Node1.id)
             'side 2-3
-            mesh3d.indices(count + 18) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 19) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.indices(count + 20) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 21) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.indices(count + 22) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.indices(count + 23) = gidtomeshid(slabElements(i).N2.id)
+            mesh3d.indices(count + 18) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 19) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.indices(count + 20) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 21) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.indices(count + 22) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.indices(count + 23) = gidtomeshid(slabElements(i).Node2.id)
             count = count + 24
         Next
         'wires
@@ -849,24 +849,24 @@ Public Class FEfoundationslab3D
         mesh3d.Wireindices = System.Array.CreateInstance(GetType(Integer), 2 * 3 * 3 * slabElements.Count)
         count = 0
         For i = 0 To slabElements.Count - 1
-            mesh3d.Wireindices(count) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 1) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 2) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 3) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 4) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 5) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 6) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 7) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 8) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 9) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 10) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 11) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 12) = gidtomeshid(slabElements(i).N1.id)
-            mesh3d.Wireindices(count + 13) = gidtomeshid(slabElements(i).N1.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 14) = gidtomeshid(slabElements(i).N2.id)
-            mesh3d.Wireindices(count + 15) = gidtomeshid(slabElements(i).N2.id) + slabnodes.Count
-            mesh3d.Wireindices(count + 16) = gidtomeshid(slabElements(i).N3.id)
-            mesh3d.Wireindices(count + 17) = gidtomeshid(slabElements(i).N3.id) + slabnodes.Count
+            mesh3d.Wireindices(count) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 1) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 2) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 3) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 4) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 5) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 6) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 7) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 8) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 9) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 10) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 11) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 12) = gidtomeshid(slabElements(i).Node1.id)
+            mesh3d.Wireindices(count + 13) = gidtomeshid(slabElements(i).Node1.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 14) = gidtomeshid(slabElements(i).Node2.id)
+            mesh3d.Wireindices(count + 15) = gidtomeshid(slabElements(i).Node2.id) + slabnodes.Count
+            mesh3d.Wireindices(count + 16) = gidtomeshid(slabElements(i).Node3.id)
+            mesh3d.Wireindices(count + 17) = gidtomeshid(slabElements(i).Node3.id) + slabnodes.Count
             count = count + 18
         Next
         graphicObject3D = mesh3d
@@ -885,13 +885,13 @@ Public Class FEfoundationslab3D
 
         For i = 0 To slabElements.Count - 1
             Dim ptpoly(2) As Point
-            ptpoly(0).X = Myxo + (slabElements(i).N1.x - MyG.Xmin) * Sclp
+            ptpoly(0).X = Myxo + (slabElements(i).Node1.x - MyG.Xmin) * Sclp
             ' Screen y grows downward, so y is measured down from Ymax.
-            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).N1.y) * Sclp
-            ptpoly(1).X = Myxo + (slabElements(i).N2.x - MyG.Xmin) * Sclp
-            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).N2.y) * Sclp
-            ptpoly(2).X = Myxo + (slabElements(i).N3.x - MyG.Xmin) * Sclp
-            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).N3.y) * Sclp
+            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).Node1.y) * Sclp
+            ptpoly(1).X = Myxo + (slabElements(i).Node2.x - MyG.Xmin) * Sclp
+            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).Node2.y) * Sclp
+            ptpoly(2).X = Myxo + (slabElements(i).Node3.x - MyG.Xmin) * Sclp
+            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).Node3.y) * Sclp
             Dim g2 As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
             g2.AddLines(ptpoly)
             g2.CloseFigure()
@@ -903,9 +903,9 @@ Public Class FEfoundationslab3D
                 If slabfemresults = 1 Then
                     Dim min As Double = PileCapResults.Dxmin
                     Dim max As Double = PileCapResults.Dxmax
-                    Dim val1 As Double = PileCapResults.Dx(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.Dx(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.Dx(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.Dx(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.Dx(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.Dx(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -914,9 +914,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 2 Then
                     Dim min As Double = PileCapResults.Dymin
                     Dim max As Double = PileCapResults.Dymax
-                    Dim val1 As Double = PileCapResults.Dy(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.Dy(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.Dy(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.Dy(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.Dy(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.Dy(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -925,9 +925,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 3 Then
                     Dim min As Double = PileCapResults.Dzmin
                     Dim max As Double = PileCapResults.Dzmax
-                    Dim val1 As Double = PileCapResults.Dz(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.Dz(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.Dz(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.Dz(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.Dz(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.Dz(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -936,9 +936,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 4 Then
                     Dim min As Double = PileCapResults.q1min
                     Dim max As Double = PileCapResults.q1max
-                    Dim val1 As Double = PileCapResults.q1(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.q1(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.q1(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.q1(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.q1(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.q1(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -947,9 +947,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 5 Then
                     Dim min As Double = PileCapResults.q2min
                     Dim max As Double = PileCapResults.q2max
-                    Dim val1 As Double = PileCapResults.q2(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.q2(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.q2(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.q2(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.q2(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.q2(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -958,9 +958,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 6 Then
                     Dim min As Double = PileCapResults.m11min
                     Dim max As Double = PileCapResults.m11max
-                    Dim val1 As Double = PileCapResults.m11(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.m11(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.m11(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.m11(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.m11(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.m11(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -969,9 +969,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 7 Then
                     Dim min As Double = PileCapResults.m22min
                     Dim max As Double = PileCapResults.m22max
-                    Dim val1 As Double = PileCapResults.m22(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.m22(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.m22(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.m22(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.m22(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.m22(slabElements(i).Node3.id - slabnodes(0).id)
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, min, max, False),
                                                                     Coloring.getColor(val2, min, max, False),
                                                                     Coloring.getColor(val3, min, max, False)}
@@ -980,9 +980,9 @@ Public Class FEfoundationslab3D
                 ElseIf slabfemresults = 8 Then
                     Dim max As Double = PileCapResults.Recmax
                     Dim min As Double = PileCapResults.Recmin
-                    Dim val1 As Double = PileCapResults.Reaction(slabElements(i).N1.id - slabnodes(0).id)
-                    Dim val2 As Double = PileCapResults.Reaction(slabElements(i).N2.id - slabnodes(0).id)
-                    Dim val3 As Double = PileCapResults.Reaction(slabElements(i).N3.id - slabnodes(0).id)
+                    Dim val1 As Double = PileCapResults.Reaction(slabElements(i).Node1.id - slabnodes(0).id)
+                    Dim val2 As Double = PileCapResults.Reaction(slabElements(i).Node2.id - slabnodes(0).id)
+                    Dim val3 As Double = PileCapResults.Reaction(slabElements(i).Node3.id - slabnodes(0).id)
                     ' For reactions, min and max are passed in reverse order, which inverts
                     ' the colour scale compared with the other result types.
                     Dim cols() As System.Drawing.Color = New System.Drawing.Color() {Coloring.getColor(val1, max, min, False),
@@ -1001,12 +1001,12 @@ Public Class FEfoundationslab3D
 
         For i = 0 To slabElements.Count - 1
             Dim ptpoly(2) As Point
-            ptpoly(0).X = Myxo + (slabElements(i).N1.x - MyG.Xmin) * Sclp
-            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).N1.y) * Sclp
-            ptpoly(1).X = Myxo + (slabElements(i).N2.x - MyG.Xmin) * Sclp
-            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).N2.y) * Sclp
-            ptpoly(2).X = Myxo + (slabElements(i).N3.x - MyG.Xmin) * Sclp
-            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).N3.y) * Sclp
+            ptpoly(0).X = Myxo + (slabElements(i).Node1.x - MyG.Xmin) * Sclp
+            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).Node1.y) * Sclp
+            ptpoly(1).X = Myxo + (slabElements(i).Node2.x - MyG.Xmin) * Sclp
+            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).Node2.y) * Sclp
+            ptpoly(2).X = Myxo + (slabElements(i).Node3.x - MyG.Xmin) * Sclp
+            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).Node3.y) * Sclp
             Dim g2 As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
             g2.AddLines(ptpoly)
             g2.CloseFigure()
@@ -1020,12 +1020,12 @@ Public Class FEfoundationslab3D
     Friend Sub PlotDeformedMesh(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphSetting, ByRef Sclp As Double, ByRef g As Graphics, ByRef scale As Double)
         For i = 0 To slabElements.Count - 1
             Dim ptpoly(2) As Point
-            ptpoly(0).X = Myxo + (slabElements(i).N1.x + scale * PileCapResults.Dx(slabElements(i).N1.id - slabnodes(0).id) - MyG.Xmin) * Sclp
-            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).N1.y - scale * PileCapResults.Dy(slabElements(i).N1.id - slabnodes(0).id)) * Sclp
-            ptpoly(1).X = Myxo + (slabElements(i).N2.x + scale * PileCapResults.Dx(slabElements(i).N2.id - slabnodes(0).id) - MyG.Xmin) * Sclp
-            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).N2.y - scale * PileCapResults.Dy(slabElements(i).N2.id - slabnodes(0).id)) * Sclp
-            ptpoly(2).X = Myxo + (slabElements(i).N3.x + scale * PileCapResults.Dx(slabElements(i).N3.id - slabnodes(0).id) - MyG.Xmin) * Sclp
-            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).N3.y - scale * PileCapResults.Dy(slabElements(i).N3.id - slabnodes(0).id)) * Sclp
+            ptpoly(0).X = Myxo + (slabElements(i).Node1.x + scale * PileCapResults.Dx(slabElements(i).Node1.id - slabnodes(0).id) - MyG.Xmin) * Sclp
+            ptpoly(0).Y = Myyo + (MyG.Ymax - slabElements(i).Node1.y - scale * PileCapResults.Dy(slabElements(i).Node1.id - slabnodes(0).id)) * Sclp
+            ptpoly(1).X = Myxo + (slabElements(i).Node2.x + scale * PileCapResults.Dx(slabElements(i).Node2.id - slabnodes(0).id) - MyG.Xmin) * Sclp
+            ptpoly(1).Y = Myyo + (MyG.Ymax - slabElements(i).Node2.y - scale * PileCapResults.Dy(slabElements(i).Node2.id - slabnodes(0).id)) * Sclp
+            ptpoly(2).X = Myxo + (slabElements(i).Node3.x + scale * PileCapResults.Dx(slabElements(i).Node3.id - slabnodes(0).id) - MyG.Xmin) * Sclp
+            ptpoly(2).Y = Myyo + (MyG.Ymax - slabElements(i).Node3.y - scale * PileCapResults.Dy(slabElements(i).Node3.id - slabnodes(0).id)) * Sclp
             Dim g2 As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
             g2.AddLines(ptpoly)
             g2.CloseFigure()
@@ -1040,7 +1040,7 @@ Public Class FEfoundationslab3D
         Dim K1, K2, K3 As Double
         For i = 0 To slabElements.Count - 1
             If slabElements(i).PointInTriangle(xc, yc, K1, K2, K3) Then
-                Return K1 * PileCapResults.Dz(slabElements(i).N1.id - slabnodes(0).id) + K2 * PileCapResults.Dz(slabElements(i).N2.id - slabnodes(0).id) + K3 * PileCapResults.Dz(slabElements(i).N3.id - slabnodes(0).id)
+                Return K1 * PileCapResults.Dz(slabElements(i).Node1.id - slabnodes(0).id) + K2 * PileCapResults.Dz(slabElements(i).Node2.id - slabnodes(0).id) + K3 * PileCapResults.Dz(slabElements(i).Node3.id - slabnodes(0).id)
             End If
         Next
         Return 0
@@ -1052,7 +1052,7 @@ Public Class FEfoundationslab3D
         Dim K1, K2, K3 As Double
         For i = 0 To slabElements.Count - 1
             If slabElements(i).PointInTriangle(xc, yc, K1, K2, K3) Then
-                Return K1 * PileCapResults.m11(slabElements(i).N1.id - slabnodes(0).id) + K2 * PileCapResults.m11(slabElements(i).N2.id - slabnodes(0).id) + K3 * PileCapResults.m11(slabElements(i).N3.id - slabnodes(0).id)
+                Return K1 * PileCapResults.m11(slabElements(i).Node1.id - slabnodes(0).id) + K2 * PileCapResults.m11(slabElements(i).Node2.id - slabnodes(0).id) + K3 * PileCapResults.m11(slabElements(i).Node3.id - slabnodes(0).id)
             End If
         Next
         Return 0
@@ -1064,7 +1064,7 @@ Public Class FEfoundationslab3D
         Dim K1, K2, K3 As Double
         For i = 0 To slabElements.Count - 1
             If slabElements(i).PointInTriangle(xc, yc, K1, K2, K3) Then
-                Return K1 * PileCapResults.m22(slabElements(i).N1.id - slabnodes(0).id) + K2 * PileCapResults.m22(slabElements(i).N2.id - slabnodes(0).id) + K3 * PileCapResults.m22(slabElements(i).N3.id - slabnodes(0).id)
+                Return K1 * PileCapResults.m22(slabElements(i).Node1.id - slabnodes(0).id) + K2 * PileCapResults.m22(slabElements(i).Node2.id - slabnodes(0).id) + K3 * PileCapResults.m22(slabElements(i).Node3.id - slabnodes(0).id)
             End If
         Next
         Return 0
@@ -1076,7 +1076,7 @@ Public Class FEfoundationslab3D
         Dim K1, K2, K3 As Double
         For i = 0 To slabElements.Count - 1
             If slabElements(i).PointInTriangle(xc, yc, K1, K2, K3) Then
-                Return K1 * PileCapResults.q1(slabElements(i).N1.id - slabnodes(0).id) + K2 * PileCapResults.q1(slabElements(i).N2.id - slabnodes(0).id) + K3 * PileCapResults.q1(slabElements(i).N3.id - slabnodes(0).id)
+                Return K1 * PileCapResults.q1(slabElements(i).Node1.id - slabnodes(0).id) + K2 * PileCapResults.q1(slabElements(i).Node2.id - slabnodes(0).id) + K3 * PileCapResults.q1(slabElements(i).Node3.id - slabnodes(0).id)
             End If
         Next
         Return 0
@@ -1088,7 +1088,7 @@ Public Class FEfoundationslab3D
         Dim K1, K2, K3 As Double
         For i = 0 To slabElements.Count - 1
             If slabElements(i).PointInTriangle(xc, yc, K1, K2, K3) Then
-                Return K1 * PileCapResults.q2(slabElements(i).N1.id - slabnodes(0).id) + K2 * PileCapResults.q2(slabElements(i).N2.id - slabnodes(0).id) + K3 * PileCapResults.q2(slabElements(i).N3.id - slabnodes(0).id)
+                Return K1 * PileCapResults.q2(slabElements(i).Node1.id - slabnodes(0).id) + K2 * PileCapResults.q2(slabElements(i).Node2.id - slabnodes(0).id) + K3 * PileCapResults.q2(slabElements(i).Node3.id - slabnodes(0).id)
             End If
         Next
         Return 0

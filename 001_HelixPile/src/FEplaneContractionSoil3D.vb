@@ -44,9 +44,9 @@ Public Class FEplaneContractionSoil3D
             doc.rungmsh3D(GmshPath)
             doc.ReadMesh(GmshPath)
             For i = 0 To doc.TriangleLinearElements.Count - 1
-                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, doc.TriangleLinearElements(i).N1.x, doc.TriangleLinearElements(i).N1.y, doc.TriangleLinearElements(i).N1.z),
-                                  New surfacePoint(0, doc.TriangleLinearElements(i).N2.x, doc.TriangleLinearElements(i).N2.y, doc.TriangleLinearElements(i).N2.z),
-                                  New surfacePoint(0, doc.TriangleLinearElements(i).N3.x, doc.TriangleLinearElements(i).N3.y, doc.TriangleLinearElements(i).N3.z)))
+                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, doc.TriangleLinearElements(i).Node1.x, doc.TriangleLinearElements(i).Node1.y, doc.TriangleLinearElements(i).Node1.z),
+                                  New surfacePoint(0, doc.TriangleLinearElements(i).Node2.x, doc.TriangleLinearElements(i).Node2.y, doc.TriangleLinearElements(i).Node2.z),
+                                  New surfacePoint(0, doc.TriangleLinearElements(i).Node3.x, doc.TriangleLinearElements(i).Node3.y, doc.TriangleLinearElements(i).Node3.z)))
             Next
 
         End If

@@ -187,7 +187,7 @@ Public Class FEslab3D
             gmesh3D.rungmsh3D(AppState.WorkingPath)
             gmesh3D.ReadMesh(AppState.WorkingPath)
             For i As Integer = 0 To gmesh3D.TriangleLinearElements.Count - 1
-                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, gmesh3D.TriangleLinearElements(i).N1.x, gmesh3D.TriangleLinearElements(i).N1.y, gmesh3D.TriangleLinearElements(i).N1.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).N2.x, gmesh3D.TriangleLinearElements(i).N2.y, gmesh3D.TriangleLinearElements(i).N2.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).N3.x, gmesh3D.TriangleLinearElements(i).N3.y, gmesh3D.TriangleLinearElements(i).N3.z)))
+                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node1.x, gmesh3D.TriangleLinearElements(i).Node1.y, gmesh3D.TriangleLinearElements(i).Node1.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node2.x, gmesh3D.TriangleLinearElements(i).Node2.y, gmesh3D.TriangleLinearElements(i).Node2.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node3.x, gmesh3D.TriangleLinearElements(i).Node3.y, gmesh3D.TriangleLinearElements(i).Node3.z)))
             Next
         End If
     End Sub

@@ -30,9 +30,9 @@ Public Class FEslabHole3D
 
         'create triangles
         For i = 0 To mesh2D.TriangleLinearElements.Count - 1
-            inPlaneTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, mesh2D.TriangleLinearElements(i).N1.x, mesh2D.TriangleLinearElements(i).N1.y, mesh2D.TriangleLinearElements(i).N1.z),
-                                                 New surfacePoint(0, mesh2D.TriangleLinearElements(i).N2.x, mesh2D.TriangleLinearElements(i).N2.y, mesh2D.TriangleLinearElements(i).N2.z),
-                                                 New surfacePoint(0, mesh2D.TriangleLinearElements(i).N3.x, mesh2D.TriangleLinearElements(i).N3.y, mesh2D.TriangleLinearElements(i).N3.z)))
+            inPlaneTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, mesh2D.TriangleLinearElements(i).Node1.x, mesh2D.TriangleLinearElements(i).Node1.y, mesh2D.TriangleLinearElements(i).Node1.z),
+                                                 New surfacePoint(0, mesh2D.TriangleLinearElements(i).Node2.x, mesh2D.TriangleLinearElements(i).Node2.y, mesh2D.TriangleLinearElements(i).Node2.z),
+                                                 New surfacePoint(0, mesh2D.TriangleLinearElements(i).Node3.x, mesh2D.TriangleLinearElements(i).Node3.y, mesh2D.TriangleLinearElements(i).Node3.z)))
         Next
 
     End Sub

@@ -462,7 +462,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             Me.GroutGroup.Visible = section.SteelSecHasConc
             Me.ShapeGroupBox.Enabled = False
 
-            Me.RotationValueTextBox.Text = section.SteelBeams(0).BM.DES
+            Me.RotationValueTextBox.Text = section.SteelBeams(0).SteelSection.DES
 
         ElseIf section.Type = BinaryResources.GetInt(21) Then
 
@@ -575,7 +575,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         Me.GroutDiameterTextBox.Text = section.Height
 
         Try
-            Me.RotationTextBox.Text = section.SteelBeams(0).BM.Rotation
+            Me.RotationTextBox.Text = section.SteelBeams(0).SteelSection.Rotation
         Catch ex As Exception
 
             Me.RotationTextBox.Text = 0

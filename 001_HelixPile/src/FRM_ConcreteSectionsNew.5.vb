@@ -155,8 +155,8 @@ Partial Public Class FRM_ConcreteSectionsNew
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
             _sections(tmpIndex).RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
-            _sections(tmpIndex).RSbot(0).Bar.Ast = Math.Round(_sections(tmpIndex).RSbot(0).Bar.Ast, 2)
-            _sections(tmpIndex).RSbot(0).SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Position2 * _sections(tmpIndex).RSbot(0).Bar.Ast, 2)
+            _sections(tmpIndex).RSbot(0).Bar.SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Bar.SteelArea, 2)
+            _sections(tmpIndex).RSbot(0).SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Position2 * _sections(tmpIndex).RSbot(0).Bar.SteelArea, 2)
         Catch
         End Try
         With SectionList
@@ -190,8 +190,8 @@ Salto:
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
             _sections(tmpIndex).RStop(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
-            _sections(tmpIndex).RStop(0).Bar.Ast = Math.Round(_sections(tmpIndex).RStop(0).Bar.Ast, 2)
-            _sections(tmpIndex).RStop(0).SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Position2 * _sections(tmpIndex).RStop(0).Bar.Ast, 2)
+            _sections(tmpIndex).RStop(0).Bar.SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Bar.SteelArea, 2)
+            _sections(tmpIndex).RStop(0).SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Position2 * _sections(tmpIndex).RStop(0).Bar.SteelArea, 2)
             If _pendingCount = 1 Then
                 _sections(tmpIndex).RSbot(0).Bar = _sections(tmpIndex).RStop(0).Bar
                 _sections(tmpIndex).RSbot(0).Position2 = _sections(tmpIndex).RStop(0).Position2

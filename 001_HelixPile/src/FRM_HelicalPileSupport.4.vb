@@ -347,7 +347,7 @@ Partial Public Class FRM_HelicalPileSupport
                     Me.CellGrid.Rows.Add()
 
                     With Me.CellGrid
-                        .Rows(i - 1).Cells(0).Value = hPile.Sections(i - 1).dL
+                        .Rows(i - 1).Cells(0).Value = hPile.Sections(i - 1).Increment
 
                         .Rows(i - 1).Cells(1).Value = Me.LayerTypeColumn.Items.Item(hPile.Sections(i - 1).NonHelicalIndex)
                         .Rows(i - 1).Cells(3).Value = TextDecoder.Decode("", 62130)
@@ -367,7 +367,7 @@ Partial Public Class FRM_HelicalPileSupport
                     hPile.Sections(i - 1).NonHelicalIndex = Min(hPile.Sections(i - 1).NonHelicalIndex, CountryLookup.Project3D.StoneColumnSections.Count - 1)
                     hPile.Sections(i - 1).NonHelicalIndex = Max(0, hPile.Sections(i - 1).NonHelicalIndex)
 
-                    Me.ScGrid.Item(0, i - 1).Value = hPile.Sections(i - 1).dL
+                    Me.ScGrid.Item(0, i - 1).Value = hPile.Sections(i - 1).Increment
 
                     Me.ScGrid.Item(1, i - 1).Value = Me.LayerSoilColumn.Items.Item(hPile.Sections(i - 1).NonHelicalIndex)
                     Me.ScGrid.Item(3, i - 1).Value = TextDecoder.Decode("", 62130)

@@ -199,7 +199,7 @@ Partial Friend Class FeModelImporter
                     Return New Gr3D_Circle(D, BinaryResources.GetDouble(8), Color.LightGray)
                 Else
                     If strut.SteelBeams.Count > 0 Then
-                        Dim strutSteel As SteelBeamXml.SteelBeamSection = strut.SteelBeams(0).BM
+                        Dim strutSteel As SteelBeamXml.SteelBeamSection = strut.SteelBeams(0).SteelSection
                         Return getStrutSteelBeam(strutSteel, Color.IndianRed)
                     Else
                         Dim D = strut.Height * pen.Span

@@ -61,7 +61,7 @@ Partial Module LoadTestHelpers
                     Dim res As SectionModule.ConcreteSection = CreateSteelPipeSection(pileRecord, steelcodeindex)
                     If res IsNot Nothing Then
                         res.SteelSecHasConc = True
-                        res.Height = res.SteelBeams(0).BM.D - BinaryResources.GetDouble(11) * res.SteelBeams(0).BM.tP
+                        res.Height = res.SteelBeams(0).SteelSection.D - BinaryResources.GetDouble(11) * res.SteelBeams(0).SteelSection.tP
                         newSections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(res))
                     End If
                 Case "单管桩联合桩筒"

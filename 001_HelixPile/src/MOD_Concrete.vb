@@ -3459,7 +3459,7 @@ EndOfFunction:
         Dc = S.Height - 2 * S.RStop(0).CentreCoord
         STEP1 = Dc / 2
         ' RC reaches the outer edge of the bars: the bar-circle diameter plus one bar diameter.
-        RC = Dc + S.RStop(0).Bar.D
+        RC = Dc + S.RStop(0).Bar.Diameter
 
         ' A cover larger than H/2 gives a negative bar-circle radius, which skips the calculation
         ' and returns 0.
@@ -3469,7 +3469,7 @@ EndOfFunction:
             ReDim XR(Nreb - 1)
             ReDim YR(Nreb - 1)
             For i = 0 To Nreb - 1
-                AR(i) = S.RStop(0).Bar.Ast
+                AR(i) = S.RStop(0).Bar.SteelArea
             Next i
 
             'DETERMINE REBAR COORDINATES

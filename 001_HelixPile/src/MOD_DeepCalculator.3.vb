@@ -201,9 +201,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.SvTL.GetUpperBound(0)
                     MyW.SvTL(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -217,9 +217,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -258,9 +258,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.Nd
                     MyW.SvTR(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterR Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
                         MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
@@ -273,9 +273,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterR Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
                         MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
@@ -409,9 +409,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.SvTL.GetUpperBound(0)
                     MyW.SvTL(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -423,9 +423,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).LayerIndx).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))

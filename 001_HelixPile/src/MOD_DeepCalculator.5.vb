@@ -175,47 +175,47 @@ Partial Module MOD_DeepCalculator
                     ' exceptions pass to the caller.
                     Try
                         For II As Integer = 0 To MyW.Nd
-                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
-                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
+                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
                             MyW.SpLI(II).LayerIndex(MyN) = 1
                             MyW.SpLJ(II).LayerIndex(MyN) = 1
                             ' Only SoilType 1 can start undrained. Every other type is forced to
                             ' drained.
-                            If MySoils(MyB.Layers(i).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpLI(II).InitialUndrained(MyN) = False
                                 MyW.SpLJ(II).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).LayerIndx).IsUndrained
-                                MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).LayerIndx).IsUndrained
+                                MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
+                                MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                             End If
                             Fc = 1
                             FSu = 1
                             Fkp = 1
-                            CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                             ' Factors come from the stage soil code when one code is used, or from
                             ' case 0 of UserSoilCode1 when multiple codes are used. Otherwise all
                             ' factors stay 1 and Phi is unfactored. The factored branches read the
                             ' friction angle from Soils, and the unfactored branch reads it from
                             ' MySoils.
-                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                                 FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
                                 Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
                                 Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Phi is in radians and is factored on its tangent. For example,
                                 ' 30° with Fkp = 1.25 gives tan = 0.577 / 1.25 = 0.462, so Phi =
                                 ' 24.8°.
-                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
-                            ElseIf MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                            ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                                 FSu = UserSoilCode1.S(0).F_Su
                                 Fc = UserSoilCode1.S(0).F_C
                                 Fkp = UserSoilCode1.S(0).F_Fr
-                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
+                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                             Else
-                                Phi = MySoils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180
-                                CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
+                                Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
+                                CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                             End If
 
-                            If MySoils(MyB.Layers(i).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
                                 MyW.SpLI(II).SoilType(MyN) = 1
                                 MyW.SpLJ(II).SoilType(MyN) = 1
                                 ' UndrainedAnalysis 0 keeps drained parameters with c / Fc. 1
@@ -227,17 +227,17 @@ Partial Module MOD_DeepCalculator
                                         CC = CC / Fc
                                     Case 1
                                         Phi = 0
-                                        CC = MySoils(MyB.Layers(i).LayerIndx).Su / (ConvC * FSu)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
                                         UndrainedAnalysisOn = True
                                     Case 2
-                                        If MySoils(MyB.Layers(i).LayerIndx).IsUndrained Then
-                                            CC = MySoils(MyB.Layers(i).LayerIndx).Su / (ConvC * FSu)
+                                        If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
+                                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
                                             Phi = 0
                                             UndrainedAnalysisOn = True
                                         End If
                                     Case 3
-                                        Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FRu * Math.PI / 180) / FSu)
-                                        CC = MySoils(MyB.Layers(i).LayerIndx).Su / (FSu * ConvC)
+                                        Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
                                 End Select
                             Else
                                 CC = CC / Fc
@@ -246,29 +246,29 @@ Partial Module MOD_DeepCalculator
                             ' For rock with a strength model, Phi and CC are passed to the
                             ' Hoek-Brown conversion after factoring, together with FSu and the
                             ' vertical stress SvL at this node and stage.
-                            If MySoils(MyB.Layers(i).LayerIndx).SoilType = 5 Then
-                                If MySoils(MyB.Layers(i).LayerIndx).RockStrengthModel > 0 Then
+                            If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 5 Then
+                                If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                     'convert from Hoek-Brown to Mohr-Coulomb
-                                    Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).LayerIndx),
+                                    Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
                                                     MyW.SvL(II, MyN), FSu, Phi, CC)
                                 End If
                             End If
 
-                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                            MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
                             MyW.SpLI(II).Fr(MyN) = Phi
                             MyW.SpLI(II).c(MyN) = CC
                             MyW.SpLJ(II).Fr(MyN) = Phi
                             MyW.SpLJ(II).c(MyN) = CC
 
-                            MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).LayerIndx).BondConcreteWalls
-                            MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).LayerIndx).BondConcreteWalls
-                            MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).LayerIndx).gt / ConvC
-                            MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).LayerIndx).gd / ConvC
+                            MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                            MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
+                            MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
+                            MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
-                            MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).LayerIndx).e50 / 100
+                            MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
                             ' For example, with ConvC = 10 and ConvkH = 4, kReese = 50 becomes 50
                             ' / 10 * 4 = 20.
-                            MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).LayerIndx).kReese / ConvC * ConvkH
+                            MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                             ' OCR is written at index 0 rather than at the stage index, so each
                             ' stage writes the same slot.
                             MyW.SpLI(II).OCR(0) = MyB.Layers(i).OCR
@@ -278,11 +278,11 @@ Partial Module MOD_DeepCalculator
                             ' undrained strength was used.
                             If HasSuProfiles Then
                                 If UndrainedAnalysisOn = True Then
-                                    Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).LayerIndx), MyB.Layers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                    Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                                 End If
                             End If
 
-                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                            MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
                             MyW.SpLJ(II).gT = MyW.SpLI(II).gT
                             MyW.SpLJ(II).gD = MyW.SpLI(II).gD
                             MyW.SpLJ(II).e50 = MyW.SpLI(II).e50
@@ -292,14 +292,14 @@ Partial Module MOD_DeepCalculator
 
                             ' The Poisson ratio is stored per node, not per stage, so the last
                             ' stage processed sets it.
-                            MyW.nPoissonI(II) = MySoils(MyB.Layers(i).LayerIndx).v
-                            MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).LayerIndx).v
+                            MyW.nPoissonI(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
+                            MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
 
-                            MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).LayerIndx).f
-                            MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).LayerIndx).f
+                            MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
+                            MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
 
-                            MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).LayerIndx).Kz
-                            MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).LayerIndx).Kz
+                            MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
+                            MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
                         Next II
 
                     Catch ex As Exception
@@ -324,50 +324,50 @@ Partial Module MOD_DeepCalculator
                         ' The index is clamped so that nodes below the last layer top stay in the
                         ' last layer.
                         i = Math.Min(i, NumLinesL)
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType = 1 Then
-                            MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).LayerIndx).IsUndrained
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
+                            MyW.SpLJ(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                         End If
-                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
                         MyW.SpLJ(II).LayerIndex(MyN) = i
 
                         Fc = 1
                         FSu = 1
                         Fkp = 1
-                        CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
                             Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
                             Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
-                        ElseIf MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                        ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.S(0).F_Su
                             Fc = UserSoilCode1.S(0).F_C
                             Fkp = UserSoilCode1.S(0).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         Else
-                            Phi = MySoils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180
-                            CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
+                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpLJ(II).SoilType(MyN) = 1
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case 0
                                     CC = CC / Fc
                                 Case 1
                                     Phi = 0
-                                    CC = MySoils(MyB.Layers(i).LayerIndx).Su / (FSu * ConvC)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
                                     ' UsingSuProfile marks that Su was used on the J side. It
                                     ' gates the Su profile adjustment further down in this loop.
                                     UsingSuProfile = True
                                 Case 2
-                                    If MySoils(MyB.Layers(i).LayerIndx).IsUndrained Then
-                                        CC = MySoils(MyB.Layers(i).LayerIndx).Su / (FSu * ConvC)
+                                    If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
                                         Phi = 0
                                         UsingSuProfile = True
                                     End If
                                 Case 3
-                                    Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FRu * Math.PI / 180) / FSu)
-                                    CC = MySoils(MyB.Layers(i).LayerIndx).Su / (FSu * ConvC)
+                                    Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
 
                                 Case Else
 
@@ -375,10 +375,10 @@ Partial Module MOD_DeepCalculator
                         Else
                             CC = CC / Fc
                         End If
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType = 5 Then
-                            If MySoils(MyB.Layers(i).LayerIndx).RockStrengthModel > 0 Then
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                 'convert from Hoek-Brown to Mohr-Coulomb
-                                Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).LayerIndx),
+                                Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
                                             MyW.SvL(II, MyN), FSu, Phi, CC)
                             End If
                         End If
@@ -386,24 +386,24 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLJ(II).Fr(MyN) = Phi
                         MyW.SpLJ(II).c(MyN) = CC
 
-                        MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).LayerIndx).BondConcreteWalls
+                        MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
 
-                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                        MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLJ(II).gT(MyN) = MySoils(MyB.Layers(i).LayerIndx).gt / ConvC
-                        MyW.SpLJ(II).gD(MyN) = MySoils(MyB.Layers(i).LayerIndx).gd / ConvC
-                        MyW.SpLJ(II).e50(MyN) = MySoils(MyB.Layers(i).LayerIndx).e50 / 100
-                        MyW.SpLJ(II).k(MyN) = MySoils(MyB.Layers(i).LayerIndx).kReese / ConvC * ConvkH
+                        MyW.SpLJ(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
+                        MyW.SpLJ(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
+                        MyW.SpLJ(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                         MyW.SpLJ(II).OCR(0) = MyB.Layers(i).OCR
                         MyW.SpLJ(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).LayerIndx).f
-                        MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).LayerIndx).Kz
-                        MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).LayerIndx).v
+                        MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
+                        MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
+                        MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
 
                         If HasSuProfiles Then
                             If UsingSuProfile = True Then
-                                Call AdjustForSoilSpringSuProfiles(MyW.SpLJ(II), MySoils(MyB.Layers(i).LayerIndx), MyB.Layers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call AdjustForSoilSpringSuProfiles(MyW.SpLJ(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 
@@ -418,49 +418,49 @@ Partial Module MOD_DeepCalculator
 
                         i = Math.Min(i, NumLinesL)
 
-                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
                         MyW.SpLI(II).LayerIndex(MyN) = i
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLI(II).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).LayerIndx).IsUndrained
+                            MyW.SpLI(II).InitialUndrained(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained
                         End If
                         Fc = 1
                         FSu = 1
                         Fkp = 1
-                        CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
                             Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
                             Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
-                        ElseIf MySoils(MyB.Layers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                        ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.S(0).F_Su
                             Fc = UserSoilCode1.S(0).F_C
                             Fkp = UserSoilCode1.S(0).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         Else
-                            Phi = MySoils(MyB.Layers(i).LayerIndx).FR * Math.PI / 180
-                            CC = MySoils(MyB.Layers(i).LayerIndx).c / ConvC
+                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpLI(II).SoilType(MyN) = 1
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case 0
                                     CC = CC / Fc
                                 Case 1
                                     Phi = 0
-                                    CC = MySoils(MyB.Layers(i).LayerIndx).Su / (ConvC * FSu)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
                                     DeactivatedLayerLines = True
                                 Case 2
-                                    If MySoils(MyB.Layers(i).LayerIndx).IsUndrained Then
-                                        CC = MySoils(MyB.Layers(i).LayerIndx).Su / (ConvC * FSu)
+                                    If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
                                         Phi = 0
                                         DeactivatedLayerLines = True
                                     End If
                                 Case 3
-                                    Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).LayerIndx).FRu * Math.PI / 180) / FSu)
-                                    CC = MySoils(MyB.Layers(i).LayerIndx).Su / (FSu * ConvC)
+                                    Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
 
                                 Case Else
 
@@ -468,10 +468,10 @@ Partial Module MOD_DeepCalculator
                         Else
                             CC = CC / Fc
                         End If
-                        If MySoils(MyB.Layers(i).LayerIndx).SoilType = 5 Then
-                            If MySoils(MyB.Layers(i).LayerIndx).RockStrengthModel > 0 Then
+                        If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(i).SoilTypeIndex).RockStrengthModel > 0 Then
                                 'convert from Hoek-Brown to Mohr-Coulomb
-                                Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).LayerIndx),
+                                Call HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(i).SoilTypeIndex),
                                             MyW.SvL(II, MyN), FSu, Phi, CC)
                             End If
                         End If
@@ -479,23 +479,23 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLI(II).Fr(MyN) = Phi
                         MyW.SpLI(II).c(MyN) = CC
 
-                        MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).LayerIndx).BondConcreteWalls
+                        MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
 
-                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).LayerIndx
+                        MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).LayerIndx).gt / ConvC
-                        MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).LayerIndx).gd / ConvC
-                        MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).LayerIndx).e50 / 100
-                        MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).LayerIndx).kReese / ConvC * ConvkH
+                        MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
+                        MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
+                        MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                         MyW.SpLI(II).OCR(0) = MyB.Layers(i).OCR
                         MyW.SpLI(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).LayerIndx).f
-                        MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).LayerIndx).Kz
+                        MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
+                        MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
 
                         If HasSuProfiles Then
                             If DeactivatedLayerLines = True Then
-                                Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).LayerIndx), MyB.Layers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.Layers(i).SoilTypeIndex), MyB.Layers(i).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 

@@ -99,8 +99,8 @@ Module MOD_Draw2DPlan
             If D > 0 Then
                 ' C is the ring radius and J its diameter. DrawArc takes the bounding box's
                 ' top-left corner at (Xc - C, Yc - C).
-                C = (S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.D + S.Rv.D) / 2
-                J = S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.D + S.Rv.D
+                C = (S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.Rv.D) / 2
+                J = S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.Rv.D
                 myPEN = New Pen(Color.DarkGray, D)
                 CX = Xc - C * CONVD * SCLP
                 CY = Yc - C * CONVD * SCLP

@@ -645,7 +645,7 @@ Partial Module MOD_FitSettlementAnalysis
             For EL As Double = 0 To maxEL Step dz
                 Dim layerIndex As Integer = ModMain.LayerAt_XYZ_Simple(0, 0, EL, MyB, Nothing)
                 If layerIndex > 0 Then
-                    Dim soilIndex As Integer = MyB.Layers(layerIndex).LayerIndx
+                    Dim soilIndex As Integer = MyB.Layers(layerIndex).SoilTypeIndex
                     If soilIndex >= 0 AndAlso soilIndex < soils.Count AndAlso soils(soilIndex).UseInVariation Then
                         ' The dictionary is keyed by soil index, so a soil met at many sampled
                         ' elevations is mutated once per call. For a repeated key, the layer

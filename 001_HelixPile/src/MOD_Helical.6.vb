@@ -387,8 +387,8 @@ err1:
             If RC.SteelBMS.Count > 0 Then
                 If RC.HasSteelBeams = True Then
                     For Each BM As PositionedSteelBeam In RC.SteelBMS
-                        If BM.BM.Type <> 1 Then
-                            If BM.BM.Type <> 5 Then
+                        If BM.SteelSection.Type <> 1 Then
+                            If BM.SteelSection.Type <> 5 Then
                                 Ismatrixarray = False
 
                                 Exit For

@@ -99,9 +99,9 @@ Partial Friend Module MOD_ImportDingo
                     If LastSection - FirstSection = 1 Then
                         'add one equivalent 0th section
                         Dim MyNHsection As New Lsection(3, 0)
-                        MyNHsection.Li = 0
-                        MyNHsection.Lf = CSng(MyPile.Length)
-                        MyNHsection.dL = CSng(MyPile.Length)
+                        MyNHsection.LowerBound = 0
+                        MyNHsection.UpperBound = CSng(MyPile.Length)
+                        MyNHsection.Increment = CSng(MyPile.Length)
                         MyNHsection.NonHelicalIndex = LastSection
                         newPile.MyPile.Li.Add(MyNHsection)
                     Else
@@ -112,9 +112,9 @@ Partial Friend Module MOD_ImportDingo
                         Dim defLen As Double = 3.66
                         For j As Integer = LastSection To FirstSection + 1 Step -1
                             Dim MyNHsection As New Lsection(3, 0)
-                            MyNHsection.Li = currL
-                            MyNHsection.Lf = currL + defLen
-                            MyNHsection.dL = MyNHsection.Lf - MyNHsection.Li
+                            MyNHsection.LowerBound = currL
+                            MyNHsection.UpperBound = currL + defLen
+                            MyNHsection.Increment = MyNHsection.UpperBound - MyNHsection.LowerBound
                             MyNHsection.NonHelicalIndex = j
                             newPile.MyPile.Li.Add(MyNHsection)
                             currL += defLen

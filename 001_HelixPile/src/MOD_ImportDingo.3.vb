@@ -140,7 +140,7 @@ Partial Module MOD_ImportDingo
                             End Select
                             cs.SteelSecHasConc = False
                             Dim psb As New PositionedSteelBeam
-                            psb.BM = sb
+                            psb.SteelSection = sb
                             cs.SteelBMS = New List(Of PositionedSteelBeam)
                             cs.SteelBMS.Add(psb)
                             cs.Type = secType
@@ -217,7 +217,7 @@ Partial Module MOD_ImportDingo
                                         sb1.Name = "Gewi thread bar 50mm"
                                         sb1.Type = 5
                                         Dim psb1 As New PositionedSteelBeam
-                                        psb1.BM = sb1
+                                        psb1.SteelSection = sb1
                                         cs.SteelBMS = New List(Of PositionedSteelBeam)
 
                                         cs.SteelBMS.Add(psb1)
@@ -408,7 +408,7 @@ Partial Module MOD_ImportDingo
 
                         cstp.SteelSecHasConc = False
                         Dim psb As New PositionedSteelBeam
-                        psb.BM = baseSec
+                        psb.SteelSection = baseSec
                         cstp.SteelBMS = New List(Of PositionedSteelBeam)
                         cstp.SteelBMS.Add(psb)
                         cstp.Type = secType

@@ -141,9 +141,9 @@ Partial Module MOD_ImportFHWAdatabase
                     If NbSections = 1 Then
                         'New Section
                         Dim NewSection As New Lsection(3, 0)
-                        NewSection.Li = 0
-                        NewSection.Lf = newPile.MyPile.Lfix
-                        NewSection.dL = newPile.MyPile.Lfix
+                        NewSection.LowerBound = 0
+                        NewSection.UpperBound = newPile.MyPile.Lfix
+                        NewSection.Increment = newPile.MyPile.Lfix
                         NewSection.NonHelicalIndex = iNonHelicalPileSectionIndex
                         newPile.MyPile.Li.Add(NewSection)
                     Else
@@ -167,18 +167,18 @@ Partial Module MOD_ImportFHWAdatabase
                             'Create upper section
                             Dim iSec = iNonHelicalPileSectionIndex - 1
                             Dim NewSection As New Lsection(3, 0)
-                            NewSection.Li = dCurrentLength
-                            NewSection.Lf = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
-                            NewSection.dL = NewSection.Lf - NewSection.Li
+                            NewSection.LowerBound = dCurrentLength
+                            NewSection.UpperBound = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
+                            NewSection.Increment = NewSection.UpperBound - NewSection.LowerBound
                             NewSection.NonHelicalIndex = iSec
                             newPile.MyPile.Li.Add(NewSection)
                             dCurrentLength += newPile.MyPile.Lfix - dCurrentLL
 
                             'Additional lower Section
                             Dim NewSection2 As New Lsection(3, 0)
-                            NewSection2.Li = dCurrentLength
-                            NewSection2.Lf = newPile.MyPile.Lfix
-                            NewSection2.dL = NewSection2.Lf - NewSection2.Li
+                            NewSection2.LowerBound = dCurrentLength
+                            NewSection2.UpperBound = newPile.MyPile.Lfix
+                            NewSection2.Increment = NewSection2.UpperBound - NewSection2.LowerBound
                             NewSection2.NonHelicalIndex = iNonHelicalPileSectionIndex
                             NewSection2.IsTampered = True
                             newPile.MyPile.Li.Add(NewSection2)
@@ -194,18 +194,18 @@ Partial Module MOD_ImportFHWAdatabase
                             'Create upper section
                             Dim iSec = iNonHelicalPileSectionIndex - 1
                             Dim NewSection As New Lsection(3, 0)
-                            NewSection.Li = dCurrentLength
-                            NewSection.Lf = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
-                            NewSection.dL = NewSection.Lf - NewSection.Li
+                            NewSection.LowerBound = dCurrentLength
+                            NewSection.UpperBound = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
+                            NewSection.Increment = NewSection.UpperBound - NewSection.LowerBound
                             NewSection.NonHelicalIndex = iSec
                             newPile.MyPile.Li.Add(NewSection)
                             dCurrentLength += newPile.MyPile.Lfix - dCurrentLL
 
                             'Additional lower Section
                             Dim NewSection2 As New Lsection(3, 0)
-                            NewSection2.Li = dCurrentLength
-                            NewSection2.Lf = newPile.MyPile.Lfix
-                            NewSection2.dL = NewSection2.Lf - NewSection2.Li
+                            NewSection2.LowerBound = dCurrentLength
+                            NewSection2.UpperBound = newPile.MyPile.Lfix
+                            NewSection2.Increment = NewSection2.UpperBound - NewSection2.LowerBound
                             NewSection2.NonHelicalIndex = iNonHelicalPileSectionIndex
                             NewSection2.IsTampered = True
                             newPile.MyPile.Li.Add(NewSection2)
@@ -223,18 +223,18 @@ Partial Module MOD_ImportFHWAdatabase
                             'Create upper section
                             Dim iSec = iNonHelicalPileSectionIndex - 1
                             Dim NewSection As New Lsection(3, 0)
-                            NewSection.Li = dCurrentLength
-                            NewSection.Lf = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
-                            NewSection.dL = NewSection.Lf - NewSection.Li
+                            NewSection.LowerBound = dCurrentLength
+                            NewSection.UpperBound = dCurrentLength + newPile.MyPile.Lfix - dCurrentLL
+                            NewSection.Increment = NewSection.UpperBound - NewSection.LowerBound
                             NewSection.NonHelicalIndex = iSec
                             newPile.MyPile.Li.Add(NewSection)
                             dCurrentLength += newPile.MyPile.Lfix - dCurrentLL
 
                             'Additional lower Section
                             Dim NewSection2 As New Lsection(3, 0)
-                            NewSection2.Li = dCurrentLength
-                            NewSection2.Lf = newPile.MyPile.Lfix
-                            NewSection2.dL = NewSection2.Lf - NewSection2.Li
+                            NewSection2.LowerBound = dCurrentLength
+                            NewSection2.UpperBound = newPile.MyPile.Lfix
+                            NewSection2.Increment = NewSection2.UpperBound - NewSection2.LowerBound
                             NewSection2.NonHelicalIndex = iNonHelicalPileSectionIndex
                             NewSection2.IsTampered = True
                             newPile.MyPile.Li.Add(NewSection2)
@@ -251,9 +251,9 @@ Partial Module MOD_ImportFHWAdatabase
                                 ' excess becomes dOverHeadFs. When the total is shorter than Lfix,
                                 ' dOverHeadFs stays 0.
                                 Dim NewSection As New Lsection(3, 0)
-                                NewSection.Li = dCurrentLength
-                                NewSection.Lf = dCurrentLength + dCurrentLL
-                                NewSection.dL = NewSection.Lf - NewSection.Li
+                                NewSection.LowerBound = dCurrentLength
+                                NewSection.UpperBound = dCurrentLength + dCurrentLL
+                                NewSection.Increment = NewSection.UpperBound - NewSection.LowerBound
                                 NewSection.NonHelicalIndex = i
                                 newPile.MyPile.Li.Add(NewSection)
                                 dCurrentLength += dCurrentLL

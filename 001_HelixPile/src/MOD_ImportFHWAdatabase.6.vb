@@ -432,7 +432,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             sec.SteelSecHasConc = False
             Dim PosBeam As PositionedSteelBeam
-            PosBeam.BM = myBeam
+            PosBeam.SteelSection = myBeam
             sec.SteelBMS = New List(Of PositionedSteelBeam)
             sec.SteelBMS.Add(PosBeam)
             sec.Type = cSecShape.RCcircularSection

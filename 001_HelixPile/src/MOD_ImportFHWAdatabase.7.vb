@@ -123,7 +123,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Create positioned steel beam and add to section
             Dim pbm As New PositionedSteelBeam()
-            pbm.BM = steelBeam
+            pbm.SteelSection = steelBeam
             ' The list is replaced, so the section holds exactly this one beam.
             section.SteelBMS = New List(Of PositionedSteelBeam)
             section.SteelBMS.Add(pbm)
@@ -220,7 +220,7 @@ Partial Module MOD_ImportFHWAdatabase
                     "tbl_DescriptionDrilledShaft", "dbl_ReinforcementTotalXArea")
 
                     If rebarArea.HasValue AndAlso rebarArea.Value > 0 Then
-                        Dim rebarAreaOneBar As Double = section.RStop(0).Bar.Ast
+                        Dim rebarAreaOneBar As Double = section.RStop(0).Bar.SteelArea
                         If rebarAreaOneBar > 0 Then
                             ' CInt rounds to the nearest whole bar (ties to even), and the count
                             ' is kept within 4 to 20. For example, a total area of 60 over a bar
@@ -702,7 +702,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Create positioned steel beam and add to section
             Dim pbm As New PositionedSteelBeam()
-            pbm.BM = steelBeam
+            pbm.SteelSection = steelBeam
             section.SteelBMS = New List(Of PositionedSteelBeam)
             section.SteelBMS.Add(pbm)
 

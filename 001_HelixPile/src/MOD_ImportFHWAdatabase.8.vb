@@ -148,7 +148,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If foundation.SectionProperties.ContainsKey("ReinforcementTotalXArea") Then
                     Dim totalArea As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ReinforcementTotalXArea")), "tbl_DescriptionPolyconcrete", "dbl_ReinforcementTotalXArea")
                     If totalArea.HasValue AndAlso totalArea.Value > 0 Then
-                        Dim barArea As Double = myConc.RStop(0).Bar.Ast
+                        Dim barArea As Double = myConc.RStop(0).Bar.SteelArea
                         If barArea > 0 Then
                             ' The bar count is rounded by CInt and clamped to 4..20. The top layer
                             ' gets the smaller half of an odd total: 7 bars gives 3 top and 4
@@ -342,7 +342,7 @@ Partial Module MOD_ImportFHWAdatabase
                     Dim totalArea As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ReinforcementTotalXArea")), "tbl_DescriptionDrilledShaft", "dbl_ReinforcementTotalXArea")
                     If totalArea.HasValue AndAlso totalArea.Value > 0 Then
                         ' Get the area of the main bar size
-                        Dim barArea As Double = myConc.RStop(0).Bar.Ast
+                        Dim barArea As Double = myConc.RStop(0).Bar.SteelArea
                         If barArea > 0 Then
                             ' Only the top layer count is replaced here, rounded by CInt and
                             ' clamped to 4..20.

@@ -27,20 +27,20 @@ Partial Module MOD_PileSettlementAnalysis
             If SX.Type = ConcreteSectionType.STEELBEAM Then
                 If SX.SteelBMS.Count = 0 Then Exit Sub
                 Dim MyBeam As PositionedSteelBeam = SX.SteelBMS(0)
-                Htot = MyBeam.BM.D * DS1.ProjectInfo.ConvDX
-                Select Case MyBeam.BM.Type
+                Htot = MyBeam.SteelSection.D * DS1.ProjectInfo.ConvDX
+                Select Case MyBeam.SteelSection.Type
                     Case BeamType.BIS
-                        Htot = Math.Sqrt(MyBeam.BM.bf ^ 2 + MyBeam.BM.D ^ 2)
-                        innerWidth = MyBeam.BM.bf * DS1.ProjectInfo.ConvDX
-                        innerHeight = MyBeam.BM.D * DS1.ProjectInfo.ConvDX
+                        Htot = Math.Sqrt(MyBeam.SteelSection.bf ^ 2 + MyBeam.SteelSection.D ^ 2)
+                        innerWidth = MyBeam.SteelSection.bf * DS1.ProjectInfo.ConvDX
+                        innerHeight = MyBeam.SteelSection.D * DS1.ProjectInfo.ConvDX
                     Case BeamType.H
-                        Htot = Math.Sqrt(MyBeam.BM.bf ^ 2 + MyBeam.BM.D ^ 2)
-                        innerWidth = MyBeam.BM.bf * DS1.ProjectInfo.ConvDX
-                        innerHeight = MyBeam.BM.D * DS1.ProjectInfo.ConvDX
+                        Htot = Math.Sqrt(MyBeam.SteelSection.bf ^ 2 + MyBeam.SteelSection.D ^ 2)
+                        innerWidth = MyBeam.SteelSection.bf * DS1.ProjectInfo.ConvDX
+                        innerHeight = MyBeam.SteelSection.D * DS1.ProjectInfo.ConvDX
                     Case BeamType.UB
                         'do nothing
                 End Select
-                iProf = MyBeam.BM.Type
+                iProf = MyBeam.SteelSection.Type
 
             ElseIf SX.Type = ConcreteSectionType.SIMPLE_CONCRETE Then
                 Htot = SX.Height * DS1.ProjectInfo.ConvDX

@@ -303,12 +303,12 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' This branch is reached only by the last section when it ends at or before L1+L2,
                 ' and that section is rebuilt to end exactly there.
-                If i = originalLi.Count AndAlso originalLi(i - 1).Lf <= L1 + L2 Then
+                If i = originalLi.Count AndAlso originalLi(i - 1).UpperBound <= L1 + L2 Then
                     'adjust bottom section length to L1+Ldepth value
                     Dim lnew As New Lsection(3, 0)
-                    lnew.Li = originalLi(i - 1).Li
-                    lnew.dL = L1 + L2 - originalLi(i - 1).Li
-                    lnew.Lf = L1 + L2
+                    lnew.LowerBound = originalLi(i - 1).LowerBound
+                    lnew.Increment = L1 + L2 - originalLi(i - 1).LowerBound
+                    lnew.UpperBound = L1 + L2
                     lnew.NonHelicalIndex = originalLi(i - 1).NonHelicalIndex
                     lnew.IsTampered = originalLi(i - 1).IsTampered
                     lnew.PreviousSection = originalLi(i - 1).PreviousSection
@@ -316,17 +316,17 @@ Partial Module MOD_PileSettlementAnalysis
                     pile.Li.Add(lnew)
 
                     Return  'we have added the last section to pile - so we can exit the routine
-                ElseIf originalLi(i - 1).Lf <= L1 + L2 Then
+                ElseIf originalLi(i - 1).UpperBound <= L1 + L2 Then
                     'add all other sections
                     pile.Li.Add(originalLi(i - 1))
                 Else
                     'we have just cut off the pile - so add one last section for toe of pile
                     Dim lnew As New Lsection(3, 0)
-                    lnew.Li = originalLi(i - 1).Li
+                    lnew.LowerBound = originalLi(i - 1).LowerBound
                     ' If a section boundary falls exactly on L1+L2, the following section lands
                     ' here with dL = 0.
-                    lnew.dL = L1 + L2 - originalLi(i - 1).Li
-                    lnew.Lf = L1 + L2
+                    lnew.Increment = L1 + L2 - originalLi(i - 1).LowerBound
+                    lnew.UpperBound = L1 + L2
                     lnew.NonHelicalIndex = originalLi(i - 1).NonHelicalIndex
                     lnew.IsTampered = originalLi(i - 1).IsTampered
                     lnew.PreviousSection = originalLi(i - 1).PreviousSection
@@ -363,7 +363,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim LICurr As Double = 0.0
             For Each l As Lsection In originalLi
                 LiTEST.Add(l.clone)
-                LICurr += l.dL
+                LICurr += l.Increment
             Next
 
             Dim LTotal As Double = L1 + L2 ' ending point of pile
@@ -375,8 +375,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             For Each l As Lsection In LiTEST
                 'adjust Li and Lf for DLimadjust
-                l.Lf += DLimadjust
-                l.Li += DLimadjust
+                l.UpperBound += DLimadjust
+                l.LowerBound += DLimadjust
             Next
 
             'if DLimadjust is negative - we have to solve for what the negative portion is
@@ -387,17 +387,17 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' A section lying wholly above zero after the shift is re-placed as 0..L1 with dL
                 ' = L1, and the sections below it are restacked from its bottom.
-                If LiTEST(i).Li < 0 And LiTEST(i).Lf <= 0 Then
+                If LiTEST(i).LowerBound < 0 And LiTEST(i).UpperBound <= 0 Then
                     'so where Li < 0 and Lf<0 - we reenter the section by setting Li as 0 and Lf as L1
                     'then adjsuting dL to just = L1
-                    LiTEST(i).dL = L1
-                    LiTEST(i).Li = 0
-                    LiTEST(i).Lf = L1
+                    LiTEST(i).Increment = L1
+                    LiTEST(i).LowerBound = 0
+                    LiTEST(i).UpperBound = L1
 
                     If i < N Then 'then we need to readjust the bottom of pile as well
                         For ik = i + 1 To Ni
-                            LiTEST(ik).Li = LiTEST(ik - 1).Lf 'so the bottom of the next pile is now dL long.
-                            LiTEST(ik).Lf += LiTEST(ik).dL
+                            LiTEST(ik).LowerBound = LiTEST(ik - 1).UpperBound 'so the bottom of the next pile is now dL long.
+                            LiTEST(ik).UpperBound += LiTEST(ik).Increment
                         Next
                     End If
 
@@ -409,27 +409,27 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' A section that still starts above zero is clipped at 0. In the example above,
                 ' the top section becomes 0..2 with dL 2.
-                If LiTEST(i).Li < 0 Then
+                If LiTEST(i).LowerBound < 0 Then
 
                     'basically the last pile... Li is always >= 0
 
-                    LiTEST(i).Li = 0
-                    LiTEST(i).dL = LiTEST(i).Lf - LiTEST(i).Li
+                    LiTEST(i).LowerBound = 0
+                    LiTEST(i).Increment = LiTEST(i).UpperBound - LiTEST(i).LowerBound
                 End If
 
             Next
 
             'adjust top of pile to start at 0
 
-            If LiTEST(0).Li > 0 Then
+            If LiTEST(0).LowerBound > 0 Then
                 ' When the pile was lengthened the offset is positive, and the top section is
                 ' stretched back up to 0. For example, 0-4 and 4-10 with L1+L2 = 13 become 0..7
                 ' and 7..13.
-                LiTEST(0).Li = 0
-                LiTEST(0).dL = LiTEST(0).Lf
+                LiTEST(0).LowerBound = 0
+                LiTEST(0).Increment = LiTEST(0).UpperBound
             End If
             'we have now dealt with the shortened piles.
-            pile.Lfix = LiTEST(Ni).Lf - L1
+            pile.Lfix = LiTEST(Ni).UpperBound - L1
 
             'and add the new list to Pile List.
             pile.Li.AddRange(LiTEST)

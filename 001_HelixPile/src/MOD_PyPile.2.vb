@@ -123,7 +123,7 @@ Partial Module MOD_PyPile
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
                 ' Only the first rebar layer, RStop(0), defines the jacket. The bar area is an
                 ' area, so it scales by D squared.
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                 ' Type 5 is the concrete jacket with the steel pipe inside it.
                 cr.InputPipe(materials(0).id, section.Dp * D, section.Tp * D, section.E * E)
                 cr.GENERAL_TYPE = 5
@@ -134,7 +134,7 @@ Partial Module MOD_PyPile
                 If pile.LrcONLY > 0 Then
                     LrcONLY = pile.LrcONLY
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -145,7 +145,7 @@ Partial Module MOD_PyPile
                 PileSections(PileSections.Count - 1).inputSteelPipe(materials(0).id, materials(2).id, materials(1).id, (section.Dp - 2 * section.Tp) * D, section.Dp * D, section.E * E, pile.ShaftGroutDiameter * D, section.Ec * E, section.ExternalPipe.Dp * D, section.ExternalPipe.Tp * D)
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                 a.InputPipe(materials(0).id, section.Dp * D, section.Tp * D, section.E * E)
                 PileSections.Add(a)
             End If
@@ -198,7 +198,7 @@ Partial Module MOD_PyPile
                 externalF = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
 
                 Dim dd As Double = section.Dp * D
 
@@ -212,7 +212,7 @@ Partial Module MOD_PyPile
                 PileSections.Add(cr)
                 If pile.LrcONLY > 0 Then
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -225,7 +225,7 @@ Partial Module MOD_PyPile
 
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
 
 
                 Dim dd As Double = section.Dp * D
@@ -298,14 +298,14 @@ Partial Module MOD_PyPile
                 externalF = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                 ' The tube's width and depth are both given as Dp, which makes it square.
                 cr.InputHS(materials(0).id, section.Dp * D, section.Dp * D, section.Tp * D, section.E * E)
 
                 PileSections.Add(cr)
                 If pile.LrcONLY > 0 Then
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -316,7 +316,7 @@ Partial Module MOD_PyPile
                 PileSections(PileSections.Count - 1).inputSteelHollowSquare(materials(0).id, materials(2).id, materials(1).id, section.Dp * D, section.Tp * D, section.E * E, pile.ShaftGroutDiameter * D, section.Ec * E, section.ExternalPipe.Dp * D, section.ExternalPipe.Tp * D)
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc With {.GENERAL_TYPE = 1}
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.Height * D, section.RC.RStop(0).CentreCoord * D, section.RC.RStop(0).Position2, section.RC.RStop(0).Bar.SteelArea * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
                 a.InputHS(materials(0).id, section.Dp * D, section.Dp * D, section.Tp * D, section.E * E)
                 PileSections.Add(a)
 

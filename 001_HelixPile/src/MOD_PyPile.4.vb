@@ -12,20 +12,20 @@ Partial Module MOD_PyPile
                 ' Bounds are compared after rounding to 4 decimals so float noise at section ends
                 ' does not misplace a node. A node strictly inside a section gets that section's
                 ' half-diameter.
-                If Math.Round(Lop - Li(v).Li, 4) > Math.Round(z, 4) And Math.Round(Lop - Li(v).Lf, 4) < Math.Round(z, 4) Then
+                If Math.Round(Lop - Li(v).LowerBound, 4) > Math.Round(z, 4) And Math.Round(Lop - Li(v).UpperBound, 4) < Math.Round(z, 4) Then
                     getPerimeterAtZ = {NonHelicalSections(Li(v).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
                     Exit Function
                 End If
             Next
-            If Math.Round(Lop - Li(0).Li, 4) = Math.Round(z, 4) Then
+            If Math.Round(Lop - Li(0).LowerBound, 4) = Math.Round(z, 4) Then
                 getPerimeterAtZ = {NonHelicalSections(Li(0).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
-            ElseIf Math.Round(Lop - Li.Last.Lf, 4) = Math.Round(z, 4) Then
+            ElseIf Math.Round(Lop - Li.Last.UpperBound, 4) = Math.Round(z, 4) Then
                 getPerimeterAtZ = {NonHelicalSections(Li.Last.NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
             Else
                 ' At an interior joint two half-diameters are returned, upper section then lower,
                 ' unless both diameters agree to 4 decimals.
                 For v = 0 To Li.Count - 2
-                    If Math.Round(Lop - Li(v).Lf, 4) = Math.Round(z, 4) Then
+                    If Math.Round(Lop - Li(v).UpperBound, 4) = Math.Round(z, 4) Then
                         If Math.Round(NonHelicalSections(Li(v).NonHelicalIndex).getD, 4) = Math.Round(NonHelicalSections(Li(v + 1).NonHelicalIndex).getD, 4) Then
                             getPerimeterAtZ = {NonHelicalSections(Li(v).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
                         Else

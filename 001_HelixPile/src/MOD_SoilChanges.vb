@@ -43,7 +43,7 @@ Module MOD_SoilChanges
                     ' This writes into the SOIL_CHANGE object held by the caller's list, so the
                     ' change keeps this layer's soil index afterwards. Lookups that match only on
                     ' Soil_Index, such as RETURN_SOilChangeFriction, then find it under that soil.
-                    SL.Item(i).Soil_Index = MyB.Layers(iLayer).LayerIndx
+                    SL.Item(i).Soil_Index = MyB.Layers(iLayer).SoilTypeIndex
                 End If
 
 

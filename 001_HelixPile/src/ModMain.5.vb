@@ -76,7 +76,7 @@ Partial Module ModMain
                 End Select
                 'Applies the Su of the Su profiles before the division takes place
                 If SuTags IsNot Nothing AndAlso SuTags.Count > 0 AndAlso IS_Undrained_HERE Then
-                    AdjustForSoilSuProfiles(MySoil, MyB.Layers(L).LayerIndx, MyN, MyB, SuTags, Z, Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(MySoil, MyB.Layers(L).SoilTypeIndex, MyN, MyB, SuTags, Z, Project3D.SuProfiles)
                 End If
             End If
         End If
@@ -294,7 +294,7 @@ Partial Module ModMain
                     L = TopSubLayer
                 End If
             Next
-            soilIDAt_XYZ_BASE = MyB.Layers(L).LayerIndx
+            soilIDAt_XYZ_BASE = MyB.Layers(L).SoilTypeIndex
         End If
     End Function
     ''' <summary>

@@ -562,7 +562,7 @@ Continuation2:
         Dim i As Integer
         If DS.UseSprings Then
             For i = 1 To MyB.Nlayers
-                If SL(MyB.Layers(i).LayerIndx).SoilType = MODsoils.eSoilType.CMtype Then
+                If SL(MyB.Layers(i).SoilTypeIndex).SoilType = MODsoils.eSoilType.CMtype Then
                     DrainagePresent = True
                     Exit For
                 End If

@@ -43,14 +43,14 @@ Partial Module PileAnalysisModule2
             ElseIf anchor.HasExternalRC = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(16)}
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 sect.InputPipe(_materials(BinaryResources.GetInt(1)).id, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1) : sect.MaterialTag = BinaryResources.GetInt(16) : _sections.Add(sect)
                 'Add RC:: reinforced concrete for skin friction./ RC:: outermost section
                 If pile.LrcONLY > BinaryResources.GetDouble(8) Then
                     LrcONLY = pile.LrcONLY
                     'Add RC only:: reinforced concrete for skin friction.
                     Dim sect2 As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(17)}
-                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                     sect2.MaterialTag = BinaryResources.GetInt(17) : _sections.Add(sect2)
                 End If
             End If
@@ -60,7 +60,7 @@ Partial Module PileAnalysisModule2
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc()
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 sect.InputPipe(_materials(BinaryResources.GetInt(1)).id, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1) : _sections.Add(sect)
             End If
         End Sub
@@ -95,12 +95,12 @@ Partial Module PileAnalysisModule2
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(16)}
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 Dim esfx As Double = anchor.PipeDiameter * esf2 : sect.InputSqPatch(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(42), BinaryResources.GetInt(42), -esfx / BinaryResources.GetDouble(11), -esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11)) : sect._momentOfInertia = sect._momentOfInertia + anchor.ElasticModulus * esf1 / BinaryResources.GetDouble(230) * (BinaryResources.GetDouble(138) * esfx ^ BinaryResources.GetDouble(15)) : _sections.Add(sect)
                 'Add RC only:: reinforced concrete for skin friction.
                 If pile.LrcONLY > BinaryResources.GetDouble(8) Then
                     Dim sect2 As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(17)}
-                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                     sect2.MaterialTag = BinaryResources.GetInt(17) : _sections.Add(sect2)
                 End If
             End If
@@ -109,7 +109,7 @@ Partial Module PileAnalysisModule2
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc()
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 Dim esfx As Double = anchor.PipeDiameter * esf2 : sect.InputSqPatch(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(42), BinaryResources.GetInt(42), -esfx / BinaryResources.GetDouble(11), -esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11), esfx / BinaryResources.GetDouble(11)) : sect._momentOfInertia = sect._momentOfInertia + anchor.ElasticModulus * esf1 / BinaryResources.GetDouble(230) * (BinaryResources.GetDouble(138) * esfx ^ BinaryResources.GetDouble(15)) : _sections.Add(sect)
             End If
         End Sub
@@ -152,12 +152,12 @@ Partial Module PileAnalysisModule2
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(16)}
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 sect.InputHS(_materials(BinaryResources.GetInt(1)).id, anchor.PipeDiameter * esf2, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1) : _sections.Add(sect)
                 'Add RC only:: reinforced concrete for skin friction.
                 If pile.LrcONLY > BinaryResources.GetDouble(8) Then
                     Dim sect2 As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(17)}
-                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                    sect2.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                     sect2.MaterialTag = BinaryResources.GetInt(17) : _sections.Add(sect2)
                 End If
             End If
@@ -167,7 +167,7 @@ Partial Module PileAnalysisModule2
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(0)}
-                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.Ast * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
+                sect.inputConcreteCircular(BinaryResources.GetInt(2627), BinaryResources.GetInt(2627), BinaryResources.GetInt(2628), anchor.ConcreteSection.Height * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord * esf2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Position2, anchor.ConcreteSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * System.Math.Pow(esf2, BinaryResources.GetDouble(11)), CountryLookup.Concrete(anchor.ConcreteSection.ConcMatIndex).E * esf1)
                 sect.InputHS(_materials(BinaryResources.GetInt(1)).id, anchor.PipeDiameter * esf2, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1) : _sections.Add(sect)
             End If
         End Sub

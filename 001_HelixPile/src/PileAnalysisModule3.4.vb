@@ -9,7 +9,7 @@ Partial Module PileAnalysisModule3
             For Tot As Integer = 1 To N.Sections.Count
 
                 rr = rr + 1
-                Dim Li As Single = Math.Round(N.Sections(Tot - 1).Li, 3), Lf As Single = Math.Round(N.Sections(Tot - 1).Lf, 3)
+                Dim Li As Single = Math.Round(N.Sections(Tot - 1).LowerBound, 3), Lf As Single = Math.Round(N.Sections(Tot - 1).UpperBound, 3)
                 Data(0, rr) = Li & "L=" & GeneralInfo().UnitLabel & Lf & "  ~" & NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(0)
                 Data(1, rr) = NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).BinaryImg
                 rr = rr + 1

@@ -243,7 +243,7 @@ Partial Module PileAnalysisModule4
                     Exit For
                 End If
             Next
-            Return (distance - ThisPile.Sections(sectionID).Li) / ThisPile.Sections(sectionID).dL
+            Return (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
         End Function
 
         Function setLid(ByRef Stratigraphy As PileResultCopier.StressPoint, ByRef ij As Integer, z As Boolean, ByRef nhSectionIDS As ProjectInfoHelper.ProjectInfo2, ByRef ThisPile As CodeTables.PileModel)
@@ -270,7 +270,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
             Dim ratio As Single
-            ratio = (distance - ThisPile.Sections(sectionID).Li) / ThisPile.Sections(sectionID).dL
+            ratio = (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
 
             If ThisPile.Sections(sectionID).IsTampered Then
                 Dim nhSection As Object = NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex))
@@ -302,9 +302,9 @@ Partial Module PileAnalysisModule4
                 End If
             Next
             Dim ratio As Single
-            ratio = (distance - ThisPile.Sections(sectionID).Li) / ThisPile.Sections(sectionID).dL
+            ratio = (distance - ThisPile.Sections(sectionID).LowerBound) / ThisPile.Sections(sectionID).Increment
             If ThisPile.Sections(sectionID).IsTampered Then
-                Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Sections(sectionID).PreviousSection, ThisPile.Sections(sectionID).dL)
+                Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Sections(sectionID).PreviousSection, ThisPile.Sections(sectionID).Increment)
             Else
 
                 Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt()

@@ -167,7 +167,7 @@ Partial Module PileAnalysisModule4
                             Exit For
                         End If
                     Next
-                    rk = (lPos - pile.Sections(rabins).Li) / pile.Sections(rabins).dL
+                    rk = (lPos - pile.Sections(rabins).LowerBound) / pile.Sections(rabins).Increment
 
                     GeoNH_bot = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).b * design.ProjectInfo.Span
                     GeoNH_bot_Foot2 = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).c * design.ProjectInfo.Span
@@ -205,7 +205,7 @@ Partial Module PileAnalysisModule4
                             Exit For
                         End If
                     Next
-                    rk = (lPos - pile.Sections(rabins).Li) / pile.Sections(rabins).dL
+                    rk = (lPos - pile.Sections(rabins).LowerBound) / pile.Sections(rabins).Increment
 
                     GeoNH_bot = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).b * design.ProjectInfo.Span
                     GeoNH_bot_Foot2 = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).c * design.ProjectInfo.Span

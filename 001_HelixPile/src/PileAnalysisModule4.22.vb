@@ -403,7 +403,7 @@ Partial Module PileAnalysisModule4
                     End If
                 Next
                 Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).Dp
-                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
                     Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
@@ -441,14 +441,14 @@ Partial Module PileAnalysisModule4
                             DopennCalc.Add(BFw)
                             HopenCalc.Add(H)
                         Case geo_LibCPP.shapeTypes.HSectionExtruded
-                            If sread.SteelBeams(BinaryResources.GetInt(1)).BM.Type = DeepEx.BiMaterialSectionType.Circular Or sread.SteelBeams(BinaryResources.GetInt(1)).BM.Type = DeepEx.BiMaterialSectionType.CircularHollow Then
-                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
-                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
+                            If sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.Type = DeepEx.BiMaterialSectionType.Circular Or sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.Type = DeepEx.BiMaterialSectionType.CircularHollow Then
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
                                 DopennCalc.Add(BFw)
                                 HopenCalc.Add(H)
                             Else
-                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).BM.bf * Zalluv.Span
-                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.bf * Zalluv.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).SteelSection.D * Zalluv.Span
                                 DopennCalc.Add(BFw)
                                 HopenCalc.Add(H)
                             End If
@@ -475,7 +475,7 @@ Partial Module PileAnalysisModule4
                     End If
                 Next
 
-                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
                     Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
@@ -591,7 +591,7 @@ Partial Module PileAnalysisModule4
                     End If
                 Next
                 Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).Diameter
-                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
                     Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
@@ -633,7 +633,7 @@ Partial Module PileAnalysisModule4
                     End If
                 Next
 
-                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+                sozi = CType((soz - uSHAFT.Sections(k).LowerBound) / uSHAFT.Sections(k).Increment, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
                     Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)

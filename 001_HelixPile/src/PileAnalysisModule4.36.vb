@@ -7,7 +7,7 @@ Partial Module PileAnalysisModule4
             For i = 1 To MyPile.XCoord.GetUpperBound(0) + 1
                 For j = 1 To SectionGeometry.Sections.Count
                     If SectionGeometry.Sections(j - 1).NonHelicalIndex = MyPile.ab(i - 1) Then
-                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - SectionGeometry.Sections(j - 1).ArcLength) / -SectionGeometry.Sections(j - 1).dL
+                        Dim dL As Single = (StressPointDistanceFromStart(i - 1, MyPile) - SectionGeometry.Sections(j - 1).ArcLength) / -SectionGeometry.Sections(j - 1).Increment
                         If SectionGeometry.Sections(j - 1).IsTampered Then
                             If CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav() = 4 Then
                                 Dim MyAxialArea As Object = CountryLookup.NonHelicalSections(SectionGeometry.Sections(j - 1).NonHelicalIndex).ShapeExcav(SectionGeometry.PileTipIsPlugged, 0, True, SectionGeometry.Sections(j - 1).PreviousSection)

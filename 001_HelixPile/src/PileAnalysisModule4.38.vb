@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
             If CallByName(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), "", CallType.Get) = 3 Then
                 Dim BeamSection As SteelBeamXml.SteelBeamSection
                 If Pile.Sections(SectionIndex).IsTampered Then
-                    Dim TaperPosition As Double = (StressPointLocation - Pile.Sections(SectionIndex).Li) / Pile.Sections(SectionIndex).dL
+                    Dim TaperPosition As Double = (StressPointLocation - Pile.Sections(SectionIndex).LowerBound) / Pile.Sections(SectionIndex).Increment
                     BeamSection = CallByName(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), "", CallType.Get, TaperPosition, Pile.Sections(SectionIndex).PreviousSection, False)
                 Else
                     BeamSection = CallByName(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), "", CallType.Get)
@@ -144,7 +144,7 @@ Partial Module PileAnalysisModule4
                 Dim SectionProperty As Single
                 Dim TipProperty As Single
                 If Pile.Sections(SectionIndex).IsTampered Then
-                    Dim TaperPosition As Double = (StressPointLocation - Pile.Sections(SectionIndex).Li) / Pile.Sections(SectionIndex).dL
+                    Dim TaperPosition As Double = (StressPointLocation - Pile.Sections(SectionIndex).LowerBound) / Pile.Sections(SectionIndex).Increment
                     SectionProperty = CSng(CallByName(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), "", CallType.Get, TaperPosition, Pile.Sections(SectionIndex).PreviousSection, False))
                     TipProperty = CSng(CallByName(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), "", CallType.Get, Pile.PileTipIsPlugged(), TaperPosition, Pile.Sections(SectionIndex).PreviousSection, False))
                 Else

@@ -73,12 +73,12 @@ Partial Friend Module PileAnalysisModule4
                 If soilData.SteelBeams.Count > 0 Then
                     For k = 0 To soilData.SteelBeams.Count - 1
                         If (Not soilData.SteelBeams(k).IsEncased) Then
-                            Dim FyDesign As Double = (soilData.SteelBeams(k).BM.Fy * geotechparam.Thickness)
-                            Dim AreaSteel As Double = soilData.SteelBeams(k).BM.A
+                            Dim FyDesign As Double = (soilData.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness)
+                            Dim AreaSteel As Double = soilData.SteelBeams(k).SteelSection.A
                             Qtot += FyDesign * AreaSteel * ConstCode.Ratio
                         Else
-                            Dim FyDesign As Double = soilData.SteelBeams(k).BM.Fy * geotechparam.Thickness
-                            Dim AreaSteel As Double = soilData.SteelBeams(k).BM.A
+                            Dim FyDesign As Double = soilData.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness
+                            Dim AreaSteel As Double = soilData.SteelBeams(k).SteelSection.A
                             Qtot += FyDesign * AreaSteel * ConstCode.Ratio
                         End If
                     Next
@@ -126,9 +126,9 @@ Partial Friend Module PileAnalysisModule4
             Dim AxBearing As New List(Of Double)
             For j As Integer = 1 To pile.Sections.Count
                 TextBlock.Add_SimpleText("Subsegment " & j)
-                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Sections(j - 1).Li, 3)) & constCode.Panel & ", Lf = " & CStr(System.Math.Round(pile.Sections(j - 1).Lf, 3)) & constCode.Panel)
-                Dim Li As Double = pile.Sections(j - 1).Li + BinaryResources.GetDouble(240)
-                Dim Lf As Double = pile.Sections(j - 1).Lf - BinaryResources.GetDouble(240)
+                TextBlock.Add_SimpleText("Li = " & CStr(System.Math.Round(pile.Sections(j - 1).LowerBound, 3)) & constCode.Panel & ", Lf = " & CStr(System.Math.Round(pile.Sections(j - 1).UpperBound, 3)) & constCode.Panel)
+                Dim Li As Double = pile.Sections(j - 1).LowerBound + BinaryResources.GetDouble(240)
+                Dim Lf As Double = pile.Sections(j - 1).UpperBound - BinaryResources.GetDouble(240)
                 If CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).soilid = 3 Then
                     Dim soilData As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).ConcreteData
                     If soilData.SteelSecHasConc Then

@@ -89,9 +89,9 @@ Partial Module PileAnalysisModule4
                     Dim ForI As Integer
                     For ForI = BinaryResources.GetInt(1) To Pile_Pipifint.SteelBeams.Count - BinaryResources.GetInt(0)
                         If Pile_Pipifint.SteelBeams.Item(ForI).IsEncased = False Then
-                            AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 58128) & Pile_Pipifint.SteelBeams.Item(ForI).BM.DES)
-                            Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelBeams.Item(ForI).BM.Fy, localB, Pile_Pipifint.SteelBeams.Item(ForI).BM.D, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 60397), AddToHistory_Init)
-                            Area = Pile_Pipifint.SteelBeams.Item(ForI).BM.A
+                            AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 58128) & Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.DES)
+                            Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.Fy, localB, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.D, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 60397), AddToHistory_Init)
+                            Area = Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.A
                             TotalCap = TotalCap + Area
 
                             AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 63516), TextDecoder.Decode("", 63283) & ForI, CStr(Math.Round(Area, LF.Precision)), LF.Texture)
@@ -101,9 +101,9 @@ Partial Module PileAnalysisModule4
                             AddToHistory_Init.Add_TwoParameterMultiply(TextDecoder.Decode("", 63712), TextDecoder.Decode("", 59021) & ForI, TextDecoder.Decode("", 60232), TextDecoder.Decode("", 63283) & ForI, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 63560) & ForI, CStr(Math.Round(tempCap, LF.Style)), LF.Material)
                             Deriv_Cap = Deriv_Cap + (Cap_TotaR_Deriv * Area * LF.Ratio)
                         Else
-                            AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 57485) & Pile_Pipifint.SteelBeams.Item(ForI).BM.DES)
-                            Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelBeams.Item(ForI).BM.Fy, localB, Pile_Pipifint.SteelBeams.Item(ForI).BM.D, BinaryResources.GetInt(0), Designed_Ref2, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 63112), AddToHistory_Init)
-                            Area = Pile_Pipifint.SteelBeams.Item(ForI).BM.A
+                            AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 57485) & Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.DES)
+                            Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.Fy, localB, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.D, BinaryResources.GetInt(0), Designed_Ref2, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 63112), AddToHistory_Init)
+                            Area = Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.A
                             AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 63516), TextDecoder.Decode("", 63283) & ForI, CStr(Math.Round(Area, LF.Precision)), LF.Texture)
 
                             AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 60303), TextDecoder.Decode("", 63560) & ForI, CStr(Math.Round(Cap_bore_Deriv, LF.Style)), LF.Solvent)

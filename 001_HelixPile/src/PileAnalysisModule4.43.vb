@@ -9,7 +9,7 @@ Partial Module PileAnalysisModule4
                 For k = 1 To Nli
                     If myHP.Sections(k - 1).NonHelicalIndex = Pile.ab(i - 1) Then
                         Dim SiN As Integer = i - 1
-                        Dim NearestHelicalBearing As Single = (StressPointDistanceFromStart(SiN, Pile) - myHP.Sections(k - 1).ArcLength) / (-myHP.Sections(k - 1).dL)
+                        Dim NearestHelicalBearing As Single = (StressPointDistanceFromStart(SiN, Pile) - myHP.Sections(k - 1).ArcLength) / (-myHP.Sections(k - 1).Increment)
                         If myHP.Sections(k - 1).IsTampered Then
                             If CountryLookup.NonHelicalSections(myHP.Sections(k - 1).NonHelicalIndex).Type = 4 Then
 

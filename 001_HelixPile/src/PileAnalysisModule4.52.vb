@@ -317,7 +317,7 @@ Partial Module PileAnalysisModule4
                         If Sec.SteelBeams.Count = 0 Then
                             Return False
                         Else
-                            Select Case Sec.SteelBeams(0).BM.Type
+                            Select Case Sec.SteelBeams(0).SteelSection.Type
                                 Case SoilPlug.availablePlugTypes.mstation, SoilPlug.availablePlugTypes.TableInput, SoilPlug.availablePlugTypes.Tashan76
                                     Return True
                                 Case Else

@@ -1822,12 +1822,12 @@ Module ProjectExportHelpers
             Else
                 If ConcreteSection.SteelBeams.Count > 0 Then
                     For bbj As Integer = 0 To ConcreteSection.SteelBeams.Count - 1
-                        Dim beamHolo As SteelBeamXml.SteelBeamSection = ConcreteSection.SteelBeams(bbj).BM
+                        Dim beamHolo As SteelBeamXml.SteelBeamSection = ConcreteSection.SteelBeams(bbj).SteelSection
 
                         Dim BeamItem As DeepExLink.BeamTypeDx = DeepEXBeamToHoloBeam(beamHolo)
-                        BeamItem.Transform.Position.x = ConcreteSection.SteelBeams(bbj).x
-                        BeamItem.Transform.Position.y = ConcreteSection.SteelBeams(bbj).y
-                        BeamItem.Transform.Rotation.z = ConcreteSection.SteelBeams(bbj).BM.Rotation
+                        BeamItem.Transform.Position.x = ConcreteSection.SteelBeams(bbj).CentroidX
+                        BeamItem.Transform.Position.y = ConcreteSection.SteelBeams(bbj).CentroidY
+                        BeamItem.Transform.Rotation.z = ConcreteSection.SteelBeams(bbj).SteelSection.Rotation
                         beamList.Add(BeamItem)
                     Next
 

@@ -220,10 +220,10 @@ Partial Module ReportModule
 
                 Dim newrep As New DevExpress.XtraReports.UI.XtraReport
 
-                aT.Add(TextDecoder.Decode("", 58946) & aI + BinaryResources.GetInt(0) & TextDecoder.Decode("", 60080) & Math.Round((aSection.Sections(aI).dL), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
+                aT.Add(TextDecoder.Decode("", 58946) & aI + BinaryResources.GetInt(0) & TextDecoder.Decode("", 60080) & Math.Round((aSection.Sections(aI).Increment), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
 
-                If aSection.Sections.Count > BinaryResources.GetInt(0) Then aT.Add(TextDecoder.Decode("", 57613) & Math.Round((aSection.Sections(aI).Li), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 62796) _
-                    & Math.Round((aSection.Sections(aI).Lf), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
+                If aSection.Sections.Count > BinaryResources.GetInt(0) Then aT.Add(TextDecoder.Decode("", 57613) & Math.Round((aSection.Sections(aI).LowerBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 62796) _
+                    & Math.Round((aSection.Sections(aI).UpperBound), BinaryResources.GetInt(2)) & CountryLookup.GeneralInfo().LengthUnit)
                 newrep = ConcSectionRep(x, bSpiral, aT)
                 aReporter.addSubreport(BinaryResources.GetInt(1), newrep)
                 If Not (CallByName(CountryLookup.NonHelicalSections(aIndex), TextDecoder.Decode("", 58765), CallType.Get) = BinaryResources.GetInt(2) Or

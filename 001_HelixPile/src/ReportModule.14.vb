@@ -113,7 +113,7 @@ Partial Module ReportModule
                         If inputSection.SteelBeams.Count > BinaryResources.GetInt(1) Then
                             For i As Integer = BinaryResources.GetInt(1) To inputSection.SteelBeams.Count - BinaryResources.GetInt(0)
 
-                                steelList.Add(inputSection.SteelBeams(i).BM)
+                                steelList.Add(inputSection.SteelBeams(i).SteelSection)
                                 If inputSection.SteelBeams(i).a Then
                                     desList.Add("Internal")
                                 Else

@@ -282,7 +282,7 @@ Partial Module ReportModule
                 Else
                     rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("", 63659), BodyFont)
                     For j As Integer = BinaryResources.GetInt(1) To renderer.Pile.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.Pile.Sections(j).Li), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.Pile.Sections(j).Lf), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.Pile.Sections(j).NonHelicalIndex).Name, BodyFont)
+                        rr.addText(BinaryResources.GetInt(1), TextDecoder.Decode("Section", 60493) & Math.Round(CDbl(renderer.Pile.Sections(j).LowerBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode("to", 59211) & Math.Round(CDbl(renderer.Pile.Sections(j).UpperBound), BinaryResources.GetInt(2)) & section.ProjectInfo.pan & TextDecoder.Decode(".", 62644) & CountryLookup.NonHelicalSections(renderer.Pile.Sections(j).NonHelicalIndex).Name, BodyFont)
                     Next
                 End If
 

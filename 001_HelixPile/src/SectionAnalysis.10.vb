@@ -688,8 +688,8 @@ TaggingDone:
                 For vR = BinaryResources.GetInt(1) To Me.Slices.Count - BinaryResources.GetInt(0)          'In the case that there are voids
                     ' Void vR is paired with section.SteelBeams(vR), so the void list and
                     ' SteelBeams must keep the same order and index.
-                    voidSteel.ElasticModulus = section.SteelBeams(vR).BM.E
-                    voidSteel.BaseStrength = section.SteelBeams(vR).BM.Fy
+                    voidSteel.ElasticModulus = section.SteelBeams(vR).SteelSection.E
+                    voidSteel.BaseStrength = section.SteelBeams(vR).SteelSection.Fy
                     voidSteel.UltimateStrain = BinaryResources.GetDouble(1840)
                     CalculatePolySteelStressStrain(Me.Slices(vR), voidSteel, code, strainA, strainB, nodeA, nodeB, angle)
                 Next

@@ -340,8 +340,8 @@ exitThisLoop:
             If Me.Slices IsNot Nothing Then
                 Dim dd As New MaterialRoutines.Material
                 For i = 0 To Slices.Count - 1
-                    dd.ElasticModulus = TypeMT.SteelBeams(i).BM.E
-                    dd.BaseStrength = TypeMT.SteelBeams(i).BM.Fy
+                    dd.ElasticModulus = TypeMT.SteelBeams(i).SteelSection.E
+                    dd.BaseStrength = TypeMT.SteelBeams(i).SteelSection.Fy
                     dd.UltimateStrain = BinaryResources.GetDouble(1840)
 
                     CalculatePolySteelStressStrainPlastic(Slices(i), dd, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, TransformedSectionM, oProjectionPointToSteelRebarLine)

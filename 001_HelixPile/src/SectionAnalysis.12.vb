@@ -398,9 +398,9 @@ Partial Module SectionAnalysis
             If Slices.Count > 0 Then
                 For j As Integer = 0 To Slices.Count - 1
                     If Section.SteelBeams(j).a = False Then
-                        fy2 += Section.SteelBeams(j).BM.Fy * Section.SteelBeams(j).BM.A
+                        fy2 += Section.SteelBeams(j).SteelSection.Fy * Section.SteelBeams(j).SteelSection.A
                     Else
-                        fy2 += (Section.SteelBeams(j).BM.Fy - Fc) * Section.SteelBeams(j).BM.A
+                        fy2 += (Section.SteelBeams(j).SteelSection.Fy - Fc) * Section.SteelBeams(j).SteelSection.A
                     End If
                 Next
             End If

@@ -31,9 +31,9 @@ Partial Module SectionAnalysis
             If Me.Slices.Count > 0 Then
                 For l = 0 To Me.Slices.Count - 1
                     If Section.SteelBeams(l).a = False Then
-                        TDF += Section.SteelBeams(l).BM.Fy * Section.SteelBeams(l).BM.A
+                        TDF += Section.SteelBeams(l).SteelSection.Fy * Section.SteelBeams(l).SteelSection.A
                     Else
-                        TDF += (Section.SteelBeams(l).BM.Fy - fpc) * Section.SteelBeams(l).BM.A
+                        TDF += (Section.SteelBeams(l).SteelSection.Fy - fpc) * Section.SteelBeams(l).SteelSection.A
                     End If
                 Next
             End If

@@ -261,7 +261,7 @@ Partial Module SectionAnalysis
                         For ij = BinaryResources.GetInt(1) To section.SteelBeams.Count - BinaryResources.GetInt(0)
                             ' Each beam adds A*Fy*ac. For example, A=5000 and Fy=355 give 1.775e6
                             ' times ac.
-                            S = section.SteelBeams(ij).BM.A * section.SteelBeams(ij).BM.Fy * CountryLookup.GeneralInfo().ac
+                            S = section.SteelBeams(ij).SteelSection.A * section.SteelBeams(ij).SteelSection.Fy * CountryLookup.GeneralInfo().ac
                             SS = SS + S
                         Next
                     End If
@@ -285,9 +285,9 @@ Partial Module SectionAnalysis
                 For c0 = BinaryResources.GetInt(1) To Me.Slices.Count - BinaryResources.GetInt(0)
                     ' Where .a is set, the beam is credited at Fy-Fc instead of Fy.
                     If Not section.SteelBeams(c0).a Then
-                        A0 = A0 + section.SteelBeams(c0).BM.Fy * section.SteelBeams(c0).BM.A
+                        A0 = A0 + section.SteelBeams(c0).SteelSection.Fy * section.SteelBeams(c0).SteelSection.A
                     Else
-                        A0 = A0 + (section.SteelBeams(c0).BM.Fy - Fc) * section.SteelBeams(c0).BM.A
+                        A0 = A0 + (section.SteelBeams(c0).SteelSection.Fy - Fc) * section.SteelBeams(c0).SteelSection.A
                     End If
                 Next
             End If

@@ -117,8 +117,8 @@ CONT01:
             ' is reused, but all three fields are set on each pass.
             If (Not Me.Slices Is Nothing) Then
                 For i = 0 To Me.Slices.Count - 1
-                    S.ElasticModulus = ps.SteelBeams(i).BM.E
-                    S.BaseStrength = ps.SteelBeams(i).BM.Fy
+                    S.ElasticModulus = ps.SteelBeams(i).SteelSection.E
+                    S.BaseStrength = ps.SteelBeams(i).SteelSection.Fy
                     S.UltimateStrain = 0.184
                     Call Me.CalculatePolySteelStressStrain(Me.Slices(i), S, CF, ec, eo,
                                                            FirstCompNode, SecondCompNode, CB)
@@ -243,9 +243,9 @@ CONT01:
                 For i = 0 To Me.Slices.Count - 1
                     ' When the flag is set, the shape's area is charged at Fy - fc rather than Fy.
                     If (Not ps.SteelBeams(i).a) Then
-                        fps += ps.SteelBeams(i).BM.Fy * ps.SteelBeams(i).BM.A
+                        fps += ps.SteelBeams(i).SteelSection.Fy * ps.SteelBeams(i).SteelSection.A
                     Else
-                        fps += (ps.SteelBeams(i).BM.Fy - fc) * ps.SteelBeams(i).BM.A
+                        fps += (ps.SteelBeams(i).SteelSection.Fy - fc) * ps.SteelBeams(i).SteelSection.A
                     End If
                 Next
             End If

@@ -51,7 +51,7 @@ ByRef IncludeArmirozamov As Boolean _
                 RC = diameter * Math.Cos(angle / BinaryResources.GetDouble(11))
                 SetReinforcement_Circular(beam, BinaryResources.GetDouble(17) * RC, centerX, centerY)
                 Dim cover As Double = BinaryResources.GetDouble(9)
-                AddNewShearReinforcementCircular(RC - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
+                AddNewShearReinforcementCircular(RC - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.Diameter * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
             End If
 
         End Sub
@@ -122,7 +122,7 @@ ByRef DefineReinforcement As Boolean, _
             If DefineReinforcement = True Then
                 SetReinforcement_Circular(beam, Radius, centerX, centerY)
                 Dim cover As Double = BinaryResources.GetDouble(9)
-                AddNewShearReinforcementCircular(diameter - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
+                AddNewShearReinforcementCircular(diameter - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.Diameter * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
             End If
 
         End Sub

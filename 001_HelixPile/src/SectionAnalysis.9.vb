@@ -453,7 +453,7 @@ Partial Friend Module SectionAnalysis
                 If Not v.SteelBeams Is Nothing Then
                     If v.SteelBeams.Count > 0 Then
                         For i = 0 To v.SteelBeams.Count - 1
-                            ste = ste + v.SteelBeams(i).BM.A * v.SteelBeams(i).BM.Fy * o.Ratio
+                            ste = ste + v.SteelBeams(i).SteelSection.A * v.SteelBeams(i).SteelSection.Fy * o.Ratio
                         Next
                     End If
                 End If
@@ -496,7 +496,7 @@ Partial Friend Module SectionAnalysis
                 If Not v.SteelBeams Is Nothing Then
                     If v.SteelBeams.Count > 0 Then
                         For i = 0 To v.SteelBeams.Count - 1
-                            ste = ste + v.SteelBeams(i).BM.A * v.SteelBeams(i).BM.Fy * o.Ratio
+                            ste = ste + v.SteelBeams(i).SteelSection.A * v.SteelBeams(i).SteelSection.Fy * o.Ratio
                         Next
                     End If
                 End If

@@ -64,7 +64,7 @@ Friend Class SectionPlotter
                 pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
+                    pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
                 pipe.rendering(g)
             Case 1
@@ -72,7 +72,7 @@ Friend Class SectionPlotter
                 solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
+                    solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
                 solidsquare.rendering(g)
             Case 2
@@ -80,7 +80,7 @@ Friend Class SectionPlotter
                 HollowSquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
+                    HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
                 HollowSquare.rendering(g)
         End Select

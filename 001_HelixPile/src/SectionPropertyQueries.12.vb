@@ -67,7 +67,7 @@ Partial Module SectionPropertyQueries
                 If pile.ExtraData.ContainsKey(TextDecoder.Decode("", 62591)) Then
                     Dim totalSteelArea As Double? = FieldConverter.ConvertFHWAFieldToDeepFND(CDbl(pile.ExtraData(TextDecoder.Decode("", 62591))), TextDecoder.Decode("", 60207), TextDecoder.Decode("", 62372))
                     If totalSteelArea.HasValue AndAlso totalSteelArea.Value > BinaryResources.GetDouble(8) Then
-                        Dim barArea As Double = section.RStop(BinaryResources.GetInt(1)).Bar.Ast
+                        Dim barArea As Double = section.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                         If barArea > BinaryResources.GetDouble(8) Then
                             Dim barCount As Integer = Math.Max(BinaryResources.GetInt(15), Math.Min(BinaryResources.GetInt(42), CInt(totalSteelArea.Value / barArea)))
                             section.RStop(BinaryResources.GetInt(1)).Position2 = barCount \ BinaryResources.GetInt(3)

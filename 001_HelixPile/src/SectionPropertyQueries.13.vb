@@ -81,7 +81,7 @@ Partial Module SectionPropertyQueries
                     If valAreast.HasValue AndAlso valAreast.Value > 0.0 Then
 
                         ' Try to change the number of rebar
-                        Dim tmpA = mSoilSection.RStop(0).Bar.Ast
+                        Dim tmpA = mSoilSection.RStop(0).Bar.SteelArea
                         If tmpA > 0.0 Then
                             mSoilSection.RStop(0).Position2 = System.Math.Max(15, System.Math.Min(42, CInt(valAreast.Value / tmpA)))
                         End If

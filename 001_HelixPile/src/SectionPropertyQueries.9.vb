@@ -181,7 +181,7 @@ Partial Module SectionPropertyQueries
                     ''update number of rebars
                     If BilongVal.HasValue Then
                         If BilongVal.Value > BinaryResources.GetDouble(8) Then
-                            Dim aAst = aCRSection.RStop(BinaryResources.GetInt(1)).Bar.Ast
+                            Dim aAst = aCRSection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                             If aAst > BinaryResources.GetDouble(8) Then
                                 aCRSection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Max(BinaryResources.GetInt(15), Math.Min(BinaryResources.GetInt(42), CInt(BilongVal.Value / aAst)))
                             End If

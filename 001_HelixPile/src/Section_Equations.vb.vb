@@ -178,7 +178,7 @@ Partial Module ShearDesign
 
             Dim barDiameter As Double
 
-            barDiameter = concreteSection.RSbot(0).Bar.D
+            barDiameter = concreteSection.RSbot(0).Bar.Diameter
             'calculated max spacing
             maxSpacing = Math.Min(BinaryResources.GetDouble(97) * barDiameter, BinaryResources.GetDouble(359)) ' max spacing
 

@@ -209,7 +209,7 @@ Partial Module SeismicCalculations
                             ElseIf Wall.UsePlainConcrete Then
                                 DeadWeight_Wall = Wall.Diaphragm(0).Area * ConcreteDensity / Area12
                             Else
-                                DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
+                                DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea * ResteelSafeStress) / Area12
                             End If
                     End Select
                 Case enuWallType.SheetPile
@@ -237,7 +237,7 @@ Partial Module SeismicCalculations
                         DeadWeight_Wall = TotalSecantArea * ConcreteDensity / Area12
                     Else
 
-                        DeadWeight_Wall = ((TotalSecantArea - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
+                        DeadWeight_Wall = ((TotalSecantArea - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea * ResteelSafeStress) / Area12
                     End If
                 Case enuWallType.Diaphragm
                     If Wall.UseReinforcement = False And Wall.UsePlainConcrete = False Then
@@ -245,10 +245,10 @@ Partial Module SeismicCalculations
                     ElseIf Wall.UsePlainConcrete Then
                         DeadWeight_Wall = Wall.Diaphragm(0).Area * ConcreteDensity / Area12
                     Else
-                        DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
+                        DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea * ResteelSafeStress) / Area12
                     End If
                 Case enuWallType.BlockOfConcrete
-                    DeadWeight_Wall = ((Wall.Diaphragm(0).Area - (Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) - (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.Ast)) * ConcreteDensity + ((Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) + (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.Ast)) * ResteelSafeStress) / Area12
+                    DeadWeight_Wall = ((Wall.Diaphragm(0).Area - (Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea) - (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.SteelArea)) * ConcreteDensity + ((Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.SteelArea) + (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.SteelArea)) * ResteelSafeStress) / Area12
                 Case enuWallType.CFA_Pile_End_Bearing
                     DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Beam.A) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Beam.A * SteelDensity) / Area12
                 Case enuWallType.CombinedSheetWall

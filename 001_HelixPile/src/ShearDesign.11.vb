@@ -18,7 +18,7 @@ Partial Module ShearDesign
         ''' </summary>
         Public Function Return_minimum_shear_reinf_String_Columns(ByRef RC_Col As SectionModule.ConcreteSection, ByRef ReturnASwProvided As Double, ByRef ReturnAsbProvidedTrue As Double, ByRef Sv As Double, ByRef Sv_true As Double, ByRef fdfe As Double, ByRef Tempstr As String, ByRef new_oa_load_Platform As ProjectInfoHelper.ProjectInfo2, ByRef e_femOut_el_dg As FormulaFormatting.FractionBuilder) As String
 
-            Dim AsTemp As Double = RC_Col.RSbot(0).Bar.D * 0.85
+            Dim AsTemp As Double = RC_Col.RSbot(0).Bar.Diameter * 0.85
 
             Sv = Math.Min(0.8 * AsTemp, 674)
             Sv_true = 0.6 * Sv

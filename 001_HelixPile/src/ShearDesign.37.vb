@@ -538,16 +538,16 @@ Partial Module ShearDesign
 
             If obj.Type = 6 Then
                 If supp = False Then
-                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
+                    Ast = obj.RStop(1).Bar.SteelArea * obj.RStop(1).Position2
                 Else
-                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
+                    Ast = obj.RSbot(1).Bar.SteelArea * obj.RSbot(1).Position2
                 End If
 
             Else
                 If supp = True Then
-                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
+                    Ast = obj.RSbot(1).Bar.SteelArea * obj.RSbot(1).Position2
                 Else
-                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
+                    Ast = obj.RStop(1).Bar.SteelArea * obj.RStop(1).Position2
                 End If
 
             End If
@@ -638,12 +638,12 @@ Partial Module ShearDesign
 
             If obj.Type <> 6 Then
                 If supp = True Then
-                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
+                    Ast = obj.RSbot(1).Bar.SteelArea * obj.RSbot(1).Position2
                 Else
-                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
+                    Ast = obj.RStop(1).Bar.SteelArea * obj.RStop(1).Position2
                 End If
             Else
-                Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
+                Ast = obj.RSbot(1).Bar.SteelArea * obj.RSbot(1).Position2
             End If
 
             AS_BeamConcreteShearStrength = VRds_factor * k1 * k3 * obj.WebThickness * d0 * fcv * ops.Ratio * (Ast / VRdc_area) ^ (1 / 3)

@@ -23,10 +23,10 @@ Partial Module ShearDesign
             Ac = b.Area
             If bottomDirection = False Then
                 d_Shear = b.Height - b.RStop(BinaryResources.GetInt(1)).CentreCoord
-                lo = BinaryResources.GetDouble(487) * b.RStop(BinaryResources.GetInt(1)).Bar.D
+                lo = BinaryResources.GetDouble(487) * b.RStop(BinaryResources.GetInt(1)).Bar.Diameter
             Else
                 d_Shear = b.Height - b.RSbot(BinaryResources.GetInt(1)).CentreCoord
-                lo = BinaryResources.GetDouble(487) * b.RSbot(BinaryResources.GetInt(1)).Bar.D
+                lo = BinaryResources.GetDouble(487) * b.RSbot(BinaryResources.GetInt(1)).Bar.Diameter
             End If
             ShearDwg.Return_ACI_pw(d_Shear)
             Av = b.ShearSpacingHorizontal

@@ -125,7 +125,7 @@ Partial Module ShearDesign
                         Fst = Math.Min(BinaryResources.GetDouble(234) * d, BinaryResources.GetDouble(195))
                         CalcSteps.Add_TwoParameterMinComma(TextDecoder.Decode("", 60574), TextDecoder.Decode("", 59829),
                                                 TextDecoder.Decode("", 61043), "", TextDecoder.Decode("", 62868), "", CStr(Math.Round(Fst, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58812))
-                        OtherRebar = BinaryResources.GetDouble(487) * InitialBeam.RStop(BinaryResources.GetInt(1)).Bar.D
+                        OtherRebar = BinaryResources.GetDouble(487) * InitialBeam.RStop(BinaryResources.GetInt(1)).Bar.Diameter
                         Fst = Math.Min(Fst, OtherRebar)
                         CalcSteps.Add_TwoParameterMinComma(TextDecoder.Decode("", 60574), TextDecoder.Decode("", 59829),
                                                 TextDecoder.Decode("", 59058), TextDecoder.Decode("", 59829), TextDecoder.Decode("", 63611), "", CStr(Math.Round(Fst, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58812))

@@ -326,9 +326,9 @@ Partial Module ShearDesign
 
                     'V3n
                     For ic = 0 To Sec.SteelBeams.Count - 1
-                        Vn_i_tmp.SteelBeam_SetGeneralShearCaps(In2ExcelUnitsClass_Loc, Sec.SteelBeams(ic).BM, SteelBeam_Vn, Sec.SteelBeams(ic).BM.Fy, In2ExcelUnitsClass)
+                        Vn_i_tmp.SteelBeam_SetGeneralShearCaps(In2ExcelUnitsClass_Loc, Sec.SteelBeams(ic).SteelSection, SteelBeam_Vn, Sec.SteelBeams(ic).SteelSection.Fy, In2ExcelUnitsClass)
 
-                        Dim Rot As Double = (Sec.SteelBeams(ic).BM.Rotation * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Theta
+                        Dim Rot As Double = (Sec.SteelBeams(ic).SteelSection.Rotation * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - Theta
                         ret += Math.Abs(In2ExcelUnitsClass_Loc.Utilization * Math.Cos(Rot)) + Math.Abs(In2ExcelUnitsClass_Loc.Deflection * Math.Sin(Rot))
 
                     Next

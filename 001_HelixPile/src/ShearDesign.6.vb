@@ -70,11 +70,11 @@ Partial Module ShearDesign
                 LastResult = SectDesignResult.GetUpperBound(BinaryResources.GetInt(1))
                 Design_M = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
                 ReturnedSect.Copy(Design_M)
-                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
-                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
+                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
+                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.Diameter = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
                 Design_M.RSbot(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
-                Design_M.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
-                Design_M.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
+                Design_M.RStop(BinaryResources.GetInt(1)).Bar.SteelArea = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
+                Design_M.RStop(BinaryResources.GetInt(1)).Bar.Diameter = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
                 Design_M.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
 
                 Dim ConcSectArea As Double = ReturnedSect.Weight
@@ -118,8 +118,8 @@ Partial Module ShearDesign
                         Dim selectedNumber As Integer = (New HelixPile.FRM_OptimizeSlabsSelect(StrReturnedListWindow, FormHeader, FormTopLabel)).MyVAL
 
                         If selectedNumber >= BinaryResources.GetInt(1) Then
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.SteelArea = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Diameter = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
                             ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
                             ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
                             ReturnedSect.RStop(BinaryResources.GetInt(1)).Position2 = StringRebarOptions(selectedNumber)
@@ -223,16 +223,16 @@ Partial Module ShearDesign
                             Dim selectedNumber As Integer = SelectDialogForm.MyVAL
                             Dim selectedNumber2 As Integer = SelectDialogForm.MyVAL2
                             If selectedNumber >= BinaryResources.GetInt(1) Then
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.SteelArea = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Diameter = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
                                 ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
                                 ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
                                 ReturnedSect.RStop(BinaryResources.GetInt(1)).Position2 = StringRebarOptions(selectedNumber)
                                 IsOptimized = BinaryResources.GetInt(0) <> 0
                             End If
                             If selectedNumber2 >= BinaryResources.GetInt(1) Then
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).SteelArea
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Diameter
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).SteelArea
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Diameter = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Diameter
                                 ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Name
                                 ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Standard
                                 ReturnedSect.RSbot(BinaryResources.GetInt(1)).Position2 = StringRebarOptions_top(selectedNumber2)

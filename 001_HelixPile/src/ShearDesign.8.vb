@@ -81,10 +81,10 @@ Partial Module ShearDesign
             Select Case layerFlag
                 Case 0
                     placedCount = Konstrukcni_profil.RStop(1).Position2
-                    barArea = Konstrukcni_profil.RStop(1).Bar.Ast
+                    barArea = Konstrukcni_profil.RStop(1).Bar.SteelArea
                 Case 1
                     placedCount = Konstrukcni_profil.RSbot(1).Position2
-                    barArea = Konstrukcni_profil.RSbot(1).Bar.Ast
+                    barArea = Konstrukcni_profil.RSbot(1).Bar.SteelArea
             End Select
 
             Return placedCount * barArea

@@ -65,7 +65,7 @@ Partial Module SlabDesign
 
                             For a2 = cycle_layer To cycle_rebar
                                 ConcSCube.RStop(0).Bar = Reinforcement(a2)
-                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.Ast * ConcSCube.FlangeWidth / cdef
+                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.SteelArea * ConcSCube.FlangeWidth / cdef
                                 ConcSCube.RStop(0).Position2 = ConcSCube.FlangeWidth / cdef
 
                                 step_index = step_index + 1
@@ -76,7 +76,7 @@ Partial Module SlabDesign
                                 AuQ(step_index) = ConcSCube.RStop(0).Position2
                                 MRu(step_index) = ConcSCube.RStop(0).Bar
 
-                                If cdef < ConcSCube.RStop(0).Bar.D * 2.5 Then
+                                If cdef < ConcSCube.RStop(0).Bar.Diameter * 2.5 Then
                                     TensionCondition(step_index) = False
 
                                 Else
@@ -214,7 +214,7 @@ Partial Module SlabDesign
 
                             For a2 = cycle_layer To cycle_rebar
                                 ConcSCube.RStop(0).Bar = Reinforcement(a2)
-                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.Ast * ConcSCube.FlangeWidth / cdef
+                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.SteelArea * ConcSCube.FlangeWidth / cdef
                                 ConcSCube.RStop(0).Position2 = ConcSCube.FlangeWidth / cdef
 
                                 step_index = step_index + 1

@@ -125,8 +125,8 @@ Partial Module SlopeStability2
 
             If Top Then
                 For n = 0 To SLab.RStop.GetUpperBound(0)
-                    plX = plX + SLab.RStop(n).Bar.Ast * SLab.RStop(n).Position2
-                    plY = plY + SLab.RStop(n).Bar.Ast * SLab.RStop(n).Position2
+                    plX = plX + SLab.RStop(n).Bar.SteelArea * SLab.RStop(n).Position2
+                    plY = plY + SLab.RStop(n).Bar.SteelArea * SLab.RStop(n).Position2
 
                 Next
                 Dim Pl_X As Double = Return_Pl_X_Y(plX, Asl)
@@ -135,8 +135,8 @@ Partial Module SlopeStability2
                 Return Pl
             Else
                 For n = 0 To SLab.RSbot.GetUpperBound(0)
-                    plX = plX + SLab.RSbot(n).Bar.Ast * SLab.RSbot(n).Position2
-                    plY = plY + SLab.RSbot(n).Bar.Ast * SLab.RSbot(n).Position2
+                    plX = plX + SLab.RSbot(n).Bar.SteelArea * SLab.RSbot(n).Position2
+                    plY = plY + SLab.RSbot(n).Bar.SteelArea * SLab.RSbot(n).Position2
                 Next
                 Dim Pl_X As Double = Return_Pl_X_Y(plX, Asl)
                 Dim Pl_Y As Double = Return_Pl_X_Y(plY, Asl)

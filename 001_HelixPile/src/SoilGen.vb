@@ -299,7 +299,7 @@ Public Class FEexcavationVolume3D
 
         Mesh3D.ReadMesh(UnitConversions.ErrorMessage)
         For i = 0 To Mesh3D.TriangleLinearElements.Count - 1
-            Me.meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, Mesh3D.TriangleLinearElements(i).N1.x, Mesh3D.TriangleLinearElements(i).N1.y, Mesh3D.TriangleLinearElements(i).N1.z), New surfacePoint(0, Mesh3D.TriangleLinearElements(i).N2.x, Mesh3D.TriangleLinearElements(i).N2.y, Mesh3D.TriangleLinearElements(i).N2.z), New surfacePoint(0, Mesh3D.TriangleLinearElements(i).N3.x, Mesh3D.TriangleLinearElements(i).N3.y, Mesh3D.TriangleLinearElements(i).N3.z)))
+            Me.meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, Mesh3D.TriangleLinearElements(i).Node1.x, Mesh3D.TriangleLinearElements(i).Node1.y, Mesh3D.TriangleLinearElements(i).Node1.z), New surfacePoint(0, Mesh3D.TriangleLinearElements(i).Node2.x, Mesh3D.TriangleLinearElements(i).Node2.y, Mesh3D.TriangleLinearElements(i).Node2.z), New surfacePoint(0, Mesh3D.TriangleLinearElements(i).Node3.x, Mesh3D.TriangleLinearElements(i).Node3.y, Mesh3D.TriangleLinearElements(i).Node3.z)))
 
         Next
 

@@ -455,7 +455,7 @@ SVEnoLT:
                                 CapPile.Pile.Sections.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Sections(0).Lf = frp
+                        CapPile.Pile.Sections(0).UpperBound = frp
                         CapPile.Pile.Sections(0).NonHelicalIndex = GType
                         CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
                         CapPile.Pile.Lfree = BinaryResources.GetDouble(9)
@@ -467,7 +467,7 @@ SVEnoLT:
                                 CapPile.Pile.Sections.RemoveAt(s)
                             Next
                         End If
-                        CapPile.Pile.Sections(0).Lf = frp
+                        CapPile.Pile.Sections(0).UpperBound = frp
                         CapPile.Pile.Sections(0).NonHelicalIndex = GType
                         CapPile.Pile.Lfix = frp - BinaryResources.GetDouble(9)
                         CapPile.Pile.Lfree = BinaryResources.GetDouble(9)

@@ -56,7 +56,7 @@ Partial Module WallDesign
             iLayer = Grip.RSbot.GetUpperBound(0)
             Dim Ybot As Double = Grip.RSbot(iLayer).CentreCoord
             If iLayer = 0 AndAlso Grip.Tsection_UseWeb2ndLayer Then
-                Ybot = Grip.RSbot(0).CentreCoord + Grip.ShearRebar.Diameter + Grip.RSbot(0).Bar.D / 2 + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
+                Ybot = Grip.RSbot(0).CentreCoord + Grip.ShearRebar.Diameter + Grip.RSbot(0).Bar.Diameter / 2 + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             End If
             Dim area As Double = Ytop - Ybot
             Dim nsideBars As Integer = Math.Abs(Int(area / Grip.Tsection_RBspace))
@@ -85,7 +85,7 @@ Partial Module WallDesign
         If Grip.Tsection_UseWeb2ndLayer And iBarBot = 0 Then
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.Tsection_Web2ndLayer.Cover + Grip.RSbot(0).CentreCoord + Grip.RSbot(0).Bar.D / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
+            Grip.UserRebars(iBotBars).Cover = Grip.Tsection_Web2ndLayer.Cover + Grip.RSbot(0).CentreCoord + Grip.RSbot(0).Bar.Diameter / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_Web2ndLayer.nBars
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_Web2ndLayer.Bar
             Grip.UserRebars(iBotBars).Y1 = Grip.UserRebars(iBotBars).Cover
@@ -150,7 +150,7 @@ Partial Module WallDesign
             iLayer = Grip.RStop.GetUpperBound(0)
             Dim Ybot As Double = Grip.Height - Grip.RStop(iLayer).CentreCoord
             If iLayer = 0 AndAlso Grip.Tsection_UseWeb2ndLayer Then
-                Ybot = Grip.Height - Grip.RStop(0).CentreCoord - Grip.ShearRebar.Diameter - Grip.RStop(0).Bar.D / 2 - Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
+                Ybot = Grip.Height - Grip.RStop(0).CentreCoord - Grip.ShearRebar.Diameter - Grip.RStop(0).Bar.Diameter / 2 - Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             End If
             Dim area As Double = Ytop - Ybot
             Dim nsideBars As Integer = Math.Abs(Int(area / Grip.Tsection_RBspace))
@@ -179,7 +179,7 @@ Partial Module WallDesign
         If Grip.Tsection_UseWeb2ndLayer And iBarBot = 0 Then
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord + Grip.RStop(0).Bar.D / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord + Grip.RStop(0).Bar.Diameter / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_Web2ndLayer.nBars
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_Web2ndLayer.Bar
             Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.UserRebars(iBotBars).Cover

@@ -308,7 +308,7 @@ Partial Friend Module WallDesign
                                 If section.UsePlainConcrete = True Then
                                     area = section.Diaphragm(1).Area / scaleSquared
                                 Else
-                                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / modularRatio) / scaleSquared
+                                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea / modularRatio) / scaleSquared
                                 End If
                             End If
                     End Select
@@ -344,7 +344,7 @@ Partial Friend Module WallDesign
                     ElseIf section.UsePlainConcrete = True Then
                         area = A_concrete / scaleSquared
                     Else
-                        area = (A_concrete - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / E_ratio) / scaleSquared
+                        area = (A_concrete - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea / E_ratio) / scaleSquared
                     End If
                 Case 3
                     If section.UseReinforcement = True And section.UsePlainConcrete = True Then
@@ -354,12 +354,12 @@ Partial Friend Module WallDesign
                         If section.UsePlainConcrete = True Then
                             area = section.Diaphragm(1).Area / scaleSquared
                         Else
-                            area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / modularRatio) / scaleSquared
+                            area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea / modularRatio) / scaleSquared
                         End If
                     End If
                 Case 4
                     Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
-                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast - section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.Ast + (section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.Ast) / modularRatio) / scaleSquared
+                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea - section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.SteelArea + (section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.SteelArea + section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.SteelArea) / modularRatio) / scaleSquared
                 Case 5
                     Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
                     area = ((section.Diaphragm(1).Area - section.Beam.A) * modularRatio + section.Diaphragm(1).RStop(1).Position2 * section.Beam.A) / scaleSquared

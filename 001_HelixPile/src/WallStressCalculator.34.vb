@@ -31,8 +31,8 @@ Partial Friend Module WallStressCalculator
             wall.Depth *= units.Dx
             For i = 0 To wall.Reinforcements.Count - 1
                 wall.Reinforcements(i).SteelArea *= units.Dx ^ 2
-                wall.Reinforcements(i).Bar.D *= units.Dx
-                wall.Reinforcements(i).Bar.Ast *= units.Dx ^ 2
+                wall.Reinforcements(i).Bar.Diameter *= units.Dx
+                wall.Reinforcements(i).Bar.SteelArea *= units.Dx ^ 2
                 wall.Reinforcements(i).Space *= units.Dx
                 wall.Reinforcements(i).CentreCoord *= units.Dx
             Next
@@ -106,8 +106,8 @@ Partial Friend Module WallStressCalculator
             Try
                 For i = 0 To wall.Reinforcements.Count - 1
                     wall.Reinforcements(i).SteelArea = System.Math.Round(wall.GetReinforcement(i).SteelArea, units.m)
-                    wall.Reinforcements(i).Bar.D = System.Math.Round(wall.GetReinforcement(i).Diameter, units.j)
-                    wall.Reinforcements(i).Bar.Ast = System.Math.Round(wall.Reinforcements(i).Bar.Ast, units.m)
+                    wall.Reinforcements(i).Bar.Diameter = System.Math.Round(wall.GetReinforcement(i).Diameter, units.j)
+                    wall.Reinforcements(i).Bar.SteelArea = System.Math.Round(wall.Reinforcements(i).Bar.SteelArea, units.m)
 
                     wall.Reinforcements(i).CentreCoord = System.Math.Round(wall.GetReinforcementCover(i), units.j)
 

@@ -30,9 +30,9 @@ Public Class TriangleMeshGEO3D
         tringen.rungmsh2D(AppState.OutputPath)
         tringen.ReadMesh(AppState.OutputPath)
         For mm As Integer = 0 To tringen.TriangleLinearElements.Count - 1
-            Dim ppp1 As New surfacePoint(0, tringen.TriangleLinearElements(mm).N1.x, tringen.TriangleLinearElements(mm).N1.y, tringen.TriangleLinearElements(mm).N1.z)
-            Dim ppp2 As New surfacePoint(0, tringen.TriangleLinearElements(mm).N2.x, tringen.TriangleLinearElements(mm).N2.y, tringen.TriangleLinearElements(mm).N2.z)
-            Dim ppp3 As New surfacePoint(0, tringen.TriangleLinearElements(mm).N3.x, tringen.TriangleLinearElements(mm).N3.y, tringen.TriangleLinearElements(mm).N3.z)
+            Dim ppp1 As New surfacePoint(0, tringen.TriangleLinearElements(mm).Node1.x, tringen.TriangleLinearElements(mm).Node1.y, tringen.TriangleLinearElements(mm).Node1.z)
+            Dim ppp2 As New surfacePoint(0, tringen.TriangleLinearElements(mm).Node2.x, tringen.TriangleLinearElements(mm).Node2.y, tringen.TriangleLinearElements(mm).Node2.z)
+            Dim ppp3 As New surfacePoint(0, tringen.TriangleLinearElements(mm).Node3.x, tringen.TriangleLinearElements(mm).Node3.y, tringen.TriangleLinearElements(mm).Node3.z)
             Triangles.Add(New surfaceTriangle(0, ppp1, ppp2, ppp3))
         Next
 

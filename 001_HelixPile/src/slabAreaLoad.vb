@@ -68,16 +68,16 @@ Class SlabAreaLoad
                 ' Each node takes a third of qz times area; area 1.5 and qz 10 give -5 per node.
                 Dim EQR As Double = slabelements(i).area / 3
                 ' File number 1 must already be open; the force acts downward in z.
-                PrintLine(1, "load " & slabelements(i).N1.id & " 0 0 " & -EQR * qz & " 0 0 0")
-                PrintLine(1, "load " & slabelements(i).N2.id & " 0 0 " & -EQR * qz & " 0 0 0")
-                PrintLine(1, "load " & slabelements(i).N3.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                PrintLine(1, "load " & slabelements(i).Node1.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                PrintLine(1, "load " & slabelements(i).Node2.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                PrintLine(1, "load " & slabelements(i).Node3.id & " 0 0 " & -EQR * qz & " 0 0 0")
             Else
                 ' Loads the whole element or none, by whether its centroid is inside.
-                If isInArea(slabelements(i).xc, slabelements(i).yc) Then
+                If isInArea(slabelements(i).CentroidX, slabelements(i).CentroidY) Then
                     Dim EQR As Double = slabelements(i).area / 3
-                    PrintLine(1, "load " & slabelements(i).N1.id & " 0 0 " & -EQR * qz & " 0 0 0")
-                    PrintLine(1, "load " & slabelements(i).N2.id & " 0 0 " & -EQR * qz & " 0 0 0")
-                    PrintLine(1, "load " & slabelements(i).N3.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                    PrintLine(1, "load " & slabelements(i).Node1.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                    PrintLine(1, "load " & slabelements(i).Node2.id & " 0 0 " & -EQR * qz & " 0 0 0")
+                    PrintLine(1, "load " & slabelements(i).Node3.id & " 0 0 " & -EQR * qz & " 0 0 0")
                 End If
             End If
         Next
