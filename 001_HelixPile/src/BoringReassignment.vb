@@ -1123,7 +1123,7 @@ Partial Module BoringReassignment
 
                                 u.Stages(i).GeneralInfo.Settlement_Ymax = qLTtrimmed.Displacement(qLTtrimmed.Displacement.GetUpperBound(0))
 
-                                Dim qSim As PileResultCopier.PYCurve = u.Anchors3(0).b.br(i)
+                                Dim qSim As PileResultCopier.PYCurve = u.Anchors3(0).Results.br(i)
 
                                 Dim assignElevation As Double = 8
 

@@ -6,7 +6,7 @@ Partial Module CalculationModule
 
         Public Sub OptimizeDesignSections(ByRef FDS() As SummaryTableBuilder.DesignSection, ByRef DS As Integer, ByRef BoreLogs As CountryLookup.ProjectModel)
 
-            Dim DS_Parent As Integer = SummaryTableBuilder.GetMyDSparent(FDS, DS)
+            Dim DS_Parent As Integer = MOD_DesignSection.GetMyDSparent(FDS, DS)
             Dim msg0 As String, msg1 As String, msg2 As String
             msg1 = ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(3366))
             msg0 = ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2258))

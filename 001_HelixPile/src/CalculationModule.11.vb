@@ -11,7 +11,7 @@ Partial Module CalculationModule
 
 
                 MyDSparent = iDS
-                MyDSparent = SummaryTableBuilder.GetMyDSparent(x.DesignSections, MyDSparent)
+                MyDSparent = MOD_DesignSection.GetMyDSparent(x.DesignSections, MyDSparent)
 
                 Dim ApplyUpdateToAllStages As Boolean = False
                 Dim str As String = ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(3369))
@@ -291,7 +291,7 @@ Partial Module CalculationModule
                                         , ByRef IndexWallToLock As Integer, ByRef ItemUpdateOption As Integer _
                    , ByVal BothPressureCEw As Boolean, ByVal ApplyToAllSubComponents As Boolean, ByVal UpdateWallNotDesignsection As Boolean, ByVal ShowAskPrompt As Boolean)
 
-            Dim iMyDS As Integer = SummaryTableBuilder.GetMyDSparent(DesignSections, iStage) 'treat the changes here on the mayor ds then apply them to the others
+            Dim iMyDS As Integer = MOD_DesignSection.GetMyDSparent(DesignSections, iStage) 'treat the changes here on the mayor ds then apply them to the others
             ApplyWallCondition(DesignSections(iMyDS), Lock_or_Unlock, IndexWallToLock, ItemUpdateOption _
                                , BothPressureCEw, ApplyToAllSubComponents, UpdateWallNotDesignsection, ShowAskPrompt)
             SummaryTableBuilder.ResetCalculatedDesignSection(DesignSections(iMyDS), False)
@@ -367,7 +367,7 @@ Partial Module CalculationModule
                                                , ByRef iStopStage As Integer, ByRef PerformConsolidation As Boolean _
                                                , ByVal AskPrompt As Boolean, ByVal ApplyToAllStages As Boolean)
 
-            Dim iMyDS As Integer = SummaryTableBuilder.GetMyDSparent(DesignSections, iDS)
+            Dim iMyDS As Integer = MOD_DesignSection.GetMyDSparent(DesignSections, iDS)
             Dim StartStageToChange As Integer = iStartStage
             Dim StopStageToChange As Integer = iStopStage
             Dim RowMax As Integer = DesignSections(iMyDS).GetNumberOfStages

@@ -138,7 +138,7 @@ Partial Module CalculationModule
             End If
             If isMissing Then
                 Dim myNewSurfaceLine As New StageListHelpers.StageSettings
-                Dim SurfaceLineSectionIndex = SummaryTableBuilder.GetMyDSparent(MyProjectInfo.DesignSections, UnitConversions.SelectedLoadCase)
+                Dim SurfaceLineSectionIndex = MOD_DesignSection.GetMyDSparent(MyProjectInfo.DesignSections, UnitConversions.SelectedLoadCase)
                 If MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).S IsNot Nothing AndAlso MyProjectInfo.DesignSections(SurfaceLineSectionIndex).GetNumberOfStages >= 0 Then
                     MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).S(0).Copy(myNewSurfaceLine, True, True, True, True)
                 Else
@@ -265,7 +265,7 @@ Partial Module CalculationModule
             ByRef MyProjectInfo As CountryLookup.ProjectModel)
 
 
-            Dim MyPartnerSurfaceLineSectionIndex = SummaryTableBuilder.GetMyDSparent(MyProjectInfo.DesignSections, MyPartnerSurfaceLineSection)
+            Dim MyPartnerSurfaceLineSectionIndex = MOD_DesignSection.GetMyDSparent(MyProjectInfo.DesignSections, MyPartnerSurfaceLineSection)
 
             Dim MyProject = MyProjectInfo.DesignSections(MyPartnerSurfaceLineSectionIndex)
 

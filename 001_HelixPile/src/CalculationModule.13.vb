@@ -53,7 +53,7 @@ Partial Module CalculationModule
             Dim ExWidthNew = Math.Abs(FormData.NumericValues(0))
             If ExWidthNew = BinaryResources.GetDouble(8) Then Exit Sub
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim LastWallIndex = CurDS.GetNumberOfWalls
             Dim LastStageIndex = CurDS.GetNumberOfStages
@@ -106,7 +106,7 @@ Partial Module CalculationModule
 
             If WLNew = BinaryResources.GetDouble(8) Then Exit Sub
 
-            Dim MyDSparent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSparent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSparent)
             Dim NumberOfWalls = CurDS.GetNumberOfWalls
 
@@ -132,7 +132,7 @@ Partial Module CalculationModule
         End Sub
         Sub ChangeWallSpacing(ByRef NumDSinMainFm As Integer, ByRef WhatWall As Integer, ByRef SharedMainFile As CountryLookup.ProjectModel, ByRef FormData As VoiceCommands.ReasonData)
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim WLoop = Math.Max(WhatWall, 0)
             If WLoop <= CurDS.GetNumberOfWalls Then
@@ -268,7 +268,7 @@ Partial Module CalculationModule
         End Sub
 
         Sub ChangeInitialModelElevation(ByRef NumDSinMainFm As Integer, ByRef SharedMainFile As CountryLookup.ProjectModel, ByRef FormData As VoiceCommands.ReasonData)
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim WL = FormData.NumericValues(0)
 
@@ -296,7 +296,7 @@ Partial Module CalculationModule
 
             If SpacNew <= BinaryResources.GetDouble(8) Then Exit Sub 'IF No Spacing Changed then DO NOT PROCEED
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim NumberOfWalls = CurDS.GetNumberOfWalls
 
@@ -389,7 +389,7 @@ Partial Module CalculationModule
         End Sub
 
         Public Shared Sub SetNoWallToDesignSection(ByRef NumDSinMainFm As Integer, ByRef FlagForNoWall As Boolean, ByRef SharedMainFile As CountryLookup.ProjectModel)
-            Dim MyParentIndx = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyParentIndx = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim HoldValue As List(Of Integer) = SummaryTableBuilder.DesignSection.ListOfLinkedDS(SharedMainFile.DesignSections, MyParentIndx)
 
             For Each J In HoldValue

@@ -437,7 +437,7 @@ l0:
 
         Public Sub AddNewTrainSurchargeWithForm(ByRef doc As CountryLookup.ProjectModel, ByRef myh() As SummaryTableBuilder.DesignSection, ByVal ih As Integer, ByVal X1 As Double, ByRef myStage As Integer, Optional ByVal isAdding As Boolean = False)
 
-            Dim iRef As Integer = SummaryTableBuilder.GetMyDSparent(myh, ih)
+            Dim iRef As Integer = MOD_DesignSection.GetMyDSparent(myh, ih)
             AddNewTrainLoad(myh(iRef), myStage, X1, doc)
             UpdateBitmapsNow(myh, BinaryResources.GetInt(1), ih)
             If isAdding Then

@@ -2,7 +2,7 @@ Partial Module CalculationModule
 
     Partial Public Class CommandHandler
         Public Sub AskDeleteAllStoneColumns(ByRef i_no As Integer, ByRef pd As CountryLookup.ProjectModel)
-            Dim ds As Integer = SummaryTableBuilder.GetMyDSparent(pd.DesignSections, i_no)
+            Dim ds As Integer = MOD_DesignSection.GetMyDSparent(pd.DesignSections, i_no)
             With pd.DesignSections(ds)
                 If .StoneColumns.Count = 0 Then Exit Sub
                 Dim FICH As MsgBoxResult

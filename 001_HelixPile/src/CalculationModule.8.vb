@@ -13,7 +13,7 @@ Partial Module CalculationModule
 
             ' Writes go to the parent returned here, which may differ from sectionIndex, and the
             ' stage count used for the range is the parent's.
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -72,7 +72,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -116,7 +116,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -156,7 +156,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -198,7 +198,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -247,7 +247,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -276,7 +276,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -316,7 +316,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -357,7 +357,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -412,7 +412,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -442,7 +442,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -484,7 +484,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -522,7 +522,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 
@@ -580,7 +580,7 @@ Partial Module CalculationModule
             Dim first As Integer = stageIndex
             Dim last As Integer = stageIndex
 
-            Dim myindex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim myindex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
 
             Dim numstages As Integer = sections(myindex).GetNumberOfStages
 

@@ -17,7 +17,7 @@ Partial Module CalculationModule
             If command.OrderNumbers.Count = 0 Then Return
             ' The parent is captured before any handler runs, so the link check below uses the
             ' parent of the section the command started on.
-            Dim parentIndex As Integer = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim parentIndex As Integer = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
             For i = BinaryResources.GetInt(1) To command.OrderNumbers.Count - BinaryResources.GetInt(0)
                 Select Case command.OrderNumbers(i)
                     ' Entries of -1 are skipped. Codes with no Case, such as 10, fall through the
@@ -340,7 +340,7 @@ Partial Module CalculationModule
             Dim childIndexes As Integer()
             ' childIndexes stays Nothing when there are no children, so both loops are guarded.
             SummaryTableBuilder.FindAllChildrenIndexes(childIndexes, sectionIndex, project)
-            Dim parentIndex = SummaryTableBuilder.GetMyDSparent(sections, sectionIndex)
+            Dim parentIndex = MOD_DesignSection.GetMyDSparent(sections, sectionIndex)
             If Not childIndexes Is Nothing Then
                 Dim childIndex As Integer
                 For i = BinaryResources.GetInt(1) To childIndexes.GetUpperBound(BinaryResources.GetInt(1))

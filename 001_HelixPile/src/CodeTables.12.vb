@@ -83,10 +83,10 @@ Partial Module CodeTables
 
             Dim ExtraLines As Integer = 0
             Dim LoadPileAssignmentExist As Boolean
-            If bz.Anchors3(LC).b.bs IsNot Nothing Then
-                Dim unextb As Integer = bz.Anchors3(LC).oen.IsActive.GetUpperBound(0)
+            If bz.Anchors3(LC).Results.bs IsNot Nothing Then
+                Dim unextb As Integer = bz.Anchors3(LC).Pile.IsActive.GetUpperBound(0)
                 For j As Integer = 0 To unextb
-                    If bz.Anchors3(LC).b.bs(j).PallGEO > 0 Then
+                    If bz.Anchors3(LC).Results.bs(j).PallGEO > 0 Then
                         LoadPileAssignmentExist = True
                         ExtraLines = 4
                         Exit For
@@ -160,29 +160,29 @@ Partial Module CodeTables
                 NLg = 2
                 TableStr(NLg, tl) = Math.Round(Math.Abs(Math.Min(bz.Anchors3(LC).MyLoads.b(CP), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 3
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.PallGEO(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.PallGEO(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 4
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.u(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.u(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 5
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.PallSTR(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.PallSTR(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 6
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bd(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bd(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 7
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.az(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.az(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 8
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bf(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bf(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 9
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bb(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bb(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If LoadPileAssignmentExist Then
-                    If bz.Anchors3(LC).b.bs(CP).PultGEO > 0 Then
+                    If bz.Anchors3(LC).Results.bs(CP).PultGEO > 0 Then
                         NLg = 10
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 12
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 13
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
                     End If
                 End If
             Next CP
@@ -263,29 +263,29 @@ Partial Module CodeTables
                 tl = CP + 3
                 TableStr(0, tl) = bz.Stages(CP).Name
                 NLg = 1
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.PultGEO(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.PultGEO(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 2
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.v(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.v(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 3
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.PultSTR(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.PultSTR(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 4
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.be(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.be(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 5
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.ba(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.ba(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 6
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bg(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bg(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 7
-                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bc(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bc(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If LoadPileAssignmentExist Then
-                    If bz.Anchors3(LC).b.bs(CP).PultGEO > 0 Then
+                    If bz.Anchors3(LC).Results.bs(CP).PultGEO > 0 Then
                         NLg = 8
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 9
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 10
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).b.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
 
                     End If
                 End If

@@ -336,7 +336,7 @@ Partial Module CountryLookup
             Dim childIndex As Integer
             Dim stageIndex As Integer
             SummaryTableBuilder.FindAllChildrenIndexes(children, sectionIndex, Me)
-            parentIndex = SummaryTableBuilder.GetMyDSparent(DesignSections, sectionIndex)
+            parentIndex = MOD_DesignSection.GetMyDSparent(DesignSections, sectionIndex)
             SummaryTableBuilder.ResetCalculatedDesignSectionSlope(DesignSections(sectionIndex))
             If children IsNot Nothing Then
                 For i As Integer = 0 To children.GetUpperBound(0)

@@ -360,7 +360,7 @@ tryNext:
             Dim NBRDS As New List(Of Integer)
             Dim ParentDS As Integer
 
-            ParentDS = SummaryTableBuilder.GetMyDSparent(setting.DesignSections, iDS)
+            ParentDS = MOD_DesignSection.GetMyDSparent(setting.DesignSections, iDS)
 
             Dim count As Integer = -1
 

@@ -21,7 +21,7 @@ Partial Public Class CptForm
 
         Dim prj = ModelInfo.Project3D
         Dim uBa As Integer = AppState.SelectedLoadCase
-        uBa = SummaryTableBuilder.GetMyDSparent(prj.DesignSections, uBa)
+        uBa = MOD_DesignSection.GetMyDSparent(prj.DesignSections, uBa)
 
         ChangeGRDcptHeadersUnits(ModelInfo.Project3D.GeneralInfo)
         Dim CL As New CptAnalysis.CptSounding(1)

@@ -61,54 +61,54 @@ Partial Module DeformationPlotHelpers
                     Dim MomComb As Double
                     Dim Shear1, Shear2 As Double
                     Dim P1, P2 As Double
-                    H.Element.ReturnMaxMinDX(i, Val1, Val2, H.Element.b.[as](i))
+                    H.Element.ReturnMaxMinDX(i, Val1, Val2, H.Element.Results.[as](i))
                     Summary.Dxmax = Math.Max(Summary.Dxmax, Math.Abs(Val1))
                     Summary.Dxmax = Math.Max(Summary.Dxmax, Math.Abs(Val2))
                     ' Per-stage fields start at zero, so folding in absolute values with Math.Max
                     ' leaves the largest magnitude over all piles.
                     Me.Stages(i).Dxmax = Math.Max(Me.Stages(i).Dxmax, Math.Abs(Val1))
                     Me.Stages(i).Dxmax = Math.Max(Me.Stages(i).Dxmax, Math.Abs(Val2))
-                    H.Element.ReturnMaxMinDy(i, Val1, Val2, H.Element.b.[as](i))
+                    H.Element.ReturnMaxMinDy(i, Val1, Val2, H.Element.Results.[as](i))
                     Summary.Dymax = Math.Max(Summary.Dymax, Math.Abs(Val1))
                     Summary.Dymax = Math.Max(Summary.Dymax, Math.Abs(Val2))
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val1))
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val2))
-                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.b.[as](i), False)
+                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.[as](i), False)
                     Summary.oej = Math.Max(Summary.oej, Math.Abs(Mom1))
                     Summary.oej = Math.Max(Summary.oej, Math.Abs(Mom2))
                     Me.Stages(i).oej = Math.Max(Me.Stages(i).oej, Math.Abs(Mom1))
                     Me.Stages(i).oej = Math.Max(Me.Stages(i).oej, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMomentXXComb(i, MomComb, H.Element.b.[as](i))
+                    H.Element.ReturnMaxMomentXXComb(i, MomComb, H.Element.Results.[as](i))
                     Summary.Mmax = Math.Max(Summary.Mmax, MomComb)
                     Me.Stages(i).Mmax = Math.Max(Me.Stages(i).Mmax, MomComb)
-                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.b.[as](i), False)
+                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.[as](i), False)
                     Summary.d = Math.Max(Summary.d, Math.Abs(Mom1))
                     Summary.d = Math.Max(Summary.d, Math.Abs(Mom2))
                     Me.Stages(i).d = Math.Max(Me.Stages(i).d, Math.Abs(Mom1))
                     Me.Stages(i).d = Math.Max(Me.Stages(i).d, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.b.[as](i), True)
+                    H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.[as](i), True)
                     Summary.e = Math.Max(Summary.e, Math.Abs(Mom1))
                     Summary.e = Math.Max(Summary.e, Math.Abs(Mom2))
                     Me.Stages(i).e = Math.Max(Me.Stages(i).e, Math.Abs(Mom1))
                     Me.Stages(i).e = Math.Max(Me.Stages(i).e, Math.Abs(Mom2))
-                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.b.[as](i), True)
+                    H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.[as](i), True)
                     Summary.f = Math.Max(Summary.f, Math.Abs(Mom1))
                     Summary.f = Math.Max(Summary.f, Math.Abs(Mom2))
                     Me.Stages(i).f = Math.Max(Me.Stages(i).f, Math.Abs(Mom1))
                     Me.Stages(i).f = Math.Max(Me.Stages(i).f, Math.Abs(Mom2))
 
-                    H.Element.ReturnMaxMinShear(i, Shear1, Shear2, H.Element.b.[as](i), False)
+                    H.Element.ReturnMaxMinShear(i, Shear1, Shear2, H.Element.Results.[as](i), False)
                     Summary.a = Math.Max(Summary.a, Math.Abs(Shear1))
                     Summary.a = Math.Max(Summary.a, Math.Abs(Shear2))
                     Me.Stages(i).a = Math.Max(Me.Stages(i).a, Math.Abs(Shear1))
                     Me.Stages(i).a = Math.Max(Me.Stages(i).a, Math.Abs(Shear2))
-                    H.Element.ReturnMaxMinShearYY(i, Shear1, Shear2, H.Element.b.[as](i))
+                    H.Element.ReturnMaxMinShearYY(i, Shear1, Shear2, H.Element.Results.[as](i))
                     Summary.b = Math.Max(Summary.b, Math.Abs(Shear1))
                     Summary.b = Math.Max(Summary.b, Math.Abs(Shear2))
                     Me.Stages(i).b = Math.Max(Me.Stages(i).b, Math.Abs(Shear1))
                     Me.Stages(i).b = Math.Max(Me.Stages(i).b, Math.Abs(Shear2))
 
-                    H.Element.ReturnMaxMinP(i, P1, P2, H.Element.b.[as](i), False)
+                    H.Element.ReturnMaxMinP(i, P1, P2, H.Element.Results.[as](i), False)
                     Summary.Pmax = Math.Max(Summary.Pmax, Math.Abs(P1))
                     Summary.Pmax = Math.Max(Summary.Pmax, Math.Abs(P2))
                     ' P2 is folded in unsigned, so the stage value never drops below its starting
@@ -117,8 +117,8 @@ Partial Module DeformationPlotHelpers
                     Me.Stages(i).i = Math.Min(Me.Stages(i).i, P1)
                     ' Reads only the first PYpileRES entry of the pile, so that array must hold at
                     ' least one entry for this stage.
-                    Me.Stages(i).h = Math.Min(Me.Stages(i).h, H.Element.b.[as](i).PYpileRES(0).DZ)
-                    Me.Stages(i).g = Math.Max(Me.Stages(i).g, H.Element.b.[as](i).PYpileRES(0).DZ)
+                    Me.Stages(i).h = Math.Min(Me.Stages(i).h, H.Element.Results.[as](i).PYpileRES(0).DZ)
+                    Me.Stages(i).g = Math.Max(Me.Stages(i).g, H.Element.Results.[as](i).PYpileRES(0).DZ)
                     ' The summary takes the running stage value after each pile, so it ends with
                     ' the extreme over all stages.
                     Summary.g = Math.Max(Summary.g, Me.Stages(i).g)
@@ -244,15 +244,15 @@ Partial Module DeformationPlotHelpers
 
                 Dim xSin As Double = Math.Sin(GeometryHelpers.ToRadians(pAngle))
 
-                results.Stages(stage).ac += pile.Element.b.Pall(stage) * xSin
-                results.Stages(stage).ad += pile.Element.b.y(stage) * xSin
-                results.Stages(stage).y += pile.Element.b.PallGEO(stage) * xSin
-                results.Stages(stage).aa += pile.Element.b.u(stage) * xSin
-                results.Stages(stage).z += pile.Element.b.PultGEO(stage) * xSin
-                results.Stages(stage).ab += pile.Element.b.v(stage) * xSin
-                results.Stages(stage).ae += pile.Element.b.Pult(stage) * xSin
-                results.Stages(stage).af += pile.Element.b.z(stage) * xSin
-                results.Stages(stage).ag += pile.Element.b.Fx(stage) * xSin
+                results.Stages(stage).ac += pile.Element.Results.Pall(stage) * xSin
+                results.Stages(stage).ad += pile.Element.Results.y(stage) * xSin
+                results.Stages(stage).y += pile.Element.Results.PallGEO(stage) * xSin
+                results.Stages(stage).aa += pile.Element.Results.u(stage) * xSin
+                results.Stages(stage).z += pile.Element.Results.PultGEO(stage) * xSin
+                results.Stages(stage).ab += pile.Element.Results.v(stage) * xSin
+                results.Stages(stage).ae += pile.Element.Results.Pult(stage) * xSin
+                results.Stages(stage).af += pile.Element.Results.z(stage) * xSin
+                results.Stages(stage).ag += pile.Element.Results.Fx(stage) * xSin
 
             Next
 

@@ -25,7 +25,7 @@ Public Class FRM_Bench
         InitFormLocale()
         Me.m_iSectCur1 = nSectionCur1
         Dim Bench As Double
-        Me.m_iSectCur1 = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections(), Me.m_iSectCur1)
+        Me.m_iSectCur1 = MOD_DesignSection.GetMyDSparent(ModelInfo.DesignSections(), Me.m_iSectCur1)
 
         Me.mw = nW1
         Update_BenchForm(MyN, NumericConstants.GetDouble(88), IsLeft, MyType, nW1)

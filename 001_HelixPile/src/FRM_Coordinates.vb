@@ -14,7 +14,7 @@ Public Class FRM_Coordinates
         InitializeComponent()
         InitFormLocale()
         nSectionCur = nSectionCur1          ' allocate here section index to nSection because form is initialized first then called with this constructor.
-        nSectionCur = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, nSectionCur)
+        nSectionCur = MOD_DesignSection.GetMyDSparent(ModelInfo.DesignSections, nSectionCur)
         Me.Xmin = Xmin
         Me.Xmax = Xmax
         Me.Zmin = Zmin

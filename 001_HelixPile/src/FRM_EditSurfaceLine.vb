@@ -37,7 +37,7 @@ Public Class FRM_EditSurfaceLine
         CHORD2 = CallByName(CallByName(DS, StringResources.Decode("", 57442), CallType.Get), StringResources.Decode("", 58849), CallType.Get)
         CHORD1 = CallByName(CallByName(DS, StringResources.Decode("", 57442), CallType.Get), StringResources.Decode("", 58685), CallType.Get)
         Me.nDES = nDES
-        Me.nDES = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections(), Me.nDES)
+        Me.nDES = MOD_DesignSection.GetMyDSparent(ModelInfo.DesignSections(), Me.nDES)
         Me.iST1 = iST1
 
         If EditedLine.GeneralType = 1 Then

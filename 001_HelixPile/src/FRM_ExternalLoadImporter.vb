@@ -280,7 +280,7 @@ Public Class FRM_ExternalLoadImporter
 
 
                 SECIND = ff.val
-                SECIND = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, SECIND)
+                SECIND = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, SECIND)
 
             End If
         End If

@@ -72,7 +72,7 @@ Partial Class FRM_Helical
         Dim i As Integer
         Dim upper As Integer = CountryLookup.HelicalAnchors().GetUpperBound(BinaryResources.GetInt(1))
         _rowCount = nSectionCur1
-        _rowCount = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections(), _rowCount)
+        _rowCount = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), _rowCount)
         ReDim _sections(upper + BinaryResources.GetInt(0) - 1)
         Try
             For i = BinaryResources.GetInt(1) To upper Step BinaryResources.GetInt(0)

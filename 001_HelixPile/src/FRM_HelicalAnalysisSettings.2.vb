@@ -27,7 +27,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.ShowDialog()
         If GetValues = True Then
             If nDES >= 0 Then
-                _currentPageIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections(), nDES)
+                _currentPageIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), nDES)
                 GetFormValues(CountryLookup.DesignSections(_currentPageIndex), CountryLookup.DesignSections(_currentPageIndex).Stages(iST).d)
                 Call SummaryTableBuilder.ExamineAllLinks(_currentPageIndex, CountryLookup.DesignSections())
             End If

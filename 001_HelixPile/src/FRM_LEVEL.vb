@@ -218,7 +218,7 @@ Public Class FRM_LEVEL
         InitFormLocale()
         Me.nSelezione = nSectionCur1 ' SEZIONE CORRENTE
 
-        Me.nSelezione = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, Me.nSelezione)
+        Me.nSelezione = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, Me.nSelezione)
 
         Me.nSoil = nn
         Me.nBoring = nW

@@ -22,7 +22,7 @@ Partial Public Class FRM_Main
 
             'update parent Stage properties based on current selectedSection
             parentSectionIndex = UnitConversions.SelectedLoadCase
-            parentSectionIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, parentSectionIndex)
+            parentSectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, parentSectionIndex)
             childSectionIndex = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             UseMobAxialsForSTR = AxialCheckToggle.Pressed
 
@@ -73,7 +73,7 @@ Partial Public Class FRM_Main
         Try
             'update parent and child Stage properties based on current selectedSection
             parentSectionIndex = UnitConversions.SelectedLoadCase
-            parentSectionIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, parentSectionIndex)
+            parentSectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, parentSectionIndex)
             childSectionIndex = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
             Dim newFS As Double = CDbl(FsStrTextBox.Text)
@@ -142,7 +142,7 @@ Partial Public Class FRM_Main
         Dim x As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - BinaryResources.GetInt(0) + BinaryResources.GetInt(0)
         Dim m As Integer = UnitConversions.SelectedLoadCase
 
-        m = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, m)
+        m = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, m)
 
 
         If UnitConversions.StageCount = BinaryResources.GetInt(0) Then
@@ -191,7 +191,7 @@ Partial Public Class FRM_Main
 
         Try
             If MsgBox(f, BinaryResources.GetInt(2), Sq) = BinaryResources.GetInt(17) Then
-                parentIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                parentIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 SummaryTableBuilder.DeleteStageDS(CountryLookup.Project3D.DesignSections, parentIndex, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, BinaryResources.GetInt(1))
 
                 SummaryTableBuilder.FindAllChildrenIndexes(ArrayOfDSchildrenIndexes, parentIndex)
@@ -266,7 +266,7 @@ Partial Public Class FRM_Main
         End If
 
         If k = BinaryResources.GetInt(17) Then
-            Dim parentIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim parentIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             SummaryTableBuilder.InsertStageDS(CountryLookup.Project3D.DesignSections, parentIndex, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage)
             Me.Invalidate()
 

@@ -333,7 +333,7 @@ Partial Public Class FRM_Main
         Dim thisSection As Integer
         Try
             thisSection = UnitConversions.SelectedLoadCase
-            thisSection = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, thisSection)
+            thisSection = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, thisSection)
             Dim CS As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim TF As Boolean = TiebackUserCheck.Checked
             Dim myTitle As String = UnitConversions.AppTitle + TextDecoder.Decode("", 59413)

@@ -7,7 +7,7 @@ Partial Public Class FRM_Main
         Dim i0 As Integer
         Try
             i0 = UnitConversions.SelectedLoadCase
-            i0 = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, i0)
+            i0 = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, i0)
 
             Dim ID As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
@@ -55,7 +55,7 @@ Partial Public Class FRM_Main
         Dim i0, si3 As Integer
         Try
             i0 = UnitConversions.SelectedLoadCase
-            i0 = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, i0)
+            i0 = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, i0)
             si3 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
             Dim s1 As String

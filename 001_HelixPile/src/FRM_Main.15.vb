@@ -27,7 +27,7 @@ Partial Public Class FRM_Main
             Select Case a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(1))
                 Case = 0
                     If a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0)) >= BinaryResources.GetInt(1) Then
-                        Dim zDSi As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0)))
+                        Dim zDSi As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0)))
                         Select Case a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(3))
                             Case = 0
                             Case = 1
@@ -94,7 +94,7 @@ Partial Public Class FRM_Main
                                                 'REMOVE FOOTING
                                                 zFF = TextDecoder.Decode("", 63055)
                                                 If MsgBox(zFF, BinaryResources.GetInt(15), UnitConversions.AppTitle & TextDecoder.Decode("", 59172)) = BinaryResources.GetInt(17) Then
-                                                    Dim zFootingDSi As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0)))
+                                                    Dim zFootingDSi As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0)))
                                                     CountryLookup.Project3D.DesignSections(zFootingDSi).Footings.RemoveAt(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(2)))
                                                     SummaryTableBuilder.ExamineAllLinks(zFootingDSi, CountryLookup.Project3D.DesignSections)
                                                     Try

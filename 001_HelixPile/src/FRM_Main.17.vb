@@ -185,7 +185,7 @@ Partial Public Class FRM_Main
         NSPT = CountryLookup.Project3D.SPTlist.Count - 1
         If NSPT < 0 Then Exit Sub
         Dim MySectionIndex As Integer = UnitConversions.SelectedLoadCase
-        MySectionIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, MySectionIndex)
+        MySectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, MySectionIndex)
         CountryLookup.Project3D.DesignSections(MySectionIndex).SPTindex = 0
         SummaryTableBuilder.ExamineAllLinks(MySectionIndex, CountryLookup.Project3D.DesignSections)
 
@@ -298,7 +298,7 @@ Partial Public Class FRM_Main
         Try
             Dim DSindex As Integer
             Dim loadtestindex As Integer
-            DSindex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            DSindex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim selectedloadtestindex As Integer = CountryLookup.Project3D.DesignSections(DSindex).Stages(CountryLookup.Project3D.DesignSections(DSindex).CurrentStage).LoadTestIndex
             loadtestindex = LoadTestComboBox.SelectedIndex - 1
 
@@ -404,7 +404,7 @@ Partial Public Class FRM_Main
         Dim DSindex As Integer
         Try
             DSindex = UnitConversions.SelectedLoadCase
-            DSindex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSindex)
+            DSindex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSindex)
             Dim MyStage As Integer
             MyStage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim nvalue As Boolean = OptimizeDepthCheckBox.Checked

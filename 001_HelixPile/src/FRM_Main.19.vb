@@ -2,7 +2,7 @@ Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
     Private Sub CHK_UseShaftDisturb_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftDisturbBox.Click
-        Dim ParentDSIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ParentDSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim n As Integer = StartStageIndex
         If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -27,7 +27,7 @@ Partial Public Class FRM_Main
     End Function
 
     Private Sub CHK_IncludeShaftResistance_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles IncludeShaftFrictionBox.Click
-        Dim ParentDSIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ParentDSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim n As Integer = StartStageIndex
         If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -42,7 +42,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CHK_IgnoreCylinderMode_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles DepthOptionCheck.Click
-        Dim ParentDSIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ParentDSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim n As Integer = StartStageIndex
         If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -66,7 +66,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim DFRC As Double = CDbl(sender.Text)
 
@@ -112,7 +112,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim DFRP As Double = CDbl(sender.Text)
 
@@ -150,7 +150,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception : End Try
     End Sub
     Private Sub CHK_Use_Additional_Mult_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles AdditionalMultCheckBox.Click
-        Dim ParentDSIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ParentDSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim n As Integer = StartStageIndex
         If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -170,7 +170,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim MULT_Shaft_Cohesion As Double = CDbl(sender.Text)
 
@@ -213,7 +213,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim MULT_SHAFT_FR As Double = CDbl(sender.Text)
 
@@ -256,7 +256,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim Cmult As Double = CDbl(sender.Text)
 
@@ -299,7 +299,7 @@ Partial Public Class FRM_Main
         Dim n As Integer
         Try
             ParentDSIndex = UnitConversions.SelectedLoadCase
-            ParentDSIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
+            ParentDSIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ParentDSIndex)
             n = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim ShaftDisturbFactor As Double = CDbl(sender.Text)
 
@@ -342,7 +342,7 @@ Partial Public Class FRM_Main
         Try
             Dim index As Integer
             Dim n As Integer
-            Dim DSIndex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim DSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             n = CountryLookup.Project3D.DesignSections(DSIndex).Stages(StartStageIndex).PileData.BearingCapEquation
             index = BearingMethodBox.SelectedIndex

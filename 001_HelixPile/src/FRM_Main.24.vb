@@ -60,7 +60,7 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim ds, stage As Integer
         Try
-            ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.PileRiskRating.RiskMethod
             Dim new_val = Math.Max(RiskMethodComboBox.SelectedIndex, 0)
@@ -88,7 +88,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub BTN_RiskSettings_Click(sender As Object, e As EventArgs) Handles RiskSettingsButton.Click
-        Dim ds As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ds As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim stage As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim f As New FRM_RiskSettings(CountryLookup.Project3D.DesignSections(ds), stage)
         If f.GetVals Then
@@ -102,7 +102,7 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim ds, stage As Integer
         Try
-            ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.ExposureClassification
             Dim new_val As Integer = sender.Tag
@@ -162,7 +162,7 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_EditBridgeModel_Click(sender As Object, e As EventArgs) Handles BridgeEditElementsButton.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
         d.ShowDialog()
         refreshViews()
@@ -170,7 +170,7 @@ Partial Public Class FRM_Main
 
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles ActionButtonD.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
         d.ShowDialog()
         refreshViews()
@@ -190,12 +190,12 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_FEM_SHOW_SOIL_Clicked(sender As Object, e As EventArgs) Handles RotationToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         CountryLookup.Project3D.em.HideSoil = (RotationToggle.Pressed)
     End Sub
     Private Sub TOG_ANALYSIS_WINKLER_Click(sender As Object, e As EventArgs) Handles AnalysisWinklerToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Try
             If CountryLookup.Project3D.DesignSections(ds).ModelType <> 0 Then
                 SummaryTableBuilder.ExamineAllLinks(ds, CountryLookup.Project3D.DesignSections)
@@ -216,7 +216,7 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_ANALYSIS_fem_Click(sender As Object, e As EventArgs) Handles AnalysisFemToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Try
             If CountryLookup.Project3D.DesignSections(ds).ModelType = 1 Then
             Else
@@ -237,7 +237,7 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_SETTLE_DEFAULT_Click(sender As Object, e As EventArgs) Handles SettleDefaultToggle.Click, SettleDefaultAltToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim message = "Warning: This will also apply to all stages for this design section.!!!"
         CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).d.SettlementAnalysisCurves = sender.Tag
         If CountryLookup.Project3D.DesignSections(ds).Stages.Count > 0 Then
@@ -259,7 +259,7 @@ Partial Public Class FRM_Main
         Try
             Dim DS As Integer
             Dim STAGE As Integer
-            DS = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            DS = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             STAGE = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim old_val = CountryLookup.Project3D.DesignSections(DS).Stages(STAGE).d.LimitShaftResistanceMode
             Dim new_val As Integer = LimitShaftBox.SelectedIndex
@@ -287,7 +287,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub TOG_TORQUE_METHOD_ADVANCED_PressedChanged(sender As Object, e As EventArgs) Handles TorqueMethodAdvancedToggle.Click, AdvancedMethodToggle.Click, AdvancedMethodAltToggle.Click
-        Dim ds As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ds As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         For s = 1 To CountryLookup.Project3D.DesignSections(ds).Stages.Count - 1
             CountryLookup.Project3D.DesignSections(ds).Stages(s).d.TorqueMethod = sender.Tag
         Next
@@ -301,7 +301,7 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_DDRAG_METHOD_SELECTED(sender As Object, e As EventArgs) Handles DdragMethodToggle.Click, DdragMethodAltToggle.Click, DdragMethodThirdToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim message = "Warning: This will also apply to all stages for this design section.!!!"
         CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).d.DownDragSettings.ANALYSIS_TYPE = sender.Tag
         If CountryLookup.Project3D.DesignSections(ds).Stages.Count > 0 Then
@@ -338,7 +338,7 @@ Partial Public Class FRM_Main
 
     Private Sub SPLT_DOWNDRAG_ButtonClick(sender As Object, e As EventArgs) Handles DownDragSplitButton.ButtonClick
         Dim ds As Integer = UnitConversions.SelectedLoadCase
-        ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
+        ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim i As Integer = CountryLookup.Project3D.DesignSections(ds).CurrentStage
         Dim ff As New FRM_DownDragSettings(ds, i)
         If ff.GetFRM Then

@@ -46,7 +46,7 @@ Partial Public Class FRM_Main
         Try
             Dim sectOBJ As Integer = UnitConversions.SelectedLoadCase
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            sectOBJ = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, sectOBJ)
+            sectOBJ = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, sectOBJ)
             Dim newFRM As New FRM_UpliftConeMethods(CountryLookup.Project3D.DesignSections(sectOBJ), li, sectOBJ)
             If newFRM.GetVals Then
                 refreshViews()
@@ -137,7 +137,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_useTexasConeFriction_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TexasConeFrictionToggle.Click
 
         Try
-            Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim S As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim thisValue As Boolean = CountryLookup.Project3D.DesignSections(S).Stages(li).GeneralInfo.UseTexasDOTcone
             Dim myV As Boolean = TexasConeFrictionToggle.Pressed
@@ -168,7 +168,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_TEXAS_CONE_TXDOT_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TexasConeTxdotToggle.Click, TexasConeTxdotAltToggle.Click, TexasConeTxdotThirdToggle.Click
 
         Try
-            Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim S As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim thisValue As Integer = CountryLookup.Project3D.DesignSections(S).Stages(li).GeneralInfo.TXdotMethod
             Dim myV As Integer = CInt(CallByName(sender, "", CallType.Get))
@@ -199,7 +199,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_SalmanForceHardShale_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForceHardShaleToggle.Click
 
         Try
-            Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim S As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim thisValue As Boolean = CountryLookup.Project3D.DesignSections(S).Stages(li).GeneralInfo.ForceHardShale
             Dim myV As Boolean = ForceHardShaleToggle.Pressed
@@ -231,7 +231,7 @@ Partial Public Class FRM_Main
 
 
         Try
-            Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim S As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim thisValue As Boolean = CountryLookup.Project3D.DesignSections(S).Stages(li).GeneralInfo.SalmanUseRockQU
             Dim myV As Boolean = RockQuToggle.Pressed
@@ -261,7 +261,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_Salman24_NoTCPlimit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NoTcpLimitToggle.Click
 
         Try
-            Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+            Dim S As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim thisValue As Boolean = CountryLookup.Project3D.DesignSections(S).Stages(li).GeneralInfo.SalmanDontLimitTCPto2INCH
             Dim myV As Boolean = NoTcpLimitToggle.Pressed
@@ -290,7 +290,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub TOG_WAVE_ISFLOODING_CLICK(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WaveFloodingToggle.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim lI As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         CalculationModule.DefaultHandler.ApplyWaveFloodingConditions(CountryLookup.Project3D.DesignSections, lS, WaveFloodingToggle.Pressed, lI, False)
 
@@ -298,7 +298,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub TOG_FLOW_ISFLOODING_CLICK(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowFloodingToggle.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim lI As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         CalculationModule.DefaultHandler.ApplyFlowFloodingConditions(CountryLookup.Project3D.DesignSections, lS, FlowFloodingToggle.Pressed, lI, False)
 
@@ -307,7 +307,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub BTN_WaveOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WaveOptionsButton.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = 0
 
         Dim newFRM As New FRM_WaveOptions(lS, li, CountryLookup.Project3D.DesignSections(lS).CurrentStage)
@@ -319,7 +319,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub BTN_FloodAnalysisSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FloodAnalysisSettingsButton.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = 0
 
         Dim newFRM As New FRM_FloodAnalysisSettings(CountryLookup.Project3D.DesignSections(lS), li, CountryLookup.Project3D.DesignSections(lS).CurrentStage)
@@ -331,7 +331,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub TOG_Timber_WetFactor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimberCmiToggle.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
 
         For li = 0 To CountryLookup.Project3D.DesignSections(lS).GetNumberOfStages
             CountryLookup.Project3D.DesignSections(lS).Stages(li).GeneralInfo.TimberPilesUseCMI = TimberCmiToggle.Pressed
@@ -340,7 +340,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub BTN_LEM_EQ_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LemEqToggle.Click
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
         Dim frm As New FRM_SeismicNew(li, True, True, lS)
@@ -422,7 +422,7 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_TORQUE_KT_USEMAXCAP_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TorqueKtMaxCapToggle.Click
 
-        Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim lS As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = 1
         If TorqueKtMaxCapToggle.Pressed Then
             li = 0
@@ -466,7 +466,7 @@ Partial Public Class FRM_Main
             Try
                 Dim v As Integer
 
-                Dim ls As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                Dim ls As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 Dim tI As Integer = CountryLookup.Project3D.DesignSections(ls).DCP_Index
                 v = DcpCombo.SelectedIndex - 1
                 If tI <> v Then
@@ -489,7 +489,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_DCP_IGNORE_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DcpIgnoreToggle.Click, DcpIgnoreSecondToggle.Click
 
 
-        Dim ls As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+        Dim ls As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Try
             'beFORE WE CHANGE WE NEED TO FIGURE OUT WETHER IT CHANGED OR NOT

@@ -429,7 +429,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_MoveModel_Click(a As Object, b As EventArgs) Handles MoveModelButton.Click
 
         Dim DSi As Integer = SelectedLoadCase
-        DSi = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSi)
+        DSi = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, DSi)
 
         Try
 
@@ -461,7 +461,7 @@ Partial Public Class FRM_Main
     Private Sub ListBoringDS_UserChangeIndex(a As Object, b As EventArgs) Handles BoringBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim DS_i As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim oldIND As Integer = Project3D.DesignSections(DS_i).BoringIndex
             Dim newIND As Integer = BoringBox.SelectedIndex + 1
             If oldIND <> newIND Then
@@ -479,7 +479,7 @@ Partial Public Class FRM_Main
     Private Sub CBX_SPTS_UserChangeIndex(a As Object, b As EventArgs) Handles DcpComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim DS_i As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim oldIND As Integer = Project3D.DesignSections(DS_i).SPTindex
             Dim newIND As Integer = DcpComboBox.SelectedIndex - 1
             If oldIND <> newIND Then
@@ -499,7 +499,7 @@ Partial Public Class FRM_Main
     Private Sub CBX_CPTS_UserChangeIndex(a As Object, b As EventArgs) Handles CptComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim DS_i As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim oldIND As Integer = Project3D.DesignSections(DS_i).CPTindex
             Dim newIND As Integer = CptComboBox.SelectedIndex - 1
             If oldIND <> newIND Then
@@ -535,7 +535,7 @@ Partial Public Class FRM_Main
     Private Sub CBX_CPT_SideMETHOD_UserChangeIndex(a As Object, b As EventArgs) Handles CptSideMethodComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim DS_i As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
 
             Dim OldMethod As Integer
             Dim NewMethod As Integer

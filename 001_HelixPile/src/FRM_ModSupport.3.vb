@@ -9,7 +9,7 @@ Partial Public Class FRM_ModSupport
 
         _pageCount = MyStage
         _sectionIndex = nSectionCur1
-        If nSectionCur1 >= 0 Then _sectionIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, _sectionIndex)
+        If nSectionCur1 >= 0 Then _sectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _sectionIndex)
         UpdateMyUnits(CountryLookup.Project3D.GeneralInfo)
         _currentSettings = SP
         If UnitConversions.StageCount = 1 Then

@@ -50,7 +50,7 @@ Partial Public Class FRM_SeismicNew
 
         Dim myparent As Integer
         Dim des As Integer = nDES
-        myparent = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, des)
+        myparent = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, des)
         _counter3 = myparent
         If Project3D.DesignSections(nDES).UseSprings Then
             _flag3 = NumericConstants.GetInt2(0) <> 0

@@ -7,7 +7,7 @@ Public Class FRM_TipResponseFactors
         ' This call is required by the designer.
         InitializeComponent()
 
-        Dim DSindex As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSnumber)
+        Dim DSindex As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, DSnumber)
 
         updateFRM(Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
 

@@ -394,7 +394,7 @@ Partial Friend Class FeModelImporter
         Dim p1 As NodeTools.Node = CalcsectionPolygon.GetStartVertexDX(Project.Nodes, Project.Connectors)
         Dim p2 As NodeTools.Node = CalcsectionPolygon.GetEndVertexDX(Project.Nodes, Project.Connectors)
         Dim ang As Double = GeometryHelpers.FindAnglefromX(p1, p2)
-        Dim pp As GraphDrawing2.DataPoint() = MyExcLoad.Load.Surface.PT
+        Dim pp As GraphDrawing2.DataPoint() = MyExcLoad.Load.Surface.Points
         For Each item As GraphDrawing2.DataPoint In pp
             myNodeNumber += 1
             Dim myLocation As New SlabReinforcement.SlabPoint

@@ -63,7 +63,7 @@ Partial Friend Class FeModelImporter
             End Select
         Else
             Dim Perimeter As New List(Of FEnode3D)
-            For Each nn As GraphDrawing2.DataPoint In al.Load.Surface.PT
+            For Each nn As GraphDrawing2.DataPoint In al.Load.Surface.Points
                 nodenumber += 1
                 Perimeter.Add(New FEnode3D(nodenumber, nn.X, nn.Y, slabcoordinate, 0))
             Next

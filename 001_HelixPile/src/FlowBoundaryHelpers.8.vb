@@ -397,8 +397,8 @@ Partial Module FlowBoundaryHelpers
             If settings IsNot Nothing Then
                 If settings.WaterData.UseSeepage = True Then
                     If settings.WaterData.SecondarySurface IsNot Nothing Then
-                        If settings.WaterData.SecondarySurface.PT IsNot Nothing Then
-                            If settings.WaterData.SecondarySurface.PT.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
+                        If settings.WaterData.SecondarySurface.Points IsNot Nothing Then
+                            If settings.WaterData.SecondarySurface.Points.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
                                 elev = settings.WaterData.SecondarySurface.Y_Surface(x)
                             End If
                         End If
@@ -452,8 +452,8 @@ Partial Module FlowBoundaryHelpers
         If settings IsNot Nothing Then
             If settings.WaterData.UseSeepage = True Then
                 If settings.WaterData.SecondarySurface IsNot Nothing Then
-                    If settings.WaterData.SecondarySurface.PT IsNot Nothing Then
-                        If settings.WaterData.SecondarySurface.PT.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
+                    If settings.WaterData.SecondarySurface.Points IsNot Nothing Then
+                        If settings.WaterData.SecondarySurface.Points.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
                             elev = settings.WaterData.SecondarySurface.Y_Surface(x)
                         End If
                     End If

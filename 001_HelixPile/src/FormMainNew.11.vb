@@ -29,7 +29,7 @@ Partial Public Class FormMainNew
         ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Max(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, 0)
         Try
             ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Min(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nSectionCur).Stages().Count - 1)
-            Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+            Dim nParent As Integer = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
             Dim nStageCurPrev As Integer = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
             Dim maxc() As Integer
             Call SummaryTableBuilder.FindAllChildrenIndexes(maxc, nSectionCur)
@@ -106,7 +106,7 @@ Partial Public Class FormMainNew
             Dim sss1 As String = ValueMaskedTextBox.Text
             Dim nStage As Integer = SectionTabs.SelectedIndex
             If sss1 <> "" Then
-                Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+                Dim nParent As Integer = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
                 ModelInfo.Project3D.DesignSections(nParent).Stages(nStage).Name = sss1
                 SectionTabs.TabPages(nStage).Text = sss1
                 SummaryTableBuilder.ExamineAllLinks(nParent, ModelInfo.Project3D.DesignSections)
@@ -141,7 +141,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_Act_Click(sender As Object, e As EventArgs) As Integer Handles GenActClickMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag.ToString)
 
@@ -162,7 +162,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_Deact_Click(sender As Object, e As EventArgs) As Integer Handles GenDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -184,7 +184,7 @@ Partial Public Class FormMainNew
     Public Function Gen_Edit1_Click(sender As Object, e As EventArgs) As Integer Handles GenEdit1MenuItem.Click
 
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -206,7 +206,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_FromAct_Click(sender As Object, e As EventArgs) As Integer Handles ContextFirstLabel.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -227,7 +227,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_FromDeact_Click(sender As Object, e As EventArgs) As Integer Handles ContextSecondLabel.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -249,7 +249,7 @@ Partial Public Class FormMainNew
 
     Public Function Gen_BeforeAct_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeActMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -268,7 +268,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_BeforeDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -287,7 +287,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Integer Handles GenAllActMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -306,7 +306,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_AllDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenAllDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -336,7 +336,7 @@ Partial Public Class FormMainNew
         Try
 
             Dim nPar As Integer = UnitConversions.SelectedLoadCase
-            nPar = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nPar)
+            nPar = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, nPar)
             If nPar < 0 Then
                 nPar = UnitConversions.SelectedLoadCase
             End If

@@ -34,7 +34,7 @@ Partial Public Class FormMainNew
         Dim MyDSisCalculated As Boolean = CountryLookup.Project3D.DesignSections(nSectionCur).IsCalculated
 
         Dim DS_MOTHER_ As Integer
-        DS_MOTHER_ = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DS_MOTHER_)
+        DS_MOTHER_ = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, DS_MOTHER_)
         Try
             If i1 = 45 And MyText = "" Then
                 RubberBanding_MC = True
@@ -323,7 +323,7 @@ Partial Public Class FormMainNew
                         sTemp = " Are you sure you want " + vbCrLf + "to Apply current Pile " + vbCrLf + "to all Load Stages?"
                         If MsgBox(sTemp, MsgBoxStyle.YesNo, UnitConversions.AppTitle & TextDecoder.Decode("", 61324)) = MsgBoxResult.Yes Then
 
-                            CountryLookup.Project3D.DesignSections(nSectionCur).ApplySamePileSectionToAll(CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(0).oen.Index, CountryLookup.Project3D.DesignSections)
+                            CountryLookup.Project3D.DesignSections(nSectionCur).ApplySamePileSectionToAll(CountryLookup.Project3D.DesignSections(nSectionCur).Anchors3(0).Pile.Index, CountryLookup.Project3D.DesignSections)
                         End If
                     End If
                     Try
@@ -391,7 +391,7 @@ Partial Public Class FormMainNew
                     End Try
 
 
-                    DS_Parent = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DS_MOTHER_)
+                    DS_Parent = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, DS_MOTHER_)
 
                     If DeepCommandManager.IsActive(TextDecoder.Decode("", 62083)) Then
                         MyText = CommandInput.Text

@@ -54,7 +54,7 @@ Partial Public Class FormMainNew
 
         Else
 
-            iq = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionCur)
+            iq = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, nSectionCur)
 
             If n = 24 Then '   ctrl x
 

@@ -16,7 +16,7 @@ Partial Public Class FormMainNew
         Dim sectionIndex As Integer = nSectionCur
         Dim refreshNeeded As Boolean = BinaryResources.GetInt(1) <> 0
         Dim stageIndex As Integer = CountryLookup.Project3D.DesignSections(sectionIndex).CurrentStage
-        sectionIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, sectionIndex)
+        sectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, sectionIndex)
         Dim activeSection As Integer = sectionIndex
         If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
             activeSection = UnitConversions.SelectedLoadCase

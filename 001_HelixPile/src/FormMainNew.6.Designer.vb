@@ -58,7 +58,7 @@ Partial Public Class FormMainNew
 
         'First check if this section is linked to another design section, and adjust global variables accordingly
         Dim nSectionD = nSection
-        nSectionD = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionD)
+        nSectionD = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, nSectionD)
         If nSectionD < 0 Then nSectionD = nSection
 
         'Then assign values to each tabpage, depending on stage to be drawn

@@ -25,7 +25,7 @@ Partial Public Class FormMainNew
         nSection = CountryLookup.Project3D.DesignSections(nDESmodel).CurrentStage
         Dim Winterconnected = False
         Dim DSmodel = nDESmodel
-        DSmodel = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSmodel)
+        DSmodel = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSmodel)
         If DSmodel < 0 Then DSmodel = nDESmodel
 
         If CountryLookup.Project3D.DesignSections(nDESmodel).IsCalculated Then DSmodel = nDESmodel

@@ -29,7 +29,7 @@ Partial Public Class LayerData
 
             End Try
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
+                RP = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
                 ModelInfo.Project3D.DesignSections(RP).SPTindex = Me.SptCombo.SelectedIndex - 1
                 ModelInfo.Project3D.DesignSections(RP).SPTindex = Math.Min(ModelInfo.Project3D.DesignSections(RP).SPTindex, ModelInfo.Project3D.ca.Count - 1)
 
@@ -50,7 +50,7 @@ Partial Public Class LayerData
             End Try
 
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
+                RP = MOD_DesignSection.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
                 ModelInfo.Project3D.DesignSections(RP).CPTindex = Me.CptCombo.SelectedIndex - 1
                 ModelInfo.Project3D.DesignSections(RP).CPTindex = Math.Min(ModelInfo.Project3D.DesignSections(RP).CPTindex, ModelInfo.Project3D.bz.Count - 1)
                 For i As Integer = 0 To ModelInfo.Project3D.DesignSections.GetUpperBound(0)

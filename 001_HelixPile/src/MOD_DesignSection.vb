@@ -369,6 +369,26 @@ Partial Module MOD_DesignSection
 
     End Function
     ''' <summary>
+    ''' The same for the design sections of SummaryTableBuilder.
+    ''' </summary>
+    Function GetMyDSparent(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef DSindex As Integer) As Integer
+
+        GetMyDSparent = DSindex
+        If DS(DSindex).LinkToDesignSection = True Then
+            Dim ChildIndex As Integer = DS(DSindex).LinkIndex
+            If ChildIndex > DS.GetUpperBound(0) Or ChildIndex < 0 Then
+                DS(DSindex).LinkToDesignSection = False
+            ElseIf ChildIndex = DSindex Then
+                DS(DSindex).LinkToDesignSection = False
+            ElseIf DS(ChildIndex).LinkToDesignSection = True Then
+                DS(DSindex).LinkToDesignSection = False
+            Else
+                GetMyDSparent = ChildIndex
+            End If
+        End If
+
+    End Function
+    ''' <summary>
     ''' With ResetAll True, every stage is cleared and MyN is ignored. Otherwise only stage MyN is
     ''' cleared, and it must be a valid index.
     ''' </summary>

@@ -25,60 +25,60 @@ Partial Module PileAnalysisModule4
             ' the threshold. Smaller groups keep whatever flag they already had.
             If Struc.Piles.Count > BinaryResources.GetInt(0) Then
                 For ini = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    Struc.Piles(ini).Element.oen.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                    Struc.Piles(ini).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
                 Next
             End If
 
             For mpi As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
 
-                AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.oen.GetLength)
+                AdjustPYfactorsForLatAnalysis(N11(mpi).Values, SoilProperties(mpi), g, MyPiles(mpi).Element.Pile.GetLength)
 
                 Dim MyLayer As Integer
-                Dim hrn As Double = MyPiles(mpi).Element.oen.CoordX
-                Dim op As Point = MyPiles(mpi).Element.oen.PileSurfaceIntersect(g, Boring)
+                Dim hrn As Double = MyPiles(mpi).Element.Pile.CoordX
+                Dim op As Point = MyPiles(mpi).Element.Pile.PileSurfaceIntersect(g, Boring)
                 ' The boring is sampled where the pile crosses the ground surface, not at the
                 ' pile's head X.
                 hrn = op.X
 
                 Dim s As BoringHelpers.Boring = Boring.BoringAtX(hrn, g, CinaticLayers)
 
-                Dim id As Integer = MyPiles(mpi).Element.oen.Index
+                Dim id As Integer = MyPiles(mpi).Element.Pile.Index
 
-                If MyPiles(mpi).Element.oen.IsHelical = False Then id = BinaryResources.GetInt(1)
+                If MyPiles(mpi).Element.Pile.IsHelical = False Then id = BinaryResources.GetInt(1)
 
-                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), Boring, MyPiles(mpi).Element.oen, SoilProperties(mpi), MyPiles(mpi).Element.b, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(g, MyLoads(mpi), Boring, MyPiles(mpi).Element.Pile, SoilProperties(mpi), MyPiles(mpi).Element.Results, BinaryResources.GetInt(0) <> 0)
 
                 ' A valid N22 series puts the constant divided by the stage value into the third
                 ' slot. Otherwise the raw stage value goes into the second slot.
                 If N22(mpi).IsValid = True Then
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.b.[as](g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.[as](g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.b.[as](g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.[as](g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
-                If MyPiles(mpi).Element.b.ar IsNot Nothing Then
+                If MyPiles(mpi).Element.Results.ar IsNot Nothing Then
 
                     Dim l As Integer
                     ' Both the p and q curves of every ar set get the same T11 factor, so the two
                     ' stay consistent with each other.
-                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.b.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                         If T11(mpi).IsValid = True Then
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.b.ar(l).p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.b.ar(l).q(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).q(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.b.ar(l).p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.b.ar(l).q(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).q(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 ' The bh curve is scaled with the same T11 rule as the ar curves above.
                 If T11(mpi).IsValid = True Then
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.b.bh.p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.b.bh.p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim TimorProgram As New PileAnalysisModule2.PileModel
@@ -142,16 +142,16 @@ Partial Module PileAnalysisModule4
                         Next
 
                     End If
-                    AdjustPYfactorsForLatAnalysisXY(N22_rot, Timor_lProgram, g, MyPiles(mpi).Element.oen.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(N11_bak, Timor_LLL, g, MyPiles(mpi).Element.oen.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(N22_rot, Timor_lProgram, g, MyPiles(mpi).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(N11_bak, Timor_LLL, g, MyPiles(mpi).Element.Pile.GetLength)
 
                     TimorProgram.inputGeneral(Timor_lProgram, Timor_LLL, BinaryResources.GetInt(1))
 
 
                 Else
 
-                    AdjustPYfactorsForLatAnalysisXY(T22(mpi).Values, Timor_lProgram, g, MyPiles(mpi).Element.oen.GetLength)
-                    AdjustPYfactorsForLatAnalysisXY(T12(mpi).Values, Timor_LLL, g, MyPiles(mpi).Element.oen.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(T22(mpi).Values, Timor_lProgram, g, MyPiles(mpi).Element.Pile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(T12(mpi).Values, Timor_LLL, g, MyPiles(mpi).Element.Pile.GetLength)
 
                     TimorProgram.inputGeneral(Timor_lProgram, Timor_LLL, BinaryResources.GetInt(1))
 
@@ -184,20 +184,20 @@ Partial Module PileAnalysisModule4
                     TimorProgram.ImplementGeorgiadisCorrection(s.EL(BinaryResources.GetInt(0)))
                 End If
 
-                TimorProgram.addPileProperties(CountryLookup.HelicalAnchors(id), MyPiles(mpi).Element.oen, MyPiles(mpi).Element.b)
+                TimorProgram.addPileProperties(CountryLookup.HelicalAnchors(id), MyPiles(mpi).Element.Pile, MyPiles(mpi).Element.Results)
                 TimorProgram.addPointLoads(MyLoads(mpi), g)
                 TimorProgram.addPointDynamicLoads(MyLoads(mpi), g)
                 ' Prestress is read from Struc.Piles while the other properties come from MyPiles,
                 ' so both lists must describe the same pile at each index.
-                TimorProgram.addPrestress(Struc.Piles(mpi).Element.oen.IsPrestressed(g), Struc.Piles(mpi).Element.oen.Prestress(g), Struc.Piles(mpi).Element.oen.Lfree)
+                TimorProgram.addPrestress(Struc.Piles(mpi).Element.Pile.IsPrestressed(g), Struc.Piles(mpi).Element.Pile.Prestress(g), Struc.Piles(mpi).Element.Pile.Lfree)
                 TimorProgram.addTrapezoidLoads(MyAppliedLoads(mpi), g)
-                TimorProgram.CenterX = MyPiles(mpi).Element.oen.CoordX
-                TimorProgram.BaselineValue = MyPiles(mpi).Element.oen.CoordY
-                TimorProgram.DepthY = MyPiles(mpi).Element.oen.CoordZ
-                TimorProgram.DeckHeight = MyPiles(mpi).Element.oen.CoordX
-                TimorProgram.Thickness = MyPiles(mpi).Element.oen.CoordY
+                TimorProgram.CenterX = MyPiles(mpi).Element.Pile.CoordX
+                TimorProgram.BaselineValue = MyPiles(mpi).Element.Pile.CoordY
+                TimorProgram.DepthY = MyPiles(mpi).Element.Pile.CoordZ
+                TimorProgram.DeckHeight = MyPiles(mpi).Element.Pile.CoordX
+                TimorProgram.Thickness = MyPiles(mpi).Element.Pile.CoordY
                 ' The final depth is the head Z less the Lf of the last section.
-                TimorProgram.FinalDepth = MyPiles(mpi).Element.oen.CoordZ - MyPiles(mpi).Element.oen.Sections(MyPiles(mpi).Element.oen.Sections.Count - BinaryResources.GetInt(0)).Lf
+                TimorProgram.FinalDepth = MyPiles(mpi).Element.Pile.CoordZ - MyPiles(mpi).Element.Pile.Sections(MyPiles(mpi).Element.Pile.Sections.Count - BinaryResources.GetInt(0)).Lf
                 MyProgram.Add(TimorProgram)
             Next
 
@@ -205,10 +205,10 @@ Partial Module PileAnalysisModule4
 
                 ' Each call appends one entry per pile, so these lists grow with every call and
                 ' stage.
-                Struc.Piles(id).Element.b.cp.Values.Add(T22(id).Values(g))
-                Struc.Piles(id).Element.b.cq.Values.Add(T12(id).Values(g))
-                Struc.Piles(id).Element.b.cr.Values.Add(N22(id).Values(g))
-                Struc.Piles(id).Element.b.cs.Values.Add(T11(id).Values(g))
+                Struc.Piles(id).Element.Results.cp.Values.Add(T22(id).Values(g))
+                Struc.Piles(id).Element.Results.cq.Values.Add(T12(id).Values(g))
+                Struc.Piles(id).Element.Results.cr.Values.Add(N22(id).Values(g))
+                Struc.Piles(id).Element.Results.cs.Values.Add(T11(id).Values(g))
 
             Next
 

@@ -30,7 +30,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef, oP)
             End If
 
         End Function
@@ -49,7 +49,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
+                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
             End If
 
         End Function
@@ -61,7 +61,7 @@ Partial Module PileAnalysisModule4
             Dim R As New List(Of Double)
 
             For i = 0 To FootingPiles.Count - 1
-                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.oen, FootingPiles, i, SoilDef, oP))
+                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.Pile, FootingPiles, i, SoilDef, oP))
             Next
 
             Return R
@@ -76,7 +76,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.oen, TargetPile, SoilDef, oP)
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.Pile, TargetPile, SoilDef, oP)
                         R += -(1 - xr)
 
                     End If
@@ -106,10 +106,10 @@ Partial Module PileAnalysisModule4
                 R = 0.0
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        L_i = Piles(k).Element.oen.Lfree + Piles(k).Element.oen.Lfix
-                        s = L_i / Piles(k).Element.oen.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
-                        Dim r_i = Math.Sqrt((RefPile.CoordX - Piles(k).Element.oen.CoordX) ^ 2 + (RefPile.CoordY - Piles(k).Element.oen.CoordY) ^ 2)
-                        sfig = r_i / Piles(k).Element.oen.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        L_i = Piles(k).Element.Pile.Lfree + Piles(k).Element.Pile.Lfix
+                        s = L_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        Dim r_i = Math.Sqrt((RefPile.CoordX - Piles(k).Element.Pile.CoordX) ^ 2 + (RefPile.CoordY - Piles(k).Element.Pile.CoordY) ^ 2)
+                        sfig = r_i / Piles(k).Element.Pile.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
                         Lj = Math.Max(RefPile.CoordZ - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
 
                         dj = RefPile.CoordX
@@ -193,35 +193,35 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
-            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.oen.Sections.Count - 1
-            Dim Ai = PileThis.Element.oen.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.Pile.Sections.Count - 1
+            Dim Ai = PileThis.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThis.Element.IsHelical Then
-                If PileThis.Element.oen.UseBelledCaisson Then
-                    Ai = PileThis.Element.oen.BelledDiam
+                If PileThis.Element.Pile.UseBelledCaisson Then
+                    Ai = PileThis.Element.Pile.BelledDiam
                 End If
             End If
-            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.oen.Sections.Count - 1
-            Dim An = PileThat.Element.oen.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.Pile.Sections.Count - 1
+            Dim An = PileThat.Element.Pile.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
             If Not PileThat.Element.IsHelical Then
-                If PileThat.Element.oen.UseBelledCaisson Then
-                    An = PileThat.Element.oen.BelledDiam
+                If PileThat.Element.Pile.UseBelledCaisson Then
+                    An = PileThat.Element.Pile.BelledDiam
                 End If
             End If
-            Dim xa = PileThis.Element.oen.CoordX
-            Dim ya = PileThis.Element.oen.CoordY
-            If PileThis.Element.oen.Angle <> 198.0 Then 'check for pile angle in 3d view
-                Dim ll = -(PileThis.Element.oen.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.oen.Angle))
-                xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.oen.AnglePlan))
-                ya += ll * Math.Sin(GeometryHelpers.ToRadians(PileThis.Element.oen.AnglePlan))
+            Dim xa = PileThis.Element.Pile.CoordX
+            Dim ya = PileThis.Element.Pile.CoordY
+            If PileThis.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThis.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.Angle))
+                xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.Pile.AnglePlan))
+                ya += ll * Math.Sin(GeometryHelpers.ToRadians(PileThis.Element.Pile.AnglePlan))
             End If
 
             Dim yb As Double
-            Dim xb = PileThat.Element.oen.CoordX
-            yb = PileThat.Element.oen.CoordY
-            If PileThat.Element.oen.Angle <> 198.0 Then 'check for pile angle in 3d view
-                Dim ll = -(PileThat.Element.oen.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.oen.Angle))
-                xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.oen.AnglePlan))
-                yb += ll * Math.Sin(GeometryHelpers.ToRadians(PileThat.Element.oen.AnglePlan))
+            Dim xb = PileThat.Element.Pile.CoordX
+            yb = PileThat.Element.Pile.CoordY
+            If PileThat.Element.Pile.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThat.Element.Pile.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.Angle))
+                xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.Pile.AnglePlan))
+                yb += ll * Math.Sin(GeometryHelpers.ToRadians(PileThat.Element.Pile.AnglePlan))
             End If
 
             Dim x = GeometryHelpers.Area_InteresectionCircles(Ai, An, xa, ya, xb, yb)
@@ -273,7 +273,7 @@ Partial Module PileAnalysisModule4
                 'the current pile is Inactive at current stage.
                 Return 1.0
             Else
-                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef)
+                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.Pile, ActiveFooting.Piles, PileIndex, SoilDef)
             End If
 
         End Function
@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule4
             Else
                 For k = 0 To Piles.Count - 1
                     If k <> TargetPileIndex Then
-                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.oen, TargetPile, SoilDef)
+                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.Pile, TargetPile, SoilDef)
                         R1 += -(1 - xr)
 
                     End If
@@ -463,7 +463,7 @@ Partial Module PileAnalysisModule4
             SoilCodeDefaults.Reset_SoilCode(oilopro)
             Dim il As Integer = -1
             For Each Pile In ActiveFooting.Piles
-                d1 = Pile.Element.oen.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
+                d1 = Pile.Element.Pile.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
                 boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
                 il += 1
                 arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))
@@ -475,22 +475,22 @@ Partial Module PileAnalysisModule4
                         Dim TipElevation = .GetPileTipElevation()
                         SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
                         ilo = arr(il) * 1.02 / Math.Tan(Math.PI / 4 - SoilAtTip.FrictionAngle / 2.0)
-                        If .Element.oen.IsHelical() Then
-                            ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.oen.Index).Return_MinFixedLength())
+                        If .Element.Pile.IsHelical() Then
+                            ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.Pile.Index).Return_MinFixedLength())
                         End If
 
-                        Dim PileLength = .Element.oen.GetLength()
+                        Dim PileLength = .Element.Pile.GetLength()
                         ilo = Math.Min(ilo, PileLength)
-                        .Element.oen.Lfix = ilo
-                        .Element.oen.Lfree = PileLength - ilo
+                        .Element.Pile.Lfix = ilo
+                        .Element.Pile.Lfree = PileLength - ilo
                         Series(il).Values(Stage) = 1.0
                     End With
                 Else
                     Dim OuterPile = ActiveFooting.Piles(il)
-                    Dim v = OuterPile.Element.oen.GetLength
+                    Dim v = OuterPile.Element.Pile.GetLength
                     d = Math.Min(d, v)
-                    OuterPile.Element.oen.Lfix = v - 0.005
-                    OuterPile.Element.oen.Lfree = 0.005
+                    OuterPile.Element.Pile.Lfix = v - 0.005
+                    OuterPile.Element.Pile.Lfree = 0.005
                 End If
             Next
         End Sub

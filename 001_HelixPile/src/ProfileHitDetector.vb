@@ -33,7 +33,7 @@ Module ProfileHitDetector
             xx = ppx - lt * Math.Cos(ang)
             zz = ppz - lt * Math.Sin(ang)
             tol = 17.5
-            Select Case ds.Anchors3(i).oen.Type
+            Select Case ds.Anchors3(i).Pile.Type
                 Case 2
                     tol = 15 / fy
                 Case 3
@@ -273,7 +273,7 @@ Module ProfileHitDetector
             Else
                 Select Case ItemOption
                     Case 0
-                        Dim ac() As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(), myparent As Integer = SummaryTableBuilder.GetMyDSparent(ac, UnitConversions.SelectedLoadCase)
+                        Dim ac() As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(), myparent As Integer = MOD_DesignSection.GetMyDSparent(ac, UnitConversions.SelectedLoadCase)
                         Dim Frm As New HelixPile.FRM_EditLineLoad(PointSelected, Stage, myparent)
                         If Frm.GetValues = True Then UnitConversions.ShowNews = True
                 End Select

@@ -26,7 +26,7 @@ Public Class ProjectData_DS
         'set the current selected cantilever base to the selected cantilever base
         '(this is in case the selected cantilever is currently a link.  if not it is
         'reset to the current cantilever
-        iSelect = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, iSelect)
+        iSelect = MOD_DesignSection.GetMyDSparent(ModelInfo.DesignSections, iSelect)
 
         'calls the initialization routine to populate the list of boring point names
         Update_Blist()
@@ -83,7 +83,7 @@ Public Class ProjectData_DS
         iSelect = nSectionCur1
         iSelect1 = nSectionCur1
 
-        iSelect = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, iSelect)
+        iSelect = MOD_DesignSection.GetMyDSparent(ModelInfo.DesignSections, iSelect)
 
         'populates the list of boring points
         Update_Blist()

@@ -77,7 +77,7 @@ Partial Friend Module SettlementFitting
             Try
                 Console.WriteLine(TextDecoder.Decode("f_5", 59498))
                 Return FitSPTParametersCascaded(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
-                                              pPile, pPile.Anchors3(BinaryResources.GetInt(1)).oen, StageBACKUP, pSoilLayers, mResults, iStage,
+                                              pPile, pPile.Anchors3(BinaryResources.GetInt(1)).Pile, StageBACKUP, pSoilLayers, mResults, iStage,
                                               pFittingInformation)
             Catch ex As Exception
                 Console.WriteLine(TextDecoder.Decode("f_6", 62349) & ex.Message)
@@ -128,7 +128,7 @@ Partial Friend Module SettlementFitting
             Try
 
                 Return FitSoilsToSettlementCurve(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
-                                                     pPile, pPile.Anchors3(BinaryResources.GetInt(1)).oen, StageBACKUP, pSoilLayers, mResults, iStage, pFittingInformation.UseRestart, BinaryResources.GetInt(1) <> 0, pFittingInformation)
+                                                     pPile, pPile.Anchors3(BinaryResources.GetInt(1)).Pile, StageBACKUP, pSoilLayers, mResults, iStage, pFittingInformation.UseRestart, BinaryResources.GetInt(1) <> 0, pFittingInformation)
             Catch ex As Exception
                 method = method
             End Try

@@ -330,7 +330,7 @@ Partial Module SettlementFitting
             If Not WorkResult.IsCalculated Then
                 retVal = GetDouble(3)
             Else
-                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).b.br(pointID), ObservedCurve)
+                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).Results.br(pointID), ObservedCurve)
             End If
             Return retVal
         End Function

@@ -678,7 +678,7 @@ Module SlabHelpers
         End Function
 
         Shared Sub RemoveOrMatchDSitemsForDeletedDS(ByRef DeletedDS As Integer, ByRef Slabs As List(Of Slab), ByRef DS As SummaryTableBuilder.DesignSection())
-            Dim oldDS = SummaryTableBuilder.GetMyDSparent(DS, DeletedDS)
+            Dim oldDS = MOD_DesignSection.GetMyDSparent(DS, DeletedDS)
             For iSlab = Slabs.Count - 1 To 0 Step -1
                 Dim mySlab = Slabs(iSlab)
                 If mySlab.DS_Index = DeletedDS Then

@@ -11,14 +11,14 @@ Partial Friend Module SlopeStability2
                                    ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel)
 
-            Dim LastIndex As Integer = gp.PT.GetUpperBound(BinaryResources.GetInt(1))
-            Dim finalPoint As GraphDrawing2.DataPoint = gp.PT(SeedPointID)
+            Dim LastIndex As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
+            Dim finalPoint As GraphDrawing2.DataPoint = gp.Points(SeedPointID)
             cancel = BinaryResources.GetInt(1) <> 0
 
             ' This is a share of the surface's horizontal span per vertex. Below, it sets the
             ' least X gap a vertex must keep from each neighbour, so vertices cannot meet or
             ' cross.
-            Dim SurfaceLength As Double = (gp.PT(LastIndex).X - gp.PT(BinaryResources.GetInt(1)).X) / ((LastIndex + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
+            Dim SurfaceLength As Double = (gp.Points(LastIndex).X - gp.Points(BinaryResources.GetInt(1)).X) / ((LastIndex + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
             PositiveMotionCounter += BinaryResources.GetInt(0)
             ' The counter is shared by reference, so it advances on every call and indexes both
             ' direction tables. Both tables must be sized up to this cap.
@@ -32,7 +32,7 @@ Partial Friend Module SlopeStability2
                     ' The direction tables only flip or zero the step. The step size still comes
                     ' from DispFract and DimenLimit.
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
                     AUTO_MovePoint(finalPoint, DispFract, DimenLimit)
                     finalPoint.X = Math.Min(finalPoint.X, gy.AUTO_XLmax)
                     finalPoint.X = Math.Max(finalPoint.X, gy.AUTO_XLmin)
@@ -49,7 +49,7 @@ Partial Friend Module SlopeStability2
                     AUTO_MovePoint(finalPoint, DispFract, DimenLimit)
                     finalPoint.X = Math.Min(finalPoint.X, gy.AUTO_XRmax)
                     finalPoint.X = Math.Max(finalPoint.X, gy.AUTO_XRmin)
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     finalPoint.X = Math.Max(finalPoint.X, LowestXValue)
                     ' Here the grid limits are applied again after the neighbour limit, so at the
                     ' right end the grid range takes priority. This is the reverse of the left
@@ -66,24 +66,24 @@ Partial Friend Module SlopeStability2
                     'LowestXValue: this is the lowest xvalue that the new point should accept
                     'only check for the point to the left of the selected one in our example and of not
                     'because the new x cooridnate is higher than the current point, this won't be a problem
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     'Additional criteria to avoid crossing lines and causing problematic surfaces
-                    LowestXValue = Math.Max(LowestXValue, gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
+                    LowestXValue = Math.Max(LowestXValue, gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
 
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
-                    HighestXValue = Math.Min(HighestXValue, gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
+                    HighestXValue = Math.Min(HighestXValue, gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
 
                     finalPoint.X = Math.Min(finalPoint.X, HighestXValue)
                     finalPoint.X = Math.Max(finalPoint.X, LowestXValue)
                     ' An interior point may not rise above the higher of its two neighbours. The
                     ' next line keeps it at or above s.Bottom.
-                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.PT(SeedPointID - BinaryResources.GetInt(0)).Y, gp.PT(SeedPointID + BinaryResources.GetInt(0)).Y))
+                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.Points(SeedPointID - BinaryResources.GetInt(0)).Y, gp.Points(SeedPointID + BinaryResources.GetInt(0)).Y))
                     finalPoint.Y = Math.Max(finalPoint.Y, s.Bottom)
                     '---------------Check Wall is not inside--------------------
                     If PointFallsWithinWallNotRT(Wall, finalPoint, StageID) Then
                         ' This exit skips the write-back and the surface check. The vertex is
                         ' reset to PreviousPt even though finalPoint was never stored.
-                        gp.PT(SeedPointID) = PreviousPt
+                        gp.Points(SeedPointID) = PreviousPt
                         cancel = BinaryResources.GetInt(0) <> 0
                         Exit Sub
                     End If
@@ -91,8 +91,8 @@ Partial Friend Module SlopeStability2
             ' VB reads each test as (a = b) = False, so this is a not-equal test. The moved point
             ' is stored only when X or Y actually changed; a point that did not move is reported
             ' through cancel.
-            If finalPoint.X = gp.PT(SeedPointID).X = False Or finalPoint.Y = gp.PT(SeedPointID).Y = False Then
-                gp.PT(SeedPointID) = finalPoint
+            If finalPoint.X = gp.Points(SeedPointID).X = False Or finalPoint.Y = gp.Points(SeedPointID).Y = False Then
+                gp.Points(SeedPointID) = finalPoint
             Else
                 cancel = BinaryResources.GetInt(0) <> 0
             End If
@@ -100,7 +100,7 @@ Partial Friend Module SlopeStability2
             ' PreviousPt, not from its value before this call, so the caller must pass the point
             ' held before the move.
             If CheckSurfaceIsReasonableSpecificPoint(gp, hftxi, hftyi, SeedPointID, gy) = False Then
-                gp.PT(SeedPointID) = PreviousPt
+                gp.Points(SeedPointID) = PreviousPt
                 cancel = BinaryResources.GetInt(0) <> 0
             Else
                 cancel = BinaryResources.GetInt(1) <> 0
@@ -115,10 +115,10 @@ Partial Friend Module SlopeStability2
                                    ByRef gy As SlopeSearchSettings, ByRef MaxNormalMotionInteger As Integer(), ByRef MinNormalMotionInteger As Integer(),
                                    ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef FixYValue As Boolean, ByRef FixYValueY As Double, ByRef FixYValueToo As Boolean, ByRef FixYValueYToo As Double, ByRef Project As CountryLookup.ProjectModel)
-            Dim NumOfVertices As Integer = gp.PT.GetUpperBound(BinaryResources.GetInt(1))
-            Dim finalPoint As GraphDrawing2.DataPoint = gp.PT(SeedPointID)
+            Dim NumOfVertices As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
+            Dim finalPoint As GraphDrawing2.DataPoint = gp.Points(SeedPointID)
             cancel = BinaryResources.GetInt(1) <> 0
-            Dim SurfaceLength As Double = (gp.PT(NumOfVertices).X - gp.PT(BinaryResources.GetInt(1)).X) / ((NumOfVertices + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
+            Dim SurfaceLength As Double = (gp.Points(NumOfVertices).X - gp.Points(BinaryResources.GetInt(1)).X) / ((NumOfVertices + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
 
             PositiveMotionCounter += BinaryResources.GetInt(0)
             PositiveMotionCounter = Math.Min(PositiveMotionCounter, BinaryResources.GetInt(19))
@@ -127,7 +127,7 @@ Partial Friend Module SlopeStability2
                     PositiveMotionCounter = Math.Max(BinaryResources.GetInt(18), PositiveMotionCounter)
                     DimenLimit = BinaryResources.GetDouble(8)
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
                     AUTO_MovePoint(finalPoint, DispFract, DimenLimit)
                     finalPoint.X = Math.Min(finalPoint.X, gy.AUTO_XLmax)
                     finalPoint.X = Math.Max(finalPoint.X, gy.AUTO_XLmin)
@@ -146,7 +146,7 @@ Partial Friend Module SlopeStability2
                     AUTO_MovePoint(finalPoint, DispFract, DimenLimit)
                     finalPoint.X = Math.Min(finalPoint.X, gy.AUTO_XRmax)
                     finalPoint.X = Math.Max(finalPoint.X, gy.AUTO_XRmin)
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     finalPoint.X = Math.Max(finalPoint.X, LowestXValue)
                     finalPoint.X = Math.Min(finalPoint.X, gy.AUTO_XRmax)
                     finalPoint.X = Math.Max(finalPoint.X, gy.AUTO_XRmin)
@@ -163,22 +163,22 @@ Partial Friend Module SlopeStability2
                     'LowestXValue: this is the lowest xvalue that the new point should accept
                     'only check for the point to the left of the selected one in our example and of not
                     'because the new x cooridnate is higher than the current point, this won't be a problem
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     'Additional criteria to avoid crossing lines and causing problematic surfaces
-                    LowestXValue = Math.Max(LowestXValue, gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
-                    HighestXValue = Math.Min(HighestXValue, gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
+                    LowestXValue = Math.Max(LowestXValue, gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
+                    HighestXValue = Math.Min(HighestXValue, gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
                     finalPoint.X = Math.Min(finalPoint.X, HighestXValue)
                     finalPoint.X = Math.Max(finalPoint.X, LowestXValue)
                     ' Unlike the first overload, this branch applies no s.Bottom floor and no wall
                     ' check.
-                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.PT(SeedPointID - BinaryResources.GetInt(0)).Y, gp.PT(SeedPointID + BinaryResources.GetInt(0)).Y))
+                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.Points(SeedPointID - BinaryResources.GetInt(0)).Y, gp.Points(SeedPointID + BinaryResources.GetInt(0)).Y))
             End Select
             ' VB reads each test as (a = b) = False, so this is a not-equal test. The moved point
             ' is stored only when X or Y actually changed; a point that did not move is reported
             ' through cancel.
-            If finalPoint.X = gp.PT(SeedPointID).X = False Or finalPoint.Y = gp.PT(SeedPointID).Y = False Then
-                gp.PT(SeedPointID) = finalPoint
+            If finalPoint.X = gp.Points(SeedPointID).X = False Or finalPoint.Y = gp.Points(SeedPointID).Y = False Then
+                gp.Points(SeedPointID) = finalPoint
             Else
                 cancel = BinaryResources.GetInt(0) <> 0
             End If
@@ -188,10 +188,10 @@ Partial Friend Module SlopeStability2
             ' result with a fixed value. The ground and angle tests then no longer decide that
             ' move.
             If SeedPointID = BinaryResources.GetInt(1) Or SeedPointID = NumOfVertices Then
-                If WallAnalysis2.ActiveSurfaceAnalyzer.SurfacePointIsWithinActiveWall(gp.PT(SeedPointID).X, StageID, myWall) >= BinaryResources.GetInt(1) Then FinalCheck = BinaryResources.GetInt(1) <> 0
+                If WallAnalysis2.ActiveSurfaceAnalyzer.SurfacePointIsWithinActiveWall(gp.Points(SeedPointID).X, StageID, myWall) >= BinaryResources.GetInt(1) Then FinalCheck = BinaryResources.GetInt(1) <> 0
             End If
             If Not FinalCheck Then
-                gp.PT(SeedPointID) = PreviousPt
+                gp.Points(SeedPointID) = PreviousPt
                 cancel = BinaryResources.GetInt(0) <> 0
             Else
                 cancel = BinaryResources.GetInt(1) <> 0
@@ -206,11 +206,11 @@ Partial Friend Module SlopeStability2
                                    ByRef gy As SlopeSearchSettings, ByRef MaxNormalMotionInteger As Integer(), ByRef MinNormalMotionInteger As Integer(),
                                    ByRef PositiveMotionCounter As Integer, ByRef cancel As Boolean, ByRef hftxi As Double(), ByRef hftyi As Double(),
                                    ByRef PreviousPt As GraphDrawing2.DataPoint, ByRef FixYValue As Boolean, ByRef FixYValueY As Double, ByRef FixYValueToo As Boolean, ByRef FixYValueYToo As Double)
-            Dim LastIndex As Integer = gp.PT.GetUpperBound(BinaryResources.GetInt(1))
-            Dim finalPoint As GraphDrawing2.DataPoint = gp.PT(SeedPointID)
+            Dim LastIndex As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
+            Dim finalPoint As GraphDrawing2.DataPoint = gp.Points(SeedPointID)
             cancel = BinaryResources.GetInt(1) <> 0
 
-            Dim SurfaceLength As Double = (gp.PT(LastIndex).X - gp.PT(BinaryResources.GetInt(1)).X) / ((LastIndex + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
+            Dim SurfaceLength As Double = (gp.Points(LastIndex).X - gp.Points(BinaryResources.GetInt(1)).X) / ((LastIndex + BinaryResources.GetInt(0)) * BinaryResources.GetInt(2))
             PositiveMotionCounter += BinaryResources.GetInt(0)
             PositiveMotionCounter = Math.Min(PositiveMotionCounter, BinaryResources.GetInt(19))
             Select Case SeedPointID
@@ -218,7 +218,7 @@ Partial Friend Module SlopeStability2
                     PositiveMotionCounter = Math.Max(BinaryResources.GetInt(18), PositiveMotionCounter)
                     DimenLimit = BinaryResources.GetDouble(8)
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
                     ' The return value is not read. If the move would leave the ground line, the
                     ' point stays where it was and the clamps below still apply.
                     AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, DispFract)
@@ -233,7 +233,7 @@ Partial Friend Module SlopeStability2
                     PositiveMotionCounter = Math.Max(BinaryResources.GetInt(18), PositiveMotionCounter)
                     DimenLimit = BinaryResources.GetDouble(8)
                     DispFract *= MaxNormalMotionInteger(PositiveMotionCounter)
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(103) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, DispFract)
                     If finalPoint.X > gy.AUTO_XRmax Then
                         AUTO_MovePointAlongSurfaceLine(finalPoint, hftxi, hftyi, gy.AUTO_XRmax - finalPoint.X)
@@ -247,25 +247,25 @@ Partial Friend Module SlopeStability2
                     'LowestXValue: this is the lowest xvalue that the new point should accept
                     'only check for the point to the left of the selected one in our example and of not
                     'because the new x cooridnate is higher than the current point, this won't be a problem
-                    Dim LowestXValue As Double = gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID).X - gp.PT(SeedPointID - BinaryResources.GetInt(0)).X)
+                    Dim LowestXValue As Double = gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID).X - gp.Points(SeedPointID - BinaryResources.GetInt(0)).X)
                     'Additional criteria to avoid crossing lines and causing problematic surfaces
-                    LowestXValue = Math.Max(LowestXValue, gp.PT(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
-                    Dim HighestXValue As Double = gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - gp.PT(SeedPointID).X)
-                    HighestXValue = Math.Min(HighestXValue, gp.PT(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
+                    LowestXValue = Math.Max(LowestXValue, gp.Points(SeedPointID - BinaryResources.GetInt(0)).X + SurfaceLength)
+                    Dim HighestXValue As Double = gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - BinaryResources.GetDouble(1) * Math.Abs(gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - gp.Points(SeedPointID).X)
+                    HighestXValue = Math.Min(HighestXValue, gp.Points(SeedPointID + BinaryResources.GetInt(0)).X - SurfaceLength)
                     finalPoint.X = Math.Min(finalPoint.X, HighestXValue)
                     finalPoint.X = Math.Max(finalPoint.X, LowestXValue)
-                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.PT(SeedPointID - BinaryResources.GetInt(0)).Y, gp.PT(SeedPointID + BinaryResources.GetInt(0)).Y))
+                    finalPoint.Y = Math.Min(finalPoint.Y, Math.Max(gp.Points(SeedPointID - BinaryResources.GetInt(0)).Y, gp.Points(SeedPointID + BinaryResources.GetInt(0)).Y))
             End Select
             ' VB reads each test as (a = b) = False, so this is a not-equal test. The moved point
             ' is stored only when X or Y actually changed; a point that did not move is reported
             ' through cancel.
-            If finalPoint.X = gp.PT(SeedPointID).X = False Or finalPoint.Y = gp.PT(SeedPointID).Y = False Then
-                gp.PT(SeedPointID) = finalPoint
+            If finalPoint.X = gp.Points(SeedPointID).X = False Or finalPoint.Y = gp.Points(SeedPointID).Y = False Then
+                gp.Points(SeedPointID) = finalPoint
             Else
                 cancel = BinaryResources.GetInt(0) <> 0
             End If
             If CheckSurfaceIsReasonableSpecificPoint(gp, hftxi, hftyi, SeedPointID, gy) = False Then
-                gp.PT(SeedPointID) = PreviousPt
+                gp.Points(SeedPointID) = PreviousPt
                 cancel = BinaryResources.GetInt(0) <> 0
             Else
                 cancel = BinaryResources.GetInt(1) <> 0
@@ -413,8 +413,8 @@ Partial Friend Module SlopeStability2
         Public Function CheckSurfaceIsReasonable(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
 
-            For i = BinaryResources.GetInt(0) To gp.PT.GetUpperBound(BinaryResources.GetInt(1))
-                If gp.PT(i - BinaryResources.GetInt(0)).X >= gp.PT(i).X Then
+            For i = BinaryResources.GetInt(0) To gp.Points.GetUpperBound(BinaryResources.GetInt(1))
+                If gp.Points(i - BinaryResources.GetInt(0)).X >= gp.Points(i).X Then
                     Return Reasonable
                 End If
             Next
@@ -423,7 +423,7 @@ Partial Friend Module SlopeStability2
             StartPoint.X = hftxi(BinaryResources.GetInt(1))
             StartPoint.Y = hftheti(BinaryResources.GetInt(1))
             Dim CountSurfaceLine As Integer = hftxi.GetUpperBound(BinaryResources.GetInt(1))
-            Dim PathUpperBound As Integer = gp.PT.GetUpperBound(BinaryResources.GetInt(1))
+            Dim PathUpperBound As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             ' Each test segment runs from the first ground point to point i, rather than between
             ' consecutive ground points.
             For i = BinaryResources.GetInt(0) To CountSurfaceLine
@@ -432,7 +432,7 @@ Partial Friend Module SlopeStability2
                 EndPoint.X = hftxi(i)
                 EndPoint.Y = hftheti(i)
                 If gp.PathLineIntersections(StartPoint, EndPoint, PointCollection, BinaryResources.GetInt(0) <> 0) Then
-                    If PointCollection(BinaryResources.GetInt(1)).X > gp.PT(BinaryResources.GetInt(1)).X And PointCollection(BinaryResources.GetInt(1)).X < gp.PT(PathUpperBound).X Then
+                    If PointCollection(BinaryResources.GetInt(1)).X > gp.Points(BinaryResources.GetInt(1)).X And PointCollection(BinaryResources.GetInt(1)).X < gp.Points(PathUpperBound).X Then
                         Return Reasonable
                     End If
                 End If
@@ -450,52 +450,52 @@ Partial Friend Module SlopeStability2
         ''' </summary>
         Public Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
-            Dim SurfaceLineUpperbound As Integer = gp.PT.GetUpperBound(BinaryResources.GetInt(1))
+            Dim SurfaceLineUpperbound As Integer = gp.Points.GetUpperBound(BinaryResources.GetInt(1))
             ' The minimum gap is the surface's X span divided by a multiple of the vertex count,
             ' so it shrinks as vertices are added.
-            Dim MinimumDistanceCondition As Double = Math.Abs(gp.PT(SurfaceLineUpperbound).X - gp.PT(BinaryResources.GetInt(1)).X) / (BinaryResources.GetInt(16) * SurfaceLineUpperbound)
+            Dim MinimumDistanceCondition As Double = Math.Abs(gp.Points(SurfaceLineUpperbound).X - gp.Points(BinaryResources.GetInt(1)).X) / (BinaryResources.GetInt(16) * SurfaceLineUpperbound)
             Select Case SeedPointId
                 Case 0
-                    If gp.PT(SeedPointId).X < gp.PT(SeedPointId + BinaryResources.GetInt(0)).X Then
-                        If Math.Abs(gp.PT(SeedPointId + BinaryResources.GetInt(0)).X - gp.PT(SeedPointId).X) >= MinimumDistanceCondition Then
+                    If gp.Points(SeedPointId).X < gp.Points(SeedPointId + BinaryResources.GetInt(0)).X Then
+                        If Math.Abs(gp.Points(SeedPointId + BinaryResources.GetInt(0)).X - gp.Points(SeedPointId).X) >= MinimumDistanceCondition Then
                             ' End points skip the angle tests and go straight to the ground
                             ' checks.
                             GoTo CheckPointIntersections
                         End If
                     End If
                 Case SurfaceLineUpperbound
-                    If gp.PT(SeedPointId).X > gp.PT(SeedPointId - BinaryResources.GetInt(0)).X Then
-                        If Math.Abs(gp.PT(SeedPointId).X - gp.PT(SeedPointId - BinaryResources.GetInt(0)).X) >= MinimumDistanceCondition Then
+                    If gp.Points(SeedPointId).X > gp.Points(SeedPointId - BinaryResources.GetInt(0)).X Then
+                        If Math.Abs(gp.Points(SeedPointId).X - gp.Points(SeedPointId - BinaryResources.GetInt(0)).X) >= MinimumDistanceCondition Then
                             GoTo CheckPointIntersections
                         End If
                     End If
                 Case Else
-                    If gp.PT(SeedPointId).X <= gp.PT(SeedPointId - BinaryResources.GetInt(0)).X Or gp.PT(SeedPointId).X >= gp.PT(SeedPointId + BinaryResources.GetInt(0)).X Or
-                            Math.Abs(gp.PT(SeedPointId).X - gp.PT(SeedPointId - BinaryResources.GetInt(0)).X) < MinimumDistanceCondition Or Math.Abs(gp.PT(SeedPointId + BinaryResources.GetInt(0)).X - gp.PT(SeedPointId).X) < MinimumDistanceCondition Then
+                    If gp.Points(SeedPointId).X <= gp.Points(SeedPointId - BinaryResources.GetInt(0)).X Or gp.Points(SeedPointId).X >= gp.Points(SeedPointId + BinaryResources.GetInt(0)).X Or
+                            Math.Abs(gp.Points(SeedPointId).X - gp.Points(SeedPointId - BinaryResources.GetInt(0)).X) < MinimumDistanceCondition Or Math.Abs(gp.Points(SeedPointId + BinaryResources.GetInt(0)).X - gp.Points(SeedPointId).X) < MinimumDistanceCondition Then
                         Exit Select
                     End If
                     If gy.LimitNegativeAngle Then
                         Dim AngleParam As Double = GeometryHelpers.ToRadians(gy.NegAngLim)
                         ' The negative limit compares sines, so angles on both sides of a right
                         ' angle with the same sine are treated alike.
-                        If Math.Sin(GeometryHelpers.FindAngle_From3Points(gp.PT(SeedPointId), gp.PT(SeedPointId + BinaryResources.GetInt(0)), gp.PT(SeedPointId - BinaryResources.GetInt(0)))) < Math.Sin(AngleParam) Then
+                        If Math.Sin(GeometryHelpers.FindAngle_From3Points(gp.Points(SeedPointId), gp.Points(SeedPointId + BinaryResources.GetInt(0)), gp.Points(SeedPointId - BinaryResources.GetInt(0)))) < Math.Sin(AngleParam) Then
                             Exit Select
                         End If
                     End If
                     If gy.LimitAngleSmall Then
                         Dim AngleParam As Double = GeometryHelpers.ToRadians(gy.PosAngLim)
-                        If GeometryHelpers.FindAngle_From3Points(gp.PT(SeedPointId), gp.PT(SeedPointId + BinaryResources.GetInt(0)), gp.PT(SeedPointId - BinaryResources.GetInt(0))) < AngleParam Then
+                        If GeometryHelpers.FindAngle_From3Points(gp.Points(SeedPointId), gp.Points(SeedPointId + BinaryResources.GetInt(0)), gp.Points(SeedPointId - BinaryResources.GetInt(0))) < AngleParam Then
                             Exit Select
                         End If
                     End If
 CheckPointIntersections:        'Modified around 20.7.2018
                     If SlidingSurfaceIntersectedByGround(gp, hftxi, hftheti) Then Exit Select
                     Dim tempx As Double = BinaryResources.GetDouble(8), FoundPoint As Integer = BinaryResources.GetInt(1)
-                    For i = BinaryResources.GetInt(0) To gp.PT.GetUpperBound(BinaryResources.GetInt(1))
+                    For i = BinaryResources.GetInt(0) To gp.Points.GetUpperBound(BinaryResources.GetInt(1))
                         ' Each surface segment is sampled at its midpoint. A ground level below
                         ' that midpoint means the segment runs above ground.
-                        If GeometryHelpers.Find_VALatX(hftxi, hftheti, BinaryResources.GetDouble(17) * (gp.PT(i - BinaryResources.GetInt(0)).X + gp.PT(i).X), tempx, FoundPoint) Then
-                            If tempx < BinaryResources.GetDouble(17) * (gp.PT(i - BinaryResources.GetInt(0)).Y + gp.PT(i).Y) Then
+                        If GeometryHelpers.Find_VALatX(hftxi, hftheti, BinaryResources.GetDouble(17) * (gp.Points(i - BinaryResources.GetInt(0)).X + gp.Points(i).X), tempx, FoundPoint) Then
+                            If tempx < BinaryResources.GetDouble(17) * (gp.Points(i - BinaryResources.GetInt(0)).Y + gp.Points(i).Y) Then
                                 Exit Select
                             End If
                         End If
@@ -511,27 +511,27 @@ CheckPointIntersections:        'Modified around 20.7.2018
         ''' </summary>
         Public Shared Function CheckSurfaceIsReasonableSpecificPoint(ByRef gp As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double, ByRef SeedPointId As Integer, ByRef gy As SlopeSearchSettings, ByRef LimitAngNeg As Double, ByRef LimitAngPos As Double) As Boolean
             Dim Reasonable As Boolean = BinaryResources.GetInt(1) <> 0
-            Dim MinimumDistanceCondition As Double = Math.Abs(gp.PT(gp.PT.GetUpperBound(BinaryResources.GetInt(1))).X - gp.PT(BinaryResources.GetInt(1)).X) / (BinaryResources.GetInt(16) * gp.PT.GetUpperBound(BinaryResources.GetInt(1)))
+            Dim MinimumDistanceCondition As Double = Math.Abs(gp.Points(gp.Points.GetUpperBound(BinaryResources.GetInt(1))).X - gp.Points(BinaryResources.GetInt(1)).X) / (BinaryResources.GetInt(16) * gp.Points.GetUpperBound(BinaryResources.GetInt(1)))
             Select Case SeedPointId
                 Case 0
-                    If gp.PT(SeedPointId).X < gp.PT(SeedPointId + BinaryResources.GetInt(0)).X Then
-                        If Math.Abs(gp.PT(SeedPointId + BinaryResources.GetInt(0)).X - gp.PT(SeedPointId).X) >= MinimumDistanceCondition Then
+                    If gp.Points(SeedPointId).X < gp.Points(SeedPointId + BinaryResources.GetInt(0)).X Then
+                        If Math.Abs(gp.Points(SeedPointId + BinaryResources.GetInt(0)).X - gp.Points(SeedPointId).X) >= MinimumDistanceCondition Then
                             GoTo CheckPointIntersections
                         End If
                     End If
-                Case gp.PT.GetUpperBound(BinaryResources.GetInt(1))
-                    If gp.PT(SeedPointId).X > gp.PT(SeedPointId - BinaryResources.GetInt(0)).X Then
-                        If Math.Abs(gp.PT(SeedPointId).X - gp.PT(SeedPointId - BinaryResources.GetInt(0)).X) >= MinimumDistanceCondition Then
+                Case gp.Points.GetUpperBound(BinaryResources.GetInt(1))
+                    If gp.Points(SeedPointId).X > gp.Points(SeedPointId - BinaryResources.GetInt(0)).X Then
+                        If Math.Abs(gp.Points(SeedPointId).X - gp.Points(SeedPointId - BinaryResources.GetInt(0)).X) >= MinimumDistanceCondition Then
                             GoTo CheckPointIntersections
                         End If
                     End If
                 Case Else
-                    If gp.PT(SeedPointId).X <= gp.PT(SeedPointId - BinaryResources.GetInt(0)).X Or gp.PT(SeedPointId).X >= gp.PT(SeedPointId + BinaryResources.GetInt(0)).X Or
-                            Math.Abs(gp.PT(SeedPointId).X - gp.PT(SeedPointId - BinaryResources.GetInt(0)).X) < MinimumDistanceCondition Or Math.Abs(gp.PT(SeedPointId + BinaryResources.GetInt(0)).X - gp.PT(SeedPointId).X) < MinimumDistanceCondition Then
+                    If gp.Points(SeedPointId).X <= gp.Points(SeedPointId - BinaryResources.GetInt(0)).X Or gp.Points(SeedPointId).X >= gp.Points(SeedPointId + BinaryResources.GetInt(0)).X Or
+                            Math.Abs(gp.Points(SeedPointId).X - gp.Points(SeedPointId - BinaryResources.GetInt(0)).X) < MinimumDistanceCondition Or Math.Abs(gp.Points(SeedPointId + BinaryResources.GetInt(0)).X - gp.Points(SeedPointId).X) < MinimumDistanceCondition Then
                         Exit Select
                     End If
                     Dim AngleParam As Double = GeometryHelpers.ToRadians(LimitAngNeg)
-                    Dim SeedAngleCriterion As Double = GeometryHelpers.FindAngle_From3Points(gp.PT(SeedPointId), gp.PT(SeedPointId + BinaryResources.GetInt(0)), gp.PT(SeedPointId - BinaryResources.GetInt(0)))
+                    Dim SeedAngleCriterion As Double = GeometryHelpers.FindAngle_From3Points(gp.Points(SeedPointId), gp.Points(SeedPointId + BinaryResources.GetInt(0)), gp.Points(SeedPointId - BinaryResources.GetInt(0)))
                     If Math.Sin(SeedAngleCriterion) < Math.Sin(AngleParam) Then
                         Exit Select
                     End If
@@ -579,7 +579,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
                 EndPoint.Y = hftheti(i)
                 Dim Intersections As GraphDrawing2.DataPoint() = Nothing
                 If gp.PathLineIntersections(StartPoint, EndPoint, Intersections, BinaryResources.GetInt(0) <> 0) Then
-                    If Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) > Math.Round(gp.PT(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) And Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) < Math.Round(gp.PT(gp.PT.GetUpperBound(BinaryResources.GetInt(1))).X, BinaryResources.GetInt(16)) Then
+                    If Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) > Math.Round(gp.Points(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) And Math.Round(Intersections(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(16)) < Math.Round(gp.Points(gp.Points.GetUpperBound(BinaryResources.GetInt(1))).X, BinaryResources.GetInt(16)) Then
                         Return BinaryResources.GetInt(0) <> 0
                     End If
                 End If
@@ -616,12 +616,12 @@ CheckPointIntersections:        'Modified around 20.7.2018
         Public Function AUTO_ExtrapolateSurface(ByRef gp1 As SurfaceLine, ByRef gp2 As SurfaceLine, ByRef gp3 As SurfaceLine, ByRef hftxi() As Double, ByRef hftheti() As Double) As Boolean
             Dim tempgpUseBelow As New SurfaceLine
             Dim i As Integer
-            ReDim tempgpUseBelow.PT(gp1.PT.GetUpperBound(BinaryResources.GetInt(1)))
-            For i = BinaryResources.GetInt(1) To gp1.PT.GetUpperBound(BinaryResources.GetInt(1))
-                tempgpUseBelow.PT(i).X = BinaryResources.GetDouble(11) * tempgpUseBelow.PT(i).X - gp1.PT(i).X
+            ReDim tempgpUseBelow.Points(gp1.Points.GetUpperBound(BinaryResources.GetInt(1)))
+            For i = BinaryResources.GetInt(1) To gp1.Points.GetUpperBound(BinaryResources.GetInt(1))
+                tempgpUseBelow.Points(i).X = BinaryResources.GetDouble(11) * tempgpUseBelow.Points(i).X - gp1.Points(i).X
             Next
-            For i = BinaryResources.GetInt(1) To gp1.PT.GetUpperBound(BinaryResources.GetInt(1))
-                tempgpUseBelow.PT(i).Y = BinaryResources.GetDouble(11) * tempgpUseBelow.PT(i).Y - gp1.PT(i).Y
+            For i = BinaryResources.GetInt(1) To gp1.Points.GetUpperBound(BinaryResources.GetInt(1))
+                tempgpUseBelow.Points(i).Y = BinaryResources.GetDouble(11) * tempgpUseBelow.Points(i).Y - gp1.Points(i).Y
             Next
             Dim Reasonable As Boolean = CheckSurfaceIsReasonable(tempgpUseBelow, hftxi, hftheti)
             If Reasonable Then

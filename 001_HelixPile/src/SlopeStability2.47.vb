@@ -249,13 +249,13 @@ Partial Friend Module SlopeStability2
                     Dim p_index As Integer = (p - AUTO_ELITESIZE - BinaryResources.GetInt(0)) Mod soil_nail_ground_surface_pop.Count
                     soil_nail_ground_surface_pop(p_index).Copy(soil_nail_ground_surface_pop(p_index), POPULATION(p))
                     exploration_success_count += BinaryResources.GetInt(0)
-                    point_id = POPULATION(p).PT.GetUpperBound(BinaryResources.GetInt(1))
+                    point_id = POPULATION(p).Points.GetUpperBound(BinaryResources.GetInt(1))
 
                     For i As Integer = BinaryResources.GetInt(0) To CInt(point_id * BinaryResources.GetDouble(16)) + BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         Dim randomPntToChoose As Integer = CInt(Rnd() * (point_id - BinaryResources.GetInt(3))) + BinaryResources.GetInt(0)
                         Dim deltaX_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD * BinaryResources.GetDouble(5))
                         Dim deltaY_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD * BinaryResources.GetDouble(5))
-                        Dim saved_point As GraphDrawing2.DataPoint = POPULATION(p).PT(randomPntToChoose)
+                        Dim saved_point As GraphDrawing2.DataPoint = POPULATION(p).Points(randomPntToChoose)
                         Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
 
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
@@ -263,7 +263,7 @@ Partial Friend Module SlopeStability2
                         AUTO_MovePoints(POPULATION(p), SLIDE_Project_NEW, case_no, randomPntToChoose, deltaX_l, deltaY_l,
                                         AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface,
                                         slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
-                        If SmoothedSurface Then POPULATION(p).PT(randomPntToChoose) = saved_point
+                        If SmoothedSurface Then POPULATION(p).Points(randomPntToChoose) = saved_point
                     Next
                     AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
@@ -283,14 +283,14 @@ Partial Friend Module SlopeStability2
                 Else
 
                     next_crit_surf.Copy(next_crit_surf, POPULATION(p))
-                    point_id = POPULATION(p).PT.GetUpperBound(BinaryResources.GetInt(1))
+                    point_id = POPULATION(p).Points.GetUpperBound(BinaryResources.GetInt(1))
 
                     For i As Integer = BinaryResources.GetInt(0) To CInt(point_id * BinaryResources.GetDouble(5) * (p / AUTO_POPULATIONSIZE)) + BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
                         Dim randomPntToChoose As Integer = CInt(Rnd() * (point_id - BinaryResources.GetInt(3))) + BinaryResources.GetInt(0)
                         Dim deltaX_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD * (p / AUTO_POPULATIONSIZE))
                         Dim deltaY_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD * (p / AUTO_POPULATIONSIZE))
-                        Dim saved_point As GraphDrawing2.DataPoint = POPULATION(p).PT(randomPntToChoose)
+                        Dim saved_point As GraphDrawing2.DataPoint = POPULATION(p).Points(randomPntToChoose)
                         Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
 
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
@@ -298,7 +298,7 @@ Partial Friend Module SlopeStability2
                                         case_no, randomPntToChoose, deltaX_l, deltaY_l,
                                         AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface,
                                         slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
-                        If SmoothedSurface Then POPULATION(p).PT(randomPntToChoose) = saved_point
+                        If SmoothedSurface Then POPULATION(p).Points(randomPntToChoose) = saved_point
                     Next
                     AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
@@ -371,7 +371,7 @@ Partial Friend Module SlopeStability2
                     Else
                         POPULATION(TRW1).Copy(POPULATION(TRW1), NEW_POPULATION(p))
                     End If
-                    Dim Number_of_points As Integer = NEW_POPULATION(p).PT.GetUpperBound(BinaryResources.GetInt(1))
+                    Dim Number_of_points As Integer = NEW_POPULATION(p).Points.GetUpperBound(BinaryResources.GetInt(1))
 
                     Dim point_mutated As Integer = BinaryResources.GetInt(1)
 
@@ -379,14 +379,14 @@ Partial Friend Module SlopeStability2
                         If Rnd() < AUTO_MUTATIONRATE Then
                             Dim deltaX_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD)
                             Dim deltaY_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD)
-                            Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).PT(pp)
+                            Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).Points(pp)
                             Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                             Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
                             AUTO_MovePoints(NEW_POPULATION(p), SLIDE_Project_NEW, case_no, pp, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
                             If Not SmoothedSurface Then
                                 point_mutated = point_mutated + BinaryResources.GetInt(0)
                             Else
-                                NEW_POPULATION(p).PT(pp) = saved_point
+                                NEW_POPULATION(p).Points(pp) = saved_point
                             End If
                         End If
                     Next
@@ -394,12 +394,12 @@ Partial Friend Module SlopeStability2
                         Dim randompoint As Integer = CInt(Rnd() * (Number_of_points - BinaryResources.GetInt(3))) + BinaryResources.GetInt(0)
                         Dim deltaX_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD)
                         Dim deltaY_l As Double = AUTO_ReturnNormalDelta(AUTO_MUTATIONSTD)
-                        Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).PT(randompoint)
+                        Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).Points(randompoint)
                         Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
                         AUTO_MovePoints(NEW_POPULATION(p), SLIDE_Project_NEW, case_no, randompoint, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
                         If SmoothedSurface Then
-                            NEW_POPULATION(p).PT(randompoint) = saved_point
+                            NEW_POPULATION(p).Points(randompoint) = saved_point
                         End If
                     End If
 
@@ -513,16 +513,16 @@ Partial Friend Module SlopeStability2
                         For r As Integer = BinaryResources.GetInt(1) To reseed_count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                             Dim target_index As Integer = AUTO_POPULATIONSIZE - BinaryResources.GetInt(0) - r
                             soil_nail_ground_surface_pop(r).Copy(soil_nail_ground_surface_pop(r), POPULATION(target_index))
-                            Dim last_point As Integer = POPULATION(target_index).PT.GetUpperBound(BinaryResources.GetInt(1))
+                            Dim last_point As Integer = POPULATION(target_index).Points.GetUpperBound(BinaryResources.GetInt(1))
                             For m As Integer = BinaryResources.GetInt(0) To BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
                                 Dim randomPntToChoose As Integer = CInt(Rnd() * (last_point - BinaryResources.GetInt(3))) + BinaryResources.GetInt(0)
                                 Dim deltaX_l As Double = AUTO_ReturnNormalDelta(BinaryResources.GetDouble(17))
                                 Dim deltaY_l As Double = AUTO_ReturnNormalDelta(BinaryResources.GetDouble(17))
-                                Dim saved_point As GraphDrawing2.DataPoint = POPULATION(target_index).PT(randomPntToChoose)
+                                Dim saved_point As GraphDrawing2.DataPoint = POPULATION(target_index).Points(randomPntToChoose)
                                 Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                                 Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
                                 AUTO_MovePoints(POPULATION(target_index), SLIDE_Project_NEW, case_no, randomPntToChoose, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
-                                If SmoothedSurface Then POPULATION(target_index).PT(randomPntToChoose) = saved_point
+                                If SmoothedSurface Then POPULATION(target_index).Points(randomPntToChoose) = saved_point
                             Next
                         Next
                         gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & TextDecoder.Decode("", 58899) & reseed_count & " Soil Nail Success!" & vbCrLf
@@ -544,23 +544,23 @@ Partial Friend Module SlopeStability2
                                 new_surface_line.Copy(new_surface_line, POPULATION(q))
 
                                 Dim weak_layer_adjust As Double = IdentifyPotentialWeakLayer(SLIDE_Project_NEW, boringData, soilLayers,
-                                    POPULATION(q).PT(BinaryResources.GetInt(1)).X, POPULATION(q).PT(POPULATION(q).PT.GetUpperBound(BinaryResources.GetInt(1))).X, case_no, project)
+                                    POPULATION(q).Points(BinaryResources.GetInt(1)).X, POPULATION(q).Points(POPULATION(q).Points.GetUpperBound(BinaryResources.GetInt(1))).X, case_no, project)
 
-                                Dim maxPTIndex As Integer = POPULATION(q).PT.GetUpperBound(BinaryResources.GetInt(1))
+                                Dim maxPTIndex As Integer = POPULATION(q).Points.GetUpperBound(BinaryResources.GetInt(1))
                                 For p As Integer = BinaryResources.GetInt(0) To maxPTIndex - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                                     Dim perOrderPoints As Double = p / maxPTIndex
-                                    Dim ground_elevation As Double = InterpolateGroundElevation(POPULATION(q).PT(p).X, slopeX, slopeY)
+                                    Dim ground_elevation As Double = InterpolateGroundElevation(POPULATION(q).Points(p).X, slopeX, slopeY)
                                     Dim weakLayerMultiplier As Double = weak_layer_adjust * (BinaryResources.GetDouble(9) + BinaryResources.GetDouble(5) * Math.Sin(BinaryResources.GetDouble(10) * perOrderPoints))
-                                    Dim LfSurfZ As Double = (ground_elevation - weakLayerMultiplier - POPULATION(q).PT(p).Y) * BinaryResources.GetDouble(82)
+                                    Dim LfSurfZ As Double = (ground_elevation - weakLayerMultiplier - POPULATION(q).Points(p).Y) * BinaryResources.GetDouble(82)
 
                                     Dim deltaY_l As Double = LfSurfZ + AUTO_ReturnNormalDelta(BinaryResources.GetDouble(83))
-                                    Dim saved_point As GraphDrawing2.DataPoint = POPULATION(q).PT(p)
+                                    Dim saved_point As GraphDrawing2.DataPoint = POPULATION(q).Points(p)
                                     Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
 
                                     Dim randsign_r As Integer = p Mod BinaryResources.GetInt(19) + BinaryResources.GetInt(0)
                                     AUTO_MovePoints(POPULATION(q), SLIDE_Project_NEW, case_no, p, BinaryResources.GetDouble(8), deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign_r, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
 
-                                    If SmoothedSurface Then POPULATION(q).PT(p) = saved_point
+                                    If SmoothedSurface Then POPULATION(q).Points(p) = saved_point
 
                                 Next
 

@@ -329,13 +329,13 @@ Partial Friend Module SlopeStability2
             Sloperad = aNail.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             'Direction search based on current angle
-            maxIndex = aReferenceFacing.BaseLine.PT.GetUpperBound(0)
+            maxIndex = aReferenceFacing.BaseLine.Points.GetUpperBound(0)
             ReDim groundSurfaceX(0 To maxIndex)
             ReDim groundSurfaceY(0 To maxIndex)
 
             For i = 0 To maxIndex
-                groundSurfaceX(i) = aReferenceFacing.BaseLine.PT(i).X
-                groundSurfaceY(i) = aReferenceFacing.BaseLine.PT(i).Y
+                groundSurfaceX(i) = aReferenceFacing.BaseLine.Points(i).X
+                groundSurfaceY(i) = aReferenceFacing.BaseLine.Points(i).Y
             Next
 
             SegmentID = -1

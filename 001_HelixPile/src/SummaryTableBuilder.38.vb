@@ -8,7 +8,7 @@ Partial Module SummaryTableBuilder
             Dim arpath() As Integer
             Dim Iid As Integer
             SummaryTableBuilder.FindAllChildrenIndexes(arpath, b, e)
-            Dim mom As Integer = SummaryTableBuilder.GetMyDSparent(a, b)
+            Dim mom As Integer = MOD_DesignSection.GetMyDSparent(a, b)
             Dim hastodo As Boolean
             If IsNothing(arpath) = False Then
                 For i As Integer = 0 To arpath.GetUpperBound(0)

@@ -155,7 +155,7 @@ Begin0:
         End Function
         Public Shared Function NumberOfParentDSusingSameRTwall(ByRef s() As DesignSection, ByRef iSection As Integer, ByRef iRT As Integer) As Integer
             Dim ireturn As Integer = 0
-            Dim iParent As Integer = SummaryTableBuilder.GetMyDSparent(s, iSection)
+            Dim iParent As Integer = MOD_DesignSection.GetMyDSparent(s, iSection)
             For j = 0 To s.GetUpperBound(0)
                 If j <> iParent AndAlso s(j).LinkToDesignSection = False Then 'ovo je onaj koji se moze linkat, ali nije ishodiste
                     For iW = 0 To s(j).GetNumberOfWalls()

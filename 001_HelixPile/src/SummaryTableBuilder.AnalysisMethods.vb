@@ -95,7 +95,7 @@ Partial Module SummaryTableBuilder
         ''' <param name="combination">CB #</param>
         ''' <param name="minFS">Lowest FS found</param>
         Public Shared Function ReturnCriticalDS_ToeFSrotation(ByRef designSections() As DesignSection, ByRef sectionIndex As Integer, ByRef combination As Integer, Optional ByRef minFS As Double = 0) As Integer
-            Dim parentIndex As Integer = SummaryTableBuilder.GetMyDSparent(designSections, sectionIndex)
+            Dim parentIndex As Integer = MOD_DesignSection.GetMyDSparent(designSections, sectionIndex)
             Dim lowestFS As Double = 9000 '>=9000 means not applicable
             Dim criticalIndex As Integer = parentIndex
             For index As Integer = 0 To designSections.GetUpperBound(0)
@@ -121,7 +121,7 @@ Partial Module SummaryTableBuilder
             Return criticalIndex
         End Function
         Public Shared Function ReturnCriticalDS_ToeFSpass(ByRef designSections() As DesignSection, ByRef sectionIndex As Integer, ByRef combination As Integer, Optional ByRef minFS As Double = 0) As Integer
-            Dim parentIndex As Integer = SummaryTableBuilder.GetMyDSparent(designSections, sectionIndex)
+            Dim parentIndex As Integer = MOD_DesignSection.GetMyDSparent(designSections, sectionIndex)
             Dim lowestFS As Double = 9000 '>=9000 means not applicable
             Dim criticalIndex As Integer = parentIndex
             For index As Integer = 0 To designSections.GetUpperBound(0)
@@ -147,7 +147,7 @@ Partial Module SummaryTableBuilder
             Return criticalIndex
         End Function
         Public Shared Function ReturnCriticalDS_ToeFSbearing(ByRef designSections() As DesignSection, ByRef sectionIndex As Integer, ByRef combination As Integer, Optional ByRef minFS As Double = 0) As Integer
-            Dim parentIndex As Integer = SummaryTableBuilder.GetMyDSparent(designSections, sectionIndex)
+            Dim parentIndex As Integer = MOD_DesignSection.GetMyDSparent(designSections, sectionIndex)
             Dim lowestFS As Double = 9000 '>=9000 means not applicable
             Dim criticalIndex As Integer = parentIndex
             For index As Integer = 0 To designSections.GetUpperBound(0)

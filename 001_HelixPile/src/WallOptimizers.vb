@@ -390,7 +390,7 @@ Module WallOptimizers
     Public Class GravityWallOptimizer
         Public Shared Sub OptimizeGravityWall(ByRef ns As Integer, ByRef nux As Integer, ByRef rts As CountryLookup.ProjectModel)
             If nux < 0 Then Exit Sub
-            Dim nsp As Integer = SummaryTableBuilder.GetMyDSparent(rts.DesignSections, ns)
+            Dim nsp As Integer = MOD_DesignSection.GetMyDSparent(rts.DesignSections, ns)
             Dim rr1, bt, br As Double
             If rts.DesignSections(ns).Walls(nux).MyWall.UseRT_Wall Then
                 'get min fs rotation

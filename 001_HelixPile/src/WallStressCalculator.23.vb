@@ -88,7 +88,7 @@ Partial Module WallStressCalculator
         Return _Updated
     End Function
     Public Function OptimizeRTheelToeReinforcement(ByRef MyWalls() As SummaryTableBuilder.DesignSection, ByRef ChildIndex As Integer, ByRef ParentIndex As Integer, ByRef TheProject As CountryLookup.ProjectModel)
-        Dim ParentOfChildIndex As Integer = SummaryTableBuilder.GetMyDSparent(MyWalls, ParentIndex)
+        Dim ParentOfChildIndex As Integer = MOD_DesignSection.GetMyDSparent(MyWalls, ParentIndex)
         Dim MyLinkedWalls As New List(Of PairItemModule.PairItemSelection)
         Dim RT_Index As Integer = MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex
         Dim myConccode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(MyWalls(ParentOfChildIndex).ConcCodeIndex)

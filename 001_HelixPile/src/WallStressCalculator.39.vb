@@ -95,7 +95,7 @@ Partial Module WallStressCalculator
 
             For Each pile In Me.FootingPiles
                 If pile.Element.IsHelical Then
-                    pile.Element.oen.GeneratePlatePositions(True, MyNodes)
+                    pile.Element.Pile.GeneratePlatePositions(True, MyNodes)
                 End If
             Next
 
@@ -106,22 +106,22 @@ Partial Module WallStressCalculator
             Dim pi As New FootingModule.FootingPile
             Dim FootingPiles_IDX As Integer = Me.FootingPiles.Count - 1
 
-            pi.Element.oen.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
-            pi.Element.oen.Type = 0 ' αλλιώς στην προέλαση δεν έχουμε πασσάλους αλλά έχουμε αύξηση φορτίου κατά 0
-            pi.Element.oen.GeneralType = 1
-            pi.Element.oen.Angle = 0
+            pi.Element.Pile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
+            pi.Element.Pile.Type = 0 ' αλλιώς στην προέλαση δεν έχουμε πασσάλους αλλά έχουμε αύξηση φορτίου κατά 0
+            pi.Element.Pile.GeneralType = 1
+            pi.Element.Pile.Angle = 0
             If Me.FootingPiles.Count > 1 Then
                 Me.FootingPiles(FootingPiles_IDX).Copy(pi)
-                pi.Element.oen.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
+                pi.Element.Pile.Name = String.Concat("Pile ", FootingPiles_IDX + 3)
             ElseIf Me.FootingPiles.Count = 1 Then
                 Dim NEWlength = 20.0
                 If MyApp.GeneralInfo.UnitSystem > 0 Then NEWlength = NEWlength * 3.28084
                 Dim dum = New HelixPile.Lsection(NEWlength, 1)
                 dum.Increment = NEWlength
-                pi.Element.oen.Sections.Add(dum)
-                pi.Element.oen.Lfix = NEWlength
-                pi.Element.oen.Redim_InputDataNstages(nstage, 1)
-                Call ArraySetVal(pi.Element.oen.IsActive, 0)
+                pi.Element.Pile.Sections.Add(dum)
+                pi.Element.Pile.Lfix = NEWlength
+                pi.Element.Pile.Redim_InputDataNstages(nstage, 1)
+                Call ArraySetVal(pi.Element.Pile.IsActive, 0)
             End If
             pi.ResetDetailedSection(MyApp)
             Me.FootingPiles.Add(pi)
@@ -136,9 +136,9 @@ Partial Module WallStressCalculator
                 Dim xx = Me.FootingPiles(i).localX
                 Dim yy = Me.FootingPiles(i).localY
                 If gamma <> 0.0 Then Call GeometryHelpers.Rotate_Coordinates(xx, yy, 0.0, 0.0, ga)
-                Me.FootingPiles(i).Element.oen.CoordX = X + xx
-                Me.FootingPiles(i).Element.oen.CoordY = Y + yy
-                Me.FootingPiles(i).Element.oen.CoordZ = Z
+                Me.FootingPiles(i).Element.Pile.CoordX = X + xx
+                Me.FootingPiles(i).Element.Pile.CoordY = Y + yy
+                Me.FootingPiles(i).Element.Pile.CoordZ = Z
                 Try
                     Me.FootingPiles(i).ResetDetailedSection(MyApp)
                 Catch ex As Exception
@@ -223,7 +223,7 @@ Partial Module WallStressCalculator
             For i = 1 To k
                 aaXplot = CInt(YC + (xg(i) - MyView.Xmin) * MyView.XScale) - 3 * 30
                 aaYplot = CInt(scale_ + (MyView.Ymax - yg(i)) * MyView.YScale) - 3 * 30
-                aaa = Me.FootingPiles(i).Element.oen.Name
+                aaa = Me.FootingPiles(i).Element.Pile.Name
                 g.DrawString(aaa, LabelFont, Brushes.Black, aaXplot, aaYplot)
             Next
 

@@ -145,7 +145,7 @@ Partial Module SettlementFitting
             Dim copyFlagB As Boolean = False
             sourceBoring.CopyTo(boringCopy, copyFlagA, copyFlagB)
             Try
-                Return FitCPTParametersCascaded(tipElevation, curve, analyzer, project, boringCopy, section, section.Anchors3(0).oen, settings, soilLayers, analysis, stageIndex, options)
+                Return FitCPTParametersCascaded(tipElevation, curve, analyzer, project, boringCopy, section, section.Anchors3(0).Pile, settings, soilLayers, analysis, stageIndex, options)
             Catch ex As Exception
                 Console.WriteLine(TextDecoder.Decode("", 62348) & ex.Message)
                 Return Nothing

@@ -194,9 +194,9 @@ Public Class systematicFEMmodel3D
 
                     ' The perimeter is rotated about the local origin by THETA, then shifted to
                     ' the footing position.
-                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.PT, 0, 0, RAD(F.THETA))
+                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.Points, 0, 0, RAD(F.THETA))
 
-                    Move_Coordinates(AreaPerim.PT, F.x + F.xg, F.y + F.yg)
+                    Move_Coordinates(AreaPerim.Points, F.x + F.xg, F.y + F.yg)
 
                     pilegroup.slab.addSAreaLoad(iST1, F.MyAreaLoads(j).IsFullAreaLoad, Load, AreaPerim)
                 End If
