@@ -468,7 +468,7 @@ Friend Class ConcreteOctaSec
         Me.SectionConcreteSection.HasSteelBeams = Me.hasSteelBeams
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                Me.SectionConcreteSection.SteelBMS.Add(copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
+                Me.SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
             Next
         End If
 
@@ -507,10 +507,10 @@ Friend Class ConcreteOctaSec
 
         Me.PositionedBeams.Clear()
         Me.hasSteelBeams = concretesection.HasSteelBeams
-        If Me.hasSteelBeams AndAlso Not concretesection.SteelBMS Is Nothing Then
+        If Me.hasSteelBeams AndAlso Not concretesection.SteelBeams Is Nothing Then
 
-            For i = 1 To concretesection.SteelBMS.Count
-                Me.PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
+            For i = 1 To concretesection.SteelBeams.Count
+                Me.PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBeams(i - 1)))
             Next
         End If
 

@@ -350,7 +350,7 @@ Friend Class ConcreteCirHoSec
 
         If hasSteelBeams Then
             For iSteel = 1 To PositionedBeams.Count
-                SectionConcreteSection.SteelBMS.Add(copyPositionedSteelBeam(PositionedBeams(iSteel - 1)))
+                SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(PositionedBeams(iSteel - 1)))
             Next
         End If
         ' Passes this section's prestress to the concrete section through Copy;
@@ -388,9 +388,9 @@ Friend Class ConcreteCirHoSec
         PositionedBeams.Clear()
         hasSteelBeams = concretesection.HasSteelBeams
         If hasSteelBeams Then
-            If concretesection.SteelBMS IsNot Nothing Then
-                For iSteel = 1 To concretesection.SteelBMS.Count
-                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBMS(iSteel - 1)))
+            If concretesection.SteelBeams IsNot Nothing Then
+                For iSteel = 1 To concretesection.SteelBeams.Count
+                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBeams(iSteel - 1)))
                 Next
             End If
         End If

@@ -575,7 +575,7 @@ Friend Class ConcreteCirSec
         If hasSteelBeams Then
             Dim Mi As Integer = PositionedBeams.Count
             For i As Integer = 1 To Mi
-                SectionConcreteSection.SteelBMS.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
+                SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
             Next
         End If
         PRS.Copy(SectionConcreteSection.PRS)
@@ -634,11 +634,11 @@ Friend Class ConcreteCirSec
 
         hasSteelBeams = concretesection.HasSteelBeams
         If hasSteelBeams Then
-            If concretesection.SteelBMS IsNot Nothing Then
-                Dim Mi As Integer = concretesection.SteelBMS.Count
+            If concretesection.SteelBeams IsNot Nothing Then
+                Dim Mi As Integer = concretesection.SteelBeams.Count
                 For i As Integer = 1 To Mi
 
-                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
+                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBeams(i - 1)))
 
                 Next
             End If
@@ -714,9 +714,9 @@ Friend Class ConcreteCirSec
         ' If the flag is off, or every beam is type 1 or 5, the YY envelope is copied from XX
         ' instead of generated. Any other beam type forces a separate envelope at π/2.
         NSteels = True
-        If SectionConcreteSection.SteelBMS.Count > 0 Then
+        If SectionConcreteSection.SteelBeams.Count > 0 Then
             If SectionConcreteSection.HasSteelBeams Then
-                For Each SBM As PositionedSteelBeam In SectionConcreteSection.SteelBMS
+                For Each SBM As PositionedSteelBeam In SectionConcreteSection.SteelBeams
                     If SBM.SteelSection.Type <> 1 And SBM.SteelSection.Type <> 5 Then NSteels = False : Exit For
                 Next
             End If

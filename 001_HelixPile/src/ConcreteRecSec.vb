@@ -565,7 +565,7 @@ Friend Class ConcreteRecSec
         If Me.hasSteelBeams = True Then
 
             For i = 1 To Me.PositionedBeams.Count
-                SectionConcreteSection.SteelBMS.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
+                SectionConcreteSection.SteelBeams.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
 
             Next
 
@@ -622,9 +622,9 @@ Friend Class ConcreteRecSec
         Me.PositionedBeams.Clear()
         hasSteelBeams = concretesection.HasSteelBeams
         If hasSteelBeams = True Then
-            If concretesection.SteelBMS IsNot Nothing Then
-                For i = 1 To concretesection.SteelBMS.Count
-                    PositionedBeams.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
+            If concretesection.SteelBeams IsNot Nothing Then
+                For i = 1 To concretesection.SteelBeams.Count
+                    PositionedBeams.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(concretesection.SteelBeams(i - 1)))
                 Next
             End If
 

@@ -14,7 +14,7 @@ Partial Module CostReports
 
         Try
 
-            If Current_StudyCase.Walls(0).STAGE(0).Allowed = True Then
+            If Current_StudyCase.Walls(0).Stages(0).Allowed = True Then
 
                 If IsBatchMode = False Then
                     If UnitConversions.StageCount = 1 Then
@@ -37,7 +37,7 @@ Partial Module CostReports
 
                     For s = 0 To Current_StudyCase.GetNumberOfStages()
                         Calculate_StageCost(s,
-                                            Current_StudyCase.Walls(0).STAGE,
+                                            Current_StudyCase.Walls(0).Stages,
                                             Current_StudyCase.Supports2,
                                             Current_StudyCase.Walls(0).zCW,
                                             USDTimeCostObject.Borings(Current_StudyCase.BoringIndex),
@@ -49,7 +49,7 @@ Partial Module CostReports
                                             USDTimeCostObject,
                                             USDTimeCostObject.Corners,
                                             USDTimeCostObject.Slots)
-                        Current_StudyCase.Walls(0).STAGE(s).Calculate_Progress = True
+                        Current_StudyCase.Walls(0).Stages(s).Calculate_Progress = True
                     Next
                 Else
                     st = RM_General_GeneratingInputCSV.Text
@@ -57,14 +57,14 @@ Partial Module CostReports
                     If ExcProg IsNot Nothing Then ExcProg.WriteMSG(RM_Error.Text & st)
                     MsgBox(st, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & RM_Warning.Text)
 
-                    Current_StudyCase.Walls(0).STAGE(s).Calculate_Progress = False
+                    Current_StudyCase.Walls(0).Stages(s).Calculate_Progress = False
 
                 End If
 
             End If
 
         Catch ex As Exception
-            Current_StudyCase.Walls(0).STAGE(s).Calculate_Progress = False
+            Current_StudyCase.Walls(0).Stages(s).Calculate_Progress = False
             MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & "Error in wall cost calculation")
             st = UnitConversions.AppTitle & "Error in wall cost calculation"
             UnitConversions.Update_TXTbox(tbMessage_Time, st)
@@ -75,19 +75,19 @@ Partial Module CostReports
             Dim Needs As Boolean = 0
 
             For s = 0 To Current_StudyCase.GetNumberOfStages()
-                If Current_StudyCase.Walls(0).STAGE(s).Calculate_TimeCost = True Then
+                If Current_StudyCase.Walls(0).Stages(s).Calculate_TimeCost = True Then
                     Needs = 1
                 End If
             Next
 
             If Needs = True Then
 
-                If Current_StudyCase.Walls(0).STAGE(0).Allowed = False Then
+                If Current_StudyCase.Walls(0).Stages(0).Allowed = False Then
                     If UnitConversions.DataFileFound = False Then
 
                         For s = 0 To Current_StudyCase.GetNumberOfStages()
                             Calculate_StageCost(s,
-                                       Current_StudyCase.Walls(0).STAGE,
+                                       Current_StudyCase.Walls(0).Stages,
                                        Current_StudyCase.Supports2,
                                        Current_StudyCase.Walls(0).zCW,
                                        USDTimeCostObject.Borings(Current_StudyCase.BoringIndex),
@@ -100,7 +100,7 @@ Partial Module CostReports
                                        USDTimeCostObject.Corners,
                                        USDTimeCostObject.Slots)
 
-                            Current_StudyCase.Walls(0).STAGE(s).Calculate_Progress = True
+                            Current_StudyCase.Walls(0).Stages(s).Calculate_Progress = True
                         Next
 
                     End If
@@ -113,7 +113,7 @@ Partial Module CostReports
                         UnitConversions.Update_TXTbox(wMessage, UnitConversions.ProjectName)
                         If ExcProg IsNot Nothing Then ExcProg.WriteMSG(RM_Error.Text & UnitConversions.ProjectName)
 
-                        ConstructionTeamXml.AUTO_SCHEDULE(Current_StudyCase.Walls(0).STAGE,
+                        ConstructionTeamXml.AUTO_SCHEDULE(Current_StudyCase.Walls(0).Stages,
                                       Current_StudyCase.Walls(0).AnalysisParameters,
                                       Current_StudyCase.ProjectInfo,
                                       USDTimeCostObject.Property_Cost_Per_Stage(0),
@@ -129,7 +129,7 @@ Partial Module CostReports
                     Else
                         st = RM_General_GeneratingInputCSV.Text
                         MsgBox(st, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & RM_Warning.Text)
-                        Current_StudyCase.Walls(0).STAGE(s).Calculate_Progress = False
+                        Current_StudyCase.Walls(0).Stages(s).Calculate_Progress = False
                         st = st & RM_General_UsingExcel.Text
                         UnitConversions.Update_TXTbox(tbMessage_Time, st)
                         If ExcProg IsNot Nothing Then ExcProg.WriteMSG(RM_Error.Text & st)

@@ -292,8 +292,8 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim Ap As Double = _sections(ind).ExternalPipe.CrossSectionArea
-        _sections(ind).ExternalPipe.CrossSectionArea = sender.Text
+        Dim Ap As Double = _sections(ind).ExternalPipe.Area
+        _sections(ind).ExternalPipe.Area = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_Ap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ApPipeTextBox.Validating

@@ -127,10 +127,10 @@ Partial Class FRM_Helical
         If index >= NumericConstants.GetInt(1) Then
             Dim finIndex As Integer = PileFinComboBox.SelectedIndex - NumericConstants.GetInt(0)
             If finIndex < NumericConstants.GetInt(1) Then
-                _sections(index).CoatingModel.CONFIG_TAG = ""
+                _sections(index).CoatingModel.ConfigTag = ""
                 Return
             End If
-            _sections(index).CoatingModel.CONFIG_TAG = CountryLookup.Project3D.PileFinConfigs(finIndex).TAG
+            _sections(index).CoatingModel.ConfigTag = CountryLookup.Project3D.PileFinConfigs(finIndex).TAG
         End If
     End Sub
 
@@ -162,13 +162,13 @@ Partial Class FRM_Helical
     Private Sub BTN_FINS_EDIT_Click(sender As Object, e As System.EventArgs) Handles EditFinsButton.Click
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
-            Dim finIndex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.CONFIG_TAG)
+            Dim finIndex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.ConfigTag)
             If (New FRM_PileFins(CountryLookup.Project3D.PileFinConfigs, finIndex)).GetVals Then
                 UpdateCBXfins(PileFinComboBox, CountryLookup.Project3D.PileFinConfigs)
-                finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.CONFIG_TAG)
+                finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _sections(index).CoatingModel.ConfigTag)
                 PileFinComboBox.SelectedIndex = finIndex + NumericConstants.GetInt(0)
                 If finIndex < NumericConstants.GetInt(1) Then
-                    _sections(index).CoatingModel.CONFIG_TAG = ""
+                    _sections(index).CoatingModel.ConfigTag = ""
                     _sections(index).HasFins = NumericConstants.GetInt(1) <> 0
                     UseFinsCheckBox.Checked = NumericConstants.GetInt(1) <> 0
                 End If

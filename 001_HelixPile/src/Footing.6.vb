@@ -527,7 +527,7 @@ Partial Module MOD_Footings
                 Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, RAD(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
                 Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.ScaleX, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
-                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, Project3D.GeneralInfo)
+                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBeams, False, x1, Y1, MyG.ScaleX, SCALE, R1, Project3D.GeneralInfo)
             End If
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.

@@ -523,7 +523,7 @@ Partial Module MOD_Helical
                     MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.ScaleX, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
 
                     'Draw Steel Sections
-                    MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBMS, False, X2, Y2, MyG.ScaleX, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)
+                    MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBeams, False, X2, Y2, MyG.ScaleX, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)
 
 
                 End If

@@ -384,9 +384,9 @@ err1:
             ' the YY envelope is copied from XX instead of generated.
             Ismatrixarray = True
 
-            If RC.SteelBMS.Count > 0 Then
+            If RC.SteelBeams.Count > 0 Then
                 If RC.HasSteelBeams = True Then
-                    For Each BM As PositionedSteelBeam In RC.SteelBMS
+                    For Each BM As PositionedSteelBeam In RC.SteelBeams
                         If BM.SteelSection.Type <> 1 Then
                             If BM.SteelSection.Type <> 5 Then
                                 Ismatrixarray = False

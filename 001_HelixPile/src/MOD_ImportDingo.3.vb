@@ -141,8 +141,8 @@ Partial Module MOD_ImportDingo
                             cs.SteelSecHasConc = False
                             Dim psb As New PositionedSteelBeam
                             psb.SteelSection = sb
-                            cs.SteelBMS = New List(Of PositionedSteelBeam)
-                            cs.SteelBMS.Add(psb)
+                            cs.SteelBeams = New List(Of PositionedSteelBeam)
+                            cs.SteelBeams.Add(psb)
                             cs.Type = secType
                             ' A concrete-filled pipe uses the bore, D - 2t, as the concrete depth.
                             ' Steel sections never reach the grade lookup below.
@@ -218,9 +218,9 @@ Partial Module MOD_ImportDingo
                                         sb1.Type = 5
                                         Dim psb1 As New PositionedSteelBeam
                                         psb1.SteelSection = sb1
-                                        cs.SteelBMS = New List(Of PositionedSteelBeam)
+                                        cs.SteelBeams = New List(Of PositionedSteelBeam)
 
-                                        cs.SteelBMS.Add(psb1)
+                                        cs.SteelBeams.Add(psb1)
                                         cs.Type = 9
                                         cs.SteelSecHasConc = True
                                     Else
@@ -409,8 +409,8 @@ Partial Module MOD_ImportDingo
                         cstp.SteelSecHasConc = False
                         Dim psb As New PositionedSteelBeam
                         psb.SteelSection = baseSec
-                        cstp.SteelBMS = New List(Of PositionedSteelBeam)
-                        cstp.SteelBMS.Add(psb)
+                        cstp.SteelBeams = New List(Of PositionedSteelBeam)
+                        cstp.SteelBeams.Add(psb)
                         cstp.Type = secType
 
                         cstp.Name = "Section " & il + 1 & "CHS" & Math.Round(sectionDia, 1) & "x" & Math.Round(sectionThickness, 1)

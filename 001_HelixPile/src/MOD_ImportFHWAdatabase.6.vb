@@ -433,8 +433,8 @@ Partial Module MOD_ImportFHWAdatabase
             sec.SteelSecHasConc = False
             Dim PosBeam As PositionedSteelBeam
             PosBeam.SteelSection = myBeam
-            sec.SteelBMS = New List(Of PositionedSteelBeam)
-            sec.SteelBMS.Add(PosBeam)
+            sec.SteelBeams = New List(Of PositionedSteelBeam)
+            sec.SteelBeams.Add(PosBeam)
             sec.Type = cSecShape.RCcircularSection
             sec.Name = myBeam.Name
 

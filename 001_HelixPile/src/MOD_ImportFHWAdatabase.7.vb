@@ -125,8 +125,8 @@ Partial Module MOD_ImportFHWAdatabase
             Dim pbm As New PositionedSteelBeam()
             pbm.SteelSection = steelBeam
             ' The list is replaced, so the section holds exactly this one beam.
-            section.SteelBMS = New List(Of PositionedSteelBeam)
-            section.SteelBMS.Add(pbm)
+            section.SteelBeams = New List(Of PositionedSteelBeam)
+            section.SteelBeams.Add(pbm)
 
             ' Set appropriate section type (SteelPipe = 9)
             section.Type = 9  ' SteelPipe
@@ -703,8 +703,8 @@ Partial Module MOD_ImportFHWAdatabase
             ' Create positioned steel beam and add to section
             Dim pbm As New PositionedSteelBeam()
             pbm.SteelSection = steelBeam
-            section.SteelBMS = New List(Of PositionedSteelBeam)
-            section.SteelBMS.Add(pbm)
+            section.SteelBeams = New List(Of PositionedSteelBeam)
+            section.SteelBeams.Add(pbm)
 
             ' Set appropriate section type (monotubes are typically filled with concrete)
             section.Type = 9  ' SteelPipe (filled)

@@ -430,8 +430,8 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Create steel beam position (simplified for FHWA section)
                 Dim mySTZxy As MOD_ConcreteSections.PositionedSteelBeam = Nothing
                 mySTZxy.BM = mySteel
-                myConc.SteelBMS = New Generic.List(Of PositionedSteelBeam)
-                myConc.SteelBMS.Add(mySTZxy)
+                myConc.SteelBeams = New Generic.List(Of PositionedSteelBeam)
+                myConc.SteelBeams.Add(mySTZxy)
                 ' Set concrete material if filled
                 myConc.ConcMatIndex = 0 ' Default concrete
 

@@ -269,14 +269,14 @@ Partial Module MOD_PileSettlementAnalysis
                             Bs.Add(CS.Height * MyI.ConvDX)
                         Case CONCRETESECTIONTYPE.BMS
                             'BMS
-                            Select Case CS.SteelBMS(0).BM.Type
+                            Select Case CS.SteelBeams(0).BM.Type
                                 ' These two types are taken as D by D in plan.
                                 Case pilebmSTANDARD.HEA2D, pilebmSTANDARD.HEB2D
-                                    Hs.Add(CS.SteelBMS(0).BM.D * MyI.ConvDX)
-                                    Bs.Add(CS.SteelBMS(0).BM.D * MyI.ConvDX)
+                                    Hs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
+                                    Bs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
                                 Case Else
-                                    Hs.Add(CS.SteelBMS(0).BM.bf * MyI.ConvDX)
-                                    Bs.Add(CS.SteelBMS(0).BM.D * MyI.ConvDX)
+                                    Hs.Add(CS.SteelBeams(0).BM.bf * MyI.ConvDX)
+                                    Bs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
                             End Select
                         Case Else
                             Hs.Add(CS.Height * MyI.ConvDX)

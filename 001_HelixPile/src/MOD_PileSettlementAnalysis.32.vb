@@ -31,17 +31,17 @@ Partial Module MOD_PileSettlementAnalysis
                 ' are not.
                 Vt = Vt + f * AgrossConc * MyI.ConvFY
             End If
-            If (CSEC.HasSteelBeams = True) AndAlso (CSEC.SteelBMS.Count > 0) Then
-                For i As Integer = 0 To CSEC.SteelBMS.Count - 1 '<---- i is the index of the SteelBeam
+            If (CSEC.HasSteelBeams = True) AndAlso (CSEC.SteelBeams.Count > 0) Then
+                For i As Integer = 0 To CSEC.SteelBeams.Count - 1 '<---- i is the index of the SteelBeam
                     ' Both branches add BM.Fy * S.Ra * BM.A, so internal and external sections
                     ' contribute alike.
-                    If CSEC.SteelBMS(i).IsInternal = False Then 'EXTERNAL Steel beam
-                        Dim fgSteelHE As Double = CSEC.SteelBMS(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBMS(i).BM.A
+                    If CSEC.SteelBeams(i).IsInternal = False Then 'EXTERNAL Steel beam
+                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
                         Vt = Vt + (fgSteelHE * AgrossSt) * MyI.ConvFY
                     Else 'INTERNAL Steel beam
-                        Dim fySteelbars As Double = CSEC.SteelBMS(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBMS(i).BM.A
+                        Dim fySteelbars As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
                         Vt = Vt + (fySteelbars * AgrossSt) * MyI.ConvFY
                     End If
                 Next

@@ -125,19 +125,19 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             'steel section, concrete filed piles
-            If CSEC.HasSteelBeams AndAlso CSEC.SteelBMS.Count > 0 Then
+            If CSEC.HasSteelBeams AndAlso CSEC.SteelBeams.Count > 0 Then
                 Dim OptBeamIsExt As Boolean = CSEC.HasExternalCasing()
 
                 ' External sections add area to TotAc, which enables the casing-ignored check.
                 ' Internal sections add capacity to TotalIntOnly, which goes into that alternative
                 ' total.
-                For i = 0 To CSEC.SteelBMS.Count - 1
-                    If CSEC.SteelBMS(i).IsInternal = False Then
-                        MyXML.Add_SimpleText("Structural strength for external steel section: " & CSEC.SteelBMS(i).BM.DES)
+                For i = 0 To CSEC.SteelBeams.Count - 1
+                    If CSEC.SteelBeams(i).IsInternal = False Then
+                        MyXML.Add_SimpleText("Structural strength for external steel section: " & CSEC.SteelBeams(i).BM.DES)
 
-                        Fy2 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBMS(i).BM.Fy, SP, CSEC.SteelBMS(i).BM.D, 2, False, "f", "y.ext", MyXML)
+                        Fy2 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).BM.Fy, SP, CSEC.SteelBeams(i).BM.D, 2, False, "f", "y.ext", MyXML)
 
-                        A2 = CSEC.SteelBMS(i).BM.A
+                        A2 = CSEC.SteelBeams(i).BM.A
 
                         'allow strecc
                         TotAc += A2
@@ -152,12 +152,12 @@ Partial Module MOD_PileSettlementAnalysis
 
                     Else
 
-                        MyXML.Add_SimpleText("Structural strength for internal steel section: " & CSEC.SteelBMS(i).BM.DES)
+                        MyXML.Add_SimpleText("Structural strength for internal steel section: " & CSEC.SteelBeams(i).BM.DES)
                         ' Internal sections pass whether an external casing exists, which may
                         ' change their design stress.
-                        Fy3 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBMS(i).BM.Fy, SP, CSEC.SteelBMS(i).BM.D, 1, OptBeamIsExt, "f", "y.int", MyXML)
+                        Fy3 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).BM.Fy, SP, CSEC.SteelBeams(i).BM.D, 1, OptBeamIsExt, "f", "y.int", MyXML)
 
-                        A2 = CSEC.SteelBMS(i).BM.A
+                        A2 = CSEC.SteelBeams(i).BM.A
 
                         'allow strecc
 

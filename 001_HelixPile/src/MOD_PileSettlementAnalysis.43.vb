@@ -509,8 +509,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim MyCS As ConcreteSection = NonHelicalSections(NHindx).GetConcreteSection
                 If MyCS.Type = 9 Then
                     ' A type 9 section with no steel members returns False.
-                    If MyCS.SteelBMS.Count = 0 Then Return False
-                    Select Case MyCS.SteelBMS(0).BM.Type
+                    If MyCS.SteelBeams.Count = 0 Then Return False
+                    Select Case MyCS.SteelBeams(0).BM.Type
                         Case 1 : Return True
                         Case 2 : Return True
                         Case 9 : Return True

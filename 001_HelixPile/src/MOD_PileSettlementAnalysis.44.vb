@@ -25,8 +25,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim innerWidth As Double = 0.0
             Dim innerHeight As Double = 0.0
             If SX.Type = ConcreteSectionType.STEELBEAM Then
-                If SX.SteelBMS.Count = 0 Then Exit Sub
-                Dim MyBeam As PositionedSteelBeam = SX.SteelBMS(0)
+                If SX.SteelBeams.Count = 0 Then Exit Sub
+                Dim MyBeam As PositionedSteelBeam = SX.SteelBeams(0)
                 Htot = MyBeam.SteelSection.D * DS1.ProjectInfo.ConvDX
                 Select Case MyBeam.SteelSection.Type
                     Case BeamType.BIS

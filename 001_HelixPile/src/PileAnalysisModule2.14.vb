@@ -237,8 +237,8 @@ Partial Module PileAnalysisModule2
                 point.PYpileRES(idx).ShearGlobalYBottom = point.PYpileRES(idx).ShearBottom * sinA + cosA * point.PYpileRES(idx).ShearYYBottom
                 point.PYpileRES(idx).ShearGlobalYTop = point.PYpileRES(idx).ShearTop * sinA + cosA * point.PYpileRES(idx).ShearYYTop
 
-                point.PYpileRES(idx).ReactionGlobalTop = point.PYpileRES(idx).ReactionX * sinA + cosA * (-point.PYpileRES(idx).ReactionY)
-                point.PYpileRES(idx).ReactionGlobalBottom = point.PYpileRES(idx).ReactionX * sinA + cosA * (-point.PYpileRES(idx).ReactionY)
+                point.PYpileRES(idx).ReactionGlobalTop = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
+                point.PYpileRES(idx).ReactionGlobalBottom = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
 
             Next idx
         End Sub
@@ -265,8 +265,8 @@ Partial Module PileAnalysisModule2
                 point.PYpileResultLists(stepIndex)(idx).ShearGlobalYBottom = point.PYpileResultLists(stepIndex)(idx).ShearBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
                 point.PYpileResultLists(stepIndex)(idx).ShearGlobalYTop = point.PYpileResultLists(stepIndex)(idx).ShearTop * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
 
-                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalTop = point.PYpileResultLists(stepIndex)(idx).ReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).ReactionY)
-                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalBottom = point.PYpileResultLists(stepIndex)(idx).ReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).ReactionY)
+                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalTop = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
+                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalBottom = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
             Next idx
         End Sub
 

@@ -312,9 +312,9 @@ Partial Module PileAnalysisModule2
                 _externalLength = pile.Lexternal
                 StepCount = BinaryResources.GetInt(0)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(2)})
-                Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea + anchor.ExternalPipe.CrossSectionArea) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g /
+                Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (anchor.CrossSectionArea + anchor.ExternalPipe.CrossSectionArea) * Len3unit, anchor.ElasticModulus * UnitE, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
                                                     myUnitGbarTop3, anchor.ExternalPipe.PipeDiameter * Lenunit, anchor.ExternalPipe.PipeDiameter * Lenunit)
             ElseIf anchor.HasExternalRC Then
                 MaxMtop = BinaryResources.GetFloat(20) 'NE THING NEW EYPARXH AKRIBH ME HELICAL ISWS NA RESEI ME AYTO
@@ -344,9 +344,9 @@ Partial Module PileAnalysisModule2
                 Dim groutA As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
                 Dim groutI As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(15)})
-                Dim myUnitGbarTop4 As Double = ((anchor.CrossSectionArea + anchor.ExternalPipe.CrossSectionArea) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g + groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
+                Dim myUnitGbarTop4 As Double = ((anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g + groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
                                                (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea + anchor.ExternalPipe.CrossSectionArea) * Len3unit, anchor.ElasticModulus * UnitE,
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE,
                                                     (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
                                                     myUnitGbarTop4, (Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.PipeDiameter)) * Lenunit,
                                                     Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.PipeDiameter) * Lenunit)

@@ -198,7 +198,7 @@ Partial Module PileAnalysisModule4
             End Select
 
             If SteelPipeProperties.HasExternalPipe And CorrosionCheckResults.Lexternal > 0 Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.CrossSectionArea
+                Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
@@ -305,7 +305,7 @@ Partial Module PileAnalysisModule4
             End Select
 
             If UseExternalPipe Then
-                Dim Aext As Double = SteelPipeProperties.ExternalPipe.CrossSectionArea
+                Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia

@@ -558,7 +558,7 @@ Partial Module PileJsonExport
                     Dim externalPipe As New Dictionary(Of String, Object)
                     externalPipe.Add("Dp", anchor.ExternalPipe.PipeDiameter)
                     externalPipe.Add("Tp", anchor.ExternalPipe.PipeThickness)
-                    externalPipe.Add("A", anchor.ExternalPipe.CrossSectionArea)
+                    externalPipe.Add("A", anchor.ExternalPipe.Area)
                     externalPipe.Add("I", anchor.ExternalPipe.MomentOfInertia)
                     externalPipe.Add("Sxx", anchor.ExternalPipe.SectionModulusX)
                     externalPipe.Add("AhelixNet=A-Ashaft", pile.Lexternal)

@@ -328,10 +328,10 @@ Partial Module Reports
                             Dim MyInt As New List(Of String)
                             ' MyBM and MyInt are filled in step, so entry ii of each refers to the
                             ' same beam.
-                            If (C.SteelBMS.Count > 0) Then
-                                For ii As Integer = 0 To (C.SteelBMS.Count - 1)
-                                    MyBM.Add(C.SteelBMS(ii).BM)
-                                    If (C.SteelBMS(ii).IsInternal = True) Then
+                            If (C.SteelBeams.Count > 0) Then
+                                For ii As Integer = 0 To (C.SteelBeams.Count - 1)
+                                    MyBM.Add(C.SteelBeams(ii).BM)
+                                    If (C.SteelBeams(ii).IsInternal = True) Then
                                         MyInt.Add("Internal")
                                     Else
                                         MyInt.Add("External")

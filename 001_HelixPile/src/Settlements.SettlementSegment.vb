@@ -135,7 +135,7 @@ Partial Module Settlements
                 sectionIndex = perimeter.DS_Index : wallNumber = perimeter.W_Index
             End If
             If designSections(sectionIndex).LinkToDesignSection Then sectionIndex = designSections(sectionIndex).LinkIndex
-            WWidth = designSections(sectionIndex).Walls(wallNumber).MyWall.Width
+            WWidth = designSections(sectionIndex).Walls(wallNumber).MyWall.WallWidth
             GeometryHelpers.Copy_Node3D(nodes(segment.StartNodeId), Node1)
             GeometryHelpers.Copy_Node3D(nodes(segment.EndNodeId), Node2)
             Dim stageNumber As Integer

@@ -2257,18 +2257,18 @@ Module MOD_SlabStripGenerator
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, Concrete, ModMain.RebarSteel, Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
-                        Select Case CSB.SteelBMS(0).BM.Type
+                        Select Case CSB.SteelBeams(0).BM.Type
                             Case eSteelShape.CircularBar, eSteelShape.Pipe
                                 Dim D As Double
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
-                                D = CSB.SteelBMS(0).BM.D * 0.5 * MyI.ConvDX
+                                D = CSB.SteelBeams(0).BM.D * 0.5 * MyI.ConvDX
                                 Outerpoly = SetCircularNodePath(D, p.MyPile.X, p.MyPile.Y, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
-                                W = CSB.SteelBMS(0).BM.bf * MyI.ConvDX
-                                H = CSB.SteelBMS(0).BM.D * MyI.ConvDX
+                                W = CSB.SteelBeams(0).BM.bf * MyI.ConvDX
+                                H = CSB.SteelBeams(0).BM.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
                                 Outerpoly = SetPathRect(H, W, p.MyPile.X, p.MyPile.Y, Ang, True)

@@ -380,7 +380,7 @@ Partial Module SummaryTableBuilder
 
                     Next
 
-                    FlowBoundaryHelpers.CopyWater(Me.Walls(w).Water, target.Walls(w).Water, True, False)
+                    FlowBoundaryHelpers.CopyWater(Me.Walls(w).GroundWater, target.Walls(w).GroundWater, True, False)
 
                 Next
 

@@ -1,28 +1,28 @@
 Partial Module WallAnalysis2
 	Public Sub ActivePassiveAutoSearchResetCalc(ByRef a As SummaryTableBuilder.DesignSection)
 		For j = 0 To a.GetNumberOfStages
-			If (a.Walls(0).Stage(j).ActiveSlopeXML IsNot Nothing) Then
-				a.Walls(0).Stage(j).ActiveSlopeXML.IsCalculated = False
+			If (a.Walls(0).Stages(j).ActiveSlopeXML IsNot Nothing) Then
+				a.Walls(0).Stages(j).ActiveSlopeXML.IsCalculated = False
 			Else
-				a.Walls(0).Stage(j).ActiveSlopeXML = New AnalysisSettings(a.ProjectInfo)
+				a.Walls(0).Stages(j).ActiveSlopeXML = New AnalysisSettings(a.ProjectInfo)
 			End If
-			If (a.Walls(0).Stage(j).ActiveSlopeResXML IsNot Nothing) Then
-				a.Walls(0).Stage(j).ActiveSlopeResXML.IsCalculated = False
+			If (a.Walls(0).Stages(j).ActiveSlopeResXML IsNot Nothing) Then
+				a.Walls(0).Stages(j).ActiveSlopeResXML.IsCalculated = False
 			Else
-				a.Walls(0).Stage(j).ActiveSlopeResXML = New AnalysisSettings(a.ProjectInfo)
+				a.Walls(0).Stages(j).ActiveSlopeResXML = New AnalysisSettings(a.ProjectInfo)
 			End If
 		Next
 		If (a.UseRightWall = True) Then
 			For j = 0 To a.GetNumberOfStages
-				If (a.Walls(1).Stage(j).ActiveSlopeXML IsNot Nothing) Then
-					a.Walls(1).Stage(j).ActiveSlopeXML.IsCalculated = False
+				If (a.Walls(1).Stages(j).ActiveSlopeXML IsNot Nothing) Then
+					a.Walls(1).Stages(j).ActiveSlopeXML.IsCalculated = False
 				Else
-					a.Walls(1).Stage(j).ActiveSlopeXML = New AnalysisSettings(a.ProjectInfo)
+					a.Walls(1).Stages(j).ActiveSlopeXML = New AnalysisSettings(a.ProjectInfo)
 				End If
-				If (a.Walls(1).Stage(j).ActiveSlopeResXML IsNot Nothing) Then
-					a.Walls(1).Stage(j).ActiveSlopeResXML.IsCalculated = False
+				If (a.Walls(1).Stages(j).ActiveSlopeResXML IsNot Nothing) Then
+					a.Walls(1).Stages(j).ActiveSlopeResXML.IsCalculated = False
 				Else
-					a.Walls(1).Stage(j).ActiveSlopeResXML = New AnalysisSettings(a.ProjectInfo)
+					a.Walls(1).Stages(j).ActiveSlopeResXML = New AnalysisSettings(a.ProjectInfo)
 				End If
 			Next
 		End If
@@ -30,7 +30,7 @@ Partial Module WallAnalysis2
 	Public Sub ResetXMLcalcsForDS(ByRef a As SummaryTableBuilder.DesignSection)
 		For k = 0 To a.GetNumberOfWalls
 			For j = 0 To a.GetNumberOfStages
-				a.Walls(k).Stage(j).MyXML = New FormulaFormatting.FractionBuilder
+				a.Walls(k).Stages(j).MyXML = New FormulaFormatting.FractionBuilder
 			Next
 		Next
 	End Sub
@@ -40,21 +40,21 @@ Partial Module WallAnalysis2
 				For k = 1 To a.GetNumberOfWalls
 					Dim j As Integer
 					For j = 0 To a.GetNumberOfStages
-						a.Walls(k).Stage(j).EQ_Use = a.Walls(0).Stage(j).EQ_Use
-						a.Walls(k).Stage(j).EQ_ax = a.Walls(0).Stage(j).EQ_ax
-						a.Walls(k).Stage(j).EQ_ay = a.Walls(0).Stage(j).EQ_ay
-						a.Walls(k).Stage(j).EQ_Method = a.Walls(0).Stage(j).EQ_Method
-						a.Walls(k).Stage(j).EQ_WallIsRigid = a.Walls(0).Stage(j).EQ_WallIsRigid
-						a.Walls(k).Stage(j).SoilCode_Case = a.Walls(0).Stage(j).SoilCode_Case
-						a.Walls(k).Stage(j).SoilCode_Index = a.Walls(0).Stage(j).SoilCode_Index
-						a.Walls(k).Stage(j).SoilCode_Use = a.Walls(0).Stage(j).SoilCode_Use
-						a.Walls(k).Stage(j).UseMultipleCodes = a.Walls(0).Stage(j).UseMultipleCodes
-						a.Walls(k).Stage(j).FS_TiebackGEO = a.Walls(0).Stage(j).FS_TiebackGEO
-						a.Walls(k).Stage(j).FS_TiebackSTR = a.Walls(0).Stage(j).FS_TiebackSTR
-						a.Walls(k).Stage(j).Use_UserTiebackGEOFS = a.Walls(0).Stage(j).Use_UserTiebackGEOFS
-						a.Walls(k).Stage(j).CodeOptions = a.Walls(0).Stage(j).CodeOptions
+						a.Walls(k).Stages(j).EQ_Use = a.Walls(0).Stages(j).EQ_Use
+						a.Walls(k).Stages(j).EQ_ax = a.Walls(0).Stages(j).EQ_ax
+						a.Walls(k).Stages(j).EQ_ay = a.Walls(0).Stages(j).EQ_ay
+						a.Walls(k).Stages(j).EQ_Method = a.Walls(0).Stages(j).EQ_Method
+						a.Walls(k).Stages(j).EQ_WallIsRigid = a.Walls(0).Stages(j).EQ_WallIsRigid
+						a.Walls(k).Stages(j).SoilCode_Case = a.Walls(0).Stages(j).SoilCode_Case
+						a.Walls(k).Stages(j).SoilCode_Index = a.Walls(0).Stages(j).SoilCode_Index
+						a.Walls(k).Stages(j).SoilCode_Use = a.Walls(0).Stages(j).SoilCode_Use
+						a.Walls(k).Stages(j).UseMultipleCodes = a.Walls(0).Stages(j).UseMultipleCodes
+						a.Walls(k).Stages(j).FS_TiebackGEO = a.Walls(0).Stages(j).FS_TiebackGEO
+						a.Walls(k).Stages(j).FS_TiebackSTR = a.Walls(0).Stages(j).FS_TiebackSTR
+						a.Walls(k).Stages(j).Use_UserTiebackGEOFS = a.Walls(0).Stages(j).Use_UserTiebackGEOFS
+						a.Walls(k).Stages(j).CodeOptions = a.Walls(0).Stages(j).CodeOptions
 						Try
-							a.Walls(k).Stage(j).MultCode = StageListHelpers.SoilCodeEntry.CloneList(a.Walls(0).Stage(j).MultCode)
+							a.Walls(k).Stages(j).MultCode = StageListHelpers.SoilCodeEntry.CloneList(a.Walls(0).Stages(j).MultCode)
 						Catch ex As Exception
 						End Try
 					Next
@@ -136,7 +136,7 @@ Partial Module WallAnalysis2
 			End Try
 			Try
 				For i = 0 To a.GetNumberOfStages
-					If a.Walls(0).Stage(i).SoilCode_Use = True Then
+					If a.Walls(0).Stages(i).SoilCode_Use = True Then
 						Counter = Counter + 1
 						ErrorString = ErrorString + vbCrLf + "Sections are not supported by the Deep Excavation (Web-Based Version)." + vbCrLf
 						Exit Try
@@ -169,7 +169,7 @@ Partial Module WallAnalysis2
 			If a.ProjectInfo.UnitSystem > 1 Then ys = BinaryResources.GetDouble(60)
 			Dim Max_Excav_Depth As Double = 0
 			For i = 0 To a.GetNumberOfStages
-				Max_Excav_Depth = Math.Max(Max_Excav_Depth, Math.Abs(a.Walls(0).Stage(i).ExcavationPoints(a.Walls(0).Stage(i).ExcavationPoints.GetUpperBound(0)).Y - a.Walls(0).Stage(i).GroundPoints(0).Y))
+				Max_Excav_Depth = Math.Max(Max_Excav_Depth, Math.Abs(a.Walls(0).Stages(i).ExcavationPoints(a.Walls(0).Stages(i).ExcavationPoints.GetUpperBound(0)).Y - a.Walls(0).Stages(i).GroundPoints(0).Y))
 			Next
 			If Max_Excav_Depth > ys Then
 				Counter = Counter + 1
@@ -301,7 +301,7 @@ Partial Module WallAnalysis2
 			SearchLimits.Type = 1
 			Dim AUTOIterJob As New SurfaceLineModule.SurfaceLine
 			If DoInitialSearch Then
-				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, project.Walls(0).Stage(stageIndex).AllSlopeSurfaces(0), log, refineSearch, BoringData, True, True)
+				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, project.Walls(0).Stages(stageIndex).AllSlopeSurfaces(0), log, refineSearch, BoringData, True, True)
 			Else
 				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, AUTOIterJob, log, refineSearch, BoringData, True, True)
 			End If

@@ -5,7 +5,7 @@ Partial Module WallDesign
         If MyProject.BaseWallIsActive(TotalWalls, j) Then
             iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
             iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
-            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
+            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
         End If
         If MyProject.Anchors.Count Then
             For i = BinaryResources.GetInt(1) To MyProject.Anchors.Count - BinaryResources.GetInt(0)
@@ -13,7 +13,7 @@ Partial Module WallDesign
                     If MyProject.Anchors(i).WallIndex = TotalWalls Then
                         iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Top)
                         iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Bottom)
-                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
+                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
                     End If
                 End If
             Next i

@@ -424,11 +424,11 @@ Partial Module WallModel
             Else
                 Dim iiu As Double
                 If Me.UseCustomDS = True Then
-                    iiu = DA(Me.DSindex).Walls(Me.WallIndex).MyWall.Width
+                    iiu = DA(Me.DSindex).Walls(Me.WallIndex).MyWall.WallWidth
                 Else
                     If sd.W_Index < 0 Then sd.W_Index = 0
 
-                    iiu = DA(sd.DS_Index).MyWall(sd.W_Index).Width
+                    iiu = DA(sd.DS_Index).MyWall(sd.W_Index).WallWidth
                 End If
                 ar = iiu
             End If

@@ -221,7 +221,7 @@ Public Class WaterData
 			lastStage = lastStage
 		End If
 		For iWall As Integer = 1 To section.GetNumberOfWalls()
-			section.Walls(iWall).Water.GroundwaterLevel = CDbl(frm.GatewayTextBox.Text)
+			section.Walls(iWall).GroundWater.GroundwaterLevel = CDbl(frm.GatewayTextBox.Text)
 		Next
 		For i = firstStage To lastStage
 			Dim opts As AnalysisOptions = section.Stages(i).WaterOptions
