@@ -148,9 +148,9 @@ Partial Module BeamDesignHelpers
             VerticalLength *= U.L
             If DoRound Then
                 eccMin = Math.Round(eccMin, U.DisplacementDecimals)
-                Length = Math.Round(Length, U.LengthDecimals)
-                Width = Math.Round(Width, U.LengthDecimals)
-                VerticalLength = Math.Round(VerticalLength, U.LengthDecimals)
+                Length = Math.Round(Length, U.h)
+                Width = Math.Round(Width, U.h)
+                VerticalLength = Math.Round(VerticalLength, U.h)
             End If
         End Sub
 

@@ -223,10 +223,10 @@ Partial Module BuildingModel
         A.CentroidY *= uc.L
         A.Radius *= uc.L
         If DoRounding Then
-            A.Area = Math.Round(A.Area, uc.LengthDecimals * BinaryResources.GetInt(3))
-            A.CentroidX = Math.Round(A.CentroidX, uc.LengthDecimals * BinaryResources.GetInt(3))
-            A.CentroidY = Math.Round(A.CentroidY, uc.LengthDecimals * BinaryResources.GetInt(3))
-            A.Radius = Math.Round(A.Radius, uc.LengthDecimals)
+            A.Area = Math.Round(A.Area, uc.h * BinaryResources.GetInt(3))
+            A.CentroidX = Math.Round(A.CentroidX, uc.h * BinaryResources.GetInt(3))
+            A.CentroidY = Math.Round(A.CentroidY, uc.h * BinaryResources.GetInt(3))
+            A.Radius = Math.Round(A.Radius, uc.h)
         End If
     End Sub
     Public Sub ModifyUnits_STRMaterial(ByRef A As MaterialRoutines.Material, ByRef uc As UnitConversions.UnitConversion, ByRef DoRounding As Boolean)
@@ -249,14 +249,14 @@ Partial Module BuildingModel
         'Round Off
         If DoRounding Then
             A.ElasticModulus = Math.Round(A.ElasticModulus, uc.ModulusDecimals)
-            A.BaseStrength = Math.Round(A.BaseStrength, uc.StressDecimals)
-            A.CompressiveStrength = Math.Round(A.CompressiveStrength, uc.StressDecimals)
+            A.BaseStrength = Math.Round(A.BaseStrength, uc.o)
+            A.CompressiveStrength = Math.Round(A.CompressiveStrength, uc.o)
             For i As Integer = BinaryResources.GetInt(1) To n
-                A.Stresses(i) = Math.Round(A.Stresses(i), uc.StressDecimals)
-                A.UltimateStresses(i) = Math.Round(A.UltimateStresses(i), uc.StressDecimals)
-                A.Strains(i) = Math.Round(A.Strains(i), uc.StressDecimals)
+                A.Stresses(i) = Math.Round(A.Stresses(i), uc.o)
+                A.UltimateStresses(i) = Math.Round(A.UltimateStresses(i), uc.o)
+                A.Strains(i) = Math.Round(A.Strains(i), uc.o)
             Next
-            A.ShearStrength = Math.Round(A.ShearStrength, uc.StressDecimals)
+            A.ShearStrength = Math.Round(A.ShearStrength, uc.o)
             A.UnitWeight = Math.Round(A.UnitWeight, uc.WeightDecimals)
         End If
     End Sub

@@ -92,20 +92,20 @@ Partial Module CodeTables
             ' Rounding happens only after every value has been scaled, so each value is rounded
             ' exactly once.
             If DoRound Then
-                CoordZ = Math.Round(CoordZ, U.Length_NumDec)
-                CoordX = Math.Round(CoordX, U.Length_NumDec)
-                Lfix = Math.Round(Lfix, U.Length_NumDec)
-                Lfree = Math.Round(Lfree, U.Length_NumDec)
-                Lexternal = Math.Round(Lexternal, U.Length_NumDec)
-                LrcONLY = Math.Round(LrcONLY, U.Length_NumDec)
-                UltimateHorizontalLoad = Math.Round(UltimateHorizontalLoad, U.Length_NumDec)
-                UltimateVerticalLoad = Math.Round(UltimateVerticalLoad, U.Length_NumDec)
-                BelledDiam = Math.Round(BelledDiam, U.Length_NumDec)
-                BelledHeight = Math.Round(BelledHeight, U.Length_NumDec)
-                BelledTbase = Math.Round(BelledTbase, U.Length_NumDec)
-                Spacing = Math.Round(Spacing, U.Length_NumDec)
+                CoordZ = Math.Round(CoordZ, U.h)
+                CoordX = Math.Round(CoordX, U.h)
+                Lfix = Math.Round(Lfix, U.h)
+                Lfree = Math.Round(Lfree, U.h)
+                Lexternal = Math.Round(Lexternal, U.h)
+                LrcONLY = Math.Round(LrcONLY, U.h)
+                UltimateHorizontalLoad = Math.Round(UltimateHorizontalLoad, U.h)
+                UltimateVerticalLoad = Math.Round(UltimateVerticalLoad, U.h)
+                BelledDiam = Math.Round(BelledDiam, U.h)
+                BelledHeight = Math.Round(BelledHeight, U.h)
+                BelledTbase = Math.Round(BelledTbase, U.h)
+                Spacing = Math.Round(Spacing, U.h)
                 ShaftGroutDiameter = Math.Round(ShaftGroutDiameter, U.Section_NumDecimals)
-                ShaftGrout_Offset = Math.Round(ShaftGrout_Offset, U.Length_NumDec)
+                ShaftGrout_Offset = Math.Round(ShaftGrout_Offset, U.h)
                 AxialRigidity = Math.Round(AxialRigidity, U.FORCE_NumDec)
                 ' The digit count is the product of the moment and inertia decimals, so 2 and 3
                 ' give 6. Math.Round throws outside 0 to 15 digits, and nothing here catches it.
@@ -119,7 +119,7 @@ Partial Module CodeTables
 
                 End Try
                 For Each fin As PileFinModule.PileFinArrangement In MyFins
-                    fin.Offset = Math.Round(fin.Offset, U.Length_NumDec)
+                    fin.Offset = Math.Round(fin.Offset, U.h)
 
                 Next
             End If

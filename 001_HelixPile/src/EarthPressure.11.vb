@@ -115,9 +115,9 @@ Partial Module EarthPressure
         'Round values after modify their units
         If DoRounding = True Then
             'c
-            Soil.Cohesion = Math.Round(Soil.Cohesion, Me_CurrentUnitSystem.Round_Stress)
+            Soil.Cohesion = Math.Round(Soil.Cohesion, Me_CurrentUnitSystem.o)
             'Su
-            Soil.UndrainedShearStrength = Math.Round(Soil.UndrainedShearStrength, Me_CurrentUnitSystem.Round_Stress)
+            Soil.UndrainedShearStrength = Math.Round(Soil.UndrainedShearStrength, Me_CurrentUnitSystem.o)
             'Gd
             Soil.UnitWeightDry = Math.Round(Soil.UnitWeightDry, Me_CurrentUnitSystem.Round_UnitWeight)
             'Gt
@@ -147,7 +147,7 @@ Partial Module EarthPressure
             'PL
             Soil.PL = Math.Round(Soil.PL, Me_CurrentUnitSystem.Round_Bond)
             'SuStart
-            Soil.SuStart = Math.Round(Soil.SuStart, Me_CurrentUnitSystem.Round_Stress)
+            Soil.SuStart = Math.Round(Soil.SuStart, Me_CurrentUnitSystem.o)
         End If
     End Sub
 

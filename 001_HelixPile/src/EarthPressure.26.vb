@@ -41,10 +41,10 @@ Partial Module EarthPressure
                 ' Math.Round with a digit count uses banker's rounding by default, sending
                 ' midpoints to the even digit. For example, Math.Round(2.5, 0) gives 2 and
                 ' Math.Round(3.5, 0) gives 4.
-                UnitWeightDry = Math.Round(GetDouble(368) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(487) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(368) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(487) * uc.Gravity, uc.k)
 
-                UndrainedShearStrength = Math.Round(GetDouble(97) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(97) * uc.CohesionCoefficient, uc.p)
                 ' Pref, ElasticModulus and G0 share the modulus factor and digit count, so all
                 ' three end up in the same unit. Unit weights use Gravity and strengths use
                 ' CohesionCoefficient instead.
@@ -104,10 +104,10 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(103)
                 EurRatio = GetDouble(15)
 
-                UnitWeightDry = Math.Round(GetDouble(201) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(88) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(201) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(88) * uc.Gravity, uc.k)
 
-                UndrainedShearStrength = Math.Round(GetDouble(674) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(674) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(619) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(898) * uc.SectionModulus, uc.ModulusDigits)
@@ -147,12 +147,12 @@ Partial Module EarthPressure
                 OCR = GetDouble(9)
                 NormalisedOcr = GetDouble(155)
 
-                UnitWeightDry = Math.Round(GetDouble(4009) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(4009) * uc.Gravity, uc.k)
                 ' Total unit weight is copied from dry here, so it must follow the dry assignment.
                 ' Any change to the dry value carries into both.
                 UnitWeightTotal = UnitWeightDry
 
-                UndrainedShearStrength = Math.Round(GetDouble(86) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(86) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4010) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = GetDouble(653)
@@ -199,11 +199,11 @@ Partial Module EarthPressure
 
                 NormalisedOcr = GetDouble(155)
 
-                UnitWeightDry = Math.Round(GetDouble(99) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(99) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
 
-                Cohesion = Math.Round(GetDouble(137) * uc.CohesionCoefficient, uc.StrengthDigits)
-                UndrainedShearStrength = Math.Round(GetDouble(871) * uc.CohesionCoefficient, uc.StrengthDigits)
+                Cohesion = Math.Round(GetDouble(137) * uc.CohesionCoefficient, uc.p)
+                UndrainedShearStrength = Math.Round(GetDouble(871) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4010) * uc.SectionModulus, uc.ModulusDigits)
 
@@ -251,12 +251,12 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(94)
 
-                UnitWeightDry = Math.Round(GetDouble(97) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(97) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
 
-                Cohesion = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.CohesionCoefficient, uc.StrengthDigits)
+                Cohesion = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.CohesionCoefficient, uc.p)
 
-                UndrainedShearStrength = Math.Round(GetDouble(91) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(91) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(88) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(3272) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2742) * uc.SectionModulus, uc.ModulusDigits)
@@ -299,10 +299,10 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(503)
 
-                UnitWeightDry = Math.Round(GetDouble(4018) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(4018) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
 
-                UndrainedShearStrength = Math.Round(GetDouble(898) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(898) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4019) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(476) * uc.SectionModulus, uc.ModulusDigits)
@@ -341,9 +341,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(92)
 
-                UnitWeightDry = Math.Round(GetDouble(2873) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(2873) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                UndrainedShearStrength = Math.Round(GetDouble(653) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(653) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(1882) * uc.SectionModulus, uc.ModulusDigits)
@@ -381,9 +381,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(SoilLayer2.BondParameterId)
 
-                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                UndrainedShearStrength = Math.Round(GetDouble(510) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(510) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(898) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(653) * uc.SectionModulus, uc.ModulusDigits)
@@ -424,10 +424,10 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(92)
 
-                UnitWeightDry = Math.Round(GetDouble(3132) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(3132) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                Cohesion = Math.Round(GetDouble(443) * uc.CohesionCoefficient, uc.StrengthDigits)
-                UndrainedShearStrength = Math.Round(GetDouble(871) * uc.CohesionCoefficient, uc.StrengthDigits)
+                Cohesion = Math.Round(GetDouble(443) * uc.CohesionCoefficient, uc.p)
+                UndrainedShearStrength = Math.Round(GetDouble(871) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(510) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2712) * uc.SectionModulus, uc.ModulusDigits)
@@ -469,8 +469,8 @@ Partial Module EarthPressure
                 EurRatio = GetDouble(SoilLayer2.EurCode)
                 Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.BondDigits)
 
-                UnitWeightDry = Math.Round(GetDouble(691) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(2717) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(691) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(2717) * uc.Gravity, uc.k)
                 UndrainedShearStrength = GetDouble(8)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4032) * uc.SectionModulus, uc.ModulusDigits)
@@ -512,9 +512,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(103)
                 EurRatio = GetDouble(503)
 
-                UnitWeightDry = Math.Round(GetDouble(88) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(2873) * uc.Gravity, uc.UnitWeightDigits)
-                UndrainedShearStrength = Math.Round(GetDouble(476) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UnitWeightDry = Math.Round(GetDouble(88) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(2873) * uc.Gravity, uc.k)
+                UndrainedShearStrength = Math.Round(GetDouble(476) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(443) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
@@ -551,9 +551,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(1602)
 
-                UnitWeightDry = Math.Round(GetDouble(88) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(99) * uc.Gravity, uc.UnitWeightDigits)
-                UndrainedShearStrength = Math.Round(GetDouble(653) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UnitWeightDry = Math.Round(GetDouble(88) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(99) * uc.Gravity, uc.k)
+                UndrainedShearStrength = Math.Round(GetDouble(653) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(86) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(871) * uc.SectionModulus, uc.ModulusDigits)
@@ -590,9 +590,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(SoilLayer2.BondParameterId)
 
-                UnitWeightDry = Math.Round(GetDouble(2873) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(3132) * uc.Gravity, uc.UnitWeightDigits)
-                UndrainedShearStrength = Math.Round(GetDouble(1685) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UnitWeightDry = Math.Round(GetDouble(2873) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(3132) * uc.Gravity, uc.k)
+                UndrainedShearStrength = Math.Round(GetDouble(1685) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(675) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4000) * uc.SectionModulus, uc.ModulusDigits)
@@ -629,9 +629,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(92)
 
-                UnitWeightDry = Math.Round(GetDouble(2717) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(2717) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                Cohesion = Math.Round(GetDouble(476) * uc.CohesionCoefficient, uc.StrengthDigits)
+                Cohesion = Math.Round(GetDouble(476) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(510) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(2712) * uc.SectionModulus, uc.ModulusDigits)
@@ -670,8 +670,8 @@ Partial Module EarthPressure
                 EurRatio = GetDouble(SoilLayer2.EurCode)
                 Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.BondDigits)
 
-                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.UnitWeightDigits)
-                UnitWeightTotal = Math.Round(GetDouble(99) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
+                UnitWeightTotal = Math.Round(GetDouble(99) * uc.Gravity, uc.k)
                 UndrainedShearStrength = GetDouble(8)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(476) * uc.SectionModulus, uc.ModulusDigits)
@@ -712,9 +712,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(503)
 
-                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                UndrainedShearStrength = Math.Round(GetDouble(2920) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(2920) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(443) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(476) * uc.SectionModulus, uc.ModulusDigits)
@@ -752,9 +752,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(3152)
 
-                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                UndrainedShearStrength = Math.Round(GetDouble(2712) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(2712) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4043) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4044) * uc.SectionModulus, uc.ModulusDigits)
@@ -792,9 +792,9 @@ Partial Module EarthPressure
                 PoissonRatio = GetDouble(1)
                 EurRatio = GetDouble(3152)
 
-                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.UnitWeightDigits)
+                UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
                 UnitWeightTotal = UnitWeightDry
-                UndrainedShearStrength = Math.Round(GetDouble(1882) * uc.CohesionCoefficient, uc.StrengthDigits)
+                UndrainedShearStrength = Math.Round(GetDouble(1882) * uc.CohesionCoefficient, uc.p)
                 Pref = Math.Round(GetDouble(11) * uc.SectionModulus, uc.ModulusDigits)
                 ElasticModulus = Math.Round(GetDouble(4043) * uc.SectionModulus, uc.ModulusDigits)
                 ShearModulusG0 = Math.Round(GetDouble(4044) * uc.SectionModulus, uc.ModulusDigits)

@@ -302,8 +302,8 @@ Partial Module EarthPressure
         If unit_system > BinaryResources.GetDouble(9) Then
             min_Su = BinaryResources.GetDouble(85)
             factor = BinaryResources.GetDouble(3524)
-            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
-            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
+            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
+            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
         End If
         Return Math.Max(BinaryResources.GetDouble(434) * Nspt * factor, min_Su)
     End Function
@@ -314,8 +314,8 @@ Partial Module EarthPressure
         If unit_system > BinaryResources.GetDouble(9) Then
             min_Su = BinaryResources.GetDouble(85)
             factor = BinaryResources.GetDouble(3524)
-            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
-            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
+            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
+            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
         End If
         Dim Su As Double
         With formula
@@ -343,8 +343,8 @@ Partial Module EarthPressure
         If unit_system > BinaryResources.GetDouble(9) Then
             min_Su = BinaryResources.GetDouble(85)
             factor = BinaryResources.GetDouble(3524)
-            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
-            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionFactor
+            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
+            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).CohesionCoefficient
         End If
         Dim Su As Double
         With formula
@@ -373,8 +373,8 @@ Partial Module EarthPressure
         If project_info.UnitSystem > BinaryResources.GetInt(0) Then
             min_Su = BinaryResources.GetDouble(85)
             factor = BinaryResources.GetDouble(3524)
-            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(project_info.UnitSystem - BinaryResources.GetInt(0)).CohesionFactor
-            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionFactor / UnitConversions.MaterialTable(project_info.UnitSystem - BinaryResources.GetInt(0)).CohesionFactor
+            min_Su *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(project_info.UnitSystem - BinaryResources.GetInt(0)).CohesionCoefficient
+            factor *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(project_info.UnitSystem - BinaryResources.GetInt(0)).CohesionCoefficient
         End If
         Dim Su As Double
         With formula

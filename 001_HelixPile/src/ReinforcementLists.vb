@@ -259,7 +259,7 @@ Module ReinforcementLists
                 St = Math.Round(St, juStd.i)
                 Ac = Math.Round(Ac, juStd.m)
                 Anet = Math.Round(Anet, juStd.m)
-                E = Math.Round(E, juStd.Code4)
+                E = Math.Round(E, juStd.ModulusDigits)
                 Fy = Math.Round(Fy, juStd.n)
             End If
         End Sub

@@ -33,13 +33,13 @@ Partial Module SectionModule
                 ElasticModulus = Math.Round(ElasticModulus, U.ModulusDigits)
                 MomentOfInertiaX = Math.Round(MomentOfInertiaX, U.InertiaDigits)
                 InertiaY = Math.Round(InertiaY, U.InertiaDigits)
-                Area = Math.Round(Area, U.AreaDigits)
-                FlangeThickness = Math.Round(FlangeThickness, U.LengthDigits)
-                WebThickness = Math.Round(WebThickness, U.LengthDigits)
-                FlangeWidth = Math.Round(FlangeWidth, U.LengthDigits)
-                Height = Math.Round(Height, U.LengthDigits)
-                Tsection_RBspace = Math.Round(Tsection_RBspace, U.LengthDigits)
-                Dinside = Math.Round(Dinside, U.LengthDigits)
+                Area = Math.Round(Area, U.m)
+                FlangeThickness = Math.Round(FlangeThickness, U.h)
+                WebThickness = Math.Round(WebThickness, U.h)
+                FlangeWidth = Math.Round(FlangeWidth, U.h)
+                Height = Math.Round(Height, U.h)
+                Tsection_RBspace = Math.Round(Tsection_RBspace, U.h)
+                Dinside = Math.Round(Dinside, U.h)
             End If
             SlabDesign.ModifyUnits_Rebar(Tsection_RBside, U, DoRound)
             ModifyUnits_ReinforcementSet(RSbot, U, DoRound)
@@ -63,8 +63,8 @@ Partial Module SectionModule
             Shear_Spacing *= U.D
             Shear_Spacing_Critical *= U.D
             If DoRound Then
-                ShearSpacingVertical = Math.Round(ShearSpacingVertical, U.LengthDigits)
-                ShearSpacingHorizontal = Math.Round(ShearSpacingHorizontal, U.LengthDigits)
+                ShearSpacingVertical = Math.Round(ShearSpacingVertical, U.h)
+                ShearSpacingHorizontal = Math.Round(ShearSpacingHorizontal, U.h)
             End If
             UnitConversions.UnitsConvertArray(AxialLoads, U.Moment, U.MomentDigits, DoRound)
             UnitConversions.UnitsConvertArray(BarDiametersY, U.PoissonRatio, U.rF, DoRound)
@@ -102,9 +102,9 @@ Partial Module SectionModule
             RS.CentreCoord *= U.D
             RS.Space *= U.D
             If DoRound Then
-                RS.SteelArea = Math.Round(RS.SteelArea, U.AreaDigits)
-                RS.CentreCoord = Math.Round(RS.CentreCoord, U.LengthDigits)
-                RS.Space = Math.Round(RS.Space, U.LengthDigits)
+                RS.SteelArea = Math.Round(RS.SteelArea, U.m)
+                RS.CentreCoord = Math.Round(RS.CentreCoord, U.h)
+                RS.Space = Math.Round(RS.Space, U.h)
             End If
 
         End Sub
@@ -120,8 +120,8 @@ Partial Module SectionModule
             Beam.CentroidX *= U.D
             Beam.CentroidY *= U.D
             If DoRound Then
-                Beam.CentroidX = Math.Round(Beam.CentroidX, U.LengthDigits)
-                Beam.CentroidY = Math.Round(Beam.CentroidY, U.LengthDigits)
+                Beam.CentroidX = Math.Round(Beam.CentroidX, U.h)
+                Beam.CentroidY = Math.Round(Beam.CentroidY, U.h)
             End If
             SteelBeamXml.ModifyUnits_SteelBeam(Beam.SteelSection, U, DoRound)
 

@@ -327,8 +327,8 @@ Partial Module ShearDesign
             Dim s1 As Double = S
 
             If p.UnitSystem > BinaryResources.GetInt(0) Then
-                fc = fc * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).StressFactor
-                Fy = Fy * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).StressFactor
+                fc = fc * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                Fy = Fy * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
 
                 b_w = b_w * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
                 s1 = s1 * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L

@@ -4,7 +4,7 @@ Partial Module ShearDesign
             Dim Fpc_ratio As Double = bw
 
             If Fpc.UnitSystem > 1 Then
-                Fpc_ratio = Fpc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
+                Fpc_ratio = Fpc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
             End If
 
 
@@ -16,7 +16,7 @@ Partial Module ShearDesign
             Dim Ec = 4700 * ScaledKfactor * Math.Sqrt(Fpc_ratio)
             FileOut.Add_TwoParameterAdd("Ec", "4700", "Ec", "kfactor", "Ec", "Sqrt{f'c}", Math.Round(Ec, 3), "MPa")
             Ec = Math.Max(Ec, 0)
-            Ec = Ec * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor
+            Ec = Ec * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus
             FileOut.Add_SimpleEqual("Ec", "Ec", Math.Round(Ec, Fpc.Style), Fpc.Solvent)
 
 
@@ -86,7 +86,7 @@ Partial Module ShearDesign
             Dim beta As Double
             If Fpc.UnitSystem <> 3 Then
 
-                fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
+                fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
                 bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
                 dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
@@ -107,7 +107,7 @@ Partial Module ShearDesign
 
 
             Dim r2 = v_R2
-            r2 = r2 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor
+            r2 = r2 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus
             FileOut.Add_SimpleEqual("vr2", "vr2", Math.Round(r2, Fpc.Style), Fpc.Solvent)
             v_R2 *= v_R2 * beta
 
@@ -125,7 +125,7 @@ Partial Module ShearDesign
             Dim beta As Double
             If Fpc.UnitSystem <> 3 Then
 
-                fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
+                fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
                 bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
                 dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
@@ -146,7 +146,7 @@ Partial Module ShearDesign
 
 
             Dim r2 = v_R2
-            r2 = r2 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor
+            r2 = r2 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus
             FileOut.Add_SimpleEqual("vr2", "vr2", Math.Round(r2, Fpc.Style), Fpc.Solvent)
             v_R2 *= v_R2 * beta
 
@@ -170,8 +170,8 @@ Partial Module ShearDesign
 
             If F.UnitSystem <> 3 Then
 
-                FC_US = FC_US * UnitConversions.MaterialTable(F.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
-                fyv_US = fyv_US * UnitConversions.MaterialTable(F.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
+                FC_US = FC_US * UnitConversions.MaterialTable(F.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
+                fyv_US = fyv_US * UnitConversions.MaterialTable(F.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
                 b_US = b_US * UnitConversions.MaterialTable(F.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
                 s_US = s_US * UnitConversions.MaterialTable(F.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
 

@@ -25,8 +25,8 @@ Partial Module SlabDesign
         item.SteelArea *= converter.CrossSectionArea
         item.Diameter *= converter.BarDiameter
         If round <> True Then Exit Sub
-        item.SteelArea = Math.Round(item.SteelArea, CInt(converter.AreaDigits + BinaryResources.GetInt(3)))
-        item.Diameter = Math.Round(item.Diameter, CInt(converter.LengthDigits + BinaryResources.GetInt(0)))
+        item.SteelArea = Math.Round(item.SteelArea, CInt(converter.m + BinaryResources.GetInt(3)))
+        item.Diameter = Math.Round(item.Diameter, CInt(converter.h + BinaryResources.GetInt(0)))
     End Sub
 
 #End Region

@@ -236,24 +236,24 @@ Partial Public Class SoilData
             ParameterLabel19.Text = Math.Round(-5 * UnitConversions.MaterialTable(1).L / UnitConversions.MaterialTable(i - 1).L, 0)
             ParameterLabel24.Text = Math.Round(1 * UnitConversions.MaterialTable(1).L / UnitConversions.MaterialTable(i - 1).L, 0)
 
-            ParameterLabel10.Text = Math.Round(5 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel09.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel08.Text = Math.Round(-0.002 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel12.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            CTrackBar.SmallChange = Math.Round(1 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            CTrackBar.TickFrequency = Math.Round(5 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
+            ParameterLabel10.Text = Math.Round(5 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel09.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel08.Text = Math.Round(-0.002 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel12.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            CTrackBar.SmallChange = Math.Round(1 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            CTrackBar.TickFrequency = Math.Round(5 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
             CTrackBar.Minimum = 0
-            CTrackBar.Maximum = Math.Round(0.001 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
+            CTrackBar.Maximum = Math.Round(0.001 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
 
-            ParameterLabel16.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel18.Text = Math.Round(0.4 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel14.Text = Math.Round(1.5 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            ParameterLabel15.Text = Math.Round(10 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
+            ParameterLabel16.Text = Math.Round(0.001 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel18.Text = Math.Round(0.4 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel14.Text = Math.Round(1.5 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            ParameterLabel15.Text = Math.Round(10 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
 
-            SuTrackBar.SmallChange = Math.Round(1 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            SuTrackBar.TickFrequency = Math.Round(0.001 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            SuTrackBar.Minimum = Math.Round(8 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
-            SuTrackBar.Maximum = Math.Round(10 * UnitConversions.MaterialTable(1).StressFactor / UnitConversions.MaterialTable(i - 1).StressFactor, 0)
+            SuTrackBar.SmallChange = Math.Round(1 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            SuTrackBar.TickFrequency = Math.Round(0.001 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            SuTrackBar.Minimum = Math.Round(8 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
+            SuTrackBar.Maximum = Math.Round(10 * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i - 1).SectionModulus, 0)
 
         End If
 

@@ -334,7 +334,7 @@ Partial Module SteelBeamXml
             Sect.Zxx = Round(Sect.Zxx, StandardUnitSys.Code11)
             Sect.Zyy = Round(Sect.Zyy, StandardUnitSys.Code11)
             Sect.W = Round(Sect.W, StandardUnitSys.t)
-            Sect.E = Round(Sect.E, StandardUnitSys.Code4)
+            Sect.E = Round(Sect.E, StandardUnitSys.ModulusDigits)
         End If
     End Sub
 

@@ -8,7 +8,7 @@ Partial Module SteelDesignChecks
             Dim refStress As Double = BinaryResources.GetDouble(1045)
 
             If profile_index <> BinaryResources.GetInt(3) Then
-                refStress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).StressFactor
+                refStress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).SectionModulus
             End If
 
             Dim epsilon As Double = Math.Sqrt(refStress / fy)
@@ -65,7 +65,7 @@ Partial Module SteelDesignChecks
             Dim refStress As Double = BinaryResources.GetDouble(1045)
 
             If profile_index <> BinaryResources.GetInt(3) Then
-                refStress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).StressFactor
+                refStress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).SectionModulus
             End If
 
             Dim epsilon As Double = Math.Sqrt(refStress / fy)
@@ -104,7 +104,7 @@ Partial Module SteelDesignChecks
         Private Function HK2021_ZxEff_RSSsection_Class3(ByRef CS As SteelBeamXml.SteelBeamSection, ByRef fy As Double, ByRef profile_index As Integer, ByRef st As FormulaFormatting.FractionBuilder, ByRef RNd As ProjectInfoHelper.ProjectInfo2) As Double
             Dim refStress As Double = BinaryResources.GetDouble(1045)
             If profile_index <> BinaryResources.GetInt(3) Then
-                refStress = refStress * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).StressFactor
+                refStress = refStress * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(profile_index - BinaryResources.GetInt(0)).SectionModulus
             End If
 
             Dim epsilon As Double = Math.Sqrt(refStress / fy)

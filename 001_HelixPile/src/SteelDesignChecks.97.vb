@@ -31,7 +31,7 @@ Partial Friend Module SteelDesignChecks
                                        Math.Round(section.T, projectInfo.Alignment), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9),
                                        Math.Round(section.tw, projectInfo.Alignment))
             If unitIndex <> BinaryResources.GetInt(3) Then
-                stressRef *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(unitIndex - BinaryResources.GetInt(0)).StressFactor
+                stressRef *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unitIndex - BinaryResources.GetInt(0)).SectionModulus
                 momentScale = projectInfo.Scale
                 designStress = yieldStress * projectInfo.Ratio
             End If

@@ -215,16 +215,16 @@ Partial Module StrutModel
             Me.HYD_Lout *= U.L
 
             If DoRound Then
-                Me.Lhydraulics = Math.Round(Me.Lhydraulics, U.LengthDecimals)
+                Me.Lhydraulics = Math.Round(Me.Lhydraulics, U.h)
                 Me.Ahydraulics = Math.Round(Me.Ahydraulics, U.AreaDecimals)
                 Me.Efluid = Math.Round(Me.Efluid, U.ModulusDecimals)
-                Me.Dhydraulic = Math.Round(Me.Dhydraulic, U.DimensionDecimals)
-                Me.DhydInner = Math.Round(Me.DhydInner, U.DimensionDecimals)
-                Me.LHydraulicUnit = Math.Round(Me.LHydraulicUnit, U.LengthDecimals)
-                Me.FySteel = Math.Round(Me.FySteel, U.StressDecimals)
-                Me.HYD_Lmax = Math.Round(Me.HYD_Lmax, U.LengthDecimals)
-                Me.HYD_Lmin = Math.Round(Me.HYD_Lmin, U.LengthDecimals)
-                Me.HYD_Lout = Math.Round(Me.HYD_Lout, U.LengthDecimals)
+                Me.Dhydraulic = Math.Round(Me.Dhydraulic, U.i)
+                Me.DhydInner = Math.Round(Me.DhydInner, U.i)
+                Me.LHydraulicUnit = Math.Round(Me.LHydraulicUnit, U.h)
+                Me.FySteel = Math.Round(Me.FySteel, U.o)
+                Me.HYD_Lmax = Math.Round(Me.HYD_Lmax, U.h)
+                Me.HYD_Lmin = Math.Round(Me.HYD_Lmin, U.h)
+                Me.HYD_Lout = Math.Round(Me.HYD_Lout, U.h)
 
             End If
 
@@ -237,7 +237,7 @@ Partial Module StrutModel
                 If DoRound Then
                     For i As Integer = 1 To Me.StandardLengths.Count - 1
 
-                        Me.StandardLengths(i) = Math.Round(Me.StandardLengths(i), U.LengthDecimals)
+                        Me.StandardLengths(i) = Math.Round(Me.StandardLengths(i), U.h)
                     Next
                 End If
             End If
@@ -278,9 +278,9 @@ Partial Module StrutModel
 
             If DoRound Then
 
-                s.Width = Math.Round(s.Width, U.DimensionDecimals)
-                s.Depth = Math.Round(s.Depth, U.DimensionDecimals)
-                s.PlateThickness = Math.Round(s.PlateThickness, U.DimensionDecimals)
+                s.Width = Math.Round(s.Width, U.i)
+                s.Depth = Math.Round(s.Depth, U.i)
+                s.PlateThickness = Math.Round(s.PlateThickness, U.i)
 
             End If
         End Sub
@@ -303,20 +303,20 @@ Partial Module StrutModel
             s.ConnectionFlangeStart *= U.Dx
 
             If DoRound Then
-                s.Length = Math.Round(s.Length, U.LengthDecimals)
-                s.Dend = Math.Round(s.Dend, U.DimensionDecimals)
-                s.Dstart = Math.Round(s.Dstart, U.DimensionDecimals)
-                s.Bend = Math.Round(s.Bend, U.DimensionDecimals)
-                s.Bstart = Math.Round(s.Bstart, U.DimensionDecimals)
-                s.WebThickness = Math.Round(s.WebThickness, U.DimensionDecimals)
-                s.Lstiff1 = Math.Round(s.Lstiff1, U.DimensionDecimals)
-                s.Lstiff2 = Math.Round(s.Lstiff2, U.DimensionDecimals)
-                s.Dstiff1 = Math.Round(s.Dstiff1, U.DimensionDecimals)
-                s.Dstiff2 = Math.Round(s.Dstiff2, U.DimensionDecimals)
-                s.Tstiff = Math.Round(s.Tstiff, U.DimensionDecimals)
-                s.Offset = Math.Round(s.Offset, U.DimensionDecimals)
-                s.ConnectionFlangeEnd = Math.Round(s.ConnectionFlangeEnd, U.DimensionDecimals)
-                s.ConnectionFlangeStart = Math.Round(s.ConnectionFlangeStart, U.DimensionDecimals)
+                s.Length = Math.Round(s.Length, U.h)
+                s.Dend = Math.Round(s.Dend, U.i)
+                s.Dstart = Math.Round(s.Dstart, U.i)
+                s.Bend = Math.Round(s.Bend, U.i)
+                s.Bstart = Math.Round(s.Bstart, U.i)
+                s.WebThickness = Math.Round(s.WebThickness, U.i)
+                s.Lstiff1 = Math.Round(s.Lstiff1, U.i)
+                s.Lstiff2 = Math.Round(s.Lstiff2, U.i)
+                s.Dstiff1 = Math.Round(s.Dstiff1, U.i)
+                s.Dstiff2 = Math.Round(s.Dstiff2, U.i)
+                s.Tstiff = Math.Round(s.Tstiff, U.i)
+                s.Offset = Math.Round(s.Offset, U.i)
+                s.ConnectionFlangeEnd = Math.Round(s.ConnectionFlangeEnd, U.i)
+                s.ConnectionFlangeStart = Math.Round(s.ConnectionFlangeStart, U.i)
 
             End If
 
@@ -332,7 +332,7 @@ Partial Module StrutModel
                 If DoRound Then
                     For n As Integer = 1 To upper
                         s.Pressures(n) = Math.Round(s.Pressures(n), U.rF)
-                        s.Lengths(n) = Math.Round(s.Lengths(n), U.LengthDecimals)
+                        s.Lengths(n) = Math.Round(s.Lengths(n), U.h)
                     Next
                 End If
             End If
@@ -348,13 +348,13 @@ Partial Module StrutModel
             s.tStiff *= U.Dx
 
             If DoRound Then
-                s.PlateWidth = Math.Round(s.PlateWidth, U.DimensionDecimals)
-                s.PlateDepth = Math.Round(s.PlateDepth, U.DimensionDecimals)
-                s.Dstiff1 = Math.Round(s.Dstiff1, U.DimensionDecimals)
-                s.BottomLength = Math.Round(s.BottomLength, U.DimensionDecimals)
-                s.LstTop = Math.Round(s.LstTop, U.DimensionDecimals)
-                s.Tplate = Math.Round(s.Tplate, U.DimensionDecimals)
-                s.tStiff = Math.Round(s.tStiff, U.DimensionDecimals)
+                s.PlateWidth = Math.Round(s.PlateWidth, U.i)
+                s.PlateDepth = Math.Round(s.PlateDepth, U.i)
+                s.Dstiff1 = Math.Round(s.Dstiff1, U.i)
+                s.BottomLength = Math.Round(s.BottomLength, U.i)
+                s.LstTop = Math.Round(s.LstTop, U.i)
+                s.Tplate = Math.Round(s.Tplate, U.i)
+                s.tStiff = Math.Round(s.tStiff, U.i)
 
             End If
 

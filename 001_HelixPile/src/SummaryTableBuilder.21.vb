@@ -252,13 +252,13 @@ Partial Module SummaryTableBuilder
         End If
 
         If TrimNumbers Then
-            mySupports.Elevation = Math.Round(mySupports.Elevation, Units.RoundL)
-            mySupports.BaseOffset = Math.Round(mySupports.BaseOffset, Units.RoundL)
-            mySupports.Lfix = Math.Round(mySupports.Lfix, Units.RoundL)
-            mySupports.Lfree = Math.Round(mySupports.Lfree, Units.RoundL)
-            mySupports.LuH = Math.Round(mySupports.LuH, Units.RoundL)
-            mySupports.LuV = Math.Round(mySupports.LuV, Units.RoundL)
-            mySupports.Spacing = Math.Round(mySupports.Spacing, Units.RoundL)
+            mySupports.Elevation = Math.Round(mySupports.Elevation, Units.h)
+            mySupports.BaseOffset = Math.Round(mySupports.BaseOffset, Units.h)
+            mySupports.Lfix = Math.Round(mySupports.Lfix, Units.h)
+            mySupports.Lfree = Math.Round(mySupports.Lfree, Units.h)
+            mySupports.LuH = Math.Round(mySupports.LuH, Units.h)
+            mySupports.LuV = Math.Round(mySupports.LuV, Units.h)
+            mySupports.Spacing = Math.Round(mySupports.Spacing, Units.h)
             mySupports.Kx = Math.Round(mySupports.Kx, BinaryResources.GetInt(2))
             mySupports.kROT = Math.Round(mySupports.kROT, BinaryResources.GetInt(16))
             mySupports.TranslationalStiffness = Math.Round(mySupports.TranslationalStiffness, BinaryResources.GetInt(19))

@@ -320,20 +320,20 @@ Module SurchargeCalculations
 
             If DoRound Then
                 For MyStage = 0 To nStages
-                    Stages(MyStage).qX1 = Math.Round(Stages(MyStage).qX1, U.StressDigits)
-                    Stages(MyStage).qX2 = Math.Round(Stages(MyStage).qX2, U.StressDigits)
-                    Stages(MyStage).qZ1 = Math.Round(Stages(MyStage).qZ1, U.StressDigits)
-                    Stages(MyStage).qZ2 = Math.Round(Stages(MyStage).qZ2, U.StressDigits)
-                    Stages(MyStage).Z1 = Math.Round(Stages(MyStage).Z1, U.LengthDigits)
-                    Stages(MyStage).Z2 = Math.Round(Stages(MyStage).Z2, U.LengthDigits)
+                    Stages(MyStage).qX1 = Math.Round(Stages(MyStage).qX1, U.o)
+                    Stages(MyStage).qX2 = Math.Round(Stages(MyStage).qX2, U.o)
+                    Stages(MyStage).qZ1 = Math.Round(Stages(MyStage).qZ1, U.o)
+                    Stages(MyStage).qZ2 = Math.Round(Stages(MyStage).qZ2, U.o)
+                    Stages(MyStage).Z1 = Math.Round(Stages(MyStage).Z1, U.h)
+                    Stages(MyStage).Z2 = Math.Round(Stages(MyStage).Z2, U.h)
                 Next MyStage
-                TopElevation = Math.Round(TopElevation, U.LengthDigits)
-                X1 = Math.Round(X1, U.LengthDigits)
-                X2 = Math.Round(X2, U.LengthDigits)
-                Z1 = Math.Round(Z1, U.LengthDigits)
-                Z2 = Math.Round(Z2, U.LengthDigits)
-                L1 = Math.Round(L1, U.LengthDigits)
-                L2 = Math.Round(L2, U.LengthDigits)
+                TopElevation = Math.Round(TopElevation, U.h)
+                X1 = Math.Round(X1, U.h)
+                X2 = Math.Round(X2, U.h)
+                Z1 = Math.Round(Z1, U.h)
+                Z2 = Math.Round(Z2, U.h)
+                L1 = Math.Round(L1, U.h)
+                L2 = Math.Round(L2, U.h)
             End If
         End Sub
 

@@ -134,7 +134,7 @@ tstart:
         Dim j As Integer
         Dim k As Integer
         Dim rF As Integer
-        Dim Code4 As Integer
+        Dim ModulusDigits As Integer
         Dim m As Integer
         Dim n As Integer
         Dim o As Integer

@@ -549,7 +549,7 @@ Partial Module UnitConversions
         a(0).p = BinaryResources.GetInt(2)
         a(0).i = BinaryResources.GetInt(2)
         a(0).j = BinaryResources.GetInt(2)
-        a(0).Code4 = 1
+        a(0).ModulusDigits = 1
         a(0).rF = BinaryResources.GetInt(2)
         a(0).n = 1
         a(0).k = BinaryResources.GetInt(2)
@@ -584,7 +584,7 @@ Partial Module UnitConversions
         a(1).p = BinaryResources.GetInt(2)
         a(1).i = BinaryResources.GetInt(2)
         a(1).j = BinaryResources.GetInt(2)
-        a(1).Code4 = 1
+        a(1).ModulusDigits = 1
         a(1).rF = BinaryResources.GetInt(2)
         a(1).n = 1
         a(1).k = BinaryResources.GetInt(2)

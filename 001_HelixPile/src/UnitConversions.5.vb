@@ -101,7 +101,7 @@ Partial Module UnitConversions
             steel_strut.Hspace = Math.Round(steel_strut.Hspace, newunits.h)
 
             steel_strut.BeamData.W = Math.Round(steel_strut.BeamData.W, newunits.t)
-            steel_strut.BeamData.E = Math.Round(steel_strut.BeamData.E, newunits.Code4)
+            steel_strut.BeamData.E = Math.Round(steel_strut.BeamData.E, newunits.ModulusDigits)
         End If
 
     End Sub
