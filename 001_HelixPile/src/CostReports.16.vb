@@ -524,12 +524,12 @@ DeleteDoubles:
         Next
         If EXTRAINF.BaseWallIsActive(0, Sa) Then
             Wsection = EXTRAINF.GetWallSection(0, GI)
-            Call Calculate_Wall_Quantities(Wsection, Stages(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev, EXTRAINF.Walls(0).nvl, EXTRAINF.Walls(0).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).MyWall, GI)
+            Call Calculate_Wall_Quantities(Wsection, Stages(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev, EXTRAINF.Walls(0).TieRods, EXTRAINF.Walls(0).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).MyWall, GI)
             Dim K_tstX, K_Bar_tstX As Double
             K_tstX = INST
             K_Bar_tstX = MAT
             Wsection = EXTRAINF.GetWallSection(0, GI)
-            Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, Stages(Sa).PileLayerData, Stages, Sa, Soil, s_out, EXTRAINF.Walls(0).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).Settings, EXTRAINF.Walls(0).MyWall.L, EXTRAINF.Walls(0).MyWall, GI)
+            Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, Stages(Sa).PileLayerData, Stages, Sa, Soil, s_out, EXTRAINF.Walls(0).TieRods, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).Settings, EXTRAINF.Walls(0).MyWall.L, EXTRAINF.Walls(0).MyWall, GI)
         End If
 
         Dim wi As Integer
@@ -540,7 +540,7 @@ DeleteDoubles:
                 Next
                 If EXTRAINF.BaseWallIsActive(1, Sa) Then
                     Wsection = EXTRAINF.GetWallSection(wi, GI)
-                    Call Calculate_Wall_Quantities(Wsection, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev_W, EXTRAINF.Walls(1).nvl, EXTRAINF.Walls(1).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).MyWall, GI)
+                    Call Calculate_Wall_Quantities(Wsection, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev_W, EXTRAINF.Walls(1).TieRods, EXTRAINF.Walls(1).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).MyWall, GI)
                 End If
                 ' Quantities of wall wi are added into the base wall's stage Sa data, so the
                 ' totals gather in Walls(0).
@@ -550,7 +550,7 @@ DeleteDoubles:
                 K_Bar_tstX = MAT
 
                 Wsection = EXTRAINF.GetWallSection(wi, GI)
-                Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages, Sa, Soil, s_out, EXTRAINF.Walls(1).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).Settings, EXTRAINF.Walls(wi).MyWall.L, EXTRAINF.Walls(wi).MyWall, GI)
+                Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages, Sa, Soil, s_out, EXTRAINF.Walls(1).TieRods, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).Settings, EXTRAINF.Walls(wi).MyWall.L, EXTRAINF.Walls(wi).MyWall, GI)
                 Call COST_Add_WallStageCost(EXTRAINF.Walls(0).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData)
             Next
         End If

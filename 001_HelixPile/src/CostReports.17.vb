@@ -39,9 +39,9 @@ Partial Module CostReports
         Next p
 
         If section.BaseWallIsActive(0, stage) Then 'trick
-            Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).nvl, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
+            Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).TieRods, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
 
-            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
+            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).TieRods, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
         End If
 
         If section.GetNumberOfWalls() > 0 Then
@@ -56,21 +56,21 @@ Partial Module CostReports
                 If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
 
                     If section.BaseWallIsActive(I, stage) Then
-                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).TieRods, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
                         ' Quantities are summed into the base wall after Calculate_Wall_Quantities
                         ' has filled wall I. Each call adds to the target again, so running this
                         ' twice double counts.
                         Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
-                        CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                        CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).TieRods, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
                     End If
                 Else
 
                     If section.BaseWallIsActive(I, stage) Then
                         Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).TieRods, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
                         Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
                         theWall = section.GetWallSection(I, project)
-                        CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                        CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).TieRods, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
                     End If
                 End If
 
@@ -283,8 +283,8 @@ Partial Module CostReports
             Deep_exc = Math.Max(Deep_exc, section.Walls(0).MyWall.Top - section.Walls(0).Stages(p).GetExcavationLevel)
         Next p
         If section.BaseWallIsActive(0, stage) Then 'trick
-            Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).nvl, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
-            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
+            Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).TieRods, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
+            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).TieRods, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
         End If
         If section.GetNumberOfWalls() > 0 Then
             For I = 1 To (section.GetNumberOfWalls)
@@ -297,23 +297,23 @@ Partial Module CostReports
 
                     If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
 
-                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).TieRods, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
 
                     Else
                         Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).TieRods, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
                     End If
                 End If
 
                 Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
 
                 If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
-                    CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                    CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).TieRods, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
 
                 Else
 
                     Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                    CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                    CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).TieRods, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
 
                 End If
 

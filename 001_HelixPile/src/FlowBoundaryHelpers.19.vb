@@ -285,15 +285,15 @@ Partial Friend Module FlowBoundaryHelpers
             For cc = 0 To CHI
                 ' QCC is the column at the wall's left face and QCD the one at its right face
                 ' (RES.x + W). With no Exit, the last exact match wins.
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Wall.RES.x, BinaryResources.GetInt(15)) Then QCC = cc
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Wall.RES.x + Soils.Walls(0).MyWall.W(), BinaryResources.GetInt(15)) Then QCD = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Settings.RES.x, BinaryResources.GetInt(15)) Then QCC = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W(), BinaryResources.GetInt(15)) Then QCD = cc
             Next
             ' Zero doubles as "not found", so a face at column 0 also re-runs this tolerance
             ' search. The tolerance search keeps the first column within ±GetDouble(1).
             If QCC = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(0).Wall.RES.x - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(0).Wall.RES.x + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(0).Settings.RES.x - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(0).Settings.RES.x + BinaryResources.GetDouble(1) Then
                         QCC = cc
                         Exit For
                     End If
@@ -301,8 +301,8 @@ Partial Friend Module FlowBoundaryHelpers
             End If
             If QCD = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(0).Wall.RES.x + Soils.Walls(0).MyWall.W() - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(0).Wall.RES.x + Soils.Walls(0).MyWall.W() + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W() - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W() + BinaryResources.GetDouble(1) Then
                         QCD = cc
                         Exit For
                     End If
@@ -342,11 +342,11 @@ donegwt:
                     ' 20.
                     Headdwn = nodes(QCC, rr).Cross
                     '--------------------------
-                    For ss = QCYd To Soils.Walls(0).Wall.Nd()
-                        If Soils.Walls(0).Wall.RES.EL(ss) <= YHU And Soils.Walls(0).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(0).Wall.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Wall.RES.EL(ss) - YHU)
+                    For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                        If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(0).Settings.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
                         End If
-                        If Soils.Walls(0).Wall.RES.EL(ss) < YHDown Then
+                        If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then
                             ' Stepping back one element lets an element on the shared boundary be
                             ' reconsidered in the next interval.
                             QCYd = System.Math.Max(0, ss - 1)
@@ -357,16 +357,16 @@ donegwt:
                     ' the profile ends on it even when the last EL falls just outside the
                     ' interval.
                     If rr + 1 = QCYu Then
-                        Soils.Walls(0).Wall.LeftPressure(Soils.Walls(0).Wall.Nd(), pn) = nodes(QCC, rr + 1).Cross
+                        Soils.Walls(0).Settings.LeftPressure(Soils.Walls(0).Settings.Nd(), pn) = nodes(QCC, rr + 1).Cross
                     End If
 
                 Else
                     ' Wall elements beside an inactive interval get the default value.
-                    For ss = QCYd To Soils.Walls(0).Wall.Nd()
-                        If Soils.Walls(0).Wall.RES.EL(ss) <= YHU And Soils.Walls(0).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(0).Wall.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
+                    For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                        If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(0).Settings.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
                         End If
-                        If Soils.Walls(0).Wall.RES.EL(ss) < YHDown Then Exit For
+                        If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then Exit For
                     Next
                 End If
             Next rr
@@ -376,9 +376,9 @@ donegwt:
             MaxV = Wall_s2w_u.LeftSurface(Wall_s2w_u.LeftSurface.GetUpperBound(0)).Y
             If NCL_U.SurfaceLevel > MaxV Then
                 GWRootY = NCL_U.SurfaceLevel
-                For cc = 0 To Soils.Walls(0).Wall.Nd()
-                    If Soils.Walls(0).Wall.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(0).Wall.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Wall.RES.EL(cc)), BinaryResources.GetDouble(8))
+                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                    If Soils.Walls(0).Settings.RES.EL(cc) < MaxV Then Exit For
+                    Soils.Walls(0).Settings.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)), BinaryResources.GetDouble(8))
                 Next
             End If
         End If
@@ -398,27 +398,27 @@ donegwt:
             If nodes(QCD, rr).IsActive And nodes(QCD, rr + 1).IsActive Then
                 slopeY = (nodes(QCD, rr + 1).Cross - nodes(QCD, rr).Cross) / (YHDown - YHU)
                 Headdwn = nodes(QCD, rr).Cross
-                For ss = QCYd To Soils.Walls(0).Wall.Nd()
-                    If Soils.Walls(0).Wall.RES.EL(ss) <= YHU And Soils.Walls(0).Wall.RES.EL(ss) >= YHDown Then
-                        Soils.Walls(0).Wall.RightPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Wall.RES.EL(ss) - YHU)
+                For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                    If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
+                        Soils.Walls(0).Settings.RightPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
                     End If
-                    If Soils.Walls(0).Wall.RES.EL(ss) < YHDown Then
+                    If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then
                         Exit For
                     End If
                 Next ss
                 '**************************************************************************************************
                 If rr + 1 = QCYu Then 'this is very important or u'll introduce an error
-                    Soils.Walls(0).Wall.RightPressure(Soils.Walls(0).Wall.Nd(), pn) = nodes(QCD, rr + 1).Cross
+                    Soils.Walls(0).Settings.RightPressure(Soils.Walls(0).Settings.Nd(), pn) = nodes(QCD, rr + 1).Cross
                 End If
                 '***************************************************************************************************
             Else
-                For ss = QCYd To Soils.Walls(0).Wall.Nd()
-                    If Soils.Walls(0).Wall.RES.EL(ss) <= YHU And Soils.Walls(0).Wall.RES.EL(ss) >= YHDown Then
-                        Soils.Walls(0).Wall.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
+                For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                    If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
+                        Soils.Walls(0).Settings.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
                     End If
                     ' On the right face QCYd moves forward only from an inactive interval, and
                     ' only the first time.
-                    If Soils.Walls(0).Wall.RES.EL(ss) < YHDown And QCYd = 0 Then
+                    If Soils.Walls(0).Settings.RES.EL(ss) < YHDown And QCYd = 0 Then
                         QCYd = System.Math.Max(0, ss - 1)
                         Exit For
                     End If
@@ -430,9 +430,9 @@ donegwt:
         ' are overwritten with unit weight * depth / steep, floored at the default.
         If NCL_U.AlternateLevel > Wall_s2w_u.RightSurface(0).Y Then
             GWRootY = NCL_U.AlternateLevel
-            For cc = 0 To Soils.Walls(0).Wall.Nd()
-                If Soils.Walls(0).Wall.RES.EL(cc) < Wall_s2w_u.RightSurface(0).Y Then Exit For
-                Soils.Walls(0).Wall.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Wall.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+            For cc = 0 To Soils.Walls(0).Settings.Nd()
+                If Soils.Walls(0).Settings.RES.EL(cc) < Wall_s2w_u.RightSurface(0).Y Then Exit For
+                Soils.Walls(0).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
             Next
         End If
         'END OF U_WALL FLOWNET
@@ -448,13 +448,13 @@ donegwt:
             QCD = 0
             QCYd = 0
             For cc = 0 To CHI
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Wall.RES.x, BinaryResources.GetInt(3)) Then QCC = cc
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Wall.RES.x + Soils.Walls(1).MyWall.W(), BinaryResources.GetInt(3)) Then QCD = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Settings.RES.x, BinaryResources.GetInt(3)) Then QCC = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W(), BinaryResources.GetInt(3)) Then QCD = cc
             Next
             If QCC = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(1).Wall.RES.x - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(1).Wall.RES.x + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(1).Settings.RES.x - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(1).Settings.RES.x + BinaryResources.GetDouble(1) Then
                         QCC = cc
                         Exit For
                     End If
@@ -463,8 +463,8 @@ donegwt:
 
             If QCD = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(1).Wall.RES.x + Soils.Walls(1).MyWall.W() - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(1).Wall.RES.x + Soils.Walls(1).MyWall.W() + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W() - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W() + BinaryResources.GetDouble(1) Then
                         QCD = cc
                         Exit For
                     End If
@@ -502,25 +502,25 @@ donegwt:
                     slopeY = (nodes(QCC, rr + 1).Cross - nodes(QCC, rr).Cross) / (YHDown - YHU)
                     Headdwn = nodes(QCC, rr).Cross
 
-                    For ss = QCYd To Soils.Walls(1).Wall.Nd()
-                        If Soils.Walls(1).Wall.RES.EL(ss) <= YHU And Soils.Walls(1).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Wall.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(1).Wall.RES.EL(ss) - YHU)
+                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                        If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(1).Settings.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
                         End If
-                        If Soils.Walls(1).Wall.RES.EL(ss) < YHDown Then
+                        If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             QCYd = System.Math.Max(0, ss - 1)
                             Exit For
                         End If
                     Next ss
                     If rr + 1 = QCYu Then
-                        Soils.Walls(1).Wall.LeftPressure(Soils.Walls(1).Wall.Nd(), pn) = nodes(QCC, rr + 1).Cross
+                        Soils.Walls(1).Settings.LeftPressure(Soils.Walls(1).Settings.Nd(), pn) = nodes(QCC, rr + 1).Cross
                     End If
 
                 Else
-                    For ss = QCYd To Soils.Walls(1).Wall.Nd()
-                        If Soils.Walls(1).Wall.RES.EL(ss) <= YHU And Soils.Walls(1).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Wall.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
+                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                        If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(1).Settings.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
                         End If
-                        If Soils.Walls(1).Wall.RES.EL(ss) < YHDown Then
+                        If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             Exit For
                         End If
                     Next ss
@@ -531,9 +531,9 @@ donegwt:
             ' The hydrostatic cap here divides by steep, as the right-face caps do.
             If NCL_D.SurfaceLevel > MaxV Then
                 GWRootY = NCL_D.SurfaceLevel
-                For cc = 0 To Soils.Walls(1).Wall.Nd()
-                    If Soils.Walls(1).Wall.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(1).Wall.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Wall.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                    If Soils.Walls(1).Settings.RES.EL(cc) < MaxV Then Exit For
+                    Soils.Walls(1).Settings.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             '************************************************************************************************************************
@@ -550,25 +550,25 @@ donegwt:
                 If nodes(QCD, rr).IsActive And nodes(QCD, rr + 1).IsActive Then
                     slopeY = (nodes(QCD, rr + 1).Cross - nodes(QCD, rr).Cross) / (YHDown - YHU)
                     GWRootY = nodes(QCD, rr).Cross
-                    For ss = QCYd To Soils.Walls(1).Wall.Nd()
+                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
                         'Set the values for the nodes within the code
-                        If Soils.Walls(1).Wall.RES.EL(ss) <= YHU And Soils.Walls(1).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Wall.RightPressure(ss, pn) = GWRootY + slopeY * (Soils.Walls(1).Wall.RES.EL(ss) - YHU)
+                        If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(1).Settings.RightPressure(ss, pn) = GWRootY + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
                         End If
-                        If Soils.Walls(1).Wall.RES.EL(ss) < YHDown Then
+                        If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             Exit For
                         End If
                     Next ss
                     If rr + 1 = QCYu Then
-                        Soils.Walls(1).Wall.RightPressure(Soils.Walls(1).Wall.Nd(), pn) = nodes(QCD, rr + 1).Cross
+                        Soils.Walls(1).Settings.RightPressure(Soils.Walls(1).Settings.Nd(), pn) = nodes(QCD, rr + 1).Cross
                     End If
 
                 Else
-                    For ss = QCYd To Soils.Walls(1).Wall.Nd()
-                        If Soils.Walls(1).Wall.RES.EL(ss) <= YHU And Soils.Walls(1).Wall.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Wall.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
+                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                        If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
+                            Soils.Walls(1).Settings.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
                         End If
-                        If Soils.Walls(1).Wall.RES.EL(ss) < YHDown And QCYd = 0 Then
+                        If Soils.Walls(1).Settings.RES.EL(ss) < YHDown And QCYd = 0 Then
                             QCYd = System.Math.Max(0, ss - 1)
                             Exit For
                         End If
@@ -579,9 +579,9 @@ donegwt:
             Next rr
             If NCL_D.AlternateLevel > Wall_s2w_d.RightSurface(0).Y Then
                 GWRootY = NCL_D.AlternateLevel
-                For cc = 0 To Soils.Walls(1).Wall.Nd()
-                    If Soils.Walls(1).Wall.RES.EL(cc) < Wall_s2w_d.RightSurface(0).Y Then Exit For
-                    Soils.Walls(1).Wall.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Wall.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                    If Soils.Walls(1).Settings.RES.EL(cc) < Wall_s2w_d.RightSurface(0).Y Then Exit For
+                    Soils.Walls(1).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             'END OF THE D/S WALL
@@ -596,32 +596,32 @@ donegwt:
             TopRight = Wall_s2w_u.RightSurface(0).Y
             ZU = NCL_U.SurfaceLevel
             ZD = NCL_U.AlternateLevel
-            XU = Soils.Walls(0).Wall.RES.x
+            XU = Soils.Walls(0).Settings.RES.x
             XD = Wall_s2w_u.RightSurface(0).X
             If NCL_U.HasSurfaceCurve Then
-                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(0).Wall.RES.x)
+                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(0).Settings.RES.x)
                 NCL_U.SurfaceCurve.Y_Surface(XD)
             End If
             If Wall_s2w_u.LeftLined Then
-                For cc = 0 To Soils.Walls(0).Wall.Nd()
-                    If Soils.Walls(0).Wall.RES.EL(cc) > TopLeft Then
-                        Soils.Walls(0).Wall.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
+                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                    If Soils.Walls(0).Settings.RES.EL(cc) > TopLeft Then
+                        Soils.Walls(0).Settings.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
             If Wall_s2w_u.RightLined Then
-                For cc = 0 To Soils.Walls(0).Wall.Nd()
-                    If Soils.Walls(0).Wall.RES.EL(cc) > TopRight Then
-                        Soils.Walls(0).Wall.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
+                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                    If Soils.Walls(0).Settings.RES.EL(cc) > TopRight Then
+                        Soils.Walls(0).Settings.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
             ZU = NCL_D.SurfaceLevel
             ZD = NCL_D.AlternateLevel
-            XU = Soils.Walls(1).Wall.RES.x
+            XU = Soils.Walls(1).Settings.RES.x
             XD = Wall_s2w_d.RightSurface(0).X
             If NCL_U.HasSurfaceCurve Then
-                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(1).Wall.RES.x)
+                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(1).Settings.RES.x)
                 NCL_U.SurfaceCurve.Y_Surface(XD)
             End If
             TopLeft = Wall_s2w_d.LeftSurface(Wall_s2w_d.LeftSurface.GetUpperBound(0)).Y
@@ -629,16 +629,16 @@ donegwt:
             ' D/S lining is applied only when NCL_U.UseLining is set, because this whole block
             ' depends on that flag.
             If Wall_s2w_d.LeftLined Then
-                For cc = 0 To Soils.Walls(1).Wall.Nd()
-                    If Soils.Walls(1).Wall.RES.EL(cc) > TopLeft Then
-                        Soils.Walls(1).Wall.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
+                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                    If Soils.Walls(1).Settings.RES.EL(cc) > TopLeft Then
+                        Soils.Walls(1).Settings.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
             If Wall_s2w_d.RightLined Then
-                For cc = 0 To Soils.Walls(1).Wall.Nd()
-                    If Soils.Walls(1).Wall.RES.EL(cc) > TopRight Then
-                        Soils.Walls(1).Wall.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
+                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                    If Soils.Walls(1).Settings.RES.EL(cc) > TopRight Then
+                        Soils.Walls(1).Settings.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If

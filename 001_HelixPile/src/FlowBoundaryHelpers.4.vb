@@ -261,13 +261,13 @@ Partial Module FlowBoundaryHelpers
                     Calculate_GWT_SoilStresses(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, MyWall, tempProject.UnitSystem,
                                                SurfaceConditions, Modifier, SoilCodes, iT)
                 ElseIf If(UseRT, 1, 0) = BinaryResources.GetInt(0) Then
-                    Solve_FiniteDifferenceFlow_RT_Wal(BelowDL, BinaryResources.GetInt(45), Modifier.Walls(BinaryResources.GetInt(1)).nvl, D6, uc_s, uc_s.WaterData, Plt,
+                    Solve_FiniteDifferenceFlow_RT_Wal(BelowDL, BinaryResources.GetInt(45), Modifier.Walls(BinaryResources.GetInt(1)).TieRods, D6, uc_s, uc_s.WaterData, Plt,
                                                       tempProject.UnitSystem, SurfaceConditions, SoilCodes, Modifier, tempBoring, bPAB_Ran, MyWall,
                                                       LineLoadLocationCorrected, iT)
 
                     Calculate_GWT_SoilStresses_RT_Wal(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, MyWall,
                                                       tempProject.UnitSystem, SurfaceConditions, Modifier,
-                                                      Modifier.Walls(BinaryResources.GetInt(1)).nvl, SoilCodes, iT)
+                                                      Modifier.Walls(BinaryResources.GetInt(1)).TieRods, SoilCodes, iT)
                 End If
                 Try
                     Calculate_GWT_SurchargeStresses(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, D6,

@@ -96,7 +96,7 @@ Partial Module SlopeStability2
                         End If
                     Else
                         If sl.WallIsActive(ColumnIndex, BD) Then
-                            With sl.Walls(BD).nvl
+                            With sl.Walls(BD).TieRods
 
                                 c_Line = GeometryHelpers.Array_FindMin(.NodeX)
                                 b_line = GeometryHelpers.Array_FindMax(.NodeX)
@@ -110,7 +110,7 @@ Partial Module SlopeStability2
                                 End If
 
                                 'the new code for rectangular
-                                Adjust_RTwallIntersection(sl.Walls(BD).nvl, project.Concrete, sl.ProjectInfo)
+                                Adjust_RTwallIntersection(sl.Walls(BD).TieRods, project.Concrete, sl.ProjectInfo)
                             End With
 
                         End If

@@ -306,9 +306,9 @@ Partial Module SoilReinforcement
         For i As Integer = 0 To SupportList.Count - 1
             If SupportList(i).IsActive(StageLoad) = True AndAlso (SupportList(i).WallIndex = WallIndex Or SupportList(i).WallIndexEnd = WallIndex) Then
                 If Case0.UseRT_Wall = True Then
-                    If WallStressCalculator.SupportIsPile(StageLoad, Line.Walls(WallIndex).nvl, WallIndex, SupportList(i), False) Then
+                    If WallStressCalculator.SupportIsPile(StageLoad, Line.Walls(WallIndex).TieRods, WallIndex, SupportList(i), False) Then
 
-                    ElseIf WallStressCalculator.SupportIsTiedown(StageLoad, Line.Walls(WallIndex).nvl, WallIndex, SupportList(i), False) Then
+                    ElseIf WallStressCalculator.SupportIsTiedown(StageLoad, Line.Walls(WallIndex).TieRods, WallIndex, SupportList(i), False) Then
 
                     Else
                         n += 1

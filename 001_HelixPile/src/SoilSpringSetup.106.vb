@@ -33,7 +33,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).NVL.bg.Count > 0 Then
+                    If MyProject.Walls(i).TieRods.bg.Count > 0 Then
                         UseAnchors = True
                         Exit For
                     End If
@@ -54,7 +54,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).NVL.bg.Count = 0 Then
+                    If MyProject.Walls(i).TieRods.bg.Count = 0 Then
                         UseAnchors = True
                         Exit For
                     End If
@@ -74,7 +74,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).NVL.GeneralType = 3 Or MyProject.Walls(i).NVL.GeneralType = 4 Then
+                    If MyProject.Walls(i).TieRods.GeneralType = 3 Or MyProject.Walls(i).TieRods.GeneralType = 4 Then
                         Encastered = True
                         Exit For
 
@@ -150,7 +150,7 @@ CodesChecked:
                 False, Iw, MyProject.UseCustomLineMode, False, MyProject.Walls(Iw).MyWall, ReportProgress, d_i.Borings, d_i.Sleeves, d_i.SptRecords, d_i.CptRecords, d_i)
             If MyProject.Walls(Iw).MyWall.UseRT_Wall Then
                 Dim k As Integer = 0
-                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Stages(0), MyProject.Walls(Iw).MyWall, MyProject.Walls(Iw).NVL, Results, AGS, MyProject.ProjectInfo.UnitSystem, MyProject, MyProject.UseCustomLineMode, d_i)
+                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Stages(0), MyProject.Walls(Iw).MyWall, MyProject.Walls(Iw).TieRods, Results, AGS, MyProject.ProjectInfo.UnitSystem, MyProject, MyProject.UseCustomLineMode, d_i)
             End If
 
             Try
@@ -330,17 +330,17 @@ CodesChecked:
 
 
                         Dim indexx As Integer = S_line.Count - 1
-                        If S_line(indexx).X <= MyProject.Walls(wall_iw).NVL.x(0) Then
+                        If S_line(indexx).X <= MyProject.Walls(wall_iw).TieRods.x(0) Then
                             Exit Do
                         End If
                         S_line.RemoveAt(indexx)
                     Loop
                     Dim indexT As Integer = S_line.Count - 1
 
-                    If MyProject.Walls(wall_iw).NVL.x(0) > S_line(indexT).X Then
+                    If MyProject.Walls(wall_iw).TieRods.x(0) > S_line(indexT).X Then
 
                         Dim nc3 As New GraphDrawing2.DataPoint
-                        nc3.X = MyProject.Walls(wall_iw).NVL.x(0)
+                        nc3.X = MyProject.Walls(wall_iw).TieRods.x(0)
                         nc3.Y = SurfaceCalculations.Y_SurfaceGeneral(st, nc3.X, MyProject, d_i)
                         S_line.Add(nc3)
                     End If

@@ -22,7 +22,7 @@ Partial Module SoilSpringSetup
                         Call SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(soil, nodes, stages, flowSettings, soilLayers, soilCodes, section, updateActivity, sectionIndex, wall, springLayers, project)
                     End If
                 Else
-                    Call SetUp_SoilSpringStrengthsCustomLayerLines_GravityWall(soil, nodes, stages, flowSettings, soilLayers, soilCodes, section, updateActivity, sectionIndex, section.Walls(sectionIndex).nvl, wall, springLayers, project)
+                    Call SetUp_SoilSpringStrengthsCustomLayerLines_GravityWall(soil, nodes, stages, flowSettings, soilLayers, soilCodes, section, updateActivity, sectionIndex, section.Walls(sectionIndex).TieRods, wall, springLayers, project)
                 End If
             End If
             Call SetUp_SoilSpringSoilTypes(nodes, soilLayers, stages.Count - 1)

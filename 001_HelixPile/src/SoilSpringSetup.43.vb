@@ -40,7 +40,7 @@ Partial Module SoilSpringSetup
             ' This RT_Wall case returns early, so no equivalent borings are built and the side
             ' routines are not called.
             If _wall.UseRT_Wall AndAlso (_allCal.SurfaceLines.Count - BinaryResources.GetInt(0)) > BinaryResources.GetInt(1) Then
-                WallStressCalculator.RT_Wall_RecalSVE_BaseCustomLine(_allCal.Walls(_JumpTime).nvl, _preload, _checkred, _stageIndex, _stageData, _allCal, _JumpTime, _wall, _overlay)
+                WallStressCalculator.RT_Wall_RecalSVE_BaseCustomLine(_allCal.Walls(_JumpTime).TieRods, _preload, _checkred, _stageIndex, _stageData, _allCal, _JumpTime, _wall, _overlay)
                 Return
             End If
 

@@ -79,7 +79,7 @@ Partial Module SoilSpringSetup
 
                 WallFriction = ""
 
-                WallStressCalculator.Set_RT_Wall_Angles(Design.Walls(i_iCalc).nvl, uSAP, Walls)
+                WallStressCalculator.Set_RT_Wall_Angles(Design.Walls(i_iCalc).TieRods, uSAP, Walls)
 
                 Drive_ReCALC_WallFriction_With_Bwall(i_stage_int, i_Wij, uSAP, IniStage, True, False, WallFriction,
                                                      i_tn & " ", Walls, ActiveAllWaterLevels)

@@ -14,8 +14,8 @@ Partial Module SoilSpringSetup
         For kk = 0 To Supports.Count - 1 Step 1
             ' Only supports that are not piles or tiedowns, are active in this stage, and attach
             ' to this wall at either end take part in the redistribution.
-            If WallStressCalculator.SupportIsPile(Wn, Section.Walls(WallIdx).nvl, WallIdx, Supports(kk), False) = False Then
-                If WallStressCalculator.SupportIsTiedown(Wn, Section.Walls(WallIdx).nvl, WallIdx, Supports(kk), False) = False Then
+            If WallStressCalculator.SupportIsPile(Wn, Section.Walls(WallIdx).TieRods, WallIdx, Supports(kk), False) = False Then
+                If WallStressCalculator.SupportIsTiedown(Wn, Section.Walls(WallIdx).TieRods, WallIdx, Supports(kk), False) = False Then
                     If Supports(kk).IsActive(Wn) = True Then
                         If Supports(kk).WallIndex = WallIdx Or Supports(kk).WallIndexEnd = WallIdx Then
 
@@ -169,7 +169,7 @@ Partial Module SoilSpringSetup
 
         Dim Place_MostCriticalWL_Node As Boolean = False
 
-        Select Case Section.Walls(WallIdx).nvl.Type
+        Select Case Section.Walls(WallIdx).TieRods.Type
             Case Is = WallStressCalculator.SoilNailType.RT_Wall
                 ' For RT_Wall this overrides both the search and the La limit.
                 lastActiveNode = Solver.NodeCount() - 1
@@ -565,7 +565,7 @@ Partial Module SoilSpringSetup
             Dim Mrot As Double
             Dim uStress_Soil As EarthPressure.SoilLayer2
 
-            Sh_Str = m_w.Concrete(Section.Walls(WallIdx).nvl.ConcMatIndex).g
+            Sh_Str = m_w.Concrete(Section.Walls(WallIdx).TieRods.ConcMatIndex).g
 
             ' WallFixedTop 1 uses g alone and 2 or more scales it by ProjectInfo.v. Any other
             ' value leaves Dim_YM at 0.
@@ -579,7 +579,7 @@ Partial Module SoilSpringSetup
 
             End Select
 
-            WallStressCalculator.Calc_RT_Wall_SelfW(Section.Walls(WallIdx).nvl, WtBack_Def, WtBack_Len, WtBack_Thi, Dim_YM, m_w.GeneralInfo, Section.Walls(WallIdx).MyWall.X)
+            WallStressCalculator.Calc_RT_Wall_SelfW(Section.Walls(WallIdx).TieRods, WtBack_Def, WtBack_Len, WtBack_Thi, Dim_YM, m_w.GeneralInfo, Section.Walls(WallIdx).MyWall.X)
 
             uStress_Soil = UnitConversions.SoilAt_XYZ_DS(Wn, Solver.RES.x, Stage.WallBottomActive, Section, BoringData, m_w.Sleeves, Codes, False, Section.UseCustomLineMode, True, True, m_w.Slabs, m_w, 0.0)
 
@@ -588,7 +588,7 @@ Partial Module SoilSpringSetup
 
             ' Base resistance is friction from DeltaB plus adhesion times wall base width times
             ' ProjectInfo.w.
-            Dim Vrbf As Double = (DeltaB + aB * Section.Walls(WallIdx).nvl.ReturnWallBase(GeometryHelpers.ToRadians(RtWall.BetaWall)) * Section.ProjectInfo.w)
+            Dim Vrbf As Double = (DeltaB + aB * Section.Walls(WallIdx).TieRods.ReturnWallBase(GeometryHelpers.ToRadians(RtWall.BetaWall)) * Section.ProjectInfo.w)
 
             Dim TEST123 As Double
 

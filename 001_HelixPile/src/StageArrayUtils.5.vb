@@ -362,27 +362,27 @@ Partial Module StageArrayUtils
                 i = 0
                 Recheck_StageCoord(MyFND.Walls(0).Stages, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
                 i = nwalls
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, Nothing, myFoundation.Walls, MyFND.Walls(i).TieRods)
                 CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).Stages, MyFND.Walls(i - 1).Stages)
                 '
                 For f = 0 To MyFND.GetNumberOfStages
                     MyFND.Walls(i).Stages(f).RightSurface(MyFND.Walls(i).Stages(f).RightSurface.GetUpperBound(0)).X = JobSite.Right
                 Next
                 For i = nwalls - 1 To 1 Step -1
-                    SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
+                    SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).TieRods)
                     CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).Stages, MyFND.Walls(i - 1).Stages)
                 Next
                 i = 0
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).TieRods)
                 CopyStageSurfaceRightSideToLeft(MyFND.Walls(i).Stages, MyFND.Walls(i + 1).Stages)
             Else
                 i = 0
                 Recheck_StageCoord(MyFND.Walls(i).Stages, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, Nothing, myFoundation.Walls, MyFND.Walls(i).TieRods)
 
             End If
             If MyFND.Walls(0).MyWall.UseRT_Wall Then
-                WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(0).Stages, MyFND.Walls(0).nvl, MyFND.Walls(0).MyWall)
+                WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(0).Stages, MyFND.Walls(0).TieRods, MyFND.Walls(0).MyWall)
                 If MyFND.UseRightWall Then
                     For j = 0 To MyFND.GetNumberOfStages()
                         Copy_Surface(MyFND.Walls(0).Stages(j).RightSurface, MyFND.Walls(1).Stages(j).LeftSurface)
@@ -393,7 +393,7 @@ Partial Module StageArrayUtils
             If MyFND.GetNumberOfWalls > 0 Then
                 For i = 1 To MyFND.GetNumberOfWalls()
                     If MyFND.Walls(i).MyWall.UseRT_Wall Then
-                        WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(i).Stages, MyFND.Walls(i).nvl, MyFND.Walls(i).MyWall)
+                        WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(i).Stages, MyFND.Walls(i).TieRods, MyFND.Walls(i).MyWall)
                         For j = 0 To MyFND.GetNumberOfStages()
                             Copy_Surface(MyFND.Walls(i).Stages(j).LeftSurface, MyFND.Walls(i - 1).Stages(j).RightSurface)
                         Next

@@ -554,8 +554,8 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).nvl.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).nvl.Piles.Count > 0) Then
-                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).nvl.ReturnMaxPileCheck())
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheck())
                             End If
                         Next
 
@@ -601,8 +601,8 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).nvl.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).nvl.Piles.Count > 0) Then
-                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).nvl.ReturnMaxPileCheckSTR())
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheckSTR())
                             End If
                         Next
 
@@ -652,8 +652,8 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).nvl.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).nvl.Piles.Count > 0) Then
-                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).nvl.ReturnMaxPileCheckGEO())
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                                MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheckGEO())
                             End If
                         Next
 

@@ -215,8 +215,8 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).nvl.GeneralType = 3 And MySoil.Walls(Jsa).nvl.bg.Count > 0 Then
-                                pil = Math.Max(pil, MySoil.Walls(Jsa).nvl.ReturnMaxPileCheck)
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                                pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheck)
                             End If
                         End If
                         If pil >= 0.0F Then
@@ -250,8 +250,8 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).nvl.GeneralType = 3 And MySoil.Walls(Jsa).nvl.bg.Count > 0 Then
-                                pil = Math.Max(pil, MySoil.Walls(Jsa).nvl.ReturnMaxPileCheckSTR)
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                                pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheckSTR)
                             End If
                         End If
                         If pil >= 0.0F Then
@@ -285,8 +285,8 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).nvl.GeneralType = 3 And MySoil.Walls(Jsa).nvl.bg.Count > 0 Then
-                                pil = Math.Max(pil, MySoil.Walls(Jsa).nvl.ReturnMaxPileCheckGEO)
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                                pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheckGEO)
                             End If
                         End If
                         If pil >= 0.0F Then

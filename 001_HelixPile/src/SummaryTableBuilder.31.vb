@@ -10,7 +10,7 @@ Partial Module SummaryTableBuilder
         Dim sMessage As String = ""
         If vI(j).Walls(i).MyWall.UseRT_Wall = True Then
             If DoNotFixToCriteria = True Then
-                If vI(j).Walls(i).nvl.Type = pe.enumDiaphragmType.PanelElement Then
+                If vI(j).Walls(i).TieRods.Type = pe.enumDiaphragmType.PanelElement Then
                     sMessage = "Redesign flag is set off for this wall element. Do you wish to turn it back on?"
                     Dim Res As Microsoft.VisualBasic.MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo, Title:=UnitConversions.AppTitle & p(738))
                     If Res = 6 Then
@@ -74,7 +74,7 @@ Partial Module SummaryTableBuilder
         If vI(j).Walls(i).MyWall.UseRT_Wall = True Then
             HasRConcrete = True
         End If
-        If vI(j).Walls(i).nvl.Type <> pe.enumDiaphragmType.PanelElement Then
+        If vI(j).Walls(i).TieRods.Type <> pe.enumDiaphragmType.PanelElement Then
             If HasRConcrete = True Then
                 oC.PassConcreteCodeSettings(SlabDesign.MaterialCodes(vI(DetCriticalI2).ConcCodeIndex), vI(DetCriticalI2).ConcCodeIndex)
                 Dim Forcingall_bar_sizes_equal_boolean As Boolean = vI(DetCriticalI2).AnalysisSettings.IgnoreMinColumnReinforcement
@@ -83,13 +83,13 @@ Partial Module SummaryTableBuilder
                 DetCriticalP(0) = New BeamLoadFunctions.BeamLoad
                 DetCriticalP(1) = New BeamLoadFunctions.BeamLoad
                 If vI(DetCriticalI2).Walls(DetCriticalS2).MyWall.UseRT_Wall = True Then
-                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                 Else
                     RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), DetCriticalMx, DetCriticalMp, DetCriticalPx, DetCriticalPp, DetCriticaljjV, DetCriticalNodeX, DetCriticalSV, DetCriticalStageX, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
                 End If
                 If vI(DetCriticalI).Walls(DetCriticalS).MyWall.UseRT_Wall = True Then
                     If DetCriticalI <> DetCriticalI2 Then
-                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).Settings, vI(DetCriticalI), vI(DetCriticalI).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).Settings, vI(DetCriticalI), vI(DetCriticalI).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                     End If
                 Else
                     RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI).Walls(DetCriticalS).Settings, vI(DetCriticalI), DetCriticalMn, DetCriticalMx, DetCriticalPn, DetCriticalPx, DetCriticalNodeX, DetCriticalIV, DetCriticalStageX, DetCriticalIIV, DetCriticalIIII, DetCriticalS, vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), ExgenInfo.GeneralInfo)

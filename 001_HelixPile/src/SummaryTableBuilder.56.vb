@@ -320,18 +320,18 @@ Partial Module SummaryTableBuilder
                                         OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.WallTopEL
                                         OUT_BreakWater.Walls(0).MyWall.L = BWproperties.Wall_Height
                                         OUT_BreakWater.Walls(0).MyWall.MyRT_WallIndex = myGlobe.cb.Count - 1
-                                        WallStressCalculator.Copy_RT_Wall(rtWall, OUT_BreakWater.Walls(0).nvl)
-                                        WallStressCalculator.Set_RT_WallPath(OUT_BreakWater.Walls(0).nvl, OUT_BreakWater.Walls(0).MyWall, OUT_BreakWater.ProjectInfo, myGlobe)
+                                        WallStressCalculator.Copy_RT_Wall(rtWall, OUT_BreakWater.Walls(0).TieRods)
+                                        WallStressCalculator.Set_RT_WallPath(OUT_BreakWater.Walls(0).TieRods, OUT_BreakWater.Walls(0).MyWall, OUT_BreakWater.ProjectInfo, myGlobe)
                                     Else
                                         Dim rtWall As New WallStressCalculator.WallData
                                         Dim indx As Integer = Math.Min(myGlobe.cb.Count - 1, BWproperties.RT_WallIndex)
-                                        WallStressCalculator.Copy_RT_Wall(myGlobe.cb(indx), OUT_BreakWater.Walls(0).nvl)
+                                        WallStressCalculator.Copy_RT_Wall(myGlobe.cb(indx), OUT_BreakWater.Walls(0).TieRods)
 
                                         OUT_BreakWater.Walls(0).MyWall.UseRT_Wall = True
                                         OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.WallTopEL
                                         OUT_BreakWater.Walls(0).MyWall.L = rtWall.WallHeight
                                         OUT_BreakWater.Walls(0).MyWall.MyRT_WallIndex = indx
-                                        WallStressCalculator.Set_RT_WallPath(OUT_BreakWater.Walls(0).nvl, OUT_BreakWater.Walls(0).MyWall, OUT_BreakWater.ProjectInfo, myGlobe)
+                                        WallStressCalculator.Set_RT_WallPath(OUT_BreakWater.Walls(0).TieRods, OUT_BreakWater.Walls(0).MyWall, OUT_BreakWater.ProjectInfo, myGlobe)
                                     End If
                                 End If
 

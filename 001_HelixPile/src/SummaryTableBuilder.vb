@@ -189,9 +189,9 @@ smr1:
                 Try
                     For y = 1 To _SD.GetNumberOfWalls()
                         If _SD.UseRT_Wall(y) Then
-                            If _SD.Walls(y).nvl.GeneralType = enmWallTypeNVL.Pile Then
-                                If _SD.Walls(y).nvl.bg.Count > 1 Then
-                                    If _SD.Walls(y).nvl.ReturnMaxPileCheck() >= Epsilon Then
+                            If _SD.Walls(y).TieRods.GeneralType = enmWallTypeNVL.Pile Then
+                                If _SD.Walls(y).TieRods.bg.Count > 1 Then
+                                    If _SD.Walls(y).TieRods.ReturnMaxPileCheck() >= Epsilon Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -210,7 +210,7 @@ smr1:
                 For k = 1 To x
                     For j = 1 To _SD.GetNumberOfWalls()
                         Dim ntest As Boolean = False
-                        If _SD.UseRT_Wall(j) And _SD.Walls(j).nvl.GeneralType = enmWallTypeNVL.Pile Then
+                        If _SD.UseRT_Wall(j) And _SD.Walls(j).TieRods.GeneralType = enmWallTypeNVL.Pile Then
                             ntest = True
                         End If
                         If ntest = False Then

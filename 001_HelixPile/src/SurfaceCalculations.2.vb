@@ -475,7 +475,7 @@ Partial Module SurfaceCalculations
         If Not theProject.Walls(iw).MyWall.UseRT_Wall Then
             Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, ElementsX, False)
         Else
-            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, theProject.Walls(iw).nvl, ElementsX)
+            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, theProject.Walls(iw).TieRods, ElementsX)
         End If
     End Function
 

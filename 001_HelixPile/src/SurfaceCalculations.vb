@@ -463,7 +463,7 @@ Partial Module SurfaceCalculations
                     SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                 Else
                     If theProject.Walls(ist).Stages(it).fa Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
                     Else 'must go to the end to find out where S(it).fa becomes false
                         SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                     End If
@@ -482,7 +482,7 @@ Partial Module SurfaceCalculations
                         SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                     Else
                         If theProject.Walls(ist).Stages(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
                             SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                         End If
@@ -504,7 +504,7 @@ Partial Module SurfaceCalculations
 
                     Else
                         If theProject.Walls(ist).Stages(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
                             SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                         End If

@@ -236,7 +236,7 @@ Partial Module WallDesign
 
         shearFactor = factor
         shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
-        WallStressCalculator.Vcapacity_RetainingWall(section, Vallow, stage, unitSystem, design, design.Walls(wallIndex).nvl, SlabDesign.MaterialCodes(design.ConcCodeIndex), project)
+        WallStressCalculator.Vcapacity_RetainingWall(section, Vallow, stage, unitSystem, design, design.Walls(wallIndex).TieRods, SlabDesign.MaterialCodes(design.ConcCodeIndex), project)
 
         If applyFactor = True Then
             If shearFactor <> BinaryResources.GetDouble(9) Then

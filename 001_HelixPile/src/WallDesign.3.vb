@@ -150,12 +150,12 @@ Partial Module WallDesign
                 Case ProjectInfo.RetainingWall
                     Dim M As Double = Phi
                     M = FS_Wall_Moment_GFRP(MyWall, M, IsServiceCase)
-                    Dim iE As Integer = p.Walls(iRetainig).nvl.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
-                    If p.Walls(iRetainig).nvl.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
-                        WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).nvl, iE)
+                    Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
+                    If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
+                        WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
                         WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
                     End If
-                    WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).nvl, MyWall)
+                    WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)
                     If Not UseWallAxial OrElse M = BinaryResources.GetDouble(9) Then GoTo L0
                     Mcap_DIVIDE(j, TotalLoadCases, M, BinaryResources.GetInt(0) <> 0, p2)
                 Case ProjectInfo.CombinedSheetWall
@@ -198,13 +198,13 @@ Partial Module WallDesign
         Else 'ΑΝΤΙΣΤΗΡΙΞΗ
             Dim M As Double = Phi
             M = FS_Wall_Moment_GFRP(MyWall, M, IsServiceCase)
-            Dim iE As Integer = p.Walls(iRetainig).nvl.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
-            If p.Walls(iRetainig).nvl.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
-                WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).nvl, iE)
+            Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
+            If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
+                WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
                 WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
             End If
 
-            WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).nvl, MyWall)
+            WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)
             If Not UseWallAxial OrElse M = BinaryResources.GetDouble(9) Then GoTo L0
             Mcap_DIVIDE(j, TotalLoadCases, M, BinaryResources.GetInt(0) <> 0, p2)
         End If

@@ -42,16 +42,16 @@ Module WallOptimizers
                 RotationFactors = New List(Of SegmentGeometry.StageResult)
                 CopeFactors = New List(Of SegmentGeometry.StageResult)
                 Dim nst As Integer = cs.GetNumberOfStages
-                For ib = 0 To cs.Walls(nux).nvl.Anchors.GetUpperBound(0)
+                For ib = 0 To cs.Walls(nux).TieRods.Anchors.GetUpperBound(0)
                     Dim d1l As SegmentGeometry.StageResult
                     d1l = New SegmentGeometry.StageResult()
-                    d1l.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, False)
-                    d1l.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, False)
+                    d1l.SlopeA = cs.Walls(nux).TieRods.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, False)
+                    d1l.FsSlide = cs.Walls(nux).TieRods.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, False)
                     RotationFactors.Add(d1l)
                     Dim d1u As SegmentGeometry.StageResult
                     d1u = New SegmentGeometry.StageResult()
-                    d1u.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, True)
-                    d1u.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, True)
+                    d1u.SlopeA = cs.Walls(nux).TieRods.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, True)
+                    d1u.FsSlide = cs.Walls(nux).TieRods.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, True)
                     CopeFactors.Add(d1u)
                 Next
             End Sub
@@ -80,12 +80,12 @@ Module WallOptimizers
             Dim dRTw As WallStressCalculator.WallData = rts.cb(cc1.Walls(nux).MyWall.MyRT_WallIndex)
             WallStressCalculator.Copy_RT_Wall(rts.cb(cc1.Walls(nux).MyWall.MyRT_WallIndex), rRT)
             For i = 0 To rod3.Elevations.Count - 1
-                cc1.Walls(nux).nvl.Blocks(i).Width = rod3.Elevations(i)
-                cc1.Walls(nux).nvl.Blocks(i).Btop = rod3.Elevations(i) + rRT.Blocks(i).Btop - rRT.Blocks(i).Width
-                dRTw.Blocks(i).Width = cc1.Walls(nux).nvl.Blocks(i).Width
-                dRTw.Blocks(i).Btop = cc1.Walls(nux).nvl.Blocks(i).Btop
+                cc1.Walls(nux).TieRods.Blocks(i).Width = rod3.Elevations(i)
+                cc1.Walls(nux).TieRods.Blocks(i).Btop = rod3.Elevations(i) + rRT.Blocks(i).Btop - rRT.Blocks(i).Width
+                dRTw.Blocks(i).Width = cc1.Walls(nux).TieRods.Blocks(i).Width
+                dRTw.Blocks(i).Btop = cc1.Walls(nux).TieRods.Blocks(i).Btop
             Next
-            WallStressCalculator.Set_RT_WallPath(cc1.Walls(nux).nvl, cc1.Walls(nux).MyWall, cc1.ProjectInfo, rts)
+            WallStressCalculator.Set_RT_WallPath(cc1.Walls(nux).TieRods, cc1.Walls(nux).MyWall, cc1.ProjectInfo, rts)
             StageArrayUtils.Recheck_Stages(cc1.ProjectInfo, cc1, rts)
             Dim ncm As Integer = 0
             SoilSpringSetup.MseCalculator.CalculateALLnew(rts, Nothing, cc1, Nothing, Nothing, l, Nothing, ncm, Nothing, False, False, False)
@@ -401,7 +401,7 @@ Module WallOptimizers
                 If bt < rr1 Then obj = rr2
 
                 Dim obj2 = rts.DesignSections(obj).Clone(rts)
-                Dim rrt = obj2.Walls(nux).nvl
+                Dim rrt = obj2.Walls(nux).TieRods
                 If rrt.Type = BinaryResources.GetInt(25) Then BlockWallOptimizerRoutine(rrt, obj2, obj, nux, rts)
             End If
         End Sub
@@ -469,8 +469,8 @@ Module WallOptimizers
                         rts.cb(wi).Blocks(ib).Width += rv
                     Next
                     WallStressCalculator.Set_RT_WallPath(rts.cb(wi), rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
-                    WallStressCalculator.Copy_RT_Wall(rts.cb(wi), rts.DesignSections(nss).Walls(nax).nvl)
-                    WallStressCalculator.Set_RT_WallPath(cs.Walls(nax).nvl, rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
+                    WallStressCalculator.Copy_RT_Wall(rts.cb(wi), rts.DesignSections(nss).Walls(nax).TieRods)
+                    WallStressCalculator.Set_RT_WallPath(cs.Walls(nax).TieRods, rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
                     StageArrayUtils.Recheck_Stages(rts.DesignSections(nss).ProjectInfo, rts.DesignSections(nss), rts)
                     StageArrayUtils.Recheck_StagesAndItems(rts.DesignSections(nss), nax, rts)
                     rts.DesignSections(nss).RecheckSurfacesAndItems(rts)

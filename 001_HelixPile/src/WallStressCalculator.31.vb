@@ -229,7 +229,7 @@ Partial Module WallStressCalculator
                                 Next
 
                                 If K.Walls(t).MyWall.UseRT_Wall Then
-                                    a3 = Set_RT_Wall_ResultScale(B, K.Walls(t).nvl, K.Walls(t).Stages(B), D, J, _Min, RightWall, CXOX, ISIPUNY)
+                                    a3 = Set_RT_Wall_ResultScale(B, K.Walls(t).TieRods, K.Walls(t).Stages(B), D, J, _Min, RightWall, CXOX, ISIPUNY)
                                     a3 = Math.Abs(a3)
                                     _Max = -_Min
                                 End If
@@ -272,7 +272,7 @@ Partial Module WallStressCalculator
                                     _Max = Math.Min(zm1, _Max)
 
                                     If UnitConversions.ForceRecalc = True Then
-                                        If K.Walls(t).nvl.Type <> WallNVLType._mesh_based Then
+                                        If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
                                             _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.d(Y, B) / K.Walls(t).Settings.S)))
                                             _Min = Math.Max(zm1, _Min)
                                             _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.e(Y, B) / K.Walls(t).Settings.S)))
@@ -331,7 +331,7 @@ Partial Module WallStressCalculator
                                 End If
 
                                 If UnitConversions.UseLiveUpdate = True Then
-                                    If K.Walls(t).nvl.Type <> WallNVLType._mesh_based Then
+                                    If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
                                         For Y = 0 To K.Walls(t).Settings.RES.f.GetUpperBound(0)
                                             If Not Double.IsNaN(K.Walls(t).Settings.RES.f(Y, B)) Then
                                                 _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.f(Y, B) / K.Walls(t).Settings.S)))

@@ -8,7 +8,7 @@ Partial Module WallStressCalculator
         Dim myWalls As New List(Of Integer)
         For ifnd = BinaryResources.GetInt(1) To hw.GetNumberOfWalls
             If hw.UseRT_Wall(ifnd) Then
-                With hw.Walls(ifnd).nvl
+                With hw.Walls(ifnd).TieRods
                     If .Type = BinaryResources.GetInt(25) Then GoTo generateExcel
 
                     If .useUserPTS Then GoTo generateExcel
@@ -48,7 +48,7 @@ Partial Module WallStressCalculator
 
         For Each iWall In myWalls
             cc = cc + BinaryResources.GetInt(0)
-            With hw.Walls(iWall).nvl
+            With hw.Walls(iWall).TieRods
                 res(BinaryResources.GetInt(1), cc) = hw.Walls(iWall).MyWall.Name
                 res(BinaryResources.GetInt(0), cc) = Math.Round(GeometryHelpers.Array_FindMaxABS(.ActiveForces), projInfo.Flags)
                 res(BinaryResources.GetInt(3), cc) = Math.Round(GeometryHelpers.Array_FindMaxABS(.Moments), projInfo.Flags)
