@@ -98,7 +98,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         ExamineAllLinks(oMySection, Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -112,7 +112,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         ExamineAllLinks(oMySection, Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -123,7 +123,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         ExamineAllLinks(oMySection, Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -134,7 +134,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         ExamineAllLinks(oMySection, Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -146,7 +146,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         ExamineAllLinks(oMySection, Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -169,7 +169,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
-            AppState.IsCalculated = False
+            UnitConversions.IsCalculated = False
             ExamineAllLinks(oMySection, Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
@@ -182,7 +182,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
-            AppState.IsCalculated = False
+            UnitConversions.IsCalculated = False
             ExamineAllLinks(oMySection, Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
