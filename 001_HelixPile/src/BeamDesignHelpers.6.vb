@@ -98,8 +98,8 @@ Partial Module BeamDesignHelpers
       Dim W As Double = 0
       Select Case Beam.Type
         Case 1
-          W = Beam.SL.A * Mycivil4.Concrete(Beam.ConcMatIndex).UnitWeight * CurProject.Span ^ 2
-          Beam.SL.W = W
+          W = Beam.SL.Area * Mycivil4.Concrete(Beam.ConcMatIndex).UnitWeight * CurProject.Span ^ 2
+          Beam.SL.Weight = W
         Case 0
           If Beam.Type = 1 Then
             If Beam.Type <> BinaryResources.GetInt(2) Then
@@ -150,7 +150,7 @@ Partial Module BeamDesignHelpers
       For i = 0 To LoadFactors.GetUpperBound(0)
         'Set load factor
         Me.AxialValues(i) = LoadFactors(i)
-        If curproject.Walls(0).S(i).im = 1 Then
+        If curproject.Walls(0).Stages(i).im = 1 Then
           StageFlags(i) = True
         End If
       Next

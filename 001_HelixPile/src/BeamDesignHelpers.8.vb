@@ -24,8 +24,8 @@ Partial Module BeamDesignHelpers
                         BM_Bf = BeamList(Index).BM.bf
                         BM_D = BeamList(Index).BM.D
                     ElseIf BeamList(Index).Type = 1 Then
-                        BM_Bf = BeamList(Index).SL.Bf
-                        BM_D = BeamList(Index).SL.H
+                        BM_Bf = BeamList(Index).SL.FlangeWidth
+                        BM_D = BeamList(Index).SL.Height
                     End If
                 Case 2
                     BM_Bf = ChannelSectionsB(Index).Breadth
@@ -65,11 +65,11 @@ Partial Module BeamDesignHelpers
                     End If
                 Case 2
             End Select
-            Dim tmpWL As GraphDrawing2.DataPoint = st.Walls(0).S(stageindex).b(0)
+            Dim tmpWL As GraphDrawing2.DataPoint = st.Walls(0).Stages(stageindex).b(0)
             Dim tmpWR As GraphDrawing2.DataPoint
             Dim xOB As Double
             If st.UseRightWall Then
-                tmpWR = st.Walls(1).S(stageindex).b(0)
+                tmpWR = st.Walls(1).Stages(stageindex).b(0)
             End If
             xOB = st.Walls(Wallindex).MyWall.X
             If st.Supports2(Supportindex).IsSlave Then

@@ -255,7 +255,7 @@ Partial Module BoreholeImport
                     d.Anchors3 = New List(Of CylinderDrawings.PileRenderer)
                     Dim nwalls As Integer = d.GetNumberOfWalls
                     For iww As Integer = 0 To nwalls
-                        d.Walls(iww).c.g = 5
+                        d.Walls(iww).GroundWater.g = 5
                     Next
                     d.Anchors3.Add(nsec)
 
@@ -445,7 +445,7 @@ Partial Module BoreholeImport
             End If
             If bbb Then
                 Dim tts As New CircularConcreteSection("here" & CountryLookup.NonHelicalSections.Count)
-                tts.WizardInput(290, 21, CountryLookup.Rebars(2).Ast, 19, CountryLookup.Rebars(2).Name, 0, 0)
+                tts.WizardInput(290, 21, CountryLookup.Rebars(2).SteelArea, 19, CountryLookup.Rebars(2).Name, 0, 0)
                 tts.ParametrizationConcreteSection()
                 tts.Name = GeometryHelpers.ConfigTextTwo & "_DEFAULT"
                 ee.NonHelicalSections.Add(tts)

@@ -53,13 +53,13 @@ Partial Module CalculationModule
             Dim ExWidthNew = Math.Abs(FormData.NumericValues(0))
             If ExWidthNew = BinaryResources.GetDouble(8) Then Exit Sub
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim LastWallIndex = CurDS.GetNumberOfWalls
             Dim LastStageIndex = CurDS.GetNumberOfStages
             If LastWallIndex = 0 Then
-                Dim WallStageLeftEL = CurDS.Walls(0).S(LastStageIndex).GetSurfaceELleft
-                Dim WallStageRightEL = CurDS.Walls(0).S(LastStageIndex).GetSurfaceELright
+                Dim WallStageLeftEL = CurDS.Walls(0).Stages(LastStageIndex).GetSurfaceELleft
+                Dim WallStageRightEL = CurDS.Walls(0).Stages(LastStageIndex).GetSurfaceELright
                 Dim ExcavationFlag = -1
 
                 If WallStageRightEL > WallStageLeftEL Then
@@ -69,7 +69,7 @@ Partial Module CalculationModule
                     CurDS.ProjectInfo.Left = CurDS.Walls(0).MyWall.X - ExWidthNew
                     CurDS.Geometry.Left = CurDS.ProjectInfo.Left
                 ElseIf ExcavationFlag = 1 Then
-                    CurDS.ProjectInfo.Right = CurDS.Walls(0).S(LastStageIndex).b(0).X + ExWidthNew
+                    CurDS.ProjectInfo.Right = CurDS.Walls(0).Stages(LastStageIndex).b(0).X + ExWidthNew
                     CurDS.Geometry.Right = CurDS.ProjectInfo.Right
                 End If
 
@@ -106,7 +106,7 @@ Partial Module CalculationModule
 
             If WLNew = BinaryResources.GetDouble(8) Then Exit Sub
 
-            Dim MyDSparent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSparent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSparent)
             Dim NumberOfWalls = CurDS.GetNumberOfWalls
 
@@ -132,7 +132,7 @@ Partial Module CalculationModule
         End Sub
         Sub ChangeWallSpacing(ByRef NumDSinMainFm As Integer, ByRef WhatWall As Integer, ByRef SharedMainFile As CountryLookup.ProjectModel, ByRef FormData As VoiceCommands.ReasonData)
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim WLoop = Math.Max(WhatWall, 0)
             If WLoop <= CurDS.GetNumberOfWalls Then
@@ -223,7 +223,7 @@ Partial Module CalculationModule
                                     If ChangeTop Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RStop.GetUpperBound(0)
-                                                di.RStop(k1).R = NewBarDia
+                                                di.RStop(k1).Bar = NewBarDia
                                             Next
                                         Next
                                     End If
@@ -231,7 +231,7 @@ Partial Module CalculationModule
                                     If ChangeBottom Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RSbot.GetUpperBound(0)
-                                                di.RSbot(k1).R = NewBarDia
+                                                di.RSbot(k1).Bar = NewBarDia
                                             Next
                                         Next
                                     End If
@@ -245,7 +245,7 @@ Partial Module CalculationModule
                                     If ChangeTop Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RStop.GetUpperBound(0)
-                                                di.RStop(k1).N = NewBarAmount
+                                                di.RStop(k1).Position2 = NewBarAmount
                                             Next
                                         Next
                                     End If
@@ -253,7 +253,7 @@ Partial Module CalculationModule
                                     If ChangeBottom Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RSbot.GetUpperBound(0)
-                                                di.RSbot(k1).N = NewBarAmount
+                                                di.RSbot(k1).Position2 = NewBarAmount
                                             Next
                                         Next
                                     End If
@@ -268,7 +268,7 @@ Partial Module CalculationModule
         End Sub
 
         Sub ChangeInitialModelElevation(ByRef NumDSinMainFm As Integer, ByRef SharedMainFile As CountryLookup.ProjectModel, ByRef FormData As VoiceCommands.ReasonData)
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim WL = FormData.NumericValues(0)
 
@@ -296,7 +296,7 @@ Partial Module CalculationModule
 
             If SpacNew <= BinaryResources.GetDouble(8) Then Exit Sub 'IF No Spacing Changed then DO NOT PROCEED
 
-            Dim MyDSParent = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyDSParent = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim CurDS As SummaryTableBuilder.DesignSection = SharedMainFile.DesignSections(MyDSParent)
             Dim NumberOfWalls = CurDS.GetNumberOfWalls
 
@@ -382,14 +382,14 @@ Partial Module CalculationModule
                 For Each CurDS In SharedMainFile.DesignSections
                     Dim NumOfWalls = CurDS.GetNumberOfWalls
                     For q1 = 0 To NumOfWalls
-                        CurDS.Walls(q1).c.g = neaDensity
+                        CurDS.Walls(q1).GroundWater.g = neaDensity
                     Next
                 Next
             End If
         End Sub
 
         Public Shared Sub SetNoWallToDesignSection(ByRef NumDSinMainFm As Integer, ByRef FlagForNoWall As Boolean, ByRef SharedMainFile As CountryLookup.ProjectModel)
-            Dim MyParentIndx = SummaryTableBuilder.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
+            Dim MyParentIndx = MOD_DesignSection.GetMyDSparent(SharedMainFile.DesignSections, NumDSinMainFm)
             Dim HoldValue As List(Of Integer) = SummaryTableBuilder.DesignSection.ListOfLinkedDS(SharedMainFile.DesignSections, MyParentIndx)
 
             For Each J In HoldValue

@@ -161,22 +161,22 @@ Partial Module CalculationModule
             SummaryTableBuilder.ActivateSupportForStages(su_syz_s(n), False, True, stageIndex, k, k)
             'add pile section
             su_syz_s(n).Footing = New FootingModule.FootingPile
-            su_syz_s(n).Footing.Element.oen.Name = GetCaption("PILES No") & CStr((n + 1))
-            su_syz_s(n).Footing.Element.oen.Type = 0
-            su_syz_s(n).Footing.Element.oen.GeneralType = 1
-            su_syz_s(n).Footing.Element.oen.Angle = su_syz_s(n).Angle
-            su_syz_s(n).Footing.Element.oen.X = su_syz_s(n).BaseOffset
-            su_syz_s(n).Footing.Element.oen.Z = su_syz_s(n).Elevation
-            su_syz_s(n).Footing.Element.oen.Angle = su_syz_s(n).Angle
+            su_syz_s(n).Footing.Element.Pile.Name = GetCaption("PILES No") & CStr((n + 1))
+            su_syz_s(n).Footing.Element.Pile.Type = 0
+            su_syz_s(n).Footing.Element.Pile.GeneralType = 1
+            su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
+            su_syz_s(n).Footing.Element.Pile.X = su_syz_s(n).BaseOffset
+            su_syz_s(n).Footing.Element.Pile.Z = su_syz_s(n).Elevation
+            su_syz_s(n).Footing.Element.Pile.Angle = su_syz_s(n).Angle
             su_syz_s(n).Type = elmPileL2
-            su_syz_s(n).Footing.Element.oen.PileInstallMethod = 0
+            su_syz_s(n).Footing.Element.Pile.PileInstallMethod = 0
             'in order to transfer values to others parameters
             Dim Ltotal As Double
             Ltotal = su_syz_s(n).Lfree + su_syz_s(n).Lfix
             Dim Length As New HelixPile.Lsection(Ltotal, 1)
-            su_syz_s(n).Footing.Element.oen.Lfree = su_syz_s(n).Lfree
-            su_syz_s(n).Footing.Element.oen.Lfix = su_syz_s(n).Lfix
-            su_syz_s(n).Footing.Element.oen.Li.Add(Length)
+            su_syz_s(n).Footing.Element.Pile.Lfree = su_syz_s(n).Lfree
+            su_syz_s(n).Footing.Element.Pile.Lfix = su_syz_s(n).Lfix
+            su_syz_s(n).Footing.Element.Pile.Li.Add(Length)
             su_syz_s(n).Footing.ResetDetailedSection(pr)
             'to change section
             su_syz_s(n).Type = elmPileL2
@@ -220,14 +220,14 @@ Partial Module CalculationModule
                 Case 0
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(1).S(1).b(1).X
+                            Rx = pr.Walls(1).Stages(1).b(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(1).MyWall.X
                     End Select
                 Case 1
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(0).S(1).b(1).X
+                            Rx = pr.Walls(0).Stages(1).b(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(0).MyWall.X
                     End Select
@@ -315,9 +315,9 @@ Partial Module CalculationModule
             Ry = he
             Select Case Ri
                 Case DRIVeLeftSide
-                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).S(1).b(1).X) * 0.5
+                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).Stages(1).b(1).X) * 0.5
                 Case DRIVeRightSide
-                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).S(1).b(1).X) * 0.5
+                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).Stages(1).b(1).X) * 0.5
             End Select
             nlsT = side
             AddNewFixity(fo, pr.Supports2, dist, Ry, supp, stageIndex, nlsT, pr)
@@ -456,8 +456,8 @@ Partial Module CalculationModule
             SummaryTableBuilder.ActivateSupportForStages(su_syz_s(n), False, True, supp, k, k)
             'end supports adjustments
             SummaryTableBuilder.SetSupportEndFix(su_syz_s(n), True, True, 1, k, k)
-            SummaryTableBuilder.Recheck_SupportCoord(su_syz_s(n), filenew.Walls(1).S, filenew, RefFoundations)
-            StageArrayUtils.Recheck_SupportLengths(filenew.Supports2, filenew.Walls(1).S, filenew.ProjectInfo, filenew, RefFoundations)
+            SummaryTableBuilder.Recheck_SupportCoord(su_syz_s(n), filenew.Walls(1).Stages, filenew, RefFoundations)
+            StageArrayUtils.Recheck_SupportLengths(filenew.Supports2, filenew.Walls(1).Stages, filenew.ProjectInfo, filenew, RefFoundations)
             su_syz_s(n).IsConnectedToHeelBlock = True
             su_syz_s(n).HeelBlockConnectionIndex = -1
         End Sub

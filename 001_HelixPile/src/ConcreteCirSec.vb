@@ -109,17 +109,17 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             Dim FI As Single
             For i As Integer = 1 To n
-                Ej = PositionedBeams(i - 1).BM.E
-                Ix = PositionedBeams(i - 1).BM.Ixx
-                Iy = PositionedBeams(i - 1).BM.Iyy
+                Ej = PositionedBeams(i - 1).SteelSection.E
+                Ix = PositionedBeams(i - 1).SteelSection.Ixx
+                Iy = PositionedBeams(i - 1).SteelSection.Iyy
                 ' Rotation is taken in degrees and converted to radians. At 0° the rotated term
                 ' gives Ix. At 90°, cos(180°) = −1 and it gives Iy. At 45° it gives the mean
                 ' (Ix+Iy)/2.
-                FI = PositionedBeams(i - 1).BM.Rotation / 360 * Math.PI * 2
-                Aj = PositionedBeams(i - 1).BM.A
+                FI = PositionedBeams(i - 1).SteelSection.Rotation / 360 * Math.PI * 2
+                Aj = PositionedBeams(i - 1).SteelSection.A
 
                 Ieq = Ieq +
-                       (Ej / Ec * ((Ix + Iy) / 2 + (Ix - Iy) / 2 * Math.Cos(2 * FI) + Aj * PositionedBeams(i - 1).y ^ 2))
+                       (Ej / Ec * ((Ix + Iy) / 2 + (Ix - Iy) / 2 * Math.Cos(2 * FI) + Aj * PositionedBeams(i - 1).CentroidY ^ 2))
             Next
         End If
 
@@ -138,8 +138,8 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
-                    t = PositionedBeams(i - 1).BM.E
-                    Aeq = Aeq + t / Ec * PositionedBeams(i - 1).BM.A
+                    t = PositionedBeams(i - 1).SteelSection.E
+                    Aeq = Aeq + t / Ec * PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -163,7 +163,7 @@ Friend Class ConcreteCirSec
             'area of sub-beam
             NN = PositionedBeams.Count
             For i = 1 To NN
-                A = A + ModMain.Steel(0).g * PositionedBeams(i - 1).BM.A
+                A = A + ModMain.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
         ' Project3D.DesignSections(0) must exist. If water unit weight times ConvG is zero, the
@@ -182,7 +182,7 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
-                    Aeq = Aeq + PositionedBeams(i - 1).BM.A
+                    Aeq = Aeq + PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
         End If
@@ -238,8 +238,8 @@ Friend Class ConcreteCirSec
 
                     ' Type 0 beams are skipped; GenerateSection builds type 0 as an I-beam. Only
                     ' external beams can raise the reported diameter above D.
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
-                        previous = Math.Max(previous, PositionedBeams(i - 1).BM.D)
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                        previous = Math.Max(previous, PositionedBeams(i - 1).SteelSection.D)
                     End If
 
                 End If
@@ -260,8 +260,8 @@ Friend Class ConcreteCirSec
 
                 If (Not (PositionedBeams(i - 1).IsInternal)) Then
 
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
-                        previous = Math.Max(previous, PositionedBeams(i - 1).BM.D)
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                        previous = Math.Max(previous, PositionedBeams(i - 1).SteelSection.D)
                     End If
                 End If
             Next
@@ -279,10 +279,10 @@ Friend Class ConcreteCirSec
             For i As Integer = 1 To n
 
                 If (Not (PositionedBeams(i - 1).IsInternal)) Then
-                    If PositionedBeams(i - 1).BM.Type <> 0 Then
+                    If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                         ' The result is the larger of πD and each external, non-type-0 beam
                         ' perimeter, not their sum. D=50 alone gives ≈157.1.
-                        previous = Math.Max(previous, steelBeamPerimeter(PositionedBeams(i - 1).BM))
+                        previous = Math.Max(previous, steelBeamPerimeter(PositionedBeams(i - 1).SteelSection))
                     End If
                 End If
             Next
@@ -528,37 +528,37 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.ConcMatIndex = ConcreteId
         SectionConcreteSection.RebarMatIndex = SteelRebarId
 
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
 
         ' RStop is resized to one set here. RSbot(0) is not allocated here and must already exist
         ' in the new ConcreteSection.
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RStop(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
-        SectionConcreteSection.RStop(0).R.Name = nameLong
-        SectionConcreteSection.RStop(0).R.Ast = Along
-        SectionConcreteSection.RStop(0).N = Nlong
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Name = nameLong
+        SectionConcreteSection.RStop(0).Bar.SteelArea = Along
+        SectionConcreteSection.RStop(0).Position2 = Nlong
+        SectionConcreteSection.RStop(0).CentreCoord = hc
 
         SectionConcreteSection.RStop(0).Cclear = hcClear
 
         SectionConcreteSection.ClearanceType = ClearanceType
 
         ' The bar ring is given to the bottom set with the same values as the top set.
-        SectionConcreteSection.RSbot(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
-        SectionConcreteSection.RSbot(0).R.Name = nameLong
-        SectionConcreteSection.RSbot(0).R.Ast = Along
-        SectionConcreteSection.RSbot(0).N = Nlong
-        SectionConcreteSection.RSbot(0).C = hc
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Name = nameLong
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = Along
+        SectionConcreteSection.RSbot(0).Position2 = Nlong
+        SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
         SectionConcreteSection.Rv.Ast = Atrans
         SectionConcreteSection.Rv.Name = nameTrans
         ' Tie diameter from tie area, √(4·Atrans/π).
         SectionConcreteSection.Rv.D = Math.Sqrt((4 * Atrans) / Math.PI)
-        SectionConcreteSection.Sv = ShearSpace
+        SectionConcreteSection.ShearSpacingVertical = ShearSpace
 
-        SectionConcreteSection.Sh = sh
+        SectionConcreteSection.ShearSpacingHorizontal = sh
 
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -575,7 +575,7 @@ Friend Class ConcreteCirSec
         If hasSteelBeams Then
             Dim Mi As Integer = PositionedBeams.Count
             For i As Integer = 1 To Mi
-                SectionConcreteSection.SteelBMS.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
+                SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
             Next
         End If
         PRS.Copy(SectionConcreteSection.PRS)
@@ -588,21 +588,21 @@ Friend Class ConcreteCirSec
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
 
         Name = concretesection.Name
-        D = concretesection.H
-        hc = concretesection.RStop(0).C
+        D = concretesection.Height
+        hc = concretesection.RStop(0).CentreCoord
 
-        Along = concretesection.RStop(0).R.Ast
-        Nlong = concretesection.RStop(0).N
+        Along = concretesection.RStop(0).Bar.SteelArea
+        Nlong = concretesection.RStop(0).Position2
 
-        nameLong = concretesection.RStop(0).R.Name
+        nameLong = concretesection.RStop(0).Bar.Name
 
         Atrans = concretesection.Rv.Ast
         nameTrans = concretesection.Rv.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
 
-        ShearSpace = concretesection.Sv
-        sh = concretesection.Sh
+        ShearSpace = concretesection.ShearSpacingVertical
+        sh = concretesection.ShearSpacingHorizontal
 
         hcClear = concretesection.RStop(0).Cclear
         ClearanceType = concretesection.ClearanceType
@@ -634,11 +634,11 @@ Friend Class ConcreteCirSec
 
         hasSteelBeams = concretesection.HasSteelBeams
         If hasSteelBeams Then
-            If concretesection.SteelBMS IsNot Nothing Then
-                Dim Mi As Integer = concretesection.SteelBMS.Count
+            If concretesection.SteelBeams IsNot Nothing Then
+                Dim Mi As Integer = concretesection.SteelBeams.Count
                 For i As Integer = 1 To Mi
 
-                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
+                    PositionedBeams.Add(copyPositionedSteelBeam(concretesection.SteelBeams(i - 1)))
 
                 Next
             End If
@@ -714,10 +714,10 @@ Friend Class ConcreteCirSec
         ' If the flag is off, or every beam is type 1 or 5, the YY envelope is copied from XX
         ' instead of generated. Any other beam type forces a separate envelope at π/2.
         NSteels = True
-        If SectionConcreteSection.SteelBMS.Count > 0 Then
+        If SectionConcreteSection.SteelBeams.Count > 0 Then
             If SectionConcreteSection.HasSteelBeams Then
-                For Each SBM As PositionedSteelBeam In SectionConcreteSection.SteelBMS
-                    If SBM.BM.Type <> 1 And SBM.BM.Type <> 5 Then NSteels = False : Exit For
+                For Each SBM As PositionedSteelBeam In SectionConcreteSection.SteelBeams
+                    If SBM.SteelSection.Type <> 1 And SBM.SteelSection.Type <> 5 Then NSteels = False : Exit For
                 Next
             End If
         End If
@@ -758,11 +758,11 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         ' Re-syncs diameter and cover from the fields before handing out the section. Under
         ' UnitSystem 6 the diameter is rounded to 6 decimals.
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
 
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).CentreCoord = hc
         If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = 6 Then
-            SectionConcreteSection.H = Math.Round(SectionConcreteSection.H, 6)
+            SectionConcreteSection.Height = Math.Round(SectionConcreteSection.Height, 6)
         End If
 
         Return SectionConcreteSection
@@ -789,7 +789,7 @@ Friend Class ConcreteCirSec
         hasSteelBeams = True
         Dim bb As New PositionedSteelBeam
 
-        bb.BM = beam 'locazione della trave di acciaio
+        bb.SteelSection = beam 'locazione della trave di acciaio
         bb.IsInternal = internal
         PositionedBeams.Add(bb)
 
@@ -808,7 +808,7 @@ Friend Class ConcreteCirSec
                 Dim T As String = ""
                 Dim m As Integer = PositionedBeams.Count
                 For i As Integer = 1 To m
-                    T &= ", " & PositionedBeams(i - 1).BM.DES
+                    T &= ", " & PositionedBeams(i - 1).SteelSection.DES
                 Next
                 S = "Composite Circular Concrete"
             Else
@@ -838,7 +838,7 @@ Friend Class ConcreteCirSec
             Dim T As String = ""
             Dim m As Integer = PositionedBeams.Count
             For i As Integer = 1 To m
-                T &= ", " & PositionedBeams(i - 1).BM.DES
+                T &= ", " & PositionedBeams(i - 1).SteelSection.DES
             Next
 
             string1(0, 1) = "Composite Circular Concrete section with" & T
@@ -1204,7 +1204,7 @@ Friend Class ConcreteCirSec
             Dim nosb As Integer = PositionedBeams.Count
 
             For bten As Integer = 1 To nosb
-                Dim beam As SteelBeamXml.SteelBeamSection = PositionedBeams(bten - 1).BM
+                Dim beam As SteelBeamXml.SteelBeamSection = PositionedBeams(bten - 1).SteelSection
                 'steel 
                 Dim steelMatB As New steel01
                 steelMatB.id = materialId + 2 + bten

@@ -336,7 +336,7 @@ Partial Module CountryLookup
             Dim childIndex As Integer
             Dim stageIndex As Integer
             SummaryTableBuilder.FindAllChildrenIndexes(children, sectionIndex, Me)
-            parentIndex = SummaryTableBuilder.GetMyDSparent(DesignSections, sectionIndex)
+            parentIndex = MOD_DesignSection.GetMyDSparent(DesignSections, sectionIndex)
             SummaryTableBuilder.ResetCalculatedDesignSectionSlope(DesignSections(sectionIndex))
             If children IsNot Nothing Then
                 For i As Integer = 0 To children.GetUpperBound(0)
@@ -354,7 +354,7 @@ Partial Module CountryLookup
                         If DesignSections(parentIndex).GetNumberOfWalls() > 0 Then
                             For wallIndex As Integer = 1 To DesignSections(parentIndex).GetNumberOfWalls()
                                 For stageIndex = 0 To DesignSections(parentIndex).GetNumberOfStages()
-                                    DesignSections(childIndex).Walls(wallIndex).S(stageIndex).g = DesignSections(parentIndex).Walls(wallIndex).S(stageIndex).g
+                                    DesignSections(childIndex).Walls(wallIndex).Stages(stageIndex).g = DesignSections(parentIndex).Walls(wallIndex).Stages(stageIndex).g
                                 Next
                             Next
                         End If

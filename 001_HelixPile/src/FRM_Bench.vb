@@ -25,7 +25,7 @@ Public Class FRM_Bench
         InitFormLocale()
         Me.m_iSectCur1 = nSectionCur1
         Dim Bench As Double
-        Me.m_iSectCur1 = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections(), Me.m_iSectCur1)
+        Me.m_iSectCur1 = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), Me.m_iSectCur1)
 
         Me.mw = nW1
         Update_BenchForm(MyN, NumericConstants.GetDouble(88), IsLeft, MyType, nW1)
@@ -424,7 +424,7 @@ Public Class FRM_Bench
     End Sub
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Dim d As Integer
-        If AppState.IsCalculated Or CountryLookup.DesignSections(Me.m_iSectCur1).Stages(CountryLookup.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
+        If UnitConversions.IsCalculated Or CountryLookup.DesignSections(Me.m_iSectCur1).Stages(CountryLookup.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
             d = MsgBox(My.Resources.Common_Warning1, MsgBoxStyle.OkCancel, My.Resources.Common_Warning2)
             If d = MsgBoxResult.Ok Then Me.ok = True
 

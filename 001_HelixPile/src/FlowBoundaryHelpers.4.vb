@@ -240,7 +240,7 @@ Partial Module FlowBoundaryHelpers
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y1, BelowDL, D6.RES.x, SurfaceConditions, Modifier.SoilZones)
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y2, BelowDL, uc_s.RightSurface(BinaryResources.GetInt(1)).X, SurfaceConditions, Modifier.SoilZones)
                     End If
-                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).c, Deep4, fA2P_Y2)
+                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).GroundWater, Deep4, fA2P_Y2)
                 Else
                     tempBoring.CopyTo(fA2P_Y1_TEMP, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
                     tempBoring.CopyTo(fA2P_Y2, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
@@ -248,7 +248,7 @@ Partial Module FlowBoundaryHelpers
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y1_TEMP, BelowDL, D6.RES.x, SurfaceConditions, Modifier.SoilZones)
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y2, BelowDL, uc_s.RightSurface(BinaryResources.GetInt(1)).X, SurfaceConditions, Modifier.SoilZones)
                     End If
-                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1_TEMP, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).c, Deep4, fA2P_Y2)
+                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1_TEMP, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).GroundWater, Deep4, fA2P_Y2)
                 End If
             Case 2
                 Deep4?.WriteMSG("Determining water pressures from Finite Difference Flow Analysis at each wall interval")
@@ -261,13 +261,13 @@ Partial Module FlowBoundaryHelpers
                     Calculate_GWT_SoilStresses(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, MyWall, tempProject.UnitSystem,
                                                SurfaceConditions, Modifier, SoilCodes, iT)
                 ElseIf If(UseRT, 1, 0) = BinaryResources.GetInt(0) Then
-                    Solve_FiniteDifferenceFlow_RT_Wal(BelowDL, BinaryResources.GetInt(45), Modifier.Walls(BinaryResources.GetInt(1)).nvl, D6, uc_s, uc_s.WaterData, Plt,
+                    Solve_FiniteDifferenceFlow_RT_Wal(BelowDL, BinaryResources.GetInt(45), Modifier.Walls(BinaryResources.GetInt(1)).TieRods, D6, uc_s, uc_s.WaterData, Plt,
                                                       tempProject.UnitSystem, SurfaceConditions, SoilCodes, Modifier, tempBoring, bPAB_Ran, MyWall,
                                                       LineLoadLocationCorrected, iT)
 
                     Calculate_GWT_SoilStresses_RT_Wal(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, MyWall,
                                                       tempProject.UnitSystem, SurfaceConditions, Modifier,
-                                                      Modifier.Walls(BinaryResources.GetInt(1)).nvl, SoilCodes, iT)
+                                                      Modifier.Walls(BinaryResources.GetInt(1)).TieRods, SoilCodes, iT)
                 End If
                 Try
                     Calculate_GWT_SurchargeStresses(uc_s.ReferenceFactors, uc_s.WaterData, BelowDL, uc_s, tempBoring, D6,

@@ -456,7 +456,7 @@ Partial Module MOD_Footings
         Public localX As Double
         Public localY As Double
         Public localROT As Double
-        Public MyPile As New Pile
+        Public MyPile As New MOD_PileClass.Pile
         Public PileIsFixed As Boolean
         Public UserPY As New PYgroupFactors
         Public DET As New SectionAnalysis.SectionState
@@ -473,7 +473,7 @@ Partial Module MOD_Footings
             F.localY = localY
             F.localROT = localROT
             F.PileIsFixed = PileIsFixed
-            F.MyPile = New Pile
+            F.MyPile = New MOD_PileClass.Pile
             F.UserPY = New PYgroupFactors
             F.EmbedmentIntoCap = EmbedmentIntoCap
             F.UseHeaderPlate = UseHeaderPlate
@@ -527,7 +527,7 @@ Partial Module MOD_Footings
                 Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
                 Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.ScaleX, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
-                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
+                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBeams, False, x1, Y1, MyG.ScaleX, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
             End If
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.

@@ -91,7 +91,7 @@ If a(b).Walls(c).MyWall.WallType() = 0 AndAlso Not (a(b).GetWallSection(c, f).Se
             If a(jj).MyWallIndex(ii) = a(b).MyWallIndex(c) Then
                 h.Add(jj)
                 g.Add(ii)
-                Dim maxP As Double = GeometryHelpers.Array_FindMax(a(jj).Walls(ii).b.RES.cp)
+                Dim maxP As Double = GeometryHelpers.Array_FindMax(a(jj).Walls(ii).Settings.RES.cp)
                 If maxP > k Then
                     i = jj
                     j = ii
@@ -102,9 +102,9 @@ If a(b).Walls(c).MyWall.WallType() = 0 AndAlso Not (a(b).GetWallSection(c, f).Se
     Next
     If i >= 0 And j >= 0 Then
         If a(i).GetWallSection(j, f).SectionType = 1 Then
-            f.bo(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).b, f.StructuralMaterials, f.bo)
+            f.bo(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).Settings, f.StructuralMaterials, f.bo)
         ElseIf a(i).GetWallSection(j, f).SectionType = 2 Then
-            OptimizeSteelPlateLaggingThickness(e(a(i).MyWallIndex(j)), f.GeneralInfo, d, a(i).Walls(j).b)
+            OptimizeSteelPlateLaggingThickness(e(a(i).MyWallIndex(j)), f.GeneralInfo, d, a(i).Walls(j).Settings)
         End If
     End If
 End If
@@ -121,7 +121,7 @@ If a.Walls(b).MyWall.WallType() = 0 AndAlso Not (a.GetWallSection(b, e).SectionT
     For ii As Integer = 0 To a.GetNumberOfWalls()
         If a.MyWallIndex(ii) = a.MyWallIndex(b) Then
             g.Add(ii)
-            Dim maxP As Double = GeometryHelpers.Array_FindMax(a.Walls(ii).b.RES.cp)
+            Dim maxP As Double = GeometryHelpers.Array_FindMax(a.Walls(ii).Settings.RES.cp)
             If maxP > k Then
                 j = ii
                 k = maxP
@@ -132,15 +132,15 @@ If a.Walls(b).MyWall.WallType() = 0 AndAlso Not (a.GetWallSection(b, e).SectionT
         Dim SectionKind As Object = a.GetWallSection(j, e).SectionType
         If SectionKind = 1 Then
             If Not f Then
-                e.bo(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).b, e.StructuralMaterials, e.bo)
+                e.bo(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials, e.bo)
             Else
                 Dim Timber As TimberLagging = New TimberLagging("", 1, 0)
                 Timber = e.bo(d.LagIndex_Timber).Clone()
-                Timber.OptimizeThickness(e.GeneralInfo, c, a.Walls(j).b, e.StructuralMaterials)
+                Timber.OptimizeThickness(e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials)
                 d.EccentricityOffset = Timber.Thickness
             End If
         ElseIf SectionKind = 2 Then
-            OptimizeSteelPlateLaggingThickness(d, e.GeneralInfo, c, a.Walls(j).b)
+            OptimizeSteelPlateLaggingThickness(d, e.GeneralInfo, c, a.Walls(j).Settings)
         End If
     End If
 End If
@@ -178,15 +178,15 @@ For j = 0 To 2
     a(j).Section.WebThickness = U.Scale
     a(j).Section.MomentOfInertiaX = a(j).Section.FlangeWidth * a(j).Section.Height ^ 3 / 12
     a(j).Section.InertiaY = a(j).Section.FlangeWidth ^ 3 * a(j).Section.Height / 12
-    a(j).Section.RStop(0).C = 2 'concrete cover at the top layer
-    a(j).Section.RSbot(0).C = 2 'concrete cover at the bottom layer
-    a(j).Section.RStop(0).N = 2 'no. of rebars at the top layer
-    a(j).Section.RSbot(0).N = 2 'no. of rebars at the bottom layer
-    a(j).Section.RStop(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), "10S") 'rebar properties at the top layer
-    a(j).Section.RSbot(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), "10S") 'rebar properties at the bottom layer
+    a(j).Section.RStop(0).CentreCoord = 2 'concrete cover at the top layer
+    a(j).Section.RSbot(0).CentreCoord = 2 'concrete cover at the bottom layer
+    a(j).Section.RStop(0).Position2 = 2 'no. of rebars at the top layer
+    a(j).Section.RSbot(0).Position2 = 2 'no. of rebars at the bottom layer
+    a(j).Section.RStop(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "10S") 'rebar properties at the top layer
+    a(j).Section.RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "10S") 'rebar properties at the bottom layer
     a(j).Section.Weight = a(j).Section.Area * V.Concrete(0).UnitWeight * U.Span ^ 2
-    a(j).Section.RStop(0).Ast = a(j).Section.RStop(0).N * a(j).Section.RStop(0).R.SteelArea
-    a(j).Section.RSbot(0).Ast = a(j).Section.RSbot(0).N * a(j).Section.RSbot(0).R.SteelArea
+    a(j).Section.RStop(0).SteelArea = a(j).Section.RStop(0).Position2 * a(j).Section.RStop(0).Bar.SteelArea
+    a(j).Section.RSbot(0).SteelArea = a(j).Section.RSbot(0).Position2 * a(j).Section.RSbot(0).Bar.SteelArea
     a(j).Section.Fmax = Math.Round(SlabDesign.Pu_RectSlab(a(j).Section, 0, 0, 0, U.UnitSystem), 1)
     a(j).Section.Fall = Math.Round(a(j).Section.Fmax / BinaryResources.GetDouble(475), 1)
     a(j).Section.Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(a(j).Section, False, SlabDesign.MaterialCodes(V.DesignSections(0).ConcCodeIndex).Fb, U.UnitSystem), 1)
@@ -1042,10 +1042,10 @@ a.LaggingEnabled = True
 MinP = FHWA_MinSteelPercent(b.ConcreteStrength, b.SteelYieldStrength, d, c)
 MaxP = FHWA_MaxSteelPercent(b.ConcreteStrength, b.SteelYieldStrength, d, c)
 Dim AgBc As Double
-AgBc = b.FlangeWidth * (b.Height - b.RSbot(0).C)
-AsBPercent = b.RSbot(0).Ast / AgBc * 100
+AgBc = b.FlangeWidth * (b.Height - b.RSbot(0).CentreCoord)
+AsBPercent = b.RSbot(0).SteelArea / AgBc * 100
 
-a.StepLimit = b.RSbot(0).Ast
+a.StepLimit = b.RSbot(0).SteelArea
 a.MinLimit = MinP * BinaryResources.GetDouble(241) * AgBc
 a.MaxLimit = MaxP * BinaryResources.GetDouble(241) * AgBc
 a.ReportEnabled = True

@@ -11,7 +11,7 @@ Partial Public Class LayerData
         Try
             Call GetLayerSections(1)
         Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle & StringResources.Decode("", 60022))
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & StringResources.Decode("", 60022))
         End Try
 
         If Reload Then
@@ -21,7 +21,7 @@ Partial Public Class LayerData
 
                 If CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex <> Me.BoringListBox.SelectedIndex + 1 AndAlso SummaryTableBuilder.CheckDSisParent(CountryLookup.Project3D.DesignSections, _designSectionIndex) Then
 
-                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & CountryLookup.Project3D.DesignSections(_designSectionIndex).Name & "  =" & CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
+                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & CountryLookup.Project3D.DesignSections(_designSectionIndex).Name & "  =" & CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, UnitConversions.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
                         CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex = Me.BoringListBox.SelectedIndex + 1
                     End If
                 End If
@@ -29,7 +29,7 @@ Partial Public Class LayerData
 
             End Try
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
+                RP = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
                 CountryLookup.Project3D.DesignSections(RP).SPTindex = Me.SptCombo.SelectedIndex - 1
                 CountryLookup.Project3D.DesignSections(RP).SPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).SPTindex, CountryLookup.Project3D.ca.Count - 1)
 
@@ -42,7 +42,7 @@ Partial Public Class LayerData
 
             End Try
             Try
-                If (CountryLookup.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(CountryLookup.Project3D.Borings) Or CountryLookup.Project3D.DesignSections(RP).RecommendApplyFEMko(CountryLookup.Project3D.Borings)) AndAlso (CountryLookup.Project3D.DesignSections(_designSectionIndex).UseFE Or CountryLookup.Project3D.DesignSections(RP).UseFE) AndAlso Not CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
+                If (CountryLookup.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(CountryLookup.Project3D.Borings) Or CountryLookup.Project3D.DesignSections(RP).RecommendApplyFEMko(CountryLookup.Project3D.Borings)) AndAlso (CountryLookup.Project3D.DesignSections(_designSectionIndex).UseFE Or CountryLookup.Project3D.DesignSections(RP).UseFE) AndAlso Not CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, UnitConversions.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
                     CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions = True
                 End If
             Catch ex As Exception
@@ -50,7 +50,7 @@ Partial Public Class LayerData
             End Try
 
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
+                RP = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
                 CountryLookup.Project3D.DesignSections(RP).CPTindex = Me.CptCombo.SelectedIndex - 1
                 CountryLookup.Project3D.DesignSections(RP).CPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).CPTindex, CountryLookup.Project3D.bz.Count - 1)
                 For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
@@ -81,7 +81,7 @@ Partial Public Class LayerData
                 Next i
 
                 If SS <> "" Then
-                    MsgBox(SS, MsgBoxStyle.OkOnly, AppState.AppTitle & StringResources.Decode("", 59947))
+                    MsgBox(SS, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & StringResources.Decode("", 59947))
                 End If
             Catch ex As Exception
 
@@ -136,7 +136,7 @@ Partial Public Class LayerData
         Me.YCoordinateTextBox.Text = _boringList(BoringNo).Y
         Me.MaxValueBox.Text = _boringList(BoringNo).Z
         For j As Integer = 1 To kd
-            AddLDATArow(_boringList(BoringNo).Layers(j).EL, CountryLookup.Project3D.by(_boringList(BoringNo).Layers(j).a).
+            AddLDATArow(_boringList(BoringNo).Layers(j).EL, CountryLookup.Project3D.by(_boringList(BoringNo).Layers(j).SoilTypeIndex).
                         Name, _boringList(BoringNo).Layers(j).OCR, _boringList(BoringNo).Layers(j).Ko)
             _layerTable.AcceptChanges()
         Next
@@ -168,7 +168,7 @@ Partial Public Class LayerData
         Try
             For i = 1 To NumRows
                 _layerTable.BeginInit()
-                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, CountryLookup.Project3D.by(_boringList(BoreNo).Layers(i).a).
+                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, CountryLookup.Project3D.by(_boringList(BoreNo).Layers(i).SoilTypeIndex).
                             Name, _boringList(BoreNo).Layers(i).OCR, _boringList(BoreNo).Layers(i).Ko)
             Next
         Catch ex As Exception

@@ -18,7 +18,7 @@ Partial Module MOD_DesignSection
     ''' ratio scale, the assumptions and soil code tables, the legend, the axes and the title. Each
     ''' part sits in its own Try, so a failure in one still lets the others draw.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As MOD_PileClass.Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
 
         Dim GraphScaleGeneral As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
         Dim GraphScaleGeneralM As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
@@ -695,7 +695,7 @@ Partial Module MOD_DesignSection
             N = MyLay
             ' Layers are indexed from 1 to Nlayers, so slot 0 is never shifted.
             For J = 1 To N
-                B(I).MyLayers(J).EL = B(I).MyLayers(J).EL + Dz
+                B(I).Layers(J).EL = B(I).Layers(J).EL + Dz
             Next
         Next
 
@@ -711,7 +711,7 @@ Partial Module MOD_DesignSection
         N = MyLay
         ' Layers are indexed from 1 to Nlayers, so slot 0 is never shifted.
         For J = 1 To N
-            B.MyLayers(J).EL = B.MyLayers(J).EL + Dz
+            B.Layers(J).EL = B.Layers(J).EL + Dz
         Next
 
     End Sub

@@ -328,7 +328,7 @@ err1:
                 ExternalPipePath = SetCircularNodePath(Rp, offSetX, offsetY, True)
 
             ElseIf HasExternalRC = True Then
-                Rp = RC.H * 0.5 * convDX
+                Rp = RC.Height * 0.5 * convDX
                 'exteranl pipe
                 ExternalPipePath = SetCircularNodePath(Rp, offSetX, offsetY, True)
 
@@ -384,11 +384,11 @@ err1:
             ' the YY envelope is copied from XX instead of generated.
             Ismatrixarray = True
 
-            If RC.SteelBMS.Count > 0 Then
+            If RC.SteelBeams.Count > 0 Then
                 If RC.HasSteelBeams = True Then
-                    For Each BM As PositionedSteelBeam In RC.SteelBMS
-                        If BM.BM.Type <> 1 Then
-                            If BM.BM.Type <> 5 Then
+                    For Each BM As PositionedSteelBeam In RC.SteelBeams
+                        If BM.SteelSection.Type <> 1 Then
+                            If BM.SteelSection.Type <> 5 Then
                                 Ismatrixarray = False
 
                                 Exit For

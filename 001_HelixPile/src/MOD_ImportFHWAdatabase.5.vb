@@ -14,7 +14,7 @@ Imports System.Text.Json
 
 Partial Module MOD_ImportFHWAdatabase
 
-    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As Pile, ByRef b As BoringHelpers.Boring, ByRef iConc As Integer) As List(Of Object)
+    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As MOD_PileClass.Pile, ByRef b As BoringHelpers.Boring, ByRef iConc As Integer) As List(Of Object)
         Dim sections As New List(Of Object)()
         ' Plug condition 1 is the default for every type, and only SH sets it to 0. It is set
         ' before the Try so the fallback path keeps it too.
@@ -48,9 +48,9 @@ Partial Module MOD_ImportFHWAdatabase
                         ' base.
                         drillSection.Copy(drillSection2)
                         drillSection2.Name = "Expanded base " & drillSection.Name
-                        drillSection2.H = drillSection2.H * 2.75
-                        drillSection2.H = Math.Round(drillSection2.H, 3)
-                        drillSection2.A = drillSection2.ReturnGrossConcreteArea(0)
+                        drillSection2.Height = drillSection2.Height * 2.75
+                        drillSection2.Height = Math.Round(drillSection2.Height, 3)
+                        drillSection2.Area = drillSection2.ReturnGrossConcreteArea(0)
                         sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(drillSection2))
                     End If
                 Case "SP"
@@ -75,7 +75,7 @@ Partial Module MOD_ImportFHWAdatabase
                         cmpSection.SteelSecHasConc = True
                         ' The fill width is the inner diameter. Example: D 12 and tP 0.25 give
                         ' 11.5.
-                        cmpSection.H = cmpSection.SteelBMS(0).BM.D - 2 * cmpSection.SteelBMS(0).BM.tP
+                        cmpSection.Height = cmpSection.SteelBeams(0).BM.D - 2 * cmpSection.SteelBeams(0).BM.tP
                         sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(cmpSection))
                     End If
                 Case "M"
@@ -122,7 +122,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If sec.Type = 4 Then
                     ' Type 4 sections match when H, rounded to 3 decimals, equals 2.75 times the
                     ' base H. Example: base 2.0 matches 5.5.
-                    If Math.Round(sec.H, 3) = Math.Round(cbase.H * 2.75, 3) Then Return tmpindex
+                    If Math.Round(sec.Height, 3) = Math.Round(cbase.Height * 2.75, 3) Then Return tmpindex
                 End If
             Catch ex As Exception
             End Try
@@ -131,7 +131,7 @@ Partial Module MOD_ImportFHWAdatabase
     End Function
 
     Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation,
-                                          projectData As FHWAProjectData, pile As Pile, DLoffsetTOP As Double)
+                                          projectData As FHWAProjectData, pile As MOD_PileClass.Pile, DLoffsetTOP As Double)
         ' Any failure is only logged, so ds may be left partly configured.
         Try
             ' Set basic properties
@@ -140,7 +140,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.ResetStages(0)
 
             ' Initialize supports list and add foundation
-            ds.Supports = New List(Of Pile)
+            ds.Supports = New List(Of MOD_PileClass.Pile)
             ds.Supports.Add(pile)
             ds.Water.g = 10.0
 

@@ -210,7 +210,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Remove boring if multiple matches and it's a weak boring
                 If borIndexFromName.Count > 1 Then
-                    If borings(borIndexFromName(0)).MyLayers.Count <= 2 Then
+                    If borings(borIndexFromName(0)).Layers.Count <= 2 Then
                         borings.RemoveAt(borIndexFromName(0))
                         ds.BoringIndex -= 1
                         assignment.BoringIndex -= 1
@@ -432,9 +432,9 @@ Partial Module MOD_ImportFHWAdatabase
 
             sec.SteelSecHasConc = False
             Dim PosBeam As PositionedSteelBeam
-            PosBeam.BM = myBeam
-            sec.SteelBMS = New List(Of PositionedSteelBeam)
-            sec.SteelBMS.Add(PosBeam)
+            PosBeam.SteelSection = myBeam
+            sec.SteelBeams = New List(Of PositionedSteelBeam)
+            sec.SteelBeams.Add(PosBeam)
             sec.Type = cSecShape.RCcircularSection
             sec.Name = myBeam.Name
 

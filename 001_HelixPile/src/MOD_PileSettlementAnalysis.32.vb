@@ -19,9 +19,9 @@ Partial Module MOD_PileSettlementAnalysis
             ' The AS3600-2018 flag reaches ReturnDesignFyFc only for non-negative LoadType,
             ' but alpha1 below is applied for any LoadType.
             If C.IsAS3600_2018 = True AndAlso LoadType >= 0 Then IsAS3600_2018 = True
-            C.ReturnDesignFyFc(CSEC.Fc, f, CSEC.Fy, fgsteel, False, 6, IsAS3600_2018)
+            C.ReturnDesignFyFc(CSEC.ConcreteStrength, f, CSEC.SteelYieldStrength, fgsteel, False, 6, IsAS3600_2018)
             If C.IsAS3600_2018 = True Then
-                Dim myAlpha1 As Double = RCsolver.AS3600_2018_ReturnAlpha1(CSEC.Fc, MyI)
+                Dim myAlpha1 As Double = RCsolver.AS3600_2018_ReturnAlpha1(CSEC.ConcreteStrength, MyI)
                 f = f * myAlpha1
             End If
             ' Concrete counts only when LoadType is zero or above.
@@ -31,17 +31,17 @@ Partial Module MOD_PileSettlementAnalysis
                 ' are not.
                 Vt = Vt + f * AgrossConc * MyI.ConvFY
             End If
-            If (CSEC.HasSteelBeams = True) AndAlso (CSEC.SteelBMS.Count > 0) Then
-                For i As Integer = 0 To CSEC.SteelBMS.Count - 1 '<---- i is the index of the SteelBeam
+            If (CSEC.HasSteelBeams = True) AndAlso (CSEC.SteelBeams.Count > 0) Then
+                For i As Integer = 0 To CSEC.SteelBeams.Count - 1 '<---- i is the index of the SteelBeam
                     ' Both branches add BM.Fy * S.Ra * BM.A, so internal and external sections
                     ' contribute alike.
-                    If CSEC.SteelBMS(i).IsInternal = False Then 'EXTERNAL Steel beam
-                        Dim fgSteelHE As Double = CSEC.SteelBMS(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBMS(i).BM.A
+                    If CSEC.SteelBeams(i).IsInternal = False Then 'EXTERNAL Steel beam
+                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
                         Vt = Vt + (fgSteelHE * AgrossSt) * MyI.ConvFY
                     Else 'INTERNAL Steel beam
-                        Dim fySteelbars As Double = CSEC.SteelBMS(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBMS(i).BM.A
+                        Dim fySteelbars As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
                         Vt = Vt + (fySteelbars * AgrossSt) * MyI.ConvFY
                     End If
                 Next
@@ -109,7 +109,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim ExtConc As Double = mycsec.SteelSection_ExternalConcreteArea
                         Dim IntConc As Double = mycsec.SteelSection_InternalConcreteArea
                         ConfinedInRock = IsConfinedInRock(RES.StressPoints(MyN), ContinuumStartIndex, ContinuumEndIndex)
-                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.Fc, ConfinedInRock))
+                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.ConcreteStrength, ConfinedInRock))
                     Else
                         Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML))
                     End If

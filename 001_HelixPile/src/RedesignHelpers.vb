@@ -599,7 +599,7 @@ Module RedesignHelpers
                     MSGSelect = MsgBoxResult.Yes
                 End If
                 If MSGSelect = vbYes Then
-                    Calculations.Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).c, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
+                    Calculations.Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).GroundWater, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
 
                     If RedesignMessage <> "" Then
                         If DoWarn = True Then
@@ -908,7 +908,7 @@ Module RedesignHelpers
         End If
     End Sub
     Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SF As SummaryTableBuilder.DesignSection, ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef rStepIndex As Integer, ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
-        Redesign_Wall_DetCriticalFull(PARAM_R, SF.Walls(rStepIndex).S, rMe, rM, rPe, rP, rBL, rBLe, rBST, rBSTe, rSL, CurrentWall, MyGeneralInfo)
+        Redesign_Wall_DetCriticalFull(PARAM_R, SF.Walls(rStepIndex).Stages, rMe, rM, rPe, rP, rBL, rBLe, rBST, rBSTe, rSL, CurrentWall, MyGeneralInfo)
     End Sub
 
     Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SE As List(Of StageSettings), ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
@@ -973,39 +973,39 @@ Module RedesignHelpers
                     End If
 
                     If PARAM_R.RES.d(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.M(u, w) / PARAM_R.RES.d(u, w)
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.d(u, w)
                         If ret0 > ret(v) Then
                             ret(v) = ret0
                             rBLt(v) = u
                             rSTt(v) = w
-                            rPt(v) = PARAM_R.RES.P(u, w)
-                            rMt(v) = PARAM_R.RES.M(u, w)
+                            rPt(v) = PARAM_R.RES.Pressure(u, w)
+                            rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.e(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.M(u, w) / PARAM_R.RES.e(u, w)
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.e(u, w)
                         If ret0 < rt(v) Then
                             rt(v) = ret0
                             reBLt(v) = u
                             reSTt(v) = w
-                            rPet(v) = PARAM_R.RES.P(u, w)
-                            rMet(v) = PARAM_R.RES.M(u, w)
+                            rPet(v) = PARAM_R.RES.Pressure(u, w)
+                            rMet(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.d(u, w) = 0 Then
-                        If PARAM_R.RES.M(u, w) > rMt(v) Then
+                        If PARAM_R.RES.Moment(u, w) > rMt(v) Then
                             rBLt(v) = u
                             rSTt(v) = w
-                            rPt(v) = PARAM_R.RES.P(u, w)
-                            rMt(v) = PARAM_R.RES.M(u, w)
+                            rPt(v) = PARAM_R.RES.Pressure(u, w)
+                            rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.e(u, w) = 0 Then
-                        If PARAM_R.RES.M(u, w) < rMet(v) Then
+                        If PARAM_R.RES.Moment(u, w) < rMet(v) Then
                             reBLt(v) = u
                             reSTt(v) = w
-                            rPet(v) = PARAM_R.RES.P(u, w)
-                            rMet(v) = PARAM_R.RES.M(u, w)
+                            rPet(v) = PARAM_R.RES.Pressure(u, w)
+                            rMet(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                 Next w
@@ -1177,7 +1177,7 @@ L0:
         Dim c0u As Integer
         Dim c0sll As Integer
         Dim c0ssl As Integer
-        Dim cq As Integer = s(SectionIndex).Walls(StepIndex).b.RES.cf
+        Dim cq As Integer = s(SectionIndex).Walls(StepIndex).Settings.RES.cf
         DetermineCriticalWallOrWallementShear(StepIndex, SectionIndex, DoRedesignBasedOnCriticalM, cq, s, rBL, rST, rOK, rM1, c0sll, c0ssl, cup0, c0u, rM0, c1c, c1s, cup1, c1sl)
         Dim rLm As Double
         Dim bi = CType(s(c1c).GetWallSection(c1s, AllProjectInfo), [Wall])
@@ -1195,7 +1195,7 @@ L0:
                 RedesignMessage &= vbNewLine & "Section with No Concrete."
             Else
                 bi = CType(s(C0Listsl).GetWallSection(C0Lists, AllProjectInfo), [Wall])
-                Redesign_WallShearReinforcement(bi, s(C0Listsl).ProjectInfo, s(C0Listsl), C0Lists, RedesignMessage, s(C0Listsl).Walls(C0Lists).b, AllProjectInfo)
+                Redesign_WallShearReinforcement(bi, s(C0Listsl).ProjectInfo, s(C0Listsl), C0Lists, RedesignMessage, s(C0Listsl).Walls(C0Lists).Settings, AllProjectInfo)
             End If
 
         End If
@@ -1222,9 +1222,9 @@ L0:
                     Vl *= 2
                 Case WallEnum.SoilNails
                     DoRedesignShear = True
-                    Vl *= bi.Diaphragm(0).Bf / bi.Diaphragm(0).Sh 'Per M2 of Shortcrete or Per ft2 of shortcrete
+                    Vl *= bi.Diaphragm(0).FlangeWidth / bi.Diaphragm(0).ShearSpacingHorizontal 'Per M2 of Shortcrete or Per ft2 of shortcrete
             End Select
-            Vl *= BinaryResources.GetDouble(9) / (bi.Diaphragm(0).Sv * ProjInfo.Span) 'Second term change unit from cm2 to m2.
+            Vl *= BinaryResources.GetDouble(9) / (bi.Diaphragm(0).ShearSpacingVertical * ProjInfo.Span) 'Second term change unit from cm2 to m2.
             Dim ShearStrength As Double = wL.RES.bw
             Dim DesignStrength As Double
             DesignStrength = Vl * ShearStrength * BinaryResources.GetDouble(493)
@@ -1269,7 +1269,7 @@ L0:
                                         ModulusOFE *= 2
                                     Case WallEnum.SoilNails
                                         DoRedesignShear = True
-                                        ModulusOFE *= bi.Diaphragm(0).Bf / bi.Diaphragm(0).Sh 'Per M2 of Shortcrete or Per ft2 of shortcrete
+                                        ModulusOFE *= bi.Diaphragm(0).FlangeWidth / bi.Diaphragm(0).ShearSpacingHorizontal 'Per M2 of Shortcrete or Per ft2 of shortcrete
                                 End Select
 
                                 ModulusOFE *= BinaryResources.GetDouble(9) / (BarDT(i) * ProjInfo.Span) 'Second term change unit from cm2 to m2.
@@ -1318,7 +1318,7 @@ L0:
                 Dim Select_Frm As New HelixPile.FRM_OptimizeSlabsSelect(OptionIndex, OptModulus, Select_Options_As_String)
                 Dim mindesign As Integer = OptionIndex(Select_Frm.MyVAL)
                 If mindesign >= 0 Then
-                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).Sv = OptBarDT(mindesign)
+                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).ShearSpacingVertical = OptBarDT(mindesign)
                     AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).Rv = OptRebars(mindesign)
                     RedesignMessage &= Vn & "Wall with index """ & CurrentSection.MyWallIndex(StageIndex) & """ and Name =  """ & AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Name & """  Had been optimized: "
                     RedesignMessage &= Vn & Math.Round(OptBarDT(mindesign), 2) & AllProjectInfo.GeneralInfo.Finish & Npa(105) & OptRebars(mindesign).Name & Npa(106)

@@ -291,10 +291,10 @@ Partial Module Reports
                     ' For section type 9 the concrete and reinforcement strengths are not printed.
                     If (C.Type <> 9) Then
                         ' Decimals follow GeneralInfo.RoundF, not a fixed count.
-                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.Fc, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
+                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.ConcreteStrength, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
 
-                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.Fy, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
+                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.SteelYieldStrength, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
                     End If
 
@@ -328,10 +328,10 @@ Partial Module Reports
                             Dim MyInt As New List(Of String)
                             ' MyBM and MyInt are filled in step, so entry ii of each refers to the
                             ' same beam.
-                            If (C.SteelBMS.Count > 0) Then
-                                For ii As Integer = 0 To (C.SteelBMS.Count - 1)
-                                    MyBM.Add(C.SteelBMS(ii).BM)
-                                    If (C.SteelBMS(ii).IsInternal = True) Then
+                            If (C.SteelBeams.Count > 0) Then
+                                For ii As Integer = 0 To (C.SteelBeams.Count - 1)
+                                    MyBM.Add(C.SteelBeams(ii).BM)
+                                    If (C.SteelBeams(ii).IsInternal = True) Then
                                         MyInt.Add("Internal")
                                     Else
                                         MyInt.Add("External")

@@ -340,8 +340,8 @@ exitThisLoop:
             If Me.Slices IsNot Nothing Then
                 Dim dd As New MaterialRoutines.Material
                 For i = 0 To Slices.Count - 1
-                    dd.ElasticModulus = TypeMT.SteelBeams(i).BM.E
-                    dd.BaseStrength = TypeMT.SteelBeams(i).BM.Fy
+                    dd.ElasticModulus = TypeMT.SteelBeams(i).SteelSection.E
+                    dd.BaseStrength = TypeMT.SteelBeams(i).SteelSection.Fy
                     dd.UltimateStrain = BinaryResources.GetDouble(1840)
 
                     CalculatePolySteelStressStrainPlastic(Slices(i), dd, tBB, MaxLength, MaxStrip, aLineP, bLineP, PlasticZOffset, TransformedSectionM, oProjectionPointToSteelRebarLine)
@@ -510,8 +510,8 @@ exitThisLoop:
                     TableString(3, i0) = Me.Rebars(i).Elongation
                     TableString(2, i0) = Math.Round(Me.Rebars(i).Width, 2)
                 Else
-                    TableString(3, i0) = Math.Round(Me.Rebars(i).NodeMaterial.D, CountryLookup.Project3D.GeneralInfo.ah)
-                    TableString(2, i0) = Math.Round(Me.Rebars(i).NodeMaterial.Ast, CountryLookup.Project3D.GeneralInfo.ae)
+                    TableString(3, i0) = Math.Round(Me.Rebars(i).NodeMaterial.Diameter, CountryLookup.Project3D.GeneralInfo.ah)
+                    TableString(2, i0) = Math.Round(Me.Rebars(i).NodeMaterial.SteelArea, CountryLookup.Project3D.GeneralInfo.ae)
                 End If
 
             Next

@@ -84,7 +84,7 @@ Partial Module SettlementFitting
                 For d1 As Double = GetDouble(8) To DepthOpenCut Step GetDouble(17)
                     Dim lNo = UnitConversions.LayerAt_XYZ_Simple(GetInt(1), GetDouble(8), d1, m, Nothing)
                     If lNo <= GetInt(1) Then Continue For
-                    Dim li = m.Layers(lNo).a
+                    Dim li = m.Layers(lNo).SoilTypeIndex
                     If li < GetInt(1) OrElse li >= c.Count OrElse Not c(li).UseInVariation Then Continue For
                     Soils(li) = lNo
                 Next
@@ -330,7 +330,7 @@ Partial Module SettlementFitting
             If Not WorkResult.IsCalculated Then
                 retVal = GetDouble(3)
             Else
-                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).b.br(pointID), ObservedCurve)
+                retVal = ReturnInitialRatio(WorkResult.Anchors3(GetInt(1)).Results.br(pointID), ObservedCurve)
             End If
             Return retVal
         End Function

@@ -135,12 +135,12 @@ Partial Module Settlements
                 sectionIndex = perimeter.DS_Index : wallNumber = perimeter.W_Index
             End If
             If designSections(sectionIndex).LinkToDesignSection Then sectionIndex = designSections(sectionIndex).LinkIndex
-            WWidth = designSections(sectionIndex).Walls(wallNumber).MyWall.Width
+            WWidth = designSections(sectionIndex).Walls(wallNumber).MyWall.WallWidth
             GeometryHelpers.Copy_Node3D(nodes(segment.StartNodeId), Node1)
             GeometryHelpers.Copy_Node3D(nodes(segment.EndNodeId), Node2)
             Dim stageNumber As Integer
             stageNumber = Math.Min(stage, designSections(sectionIndex).GetNumberOfStages)
-            SetFromStage(designSections(sectionIndex).Walls(wallNumber).S(stageNumber), stageNumber, wallNumber, sectionIndex, perimeterIndex)
+            SetFromStage(designSections(sectionIndex).Walls(wallNumber).Stages(stageNumber), stageNumber, wallNumber, sectionIndex, perimeterIndex)
             WallPerimeter = perimeterIndex
             WallIndex = wallNumber
             WallSegIndex = segmentIndex 'v9.530

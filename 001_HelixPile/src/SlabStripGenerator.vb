@@ -1246,17 +1246,17 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As StripModel.StripSegment, ByRef H As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As ConcreteSection
             Dim j As Integer
             GenerateConcreteSectionFromStripSeg = New ConcreteSection(j)
-            GenerateConcreteSectionFromStripSeg.H = H
+            GenerateConcreteSectionFromStripSeg.Height = H
             GenerateConcreteSectionFromStripSeg.ConcMatIndex = o.ConcMatIndex
             GenerateConcreteSectionFromStripSeg.RebarMatIndex = o.RebarMatIndex
             ' Bf is the strip width in section units. Tw equals Bf, so the section is treated as a
             ' solid rectangle.
-            GenerateConcreteSectionFromStripSeg.Bf = o.Width * MyI.ConvLD
-            GenerateConcreteSectionFromStripSeg.Tw = GenerateConcreteSectionFromStripSeg.Bf
-            GenerateConcreteSectionFromStripSeg.A = GenerateConcreteSectionFromStripSeg.Bf * GenerateConcreteSectionFromStripSeg.H
-            GenerateConcreteSectionFromStripSeg.Ixx = RectIxx(GenerateConcreteSectionFromStripSeg.Bf, GenerateConcreteSectionFromStripSeg.H)
+            GenerateConcreteSectionFromStripSeg.FlangeWidth = o.Width * MyI.ConvLD
+            GenerateConcreteSectionFromStripSeg.WebThickness = GenerateConcreteSectionFromStripSeg.FlangeWidth
+            GenerateConcreteSectionFromStripSeg.Area = GenerateConcreteSectionFromStripSeg.FlangeWidth * GenerateConcreteSectionFromStripSeg.Height
+            GenerateConcreteSectionFromStripSeg.MomentOfInertiaX = RectIxx(GenerateConcreteSectionFromStripSeg.FlangeWidth, GenerateConcreteSectionFromStripSeg.Height)
             ' Iyy is RectIxx with the two arguments swapped.
-            GenerateConcreteSectionFromStripSeg.Iyy = RectIxx(GenerateConcreteSectionFromStripSeg.H, GenerateConcreteSectionFromStripSeg.Bf)
+            GenerateConcreteSectionFromStripSeg.InertiaY = RectIxx(GenerateConcreteSectionFromStripSeg.Height, GenerateConcreteSectionFromStripSeg.FlangeWidth)
             GenerateConcreteSectionFromStripSeg.Type = eConcreteSectionType.Rectangular
             Dim jmax As Integer
 
@@ -1270,7 +1270,7 @@ Module MOD_SlabStripGenerator
                     RR = o.RTOP(j).clone
                     ' N is rebuilt from the section width and spacing, at least 1. Example: Bf
                     ' 1200 with spacing 150 gives 8.
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
+                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RStop(j) = RR.clone
 
 
@@ -1284,7 +1284,7 @@ Module MOD_SlabStripGenerator
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = New SectionModule.RebarGroup
                     Dim RR As SectionModule.RebarGroup
                     RR = o.RBOT(j).clone
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
+                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = RR.clone
 
                 Next
@@ -1329,10 +1329,10 @@ Module MOD_SlabStripGenerator
 
             Dim CRS1 As New ShearDesign.ShearCalculator
 
-            CSB.Fc = ModMain.Concrete(CSB.ConcMatIndex).Fc
-            CSB.Fy = ModMain.RebarSteel(CSB.RebarMatIndex).Fb
+            CSB.ConcreteStrength = ModMain.Concrete(CSB.ConcMatIndex).Fc
+            CSB.SteelYieldStrength = ModMain.RebarSteel(CSB.RebarMatIndex).Fb
             CSB.Pass_Fcd_Fyd(CC)
-            CSB.E = ModMain.Concrete(CSB.ConcMatIndex).E
+            CSB.ElasticModulus = ModMain.Concrete(CSB.ConcMatIndex).E
             Dim CL As New SectionAnalysis.SectionState
             Dim MbotEnv As Double
             Dim MtopEnv As Double
@@ -1845,7 +1845,7 @@ Module MOD_SlabStripGenerator
                     PassBotRebar = Redesign_SlabStrip(vps(iCriticalB), F, MyResult, MyC, ConcreteCodeIndex, DS, False, True, addDescribe & " max bottom moment ", TreatAsSlab, MinSpacing, MaxSpacing)
                 End If
                 If PassTopRebar = True Then
-                    MyResult = MyResult & "Top reinforcement optimized " & addDescribe & vps(iCriticalT).Strips(0).RTOP(0).R.Name
+                    MyResult = MyResult & "Top reinforcement optimized " & addDescribe & vps(iCriticalT).Strips(0).RTOP(0).Bar.Name
                     For i = 0 To vps.Count - 1
                         If i <> iCriticalT Then
                             For Each e In vps(i).Strips
@@ -1861,7 +1861,7 @@ Module MOD_SlabStripGenerator
                     Next
                 End If
                 If PassBotRebar = True Then
-                    MyResult = MyResult & "Bottom reinforcement optimized " & addDescribe & vps(iCriticalB).Strips(0).RBOT(0).R.Name
+                    MyResult = MyResult & "Bottom reinforcement optimized " & addDescribe & vps(iCriticalB).Strips(0).RBOT(0).Bar.Name
 
                     For i = 0 To vps.Count - 1
                         If i <> iCriticalB Then
@@ -2257,18 +2257,18 @@ Module MOD_SlabStripGenerator
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
-                        Select Case CSB.SteelBMS(0).BM.Type
+                        Select Case CSB.SteelBeams(0).BM.Type
                             Case eSteelShape.CircularBar, eSteelShape.Pipe
                                 Dim D As Double
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
-                                D = CSB.SteelBMS(0).BM.D * 0.5 * MyI.ConvDX
+                                D = CSB.SteelBeams(0).BM.D * 0.5 * MyI.ConvDX
                                 Outerpoly = SetCircularNodePath(D, p.MyPile.X, p.MyPile.Y, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
-                                W = CSB.SteelBMS(0).BM.bf * MyI.ConvDX
-                                H = CSB.SteelBMS(0).BM.D * MyI.ConvDX
+                                W = CSB.SteelBeams(0).BM.bf * MyI.ConvDX
+                                H = CSB.SteelBeams(0).BM.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
                                 Outerpoly = SetPathRect(H, W, p.MyPile.X, p.MyPile.Y, Ang, True)

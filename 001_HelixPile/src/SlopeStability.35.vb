@@ -136,8 +136,8 @@ Partial Module SlopeStability
                                                   ByRef WRKGEOL As SummaryTableBuilder.DesignSection,
                                                   ByRef index As Integer, ByRef landside As List(Of EarthPressure.SoilLayer2)) As List(Of AnalysisOptions)
         Dim myECSz As New List(Of AnalysisOptions)
-        Dim sx2D As Double = WRKGEOL.Walls(index).S(0).GetSurfaceELleftX
-        Dim dx2D As Double = WRKGEOL.Walls(index).S(0).RightSurface(0).X
+        Dim sx2D As Double = WRKGEOL.Walls(index).Stages(0).GetSurfaceELleftX
+        Dim dx2D As Double = WRKGEOL.Walls(index).Stages(0).RightSurface(0).X
         Dim MaxSTnum As Integer = WRKGEOL.GetNumberOfStages
         For Each cSz As SoilModel.SoilZone In WRKGEOL.SoilZones
             Dim myECSz1, myECSz2 As List(Of AnalysisOptions)
@@ -165,7 +165,7 @@ Partial Module SlopeStability
                 ActiveConstructionPhase.EL(i + 1)
             End If
             If cv.IsIntersected(X0) Then
-                loSPid = ActiveConstructionPhase.Layers(i).a
+                loSPid = ActiveConstructionPhase.Layers(i).SoilTypeIndex
                 loSPid0 = loSPid
                 For j As Integer = 0 To MaxStageNumber
                     If cv.GetActiveState(j) Then
@@ -195,8 +195,8 @@ Partial Module SlopeStability
         ReDim Eact(0 To ConstructionPhase_active.Nlayers)
         ReDim Kzact(0 To ConstructionPhase_active.Nlayers)
         For i As Integer = 1 To ConstructionPhase_active.Nlayers
-            Eact(i) = Landside(ConstructionPhase_active.Layers(i).a).ElasticModulus
-            Kzact(i) = Landside(ConstructionPhase_active.Layers(i).a).ShearStiffnessZ
+            Eact(i) = Landside(ConstructionPhase_active.Layers(i).SoilTypeIndex).ElasticModulus
+            Kzact(i) = Landside(ConstructionPhase_active.Layers(i).SoilTypeIndex).ShearStiffnessZ
         Next
     End Sub
     Public Function AdjustPoissonRatioAxisym() As Double
@@ -238,7 +238,7 @@ Partial Module SlopeStability
                 End If
                 Es = currentWall.Econc
             Case 4
-                ReturnEffectiveWallAxisymThick = currentWall.Diaphragm(0).H * clsTXT.Span
+                ReturnEffectiveWallAxisymThick = currentWall.Diaphragm(0).Height * clsTXT.Span
                 txt = "" & Round(ReturnEffectiveWallAxisymThick, 5) & clsTXT.Panel
                 Es = currentWall.Econc
             Case 5
@@ -344,10 +344,10 @@ Partial Module SlopeStability
         Next
         For myG As Integer = 0 To WRKGEOL.GetNumberOfWalls
             For i = 0 To WRKGEOL.GetNumberOfStages
-                If WRKGEOL.Walls(myG).S(i).ak Or WRKGEOL.Walls(myG).S(i).at Then
+                If WRKGEOL.Walls(myG).Stages(i).ak Or WRKGEOL.Walls(myG).Stages(i).at Then
                     Return True
                 End If
-                If WRKGEOL.Walls(myG).S(i).FactorSet.ConsiderArching Then
+                If WRKGEOL.Walls(myG).Stages(i).FactorSet.ConsiderArching Then
                     Return True
                 End If
             Next

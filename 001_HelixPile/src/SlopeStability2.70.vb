@@ -25,7 +25,7 @@ Partial Friend Module SlopeStability2
                     ResultString(1, 0) = ResStrings.strSymbol '"Symbol"
                     ResultString(BinaryResources.GetInt(3), 0) = ResStrings.strUnitDistance & "(m)"
                     If StageIndex >= 0 Then
-                        ResultString(BinaryResources.GetInt(3), 0) = ResultString(BinaryResources.GetInt(3), 0) & vbCrLf & ResStrings.strUnitDistance & "(" & DataWindow.Walls(0).S(StageIndex).Name
+                        ResultString(BinaryResources.GetInt(3), 0) = ResultString(BinaryResources.GetInt(3), 0) & vbCrLf & ResStrings.strUnitDistance & "(" & DataWindow.Walls(0).Stages(StageIndex).Name
                     End If
                     ResultString(BinaryResources.GetInt(2), 0) = ResStrings.strType 'Type
                     ResultString(BinaryResources.GetInt(15), 0) = ResStrings.strAll 'All
@@ -329,13 +329,13 @@ Partial Friend Module SlopeStability2
             Sloperad = aNail.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             'Direction search based on current angle
-            maxIndex = aReferenceFacing.BaseLine.PT.GetUpperBound(0)
+            maxIndex = aReferenceFacing.BaseLine.Points.GetUpperBound(0)
             ReDim groundSurfaceX(0 To maxIndex)
             ReDim groundSurfaceY(0 To maxIndex)
 
             For i = 0 To maxIndex
-                groundSurfaceX(i) = aReferenceFacing.BaseLine.PT(i).X
-                groundSurfaceY(i) = aReferenceFacing.BaseLine.PT(i).Y
+                groundSurfaceX(i) = aReferenceFacing.BaseLine.Points(i).X
+                groundSurfaceY(i) = aReferenceFacing.BaseLine.Points(i).Y
             Next
 
             SegmentID = -1
@@ -377,7 +377,7 @@ Partial Friend Module SlopeStability2
             If ConnectToFacing = True And FacingIndex >= 0 AndAlso DataWindow.Nails Is Nothing = False Then
                 Dim currentFacing As NailFacing = DataWindow.Nails(FacingIndex)
                 Dim soilLayer = ModuleSelection.Slabs(currentFacing.SlabIndex)
-                Dim mildSteelEffectiveAbove As Double = (soilLayer.H - soilLayer.RSbot(0).C) * ModuleSelection.GeneralInfo.x
+                Dim mildSteelEffectiveAbove As Double = (soilLayer.Height - soilLayer.RSbot(0).CentreCoord) * ModuleSelection.GeneralInfo.x
 
                 Select Case PlatePositionOption
                     Case 0

@@ -249,12 +249,12 @@ Partial Public Class SoilData
                 naturalSoilLy = 1604
                 If MOD_3D_Project.GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 1048
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).Gravity) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).Gravity, 1)
                 End If
             Else
                 If MOD_3D_Project.GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 113
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).Gravity) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).Gravity, 1)
                 End If
             End If
             If soilLy > naturalSoilLy Then

@@ -12,7 +12,7 @@ Partial Module SoilSpringSetup
             Dim RSti As Double = MSE_returnAverageRstiffnessGlobal(iYATEL, DEEPOBJ, SITE_AREA, cDEEPEXDLL, P, MainDir)
             Dim RSti_ref As Double = BinaryResources.GetDouble(473)
             If DEEPOBJ.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
-                RSti_ref *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(DEEPOBJ.ProjectInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                RSti_ref *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(DEEPOBJ.ProjectInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
             End If
             Dim MSE_PHIg_p As Double = BinaryResources.GetDouble(460) * (RSti / RSti_ref) ^ BinaryResources.GetDouble(474)
 
@@ -172,11 +172,11 @@ Partial Module SoilSpringSetup
                 End If
 
 
-                Dim whichSurcharge As Double = DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).WallTopActive
+                Dim whichSurcharge As Double = DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).WallTopActive
                 If iSide <= BinaryResources.GetInt(1) Then
-                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).GetSurfaceELleft())
+                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).GetSurfaceELleft())
                 Else
-                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).GetMaxSurfaceELright())
+                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).GetMaxSurfaceELright())
                 End If
 
 

@@ -238,7 +238,7 @@ Partial Module SummaryTableBuilder
                                 str_list = New String(GetInt(21) - 1) {}
                                 str_list(GetInt(1)) = str
                                 str_list(GetInt(0)) = Decode("", 61188)
-                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                                 str_list(GetInt(2)) = Decode("", 62815)
                                 str_list(GetInt(15)) = cal_nam_rbf_text
                                 str_list(GetInt(16)) = Decode("", 63068)
@@ -251,13 +251,13 @@ Partial Module SummaryTableBuilder
                                 str_list = New String(GetInt(25) - 1) {}
                                 str_list(GetInt(1)) = str
                                 str_list(GetInt(0)) = Decode("", 61188)
-                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                                 str_list(GetInt(2)) = Decode("", 62815)
                                 str_list(GetInt(15)) = cal_nam_rbf_text
                                 str_list(GetInt(16)) = Decode("", 61415)
-                                str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                                str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                                 str_list(GetInt(18)) = Decode("", 57754)
-                                str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                                str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                                 str_list(GetInt(20)) = Decode("", 61279)
                                 str_list(GetInt(21)) = CStr(Math.Round(Wall.S, GetInt(3)))
                                 str_list(GetInt(22)) = Decode("", 62815)
@@ -297,11 +297,11 @@ Partial Module SummaryTableBuilder
                                 str_list = New String(GetInt(24) - 1) {}
                                 str_list(GetInt(1)) = str
                                 str_list(GetInt(0)) = Decode("", 58847)
-                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                                 str_list(GetInt(2)) = Decode("", 62815)
                                 str_list(GetInt(15)) = cal_nam_rbf_text
                                 str_list(GetInt(16)) = Decode("", 61395)
-                                str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Bf, GetInt(3)))
+                                str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).FlangeWidth, GetInt(3)))
                                 str_list(GetInt(18)) = cal_nam_rbf_text
                                 str_list(GetInt(19)) = Decode("", 61279)
                                 str_list(GetInt(20)) = CStr(Math.Round(Wall.S, GetInt(3)))
@@ -313,7 +313,7 @@ Partial Module SummaryTableBuilder
                                 str_list = New String(GetInt(17) - 1) {}
                                 str_list(GetInt(1)) = str
                                 str_list(GetInt(0)) = Decode("", 61188)
-                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                                str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                                 str_list(GetInt(2)) = Decode("", 62815)
                                 str_list(GetInt(15)) = cal_nam_rbf_text
                                 str_list(GetInt(16)) = Decode("", 59221)
@@ -337,7 +337,7 @@ Partial Module SummaryTableBuilder
                     str_list = New String(GetInt(21) - 1) {}
                     str_list(GetInt(1)) = str
                     str_list(GetInt(0)) = Decode("", 61188)
-                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                     str_list(GetInt(2)) = Decode("", 62815)
                     str_list(GetInt(15)) = cal_nam_rbf_text
                     str_list(GetInt(16)) = Decode("", 61279)
@@ -487,7 +487,7 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(21) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 61188)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 63068)
@@ -500,13 +500,13 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(25) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 61188)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 61415)
-                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                         str_list(GetInt(18)) = Decode("", 57754)
-                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                         str_list(GetInt(20)) = Decode("", 61279)
                         str_list(GetInt(21)) = CStr(Math.Round(Wall.S, GetInt(3)))
                         str_list(GetInt(22)) = Decode("", 62815)
@@ -551,7 +551,7 @@ Partial Module SummaryTableBuilder
                     str_list = New String(GetInt(21) - 1) {}
                     str_list(GetInt(1)) = str
                     str_list(GetInt(0)) = Decode("", 61188)
-                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                     str_list(GetInt(2)) = Decode("", 62815)
                     str_list(GetInt(15)) = cal_nam_rbf_text
                     str_list(GetInt(16)) = Decode("", 61279)
@@ -631,13 +631,13 @@ Partial Module SummaryTableBuilder
                     str_list = New String(GetInt(25) - 1) {}
                     str_list(GetInt(1)) = str
                     str_list(GetInt(0)) = Decode("", 61188)
-                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                     str_list(GetInt(2)) = Decode("", 62815)
                     str_list(GetInt(15)) = cal_nam_rbf_text
                     str_list(GetInt(16)) = Decode("", 61415)
-                    str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                    str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                     str_list(GetInt(18)) = Decode("", 57754)
-                    str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                    str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                     str_list(GetInt(20)) = Decode("", 61279)
                     str_list(GetInt(21)) = CStr(Math.Round(Wall.S, GetInt(3)))
                     str_list(GetInt(22)) = Decode("", 62815)
@@ -678,7 +678,7 @@ Partial Module SummaryTableBuilder
                     str_list = New String(GetInt(21) - 1) {}
                     str_list(GetInt(1)) = str
                     str_list(GetInt(0)) = Decode("", 61188)
-                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                    str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                     str_list(GetInt(2)) = Decode("", 62815)
                     str_list(GetInt(15)) = cal_nam_rbf_text
                     str_list(GetInt(16)) = Decode("", 61279)
@@ -732,7 +732,7 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(21) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 59856)
@@ -745,17 +745,17 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(14) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 61415)
-                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                         str_list(GetInt(18)) = Decode("", 59104)
-                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                         str_list(GetInt(20)) = Decode("", 61415)
-                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).N, GetInt(3)))
+                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).Position2, GetInt(3)))
                         str_list(GetInt(22)) = Decode("", 63106)
-                        str_list(GetInt(23)) = Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).R.Name
+                        str_list(GetInt(23)) = Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).Bar.Name
                         str_list(GetInt(24)) = Decode("", 57866)
                         str_list(GetInt(25)) = CStr(Math.Round(Wall.S, GetInt(3)))
                         str_list(GetInt(26)) = Decode("", 62815)
@@ -766,17 +766,17 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(16) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str = String.Concat(str_list)
-                        If Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N > GetDouble(8) Then
+                        If Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2 > GetDouble(8) Then
                             str_list = New String(GetInt(17) - 1) {}
                             str_list(GetInt(1)) = str
                             str_list(GetInt(0)) = Decode("", 61415)
-                            str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                            str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                             str_list(GetInt(2)) = Decode("", 63328)
-                            str_list(GetInt(15)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                            str_list(GetInt(15)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                             str_list(GetInt(16)) = Decode("", 59221)
                             str = String.Concat(str_list)
                         Else
@@ -787,15 +787,15 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(25) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 63108)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Bf, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).FlangeWidth, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 61985)
-                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Tf, GetInt(3)))
+                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).FlangeThickness, GetInt(3)))
                         str_list(GetInt(18)) = Decode("", 62815)
                         str_list(GetInt(19)) = cal_nam_rbf_text
                         str_list(GetInt(20)) = Decode("", 63348)
-                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Tw, GetInt(3)))
+                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).WebThickness, GetInt(3)))
                         str_list(GetInt(22)) = Decode("", 62815)
                         str_list(GetInt(23)) = cal_nam_rbf_text
                         str_list(GetInt(24)) = Decode("", 59221)
@@ -846,7 +846,7 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(21) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 59856)
@@ -859,17 +859,17 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(14) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 61415)
-                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                         str_list(GetInt(18)) = Decode("", 59104)
-                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                        str_list(GetInt(19)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                         str_list(GetInt(20)) = Decode("", 61415)
-                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).N, GetInt(3)))
+                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).Position2, GetInt(3)))
                         str_list(GetInt(22)) = Decode("", 63106)
-                        str_list(GetInt(23)) = Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).R.Name
+                        str_list(GetInt(23)) = Wall.Diaphragm(GetInt(1)).RSbot(GetInt(1)).Bar.Name
                         str_list(GetInt(24)) = Decode("", 57866)
                         str_list(GetInt(25)) = CStr(Math.Round(Wall.S, GetInt(3)))
                         str_list(GetInt(26)) = Decode("", 62815)
@@ -880,17 +880,17 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(16) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 59144)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).H, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Height, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str = String.Concat(str_list)
-                        If Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N > GetDouble(8) Then
+                        If Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2 > GetDouble(8) Then
                             str_list = New String(GetInt(17) - 1) {}
                             str_list(GetInt(1)) = str
                             str_list(GetInt(0)) = Decode("", 61415)
-                            str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).N, GetInt(3)))
+                            str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Position2, GetInt(3)))
                             str_list(GetInt(2)) = Decode("", 63328)
-                            str_list(GetInt(15)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).R.Name
+                            str_list(GetInt(15)) = Wall.Diaphragm(GetInt(1)).RStop(GetInt(1)).Bar.Name
                             str_list(GetInt(16)) = Decode("", 59221)
                             str = String.Concat(str_list)
                         Else
@@ -901,15 +901,15 @@ Partial Module SummaryTableBuilder
                         str_list = New String(GetInt(25) - 1) {}
                         str_list(GetInt(1)) = str
                         str_list(GetInt(0)) = Decode("", 63108)
-                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Bf, GetInt(3)))
+                        str_list(GetInt(3)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).FlangeWidth, GetInt(3)))
                         str_list(GetInt(2)) = Decode("", 62815)
                         str_list(GetInt(15)) = cal_nam_rbf_text
                         str_list(GetInt(16)) = Decode("", 61985)
-                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Tf, GetInt(3)))
+                        str_list(GetInt(17)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).FlangeThickness, GetInt(3)))
                         str_list(GetInt(18)) = Decode("", 62815)
                         str_list(GetInt(19)) = cal_nam_rbf_text
                         str_list(GetInt(20)) = Decode("", 63348)
-                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).Tw, GetInt(3)))
+                        str_list(GetInt(21)) = CStr(Math.Round(Wall.Diaphragm(GetInt(1)).WebThickness, GetInt(3)))
                         str_list(GetInt(22)) = Decode("", 62815)
                         str_list(GetInt(23)) = cal_nam_rbf_text
                         str_list(GetInt(24)) = Decode("", 59221)
@@ -1114,7 +1114,7 @@ Partial Module SummaryTableBuilder
                     str_list(GetInt(17)) = cal_nam_fc_text
                     str = String.Concat(str_list)
                     Dim stI As New TimberDesignModule.DesignCalculator
-                    If Prj.Walls(waz).S(wpg).MemberKind = GetInt(0) Then
+                    If Prj.Walls(waz).Stages(wpg).MemberKind = GetInt(0) Then
                         GFB_Exist = CBool(GetInt(0))
                     End If
 
@@ -1204,12 +1204,12 @@ Partial Module SummaryTableBuilder
             End Try
             If ActiveSupports < GetInt(1) Then
                 cal_string = Decode("", 58906)
-                If Prj.Walls(waz).S(wpg).FreeEarth Then
-                    If Prj.Walls(waz).S(wpg).SurchargeLoad.Enabled Then
-                        cal_string3 = Decode("", 62059) & CStr(Math.Round(Prj.Walls(waz).S(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
+                If Prj.Walls(waz).Stages(wpg).FreeEarth Then
+                    If Prj.Walls(waz).Stages(wpg).SurchargeLoad.Enabled Then
+                        cal_string3 = Decode("", 62059) & CStr(Math.Round(Prj.Walls(waz).Stages(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
                     End If
                     Dim added_load_fr_wall As String = ""
-                    If Prj.Walls(waz).S(wpg).CurveStrut Then
+                    If Prj.Walls(waz).Stages(wpg).CurveStrut Then
                         added_load_fr_wall = Decode("", 60240)
                     End If
                     str_list = New String(GetInt(16) - 1) {}
@@ -1225,8 +1225,8 @@ Partial Module SummaryTableBuilder
             Else
                 If ActiveSupports > GetInt(1) Then
                     cal_string = Decode("", 58741)
-                    If Prj.Walls(waz).S(wpg).Multi_DistributeF = False Then
-                        Select Case Prj.Walls(waz).S(wpg).DistributionType
+                    If Prj.Walls(waz).Stages(wpg).Multi_DistributeF = False Then
+                        Select Case Prj.Walls(waz).Stages(wpg).DistributionType
                             Case 0
                                 cal_string += Decode("", 59984)
                             Case 1
@@ -1239,7 +1239,7 @@ Partial Module SummaryTableBuilder
                                 cal_string += Decode("", 60803)
                         End Select
                     Else
-                        Select Case Prj.Walls(waz).S(wpg).DistributionType
+                        Select Case Prj.Walls(waz).Stages(wpg).DistributionType
                             Case 0
                                 cal_string += Decode("", 58379)
                             Case 1
@@ -1255,8 +1255,8 @@ Partial Module SummaryTableBuilder
                     End If
                 End If
                 If ActiveSupports = 0 Then cal_string = Decode("", 62475)
-                If Prj.Walls(waz).S(wpg).SurchargeLoad.Enabled And ActiveSupports = GetInt(1) Then
-                    cal_string3 = Decode("", 57459) & CStr(Math.Round(Prj.Walls(waz).S(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
+                If Prj.Walls(waz).Stages(wpg).SurchargeLoad.Enabled And ActiveSupports = GetInt(1) Then
+                    cal_string3 = Decode("", 57459) & CStr(Math.Round(Prj.Walls(waz).Stages(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
                 End If
                 cal_string = cal_string & cal_string3 & Decode("", 59221)
             End If
@@ -1268,9 +1268,9 @@ Partial Module SummaryTableBuilder
         Dim cal_string3_W As String = ""
         Dim bWallFr As Boolean = CBool(GetInt(1))
         Dim bWallFra As Boolean = CBool(GetInt(1))
-        If Prj.Walls(waz).S(wpg).UseWallFRP Or Prj.Walls(waz).S(wpg).UseWallFRA Then
+        If Prj.Walls(waz).Stages(wpg).UseWallFRP Or Prj.Walls(waz).Stages(wpg).UseWallFRA Then
             bWallFr = CBool(GetInt(0))
-            If Prj.Walls(waz).S(wpg).UseWallFRA Then bWallFra = CBool(GetInt(0))
+            If Prj.Walls(waz).Stages(wpg).UseWallFRA Then bWallFra = CBool(GetInt(0))
         End If
         If bWallFr = True Then
             If Unit IsNot Nothing Then

@@ -49,7 +49,7 @@ Partial Module WallDesign
 
         If Not skipDesign Then
             checkStrut = CBool(BinaryResources.GetInt(1))
-            RequiresCheckSpacing = SlabDesign.MaterialCodes(codeIndex).ExamineIfHighSeismicApplies(design, design.Walls(wallIndex).S(DesignLcase))
+            RequiresCheckSpacing = SlabDesign.MaterialCodes(codeIndex).ExamineIfHighSeismicApplies(design, design.Walls(wallIndex).Stages(DesignLcase))
 
             section.UseSlabs = CBool(BinaryResources.GetInt(1))
 
@@ -92,7 +92,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
                         Else
@@ -151,7 +151,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
 
@@ -186,7 +186,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                         Else
@@ -207,7 +207,7 @@ Partial Module WallDesign
                     shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
 
 
-                    VSP_DIAPHRAGM_RECT(wall, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, section, ServiceCombination)
+                    VSP_DIAPHRAGM_RECT(wall, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, section, ServiceCombination)
 
                     If applyFactor = True Then
                         If shearFactor <> BinaryResources.GetDouble(9) Then
@@ -236,7 +236,7 @@ Partial Module WallDesign
 
         shearFactor = factor
         shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
-        WallStressCalculator.Vcapacity_RetainingWall(section, Vallow, stage, unitSystem, design, design.Walls(wallIndex).nvl, SlabDesign.MaterialCodes(design.ConcCodeIndex), project)
+        WallStressCalculator.Vcapacity_RetainingWall(section, Vallow, stage, unitSystem, design, design.Walls(wallIndex).TieRods, SlabDesign.MaterialCodes(design.ConcCodeIndex), project)
 
         If applyFactor = True Then
             If shearFactor <> BinaryResources.GetDouble(9) Then
@@ -472,7 +472,7 @@ eee:
         End If
 
         If vf.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Then
-            Amed = vf.ShearRebar.Ast * vf.FlangeWidth / vf.ShearSpacingHorizontal
+            Amed = vf.ShearRebar.SteelArea * vf.FlangeWidth / vf.ShearSpacingHorizontal
         End If
         Smed = vf.ShearSpacingVertical
 
@@ -505,7 +505,7 @@ eee:
                     If unitSystem >= BinaryResources.GetInt(3) Then vf.ModifyUnits(iww, CBool(BinaryResources.GetInt(1)))
                     Amed = BinaryResources.GetDouble(8)
                     If vf.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Then
-                        Amed = vf.ShearRebar.Ast * vf.FlangeWidth / vf.ShearSpacingHorizontal
+                        Amed = vf.ShearRebar.SteelArea * vf.FlangeWidth / vf.ShearSpacingHorizontal
                     End If
                     Smed = vf.ShearSpacingVertical
                 End If

@@ -83,7 +83,7 @@ Partial Module WallDesign
         ' The base wall is assigned (not added) first, before the loop below adds the sheet piles.
         ' Reversing the order would overwrite the additions. When S(wpb).fa is False, only the
         ' sheet piles and the zero fill set EI.
-        If NA.Walls(Iwall).S(wpb).fa Then
+        If NA.Walls(Iwall).Stages(wpb).fa Then
             ' Find_iAtEL returns a negative index when no node matches. A missing top becomes node
             ' 0, and a missing bottom becomes the last node WInod. Both are kept within 0..WInod.
             YZ1 = Find_iAtEL(solver.RES.EL, NA.Walls(Iwall).MyWall.Top)
@@ -205,7 +205,7 @@ Partial Module WallDesign
         End If
 
         Dim _EI As Double = 0.0#
-        Dim _Ihd As Double = MyWall.Diaphragm(0).Ixx
+        Dim _Ihd As Double = MyWall.Diaphragm(0).MomentOfInertiaX
         _EI = MyWall.Econc * _Ihd * _S
 
         SetOrAddToEI(solver, _EI, wpb, ym1, ym2, IsAdditive)
@@ -254,7 +254,7 @@ Partial Module WallDesign
                     _EI *= 2.0
                 End If
             Else
-                _EI = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * Ix
+                _EI = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * Ix
             End If
         End If
 
@@ -283,7 +283,7 @@ Partial Module WallDesign
         If MyWall.Beam.Type = enumSectionType.Channel And MyWall.UseDoubleChannel Then mwc = 2
         ' Steel EI plus concrete rectangle Bf·H³/12 reduced to ConcreteEffectI percent. For
         ' example, Bf 1 and H 0.6 give 0.018, and at 35 percent that is 0.0063.
-        i = _S * (mwc * MyWall.Beam.Ixx * MyWall.Esteel + MyWall.ConcreteEffectI / 100.0 * (MyWall.Diaphragm(0).Bf * MyWall.Diaphragm(0).H ^ 3 / 12.0) * MyWall.Econc)
+        i = _S * (mwc * MyWall.Beam.Ixx * MyWall.Esteel + MyWall.ConcreteEffectI / 100.0 * (MyWall.Diaphragm(0).FlangeWidth * MyWall.Diaphragm(0).Height ^ 3 / 12.0) * MyWall.Econc)
 
         'Set-Up EI in WALL FEM Model
         SetOrAddToEI(solver, i, wpb, ym1, _ym2, IsAdditive)
@@ -448,12 +448,12 @@ Partial Module WallDesign
             'CONCRETE ONLY!
             If MyWall.UsePlainConcrete = False Then
                 For _i = ym1 To _ym2
-                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * S
+                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * S
                 Next _i
             Else
                 'Plain concrete isection assumes secondary pile member for secant/tangent walls
                 For _i = ym1 To _ym2
-                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * S
+                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * S
                 Next _i
             End If
         End If
@@ -464,7 +464,7 @@ Partial Module WallDesign
             Dim _ind As Integer = MyWall.ConcMatIndex
             If MyWall.UnreinforcedConcMatIndex >= 0 Then _ind = MyWall.UnreinforcedConcMatIndex
             Dim Ec As Double = scd(_ind).ElasticModulus
-            Dim _EIsec As Double = 0.45 * Ec * Math.PI * (MyWall.SecondaryPile.H ^ 4 / 64.0) * S
+            Dim _EIsec As Double = 0.45 * Ec * Math.PI * (MyWall.SecondaryPile.Height ^ 4 / 64.0) * S
             If MyWall.Secant_MultipleEmptyPiles = True Then
                 _EIsec *= MyWall.Secant_NemptyPiles
             End If
@@ -507,7 +507,7 @@ Partial Module WallDesign
         ' Combination secant sheet walls add a circular concrete pile at ConcreteEffectI percent
         ' of its gross EI.
         If MyWall.WallTypeClassIndex = enumWallType.Combination_secant_sheet_pile_wall Then
-            y += MyWall.Diaphragm(0).H ^ 4 * Math.PI / 64.0 * MyWall.Econc * MyWall.ConcreteEffectI / 100.0 * S
+            y += MyWall.Diaphragm(0).Height ^ 4 * Math.PI / 64.0 * MyWall.Econc * MyWall.ConcreteEffectI / 100.0 * S
         End If
         SetOrAddToEI(solver, y, wpb, ym1, _ym2, IsAdditive)
     End Sub
@@ -587,7 +587,7 @@ Partial Module WallDesign
         If FU >= 2 Then
             Iu = UnitConversions.MaterialTable(FU - 1).Dx / UnitConversions.MaterialTable(0).Dx
             Au = UnitConversions.MaterialTable(FU - 1).I / UnitConversions.MaterialTable(0).I
-            Eu = UnitConversions.MaterialTable(FU - 1).A / UnitConversions.MaterialTable(0).A
+            Eu = UnitConversions.MaterialTable(FU - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea
             Ce = UnitConversions.MaterialTable(FU - 1).E / UnitConversions.MaterialTable(0).E
             Du = UnitConversions.MaterialTable(FU - 1).d / UnitConversions.MaterialTable(0).d
             Mu = UnitConversions.MaterialTable(FU - 1).M / UnitConversions.MaterialTable(0).M
@@ -710,13 +710,13 @@ Partial Module WallDesign
             ' An exception while distributing moments to elements is ignored, and P keeps the
             ' values already written.
             Try
-                NA.Anchors(0).DistributeBaseWallMomentsToElements(NA.Walls(Iwall).b, Iwall, NA.Anchors, MyWalls, wpb, NA.ProjectInfo, False, True, NA, ts)
+                NA.Anchors(0).DistributeBaseWallMomentsToElements(NA.Walls(Iwall).Settings, Iwall, NA.Anchors, MyWalls, wpb, NA.ProjectInfo, False, True, NA, ts)
             Catch ex As Exception
             End Try
         Else
             ' Without axial loading, this stage's P column is zeroed over nodes 0..Nd.
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).b.RES.P(i, wpb) = 0.0#
+                NA.Walls(Iwall).Settings.RES.P(i, wpb) = 0.0#
             Next i
         End If
     End Sub
@@ -727,27 +727,27 @@ Partial Module WallDesign
             ' A new array is created only when none was passed. Calc_AxialWallLoad always passes
             ' one sized Nd+1.
             If AxialLoads Is Nothing Then
-                ReDim AxialLoads(NA.Walls(Iwall).b.RES.P.GetUpperBound(0))
+                ReDim AxialLoads(NA.Walls(Iwall).Settings.RES.P.GetUpperBound(0))
             End If
             ' Support forces go in before self weight, and both are accumulated in AxialLoads
             ' before P for this stage is written.
-            Calc_AxialWallLoadSupports(wpb, NA.Walls(Iwall).b, AxialLoads, NA.Supports2, Iwall, ts)
-            If NA.Walls(Iwall).S(wpb).ew Then
+            Calc_AxialWallLoadSupports(wpb, NA.Walls(Iwall).Settings, AxialLoads, NA.Supports2, Iwall, ts)
+            If NA.Walls(Iwall).Stages(wpb).ew Then
                 Calc_DeadWeightWallToAxial(wpb, NA, MyWalls, Iwall, AxialLoads, Steel, Concrete, Timber, ts)
             End If
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).b.RES.P(i, wpb) = AxialLoads(i)
+                NA.Walls(Iwall).Settings.RES.P(i, wpb) = AxialLoads(i)
             Next i
         Catch ex As Exception
         End Try
         ' Surcharges and line loads are called after P for this stage has been written. Each sits
         ' in its own Try, so a failure in one does not stop the next.
         Try
-            SoilSpringSetup.PAXIAL_VerticalSurcharge(NA.Surcharges, wpb, NA.Walls(Iwall).b, Iwall)
+            SoilSpringSetup.PAXIAL_VerticalSurcharge(NA.Surcharges, wpb, NA.Walls(Iwall).Settings, Iwall)
         Catch ex As Exception
         End Try
         Try
-            SoilSpringSetup.PAXIAL_VerticalLineLoads(NA.LineLoads, NA.Walls(Iwall).b, Iwall, wpb)
+            SoilSpringSetup.PAXIAL_VerticalLineLoads(NA.LineLoads, NA.Walls(Iwall).Settings, Iwall, wpb)
         Catch ex As Exception
         End Try
     End Sub

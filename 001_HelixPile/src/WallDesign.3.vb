@@ -3,17 +3,17 @@ Partial Module WallDesign
     Public Sub Calc_DeadWeightWallToAxial(ByRef j As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Walls() As WallDesign.Wall, ByRef TotalWalls As Integer, ByRef Pa() As Double, ByRef WallAxialLoads() As MaterialRoutines.Material, ByRef WallShearLoads() As MaterialRoutines.Material, ByRef WallMomentLoads() As MaterialRoutines.Material, ByRef SectionCenter As CountryLookup.ProjectModel)
         Dim iTop, iBottom As Integer
         If MyProject.BaseWallIsActive(TotalWalls, j) Then
-            iTop = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
-            iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
-            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).b, SectionCenter.StructuralMaterials)
+            iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
+            iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
+            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
         End If
         If MyProject.Anchors.Count Then
             For i = BinaryResources.GetInt(1) To MyProject.Anchors.Count - BinaryResources.GetInt(0)
                 If MyProject.Anchors(i).IsActive(j) Then
                     If MyProject.Anchors(i).WallIndex = TotalWalls Then
-                        iTop = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Anchors(i).Top)
-                        iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Anchors(i).Bottom)
-                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).b, SectionCenter.StructuralMaterials)
+                        iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Top)
+                        iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Bottom)
+                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
                     End If
                 End If
             Next i
@@ -150,12 +150,12 @@ Partial Module WallDesign
                 Case ProjectInfo.RetainingWall
                     Dim M As Double = Phi
                     M = FS_Wall_Moment_GFRP(MyWall, M, IsServiceCase)
-                    Dim iE As Integer = p.Walls(iRetainig).nvl.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
-                    If p.Walls(iRetainig).nvl.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
-                        WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).nvl, iE)
+                    Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
+                    If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
+                        WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
                         WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
                     End If
-                    WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).nvl, MyWall)
+                    WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)
                     If Not UseWallAxial OrElse M = BinaryResources.GetDouble(9) Then GoTo L0
                     Mcap_DIVIDE(j, TotalLoadCases, M, BinaryResources.GetInt(0) <> 0, p2)
                 Case ProjectInfo.CombinedSheetWall
@@ -198,13 +198,13 @@ Partial Module WallDesign
         Else 'ΑΝΤΙΣΤΗΡΙΞΗ
             Dim M As Double = Phi
             M = FS_Wall_Moment_GFRP(MyWall, M, IsServiceCase)
-            Dim iE As Integer = p.Walls(iRetainig).nvl.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
-            If p.Walls(iRetainig).nvl.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
-                WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).nvl, iE)
+            Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
+            If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
+                WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
                 WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
             End If
 
-            WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).nvl, MyWall)
+            WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)
             If Not UseWallAxial OrElse M = BinaryResources.GetDouble(9) Then GoTo L0
             Mcap_DIVIDE(j, TotalLoadCases, M, BinaryResources.GetInt(0) <> 0, p2)
         End If

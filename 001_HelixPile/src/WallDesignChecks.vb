@@ -121,7 +121,7 @@ Module WallDesignChecks
       hasElementInput = 0
       Rw = cl1 + LocEx
 
-      SummaryTable(0, Rw) = Summary.Walls(0).S(cl1).Name
+      SummaryTable(0, Rw) = Summary.Walls(0).Stages(cl1).Name
       If Summary.BaseWallIsActive(0, Rw) = 0 Then
         Rw = cl1 + LocEx
         SummaryTable(1, Rw) = ""
@@ -171,7 +171,7 @@ Module WallDesignChecks
           End If
           SummaryTable(2, Rw) = System.Math.Round(Results.RES.MaxSecondaryShear(cl1), 2)
           SummaryTable(15, Rw) = System.Math.Round(Results.RES.LevelPressure(cl1), 2)
-          If Not Summary.Walls(0).S(cl1).UseLongTermConditions Then
+          If Not Summary.Walls(0).Stages(cl1).UseLongTermConditions Then
             SummaryTable(16, Rw) = Summary.Crack_AllowWidth_ShortTerm
           Else
             SummaryTable(16, Rw) = Summary.Crack_AllowWidth_LongTerm
@@ -319,7 +319,7 @@ Module WallDesignChecks
     Results.CouplingLimit = MaxSpacing
     Results.MomentLimit = MinimumSpacing
 
-    If ((Not (Wall.Diaphragm(0).Sv <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(0).Sv >= MinimumSpacing)) = False) Then
+    If ((Not (Wall.Diaphragm(0).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(0).ShearSpacingVertical >= MinimumSpacing)) = False) Then
       Results.IncludeFrames = True
     Else
       Results.IncludeFrames = False
@@ -352,7 +352,7 @@ Module WallDesignChecks
     MaxSpacing = Max_Spacing
     MinimumSpacing = UpperLimitShearRebarSpacing
 
-    If ((Not (Wall.Diaphragm(SlabIndex).Sv <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(SlabIndex).Sv >= MinimumSpacing)) = False) Then
+    If ((Not (Wall.Diaphragm(SlabIndex).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(SlabIndex).ShearSpacingVertical >= MinimumSpacing)) = False) Then
       ListOfBooleanParamsSs = True
     Else
       ListOfBooleanParamsSs = False
@@ -391,7 +391,7 @@ Module WallDesignChecks
           WallElementGroup.NodalValuesW(cl1) = UpperLimitShearRebarSpacing
 
           'Test the max Rv output from the Slab design method
-          If ((Not (Walls(Index).Diaphragm(0).Sv <= MaxSpacing)) = False) And ((Not (Walls(Index).Diaphragm(0).Sv >= UpperLimitShearRebarSpacing)) = False) Then
+          If ((Not (Walls(Index).Diaphragm(0).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Walls(Index).Diaphragm(0).ShearSpacingVertical >= UpperLimitShearRebarSpacing)) = False) Then
 
             WallElementGroup.HasBraces(cl1) = True
           Else
@@ -425,7 +425,7 @@ Module WallDesignChecks
       If Wall.Diaphragm(cl1).Rv.Ast <= 0 Then
         ListOfBooleanParamsRvs(cl1) = False
       Else
-        If Wall.Diaphragm(cl1).Sh = 0 Or Wall.Diaphragm(cl1).Sv = 0 Then
+        If Wall.Diaphragm(cl1).ShearSpacingHorizontal = 0 Or Wall.Diaphragm(cl1).ShearSpacingVertical = 0 Then
           ListOfBooleanParamsRvs(cl1) = False
         End If
       End If

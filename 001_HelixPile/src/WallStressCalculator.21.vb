@@ -232,11 +232,11 @@ Partial Friend Module WallStressCalculator
             Dim MirrorU As Boolean = BinaryResources.GetInt(1)
             Select Case WW
                 Case 0
-                    If f.Walls(BinaryResources.GetInt(0)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                    If f.Walls(BinaryResources.GetInt(0)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                         MirrorU = BinaryResources.GetInt(0)
                     End If
                 Case BinaryResources.GetInt(0)
-                    If f.Walls(BinaryResources.GetInt(1)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                    If f.Walls(BinaryResources.GetInt(1)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                         MirrorU = BinaryResources.GetInt(0)
                     End If
             End Select
@@ -334,7 +334,7 @@ Partial Friend Module WallStressCalculator
         Dim FC As Double = BinaryResources.GetDouble(9)
         ' When a soil code is in use, its load factor replaces the default factor.
         If fsee.SoilCode_Use Then
-            FC = SoilCodeDefaults.Columns(fsee.SoilCode_Index).S(fsee.SoilCode_Case).F_LV
+            FC = SoilCodeDefaults.Columns(fsee.SoilCode_Index).Cases(fsee.SoilCode_Case).F_LV
         End If
 
         Dim a_ As Boolean
@@ -541,11 +541,11 @@ P_410:
         Dim MirrorU As Boolean = BinaryResources.GetInt(1)
         Select Case WW
             Case 0
-                If f.Walls(BinaryResources.GetInt(0)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                If f.Walls(BinaryResources.GetInt(0)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                     MirrorU = BinaryResources.GetInt(0)
                 End If
             Case BinaryResources.GetInt(0)
-                If f.Walls(BinaryResources.GetInt(1)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                If f.Walls(BinaryResources.GetInt(1)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                     MirrorU = BinaryResources.GetInt(0)
                 End If
         End Select

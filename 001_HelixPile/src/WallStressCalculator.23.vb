@@ -23,10 +23,10 @@ Partial Module WallStressCalculator
         Dim _Fb = SlabDesign.MaterialCodes(TheDesignSection.ConcCodeIndex).AllowBending
         FieldStress(0) = TheDesignSection.ReturnWallFS_STR(TopWallStation)
         FieldStress2(0) = TheDesignSection.ReturnWallFS_STR(BottomWallStation)
-        PuMu(0).MomentX = (Math.Abs(TheSolution.RES.M(TopLocation, TopWallStation)))
-        PuMu(0).AxialForce = (TheSolution.RES.P(TopLocation, TopWallStation))
-        PuMu2(0).MomentX = (Math.Abs(TheSolution.RES.M(BottomLocation, BottomWallStation)))
-        PuMu2(0).AxialForce = (TheSolution.RES.P(BottomLocation, BottomWallStation))
+        PuMu(0).MomentX = (Math.Abs(TheSolution.RES.Moment(TopLocation, TopWallStation)))
+        PuMu(0).AxialForce = (TheSolution.RES.Pressure(TopLocation, TopWallStation))
+        PuMu2(0).MomentX = (Math.Abs(TheSolution.RES.Moment(BottomLocation, BottomWallStation)))
+        PuMu2(0).AxialForce = (TheSolution.RES.Pressure(BottomLocation, BottomWallStation))
         _DesignSection.Kx = (BinaryResources.GetDouble(9))
         _DesignSection.Ky = (BinaryResources.GetDouble(9))
         _DesignSection.FlexuralCapacity = (BinaryResources.GetDouble(9))
@@ -88,7 +88,7 @@ Partial Module WallStressCalculator
         Return _Updated
     End Function
     Public Function OptimizeRTheelToeReinforcement(ByRef MyWalls() As SummaryTableBuilder.DesignSection, ByRef ChildIndex As Integer, ByRef ParentIndex As Integer, ByRef TheProject As CountryLookup.ProjectModel)
-        Dim ParentOfChildIndex As Integer = SummaryTableBuilder.GetMyDSparent(MyWalls, ParentIndex)
+        Dim ParentOfChildIndex As Integer = MOD_DesignSection.GetMyDSparent(MyWalls, ParentIndex)
         Dim MyLinkedWalls As New List(Of PairItemModule.PairItemSelection)
         Dim RT_Index As Integer = MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex
         Dim myConccode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(MyWalls(ParentOfChildIndex).ConcCodeIndex)
@@ -138,7 +138,7 @@ Partial Module WallStressCalculator
             Dim myDS As SummaryTableBuilder.DesignSection = MyWalls(LinkWall.ItemId)
             Dim MyWall As Integer = LinkWall.StartValue
             For STAGEindex As Integer = 0 To myDS.GetNumberOfStages
-                If myDS.Walls(MyWall).S(STAGEindex).IsActive Then
+                If myDS.Walls(MyWall).Stages(STAGEindex).IsActive Then
                     Dim fs As Double = myDS.ReturnWallFS_STR(STAGEindex)
                     RTminHeelSlabP = Math.Max(RTminHeelSlabP, myDS.Walls(MyWall).RetainingWall.Deflections2(STAGEindex) * fs)
                     RTmaxToeSlabMx = Math.Max(RTmaxToeSlabMx, myDS.Walls(MyWall).RetainingWall.ActiveForces(STAGEindex) * fs)
@@ -218,8 +218,8 @@ Partial Module WallStressCalculator
                     MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
                     If ToeUpdated Then
                         If BottomToeLocation = BottomLocation Then
-                            Dim AST_Toe As Double = dsg1.RSbot(0).R.SteelArea * dsg1.RSbot(0).N
-                            Dim AST_heel As Double = dsg2.RSbot(0).R.SteelArea * dsg2.RSbot(0).N
+                            Dim AST_Toe As Double = dsg1.RSbot(0).Bar.SteelArea * dsg1.RSbot(0).Position2
+                            Dim AST_heel As Double = dsg2.RSbot(0).Bar.SteelArea * dsg2.RSbot(0).Position2
                             If AST_heel > AST_Toe Then
                                 TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                                 MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)

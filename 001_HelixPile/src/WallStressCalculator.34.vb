@@ -26,15 +26,15 @@ Partial Friend Module WallStressCalculator
         End Try
 
         Try
-            wall.REB_Shrink.Ast *= units.Dx ^ 2
-            wall.REB_Shrink.D *= units.Dx
+            wall.REB_Shrink.SteelArea *= units.Dx ^ 2
+            wall.REB_Shrink.Diameter *= units.Dx
             wall.Depth *= units.Dx
             For i = 0 To wall.Reinforcements.Count - 1
-                wall.Reinforcements(i).Ast *= units.Dx ^ 2
-                wall.Reinforcements(i).R.D *= units.Dx
-                wall.Reinforcements(i).R.Ast *= units.Dx ^ 2
+                wall.Reinforcements(i).SteelArea *= units.Dx ^ 2
+                wall.Reinforcements(i).Bar.Diameter *= units.Dx
+                wall.Reinforcements(i).Bar.SteelArea *= units.Dx ^ 2
                 wall.Reinforcements(i).Space *= units.Dx
-                wall.Reinforcements(i).C *= units.Dx
+                wall.Reinforcements(i).CentreCoord *= units.Dx
             Next
         Catch
         End Try
@@ -105,11 +105,11 @@ Partial Friend Module WallStressCalculator
 
             Try
                 For i = 0 To wall.Reinforcements.Count - 1
-                    wall.Reinforcements(i).Ast = System.Math.Round(wall.GetReinforcement(i).Ast, units.m)
-                    wall.Reinforcements(i).R.D = System.Math.Round(wall.GetReinforcement(i).D, units.j)
-                    wall.Reinforcements(i).R.Ast = System.Math.Round(wall.Reinforcements(i).R.Ast, units.m)
+                    wall.Reinforcements(i).SteelArea = System.Math.Round(wall.GetReinforcement(i).SteelArea, units.m)
+                    wall.Reinforcements(i).Bar.Diameter = System.Math.Round(wall.GetReinforcement(i).Diameter, units.j)
+                    wall.Reinforcements(i).Bar.SteelArea = System.Math.Round(wall.Reinforcements(i).Bar.SteelArea, units.m)
 
-                    wall.Reinforcements(i).C = System.Math.Round(wall.GetReinforcementCover(i), units.j)
+                    wall.Reinforcements(i).CentreCoord = System.Math.Round(wall.GetReinforcementCover(i), units.j)
 
                     wall.Reinforcements(i).Space = System.Math.Round(wall.Reinforcements(i).Space, units.j)
 
@@ -217,7 +217,7 @@ Partial Friend Module WallStressCalculator
         jj = -1
         For i = 2 To lenTableColumn + 2
             jj += 1
-            table1(i, 0) = jj & ")" & section.Walls(0).S(jj).Name
+            table1(i, 0) = jj & ")" & section.Walls(0).Stages(jj).Name
             table1(i, 1) = CStr(System.Math.Round(ReStable.Analysis.SeriesR(jj), 3))
             table1(i, 2) = CStr(System.Math.Round(ReStable.Analysis.SeriesAf(jj), 3))
             table1(i, 3) = CStr(System.Math.Round(ReStable.Analysis.SeriesAt(jj), 3))
@@ -230,7 +230,7 @@ Partial Friend Module WallStressCalculator
             table1(i, 10) = CStr(System.Math.Round(ReStable.Analysis.SeriesCl(jj), 3))
             table1(i, 11) = CStr(System.Math.Round(ReStable.Analysis.FSbear(jj), 3))
 
-            table2(i, 0) = jj & ")" & section.Walls(0).S(jj).Name
+            table2(i, 0) = jj & ")" & section.Walls(0).Stages(jj).Name
             table2(i, 1) = CStr(System.Math.Round(ReStable.Analysis.SeriesCd(jj), 3))
             table2(i, 2) = CStr(System.Math.Round(ReStable.Analysis.SeriesCe(jj), 3))
             table2(i, 3) = CStr(System.Math.Round(ReStable.Analysis.SeriesCf(jj), 3))
@@ -371,7 +371,7 @@ Partial Friend Module WallStressCalculator
         For k = 0 To FinalRowNum
             Scawwe += 1
 
-            File(0, Scawwe) = r.Walls(0).S(k).Name
+            File(0, Scawwe) = r.Walls(0).Stages(k).Name
             File(1, Scawwe) = CStr(System.Math.Round(WallsResult.ActiveForces(k), u.Flags))
             File(2, Scawwe) = CStr(System.Math.Round(WallsResult.Moments(k), u.Flags))
             File(3, Scawwe) = CStr(System.Math.Round(WallsResult.Forces(k), u.Flags))
