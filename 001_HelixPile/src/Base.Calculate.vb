@@ -53,6 +53,7 @@ Partial Module SoilSpringSetup
             Dim F_Delta_x1(SurfacePoints.NodeCount()) As Double
             Dim F_Delta_x2(SurfacePoints.NodeCount()) As Double
             Dim BoundaryCondition As Double
+            Const left As Double = -1, right As Double = 1 ' the sides, as in MOD_FloodLoads: -1 left, +1 right
             Dim i As Integer
             Dim Delta_sx As Double
             Dim Delta_sx2 As Double

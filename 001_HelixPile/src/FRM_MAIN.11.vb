@@ -194,7 +194,7 @@ Partial Public Class FRM_Main
                 parentIndex = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
                 SummaryTableBuilder.DeleteStageDS(CountryLookup.Project3D.DesignSections, parentIndex, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, BinaryResources.GetInt(1))
 
-                SummaryTableBuilder.FindAllChildrenIndexes(ArrayOfDSchildrenIndexes, parentIndex)
+                SummaryTableBuilder.FindAllChildrenIndexes(ArrayOfDSchildrenIndexes, parentIndex, CountryLookup.Project3D)
                 CountryLookup.Project3D.DesignSections(parentIndex).CurrentStage = Math.Max(BinaryResources.GetInt(1), DSchildIndex - BinaryResources.GetInt(0))
 
                 If IsNothing(ArrayOfDSchildrenIndexes) = BinaryResources.GetInt(1) Then

@@ -562,7 +562,7 @@ Partial Module FemPileAnalysis
                     LTYP.Add(BinaryResources.GetInt(3))
             End Select
             Dim INDEX As Integer = -1
-            For Each loc In TOLR
+            For Each loc As Double In TOLR
                 INDEX += BinaryResources.GetInt(0)
 
                 Dim Pts As New PileNode

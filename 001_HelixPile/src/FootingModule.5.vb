@@ -262,7 +262,7 @@ Partial Module FootingModule
                     ' is drawn on the opposite side for the same sign.
                     D = -pc.ReturnResultDrawScalePileCaps(17, PlotMaxSizeCaps, ResMin, ResMax) / 85
                     For Each s In SlabStrips
-                        For Each str In s.Strips
+                        For Each str As StripModel.StripSegment In s.Strips
                             ' Strips with no result at index iS are skipped instead of indexed.
                             If str.RES.Count - 1 >= [iS] Then
                                 LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsMoment(g, str.RES([iS]), GS, D, FirstX, FirstY, UnitConversions.GroundLayers(19).FillBrush, UnitConversions.GroundLayers(19).LinePen, minPlotCentroid, 0, CountryLookup.Project3D.GeneralInfo.MomentSignNotation, False, True)
@@ -276,7 +276,7 @@ Partial Module FootingModule
                     PlotMaxSizeCaps = Math.Max(PlotMaxSizeCaps, 60)
                     D = pc.ReturnResultDrawScalePileCaps(15, PlotMaxSizeCaps, ResMin, ResMax) / 85
                     For Each s In SlabStrips
-                        For Each str In s.Strips
+                        For Each str As StripModel.StripSegment In s.Strips
                             If str.RES.Count - 1 >= [iS] Then
                                 LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsShear(g, str.RES([iS]), GS, D, FirstX, FirstY, UnitConversions.GroundLayers(20).FillBrush, UnitConversions.GroundLayers(20).LinePen, minPlotCentroid, 0, CountryLookup.Project3D.GeneralInfo.ShearLabel, False, True)
                             End If

@@ -508,7 +508,7 @@ Partial Module MOD_ImportDingo
         ''' filled first.
         ''' </summary>
         Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapDataHelpers.MapData, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
-            For Each loc In d.Locations
+            For Each loc As DingoLocation In d.Locations
                 Dim easting As Double
                 Dim northing As Double
                 ' Only the first location whose easting and northing both parse is used. If none

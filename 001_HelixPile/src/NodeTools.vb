@@ -3,7 +3,7 @@ Module NodeTools
     Public Class Node
 
         'Constructor
-        Sub New(useTag As Boolean)
+        Sub New(Optional useTag As Boolean = False)
 
             If useTag = True Then TAG = SetNextTag() 'Auto assign the next tag
 

@@ -14,7 +14,7 @@ Partial Module SummaryTableBuilder
 
         'EXTRACT INDEXES OF ALL DESIGN SECTIONS THAT HAVE
         'CURRENT DESIGN SECTION AS THEIR PARENTS
-        FindAllChildrenIndexes(children, dsIndx)
+        FindAllChildrenIndexes(children, dsIndx, CountryLookup.Project3D)
 
         'EXTRACT INDEX OF PARENT OF CURRENT DESIGN SECTION
         Dim parent As Integer = GetMyDSparent(dsArr, dsIndx)
@@ -76,7 +76,7 @@ Partial Module SummaryTableBuilder
 
         'EXTRACT INDEXES OF ALL DESIGN SECTIONS THAT HAVE
         'CURRENT DESIGN SECTION AS THEIR PARENTS
-        FindAllChildrenIndexes(children, dsIndx)
+        FindAllChildrenIndexes(children, dsIndx, CountryLookup.Project3D)
 
         'EXTRACT INDEX OF PARENT OF CURRENT DESIGN SECTION
         Dim parent As Integer = GetMyDSparent(dsArr, dsIndx)
@@ -143,7 +143,7 @@ Partial Module SummaryTableBuilder
 
         'EXTRACT INDEXES OF ALL DESIGN SECTIONS THAT HAVE
         'CURRENT DESIGN SECTION AS THEIR PARENTS
-        FindAllChildrenIndexes(children, dsIndx)
+        FindAllChildrenIndexes(children, dsIndx, CountryLookup.Project3D)
 
         'EXTRACT INDEX OF PARENT OF CURRENT DESIGN SECTION
         Dim parent As Integer = GetMyDSparent(dsArr, dsIndx)

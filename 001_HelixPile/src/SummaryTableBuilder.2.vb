@@ -59,7 +59,7 @@ Partial Module SummaryTableBuilder
         If DesignSections Is Nothing Then Exit Sub
         Dim myDSparent As Integer
         Dim LinkedDsList() As Integer
-        FindAllChildrenIndexes(LinkedDsList, myDSindex)
+        FindAllChildrenIndexes(LinkedDsList, myDSindex, CountryLookup.Project3D)
         myDSparent = GetMyDSparent(DesignSections, myDSindex)
 
         ResetCalculatedDesignSection(DesignSections(myDSindex), False)

@@ -59,7 +59,7 @@ Partial Module UnitConversions
         Return errorCode = lock OrElse errorCode = [sharing]
 
     End Function
-    Public Function WaitFileToOpen(ByVal path As String, ByRef interval As Single, ByRef MaxWait As Single) As Boolean
+    Public Function WaitFileToOpen(ByVal path As String, Optional ByRef interval As Single = 0.1F, Optional ByRef MaxWait As Single = 1.5F) As Boolean
         Dim a As Single
         Do While a < MaxWait
             If Not IsFileOpen(path) Then
@@ -72,7 +72,7 @@ Partial Module UnitConversions
 
         Return True
     End Function
-    Public Function WaitIfFileExists(ByRef path As String, ByRef interval As Single, ByRef MaxWait As Single)
+    Public Function WaitIfFileExists(ByRef path As String, Optional ByRef interval As Single = 0.1F, Optional ByRef MaxWait As Single = 1.5F)
 
 tstart:
         If My.Computer.FileSystem.FileExists(path) = True Then

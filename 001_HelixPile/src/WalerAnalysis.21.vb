@@ -252,7 +252,7 @@ DOIT:       If STRUTs IsNot Nothing Then
                 PositionStrutArrays(Project.Struts, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, NodeIndex, MyStrutIndexes, True, HOLES, SLOTS, WALLS, SegmentArray, True)
                 Dim str As Integer
                 If MyStrutValues IsNot Nothing Then
-                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                    For str As Integer = 0 To MyStrutValues.GetUpperBound(0)
                         stridx = MyStrutIndexes(str)
 
                         StrutHelpers.Delete_Strut3D(Project.Struts, stridx, False, Project, True)
@@ -271,7 +271,7 @@ StartAnchors:
                 PositionAnchorArrays(Project.Anchors, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, NodeIndex, MyStrutIndexes, SLength, True, HOLES, SLOTS, WALLS, Project.Walers, True)
 
                 If MyStrutValues IsNot Nothing Then
-                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                    For str As Integer = 0 To MyStrutValues.GetUpperBound(0)
                         stridx = MyStrutIndexes(str)
 
                         AnchorModule2.Delete_Anchor3D(Project.Anchors, stridx, True)
@@ -325,7 +325,7 @@ StartAnchors:
                 PositionAnchorArrays(Project.Anchors, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, waleind, MyStrutIndexes, SLength, True, HOLES, SLOTS, WALLS, Project.Walers, True)
 
                 If MyStrutValues IsNot Nothing Then
-                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                    For str As Integer = 0 To MyStrutValues.GetUpperBound(0)
                         If MyStrutValues(str) < XW Or MyStrutValues(str) > SLength Then
                             stridx = MyStrutIndexes(str)
 

@@ -165,7 +165,7 @@ Partial Module WallAnalysis2
             Dim total As Double = BinaryResources.GetDouble(8)
             Dim count As Integer = 0
             For first = 0 To _swarmSettings.ParticleCount - 2
-                For second = first + 1 To _swarmSettings.ParticleCount - 1
+                For second As Integer = first + 1 To _swarmSettings.ParticleCount - 1
                     ' Only valid pairs count, and there are n(n-1)/2 of them. For example, 20
                     ' particles give 190 distance calls per statistics pass.
                     If Particles(first).IsValid AndAlso Particles(second).IsValid Then

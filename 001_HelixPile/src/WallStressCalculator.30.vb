@@ -46,7 +46,7 @@ Partial Module WallStressCalculator
 
                     ' Skips a zero-length arrow when the value maps to no pixel offset.
                     If oBeam_X1 <> Beam_Y0 Then
-                        GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                        GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
                     End If
 
                     If UnitConversions.ShowMeshLines Then
@@ -78,7 +78,7 @@ Partial Module WallStressCalculator
                             oBeam_X1 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof)
                             oBeam_Y1 = Beam_X0
 
-                            GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                            GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
                             counter = BinaryResources.GetInt(1)
                         End If
                     End If
@@ -97,7 +97,7 @@ Partial Module WallStressCalculator
                     oBeam_X1 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof)
                     oBeam_Y1 = Beam_X0
 
-                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
 
                     If UnitConversions.ShowMeshLines Then
                         If Not Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)) = BinaryResources.GetDouble(8) Then
@@ -119,7 +119,7 @@ Partial Module WallStressCalculator
                     oBeam_X1 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof)
                     oBeam_Y1 = Beam_X0
 
-                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
 
                     If UnitConversions.ShowMeshLines Then
                         If Not Math.Round(timestep(ipw, frrr), BinaryResources.GetInt(2)) = BinaryResources.GetDouble(8) Then
@@ -150,7 +150,7 @@ Partial Module WallStressCalculator
                             oBeam_X1 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof)
                             oBeam_Y1 = Beam_X0
 
-                            GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                            GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
                             counter = BinaryResources.GetInt(1)
                         End If
                     End If
@@ -163,7 +163,7 @@ Partial Module WallStressCalculator
                     oBeam_X1 = CInt(x0 + (stressLine.xp(ipw) - vertex_extr.Xmin) * distFcoof)
                     oBeam_Y1 = Beam_X0
 
-                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, , _MainFont, vBrush)
+                    GraphDrawing2.Draw_Arrow_FromTo(gr, Beam_Y0, Beam_X0, oBeam_X1, oBeam_Y1, Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)), BinaryResources.GetInt(1) <> 0, grayPen.Color, _MainFont, vBrush)
 
                     If UnitConversions.ShowMeshLines Then
                         If Not Math.Round(PRSx(ipw, frrr), BinaryResources.GetInt(2)) = BinaryResources.GetDouble(8) Then

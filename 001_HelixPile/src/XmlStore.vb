@@ -87,7 +87,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteDpointListToXML(ByRef xmlWriter As XmlWriter, ByRef list As List(Of GraphDrawing2.DataPoint), ByRef XMLname As String, ByRef ID_paret As String)
+    Public Sub WriteDpointListToXML(ByRef xmlWriter As XmlWriter, ByRef list As List(Of GraphDrawing2.DataPoint), ByRef XMLname As String, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer
@@ -124,7 +124,7 @@ Module XmlStore
         Next
     End Sub
 
-    Public Sub WriteIntegerListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of Integer), ByRef ID_paret As String)
+    Public Sub WriteIntegerListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of Integer), Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer
@@ -140,7 +140,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteDoubleListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of Double), ByRef ID_paret As String)
+    Public Sub WriteDoubleListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of Double), Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer
@@ -172,7 +172,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteStringListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of String), ByRef ID_paret As String)
+    Public Sub WriteStringListToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef list As List(Of String), Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer
@@ -189,7 +189,7 @@ Module XmlStore
         xmlWriter.WriteEndElement()
     End Sub
 
-    Public Sub WriteBooleanArrayToXM(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Boolean, ByRef ID_paret As String)
+    Public Sub WriteBooleanArrayToXM(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Boolean, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer = -1
@@ -207,7 +207,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteDoubleArrayToXM(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Double, ByRef ID_paret As String)
+    Public Sub WriteDoubleArrayToXM(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Double, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer = -1
@@ -225,7 +225,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteIntegerArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Integer, ByRef ID_paret As String)
+    Public Sub WriteIntegerArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr() As Integer, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Count As Integer = -1
@@ -244,7 +244,7 @@ Module XmlStore
         xmlWriter.WriteEndElement()
     End Sub
 
-    Public Sub WriteBoolean2ArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr(,) As Boolean, ByRef ID_paret As String)
+    Public Sub WriteBoolean2ArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr(,) As Boolean, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Icount As Integer
@@ -276,7 +276,7 @@ Module XmlStore
         End If
         xmlWriter.WriteEndElement()
     End Sub
-    Public Sub WriteInteger2ArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr(,) As Integer, ByRef ID_paret As String)
+    Public Sub WriteInteger2ArrayToXML(ByRef xmlWriter As XmlWriter, ByRef XMLname As String, ByRef arr(,) As Integer, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         Dim Icount As Integer
@@ -561,7 +561,7 @@ Module XmlStore
         Next
     End Sub
 
-    Public Sub WriteNode3ToXML(ByRef xmlWriter As XmlWriter, ByRef node As NodeTools.Node, ByRef XMLname As String, ByRef ID_paret As String)
+    Public Sub WriteNode3ToXML(ByRef xmlWriter As XmlWriter, ByRef node As NodeTools.Node, ByRef XMLname As String, Optional ByRef ID_paret As String = "")
         xmlWriter.WriteStartElement(XMLname)
         xmlWriter.WriteAttributeString("id", ID_paret)
         If node Is Nothing Then node = New NodeTools.Node(True)
