@@ -1554,7 +1554,7 @@ Module AssessmentData
         End Sub
 
         Public Sub WriteToXML(ByRef w As XmlWriter,
-                         ByRef ID As String,
+                         Optional ByRef ID As String = "",
                          Optional ByRef GENNAME As String = "AlertLevelLimit")
 
             w.WriteStartElement(GENNAME)

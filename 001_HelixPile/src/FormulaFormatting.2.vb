@@ -93,7 +93,7 @@ Partial Module FormulaFormatting
                     "</item>")
 
         End Sub
-        Public Sub Add_SimpleEqual(ByRef a As String, ByRef b As String, ByRef c As String, ByRef d As String)
+        Public Sub Add_SimpleEqual(Optional ByRef a As String = "", Optional ByRef b As String = "", Optional ByRef c As String = "", Optional ByRef d As String = "")
             Formulas.Add("<item xml:space=""preserve"">" &
                     a & "=" &
                     b & "&#xD;" &

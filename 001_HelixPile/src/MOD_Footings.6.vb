@@ -125,7 +125,7 @@ Partial Module MOD_Footings
         ''' per-stage value is reset to False or 0. The slab spring arrays are resized too, so they
         ''' keep the same stage count as the footing.
         ''' </summary>
-        Public Sub RedimStages(ByRef nST1 As Integer, ByRef OptPreserve As Boolean)
+        Public Sub RedimStages(ByRef nST1 As Integer, Optional ByRef OptPreserve As Boolean = False)
             Dim i, k As Integer
             If OptPreserve = False Then
                 ReDim IsActive(nST1)

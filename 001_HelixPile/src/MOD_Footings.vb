@@ -121,7 +121,7 @@ Partial Module MOD_Footings
 
         Public FlowDirectionCalcRAD As Double() ' Used when inclined piles are present in a cap
 
-        Public Sub New(ByVal OptionSetTag As Boolean)
+        Public Sub New(Optional ByVal OptionSetTag As Boolean = False)
             Name = "New Footing"
             TAG = " "
         End Sub

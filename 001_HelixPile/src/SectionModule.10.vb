@@ -423,7 +423,7 @@ Partial Friend Module SectionModule
             End If
         End Function
 
-        Public Function ReturnGrossConcreteArea(ByRef ByRefAreaOfBars As Double) As Double
+        Public Function ReturnGrossConcreteArea(Optional ByRef ByRefAreaOfBars As Double = 0) As Double
             'Use this function to find the reinforcement area while internal indexes have been established otherwise use other function version
             '--------------------------Only Concrete Area determined here
             ByRefAreaOfBars = BinaryResources.GetDouble(8)
