@@ -113,37 +113,38 @@ Module CapacityModule
             Dim im As Integer = Me.RES.Count - 1
 
             Dim i As Integer
-            ReDim GenerateSummaryTable(7, im + 2)
+            Dim tbl(7, im + 2) As String
+            GenerateSummaryTable = tbl
             i = 0
-            GenerateSummaryTable(0, i) = "Name"
-            GenerateSummaryTable(1, i) = "MaxM11 [kNm/m]"
-            GenerateSummaryTable(2, i) = "MinM11 [kNm/m]"
-            GenerateSummaryTable(3, i) = "MaxM22 [kNm/m]"
-            GenerateSummaryTable(4, i) = "MinM22 [kNm/m]"
-            GenerateSummaryTable(5, i) = "MaxV [kN/m]"
-            GenerateSummaryTable(6, i) = "MaxP [kN/m]"
-            GenerateSummaryTable(7, i) = "Wall Reinf."
+            tbl(0, i) = "Name"
+            tbl(1, i) = "MaxM11 [kNm/m]"
+            tbl(2, i) = "MinM11 [kNm/m]"
+            tbl(3, i) = "MaxM22 [kNm/m]"
+            tbl(4, i) = "MinM22 [kNm/m]"
+            tbl(5, i) = "MaxV [kN/m]"
+            tbl(6, i) = "MaxP [kN/m]"
+            tbl(7, i) = "Wall Reinf."
 
             i += 1
-            GenerateSummaryTable(0, i) = "ID"
-            GenerateSummaryTable(1, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTable(2, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTable(3, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTable(4, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTable(5, i) = "b: " & mypr.Material & ""
-            GenerateSummaryTable(6, i) = "b: " & mypr.Material & ""
-            GenerateSummaryTable(7, i) = "ratio"
+            tbl(0, i) = "ID"
+            tbl(1, i) = "r: " & mypr.Packaging & ""
+            tbl(2, i) = "r: " & mypr.Packaging & ""
+            tbl(3, i) = "r: " & mypr.Packaging & ""
+            tbl(4, i) = "r: " & mypr.Packaging & ""
+            tbl(5, i) = "b: " & mypr.Material & ""
+            tbl(6, i) = "b: " & mypr.Material & ""
+            tbl(7, i) = "ratio"
 
             For Each s As SegmentResult In Me.RES
                 i += 1
-                GenerateSummaryTable(0, i) = proj.WallPerimeters(Me.WallIndex).SEGS(s.SegmentIndex).Name
-                GenerateSummaryTable(1, i) = Math.Round(s.GetMaxM11(), mypr.Flags)
-                GenerateSummaryTable(2, i) = Math.Round(s.GetMinM11(), mypr.Flags)
-                GenerateSummaryTable(3, i) = Math.Round(s.GetMaxM22(), mypr.Flags)
-                GenerateSummaryTable(4, i) = Math.Round(s.GetMinM22(), mypr.Flags)
-                GenerateSummaryTable(5, i) = Math.Round(s.GetVmax11(), mypr.Style)
-                GenerateSummaryTable(6, i) = Math.Round(s.GetPmax(), mypr.Style)
-                GenerateSummaryTable(7, i) = Math.Round(s.GetSTRmax(), 3)
+                tbl(0, i) = proj.WallPerimeters(Me.WallIndex).SEGS(s.SegmentIndex).Name
+                tbl(1, i) = Math.Round(s.GetMaxM11(), mypr.Flags)
+                tbl(2, i) = Math.Round(s.GetMinM11(), mypr.Flags)
+                tbl(3, i) = Math.Round(s.GetMaxM22(), mypr.Flags)
+                tbl(4, i) = Math.Round(s.GetMinM22(), mypr.Flags)
+                tbl(5, i) = Math.Round(s.GetVmax11(), mypr.Style)
+                tbl(6, i) = Math.Round(s.GetPmax(), mypr.Style)
+                tbl(7, i) = Math.Round(s.GetSTRmax(), 3)
             Next
 
         End Function
@@ -163,39 +164,40 @@ Module CapacityModule
 
             Dim i As Integer
             ReDim GenerateSummaryTableAllPiles(7, im + 2)
+            Dim tbl = GenerateSummaryTableAllPiles ' the table is filled through tbl: GenerateSummaryTableAllPiles(i, j) would call the function
             i = 0
-            GenerateSummaryTableAllPiles(0, i) = "Name"
-            GenerateSummaryTableAllPiles(1, i) = "MaxM11 [kNm/m]"
-            GenerateSummaryTableAllPiles(2, i) = "MinM11 [kNm/m]"
-            GenerateSummaryTableAllPiles(3, i) = "MaxM22 [kNm/m]"
-            GenerateSummaryTableAllPiles(4, i) = "MinM22 [kNm/m]"
-            GenerateSummaryTableAllPiles(5, i) = "MaxV [kN/m]"
-            GenerateSummaryTableAllPiles(6, i) = "MaxP [kN/m]"
-            GenerateSummaryTableAllPiles(7, i) = "Wall Reinf."
+            tbl(0, i) = "Name"
+            tbl(1, i) = "MaxM11 [kNm/m]"
+            tbl(2, i) = "MinM11 [kNm/m]"
+            tbl(3, i) = "MaxM22 [kNm/m]"
+            tbl(4, i) = "MinM22 [kNm/m]"
+            tbl(5, i) = "MaxV [kN/m]"
+            tbl(6, i) = "MaxP [kN/m]"
+            tbl(7, i) = "Wall Reinf."
 
             i += 1
-            GenerateSummaryTableAllPiles(0, i) = "ID"
-            GenerateSummaryTableAllPiles(1, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTableAllPiles(2, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTableAllPiles(3, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTableAllPiles(4, i) = "r: " & mypr.Packaging & ""
-            GenerateSummaryTableAllPiles(5, i) = "b: " & mypr.Material & ""
-            GenerateSummaryTableAllPiles(6, i) = "b: " & mypr.Material & ""
-            GenerateSummaryTableAllPiles(7, i) = "ratio"
+            tbl(0, i) = "ID"
+            tbl(1, i) = "r: " & mypr.Packaging & ""
+            tbl(2, i) = "r: " & mypr.Packaging & ""
+            tbl(3, i) = "r: " & mypr.Packaging & ""
+            tbl(4, i) = "r: " & mypr.Packaging & ""
+            tbl(5, i) = "b: " & mypr.Material & ""
+            tbl(6, i) = "b: " & mypr.Material & ""
+            tbl(7, i) = "ratio"
             If r < 0 Then Exit Function
             For Each s As SegmentResult In Me.RES
 
                 For Each ws As WallAnalysis3.WallSection In s.RES
                     i += 1
                     Dim ITEMs As WallSegmentDx = proj.WallPerimeters(Me.WallIndex).SEGS(s.SegmentIndex).GetSegmentDx(proj)
-                    GenerateSummaryTableAllPiles(0, i) = proj.WallPerimeters(Me.WallIndex).SEGS(s.SegmentIndex).Name & " - " & ITEMs.ItemList(ws.ReportMode).Name
-                    GenerateSummaryTableAllPiles(1, i) = Math.Round(ws.MaxNegativeMomentPerLevel(r), mypr.Flags)
-                    GenerateSummaryTableAllPiles(2, i) = Math.Round(ws.MaxPositiveMomentPerLevel(r), mypr.Flags)
-                    GenerateSummaryTableAllPiles(3, i) = Math.Round(ws.MaxDisplacementPerLevel(r), mypr.Flags)
-                    GenerateSummaryTableAllPiles(4, i) = Math.Round(ws.MinDisplacementPerLevel(r), mypr.Flags)
-                    GenerateSummaryTableAllPiles(5, i) = Math.Round(Math.Max(ws.MaxShearDisplayPerLevel(r), Math.Abs(ws.MaxShearDisplayPerLevel(r))), mypr.Style)
-                    GenerateSummaryTableAllPiles(6, i) = Math.Round(ws.MaxPressure(r), mypr.Style)
-                    GenerateSummaryTableAllPiles(7, i) = Math.Round(ws.MaxStressMPerLevel(r), 3)
+                    tbl(0, i) = proj.WallPerimeters(Me.WallIndex).SEGS(s.SegmentIndex).Name & " - " & ITEMs.ItemList(ws.ReportMode).Name
+                    tbl(1, i) = Math.Round(ws.MaxNegativeMomentPerLevel(r), mypr.Flags)
+                    tbl(2, i) = Math.Round(ws.MaxPositiveMomentPerLevel(r), mypr.Flags)
+                    tbl(3, i) = Math.Round(ws.MaxDisplacementPerLevel(r), mypr.Flags)
+                    tbl(4, i) = Math.Round(ws.MinDisplacementPerLevel(r), mypr.Flags)
+                    tbl(5, i) = Math.Round(Math.Max(ws.MaxShearDisplayPerLevel(r), Math.Abs(ws.MaxShearDisplayPerLevel(r))), mypr.Style)
+                    tbl(6, i) = Math.Round(ws.MaxPressure(r), mypr.Style)
+                    tbl(7, i) = Math.Round(ws.MaxStressMPerLevel(r), 3)
                 Next
 
             Next

@@ -770,47 +770,48 @@ Module DamageModule
             If DoMaxLine Then m += 1
 
             ReDim GenerateDamageMaxSummaryTableAllStages(15, m)
+            Dim tbl = GenerateDamageMaxSummaryTableAllStages ' the table is filled through tbl: GenerateDamageMaxSummaryTableAllStages(i, j) would call the function
 
             If DoMaxLine Then
                 Z += 1
-                GenerateDamageMaxSummaryTableAllStages(0, Z) = TextDecoder.Decode("", 60874)
-                GenerateDamageMaxSummaryTableAllStages(1, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 61643)
-                GenerateDamageMaxSummaryTableAllStages(2, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 62166)
-                GenerateDamageMaxSummaryTableAllStages(3, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 61238)
-                GenerateDamageMaxSummaryTableAllStages(4, Z) = GeometryHelpers.CaptionText
-                GenerateDamageMaxSummaryTableAllStages(5, Z) = GeometryHelpers.ConfigTextThirteen & TextDecoder.Decode("", 63112)
-                GenerateDamageMaxSummaryTableAllStages(6, Z) = GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 58383)
-                GenerateDamageMaxSummaryTableAllStages(7, Z) = GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 58605)
-                GenerateDamageMaxSummaryTableAllStages(8, Z) = TextDecoder.Decode("", 61027) & gs.Finish & TextDecoder.Decode("", 61702)
-                GenerateDamageMaxSummaryTableAllStages(9, Z) = TextDecoder.Decode("", 62343) & gs.Finish & TextDecoder.Decode("", 61702)
-                GenerateDamageMaxSummaryTableAllStages(10, Z) = TextDecoder.Decode("", 61175) & gs.Finish & TextDecoder.Decode("", 61702)
-                GenerateDamageMaxSummaryTableAllStages(11, Z) = TextDecoder.Decode("", 62411) & gs.Finish & TextDecoder.Decode("", 61702)
-                GenerateDamageMaxSummaryTableAllStages(12, Z) = TextDecoder.Decode("", 59739)
-                GenerateDamageMaxSummaryTableAllStages(13, Z) = TextDecoder.Decode("", 60166)
-                GenerateDamageMaxSummaryTableAllStages(14, Z) = TextDecoder.Decode("", 60087)
-                GenerateDamageMaxSummaryTableAllStages(15, Z) = TextDecoder.Decode("", 62029)
+                tbl(0, Z) = TextDecoder.Decode("", 60874)
+                tbl(1, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 61643)
+                tbl(2, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 62166)
+                tbl(3, Z) = GeometryHelpers.ConfigTextTwelve & TextDecoder.Decode("", 61238)
+                tbl(4, Z) = GeometryHelpers.CaptionText
+                tbl(5, Z) = GeometryHelpers.ConfigTextThirteen & TextDecoder.Decode("", 63112)
+                tbl(6, Z) = GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 58383)
+                tbl(7, Z) = GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 58605)
+                tbl(8, Z) = TextDecoder.Decode("", 61027) & gs.Finish & TextDecoder.Decode("", 61702)
+                tbl(9, Z) = TextDecoder.Decode("", 62343) & gs.Finish & TextDecoder.Decode("", 61702)
+                tbl(10, Z) = TextDecoder.Decode("", 61175) & gs.Finish & TextDecoder.Decode("", 61702)
+                tbl(11, Z) = TextDecoder.Decode("", 62411) & gs.Finish & TextDecoder.Decode("", 61702)
+                tbl(12, Z) = TextDecoder.Decode("", 59739)
+                tbl(13, Z) = TextDecoder.Decode("", 60166)
+                tbl(14, Z) = TextDecoder.Decode("", 60087)
+                tbl(15, Z) = TextDecoder.Decode("", 62029)
             End If
 
 
             For i = 0 To RES.Count - 1
 
                 Z += 1
-                GenerateDamageMaxSummaryTableAllStages(0, Z) = TextDecoder.Decode("", 60585) & i
-                GenerateDamageMaxSummaryTableAllStages(1, Z) = Math.Round(RES(i).Damage.HorizontalStrain, 6)
-                GenerateDamageMaxSummaryTableAllStages(2, Z) = Math.Round(RES(i).Damage.TotalStrain, 6)
-                GenerateDamageMaxSummaryTableAllStages(3, Z) = Math.Round(RES(i).Damage.PlanStrain, 6)
-                GenerateDamageMaxSummaryTableAllStages(4, Z) = Math.Round(RES(i).Damage.Beta, 6)
-                GenerateDamageMaxSummaryTableAllStages(5, Z) = Math.Round(RES(i).Damage.ROToutOfPlane, 6)
-                GenerateDamageMaxSummaryTableAllStages(6, Z) = Math.Round(RES(i).Damage.gammaMax, 6)
-                GenerateDamageMaxSummaryTableAllStages(7, Z) = Math.Round(RES(i).Damage.gammaAve, 6)
-                GenerateDamageMaxSummaryTableAllStages(8, Z) = Math.Round(RES(i).Damage.Cp, gs.Alignment + 1)
-                GenerateDamageMaxSummaryTableAllStages(9, Z) = Math.Round(RES(i).Damage.Ct, gs.Alignment + 1)
-                GenerateDamageMaxSummaryTableAllStages(10, Z) = Math.Round(RES(i).Damage.CrPmax, gs.Alignment + 1)
-                GenerateDamageMaxSummaryTableAllStages(11, Z) = Math.Round(RES(i).Damage.CrTmax, gs.Alignment + 1)
-                GenerateDamageMaxSummaryTableAllStages(12, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndexMax)
-                GenerateDamageMaxSummaryTableAllStages(13, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_Cr)
-                GenerateDamageMaxSummaryTableAllStages(14, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_BoscardinCording)
-                GenerateDamageMaxSummaryTableAllStages(15, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_Hogging)
+                tbl(0, Z) = TextDecoder.Decode("", 60585) & i
+                tbl(1, Z) = Math.Round(RES(i).Damage.HorizontalStrain, 6)
+                tbl(2, Z) = Math.Round(RES(i).Damage.TotalStrain, 6)
+                tbl(3, Z) = Math.Round(RES(i).Damage.PlanStrain, 6)
+                tbl(4, Z) = Math.Round(RES(i).Damage.Beta, 6)
+                tbl(5, Z) = Math.Round(RES(i).Damage.ROToutOfPlane, 6)
+                tbl(6, Z) = Math.Round(RES(i).Damage.gammaMax, 6)
+                tbl(7, Z) = Math.Round(RES(i).Damage.gammaAve, 6)
+                tbl(8, Z) = Math.Round(RES(i).Damage.Cp, gs.Alignment + 1)
+                tbl(9, Z) = Math.Round(RES(i).Damage.Ct, gs.Alignment + 1)
+                tbl(10, Z) = Math.Round(RES(i).Damage.CrPmax, gs.Alignment + 1)
+                tbl(11, Z) = Math.Round(RES(i).Damage.CrTmax, gs.Alignment + 1)
+                tbl(12, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndexMax)
+                tbl(13, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_Cr)
+                tbl(14, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_BoscardinCording)
+                tbl(15, Z) = DA.ReturnDamageCatDescribe(RES(i).Damage.DamageIndex_Hogging)
 
             Next i
 

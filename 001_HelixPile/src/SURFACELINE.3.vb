@@ -30,12 +30,12 @@ Partial Module SurfaceLineModule
             Next
             If (InternalPointsIntersect.Count <= 0) Then Return InternalPointsIntersect
             Call GeometryHelpers.ListRemoveDuplicates(InternalPointsIntersect)
-            If Round(InternalPointsIntersect(0).X, 15) = Round(Points(0).X, 15) Then
+            If Round(InternalPointsIntersect.Item(0).X, 15) = Round(Points(0).X, 15) Then
                 InternalPointsIntersect.RemoveAt(0)
             End If
             If InternalPointsIntersect.Count <= 0 Then Return InternalPointsIntersect
             Dim k As Integer = InternalPointsIntersect.Count - 1
-            If Round(InternalPointsIntersect(k).X, 15) = Round(Points(i).X, 15) Then
+            If Round(InternalPointsIntersect.Item(k).X, 15) = Round(Points(i).X, 15) Then
                 InternalPointsIntersect.RemoveAt(k)
             End If
         End Function
@@ -63,14 +63,14 @@ Partial Module SurfaceLineModule
             Next
             If (InternalPointsIntersect.Count <= 0) Then Return InternalPointsIntersect
             Call GeometryHelpers.ListRemoveDuplicates(InternalPointsIntersect)
-            If Round(InternalPointsIntersect(0).X, 15) = Round(Points(0).X, 15) Then
+            If Round(InternalPointsIntersect.Item(0).X, 15) = Round(Points(0).X, 15) Then
                 InternalPointsIntersect.RemoveAt(0)
                 SEGMENTforXpoint.RemoveAt(0)
             End If
             If InternalPointsIntersect.Count <= 0 Then Return InternalPointsIntersect
             m = InternalPointsIntersect.Count - 1
             Do While m >= 0
-                If Round(InternalPointsIntersect(m).X, 15) = Round(Points(i).X, 15) And Round(InternalPointsIntersect(m).Y, 15) = Round(Points(i).Y, 15) Then
+                If Round(InternalPointsIntersect.Item(m).X, 15) = Round(Points(i).X, 15) And Round(InternalPointsIntersect.Item(m).Y, 15) = Round(Points(i).Y, 15) Then
                     InternalPointsIntersect.RemoveAt(m)
                     SEGMENTforXpoint.RemoveAt(m)
                 End If

@@ -310,7 +310,7 @@ Partial Module WalerAnalysis
                             End If
                         Next
                         For j = 0 To HYDpinJointLocationsnl.Count - 1
-                            If Math.Round(HYDpinJointLocationsnl(j), BinaryResources.GetInt(18)) = Math.Round(TransL, BinaryResources.GetInt(18)) Then
+                            If Math.Round(HYDpinJointLocationsnl.Item(j), BinaryResources.GetInt(18)) = Math.Round(TransL, BinaryResources.GetInt(18)) Then
                                 oData = True
                             End If
                         Next

@@ -22,7 +22,7 @@ Partial Module WalerAnalysis
             'Add up the end point loads from adjacent wall perimeters
             If Me.StartWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWalls.Count > 0 Then
                 PL = CalculateLineLoadDueToAdjWallSegmentsPointLoad(iSection, Me.StartNodeId(), desWallPerimeters, desNodes, pileKeepOutLocations, 0)
-                PlacePilePointLoadsWithAdjacentWalls(0) += PL
+                PlacePilePointLoadsWithAdjacentWalls.Item(0) += PL
             End If
             If Me.EndWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWalls.Count > 0 Then
                 ' Indexing by the last pile location assumes the result holds one load per
@@ -34,7 +34,7 @@ Partial Module WalerAnalysis
                                                                     desNodes,
                                                                     pileKeepOutLocations,
                                                                     iLastPos)
-                PlacePilePointLoadsWithAdjacentWalls(iLastPos) += PL
+                PlacePilePointLoadsWithAdjacentWalls.Item(iLastPos) += PL
             End If
         End Function
         ''' <summary>
@@ -59,7 +59,7 @@ Partial Module WalerAnalysis
             'Add up the end point loads from adjacent wall perimeters
             If Me.StartWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWallsForBracingLine.Count > 0 Then
                 PL = CalculateLineLoadDueToAdjWallSegmentsPointLoad(iSection, Me.StartNodeId(), desWallPerimeters, desNodes, pileKeepOutLocations, 0)
-                PlacePilePointLoadsWithAdjacentWallsForBracingLine(0) += PL
+                PlacePilePointLoadsWithAdjacentWallsForBracingLine.Item(0) += PL
             End If
             If Me.EndWalerIndex = BinaryResources.GetInt(175) And PlacePilePointLoadsWithAdjacentWallsForBracingLine.Count > 0 Then
                 Dim iLastPos As Integer = pileLocations.Count - 1
@@ -69,7 +69,7 @@ Partial Module WalerAnalysis
                                                                     desNodes,
                                                                     pileKeepOutLocations,
                                                                     iLastPos)
-                PlacePilePointLoadsWithAdjacentWallsForBracingLine(iLastPos) += PL
+                PlacePilePointLoadsWithAdjacentWallsForBracingLine.Item(iLastPos) += PL
             End If
         End Function
         ''' <summary>
