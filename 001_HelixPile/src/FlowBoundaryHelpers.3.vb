@@ -96,7 +96,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="WaterIndex">Returns the index of the water barrier</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function Water_EL(ByRef StageIndex As Integer, ByRef XStation As Double, ByRef mType As SummaryTableBuilder.DesignSection, ByRef WaterIndex As Integer) As Double
+    Public Function Water_EL(ByRef StageIndex As Integer, ByRef XStation As Double, ByRef mType As SummaryTableBuilder.DesignSection, Optional ByRef WaterIndex As Integer = 0) As Double
 
         WaterIndex = BinaryResources.GetInt(1)
 

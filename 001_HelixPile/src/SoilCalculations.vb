@@ -188,7 +188,7 @@ Module SoilCalculations
             Next
 
             If perSPT.Count = 0 Then
-                For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+                For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                     If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(2255) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3434) Then
                         For Boringanalysisloop As Integer = 0 To num.Count - 1
                             Dim borenumber As Integer = num(Boringanalysisloop)
@@ -219,7 +219,7 @@ Module SoilCalculations
             End If
 
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(2255) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3434) Then
                     For Each l As SoilSetRegistry.ParameterSet In perSPT
                         For Each x As SeriesTools.DataPoint In l.Points
@@ -343,7 +343,7 @@ Module SoilCalculations
             Next
 
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                 If estimationSet.GeneralTypes(analysis) >= 0 And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(848) Then
                     Dim thetype As Integer = ReferenceData.EquationCatalog.EquationUsesTestType(estimationSet.GeneralTypes(analysis))(0)
 
@@ -724,7 +724,7 @@ Module SoilCalculations
                 End If
             Next
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(1381) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3332) Then
                     Dim thetype As Integer = ReferenceData.EquationCatalog.EquationUsesTestType(estimationSet.GeneralTypes(analysis))(0)
 
@@ -1134,7 +1134,7 @@ Module SoilCalculations
                 End If
             Next
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(3809) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3820) Then
 
                     Dim thetype As Integer = ReferenceData.EquationCatalog.EquationUsesTestType(estimationSet.GeneralTypes(analysis))(0)
@@ -1574,7 +1574,7 @@ Module SoilCalculations
 
             If Not su Is Nothing Then
 
-                For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+                For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                     Dim test As Integer = BinaryResources.GetInt(17)
                     If SoilSetRegistry.SoilEstimationSet.ContainsGeneralTypeEquation(test, estimationSet.GeneralTypes(analysis)) Then
                         For Each xc As SeriesTools.DataPoint In su.Points
@@ -1653,7 +1653,7 @@ Module SoilCalculations
 
             If Not fr Is Nothing Then
 
-                For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+                For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                     Dim test As Integer = BinaryResources.GetInt(18)
                     If SoilSetRegistry.SoilEstimationSet.ContainsGeneralTypeEquation(test, estimationSet.GeneralTypes(analysis)) Then
                         For Each xc As SeriesTools.DataPoint In fr.Points
@@ -1696,7 +1696,7 @@ Module SoilCalculations
 
             If Not dr Is Nothing Then
 
-                For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+                For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                     Dim test As Integer = BinaryResources.GetInt(18)
                     If SoilSetRegistry.SoilEstimationSet.ContainsGeneralTypeEquation(test, estimationSet.GeneralTypes(analysis)) Then
                         For Each xc As SeriesTools.DataPoint In dr.Points
@@ -1839,7 +1839,7 @@ Module SoilCalculations
             Next
 
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
 
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(2258) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3821) Then
 
@@ -1996,7 +1996,7 @@ Module SoilCalculations
                 End If
             Next
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(3812) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3825) Then
                     For Boringanalysisloop As Integer = 0 To num.Count - 1
                         Dim borenumber As Integer = num(Boringanalysisloop)
@@ -2189,7 +2189,7 @@ Module SoilCalculations
                 End If
             Next
 
-            For analysis = 0 To estimationSet.GeneralTypes.Count - 1
+            For analysis As Integer = 0 To estimationSet.GeneralTypes.Count - 1
 
 
                 If estimationSet.GeneralTypes(analysis) >= BinaryResources.GetInt(3334) And estimationSet.GeneralTypes(analysis) < BinaryResources.GetInt(3824) Then

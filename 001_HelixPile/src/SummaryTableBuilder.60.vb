@@ -566,7 +566,7 @@ Partial Module SummaryTableBuilder
             ProjectInfo.Left = Math.Round(ProjectInfo.Left, RoundDigit)
             ProjectInfo.Right = Math.Round(ProjectInfo.Right, RoundDigit)
 
-            For Each MyWall In Me.Walls
+            For Each MyWall As StageHelpers.WallModel In Me.Walls
                 MyWall.MyWall.Top = Math.Round(MyWall.MyWall.Top, RoundDigit)
                 MyWall.MyWall.X = Math.Round(MyWall.MyWall.X, RoundDigit)
 
