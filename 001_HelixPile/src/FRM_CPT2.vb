@@ -56,7 +56,7 @@ Public Class FRM_CPT2
         Try
             If GetvaluesB Then
                 cp.copyCPTlogs(FormCPTs, CountryLookup.Project3D.CPTs)
-                Call SummaryTableBuilder.ExamineAllLinks(myds, MOD_3D_Project.DesignSections)
+                Call MOD_DesignSection.ExamineAllLinks(myds, MOD_3D_Project.DesignSections)
             End If
 
         Catch ex As Exception

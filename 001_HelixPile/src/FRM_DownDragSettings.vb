@@ -15,7 +15,7 @@ Public Class FRM_DownDragSettings
                     GetForm(MOD_3D_Project.DesignSections(iu).Stages(i).d.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(i).d)
                 Next
                 ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(iu), True)
-                SummaryTableBuilder.ExamineAllLinks(iu, MOD_3D_Project.DesignSections())
+                MOD_DesignSection.ExamineAllLinks(iu, MOD_3D_Project.DesignSections())
             End If
             If ChkAllSections.Checked Then
                 For ii = 1 To MOD_3D_Project.DesignSections.GetUpperBound(0)

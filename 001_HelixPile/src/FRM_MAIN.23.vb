@@ -204,7 +204,7 @@ Partial Public Class FRM_Main
             Dim DesignSelectionKey = SelectedLoadCase
             DesignSelectionKey = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DesignSelectionKey)
             MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).UseProfileSoilModels = UsePileAnalysisProfilesCheck.Checked
-            SummaryTableBuilder.ExamineAllLinks(DesignSelectionKey, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(DesignSelectionKey, MOD_3D_Project.Project3D.DesignSections)
         Catch ex As Exception
         End Try
         refreshViews()
@@ -230,7 +230,7 @@ Partial Public Class FRM_Main
                 Next
                 Dim a0 = CStr(HelicalDisturbanceComboBox.Items(theselect + 1))
                 HelicalDisturbanceComboBox.SelectedItem = a0
-                SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
+                MOD_DesignSection.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
                 refreshViews()
                 Me.Invalidate()
             End If
@@ -256,7 +256,7 @@ Partial Public Class FRM_Main
             SeismicPanel.Enabled = EquipmentCheck.Checked
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -271,7 +271,7 @@ Partial Public Class FRM_Main
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ax = Convert.ToDouble(AxNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -297,7 +297,7 @@ Partial Public Class FRM_Main
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ay = Convert.ToDouble(AyNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -325,7 +325,7 @@ Partial Public Class FRM_Main
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_az = Convert.ToDouble(AzNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub

@@ -160,7 +160,7 @@ RefreshOnly:
         Catch ez As Exception
 
         End Try
-        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
         Call refreshViews()
         Me.Invalidate()
 
@@ -178,7 +178,7 @@ RefreshOnly:
         Catch ez As Exception
 
         End Try
-        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
 
         Call refreshViews()
         Me.Invalidate()
@@ -196,7 +196,7 @@ RefreshOnly:
         Catch ez As Exception
 
         End Try
-        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
 
         Call refreshViews()
         Me.Invalidate()
@@ -289,9 +289,9 @@ RefreshOnly:
         Try
             d1 = CountryLookup.DesignSections().GetUpperBound(0)
             If a < 0 Then
-                Call SummaryTableBuilder.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, False) 'add a DesignSection
+                Call MOD_DesignSection.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, False) 'add a DesignSection
             Else
-                Call SummaryTableBuilder.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, a, True) 'add a DesignSection
+                Call MOD_DesignSection.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, a, True) 'add a DesignSection
             End If
         Catch exx As Exception
 

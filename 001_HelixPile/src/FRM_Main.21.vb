@@ -400,7 +400,7 @@ Partial Public Class FRM_Main
 
 
         If mydialog.GetValues Then
-            SummaryTableBuilder.ResetALLDesignSections(MOD_3D_Project.DesignSections)
+            MOD_DesignSection.ResetALLDesignSections(MOD_3D_Project.DesignSections)
 
         End If
 

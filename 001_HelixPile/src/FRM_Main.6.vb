@@ -47,7 +47,7 @@ Partial Public Class FRM_Main
                 TipMethodComboBox.Text = ZSval
             End If
 
-            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
 
@@ -90,7 +90,7 @@ Partial Public Class FRM_Main
 
             End If
 
-            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception
@@ -155,7 +155,7 @@ Partial Public Class FRM_Main
 
             End If
 
-            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception
@@ -198,7 +198,7 @@ Partial Public Class FRM_Main
 
             End If
 
-            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception

@@ -30,7 +30,7 @@ Public Class FRM_OptimizeSlabsSelect
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
             ds = ModelInfo.DesignSections()
-            SummaryTableBuilder.ExamineAllLinks(ID, ds)
+            MOD_DesignSection.ExamineAllLinks(ID, ds)
         End If
 
     End Sub
@@ -53,7 +53,7 @@ Public Class FRM_OptimizeSlabsSelect
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
             ds = ModelInfo.DesignSections()
-            SummaryTableBuilder.ExamineAllLinks(ID, ds)
+            MOD_DesignSection.ExamineAllLinks(ID, ds)
         End If
 
     End Sub

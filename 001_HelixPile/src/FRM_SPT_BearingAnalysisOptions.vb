@@ -14,7 +14,7 @@ Public Class FRM_SPT_BearingAnalysisOptions
         If GetValues Then
             GetFrm(SptAnalysis.Analysis)
             Dim DesignSections As MOD_DesignSection.DesignSection() = ModelInfo.DesignSections
-            SummaryTableBuilder.ResetALLDesignSections(DesignSections)
+            MOD_DesignSection.ResetALLDesignSections(DesignSections)
         End If
 
 

@@ -91,7 +91,7 @@ Partial Public Class FRM_SeismicNew
 
             End Try
 
-            SummaryTableBuilder.ExamineAllLinks(myparent, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(myparent, MOD_3D_Project.Project3D.DesignSections)
         End If
 
         MyBase.Dispose()

@@ -99,7 +99,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -113,7 +113,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -124,7 +124,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -135,7 +135,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -147,7 +147,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -157,7 +157,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -170,7 +170,7 @@ Partial Public Class FormMainNew
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             AppState.IsCalculated = False
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -183,7 +183,7 @@ Partial Public Class FormMainNew
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             AppState.IsCalculated = False
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -233,7 +233,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -246,7 +246,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -258,7 +258,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -273,7 +273,7 @@ Partial Public Class FormMainNew
             End Try
         End If
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -285,7 +285,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -300,7 +300,7 @@ Partial Public Class FormMainNew
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class FormMainNew
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -327,7 +327,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -341,7 +341,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -355,7 +355,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -368,7 +368,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -395,7 +395,7 @@ Partial Public Class FormMainNew
         End If
         b_EsistonoMenu = True
         MenuRedrawMode = 0
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub

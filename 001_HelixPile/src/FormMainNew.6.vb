@@ -148,7 +148,7 @@ Partial Public Class FormMainNew
 
                     End Select
                     If relink Then
-                        SummaryTableBuilder.ExamineAllLinks(iDS, MOD_3D_Project.Project3D.DesignSections)
+                        MOD_DesignSection.ExamineAllLinks(iDS, MOD_3D_Project.Project3D.DesignSections)
                     End If
                     If RedrawPending Then
                         RedrawPending = False

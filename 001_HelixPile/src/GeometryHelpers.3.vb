@@ -472,6 +472,15 @@ Partial Module GeometryHelpers
         Circle_FindRadiusAndCenterFrom3Points(point1.X, point1.Y, point2.X, point2.Y, point3.X, point3.Y, radius, center.X, center.Y)
     End Sub
 
+    ''' <summary>
+    ''' Foot (xp, yp) of the perpendicular from (x, y) to the line through (x0, y0) at angle from X.
+    ''' Its callers pass the line point with Y first; the work is done by Projection_PointToLine.
+    ''' </summary>
+    Public Function FindProjectionPointToLine(ByRef y0 As Double, ByRef x0 As Double, ByRef angle As Double, ByRef x As Double, ByRef y As Double, ByRef xp As Double, ByRef yp As Double) As Boolean
+        Projection_PointToLine(x0, y0, angle, x, y, xp, yp)
+        Return True
+    End Function
+
     Public Function FindProjectionPointToLine(ByRef lineStart As DeepExLink.Vertex, ByRef lineEnd As DeepExLink.Vertex, ByRef point As DeepExLink.Vertex, ByRef projection As DeepExLink.Vertex) As Boolean
         Dim lineAngle As Double = FindAnglefromX(lineEnd.x, lineEnd.y, lineStart.x, lineStart.y)
         ' This overload creates the projection when it is passed Nothing and hands the new Vertex
