@@ -191,7 +191,7 @@ Public Class FEfoundationslab3D
             ' and plots all index by that.
             If mesh3D.nodes(i).z <= zc + geotol And mesh3D.nodes(i).z >= zc - geotol Then
                 If withinperimeter(mesh3D.nodes(i).x, mesh3D.nodes(i).y) Then
-                    slabnodes.Add(New FEnode3D(NodeId + 1, mesh3D.nodes(i).x, mesh3D.nodes(i).y, mesh3D.nodes(i).z))
+                    slabnodes.Add(New FEnode3D(NodeId + 1, mesh3D.nodes(i).x, mesh3D.nodes(i).y, mesh3D.nodes(i).z, 6))
                     ' Six components per node, matching the six-value load lines written by
                     ' recordselfweightOpensees.
                     slabnodes.Last.Ndof = 6

@@ -16,7 +16,7 @@ Public Class FEnode3D
     Public rx As Double
     Public ry As Double
     Public rz As Double
-    Sub New(ByVal id As Integer, ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal Ndof As Integer)
+    Sub New(Optional ByVal id As Integer = 0, Optional ByVal x As Double = 0, Optional ByVal y As Double = 0, Optional ByVal z As Double = 0, Optional ByVal Ndof As Integer = 0)
 
         Me.id = id
         Me.x = x

@@ -69,7 +69,7 @@ Friend Class PileRaftSlabModel 'PHASE-like model (quadrilateral shell elements)
         LineLoads.Add(New SlabLineLoad(forcetype, q1, q2, x1, y1, x2, y2, isdyn, excid))
     End Sub
 
-    Public Sub addSlabPointLoad(ByVal arg1, ByVal arg2, ByVal arg3, ByVal arg4, ByVal arg5, ByVal arg6, ByVal arg7, ByVal arg8, ByVal arg9, ByVal arg10)
+    Public Sub addSlabPointLoad(ByVal arg1, ByVal arg2, ByVal arg3, ByVal arg4, ByVal arg5, ByVal arg6, ByVal arg7, ByVal arg8, Optional ByVal arg9 = False, Optional ByVal arg10 = 0)
         slabpointloadS.Add(New SlabPointLoad(arg1, arg2, arg3, arg4, arg5, arg6, arg7, arg8, arg9, arg10))
     End Sub
 

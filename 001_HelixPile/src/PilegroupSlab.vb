@@ -103,7 +103,7 @@ Friend Class PilegroupSlab
         slabLineLoads.Add(New SlabLineLoad(forcetype, q1, q2, x1, y1, x2, y2, isdyn, excid))
 
     End Sub
-    Sub addSlabPointLoad(ByVal Px, ByVal Py, ByVal N, ByVal Mx, ByVal My, ByVal T, ByVal xc, ByVal yc, ByVal isdyn, ByVal excid)
+    Sub addSlabPointLoad(ByVal Px, ByVal Py, ByVal N, ByVal Mx, ByVal My, ByVal T, ByVal xc, ByVal yc, Optional ByVal isdyn = False, Optional ByVal excid = 0)
         slabpointloadS.Add(New SlabPointLoad(Px, Py, N, Mx, My, T, xc, yc, isdyn, excid))
     End Sub
     Sub addSlabSpring(ByVal Kx As Double, ByVal Ky As Double, ByVal Kz As Double, ByVal xc As Double, ByVal yc As Double)

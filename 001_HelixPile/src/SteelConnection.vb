@@ -328,7 +328,7 @@ Partial Module SteelConnection
         End Sub
 
 
-        Public Shared Sub WriteList(ByRef writer As Xml.XmlWriter, ByRef list As List(Of Weld), ByRef elementName As String, ByRef id As String)
+        Public Shared Sub WriteList(ByRef writer As Xml.XmlWriter, ByRef list As List(Of Weld), ByRef elementName As String, Optional ByRef id As String = "")
 
             writer.WriteStartElement(elementName)
 
@@ -522,7 +522,7 @@ Partial Module SteelConnection
 
         End Sub
 
-        Public Shared Sub WriteList(ByRef writer As Xml.XmlWriter, ByRef list As List(Of StiffenerPlate), ByRef elementName As String, ByRef id As String)
+        Public Shared Sub WriteList(ByRef writer As Xml.XmlWriter, ByRef list As List(Of StiffenerPlate), ByRef elementName As String, Optional ByRef id As String = "")
 
 
             writer.WriteStartElement(elementName)
