@@ -85,7 +85,7 @@ Partial Module BoreholeImport
                                 asws(56), asws(11), asws(57), asws(58), asws(59), asws(60), asws(61), asws(62),
                                 asws(63), asws(64), asws(65)}
 
-            For Each unit In units
+            For Each unit As String In units
                 If text.Contains(unit) Then Return True
             Next
 

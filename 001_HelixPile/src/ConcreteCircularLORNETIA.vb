@@ -638,70 +638,70 @@ Public Class ConcreteCircularLORNETIA
     End Function
     Public Function SectionVertices(xc, yc, zc, thetax, thetay, thetaz)
 
-        Dim sectionvertices(98) As Single
+        Dim vertexCoords(98) As Single
         For i As Integer = 1 To 2 * 16
-            sectionvertices(3 * (i - 1) + 0) = xc + Diameter / 2 * Math.Cos(i / (2 * 16) * 2 * Math.PI)
-            sectionvertices(3 * (i - 1) + 1) = yc + Diameter / 2 * Math.Sin(i / (2 * 16) * 2 * Math.PI)
-            sectionvertices(3 * (i - 1) + 2) = zc
+            vertexCoords(3 * (i - 1) + 0) = xc + Diameter / 2 * Math.Cos(i / (2 * 16) * 2 * Math.PI)
+            vertexCoords(3 * (i - 1) + 1) = yc + Diameter / 2 * Math.Sin(i / (2 * 16) * 2 * Math.PI)
+            vertexCoords(3 * (i - 1) + 2) = zc
         Next
-        sectionvertices(96) = xc
-        sectionvertices(97) = yc
-        sectionvertices(98) = zc
+        vertexCoords(96) = xc
+        vertexCoords(97) = yc
+        vertexCoords(98) = zc
 
-        Dim vertexN As Double = sectionvertices.Count / 3
+        Dim vertexN As Double = vertexCoords.Count / 3
         For j As Double = 1 To vertexN Step 1
-            PointTransform.rotatePointLORNETIA(sectionvertices(3 * (j - 1)), sectionvertices(3 * (j - 1) + 1), sectionvertices(3 * (j - 1) + 2), xc, yc, zc, thetax, thetay, thetaz)
+            PointTransform.rotatePointLORNETIA(vertexCoords(3 * (j - 1)), vertexCoords(3 * (j - 1) + 1), vertexCoords(3 * (j - 1) + 2), xc, yc, zc, thetax, thetay, thetaz)
         Next
-        Return sectionvertices
+        Return vertexCoords
     End Function
     Public Function SectionIndices(vertexId)
-        Dim sectionindices(95) As Short
+        Dim vertexIndices(95) As Short
         For i As Integer = 1 To 2 * 16 - 1
-            sectionindices(3 * (i - 1) + 0) = vertexId + 32
-            sectionindices(3 * (i - 1) + 1) = vertexId + i - 1
-            sectionindices(3 * (i - 1) + 2) = vertexId + i
+            vertexIndices(3 * (i - 1) + 0) = vertexId + 32
+            vertexIndices(3 * (i - 1) + 1) = vertexId + i - 1
+            vertexIndices(3 * (i - 1) + 2) = vertexId + i
         Next
-        sectionindices(93) = vertexId + 32
-        sectionindices(94) = vertexId + 31
-        sectionindices(95) = vertexId + 0
-        Return sectionindices
+        vertexIndices(93) = vertexId + 32
+        vertexIndices(94) = vertexId + 31
+        vertexIndices(95) = vertexId + 0
+        Return vertexIndices
     End Function
     Public Function SectionColors(color)
-        Dim sectioncolors(98) As Single
+        Dim vertexColors(98) As Single
         If color = 0 Then
             For i As Integer = 1 To 2 * 16 + 1
-                sectioncolors(3 * i - 3) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
-                sectioncolors(3 * i - 2) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
-                sectioncolors(3 * i - 1) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
+                vertexColors(3 * i - 3) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
+                vertexColors(3 * i - 2) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
+                vertexColors(3 * i - 1) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
             Next
         Else
             For i As Integer = 1 To 2 * 16 + 1
-                sectioncolors(3 * i - 3) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
-                sectioncolors(3 * i - 2) = 0
-                sectioncolors(3 * i - 1) = 0
+                vertexColors(3 * i - 3) = 1 - Math.Cos(i * 2 * Math.PI / 450) * (143 / 255)
+                vertexColors(3 * i - 2) = 0
+                vertexColors(3 * i - 1) = 0
             Next
 
         End If
-        Return sectioncolors
+        Return vertexColors
     End Function
     Public Function SideIndices(vertexId)
-        Dim sideIndices(191) As Short
+        Dim sideVertexIndices(191) As Short
         Dim N As Integer = 2 * 16 + 1
         For i As Integer = 1 To 2 * 16 - 1
-            sideIndices(6 * (i - 1) + 0) = vertexId + (i - 1)
-            sideIndices(6 * (i - 1) + 1) = vertexId + i
-            sideIndices(6 * (i - 1) + 2) = vertexId + i - 1 - N
-            sideIndices(6 * (i - 1) + 3) = vertexId + i - 1 - N
-            sideIndices(6 * (i - 1) + 4) = vertexId + i - N
-            sideIndices(6 * (i - 1) + 5) = vertexId + i
+            sideVertexIndices(6 * (i - 1) + 0) = vertexId + (i - 1)
+            sideVertexIndices(6 * (i - 1) + 1) = vertexId + i
+            sideVertexIndices(6 * (i - 1) + 2) = vertexId + i - 1 - N
+            sideVertexIndices(6 * (i - 1) + 3) = vertexId + i - 1 - N
+            sideVertexIndices(6 * (i - 1) + 4) = vertexId + i - N
+            sideVertexIndices(6 * (i - 1) + 5) = vertexId + i
         Next
-        sideIndices(186) = vertexId + 0
-        sideIndices(187) = vertexId + 31
-        sideIndices(188) = vertexId + 0 - N
-        sideIndices(189) = vertexId + 0 - N
-        sideIndices(190) = vertexId + 31 - N
-        sideIndices(191) = vertexId + 31
-        Return sideIndices
+        sideVertexIndices(186) = vertexId + 0
+        sideVertexIndices(187) = vertexId + 31
+        sideVertexIndices(188) = vertexId + 0 - N
+        sideVertexIndices(189) = vertexId + 0 - N
+        sideVertexIndices(190) = vertexId + 31 - N
+        sideVertexIndices(191) = vertexId + 31
+        Return sideVertexIndices
     End Function
 
     Public Function WireIndices(vertexId)

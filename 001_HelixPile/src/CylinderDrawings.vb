@@ -57,14 +57,14 @@ Partial Module CylinderDrawings
 
             If Not settings.ReverseXAxis Then
                 qk = BinaryResources.GetInt(0)
-                sk = settings.Xmin()
+                sk = settings.Xmin
             Else
                 qk = -1
                 sk = settings.Xmax
             End If
             If Not settings.DrawCurve Then
                 rk = BinaryResources.GetInt(0)
-                tk = settings.Ymin()
+                tk = settings.Ymin
             Else
                 rk = -1
                 tk = settings.Ymax
@@ -498,14 +498,14 @@ Partial Module CylinderDrawings
 
                 If Not settings.ReverseXAxis Then
                     uk = BinaryResources.GetInt(0)
-                    wk = settings.Xmin()
+                    wk = settings.Xmin
                 Else
                     uk = -1
                     wk = settings.Xmax
                 End If
                 If Not settings.DrawCurve Then
                     vk = BinaryResources.GetInt(0)
-                    xk = settings.Ymin()
+                    xk = settings.Ymin
                 Else
                     vk = -1
                     xk = settings.Ymax

@@ -281,7 +281,7 @@ Public Class Deck
         FileOpen(2, url & "singleBernulli.plt", OpenMode.Output)
         Dim val1 = SECOPTgetAccuracy(url, 37, spanid) 'solution at 37
         Dim val2 As New List(Of Object)
-        For design = 15 To 37
+        For design As Integer = 15 To 37
             Dim objValue = ObjectiveFunction(url, design, val1, spanid)
             PrintLine(2, design & _
                       "          " & objValue)

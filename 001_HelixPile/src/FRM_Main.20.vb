@@ -334,7 +334,7 @@ Partial Public Class FRM_Main
         Dim mystage = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
         Dim bb As New FRM_HelicalPileSupport(0, mystage, mydS, False)
-        If bb.GetValues() Then
+        If bb.GetValues Then
 
             SummaryTableBuilder.ExamineAllLinks(mydS, CountryLookup.Project3D.DesignSections)
             Me.refreshViews()

@@ -547,7 +547,7 @@ Partial Friend Class FeModelImporter
 
         Next
 
-        For io = BinaryResources.GetInt(1) To Me.SecondaryTiebacks.Count - 1
+        For io As Integer = BinaryResources.GetInt(1) To Me.SecondaryTiebacks.Count - 1
 
             Me.SecondaryTiebacks(io).locateSoilInterface(Me)
 

@@ -36,7 +36,7 @@ Partial Module FlowBoundaryHelpers
         Lp = GW.GetUpperBound(1)
         For I = 0 To nX
             For J = 0 To Lp
-                If GW(I, J).IsActive() = True Then
+                If GW(I, J).IsActive = True Then
                     ' Cross holds the pressure head H - Y scaled by Lining.Height / r. Example: H
                     ' 12, Y 10 and Lining.Height / r = 10 give 20. Inactive nodes hold 0.
                     GW(I, J).Cross = (GW(I, J).H - GW(I, J).Y) * Lining.Height / r
@@ -117,7 +117,7 @@ Partial Module FlowBoundaryHelpers
             If Y <= GW(0, 0).Y And Y >= GW(0, Lp).Y Then
                 For iY = 0 To Lp - 1
                     If Y <= GW(0, iY).Y And Y > GW(0, iY + 1).Y Then
-                        If GW(0, iY).IsActive() = True And GW(0, iY + 1).IsActive() = True Then
+                        If GW(0, iY).IsActive = True And GW(0, iY + 1).IsActive = True Then
                             U_FlowNetXYZ = GeometryHelpers.Find_VALinBetweenX(Y, GW(0, iY).Y, GW(0, iY).Cross, GW(0, iY + 1).Y, GW(0, iY + 1).Cross)
                         Else
                             U_FlowNetXYZ = 0
@@ -146,7 +146,7 @@ Partial Module FlowBoundaryHelpers
                 If Y <= GW(nX, 0).Y And Y >= GW(nX, Lp).Y Then
                     For iY = 0 To Lp - 1
                         If Y <= GW(nX, iY).Y And Y > GW(nX, iY + 1).Y Then
-                            If GW(nX, iY).IsActive() = True And GW(nX, iY + 1).IsActive() = True Then
+                            If GW(nX, iY).IsActive = True And GW(nX, iY + 1).IsActive = True Then
                                 U_FlowNetXYZ = GeometryHelpers.Find_VALinBetweenX(Y, GW(nX, iY).Y, GW(nX, iY).Cross, GW(nX, iY + 1).Y, GW(nX, iY + 1).Cross)
                             Else
                                 U_FlowNetXYZ = 0
@@ -260,7 +260,7 @@ Partial Module FlowBoundaryHelpers
         For iY = 0 To i0 - 1
             dY2 = GW(i1, iY).Y
             dY3 = GW(i1, iY + 1).Y
-            If GW(i1, iY).IsActive() = True And GW(i1, iY + 1).IsActive() = True Then
+            If GW(i1, iY).IsActive = True And GW(i1, iY + 1).IsActive = True Then
                 ' Linear pressure gradient over this grid segment. Example: rows at Y 5 and 3
                 ' holding Cross 20 and 40 give h1 = -10, so a node at Y 4 gets 20 + (-10)(4 - 5) =
                 ' 30.
@@ -309,7 +309,7 @@ Partial Module FlowBoundaryHelpers
         For iY = 0 To i0 - 1
             dY2 = GW(i2, iY).Y
             dY3 = GW(i2, iY + 1).Y
-            If GW(i2, iY).IsActive() = True And GW(i2, iY + 1).IsActive() = True Then
+            If GW(i2, iY).IsActive = True And GW(i2, iY + 1).IsActive = True Then
                 h1 = (GW(i2, iY + 1).Cross - GW(i2, iY).Cross) / (dY3 - dY2)
                 Yw_GW1 = GW(i2, iY).Cross
                 For I = i3 To NNC.NodeCount()

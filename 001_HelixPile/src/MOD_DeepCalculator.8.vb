@@ -54,7 +54,7 @@ Partial Module MOD_DeepCalculator
                 AmtWaterExc = MyST.Item(Myi).Water.Zexc
                 ' A custom water surface overrides both Z and Zexc with the single surface
                 ' elevation at the wall X.
-                If MyST.Item(Myi).Water.UseCustomSurface() Then
+                If MyST.Item(Myi).Water.UseCustomSurface Then
                     AmtWater = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
                     AmtWaterExc = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
 

@@ -612,7 +612,7 @@ Partial Module MOD_ImportDingo
             "s", "min", "hr", "day"              ' Time
         }
 
-            For Each unit In units
+            For Each unit As String In units
                 If value.Contains(unit) Then Return True
             Next
 

@@ -167,7 +167,7 @@ Module ProfileStore
 
         Public Shared Function ReturnFromTag(ByRef TAG As String, ByRef list As List(Of Profile)) As Profile
             If list Is Nothing Then Return Nothing
-            For Each one In list
+            For Each one As Profile In list
                 If one.TAG = TAG Then
                     Return one
                 End If
@@ -178,7 +178,7 @@ Module ProfileStore
         Public Shared Function ReturnIndexFromTag(ByRef TAG As String, ByRef list As List(Of Profile)) As Integer
             If list Is Nothing Then Return -1
             Dim i As Integer = -1
-            For Each one In list
+            For Each one As Profile In list
                 i += BinaryResources.GetInt(0)
                 If one.TAG = TAG Then
                     Return i

@@ -339,35 +339,35 @@ Partial Module Reports
                 For i1 = 0 To i
                     Dim ii As Integer
                     ii = UsedTiebacks(i1)
-                    TS(0, i1 + 2) = Tiebacks(ii).Name
-                    TS(1, i1 + 2) = Math.Round(Tiebacks(ii).Fy, 2).ToString
-                    TS(2, i1 + 2) = Math.Round(Tiebacks(ii).Fc, 2).ToString
-                    TS(3, i1 + 2) = Math.Round(Tiebacks(ii).Dfix, 3).ToString
-                    TS(4, i1 + 2) = Tiebacks(ii).Nstrands.ToString
-                    TS(5, i1 + 2) = Math.Round(Tiebacks(ii).Dinternal, 3).ToString
-                    TS(6, i1 + 2) = Math.Round(Tiebacks(ii).Afree, 2).ToString
-                    TS(7, i1 + 2) = Math.Round(Tiebacks(ii).Efree, 2).ToString
-                    TS(8, i1 + 2) = Math.Round(Tiebacks(ii).Fall, 1).ToString
-                    TS(9, i1 + 2) = Math.Round(Tiebacks(ii).Fmax, 1).ToString
-                    If Tiebacks(ii).IsPressured Then
-                        TS(10, i1 + 2) = Math.Round(Tiebacks(ii).Pressure, 2).ToString
+                    TS(0, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).Name
+                    TS(1, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fy, 2).ToString
+                    TS(2, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fc, 2).ToString
+                    TS(3, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Dfix, 3).ToString
+                    TS(4, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).Nstrands.ToString
+                    TS(5, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Dinternal, 3).ToString
+                    TS(6, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Afree, 2).ToString
+                    TS(7, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Efree, 2).ToString
+                    TS(8, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fall, 1).ToString
+                    TS(9, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Fmax, 1).ToString
+                    If MOD_Tiebacks.Tiebacks(ii).IsPressured Then
+                        TS(10, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).Pressure, 2).ToString
                     Else
                         TS(10, i1 + 2) = "N/A"
                     End If
-                    TS(11, i1 + 2) = Math.Round(Tiebacks(ii).FSgeo, 1).ToString
+                    TS(11, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).FSgeo, 1).ToString
                     ' This shows the flag's own text form instead of a number.
-                    TS(12, i1 + 2) = Tiebacks(ii).UserGeoCap.ToString
+                    TS(12, i1 + 2) = MOD_Tiebacks.Tiebacks(ii).UserGeoCap.ToString
                     'Geo capacities
-                    If Tiebacks(ii).UserGeoCap Then
-                        TS(13, i1 + 2) = Math.Round(Tiebacks(ii).FallGEO, 1).ToString
-                        TS(14, i1 + 2) = Math.Round(Tiebacks(ii).FmaxGEO, 1).ToString
+                    If MOD_Tiebacks.Tiebacks(ii).UserGeoCap Then
+                        TS(13, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).FallGEO, 1).ToString
+                        TS(14, i1 + 2) = Math.Round(MOD_Tiebacks.Tiebacks(ii).FmaxGEO, 1).ToString
                     Else
                         TS(13, i1 + 2) = "N/A"
                         TS(14, i1 + 2) = "N/A"
                     End If
                     ' IIf evaluates both branches, which is harmless here because both are plain
                     ' strings. The Object result is converted to String.
-                    TS(15, i1 + 2) = IIf(Tiebacks(ii).UseWire, STres, LTres)
+                    TS(15, i1 + 2) = IIf(MOD_Tiebacks.Tiebacks(ii).UseWire, STres, LTres)
                 Next i1
                 XRB.addTable(0, ColWs, TS, BorderSide.All, TABLE_FONT, 2, True)
                 XRB.addLines(0, ReportContent.getBlock("Tieback", "legend"), SECTION_TEXT_FONT)

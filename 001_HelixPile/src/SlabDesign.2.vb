@@ -54,7 +54,7 @@ Partial Module SlabDesign
 
     Public Function Mn_Conc_Rect(ByRef section As SectionModule.ConcreteSection, ByVal isPositive As Boolean,
                             ByRef factor#, ByRef unitSystem As Integer) As Double
-        Dim m#, u00 As SectionModule.ConcreteSection, me00 As UnitConversions.UnitConversion
+        Dim m As Double, u00 As SectionModule.ConcreteSection, me00 As UnitConversions.UnitConversion
         u00 = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
         me00 = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(unitSystem - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(1)))
 
@@ -136,7 +136,7 @@ Partial Module SlabDesign
     Public Function Ieff_ConcRect(ByRef section As SectionModule.ConcreteSection, ByVal kc#, ByVal v#,
                                ByRef unitSystem%, ByRef converter As UnitConversions.UnitConversion) As Double
         'assume using gross area for estimation'
-        Dim Icr#, Icrb#, Ir#, k0 As SectionModule.ConcreteSection
+        Dim Icr As Double, Icrb As Double, Ir As Double, k0 As SectionModule.ConcreteSection
         k0 = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
         If unitSystem >= BinaryResources.GetInt(3) Then
             section.Copy(k0)
@@ -400,7 +400,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
     Public Function Mu_RectConc(ByRef section As SectionModule.ConcreteSection, ByVal load#, ByVal isPositive As Boolean,
                                 ByRef unitSystem%, ByRef factor#) As Double
         Dim LefT# = load, RighT As Object, upX#, loX#, GetmaM#, aUG#
-        Dim Fc0 As Double = BinaryResources.GetDouble(247), Fc1 As Double = BinaryResources.GetDouble(247), m_pure#, piY#,
+        Dim Fc0 As Double = BinaryResources.GetDouble(247), Fc1 As Double = BinaryResources.GetDouble(247), m_pure As Double, piY As Double,
             a0 As SectionModule.ConcreteSection, nM0 As UnitConversions.UnitConversion
 
         a0 = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))

@@ -178,7 +178,7 @@ Partial Module SummaryTableBuilder
                 Case 2
                     p(i).Pile.drawStoneColumn(g, CountryLookup.Project3D.StoneColumnSections, LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused, 0, False, 0, 0, 0)
                     If isPileDrawn = True Then
-                        If FEARadio.IsCalculated() = True And FEARadio.Stages(LastPrintedStageNumber).IsCalculated = True Then
+                        If FEARadio.IsCalculated = True And FEARadio.Stages(LastPrintedStageNumber).IsCalculated = True Then
                             p(i).Pile.drawStoneColumnStressCheck(g, p(i).Results, LastPrintedStageNumber, startingX, y0, zgraph, Fontused)
                         End If
                     End If
@@ -187,7 +187,7 @@ Partial Module SummaryTableBuilder
 
             End Select
 
-            If FEARadio.IsCalculated() = True Then
+            If FEARadio.IsCalculated = True Then
                 Call p(i).DrawCorrosion(g, CountryLookup.HelicalAnchors(p(i).Pile.Index), LastPrintedStageNumber, startingX, y0, zgraph, Data, FirstTimeDrawn, pileWidth, isPileDrawn, x0, Fontused)
             End If
 

@@ -252,7 +252,7 @@ DOIT:       If STRUTs IsNot Nothing Then
                 PositionStrutArrays(Project.Struts, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, NodeIndex, MyStrutIndexes, True, HOLES, SLOTS, WALLS, SegmentArray, True)
                 Dim str As Integer
                 If MyStrutValues IsNot Nothing Then
-                    For str As Integer = 0 To MyStrutValues.GetUpperBound(0)
+                    For str = 0 To MyStrutValues.GetUpperBound(0)
                         stridx = MyStrutIndexes(str)
 
                         StrutHelpers.Delete_Strut3D(Project.Struts, stridx, False, Project, True)

@@ -218,7 +218,7 @@ Public Class siltReese
         Dim fFem As Double = (CFem / kTotal / -u) ^ (eFem / (eFem - BinaryResources.GetFloat(0)))
         Dim qFem As Double = kTotal * -u * fFem
         Dim hFem As Double = (fFem + URes3) / BinaryResources.GetDouble(11)
-        Dim pFem As Double = CFem * hFem ^ (BinaryResources.GetFloat(0) / eFem)
+        Dim pFemPeak As Double = CFem * hFem ^ (BinaryResources.GetFloat(0) / eFem)
 
         If fFem > URes3 Then
             ReDim Ufem(BinaryResources.GetInt(18) - 1) : ReDim Pfem(BinaryResources.GetInt(18) - 1)
@@ -244,7 +244,7 @@ Public Class siltReese
             Pfem(BinaryResources.GetInt(17)) = L * Pmult * qFem
 
             Ufem(BinaryResources.GetInt(18)) = Umult * hFem
-            Pfem(BinaryResources.GetInt(18)) = L * Pmult * pFem
+            Pfem(BinaryResources.GetInt(18)) = L * Pmult * pFemPeak
 
             Ufem(BinaryResources.GetInt(19)) = Umult * URes3
             Pfem(BinaryResources.GetInt(19)) = L * Pmult * u12
