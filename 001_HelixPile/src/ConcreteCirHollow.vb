@@ -7,7 +7,7 @@ Public Class ConcreteCirHollow
         MyBase.New()
     End Sub
     Public Overrides Sub inputConcreteCircularHollow(ConfinedConcreteID As Object, UnconfinedConcreteID As Object, ByVal steelId As Object, Di As Object, Dout As Object, hc As Object, numbars As Object, bararea As Object, Ec As Object)
-        Diameter = Dout
+        DiameterValue = Dout
         Width = Dout
         Height = Dout
         InputCirPatch(ConfinedConcreteID, 21, 21, 0, 0, Di / 3, (Dout - hc) / 3)

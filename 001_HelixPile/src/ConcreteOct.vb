@@ -5,7 +5,7 @@ Public Class ConcreteOct : Inherits InelasticSection
         MyBase.New()
     End Sub
     Public Overrides Sub inputConcreteCircular(ConfinedConcreteID As Object, UnconfinedConcreteID As Object, ByVal steelId As Object, D As Object, hc As Object, numbars As Object, bararea As Object, Ec As Object)
-        Diameter = D
+        DiameterValue = D
         Width = D
         Height = D
         InputCirPatch(ConfinedConcreteID, 21, 21, 0, 0, 0, (D - hc) / 3)

@@ -14,7 +14,7 @@ Public Class ConcreteRec
                                                   barArea, _
                                                   Ec)
 
-        Diameter = h
+        DiameterValue = h
         Width = h
         Height = b
 

@@ -15,7 +15,7 @@ Public Class ElasticSection : Inherits Section
         Me.sectionId = ID
         E = youngmodulus
         G = E / NumericConstants.GetFloat(2) / (NumericConstants.GetFloat(0) + v)
-        Me.Diameter = D : Me.Width = D : Me.Height = D
+        Me.DiameterValue = D : Me.Width = D : Me.Height = D
         If Dy > 0 Then Height = Dy
 
     End Sub

@@ -2,7 +2,7 @@ Public Class SteelHollowSquare
     Inherits InelasticSection 'cell structure
     Dim torsionalRigidity As Single
     Public Overrides Sub inputSteelHollowSquare(steelid, ConfconcId, concId, b, t, Es, Optional Dgrout = 0, Optional Ec = 0, Optional Dexternal = 0, Optional hexternal = 0)
-        Diameter = Math.Max(Math.Max(b, Dgrout), Dexternal)
+        DiameterValue = Math.Max(Math.Max(b, Dgrout), Dexternal)
         Width = Diameter
         Height = Diameter
         InputSqPatch(steelid, 42, 21, -b / 2, b / 2 - t, b / 2, b / 2) 'steel2

@@ -2,7 +2,7 @@ Public Class steelIbeam
     Inherits InelasticSection 'cell structure
     Dim torsionalRigidity As Single
     Public Overrides Sub inputSteelIbeam(steelid, ConfconcId, concId, bf, tf, H, tw, Es, J, I, Optional Dgrout = 0, Optional Ec = 0)
-        Diameter = Math.Max(bf, Dgrout)
+        DiameterValue = Math.Max(bf, Dgrout)
         Width = Diameter
         Height = Math.Max(H, Dgrout)
         torsionalRigidity = (Es / 230000) * J

@@ -8,7 +8,7 @@ Public Class SteelPipe : Inherits InelasticSection
     Overrides Sub inputSteelPipe(steelid, ConfconcId, concId, Din, Dout, Es, Optional Dgrout = 0, Optional Ec = 0, Optional Dexternal = 0, Optional hexternal = 0)
 
 
-        Diameter = Math.Max(Math.Max(Dout, Dgrout), Dexternal)
+        DiameterValue = Math.Max(Math.Max(Dout, Dgrout), Dexternal)
         Width = Diameter
         Height = Diameter
 

@@ -8,7 +8,7 @@ Public Class SteelSolidSquare : Inherits InelasticSection
     Overrides Sub inputSteelSolidSquare(steelid, concId, b, Es, Optional Dgrout = 0, Optional Ec = 0, Optional Dexternal = 0, Optional hexternal = 0)
 
 
-        Diameter = Math.Max(Math.Max(b, Dgrout), Dexternal)
+        DiameterValue = Math.Max(Math.Max(b, Dgrout), Dexternal)
         Width = Diameter
         Height = Diameter
 

@@ -6,7 +6,7 @@ Partial Public Class StoneColumnCirc
     End Sub
     Public Overrides Sub inputStoneCircular(ByVal stoneMatID As Integer, ByVal D As Double, ByVal Es As Double)
 
-        Diameter = CSng(D)
+        DiameterValue = CSng(D)
         Width = CSng(D)
         Height = CSng(D)
         InputCirPatch(stoneMatID, NumericConstants.GetInt(21), NumericConstants.GetInt(21), 0, 0, 0, D / NumericConstants.GetDouble(11))

@@ -5,7 +5,7 @@ Public Class concreteCirc
     Inherits InelasticSection
 
     Public Overrides Sub inputConcreteCircular(ConfinedConcreteID, UnconfinedConcreteID, steelId, D, hc, numbars, bararea, Ec)
-        Me.Diameter = D
+        Me.DiameterValue = D
         Me.Width = D
         Me.Height = D
         InputCirPatch(ConfinedConcreteID, 21, 21, 1, 1, 1, (D - hc) / 3)
