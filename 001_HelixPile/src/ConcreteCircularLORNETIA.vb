@@ -705,33 +705,33 @@ Public Class ConcreteCircularLORNETIA
     End Function
 
     Public Function WireIndices(vertexId)
-        Dim wireindices(63) As Short
+        Dim wireVertexIndices(63) As Short
         For i = 1 To 2 * 16 - 1
-            wireindices(2 * (i - 1) + 0) = vertexId + (i - 1)
-            wireindices(2 * (i - 1) + 1) = vertexId + i
+            wireVertexIndices(2 * (i - 1) + 0) = vertexId + (i - 1)
+            wireVertexIndices(2 * (i - 1) + 1) = vertexId + i
         Next
-        wireindices(62) = vertexId + 0
-        wireindices(63) = vertexId + 31
-        Return wireindices
+        wireVertexIndices(62) = vertexId + 0
+        wireVertexIndices(63) = vertexId + 31
+        Return wireVertexIndices
     End Function
     Public Function WireColors()
-        Dim wirecolors(98) As Single
+        Dim wireVertexColors(98) As Single
         For i As Integer = 1 To 2 * 16 + 1
-            wirecolors(3 * i - 3) = 0
-            wirecolors(3 * i - 2) = 0
-            wirecolors(3 * i - 1) = 0
+            wireVertexColors(3 * i - 3) = 0
+            wireVertexColors(3 * i - 2) = 0
+            wireVertexColors(3 * i - 1) = 0
         Next
-        Return wirecolors
+        Return wireVertexColors
     End Function
     Public Function WireSideIndices(vertexId)
-        Dim wiresideindices(63) As Short
+        Dim wireSideVertexIndices(63) As Short
         For i = 1 To 2 * 16 - 1
-            wiresideindices(2 * (i - 1) + 0) = vertexId + (i - 1)
-            wiresideindices(2 * (i - 1) + 1) = vertexId + i
+            wireSideVertexIndices(2 * (i - 1) + 0) = vertexId + (i - 1)
+            wireSideVertexIndices(2 * (i - 1) + 1) = vertexId + i
         Next
-        wiresideindices(62) = vertexId + 0
-        wiresideindices(63) = vertexId + 31
-        Return wiresideindices
+        wireSideVertexIndices(62) = vertexId + 0
+        wireSideVertexIndices(63) = vertexId + 31
+        Return wireSideVertexIndices
     End Function
     Public Function limistate(limitId)
         If limitId = 0 Then

@@ -396,10 +396,10 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 1
                         Try
                             Call pg.addraftpropertiesAtEachPT(tempFTC, F, MySoils, 0.0, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
-                        Catch ex As Exception
+                        Catch exc As Exception
                             ' A failure is only reported, and the model is still written
                             ' without the per-point raft properties.
-                            MsgBox(ex.ToString)
+                            MsgBox(exc.ToString)
                         End Try
 
 

@@ -95,7 +95,7 @@ Partial Module WarningChecks
             w.WriteAttributeString("Type", "an Action list.")
             Dim i As Integer = -1
 
-            For Each ms In lss
+            For Each ms As WarningItem In lss
                 i += 1
                 ms.WriteToXML(w, i)
 
