@@ -100,7 +100,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -114,7 +114,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -125,7 +125,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -136,7 +136,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -148,7 +148,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -158,7 +158,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -171,7 +171,7 @@ Partial Public Class FormMainNew
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -184,7 +184,7 @@ Partial Public Class FormMainNew
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -234,7 +234,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -247,7 +247,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -259,7 +259,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -274,7 +274,7 @@ Partial Public Class FormMainNew
             End Try
         End If
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -286,7 +286,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -301,7 +301,7 @@ Partial Public Class FormMainNew
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -312,7 +312,7 @@ Partial Public Class FormMainNew
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -328,7 +328,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -342,7 +342,7 @@ Partial Public Class FormMainNew
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+            MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -356,7 +356,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -369,7 +369,7 @@ Partial Public Class FormMainNew
             SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -396,7 +396,7 @@ Partial Public Class FormMainNew
         End If
         b_EsistonoMenu = True
         MenuRedrawMode = 0
-        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
+        MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
