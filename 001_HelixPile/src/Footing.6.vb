@@ -508,11 +508,11 @@ Partial Module MOD_Footings
             'right now we are looking from the top.....
             Dim R1 As Double = Me.localROT + FootingTHETA
             Dim SCALE As Double
-            SCALE = MyG.ScaleX * MyI.ConvDX
-            Dim x1 As Integer = Xo + (MyPileX - MyG.Xmin) * MyG.ScaleX
+            SCALE = MyG.XScale * MyI.ConvDX
+            Dim x1 As Integer = Xo + (MyPileX - MyG.Xmin) * MyG.XScale
             ' Screen y grows downward, so y is measured from Ymax. Both axes use ScaleX so the
             ' plan keeps its proportions.
-            Dim Y1 As Integer = Yo + (MyG.Ymax - MyPileY) * MyG.ScaleX
+            Dim Y1 As Integer = Yo + (MyG.Ymax - MyPileY) * MyG.XScale
             If Me.MyPile.MyPile.IsHelical Then
                 Call Me.MyPile.MyPile.DrawPlanHelicalPile(g, MyN, Xo, Yo, MyG, MyI, ModMain.HelicalAnchors(Me.MyPile.MyPile.Index), MyPileX, MyPileY, R1, MyPile.MyPile.DetectPathPlan)
             Else
@@ -524,10 +524,10 @@ Partial Module MOD_Footings
                 Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
-                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
-                Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.ScaleX, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
+                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
+                Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.XScale, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
-                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
+                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.XScale, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
             End If
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.

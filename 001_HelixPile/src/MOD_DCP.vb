@@ -473,58 +473,58 @@ Module MOD_DCP
             MYGRAPH.Xmin = 0.0#
 
 
-            MYGRAPH.MajorGridX = 10
-            MYGRAPH.MinorGridX = 5
+            MYGRAPH.MinValue = 10
+            MYGRAPH.MaxValue = 5
 
 
-            MYGRAPH.XaxisPen = New Pen(Brushes.Black)
-            MYGRAPH.XaxisPen.Width = 1.0!
-            MYGRAPH.UseAutoScale = False
-            MYGRAPH.MajorGridPenX = New Pen(Brushes.DarkGray)
-            MYGRAPH.MajorGridPenX.Width = 1.0!
-            MYGRAPH.MajorGridPenY = New Pen(Brushes.LightGray)
-            MYGRAPH.MajorGridPenY.Width = 1.0!
-            MYGRAPH.MinorGridPenX = New Pen(Brushes.LightGray)
-            MYGRAPH.MinorGridPenX.Width = 1.0!
-            MYGRAPH.MinorGridPenY = New Pen(Brushes.DarkGray)
-            MYGRAPH.MinorGridPenY.Width = 1.0!
-            MYGRAPH.LegendLocate = 3
+            MYGRAPH.FramePen = New Pen(Brushes.Black)
+            MYGRAPH.FramePen.Width = 1.0!
+            MYGRAPH.ShowGrid = False
+            MYGRAPH.MinorGridPen = New Pen(Brushes.DarkGray)
+            MYGRAPH.MinorGridPen.Width = 1.0!
+            MYGRAPH.ZeroLinePen = New Pen(Brushes.LightGray)
+            MYGRAPH.ZeroLinePen.Width = 1.0!
+            MYGRAPH.MajorGridPen = New Pen(Brushes.LightGray)
+            MYGRAPH.MajorGridPen.Width = 1.0!
+            MYGRAPH.TickPen = New Pen(Brushes.DarkGray)
+            MYGRAPH.TickPen.Width = 1.0!
+            MYGRAPH.SelectedIndex = 3
             MYGRAPH.ShowLegend = True
 
-            MYGRAPH.TickSizeX = 8
-            MYGRAPH.TickSizeY = 10
-            MYGRAPH.UseMajorGridX = True
-            MYGRAPH.UseMajorGridY = True
-            MYGRAPH.UseMajorTickX = True
-            MYGRAPH.UseMajorTickY = True
-            MYGRAPH.UseMinorGridX = False
-            MYGRAPH.UseMinorGridY = False
-            MYGRAPH.UseMinorTickX = True
-            MYGRAPH.UseMinorTickY = False
-            MYGRAPH.ReverseY = True
+            MYGRAPH.PlotWidth = 8
+            MYGRAPH.PlotHeight = 10
+            MYGRAPH.ShowPoints = True
+            MYGRAPH.Enabled = True
+            MYGRAPH.ShowFill = True
+            MYGRAPH.ShowBorder = True
+            MYGRAPH.AutoScale = False
+            MYGRAPH.Visible = False
+            MYGRAPH.AbsoluteLabels = True
+            MYGRAPH.ShowAxisNames = False
+            MYGRAPH.DrawCurve = True
             If MyInfo.UnitSystem = 1 Then
-                MYGRAPH.Xtitle = "DCP N10"
+                MYGRAPH.XLabel = "DCP N10"
             Else
-                MYGRAPH.Xtitle = "DCP N/10cm"
+                MYGRAPH.XLabel = "DCP N/10cm"
             End If
-            MYGRAPH.ScaleY = SCLy
+            MYGRAPH.YScale = SCLy
 
-            MYGRAPH.UseAutoScale = False
-            MYGRAPH.ReverseX = False
+            MYGRAPH.ShowGrid = False
+            MYGRAPH.ReverseXAxis = False
 
 
             MYGRAPH.Ymax = MyGS.Ymax
             MYGRAPH.Ymin = MyGS.Ymin
-            MYGRAPH.CustomLocateZeroX = True
-            Dim ZeroX As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.ScaleX + 100
+            MYGRAPH.HasCustomPosition = True
+            Dim ZeroX As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
             ' MyWidth is ByRef. Here it is a quarter of the space left of the first support minus
             ' 100 px, at least 70. It is reset to 100 after the axis is drawn, so the caller
             ' always gets 100 back.
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X - DS.ProjectInfo.Left) * MyGS.ScaleX - 100))
+            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim ZeroY As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
-            MYGRAPH.CustomLocation.X = ZeroX
-            MYGRAPH.CustomLocation.Y = ZeroY
-            MYGRAPH.ScaleX = MyWidth / (MYGRAPH.Xmax - MYGRAPH.Xmin)
+            MYGRAPH.CustomPosition.X = ZeroX
+            MYGRAPH.CustomPosition.Y = ZeroY
+            MYGRAPH.XScale = MyWidth / (MYGRAPH.Xmax - MYGRAPH.Xmin)
             'Draw Horizontal Grapgh axis
             DrawXAxis(g, ZeroX, ZeroY - 40 - AddYtittle, MYGRAPH, MyFontTitle, MyFont)
             MyWidth = 100
@@ -534,7 +534,7 @@ Module MOD_DCP
                 ZXX(i) = Ymax - DP(i).Z
                 XXI(i) = DP(i).N10
             Next
-            Draw_NewSingleArrayGraph(g, XXI, ZXX, 1.0#, MYGRAPH, ModMain.DrawResultsSettings(35), MYGRAPH.ScaleX, ZeroX, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MYGRAPH, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, XXI, ZXX, 1.0#, MYGRAPH, ModMain.DrawResultsSettings(35), MYGRAPH.XScale, ZeroX, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MYGRAPH, 2, MyFont)
 
 
 L0:

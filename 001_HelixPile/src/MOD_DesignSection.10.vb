@@ -283,26 +283,26 @@ Partial Module MOD_DesignSection
                     ' This is the pixel room left of the first pile, or left of the section
                     ' midline when there are no piles. Less than 140 px shifts the CPT graphs 60
                     ' px.
-                    Xmax_LeftSide = (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.ScaleX - 100 - Xo
+                    Xmax_LeftSide = (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 100 - Xo
                 Else
-                    Xmax_LeftSide = (0.5 * (DS.ProjectInfo.Right + DS.ProjectInfo.Left) - MyG.Xmin) * MyG.ScaleX - 100 - Xo
+                    Xmax_LeftSide = (0.5 * (DS.ProjectInfo.Right + DS.ProjectInfo.Left) - MyG.Xmin) * MyG.XScale - 100 - Xo
                 End If
                 If Xmax_LeftSide < 140 Then CPTcnt = 60
                 ' The CPT graphs step 65 px apart. With the 60 px shift, SBTN sits at 60, then qt
                 ' at 125, fs at 190 and u2 at 255. Every CPT graph reads EL(1) of boring
                 ' DS.BoringIndex.
-                If Show_CPT_SBTN Then Project.CPTlogs(DS.CPTindex).DrawSBTNgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                If Show_CPT_SBTN Then Project.CPTlogs(DS.CPTindex).DrawSBTNgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 If DrawMyResults(45) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_qtgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_qtgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(46) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_fsgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_fsgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(47) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_u2graph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_u2graph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
 
             End If
@@ -340,19 +340,19 @@ Partial Module MOD_DesignSection
                         If DS.Supports.Count > 0 Then
                             ' The graphs move 40 px right when the first pile is drawn fewer than
                             ' 550 px (350 + 200) past Xo.
-                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.ScaleX - 250 - 100 - Xo < 200 Then
+                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
                                 PlanGraph_Xcnt = 40
                             End If
 
                         End If
 
 
-                        Project.SPT_Records(DS.SPTindex).DrawSPTgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
+                        Project.SPT_Records(DS.SPTindex).DrawSPTgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
 
                         If Project.SPT_Records(DS.SPTindex).MaxRQD > 0 Then
                             ' The RQD graph appears only when the record holds RQD and sits 50 px
                             ' right of the SPT graph.
-                            Project.SPT_Records(DS.SPTindex).DrawRQDgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
+                            Project.SPT_Records(DS.SPTindex).DrawRQDgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
                         End If
 
                     End If
@@ -388,14 +388,14 @@ Partial Module MOD_DesignSection
                         Dim PlanGraph_Xcnt = 0
 
                         If DS.Supports.Count > 0 Then
-                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.ScaleX - 250 - 100 - Xo < 200 Then
+                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
                                 PlanGraph_Xcnt = 40
                             End If
 
                         End If
 
 
-                        Project.DCP_Records(DS.DCP_Index).DrawDCPgraph(g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
+                        Project.DCP_Records(DS.DCP_Index).DrawDCPgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
 
 
                     End If
@@ -492,7 +492,7 @@ Partial Module MOD_DesignSection
                     Dim ReverseIt As Boolean = S.MyLoads.DetermineLoadDirection(MyN, DS, S.MyRes, Show_ResultControling, Show_ResultTension)
                     S.MyLoads.Draw(g, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide, OptShowY)
                     S.myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide)
-                    S.MyLoads.DrawMoment(g, MyN, MyG.ScaleX, MyG.ScaleY, Xo, Zo, DS.MyInfo, LoadScale, SmallFont)
+                    S.MyLoads.DrawMoment(g, MyN, MyG.XScale, MyG.YScale, Xo, Zo, DS.MyInfo, LoadScale, SmallFont)
                 Next
             End If
 
@@ -521,7 +521,7 @@ Partial Module MOD_DesignSection
                         ' is drawn.
                         PlanGraph_Ycnt = 60
 
-                        DS.Supports(0).DrawDepthCapGraph(MyN, g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
+                        DS.Supports(0).DrawDepthCapGraph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
                     End If
                 End If
 
@@ -537,7 +537,7 @@ Partial Module MOD_DesignSection
 
                             ' The torque graph sits GraphSpacing to the right of the depth graph
                             ' position.
-                            DS.Supports(0).MyRes.DrawTorqueGraph(MyN, g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Supports(0))
+                            DS.Supports(0).MyRes.DrawTorqueGraph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Supports(0))
 
                         End If
                     End If
@@ -553,7 +553,7 @@ Partial Module MOD_DesignSection
                 If MyDrawMyResults(24) And DS.IsCalculated Then
                     If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis Then
 
-                        DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.MyInfo, MyG.ScaleY, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
+                        DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
 
                     End If
                 End If
@@ -636,7 +636,7 @@ Partial Module MOD_DesignSection
 
                         ' This is the bottom of the graph plus 10 px; Zo 50, a 20 m range and
                         ' ScaleY 30 give 660.
-                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 10)
+                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10)
 
                         Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, YoLabelLowOfGraph, Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, SmallFont)
                     End If
@@ -662,10 +662,10 @@ Partial Module MOD_DesignSection
 
                         ' Inside the graph, the table sits 80 px above its bottom; in the bottom
                         ' band it sits 40 px below it.
-                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY - 80)
+                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale - 80)
                         Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, YoLabelLowOfGraph, Xo + 40, False, SmallFont)
                     Else
-                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 40)
+                        Dim YoLabelLowOfGraph = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 40)
                         Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, YoLabelLowOfGraph, Xo - 60, False, SmallFont)
 
                     End If
@@ -707,7 +707,7 @@ Partial Module MOD_DesignSection
                     ' WWW is the space right of the graph when the depth graph and assumptions are
                     ' both shown, otherwise 0.
                     If DrawMyResults(28) And Show_Assumptions Then
-                        WWW = MyWidth - MyG.ScaleX * (MyG.Xmax - MyG.Xmin) - Xo
+                        WWW = MyWidth - MyG.XScale * (MyG.Xmax - MyG.Xmin) - Xo
                     End If
 
                     DrawDesignSectionResultLegend(g, DS.GlobalXY, Zo, Zo + 30, MyWidth, DrawMyResults, DrawResultsSettings, True, SmallFont, MakeExcavateTable, WWW, DS)
@@ -731,12 +731,12 @@ Partial Module MOD_DesignSection
                                 Case Is = 0
                                     Xo_Local = Xo + 10
                                 Case Is = 1
-                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.ScaleX - 10)
+                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.XScale - 10)
                                 Case Is = 2
-                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.ScaleX - 10)
-                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.ScaleY - 10)
+                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.XScale - 10)
+                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
                                 Case Is = 3
-                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.ScaleY - 10)
+                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
                             End Select
                             ModBorings.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
                         End If

@@ -93,8 +93,8 @@ Partial Module MOD_DesignSection
         Dim YYO As Integer
         Dim i As Integer
 
-        ScaleX = MyG.ScaleX
-        ScaleY = MyG.ScaleY
+        ScaleX = MyG.XScale
+        ScaleY = MyG.YScale
 
         Try
             mysolidbrushfill.Color = MyFillColor
@@ -102,14 +102,14 @@ Partial Module MOD_DesignSection
             ' A reversed axis measures from Xmax with a negative sign. With Xmin 0, Xmax 10,
             ' ScaleX 5 and Xo 100, the value 2 maps to 110 normally and to 100 + (2 - 10) * -1 * 5
             ' = 140 when reversed.
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 kSign = 1
                 XminP = MyG.Xmin
             Else
                 kSign = -1
                 XminP = MyG.Xmax
             End If
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 lSign = 1
                 YminP = MyG.Ymin
             Else

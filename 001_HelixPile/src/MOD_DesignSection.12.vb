@@ -129,14 +129,14 @@ Partial Module MOD_DesignSection
 
         Dim MB As New SolidBrush(Drawing.Color.Black)
 
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
 
         Dim i1 As Integer
         Dim a As Double
         ' With a reversed axis, distances are measured from Xmax and negated, so the same formula
         ' serves both directions.
-        If (MyG.ReverseX = False) Then
+        If (MyG.ReverseXAxis = False) Then
             i1 = 1 : a = MyG.Xmin
         Else
             i1 = -1 : a = MyG.Xmax
@@ -144,7 +144,7 @@ Partial Module MOD_DesignSection
 
         Dim i2 As Integer
         Dim b As Double
-        If (MyG.ReverseY = False) Then
+        If (MyG.DrawCurve = False) Then
             i2 = 1 : b = MyG.Ymin
         Else
             i2 = -1 : b = MyG.Ymax

@@ -241,7 +241,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                     Else
                         ' The pixel row just below the model bottom: Zo plus the Y range in
                         ' pixels, plus 10.
-                        PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 10)
+                        PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10)
                         Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, PLX, Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
                     End If
                 Else
@@ -259,10 +259,10 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                         If Not Show_AssumptionsInBottomB Then
                             ' Places the soil-code table 80 px above the model bottom, inside the
                             ' drawing.
-                            PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY - 80)
+                            PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale - 80)
                             Call Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, PLX, Xo + 40, False, MyFontSmall)
                         Else
-                            PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 40)
+                            PLX = CInt(Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 40)
                             Call Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, PLX, Xo - 60, False, MyFontSmall)
                         End If
                     Else

@@ -318,7 +318,7 @@ Partial Module MOD_DesignSection
 
                         ' NewZo sits 10 px below the graph area. For example, a 10 m extent at
                         ' ScaleY 30 with Zo 50 gives 360.
-                        Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 10
+                        Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 10
                         Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 20, NewZo,
                                                                           Xo - 20, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
                     End If
@@ -343,11 +343,11 @@ Partial Module MOD_DesignSection
                     If ShowInfoOnSideB = False Then
                         If Not Show_AssumptionsInBottomB Then
 
-                            Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY - 80
+                            Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale - 80
                             Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, NewZo,
                                                         Xo + 40, False, MyFontSmall)
                         Else
-                            Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.ScaleY + 40
+                            Dim NewZo As Integer = Zo + (MyG.Ymax - MyG.Ymin) * MyG.YScale + 40
                             Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, NewZo,
                                                                          Xo - 60, False, MyFontSmall)
 

@@ -289,22 +289,22 @@ Partial Module MOD_DesignSection
         Dim ms, minc As Double
         Dim iXo, i2Xo As Integer
         Dim iYo, i2Yo As Integer
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
         Dim x1, y1 As Integer
         Dim StartX, StartY As Double
         Dim j As Integer = 0
         ' On a reversed axis, drawing starts at the maximum and the offset changes sign. For
         ' example, with ReverseX, Xmax = 50 and ScaleX = 10, x = 40 maps to Xo + (40 - 50) * -1 *
         ' 10 = Xo + 100.
-        If MyG.ReverseX = False Then
+        If MyG.ReverseXAxis = False Then
             x1 = 1
             StartX = MyG.Xmin
         Else
             x1 = -1
             StartX = MyG.Xmax
         End If
-        If MyG.ReverseY = False Then
+        If MyG.DrawCurve = False Then
             y1 = 1
             StartY = MyG.Ymin
         Else

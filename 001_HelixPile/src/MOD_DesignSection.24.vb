@@ -560,10 +560,10 @@ Partial Module MOD_DesignSection
                 ' margin, floored at 100 px and split equally among the panels. Example: (X -
                 ' Left) = 20 and ScaleX = 30 give 600 - 150 = 450 px; with 3 panels each is 150 px
                 ' wide, and GVIR = 150 / 30 = 5 model units.
-                GWID = (SP.MyPile.X - ProjectInfo.Left) * MyG.ScaleX - 150
+                GWID = (SP.MyPile.X - ProjectInfo.Left) * MyG.XScale - 150
                 GWID = Math.Max(GWID, 100)
                 GWID /= (iC + 1)
-                GVIR = GWID / MyG.ScaleX
+                GVIR = GWID / MyG.XScale
                 DrawLateralAnalysisResults(g, MyN, SP, MyDrawResults, MyG, MyXo, MyYo, GWID, GVIR, SP.MyRes, OptShowAxistype)
             End If
         End Sub

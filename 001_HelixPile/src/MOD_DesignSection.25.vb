@@ -67,7 +67,7 @@ Partial Module MOD_DesignSection
             Dim ScaleM As Double, ScaleV As Double, ScaleD As Double, ScaleH As Double, OffsetX As Double
             ' The gap is 20 drawing units converted through MyG.ScaleX, so ScaleX 4 gives a Gap of
             ' 5.
-            Dim Gap As Double = 20 / MyG.ScaleX
+            Dim Gap As Double = 20 / MyG.XScale
 
             'lateral soil reactions
             Dim Hmax As Double, Hmin As Double
@@ -79,7 +79,7 @@ Partial Module MOD_DesignSection
                 If Hmax - Hmin <> 0 Then ScaleH = -Width1 / (Hmax - Hmin) Else ScaleH = -1
                 SP.Draw_Pile_LateralSoilReactions(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(0).MyFillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromHreaction(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
-                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
 
             'wave loads
@@ -99,7 +99,7 @@ Partial Module MOD_DesignSection
                 End If
                 SP.Draw_Pile_LateralWaveLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(51).MyFillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromUwave(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
-                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
 
             'flow loads
@@ -116,7 +116,7 @@ Partial Module MOD_DesignSection
                 End If
                 SP.Draw_Pile_LateralFlowLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(52).MyFillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromUFlow(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
-                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
 
             'water pressures
@@ -128,7 +128,7 @@ Partial Module MOD_DesignSection
                 If Umax > 0 Then
                     ScaleU = Width1 / Umax
                     SP.Draw_Pile_WatePressures(g, MyN, RES.StressPoints(MyN), MyG, ScaleU, MyXo, MyYo, DrawResultsSettings(6).MyFillBrush, OffsetX, 0)
-                    OffsetX += -Math.Abs(Umax) * ScaleU / MyG.ScaleX + Gap
+                    OffsetX += -Math.Abs(Umax) * ScaleU / MyG.XScale + Gap
                 End If
             End If
 
@@ -141,7 +141,7 @@ Partial Module MOD_DesignSection
                 If Mmax - Mmin <> 0 Then ScaleM = -Width1 / (Mmax - Mmin) Else ScaleM = -1
                 ' When soil reactions are drawn, OffsetX is shifted by the width of the moment
                 ' maximum so the moment diagram clears them.
-                If MyDrawResults(0) Then OffsetX += Math.Abs(Mmax * ScaleM / MyG.ScaleX)
+                If MyDrawResults(0) Then OffsetX += Math.Abs(Mmax * ScaleM / MyG.XScale)
                 SP.Draw_Pile_Moments(g, MyN, RES.StressPoints(MyN), MyG, ScaleM, MyXo, MyYo, DrawResultsSettings(8).MyFillBrush, OffsetX, OptShowAxisType)
                 If Show_CapacityM Then
                     SP.Draw_PileCap_Moment(g, MyN, RES.StressPoints(MyN), MyG, ScaleM, MyXo, MyYo, CType(Brushes.Red, SolidBrush), OffsetX, OptShowAxisType)
@@ -149,7 +149,7 @@ Partial Module MOD_DesignSection
                 MOD_PileResultsTracker.PileResultsTracking.SetFromMoment(MyN, SP, MyG, ScaleM, MyXo, MyYo, OffsetX)
                 ' ScaleM is negative, so a negative Mmin increases OffsetX past the left side of
                 ' the moment diagram.
-                OffsetX += Mmin * ScaleM / MyG.ScaleX
+                OffsetX += Mmin * ScaleM / MyG.XScale
             End If
 
             'shears
@@ -157,13 +157,13 @@ Partial Module MOD_DesignSection
             If MyDrawResults(9) Then
                 SP.ReturnMaxMinShear(MyN, Vmin, Vmax, RES.StressPoints(MyN), Show_CapacityV)
                 If Vmax - Vmin <> 0 Then ScaleV = -Width1 / (Vmax - Vmin) Else ScaleV = -1
-                OffsetX += -Math.Abs(Vmax) * ScaleV / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Vmax) * ScaleV / MyG.XScale + Gap
                 SP.Draw_Pile_Shears(g, MyN, RES.StressPoints(MyN), MyG, ScaleV, MyXo, MyYo, DrawResultsSettings(9).MyFillBrush, OffsetX, OptShowAxisType)
                 If Show_CapacityV Then
                     SP.Draw_PileCap_Shear(g, MyN, RES.StressPoints(MyN), MyG, ScaleV, MyXo, MyYo, CType(Brushes.Brown, SolidBrush), OffsetX, OptShowAxisType)
                 End If
                 MOD_PileResultsTracker.PileResultsTracking.SetFromShear(MyN, SP, MyG, ScaleV, MyXo, MyYo, OffsetX)
-                OffsetX += Vmin * ScaleV / MyG.ScaleX
+                OffsetX += Vmin * ScaleV / MyG.XScale
             End If
 
             'lateral displacements
@@ -181,9 +181,9 @@ Partial Module MOD_DesignSection
                 End Select
                 ' Unlike the force diagrams, the zero-range fallback here is +1.
                 If Dmax - Dmin <> 0 Then ScaleD = -Width1 / (Dmax - Dmin) Else ScaleD = 1
-                OffsetX += -Math.Abs(Dmax) * ScaleD / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Dmax) * ScaleD / MyG.XScale + Gap
                 SP.Draw_Pile_LateralDisplacements(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(10).MyFillBrush, OffsetX, OptShowAxisType)
-                OffsetX += Dmin * ScaleD / MyG.ScaleX
+                OffsetX += Dmin * ScaleD / MyG.XScale
             End If
 
             'vertical displacements
@@ -191,9 +191,9 @@ Partial Module MOD_DesignSection
             If MyDrawResults(49) Then
                 SP.ReturnMaxMinDZ(MyN, DZmin, DZmax, RES.StressPoints(MyN))
                 If DZmax - DZmin <> 0 Then ScaleD = -Width1 / (DZmax - DZmin) Else ScaleD = 1
-                OffsetX += -Math.Abs(DZmax) * ScaleD / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(DZmax) * ScaleD / MyG.XScale + Gap
                 SP.Draw_Pile_VerticalDisplacement(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(49).MyFillBrush, OffsetX, OptShowAxisType)
-                OffsetX += DZmin * ScaleD / MyG.ScaleX
+                OffsetX += DZmin * ScaleD / MyG.XScale
             End If
 
             'rotations
@@ -210,9 +210,9 @@ Partial Module MOD_DesignSection
                         SP.ReturnMaxRotMax(MyN, RotMax, RES.StressPoints(MyN))
                 End Select
                 If RotMax - RotMin <> 0 Then ScaleD = -Width1 / (RotMax - RotMin) Else ScaleD = 1
-                OffsetX += -Math.Abs(RotMax) * ScaleD / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(RotMax) * ScaleD / MyG.XScale + Gap
                 SP.Draw_Pile_LateralRotations(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(50).MyFillBrush, OffsetX, OptShowAxisType)
-                OffsetX += RotMin * ScaleD / MyG.ScaleX
+                OffsetX += RotMin * ScaleD / MyG.XScale
             End If
 
             'axial load distribution
@@ -220,7 +220,7 @@ Partial Module MOD_DesignSection
             If MyDrawResults(42) Then
                 SP.ReturnMaxMinP(MyN, Pmin, Pmax, RES.StressPoints(MyN), MyDrawResults(37))
                 If Pmax - Pmin <> 0 Then ScaleP = -Width1 / (Pmax - Pmin) Else ScaleP = 1
-                OffsetX += -Math.Abs(Pmax) * ScaleP / MyG.ScaleX + Gap
+                OffsetX += -Math.Abs(Pmax) * ScaleP / MyG.XScale + Gap
                 SP.Draw_Pile_AxialLoadDistribution(g, MyN, RES.StressPoints(MyN), MyG, ScaleP, MyXo, MyYo, DrawResultsSettings(42).MyFillBrush, OffsetX, MyDrawResults(37))
             End If
 
@@ -249,7 +249,7 @@ Partial Module MOD_DesignSection
                     SP.Draw_Pile_SideShear(g, MyN, RES.StressPoints(MyN), MyG, ScaleS, MyXo, MyYo, DrawResultsSettings(44).MyFillBrush, OffsetX)
                     MOD_PileResultsTracker.PileResultsTracking.SetFromSideShear(MyN, SP, MyG, ScaleS, MyXo, MyYo, OffsetX)
                 End If
-                OffsetX += Math.Abs(Smax - Smin) * ScaleS / MyG.ScaleX
+                OffsetX += Math.Abs(Smax - Smin) * ScaleS / MyG.XScale
             End If
         End Sub
 

@@ -210,8 +210,8 @@ Partial Module MOD_DesignSection
             Dim MyBrush As New SolidBrush(Color.Orange)
             Dim i As Integer
             Dim sclX As Double, sclY As Double
-            sclX = MyG.ScaleX
-            sclY = MyG.ScaleY
+            sclX = MyG.XScale
+            sclY = MyG.YScale
             Dim SignRotX, SignRotY As Integer
             Dim Xmin, Ymin As Double
 
@@ -220,7 +220,7 @@ Partial Module MOD_DesignSection
             Dim ANGLE As Single = 90 - MySP.Angle
             ' On a reversed axis the origin is taken from the opposite limit and offsets change
             ' sign.
-            If Not MyG.ReverseX Then
+            If Not MyG.ReverseXAxis Then
                 SignRotX = 1
                 Xmin = MyG.Xmin
             Else
@@ -228,7 +228,7 @@ Partial Module MOD_DesignSection
                 Xmin = MyG.Xmax
             End If
 
-            If Not MyG.ReverseY Then
+            If Not MyG.DrawCurve Then
                 SignRotY = 1
                 Ymin = MyG.Ymin
             Else

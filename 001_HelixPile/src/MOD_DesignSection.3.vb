@@ -15,8 +15,8 @@ Partial Module MOD_DesignSection
         Dim ArrowsHeadLength As Integer = 8
         Dim MyP As New Pen(Color.DimGray)
         Dim MySB As New SolidBrush(MyColor)
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
         Dim xSign As Integer
         Dim ySign As Integer
         Dim Xmin As Double
@@ -24,8 +24,8 @@ Partial Module MOD_DesignSection
         ' With a reversed axis the origin moves to the maximum and distances are negated. Example:
         ' Xo = 50, ScaleX = 10, X = 3 maps to 80 with Xmin = 0, and to 220 with ReverseX and Xmax
         ' = 20.
-        If MyG.ReverseX = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
-        If MyG.ReverseY = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
+        If MyG.ReverseXAxis = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
+        If MyG.DrawCurve = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
 
         Dim Alfa As Double
         Dim H As Double
@@ -153,8 +153,8 @@ Partial Module MOD_DesignSection
         Dim ArrowsHeadLength As Integer = 8
         Dim MyP As New Pen(Color.DimGray)
         Dim MySB As New SolidBrush(Color.Red)
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
         Dim xSign As Integer
         Dim ySign As Integer
         Dim Xmin As Double
@@ -163,8 +163,8 @@ Partial Module MOD_DesignSection
         Dim H As Double
         Dim PATTERN_COUNTER As Integer = 0
 
-        If MyG.ReverseX = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
-        If MyG.ReverseY = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
+        If MyG.ReverseXAxis = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
+        If MyG.DrawCurve = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
 
         MyP.Width = 1
 
@@ -272,14 +272,14 @@ Partial Module MOD_DesignSection
         Dim ArrowsHeadLength As Integer = 8
         Dim MyP As New Pen(Color.DimGray)
         Dim MySB As New SolidBrush(Color.Red)
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
         Dim xSign As Integer
         Dim ySign As Integer
         Dim Xmin As Double
         Dim Ymin As Double
-        If MyG.ReverseX = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
-        If MyG.ReverseY = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
+        If MyG.ReverseXAxis = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
+        If MyG.DrawCurve = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
 
         Dim H As Double
         MyP.Width = 1
@@ -357,7 +357,7 @@ Partial Module MOD_DesignSection
             Try
                 Dim sx As Double
                 sx = DS.Stages(0).SurfaceL(0).X
-                xo = CInt(MyXo + (sx - MyG.Xmin) * MyG.ScaleX)
+                xo = CInt(MyXo + (sx - MyG.Xmin) * MyG.XScale)
                 ModBorings.DrawBoringSectionTableFormat(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, BoringIsDrawnOnRight, Soils)
             Catch ex As Exception
 
@@ -368,7 +368,7 @@ Partial Module MOD_DesignSection
                 ' draw call.
                 If MyB(MyBoringIndex).X >= MyG.Xmin And MyB(MyBoringIndex).X <= MyG.Xmax Then
                     ' The boring is shifted 5 px left of its X.
-                    xo = CInt(MyXo + (MyB(MyBoringIndex).X - MyG.Xmin) * MyG.ScaleX - 5)
+                    xo = CInt(MyXo + (MyB(MyBoringIndex).X - MyG.Xmin) * MyG.XScale - 5)
                 Else
                     Exit Try
                 End If
@@ -382,7 +382,7 @@ Partial Module MOD_DesignSection
         ' This runs outside the Try blocks, so an exception here, such as a boring with no layer
         ' 1, reaches the caller.
         If Show_Soil_CF = True Then
-            MOD_DrawWallResults.DrawDeepEX2D.DrawSuGraphs(g, MyI, MyG.ScaleY, MyB(DS.BoringIndex).MyLayers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
+            MOD_DrawWallResults.DrawDeepEX2D.DrawSuGraphs(g, MyI, MyG.YScale, MyB(DS.BoringIndex).MyLayers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
         End If
         ' The caller receives the local flag, which starts False and is handed only to the
         ' table-format call.
@@ -419,8 +419,8 @@ Partial Module MOD_DesignSection
 
         Dim MyGpath As New Drawing2D.GraphicsPath
 
-        Dim ScaleX As Double = MyG.ScaleX
-        Dim ScaleY As Double = MyG.ScaleY
+        Dim ScaleX As Double = MyG.XScale
+        Dim ScaleY As Double = MyG.YScale
         Dim xSign As Integer
         Dim ySign As Integer
         Dim Xmin As Double
@@ -430,10 +430,10 @@ Partial Module MOD_DesignSection
         Dim MyP As New Pen(Color.Red)
         MyP.Width = 3
 
-        If MyG.ReverseX = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
+        If MyG.ReverseXAxis = False Then xSign = 1 : Xmin = MyG.Xmin Else xSign = -1 : Xmin = MyG.Xmax
         ' Example with ReverseY: Yo = 30, ScaleY = 10, Ymax = 20. Elevation 20 maps to 30 and
         ' elevation 15 maps to 80, so higher elevations draw higher on screen.
-        If MyG.ReverseY = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
+        If MyG.DrawCurve = False Then ySign = 1 : Ymin = MyG.Ymin Else ySign = -1 : Ymin = MyG.Ymax
 
         Dim ISUPb As Integer
         ISUPb = MyST.SurfaceL.GetUpperBound(0)

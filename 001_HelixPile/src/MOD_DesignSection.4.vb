@@ -217,15 +217,15 @@ Partial Module MOD_DesignSection
         SI = 0
         BrushWhite = New SolidBrush(Color.Black)
 
-        ScaleX = MyG.ScaleX
-        ScaleY = MyG.ScaleY
+        ScaleX = MyG.XScale
+        ScaleY = MyG.YScale
         PenLine = New Pen(Color.Red)
         PenLine.Width = 3
         PenSurface = New Pen(Color.Red)
         PenSurface.Width = 3
 
 
-        If (MyG.UseAutoScale) Then
+        If (MyG.ShowGrid) Then
             ' Auto scale fits each range into the target size, less the origin offset and a margin
             ' of 40 px in X and 50 px in Y. A width of 840, MyXo of 40 and an X range of 20 give
             ' 38 px per unit.
@@ -235,7 +235,7 @@ Partial Module MOD_DesignSection
 
         ' A reversed axis negates the scale and measures from the maximum, so the maximum lands on
         ' the origin.
-        If Not (MyG.ReverseX) Then
+        If Not (MyG.ReverseXAxis) Then
             XScalKoeficient = 1
             XminA = MyG.Xmin
         Else
@@ -244,7 +244,7 @@ Partial Module MOD_DesignSection
 
         End If
 
-        If Not (MyG.ReverseY) Then
+        If Not (MyG.DrawCurve) Then
             YScalKoeficient = 1
             YminA = MyG.Ymin
         Else

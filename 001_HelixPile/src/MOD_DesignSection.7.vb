@@ -640,14 +640,14 @@ Partial Module MOD_DesignSection
 
         Dim ix1, iy1, ix2, iy2 As Integer
         Dim MySX, MySY As Double
-        MySX = MyG.ScaleX
-        MySY = MyG.ScaleY
+        MySX = MyG.XScale
+        MySY = MyG.YScale
         Try
 
         nn = MyXP.GetUpperBound(0)
             ' Drawing happens only when ReverseY is set. Higher elevations map to smaller screen
             ' Y. For example, Ymax=100, y=90, ScaleY=2 and Yo=10 give 10+(100-90)*2=30.
-            If MyG.ReverseY Then
+            If MyG.DrawCurve Then
                 ' Connecting segments need at least two points. The marks below are drawn even for
                 ' a single point.
                 If nn >= 1 Then

@@ -315,11 +315,11 @@ Partial Module MOD_DesignSection
                 If AllignToBottom = True Then
                     ' This puts the legend at the bottom of the plot area. For example, Yo 50,
                     ' ScaleY 2 and a Y range of 100 give 50 + 200 - 10 = 240.
-                    Yo2 = CInt(Yo + MyG.ScaleY * (MyG.Ymax - MyG.Ymin) - 10)
+                    Yo2 = CInt(Yo + MyG.YScale * (MyG.Ymax - MyG.Ymin) - 10)
                 End If
                 If DoNotDrawOnRightB = False Then
                     ' The X position is the right edge of the plot, less 20, shifted by Xaddition.
-                    GraphDrawing2.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, CInt(Xo + MyG.ScaleX * (MyG.Xmax - MyG.Xmin) - 20 + Xaddition), Yo2, DRB2, False, True, AllignToBottom, MyFont)
+                    GraphDrawing2.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, CInt(Xo + MyG.XScale * (MyG.Xmax - MyG.Xmin) - 20 + Xaddition), Yo2, DRB2, False, True, AllignToBottom, MyFont)
                 Else
                     GraphDrawing2.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, Xo + 20, Yo2, DRB2, False, False, AllignToBottom, MyFont)
 

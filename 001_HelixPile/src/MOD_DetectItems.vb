@@ -5,7 +5,7 @@ Module MOD_DetectItems
         For i = 1 To (MOD_3D_Project.Project3D.Borings.Count - 1)
             ' The box runs 10 pixels right of the boring X and from the top elevation EL(1) down
             ' to the graph bottom. Entry 0 is never tested.
-            If Xcur >= B(i).X And Xcur <= B(i).X + 10 / GLXY.ScaleX AndAlso Zcur <= B(i).EL(1) And Zcur >= GLXY.Ymin Then
+            If Xcur >= B(i).X And Xcur <= B(i).X + 10 / GLXY.XScale AndAlso Zcur <= B(i).EL(1) And Zcur >= GLXY.Ymin Then
                 retval = i
                 Exit For
             End If
@@ -23,8 +23,8 @@ Module MOD_DetectItems
         Dim Xo As Double, Zo As Double, Xe As Double, Ze As Double, Ys As Double
         Dim tol As Double = 0.5
         If DS.MyInfo.UnitSystem = 2 Then tol = 0.15
-        Dim sX As Double = GLXY.ScaleX
-        Dim sy As Double = GLXY.ScaleY
+        Dim sX As Double = GLXY.XScale
+        Dim sy As Double = GLXY.YScale
         For i = 0 To nMax
             ' Angle is in degrees. (X, Z) is the head, and the other end lies Lp back along the
             ' angle. For Angle 30 and Lp 10, Xo = X - 8.66 and Zo = Z - 5.
@@ -253,7 +253,7 @@ Module MOD_DetectItems
     Public Function DetectLineLoad(ByVal MyL As LineLoads.LineLoad, ByRef MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         ' The 6-pixel box is turned into drawing units. The Max with 1 caps it at 6 units when
         ' zoomed out below one pixel per unit. At scales 12 and 20 the box is ±0.5.
-        Dim DY As Double = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
+        Dim DY As Double = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
         Dim IsFound As Boolean = False
         Dim Xo, YO As Double
         YO = MyL.Z(MyStage)
@@ -267,7 +267,7 @@ Module MOD_DetectItems
     End Function
     Public Function DetectStagePointL(ByVal MyST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Integer
         Dim dY As Double = 1
-        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
+        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
         Dim IsFound As Integer = -1
         Dim imem As Integer
         ' Returns the first surface point whose square box holds the cursor, or -1.
@@ -283,7 +283,7 @@ Module MOD_DetectItems
     End Function
     Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         Dim dY As Double = 1
-        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
+        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
         Dim IsFound As Boolean = False
         ' Only height is tested, so any X along the water line matches.
         If Y <= MyW.Z + dY And Y >= MyW.Z - dY Then
@@ -293,7 +293,7 @@ Module MOD_DetectItems
     End Function
     Public Function DetectPoint(ByRef X As Double, ByRef Y As Double, ByRef Xp As Double, ByRef Yp As Double, ByRef MyG As GraphDrawing2.GraphSettings) As Boolean
         Dim dy As Double = 1
-        dy = 6 / Math.Max(Math.Min(MyG.ScaleY, MyG.ScaleX), 1)
+        dy = 6 / Math.Max(Math.Min(MyG.YScale, MyG.XScale), 1)
         Dim IsFound As Boolean = False
         If Y >= Yp - dy And Y <= Yp + dy Then
             If X >= Xp - dy And X <= Xp + dy Then

@@ -78,16 +78,16 @@ Module MOD_Draw2DPlan
         MyG.Ymin = Yc - WY / 2.0
         MyG.Ymax = MyG.Ymin + WY
 
-        MyG.MajorGridX = (MyG.Xmax - MyG.Xmin) / 10
-        MyG.MajorGridY = (MyG.Ymax - MyG.Ymin) / 10
-        MyG.UseMajorTickY = True
-        MyG.UseMajorTickX = True
-        MyG.Ytitle = "Y"
-        MyG.Xtitle = "X"
-        MyG.ScaleX = SCLP
-        MyG.ScaleY = SCLP
-        MyG.MinorGridX = MyG.MajorGridX / 2
-        MyG.MinorGridY = MyG.MajorGridY / 2
+        MyG.MinValue = (MyG.Xmax - MyG.Xmin) / 10
+        MyG.Offset = (MyG.Ymax - MyG.Ymin) / 10
+        MyG.ShowBorder = True
+        MyG.ShowFill = True
+        MyG.YLabel = "Y"
+        MyG.XLabel = "X"
+        MyG.XScale = SCLP
+        MyG.YScale = SCLP
+        MyG.MaxValue = MyG.MinValue / 2
+        MyG.Spacing = MyG.Offset / 2
     End Sub
     Public Sub Draw_CIRCOLreinf(ByRef g As Graphics, ByVal Xc As Integer, ByVal Yc As Integer, ByRef S As ConcreteSection, ByRef CONVD As Double, ByRef SCLP As Double, ByRef SCLR As Double)
         Dim X() As Double, Y() As Double, N As Integer, C As Double, I As Integer, J As Integer, CX As Integer, CY As Integer, D As Integer, myPEN As Pen
@@ -138,8 +138,8 @@ Module MOD_Draw2DPlan
         If Yc >= MyG.Ymax Then Exit Sub
         If Yc < MyG.Ymin Then Exit Sub
 
-        SCLX = MyG.ScaleX
-        SCLY = MyG.ScaleY
+        SCLX = MyG.XScale
+        SCLY = MyG.YScale
         Dim myGRP As New Drawing2D.GraphicsPath
 
         'Calculate the final beam coordinates NOT TAKING INTO ACCOUNT BETA' ANGLE
@@ -196,8 +196,8 @@ Module MOD_Draw2DPlan
         If Zc >= MyG.Ymax Then Exit Sub
         If Zc < MyG.Ymin Then Exit Sub
 
-        SCLX = MyG.ScaleX
-        SCLY = MyG.ScaleY
+        SCLX = MyG.XScale
+        SCLY = MyG.YScale
 
         Dim GrpPath1 As New Drawing2D.GraphicsPath()
         Dim GrpPath2 As New Drawing2D.GraphicsPath()
@@ -280,8 +280,8 @@ Module MOD_Draw2DPlan
         If Yc < MyG.Ymin Then Exit Sub
 
 
-        SCLX = MyG.ScaleX
-        SCLY = MyG.ScaleY
+        SCLX = MyG.XScale
+        SCLY = MyG.YScale
         'Calculate the final beam coordinates NOT TAKING INTO ACCOUNT BETA' ANGLE
         XP(0) = Xc + Width * 0.5
         XP(1) = Xc - Width * 0.5
@@ -325,8 +325,8 @@ Module MOD_Draw2DPlan
         If Zc >= MyG.Ymax Then Exit Sub
         If Zc < MyG.Ymin Then Exit Sub
 
-        SCLX = MyG.ScaleX
-        SCLY = MyG.ScaleY
+        SCLX = MyG.XScale
+        SCLY = MyG.YScale
 
         Dim GrpPath1 As New Drawing2D.GraphicsPath()
         Dim GrpPath2 As New Drawing2D.GraphicsPath()
@@ -609,8 +609,8 @@ Module MOD_Draw2DPlan
         Dim YPc As Integer
         Dim MyText As String
 
-        XPc = MyXo + (N.X - MyG.Xmin) * MyG.ScaleX
-        YPc = MyYo + (MyG.Ymax - N.Y) * MyG.ScaleY
+        XPc = MyXo + (N.X - MyG.Xmin) * MyG.XScale
+        YPc = MyYo + (MyG.Ymax - N.Y) * MyG.YScale
 
         ' Each draw creates a fresh detection path from the current screen position. DetectNodes3D
         ' tests against whatever the last draw produced, so nodes must be drawn before they can be
@@ -1093,11 +1093,11 @@ L0:
         Dim SCALEy As Double = (MyHeight - MyYo) / (MyYmax - MyYmin)
 
         If ScaleX <= SCALEy Then
-            MyG.ScaleX = ScaleX : MyG.ScaleY = ScaleX
+            MyG.XScale = ScaleX : MyG.YScale = ScaleX
             MyG.Xmax = MyXmax : MyG.Xmin = MyXmin
             MyG.Ymax = MyYcent + 0.5 * (MyHeight - MyYo) / ScaleX : MyG.Ymin = MyYcent - 0.5 * (MyHeight - MyYo) / ScaleX
         Else
-            MyG.ScaleX = SCALEy : MyG.ScaleY = SCALEy
+            MyG.XScale = SCALEy : MyG.YScale = SCALEy
             MyG.Ymax = MyYmax : MyG.Ymin = MyYmin
             MyG.Xmax = MyXcent + 0.5 * (MyWidth - MyXo) / SCALEy : MyG.Xmin = MyXcent - 0.5 * (MyWidth - MyXo) / SCALEy
         End If
@@ -1237,11 +1237,11 @@ L0:
         Dim GRP As New Drawing2D.GraphicsPath
         Dim X1 As Integer, Y1 As Integer, X2 As Integer, Y2 As Integer
 
-        X1 = xo + (L.Item(0).X - MyG.Xmin) * MyG.ScaleX
-        Y1 = yo + (MyG.Ymax - L.Item(0).Y) * MyG.ScaleY
+        X1 = xo + (L.Item(0).X - MyG.Xmin) * MyG.XScale
+        Y1 = yo + (MyG.Ymax - L.Item(0).Y) * MyG.YScale
         For J = 1 To L.Count - 1
-            X2 = xo + (L.Item(J).X - MyG.Xmin) * MyG.ScaleX
-            Y2 = yo + (MyG.Ymax - L.Item(J).Y) * MyG.ScaleY
+            X2 = xo + (L.Item(J).X - MyG.Xmin) * MyG.XScale
+            Y2 = yo + (MyG.Ymax - L.Item(J).Y) * MyG.YScale
             GRP.AddLine(X1, Y1, X2, Y2)
             X1 = X2 : Y1 = Y2
         Next

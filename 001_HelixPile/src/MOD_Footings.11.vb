@@ -126,15 +126,15 @@ Partial Module MOD_Footings
             ' Screen Y grows downward, so heights are measured from MyG.Ymax. For example, with
             ' Ymax=10, z=2, T=3, ScaleY=20 and Yo=0: yy1 (top, z+T) = 100 and yy2 (bottom, z) =
             ' 160.
-            yy1 = Yo + (MyG.Ymax - (Me.z + Me.T)) * MyG.ScaleY
-            yy2 = Yo + (MyG.Ymax - Me.z) * MyG.ScaleY
+            yy1 = Yo + (MyG.Ymax - (Me.z + Me.T)) * MyG.YScale
+            yy2 = Yo + (MyG.Ymax - Me.z) * MyG.YScale
 
             Dim PTH As New GraphicsPath
             'THE MAIN Pile Cap
             For j = 0 To ListX.Count - 1 Step 2
                 Dim gp As New GraphicsPath 'Contains 4 points rectangle
-                Dim x1 As Integer = Xo + (ListX(j) - MyG.Xmin) * MyG.ScaleX
-                Dim x2 As Integer = Xo + (ListX(j + 1) - MyG.Xmin) * MyG.ScaleX
+                Dim x1 As Integer = Xo + (ListX(j) - MyG.Xmin) * MyG.XScale
+                Dim x2 As Integer = Xo + (ListX(j + 1) - MyG.Xmin) * MyG.XScale
                 'y1
                 gp.AddLine(x1, yy1, x2, yy1)
                 gp.AddLine(x2, yy1, x2, yy2)
@@ -188,16 +188,16 @@ Partial Module MOD_Footings
             If PTX Is Nothing Then Exit Sub
 
             Dim gp As New GraphicsPath
-            Dim x1 As Integer = Xo + (PTX(0) - MyG.Xmin) * MyG.ScaleX
+            Dim x1 As Integer = Xo + (PTX(0) - MyG.Xmin) * MyG.XScale
             Dim x2 As Integer
-            Dim y1 As Integer = Yo + (MyG.Ymax - PTY(0)) * MyG.ScaleY
+            Dim y1 As Integer = Yo + (MyG.Ymax - PTY(0)) * MyG.YScale
             Dim y2 As Integer
 
             ' CloseFigure adds the edge from the last point back to PTX(0), so the outline does
             ' not need to repeat its first point.
             For j = 1 To PTX.GetUpperBound(0)
-                x2 = Xo + (PTX(j) - MyG.Xmin) * MyG.ScaleX
-                y2 = Yo + (MyG.Ymax - PTY(j)) * MyG.ScaleY
+                x2 = Xo + (PTX(j) - MyG.Xmin) * MyG.XScale
+                y2 = Yo + (MyG.Ymax - PTY(j)) * MyG.YScale
                 gp.AddLine(x1, y1, x2, y2)
                 x1 = x2
                 y1 = y2
@@ -476,11 +476,11 @@ Partial Module MOD_Footings
             Myg.Ymin = Myg.Ymin - Me.T * 3
             '*************************************************
 
-            Myg.ScaleX = MyWidth / (Myg.Xmax - Myg.Xmin)
+            Myg.XScale = MyWidth / (Myg.Xmax - Myg.Xmin)
             ' X and Y are scaled separately to fill the area, so the side view is not drawn at
             ' equal aspect.
-            Myg.ScaleY = MyHeight / (Myg.Ymax - Myg.Ymin)
-            Myg.ReverseY = True
+            Myg.YScale = MyHeight / (Myg.Ymax - Myg.Ymin)
+            Myg.DrawCurve = True
 
 
             Draw(g, Myg, MyN, xc, yc, MyI, True, yMin, yMax, True, DS)

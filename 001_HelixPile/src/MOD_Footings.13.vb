@@ -329,7 +329,7 @@ Partial Module MOD_Footings
 
             Dim myfont As Font = New Font("Arial", 8, FontStyle.Regular)
             Dim MybrushPold As SolidBrush = New SolidBrush(Color.Black), MybrushNeg As SolidBrush = New SolidBrush(Color.Black)
-            Dim PScale As Double = MyG.ScaleX, LScale As Double = MyG.ScaleY
+            Dim PScale As Double = MyG.XScale, LScale As Double = MyG.YScale
             Dim pGraph As New System.Drawing.Drawing2D.GraphicsPath
             Dim X1y As Integer, X1x As Integer, x2x As Integer, x2y As Integer
             Dim i As Integer

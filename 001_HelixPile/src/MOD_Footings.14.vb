@@ -33,7 +33,7 @@ Partial Module MOD_Footings
                 If DrawNameAtBottom Then
                     ' The name goes 15 pixels below the tip. Model Y is measured down from Ymax
                     ' because screen Y grows downward.
-                    g.DrawString(MyPile.MyPile.Name, MyFontSmall, Brushes.Black, CInt(Xo + ((MyPile.MyPile.X - MyPile.MyPile.GetLength * Math.Cos(ToRadians(MyPile.Angle))) - MyG.Xmin) * MyG.ScaleX), CInt(Yo + ((MyG.Ymax - (MyPile.Z - MyPile.MyPile.GetLength * Math.Sin(ToRadians(MyPile.Angle)))) * MyG.ScaleY)) + 15)
+                    g.DrawString(MyPile.MyPile.Name, MyFontSmall, Brushes.Black, CInt(Xo + ((MyPile.MyPile.X - MyPile.MyPile.GetLength * Math.Cos(ToRadians(MyPile.Angle))) - MyG.Xmin) * MyG.XScale), CInt(Yo + ((MyG.Ymax - (MyPile.Z - MyPile.MyPile.GetLength * Math.Sin(ToRadians(MyPile.Angle)))) * MyG.YScale)) + 15)
                 End If
             Catch ex As Exception
 

@@ -27,8 +27,8 @@ Partial Module MOD_Footings
             MyFont1 = New Font("Arial", 8, FontStyle.Regular)
             MyBrushText = New SolidBrush(Color.Black)
             MyBrush = New SolidBrush(Color.Black)
-            ScaleX = MyG.ScaleX
-            ScaleY = MyG.ScaleY
+            ScaleX = MyG.XScale
+            ScaleY = MyG.YScale
             Ymean = 0.5 * (y1Max + y1Min)
             MyIntersects = ReturnListOfIntersectsAtY(Ymean)
             ' With no intersection at the mid level nothing is drawn, not even the name, loads or

@@ -410,7 +410,7 @@ Partial Module MOD_Footings
                 ' SCLB scales the summed pressure so its ordinate equals 1.5 times the footing
                 ' thickness in graph units. Example: T = 0.5, ScaleY = 100, q = -25 gives SCLB =
                 ' 3.
-                SCLB = 1.5 * Me.T * MyG.ScaleY / Math.Abs(my_q)
+                SCLB = 1.5 * Me.T * MyG.YScale / Math.Abs(my_q)
 
 
                 For i As Integer = 0 To x1.Count - 1 Step 2

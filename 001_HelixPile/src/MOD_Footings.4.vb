@@ -49,22 +49,22 @@ Partial Module MOD_Footings
 
             Dim SCALEY As Double
 
-            SCALEX = MyG.ScaleX
-            SCALEY = MyG.ScaleY
+            SCALEX = MyG.XScale
+            SCALEY = MyG.YScale
 
             Dim XsignD, YsignD As Integer
             Dim xS, yS As Double
 
             ' A reversed axis is measured from its max with the sign flipped. Example: Xmin=0,
             ' Xmax=10, ScaleX=20, Xo=5, x=2 gives 45 normally and 165 reversed.
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 XsignD = 1
                 xS = MyG.Xmin
             Else
                 XsignD = -1
                 xS = MyG.Xmax
             End If
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 YsignD = 1
                 yS = MyG.Ymin
             Else
@@ -289,10 +289,10 @@ Partial Module MOD_Footings
 
                 ' Screen Y grows downward, so Y is measured down from Ymax. ReverseX and ReverseY
                 ' are not consulted in plan drawing.
-                Dim x1 As Integer = Xo + (o.N1global.X - MyG.Xmin) * MyG.ScaleX
-                Dim y1 As Integer = Yo + (MyG.Ymax - o.N1global.Y) * MyG.ScaleY
-                Dim x2 As Integer = Xo + (o.N2global.X - MyG.Xmin) * MyG.ScaleX
-                Dim y2 As Integer = Yo + (MyG.Ymax - o.N2global.Y) * MyG.ScaleY
+                Dim x1 As Integer = Xo + (o.N1global.X - MyG.Xmin) * MyG.XScale
+                Dim y1 As Integer = Yo + (MyG.Ymax - o.N1global.Y) * MyG.YScale
+                Dim x2 As Integer = Xo + (o.N2global.X - MyG.Xmin) * MyG.XScale
+                Dim y2 As Integer = Yo + (MyG.Ymax - o.N2global.Y) * MyG.YScale
 
                 Dim PenDash As Pen = New Pen(MyPen.Color, 2)
                 PenDash.DashStyle = DashStyle.Dash
@@ -322,7 +322,7 @@ Partial Module MOD_Footings
                 Case 1
                     'bending moment zz
                     Dim ZPosMax As Double = 100
-                    ZPosMax = 3 * MyG.ScaleX * 0.5
+                    ZPosMax = 3 * MyG.XScale * 0.5
                     ZPosMax = Max(ZPosMax, 5)
                     ' The largest moment is drawn about 1.5·ScaleX px (at least 5 px). Shear below
                     ' uses 3·ScaleX. The moment factor is negated, so moments plot on the opposite
@@ -341,7 +341,7 @@ Partial Module MOD_Footings
                 Case 2
                     'shear force VY
                     Dim ZPosMaxV As Double = 100
-                    ZPosMaxV = 3 * MyG.ScaleX
+                    ZPosMaxV = 3 * MyG.XScale
                     ZPosMaxV = Max(ZPosMaxV, 5)
                     Dim SCLF1 = DS.ReturnResultDrawScalePileCaps(4, ZPosMaxV, 0, 0)
 
@@ -380,14 +380,14 @@ Partial Module MOD_Footings
 
             ' The bar diameter is converted to pixels and rounded to a whole width, at least 1 px,
             ' so thin bars still show.
-            Dim PenWidth As Integer = R3.R.D * MOD_3D_Project.GeneralInfo().ConvDX * MyG.ScaleX
+            Dim PenWidth As Integer = R3.R.D * MOD_3D_Project.GeneralInfo().ConvDX * MyG.XScale
             PenWidth = Max(PenWidth, 1)
             Dim MyPEN As Pen = New Pen(MyColor, PenWidth)
 
             Dim PNT(R3.N.Count - 1) As PointF
             For i = 0 To R3.N.Count - 1
-                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.ScaleX
-                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.ScaleY
+                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.YScale
             Next
 
             Dim MyPATH As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
@@ -404,8 +404,8 @@ Partial Module MOD_Footings
 
             Dim PNT(R3.N.Count - 1) As PointF
             For i = 0 To R3.N.Count - 1
-                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.ScaleX
-                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.ScaleY
+                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.YScale
             Next
 
             Dim Angle1, Angle2, Angle3 As Double
@@ -493,8 +493,8 @@ Partial Module MOD_Footings
 
             Dim PNT(R3.PTS.Count - 1) As PointF
             For i = 0 To R3.PTS.Count - 1
-                PNT(i).X = Xo + (R3.PTS(i).X - MyG.Xmin) * MyG.ScaleX
-                PNT(i).Y = Yo + (MyG.Ymax - R3.PTS(i).Y) * MyG.ScaleY
+                PNT(i).X = Xo + (R3.PTS(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.PTS(i).Y) * MyG.YScale
             Next
 
             Dim MyPATH As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath

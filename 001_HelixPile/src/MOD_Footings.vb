@@ -162,7 +162,7 @@ Partial Module MOD_Footings
 
             With FF(i)
                 ' draw the footing plan view
-                FF(i).DrawOnRotatedAxis(g, MyG.ScaleX, MyG.ScaleY, MyG, MyN, Xo, Yo, MyI, True, True, DS.AngleFromY, 0, 0)
+                FF(i).DrawOnRotatedAxis(g, MyG.XScale, MyG.YScale, MyG, MyN, Xo, Yo, MyI, True, True, DS.AngleFromY, 0, 0)
                 ' draw the piles as if they were following the plan view
                 If FF(i).IsActive(MyN) = True And FF(i).Piles.Count > 0 Then
                     FF(i).DrawSideViewPiles(g, MyG, MyN, Xo, Yo, MyI, ModMain.NonHelicalSections, ModMain.HelicalAnchors, ModMain.ShowTransparentModel, ModMain.ShowTransparentLevel, ModMain.MyFontSmall, 0, ConsiderYlims, y1Min, y1Max, False)

@@ -77,92 +77,92 @@ Partial Module MOD_PileClass
 
             P.Xmax = myXMAX
             P.Xmin = 0.0#
-            P.MajorGridX = 10.0#
-            P.MinorGridX = 5.0#
+            P.MinValue = 10.0#
+            P.MaxValue = 5.0#
             Xmin = 0.0#
 
             Select Case MyInfo.UnitSystem
                 Case 1
                     Xmin = 0.0#
-                    P.MajorGridX = 10.0#
-                    P.MinorGridX = 5.0#
-                    P.MinorGridY = 0.25
-                    P.MajorGridY = 1.0#
+                    P.MinValue = 10.0#
+                    P.MaxValue = 5.0#
+                    P.Spacing = 0.25
+                    P.Offset = 1.0#
                 Case Is >= 2
                     Xmin = 0.0#
-                    P.MajorGridX = 50.0#
-                    P.MinorGridX = 10.0#
+                    P.MinValue = 50.0#
+                    P.MaxValue = 10.0#
                     MyScale = UnitConvert(1).Dx / (UnitConvert(MyInfo.UnitSystem - 1).Dx)
-                    P.MajorGridY = 2.5 * MyScale
-                    P.UseMinorGridY = Not (0.5 * MyScale = 0#)
-                    P.MinorGridY = 0.5
-                    P.MajorGridY = 1.0#
+                    P.Offset = 2.5 * MyScale
+                    P.Visible = Not (0.5 * MyScale = 0#)
+                    P.Spacing = 0.5
+                    P.Offset = 1.0#
             End Select
             ' Rounds the axis end up to a minor grid step: 123 with step 5 gives 125, while an
             ' exact 120 stays 120.
-            P.Xmax = Int(myXMAX / P.MinorGridX) * P.MinorGridX
-            If P.Xmax < myXMAX Then P.Xmax += P.MinorGridX
+            P.Xmax = Int(myXMAX / P.MaxValue) * P.MaxValue
+            If P.Xmax < myXMAX Then P.Xmax += P.MaxValue
             ' MyHeight is ByRef. It is raised here to the pile length in screen units for the Y
             ' scale, then replaced further down with the pile length at SCLy, which is what the
             ' caller receives.
-            MyHeight = System.Math.Max(MyHeight, (MyPile.Lfree + MyPile.Lfix) * MyGS.ScaleY)
+            MyHeight = System.Math.Max(MyHeight, (MyPile.Lfree + MyPile.Lfix) * MyGS.YScale)
             ' Doubles both grid spacings until the range spans at most five major steps, rounding
             ' myXMAX up to the new step on each pass. Starting from 123 and step 10, the passes
             ' give 20/140, then 40/160, and stop at four steps. Xmin stays 0. P.Xmax keeps its
             ' minor-step rounding; only the spacing comes out of this loop.
-            If (myXMAX - Xmin) / P.MajorGridX > 5 Then
-                While (myXMAX - Xmin) / P.MajorGridX > 5
-                    P.MajorGridX *= 2
-                    P.MinorGridX *= 2
-                    If (-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX <> Xmin Then
-                        Xmin = ((-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX) - P.MajorGridX
+            If (myXMAX - Xmin) / P.MinValue > 5 Then
+                While (myXMAX - Xmin) / P.MinValue > 5
+                    P.MinValue *= 2
+                    P.MaxValue *= 2
+                    If (-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue <> Xmin Then
+                        Xmin = ((-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue) - P.MinValue
                     Else
-                        Xmin = (-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX
+                        Xmin = (-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue
                     End If
-                    If Int(myXMAX / P.MajorGridX) * P.MajorGridX <> myXMAX Then
-                        myXMAX = (Int(myXMAX / P.MajorGridX) * P.MajorGridX) + P.MajorGridX
+                    If Int(myXMAX / P.MinValue) * P.MinValue <> myXMAX Then
+                        myXMAX = (Int(myXMAX / P.MinValue) * P.MinValue) + P.MinValue
                     Else
-                        myXMAX = Int(myXMAX / P.MajorGridX) * P.MajorGridX
+                        myXMAX = Int(myXMAX / P.MinValue) * P.MinValue
                     End If
                 End While
             End If
-            P.Xmax = ((Math.Abs((P.Xmax - P.Xmin) / P.MajorGridX) - Int((P.Xmax - P.Xmin) / P.MajorGridX)) * P.MajorGridX) + P.Xmax
-            P.XaxisPen = New Pen(Color.Black)
-            P.XaxisPen.Width = 1
-            P.UseAutoScale = False
-            P.MajorGridPenX = New Pen(Color.DarkGray)
-            P.MajorGridPenX.Width = 1
-            P.MajorGridPenY = New Pen(Color.LightGray)
-            P.MajorGridPenY.Width = 1
-            P.MinorGridPenX = New Pen(Color.LightGray)
-            P.MinorGridPenX.Width = 1
-            P.MinorGridPenY = New Pen(Color.DarkGray)
-            P.MinorGridPenY.Width = 1
-            P.LegendLocate = 3
+            P.Xmax = ((Math.Abs((P.Xmax - P.Xmin) / P.MinValue) - Int((P.Xmax - P.Xmin) / P.MinValue)) * P.MinValue) + P.Xmax
+            P.FramePen = New Pen(Color.Black)
+            P.FramePen.Width = 1
+            P.ShowGrid = False
+            P.MinorGridPen = New Pen(Color.DarkGray)
+            P.MinorGridPen.Width = 1
+            P.ZeroLinePen = New Pen(Color.LightGray)
+            P.ZeroLinePen.Width = 1
+            P.MajorGridPen = New Pen(Color.LightGray)
+            P.MajorGridPen.Width = 1
+            P.TickPen = New Pen(Color.DarkGray)
+            P.TickPen.Width = 1
+            P.SelectedIndex = 3
             P.ShowLegend = True
-            P.TickSizeX = 8
-            P.TickSizeY = 10
-            P.UseMajorGridX = True
-            P.UseMajorGridY = True
-            P.UseMajorTickX = True
-            P.UseMajorTickY = True
-            P.UseMinorGridX = False
-            P.UseMinorGridY = False
-            P.UseMinorTickX = True
-            P.UseMinorTickY = True
-            P.ReverseY = True
+            P.PlotWidth = 8
+            P.PlotHeight = 10
+            P.ShowPoints = True
+            P.Enabled = True
+            P.ShowFill = True
+            P.ShowBorder = True
+            P.AutoScale = False
+            P.Visible = False
+            P.AbsoluteLabels = True
+            P.ShowAxisNames = True
+            P.DrawCurve = True
 
-            P.Xtitle = MyString & " (" & MyInfo.UnitF & ")"
+            P.XLabel = MyString & " (" & MyInfo.UnitF & ")"
 
             'added to draw results from top, scale Y refers to screen not value
             'Used to be (MyGS.Ymax - MyGS.Ymin) in denominator
             MyScale = MyHeight / MyYmax
-            P.ScaleY = MyScale
+            P.YScale = MyScale
 
 
-            P.UseAutoScale = False
+            P.ShowGrid = False
 
-            P.ReverseX = False
+            P.ReverseXAxis = False
             P.Ymax = MyYmax
 
             If ShowComp Then
@@ -171,49 +171,49 @@ Partial Module MOD_PileClass
                 ' lower of the test minimum and -MyYmax, then Int floors it to a major Y step. For
                 ' example, MyYmax 2, test minimum -2.7 and step 1 give Ymin -3.
                 P.Ymin = System.Math.Min(MyPmin, -MyYmax)
-                P.Ymin = P.MajorGridY * Int(P.Ymin / P.MajorGridY)
+                P.Ymin = P.Offset * Int(P.Ymin / P.Offset)
 
                 MyScale = MyHeight / (P.Ymax - P.Ymin)
-                P.ScaleY = MyScale
+                P.YScale = MyScale
 
             Else
                 P.Ymin = 0.0#
             End If
-            P.CustomLocateZeroX = True
-            P.Ytitle = "Settlement" & " (" & MyInfo.UnitD & ")"
+            P.HasCustomPosition = True
+            P.YLabel = "Settlement" & " (" & MyInfo.UnitD & ")"
 
             'Convert current location of screen to Pile's x-y
 
             With DS.ProjectInfo
                 ' The graph's right edge sits 30 px inside the project's right boundary.
                 ' Subtracting MyWidth below makes MyXo the left edge.
-                MyXo = Xo + (.Right - MyGS.Xmin) * MyGS.ScaleX - 30
+                MyXo = Xo + (.Right - MyGS.Xmin) * MyGS.XScale - 30
             End With
 
             MyHeight = (MyPile.Lfix + MyPile.Lfree) * SCLy
 
             MyXo = MyXo - MyWidth
-            P.CustomLocation.X = MyXo    'location of drawing (0,0)
+            P.CustomPosition.X = MyXo    'location of drawing (0,0)
             With MyInfo
 
                 ' Zero settlement lines up with MyPile.Z on the drawing at scale SCLy.
                 MyYo = Yo + (.Top - MyPile.Z) * SCLy
 
-                P.CustomLocation.Y = MyYo    'location of drawing (0,0)
-                P.ReverseY = False
+                P.CustomPosition.Y = MyYo    'location of drawing (0,0)
+                P.DrawCurve = False
                 If ShowComp Then
                     ' With Ymax at 0 in uplift mode, the origin moves up by the full plot height.
-                    P.CustomLocation.Y = MyYo - (P.ScaleY * (P.Ymax - P.Ymin))
+                    P.CustomPosition.Y = MyYo - (P.YScale * (P.Ymax - P.Ymin))
                 End If
 
 
-                P.ScaleX = MyWidth / (P.Xmax - P.Xmin)
+                P.XScale = MyWidth / (P.Xmax - P.Xmin)
                 If ShowComp = False Then
                     ' The X axis is drawn 20 px plus AddYtitle above the origin.
                     DrawXAxis(g, MyXo, (MyYo - 20 - AddYtitle), P, MyFontTitle, MyFont)
                     DrawYAxis(g, MyXo, MyYo, P, MyFontTitle, MyFont, 2)
                 Else
-                    P.Ytitle = "Uplift" & " (" & MyInfo.UnitD & ")"
+                    P.YLabel = "Uplift" & " (" & MyInfo.UnitD & ")"
                     DrawXAxis(g, MyXo, (MyYo - 20 - AddYtitle), P, MyFontTitle, MyFont)
                     DrawYAxis(g, MyXo, MyYo, P, MyFontTitle, MyFont, 2)
 
@@ -225,7 +225,7 @@ Partial Module MOD_PileClass
                     Dim MyIndex As Integer = DS.Stages(MyN).LoadTestIndex
 
                     If MyIndex >= 0 And MyIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
-                        Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                        Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.XScale, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
                     End If
                 End If
             End If
@@ -242,14 +242,14 @@ Partial Module MOD_PileClass
                             SR.MyPen.Color = PileSettlementCriteria(I).MyColor
                             SR.FillSeries = False
                             SR.CustomType = 0
-                            Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
+                            Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
                             If MyRes.PYcriteria(MyN).HasPult(I) Then
                                 SR.MarkStyle = 3
                                 SR.MarkSize = 5
                                 MyString = vbCrLf & PileSettlementCriteria(I).Name & vbCrLf
 
 
-                                Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).Pult(I), MyRes.PYcriteria(MyN).yUlt(I), 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
+                                Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).Pult(I), MyRes.PYcriteria(MyN).yUlt(I), 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
                             End If
                         End If
                     Next
@@ -258,17 +258,17 @@ Partial Module MOD_PileClass
                     ' point. With no visible criterion, SR carries only MarkStyle 0 and UseLine.
                     If MyRes.PYcriteria(MyN).PallGEO > 0 Then
                         MyString = vbCrLf & "      Design capacity"
-                        Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).PallGEO, MyRes.PYcriteria(MyN).yALLGEO, 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
+                        Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).PallGEO, MyRes.PYcriteria(MyN).yALLGEO, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
 
                     End If
                 End If
             End If
             ' Drawn after the test and criteria curves so the computed response paints over them.
-            Draw_NewSingleArrayGraph(g, MyRes.PYresponse(MyN).P, MyRes.PYresponse(MyN).y, 1.0#, P, DrawResultsSettings(24), P.ScaleX, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, MyRes.PYresponse(MyN).P, MyRes.PYresponse(MyN).y, 1.0#, P, DrawResultsSettings(24), P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
 
 
             Dim YYmin As Integer
-            YYmin = MyYo - P.ScaleY * P.Ymax
+            YYmin = MyYo - P.YScale * P.Ymax
 
 
             MOD_PileResultsTracker.PileResultsTracking.SetFromDY(MyN, Me, P, MyXo, Xo, YYmin, P)
@@ -282,14 +282,14 @@ Partial Module MOD_PileClass
                 MyX(1) = MyX(0)
                 ' An empty response array raises an error here and ends the routine through L0.
                 Myy(1) = MyRes.PYresponse(MyN).y(MyRes.PYresponse(MyN).y.GetUpperBound(0))
-                Draw_NewSingleArrayGraph(g, MyX, Myy, 1.0#, P, DrawResultsSettings(37), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyX, Myy, 1.0#, P, DrawResultsSettings(37), P.XScale, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
             End If
 
             If DrawMyResults(38) Then
                 MyX(0) = Math.Abs(MyRes.PultSTR(MyN))
                 MyX(1) = MyX(0)
                 Myy(1) = MyRes.PYresponse(MyN).y(MyRes.PYresponse(MyN).y.GetUpperBound(0))
-                Draw_NewSingleArrayGraph(g, MyX, Myy, 1.0#, P, DrawResultsSettings(38), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyX, Myy, 1.0#, P, DrawResultsSettings(38), P.XScale, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
             End If
 
             Exit Sub
@@ -341,100 +341,100 @@ L0:
 
             P.Xmax = myXMAX
             P.Xmin = 0.0#
-            P.MajorGridX = 10.0#
-            P.MinorGridX = 5.0#
+            P.MinValue = 10.0#
+            P.MaxValue = 5.0#
             Xmin = 0.0#
 
             Select Case MyInfo.UnitSystem
                 Case 1
                     Xmin = 0.0#
-                    P.MajorGridX = 10.0#
-                    P.MinorGridX = 5.0#
-                    P.MinorGridY = 0.25
-                    P.MajorGridY = 1.0#
+                    P.MinValue = 10.0#
+                    P.MaxValue = 5.0#
+                    P.Spacing = 0.25
+                    P.Offset = 1.0#
                 Case Is >= 2
                     Xmin = 0.0#
-                    P.MajorGridX = 50.0#
-                    P.MinorGridX = 10.0#
+                    P.MinValue = 50.0#
+                    P.MaxValue = 10.0#
                     MyScale = UnitConvert(1).Dx / (UnitConvert(MyInfo.UnitSystem - 1).Dx)
-                    P.MajorGridY = 2.5 * MyScale
-                    P.UseMinorGridY = Not (0.5 * MyScale = 0#)
+                    P.Offset = 2.5 * MyScale
+                    P.Visible = Not (0.5 * MyScale = 0#)
             End Select
-            P.Xmax = Int(myXMAX / P.MinorGridX) * P.MinorGridX
-            If P.Xmax < myXMAX Then P.Xmax += P.MinorGridX
+            P.Xmax = Int(myXMAX / P.MaxValue) * P.MaxValue
+            If P.Xmax < myXMAX Then P.Xmax += P.MaxValue
 
 
             ' Same spacing loop as the full graph; P.Xmax is not readjusted afterwards.
-            If (myXMAX - Xmin) / P.MajorGridX > 5 Then
-                While (myXMAX - Xmin) / P.MajorGridX > 5
-                    P.MajorGridX *= 2
-                    P.MinorGridX *= 2
-                    If (-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX <> Xmin Then
-                        Xmin = ((-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX) - P.MajorGridX
+            If (myXMAX - Xmin) / P.MinValue > 5 Then
+                While (myXMAX - Xmin) / P.MinValue > 5
+                    P.MinValue *= 2
+                    P.MaxValue *= 2
+                    If (-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue <> Xmin Then
+                        Xmin = ((-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue) - P.MinValue
                     Else
-                        Xmin = (-Int(Math.Abs(Xmin / P.MajorGridX))) * P.MajorGridX
+                        Xmin = (-Int(Math.Abs(Xmin / P.MinValue))) * P.MinValue
                     End If
-                    If Int(myXMAX / P.MajorGridX) * P.MajorGridX <> myXMAX Then
-                        myXMAX = (Int(myXMAX / P.MajorGridX) * P.MajorGridX) + P.MajorGridX
+                    If Int(myXMAX / P.MinValue) * P.MinValue <> myXMAX Then
+                        myXMAX = (Int(myXMAX / P.MinValue) * P.MinValue) + P.MinValue
                     Else
-                        myXMAX = Int(myXMAX / P.MajorGridX) * P.MajorGridX
+                        myXMAX = Int(myXMAX / P.MinValue) * P.MinValue
                     End If
                 End While
             End If
 
-            P.XaxisPen = New Pen(Color.Black)
-            P.XaxisPen.Width = 1
-            P.UseAutoScale = False
-            P.MajorGridPenX = New Pen(Color.DarkGray)
-            P.MajorGridPenX.Width = 1
-            P.MajorGridPenY = New Pen(Color.LightGray)
-            P.MajorGridPenY.Width = 1
-            P.MinorGridPenX = New Pen(Color.LightGray)
-            P.MinorGridPenX.Width = 1
-            P.MinorGridPenY = New Pen(Color.DarkGray)
-            P.MinorGridPenY.Width = 1
-            P.LegendLocate = 3
+            P.FramePen = New Pen(Color.Black)
+            P.FramePen.Width = 1
+            P.ShowGrid = False
+            P.MinorGridPen = New Pen(Color.DarkGray)
+            P.MinorGridPen.Width = 1
+            P.ZeroLinePen = New Pen(Color.LightGray)
+            P.ZeroLinePen.Width = 1
+            P.MajorGridPen = New Pen(Color.LightGray)
+            P.MajorGridPen.Width = 1
+            P.TickPen = New Pen(Color.DarkGray)
+            P.TickPen.Width = 1
+            P.SelectedIndex = 3
             P.ShowLegend = True
-            P.TickSizeX = 8
-            P.TickSizeY = 10
-            P.UseMajorGridX = True
-            P.UseMajorGridY = True
-            P.UseMajorTickX = True
-            P.UseMajorTickY = True
-            P.UseMinorGridX = False
-            P.UseMinorGridY = False
-            P.UseMinorTickX = True
-            P.UseMinorTickY = False
-            P.ReverseY = True
+            P.PlotWidth = 8
+            P.PlotHeight = 10
+            P.ShowPoints = True
+            P.Enabled = True
+            P.ShowFill = True
+            P.ShowBorder = True
+            P.AutoScale = False
+            P.Visible = False
+            P.AbsoluteLabels = True
+            P.ShowAxisNames = False
+            P.DrawCurve = True
 
-            P.Xtitle = "Compression load P" & " (" & MyInfo.UnitF & ")"
+            P.XLabel = "Compression load P" & " (" & MyInfo.UnitF & ")"
 
             'added to draw results from top, scale Y refers to screen not value
             'Used to be (MyGS.Ymax - MyGS.Ymin) in denominator
             MyScale = (MyHeight - Yo) / Ymax
-            P.ScaleY = MyScale
+            P.YScale = MyScale
 
 
-            P.UseAutoScale = False
+            P.ShowGrid = False
 
-            P.ReverseX = False
+            P.ReverseXAxis = False
             P.Ymax = Ymax
             P.Ymin = 0.0#
-            P.CustomLocateZeroX = True
-            P.Ytitle = "Settlement" & " (" & MyInfo.UnitD & ")"
+            P.HasCustomPosition = True
+            P.YLabel = "Settlement" & " (" & MyInfo.UnitD & ")"
 
             'Convert current location of screen to Pile's x-y
 
             MyXo = Xo
 
-            P.CustomLocation.X = MyXo    'location of drawing (0,0)
+            P.CustomPosition.X = MyXo    'location of drawing (0,0)
             MyYo = Yo
-            P.CustomLocation.Y = MyYo    'location of drawing (0,0)
-            P.ReverseY = False
+            P.CustomPosition.Y = MyYo    'location of drawing (0,0)
+            P.DrawCurve = False
 
             ' MyWidth and MyHeight are used here as right and bottom edge coordinates, not sizes,
             ' because the drawable span is measured from Xo and Yo.
-            P.ScaleX = (MyWidth - Xo) / (P.Xmax - P.Xmin)
+            P.XScale = (MyWidth - Xo) / (P.Xmax - P.Xmin)
             DrawXAxis(g, MyXo, MyYo - AddYtitle, P, MyFontTitle, MyFont)
             DrawYAxis(g, MyXo, MyYo, P, MyFontTitle, MyFont, 2)
 
@@ -443,7 +443,7 @@ L0:
                 Dim MyIndex As Integer = DS.Stages(MyN).LoadTestIndex
 
                 If MyIndex >= 0 And MyIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
-                    Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                    Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.XScale, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
                 End If
             End If
             Dim I As Integer
@@ -459,25 +459,25 @@ L0:
                             SR.MyPen.Color = PileSettlementCriteria(I).MyColor
                             SR.FillSeries = False
                             SR.CustomType = 0
-                            Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
+                            Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
                             If MyRes.PYcriteria(MyN).HasPult(I) Then
                                 SR.MarkStyle = 3
                                 SR.MarkSize = 5
                                 MyString = vbCrLf & PileSettlementCriteria(I).Name
 
-                                Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).Pult(I), MyRes.PYcriteria(MyN).yUlt(I), 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
+                                Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).Pult(I), MyRes.PYcriteria(MyN).yUlt(I), 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
                             End If
                         End If
                     Next
                     If MyRes.PYcriteria(MyN).PallGEO > 0 Then
 
                         MyString = vbCrLf & "Design capacity"
-                        Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).PallGEO, MyRes.PYcriteria(MyN).yALLGEO, 1.0#, P, SR, P.ScaleX, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
+                        Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).PallGEO, MyRes.PYcriteria(MyN).yALLGEO, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)
 
                     End If
                 End If
             End If
-            Draw_NewSingleArrayGraph(g, MyRes.PYresponse(MyN).P, MyRes.PYresponse(MyN).y, 1.0#, P, DrawResultsSettings(24), P.ScaleX, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, MyRes.PYresponse(MyN).P, MyRes.PYresponse(MyN).y, 1.0#, P, DrawResultsSettings(24), P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
 
 
             Exit Sub
@@ -491,7 +491,7 @@ L0:
         ''' </summary>
         Public Sub SetGraphPositionsFromRight(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef Width1 As Integer, ByRef Width2 As Integer, ByRef MyDR() As Boolean)
 
-            Dim SplitWidth As Integer = (DS.ProjectInfo.Right - DS.Supports(0).MyPile.X) * MyGS.ScaleX
+            Dim SplitWidth As Integer = (DS.ProjectInfo.Right - DS.Supports(0).MyPile.X) * MyGS.XScale
             SplitWidth = SplitWidth - 120
 
             Width1 = SplitWidth - 40

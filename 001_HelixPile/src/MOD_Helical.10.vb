@@ -27,13 +27,13 @@ Partial Module MOD_Helical
             Dim MyPen As Pen = New Pen(Color.DimGray)
             Dim myBrush As SolidBrush = New SolidBrush(Color.Black)
             Dim ScaleX As Double, ScaleY As Double, Dirx As Integer, Diry As Integer, xMin As Double, xMax As Double, Ymin As Double, Ymax As Double
-            ScaleX = MyG.ScaleX
-            ScaleY = MyG.ScaleY
+            ScaleX = MyG.XScale
+            ScaleY = MyG.YScale
 
 
             ' When an axis is reversed, Dir becomes -1 and positions are measured from the
             ' opposite limit, so the view mirrors without changing the formulas below.
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 Dirx = 1
                 xMin = MyG.Xmin
 
@@ -43,7 +43,7 @@ Partial Module MOD_Helical
 
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 Diry = 1
                 Ymin = MyG.Ymin
             Else

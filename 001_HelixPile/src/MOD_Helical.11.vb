@@ -24,8 +24,8 @@ Partial Module MOD_Helical
             Dim MyI4 As Integer
             Dim MyI5 As Integer
 
-            Dim MyScaleX As Double = MyG.ScaleX
-            Dim MyScaleY As Double = MyG.ScaleY
+            Dim MyScaleX As Double = MyG.XScale
+            Dim MyScaleY As Double = MyG.YScale
 
             ' Compute center of original circle
             Dim CenterX As Integer
@@ -39,7 +39,7 @@ Partial Module MOD_Helical
 
             ' With a reversed axis the origin moves to the maximum and the direction flips, so
             ' screen coordinates grow as world values shrink.
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 ReverseDirX = 1
                 ReverseXmin = MyG.Xmin
             Else
@@ -47,7 +47,7 @@ Partial Module MOD_Helical
                 ReverseXmin = MyG.Xmax
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 ReverseDirY = 1
                 ReverseYmin = MyG.Ymin
             Else
@@ -183,8 +183,8 @@ Partial Module MOD_Helical
             Dim MyI4 As Integer
             Dim MyI5 As Integer
 
-            Dim MyScaleX As Double = MyG.ScaleX
-            Dim MyScaleY As Double = MyG.ScaleY
+            Dim MyScaleX As Double = MyG.XScale
+            Dim MyScaleY As Double = MyG.YScale
 
             ' Compute center of original circle
             Dim CenterX As Integer
@@ -195,13 +195,13 @@ Partial Module MOD_Helical
             Dim ReverseXmin As Double
             Dim ReverseYmin As Double
 
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 ReverseXmin = MyG.Xmin
             Else
                 ReverseXmin = MyG.Xmax
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 ReverseDirY = 1
                 ReverseYmin = MyG.Ymin
             Else
@@ -314,8 +314,8 @@ Partial Module MOD_Helical
             Dim MyI6 As Integer
             Dim MyI7 As Integer
 
-            Dim MyScaleX As Double = MyG.ScaleX
-            Dim MyScaleY As Double = MyG.ScaleY
+            Dim MyScaleX As Double = MyG.XScale
+            Dim MyScaleY As Double = MyG.YScale
 
 
             ' Compute center of original circle
@@ -328,7 +328,7 @@ Partial Module MOD_Helical
             Dim ReverseXmin As Double
             Dim ReverseYmin As Double
 
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 ReverseDirX = 1
                 ReverseXmin = MyG.Xmin
             Else
@@ -336,7 +336,7 @@ Partial Module MOD_Helical
                 ReverseXmin = MyG.Xmax
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 ReverseDirY = 1
                 ReverseYmin = MyG.Ymin
             Else
@@ -420,8 +420,8 @@ Partial Module MOD_Helical
             Dim MyI6 As Integer
             Dim MyI7 As Integer
 
-            Dim MyScaleX As Double = MyG.ScaleX
-            Dim MyScaleY As Double = MyG.ScaleY
+            Dim MyScaleX As Double = MyG.XScale
+            Dim MyScaleY As Double = MyG.YScale
 
 
             ' Compute center of original circle
@@ -434,7 +434,7 @@ Partial Module MOD_Helical
             Dim ReverseXmin As Double
             Dim ReverseYmin As Double
 
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 ReverseDirX = 1
                 ReverseXmin = MyG.Xmin
             Else
@@ -442,7 +442,7 @@ Partial Module MOD_Helical
                 ReverseXmin = MyG.Xmax
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 ReverseDirY = 1
                 ReverseYmin = MyG.Ymin
             Else
@@ -572,12 +572,12 @@ Partial Module MOD_Helical
             'if we choose not to include shaft friction
             If OptIncludeShaftFriction = False Then Exit Sub
 
-            X1 = Xo + (X - (Lfree + Lfix) * Math.Cos(Angle * Math.PI / 180.0) - MyG.Xmin) * MyG.ScaleX
-            X2 = Xo + (X - Lfree * Math.Cos(Angle * Math.PI / 180.0) - MyG.Xmin) * MyG.ScaleX
+            X1 = Xo + (X - (Lfree + Lfix) * Math.Cos(Angle * Math.PI / 180.0) - MyG.Xmin) * MyG.XScale
+            X2 = Xo + (X - Lfree * Math.Cos(Angle * Math.PI / 180.0) - MyG.Xmin) * MyG.XScale
             ' Screen y here is measured down from Ymax and ignores ReverseX and ReverseY, so
             ' higher elevations always plot higher.
-            Z1 = Yo + (MyG.Ymax - (Z - (Lfree + Lfix) * Math.Sin(Angle * Math.PI / 180.0))) * MyG.ScaleY
-            Z2 = Yo + (MyG.Ymax - (Z - Lfree * Math.Sin(Angle * Math.PI / 180.0))) * MyG.ScaleY
+            Z1 = Yo + (MyG.Ymax - (Z - (Lfree + Lfix) * Math.Sin(Angle * Math.PI / 180.0))) * MyG.YScale
+            Z2 = Yo + (MyG.Ymax - (Z - Lfree * Math.Sin(Angle * Math.PI / 180.0))) * MyG.YScale
             Ldist = Math.Sqrt((X2 - X1) ^ 2 + (Z2 - Z1) ^ 2)
             Dim MyAngle As Double = FindAnglefromX(X1, Z1, X2, Z2)
             MyAngle = MyAngle + Math.PI
@@ -602,7 +602,7 @@ Partial Module MOD_Helical
             ' column puts arrows 18 px each side of the axis.
             CDiam = Dcol
             CDiam *= MyI.ConvDX 'convert to user units 
-            CDiam *= MyG.ScaleX 'convert to  screen units
+            CDiam *= MyG.XScale 'convert to  screen units
             CDiam += 6 ' separate arrows from concrete surface
             CDiam = Math.Max(CDiam, 4) / 2
 

@@ -12,8 +12,8 @@ Partial Module MOD_Helical
             Dim Y1 As Double
             Dim X2 As Double
             Dim Y2 As Double
-            Dim MyScaX As Double = MyG.ScaleX
-            Dim MyScaY As Double = MyG.ScaleY
+            Dim MyScaX As Double = MyG.XScale
+            Dim MyScaY As Double = MyG.YScale
             Dim ARout As Double
             Dim Penarrow As New Pen(Color.Violet, 2)
             Dim ArrowAngle As Double
@@ -45,7 +45,7 @@ Partial Module MOD_Helical
             If ShaftIsGrouted Then
                 Dim DgroutScaled As Double = System.Math.Max(MyTB.Dp, ShaftGroutDiameter)
                 DgroutScaled *= MyI.ConvDX
-                DgroutScaled *= MyG.ScaleX
+                DgroutScaled *= MyG.XScale
                 DgroutScaled += 6
                 ' Grouted half-offset in pixels: the larger of Dp and grout diameter, converted
                 ' and scaled, plus 6, at least 4, then halved. Example: 0.3 × ConvDX 1 × ScaleX
@@ -108,8 +108,8 @@ Partial Module MOD_Helical
             Dim Y1 As Double
             Dim X2 As Double
             Dim Y2 As Double
-            Dim MyScaX As Double = MyG.ScaleX
-            Dim MyScaY As Double = MyG.ScaleY
+            Dim MyScaX As Double = MyG.XScale
+            Dim MyScaY As Double = MyG.YScale
             Dim ARout As Double
             Dim Penarrow As New Pen(Color.Violet, 2)
             Dim ArrowAngle As Double
@@ -125,8 +125,8 @@ Partial Module MOD_Helical
             ' Arrows span from the plate at the highest index of MyPlates to the end of Lfree; the
             ' rest of the layout matches DrawSideArrow.
             Dim NR As Integer = MyPlates.GetUpperBound(0)
-            X1 = Xo + (MyPlates(NR).X - MyG.Xmin) * MyG.ScaleX
-            Y1 = Yo + (MyG.Ymax - MyPlates(NR).Z) * MyG.ScaleY
+            X1 = Xo + (MyPlates(NR).X - MyG.Xmin) * MyG.XScale
+            Y1 = Yo + (MyG.Ymax - MyPlates(NR).Z) * MyG.YScale
             X2 = Xo + (X - Lfree * Cos(Angle * PI / 180.0) - MyG.Xmin) * MyScaX
             Y2 = Yo + (MyG.Ymax - (Z - Lfree * Sin(Angle * PI / 180.0))) * MyScaY
 
@@ -141,7 +141,7 @@ Partial Module MOD_Helical
             If ShaftIsGrouted Then
                 Dim DgroutScaled As Double = System.Math.Max(MyTB.Dp, ShaftGroutDiameter)
                 DgroutScaled *= MyI.ConvDX
-                DgroutScaled *= MyG.ScaleX
+                DgroutScaled *= MyG.XScale
                 DgroutScaled += 6
                 DiamNominal = System.Math.Max(DgroutScaled, 4) / 2
             End If
@@ -200,8 +200,8 @@ Partial Module MOD_Helical
             Dim Pen As New Pen(Color.DarkGreen)
             Dim BrushPN As New SolidBrush(Color.Orange)
             Dim CurrX As Integer, CurrY As Integer, X1 As Integer, Y1 As Integer
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dim L As Double
 
             Dim pth1, pth2 As New Drawing2D.GraphicsPath
@@ -225,7 +225,7 @@ Partial Module MOD_Helical
             ' Tan is scaled by ScaleY/ScaleX so the offset direction follows the axis as drawn
             ' with unequal scales. Example: 30° with ScaleY twice ScaleX gives 0.577 × 2 = 1.155,
             ' about 49°.
-            AngP = Math.Atan(Math.Tan(AngP) * MyG.ScaleY / MyG.ScaleX)
+            AngP = Math.Atan(Math.Tan(AngP) * MyG.YScale / MyG.XScale)
 
             ' The whole diagram is moved 30 px off the axis so it does not cover the shaft.
             Dim DistOffset As Double = 30
@@ -340,9 +340,9 @@ Partial Module MOD_Helical
 
             BrushWF = New SolidBrush(Color.LightGray)
 
-            Dim X2 As Integer = Xo + (MyXpile - MyG.Xmin) * MyG.ScaleX
+            Dim X2 As Integer = Xo + (MyXpile - MyG.Xmin) * MyG.XScale
             ' ScaleX serves for Y too, as for every size in this plan, so circles stay round.
-            Dim Y2 As Integer = Yo + (MyG.Ymax - MyYpile) * MyG.ScaleX
+            Dim Y2 As Integer = Yo + (MyG.Ymax - MyYpile) * MyG.XScale
 
             ' Passing Nothing gives a local path the caller never sees; GRP is replaced on every
             ' call.
@@ -372,7 +372,7 @@ Partial Module MOD_Helical
                             L = System.Math.Max(L, MyPlates(i).D)
                         Next i
                         L *= MyI.ConvDX
-                        Lpix = CInt(L * MyG.ScaleX)
+                        Lpix = CInt(L * MyG.XScale)
 
                         DimY = CInt(Y2 - Lpix / 2)
                         DimX = CInt(X2 - Lpix / 2)
@@ -387,7 +387,7 @@ Partial Module MOD_Helical
                             L = System.Math.Max(L, MyPlates(i).D)
                         Next i
                         L *= MyI.ConvDX
-                        Lpix = CInt(L * MyG.ScaleX)
+                        Lpix = CInt(L * MyG.XScale)
 
                         DimY = CInt(Y2 - Lpix / 2)
                         DimX = CInt(X2 - Lpix / 2)
@@ -413,8 +413,8 @@ Partial Module MOD_Helical
                         L *= MyI.ConvDX
                         LB *= MyI.ConvDX
                         Dim Lbpix As Integer
-                        Lbpix = CInt(LB * MyG.ScaleX)
-                        Lpix = CInt(L * MyG.ScaleX)
+                        Lbpix = CInt(LB * MyG.XScale)
+                        Lpix = CInt(L * MyG.XScale)
 
                         DimY = CInt(Y2 - Lbpix / 2)
                         DimX = CInt(X2 - Lpix / 2)
@@ -442,8 +442,8 @@ Partial Module MOD_Helical
                         L *= MyI.ConvDX
                         Lex *= MyI.ConvDX
                         Dim Lxpix As Integer
-                        Lxpix = CInt(Lex * MyG.ScaleX)
-                        Lpix = CInt(L * MyG.ScaleX)
+                        Lxpix = CInt(Lex * MyG.XScale)
+                        Lpix = CInt(L * MyG.XScale)
 
                         DimY = CInt(Y2 - Lxpix / 2)
                         DimX = CInt(X2 - Lpix / 2)
@@ -481,7 +481,7 @@ Partial Module MOD_Helical
                 ' and the steel covers the grout.
                 If ShaftIsGrouted Then
                     'Draw Circle as external colr
-                    Lpix = CInt(ShaftGroutDiameter * MyI.ConvDX * MyG.ScaleX)
+                    Lpix = CInt(ShaftGroutDiameter * MyI.ConvDX * MyG.XScale)
                     DimY = CInt(Y2 - Lpix / 2)
                     DimX = CInt(X2 - Lpix / 2)
                     pth.Reset()
@@ -489,7 +489,7 @@ Partial Module MOD_Helical
                     g.FillPath(Brushes.DarkGray, pth)
                 End If
 
-                Dim SCL As Double = MyG.ScaleX * MyI.ConvDX
+                Dim SCL As Double = MyG.XScale * MyI.ConvDX
                 Dim ShaftDetect As DetectionPath = Nothing
 
                 'External Pipe
@@ -517,13 +517,13 @@ Partial Module MOD_Helical
                     MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
                     'Draw Concrete Section
-                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
+                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
 
                     'Draw Rebars
-                    MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.ScaleX, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
+                    MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.XScale, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
 
                     'Draw Steel Sections
-                    MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBMS, False, X2, Y2, MyG.ScaleX, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)
+                    MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBMS, False, X2, Y2, MyG.XScale, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)
 
 
                 End If

@@ -293,8 +293,8 @@ Partial Module MOD_Helical
         Public Bext As Double
 
         Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, MyPen As Pen)
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
 
             Dim FI As Double = H.Angle * Math.PI / 180
 
@@ -416,8 +416,8 @@ Partial Module MOD_Helical
         End Sub
 
         Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, MyPen As Pen)
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
 
             Dim FI As Double = H.Angle * Math.PI / 180
 

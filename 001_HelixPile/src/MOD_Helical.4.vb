@@ -9,8 +9,8 @@ Partial Module MOD_Helical
             On Error GoTo L0
             Dim Dx1, Dy1, DH As Double
 
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             ' Half-extents of the plate line on screen. Pitch is scaled by ScaleY and D by ScaleX,
             ' then both are rotated by the pile angle. At Angle = 0, Dx1 comes only from Pitch and
             ' Dy1 only from D.
@@ -52,7 +52,7 @@ Partial Module MOD_Helical
                     ' direction is rebuilt from the tangent to allow for unequal X and Y scales.
                     ' Pile angles above 90 lose a half-turn here, and the next line adds it back.
                     ' With equal scales and Angle = 30, AA stays at -30 degrees in radians.
-                    AA = Math.Atan(Math.Tan(AA) * MyG.ScaleY / MyG.ScaleX)
+                    AA = Math.Atan(Math.Tan(AA) * MyG.YScale / MyG.XScale)
                     If H.Angle > 90 Then AA += Math.PI
 
                     Dim AA_DIsPLAY = AA
@@ -130,7 +130,7 @@ Partial Module MOD_Helical
                     M = q * SCLR
 
                     Dim AA = -H.Angle * Math.PI / 180
-                    AA = Math.Atan(Math.Tan(AA) * MyG.ScaleY / MyG.ScaleX)
+                    AA = Math.Atan(Math.Tan(AA) * MyG.YScale / MyG.XScale)
 
                     ' Same spacing rule as case 0: about one leader per 10 pixels.
                     NA = Dx1 * 2 / 10
@@ -169,8 +169,8 @@ L0:
         Public Sub ReturnDrawCoordinates(ByRef MyN As Integer, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyPen As Pen, ByRef P1 As PointF, ByRef P2 As PointF)
             Dim Dx1, Dy1, DH As Double
 
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dx1 = 0.5 * ScaleY * Pitch * MyI.ConvDX * Math.Cos(H.Angle * Math.PI / 180) + 0.5 * ScaleX * D * MyI.ConvDX * Math.Sin(H.Angle * Math.PI / 180)
             Dy1 = 0.5 * ScaleY * Pitch * MyI.ConvDX * Math.Sin(H.Angle * Math.PI / 180) + 0.5 * ScaleX * D * MyI.ConvDX * Math.Cos(H.Angle * Math.PI / 180)
             DH = Math.Max(2, ScaleX * T * MyI.ConvDX)

@@ -1386,8 +1386,8 @@ Module MOD_HelicalPileResults
             Xmax = Math.Max(Xmax, ModMain.HelicalAnchors(SP.MyPile.Index).Ty)
             MyGrdPrms.Xmax = Xmax
             MyGrdPrms.Xmin = 0
-            MyGrdPrms.MajorGridX = 10
-            MyGrdPrms.MinorGridX = 5
+            MyGrdPrms.MinValue = 10
+            MyGrdPrms.MaxValue = 5
 
 
             ' Unit system 1 uses a 10/2 grid and 2 or higher uses a 50/10 grid. Any other value
@@ -1395,101 +1395,101 @@ Module MOD_HelicalPileResults
             Select Case MyInfo.UnitSystem
                 Case 1
                     Xmin = 0
-                    MyGrdPrms.MajorGridX = 10
-                    MyGrdPrms.MinorGridX = 2
+                    MyGrdPrms.MinValue = 10
+                    MyGrdPrms.MaxValue = 2
                 Case Is >= 2
                     Xmin = 0
-                    MyGrdPrms.MajorGridX = 50
-                    MyGrdPrms.MinorGridX = 10
+                    MyGrdPrms.MinValue = 50
+                    MyGrdPrms.MaxValue = 10
 
             End Select
 
             ' Rounds the axis maximum up to a whole number of minor divisions. For example, a peak
             ' torque of 37 with a minor step of 2 gives Int(18.5)*2 = 36, which is below 37, so
             ' the next line raises it to 38.
-            MyGrdPrms.Xmax = Int(Xmax / MyGrdPrms.MinorGridX) * MyGrdPrms.MinorGridX
+            MyGrdPrms.Xmax = Int(Xmax / MyGrdPrms.MaxValue) * MyGrdPrms.MaxValue
 
-            If MyGrdPrms.Xmax < Xmax Then MyGrdPrms.Xmax += MyGrdPrms.MinorGridX
+            If MyGrdPrms.Xmax < Xmax Then MyGrdPrms.Xmax += MyGrdPrms.MaxValue
             ' The axis always spans at least two major divisions, so a very small torque still
             ' gets a readable scale. For example, a rounded maximum of 8 with a major step of 10
             ' becomes 20.
-            MyGrdPrms.Xmax = Math.Max(MyGrdPrms.Xmax, 2 * MyGrdPrms.MajorGridX)
+            MyGrdPrms.Xmax = Math.Max(MyGrdPrms.Xmax, 2 * MyGrdPrms.MinValue)
 
 
             ' The grid is coarsened until the axis holds at most five major divisions, doubling
             ' major and minor spacing together. For example, with a peak of 130 in unit system 1
             ' the spacing goes 10, 20, 40, and the loop stops at 40 because 160/40 = 4. Xmin
             ' starts at 0 on every path, so the Xmin branch below keeps it at 0.
-            Do While (Xmax - Xmin) / MyGrdPrms.MajorGridX > 5
-                MyGrdPrms.MajorGridX *= 2
-                MyGrdPrms.MinorGridX *= 2
-                If -Int(Math.Abs(Xmin / MyGrdPrms.MajorGridX)) * MyGrdPrms.MajorGridX <> Xmin Then
-                    Xmin = -Int(Math.Abs(Xmin / MyGrdPrms.MajorGridX)) * MyGrdPrms.MajorGridX - MyGrdPrms.MajorGridX
+            Do While (Xmax - Xmin) / MyGrdPrms.MinValue > 5
+                MyGrdPrms.MinValue *= 2
+                MyGrdPrms.MaxValue *= 2
+                If -Int(Math.Abs(Xmin / MyGrdPrms.MinValue)) * MyGrdPrms.MinValue <> Xmin Then
+                    Xmin = -Int(Math.Abs(Xmin / MyGrdPrms.MinValue)) * MyGrdPrms.MinValue - MyGrdPrms.MinValue
                 Else
-                    Xmin = -Int(Math.Abs(Xmin / MyGrdPrms.MajorGridX)) * MyGrdPrms.MajorGridX
+                    Xmin = -Int(Math.Abs(Xmin / MyGrdPrms.MinValue)) * MyGrdPrms.MinValue
                 End If
 
-                If Int(Xmax / MyGrdPrms.MajorGridX) * MyGrdPrms.MajorGridX <> Xmax Then
-                    Xmax = Int(Xmax / MyGrdPrms.MajorGridX) * MyGrdPrms.MajorGridX + MyGrdPrms.MajorGridX
+                If Int(Xmax / MyGrdPrms.MinValue) * MyGrdPrms.MinValue <> Xmax Then
+                    Xmax = Int(Xmax / MyGrdPrms.MinValue) * MyGrdPrms.MinValue + MyGrdPrms.MinValue
                 Else
-                    Xmax = Int(Xmax / MyGrdPrms.MajorGridX) * MyGrdPrms.MajorGridX
+                    Xmax = Int(Xmax / MyGrdPrms.MinValue) * MyGrdPrms.MinValue
                 End If
             Loop
 
             ' The axis maximum is taken from MyGrdPrms.Xmax, not from the local Xmax that the loop
             ' enlarged. In the 130 example the axis stays at 130 while the grid step becomes 40.
-            MyGrdPrms.Xmax = Math.Max(MyGrdPrms.Xmax, MyGrdPrms.MajorGridX)
+            MyGrdPrms.Xmax = Math.Max(MyGrdPrms.Xmax, MyGrdPrms.MinValue)
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            MyGrdPrms.XaxisPen = New Pen(Color.Black) : MyGrdPrms.XaxisPen.Width = 1
+            MyGrdPrms.FramePen = New Pen(Color.Black) : MyGrdPrms.FramePen.Width = 1
 
-            MyGrdPrms.UseAutoScale = False
-            MyGrdPrms.MajorGridPenX = New Pen(Color.DarkGray) : MyGrdPrms.MajorGridPenX.Width = 1
-            MyGrdPrms.MajorGridPenY = New Pen(Color.LightGray) : MyGrdPrms.MajorGridPenY.Width = 1
-            MyGrdPrms.MinorGridPenX = New Pen(Color.LightGray) : MyGrdPrms.MinorGridPenX.Width = 1
-            MyGrdPrms.MinorGridPenY = New Pen(Color.DarkGray) : MyGrdPrms.MinorGridPenY.Width = 1
-            MyGrdPrms.LegendLocate = 3
+            MyGrdPrms.ShowGrid = False
+            MyGrdPrms.MinorGridPen = New Pen(Color.DarkGray) : MyGrdPrms.MinorGridPen.Width = 1
+            MyGrdPrms.ZeroLinePen = New Pen(Color.LightGray) : MyGrdPrms.ZeroLinePen.Width = 1
+            MyGrdPrms.MajorGridPen = New Pen(Color.LightGray) : MyGrdPrms.MajorGridPen.Width = 1
+            MyGrdPrms.TickPen = New Pen(Color.DarkGray) : MyGrdPrms.TickPen.Width = 1
+            MyGrdPrms.SelectedIndex = 3
             MyGrdPrms.ShowLegend = True
-            MyGrdPrms.TickSizeX = 8
-            MyGrdPrms.TickSizeY = 10
-            MyGrdPrms.UseMajorGridX = True
-            MyGrdPrms.UseMajorGridY = True
-            MyGrdPrms.UseMajorTickX = True
-            MyGrdPrms.UseMajorTickY = True
-            MyGrdPrms.UseMinorGridX = False
-            MyGrdPrms.UseMinorGridY = False
-            MyGrdPrms.UseMinorTickX = True
-            MyGrdPrms.UseMinorTickY = False
-            MyGrdPrms.ReverseY = True
-            MyGrdPrms.Xtitle = "Torque (EST)" & MyInfo.UnitM
+            MyGrdPrms.PlotWidth = 8
+            MyGrdPrms.PlotHeight = 10
+            MyGrdPrms.ShowPoints = True
+            MyGrdPrms.Enabled = True
+            MyGrdPrms.ShowFill = True
+            MyGrdPrms.ShowBorder = True
+            MyGrdPrms.AutoScale = False
+            MyGrdPrms.Visible = False
+            MyGrdPrms.AbsoluteLabels = True
+            MyGrdPrms.ShowAxisNames = False
+            MyGrdPrms.DrawCurve = True
+            MyGrdPrms.XLabel = "Torque (EST)" & MyInfo.UnitM
 
-            MyGrdPrms.ScaleY = SCLy
-            MyGrdPrms.UseAutoScale = False
-            MyGrdPrms.ReverseX = False
+            MyGrdPrms.YScale = SCLy
+            MyGrdPrms.ShowGrid = False
+            MyGrdPrms.ReverseXAxis = False
             MyGrdPrms.Ymax = MyGS.Ymax
             MyGrdPrms.Ymin = MyGS.Ymin
-            MyGrdPrms.CustomLocateZeroX = True
+            MyGrdPrms.HasCustomPosition = True
             Dim zeroX As Integer
             ' Places the torque graph's origin inside the design-section drawing. The right edge
             ' is converted to pixels, pulled in by a 30 px margin, then moved left by the graph
             ' width and the extra offset, so the whole graph ends at that edge.
-            zeroX = Xo + (DS.ProjectInfo.Right - MyGS.Xmin) * MyGS.ScaleX - 30
+            zeroX = Xo + (DS.ProjectInfo.Right - MyGS.Xmin) * MyGS.XScale - 30
             zeroX -= MyWidth + AddXoffset
 
             ' The graph's zero line is at the pile head: the head elevation SP.Z is measured down
             ' from the drawing top at the shared vertical scale SCLy.
             Dim zeroY As Integer = Yo + (MyInfo.Top - SP.Z) * SCLy
-            MyGrdPrms.CustomLocation.X = zeroX
-            MyGrdPrms.CustomLocation.Y = zeroY
+            MyGrdPrms.CustomPosition.X = zeroX
+            MyGrdPrms.CustomPosition.Y = zeroY
 
             Dim FmainX As Double
             ' Converts the pixel origin back into the main graph's x units so the results tracker
             ' can map mouse positions on both graphs.
-            FmainX = MyGS.Xmin + (zeroX - Xo) / MyGS.ScaleX
+            FmainX = MyGS.Xmin + (zeroX - Xo) / MyGS.XScale
 
             ' Pixels per torque unit. For example, an axis of 0 to 130 drawn 200 px wide gives
             ' about 1.54 px per unit.
-            MyGrdPrms.ScaleX = MyWidth / (MyGrdPrms.Xmax - MyGrdPrms.Xmin)
+            MyGrdPrms.XScale = MyWidth / (MyGrdPrms.Xmax - MyGrdPrms.Xmin)
             DrawXAxis(g, zeroX, zeroY - 20 - AddYtitle, MyGrdPrms, MyFontTitle, MyFont)
             Dim iUB As Integer = Ztorque.GetUpperBound(0)
             Dim Zelev(iUB) As Double
@@ -1502,7 +1502,7 @@ Module MOD_HelicalPileResults
 
             ' Torque values are the horizontal data and elevations the vertical data, which
             ' matches the reversed Y axis set above.
-            Draw_NewSingleArrayGraph(g, TtorqueCalc, Zelev, 1, MyGrdPrms, ModMain.DrawResultsSettings(39), MyGrdPrms.ScaleX, zeroX, Xo, Yo, False, "", 2, Brushes.LightBlue, False, MyGrdPrms, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, TtorqueCalc, Zelev, 1, MyGrdPrms, ModMain.DrawResultsSettings(39), MyGrdPrms.XScale, zeroX, Xo, Yo, False, "", 2, Brushes.LightBlue, False, MyGrdPrms, 2, MyFont)
 
             MOD_PileResultsTracker.PileResultsTracking.SetFromTorque(MyN, SP, MyGS, FmainX, Xo, Yo, MyGrdPrms)
 ' Any error while drawing the torque curve jumps here, so the capacity line is still attempted.
@@ -1521,7 +1521,7 @@ L0:
                 Y(0) = Math.Abs(ModMain.HelicalAnchors(SP.MyPile.Index).Ty)
                 Y(1) = Y(0)
 
-                Draw_NewSingleArrayGraph(g, Y, X, 1, MyGrdPrms, ModMain.DrawResultsSettings(40), MyGrdPrms.ScaleX, zeroX, Xo, Yo, False, "", 2, Brushes.LightBlue, False, MyGrdPrms, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, Y, X, 1, MyGrdPrms, ModMain.DrawResultsSettings(40), MyGrdPrms.XScale, zeroX, Xo, Yo, False, "", 2, Brushes.LightBlue, False, MyGrdPrms, 2, MyFont)
 
             End If
         End Sub

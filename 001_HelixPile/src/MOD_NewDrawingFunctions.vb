@@ -842,8 +842,8 @@ Module MOD_NewDrawingFunctions
                                        ByRef Yo As Integer)
             Dim x1, x2, x3, y1, y2, y3 As Integer
             Dim myP As New Pen(Color.DimGray)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             DP.ActualX = MySP.X
             DP.ActualY = MySP.Z
             ' Model to pixel conversion: x grows with X from MyG.Xmin, and y is flipped because
@@ -915,8 +915,8 @@ Module MOD_NewDrawingFunctions
                                        ByRef Yo As Integer)
             Dim x1, x2, x3, y1, y2, y3 As Integer
             Dim myP As New Pen(Color.DimGray)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             ' ph shortens the x run of the axis and the y part of the offsets for a pile set at a
             ' plan angle to the section.
             Dim ph As Double = Math.Cos(MySP.AnglePlan / 360 * 2 * Math.PI)
@@ -976,8 +976,8 @@ Module MOD_NewDrawingFunctions
                                          ByRef Yo As Integer)
             Dim myP As New Pen(Color.DimGray)
             Dim i As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim largeSizeofArrayGX, largeSizeofArrayGY As Single
             Dim GX() As Single
             Dim GY() As Single
@@ -1094,8 +1094,8 @@ Module MOD_NewDrawingFunctions
                                          ByRef Yo As Integer)
             Dim myP As New Pen(Color.DimGray)
             Dim i As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim largeSizeofArrayGX, largeSizeofArrayGY As Single
             Dim GX() As Single
             Dim GY() As Single
@@ -1392,8 +1392,8 @@ Module MOD_NewDrawingFunctions
                                          ByRef Yo As Integer,
                                          ByRef DP As DetectionPath)
             Dim x1, y1, i, n As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim xref, yref As Integer
             Dim Xmin, Ymax As Double
             i = 0
@@ -1511,8 +1511,8 @@ Module MOD_NewDrawingFunctions
                                          ByRef Yo As Integer,
                                          ByRef DP As DetectionPath)
             Dim x1, y1, i, n As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim xref, yref As Integer
             Dim Xmin, Ymax As Double
             i = 0
@@ -1573,8 +1573,8 @@ Module MOD_NewDrawingFunctions
             Dim Qlength As Integer = 8
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.Red)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim RSLT As Double
             myP.Width = 1
             x1 = Xo + (MyL.X - MyG.Xmin) * Ratio_X
@@ -1612,8 +1612,8 @@ Module MOD_NewDrawingFunctions
             Dim Qlength As Integer = 8
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.Red)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim RSLT As Double
             myP.Width = 1
             x1 = Xo + (MyL.X - MyG.Xmin) * Ratio_X
@@ -1624,7 +1624,7 @@ Module MOD_NewDrawingFunctions
                 angle_force = FindAnglefromX(MyL.TotalLoadXmax(MyStage), MyL.TotalLoadZcomp(MyStage), 0, 0)
                 ' Adds the pile's tilt to the load angle, corrected for unequal axis scales as
                 ' atan(tan(90° - Angle)*ScaleX/ScaleY). A vertical pile adds 0.
-                angle_force = angle_force + Math.Atan(Math.Tan(Math.PI / 2 - (MySP.Angle * Math.PI / 180)) * MyG.ScaleX / MyG.ScaleY)
+                angle_force = angle_force + Math.Atan(Math.Tan(Math.PI / 2 - (MySP.Angle * Math.PI / 180)) * MyG.XScale / MyG.YScale)
             Catch ex As Exception
             End Try
             RSLT = Math.Round((MyL.TotalLoadXmax(MyStage) ^ 2 + MyL.TotalLoadZcomp(MyStage) ^ 2) ^ 0.5, 3)
@@ -1650,20 +1650,20 @@ Module MOD_NewDrawingFunctions
             Dim MyL As Loads.StagedLoad = MyLoads.Combinations(myloadsIndex)
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.Red)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             myP.Width = 1
             Dim xref, yref As Integer
             Dim Xmin, Ymax As Single
             Dim ANGLE_SUM As Single = 90 - MySP.Angle
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 xref = 1
                 Xmin = MyG.Xmin
             Else
                 xref = -1
                 Xmin = MyG.Xmax
             End If
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 yref = 1
                 Ymax = MyG.Ymin
             Else
@@ -1773,8 +1773,8 @@ Module MOD_NewDrawingFunctions
         ''' </summary>
         Public Sub GenerateFromPoint(ByRef g As Graphics, ByRef MyD As GraphDrawing2.SeriesStyle, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xval As Double, ByRef Yval As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1, i As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim xref, yref As Integer
             Dim Xmin, Ymax As Double
             Dim MyText As String
@@ -1789,14 +1789,14 @@ Module MOD_NewDrawingFunctions
             i = MyD.MarkSize + 5 : jj = i
 
             Try
-                If MyG.ReverseX = False Then
+                If MyG.ReverseXAxis = False Then
                     xref = 1
                     Xmin = MyG.Xmin
                 Else
                     xref = -1
                     Xmin = MyG.Xmax
                 End If
-                If MyG.ReverseY = False Then
+                If MyG.DrawCurve = False Then
                     yref = 1
                     Ymax = MyG.Ymin
                 Else
@@ -1804,7 +1804,7 @@ Module MOD_NewDrawingFunctions
                     Ymax = MyG.Ymax
                 End If
                 x1 = Xo + ((Xval) - Xmin) * xref * Ratio_X
-                If MyG.LogScaleX = True Then
+                If MyG.LogXAxis = True Then
                     x1 = Xo + ((Math.Log(Xval, 10)) - Xlog) * xref * Ratio_X
                 End If
                 y1 = Yo + (Yval - Ymax) * yref * Ratio_Y
@@ -1877,21 +1877,21 @@ Module MOD_NewDrawingFunctions
         ''' </summary>
         Public Sub GenerateFromLine(ByRef g As Graphics, ByRef MyD As GraphDrawing2.SeriesStyle, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xval1 As Double, ByRef Yval1 As Double, ByRef Xval2 As Double, ByRef Yval2 As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1, X2, Yon, j As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim xref, yref As Integer
             Dim Xmin, Ymax As Double
             Dim Xlog As Double
             If MyG.Xmin >= 10 Then Xlog = Math.Log(MyG.Xmin, 10)
             Try
-                If MyG.ReverseX = False Then
+                If MyG.ReverseXAxis = False Then
                     xref = 1
                     Xmin = MyG.Xmin
                 Else
                     xref = -1
                     Xmin = MyG.Xmax
                 End If
-                If MyG.ReverseY = False Then
+                If MyG.DrawCurve = False Then
                     yref = 1
                     Ymax = MyG.Ymin
                 Else
@@ -1899,12 +1899,12 @@ Module MOD_NewDrawingFunctions
                     Ymax = MyG.Ymax
                 End If
                 x1 = Xo + ((Xval1) - Xmin) * xref * Ratio_X
-                If MyG.LogScaleX = True Then
+                If MyG.LogXAxis = True Then
                     x1 = Xo + ((Math.Log(Xval1, 10)) - Xlog) * xref * Ratio_X
                 End If
                 y1 = Yo + (Yval1 - Ymax) * yref * Ratio_Y
                 X2 = Xo + ((Xval2 - Xval1) * xref * Ratio_X)
-                If MyG.LogScaleX = True Then
+                If MyG.LogXAxis = True Then
                     X2 = Xo + ((Math.Log(Xval2, 10)) - (Math.Log(Xval1, 10))) * xref * Ratio_X
                 End If
                 Yon = Yo + (Yval2 - Yval1) * yref * Ratio_Y
@@ -1954,8 +1954,8 @@ Module MOD_NewDrawingFunctions
         ''' </summary>
         Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
             Dim x1, y1, y2, i, j As Integer
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim MaxwidText As Integer = 10
             Dim bottom As Double
             bottom = Math.Max(MyB.Z, MyB.EL(1))
@@ -2078,8 +2078,8 @@ Module MOD_NewDrawingFunctions
             Dim x1, y1, x2, y2 As Integer
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.LightBlue)
-            Dim Ratio_X As Double = MyG.ScaleX
-            Dim Ratio_Y As Double = MyG.ScaleY
+            Dim Ratio_X As Double = MyG.XScale
+            Dim Ratio_Y As Double = MyG.YScale
             Dim Xmin As Double
             Dim xref As Integer
             xref = 1

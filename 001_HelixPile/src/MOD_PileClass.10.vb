@@ -299,8 +299,8 @@ Partial Module MOD_PileClass
             Dim Points(v.Count - 1) As Point
             Dim count As Integer
             For count = 0 To v.Count - 1
-                Points(count).X = CInt(Xo + (v(count).X - MyG.Xmin) * MyG.ScaleX)
-                Points(count).Y = CInt(Yo + (MyG.Ymax - v(count).Y) * MyG.ScaleY)
+                Points(count).X = CInt(Xo + (v(count).X - MyG.Xmin) * MyG.XScale)
+                Points(count).Y = CInt(Yo + (MyG.Ymax - v(count).Y) * MyG.YScale)
             Next
             P.AddLines(Points)
             Return P

@@ -42,109 +42,109 @@ Partial Module MOD_PileClass
             GS.Xmax = Xmax
             GS.Xmin = 0
             'set up reasonable grid spacing
-            GS.MajorGridX = 10
-            GS.MinorGridX = 5
+            GS.MinValue = 10
+            GS.MaxValue = 5
             Select Case MyInfo.UnitSystem
                 Case UnitSystems.Metric
                     Xmin = 0
-                    GS.MajorGridX = 10
-                    GS.MinorGridX = 5
+                    GS.MinValue = 10
+                    GS.MaxValue = 5
                 Case Is >= UnitSystems.US
                     Xmin = 0
-                    GS.MajorGridX = 50
-                    GS.MinorGridX = 10
+                    GS.MinValue = 50
+                    GS.MaxValue = 10
             End Select
             'adjust this to the nearest major grid markers
-            GS.Xmax = Int(Xmax / GS.MinorGridX) * GS.MinorGridX
+            GS.Xmax = Int(Xmax / GS.MaxValue) * GS.MaxValue
             ' Round up to the next minor grid multiple, e.g. Xmax 137 with US minor 10 gives 130,
             ' then 140.
             If GS.Xmax < Xmax Then
-                GS.Xmax += GS.MinorGridX
+                GS.Xmax += GS.MaxValue
             End If
             'make sure we don't have TOO many grid lines in terms of x
             'this loop just double the grid size until we have a manageable number of grid lines
-            If (Xmax - Xmin) / GS.MajorGridX > 5 Then
+            If (Xmax - Xmin) / GS.MinValue > 5 Then
                 ' Doubles both grid sizes until the range spans at most 5 major intervals. Only
                 ' the local Xmax and Xmin are rounded here, not GS.Xmax. Example: US, Xmax 600:
                 ' major 50 gives 12, 100 gives 6, 200 gives 3, so it stops at 200.
-                Do While (Xmax - Xmin) / GS.MajorGridX > 5
-                    GS.MajorGridX *= 2
-                    GS.MinorGridX *= 2
-                    If -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX <> Xmin Then
-                        Xmin = -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX - GS.MajorGridX
+                Do While (Xmax - Xmin) / GS.MinValue > 5
+                    GS.MinValue *= 2
+                    GS.MaxValue *= 2
+                    If -Int(Math.Abs(Xmin / GS.MinValue)) * GS.MinValue <> Xmin Then
+                        Xmin = -Int(Math.Abs(Xmin / GS.MinValue)) * GS.MinValue - GS.MinValue
                     Else
-                        Xmin = -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX
+                        Xmin = -Int(Math.Abs(Xmin / GS.MinValue)) * GS.MinValue
                     End If
-                    If Int(Xmax / GS.MajorGridX) * GS.MajorGridX <> Xmax Then
-                        Xmax = Int(Xmax / GS.MajorGridX) * GS.MajorGridX + GS.MajorGridX
+                    If Int(Xmax / GS.MinValue) * GS.MinValue <> Xmax Then
+                        Xmax = Int(Xmax / GS.MinValue) * GS.MinValue + GS.MinValue
                     Else
-                        Xmax = Int(Xmax / GS.MajorGridX) * GS.MajorGridX
+                        Xmax = Int(Xmax / GS.MinValue) * GS.MinValue
                     End If
                 Loop
             End If
             'now adjust the xmax because for columns it is nice to put the column  on a grid line
-            GS.Xmax = (Math.Abs((GS.Xmax - GS.Xmin) / GS.MajorGridX) - Int(((GS.Xmax - GS.Xmin) / GS.MajorGridX))) * GS.MajorGridX + GS.Xmax
+            GS.Xmax = (Math.Abs((GS.Xmax - GS.Xmin) / GS.MinValue) - Int(((GS.Xmax - GS.Xmin) / GS.MinValue))) * GS.MinValue + GS.Xmax
             'set up DRAWING parameters
-            GS.XaxisPen = New Pen(Color.Black)
-            GS.XaxisPen.Width = 1
+            GS.FramePen = New Pen(Color.Black)
+            GS.FramePen.Width = 1
 
-            GS.UseAutoScale = False
+            GS.ShowGrid = False
 
             'major grid also represents the axis markers
-            GS.MajorGridPenX = New Pen(Color.DarkGray)
-            GS.MajorGridPenX.Width = 1
-            GS.MajorGridPenY = New Pen(Color.LightGray)
-            GS.MajorGridPenY.Width = 1
+            GS.MinorGridPen = New Pen(Color.DarkGray)
+            GS.MinorGridPen.Width = 1
+            GS.ZeroLinePen = New Pen(Color.LightGray)
+            GS.ZeroLinePen.Width = 1
             'minor grid will give the vertical light grey lines
-            GS.MinorGridPenX = New Pen(Color.LightGray)
-            GS.MinorGridPenX.Width = 1
-            GS.MinorGridPenY = New Pen(Color.DarkGray)
-            GS.MinorGridPenY.Width = 1
-            GS.LegendLocate = 3
+            GS.MajorGridPen = New Pen(Color.LightGray)
+            GS.MajorGridPen.Width = 1
+            GS.TickPen = New Pen(Color.DarkGray)
+            GS.TickPen.Width = 1
+            GS.SelectedIndex = 3
             GS.ShowLegend = True
 
             'length of the major tick marks in pixels
-            GS.TickSizeX = 8
-            GS.TickSizeY = 10
+            GS.PlotWidth = 8
+            GS.PlotHeight = 10
 
             '************************** Axis and grids ********************
-            GS.UseMajorGridX = True
-            GS.UseMajorGridY = True
-            GS.UseMajorTickX = True
-            GS.UseMajorTickY = True
+            GS.ShowPoints = True
+            GS.Enabled = True
+            GS.ShowFill = True
+            GS.ShowBorder = True
 
-            GS.UseMinorGridX = False
-            GS.UseMinorGridY = False
-            GS.UseMinorTickX = True
-            GS.UseMinorTickY = False
+            GS.AutoScale = False
+            GS.Visible = False
+            GS.AbsoluteLabels = True
+            GS.ShowAxisNames = False
 
             ' Depth increases downward, matching the pile drawing.
-            GS.ReverseY = True
-            GS.Xtitle = ResultString & MyInfo.UnitF
-            GS.ScaleY = SCLy
-            GS.UseAutoScale = False
-            GS.ReverseX = False
+            GS.DrawCurve = True
+            GS.XLabel = ResultString & MyInfo.UnitF
+            GS.YScale = SCLy
+            GS.ShowGrid = False
+            GS.ReverseXAxis = False
             ' The main drawing's vertical range is reused so capacity values line up with pile
             ' elevations.
             GS.Ymax = MyGS.Ymax
             GS.Ymin = MyGS.Ymin
-            GS.CustomLocateZeroX = True
+            GS.HasCustomPosition = True
             ' Places the graph so its right end sits 30 px left of the right edge of the project
             ' info, converted with the main drawing's scale.
-            xloc = Xo + (DS.ProjectInfo.Right - MyGS.Xmin) * MyGS.ScaleX - 30
+            xloc = Xo + (DS.ProjectInfo.Right - MyGS.Xmin) * MyGS.XScale - 30
             xloc = xloc - MyWidth
             ' The graph origin is at the pile head elevation.
             yloc = Yo + (MyInfo.Top - MyPile.Z) * SCLy
-            GS.CustomLocation.X = xloc
-            GS.CustomLocation.Y = yloc
+            GS.CustomPosition.X = xloc
+            GS.CustomPosition.Y = yloc
             'find where we keep the x-axis in terms of "depth" which
             'will correspond to where we keep the Z-axis otherwise
-            Dim ZdepthOffSet As Double = (MyGS.Xmin + ((xloc - Xo)) / MyGS.ScaleX)
+            Dim ZdepthOffSet As Double = (MyGS.Xmin + ((xloc - Xo)) / MyGS.XScale)
 
             'setup the new scale
-            GS.ScaleX = MyWidth / (GS.Xmax - GS.Xmin)
+            GS.XScale = MyWidth / (GS.Xmax - GS.Xmin)
             If MyRes.Fx(MyN) < 0 Then
-                GS.Xtitle = "Tension GEO Cap." & MyInfo.UnitF
+                GS.XLabel = "Tension GEO Cap." & MyInfo.UnitF
             End If
             ' The axis is drawn 20 px above the pile head.
             Call DrawXAxis(g, xloc, yloc - 20, GS, MyFontTitle, MyFont)
@@ -161,22 +161,22 @@ Partial Module MOD_PileClass
             'Draw the GEO cap
             If MyRes.Fx(MyN) >= 0 Then
                 If DrawMyResults(41) Then
-                    Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
                     ' The trackers are registered after drawing so they can map cursor positions
                     ' on this graph. The last argument marks tension (True) or compression
                     ' (False).
                     Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
                 End If
-                Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
 
                 Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
             Else
                 'Tension loads
                 If DrawMyResults(41) Then
-                    Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
                     Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
                 End If
-                Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
 
                 Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
 
@@ -192,17 +192,17 @@ Err_:
                 ' capacity.
                 Xarr(0) = Math.Abs(MyRes.Fx(MyN))
                 Xarr(1) = Xarr(0)
-                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(26), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(26), GS.XScale, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
             End If
             If DrawMyResults(37) Then
                 Xarr(0) = Math.Abs(MyRes.PallSTR(MyN))
                 Xarr(1) = Xarr(0)
-                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(37), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(37), GS.XScale, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
             End If
             If DrawMyResults(38) Then
                 Xarr(0) = Math.Abs(MyRes.PultSTR(MyN))
                 Xarr(1) = Xarr(0)
-                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(38), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(38), GS.XScale, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
             End If
 
         End Sub

@@ -402,8 +402,8 @@ Err_:
             Dim Xp1_SC, Yp1_SC, Xp2_SC, Yp2_SC As Integer
             Dim myBrushT As New SolidBrush(Color.Black)
             Dim MyBrushTrans As New SolidBrush(Color.Black)
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dim GP As New GraphicsPath
             '--------------------------------------------------------------------
             '1. Find axis length and the pile inclination
@@ -493,8 +493,8 @@ Err_:
             Dim Xp1_SC, Yp1_SC, Xp2_SC, Yp2_SC As Integer
             Dim myBrushT As New SolidBrush(Color.Black)
             Dim MyBrushTrans As New SolidBrush(Color.Black)
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dim GP As New GraphicsPath
             '--------------------------------------------------------------------
             '1. Find axis length and the pile inclination

@@ -27,8 +27,8 @@ Partial Module MOD_PileClass
 
             Dim MyFillBrushTr As New SolidBrush(Color.Black)
             Dim myFillNoBrush As New SolidBrush(Color.Black)
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
 
             Dim gpBody As New Drawing2D.GraphicsPath
             Try
@@ -105,8 +105,8 @@ Partial Module MOD_PileClass
         ''' </summary>
         Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
 
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dim i As Integer, X2 As Integer, Y2 As Integer
             Dim MyStringTMP As String, Nsteps As Integer
             Dim OptVisible As Boolean
@@ -204,8 +204,8 @@ Partial Module MOD_PileClass
         ''' </summary>
         Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
 
-            Dim ScaleX As Double = MyG.ScaleX
-            Dim ScaleY As Double = MyG.ScaleY
+            Dim ScaleX As Double = MyG.XScale
+            Dim ScaleY As Double = MyG.YScale
             Dim i As Integer, X2 As Integer, Y2 As Integer
             Dim MyStringTMP As String, Nsteps As Integer
             Dim ValMinIN As Boolean

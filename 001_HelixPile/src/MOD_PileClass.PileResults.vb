@@ -298,14 +298,14 @@ Partial Module MOD_PileClass
                     Dim YY As Double
 
                     ' A reversed axis measures from its maximum and flips the sign.
-                    If MyG.ReverseX = False Then
+                    If MyG.ReverseXAxis = False Then
                         SignX = 1
                         XX = MyG.Xmin
                     Else
                         SignX = -1
                         XX = MyG.Xmax
                     End If
-                    If MyG.ReverseY = False Then
+                    If MyG.DrawCurve = False Then
                         SignY = 1
                         YY = MyG.Ymin
                     Else
@@ -316,8 +316,8 @@ Partial Module MOD_PileClass
                     ' Converts pile coordinates to screen space, 20 px above the head. For
                     ' example, with Xo=100, Xmin=0, X=2.5 and ScaleX=40, x=200. Reversed with
                     ' Xmax=10, x=100+(2.5-10)*-1*40=400.
-                    x = (Xo + (MyPile.X - XX) * SignX * MyG.ScaleX)
-                    Y = (Yo + (MyPile.Z - YY) * SignY * MyG.ScaleY) - 20
+                    x = (Xo + (MyPile.X - XX) * SignX * MyG.XScale)
+                    Y = (Yo + (MyPile.Z - YY) * SignY * MyG.YScale) - 20
                     Dim HT As Integer
                     Dim HTT As Integer
                     ' HT is the block height in pixels, starting at six text lines. HTT is one

@@ -46,10 +46,10 @@ Partial Module MOD_PileClass
 
 
             'now draw a leader
-            Xcyl = Xo + (MyPile.X - (MyPile.Lfree + MyPile.Lfix) * Math.Cos(MyPile.Angle * Math.PI / 180) - MyG.Xmin) * MyG.ScaleX
-            Xcylout = Xo + (MyPile.X - (MyPile.Lfree) * Math.Cos(MyPile.Angle * Math.PI / 180) - MyG.Xmin) * MyG.ScaleX
-            Ycyl = Yo + (MyG.Ymax - (MyPile.Z - (MyPile.Lfree + MyPile.Lfix) * Math.Sin(MyPile.Angle * Math.PI / 180))) * MyG.ScaleY 'Ymax used since reversed
-            Ycylout = Yo + (MyG.Ymax - (MyPile.Z - (MyPile.Lfree) * Math.Sin(MyPile.Angle * Math.PI / 180))) * MyG.ScaleY 'Ymax used since reversed
+            Xcyl = Xo + (MyPile.X - (MyPile.Lfree + MyPile.Lfix) * Math.Cos(MyPile.Angle * Math.PI / 180) - MyG.Xmin) * MyG.XScale
+            Xcylout = Xo + (MyPile.X - (MyPile.Lfree) * Math.Cos(MyPile.Angle * Math.PI / 180) - MyG.Xmin) * MyG.XScale
+            Ycyl = Yo + (MyG.Ymax - (MyPile.Z - (MyPile.Lfree + MyPile.Lfix) * Math.Sin(MyPile.Angle * Math.PI / 180))) * MyG.YScale 'Ymax used since reversed
+            Ycylout = Yo + (MyG.Ymax - (MyPile.Z - (MyPile.Lfree) * Math.Sin(MyPile.Angle * Math.PI / 180))) * MyG.YScale 'Ymax used since reversed
             ' This is the angle of the pile axis between the points at depths Lfree+Lfix and
             ' Lfree, turned half a turn.
             AngleY = FindAnglefromX(Xcyl, Ycyl, Xcylout, Ycylout)
@@ -144,12 +144,12 @@ Partial Module MOD_PileClass
             Pen1 = New Pen(Color.DimGray)
             SolidBrush1 = New SolidBrush(Color.Black)
 
-            Scx = MyG.ScaleX
-            Scy = MyG.ScaleY
+            Scx = MyG.XScale
+            Scy = MyG.YScale
             ' With a reversed axis the sign flips and the far limit becomes the origin, so one
             ' formula serves both directions.
-            If MyG.ReverseX = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
-            If MyG.ReverseY = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
+            If MyG.ReverseXAxis = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
+            If MyG.DrawCurve = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
 
             DX1 = CInt(Xo + (MyPile.X - MyPile.Lfree * Math.Cos(MyPile.Angle * Math.PI / 180) - Xmin) * J1 * Scx)
             DY1 = CInt(Yo + (MyPile.Z - MyPile.Lfree * Math.Sin(MyPile.Angle * Math.PI / 180) - Ymin) * J2 * Scy)
@@ -203,10 +203,10 @@ Partial Module MOD_PileClass
             Pen1 = New Pen(Color.DimGray)
             SolidBrush1 = New SolidBrush(Color.Black)
 
-            Scx = MyG.ScaleX
-            Scy = MyG.ScaleY
-            If MyG.ReverseX = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
-            If MyG.ReverseY = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
+            Scx = MyG.XScale
+            Scy = MyG.YScale
+            If MyG.ReverseXAxis = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
+            If MyG.DrawCurve = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
 
             DX1 = CInt(Xo + (MyPile.X - MyPile.Lfree * Math.Cos(MyPile.Angle * Math.PI / 180) - Xmin) * J1 * Scx)
             DY1 = CInt(Yo + (MyPile.Z - MyPile.Lfree * Math.Sin(MyPile.Angle * Math.PI / 180) - Ymin) * J2 * Scy)
@@ -256,10 +256,10 @@ Partial Module MOD_PileClass
                     If MyRes.TlossSteel(MyStage) > 0 Then
                         Pen1 = New Pen(Color.DimGray)
                         SolidBrush1 = New SolidBrush(Color.Black)
-                        Scx = MyG.ScaleX
-                        Scy = MyG.ScaleY
-                        If MyG.ReverseX = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
-                        If MyG.ReverseY = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
+                        Scx = MyG.XScale
+                        Scy = MyG.YScale
+                        If MyG.ReverseXAxis = False Then J1 = 1 : Xmin = MyG.Xmin Else J1 = -1 : Xmin = MyG.Xmax
+                        If MyG.DrawCurve = False Then J2 = 1 : Ymin = MyG.Ymin Else J2 = -1 : Ymin = MyG.Ymax
                         DX1 = CInt(Xo + (MyPile.X - Xmin) * J1 * Scx)
                         DY1 = CInt(Yo + (MyPile.Z - Ymin) * J2 * Scy)
                         DX2 = CInt(Xo + (MyPile.X - MyPile.Lfree * Math.Cos(MyPile.Angle * Math.PI / 180) - Xmin) * J1 * Scx)

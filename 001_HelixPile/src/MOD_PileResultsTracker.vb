@@ -131,7 +131,7 @@ Module MOD_PileResultsTracker
                     tempDepth(I) = MyP.Z - MyP.MyRes.Zdepth(I)
                 Next
             End If
-            GEOALL.SetFromGraph(tempPOINT, 1, tempDepth, Xo, Yo, MyXplot, MyG, MyGS, MyG.ScaleX, MyG.ScaleY, MyGS.ScaleX)
+            GEOALL.SetFromGraph(tempPOINT, 1, tempDepth, Xo, Yo, MyXplot, MyG, MyGS, MyG.XScale, MyG.YScale, MyGS.XScale)
         End Sub
 
         ''' <summary>
@@ -154,7 +154,7 @@ Module MOD_PileResultsTracker
                     tempDepth(I) = MyP.Z - MyP.MyRes.Zdepth(I)
                 Next
             End If
-            GEOULT.SetFromGraph(tempPOINT, 1, tempDepth, Xo, Yo, MyXplot, MyG, MyGS, MyG.ScaleX, MyG.ScaleY, MyGS.ScaleX)
+            GEOULT.SetFromGraph(tempPOINT, 1, tempDepth, Xo, Yo, MyXplot, MyG, MyGS, MyG.XScale, MyG.YScale, MyGS.XScale)
         End Sub
 
         ''' <summary>
@@ -170,7 +170,7 @@ Module MOD_PileResultsTracker
                 tempP(I) = MyP.MyRes.TtorqueCalc(I)
                 tempZ(I) = MyP.Z - MyP.MyRes.Ztorque(I)
             Next
-            Torque.SetFromGraph(tempP, 1, tempZ, Xo, Yo, MyXplot, MyG, MyGS, MyG.ScaleX, MyG.ScaleY, MyGS.ScaleX)
+            Torque.SetFromGraph(tempP, 1, tempZ, Xo, Yo, MyXplot, MyG, MyGS, MyG.XScale, MyG.YScale, MyGS.XScale)
         End Sub
 
         ''' <summary>
@@ -187,7 +187,7 @@ Module MOD_PileResultsTracker
                 tempP(I) = MyP.MyRes.PYresponse(MyN).P(I)
                 tempZ(I) = -MyP.MyRes.PYresponse(MyN).y(I)
             Next
-            DY.SetFromGraph(tempP, 1, tempZ, Xo, Yo, MyXplot, MyG, MyGS, MyG.ScaleX, MyG.ScaleY, MyGS.ScaleX)
+            DY.SetFromGraph(tempP, 1, tempZ, Xo, Yo, MyXplot, MyG, MyGS, MyG.XScale, MyG.YScale, MyGS.XScale)
         End Sub
 
         ''' <summary>

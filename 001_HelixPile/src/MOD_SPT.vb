@@ -741,67 +741,67 @@ Module MOD_SPT
 
             MyGSS.Xmax = MaxSPTvalue
             MyGSS.Xmin = 0
-            MyGSS.MajorGridX = 10
-            MyGSS.MinorGridX = 5
-            MyGSS.XaxisPen = New Pen(System.Drawing.Color.Black)
-            MyGSS.XaxisPen.Width = 1
-            MyGSS.UseAutoScale = False
-            MyGSS.MajorGridPenX = New Pen(System.Drawing.Color.DarkGray)
-            MyGSS.MajorGridPenX.Width = 1
+            MyGSS.MinValue = 10
+            MyGSS.MaxValue = 5
+            MyGSS.FramePen = New Pen(System.Drawing.Color.Black)
+            MyGSS.FramePen.Width = 1
+            MyGSS.ShowGrid = False
+            MyGSS.MinorGridPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.MinorGridPen.Width = 1
 
-            MyGSS.MajorGridPenY = New Pen(System.Drawing.Color.LightGray)
-            MyGSS.MajorGridPenY.Width = 1
-            MyGSS.MinorGridPenX = New Pen(System.Drawing.Color.LightGray)
-            MyGSS.MinorGridPenX.Width = 1
+            MyGSS.ZeroLinePen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.ZeroLinePen.Width = 1
+            MyGSS.MajorGridPen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.MajorGridPen.Width = 1
 
-            MyGSS.MinorGridPenY = New Pen(System.Drawing.Color.DarkGray)
-            MyGSS.MinorGridPenY.Width = 1
+            MyGSS.TickPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.TickPen.Width = 1
 
-            MyGSS.LegendLocate = 3
+            MyGSS.SelectedIndex = 3
             MyGSS.ShowLegend = True
 
-            MyGSS.TickSizeX = 8
-            MyGSS.TickSizeY = 10
+            MyGSS.PlotWidth = 8
+            MyGSS.PlotHeight = 10
 
-            MyGSS.UseMajorGridX = True
-            MyGSS.UseMajorGridY = True
+            MyGSS.ShowPoints = True
+            MyGSS.Enabled = True
 
-            MyGSS.UseMajorTickX = True
-            MyGSS.UseMajorTickY = True
-            MyGSS.UseMinorGridX = False
-            MyGSS.UseMinorGridY = False
-            MyGSS.UseMinorTickX = True
-            MyGSS.UseMinorTickY = False
+            MyGSS.ShowFill = True
+            MyGSS.ShowBorder = True
+            MyGSS.AutoScale = False
+            MyGSS.Visible = False
+            MyGSS.AbsoluteLabels = True
+            MyGSS.ShowAxisNames = False
 
-            MyGSS.ReverseY = True
+            MyGSS.DrawCurve = True
 
             If MyInfo.UnitSystem = 1 Then
-                MyGSS.Xtitle = "SPT N/ft"
+                MyGSS.XLabel = "SPT N/ft"
             Else
-                MyGSS.Xtitle = "SPT N/30cm"
+                MyGSS.XLabel = "SPT N/30cm"
             End If
 
 
-            MyGSS.ScaleY = SCLy
+            MyGSS.YScale = SCLy
 
-            MyGSS.UseAutoScale = False
+            MyGSS.ShowGrid = False
 
-            MyGSS.ReverseX = False
+            MyGSS.ReverseXAxis = False
 
 
             MyGSS.Ymax = MyGS.Ymax
             MyGSS.Ymin = MyGS.Ymin
 
-            MyGSS.CustomLocateZeroX = True
+            MyGSS.HasCustomPosition = True
 
-            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.ScaleX + 100
+            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
             ' The width is used only to set the axis scale; the caller receives 100 back.
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.ScaleX - 100))
+            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
-            MyGSS.CustomLocation.X = Xtemp
-            MyGSS.CustomLocation.Y = Yorigin
+            MyGSS.CustomPosition.X = Xtemp
+            MyGSS.CustomPosition.Y = Yorigin
 
-            MyGSS.ScaleX = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
+            MyGSS.XScale = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
 
             DrawXAxis(g, Xtemp, Yorigin - 40 - AddYtittle, MyGSS, MyFontTitle, MyFont)
             MyWidth = 100
@@ -817,7 +817,7 @@ Module MOD_SPT
                 SX(i) = Me.DP(i).SPT
             Next
 
-            Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, DrawResultsSettings(35), MyGSS.ScaleX, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, DrawResultsSettings(35), MyGSS.XScale, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
 L0:
         End Sub
 
@@ -838,59 +838,59 @@ L0:
 
             MyGSS.Xmax = MaxSPTvalue
             MyGSS.Xmin = 0
-            MyGSS.MajorGridX = 25
-            MyGSS.MinorGridX = 5
-            MyGSS.XaxisPen = New Pen(System.Drawing.Color.Black)
-            MyGSS.XaxisPen.Width = 1
-            MyGSS.UseAutoScale = False
-            MyGSS.MajorGridPenX = New Pen(System.Drawing.Color.DarkGray)
-            MyGSS.MajorGridPenX.Width = 1
+            MyGSS.MinValue = 25
+            MyGSS.MaxValue = 5
+            MyGSS.FramePen = New Pen(System.Drawing.Color.Black)
+            MyGSS.FramePen.Width = 1
+            MyGSS.ShowGrid = False
+            MyGSS.MinorGridPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.MinorGridPen.Width = 1
 
-            MyGSS.MajorGridPenY = New Pen(System.Drawing.Color.LightGray)
-            MyGSS.MajorGridPenY.Width = 1
-            MyGSS.MinorGridPenX = New Pen(System.Drawing.Color.LightGray)
-            MyGSS.MinorGridPenX.Width = 1
+            MyGSS.ZeroLinePen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.ZeroLinePen.Width = 1
+            MyGSS.MajorGridPen = New Pen(System.Drawing.Color.LightGray)
+            MyGSS.MajorGridPen.Width = 1
 
-            MyGSS.MinorGridPenY = New Pen(System.Drawing.Color.DarkGray)
-            MyGSS.MinorGridPenY.Width = 1
+            MyGSS.TickPen = New Pen(System.Drawing.Color.DarkGray)
+            MyGSS.TickPen.Width = 1
 
-            MyGSS.LegendLocate = 3
+            MyGSS.SelectedIndex = 3
             MyGSS.ShowLegend = True
 
-            MyGSS.TickSizeX = 8
-            MyGSS.TickSizeY = 10
+            MyGSS.PlotWidth = 8
+            MyGSS.PlotHeight = 10
 
-            MyGSS.UseMajorGridX = True
-            MyGSS.UseMajorGridY = True
+            MyGSS.ShowPoints = True
+            MyGSS.Enabled = True
 
-            MyGSS.UseMajorTickX = True
-            MyGSS.UseMajorTickY = True
-            MyGSS.UseMinorGridX = False
-            MyGSS.UseMinorGridY = False
-            MyGSS.UseMinorTickX = True
-            MyGSS.UseMinorTickY = False
+            MyGSS.ShowFill = True
+            MyGSS.ShowBorder = True
+            MyGSS.AutoScale = False
+            MyGSS.Visible = False
+            MyGSS.AbsoluteLabels = True
+            MyGSS.ShowAxisNames = False
 
-            MyGSS.ReverseY = True
+            MyGSS.DrawCurve = True
 
-            MyGSS.Xtitle = "RQD (%)"
+            MyGSS.XLabel = "RQD (%)"
 
-            MyGSS.ScaleY = SCLy
+            MyGSS.YScale = SCLy
 
-            MyGSS.UseAutoScale = False
+            MyGSS.ShowGrid = False
 
-            MyGSS.ReverseX = False
+            MyGSS.ReverseXAxis = False
             MyGSS.Ymax = MyGS.Ymax
             MyGSS.Ymin = MyGS.Ymin
 
-            MyGSS.CustomLocateZeroX = True
+            MyGSS.HasCustomPosition = True
 
-            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.ScaleX + 100
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.ScaleX - 100))
+            Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
+            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
-            MyGSS.CustomLocation.X = Xtemp
-            MyGSS.CustomLocation.Y = Yorigin
+            MyGSS.CustomPosition.X = Xtemp
+            MyGSS.CustomPosition.Y = Yorigin
 
-            MyGSS.ScaleX = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
+            MyGSS.XScale = MyWidth / (MyGSS.Xmax - MyGSS.Xmin)
 
             ' This axis sits 80 pixels above the origin, against 40 for the SPT axis, so the two
             ' graphs' axes stack.
@@ -913,7 +913,7 @@ L0:
                 End If
             Next
 
-            Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, DrawResultsSettings(43), MyGSS.ScaleX, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
+            Draw_NewSingleArrayGraph(g, SX, SY, 1, MyGSS, DrawResultsSettings(43), MyGSS.XScale, Xtemp, Xo, Yo, False, "", 0, Brushes.LightBlue, False, MyGSS, 2, MyFont)
 L0:
         End Sub
 

@@ -613,11 +613,11 @@ Module MOD_Tiebacks
             '--------------------------------------------------------------------------------------
 
             'SET SCALING -------------------------------------------------------------
-            ScaleX = MyG.ScaleX
-            ScaleY = MyG.ScaleY
+            ScaleX = MyG.XScale
+            ScaleY = MyG.YScale
             'SET SCALING -------------------------------------------------------------
 
-            If MyG.ReverseX = False Then
+            If MyG.ReverseXAxis = False Then
                 XDIR = 1
                 Xmin = MyG.Xmin
             Else
@@ -625,7 +625,7 @@ Module MOD_Tiebacks
                 Xmin = MyG.Xmax
             End If
 
-            If MyG.ReverseY = False Then
+            If MyG.DrawCurve = False Then
                 YDIR = 1
                 Ymin = MyG.Ymin
             Else

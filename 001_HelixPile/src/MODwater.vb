@@ -249,7 +249,7 @@ Module MODwater
 
         Dim XsA As Double, XsB As Double
         Dim ScaleX As Double, ScaleY As Double
-        ScaleX = MyG.ScaleX : ScaleY = MyG.ScaleY
+        ScaleX = MyG.XScale : ScaleY = MyG.YScale
 
         If ShowTransparentB Then
             MyPen.Color = Color.FromArgb(TranLevel, CType(MyPen.Color.R, Integer), CType(MyPen.Color.G, Integer), CType(MyPen.Color.B, Integer))
@@ -278,14 +278,14 @@ Module MODwater
         ' Reversed axes measure from the maximum with the sign flipped. Example: Xo 50, ScaleX 10
         ' and X 12 give 50 + 12 * 10 = 170 from Xmin 0, or 50 + (12 - 40) * -1 * 10 = 330 from
         ' Xmax 40.
-        If Not MyG.ReverseX Then
+        If Not MyG.ReverseXAxis Then
             SignX = 1
             XrefBase = MyG.Xmin
         Else
             SignX = -1
             XrefBase = MyG.Xmax
         End If
-        If Not MyG.ReverseY Then
+        If Not MyG.DrawCurve Then
             SignY = 1
             YrefBase = MyG.Ymin
         Else
@@ -396,7 +396,7 @@ Module MODwater
 
         Dim XsA As Double, XsB As Double
         Dim ScaleX As Double, ScaleY As Double
-        ScaleX = MyG.ScaleX : ScaleY = MyG.ScaleY
+        ScaleX = MyG.XScale : ScaleY = MyG.YScale
 
 
         Dim SignX As Integer
@@ -421,14 +421,14 @@ Module MODwater
         'ensure piezo surface is always drawn by default if nothing else is selected. 
         If (DrawCodeIndexPt = -1) AndAlso (DrawMyResults(14)) Then DrawCodeIndexPt = 1
 
-        If Not MyG.ReverseX Then
+        If Not MyG.ReverseXAxis Then
             SignX = 1
             XrefBase = MyG.Xmin
         Else
             SignX = -1
             XrefBase = MyG.Xmax
         End If
-        If Not MyG.ReverseY Then
+        If Not MyG.DrawCurve Then
 
 
         End If
@@ -496,21 +496,21 @@ Module MODwater
         Dim MyPen As New Pen(Color.OrangeRed)
         Dim MyBrush As New SolidBrush(Color.Red)
         Dim ScaleX As Double, ScaleY As Double
-        ScaleX = MyG.ScaleX : ScaleY = MyG.ScaleY
+        ScaleX = MyG.XScale : ScaleY = MyG.YScale
         Dim SignX As Integer
         Dim XrefBase As Double
         Dim P1 As Single, P2 As Single
         Dim MyfontURL As New Font("Arial", 8, FontStyle.Regular)
         Dim MyMessage As String
 
-        If Not MyG.ReverseX Then
+        If Not MyG.ReverseXAxis Then
             SignX = 1
             XrefBase = MyG.Xmin
         Else
             SignX = -1
             XrefBase = MyG.Xmax
         End If
-        If Not MyG.ReverseY Then
+        If Not MyG.DrawCurve Then
         End If
         MyPen.Width = 1.0F
 
@@ -643,17 +643,17 @@ Module MODwater
             Dim MyPen As New Pen(Color.Orange)
             MyPen.Width = 1.0
             Dim ScaleX As Double, ScaleY As Double
-            ScaleX = MyG.ScaleX : ScaleY = MyG.ScaleY
+            ScaleX = MyG.XScale : ScaleY = MyG.YScale
             Dim SignX As Integer
             Dim XrefBase As Double
-            If Not MyG.ReverseX Then
+            If Not MyG.ReverseXAxis Then
                 SignX = 1
                 XrefBase = MyG.Xmin
             Else
                 SignX = -1
                 XrefBase = MyG.Xmax
             End If
-            If Not MyG.ReverseY Then
+            If Not MyG.DrawCurve Then
             End If
             Dim GrPath As System.Drawing.Drawing2D.GraphicsPath
             Dim xo1 As Integer, yo1 As Integer, x1 As Integer, y1 As Integer

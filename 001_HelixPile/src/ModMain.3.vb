@@ -204,16 +204,16 @@ Partial Module ModMain
 
             ' Any target other than index 0 gets a 2/1 grid spacing. Index 0 gets 10/5.
             If DS(I).MyInfo.UnitSystem >= 2 Then
-                DS(I).GlobalXY.MajorGridY = 2
-                DS(I).GlobalXY.MinorGridY = 1
-                DS(I).GlobalXY.MajorGridX = 2
-                DS(I).GlobalXY.MinorGridX = 1
+                DS(I).GlobalXY.Offset = 2
+                DS(I).GlobalXY.Spacing = 1
+                DS(I).GlobalXY.MinValue = 2
+                DS(I).GlobalXY.MaxValue = 1
 
             Else
-                DS(I).GlobalXY.MajorGridY = 10
-                DS(I).GlobalXY.MinorGridY = 5
-                DS(I).GlobalXY.MajorGridX = 10
-                DS(I).GlobalXY.MinorGridX = 5
+                DS(I).GlobalXY.Offset = 10
+                DS(I).GlobalXY.Spacing = 5
+                DS(I).GlobalXY.MinValue = 10
+                DS(I).GlobalXY.MaxValue = 5
 
             End If
 
@@ -231,8 +231,8 @@ Partial Module ModMain
             DS(I).GlobalXY.Xmax = DS(I).ProjectInfo.Right
             DS(I).GlobalXY.Ymax = DS(I).ProjectInfo.Top
             DS(I).GlobalXY.Ymin = DS(I).ProjectInfo.Bottom
-            DS(I).GlobalXY.Xtitle = "X (" & DS(I).MyInfo.UnitL & ")"
-            DS(I).GlobalXY.Ytitle = "Z (" & DS(I).MyInfo.UnitL & ")"
+            DS(I).GlobalXY.XLabel = "X (" & DS(I).MyInfo.UnitL & ")"
+            DS(I).GlobalXY.YLabel = "Z (" & DS(I).MyInfo.UnitL & ")"
             Recheck_Stages(DS(I).Stages, DS(I).ProjectInfo, DS(I))
             SetDefaultGlobal(DS(I).GlobalXY, DS(0).MyInfo)
 

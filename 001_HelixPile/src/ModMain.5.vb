@@ -907,8 +907,8 @@ Partial Module ModMain
         ' A floor of 1 avoids dividing by zero when there are no loads.
         Pmax = Math.Max(Pmax, 1)
         Qmax = Math.Max(Qmax, 1)
-        Dim Wg As Integer = CInt(MyG.ScaleX * (MyG.Xmax - MyG.Xmin))
-        Dim Hg As Integer = CInt(MyG.ScaleY * (MyG.Ymax - MyG.Ymin))
+        Dim Wg As Integer = CInt(MyG.XScale * (MyG.Xmax - MyG.Xmin))
+        Dim Hg As Integer = CInt(MyG.YScale * (MyG.Ymax - MyG.Ymin))
         Dim a As Double = (Wg * 0.05) / Pmax
         Dim b As Double = (Hg * 0.1) / Qmax
         ' For example, Wg = 800 px with Pmax = 200 gives a = 0.2, and Hg = 600 px with Qmax = 50

@@ -117,9 +117,9 @@ Partial Module ModMain
                         ' width; the first plate uses its diameter converted to drawing units.
                         If MyL > 0 And j > 0 Then
                             LineLength = Sqrt((DS.Supports(i).MyPile.MyPlates(j).X - DS.Supports(i).MyPile.MyPlates(j - 1).X) ^ 2 + (DS.Supports(i).MyPile.MyPlates(j).Z - DS.Supports(i).MyPile.MyPlates(j - 1).Z) ^ 2)
-                            LineWidth = MyG.ScaleY * Max(LineLength, GraphLinescale)
+                            LineWidth = MyG.YScale * Max(LineLength, GraphLinescale)
                         Else
-                            LineWidth = MyG.ScaleY * Max(DS.Supports(i).MyPile.MyPlates(j).D * MyG.ScaleX / MyG.ScaleY * MOD_3D_Project.GeneralInfo.ConvDX, GraphLinescale)
+                            LineWidth = MyG.YScale * Max(DS.Supports(i).MyPile.MyPlates(j).D * MyG.XScale / MyG.YScale * MOD_3D_Project.GeneralInfo.ConvDX, GraphLinescale)
                         End If
                         If p > 0 Then
                             ' The longest pressure arrow is 40% of the width; for example, a width
@@ -128,7 +128,7 @@ Partial Module ModMain
                         End If
                     Next
                 Else
-                    LineWidth = MyG.ScaleY * GraphLinescale * 1.5
+                    LineWidth = MyG.YScale * GraphLinescale * 1.5
                 End If
                 If DS.Stages(MyN).HelicalSettings.IncludeTipResistance = True Then
                     p = DS.Supports(i).MyRes.MyTipPlate.CAPGEO(MyN) / DS.Supports(i).MyRes.MyTipPlate.Ah

@@ -190,7 +190,7 @@ Partial Module ModMain
         ' Converts the box centre from model units to screen units. Y is measured down from Ymax
         ' because screen Y grows downward. For example, with Ymax 10, Top 8, Bottom 2 and ScaleY
         ' 20, the offset is (10 - 5) * 20 = 100.
-        GraphDrawing2.DrawRotatedText(g, TXT, 0, Xo + (0.5 * (MyI.Right + MyI.Left) - MyG.Xmin) * MyG.ScaleX, Yo + (MyG.Ymax - 0.5 * (MyI.Top + MyI.Bottom)) * MyG.ScaleY, FNT, br)
+        GraphDrawing2.DrawRotatedText(g, TXT, 0, Xo + (0.5 * (MyI.Right + MyI.Left) - MyG.Xmin) * MyG.XScale, Yo + (MyG.Ymax - 0.5 * (MyI.Top + MyI.Bottom)) * MyG.YScale, FNT, br)
     End Sub
 #End Region
 

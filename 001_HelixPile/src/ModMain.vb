@@ -349,59 +349,59 @@ Partial Module ModMain
     Public Sub SetDefaultGlobal(ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2)
         MyG.Xmin = MyI.Left
         MyG.Xmax = MyI.Right
-        MyG.UseAutoScale = True
-        MyG.UseAutoScaleX = True
-        MyG.UseAutoScaleY = True
+        MyG.ShowGrid = True
+        MyG.ShowLegend = True
+        MyG.ShowTicks = True
         MyG.Ymax = MyI.Top
         MyG.Ymin = MyI.Bottom
-        MyG.XaxisPen = New Pen(Color.Black)
-        MyG.YaxisPen = New Pen(Color.Black)
-        MyG.XaxisPen.Width = 1.0F
-        MyG.YaxisPen.Width = 1.0F
-        MyG.UseAutoScale = True
-        MyG.ScaleX = 50.0
-        MyG.ScaleY = 50.0
-        MyG.UseMajorTickX = True
-        MyG.UseMinorTickX = True
-        MyG.TickSizeX = 10
-        MyG.UseMajorTickY = True
-        MyG.UseMinorTickY = True
-        MyG.TickSizeY = 10
-        MyG.UseMajorGridX = False
-        MyG.UseMinorGridX = False
-        MyG.MajorGridX = 10.0
-        MyG.MinorGridX = 2.5
-        MyG.UseMajorGridY = False
-        MyG.UseMinorGridY = False
-        MyG.MajorGridY = 10.0
-        MyG.MinorGridY = 2.5
-        MyG.ReverseX = False
+        MyG.FramePen = New Pen(Color.Black)
+        MyG.AxisPen = New Pen(Color.Black)
+        MyG.FramePen.Width = 1.0F
+        MyG.AxisPen.Width = 1.0F
+        MyG.ShowGrid = True
+        MyG.XScale = 50.0
+        MyG.YScale = 50.0
+        MyG.ShowFill = True
+        MyG.AbsoluteLabels = True
+        MyG.PlotWidth = 10
+        MyG.ShowBorder = True
+        MyG.ShowAxisNames = True
+        MyG.PlotHeight = 10
+        MyG.ShowPoints = False
+        MyG.AutoScale = False
+        MyG.MinValue = 10.0
+        MyG.MaxValue = 2.5
+        MyG.Enabled = False
+        MyG.Visible = False
+        MyG.Offset = 10.0
+        MyG.Spacing = 2.5
+        MyG.ReverseXAxis = False
         ' Y carries elevation Z, with Ymax taken from Top and Ymin from Bottom.
-        MyG.ReverseY = True
-        MyG.MajorGridPenX = New Pen(Color.DarkGray)
-        MyG.MinorGridPenX = New Pen(Color.Gray)
-        MyG.MajorGridPenX.Width = 1.0F
-        MyG.MinorGridPenX.Width = 1.0F
-        MyG.MajorGridPenY = New Pen(Color.DarkGray)
-        MyG.MinorGridPenY = New Pen(Color.Gray)
-        MyG.MajorGridPenY.Width = 1.0F
-        MyG.MinorGridPenY.Width = 1.0F
-        MyG.Xtitle = "X (" & MyI.UnitL & ")"
-        MyG.Ytitle = "Z (" & MyI.UnitL & ")"
+        MyG.DrawCurve = True
+        MyG.MinorGridPen = New Pen(Color.DarkGray)
+        MyG.MajorGridPen = New Pen(Color.Gray)
+        MyG.MinorGridPen.Width = 1.0F
+        MyG.MajorGridPen.Width = 1.0F
+        MyG.ZeroLinePen = New Pen(Color.DarkGray)
+        MyG.TickPen = New Pen(Color.Gray)
+        MyG.ZeroLinePen.Width = 1.0F
+        MyG.TickPen.Width = 1.0F
+        MyG.XLabel = "X (" & MyI.UnitL & ")"
+        MyG.YLabel = "Z (" & MyI.UnitL & ")"
 
         ' These lines override the fixed grid values set above, so the grid is always a tenth of
         ' the project extents. For example, Left 0 and Right 50 give a major grid of 5 and a minor
         ' grid of 2.5.
-        MyG.MajorGridX = Math.Round((MyI.Right - MyI.Left) / 10.0, 3)
-        MyG.MajorGridY = Math.Round((MyI.Top - MyI.Bottom) / 10.0, 3)
-        MyG.MinorGridX = Math.Round(MyG.MajorGridX / 2.0, 3)
-        MyG.MinorGridY = Math.Round(MyG.MajorGridY / 2.0, 3)
-        MyG.TickSizeX = 10
-        MyG.TickSizeY = 10
-        MyG.TickSizeXmin = 5
-        MyG.TickSizeYmin = 5
+        MyG.MinValue = Math.Round((MyI.Right - MyI.Left) / 10.0, 3)
+        MyG.Offset = Math.Round((MyI.Top - MyI.Bottom) / 10.0, 3)
+        MyG.MaxValue = Math.Round(MyG.MinValue / 2.0, 3)
+        MyG.Spacing = Math.Round(MyG.Offset / 2.0, 3)
+        MyG.PlotWidth = 10
+        MyG.PlotHeight = 10
+        MyG.MarginLeft = 5
+        MyG.MarginTop = 5
         MyG.ShowLegend = True
-        MyG.LegendLocate = 3
+        MyG.SelectedIndex = 3
     End Sub
 
     Public Arial14 As New font3D(0)

@@ -48,12 +48,12 @@ Partial Module MOD_PileClass
             Dim pWIDTH As Single
             Dim pHEIGHT As Single
             Dim MyBrush As New SolidBrush(Color.Black)
-            Dim ScaleX_C As Double = MyG.ScaleX
-            Dim ScaleY_C As Double = MyG.ScaleY
+            Dim ScaleX_C As Double = MyG.XScale
+            Dim ScaleY_C As Double = MyG.YScale
 
             Dim Scalex, Scaley As Integer
             Dim X0, Y0 As Double
-            If Not MyG.ReverseX Then
+            If Not MyG.ReverseXAxis Then
                 Scalex = 1
                 X0 = MyG.Xmin
             Else
@@ -61,7 +61,7 @@ Partial Module MOD_PileClass
                 X0 = MyG.Xmax
             End If
 
-            If Not MyG.ReverseY Then
+            If Not MyG.DrawCurve Then
                 Scaley = 1
                 Y0 = MyG.Ymin
             Else

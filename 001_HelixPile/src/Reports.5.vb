@@ -147,14 +147,14 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DWO(i) = DrawMyResults(i)
                     Next
-                    Dim b1 As Boolean = DS.GlobalXY.UseAutoScale
-                    Dim b2 As Boolean = DS.GlobalXY.UseAutoScaleX
-                    Dim b3 As Boolean = DS.GlobalXY.UseAutoScaleY
+                    Dim b1 As Boolean = DS.GlobalXY.ShowGrid
+                    Dim b2 As Boolean = DS.GlobalXY.ShowLegend
+                    Dim b3 As Boolean = DS.GlobalXY.ShowTicks
                     ' Autoscale is forced for the report sketch only. The user's three flags are
                     ' put back from b1, b2 and b3 afterwards.
-                    DS.GlobalXY.UseAutoScale = True
-                    DS.GlobalXY.UseAutoScaleX = True
-                    DS.GlobalXY.UseAutoScaleY = True
+                    DS.GlobalXY.ShowGrid = True
+                    DS.GlobalXY.ShowLegend = True
+                    DS.GlobalXY.ShowTicks = True
 
                     Dim SR_Ct As Boolean = Show_ResultControling
                     Dim SR_Cy As Boolean = Show_ResultCylinder
@@ -238,9 +238,9 @@ Partial Module Reports
                         DrawMyResults(i) = DWO(i)
                     Next
 
-                    DS.GlobalXY.UseAutoScale = b1
-                    DS.GlobalXY.UseAutoScaleX = b2
-                    DS.GlobalXY.UseAutoScaleY = b3
+                    DS.GlobalXY.ShowGrid = b1
+                    DS.GlobalXY.ShowLegend = b2
+                    DS.GlobalXY.ShowTicks = b3
 
                 End If
 

@@ -69,14 +69,14 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DrawMyResultsORIGINAL(i) = DrawMyResults(i)
                     Next
-                    Dim UseAutoScaleSAVE = MyDesignSection.GlobalXY.UseAutoScale
-                    Dim UseAutoScaleX = MyDesignSection.GlobalXY.UseAutoScaleX
-                    Dim UseAutoScaleY = MyDesignSection.GlobalXY.UseAutoScaleY
+                    Dim UseAutoScaleSAVE = MyDesignSection.GlobalXY.ShowGrid
+                    Dim UseAutoScaleX = MyDesignSection.GlobalXY.ShowLegend
+                    Dim UseAutoScaleY = MyDesignSection.GlobalXY.ShowTicks
                     ' Auto scaling is forced so the sketch fits the bitmap whatever the user's
                     ' view settings are. The saved values are put back after drawing.
-                    MyDesignSection.GlobalXY.UseAutoScale = True
-                    MyDesignSection.GlobalXY.UseAutoScaleX = True
-                    MyDesignSection.GlobalXY.UseAutoScaleY = True
+                    MyDesignSection.GlobalXY.ShowGrid = True
+                    MyDesignSection.GlobalXY.ShowLegend = True
+                    MyDesignSection.GlobalXY.ShowTicks = True
 
                     Dim Show_ResultControlingSave = Show_ResultControling
                     Dim Show_ResultCylinderSave = Show_ResultCylinder
@@ -111,9 +111,9 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DrawMyResults(i) = DrawMyResultsORIGINAL(i)
                     Next
-                    MyDesignSection.GlobalXY.UseAutoScale = UseAutoScaleSAVE
-                    MyDesignSection.GlobalXY.UseAutoScaleX = UseAutoScaleX
-                    MyDesignSection.GlobalXY.UseAutoScaleY = UseAutoScaleY
+                    MyDesignSection.GlobalXY.ShowGrid = UseAutoScaleSAVE
+                    MyDesignSection.GlobalXY.ShowLegend = UseAutoScaleX
+                    MyDesignSection.GlobalXY.ShowTicks = UseAutoScaleY
 
 
                     mybmp.RotateFlip(System.Drawing.RotateFlipType.Rotate270FlipNone)
