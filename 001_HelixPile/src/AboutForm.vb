@@ -5,8 +5,8 @@ Public Class AboutForm
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         MainTabs.SelectedIndex = MyTabPage
-        VersionLabel.Text = CStr(AppState.MyVersion)
-        Me.Text = AppState.AppTitle
+        VersionLabel.Text = CStr(UnitConversions.MyVersion)
+        Me.Text = UnitConversions.AppTitle
         ' Add any initialization after the InitializeComponent() call.
         Me.ShowDialog()
 

@@ -164,7 +164,7 @@ Public Class CorrelationPickerForm
 
         Try
 
-            Call AppState.ValidateNumber(sender)
+            Call UnitConversions.ValidateNumber(sender)
 
             If CDbl(sender.Text) < 0.0R Then
                 Throw New Exception("Inserire un valore maggiore di 0.0")
@@ -183,7 +183,7 @@ Public Class CorrelationPickerForm
 
         Try
 
-            Call AppState.ValidateNumber(sender)
+            Call UnitConversions.ValidateNumber(sender)
 
             Dim Value As Double = CDbl(sender.Text)
 

@@ -20,7 +20,7 @@ Partial Public Class CptForm
         Call InitFormLocale()
 
         Dim prj = CountryLookup.Project3D
-        Dim uBa As Integer = AppState.SelectedLoadCase
+        Dim uBa As Integer = UnitConversions.SelectedLoadCase
         uBa = SummaryTableBuilder.GetMyDSparent(prj.DesignSections, uBa)
 
         ChangeGRDcptHeadersUnits(CountryLookup.Project3D.GeneralInfo)
@@ -151,7 +151,7 @@ Partial Public Class CptForm
     Private Sub TXTWaterDepth_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles WaterDepthTextBox.Validating
         Dim v As Double
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Try
                 v = CDbl(a.Text)
             Catch ex As Exception

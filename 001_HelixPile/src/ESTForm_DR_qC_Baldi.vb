@@ -216,7 +216,7 @@ Public Class ESTForm_DR_qC_Baldi
 
     Private Sub TXT_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles QcTextBox.Validating, DrTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             If a.Text < 0 Then
                 Throw New Exception("Minimum value admitted is 0.")
             End If

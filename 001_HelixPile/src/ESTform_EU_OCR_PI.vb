@@ -213,7 +213,7 @@ Public Class ESTform_EU_OCR_PI
 
         Try
 
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             Dim x As Double = CType(sender.Text, Double)
 
             If x < 0.1 Then
@@ -244,7 +244,7 @@ Public Class ESTform_EU_OCR_PI
 
         Try
 
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             Dim x As Double = CType(sender.Text, Double)
 
             If x < 0.0 Then
@@ -273,7 +273,7 @@ Public Class ESTform_EU_OCR_PI
 
         Try
 
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             Dim x As Double = CType(sender.Text, Double)
 
             If x < 0.0 Then

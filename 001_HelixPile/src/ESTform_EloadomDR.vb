@@ -78,7 +78,7 @@ Public Class ESTform_EloadomDR
             Dim ff As Double = NumericConstants.GetDouble(9)
 
             If unitSystem <> NumericConstants.GetInt(3) Then
-                ff *= AppState.MaterialTable(NumericConstants.GetInt(0)).S / AppState.MaterialTable(unitSystem - NumericConstants.GetInt(0)).S
+                ff *= UnitConversions.MaterialTable(NumericConstants.GetInt(0)).S / UnitConversions.MaterialTable(unitSystem - NumericConstants.GetInt(0)).S
                 np = NumericConstants.GetInt(362)
             End If
 
@@ -190,7 +190,7 @@ Public Class ESTform_EloadomDR
 
         Try
             DR = CDbl([aS])
-            AppState.InterpolateValuesFromCorrelationControl(Me.CorrelationPicker, DR, Me.Eload, Me.EloadTextBox, NumericConstants.GetInt(2))
+            UnitConversions.InterpolateValuesFromCorrelationControl(Me.CorrelationPicker, DR, Me.Eload, Me.EloadTextBox, NumericConstants.GetInt(2))
 
         Catch ex As Exception
 
@@ -204,7 +204,7 @@ Public Class ESTform_EloadomDR
             Try
                 DR = CDbl([aS])
 
-                AppState.InterpolateValuesFromCorrelationControl(Me.CorrelationPicker, DR, Me.Eload, Me.EloadTextBox, NumericConstants.GetInt(2))
+                UnitConversions.InterpolateValuesFromCorrelationControl(Me.CorrelationPicker, DR, Me.Eload, Me.EloadTextBox, NumericConstants.GetInt(2))
 
             Catch ex As Exception
 
@@ -230,7 +230,7 @@ Public Class ESTform_EloadomDR
     Private Sub TXT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles EloadTextBox.Validating
         Try
 
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             If CDbl(sender.text) < NumericConstants.GetDouble(8) Then Throw New Exception("Value must be > " & NumericConstants.GetDouble(8))
 
         Catch ex As Exception
@@ -242,7 +242,7 @@ Public Class ESTform_EloadomDR
 
     Private Sub TXT_PAR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles EloadTextBox.Validating
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             Dim R As Double = (sender.text)
             If R < NumericConstants.GetDouble(8) Then Throw New Exception("R must be > " & NumericConstants.GetDouble(8))
             If R > NumericConstants.GetDouble(88) Then Throw New Exception("R must be < " & NumericConstants.GetDouble(88))

@@ -71,7 +71,7 @@ Public Class ESTform_EsoilfromQc
             Dim myN As Integer = 362
 
             If myunit > 3 Then
-                StepSize *= AppState.MaterialTable(1).S / AppState.MaterialTable(myunit - 1).S
+                StepSize *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(myunit - 1).S
                 myN = 362
             End If
 
@@ -168,7 +168,7 @@ Public Class ESTform_EsoilfromQc
         Try
             ConeResistance = CDbl(myStr)
 
-            AppState.InterpolateValuesFromCorrelationControl(CorrelationPicker, ConeResistance, SoilModulus, EvcTextBox, 2)
+            UnitConversions.InterpolateValuesFromCorrelationControl(CorrelationPicker, ConeResistance, SoilModulus, EvcTextBox, 2)
         Catch ex As Exception
 
         End Try
@@ -188,7 +188,7 @@ Public Class ESTform_EsoilfromQc
 
     Private Sub TXT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles EvcTextBox.Validating, QcTextBox.Validating
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             If sender.Text < 0 Then
                 Throw New Exception("Value < 0")
             End If
@@ -205,7 +205,7 @@ Public Class ESTform_EsoilfromQc
             Dim myStr As String = sender.text
             Try
                 ConeResistance = CDbl(myStr)
-                AppState.InterpolateValuesFromCorrelationControl(CorrelationPicker, ConeResistance, SoilModulus, EvcTextBox, 2)
+                UnitConversions.InterpolateValuesFromCorrelationControl(CorrelationPicker, ConeResistance, SoilModulus, EvcTextBox, 2)
             Catch ex As Exception
 
             End Try

@@ -177,7 +177,7 @@ Public Class ESTform_FRcv_from_PI
     Private Sub TXT_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FrcvTextBox.Validating
         Dim S As Double
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             S = CallByName(sender, StringResources.Decode("", 63619), CallType.Get)
             If S < NumericConstants.GetDouble(8) Then
                 Throw New Exception(StringResources.Decode("", 59933))
@@ -194,7 +194,7 @@ Public Class ESTform_FRcv_from_PI
         Dim s As Double
 
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             s = CallByName(sender, StringResources.Decode("", 60335), CallType.Get)
             If s < NumericConstants.GetDouble(8) Then
                 Throw New Exception(StringResources.Decode("", 58636))

@@ -150,7 +150,7 @@ Public Class ESTform_FpeakFromDR_Bolton
     Private Sub TXT_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles DfrTextBox.Validating
 
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             If a.Text < 0.0R Then Throw New System.Exception("qS cannot be less than 0.0 kPa")
         Catch ex As Exception
             b.Cancel = False
@@ -160,7 +160,7 @@ Public Class ESTform_FpeakFromDR_Bolton
     End Sub
     Private Sub TXT_PAR_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles DfrTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
 
             Dim value As Double = a.text
             If value < 0.0R Then Throw New System.Exception("DR Can Not Be Neagative")

@@ -170,7 +170,7 @@ Public Class ESTform_FrPeakRalnelor
     Private Sub TXT_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles FrPeakTextBox.Validating
 
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
             Dim d As Double = sender.Value
             If d < 8.0 Then Throw New Exception("Number too small")
@@ -186,7 +186,7 @@ Public Class ESTform_FrPeakRalnelor
     Private Sub TXT_PAR_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles FrPeakTextBox.Validating
 
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             'Text cast to double
             Dim d As Double = sender.Value
             If d < 8.0 Then Throw New Exception("Number too small")

@@ -106,7 +106,7 @@ Public NotInheritable Class ESTform_N60
 
     Private Sub TXT_SVeff_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SVeffTextBox.Validating
         Try
-            AppState.GetTextBox(sender, 0, True, EffectiveStress, True)
+            UnitConversions.GetTextBox(sender, 0, True, EffectiveStress, True)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(DirectCast(sender, Control), ex.Message)
@@ -123,7 +123,7 @@ Public NotInheritable Class ESTform_N60
 
     Private Sub TXT_nSPT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SptTextBox.Validating
         Try
-            AppState.GetTextBox(sender, 0, True, SptCount, True)
+            UnitConversions.GetTextBox(sender, 0, True, SptCount, True)
 
         Catch ex As Exception
             e.Cancel = True
@@ -137,7 +137,7 @@ Public NotInheritable Class ESTform_N60
 
     Private Sub TXT_nHammer_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles HammerTextBox.Validating
         Try
-            AppState.GetTextBox(sender, 0, True, HammerEnergy, True)
+            UnitConversions.GetTextBox(sender, 0, True, HammerEnergy, True)
             HammerEnergy = Math.Min(HammerEnergy, 88)
             If HammerEnergy < 87 Or HammerEnergy > 373 Then
                 Dim DR As Integer = MsgBox("The permissible range of nHammer is 87 to 373. Do you want change to Standard value(317) ?", MsgBoxStyle.YesNo, "nHammer")

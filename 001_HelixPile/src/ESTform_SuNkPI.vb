@@ -136,7 +136,7 @@ Public Class ESTform_SuNkPI
     End Sub
     Private Sub TXT_PI_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles PlasticityIndexTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Dim v As Double = CDbl(a.Text)
             If v < 2.0 Then Throw New Exception("cannot be less than 2")
             If v > 20 Then Throw New Exception("must be less than 20")
@@ -157,7 +157,7 @@ Public Class ESTform_SuNkPI
     End Sub
     Private Sub TXT_Nk_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles NkTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Dim v As Double = CDbl(a.Text)
             If v < 8.0 Then Throw New Exception("cannot be less than 8")
             If v > 113.0 Then Throw New Exception("must be less than 113")
@@ -178,7 +178,7 @@ Public Class ESTform_SuNkPI
     End Sub
     Private Sub TXT_QC_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles QcTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             If CDbl(a.Text) < 8 Then Throw New Exception("cannot be less than 8")
         Catch ex As Exception
             b.Cancel = True
@@ -197,7 +197,7 @@ Public Class ESTform_SuNkPI
     End Sub
     Private Sub TXT_SVT_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles SvtTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             If CDbl(a.Text) < 8 Then Throw New Exception("cannot be less than 8")
         Catch ex As Exception
             b.Cancel = True
@@ -214,7 +214,7 @@ Public Class ESTform_SuNkPI
     End Sub
     Private Sub TXT_SU_Validating(ByVal a As Object, ByVal b As CancelEventArgs) Handles SuTextBox.Validating
         Try
-            AppState.ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             If CDbl(a.Text) < 8 Then Throw New Exception("cannot be less than 8")
         Catch ex As Exception
             b.Cancel = True

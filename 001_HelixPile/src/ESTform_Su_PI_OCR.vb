@@ -225,7 +225,7 @@ Public Class ESTform_Su_PI_OCR
         '
         Try
             '
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
             Dim MyNumber As Double = CType(sender.Text, Double)
 
@@ -255,7 +255,7 @@ Public Class ESTform_Su_PI_OCR
         '
         Try
             '
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
             Dim MyNumber As Double = CType(sender.Text, Double)
 
@@ -287,7 +287,7 @@ Public Class ESTform_Su_PI_OCR
         '
         Try
             '
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
             If CType(sender.Text, Double) < NumericConstants.GetDouble2(8) Then Throw New Exception(StringResources.Decode2("", 60395))
 
@@ -312,7 +312,7 @@ Public Class ESTform_Su_PI_OCR
         '
         Try
             '
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
             If CType(sender.Text, Double) < NumericConstants.GetDouble2(8) Then Throw New Exception(StringResources.Decode2("", 57542))
 

@@ -106,10 +106,10 @@ Public Class FEManalysis
     Public Function SolvePLastic()
 
         ' Define folders
-        Dim WorkDIr As String = AppState.ColumnHeaderText & spr_FemWorkingPath
-        Dim DDNameOut As String = AppState.ColumnHeaderText & spr_FemSolvingPath
-        Dim FemAnalysis_solver As String = AppState.ColumnHeaderText & spr_FemAnalysisExe
-        Dim DeepEXParentPath As String = AppState.ProjectFolder & AppState.WarningMessage
+        Dim WorkDIr As String = UnitConversions.ColumnHeaderText & spr_FemWorkingPath
+        Dim DDNameOut As String = UnitConversions.ColumnHeaderText & spr_FemSolvingPath
+        Dim FemAnalysis_solver As String = UnitConversions.ColumnHeaderText & spr_FemAnalysisExe
+        Dim DeepEXParentPath As String = UnitConversions.ProjectFolder & UnitConversions.WarningMessage
 
         If Not IO.Directory.Exists(WorkDIr) Then IO.Directory.CreateDirectory(WorkDIr)
         If Not IO.Directory.Exists(DDNameOut) Then IO.Directory.CreateDirectory(DDNameOut)

@@ -47,9 +47,9 @@ Public Class FRM_3DFEM
         Arial14.load14Font()
 
         If AppState.IsPadEnabled Then
-            graphics3Dpath = AppState.ProjectFolder & "\graphics3D"
+            graphics3Dpath = UnitConversions.ProjectFolder & "\graphics3D"
         Else
-            graphics3Dpath = FileUtilities.GetDeepEXDocumentsFolder() & "\DeepExUserModels\" & AppState.FileNameZ & "\graphics3D"
+            graphics3Dpath = FileUtilities.GetDeepEXDocumentsFolder() & "\DeepExUserModels\" & UnitConversions.FileNameZ & "\graphics3D"
         End If
 
         GraphicsHelpers2.loadtexture(2, graphics3Dpath & "\rotation1.png")

@@ -424,7 +424,7 @@ Public Class FRM_Bench
     End Sub
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Dim d As Integer
-        If AppState.IsCalculated Or CountryLookup.DesignSections(Me.m_iSectCur1).Stages(CountryLookup.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
+        If UnitConversions.IsCalculated Or CountryLookup.DesignSections(Me.m_iSectCur1).Stages(CountryLookup.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
             d = MsgBox(My.Resources.Common_Warning1, MsgBoxStyle.OkCancel, My.Resources.Common_Warning2)
             If d = MsgBoxResult.Ok Then Me.ok = True
 

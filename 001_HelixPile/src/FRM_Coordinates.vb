@@ -77,21 +77,21 @@ Public Class FRM_Coordinates
         GetValues = False
         RePoint.X = TXT_X.Text : RePoint.Y = TXT_Z.Text
 
-        If AppState.IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim My_MsgBoxResults4 As Integer
-            If AppState.StageCount = 0 Then
+            If UnitConversions.StageCount = 0 Then
                 My_MsgBoxResults4 = MsgBox("You are going to change a designed section!" & vbCrLf &
                                            "By this operation your design section will be lost." & vbCrLf &
                                            "If you make a change, a new barrette axis will be defined for this section" & vbCrLf &
                                            "Select ""Yes"" if you want to change the axis",
-                   MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton2, AppState.AppTitle & ":Change barrette axis coordinates")
+                   MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton2, UnitConversions.AppTitle & ":Change barrette axis coordinates")
             Else
                 My_MsgBoxResults4 = MsgBox("You are going to change barrette points coordinates!" & vbCrLf &
                                            "If you make a change then total stations coordinates,link coordinates, input stratigraphic profile, inclinometer, position" & vbCrLf &
                                            "in calculations form and maybe other more information will be deleted." & vbCrLf &
                                            "Please be sure about this action!" & vbCrLf &
                                            "Select ""Yes"" if you want to change coordinates", MsgBoxStyle.YesNo,
-                                            AppState.AppTitle & ":Change barrette points coordinates")
+                                            UnitConversions.AppTitle & ":Change barrette points coordinates")
             End If
 
             Select Case My_MsgBoxResults4

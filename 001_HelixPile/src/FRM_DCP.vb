@@ -270,7 +270,7 @@ Partial Public Class FRM_DCP
     End Sub
     Private Sub TXTZ_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles TxtTopElevation.Validating
         Try
-            Call AppState.ValidatePositiveNumber(sender)
+            Call UnitConversions.ValidatePositiveNumber(sender)
             Dim vT As Double = sender.Text
         Catch ex As Exception
             e.Cancel = True
@@ -285,7 +285,7 @@ Partial Public Class FRM_DCP
     End Sub
     Private Sub TXT_Neff_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles TxtEfficiency.Validating
         Try
-            Call AppState.ValidateNumber(sender, 0.8, 0.88, "nEff")
+            Call UnitConversions.ValidateNumber(sender, 0.8, 0.88, "nEff")
             Dim vT As Double = sender.Text
         Catch ex As Exception
             e.Cancel = True

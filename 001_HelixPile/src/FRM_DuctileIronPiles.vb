@@ -63,7 +63,7 @@ Public Class FRM_DuctileIronPiles
                             Dim ConVals As AppState.UnitConverterStruct
                             ConVals = New AppState.UnitConverterStruct
 
-                            ConVals = AppState.DetermineUnitConvertor(2, GenDATA.UnitSystem)
+                            ConVals = UnitConversions.DetermineUnitConvertor(2, GenDATA.UnitSystem)
 
                             OD = OD * ConVals.FOR_Length_DIV
                             THK = THK * ConVals.FOR_Length_DIV

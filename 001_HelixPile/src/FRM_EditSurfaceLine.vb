@@ -126,7 +126,7 @@ Public Class FRM_EditSurfaceLine
         InitFormLocale()
 
 
-        If AppState.StageCount = 1 Then
+        If UnitConversions.StageCount = 1 Then
             MoveUpButton.Text = "Move Quake"
         Else
             MoveUpButton.Text = "Move Earth"
@@ -149,7 +149,7 @@ Public Class FRM_EditSurfaceLine
         ' Add any initialization after the InitializeComponent() call.
         InitFormLocale()
 
-        If AppState.StageCount = 1 Then
+        If UnitConversions.StageCount = 1 Then
             MoveUpButton.Text = "DZ0"
         Else
             MoveUpButton.Text = "Depth 0"
@@ -441,7 +441,7 @@ Public Class FRM_EditSurfaceLine
     End Sub
     Private Sub TXT_OCR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OcrTextBox.Validating
         Try
-            AppState.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             If CDbl(sender.text) < NumericConstants.GetDouble(9) Then
                 OcrTextBox.Text = 1
             End If

@@ -259,7 +259,7 @@ Public Class FRM_ExternalLoadImporter
 
         If MAXDS = 0 Then
             If CountryLookup.Project3D.DesignSections(0).ModelType = 0 Then
-                If MsgBox("Assign all loads to the design section?", MsgBoxStyle.YesNo, AppState.AppTitle + " - Material") = MsgBoxResult.Yes Then
+                If MsgBox("Assign all loads to the design section?", MsgBoxStyle.YesNo, UnitConversions.AppTitle + " - Material") = MsgBoxResult.Yes Then
                     ALL = False
                     SECIND = 0
                 End If
@@ -268,7 +268,7 @@ Public Class FRM_ExternalLoadImporter
             End If
 
         Else
-            If MsgBox("Assign all loads to all design sections? Select No to choose one design section.", MsgBoxStyle.YesNo, AppState.AppTitle + " - Design Sections") = MsgBoxResult.Yes Then
+            If MsgBox("Assign all loads to all design sections? Select No to choose one design section.", MsgBoxStyle.YesNo, UnitConversions.AppTitle + " - Design Sections") = MsgBoxResult.Yes Then
                 ALL = True
 
             Else

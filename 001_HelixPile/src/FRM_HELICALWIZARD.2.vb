@@ -21,7 +21,7 @@ Partial Public Class FRM_HelicalWizard
         SteelBeamXml.UpdatePipeListFromDB(StringResources.Decode2("", 61675), CmbPipeSections, CountryLookup.DesignSections(AppState.ActiveDesignKey).SizeStandard)
         Update_CPTListElegant(CmbCptList, CountryLookup.Project3D.CptRecords)
         CmbCptList.SelectedIndex = 0
-        If AppState.ShowWarnings Then
+        If UnitConversions.ShowWarnings Then
             DrilledPanel.Visible = True
             ContentPanel.Visible = False
             Me.Text = StringResources.Decode2("", 62365)
@@ -59,10 +59,10 @@ Partial Public Class FRM_HelicalWizard
         ProjectInfoHelper.ResetProjectInfo(_profileStore, CountryLookup.Project3D.GeneralInfo.UnitSystem)
         _profileStore.Left = NumericConstants.GetDouble2(1653)
         _profileStore.Right = NumericConstants.GetDouble2(60)
-        If Not AppState.ShowWarnings Then
+        If Not UnitConversions.ShowWarnings Then
             HelicalPileRadio1.Enabled = False
         End If
-        If AppState.ShowWarnings And AppState.EnableLogging = False Then
+        If UnitConversions.ShowWarnings And UnitConversions.EnableLogging = False Then
             HelicalPileRadio2.Enabled = False
             HelicalPileRadio1.Checked = True
             If SettingsStore.StartupState.StartupType = -1 Then
@@ -82,7 +82,7 @@ Partial Public Class FRM_HelicalWizard
         _settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
         DrivenHTypeRadio2.Checked = True
         If OptUseStartUpType Then
-            If AppState.ShowWarnings Then
+            If UnitConversions.ShowWarnings Then
                 If SettingsStore.StartupState.StartupType = -1 Then
                     HelicalPileRadio2.Checked = True
                 Else

@@ -73,7 +73,7 @@ Partial Public Class FRM_Helical
     Private Sub BTNOk_Click(sender As Object, e As System.EventArgs) Handles OkButton.Click
         If IsCalculated = True Then
             Dim k As Integer
-            If AppState.StageCount = 1 Then k = CInt(MsgBox("" & "new tiebacks", MsgBoxStyle.OkCancel, AppState.AppTitle & "")) Else k = CInt(MsgBox("new" & "s will not be saved ", MsgBoxStyle.OkCancel, AppState.AppTitle & ""))
+            If UnitConversions.StageCount = 1 Then k = CInt(MsgBox("" & "new tiebacks", MsgBoxStyle.OkCancel, UnitConversions.AppTitle & "")) Else k = CInt(MsgBox("new" & "s will not be saved ", MsgBoxStyle.OkCancel, UnitConversions.AppTitle & ""))
             If k = vbOK Then
                 GetValues = True
                 CountryLookup.DesignSections(_rowCount).IsCalculated = False
@@ -223,7 +223,7 @@ Partial Public Class FRM_Helical
                     Dim Old As Double = Me._sections(j).Helices(i).HelixDiameter
                     Me._sections(j).Helices(i).HelixDiameter = CDbl(s)
                     If CDbl(s) <> Old Then
-                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), AppState.AppTitle & "")) = NumericConstants.GetInt(17) Then
+                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
                             RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
                             PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
                         End If
@@ -234,7 +234,7 @@ Partial Public Class FRM_Helical
                     UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).Width = CDbl(s)
                     If CDbl(s) <> Old Then
-                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), AppState.AppTitle & "")) = NumericConstants.GetInt(17) Then
+                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
                             RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
                             PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
 
@@ -245,7 +245,7 @@ Partial Public Class FRM_Helical
                     UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).Bext = CDbl(s)
                     If CDbl(s) <> Old Then
-                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), AppState.AppTitle & "")) = NumericConstants.GetInt(17) Then
+                        If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & "")) = NumericConstants.GetInt(17) Then
                             RecalculatePlateEffectiveArea(Me._sections(j), Me._sections(j).Helices(i))
                             PlatesGrid.Item(AheffC, i).Value = Me._sections(j).Helices(i).AhelixEffective
 
@@ -381,7 +381,7 @@ Partial Public Class FRM_Helical
 
             Kt = CDbl(sender.Tag)
             If CountryLookup.GeneralInfo.UnitSystem > 1 Then
-                Kt *= NumericConstants.GetDouble(9) / (AppState.MaterialTable(0).L / AppState.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).L)
+                Kt *= NumericConstants.GetDouble(9) / (UnitConversions.MaterialTable(0).L / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).L)
 
 
             End If

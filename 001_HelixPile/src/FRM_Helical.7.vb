@@ -5,7 +5,7 @@ Partial Public Class FRM_Helical
     'db
     Private Sub BTN_DataBaseSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataBaseSaveButton.Click
 
-        Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
+        Dim ProgramDBDirectory As String = UnitConversions.ProjectFolder & "\Helicals"
         Dim SaveFileDialog1 As New System.Windows.Forms.SaveFileDialog()
         Dim ind As Integer = Me.SectionList.SelectedIndex
 
@@ -19,7 +19,7 @@ Partial Public Class FRM_Helical
             Try
                 _sections(ind).SaveXMLFile(SaveFileDialog1.FileName)
             Catch Ex As Exception
-                MsgBox(Ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle & " : Πρόβλημα Αποθήκευσης Δεδομένων")
+                MsgBox(Ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & " : Πρόβλημα Αποθήκευσης Δεδομένων")
             End Try
         End If
 
@@ -37,7 +37,7 @@ Partial Public Class FRM_Helical
 
     Private Sub BTN_DataBase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataBaseButton.Click
 
-        Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
+        Dim ProgramDBDirectory As String = UnitConversions.ProjectFolder & "\Helicals"
         Dim OpenFileDialog1 As New System.Windows.Forms.OpenFileDialog()
         Dim ind As Integer = Me.SectionList.SelectedIndex
 
@@ -52,7 +52,7 @@ Partial Public Class FRM_Helical
                 Dim message As String = "Δημιουργία νέου στοιχείου?"
                 Dim answer As MsgBoxResult
                 If Me._isDirty = False Then
-                    answer = MsgBox(message, vbYesNo, AppState.AppTitle & " : Παρατήρηση")
+                    answer = MsgBox(message, vbYesNo, UnitConversions.AppTitle & " : Παρατήρηση")
                     If answer = vbYes Then
                         ind = _sections.GetUpperBound(0) + 1
                         ReDim Preserve _sections(ind)
@@ -120,7 +120,7 @@ Partial Public Class FRM_Helical
         answer = MsgBox(message, vbYesNo, " : Παρατήρηση")
         If answer = vbYes Then
             RecalcAndUpdateBasicProperties(_sections(ind), False)
-            MsgBox("Τα χαρακτηριστικά έχουν επαναυπολογιστεί !", vbOKOnly, AppState.AppTitle & " : Ενημέρωση")
+            MsgBox("Τα χαρακτηριστικά έχουν επαναυπολογιστεί !", vbOKOnly, UnitConversions.AppTitle & " : Ενημέρωση")
         End If
 
 
@@ -128,7 +128,7 @@ Partial Public Class FRM_Helical
 
     Private Sub BTN_Save_ALL_ToDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAllButton.Click
 
-        Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
+        Dim ProgramDBDirectory As String = UnitConversions.ProjectFolder & "\Helicals"
         Dim FolderBrowserDialog1 As New System.Windows.Forms.FolderBrowserDialog
         Dim AllHelicalDataFile As String
         Dim ind As Int32
@@ -144,7 +144,7 @@ Partial Public Class FRM_Helical
                     _sections(ind).SaveXMLFile(AllHelicalDataFile)
                 Next ind
             Catch Ex As Exception
-                MsgBox(Ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle & " : Πρόβλημα Αποθήκευσης Δεδομένων Ελικοειδούς στο " & _sections(ind).Name)
+                MsgBox(Ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & " : Πρόβλημα Αποθήκευσης Δεδομένων Ελικοειδούς στο " & _sections(ind).Name)
             End Try
         End If
 
@@ -164,7 +164,7 @@ Partial Public Class FRM_Helical
 
     Private Sub OpenStandardManufacturer(ByRef manufacturer As String)
 
-        Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals\" & manufacturer
+        Dim ProgramDBDirectory As String = UnitConversions.ProjectFolder & "\Helicals\" & manufacturer
         Dim OpenFileDialog1 As New System.Windows.Forms.OpenFileDialog()
         Dim ind As Integer = Me.SectionList.SelectedIndex
 
@@ -179,7 +179,7 @@ Partial Public Class FRM_Helical
 
                 Dim message As String = "Δημιουργία νέου στοιχείου?"
                 Dim answer As MsgBoxResult
-                answer = MsgBox(message, vbYesNo, AppState.AppTitle & " : Παρατήρηση")
+                answer = MsgBox(message, vbYesNo, UnitConversions.AppTitle & " : Παρατήρηση")
                 If answer = vbYes Then
                     ind = _sections.GetUpperBound(0) + 1
                     ReDim Preserve _sections(ind)
@@ -229,7 +229,7 @@ Partial Public Class FRM_Helical
 
         Dim Value As Double
         Try
-            Value = AppState.ValidatePositiveNumber(sender)
+            Value = UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -280,7 +280,7 @@ Partial Public Class FRM_Helical
         Dim Value As Double
         Try
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = AppState.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.PipeDiameter, CountryLookup.Project3D.GeneralInfo.d)
+            Value = UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.PipeDiameter, CountryLookup.Project3D.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -302,7 +302,7 @@ Partial Public Class FRM_Helical
         Try
 
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = AppState.ValidatePositiveNumber(sender)
+            Value = UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -322,7 +322,7 @@ Partial Public Class FRM_Helical
         Try
 
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = AppState.ValidatePositiveNumber(sender)
+            Value = UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)

@@ -34,7 +34,7 @@ Partial Class FRM_Helical
                 _sections(index).Attachments(configIndex) = config
                 selectIndex = configIndex + NumericConstants.GetInt(0)
             Else
-                MsgBox(StringResources.Decode("", 58070), CType(NumericConstants.GetInt(1), MsgBoxStyle), AppState.AppTitle & StringResources.Decode("", 63456))
+                MsgBox(StringResources.Decode("", 58070), CType(NumericConstants.GetInt(1), MsgBoxStyle), UnitConversions.AppTitle & StringResources.Decode("", 63456))
                 Return
             End If
         End If

@@ -11,9 +11,9 @@ Partial Public Class FRM_HelicalPileSupport
         Try
             ValidatePositiveNumber(sender)
             Dim xxh As Double = sender.Text()
-            Dim str_bbb As String = AppState.AppTitle & ""
+            Dim str_bbb As String = UnitConversions.AppTitle & ""
             If AppState.AILanguage = 0 Then
-                str_bbb = AppState.AppTitle & "D"
+                str_bbb = UnitConversions.AppTitle & "D"
             End If
             Dim msg780 As String
             Dim rr = Math.Round(CDbl(FixedLengthTextBox.Text) + CDbl(FreeLengthTextBox2.Text), 3)

@@ -102,9 +102,9 @@ Partial Public Class FRM_HelicalPileSupport
             ValidatePositiveNumber(A)
             PropertyValue = CDbl(A.Text)
 
-            caption = AppState.AppTitle & " - Warning"
+            caption = UnitConversions.AppTitle & " - Warning"
             If AppState.LanguageIndex = 1 Then
-                caption = AppState.AppTitle & " - Waarschuwing"
+                caption = UnitConversions.AppTitle & " - Waarschuwing"
             End If
 
             If (CountryLookup.DesignSections(RowCount).Details.UnitSystem = 1) Then
@@ -163,9 +163,9 @@ Partial Public Class FRM_HelicalPileSupport
             ValidatePositiveNumber(A)
             PropertyValue = CDbl(A.Text)
 
-            caption = AppState.AppTitle & " - Warning"
+            caption = UnitConversions.AppTitle & " - Warning"
             If AppState.LanguageIndex = 1 Then
-                caption = AppState.AppTitle & " - Waarschuwing"
+                caption = UnitConversions.AppTitle & " - Waarschuwing"
             End If
 
             'minimum toegestaand aantal schroeven. sterke overschrijding indien voor niet-continue lift

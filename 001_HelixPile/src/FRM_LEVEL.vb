@@ -179,11 +179,11 @@ Public Class FRM_LEVEL
     ''' <remarks></remarks>
     Private Sub BTNok_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles OkButton.Click
         Dim MyRes As Integer
-        If AppState.IsCalculated Then ' Va reso il progetto, a meno di non applicare queste variazioni su un nuovo moinitoraggio
-            If AppState.StageCount = NumericConstants.GetInt(0) Then
-                MyRes = MsgBox(My.Resources.Applying_variations_to_the_layer & My.Resources.Make_sure_you_have_first_defined_a_new_monitoring, NumericConstants.GetInt(0), AppState.AppTitle & My.Resources.Warning)
+        If UnitConversions.IsCalculated Then ' Va reso il progetto, a meno di non applicare queste variazioni su un nuovo moinitoraggio
+            If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
+                MyRes = MsgBox(My.Resources.Applying_variations_to_the_layer & My.Resources.Make_sure_you_have_first_defined_a_new_monitoring, NumericConstants.GetInt(0), UnitConversions.AppTitle & My.Resources.Warning)
             Else
-                MyRes = MsgBox(My.Resources.Applying_variations_to_the_layer & My.Resources.Continue_question, NumericConstants.GetInt(0), AppState.AppTitle & My.Resources.Variation_1)
+                MyRes = MsgBox(My.Resources.Applying_variations_to_the_layer & My.Resources.Continue_question, NumericConstants.GetInt(0), UnitConversions.AppTitle & My.Resources.Variation_1)
             End If
             If MyRes = NumericConstants.GetInt(0) Then
                 nsai = NumericConstants.GetInt(0)
@@ -236,7 +236,7 @@ Public Class FRM_LEVEL
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(16), NumericConstants.GetInt(0))
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(17), NumericConstants.GetInt(0))
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(18), NumericConstants.GetInt(1))
-        If AppState.StageCount = NumericConstants.GetInt(0) Then
+        If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
             Me.ItemList.Items(NumericConstants.GetInt(1)) = My.Resources.Section_points
             Me.ItemList.Items(NumericConstants.GetInt(0)) = My.Resources.Piles
             Me.ItemList.Items(NumericConstants.GetInt(3)) = My.Resources.Anchors
@@ -269,26 +269,26 @@ Public Class FRM_LEVEL
                 Case 0
                     Me.HeaderLabel.Text = My.Resources.New_EL_masl
                     Me.Text = My.Resources.Variation_1
-                    If AppState.StageCount = NumericConstants.GetInt(0) Then
+                    If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
                         Me.HeaderLabel.Text = My.Resources.New_head_elevation
                         Me.Text = My.Resources.Variation_in_a_BL
                     End If
                 Case 1
                     Me.HeaderLabel.Text = My.Resources.New_EL_masl
                     Me.Text = My.Resources.Variation_1
-                    If AppState.StageCount = NumericConstants.GetInt(0) Then
+                    If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
                         Me.HeaderLabel.Text = My.Resources.New_Elev
                         Me.Text = My.Resources.Variation_in_a_BL
                     End If
                 Case -1
                     Me.HeaderLabel.Text = My.Resources.New_EL_masl_for_pressure
                     Me.Text = My.Resources.Variation_1
-                    If AppState.StageCount = NumericConstants.GetInt(0) Then
+                    If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
                         Me.HeaderLabel.Text = My.Resources.New_EL_strain
                         Me.Text = My.Resources.Variation_in_a_BL
                     End If
                 Case 2
-                    If AppState.StageCount = NumericConstants.GetInt(0) Then
+                    If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
                         Me.HeaderLabel.Text = My.Resources.New_Ground_elevation
                         Me.Text = My.Resources.Variazione_in_uno_Scavo
                     Else

@@ -204,7 +204,7 @@ Partial Public Class FRM_LoadAlongPile
     End Sub
     Private Sub TXT_F_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TxtFx.Validating, TxtFz.Validating, TxtMx.Validating
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ErrorProv.SetError(sender, ex.Message)

@@ -4,13 +4,13 @@ Partial Public Class FRM_ModSupport
     'Erforderlich für den Windows Form-Designer
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        If AppState.IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim Msg As String = "Support modification is not possible after analysis."
             Msg = Msg & vbCr & vbCr
 
-            Dim Title As String = AppState.AppTitle & " already analyzed"
-            If AppState.StageCount = 0 Then
-                Title = AppState.AppTitle & " already analyzed"
+            Dim Title As String = UnitConversions.AppTitle & " already analyzed"
+            If UnitConversions.StageCount = 0 Then
+                Title = UnitConversions.AppTitle & " already analyzed"
                 Msg = "All support groups are affected after analysis."
                 Msg = Msg & vbCr & vbCr
             End If

@@ -208,7 +208,7 @@ Public Class FRM_PileCriteria
 
     Private Sub TXT_A_Validating(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles ATextBox.Validating
         Try
-            Call AppState.ValidateNumber(a)
+            Call UnitConversions.ValidateNumber(a)
         Catch ex As Exception
             b.Cancel = True
             Me.ErrorProvider.SetError(a, ex.Message)
@@ -223,7 +223,7 @@ Public Class FRM_PileCriteria
 
     Private Sub TXT_bs_Validating(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles BsTextBox.Validating
         Try
-            Call AppState.ValidateNumber(a)
+            Call UnitConversions.ValidateNumber(a)
         Catch ex As Exception
             b.Cancel = True
             Me.ErrorProvider.SetError(a, ex.Message)
@@ -239,7 +239,7 @@ Public Class FRM_PileCriteria
 
     Private Sub TXT_bpl_Validating(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles BpTextBox.Validating
         Try
-            Call AppState.ValidateNumber(a)
+            Call UnitConversions.ValidateNumber(a)
         Catch ex As Exception
             b.Cancel = True
             Me.ErrorProvider.SetError(a, ex.Message)
@@ -255,7 +255,7 @@ Public Class FRM_PileCriteria
 
     Private Sub TXT_mEL_Validating(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles ElTextBox.Validating
         Try
-            Call AppState.ValidateNumber(a)
+            Call UnitConversions.ValidateNumber(a)
         Catch ex As Exception
             b.Cancel = True
             Me.ErrorProvider.SetError(a, ex.Message)
@@ -282,7 +282,7 @@ Public Class FRM_PileCriteria
 
     Private Sub TXT_maxnetsettlement_Validating(ByVal a As System.Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles MaxNetTextBox.Validating
         Try
-            Call AppState.ValidatePositiveNumber(a)
+            Call UnitConversions.ValidatePositiveNumber(a)
         Catch ex As Exception
             b.Cancel = True
             Me.ErrorProvider.SetError(a, ex.Message)

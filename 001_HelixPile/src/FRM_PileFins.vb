@@ -147,7 +147,7 @@ Public Class FRM_PileFins
     Private Sub TXT_Dp_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles DiameterTextBox.Validating
 
         Try
-            AppState.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim i As Integer = FinListBox.SelectedIndex
             If i < 0 Then Exit Sub
             L.Item(i).Diameter = DiameterTextBox.Text
@@ -160,7 +160,7 @@ Public Class FRM_PileFins
     Private Sub TXT_Tp_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ThicknessTextBox.Validating
 
         Try
-            AppState.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim i As Integer = FinListBox.SelectedIndex
             If i < 0 Then Exit Sub
             L.Item(i).WebThickness = ThicknessTextBox.Text
@@ -173,7 +173,7 @@ Public Class FRM_PileFins
     Private Sub TXT_L_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles LengthTextBox.Validating
 
         Try
-            AppState.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim i As Integer = FinListBox.SelectedIndex
             If i < 0 Then Exit Sub
             L.Item(i).Length = LengthTextBox.Text
@@ -309,7 +309,7 @@ Public Class FRM_PileFins
     Private Sub TXT_Bf_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles WidthTextBox.Validating
 
         Try
-            AppState.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim i As Integer = FinListBox.SelectedIndex
             If i < 0 Then Exit Sub
             L.Item(i).FlangeWidth = WidthTextBox.Text

@@ -300,7 +300,7 @@ Partial Public Class FRM_SeismicNew
 #Region "Seismic Input Form Validation"
     Private Sub TXT_EQ_RU_Validating(a As Object, b As CancelEventArgs) Handles EqRuBox.Validating
         Try
-            AppState.ValidateNumber(EqRuBox, 0, 1, "General Validation Pore Pressure Failed")
+            UnitConversions.ValidateNumber(EqRuBox, 0, 1, "General Validation Pore Pressure Failed")
 
         Catch ex As Exception
             ' Cancel the event.

@@ -7,11 +7,11 @@ Partial Public Class FRM_SeismicNew
         Dim minValue As Double = NumericConstants.GetDouble(8)
         Dim maxValue As Double = NumericConstants.GetDouble(88)
         Try
-            AppState.ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             Dim value As Double = CDbl(CallByName(sender, StringResources.Decode("", 59786), CallType.Get))
             If value < minValue Or value > maxValue Then
                 Dim message As String = StringResources.Decode("", 61308) & minValue & StringResources.Decode("", 62955) & maxValue & StringResources.Decode("", 58167)
-                MsgBox(message, CType(NumericConstants.GetInt(1), MsgBoxStyle), AppState.AppTitle & StringResources.Decode("", 57651))
+                MsgBox(message, CType(NumericConstants.GetInt(1), MsgBoxStyle), UnitConversions.AppTitle & StringResources.Decode("", 57651))
                 Throw New Exception(message)
             End If
         Catch ex As Exception

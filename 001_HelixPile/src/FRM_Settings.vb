@@ -95,7 +95,7 @@ Public Class FRM_Settings
 	End Sub
 
 	Private Sub UpdateMyForm(ByRef form As FRM_Settings, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef unitIndex As Integer)
-		CompanyTextBox.Text = AppState.CompanyName
+		CompanyTextBox.Text = UnitConversions.CompanyName
 		EngineerTextBox.Text = AppState.EngineerName
 		If info.UnitSystem = NumericConstants.GetInt(0) Then
 			form.UnitRadioZero.Checked = NumericConstants.GetInt(0) <> 0
@@ -125,8 +125,8 @@ Public Class FRM_Settings
 		FontFamilyTextBox.Text = AppState.CommonFont.FontFamily.Name.ToString
 		FontSizeCombo.Text = AppState.CommonFont.Size.ToString
 		HeadingFontSizeCombo.Text = AppState.HeadingFont.Size.ToString
-		TitleFontSizeCombo.Text = AppState.TitleFont.Size.ToString
-		BoldToggle.Pressed = AppState.TitleFont.Bold
+		TitleFontSizeCombo.Text = UnitConversions.TitleFont.Size.ToString
+		BoldToggle.Pressed = UnitConversions.TitleFont.Bold
 		Dim index, layerIndex As Integer
 		Dim showRight, showLeft As Boolean
 		Dim leftType, rightType As Integer
@@ -204,7 +204,7 @@ Public Class FRM_Settings
 			EngineerTextBox.Text = StringResources.Decode("", 62032)
 		End If
 		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
-		AppState.CompanyName = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
+		UnitConversions.CompanyName = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
 		AppState.EngineerName = EngineerTextBox.Text
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
 		If UnitRadioZero.Checked Then
@@ -275,21 +275,21 @@ Public Class FRM_Settings
 			Loop
 			FileClose(NumericConstants.GetInt(45))
 			lastIndex = content.Length - NumericConstants.GetInt(0)
-			CompanyTextBox.Text = AppState.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
+			CompanyTextBox.Text = UnitConversions.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
 			value = CompanyTextBox.Text
 			position = position + value.Length + NumericConstants.GetInt(3)
-			EngineerTextBox.Text = AppState.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
+			EngineerTextBox.Text = UnitConversions.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
 			value = EngineerTextBox.Text
 			position = position + value.Length + NumericConstants.GetInt(3)
-			value = AppState.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
+			value = UnitConversions.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
 			OptionsListBox.SelectedIndex = CInt(CDbl(value) - NumericConstants.GetDouble(9))
 			position = position + value.Length + NumericConstants.GetInt(3)
-			value = AppState.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
+			value = UnitConversions.GetTextToChar(content, position, lastIndex, StringResources.Decode("", 57555), NumericConstants.GetInt(0) <> 0)
 			unitValue = CInt(value)
 			position = position + value.Length + NumericConstants.GetInt(3)
 		Catch ex As Exception
 			MessageBox.Show(ex.ToString)
-			CompanyTextBox.Text = AppState.CompanyName
+			CompanyTextBox.Text = UnitConversions.CompanyName
 			EngineerTextBox.Text = AppState.EngineerName
 			OptionsListBox.SelectedIndex = CInt(value)
 			UpdateMyForm(Me, CountryLookup.Project3D.GeneralInfo, SizeStandard)

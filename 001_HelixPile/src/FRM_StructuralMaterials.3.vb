@@ -19,7 +19,7 @@ Partial Public Class FRM_StructuralMaterials
 
         'Set directories for steel standard database 
         Try
-            SteelWorldDir = AppState.ProjectFolder + StringResources.Decode("", 61146)
+            SteelWorldDir = UnitConversions.ProjectFolder + StringResources.Decode("", 61146)
             _databasePath = SteelWorldDir + StringResources.Decode("", 57765)
 
             'Read steel names database 

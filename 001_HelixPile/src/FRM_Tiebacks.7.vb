@@ -12,7 +12,7 @@ Partial Public Class FRM_Tiebacks
                 Dim tempFy As Double = sender.Text
                 _tiebacks(GroupIndex).YieldStrength = tempFy
 
-                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
                 _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                 FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
@@ -27,16 +27,16 @@ Partial Public Class FRM_Tiebacks
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
-        If AppState.IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim result As Integer
-            If AppState.StageCount = 1 Then
+            If UnitConversions.StageCount = 1 Then
                 Dim Message As String = "" & ""
                 Beep()
-                result = MsgBox(Message, MsgBoxStyle.OkCancel, AppState.AppTitle & "Warning")
+                result = MsgBox(Message, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & "Warning")
             Else
                 Dim Message As String = "" & ""
                 Beep()
-                result = MsgBox(Message, MsgBoxStyle.OkCancel, AppState.AppTitle & " - Warning")
+                result = MsgBox(Message, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & " - Warning")
             End If
 
             If result = MsgBoxResult.Ok Then
@@ -105,7 +105,7 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
                     _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
                     _tiebacks(GroupIndex).Tieback_SetSxxZxxIxx(CountryLookup.GeneralInfo)
                     IxxTextBox.Text = CStr(_tiebacks(GroupIndex).Ixx)
@@ -207,7 +207,7 @@ Partial Public Class FRM_Tiebacks
                 Try
                     DstrandCombo.Text = CStr(_tiebacks(GroupIndex).Dstrand)
                     AfreeTextBox.Text = CStr(_tiebacks(GroupIndex).Afree)
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
                     _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
@@ -320,7 +320,7 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
                     _tiebacks(pileNr).Fall = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(pileNr).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(pileNr).Fmax)

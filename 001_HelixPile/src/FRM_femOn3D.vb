@@ -70,9 +70,9 @@ Public Class FRM_femOn3D
         Arial14.load14Font()
         Dim folderpath As String = ""
         If AppState.IsPadEnabled = True Then
-            folderpath = AppState.ProjectFolder + "/GlyphicsIDB"
+            folderpath = UnitConversions.ProjectFolder + "/GlyphicsIDB"
         Else
-            folderpath = FileUtilities.GetDeepEXDocumentsFolder() + "\" + AppState.FileNameZ + "\GlyphicsDB"
+            folderpath = FileUtilities.GetDeepEXDocumentsFolder() + "\" + UnitConversions.FileNameZ + "\GlyphicsDB"
         End If
         GraphicsHelpers2.loadtexture(2, folderpath + "\Alphabet.jpg")
     End Sub

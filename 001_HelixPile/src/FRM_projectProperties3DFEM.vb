@@ -26,7 +26,7 @@ Public Class FRM_projectProperties3DFEM
         YMaxTextBox.Text = FEM3dproperties.Ymax
         MeshDiscretizationCombo.SelectedIndex = FEM3dproperties.FE_MeshDiscritization3D
         UserDefinedMeshCheck.Checked = FEM3dproperties.FE_UserdefinedMesh3D
-        AppState.WriteTextBox(FEM3dproperties.FE_soilmesh3D, Me.SoilMeshTextBox, 1, False)
+        UnitConversions.WriteTextBox(FEM3dproperties.FE_soilmesh3D, Me.SoilMeshTextBox, 1, False)
         Me.UseMinCohesionCheck.Checked = Me.femProperties.UseMinimumCohesion
         Me.MinCohesionTextBox.Text = CStr(Me.femProperties.MinCohesion)
         HardeningSolutionCombo.SelectedIndex = FEM3dproperties.FE_HardeningSoil_Solution

@@ -30,9 +30,9 @@ Partial Public Class FormMainNew
 #End Region
 
     Private Sub Form_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
-        If AppState.ShowExpertOptions Then
+        If UnitConversions.ShowExpertOptions Then
             CachedStageIndex = -1
-            AppState.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
+            UnitConversions.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
         End If
 
         DrawRoutines123()
@@ -49,9 +49,9 @@ Partial Public Class FormMainNew
     End Sub
 
     Private Sub Form_Invalidate(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Invalidated
-        If AppState.ShowExpertOptions Then
+        If UnitConversions.ShowExpertOptions Then
             CachedStageIndex = -1
-            AppState.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
+            UnitConversions.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
         End If
     End Sub
 

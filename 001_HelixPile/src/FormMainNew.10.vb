@@ -99,7 +99,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -113,7 +113,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -124,7 +124,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -135,7 +135,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -147,7 +147,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, activate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-        AppState.IsCalculated = False
+        UnitConversions.IsCalculated = False
         SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -170,7 +170,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-            AppState.IsCalculated = False
+            UnitConversions.IsCalculated = False
             SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
@@ -183,7 +183,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
-            AppState.IsCalculated = False
+            UnitConversions.IsCalculated = False
             SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True

@@ -69,7 +69,7 @@ Partial Public Class FormMainNew
                 If DeepCommandManager.IsActive(StringResources.Decode("", 59009)) Then
 
                     DefaultValue = CommandInput.Text
-                    If AppState.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
+                    If UnitConversions.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
                         Me.CachedStageIndex += 1
                         If Me.CachedStageIndex = 1 Then  '...first click
 
@@ -103,7 +103,7 @@ Partial Public Class FormMainNew
                 ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 59454)) Then
 
                     DefaultValue = CommandInput.Text
-                    If AppState.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
+                    If UnitConversions.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
                         Me.CachedStageIndex += 1
                         If Me.CachedStageIndex = 1 Then  '...first click
 
@@ -214,7 +214,7 @@ Partial Public Class FormMainNew
             InfoStatusBar.Panels.Item(17).Text = Math.Round((CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleX /
                                                   CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleY), 3) & " "
 
-            If Not CBool(AppState.DrawButtonsArePushed()) Then
+            If Not CBool(UnitConversions.DrawButtonsArePushed()) Then
                 InfoStatusBar.Panels.Item(2).Text = ""
             End If
 

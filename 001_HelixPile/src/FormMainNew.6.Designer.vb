@@ -50,10 +50,10 @@ Partial Public Class FormMainNew
         Dim MyLegendStepY As Integer = 373
         Dim AnalysisTitleOnSide As Boolean = False
         Dim ResultsAreShown As Boolean = False
-        Dim SoilCodeFont As Font = AppState.TitleFont
-        Dim GeneralLegendFont As Font = AppState.LabelFont
-        Dim FontTab4 As Font = AppState.ValueFont
-        Dim SideTableFont As Font = AppState.LabelFont
+        Dim SoilCodeFont As Font = UnitConversions.TitleFont
+        Dim GeneralLegendFont As Font = UnitConversions.LabelFont
+        Dim FontTab4 As Font = UnitConversions.ValueFont
+        Dim SideTableFont As Font = UnitConversions.LabelFont
         Dim UsePrintPageSetup As Boolean = False
 
         'First check if this section is linked to another design section, and adjust global variables accordingly
@@ -98,35 +98,35 @@ Partial Public Class FormMainNew
             End Select
         End If
 
-        If AppState.ShowHingeSymbols = False Then
+        If UnitConversions.ShowHingeSymbols = False Then
 
             If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) Then
                 DrawLegendsOnSide = True
             End If
             If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
-                If AppState.MemberFlags(23) Then
+                If UnitConversions.MemberFlags(23) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(22) Then
+                If UnitConversions.MemberFlags(22) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(27) Then
+                If UnitConversions.MemberFlags(27) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(28) Then
+                If UnitConversions.MemberFlags(28) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(26) Then
+                If UnitConversions.MemberFlags(26) Then
                     AnalysisTitleOnSide = True
                 End If
             End If
             If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 ResultLegendsOnSide = False
-                If AppState.MemberFlags(71) Then
+                If UnitConversions.MemberFlags(71) Then
                     ResultLegendsOnSide = True
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+                If UnitConversions.ShowCentroids Or ResultLegendsOnSide Or UnitConversions.ShowAnnotations Or UnitConversions.ShowDimensionLines Then
                     AnalysisTitleOnSide = True
                 End If
             End If
@@ -134,29 +134,29 @@ Partial Public Class FormMainNew
         Else
             MyWidthAvailable = MyWidth - MySoilLayerLegendWidth - 37
             If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
-                If AppState.MemberFlags(23) Then
+                If UnitConversions.MemberFlags(23) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(22) Then
+                If UnitConversions.MemberFlags(22) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(27) Then
+                If UnitConversions.MemberFlags(27) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(28) Then
+                If UnitConversions.MemberFlags(28) Then
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.MemberFlags(26) Then
+                If UnitConversions.MemberFlags(26) Then
                     AnalysisTitleOnSide = True
                 End If
             End If
             If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 ResultLegendsOnSide = False
-                If AppState.MemberFlags(71) Then
+                If UnitConversions.MemberFlags(71) Then
                     ResultLegendsOnSide = True
                     AnalysisTitleOnSide = True
                 End If
-                If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+                If UnitConversions.ShowCentroids Or ResultLegendsOnSide Or UnitConversions.ShowAnnotations Or UnitConversions.ShowDimensionLines Then
                     AnalysisTitleOnSide = True
                 End If
             End If
@@ -172,12 +172,12 @@ Partial Public Class FormMainNew
             Dim fontSize As Double = (MyHeight - Me.HitColumn - SectionTabs.Height - InfoStatusBar.Height) / nLegendLines
             fontSize = Int(fontSize)
             fontSize = Math.Max(fontSize, 7)
-            SideTableFont = New Font(AppState.LabelFont.FontFamily, CSng(fontSize), FontStyle.Regular, GraphicsUnit.Pixel)
+            SideTableFont = New Font(UnitConversions.LabelFont.FontFamily, CSng(fontSize), FontStyle.Regular, GraphicsUnit.Pixel)
         End If
 
         If DrawLegendsOnSide Then
             MyWidthAvailable = MyWidth - MySoilLayerLegendWidth - 42
-            If AppState.ShowHingeSymbols Then
+            If UnitConversions.ShowHingeSymbols Then
                 MySoilLayerLegendY = MyGWlegendPosition.Y + 307
             Else
                 MySoilLayerLegendY = Me.HitColumn
@@ -202,24 +202,24 @@ Partial Public Class FormMainNew
 
 
         GraphDrawing2.SetDrawingScales(CountryLookup.Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn)
-        If AppState.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, CountryLookup.Project3D.DesignSections(nSection).GroundProfile, CountryLookup.Project3D.GeneralInfo, AppState.DefaultSpacing)
-        Me.DetectionScaleX = AppState.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, False, True)
-        Me._marginTop = AppState.DeterminePlateLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile)
-        Me.DetectionScale = AppState.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, True, False)
+        If UnitConversions.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, CountryLookup.Project3D.DesignSections(nSection).GroundProfile, CountryLookup.Project3D.GeneralInfo, UnitConversions.DefaultSpacing)
+        Me.DetectionScaleX = UnitConversions.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, False, True)
+        Me._marginTop = UnitConversions.DeterminePlateLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile)
+        Me.DetectionScale = UnitConversions.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, True, False)
         Me.DetectionScale *= 68 * 0.75
 
         Dim dsProj As GraphDrawing2.GraphSettings, dsData As ProjectInfoHelper.ProjectInfo2
         dsProj = CountryLookup.Project3D.DesignSections(nSection).GroundProfile
         dsData = CountryLookup.Project3D.DesignSections(nSection).Geometry
-        If AppState.ResultAxesDisplayed(CountryLookup.Project3D.DesignSections(nSection), iStage, AppState.MemberFlags) Then
+        If UnitConversions.ResultAxesDisplayed(CountryLookup.Project3D.DesignSections(nSection), iStage, UnitConversions.MemberFlags) Then
             Me.DetectionScaleX /= 43
             Me.DetectionScale /= 43
         End If
 
-        ResultsAreShown = SummaryTableBuilder.ResultsAreShown(CountryLookup.Project3D.DesignSections(nSection), iStage, AppState.MemberFlags)
-        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And AppState.ShowGridNumbers Then
+        ResultsAreShown = SummaryTableBuilder.ResultsAreShown(CountryLookup.Project3D.DesignSections(nSection), iStage, UnitConversions.MemberFlags)
+        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And UnitConversions.ShowGridNumbers Then
             LegendsOnSide = ResultsAreShown
-            MyLegendStartY = CInt(AppState.CutoffDepth)
+            MyLegendStartY = CInt(UnitConversions.CutoffDepth)
             MyLoadLegendY = Math.Max(MyLegendStartY - 71, 0)
         End If
 
@@ -228,10 +228,10 @@ Partial Public Class FormMainNew
         Dim ListAllItems As Boolean = False
 
         Try
-            If Not (AppState.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+            If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
 
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
 
             End If
         Catch ex As Exception
@@ -254,16 +254,16 @@ Partial Public Class FormMainNew
         Try
             If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
                 SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, CountryLookup.Project3D.DesignSections(nSectionD), Me.HitIndex, Me.HitColumn, LegendsOnSide, MyLegendStartY)
-                SummaryTableBuilder.DrawCustomLayerLines(g, CountryLookup.Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, AppState.TitleFont)
+                SummaryTableBuilder.DrawCustomLayerLines(g, CountryLookup.Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, UnitConversions.TitleFont)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If Not (AppState.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+            If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
 
             End If
         Catch ex As Exception
@@ -272,7 +272,7 @@ Partial Public Class FormMainNew
 
         'draw cpt
         Try
-            If CountryLookup.Project3D.DesignSections(AppState.SelectedLoadCase).CPTindex >= 0 Then
+            If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CPTindex >= 0 Then
                 Dim CPTrqdPosition As Integer = 0
                 Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                 If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
@@ -281,17 +281,17 @@ Partial Public Class FormMainNew
                     CPTrqdPosition += 379
                 End If
 
-                If AppState.MemberFlags(260) Then
+                If UnitConversions.MemberFlags(260) Then
                     CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
-                If AppState.MemberFlags(173) Then
+                If UnitConversions.MemberFlags(173) Then
                     CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
-                If AppState.MemberFlags(261) Then
+                If UnitConversions.MemberFlags(261) Then
                     CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                 End If
 
@@ -303,7 +303,7 @@ Partial Public Class FormMainNew
 
         'Draw SPT
         Try
-            If AppState.MemberFlags(80) Or AppState.HasUnsavedChanges Then
+            If UnitConversions.MemberFlags(80) Or UnitConversions.HasUnsavedChanges Then
 
                 Dim DrawSPT As Boolean = False
                 'Determine if any options was selected which requires the soil SPT table
@@ -323,7 +323,7 @@ Partial Public Class FormMainNew
                 If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
                     DrawSPT = True
                 End If
-                If DrawSPT = True Or AppState.HasUnsavedChanges Then
+                If DrawSPT = True Or UnitConversions.HasUnsavedChanges Then
                     If CountryLookup.Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
                         Dim SPTrqdPosition As Integer = 0
                         Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
@@ -349,7 +349,7 @@ Partial Public Class FormMainNew
 
 
         'draw groundwater grid data
-        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated AndAlso (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And AppState.MemberFlags(25)) Then
+        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated AndAlso (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And UnitConversions.MemberFlags(25)) Then
             Try
                 FlowBoundaryHelpers.DrawGroundWaterGrid(g, CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.HitIndex, Me.HitColumn)
             Catch ex As Exception
@@ -407,13 +407,13 @@ Partial Public Class FormMainNew
             DrawLegendsOnSide = False
             ResultLegendsOnSide = False
 
-            If AppState.MemberFlags(71) Then
+            If UnitConversions.MemberFlags(71) Then
                 If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
                     MyDSsectionIndex = nSection
                     DrawLegendsOnSide = True
                     ResultLegendsOnSide = True
-                    If AppState.IsMetric Then WhichStageToDrawU = 1
-                    If AppState.IsSolving Then WhichStageToDrawU = 2
+                    If UnitConversions.IsMetric Then WhichStageToDrawU = 1
+                    If UnitConversions.IsSolving Then WhichStageToDrawU = 2
                 End If
             End If
 
@@ -429,7 +429,7 @@ Partial Public Class FormMainNew
 
         End Try
 
-        If AppState.ShowCentroids Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+        If UnitConversions.ShowCentroids Or UnitConversions.ShowAnnotations Or UnitConversions.ShowDimensionLines Then
             If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
                 MyDSsectionIndex = nSection
             End If
@@ -456,14 +456,14 @@ Partial Public Class FormMainNew
             Dim LateralAnalysisResultWidth As Integer = 0
 
             Try
-                CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).SetGraphPositionsFromRight(CountryLookup.Project3D.DesignSections(MyDSsectionIndex), dsProj, LateralAnalysisResultX, LateralAnalysisResultWidth, AppState.MemberFlags)
+                CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).SetGraphPositionsFromRight(CountryLookup.Project3D.DesignSections(MyDSsectionIndex), dsProj, LateralAnalysisResultX, LateralAnalysisResultWidth, UnitConversions.MemberFlags)
             Catch ex As Exception
 
             End Try
 
             'Draw DepthCap graph
             Try
-                If AppState.MemberFlags(74) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated Then
+                If UnitConversions.MemberFlags(74) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated Then
                     If CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then
                         'axial transfer
                         LateralAnalysisResultMyWidth = 290
@@ -477,9 +477,9 @@ Partial Public Class FormMainNew
 
             'draw torque graph
             Try
-                If AppState.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
+                If UnitConversions.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
                     Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
-                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), AppState.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), UnitConversions.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
                 End If
             Catch ex As Exception
 
@@ -487,7 +487,7 @@ Partial Public Class FormMainNew
 
             'settlements
             Try
-                If AppState.MemberFlags(70) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
+                If UnitConversions.MemberFlags(70) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
 
                     CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
                 End If
@@ -501,12 +501,12 @@ Partial Public Class FormMainNew
                 Try
 
 
-                    If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+                    If UnitConversions.ShowCentroids Or ResultLegendsOnSide Or UnitConversions.ShowAnnotations Or UnitConversions.ShowDimensionLines Then
 
                         MyDegOfUnitySummary = ("Design Summary")
-                        If AppState.ShowCentroids Then MyDegOfUnitySummary = ("Latest Analysis")
-                        If AppState.ShowAnnotations Then MyDegOfUnitySummary = ("DCR Analysis")
-                        If AppState.ShowDimensionLines Then MyDegOfUnitySummary = ("ASD Factor of Saftey")
+                        If UnitConversions.ShowCentroids Then MyDegOfUnitySummary = ("Latest Analysis")
+                        If UnitConversions.ShowAnnotations Then MyDegOfUnitySummary = ("DCR Analysis")
+                        If UnitConversions.ShowDimensionLines Then MyDegOfUnitySummary = ("ASD Factor of Saftey")
                         FlowBoundaryHelpers.DrawShadeMeasureWithInterColorUpperLimit1(g, MyGWlegendPosition.X, MyGWlegendPosition.Y, 26, 1083, CountryLookup.Project3D.DesignSections(nSection).MaxDemand, MyDegOfUnitySummary, 5, SoilCodeFont)
 
                         If Not DrawPrintBorder Then
@@ -528,7 +528,7 @@ Partial Public Class FormMainNew
             Try
                 If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
 
-                    CountryLookup.Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, CountryLookup.Project3D.DesignSections(nSection).Anchors3(0), AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, CountryLookup.Project3D.DesignSections(nSection).Anchors3(0), UnitConversions.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
                 End If
             Catch ex As Exception
@@ -540,7 +540,7 @@ Partial Public Class FormMainNew
         If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 1 Then
             Dim dLineLoadDrawingScaleForCaps As Double = MyStartX
             Dim dLineLoadDrawingScaleForCaps2 As Double = myendx
-            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, CountryLookup.Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, UnitConversions.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, CountryLookup.Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
             If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 Try
@@ -550,7 +550,7 @@ Partial Public Class FormMainNew
                     If CountryLookup.Project3D.DesignSections(nSection).Footings.Count > 0 Then DrawingLegendWidth = Math.Max(DrawingLegendWidth, 22 * CountryLookup.Project3D.DesignSections(nSection).Footings(0).Thickness)
                     Dim ColorLegendPositionX As Double = 0
                     Dim ColorLegendPositionY As Double = 0
-                    Dim caplegendwidth As Double = CountryLookup.Project3D.DesignSections(nSection).ReturnResultDrawScalePileCaps(AppState.ActiveLayer, DrawingLegendWidth, ColorLegendPositionX, ColorLegendPositionY)
+                    Dim caplegendwidth As Double = CountryLookup.Project3D.DesignSections(nSection).ReturnResultDrawScalePileCaps(UnitConversions.ActiveLayer, DrawingLegendWidth, ColorLegendPositionX, ColorLegendPositionY)
                     Dim ColorLegendIntervalY As Double = 40 * (dLineLoadDrawingScaleForCaps + dLineLoadDrawingScaleForCaps2)
 
                     Dim dActLegendPosY As Integer
@@ -558,8 +558,8 @@ Partial Public Class FormMainNew
 
                     For Each F As FootingModule.Footing In CountryLookup.Project3D.DesignSections(nSection).Footings
                         dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation - F.Thickness / 22) * dsProj.YScale
-                        If AppState.ActiveLayer = 19 Then dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
-                        F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.HitIndex, Me.HitColumn, dsProj, AppState.ShowMeshLines, AppState.ActiveLayer, caplegendwidth, dActLegendPosY)
+                        If UnitConversions.ActiveLayer = 19 Then dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
+                        F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.HitIndex, Me.HitColumn, dsProj, UnitConversions.ShowMeshLines, UnitConversions.ActiveLayer, caplegendwidth, dActLegendPosY)
 
                     Next
 
@@ -578,7 +578,7 @@ Partial Public Class FormMainNew
 
         'draw the legend for the general assumption table
         Try
-            If AppState.ShowHingeSymbols = True Then
+            If UnitConversions.ShowHingeSymbols = True Then
                 SummaryTableBuilder.Draw_GeneralAssumptionTableOnSide(g, iStage, CountryLookup.Project3D.DesignSections(nSection), MySoilLayerLegendPosition.X, MySoilLayerLegendY, MySoilLayerLegendWidth, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow)
             End If
         Catch ex As Exception
@@ -617,7 +617,7 @@ Partial Public Class FormMainNew
         Try
             If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
 
-                If AppState.HasUnsavedChanges AndAlso Not (CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And AppState.ShowProgress) Then
+                If UnitConversions.HasUnsavedChanges AndAlso Not (CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And UnitConversions.ShowProgress) Then
                     Dim CustomSoilLineTableX = Me.HitIndex + 42
                     Dim CustomSoilLineTableY = Me.HitColumn + 21
                     Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
@@ -633,7 +633,7 @@ Partial Public Class FormMainNew
 
                 End If
             Else
-                If AppState.HasUnsavedChanges And Not (CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
+                If UnitConversions.HasUnsavedChanges And Not (CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
                     Dim CustomSoilLineTableX = Me.HitIndex + 45
                     Dim CustomSoilLineTableY = Me.HitColumn + 21
                     Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
@@ -658,7 +658,7 @@ Partial Public Class FormMainNew
 
 
         'draw the graph axes
-        If AppState.HasChanges Then
+        If UnitConversions.HasChanges Then
             Try
 
                 GraphDrawing2.DrawGraphAxes(g, Me.HitIndex, Me.HitColumn, dsProj, GeneralLegendFont, GeneralLegendFont)
@@ -682,16 +682,16 @@ Partial Public Class FormMainNew
         End Try
 
         'draw comment about demo mode
-        If ResultsAreShown Then AppState.DrawGeneralDemoModeNote(g, dsProj, Me.HitIndex, Me.HitColumn, dsData)
+        If ResultsAreShown Then UnitConversions.DrawGeneralDemoModeNote(g, dsProj, Me.HitIndex, Me.HitColumn, dsData)
 
         'draw result legends
         Try
-            If AppState.ShowWeldMarks Then
+            If UnitConversions.ShowWeldMarks Then
                 If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).IsCalculated) Then
                     Dim DSSnapLegendListAllPermAnchors As Boolean = ListAllItems
                     Dim DSSnapLegendOnSide_TempTable As Integer = 0
-                    If AppState.MemberFlags(74) And AppState.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.HitIndex
-                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, AppState.MemberFlags, AppState.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, CountryLookup.Project3D.DesignSections(nSection))
+                    If UnitConversions.MemberFlags(74) And UnitConversions.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.HitIndex
+                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, UnitConversions.MemberFlags, UnitConversions.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, CountryLookup.Project3D.DesignSections(nSection))
                 End If
             End If
         Catch ex As Exception
@@ -701,8 +701,8 @@ Partial Public Class FormMainNew
 
 
         Try
-            If DeepCommandManager.IsActive("57774") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+            If DeepCommandManager.IsActive("57774") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -710,8 +710,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("58633") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+            If DeepCommandManager.IsActive("58633") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -719,8 +719,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("57580") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
+            If DeepCommandManager.IsActive("57580") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
             End If
         Catch ex As Exception
@@ -728,8 +728,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("62576") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
+            If DeepCommandManager.IsActive("62576") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
             End If
         Catch ex As Exception
@@ -737,8 +737,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("63196") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+            If DeepCommandManager.IsActive("63196") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -746,8 +746,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("63687") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
+            If DeepCommandManager.IsActive("63687") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -755,8 +755,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("59834") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
+            If DeepCommandManager.IsActive("59834") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
             End If
         Catch ex As Exception
@@ -764,8 +764,8 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            If DeepCommandManager.IsActive("61647") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
+            If DeepCommandManager.IsActive("61647") And Me.CachedStageIndex > 0 And UnitConversions.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
             End If
         Catch ex As Exception

@@ -40,7 +40,7 @@ Partial Public Class LayerData
                 LayerGrid2(3, k - 1).Value = L.Layers.Item(k).Ko
                 LayerGrid2.Rows(k - 1).Cells(3).Style.BackColor = Color.LightGray
 
-                If AppState.StageCount = 1 Then
+                If UnitConversions.StageCount = 1 Then
                     LayerGrid2(15, k - 1).Value = ChrW(&HF45A)
                 Else
                     LayerGrid2(15, k - 1).Value = ChrW(&HF358)
@@ -318,7 +318,7 @@ Partial Public Class LayerData
         Try
             ActiveBoring = BoringListBox.SelectedIndex + 1
             If _boringList.Count - 1 > 1 Then
-                Dim ExitANS As Integer = MsgBox(Msg, vbYesNoCancel, AppState.AppTitle & My.Resources.RemoveBoring)
+                Dim ExitANS As Integer = MsgBox(Msg, vbYesNoCancel, UnitConversions.AppTitle & My.Resources.RemoveBoring)
                 If ExitANS = vbYes Then
                     _boringList.RemoveAt(ActiveBoring)
                     fbe = Math.Max(0, Math.Min(ActiveBoring - 1, _boringList.Count - 1))
@@ -346,7 +346,7 @@ Partial Public Class LayerData
             ActiveBoring = BoringListBox.SelectedIndex + 1
             ActiveLayer = LayerGrid2.CurrentRow.Index + 1
             ActiveSoil = _boringList(ActiveBoring).Layers(ActiveLayer).SoilTypeIndex
-            Call (New SoilData(AppState.SelectedLoadCase, ActiveSoil, True)).ShowDialog()
+            Call (New SoilData(UnitConversions.SelectedLoadCase, ActiveSoil, True)).ShowDialog()
 
         Catch ex As Exception
 
@@ -401,7 +401,7 @@ Partial Public Class LayerData
                 ActiveBoring = BoringListBox.SelectedIndex + 1
                 ActiveLayer = LayerGrid2.CurrentRow.Index + 1
                 ActiveSoil = _boringList(ActiveBoring).Layers(ActiveLayer).SoilTypeIndex
-                Call (New SoilData(AppState.SelectedLoadCase, ActiveSoil, True)).ShowDialog()
+                Call (New SoilData(UnitConversions.SelectedLoadCase, ActiveSoil, True)).ShowDialog()
                 Try
                     ProfileColumn.Items.Clear()
                     For k As Integer = 1 To CountryLookup.Project3D.Soils.Count - 1
@@ -448,7 +448,7 @@ Partial Public Class LayerData
         If CountryLookup.Project3D.SPTs IsNot Nothing Then
             SPTindex = SptCombo.SelectedIndex - 1
         End If
-        If (New FRM_SPT(AppState.SelectedLoadCase, SPTindex)).GetValues = True Then
+        If (New FRM_SPT(UnitConversions.SelectedLoadCase, SPTindex)).GetValues = True Then
             UpdateSPTrecs(CountryLookup.Project3D.SPTs, SptCombo)
             If (SPTindex < 0) And (CountryLookup.Project3D.SPTs.Count - 1 < 0) = False Then
                 SptCombo.SelectedIndex = 1

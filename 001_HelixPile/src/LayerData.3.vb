@@ -11,7 +11,7 @@ Partial Public Class LayerData
         Try
             Call GetLayerSections(1)
         Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle & StringResources.Decode("", 60022))
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & StringResources.Decode("", 60022))
         End Try
 
         If Reload Then
@@ -21,7 +21,7 @@ Partial Public Class LayerData
 
                 If CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex <> Me.BoringListBox.SelectedIndex + 1 AndAlso SummaryTableBuilder.CheckDSisParent(CountryLookup.Project3D.DesignSections, _designSectionIndex) Then
 
-                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & CountryLookup.Project3D.DesignSections(_designSectionIndex).Name & "  =" & CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
+                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & CountryLookup.Project3D.DesignSections(_designSectionIndex).Name & "  =" & CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, UnitConversions.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
                         CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex = Me.BoringListBox.SelectedIndex + 1
                     End If
                 End If
@@ -42,7 +42,7 @@ Partial Public Class LayerData
 
             End Try
             Try
-                If (CountryLookup.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(CountryLookup.Project3D.Borings) Or CountryLookup.Project3D.DesignSections(RP).RecommendApplyFEMko(CountryLookup.Project3D.Borings)) AndAlso (CountryLookup.Project3D.DesignSections(_designSectionIndex).UseFE Or CountryLookup.Project3D.DesignSections(RP).UseFE) AndAlso Not CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
+                If (CountryLookup.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(CountryLookup.Project3D.Borings) Or CountryLookup.Project3D.DesignSections(RP).RecommendApplyFEMko(CountryLookup.Project3D.Borings)) AndAlso (CountryLookup.Project3D.DesignSections(_designSectionIndex).UseFE Or CountryLookup.Project3D.DesignSections(RP).UseFE) AndAlso Not CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, UnitConversions.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
                     CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions = True
                 End If
             Catch ex As Exception
@@ -81,7 +81,7 @@ Partial Public Class LayerData
                 Next i
 
                 If SS <> "" Then
-                    MsgBox(SS, MsgBoxStyle.OkOnly, AppState.AppTitle & StringResources.Decode("", 59947))
+                    MsgBox(SS, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & StringResources.Decode("", 59947))
                 End If
             Catch ex As Exception
 

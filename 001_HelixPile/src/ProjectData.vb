@@ -29,11 +29,11 @@ Public Class ProjectData
 #Region " Project Data Form Methods "
 
     Private Sub BTNok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
-        If AppState.IsCalculated Then
-            If AppState.StageCount = NumericConstants.GetInt(0) Then
-                If MessageBox.Show(StringResources.Decode("", 63557) + StringResources.Decode("", 61721), AppState.AppTitle + StringResources.Decode("", 60318), CType(NumericConstants.GetInt(0), MessageBoxButtons), CType(NumericConstants.GetInt(77), MessageBoxIcon)) = NumericConstants.GetInt(0) Then
+        If UnitConversions.IsCalculated Then
+            If UnitConversions.StageCount = NumericConstants.GetInt(0) Then
+                If MessageBox.Show(StringResources.Decode("", 63557) + StringResources.Decode("", 61721), UnitConversions.AppTitle + StringResources.Decode("", 60318), CType(NumericConstants.GetInt(0), MessageBoxButtons), CType(NumericConstants.GetInt(77), MessageBoxIcon)) = NumericConstants.GetInt(0) Then
                     DataAccepted = NumericConstants.GetInt(0) <> 0
-                    AppState.IsCalculated = NumericConstants.GetInt(1) <> 0
+                    UnitConversions.IsCalculated = NumericConstants.GetInt(1) <> 0
                     SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
                 Else
                     DataAccepted = NumericConstants.GetInt(1) <> 0
@@ -41,7 +41,7 @@ Public Class ProjectData
             Else
                 If MessageBox.Show(StringResources.Decode("", 63320) + StringResources.Decode("", 57907), StringResources.Decode("", 63128), CType(NumericConstants.GetInt(0), MessageBoxButtons), CType(NumericConstants.GetInt(77), MessageBoxIcon)) = NumericConstants.GetInt(0) Then
                     DataAccepted = NumericConstants.GetInt(0) <> 0
-                    AppState.IsCalculated = NumericConstants.GetInt(1) <> 0
+                    UnitConversions.IsCalculated = NumericConstants.GetInt(1) <> 0
                     SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
                 Else
                     DataAccepted = NumericConstants.GetInt(1) <> 0

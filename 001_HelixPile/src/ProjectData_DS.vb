@@ -142,9 +142,9 @@ Public Class ProjectData_DS
 
     Private Sub BTNok_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
 
-        If AppState.IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim iRet As Integer
-            If AppState.StageCount = 1 Then
+            If UnitConversions.StageCount = 1 Then
                 iRet = MsgBox("警告 : 更改当前数据会导致设计剖面重新计算需要一段时间，是否继续进行?", MsgBoxStyle.OkCancel, "重新计算警告")
             Else
                 iRet = MsgBox("警告:更改当前数据会导致设计剖面重新计算需要一段时间，是否继续？", MsgBoxStyle.OkCancel, "重新计算警告")
@@ -153,7 +153,7 @@ Public Class ProjectData_DS
             If iRet = MsgBoxResult.Ok Then
                 'accept = False means that all the data on the screen should be rejected
                 bAccept = False
-                AppState.IsCalculated = False
+                UnitConversions.IsCalculated = False
                 'the next two line set the calculations to be dome
                 SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(iSelect).Stages, 0, True)
 
