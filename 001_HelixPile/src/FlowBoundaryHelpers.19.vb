@@ -7,7 +7,7 @@ Partial Friend Module FlowBoundaryHelpers
         '--------------------------------------------------------------
         Dim ZU, ZD, XD As Double
         '------------------------------------------------------------------------------------------
-        ZU = NCL_U.SurfaceLevel
+        ZU = NCL_U.Z
         ' ZU, ZD and XD are the three heads applied below: ZU up to the U/S wall, ZD between the
         ' walls and XD beyond the D/S wall. ZU and ZD come from NCL_U, XD from NCL_D.
         ZD = NCL_U.AlternateLevel
@@ -374,8 +374,8 @@ donegwt:
             ' elements at or above MaxV are overwritten with Gap * unit weight * depth, floored at
             ' the default. For example, Gap = 1, unit weight 9.81, level 10 and EL 8 give 19.62.
             MaxV = Wall_s2w_u.LeftSurface(Wall_s2w_u.LeftSurface.GetUpperBound(0)).Y
-            If NCL_U.SurfaceLevel > MaxV Then
-                GWRootY = NCL_U.SurfaceLevel
+            If NCL_U.Z > MaxV Then
+                GWRootY = NCL_U.Z
                 For cc = 0 To Soils.Walls(0).Wall.Nd()
                     If Soils.Walls(0).Wall.RES.EL(cc) < MaxV Then Exit For
                     Soils.Walls(0).Wall.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).Water.UnitWeight * (GWRootY - Soils.Walls(0).Wall.RES.EL(cc)), BinaryResources.GetDouble(8))
@@ -529,8 +529,8 @@ donegwt:
             Next rr
             MaxV = Wall_s2w_d.LeftSurface(Wall_s2w_d.LeftSurface.GetUpperBound(0)).Y
             ' The hydrostatic cap here divides by steep, as the right-face caps do.
-            If NCL_D.SurfaceLevel > MaxV Then
-                GWRootY = NCL_D.SurfaceLevel
+            If NCL_D.Z > MaxV Then
+                GWRootY = NCL_D.Z
                 For cc = 0 To Soils.Walls(1).Wall.Nd()
                     If Soils.Walls(1).Wall.RES.EL(cc) < MaxV Then Exit For
                     Soils.Walls(1).Wall.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).Water.UnitWeight * (GWRootY - Soils.Walls(1).Wall.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
@@ -594,7 +594,7 @@ donegwt:
             ' exactly at the top keeps its value.
             TopLeft = Wall_s2w_u.LeftSurface(Wall_s2w_u.LeftSurface.GetUpperBound(0)).Y
             TopRight = Wall_s2w_u.RightSurface(0).Y
-            ZU = NCL_U.SurfaceLevel
+            ZU = NCL_U.Z
             ZD = NCL_U.AlternateLevel
             XU = Soils.Walls(0).Wall.RES.x
             XD = Wall_s2w_u.RightSurface(0).X
@@ -616,7 +616,7 @@ donegwt:
                     End If
                 Next
             End If
-            ZU = NCL_D.SurfaceLevel
+            ZU = NCL_D.Z
             ZD = NCL_D.AlternateLevel
             XU = Soils.Walls(1).Wall.RES.x
             XD = Wall_s2w_d.RightSurface(0).X

@@ -15,7 +15,7 @@ Partial Module FlowBoundaryHelpers
                     nsy = nn(j, i).Y
                     ' Nodes at or left of the wall take n.SurfaceLevel as ground level and nodes
                     ' to its right take n.PrimaryValue, so each side gets its own ground line.
-                    If nn(j, i).X <= nc.X Then nSu = n.SurfaceLevel Else nSu = n.PrimaryValue
+                    If nn(j, i).X <= nc.X Then nSu = n.Z Else nSu = n.PrimaryValue
                     nn(j, i).Normal = SurfaceCalculations.SVE(nj.Slabs, nw, nsx, nsy, nSu, 0, na, nb, nc, True, nx, nd, oe, True, oe.UseCustomLineMode, og, True, nj)
                     ' Shear holds Normal minus Cross. For example, Normal 120 and Cross 40 give
                     ' Shear 80 and FS 3.
@@ -74,7 +74,7 @@ Partial Module FlowBoundaryHelpers
                     ' the first wall use n.SurfaceLevel, nodes between the walls use
                     ' n.PrimaryValue, and nodes right of the second wall use n2 with stage na2.
                     If nsx <= oe.Walls(0).MyWall.X Then
-                        nSu = n.SurfaceLevel
+                        nSu = n.Z
                         nn(j, i).Normal = SurfaceCalculations.SVE(nj.Slabs, nw, nsx, nsy, nSu, 0, na, nb, oe.Walls(0).MyWall, True, nx, nd, oe, True, oe.UseCustomLineMode, og, True, nj)
                     ElseIf nsx > oe.Walls(0).MyWall.X And nsx <= oe.Walls(1).MyWall.X = True Then
                         nSu = n.PrimaryValue
@@ -124,7 +124,7 @@ Partial Module FlowBoundaryHelpers
                 For i = 0 To nzzz
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
-                    If nn(j, i).X <= nc.X Then nSu = n.SurfaceLevel Else nSu = n.PrimaryValue
+                    If nn(j, i).X <= nc.X Then nSu = n.Z Else nSu = n.PrimaryValue
 
                     nn(j, i).Normal = SurfaceCalculations.SVE(nj.Slabs, nw, nsx, nsy, nSu, 0, na, nb, nc, True, nx, nd, oe, nh, oe.UseCustomLineMode, og, True, nj)
 

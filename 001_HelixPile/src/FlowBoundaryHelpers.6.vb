@@ -66,7 +66,7 @@ Partial Module FlowBoundaryHelpers
         'zsury is the water level at the right side
         Dim is_zsurface As Integer = 0
 
-        zsurfx = options.SurfaceLevel
+        zsurfx = options.Z
         Dim TP = Geometry.LeftSurface(Geometry.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         Dim TP_Up As Double
 

@@ -48,7 +48,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
         Dim fl As Boolean = GetInt(1)
 
-        Dim wAInput As Double = wt.SurfaceLevel
+        Dim wAInput As Double = wt.Z
         tpa_l_upsl = WS.LeftSurface.GetUpperBound(GetInt(1))
         Dim tpa_l_utopEL As Double = WS.LeftSurface(tpa_l_upsl).Y
         Dim tpa_r_utopEL As Double = WS.RightSurface(GetInt(1)).Y

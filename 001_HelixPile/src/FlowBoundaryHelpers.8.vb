@@ -1,6 +1,6 @@
 Partial Module FlowBoundaryHelpers
     Public Sub Water_Balanced1D(ByVal stage As Integer, ByRef solver As WallAnalysis.WallSolver, ByRef settings As StageListHelpers.StageSettings, ByRef options As AnalysisOptions, ByRef section As SummaryTableBuilder.DesignSection, ByRef log As FileUtilities.LogFile)
-        Dim elevLeft As Double = options.SurfaceLevel
+        Dim elevLeft As Double = options.Z
         Dim elevRight As Double = options.AlternateLevel
         Water_Hydrostatic(stage, solver, settings, options, section, log)
         If Not (If(Not elevLeft <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1) And If(Not elevRight <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1)) Then
@@ -53,7 +53,7 @@ Partial Module FlowBoundaryHelpers
 
         Dim thickness As Double = settings.RightSurface(BinaryResources.GetInt(1)).X - settings.LeftSurface(settings.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
 
-        elevLeft = options.SurfaceLevel
+        elevLeft = options.Z
         elevRight = options.AlternateLevel
         Water_Hydrostatic(stage, solver, settings, options, section, log)
 
@@ -367,10 +367,10 @@ Partial Module FlowBoundaryHelpers
 
             Select Case settings.FloodSettings.WaterElevationMode - BinaryResources.GetInt(0)
                 Case 0
-                    options.SurfaceLevel = swel
+                    options.Z = swel
                     options.AlternateLevel = swel
                 Case 1
-                    options.SurfaceLevel = swel
+                    options.Z = swel
                 Case 2
                     options.AlternateLevel = swel
             End Select
@@ -381,7 +381,7 @@ Partial Module FlowBoundaryHelpers
         Dim elev As Double
 
         If x <= xWall Then
-            elev = options.SurfaceLevel
+            elev = options.Z
         Else
             elev = options.AlternateLevel
         End If

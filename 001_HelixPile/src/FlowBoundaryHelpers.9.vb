@@ -11,7 +11,7 @@ Partial Module FlowBoundaryHelpers
 
         groundLeft = stage.LeftSurface(stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         groundRight = stage.RightSurface(BinaryResources.GetInt(1)).Y
-        waterLeft = options.SurfaceLevel
+        waterLeft = options.Z
         waterRight = options.AlternateLevel
         If options.HasSurfaceCurve = True Then
             waterLeft = options.SurfaceCurve.Y_Surface(solver.RES.x)

@@ -104,7 +104,7 @@ Partial Module FlowBoundaryHelpers
         ' Points at or left of the wall use SurfaceLevel and points to the right use
         ' AlternateLevel. Refine_RT_U_wall uses the same rule.
         If pointX <= wallX Then
-            zwT = options.SurfaceLevel
+            zwT = options.Z
         Else
             zwT = options.AlternateLevel
         End If
@@ -260,7 +260,7 @@ Partial Module FlowBoundaryHelpers
                 npc = wall.LineSegments(i).xp.GetUpperBound(0)
                 For j = 0 To npc
                     If wall.LineSegments(i).xp(j) <= wallX Then
-                        zwT = options.SurfaceLevel
+                        zwT = options.Z
                     Else
                         zwT = options.AlternateLevel
                     End If

@@ -148,7 +148,7 @@ Partial Module FlowBoundaryHelpers
 
     Public Class AnalysisOptions
 
-        Public SurfaceLevel As Double
+        Public Z As Double
         Public [Type] As Int32
         Public PrimaryValue As Double
         Public SecondaryValue As Double
@@ -173,7 +173,7 @@ Partial Module FlowBoundaryHelpers
 
         Public Sub CopyTo(ByRef W As FlowBoundaryHelpers.AnalysisOptions, Optional OptCopyMethods As Boolean = True, Optional OptCopyCustomSurface As Boolean = True)
 
-            W.SurfaceLevel = SurfaceLevel
+            W.Z = Z
             W.PrimaryValue = PrimaryValue
             W.SecondaryValue = SecondaryValue
 
@@ -227,7 +227,7 @@ Partial Module FlowBoundaryHelpers
             'attributes
             w.WriteAttributeString("ID", ID)
             'elements
-            w.WriteElementString("Value", CStr(SurfaceLevel))
+            w.WriteElementString("Value", CStr(Z))
             w.WriteElementString("Type", CStr([Type]))
             w.WriteElementString("Value1", CStr(PrimaryValue))
             w.WriteElementString("Value2", CStr(SecondaryValue))
@@ -252,7 +252,7 @@ Partial Module FlowBoundaryHelpers
             Dim N As Xml.XmlNode
             For Each N In wl
                 Select Case N.LocalName
-                    Case "Value" : SurfaceLevel = CDbl(N.InnerText)
+                    Case "Value" : Z = CDbl(N.InnerText)
                     Case "Type" : [Type] = CInt(N.InnerText)
                     Case "Value1" : PrimaryValue = CDbl(N.InnerText)
                     Case "Value2" : SecondaryValue = CDbl(N.InnerText)
