@@ -10,8 +10,8 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.SVtot, target.SVtot)
         GeometryHelpers.Array_Copy(source.PorePressure, target.PorePressure)
         GeometryHelpers.Array_Copy(source.FrictionResistance, target.FrictionResistance)
-        GeometryHelpers.Array_Copy(source.PointValue1, target.PointValue1)
-        GeometryHelpers.Array_Copy(source.PointValue2, target.PointValue2)
+        GeometryHelpers.Array_Copy(source.q, target.q)
+        GeometryHelpers.Array_Copy(source.c, target.c)
         GeometryHelpers.Array_Copy(source.PointValue3, target.PointValue3)
         GeometryHelpers.Array_Copy(source.PointValue4, target.PointValue4)
         GeometryHelpers.Array_Copy(source.PointValue5, target.PointValue5)
@@ -37,9 +37,9 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.ThicknessOfEquivalentLayer, target.ThicknessOfEquivalentLayer)
         GeometryHelpers.Array_Copy(source.UpperLayerIndex, target.UpperLayerIndex)
         GeometryHelpers.Array_Copy(source.PileEccentricityRatio, target.PileEccentricityRatio)
-        GeometryHelpers.Array_Copy(source.LateralResult1, target.LateralResult1)
-        GeometryHelpers.Array_Copy(source.LateralResult2, target.LateralResult2)
-        GeometryHelpers.Array_Copy(source.LateralResult3, target.LateralResult3)
+        GeometryHelpers.Array_Copy(source.X3D, target.X3D)
+        GeometryHelpers.Array_Copy(source.Y3D, target.Y3D)
+        GeometryHelpers.Array_Copy(source.Z3D, target.Z3D)
         GeometryHelpers.Array_Copy(source.LateralResult4, target.LateralResult4)
         GeometryHelpers.Array_Copy(source.LateralResult5, target.LateralResult5)
         GeometryHelpers.Array_Copy(source.LateralResult6, target.LateralResult6)
@@ -693,7 +693,7 @@ Module PileResultCopier
         End Sub
 
         Public Sub RedimStressPoint(ByRef point As StressPoint, ByRef pointCount As Integer)
-            ReDim point.PointValue2(pointCount)
+            ReDim point.c(pointCount)
             ReDim point.XCoord(pointCount)
             ReDim point.YCoord(pointCount)
             ReDim point.ZCoord(pointCount)
@@ -710,7 +710,7 @@ Module PileResultCopier
             ReDim point.PointValue3(pointCount)
             ReDim point.PointValue7(pointCount)
             ReDim point.PointValue9(pointCount)
-            ReDim point.PointValue1(pointCount)
+            ReDim point.q(pointCount)
             ReDim point.PorePressure(pointCount)
             ReDim point.SoilLayers(pointCount)
             ReDim point.OverConsolidationRatio(pointCount)
@@ -1278,8 +1278,8 @@ Module PileResultCopier
                         table(4, row) = CStr(Math.Round(point.SVtot(i), 3))
                         table(5, row) = CStr(Math.Round(point.PorePressure(i), 3))
                         table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
-                        table(7, row) = CStr(Math.Round(point.PointValue1(i), 3))
-                        table(8, row) = CStr(Math.Round(point.PointValue2(i), 3))
+                        table(7, row) = CStr(Math.Round(point.q(i), 3))
+                        table(8, row) = CStr(Math.Round(point.c(i), 3))
                         table(9, row) = CStr(Math.Round(point.PointValue3(i), 3))
                         table(10, row) = CStr(Math.Round(point.PointValue7(i), 3))
                         table(11, row) = CStr(Math.Round(point.PileDiameter(i), info.Alignment))
@@ -1299,8 +1299,8 @@ Module PileResultCopier
                     table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
                     table(7, row) = CStr(Math.Round(point.OverConsolidationRatio(i), 3))
                     table(8, row) = CStr(Math.Round(point.OverburdenIntensity(i), 3))
-                    table(9, row) = CStr(Math.Round(point.PointValue1(i), 3))
-                    table(10, row) = CStr(Math.Round(point.PointValue2(i), 3))
+                    table(9, row) = CStr(Math.Round(point.q(i), 3))
+                    table(10, row) = CStr(Math.Round(point.c(i), 3))
                     table(11, row) = CStr(Math.Round(point.AdvancedValue2(i), 3))
                     table(12, row) = CStr(Math.Round(point.AdvancedValue1(i), info.Alignment + 2))
                     table(13, row) = CStr(Math.Round(point.PointValue3(i), 3))
@@ -2322,8 +2322,8 @@ Module PileResultCopier
         Public SVtot() As Double
         Public PorePressure() As Double
         Public FrictionResistance() As Double
-        Public PointValue1() As Double
-        Public PointValue2() As Double
+        Public q() As Double
+        Public c() As Double
         Public PointValue3() As Double
         Public PointValue4() As Double
         Public PointValue5() As Double
@@ -2366,9 +2366,9 @@ Module PileResultCopier
         Public Dymax As Double
         Public Tolerance As Double
         Public ToleranceY As Double
-        Public LateralResult1() As Double
-        Public LateralResult2() As Double
-        Public LateralResult3() As Double
+        Public X3D() As Double
+        Public Y3D() As Double
+        Public Z3D() As Double
         Public LateralResult4() As Double
         Public LateralResult5() As Double
         Public LateralResult6() As Double
