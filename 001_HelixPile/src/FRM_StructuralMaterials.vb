@@ -25,14 +25,14 @@ Partial Public Class FRM_StructuralMaterials
     Friend WithEvents MaterialLabel As System.Windows.Forms.Label
     Friend WithEvents ImportSteelButton As System.Windows.Forms.Button
     Friend WithEvents MaterialTypeLabel As System.Windows.Forms.Label
-    Friend WithEvents MaterialNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialUnitColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialNoteColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionDepthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionWidthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionThicknessColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents NameTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SteelEntryTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SteelLabel1 As System.Windows.Forms.Label
@@ -43,16 +43,16 @@ Partial Public Class FRM_StructuralMaterials
     Friend WithEvents ConcreteStrengthLabel As System.Windows.Forms.Label
     Friend WithEvents DensityTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SteelDensityLabel As System.Windows.Forms.Label
-    Friend WithEvents AddConcreteButton As System.Windows.Forms.Button
+    Friend WithEvents ConcreteAddButton As System.Windows.Forms.Button
     Friend WithEvents ConcreteLabel1 As System.Windows.Forms.Label
     Friend WithEvents ImportConcreteButton As System.Windows.Forms.Button
     Friend WithEvents ConcreteStandardLabel As System.Windows.Forms.Label
     Friend WithEvents ConcretePictureBox As System.Windows.Forms.PictureBox
-    Friend WithEvents ConcreteGridColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents CodeColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents AreaLabel As System.Windows.Forms.Label
     Friend WithEvents ConcreteLabel2 As System.Windows.Forms.Label
     Friend WithEvents ConcreteEntryLabel As System.Windows.Forms.Label
