@@ -124,7 +124,7 @@ Partial Module BasalFootingCalculator
                     If MW.Supports2(loopReinforcemenStrings).WallIndex = ReinforcemenStringId Or MW.Supports2(loopReinforcemenStrings).WallIndexEnd = ReinforcemenStringId Then
                         LoopReinforcemenStringsLast += BinaryResources.GetInt(0)
                         ReDim Preserve LoopReinforcemenStringsArray(LoopReinforcemenStringsLast + BinaryResources.GetInt(0) - 1)
-                        LoopReinforcemenStringsArray(LoopReinforcemenStringsLast) = MW.Supports2(loopReinforcemenStrings).Z
+                        LoopReinforcemenStringsArray(LoopReinforcemenStringsLast) = MW.Supports2(loopReinforcemenStrings).Elevation
                     End If
                 End If
             Next loopReinforcemenStrings

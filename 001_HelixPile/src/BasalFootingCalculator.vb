@@ -26,10 +26,10 @@ Partial Module BasalFootingCalculator
             For Count = 0 To WallIndex
                 If i_Housing_SoilLayers(Count).IsActive(i_Housing_Unit) AndAlso (i_Housing_SoilLayers(Count).WallIndex = i_WallIndex _
                   Or i_Housing_SoilLayers(Count).WallIndexEnd = i_WallIndex) Then
-                    If i_Housing_SoilLayers(Count).Z > Z Then
+                    If i_Housing_SoilLayers(Count).Elevation > Z Then
                         TabCounter = TabCounter + 1
                         ReDim Preserve Layer_Contacts(TabCounter)
-                        Layer_Contacts(TabCounter) = i_Housing_SoilLayers(Count).Z
+                        Layer_Contacts(TabCounter) = i_Housing_SoilLayers(Count).Elevation
                     End If
                 End If
             Next

@@ -68,11 +68,11 @@ Partial Module BeamDesignHelpers
         newIndex = newIndex + 1
         Dim supportX As Double
         design.Beams.Add(New LoadRecord("" & newIndex, stageIndex, 0, supportIndex, design.GetNumberOfStages(), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8)))
-        supportX = design.Supports2(supportIndex).X
+        supportX = design.Supports2(supportIndex).BaseOffset
         Select Case design.Supports2(supportIndex).Type
             Case 0
-                design.Beams(newIndex).PositionX = design.Supports2(supportIndex).X
-                design.Beams(newIndex).PositionZ = design.Supports2(supportIndex).Z
+                design.Beams(newIndex).PositionX = design.Supports2(supportIndex).BaseOffset
+                design.Beams(newIndex).PositionZ = design.Supports2(supportIndex).Elevation
                 If design.UseRightWall = False Or design.Supports2(supportIndex).WallIndexEnd < -1 Then
                     design.Beams(newIndex).Wallindex = design.Supports2(supportIndex).WallIndex
                     design.Supports2(supportIndex).WaleBeamIndex = newIndex
@@ -136,7 +136,7 @@ Partial Module BeamDesignHelpers
                     design.Beams(newIndex).PositionX = design.Walls(1).S(stageIndex).b(0).X
                 End If
         End Select
-        design.Beams(newIndex).PositionZ = design.Supports2(supportIndex).Z
+        design.Beams(newIndex).PositionZ = design.Supports2(supportIndex).Elevation
         design.Beams(newIndex).Supportindex = supportIndex
     End Sub
 

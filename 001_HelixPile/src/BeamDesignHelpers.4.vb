@@ -193,12 +193,12 @@ Partial Friend Module BeamDesignHelpers
             Dim ReactionXPLoad0 As Double
             Dim ReactionYPLoad0 As Double
 
-            Dim WallSectionNumber As Double = x.Supports2(Supportindex).S
+            Dim WallSectionNumber As Double = x.Supports2(Supportindex).Spacing
             Dim WallSection As Double = x.Walls(Wallindex).MyWall.S()
 
             Dim CurrentF As Double
             If x.UseRightWall = False Then
-                CurrentF = Math.Abs(x.Supports2(Supportindex).Fx(StageNumber) / WallSectionNumber)
+                CurrentF = Math.Abs(x.Supports2(Supportindex).AxialForces(StageNumber) / WallSectionNumber)
             ElseIf Wallindex = x.Supports2(Supportindex).WallIndex Then
                 CurrentF = Math.Abs(x.Supports2(Supportindex).FxST(StageNumber) / WallSectionNumber)
             Else

@@ -70,10 +70,10 @@ Partial Module BeamDesignHelpers
     End Sub
 
     Public Function SetMyUnbracedLy(ByRef Wall As SummaryTableBuilder.DesignSection) As Double
-      SetMyUnbracedLy = Wall.Supports2(Supportindex).S
+      SetMyUnbracedLy = Wall.Supports2(Supportindex).Spacing
       Select Case TypeUnbracedY
         Case 0
-          SetMyUnbracedLy = Wall.Supports2(Supportindex).S
+          SetMyUnbracedLy = Wall.Supports2(Supportindex).Spacing
         Case 1
           SetMyUnbracedLy = Wall.Walls(Wallindex).MyWall.S()
         Case 2
@@ -134,7 +134,7 @@ Partial Module BeamDesignHelpers
         Case 0
           SetAxialLoad = 0
         Case 1
-          SetAxialLoad = CurProject.Supports2(Supportindex).Fx(StageIndex) * Npercent / 100
+          SetAxialLoad = CurProject.Supports2(Supportindex).AxialForces(StageIndex) * Npercent / 100
         Case 2
           Return Nuser
       End Select

@@ -73,15 +73,15 @@ Partial Module BeamDesignHelpers
             End If
             xOB = st.Walls(Wallindex).MyWall.X
             If st.Supports2(Supportindex).IsSlave Then
-                xOB = st.Supports2(Supportindex).X
+                xOB = st.Supports2(Supportindex).BaseOffset
                 tmpWL.X = xOB
                 Select Case st.Supports2(Supportindex).Type
                     Case 0, 1, 3
                         If st.Supports2(Supportindex).WallIndexEnd >= 0 Then
                             If Wallindex = st.Supports2(Supportindex).WallIndexEnd Then
-                                xOB = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
+                                xOB = st.Supports2(Supportindex).BaseOffset - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
                             End If
-                            tmpWR.X = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
+                            tmpWR.X = st.Supports2(Supportindex).BaseOffset - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
                         End If
                 End Select
             End If
@@ -188,11 +188,11 @@ Partial Module BeamDesignHelpers
                 End If
             End If
             If DirectionAlongFace Then
-                Me.PositionZ = st.Supports2(sprt).Z
+                Me.PositionZ = st.Supports2(sprt).Elevation
                 Dim anglex As Double = (Angle + 195) * Math.PI / 180
                 tempXface = Me.PositionX + BM_D * System.Math.Cos(anglex) / System.Math.Abs(System.Math.Cos(anglex)) / 11
             Else
-                Me.PositionZ = st.Supports2(sprt).Z + tempX * System.Math.Sin(Angle90)
+                Me.PositionZ = st.Supports2(sprt).Elevation + tempX * System.Math.Sin(Angle90)
                 tempXface = Me.PositionX + BM_D * System.Math.Cos(Me.Angle * Math.PI / 180) / System.Math.Abs(System.Math.Cos(Me.Angle * Math.PI / 180)) / 11
             End If
             Try

@@ -314,9 +314,9 @@ Partial Module CalculationModule
                     For Each s In CurDS.Supports2
                         If s.WallIndex = 0 Or s.WallIndexEnd = 0 Then
                             If STypeIndntifier >= 0 Then
-                                If s.Type = STypeIndntifier Then s.S = SpacNew
+                                If s.Type = STypeIndntifier Then s.Spacing = SpacNew
                             Else
-                                s.S = SpacNew
+                                s.Spacing = SpacNew
                             End If
                         End If
                     Next
@@ -325,10 +325,10 @@ Partial Module CalculationModule
                         For Each s In CurDS.Supports2
                             If s.WallIndex = 0 Or s.WallIndexEnd = 0 Then
                                 If STypeIndntifier >= 0 Then
-                                    If s.Type = STypeIndntifier Then s.S = SpacNew
+                                    If s.Type = STypeIndntifier Then s.Spacing = SpacNew
 
                                 Else
-                                    s.S = SpacNew
+                                    s.Spacing = SpacNew
                                 End If
                             End If
                         Next
@@ -337,9 +337,9 @@ Partial Module CalculationModule
                             If s.WallIndex = WhatWall Or s.WallIndexEnd = WhatWall Then
 
                                 If STypeIndntifier >= 0 Then
-                                    If s.Type = STypeIndntifier Then s.S = SpacNew
+                                    If s.Type = STypeIndntifier Then s.Spacing = SpacNew
                                 Else
-                                    s.S = SpacNew
+                                    s.Spacing = SpacNew
                                 End If
                             End If
                         Next
@@ -350,20 +350,20 @@ Partial Module CalculationModule
                 If NumberOfWalls = 0 Then
                     TL = CurDS.ListOfSupportsAtWallDoNotCheckActive(0, True, False)
                     If TL.Count > 0 And HoldFrom <= TL.Count - 1 Then
-                        CurDS.Supports2(TL(HoldFrom)).S = SpacNew
+                        CurDS.Supports2(TL(HoldFrom)).Spacing = SpacNew
                     End If
                 Else
                     If WhatWall < 0 Then 'ALL WALLS are Selected
                         For SelWIndx = 0 To CurDS.GetNumberOfWalls
                             TL = CurDS.ListOfSupportsAtWallDoNotCheckActive(SelWIndx, True, False)
                             If TL.Count > 0 And HoldFrom <= TL.Count - 1 Then
-                                CurDS.Supports2(TL(HoldFrom)).S = SpacNew
+                                CurDS.Supports2(TL(HoldFrom)).Spacing = SpacNew
                             End If
                         Next
                     Else
                         TL = CurDS.ListOfSupportsAtWallDoNotCheckActive(WhatWall, True, False)
                         If TL.Count > 0 And HoldFrom <= TL.Count - 1 Then
-                            CurDS.Supports2(TL(HoldFrom)).S = SpacNew
+                            CurDS.Supports2(TL(HoldFrom)).Spacing = SpacNew
                         End If
 
                     End If

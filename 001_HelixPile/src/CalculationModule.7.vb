@@ -148,13 +148,13 @@ again:
                 'Left wall only
                 If WhichSupport < BinaryResources.GetInt(1) Then
                     For i = BinaryResources.GetInt(1) To lst_Upper
-                        Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Z : mi.Index = i : d.Add(mi)
+                        Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Elevation : mi.Index = i : d.Add(mi)
                     Next i
                 Else
                     'A specific support type
                     For i = BinaryResources.GetInt(1) To lst_Upper
                         If WhichSupport = FND.Supports2(i).Type Then
-                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Z : mi.Index = i : d.Add(mi)
+                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Elevation : mi.Index = i : d.Add(mi)
                         End If
                     Next i
                 End If
@@ -163,7 +163,7 @@ again:
                 If WhichSupport < BinaryResources.GetInt(1) Then
                     For i = BinaryResources.GetInt(1) To lst_Upper
                         If FND.Supports2(i).WallIndex = wall_No Or FND.Supports2(i).WallIndexEnd = wall_No Then
-                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Z : mi.Index = i : d.Add(mi)
+                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Elevation : mi.Index = i : d.Add(mi)
                         End If
                     Next i
                 Else
@@ -171,7 +171,7 @@ again:
                     For i = BinaryResources.GetInt(1) To lst_Upper
                         If WhichSupport = FND.Supports2(i).Type AndAlso _
                           (FND.Supports2(i).WallIndex = wall_No Or FND.Supports2(i).WallIndexEnd = wall_No) Then
-                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Z : mi.Index = i : d.Add(mi)
+                            Dim mi As New ElevationIndexPair() : mi.Elevation = FND.Supports2(i).Elevation : mi.Index = i : d.Add(mi)
                         End If
                     Next i
                 End If

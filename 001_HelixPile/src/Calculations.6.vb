@@ -42,8 +42,8 @@ Partial Module Calculations
                     Final_Adhesion = BinaryResources.GetDouble(10) * (Dfix / Section.ProjectInfo.z) * Pressure * Anc.Lfix * LF
                     ana_note = ana_note & vbNewLine & "Design Load (FD) =" & Pressure
                 ElseIf Anc.Type = 0 Then
-                    X(BinaryResources.GetInt(1)) = Anc.X - Anc.Lfree * Math.Cos(Theta_Local)
-                    Z(BinaryResources.GetInt(1)) = Anc.Z - Anc.Lfree * Math.Sin(Theta_Local)
+                    X(BinaryResources.GetInt(1)) = Anc.BaseOffset - Anc.Lfree * Math.Cos(Theta_Local)
+                    Z(BinaryResources.GetInt(1)) = Anc.Elevation - Anc.Lfree * Math.Sin(Theta_Local)
                     Wn_top = FlowBoundaryHelpers.Water_EL(PrjC, Soils, X(BinaryResources.GetInt(1)))
                     Wn_bottom = FlowBoundaryHelpers.Water_UatXYZ(PrjC, Soils, DefaultCase, DefaultCase, X(BinaryResources.GetInt(1)), Z(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), Cal_method, Section.ProjectInfo, Section)
                     If gendb Then Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(PrjC, X(BinaryResources.GetInt(1)), Section, Layering, TielayersID, calmethodCNS)
@@ -116,8 +116,8 @@ Partial Module Calculations
                 End If
             ElseIf FullLength Then
                 ana_note = ana_note & ", Display newly calculated full length anchorage as below."
-                X(BinaryResources.GetInt(1)) = Anc.X - Anc.Lfree * Math.Cos(Theta_Local)
-                Z(BinaryResources.GetInt(1)) = Anc.Z - Anc.Lfree * Math.Sin(Theta_Local)
+                X(BinaryResources.GetInt(1)) = Anc.BaseOffset - Anc.Lfree * Math.Cos(Theta_Local)
+                Z(BinaryResources.GetInt(1)) = Anc.Elevation - Anc.Lfree * Math.Sin(Theta_Local)
                 VerticalPressureSpan(BinaryResources.GetInt(1)) = Dfix / Section.ProjectInfo.z
                 Latom = Anc.Lfix / L_num
                 If gendb Then Section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(PrjC, X(BinaryResources.GetInt(1)), Section, Layering, TielayersID, calmethodCNS)

@@ -64,15 +64,15 @@ Partial Friend Class FeModelImporter
             Dim beam3D = DirectCast(getComponent(Project.Struts(i).Tag), FEgenericBeam3D)
 
             Project.Struts(i).MySupport.FxST(nfi) = -beam3D.GetN(MeshTolerance)
-            Project.Struts(i).MySupport.Fx(nfi) = -beam3D.GetNmin
+            Project.Struts(i).MySupport.AxialForces(nfi) = -beam3D.GetNmin
             Project.Struts(i).MySupport.FxEND(nfi) = -beam3D.GetN(beam3D.L - MeshTolerance)
             Dim Mag1 = Math.Max(beam3D.GetM2max, beam3D.GetM1max)
             Dim Mag2 = Math.Min(beam3D.GetM2min, beam3D.GetM1min)
             If Math.Abs(Mag2) > Math.Abs(Mag1) Then Mag1 = Mag2
 
-            Project.Struts(i).MySupport.M(nfi) = Mag1
+            Project.Struts(i).MySupport.MomentsPrimary(nfi) = Mag1
             Dim TagInd = Math.Min(CountryLookup.Project3D.Struts(i).IsActive.GetUpperBound(0), nfi)
-            If CountryLookup.Project3D.Struts(i).IsActive(TagInd) = False Then Project.Struts(i).MySupport.M(nfi) = BinaryResources.GetDouble(8)
+            If CountryLookup.Project3D.Struts(i).IsActive(TagInd) = False Then Project.Struts(i).MySupport.MomentsPrimary(nfi) = BinaryResources.GetDouble(8)
             Dim point = 0
             If CountryLookup.Project3D.Struts(i).IsActive(TagInd) = True Then
                 For j = 0 To beam3D.beamElements.Count - 1 Step +1

@@ -380,7 +380,7 @@ Friend Module FootingPileAnalysis
                     Dim bb As Double = b.Spacing
                     If ab.Count >= BinaryResources.GetInt(1) Then
                         For ac = BinaryResources.GetInt(1) To ab.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            bb = Math.Max(bb, e.Supports2(ab(ac)).S)
+                            bb = Math.Max(bb, e.Supports2(ab(ac)).Spacing)
                         Next
                     End If
                     Dim ftg1 As New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)

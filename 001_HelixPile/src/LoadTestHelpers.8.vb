@@ -104,14 +104,14 @@ Partial Module LoadTestHelpers
                 Next
             End With
             Dim orgtopZ As Double
-            Pile.Pile.Z = Math.Round(Pile.Pile.Z)
-            orgtopZ = Math.Round(Pile.Pile.Z, 2)
-            Pile.Pile.Z += Z_Design
+            Pile.Pile.CoordZ = Math.Round(Pile.Pile.CoordZ)
+            orgtopZ = Math.Round(Pile.Pile.CoordZ, 2)
+            Pile.Pile.CoordZ += Z_Design
 
 
             With MyProject.ProjectInfo
-                .Top = Pile.Pile.Z + BinaryResources.GetDouble(288)
-                .Bottom = Pile.Pile.Z - Pile.Pile.Lfix - Pile.Pile.Lfree - BinaryResources.GetDouble(85)
+                .Top = Pile.Pile.CoordZ + BinaryResources.GetDouble(288)
+                .Bottom = Pile.Pile.CoordZ - Pile.Pile.Lfix - Pile.Pile.Lfree - BinaryResources.GetDouble(85)
                 .Right = BinaryResources.GetDouble(96)
                 .Left = BinaryResources.GetDouble(381)
                 .UnitSystem = 1
@@ -130,7 +130,7 @@ Partial Module LoadTestHelpers
             If pileLength > BinaryResources.GetDouble(8) Then
                 If Math.Round(Pile.ZCoordinate(), 3) = Math.Round(orgtopZ, 3) Then
                     Dim v2 As Double = Math.Max(Pile.Pile.GetLength() - pileLength, BinaryResources.GetDouble(8))
-                    Pile.Pile.Z += Math.Round(v2, 3)
+                    Pile.Pile.CoordZ += Math.Round(v2, 3)
                 End If
             End If
 

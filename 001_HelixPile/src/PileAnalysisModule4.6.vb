@@ -26,8 +26,8 @@ Partial Module PileAnalysisModule4
 
 
             Dim TipSoil As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
-            Dim x1 As Double = Pile.X - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim z1 As Double = Pile.Z - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim x1 As Double = Pile.CoordX - (Pile.Lfree + Pile.Lfix) * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim z1 As Double = Pile.CoordZ - (Pile.Lfree + Pile.Lfix) * Math.Sin(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             TipSoil = UnitConversions.SoilAt_XYZ(StageIndex, x1, z1, d, SoilBoring, SoilLayers, SoilCodes, CBool(BinaryResources.GetInt(0)), d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), U)
 
             Dim AllowOverStress As Boolean

@@ -25,8 +25,8 @@ Partial Module PileAnalysisModule4
 
             Dim DLine As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
 
-            Dim zIntersect As Double = p_Pile.X - (p_Pile.Lfree + p_Pile.Lfix) * Math.Cos(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-            Dim xIntersect As Double = p_Pile.Z - (p_Pile.Lfree + p_Pile.Lfix) * Math.Sin(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim zIntersect As Double = p_Pile.CoordX - (p_Pile.Lfree + p_Pile.Lfix) * Math.Cos(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim xIntersect As Double = p_Pile.CoordZ - (p_Pile.Lfree + p_Pile.Lfix) * Math.Sin(p_Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             DLine = UnitConversions.SoilAt_XYZ(i, zIntersect, xIntersect, projSt,
              p_Boring, ListOfSoilLayers, codeSet, BinaryResources.GetInt(0) <> 0, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, p_Project)
 

@@ -276,7 +276,7 @@ Partial Module PlanDrawing
                         If MyBases(j).RelateToDS And SLIndex >= 0 Then
                             IsActiveWorkingIndex = Math.Min(PhaseIndex, DeepExcavation.DesignSections(DSIndex).Supports2(SLIndex).IsActive.GetUpperBound(0))
                             IsActive = DeepExcavation.DesignSections(DSIndex).Supports2(SLIndex).IsActive(IsActiveWorkingIndex)
-                            Dim mZ As Double = DeepExcavation.DesignSections(DSIndex).Supports2(SLIndex).Z
+                            Dim mZ As Double = DeepExcavation.DesignSections(DSIndex).Supports2(SLIndex).Elevation
                         ElseIf MyBases(j).ACT_SUR Then
                             IsActiveWorkingIndex = Math.Min(PhaseIndex, MySurfaces(MyBases(j).SUR_Index).IsActive.GetUpperBound(0))
                             IsActive = MySurfaces(MyBases(j).SUR_Index).IsActive(IsActiveWorkingIndex)

@@ -15,7 +15,7 @@ Partial Module PlanDrawing
             Dim signX, signY As Integer
             Dim originX, originY As Double
 
-            Dim supportX As Double = vpaSupport.X
+            Dim supportX As Double = vpaSupport.BaseOffset
 
             If If(vpaAnalysis = BinaryResources.GetDouble(10), 1, 0) = BinaryResources.GetInt(1) Or If(vpaAnalysis = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
                 supportX = vpadX_CutnFill

@@ -326,10 +326,10 @@ Partial Module PlanDrawing
             End If
 
 
-            Dim x0 As Integer = CInt(X_Start + (supp.X - dsZERO) * rakerlx_Ex_min * total_dX)
+            Dim x0 As Integer = CInt(X_Start + (supp.BaseOffset - dsZERO) * rakerlx_Ex_min * total_dX)
             Dim y0 As Integer = CInt(Y_Start + (y - dirY) * rakerlx_Ex_max * total_dY)
 
-            Dim x1 As Integer = CInt(X_Start + (supp.X - supp.Lfree * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - dsZERO) * rakerlx_Ex_min * total_dX)
+            Dim x1 As Integer = CInt(X_Start + (supp.BaseOffset - supp.Lfree * Math.Cos(supp.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) - dsZERO) * rakerlx_Ex_min * total_dX)
             Dim y1 As Integer = y0
 
 

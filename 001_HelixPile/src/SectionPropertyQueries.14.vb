@@ -7,30 +7,30 @@ Partial Module SectionPropertyQueries
         If b.WallThickness.HasValue Then
             Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , xInDeepFndUnits.LengthUnit)
             If z.HasValue Then
-                a.Pile.Z = z.Value
+                a.Pile.CoordZ = z.Value
                 Console.WriteLine($"Z position {b.WallThickness}ft {z.Value}m converted")
             End If
         ElseIf c.ProjectInfo.SiteElevation.HasValue Then
             Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , xInDeepFndUnits.LengthUnit)
             If value.HasValue Then
-                a.Pile.Z = value.Value
+                a.Pile.CoordZ = value.Value
             End If
         Else
-            a.Pile.Z = t
+            a.Pile.CoordZ = t
         End If
 
         If b.Latitude.HasValue And b.Longitude.HasValue Then
             Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , xInDeepFndUnits.LengthUnit)
             Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , xInDeepFndUnits.LengthUnit)
             If x.HasValue Then
-                a.Pile.X = x.Value
+                a.Pile.CoordX = x.Value
             End If
             If y.HasValue Then
-                a.Pile.Y = y.Value
+                a.Pile.CoordY = y.Value
             End If
         Else
-            a.Pile.X = b.PileNumber * 21
-            a.Pile.Y = t
+            a.Pile.CoordX = b.PileNumber * 21
+            a.Pile.CoordY = t
         End If
 
     End Sub

@@ -126,13 +126,13 @@ Partial Module SectionPropertyQueries
             Next index
 
             ' Set the soil type plus soil length
-            designSoil.Pile.Z = Math.Round(designSoil.Pile.Z) ' Force roundign of field test above grade length
-            Dim GEOPierTopElevation As Double = Math.Round(designSoil.Pile.Z, BinaryResources.GetInt(3))
-            designSoil.Pile.Z += designSoilLength  ' Set the soil layer down
+            designSoil.Pile.CoordZ = Math.Round(designSoil.Pile.CoordZ) ' Force roundign of field test above grade length
+            Dim GEOPierTopElevation As Double = Math.Round(designSoil.Pile.CoordZ, BinaryResources.GetInt(3))
+            designSoil.Pile.CoordZ += designSoilLength  ' Set the soil layer down
 
             ' update surface
-            deepFNDFoundation.ProjectInfo.Top = designSoil.Pile.Z + BinaryResources.GetDouble(85)
-            deepFNDFoundation.ProjectInfo.Bottom = designSoil.Pile.Z - designSoil.Pile.Lfix - designSoil.Pile.Lfree - BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Top = designSoil.Pile.CoordZ + BinaryResources.GetDouble(85)
+            deepFNDFoundation.ProjectInfo.Bottom = designSoil.Pile.CoordZ - designSoil.Pile.Lfix - designSoil.Pile.Lfree - BinaryResources.GetDouble(85)
             deepFNDFoundation.ProjectInfo.Right = BinaryResources.GetDouble(96)
             deepFNDFoundation.ProjectInfo.Left = BinaryResources.GetDouble(381)
             deepFNDFoundation.ProjectInfo.UnitSystem = BinaryResources.GetInt(3)
@@ -153,7 +153,7 @@ Partial Module SectionPropertyQueries
 
             If transitionDepth > BinaryResources.GetDouble(8) AndAlso Math.Round(designSoil.ZCoordinate(), BinaryResources.GetInt(2)) = Math.Round(GEOPierTopElevation, BinaryResources.GetInt(2)) Then
                 Dim embeddedLe = Math.Max(designSoil.Pile.GetLength() - transitionDepth, BinaryResources.GetDouble(8))
-                designSoil.Pile.Z += Math.Round(embeddedLe, BinaryResources.GetInt(2))
+                designSoil.Pile.CoordZ += Math.Round(embeddedLe, BinaryResources.GetInt(2))
             End If
 
             ' Set pier bottoms and tops - 

@@ -639,7 +639,7 @@ Module SlabHelpers
                 'Top side of adjacent DS
                 If DS(dsn).Supports2 IsNot Nothing Then
                     spn = Math.Min(spn, DS(dsn).Supports2.Count - 1)
-                    Return DS(dsn).Supports2(spn).Z
+                    Return DS(dsn).Supports2(spn).Elevation
                 End If
             Else
                 If UserZ Then

@@ -64,10 +64,10 @@ Partial Module SoilSpringSetup
                     For Each j In ForceSupportNumbers
                         ' now give values to these springs. parallel to the wall, no angle, pretask force, and least amount of reaction = active force 
 
-                        WallsInModel.Supports2(j).Fx(StageNo) = WallsInModel.Supports2(j).SpringAtStage(StageNo).MinReaction
+                        WallsInModel.Supports2(j).AxialForces(StageNo) = WallsInModel.Supports2(j).SpringAtStage(StageNo).MinReaction
                         ' The stored copy is kept equal to Fx, and both hold the spring's minimum
                         ' reaction.
-                        WallsInModel.Supports2(j).FxST(StageNo) = WallsInModel.Supports2(j).Fx(StageNo)
+                        WallsInModel.Supports2(j).FxST(StageNo) = WallsInModel.Supports2(j).AxialForces(StageNo)
 
                     Next
 

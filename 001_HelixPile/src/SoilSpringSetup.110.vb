@@ -160,7 +160,7 @@ Partial Module SoilSpringSetup
             For Each El As Integer In iYATEL
 
                 iPREvious = iPREvious + BinaryResources.GetInt(0)
-                Dim zi As Double = DEEPOBJ.Supports2(El).Z
+                Dim zi As Double = DEEPOBJ.Supports2(El).Elevation
                 Dim el_top As Double = BinaryResources.GetDouble(8)
                 Dim whichWall As Integer = DEEPOBJ.Supports2(El).WallIndex
 
@@ -184,17 +184,17 @@ Partial Module SoilSpringSetup
                     iEDEPTH = BinaryResources.GetInt(1)
 
                     If iTOTAL > BinaryResources.GetInt(1) Then
-                        el_top = BinaryResources.GetDouble(17) * (zi + DEEPOBJ.Supports2(iYATEL(iPREvious + BinaryResources.GetInt(0))).Z)
+                        el_top = BinaryResources.GetDouble(17) * (zi + DEEPOBJ.Supports2(iYATEL(iPREvious + BinaryResources.GetInt(0))).Elevation)
                         iBEDR = WallDesign.Find_iAtEL(uWall.RES.EL, el_top) 'EXTrAPOLATION depth
                     End If
 
                 ElseIf iPREvious = iTOTAL Then
                     iBEDR = iBEDR_INITIAL
-                    el_top = BinaryResources.GetDouble(17) * (INS.WallBottomActive + DEEPOBJ.Supports2(iYATEL(iPREvious)).Z)
+                    el_top = BinaryResources.GetDouble(17) * (INS.WallBottomActive + DEEPOBJ.Supports2(iYATEL(iPREvious)).Elevation)
 
                 Else
 
-                    el_top = BinaryResources.GetDouble(17) * (zi + DEEPOBJ.Supports2(iYATEL(iPREvious + BinaryResources.GetInt(0))).Z)
+                    el_top = BinaryResources.GetDouble(17) * (zi + DEEPOBJ.Supports2(iYATEL(iPREvious + BinaryResources.GetInt(0))).Elevation)
                     iBEDR = WallDesign.Find_iAtEL(uWall.RES.EL, el_top) 'EXTrAPOLATION depth
 
                 End If

@@ -83,7 +83,7 @@ Partial Module SoilSpringSetup
 
             ' The tail end of a support lies back from X along its angle by Lfix + Lfree. For
             ' example, X = 10, Lfix + Lfree = 6 and angle 0 give x = 4.
-            Dim xmvcS As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).X - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
+            Dim xmvcS As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).BaseOffset - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
 
             Dim cloneSurchargeList = supRegions.ListOfSurfaceSurchargesWithClosePointX(xmvcS, BinaryResources.GetDouble(3))
             supRegions.ListOfSurfaceSurchargesIndexesWithClosePointX(xmvcS)
@@ -119,12 +119,12 @@ Partial Module SoilSpringSetup
 
                 ' The tail is recomputed after Lfix changes, because every later edit to zones and
                 ' surcharges is placed from this point.
-                Dim xmvcS0 As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).X - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
-                Dim ymvcS0 As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Z - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
+                Dim xmvcS0 As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).BaseOffset - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
+                Dim ymvcS0 As Double = supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Elevation - (supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfix + supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(BinaryResources.GetInt(1))).Angle))
 
                 If Not supRegions.SoilZones Is Nothing AndAlso supRegions.SoilZones.Count > BinaryResources.GetInt(1) AndAlso supportListD.Count > BinaryResources.GetInt(0) AndAlso Not listInterSection Is Nothing Then
                     Dim indexL As Integer = supportListD.Count - BinaryResources.GetInt(0)
-                    Dim xmvcSL_L As Double = supRegions.Supports2(supportListD(indexL)).X - (supRegions.Supports2(supportListD(indexL)).Lfix + supRegions.Supports2(supportListD(indexL)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(indexL)).Angle))
+                    Dim xmvcSL_L As Double = supRegions.Supports2(supportListD(indexL)).BaseOffset - (supRegions.Supports2(supportListD(indexL)).Lfix + supRegions.Supports2(supportListD(indexL)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(indexL)).Angle))
 
                     For Each YgeoIndex As Integer In listInterSection
                         Dim SoilZoneRegion As SoilModel.SoilZone = supRegions.SoilZones(YgeoIndex)
@@ -159,8 +159,8 @@ Partial Module SoilSpringSetup
                                     SoilZoneRegion.Points(indexM(BinaryResources.GetInt(0))) = New GraphDrawing2.DataPoint With {.X = xmvcSL_L, .Y = SoilZoneRegion.yMin}
 
                                     For j1 As Integer = indexL To BinaryResources.GetInt(1) Step -1
-                                        Dim newX As Double = supRegions.Supports2(supportListD(j1)).X - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle)) + BinaryResources.GetDouble(241)
-                                        Dim newY As Double = supRegions.Supports2(supportListD(j1)).Z - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle))
+                                        Dim newX As Double = supRegions.Supports2(supportListD(j1)).BaseOffset - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle)) + BinaryResources.GetDouble(241)
+                                        Dim newY As Double = supRegions.Supports2(supportListD(j1)).Elevation - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle))
 
                                         ' Math.Min keeps the rebuilt x values non-increasing, so
                                         ' the boundary cannot fold back on itself when tails are
@@ -183,8 +183,8 @@ Partial Module SoilSpringSetup
                                 SoilZoneRegion.Points(indexM(BinaryResources.GetInt(0))) = New GraphDrawing2.DataPoint With {.X = xmvcSL_L, .Y = SoilZoneRegion.yMin}
 
                                 For j1 As Integer = indexL To BinaryResources.GetInt(1) Step -1
-                                    Dim newX As Double = supRegions.Supports2(supportListD(j1)).X - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle)) + BinaryResources.GetDouble(241)
-                                    Dim newY As Double = supRegions.Supports2(supportListD(j1)).Z - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle))
+                                    Dim newX As Double = supRegions.Supports2(supportListD(j1)).BaseOffset - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Cos(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle)) + BinaryResources.GetDouble(241)
+                                    Dim newY As Double = supRegions.Supports2(supportListD(j1)).Elevation - (supRegions.Supports2(supportListD(j1)).Lfix + supRegions.Supports2(supportListD(j1)).Lfree) * Math.Sin(GeometryHelpers.ToRadians(supRegions.Supports2(supportListD(j1)).Angle))
 
                                     xmvcSL_L = Math.Min(newX, xmvcSL_L)
                                     SoilZoneRegion.Points.Add(New GraphDrawing2.DataPoint With {.X = xmvcSL_L, .Y = newY})
@@ -258,8 +258,8 @@ Partial Module SoilSpringSetup
             For Each mvc_l As Integer In listSupGeo
                 ' The probe point is measured back from X, Z along the support angle by Lfree plus
                 ' a scaled share of Lfix.
-                Dim xmvcS As Double = VarsupportsGeo.Supports2(mvc_l).X - (BinaryResources.GetDouble(17) * VarsupportsGeo.Supports2(mvc_l).Lfix + VarsupportsGeo.Supports2(mvc_l).Lfree) * Math.Cos(GeometryHelpers.ToRadians(VarsupportsGeo.Supports2(mvc_l).Angle))
-                Dim ymvcS As Double = VarsupportsGeo.Supports2(mvc_l).Z - (BinaryResources.GetDouble(17) * VarsupportsGeo.Supports2(mvc_l).Lfix + VarsupportsGeo.Supports2(mvc_l).Lfree) * Math.Sin(GeometryHelpers.ToRadians(VarsupportsGeo.Supports2(mvc_l).Angle))
+                Dim xmvcS As Double = VarsupportsGeo.Supports2(mvc_l).BaseOffset - (BinaryResources.GetDouble(17) * VarsupportsGeo.Supports2(mvc_l).Lfix + VarsupportsGeo.Supports2(mvc_l).Lfree) * Math.Cos(GeometryHelpers.ToRadians(VarsupportsGeo.Supports2(mvc_l).Angle))
+                Dim ymvcS As Double = VarsupportsGeo.Supports2(mvc_l).Elevation - (BinaryResources.GetDouble(17) * VarsupportsGeo.Supports2(mvc_l).Lfix + VarsupportsGeo.Supports2(mvc_l).Lfree) * Math.Sin(GeometryHelpers.ToRadians(VarsupportsGeo.Supports2(mvc_l).Angle))
 
                 Dim listgeoSoilIndex As List(Of Integer) = SoilModel.SoilZone.ReturnSoilRegionListAtPoints(xmvcS, ymvcS, VarsupportsGeo.SoilZones, stationIndex)
                 If Not listgeoSoilIndex Is Nothing Then

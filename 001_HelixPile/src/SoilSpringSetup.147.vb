@@ -119,7 +119,7 @@ Partial Module SoilSpringSetup
 
                         If SupportsList.Count >= 0 Then
                             For jj As Integer = 0 To SupportsList.Count - 1
-                                MaxSpacing = Max(MaxSpacing, ProjectData.Supports2(SupportsList(jj)).S)
+                                MaxSpacing = Max(MaxSpacing, ProjectData.Supports2(SupportsList(jj)).Spacing)
                             Next
                         End If
 

@@ -112,7 +112,7 @@ Partial Friend Module SoilSpringSetup
                     NOPANEL = WALL.Supports2.Count - BinaryResources.GetInt(0)
                     For i = BinaryResources.GetInt(1) To NOPANEL
                         If WALL.Supports2(i).IsActive(s) Then
-                            Span = Max(Span, WALL.Supports2(i).S)
+                            Span = Max(Span, WALL.Supports2(i).Spacing)
                         End If
                     Next
                 Catch ex As Exception

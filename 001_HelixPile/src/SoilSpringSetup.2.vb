@@ -50,20 +50,20 @@ Partial Module SoilSpringSetup
                 If ymaxL <> yminL Then Exit Sub 'dead space width is greate for the left than the main excavation
                 ' Only the first collected support decides whether the branch runs, but each
                 ' support is still checked against ymaxL inside the loop.
-                If myProject.Supports2(paramsw(0)).Z <= ymaxL Then
+                If myProject.Supports2(paramsw(0)).Elevation <= ymaxL Then
                     If Not UseNetWater Then
                         For k = 0 To a
-                            If myProject.Supports2(paramsw(k)).Z <= ymaxL Then 'only change life to dead for walls near this wall that get into the main soil layer (so cause zero fx for this wall)
+                            If myProject.Supports2(paramsw(k)).Elevation <= ymaxL Then 'only change life to dead for walls near this wall that get into the main soil layer (so cause zero fx for this wall)
                                 If myProject.Supports2(paramsw(k)).WallIndex = 0 Then
                                     ' Both forces restart from FxEND and are then scaled. With
                                     ' SelfWeight 9 and FxEND 10, FxST becomes -90, and Fx becomes
                                     ' 90 for Type 0 or -90 otherwise.
                                     myProject.Supports2(paramsw(k)).FxST(i) = myProject.Supports2(paramsw(k)).FxEND(i)
-                                    myProject.Supports2(paramsw(k)).Fx(i) = myProject.Supports2(paramsw(k)).FxEND(i)
+                                    myProject.Supports2(paramsw(k)).AxialForces(i) = myProject.Supports2(paramsw(k)).FxEND(i)
 
                                     myProject.Supports2(paramsw(k)).FxST(i) *= -SelfWeight
                                     ext2 = SelfWeight : If myProject.Supports2(paramsw(k)).Type = 0 Then ext2 = -SelfWeight
-                                    myProject.Supports2(paramsw(k)).Fx(i) *= -ext2
+                                    myProject.Supports2(paramsw(k)).AxialForces(i) *= -ext2
                                 End If
                             End If
                         Next
@@ -90,14 +90,14 @@ Partial Module SoilSpringSetup
                         For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
                             ' Each support adds -spacing*FxST/S. With spacing 2, FxST -90 and S 3,
                             ' that adds 60.
-                            DrivingMoment += -myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxST(i) / myProject.Supports2(paramsw(k)).S
+                            DrivingMoment += -myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxST(i) / myProject.Supports2(paramsw(k)).Spacing
                         Next
 
                         ResistingMoment = myProject.Walls(0).S(i).bs
 
                     Else
 
-                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).AxialForces(i) / myProject.Supports2(paramsw(0)).Spacing)
                         ResistingMoment = myProject.Walls(0).S(i).bw
 
                     End If
@@ -121,18 +121,18 @@ Partial Module SoilSpringSetup
             Else
                 If b12E Then myProject.Walls(0).S(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
                 If ymaxR <> yminR Then Exit Sub 'dead space width is greate for the left than the main excavation
-                If myProject.Supports2(paramsw(0)).Z <= ymaxR Then
+                If myProject.Supports2(paramsw(0)).Elevation <= ymaxR Then
                     If Not UseNetWater Then
                         For k = 0 To a
                             ' On this side only supports running from wall 0 to wall 1 are
                             ' rewritten.
-                            If myProject.Supports2(paramsw(k)).Z <= ymaxR AndAlso (myProject.Supports2(paramsw(k)).WallIndex = 0 And myProject.Supports2(paramsw(k)).WallIndexEnd = 1) Then
+                            If myProject.Supports2(paramsw(k)).Elevation <= ymaxR AndAlso (myProject.Supports2(paramsw(k)).WallIndex = 0 And myProject.Supports2(paramsw(k)).WallIndexEnd = 1) Then
                                 ' SelfWeight keeps the value 3 for the rest of the call. With FxST
                                 ' 10, FxEND becomes 30, and Fx becomes 30 for Type 0 or -30
                                 ' otherwise.
                                 SelfWeight = 3 : ext2 = SelfWeight : If myProject.Supports2(paramsw(k)).Type <> 0 Then ext2 = -SelfWeight
                                 myProject.Supports2(paramsw(k)).FxEND(i) = SelfWeight * myProject.Supports2(paramsw(k)).FxST(i)
-                                myProject.Supports2(paramsw(k)).Fx(i) = ext2 * myProject.Supports2(paramsw(k)).FxST(i)
+                                myProject.Supports2(paramsw(k)).AxialForces(i) = ext2 * myProject.Supports2(paramsw(k)).FxST(i)
                             End If
                         Next
                         myProject.Walls(1).S(i).bn = -88
@@ -150,11 +150,11 @@ Partial Module SoilSpringSetup
                         For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
                             ' Here FxEND is added with a positive sign, unlike the -FxST term on
                             ' the left side.
-                            DrivingMoment += myProject.Walls(1).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxEND(i) / myProject.Supports2(paramsw(k)).S
+                            DrivingMoment += myProject.Walls(1).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxEND(i) / myProject.Supports2(paramsw(k)).Spacing
                         Next
                         ResistingMoment = myProject.Walls(1).S(i).bs
                     Else
-                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).AxialForces(i) / myProject.Supports2(paramsw(0)).Spacing)
                         ResistingMoment = myProject.Walls(0).S(i).bw
                     End If
 

@@ -36,7 +36,7 @@ Partial Module SoilSpringSetup
         ' The last listed support is taken as the top one; its elevation picks the result row for
         ' force and moment.
         Dim iTopSupport As Integer = ListOfSupportsAtWall(ListOfSupportsAtWall.Count - 1)
-        Dim SupportElevation = myWall.Supports2(iTopSupport).Z
+        Dim SupportElevation = myWall.Supports2(iTopSupport).Elevation
 
         Dim Fmob = 0.0
         ' just lateral force for unmodified FS rot

@@ -46,11 +46,11 @@ Partial Module SoilSpringSetup
         For jL = 0 To Watercontours.Count - 1
             If Watercontours(jL).IsActive(i) = True Then
                 If Watercontours(jL).WallIndex = w Or Watercontours(jL).WallIndexEnd = w Then
-                    If Watercontours(jL).Z > R.RES.EL(R.RES.ExcavationLevelIndex(i)) Then
+                    If Watercontours(jL).Elevation > R.RES.EL(R.RES.ExcavationLevelIndex(i)) Then
                         NumberOfLoadIndexes = NumberOfLoadIndexes + 1
                         ReDim Preserve Layer_iAtEL_Tow(NumberOfLoadIndexes)
                         ReDim Preserve ConcernedLoadIndexes(NumberOfLoadIndexes)
-                        Layer_iAtEL_Tow(NumberOfLoadIndexes) = WallDesign.Find_iAtEL(R, Watercontours(jL).Z)
+                        Layer_iAtEL_Tow(NumberOfLoadIndexes) = WallDesign.Find_iAtEL(R, Watercontours(jL).Elevation)
                         Layer_EL_Tow = R.RES.EL(Layer_iAtEL_Tow(NumberOfLoadIndexes))
                         ConcernedLoadIndexes(NumberOfLoadIndexes) = jL
                         FacEQN = FacEQN & jL & "=QLC(]L1[" & Layer_iAtEL_Tow(NumberOfLoadIndexes) & vbCrLf

@@ -33,7 +33,7 @@ Partial Friend Module SoilSpringSetup
                     If Supports(i).IsActive(LoadCombinationIndex) AndAlso (Supports(i).WallIndex = wallNum Or Supports(i).WallIndexEnd = wallNum) Then
                         ' Supports below minSuppZ are skipped only when checkpolysolid is set. A Z
                         ' equal to minSuppZ is kept.
-                        If checkpolysolid = False OrElse Not (Supports(i).Z < minSuppZ) Then
+                        If checkpolysolid = False OrElse Not (Supports(i).Elevation < minSuppZ) Then
                             FoundSupports = FoundSupports + 1
                             ReDim Preserve SuppNumInTheWall(FoundSupports)
                             SuppNumInTheWall(FoundSupports) = i
@@ -57,12 +57,12 @@ Partial Friend Module SoilSpringSetup
             Try
                 For i = 0 To Supports.Count - 1
                     If Supports(i).IsActive(LoadCombinationIndex) AndAlso (Supports(i).WallIndex = wallNum Or Supports(i).WallIndexEnd = wallNum) Then
-                        If checkpolysolid = False OrElse Not (Supports(i).Z < minSuppZ) Then
+                        If checkpolysolid = False OrElse Not (Supports(i).Elevation < minSuppZ) Then
                             FoundSupports = FoundSupports + 1
                             ReDim Preserve SuppNumInTheWall(FoundSupports)
                             ReDim Preserve SuppNumInTheWall_suppZ(FoundSupports)
                             SuppNumInTheWall(FoundSupports) = i
-                            SuppNumInTheWall_suppZ(FoundSupports) = Supports(i).Z
+                            SuppNumInTheWall_suppZ(FoundSupports) = Supports(i).Elevation
                         End If
                     End If
                 Next

@@ -511,9 +511,9 @@ Module SteelConnectionModule
                 Else
 
                     If Px > 0 Then
-                        Px = Math.Max(Px, STRUT1.MySupport.Fx(i))
+                        Px = Math.Max(Px, STRUT1.MySupport.AxialForces(i))
                     Else
-                        Px = Math.Min(Px, STRUT1.MySupport.Fx(i))
+                        Px = Math.Min(Px, STRUT1.MySupport.AxialForces(i))
                     End If
                     PS.ShearY = STRUT1.Return_Weight(BCs) / 2
                 End If

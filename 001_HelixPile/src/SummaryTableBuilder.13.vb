@@ -489,8 +489,8 @@ Partial Module SummaryTableBuilder
                         End If
 
                         For ii = 0 To LastSupportIndex
-                            MaxSupportRatio = Math.Max(MaxSupportRatio, Math.Abs(MyWallsArray(jjj).Supports2(ii).Rmax / MyWallsArray(jjj).Supports2(ii).S))
-                            MaxSupportRatio = Math.Max(MaxSupportRatio, Math.Abs(MyWallsArray(jjj).Supports2(ii).Rmin / MyWallsArray(jjj).Supports2(ii).S))
+                            MaxSupportRatio = Math.Max(MaxSupportRatio, Math.Abs(MyWallsArray(jjj).Supports2(ii).Rmax / MyWallsArray(jjj).Supports2(ii).Spacing))
+                            MaxSupportRatio = Math.Max(MaxSupportRatio, Math.Abs(MyWallsArray(jjj).Supports2(ii).Rmin / MyWallsArray(jjj).Supports2(ii).Spacing))
                         Next
 
                         oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MaxSupportRatio, 3)

@@ -168,7 +168,7 @@ Partial Module SummaryTableBuilder
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 CountAnchor += 1
-                                MomentMax = Math.Max(MomentMax, Math.Abs(MySoil.Supports2(Jsa).Fx(i) / MySoil.Supports2(Jsa).S))
+                                MomentMax = Math.Max(MomentMax, Math.Abs(MySoil.Supports2(Jsa).AxialForces(i) / MySoil.Supports2(Jsa).Spacing))
                             End If
                         Next
                         If CountAnchor >= 0 Then
@@ -187,7 +187,7 @@ Partial Module SummaryTableBuilder
                         For Jsa = 0 To MySoil.Supports2.Count - 1
                             If MySoil.Supports2(Jsa).WallIndex = CurrentWallIndex Or MySoil.Supports2(Jsa).WallIndexEnd = CurrentWallIndex Then
                                 CountAnchor += 1
-                                MomentMax = Math.Max(MomentMax, Math.Abs(MySoil.Supports2(Jsa).Fx(i)))
+                                MomentMax = Math.Max(MomentMax, Math.Abs(MySoil.Supports2(Jsa).AxialForces(i)))
                             End If
                         Next
                         If CountAnchor >= 0 Then MySoilArray(nDS, i) = Math.Round(MomentMax, 3) Else MySoilArray(nDS, i) = "Not Calculated (" & CurrentWallIndex

@@ -269,7 +269,7 @@ Partial Module SummaryTableBuilder
                     If Me.Supports2(index).Type = BinaryResources.GetInt(1) Or Me.Supports2(index).Type = BinaryResources.GetInt(0) Or Me.Supports2(index).Type = BinaryResources.GetInt(2) Then
                         If Me.Supports2(index).WallIndex > Me.Supports2(index).WallIndexEnd And If(Me.Supports2(index).WallIndexEnd < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
                             GeometryHelpers.SwapValues(Me.Supports2(index).WallIndexEnd, Me.Supports2(index).WallIndex)
-                            Me.Supports2(index).X = Me.Walls(Me.Supports2(index).WallIndex).MyWall.X
+                            Me.Supports2(index).BaseOffset = Me.Walls(Me.Supports2(index).WallIndex).MyWall.X
                             Me.Supports2(index).Angle = BinaryResources.GetDouble(90)
                         End If
                     End If

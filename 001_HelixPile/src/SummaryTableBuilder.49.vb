@@ -269,7 +269,7 @@ Partial Friend Module SummaryTableBuilder
             If ptnShow(263) Then MaxHydroPlots += 1
             If ptnShow(306) Then MaxHydroPlots += 1
             If MaxHydroPlots < 0 Then Exit Sub
-            Dim hpl As Double = (og.Pile.X - ProjectInfo.Left) * goj.XScale
+            Dim hpl As Double = (og.Pile.CoordX - ProjectInfo.Left) * goj.XScale
             hpl -= 90
             hpl = Math.Max(hpl, 85)
             hpl /= MaxHydroPlots + 1

@@ -15,8 +15,8 @@ Partial Module SummaryTableBuilder
 
 
             For Each renderer In Anchors3
-                renderer.Pile.X += shiftX
-                renderer.Pile.Y += shiftY
+                renderer.Pile.CoordX += shiftX
+                renderer.Pile.CoordY += shiftY
             Next
 
             For Each wall In Walls

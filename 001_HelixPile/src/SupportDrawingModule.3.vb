@@ -42,13 +42,13 @@ Partial Module SupportDrawingModule
             End If
 
             If sup.Angle <> BinaryResources.GetDouble(8) Then
-                xLeft = CInt(originX + (sup.X - Xmin) * gx * MyScaleX)
-                yTop = CInt(originY + (sup.Z - Ymin) * gy * MyScaleY - slabHeight / BinaryResources.GetDouble(11))
-                xRight = CInt(originX + (sup.X + sup.Lfree - Xmin) * gx * MyScaleX)
+                xLeft = CInt(originX + (sup.BaseOffset - Xmin) * gx * MyScaleX)
+                yTop = CInt(originY + (sup.Elevation - Ymin) * gy * MyScaleY - slabHeight / BinaryResources.GetDouble(11))
+                xRight = CInt(originX + (sup.BaseOffset + sup.Lfree - Xmin) * gx * MyScaleX)
             Else
-                xLeft = CInt(originX + (sup.X - sup.Lfree - Xmin) * gx * MyScaleX)
-                yTop = CInt(originY + (sup.Z - Ymin) * gy * MyScaleY - slabHeight / BinaryResources.GetDouble(11))
-                xRight = CInt(originX + (sup.X - Xmin) * gx * MyScaleX)
+                xLeft = CInt(originX + (sup.BaseOffset - sup.Lfree - Xmin) * gx * MyScaleX)
+                yTop = CInt(originY + (sup.Elevation - Ymin) * gy * MyScaleY - slabHeight / BinaryResources.GetDouble(11))
+                xRight = CInt(originX + (sup.BaseOffset - Xmin) * gx * MyScaleX)
             End If
 
             yBottom = yTop + slabHeight
@@ -79,12 +79,12 @@ Partial Module SupportDrawingModule
                 surchg.RedimStages(stage)
                 surchg.IsSurface = BinaryResources.GetInt(1)
                 surchg.Stages(stage).IsActive = BinaryResources.GetInt(0)
-                surchg.X1 = sup.X
-                surchg.X2 = sup.X - Math.Cos(sup.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * sup.Lfree
+                surchg.X1 = sup.BaseOffset
+                surchg.X2 = sup.BaseOffset - Math.Cos(sup.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * sup.Lfree
                 Try
-                    surchg.Stages(stage).Z2 = sup.Z + BinaryResources.GetDouble(60) / MyScaleY
+                    surchg.Stages(stage).Z2 = sup.Elevation + BinaryResources.GetDouble(60) / MyScaleY
                 Catch ex As Exception
-                    surchg.Stages(stage).Z2 = sup.Z + BinaryResources.GetDouble(9)
+                    surchg.Stages(stage).Z2 = sup.Elevation + BinaryResources.GetDouble(9)
                 End Try
 
                 surchg.Stages(stage).Z1 = surchg.Stages(stage).Z2
@@ -97,7 +97,7 @@ Partial Module SupportDrawingModule
             If Not sup.IsActive(stage) Then
                 pen.Width = slabHeight
                 pen.DashStyle = BinaryResources.GetInt(0)
-                yTop = CInt(originY + (sup.Z - Ymin) * gy * MyScaleY)
+                yTop = CInt(originY + (sup.Elevation - Ymin) * gy * MyScaleY)
                 g.DrawLine(pen, xLeft, yTop, xRight, yTop)
             End If
 
@@ -220,7 +220,7 @@ Partial Module SupportDrawingModule
                 Dim dx As Double = -sup.Lfree * Math.Cos(sup.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / m
                 For idx As Integer = BinaryResources.GetInt(1) To m Step BinaryResources.GetInt(0)
 
-                    xd(idx) = sup.X + dx * idx
+                    xd(idx) = sup.BaseOffset + dx * idx
                     vd(idx) = a_start - MySlabS * dx * idx
                     md(idx) = M_left + (BinaryResources.GetDouble(11) * a_start - MySlabS * dx * idx) * dx * idx / BinaryResources.GetDouble(11)
                 Next
@@ -229,7 +229,7 @@ Partial Module SupportDrawingModule
 
                     If M_left <> M_right Then
                         Xtmp = a_start / (a_start + a_end) * sup.Lfree
-                        Xtmp = sup.X + Xtmp * Math.Cos(-sup.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                        Xtmp = sup.BaseOffset + Xtmp * Math.Cos(-sup.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                         For idx As Integer = BinaryResources.GetInt(1) To m - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                             If Xtmp > xd(idx) And (Not Xtmp <= xd(idx + BinaryResources.GetInt(0))) = CBool(BinaryResources.GetInt(1)) Then
                                 xd(idx + BinaryResources.GetInt(0)) = Xtmp
@@ -244,7 +244,7 @@ Partial Module SupportDrawingModule
                     Xtmp = (xd(BinaryResources.GetInt(1)) + xd(m)) / BinaryResources.GetDouble(11)
                 End If
 
-                Dim MySlabZ As Double = sup.Z
+                Dim MySlabZ As Double = sup.Elevation
                 If showShear Then
                     Try
                         y1 = CInt(originY + (graph.Ymax - MySlabZ) * MyScaleY - vd(BinaryResources.GetInt(1)) * shearScale)

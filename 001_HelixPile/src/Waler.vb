@@ -513,7 +513,7 @@ Partial Module WalerAnalysis
                     End If
                     If connectedWaler >= 0 Then
                         Dim StrutReactionAtConnection As Double
-                        Dim StrutReactionAtConnectionAbs As Double = Math.Abs(ProjectTimeForce.Struts(connectedWaler).MySupport.Fx(thisStage))
+                        Dim StrutReactionAtConnectionAbs As Double = Math.Abs(ProjectTimeForce.Struts(connectedWaler).MySupport.AxialForces(thisStage))
                         ' EndSupportArray 0 removes the FxST share from the total reaction;
                         ' otherwise the FxEND share is removed. The result is floored at the
                         ' BinaryResources bound.

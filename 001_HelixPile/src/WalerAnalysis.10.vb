@@ -96,7 +96,7 @@ Partial Module WalerAnalysis
                     If iSP < BinaryResources.GetInt(1) Then Return BinaryResources.GetDouble(8)
                     ' A stage past the support's last stage reuses the last stage's force.
                     i = Math.Min(n, b(DSi).Supports2(iSP).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
-                    Loadding = b(DSi).Supports2(iSP).Fx(i)
+                    Loadding = b(DSi).Supports2(iSP).AxialForces(i)
                 Else
                     Return Loadding
                 End If
@@ -116,7 +116,7 @@ Partial Module WalerAnalysis
                         Loadding = Math.Abs(Loadding)
 
                         For Each LinkedDSi As Integer In iDA
-                            Loadding = Math.Max(Loadding, Math.Abs(b(LinkedDSi).Supports2(iSP).Fx(i)))
+                            Loadding = Math.Max(Loadding, Math.Abs(b(LinkedDSi).Supports2(iSP).AxialForces(i)))
                         Next
                     Catch ex As Exception
 
@@ -129,7 +129,7 @@ Partial Module WalerAnalysis
                 ' Keeps the force component set by the support angle, then divides by S. At zero
                 ' angle, Fx 200 with S 4 gives 50.
                 Loadding *= Math.Cos(b(DSi).Supports2(iSP).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                Loadding = Math.Abs(Loadding / b(DSi).Supports2(iSP).S)
+                Loadding = Math.Abs(Loadding / b(DSi).Supports2(iSP).Spacing)
             Catch
             End Try
 
@@ -191,9 +191,9 @@ Partial Module WalerAnalysis
                 iSP = Math.Min(iSP, b(DSi).Supports2.Count - BinaryResources.GetInt(0))
                 Dim i As Integer = Math.Min(n, b(DSi).Supports2(iSP).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
 
-                Pj = b(DSi).Supports2(iSP).Fx(i)
+                Pj = b(DSi).Supports2(iSP).AxialForces(i)
                 Pj *= Math.Cos(b(DSi).Supports2(iSP).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                Pj = Math.Abs(Pj / b(DSi).Supports2(iSP).S)
+                Pj = Math.Abs(Pj / b(DSi).Supports2(iSP).Spacing)
                 DistributeLoadCustom(Pj, ic, ie, n)
             End If
 
@@ -235,9 +235,9 @@ Partial Module WalerAnalysis
                 iSP = Math.Min(iSP, b(DSi).Supports2.Count - BinaryResources.GetInt(0))
                 Dim i As Integer = Math.Min(n, b(DSi).Supports2(iSP).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
 
-                Pj = b(DSi).Supports2(iSP).Fx(i)
+                Pj = b(DSi).Supports2(iSP).AxialForces(i)
                 Pj *= Math.Cos(b(DSi).Supports2(iSP).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
-                Pj = Math.Abs(Pj / b(DSi).Supports2(iSP).S)
+                Pj = Math.Abs(Pj / b(DSi).Supports2(iSP).Spacing)
                 DistributeLoadCustom(Pj, ic, ie, n)
             End If
 

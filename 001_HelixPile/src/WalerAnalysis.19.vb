@@ -222,7 +222,7 @@ Partial Module WalerAnalysis
                                     AxialAtNode(ii) = Struts(SupportIndex(ii)).MyAngle(Jobject.Nodes, Jobject.Walers, False, Jobject.WallPerimeters, Jobject)
                             End Select
                             Dim startrange As Integer = Math.Min(load_case, Struts(SupportIndex(ii)).IsActive.GetUpperBound(0))
-                            FxComponent = Struts(SupportIndex(ii)).MySupport.Fx(startrange)
+                            FxComponent = Struts(SupportIndex(ii)).MySupport.AxialForces(startrange)
                             FxComponent *= Math.Abs(Math.Cos(WalerAngleZ - angleZ))
                             If Me.FrictionReductionMode = 1 Then FxComponent *= Math.Tan(Me.deltaInterface * Math.PI / 180)
 

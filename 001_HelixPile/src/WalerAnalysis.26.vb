@@ -57,7 +57,7 @@ Partial Module WalerAnalysis
                                     MyangDelta = Soldier(SourceElementIndex(ii)).MyAngle(Lp.Nodes, Lp.Walers, False, Wl, Lp)
                                     bForce = Soldier(SourceElementIndex(ii)).MySupport.FxEND(iParkSpot)
                             End Select
-                            dSupportReaction = Soldier(SourceElementIndex(ii)).MySupport.Fx(iParkSpot)
+                            dSupportReaction = Soldier(SourceElementIndex(ii)).MySupport.AxialForces(iParkSpot)
                         Case 1
                             iParkSpot = Math.Min(stage, Wall(SourceElementIndex(ii)).IsActive.GetUpperBound(0))
                             bText = Wall(SourceElementIndex(ii)).Name

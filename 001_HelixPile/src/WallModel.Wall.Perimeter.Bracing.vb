@@ -220,8 +220,8 @@ Partial Module WallModel
             If theSupLevels_atDS.Count > 0 Then
                 For i = 0 To theSupLevels_atDS.Count - 1
                     Dim myBrae As New BracingModel.BracingLine
-                    myBrae = Me.SetBracingLineBasic(DSi.Supports2(theSupLevels_atDS(i)).Z, TRIBUTARYLINES, TRIBUTARYPOLYLINES, theSupLevels_atDS(i))
-                    myBrae.Name = "Line_n" + CStr(i + 1) + "__z=" + CStr(Math.Round(DSi.Supports2(theSupLevels_atDS(i)).Z, 2))
+                    myBrae = Me.SetBracingLineBasic(DSi.Supports2(theSupLevels_atDS(i)).Elevation, TRIBUTARYLINES, TRIBUTARYPOLYLINES, theSupLevels_atDS(i))
+                    myBrae.Name = "Line_n" + CStr(i + 1) + "__z=" + CStr(Math.Round(DSi.Supports2(theSupLevels_atDS(i)).Elevation, 2))
                     Me.AddBracingLine(myProject, myBrae, True)
                 Next
             End If

@@ -30,7 +30,7 @@ Partial Module WallStressCalculator
                         If Supports(k).IsPrestressed(Stage) Then
                             SupportForce = Supports(k).Prestress(Stage)
                         Else
-                            SupportForce = Supports(k).Fx(Stage)
+                            SupportForce = Supports(k).AxialForces(Stage)
                             Fx_ST = Supports(k).FxST(Stage)
                             Fx_END = Supports(k).FxEND(Stage)
                             If SupportForce = BinaryResources.GetDouble(8) Then
@@ -44,7 +44,7 @@ Partial Module WallStressCalculator
                         Vslice = BinaryResources.GetDouble(8)
                         WxP = BinaryResources.GetDouble(8)
                         kapparad = BinaryResources.GetDouble(8)
-                        X0 = Supports(k).X
+                        X0 = Supports(k).BaseOffset
                         'verificar el tipo de apuntalamiento
                         SupportTypeS = Supports(k).Type
                         Select Case SupportTypeS
@@ -75,14 +75,14 @@ Partial Module WallStressCalculator
                                 SupportForce = Min(SupportForce, Supports(k).PultSTR(Stage))
                                 If Supports(k).WallIndexEnd = WallIndex Then
                                     RightSide = BinaryResources.GetInt(1) <> 0
-                                    X0 = Supports(k).X + Supports(k).Lfree
+                                    X0 = Supports(k).BaseOffset + Supports(k).Lfree
                                 End If
                                 Lenght = Supports(k).Lfree / BinaryResources.GetDouble(11)
                                 If Supports(k).UseCustomUnbraced Then
                                     Lenght = Supports(k).LuV / BinaryResources.GetDouble(11)
                                 End If
-                                Vslice = Lenght * SlabDesign.W_Slab(Project.Slabs(Supports(k).Index), SlabCase, ProjectInfo, Project.Concrete(Project.Slabs(Supports(k).Index).ConcMatIndex).g) / Supports(k).S
-                                WxP = Lenght * Supports(k).wL(Stage) / Supports(k).S
+                                Vslice = Lenght * SlabDesign.W_Slab(Project.Slabs(Supports(k).Index), SlabCase, ProjectInfo, Project.Concrete(Project.Slabs(Supports(k).Index).ConcMatIndex).g) / Supports(k).Spacing
+                                WxP = Lenght * Supports(k).wL(Stage) / Supports(k).Spacing
                                 FxSupport = Supports(k).PultSTR(Stage)
                                 FxSupportP = Supports(k).PallSTR(Stage)
                                 kapparad = BinaryResources.GetDouble(466)
@@ -105,57 +105,57 @@ Partial Module WallStressCalculator
                         FxSupport = FxSupport * Abs(Cos(SupportAngle))
                         Dim AxialFD As Double = FxSupportP * Sin(SupportAngle) + WxP + Vslice
                         FxSupportP = FxSupportP * Abs(Cos(SupportAngle))
-                        SumFxP = SumFxP + FxSupportP * UnitWidth / Supports(k).S
-                        SumFx = SumFx + FxSupport * UnitWidth / Supports(k).S
+                        SumFxP = SumFxP + FxSupportP * UnitWidth / Supports(k).Spacing
+                        SumFx = SumFx + FxSupport * UnitWidth / Supports(k).Spacing
 
                         If kj > BinaryResources.GetInt(1) Then
                             If Wx > BinaryResources.GetDouble(8) Then
-                                SumForceP = SumForceP + Abs(Wx) * UnitWidth / Supports(k).S
+                                SumForceP = SumForceP + Abs(Wx) * UnitWidth / Supports(k).Spacing
                             Else
-                                SumForceA = SumForceA + Abs(Wx) * UnitWidth / Supports(k).S
+                                SumForceA = SumForceA + Abs(Wx) * UnitWidth / Supports(k).Spacing
                             End If
                         ElseIf Wx < BinaryResources.GetDouble(8) Then
-                            SumForceP = SumForceP + Abs(Wx) * UnitWidth / Supports(k).S
+                            SumForceP = SumForceP + Abs(Wx) * UnitWidth / Supports(k).Spacing
                         Else
-                            SumForceA = SumForceA + Abs(Wx) * UnitWidth / Supports(k).S
+                            SumForceA = SumForceA + Abs(Wx) * UnitWidth / Supports(k).Spacing
                         End If
 
                         If HormSupport < BinaryResources.GetDouble(8) Then
-                            SumVerticalA = SumVerticalA + Abs(HormSupport) * UnitWidth / Supports(k).S
+                            SumVerticalA = SumVerticalA + Abs(HormSupport) * UnitWidth / Supports(k).Spacing
                         Else
-                            SumVerticalP = SumVerticalP + Abs(HormSupport) * UnitWidth / Supports(k).S
+                            SumVerticalP = SumVerticalP + Abs(HormSupport) * UnitWidth / Supports(k).Spacing
                         End If
 
                         'momento
-                        MomentWstabilizingS = Wx * (Supports(k).Z - WallBY)
+                        MomentWstabilizingS = Wx * (Supports(k).Elevation - WallBY)
                         MomentWoverturningS = HormSupport * (WallX - X0)
-                        MomentLIWStabilizing = FxSupport * (Supports(k).Z - WallBY) * UnitWidth / Supports(k).S
-                        MomentLIWoverturning = WxA * (WallX - X0) * UnitWidth / Supports(k).S
-                        MomentLIWStabilizingP = FxSupportP * (Supports(k).Z - WallBY) * UnitWidth / Supports(k).S
-                        MomentLIWoverturningP = AxialFD * (WallX - X0) * UnitWidth / Supports(k).S
+                        MomentLIWStabilizing = FxSupport * (Supports(k).Elevation - WallBY) * UnitWidth / Supports(k).Spacing
+                        MomentLIWoverturning = WxA * (WallX - X0) * UnitWidth / Supports(k).Spacing
+                        MomentLIWStabilizingP = FxSupportP * (Supports(k).Elevation - WallBY) * UnitWidth / Supports(k).Spacing
+                        MomentLIWoverturningP = AxialFD * (WallX - X0) * UnitWidth / Supports(k).Spacing
 
                         If kj <= BinaryResources.GetInt(1) Then
                             If MomentWstabilizingS <= BinaryResources.GetDouble(8) Then
-                                SumMomentP = SumMomentP + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).S
+                                SumMomentP = SumMomentP + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).Spacing
                                 SumMomentAxialA = SumMomentAxialA + MomentLIWStabilizing
                                 SumMomentAxialP = SumMomentAxialP + MomentLIWStabilizingP
                             Else
-                                SumMomentA = SumMomentA + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).S
+                                SumMomentA = SumMomentA + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).Spacing
                             End If
                         ElseIf MomentWstabilizingS >= BinaryResources.GetDouble(8) Then
-                            SumMomentP = SumMomentP + MomentWstabilizingS * UnitWidth / Supports(k).S
+                            SumMomentP = SumMomentP + MomentWstabilizingS * UnitWidth / Supports(k).Spacing
                             SumMomentAxialA = SumMomentAxialA + MomentLIWStabilizing
                             SumMomentAxialP = SumMomentAxialP + MomentLIWStabilizingP
                         Else
-                            SumMomentA = SumMomentA + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).S
+                            SumMomentA = SumMomentA + Abs(MomentWstabilizingS) * UnitWidth / Supports(k).Spacing
                         End If
 
                         If MomentWoverturningS >= BinaryResources.GetDouble(8) Then
-                            SumMomentP = SumMomentP + MomentWoverturningS * UnitWidth / Supports(k).S
+                            SumMomentP = SumMomentP + MomentWoverturningS * UnitWidth / Supports(k).Spacing
                             SumMomentAxialA = SumMomentAxialA + MomentLIWoverturning
                             SumMomentAxialP = SumMomentAxialP + MomentLIWoverturningP
                         Else
-                            SumMomentA = SumMomentA + Abs(MomentWoverturningS) * UnitWidth / Supports(k).S
+                            SumMomentA = SumMomentA + Abs(MomentWoverturningS) * UnitWidth / Supports(k).Spacing
                         End If
                     End If
                 End If

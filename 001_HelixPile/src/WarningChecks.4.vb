@@ -243,7 +243,7 @@ Partial Module WarningChecks
                     If design.Supports2(i).Lfree < Lfree(i) Then
                         j = 410
                         S2 = Math.Round(design.Supports2(i).Lfree, 2)
-                        S1 = "Free Length of Retaining Wall Tieback Z = " & Math.Round(design.Supports2(i).Z, 2) & " m is lower than the minimum calculated value of the software." & project.GeneralInfo.pan
+                        S1 = "Free Length of Retaining Wall Tieback Z = " & Math.Round(design.Supports2(i).Elevation, 2) & " m is lower than the minimum calculated value of the software." & project.GeneralInfo.pan
                         standardWarnings(j).AddFromStandardWarning(warnings, standardWarnings(j), warningCount, design.Supports2(i).WallIndex, -1, i, S1, S2, S1)
                         warnings(warnings.Count - 1).ValueRec = CStr(Lfree(i))
                     End If

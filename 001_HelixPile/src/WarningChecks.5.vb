@@ -16,7 +16,7 @@ Partial Module WarningChecks
 
                                 Dim ContextIndex = 1088
                                 Dim aaaa As Double = Math.Round(DeepExCase.Supports2(j).PultGEO(i), 3)
-                                Dim Title As String = "Tieback was designed for geotechncal allowable load (" & Math.Round(DeepExCase.Supports2(j).Z, 3) & ") less than structural (" & DeepExSet.Panel & ")" & i
+                                Dim Title As String = "Tieback was designed for geotechncal allowable load (" & Math.Round(DeepExCase.Supports2(j).Elevation, 3) & ") less than structural (" & DeepExSet.Panel & ")" & i
 
                                 WarningsContext(ContextIndex).AddFromStandardWarning(WarningsList, WarningsContext(ContextIndex), WarningsCounter, DeepExCase.Supports2(j).WallIndex, -1, j, Title, aaaa, Title)
 

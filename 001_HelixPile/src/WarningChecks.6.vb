@@ -115,31 +115,31 @@ Partial Module WarningChecks
                                 CheckAnchPallSTR = True
                                 If Not ((Supports.Supports2(j).WallIndex < 0) = False And (Supports.Supports2(j).WallIndexEnd < 0) = False) Then
                                     CheckAnchPallGEO = True
-                                    RecEC = "Specify Adoption Factors on Ground Anchors results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Z, 3)) & "m from " & BaseInput.GeneralInfo.pan
+                                    RecEC = "Specify Adoption Factors on Ground Anchors results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Elevation, 3)) & "m from " & BaseInput.GeneralInfo.pan
                                 End If
                             Case 1 'Internal Bracing
                                 CheckAnchPallSTR = True
-                                RecEC = "Specify Adoption Factors on Internal Bracing results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Z, 3)) & "m from " & BaseInput.GeneralInfo.pan
+                                RecEC = "Specify Adoption Factors on Internal Bracing results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Elevation, 3)) & "m from " & BaseInput.GeneralInfo.pan
                             Case 2 'Excavator reaction
                                 CheckAnchPallSTR = True
-                                RecEC = "Specify Adoption Factors on Excavator Reaction results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Z, 3)) & "m from " & BaseInput.GeneralInfo.pan
+                                RecEC = "Specify Adoption Factors on Excavator Reaction results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Elevation, 3)) & "m from " & BaseInput.GeneralInfo.pan
                             Case 3 'Support beam
                                 CheckAnchPallSTR = True
-                                RecEC = "Specify Adoption Factors on Support Beam results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Z, 3)) & "m from " & BaseInput.GeneralInfo.pan
+                                RecEC = "Specify Adoption Factors on Support Beam results as per EC7 DAs at Z=" & CStr(Math.Round(Supports.Supports2(j).Elevation, 3)) & "m from " & BaseInput.GeneralInfo.pan
                             Case 4 'Not Assigned
                         End Select
 
                         'CHECK AGAINST GEO LIMITS (EC7 DAs)
                         If CheckAnchPallGEO = True Then
-                            If Math.Abs(Supports.Supports2(j).Fx(i)) > Supports.Supports2(j).PultGEO(i) Then
+                            If Math.Abs(Supports.Supports2(j).AxialForces(i)) > Supports.Supports2(j).PultGEO(i) Then
                                 Dim index As Integer = 18
-                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).Fx(i), 3))
+                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).AxialForces(i), 3))
                                 WarningsSupports(index).AddFromStandardWarning(Warnings, WarningsSupports(index), LoadCombination, Supports.Supports2(j).WallIndex, i, j, Rec, val1, RecEC)
                                 Warnings(Warnings.Count - 1).Recommend = Warnings(Warnings.Count - 1).Recommend & "(GEO)=" & CStr(Math.Round(Supports.Supports2(j).PallGEO(i), 3)) & "kN / " & BaseInput.GeneralInfo.bar
 
-                            ElseIf Math.Abs(Supports.Supports2(j).Fx(i)) > Supports.Supports2(j).PallGEO(i) And Math.Abs(Supports.Supports2(j).Fx(i)) <= Supports.Supports2(j).PultGEO(i) Then
+                            ElseIf Math.Abs(Supports.Supports2(j).AxialForces(i)) > Supports.Supports2(j).PallGEO(i) And Math.Abs(Supports.Supports2(j).AxialForces(i)) <= Supports.Supports2(j).PultGEO(i) Then
                                 Dim index As Integer = 20
-                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).Fx(i), 3))
+                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).AxialForces(i), 3))
                                 WarningsSupports(index).AddFromStandardWarning(Warnings, WarningsSupports(index), LoadCombination, Supports.Supports2(j).WallIndex, i, j, Rec, val1, RecEC)
                                 Warnings(Warnings.Count - 1).Recommend = Warnings(Warnings.Count - 1).Recommend & "(GEO)=" & CStr(Math.Round(Supports.Supports2(j).PallGEO(i), 3))
                             End If
@@ -148,16 +148,16 @@ Partial Module WarningChecks
 
                         'CHECK AGAINST STR LIMITS
                         If CheckAnchPallSTR = True Then
-                            If Math.Abs(Supports.Supports2(j).Fx(i)) > Supports.Supports2(j).PultSTR(i) Then
+                            If Math.Abs(Supports.Supports2(j).AxialForces(i)) > Supports.Supports2(j).PultSTR(i) Then
                                 Dim index As Integer = 17
-                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).Fx(i), 3))
+                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).AxialForces(i), 3))
                                 WarningsSupports(index).AddFromStandardWarning(Warnings, WarningsSupports(index), LoadCombination, Supports.Supports2(j).WallIndex, i, j, Rec, val1, RecEC)
                                 Warnings(Warnings.Count - 1).Recommend = Warnings(Warnings.Count - 1).Recommend & "(STR)=" & CStr(Math.Round(Supports.Supports2(j).PallSTR(i), 3)) & "kN / " & BaseInput.GeneralInfo.bar
 
 
-                            ElseIf Math.Abs(Supports.Supports2(j).Fx(i)) > Supports.Supports2(j).PallSTR(i) And Math.Abs(Supports.Supports2(j).Fx(i)) <= Supports.Supports2(j).PultSTR(i) Then
+                            ElseIf Math.Abs(Supports.Supports2(j).AxialForces(i)) > Supports.Supports2(j).PallSTR(i) And Math.Abs(Supports.Supports2(j).AxialForces(i)) <= Supports.Supports2(j).PultSTR(i) Then
                                 Dim index As Integer = 19
-                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).Fx(i), 3))
+                                Dim val1 As Double = Math.Abs(Math.Round(Supports.Supports2(j).AxialForces(i), 3))
                                 WarningsSupports(index).AddFromStandardWarning(Warnings, WarningsSupports(index), LoadCombination, Supports.Supports2(j).WallIndex, i, j, Rec, val1, RecEC)
                                 Warnings(Warnings.Count - 1).Recommend = Warnings(Warnings.Count - 1).Recommend & "(STR)=" & CStr(Math.Round(Supports.Supports2(j).PallSTR(i), 3)) & "kN / " & BaseInput.GeneralInfo.bar
                             End If

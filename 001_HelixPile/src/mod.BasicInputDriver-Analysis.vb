@@ -97,7 +97,7 @@ Module WallAnalysisHelpers
             Dim iSur As Integer = WallDesign.Find_iSur(d1, sp)
             Dim ZSur As Double = d1.RES.EL(iSur)
             Dim ds As Double = ZSur - ZEx
-            Dim x1 As Double = (ZSur - pr0.Supports2(supports(0)).Z) / ds, iFirstSpring As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Z)
+            Dim x1 As Double = (ZSur - pr0.Supports2(supports(0)).Elevation) / ds, iFirstSpring As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Elevation)
 
             If x1 <= 0.2 Then
                 ' custom pressures
@@ -156,14 +156,14 @@ Module WallAnalysisHelpers
             Dim ZSur As Double = d1.RES.EL(iSur)
             Dim ds As Double = ZSur - ZEx
 
-            Dim iTop As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Z)
-            Dim iMid As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(1)).Z)
+            Dim iTop As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Elevation)
+            Dim iMid As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(1)).Elevation)
 
             Dim lim As Double = 5.07
 
             If pr0.ProjectInfo.UnitSystem = 1 Then lim = 50 * mm2m
 
-            Dim ZTop As Double = pr0.Supports2(supports(0)).Z, ZMid As Double = pr0.Supports2(supports(1)).Z
+            Dim ZTop As Double = pr0.Supports2(supports(0)).Elevation, ZMid As Double = pr0.Supports2(supports(1)).Elevation
             Dim xTop As Double = (ZSur - ZTop) / ds, xMid As Double = (ZSur - ZMid) / ds
             Dim diffTopSur As Double = ZSur - ZTop
             If xTop <= 0.2 And diffTopSur <= lim And xMid <= 0.25 And xMid > 0 Then
@@ -217,7 +217,7 @@ Module WallAnalysisHelpers
             Dim iFirstBelSurface As Integer = -1
             For iSupp = 1 To supports.Count - 1
                 ' if this one is below iSurface
-                Dim ZSupp = pr0.Supports2(supports(iSupp)).Z
+                Dim ZSupp = pr0.Supports2(supports(iSupp)).Elevation
                 If ZSupp < ZSur Then
                     iFirstBelSurface = supports(iSupp)
                     Exit For
@@ -233,8 +233,8 @@ Module WallAnalysisHelpers
                 If supports.Count = 4 Then iSecondTopSupport = 3
 
                 'compute and place new pressures
-                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Z
-                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Z)
+                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Elevation
+                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Elevation)
                 Dim iSecondTopSpring = WallDesign.Find_iAtEL(d1, ZSecondTopSupport)
                 Call SoldierPile_MultipleSupports(d1, iPhase, iSur, iTopSPring, iSecondTopSpring, iex, iCase)
 
@@ -254,7 +254,7 @@ Module WallAnalysisHelpers
             Dim iFirstBelSurface As Integer = -1
             For iSupp = 1 To supports.Count - 1
                 ' if this one is below iSurface
-                Dim ZSupp = pr0.Supports2(supports(iSupp)).Z
+                Dim ZSupp = pr0.Supports2(supports(iSupp)).Elevation
                 If ZSupp < ZSur Then
                     iFirstBelSurface = supports(iSupp)
                     Exit For
@@ -264,10 +264,10 @@ Module WallAnalysisHelpers
 
             ' find last support that affects places new pressures across
             If iFirstBelSurface >= 0 Then
-                Dim ZSecondTopSupport = pr0.Supports2(supports(supports.Count - 2)).Z
+                Dim ZSecondTopSupport = pr0.Supports2(supports(supports.Count - 2)).Elevation
 
                 'compute and place new pressures
-                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Z)
+                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Elevation)
                 Dim iSecondTopSpring = WallDesign.Find_iAtEL(d1, ZSecondTopSupport)
                 Call SoldierPile_MultipleSupports(d1, iPhase, iSur, iTopSPring, iSecondTopSpring, iex, iCase)
             End If
@@ -338,7 +338,7 @@ Module WallAnalysisHelpers
             Dim iSur As Integer = WallDesign.Find_iSur(d1, sp)
             Dim ZSur As Double = d1.RES.EL(iSur)
             Dim ds As Double = ZSur - ZEx
-            Dim x1 As Double = (ZSur - pr0.Supports2(supports(0)).Z) / ds, iFirstSpring As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Z)
+            Dim x1 As Double = (ZSur - pr0.Supports2(supports(0)).Elevation) / ds, iFirstSpring As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Elevation)
 
             If x1 <= 0.2 Then
                 ' custom pressures
@@ -416,14 +416,14 @@ Module WallAnalysisHelpers
             Dim ZSur As Double = d1.RES.EL(iSur)
             Dim ds As Double = ZSur - ZEx
 
-            Dim iTop As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Z)
-            Dim iMid As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(1)).Z)
+            Dim iTop As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(0)).Elevation)
+            Dim iMid As Integer = WallDesign.Find_iAtEL(d1, pr0.Supports2(supports(1)).Elevation)
 
             Dim lim As Double = 5.07
 
             If pr0.ProjectInfo.UnitSystem = 1 Then lim = 50 * mm2m
 
-            Dim ZTop As Double = pr0.Supports2(supports(0)).Z, ZMid As Double = pr0.Supports2(supports(1)).Z
+            Dim ZTop As Double = pr0.Supports2(supports(0)).Elevation, ZMid As Double = pr0.Supports2(supports(1)).Elevation
             Dim xTop As Double = (ZSur - ZTop) / ds, xMid As Double = (ZSur - ZMid) / ds
             Dim diffTopSur As Double = ZSur - ZTop
             If xTop <= 0.2 And diffTopSur <= lim And xMid <= 0.25 And xMid > 0 Then
@@ -508,7 +508,7 @@ Module WallAnalysisHelpers
             Dim iFirstBelSurface As Integer = -1
             For iSupp = 1 To supports.Count - 1
                 ' if this one is below iSurface
-                Dim ZSupp = pr0.Supports2(supports(iSupp)).Z
+                Dim ZSupp = pr0.Supports2(supports(iSupp)).Elevation
                 If ZSupp < ZSur Then
                     iFirstBelSurface = supports(iSupp)
                     Exit For
@@ -524,8 +524,8 @@ Module WallAnalysisHelpers
                 If supports.Count = 4 Then iSecondTopSupport = 2
 
                 'compute and place new pressures
-                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Z
-                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Z)
+                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Elevation
+                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Elevation)
                 Dim iSecondTopSpring = WallDesign.Find_iAtEL(d1, ZSecondTopSupport)
                 Call SheetPile_MultipleSupports(d1, iPhase, iSur, iTopSPring, iSecondTopSpring, iex, iCase)
             End If
@@ -543,7 +543,7 @@ Module WallAnalysisHelpers
             Dim iFirstBelSurface As Integer = -1
             For iSupp = 1 To supports.Count - 1
                 ' if this one is below iSurface
-                Dim ZSupp = pr0.Supports2(supports(iSupp)).Z
+                Dim ZSupp = pr0.Supports2(supports(iSupp)).Elevation
                 If ZSupp < ZSur Then
                     iFirstBelSurface = supports(iSupp)
                     Exit For
@@ -554,10 +554,10 @@ Module WallAnalysisHelpers
             ' find last support that affects places new pressures across
             If iFirstBelSurface >= 0 Then
                 Dim iSecondTopSupport As Integer = supports.Count - 2
-                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Z
+                Dim ZSecondTopSupport = pr0.Supports2(supports(iSecondTopSupport)).Elevation
 
                 'compute and place new pressures
-                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Z)
+                Dim iTopSPring = WallDesign.Find_iAtEL(d1, pr0.Supports2(iFirstBelSurface).Elevation)
                 Dim iSecondTopSpring = WallDesign.Find_iAtEL(d1, ZSecondTopSupport)
                 Call SheetPile_MultipleSupports(d1, iPhase, iSur, iTopSPring, iSecondTopSpring, iex, iCase)
             End If
