@@ -35,7 +35,7 @@ Partial Public Class LayerData
                     LayerGrid2.Rows.Add()
                 End If
                 LayerGrid2(0, k - 1).Value = L.Layers.Item(k).EL
-                LayerGrid2(1, k - 1).Value = CountryLookup.Project3D.Soils.Item(L.Layers.Item(k).SoilTypeIndex).Name
+                LayerGrid2(1, k - 1).Value = CountryLookup.Project3D.Sleeves.Item(L.Layers.Item(k).SoilTypeIndex).Name
                 LayerGrid2(2, k - 1).Value = L.Layers.Item(k).OCR
                 LayerGrid2(3, k - 1).Value = L.Layers.Item(k).Ko
                 LayerGrid2.Rows(k - 1).Cells(3).Style.BackColor = Color.LightGray
@@ -107,11 +107,11 @@ Partial Public Class LayerData
                     SortLayerData(_boringList(ActiveBoring))
                     Update_DGV2(_boringList(ActiveBoring))
                 Case 1
-                    For k = 0 To CountryLookup.Project3D.Soils.Count - 1
-                        If DGVTEXT = CountryLookup.Project3D.Soils(k).Name Then
+                    For k = 0 To CountryLookup.Project3D.Sleeves.Count - 1
+                        If DGVTEXT = CountryLookup.Project3D.Sleeves(k).Name Then
                             _boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex = k
                             If ActiveCheckBox.Checked Then
-                                DGVDBL = Math.Round(CountryLookup.Project3D.Soils(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Soils(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
+                                DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
                                 _boringList(ActiveBoring).Layers(ActiveRow + 1).Ko = DGVDBL
                                 LayerGrid2(3, ActiveRow).Value = DGVDBL
                             End If
@@ -125,7 +125,7 @@ Partial Public Class LayerData
                     End If
                     _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR = CDbl(DGVTEXT)
                     If ActiveCheckBox.Checked Then
-                        DGVDBL = Math.Round(CountryLookup.Project3D.Soils(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Soils(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
+                        DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
                         _boringList(ActiveBoring).Layers(ActiveRow + 1).Ko = DGVDBL
                         LayerGrid2(3, ActiveRow).Value = DGVDBL
                     End If
@@ -191,7 +191,7 @@ Partial Public Class LayerData
             Try
                 DGVSoilIrd = NewDGVRowIndex
                 LayerGrid2(0, DGVSoilIrd - 1).Value = _boringList(LayerNum).Layers.Item(DGVSoilIrd).EL
-                LayerGrid2(1, DGVSoilIrd - 1).Value = CountryLookup.Project3D.Soils.Item(_boringList(LayerNum).Layers.Item(DGVSoilIrd).SoilTypeIndex).Name
+                LayerGrid2(1, DGVSoilIrd - 1).Value = CountryLookup.Project3D.Sleeves.Item(_boringList(LayerNum).Layers.Item(DGVSoilIrd).SoilTypeIndex).Name
                 LayerGrid2(2, DGVSoilIrd - 1).Value = _boringList(LayerNum).Layers.Item(DGVSoilIrd).OCR
                 LayerGrid2(3, DGVSoilIrd - 1).Value = _boringList(LayerNum).Layers.Item(DGVSoilIrd).Ko
             Catch ex As Exception
@@ -287,8 +287,8 @@ Partial Public Class LayerData
                 L.Layers(k).Ko = DGV(3, k - 1).Value
 
                 Dim txtKoY As String = DGV(1, k - 1).Value
-                For i = 0 To CountryLookup.Project3D.Soils.Count - 1
-                    If txtKoY = CountryLookup.Project3D.Soils(i).Name Then
+                For i = 0 To CountryLookup.Project3D.Sleeves.Count - 1
+                    If txtKoY = CountryLookup.Project3D.Sleeves(i).Name Then
                         L.Layers(k).SoilTypeIndex = i
                         Exit For
                     End If
@@ -404,8 +404,8 @@ Partial Public Class LayerData
                 Call (New SoilData(UnitConversions.SelectedLoadCase, ActiveSoil, True)).ShowDialog()
                 Try
                     ProfileColumn.Items.Clear()
-                    For k As Integer = 1 To CountryLookup.Project3D.Soils.Count - 1
-                        ProfileColumn.Items.Add(CountryLookup.Project3D.Soils.Item(k).Name)
+                    For k As Integer = 1 To CountryLookup.Project3D.Sleeves.Count - 1
+                        ProfileColumn.Items.Add(CountryLookup.Project3D.Sleeves.Item(k).Name)
                     Next
                     Update_DGV2(_boringList(_baseIndex))
                 Catch ex As Exception

@@ -13,7 +13,7 @@ Partial Friend Module ReportModule
             Dim usedSoils() As Integer = Nothing
             Try
                 builder = New Reports.XtraReportBuilder()
-                lastSoil = CountryLookup.Project3D.Soils.Count - BinaryResources.GetInt(0)
+                lastSoil = CountryLookup.Project3D.Sleeves.Count - BinaryResources.GetInt(0)
                 builder.addSpace(BinaryResources.GetInt(15))
                 Dim lateralAnalysis As Boolean
                 Dim widths() As Integer
@@ -63,20 +63,20 @@ Partial Friend Module ReportModule
                 Dim row As Integer
                 For row = BinaryResources.GetInt(1) To lastSoil Step BinaryResources.GetInt(0)
                     soilIndex = usedSoils(row)
-                    cells(BinaryResources.GetInt(1), row + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(soilIndex).Name
-                    cells(BinaryResources.GetInt(0), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).gt, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(3), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).gd, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(2), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).FR, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(15), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).c, BinaryResources.GetInt(3)).ToString()
-                    If CountryLookup.Project3D.Soils(soilIndex).SoilType = BinaryResources.GetInt(0) Then
-                        cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).Su, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(1), row + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(soilIndex).Name
+                    cells(BinaryResources.GetInt(0), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).gt, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(3), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).gd, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(2), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).FR, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(15), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).c, BinaryResources.GetInt(3)).ToString()
+                    If CountryLookup.Project3D.Sleeves(soilIndex).SoilType = BinaryResources.GetInt(0) Then
+                        cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).Su, BinaryResources.GetInt(3)).ToString()
                     Else
                         cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58615)
                     End If
-                    cells(BinaryResources.GetInt(17), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(soilIndex).Bond, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(17), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).Bond, BinaryResources.GetInt(3)).ToString()
                     cells(BinaryResources.GetInt(21), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 62050)
                     cells(BinaryResources.GetInt(RowHeight), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
-                    Select Case CountryLookup.Project3D.Soils(soilIndex).Model
+                    Select Case CountryLookup.Project3D.Sleeves(soilIndex).Model
                         Case 0
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59122)
                         Case 1
@@ -87,12 +87,12 @@ Partial Friend Module ReportModule
                         Case 3
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61750)
                     End Select
-                    cells(BinaryResources.GetInt(19), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).E, BinaryResources.GetInt(3)))
+                    cells(BinaryResources.GetInt(19), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).E, BinaryResources.GetInt(3)))
                 Next
                 builder.addSpace(BinaryResources.GetInt(15))
                 table = builder.addTable(BinaryResources.GetInt(1), TextDecoder.Decode("", 62580), widths, cells, CType(BinaryResources.GetInt(26), BorderSide), TableFont, BinaryResources.GetInt(3), CBool(BinaryResources.GetInt(0)))
                 For tableRow As Integer = BinaryResources.GetInt(3) To lastSoil + BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
-                    table.Rows(tableRow + BinaryResources.GetInt(0)).Cells(BinaryResources.GetInt(21)).BackColor = CountryLookup.Project3D.Soils(usedSoils(tableRow - BinaryResources.GetInt(3))).Color
+                    table.Rows(tableRow + BinaryResources.GetInt(0)).Cells(BinaryResources.GetInt(21)).BackColor = CountryLookup.Project3D.Sleeves(usedSoils(tableRow - BinaryResources.GetInt(3))).Color
                 Next
                 builder.addLine(BinaryResources.GetInt(1), TextDecoder.Decode("", 62050), BodyFont)
                 If CountryLookup.DesignSections(BinaryResources.GetInt(1)).UsesUserDefinedBearing(CountryLookup.DesignSections()) Then
@@ -107,8 +107,8 @@ Partial Friend Module ReportModule
                     bearingWidths(BinaryResources.GetInt(0)) = BinaryResources.GetInt(38)
                     For bearingRow As Integer = BinaryResources.GetInt(1) To lastSoil Step BinaryResources.GetInt(0)
                         soilIndex = usedSoils(bearingRow)
-                        bearingCells(BinaryResources.GetInt(1), bearingRow + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(soilIndex).Name
-                        bearingCells(BinaryResources.GetInt(0), bearingRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).qBearingULT, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0)))
+                        bearingCells(BinaryResources.GetInt(1), bearingRow + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(soilIndex).Name
+                        bearingCells(BinaryResources.GetInt(0), bearingRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).qBearingULT, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0)))
                     Next
                     builder.addTable(BinaryResources.GetInt(1), TextDecoder.Decode("", 62923), bearingWidths, bearingCells, CType(BinaryResources.GetInt(26), BorderSide), TableFont, BinaryResources.GetInt(3), CBool(BinaryResources.GetInt(0)))
                 End If
@@ -140,7 +140,7 @@ Partial Friend Module ReportModule
                     Dim lateralTable As XRTable
                     For lateralRow As Integer = BinaryResources.GetInt(1) To lastSoil Step BinaryResources.GetInt(0)
                         soilIndex = usedSoils(lateralRow)
-                        lateralCells(BinaryResources.GetInt(1), lateralRow + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(soilIndex).Name
+                        lateralCells(BinaryResources.GetInt(1), lateralRow + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(soilIndex).Name
                         lateralCells(BinaryResources.GetInt(0), lateralRow + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
                         lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
                         lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
@@ -148,7 +148,7 @@ Partial Friend Module ReportModule
                         lateralCells(BinaryResources.GetInt(16), lateralRow + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
                         lateralCells(BinaryResources.GetInt(17), lateralRow + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58338)
                         modelName = TextDecoder.Decode("", 62050)
-                        Select Case CountryLookup.Project3D.Soils(soilIndex).PYmodel
+                        Select Case CountryLookup.Project3D.Sleeves(soilIndex).PYmodel
                             Case 0
                                 modelName = TextDecoder.Decode("", 58782)
                                 lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
@@ -177,7 +177,7 @@ Partial Friend Module ReportModule
                     Next
                     lateralTable = builder.addTable(BinaryResources.GetInt(1), TextDecoder.Decode("", 62250), lateralWidths, lateralCells, CType(BinaryResources.GetInt(26), BorderSide), TableFont, BinaryResources.GetInt(3), CBool(BinaryResources.GetInt(0)))
                     For tableRow As Integer = BinaryResources.GetInt(3) To lastSoil + BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
-                        lateralTable.Rows(tableRow + BinaryResources.GetInt(0)).Cells(BinaryResources.GetInt(1)).BackColor = CountryLookup.Project3D.Soils(usedSoils(tableRow - BinaryResources.GetInt(3))).Color
+                        lateralTable.Rows(tableRow + BinaryResources.GetInt(0)).Cells(BinaryResources.GetInt(1)).BackColor = CountryLookup.Project3D.Sleeves(usedSoils(tableRow - BinaryResources.GetInt(3))).Color
                     Next
                     builder.addLine(BinaryResources.GetInt(1), TextDecoder.Decode("", 62050), BodyFont)
                 End If

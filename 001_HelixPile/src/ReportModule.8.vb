@@ -221,7 +221,7 @@ Partial Module ReportModule
                     sig(BinaryResources.GetInt(2), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 61931)
                     For lr As Integer = BinaryResources.GetInt(0) To nLayers Step BinaryResources.GetInt(0)
                         sig(BinaryResources.GetInt(1), lr) = Math.Round(Bors(bor).EL(lr), BinaryResources.GetInt(3)).ToString
-                        sig(BinaryResources.GetInt(0), lr) = CountryLookup.Project3D.Soils(Bors(bor).MyLayerIndex(lr)).Name
+                        sig(BinaryResources.GetInt(0), lr) = CountryLookup.Project3D.Sleeves(Bors(bor).MyLayerIndex(lr)).Name
                         sig(BinaryResources.GetInt(3), lr) = Math.Round(Bors(bor).OCR(lr), BinaryResources.GetInt(3)).ToString
                         sig(BinaryResources.GetInt(2), lr) = Math.Round(Bors(bor).Ko(lr), BinaryResources.GetInt(3)).ToString
                     Next

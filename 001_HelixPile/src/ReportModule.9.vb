@@ -8,7 +8,7 @@ Partial Module ReportModule
             Try
                 Dim Page As New Reports.XtraReportBuilder, nbStrato, StratoNum(), i As Integer, idStrato As Integer
                 Dim StrataHeading(,) As String
-                nbStrato = CountryLookup.Project3D.Soils.Count - BinaryResources.GetInt(0)
+                nbStrato = CountryLookup.Project3D.Sleeves.Count - BinaryResources.GetInt(0)
                 With Page
                     Dim TitleLine As XRLabel = .addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock(TextDecoder.Decode("", 59756), TextDecoder.Decode("", 58167)), TitleFont)
                     TitleLine.Borders = CType(BinaryResources.GetInt(19), BorderSide)
@@ -82,34 +82,34 @@ Partial Module ReportModule
 
                     For i = BinaryResources.GetInt(1) To nbStrato
                         idStrato = StratoNum(i)
-                        StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(idStrato).Name
-                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).gt, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).gd, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).FR, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).c, BinaryResources.GetInt(3)).ToString
-                        If CountryLookup.Project3D.Soils(idStrato).SoilType = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).Su, BinaryResources.GetInt(3)).ToString
-                            StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).FRpeak, BinaryResources.GetInt(3)).ToString
-                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).FRcv, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(idStrato).Name
+                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).gt, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).gd, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FR, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).c, BinaryResources.GetInt(3)).ToString
+                        If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
+                            StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Su, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FRpeak, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FRcv, BinaryResources.GetInt(3)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                         End If
-                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).E, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).rEur, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).KaP, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).KpP, BinaryResources.GetInt(3)).ToString
-                        If CountryLookup.Project3D.Soils(idStrato).SoilType = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).KaCV, BinaryResources.GetInt(3)).ToString
-                            StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).KpCV, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).E, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).rEur, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KaP, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KpP, BinaryResources.GetInt(3)).ToString
+                        If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
+                            StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KaCV, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KpCV, BinaryResources.GetInt(3)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                         End If
-                        StrataHeading(BinaryResources.GetInt(25), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(idStrato).UseInVariation.ToString
+                        StrataHeading(BinaryResources.GetInt(25), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(idStrato).UseInVariation.ToString
 
-                        Select Case CountryLookup.Project3D.Soils(idStrato).Model
+                        Select Case CountryLookup.Project3D.Sleeves(idStrato).Model
                             Case 0
                                 StrataHeading(BinaryResources.GetInt(26), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 62867)
                             Case 1
@@ -126,7 +126,7 @@ Partial Module ReportModule
                     Dim Betoncini = .addTable(BinaryResources.GetInt(1), ColumnsWidth, StrataHeading, CType(BinaryResources.GetInt(26), BorderSide), TableFont, BinaryResources.GetInt(3), BinaryResources.GetInt(0) <> 0)
 
                     For i = BinaryResources.GetInt(3) To nbStrato + BinaryResources.GetInt(3)
-                        Betoncini.Rows(i).Cells(BinaryResources.GetInt(27)).BackColor = CountryLookup.Project3D.Soils(StratoNum(i - BinaryResources.GetInt(3))).Color
+                        Betoncini.Rows(i).Cells(BinaryResources.GetInt(27)).BackColor = CountryLookup.Project3D.Sleeves(StratoNum(i - BinaryResources.GetInt(3))).Color
                     Next
                     .addSpace(BinaryResources.GetInt(3))
 
@@ -179,29 +179,29 @@ Partial Module ReportModule
 
                     For i = BinaryResources.GetInt(1) To nbStrato
                         idStrato = StratoNum(i)
-                        StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Soils(idStrato).Name
-                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).v, BinaryResources.GetInt(3)).ToString
-                        If CountryLookup.Project3D.Soils(idStrato).SoilType = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).MinK, BinaryResources.GetInt(2)).ToString
-                            StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).MinSh, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(idStrato).Name
+                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).v, BinaryResources.GetInt(3)).ToString
+                        If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
+                            StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).MinK, BinaryResources.GetInt(2)).ToString
+                            StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).MinSh, BinaryResources.GetInt(2)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                             StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                         End If
-                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).KoNC, BinaryResources.GetInt(2)).ToString
-                        StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).nOCR, BinaryResources.GetInt(3)).ToString
-                        If CountryLookup.Project3D.Soils(idStrato).Model = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).Coefh, BinaryResources.GetInt(2)).ToString
-                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).Coefv, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KoNC, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).nOCR, BinaryResources.GetInt(3)).ToString
+                        If CountryLookup.Project3D.Sleeves(idStrato).Model = BinaryResources.GetInt(0) Then
+                            StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Coefh, BinaryResources.GetInt(2)).ToString
+                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Coefv, BinaryResources.GetInt(2)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                             StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                         End If
-                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).Bond, BinaryResources.GetInt(2)).ToString
-                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).BondNails, BinaryResources.GetInt(2)).ToString
-                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).Ks_Nails, BinaryResources.GetInt(3)).ToString
-                        If CountryLookup.Project3D.Soils(idStrato).PL > BinaryResources.GetDouble(8) Then
-                            StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Soils(idStrato).PL, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Bond, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).BondNails, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Ks_Nails, BinaryResources.GetInt(3)).ToString
+                        If CountryLookup.Project3D.Sleeves(idStrato).PL > BinaryResources.GetDouble(8) Then
+                            StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).PL, BinaryResources.GetInt(3)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                         End If

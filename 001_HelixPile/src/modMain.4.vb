@@ -573,7 +573,7 @@ Partial Module ModMain
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempID
@@ -604,7 +604,7 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempLayerIndex
@@ -627,7 +627,7 @@ Partial Module ModMain
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)
         End If
