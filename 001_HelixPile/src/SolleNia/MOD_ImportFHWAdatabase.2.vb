@@ -1,5 +1,5 @@
 Imports HelixPile
-Namespace Global.SolleNia
+Namespace Global.HelixPile
 Partial Module MOD_ImportFHWAdatabase
 
     Partial Public Class FHWADataRetriever

@@ -5,12 +5,12 @@ Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.Math
 Imports System.Runtime.InteropServices.ComTypes
 Imports System.Data.OleDb
-Imports SolleNia.MOD_ImportFHWAdatabase.FHWAUnitConverter
+Imports HelixPile.MOD_ImportFHWAdatabase.FHWAUnitConverter
 Imports Clipper2Lib
 Imports SolleNia.ClpPile
 Imports netDxf.Entities
 
-Namespace Global.SolleNia
+Namespace Global.HelixPile
 Partial Module MOD_ImportFHWAdatabase
 
     Partial Public Class FHWADataRetriever

@@ -3,7 +3,7 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Text.RegularExpressions
 
-Namespace Global.SolleNia
+Namespace Global.HelixPile
 Partial Module MOD_ImportFHWAdatabase
 
 #Region "FHWA Data Retriever"
