@@ -57,7 +57,7 @@ Partial Module MOD_DesignSection
         Call MOD_3D_Project.DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x)
         Dim tfp As New MOD_Helical.TorqueFactorProfile
         Call tfp.WriteInstallationFactorsToXML(x, TorqueInstallationProfiles, "TorqueInstallationFactors")
-        Call PlateInstallationDisturb.WriteToXML(x, "PlateInstallationDisturbance")
+        Call CodeTables.PileHandler.WriteToXML(x, "PlateInstallationDisturbance")
         Call PileAnalysisProfile.WriteProfilesToXML(x, "All", MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
         'added to be consistant with the 1D pile program
@@ -93,7 +93,7 @@ Partial Module MOD_DesignSection
         GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
         SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
-        PlateInstallationDisturb = New PlateDisturbanceFactors
+        CodeTables.PileHandler = New CodeTables.FactorTable
         Dim pilesettlementcrit As New PileSettlementAcceptance
         Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         tfs = New MOD_Helical.TorqueFactorProfile
@@ -244,9 +244,9 @@ line22:
 
                     Case "DisturbanceFactors"
 
-                        PlateInstallationDisturb = New PlateDisturbanceFactors
+                        CodeTables.PileHandler = New CodeTables.FactorTable
                         xL = xe.ChildNodes(i)
-                        Call PlateInstallationDisturb.ReadFromXML(xL)
+                        Call CodeTables.PileHandler.ReadFromXML(xL)
 
                     Case "PileAnalysisProfiles"
 

@@ -145,7 +145,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If DS.Stages(MyN).HelicalSettings.DownDragSettings.ANALYSIS_TYPE > 0 Then KUP += 1
             ' Disturbance effects add "Bearing disturb reduce" in every case. They add "PL install
             ' E factors" only when settlement analysis is also on.
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 KUP += 1
                 If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then KUP += 1
             End If
@@ -272,10 +272,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 S(1, L) = "Soil E, rM= " & Math.Round(DS.Stages(MyN).HelicalSettings.Settlement_Shaft_RM, 3)
                 If DS.Stages(MyN).HelicalSettings.Settlement_Shaft_EXP <> 1.0# Then S(1, L) = S(1, L) & ", mS= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Shaft_EXP, 3)
                 If DS.Stages(MyN).HelicalSettings.Settlement_Aeffect <> 1.0# Then S(1, L) = S(1, L) & ", Aeff= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Aeffect, 1) & "%"
-                If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+                If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                     L += 1
                     S(0, L) = "PL install E factors"
-                    S(1, L) = PlateInstallationDisturb.Return_String_Elastic
+                    S(1, L) = CodeTables.PileHandler.Return_String_Elastic
                 End If
 
                 If DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves > 0 Then
@@ -700,10 +700,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 End Select
             End If
 
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 L += 1
                 S(0, L) = "Bearing disturb reduce"
-                S(1, L) = PlateInstallationDisturb.Return_String_Bearing
+                S(1, L) = CodeTables.PileHandler.Return_String_Bearing
             End If
 
             L += 1

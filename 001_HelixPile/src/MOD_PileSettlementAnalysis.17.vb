@@ -110,11 +110,11 @@ Partial Module MOD_PileSettlementAnalysis
             ElseIf HA.ConsiderDisturbanceEffects Then
                 ' Disturbance factors apply only when no custom tip response is set. Entry 0 is
                 ' used.
-                If PlateInstallationDisturb Is Nothing = False Then
+                If CodeTables.PileHandler Is Nothing = False Then
                     Dim MyM1 As Double, MyM2 As Double
                     MyM1 = 1 : MyM2 = 1
-                    MyM1 = PlateInstallationDisturb.Return_Installation_Distrurbance(0)
-                    MyM2 = PlateInstallationDisturb.Return_Installation_Distrurbance_Tension(0)
+                    MyM1 = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
+                    MyM2 = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
 
                     If MyM1 <> 1 Then
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleText("Installation effects considered:")

@@ -295,12 +295,12 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Installation disturbance multiplies the stored ultimate values and the
                         ' plate values. Tension starts from the disturbed leading-plate result, so
                         ' that result reaches TenDES_PLATE only when this block runs.
-                        If HA.ConsiderDisturbanceEffects = True AndAlso PlateInstallationDisturb IsNot Nothing Then
+                        If HA.ConsiderDisturbanceEffects = True AndAlso CodeTables.PileHandler IsNot Nothing Then
 
                             Dim ccsTemp As Double = 1 'compression
                             Dim ccsTempTENS As Double = 1 'tension
-                            ccsTemp = PlateInstallationDisturb.Return_Installation_Distrurbance(CheckPlateAcutual)
-                            ccsTempTENS = PlateInstallationDisturb.Return_Installation_Distrurbance_Tension(CheckPlateAcutual)
+                            ccsTemp = CodeTables.PileHandler.Return_Installation_Distrurbance(CheckPlateAcutual)
+                            ccsTempTENS = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(CheckPlateAcutual)
 
                             HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleText("Installation disturbance effects considered:")
                             HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("M", "D.Comp", Math.Round(ccsTemp, 3), " disturbance factor for compression")

@@ -179,13 +179,13 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             'Add disturbance effects to plate (tip) compressive and UPLIFT resistance
-            If HA.ConsiderDisturbanceEffects = True And MOD_Helical.PlateInstallationDisturb IsNot Nothing Then
+            If HA.ConsiderDisturbanceEffects = True And CodeTables.PileHandler IsNot Nothing Then
 
                 Dim fCompr As Double = 1.0
                 Dim fTens As Double = 1.0
 
-                fCompr = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance(0)
-                fTens = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance_Tension(0)
+                fCompr = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
+                fTens = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
                 ' Both factors are applied only when the compression factor is not 1. A tension
                 ' factor other than 1 is ignored when compression is exactly 1.
                 If Not fCompr = 1.0 Then

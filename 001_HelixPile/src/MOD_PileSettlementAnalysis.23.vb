@@ -391,7 +391,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The disturbance factor is read only when it is enabled, and it is indexed by the
             ' base plate Ymax.
-            If HA.ConsiderDisturbanceEffects = True Then tempDistE = PlateInstallationDisturb.Return_Installation_Distrurbance_EL_Tension(Ymax)
+            If HA.ConsiderDisturbanceEffects = True Then tempDistE = CodeTables.PileHandler.Return_Installation_Distrurbance_EL_Tension(Ymax)
             Call SetPYresponse_Plate(MyN, MyPYPlates(Ymax), HRES.MyPlates(Ymax), Plate0ULT, PlateSUM, tempDistE, HA, k_helical, True, False, 0.0, HP)
 
             'Lets optimize the mplate locations to that of the interp plates instead of the lead plate as postion matters and may sure the lead plate and tip plate have the same postion'

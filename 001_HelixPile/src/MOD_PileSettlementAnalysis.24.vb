@@ -58,7 +58,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ConsiderPastPressure = True
                 PastPressure = HRES.MyTipPlate.ReturnNetPastPressure(MyN)
                 If HA.ConsiderDisturbanceEffects = True Then
-                    If PlateInstallationDisturb IsNot Nothing Then DisturbanceRatio = PlateInstallationDisturb.Return_Installation_Distrurbance_EL(0)
+                    If CodeTables.PileHandler IsNot Nothing Then DisturbanceRatio = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
                 End If
                 If HA.ConsiderCustomTipResponse = True Then
                     ' This check comes after the disturbance lookup, so a custom tip response
@@ -297,7 +297,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ConsiderPastPressure = True
                 PastPressure = HRES.MyTipPlate.ReturnNetPastPressure(MyN)
                 If HA.ConsiderDisturbanceEffects = True Then
-                    If PlateInstallationDisturb IsNot Nothing Then DisturbanceRatio = PlateInstallationDisturb.Return_Installation_Distrurbance_EL(0)
+                    If CodeTables.PileHandler IsNot Nothing Then DisturbanceRatio = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
                 End If
                 If HA.ConsiderCustomTipResponse = True Then
                     DisturbanceRatio = HA.mTipElasticResponse

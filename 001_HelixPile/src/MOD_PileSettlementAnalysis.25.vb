@@ -42,13 +42,13 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To NplatesTOT
                 kShaft(i) = 1.0
             Next
-            If MOD_Helical.PlateInstallationDisturb IsNot Nothing Then
+            If CodeTables.PileHandler IsNot Nothing Then
                 If HA.ConsiderDisturbanceEffects = True Then
                     For i = 0 To NplatesTOT
                         If OptPerformTension = True Then
-                            kShaft(i) = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance_EL_Tension(i)
+                            kShaft(i) = CodeTables.PileHandler.Return_Installation_Distrurbance_EL_Tension(i)
                         Else
-                            kShaft(i) = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance_EL(i)
+                            kShaft(i) = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(i)
                         End If
                     Next
                 End If

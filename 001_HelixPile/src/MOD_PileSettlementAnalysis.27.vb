@@ -256,8 +256,8 @@ Partial Module MOD_PileSettlementAnalysis
                 MactCOMP = 1
                 MactTEN = 1
                 If HS.ConsiderDisturbanceEffects Then
-                    MinstCOMP = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance(j)
-                    MinstTEN = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance_Tension(j)
+                    MinstCOMP = CodeTables.PileHandler.Return_Installation_Distrurbance(j)
+                    MinstTEN = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(j)
                 End If
 
                 Call SetActiveFactorsForPYplateResponse(MyN, j, MactCOMP, MactTEN, HP, HRES)
@@ -308,8 +308,8 @@ Partial Module MOD_PileSettlementAnalysis
                 MactTEN = 1
 
                 If HS.ConsiderDisturbanceEffects Then
-                    MinstCOMP = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance(j)
-                    MinstTEN = MOD_Helical.PlateInstallationDisturb.Return_Installation_Distrurbance_Tension(j)
+                    MinstCOMP = CodeTables.PileHandler.Return_Installation_Distrurbance(j)
+                    MinstTEN = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(j)
                 End If
 
                 Call SetActiveFactorsForPYplateResponse(MyN, j, MactCOMP, MactTEN, HP, HRES)

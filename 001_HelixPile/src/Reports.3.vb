@@ -107,44 +107,44 @@ Partial Module Reports
                         ' whatever the previous one left behind.
                         ReportContent.enableVariableReplacement = False
                         Select Case templ.sections.getSection(ii)
-                            Case ReportSectionEnum.BasicsAndUnits
+                            Case FRM_Reports.SECN_BASICS_AND_UNITS
                                 Dim r As XtraReport = SubReport.basicsAndUnits()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.Scope
+                            Case FRM_Reports.SECN_SCOPE
                                 Dim r As XtraReport = SubReport.scope()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.References
+                            Case FRM_Reports.SECN_REFERENCES
                                 Dim r As XtraReport = SubReport.references()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.Codes
+                            Case FRM_Reports.SECN_CODES
                                 Dim r As XtraReport = SubReport.codes()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.GeneralAssumptions
+                            Case FRM_Reports.SECN_GENERAL_ASSUMPTIONS
                                 Dim r As XtraReport = SubReport.generalAssumptions()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.DesignParameters
+                            Case FRM_Reports.SECN_DESIGN_PARAMETERS
                                 Dim r As XtraReport = SubReport.designParameters()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.StructuralMaterials
+                            Case FRM_Reports.SECN_STRUCTURAL_MATERIALS
                                 Dim r As XtraReport = SubReport.structuralMaterials()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Tiebacks
+                            Case FRM_Reports.SECN_TIEBACKS
                                 Dim r As XtraReport = SubReport.tiebacks()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Helicals
+                            Case FRM_Reports.SECN_HELICAL
                                 Dim g As XtraReport = SubReport.Helicals()
                                 InsertReport(rep, g, y, False, False)
                                 y += 32
@@ -198,78 +198,78 @@ Partial Module Reports
                     For ii As Integer = 0 To sectCount - 1
                         ReportContent.enableVariableReplacement = False
                         Select Case templ.sections.getSection(ii)
-                            Case ReportSectionEnum.ExtendedSummary
+                            Case FRM_Reports.SECN_SUMMARY_TABLES
                                 Dim r As XtraReport = SubReport.ExtendedSummary(dsIndex, True, True)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.QuickSummary
+                            Case FRM_Reports.SECN_QUICK_SUMMARY
                                 Dim r As XtraReport = SubReport.quickSummary(dsIndex, True, True)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Index
+                            Case FRM_Reports.SECN_INDEX
                                 Dim r As XtraReport = SubReport.index(templ)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.helicalSoilLayerProperties
+                            Case FRM_Reports.SECN_SOIL_LAYERS
                                 Dim r As XtraReport = SubReport.soilLayersForHelicals()
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.SoilTypes
+                            Case FRM_Reports.SECN_SOIL_TYPES
                                 Dim r As XtraReport = SubReport.soilTypes(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.SupportProperties
+                            Case FRM_Reports.SECN_SUPPORT_PROPERTIES
                                 'Piles
                                 Dim r As XtraReport = SubReport.supportProperties(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.SeismicProperties
+                            Case FRM_Reports.SECN_SEISMIC
                                 'Seismic
                                 Dim r As XtraReport = SubReport.seismic(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LineLoads
+                            Case FRM_Reports.SECN_LINE_LOADS_TABLES
                                 Dim r As XtraReport = SubReport.lineLoads(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Surcharges
+                            Case FRM_Reports.SECN_SURCHARGE_TABLES
                                 Dim r As XtraReport = SubReport.surcharges(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LateralBehavior_WaterPressure
+                            Case FRM_Reports.SECN_WATER_PRESSURE_SHADING
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_WATER_PRESSURE, dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LateralBehavior_WaterHead
+                            Case FRM_Reports.SECN_WATER_HEAD_SHADING
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_WATER_HEAD, dsIndex)
 
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LateralBehavior_WaterHeadGrid
+                            Case FRM_Reports.SECN_WATER_HEAD_GRID
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_WATER_HEAD_GRID, dsIndex)
 
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.LateralBehavior_VerticalStress
+                            Case FRM_Reports.SECN_TOTAL_VERTICAL_STRESS
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_TOTAL_VERTICAL_STRESS, dsIndex)
 
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.LateralBehavior_VerticalEffectiveStress
+                            Case FRM_Reports.SECN_EFFECTIVE_VERTICAL_STRESS
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_EFFECTIVE_VERTICAL_STRESS, dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.LateralBehavior_Uplift
+                            Case FRM_Reports.SECN_UPLIFT_FS
 
                                 Dim r As XtraReport = SubReport.shadingGraphs(SubReport.SHADING_UPLIFT_FT, dsIndex)
 
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.Reactions
+                            Case FRM_Reports.SECN_REACTIONS
                                 ' These three tables need support data. A section without supports
                                 ' simply omits them instead of failing.
                                 If (ds.Supports Is Nothing) Then
@@ -279,7 +279,7 @@ Partial Module Reports
                                 Dim reac As XtraReport = SubReport.reactions(dsIndex)
                                 InsertReport(rep, reac, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.StressChecks
+                            Case FRM_Reports.SECN_STRESS_CHECKS
                                 If (ds.Supports Is Nothing) Then
                                     Continue For
                                 End If
@@ -287,7 +287,7 @@ Partial Module Reports
                                 Dim sc As XtraReport = SubReport.stressChecks(dsIndex)
                                 InsertReport(rep, sc, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Capacities
+                            Case FRM_Reports.SECN_CAPACITIES
                                 If (ds.Supports Is Nothing) Then
                                     Continue For
                                 End If
@@ -300,19 +300,19 @@ Partial Module Reports
                                 Dim cs As XtraReport = SubReport.designCodes(dsIndex)
                                 InsertReport(rep, cs, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Figures_StageSketches
+                            Case FRM_Reports.SECN_STAGE_SKETCH
                                 'draw stage Sketches
                                 Dim il As XtraReport = SubReport.stageSketches(dsIndex)
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Figures_StageSketchesFailureMode_Shading
+                            Case FRM_Reports.SECN_FAILUREMODE_SKETCHES
 
                                 Dim x = 0
 
                                 Dim il As XtraReport = SubReport.stageSketchesFailureModes(dsIndex, x)
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.Figures_StageSketches_Lateral_Full
+                            Case FRM_Reports.SECN_STAGE_LATERALRESULTS
 
                                 Dim x = 0
 
@@ -320,29 +320,29 @@ Partial Module Reports
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.ExportPlateResults
+                            Case FRM_Reports.SECN_PLATE_RESULTS
 
                                 Dim il As XtraReport = SubReport.stagePlateResults(dsIndex)
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.Figures_StageSketchesDepth
+                            Case FRM_Reports.SECN_STAGE_SKETCH_DEPTH_ANALYSIS
 
                                 Dim il As XtraReport = SubReport.stageSketchesWithDepthAnalysis(dsIndex)
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.Figures_StageSketchesSettlement
+                            Case FRM_Reports.SECN_STAGE_SKETCH_SETTLEMENT_ANALYSIS
                                 'draw stage Sketches
                                 Dim il As XtraReport = SubReport.stageSketchesWithSettlementAnalysis(dsIndex)
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LateralAnalysis_PYup
+                            Case FRM_Reports.SECN_PY_RESPONSE_DATA
                                 'draw Pile PYup
                                 Dim il As XtraReport = SubReport.InsertPYresponse(MOD_3D_Project.DesignSections(dsIndex))
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.LateralAnalysis_TorqueTime
+                            Case FRM_Reports.SECN_INSTALLATION_TORQUE
                                 'draw Pile Torque over Time
                                 Dim il As XtraReport = SubReport.InstallationTorqueTable(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
 
@@ -350,7 +350,7 @@ Partial Module Reports
                                 y += 32
 
 
-                            Case ReportSectionEnum.axialResults
+                            Case FRM_Reports.SECN_STRESS_POINTS
                             Case ReportSectionEnum.lateralResults
                                 'draw Pile Stress points
                                 Dim il As XtraReport = SubReport.StressPointsAlongPile(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
@@ -360,14 +360,14 @@ Partial Module Reports
 
                             Case ReportSectionEnum.HelixGeometry
 
-                            Case ReportSectionEnum.LateralAnalysis_Y_Stress_Points
+                            Case FRM_Reports.SECN_STRESS_POINTS_LATERAL
                                 'draw Pile Stress points
                                 Dim il As XtraReport = SubReport.StressPointsAlongPileLateral(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.LateralAnalysis_Results_Table
+                            Case FRM_Reports.SECN_STRESS_POINTS_LATERAL_TABLE
                                 'draw Pile Stress points
                                 Dim il As XtraReport = SubReport.StressPointsAlongPileLateralTableResults(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex, ds)
 
@@ -375,14 +375,14 @@ Partial Module Reports
                                 y += 32
 
 
-                            Case ReportSectionEnum.PileStageEQuationsCritical
+                            Case FRM_Reports.SECN_DETAILED_CALCULATIONS
 
                                 Dim il As XtraReport = SubReport.InsertPileStageEquationsCritical(MOD_3D_Project.DesignSections(dsIndex))
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.LoadGroupData
+                            Case FRM_Reports.SECN_LOADGROUP_DATA
                                 'Stage Statistics/Surcharge/Load Group
 
                                 Dim il As XtraReport = SubReport.LoadGroupData(MOD_3D_Project.DesignSections(dsIndex), dsIndex, 0)
@@ -390,7 +390,7 @@ Partial Module Reports
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.AssumptionsPerStage
+                            Case FRM_Reports.SECN_STAGE_ASSUMPTIONS
 
                                 Dim r As XtraReport = SubReport.stageAssumptions(dsIndex)
                                 InsertReport(rep, r, y, False, False)
@@ -398,59 +398,59 @@ Partial Module Reports
 
                                 'Pile Group
 
-                            Case ReportSectionEnum.PileCapGraphGeometry_Group
+                            Case FRM_Reports.SECN_PILEGROUP_Pile_cap_data
                                 Dim r As XtraReport = SubReport.PileGroupPileCapInput(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
                                 'Summary Results
-                            Case ReportSectionEnum.PileGroup_Stage_Summary
+                            Case FRM_Reports.SECN_PILEGROUP_STAGE_SUMMARY
 
                                 Dim r As XtraReport = SubReport.PileGroupStageSummaryResults(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
-                            Case ReportSectionEnum.PileGroup_Stage_Figures_Summary
+                            Case FRM_Reports.SECN_PILEGROUP_Lateral_result_views
 
                                 Dim r As XtraReport = SubReport.PileGroupLateralPileResultGraphs(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCapContours_LateralDeflection
+                            Case FRM_Reports.SECN_PILEGROUP_lateral_displacements
 
                                 Dim r As XtraReport = SubReport.PileGroupPileCapLateralContours(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCapContours_SettlementDZ
+                            Case FRM_Reports.SECN_PILEGROUP_settlements
 
                                 Dim r As XtraReport = SubReport.PileGroupPileCapDZcontours(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCapContours_Shear
+                            Case FRM_Reports.SECN_PILEGROUP_shears
 
                                 Dim r As XtraReport = SubReport.PileGroupPileCapShearContours(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCapContours_Moment
+                            Case FRM_Reports.SECN_PILEGROUP_moments
 
                                 Dim r As XtraReport = SubReport.PileGroupPileCapMomentContours(dsIndex)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileStageSummary
+                            Case FRM_Reports.SECN_PILEGROUP_Individual_pile_table_results
 
                                 Dim r As XtraReport = SubReport.PileGroupPileIndividualStageSummary(MOD_3D_Project.DesignSections(dsIndex))
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCapStripResults
+                            Case FRM_Reports.SECN_PILECAP_REINFORCEMENT_COMPLETE_RESULTS
                                 Dim r As XtraReport = SubReport.PileCapSlabStripsSummaryResults(dsIndex, True)
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
-                            Case ReportSectionEnum.PileCap_Punching
+                            Case FRM_Reports.SECN_PILECAP_PUNCHING_SUMMARY
 
                                 Dim r As XtraReport = SubReport.PileCapPunchingChecks(dsIndex, True)
                                 InsertReport(rep, r, y, False, False)
@@ -520,44 +520,44 @@ Partial Module Reports
                 For sect_i = 0 To sectCount - 1
                     ReportContent.enableVariableReplacement = False
                     Select Case templ.sections.getSection(sect_i)
-                        Case ReportSectionEnum.BasicsAndUnits
+                        Case FRM_Reports.SECN_BASICS_AND_UNITS
                             Dim r As XtraReport = SubReport.basicsAndUnits()
                             InsertReport(rep, r, y, False, False)
                             y += 32
 
-                        Case ReportSectionEnum.Scope
+                        Case FRM_Reports.SECN_SCOPE
                             Dim r As XtraReport = SubReport.scope()
                             InsertReport(rep, r, y, False, False)
                             y += 32
-                        Case ReportSectionEnum.References
+                        Case FRM_Reports.SECN_REFERENCES
                             Dim r As XtraReport = SubReport.references()
                             InsertReport(rep, r, y, False, False)
                             y += 32
 
-                        Case ReportSectionEnum.Codes
+                        Case FRM_Reports.SECN_CODES
                             Dim r As XtraReport = SubReport.codes()
                             InsertReport(rep, r, y, False, False)
                             y += 32
 
-                        Case ReportSectionEnum.GeneralAssumptions
+                        Case FRM_Reports.SECN_GENERAL_ASSUMPTIONS
                             Dim r As XtraReport = SubReport.generalAssumptions()
                             InsertReport(rep, r, y, False, False)
                             y += 32
 
-                        Case ReportSectionEnum.DesignParameters
+                        Case FRM_Reports.SECN_DESIGN_PARAMETERS
                             Dim r As XtraReport = SubReport.designParameters()
                             InsertReport(rep, r, y, False, False)
                             y += 32
 
-                        Case ReportSectionEnum.StructuralMaterials
+                        Case FRM_Reports.SECN_STRUCTURAL_MATERIALS
                             Dim r As XtraReport = SubReport.structuralMaterials()
                             InsertReport(rep, r, y, False, False)
                             y += 32
-                        Case ReportSectionEnum.Tiebacks
+                        Case FRM_Reports.SECN_TIEBACKS
                             Dim r As XtraReport = SubReport.tiebacks()
                             InsertReport(rep, r, y, False, False)
                             y += 32
-                        Case ReportSectionEnum.Helicals
+                        Case FRM_Reports.SECN_HELICAL
                             Dim g As XtraReport = SubReport.Helicals()
                             InsertReport(rep, g, y, False, False)
                             y += 32
