@@ -7,6 +7,21 @@ Module MOD_PileResultsTracker
     ''' </summary>
     Public PileResultsTracking As New PileResultsTracker
     ''' <summary>
+    ''' Places of the result curves in the DrawMyResults switches, as the drawing code reads them.
+    ''' </summary>
+    Public Enum PileRes
+        PileLateralSoilReaction = 0
+        PileM = 8
+        PileV = 9
+        PileDX = 10
+        PiletSettle = 24
+        PileTension = 28
+        PileSerewTorque = 39
+        PileTensionULT = 41
+        PilesidefrictionF = 44
+        PileWave = 51
+    End Enum
+    ''' <summary>
     ''' Runs only once the design section and stage MyN are both calculated and the first support is
     ''' active in that stage, so the result arrays read below exist for this stage.
     ''' </summary>

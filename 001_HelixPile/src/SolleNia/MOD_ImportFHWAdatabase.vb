@@ -15,12 +15,6 @@ Partial Module MOD_ImportFHWAdatabase
     Partial Public Class FHWADataRetriever
 
         ''' <summary>
-        ''' Each public method opens and disposes its own connection through this object.
-        ''' GetProjectInfo is the only one that borrows an open connection from its caller.
-        ''' </summary>
-        Private dbConnection As UniversalDatabaseConnection
-
-        ''' <summary>
         ''' Check if project has SPT data
         ''' </summary>
         Private Function CheckForSPTData(ByVal projectKey As Integer) As Boolean
