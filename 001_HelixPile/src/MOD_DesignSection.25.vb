@@ -91,7 +91,7 @@ Partial Module MOD_DesignSection
                     ' scale is negative.
                     ScaleH *= -1
                 Else
-                    MOD_DrawHelicalPileResults.DrawHelicalPileResults.SetMaxMinWaveAndFlowPressures(MyDrawResults(51), MyDrawResults(52), MyN, WaveMin, WaveMax, RES, OptShowAxisType)
+                    LateralPileDrawing.DrawingSettings.SetMaxMinWaveAndFlowPressures(MyDrawResults(51), MyDrawResults(52), MyN, WaveMin, WaveMax, RES, OptShowAxisType)
                     If WaveMax - WaveMin <> 0 Then ScaleH = Width1 / (WaveMax - WaveMin) Else ScaleH = 1
                     ' Hmin takes the lowest wave value so the offset below leaves room for it.
                     ' When reactions are drawn, Hmin still holds the reaction minimum.
@@ -110,7 +110,7 @@ Partial Module MOD_DesignSection
                     ' again would reverse the flow diagram.
                     If Not MyDrawResults(51) Then ScaleH *= -1
                 Else
-                    MOD_DrawHelicalPileResults.DrawHelicalPileResults.SetMaxMinWaveAndFlowPressures(MyDrawResults(51), MyDrawResults(52), MyN, FlowMin, FlowMax, RES, OptShowAxisType)
+                    LateralPileDrawing.DrawingSettings.SetMaxMinWaveAndFlowPressures(MyDrawResults(51), MyDrawResults(52), MyN, FlowMin, FlowMax, RES, OptShowAxisType)
                     If FlowMax - FlowMin <> 0 Then ScaleH = Width1 / (FlowMax - FlowMin) Else ScaleH = 1
                     Hmin = FlowMin
                 End If

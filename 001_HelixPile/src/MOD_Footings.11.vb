@@ -395,7 +395,7 @@ Partial Module MOD_Footings
 
             MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
             DrawPlan(g, System.Drawing.Color.LightGray, MyN, MyGraph, 0, 0, NewScale, True, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
-                    False, False, False, 0, False, DrawHelicalPileResults.ShowLocalReactions)
+                    False, False, False, 0, False, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
         End Sub
         Public Sub DrawReportPlanReinforcements(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0,
@@ -424,7 +424,7 @@ Partial Module MOD_Footings
             MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
             DrawPlan(g, System.Drawing.Color.LightYellow, MyN, MyGraph, 0, 0, NewScale, False, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
                      ShowStrips, ShowBotR, ShowTopR, SlabResultVis, ShowRnames,
-                     DrawHelicalPileResults.ShowLocalReactions
+                     LateralPileDrawing.DrawingSettings.ShowLocalReactions
                      )
         End Sub
 
@@ -496,11 +496,11 @@ Partial Module MOD_Footings
                 ' OPTION : Draw Helical pile results
                 Dim MyLog As Integer = 0
                 If OptShowYY Then MyLog = 1
-                DrawHelicalPileResults.DrawLateralAnalysisResultsPileCapBase(g, MyN, MyDrawResults, Myg, xc, yc, Shapex, Shapey, Me, LIST_PILES_PLAN_VIEW, LIST_ANGLES_PLAN_VIEW, yMin, yMax, MyLog)
+                LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCapBase(g, MyN, MyDrawResults, Myg, xc, yc, Shapex, Shapey, Me, LIST_PILES_PLAN_VIEW, LIST_ANGLES_PLAN_VIEW, yMin, yMax, MyLog)
                 ' Flag 26 in MyDrawResults turns on the axial reaction drawing.
                 If MyDrawResults(26) And IsComb = True Then
-                    Dim SCLLoad As Double = DrawHelicalPileResults.DetermineLoadDrawingScale(DS, MyN, Myg)
-                    DrawHelicalPileResults.DrawAxialLoadReaction(g, MyN, Myg, xc, yc, Me, SCLLoad, yMin, yMax)
+                    Dim SCLLoad As Double = LateralPileDrawing.DrawingSettings.DetermineLoadDrawingScale(DS, MyN, Myg)
+                    LateralPileDrawing.DrawingSettings.DrawAxialLoadReaction(g, MyN, Myg, xc, yc, Me, SCLLoad, yMin, yMax)
                 End If
             End If
 

@@ -213,12 +213,12 @@ Partial Module MOD_Footings
         ''' </summary>
         Public Sub DrawAllPlanReactions(ByRef g As System.Drawing.Graphics, MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, Xo As Double, Yo As Double, ByRef LAT_RES As Integer, ByRef MyPEN As Pen, ByRef SCLLOAD As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptShowLocalReactions As Boolean)
             For Each FP In Piles
-                MOD_DrawHelicalPileResults.DrawHelicalPileResults.DrawShearsOnPlan(g, MyN, FP.MyPile.MyRes.StressPoints(MyN), MyG, Xo, Yo, FP, LAT_RES, MyPEN, SCLLOAD, MyI, OptShowLocalReactions)
+                LateralPileDrawing.DrawingSettings.DrawShearsOnPlan(g, MyN, FP.MyPile.MyRes.StressPoints(MyN), MyG, Xo, Yo, FP, LAT_RES, MyPEN, SCLLOAD, MyI, OptShowLocalReactions)
             Next
 
             'for restrained springs
             For Each SprRest In RestrainSlabSprings
-                MOD_DrawHelicalPileResults.DrawHelicalPileResults.DrawSpringReactionsOnPlan(g, MyN, SprRest.xc, SprRest.yc, SprRest.Rx(MyN), SprRest.Ry(MyN), SprRest.Rz(MyN), MyG, Xo, Yo, LAT_RES, MyPEN, SCLLOAD, MyI)
+                LateralPileDrawing.DrawingSettings.DrawSpringReactionsOnPlan(g, MyN, SprRest.xc, SprRest.yc, SprRest.Rx(MyN), SprRest.Ry(MyN), SprRest.Rz(MyN), MyG, Xo, Yo, LAT_RES, MyPEN, SCLLOAD, MyI)
             Next
 
         End Sub
@@ -334,7 +334,7 @@ Partial Module MOD_Footings
                     For Each SS In SlabStrips
                         For Each SlStSeg In SS.Strips
                             ' Segments with no result for stage MyN are skipped.
-                            If SlStSeg.RES.Count - 1 >= MyN Then MOD_DrawHelicalPileResults.DrawHelicalPileResults.Draw_SlabStripResultsMoment(g, SlStSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(8).MyFillBrush, DrawResultsSettings(8).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False, True)
+                            If SlStSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsMoment(g, SlStSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(8).MyFillBrush, DrawResultsSettings(8).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False, True)
                         Next
                     Next
 
@@ -349,7 +349,7 @@ Partial Module MOD_Footings
 
                     For Each SS In SlabStrips
                         For Each ComSeg In SS.Strips
-                            If ComSeg.RES.Count - 1 >= MyN Then MOD_DrawHelicalPileResults.DrawHelicalPileResults.Draw_SlabStripResultsShear(g, ComSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(9).MyFillBrush, DrawResultsSettings(9).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
+                            If ComSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsShear(g, ComSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(9).MyFillBrush, DrawResultsSettings(9).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
                         Next
                     Next
 
