@@ -295,7 +295,7 @@ Partial Module Reports
                                 Dim cs As XtraReport = SubReport.capacities(dsIndex)
                                 InsertReport(rep, cs, y, False, False)
                                 y += 32
-                            Case reportsectionenum.DesignCodes  'must work for new design codes
+                            Case FRM_Reports.SECN_DESIGN_CODES  'must work for new design codes
 
                                 Dim cs As XtraReport = SubReport.designCodes(dsIndex)
                                 InsertReport(rep, cs, y, False, False)

@@ -3,6 +3,8 @@ Imports System.Xml
 Module StageActivation
    ' First index of a stage list, and the step to the next one.
    Private Const Default_I As Integer = 0, Default_Index As Integer = 1
+   ' The state an activation sets, and the one a deactivation sets.
+   Private Const Default_StageActive As Boolean = True, Default_StageDeactivate As Boolean = False
    ''' <summary>
    ''' Class to control the activation of an object for different stages. It is mainly used to deactivate elements (such as nodes, joints, meshes..etc), so that they can be visualized or exported.
    ''' </summary>
