@@ -386,10 +386,10 @@ Partial Friend Class FootingDesignForm
 
         thisFooting.SlabDesignData = Me._footing.SlabDesignData.Clone
         If Me.EmbedCheckBox.Checked Then
-            SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(thisFooting, CountryLookup.Project3D.GeneralInfo)
+            MOD_SlabStripGenerator.SlabStripGenerator.GenerateFootingCapBars(thisFooting, CountryLookup.Project3D.GeneralInfo)
         Else
             If mesh Then
-                SlabStripModule.SlabStripGenerator.RepositionSlabStripPlacedRebars(thisFooting)
+                MOD_SlabStripGenerator.SlabStripGenerator.RepositionSlabStripPlacedRebars(thisFooting)
             End If
         End If
 

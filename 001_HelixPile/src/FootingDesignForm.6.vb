@@ -227,11 +227,11 @@ Partial Friend Class FootingDesignForm
         Me._footing.SlabStrips.Clear()
         If Me._footing.SlabDesignData.BottomPrimary.CentreCoord = 0 Then Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(CountryLookup.GeneralInfo())
         If Me._footing.Shape = 0 Then
-            Me._footing.SlabStrips.AddRange(SlabStripModule.SlabStripGenerator.GenerateSlabStripsRect(_footing, 1))
+            Me._footing.SlabStrips.AddRange(MOD_SlabStripGenerator.SlabStripGenerator.GenerateSlabStripsRect(_footing, 1))
         Else
-            Me._footing.SlabStrips.AddRange(SlabStripModule.SlabStripGenerator.GenerateSlabAnyShape(_footing, 1))
+            Me._footing.SlabStrips.AddRange(MOD_SlabStripGenerator.SlabStripGenerator.GenerateSlabAnyShape(_footing, 1))
         End If
-        SlabStripModule.SlabStripGenerator.PassStandardReinforcements(_footing)
+        MOD_SlabStripGenerator.SlabStripGenerator.PassStandardReinforcements(_footing)
         UpdateDVG_SlabStrips(SlabStripGrid, _footing)
     End Sub
     Private Sub DGV_springs_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles SpringsGrid.CellContentClick

@@ -80,7 +80,7 @@ Partial Class FootingDesignForm
         Exit Sub
     End Sub
     Private Sub BTN_RegenStripReinforcements_Click(sender As Object, e As EventArgs) Handles RegenStripReinforcementsButton.Click
-        SlabStripModule.SlabStripGenerator.PassStandardReinforcements(Me._footing)
+        MOD_SlabStripGenerator.SlabStripGenerator.PassStandardReinforcements(Me._footing)
         Me.EmbedCheckBox.Checked = True
         UpdateDVG_SlabStrips(Me.SlabStripGrid, Me._footing)
         Exit Sub
@@ -241,7 +241,7 @@ Partial Class FootingDesignForm
         End Try
     End Sub
     Private Sub BTN_REGEN_PLACED_R_Click(sender As Object, e As EventArgs) Handles RegenPlacedButton.Click
-        SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(Me._footing, CountryLookup.Project3D.GeneralInfo)
+        MOD_SlabStripGenerator.SlabStripGenerator.GenerateFootingCapBars(Me._footing, CountryLookup.Project3D.GeneralInfo)
         UpdateDVG_SlabStrips(Me.SlabStripGrid, Me._footing)
     End Sub
 

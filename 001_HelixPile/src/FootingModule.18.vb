@@ -24,8 +24,8 @@ Partial Module FootingModule
             AA(13, 0) = "Bottom steel"
 
             Dim TC1 As Integer = 0
-            Dim iMmax = SlabStripModule.SlabStripGenerator.ReturnSlabStripMaxMomentPerWidthIndex(SlabStrips, False)
-            Dim iMmin = SlabStripModule.SlabStripGenerator.ReturnSlabStripMinMomentPerWidthIndex(SlabStrips, False)
+            Dim iMmax = MOD_SlabStripGenerator.SlabStripGenerator.ReturnSlabStripMaxMomentPerWidthIndex(SlabStrips, False)
+            Dim iMmin = MOD_SlabStripGenerator.SlabStripGenerator.ReturnSlabStripMinMomentPerWidthIndex(SlabStrips, False)
             TC1 += 1
 
             AA(0, TC1) = "Overal"

@@ -539,7 +539,7 @@ Partial Module MOD_DeepCalculator
 
             Dim MyBWorking As New BoringHelpers.Boring(False)
             MyB1.CopyTo(MyBWorking, False, False)         'make a copy of the original borings, that always has all the original soil layer data
-            MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBWorking, 0, MyW.RES.x, MySoils, DS.SoilZones)  'now update it for max mines, strengths, etc. - if necessary
+            SoilModel.SoilZone.AdjustBoringForZones(MyBWorking, 0, MyW.RES.x, MySoils, DS.SoilZones)  'now update it for max mines, strengths, etc. - if necessary
 
             Dim Ks As Double = 1 / DS.ProjectInfo.ConvC
             Dim K2 As Double = DS.ProjectInfo.ConvLD ^ 2
@@ -548,7 +548,7 @@ Partial Module MOD_DeepCalculator
                 ' Resetting from MyB1 every stage keeps one stage's zone changes from carrying
                 ' into the next.
                 MyB1.CopyTo(MyBWorking, False, False)         'make a copy of the original borings, that always has all the original soil layer data
-                MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBWorking, i, MyW.RES.x, MySoils, DS.SoilZones)  'now update it for max mines, strengths, etc. - if necessary
+                SoilModel.SoilZone.AdjustBoringForZones(MyBWorking, i, MyW.RES.x, MySoils, DS.SoilZones)  'now update it for max mines, strengths, etc. - if necessary
                 MyBWorking.Nlayers()
 
                 SetLeftSideSprings(MyBWorking, i, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, SUPROFS)

@@ -35,14 +35,14 @@ Partial Module MOD_DeepCalculator
                 ' Each stage restarts from the unzoned boring Bx before its zones are applied.
                 ' This keeps zone changes for one stage out of the next.
                 Bx.CopyTo(B)
-                Call MOD_SoilZone.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
+                Call SoilModel.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
                 Call Setup_LeftSoilSpringsStandardOneStage(B, MyW, MySoils, Myi, DS)
             Next
 
             DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
             For Myi = 0 To MyST.Count - 1
                 Bx.CopyTo(B)
-                Call MOD_SoilZone.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
+                Call SoilModel.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
                 Call Setup_RightSoilSpringsStandardOneStage(B, MyW, MySoils, Myi, DS)
             Next
 

@@ -399,8 +399,8 @@ Partial Module MOD_DeepCalculator
                             DS.LayerLines(0).GenerateEquivalentBoringAtX(0, x2, DS, MyBoring_rm, MySoils, P3)
                             '
                             If DS.SoilZones.Count > 0 Then
-                                MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBoring, n, MyW.RES.x, MySoils, DS.SoilZones)
-                                MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBoring_rm, n, x2, MySoils, DS.SoilZones)
+                                SoilModel.SoilZone.AdjustBoringForZones(MyBoring, n, MyW.RES.x, MySoils, DS.SoilZones)
+                                SoilModel.SoilZone.AdjustBoringForZones(MyBoring_rm, n, x2, MySoils, DS.SoilZones)
                             End If
                             '
                             Water_SimpleFlow(n, MyW, MyST, MyGWT, MyBoring, MySoils, DS.ProjectInfo, DS.Water, MyScratch, MyBoring_rm)
@@ -410,9 +410,9 @@ Partial Module MOD_DeepCalculator
                             MyBR.CopyTo(MyBoring, False, False)
                             MyBR.CopyTo(MyBoring_rm, False, False)
                             If DS.SoilZones.Count > 0 Then
-                                MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBoring, n, MyW.RES.x, MySoils, DS.SoilZones)
+                                SoilModel.SoilZone.AdjustBoringForZones(MyBoring, n, MyW.RES.x, MySoils, DS.SoilZones)
                                 Dim N1b As Double = MyW.RES.x + MyW.RES.W
-                                MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBoring_rm, n, N1b, MySoils, DS.SoilZones)
+                                SoilModel.SoilZone.AdjustBoringForZones(MyBoring_rm, n, N1b, MySoils, DS.SoilZones)
                             End If
                             Water_SimpleFlow(n, MyW, MyST, MyGWT, MyBoring, MySoils, DS.ProjectInfo, DS.Water, MyScratch, MyBoring_rm)
                         End If
