@@ -458,7 +458,7 @@ Partial Module MOD_DesignSection
             SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportALL_STEEL
             SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportULT_STEEL
             FS_ULT = SoilCodeDefaults.CodeModes(GeneralType).FS_ULT
-            FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
+            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
 
             j = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_STEEL
             FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GEO
@@ -475,8 +475,8 @@ Partial Module MOD_DesignSection
             MySupportSteelCodeALL = SteelCodeIndexALL
             MySupportSteelCodeULT = SteelCodeIndexULT
 
-            FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
-            FS_STRhighstrength = SteelCodes(MySupportSteelCodeALL).RtbFULT
+            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
+            FS_STRhighstrength = SteelCodes.CodeRecords(MySupportSteelCodeALL).RtbFULT
             If SoilCodeDefaults.CodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
                 FS_STR = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTR
                 FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTRhighstrength
@@ -560,7 +560,7 @@ Partial Module MOD_DesignSection
                         ' Fmax uses the ULT steel code factor and Fall uses the base FS_STR, even
                         ' when AllSTR was raised for high strength. Both are rounded to 2
                         ' decimals.
-                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, SteelCodes(MySupportSteelCodeULT).Rtb), 2)
+                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).Rtb), 2)
                         Tiebacks(i).Fall = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, FS_STR), 2)
                     Next
                 Catch ex As Exception

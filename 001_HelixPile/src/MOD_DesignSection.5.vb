@@ -76,7 +76,7 @@ Partial Module MOD_DesignSection
 
             ' Only the service column depends on the steel code. The living, permanent and seismic
             ' flags are never set here and stay False.
-            If SteelCodes(DS.MySteelCode).IsService Then ShowServiceFS = True
+            If SteelCodes.CodeRecords(DS.MySteelCode).IsService Then ShowServiceFS = True
 
             Call SoilCodeDefaults.GenerateUserSoilCodeCaseTableVertical(MyScode, SCODES, IncludeB, True, ShowLivingCodeFS, ShowPermCodeFS, ShowEQcodeFS, ShowServiceFS)
 
@@ -570,7 +570,7 @@ Partial Module MOD_DesignSection
         ' in Italian.
         Try
 
-            S(1, i) = SteelCodes(DS.MySteelCode).Name
+            S(1, i) = SteelCodes.CodeRecords(DS.MySteelCode).Name
 
             If DS.DoNotPerformStructuralDesign Then S(1, i) = S(1, i) & " (NO Wall Design)"
         Catch exSteel As Exception

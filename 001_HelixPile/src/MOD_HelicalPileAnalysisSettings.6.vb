@@ -338,7 +338,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' If the steel code lookup fails, the row is still used and shows "Not found", or
             ' "N/A" in Italian.
             Try
-                S(1, L) = SteelCodes(DS.MySteelCode).Name
+                S(1, L) = SteelCodes.CodeRecords(DS.MySteelCode).Name
                 If DS.DoNotPerformStructuralDesign = True Then S(1, L) = S(1, L) & " (NO structural Design)"
 
             Catch ex As Exception
@@ -346,7 +346,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If LangNumber = 1 Then S(1, L) = "N/A"
             End Try
 
-            If SteelCodes(DS.SteelCodeIndex).IsLRFD = True Or SteelCodes(DS.SteelCodeIndex).IsEC3code = True Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD = True Or SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEC3code = True Then
                 If DS.Stages(MyN).FS_STR_Wall > 1 And DS.Stages(MyN).UseWallFS = True Then
                     S(1, L) = S(1, L) & "/ FS= " & Math.Round(DS.Stages(MyN).FS_STR_Wall, 3)
                 End If

@@ -108,7 +108,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             LoadFactor = 1
-            If SteelCodes(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
                 LoadFactor = DS.Stages(MyN).FS_STR_Wall
 
                 ' Scaling MyBeamLoad here means both Analyze_SteelBeamComb calls below see the
@@ -120,7 +120,7 @@ Partial Module MOD_PileSettlementAnalysis
             PassBeamCheckOptions(beamCheck, MyN, DS, RES)
             Dim MyXLhlp As New FormulaFormatting.FractionBuilder
             Dim BC As New SteelDesignChecks.BeamChecker
-            BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo) 'don't need to calculate Pa for service state since resistance can not be greater than factored ultimate resistance, stresses will be smaller anyway
+            BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo) 'don't need to calculate Pa for service state since resistance can not be greater than factored ultimate resistance, stresses will be smaller anyway
 
 
             'If service resistance is greater than factored ultimate then we should try the higher load case
@@ -147,17 +147,17 @@ Partial Module MOD_PileSettlementAnalysis
             ' If the selected code is a service code, the ultimate check runs with code index 2.
             ' Otherwise it reuses the selected code. This call overwrites beamCheck.
             modNo = 2
-            If Not SteelCodes(DS.SteelCodeIndex).IsService Then
+            If Not SteelCodes.CodeRecords(DS.SteelCodeIndex).IsService Then
                 modNo = DS.SteelCodeIndex
             End If
 
-            BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes(modNo), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo)
+            BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes.CodeRecords(modNo), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo)
 
             ' PultSTR can only decrease here, so it must already hold an upper bound before this
             ' call.
             RES.PultSTR(MyN) = Math.Min(RES.PultSTR(MyN), beamCheck.Pa)
             MyXL.Add_SimpleEqual("P", "CAP.STR.ULT", Math.Round(RES.PultSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " structural capacity")
-            CheckMechanicalStrength(SP, H(SP.Index), MyN, DS, SteelCodes(DS.SteelCodeIndex), MyXL, RES, HA)
+            CheckMechanicalStrength(SP, H(SP.Index), MyN, DS, SteelCodes.CodeRecords(DS.SteelCodeIndex), MyXL, RES, HA)
 
         End Sub
 

@@ -144,10 +144,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'structural capacity
                 RES.PultSTR(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex),
-                                                                MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT),
+                                                                SteelCodes.CodeRecords(DS.MySupportSteelCodeULT),
                                                                 DS.ProjectInfo, MOD_TimberDesign.TimberCodes(1))
                 RES.PultSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex),
-                                                                MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT),
+                                                                SteelCodes.CodeRecords(DS.MySupportSteelCodeULT),
                                                                 DS.ProjectInfo, MOD_TimberDesign.TimberCodes(1))
                 If HA.UseMobAxialForSTRcheckAxial Then
                     MyXL.Add_SimpleText("Preliminary structural pile capacities will be calculated next:")
@@ -175,10 +175,10 @@ Partial Module MOD_PileSettlementAnalysis
                         FS_STR = DS.Stages(MyN).FS_STR_Wall
                         MyXL.Add_SimpleEqual("Safety factor for structural design FS", "STR", Math.Round(FS_STR, 3), " used with ultimate codes only")
                     End If
-                    RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo,
+                    RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo,
                                                                         MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
                     MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_ALPHA, "DES.STR", Math.Round(PHI_STR, 3), " design stress factor for structural section.")
-                    RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo,
+                    RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo,
                                                                         MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
                 End If
                 If HA.UseMobAxialForSTRcheckAxial Then
@@ -327,10 +327,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'structural capacity
                 RES.PultSTR(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex),
-                                                                MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT),
+                                                                SteelCodes.CodeRecords(DS.MySupportSteelCodeULT),
                                                                 DS.ProjectInfo, MOD_TimberDesign.TimberCodes(1))
                 RES.PultSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex),
-                                                                MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT),
+                                                                SteelCodes.CodeRecords(DS.MySupportSteelCodeULT),
                                                                 DS.ProjectInfo, MOD_TimberDesign.TimberCodes(1))
                 If HA.UseMobAxialForSTRcheckAxial Then
                     MyXL.Add_SimpleText("End of preliminary structural capacity calculations.")

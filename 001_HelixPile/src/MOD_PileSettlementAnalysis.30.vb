@@ -84,7 +84,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim FS As Double = 1
                 ' The load factor applies only under an LRFD steel code when the stage enables the
                 ' wall factor. Otherwise FS stays 1 and the division below is skipped.
-                If SteelCodes(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+                If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
                     FS = DS.Stages(MyN).FS_STR_Wall
                     MultiplyBeamLoadsByFactor(BeamLoad, FS)
                     MyXL.Add_SimpleEqual("Multiply loads by load factor LF", "user", Math.Round(FS, 3), " since design code is LRFD")
@@ -103,8 +103,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim SteelBeamCalculator As SteelDesignChecks.BeamChecker = New SteelDesignChecks.BeamChecker
                 ' Analyze_SteelBeamComb fills BeamCheck, which the capacity lines below read, so
                 ' it has to run first.
-                SteelBeamCalculator.Analyze_SteelBeamComb(BeamSteel, BeamLoad, BeamCheck, CommentR, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
-                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes(DS.SteelCodeIndex), BeamCheck, BeamLoad.P, DS.ProjectInfo.UnitSystem, BeamLoad.Mx, BeamLoad.Myy, False, 0, MyXL, BeamLoad.Vx, DS.ProjectInfo)
+                SteelBeamCalculator.Analyze_SteelBeamComb(BeamSteel, BeamLoad, BeamCheck, CommentR, SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
+                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes.CodeRecords(DS.SteelCodeIndex), BeamCheck, BeamLoad.P, DS.ProjectInfo.UnitSystem, BeamLoad.Mx, BeamLoad.Myy, False, 0, MyXL, BeamLoad.Vx, DS.ProjectInfo)
                 STRP.PYpileRES(iSTRP).McapYY = BeamCheck.MaY
                 STRP.PYpileRES(iSTRP).VcapXX = BeamCheck.VcapXX
                 STRP.PYpileRES(iSTRP).VcapYY = BeamCheck.VcapYY

@@ -18,9 +18,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The ultimate check uses the ULT steel code and TimberCodes(1). The design branch
             ' below uses DS.SteelCodeIndex and DS.TimberCodeIndex.
-            RES.PultSTR(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT), DS.ProjectInfo, TimberCodes(1))
+            RES.PultSTR(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.MySupportSteelCodeULT), DS.ProjectInfo, TimberCodes(1))
             ' Tension capacity is always computed with -1, whatever the sign of the current force.
-            RES.PultSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.MySupportSteelCodeULT), DS.ProjectInfo, TimberCodes(1))
+            RES.PultSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_ULT(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.MySupportSteelCodeULT), DS.ProjectInfo, TimberCodes(1))
 
 
             ' These lines only add text to the report. The preliminary capacities are still
@@ -58,11 +58,11 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 Dim myVal As Double = HA.MyTB.AllSTR
 
-                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
+                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
                 ' This reports myVal, which is HA.MyTB.AllSTR, even when myFS came from a stage
                 ' override.
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", CStr(Math.Round(myVal, 3)), " design stress factor for structural section.")
-                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
+                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
             End If
 
         End Sub

@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
             LFactor = 1.0
             ' Loads are factored only when the code is LRFD and the stage uses the wall factor.
             ' Otherwise LFactor stays 1 and capacities are left as computed.
-            If SteelCodes(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
                 LFactor = DS.Stages(MyN).FS_STR_Wall
                 MultiplyBeamLoadsByFactor(MYL, LFactor)
                 MyXL.Add_SimpleEqual("Multiply loads by load factor LF", "user", Round(LFactor, 3), " since design code is LRFD")
@@ -114,13 +114,13 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim MsCalc As New SteelDesignChecks.BeamChecker
                 Dim CombName As String = Nothing
 
-                MsCalc.Analyze_SteelBeamComb(MySteelSECT, MYL, MYBC, CombName, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
+                MsCalc.Analyze_SteelBeamComb(MySteelSECT, MYL, MYBC, CombName, SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
 
                 ' Keep the check ratio from the combined analysis before Mall_SteelBeam runs again
                 ' on the same MYBC, so the larger of the two passes is kept.
                 Dim oldstrc As Double = MYBC.StressCheck
 
-                STRP.PYpileRES(iSTRP).McapXX = MsCalc.Mall_SteelBeam(MySteelSECT, SteelCodes(DS.SteelCodeIndex), MYBC, MYL.P, DS.ProjectInfo.UnitSystem, MYL.Mx, MYL.Myy, False, 0,
+                STRP.PYpileRES(iSTRP).McapXX = MsCalc.Mall_SteelBeam(MySteelSECT, SteelCodes.CodeRecords(DS.SteelCodeIndex), MYBC, MYL.P, DS.ProjectInfo.UnitSystem, MYL.Mx, MYL.Myy, False, 0,
                                                       MyXL, MYL.Vx, DS.ProjectInfo)
 
                 If SP.IsHelical() Then MYBC.MaY = MYBC.MaX 'If screw pile then Y axis is same with x for buckling reasons
