@@ -204,7 +204,7 @@ Partial Module MOD_DeepCalculator
                                 Vpath(i).X = xInt(i)
                                 Vpath(i).Y = zInt(i)
                             Next
-                            SI = Mod_Math.VectorSurfaceLineIntersect(NODE3A, Math.PI - THETArad, Vpath, False)
+                            SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, Math.PI - THETArad, Vpath, False)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
                                 tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))
@@ -270,7 +270,7 @@ Partial Module MOD_DeepCalculator
                                 Vpath(i).X = xInt(i)
                                 Vpath(i).Y = zInt(i)
                             Next
-                            SI = Mod_Math.VectorSurfaceLineIntersect(NODE3A, THETArad, Vpath, True)
+                            SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, THETArad, Vpath, True)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
                                 tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))

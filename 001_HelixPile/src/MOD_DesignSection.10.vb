@@ -738,7 +738,7 @@ Partial Module MOD_DesignSection
                                 Case Is = 3
                                     Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.ScaleY - 10)
                             End Select
-                            ModBorings.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
+                            SurfaceLineModule.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
                         End If
                     End If
 

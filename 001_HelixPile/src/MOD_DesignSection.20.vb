@@ -85,7 +85,7 @@ Module MOD_DesignSection
                         ' by 1 / c. A PhiFactor of zero makes 1 / c infinite. An index outside the
                         ' list, or no list, leaves all factors unadjusted.
                         SoilCodeDefaults.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
-                        MOD_SoilCodes.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
+                        SoilCodeDefaults.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
                         SoilCodeDefaults.PileResistanceFactor.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
                     End If
                 End If

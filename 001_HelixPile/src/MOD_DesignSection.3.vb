@@ -358,7 +358,7 @@ Partial Module MOD_DesignSection
                 Dim sx As Double
                 sx = DS.Stages(0).SurfaceL(0).X
                 xo = CInt(MyXo + (sx - MyG.Xmin) * MyG.ScaleX)
-                ModBorings.DrawBoringSectionTableFormat(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, BoringIsDrawnOnRight, Soils)
+                SurfaceLineModule.DrawBoringSectionTableFormat(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, BoringIsDrawnOnRight, Soils)
             Catch ex As Exception
 
             End Try
@@ -372,7 +372,7 @@ Partial Module MOD_DesignSection
                 Else
                     Exit Try
                 End If
-                ModBorings.DrawBoringSection(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, Soils)
+                SurfaceLineModule.DrawBoringSection(g, MyB(MyBoringIndex), MyG, xo, MyYo, MyNst, DS, ShowTransparentB, TransLevel, MyFont, MyFontC, Soils)
             Catch ex As Exception
 
             End Try

@@ -570,7 +570,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If P.MySL(MyN).SoilType = 1 And FR = 0 Then
                             MyXL.Add_SimpleText("Follow CALTRANS 8th 2019 for tip resistance in clays.")
                             Dim Caltrans As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
-                            Dim LayerIndex As Integer = ModBorings.LayerIndexAtEL(MyB, P.Z)
+                            Dim LayerIndex As Integer = SurfaceLineModule.LayerIndexAtEL(MyB, P.Z)
                             LayerIndex = Math.Max(LayerIndex, 1)
                             Dim ySurface As Double = ModMain.Y_SurfaceGeneral(0, P.X, DS1)
                             Dim zBase As Double = Math.Min(MyB.EL(LayerIndex), ySurface) - P.Z
