@@ -30,7 +30,7 @@ Partial Module MOD_DesignSection
         MaterialsToXML(x, ModMain.Steel, "SteelMaterials")
         MaterialsToXML(x, ModMain.Timber, "TimberMaterials")
 
-        GFRP_Material.WriteMaterialsToXML(x, GFRP_Materials)
+        MaterialLibrary.Laminate.WriteMaterialsToXML(x, CountryLookup.Project3D.GFRP_Materials)
 
         WriteAllDesignSectionsToXML(x, MOD_3D_Project.DesignSections, "DesignSections")
 
@@ -90,7 +90,7 @@ Partial Module MOD_DesignSection
         ' default and any element present overwrites it.
         MOD_3D_Project.Project3D.SPT_Records.Clear()
         MOD_LoadTest.LoadTestRecords = Nothing
-        GFRP_Materials.Clear()
+        CountryLookup.Project3D.GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
         SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
         CodeTables.PileHandler = New CodeTables.FactorTable
@@ -181,7 +181,7 @@ line22:
                     Case "GFRP_Materials"
 
                         ' The GFRP reader gets every child of the root, not just this element.
-                        GFRP_Material.ReadMaterialsFromXML(xe.ChildNodes, GFRP_Materials)
+                        MaterialLibrary.Laminate.ReadMaterialsFromXML(xe.ChildNodes, CountryLookup.Project3D.GFRP_Materials)
 
                     Case "DesignSections"
 
@@ -269,10 +269,10 @@ line22:
         Call MOD_Concrete.SetUpAllDefaultRebars(MOD_Concrete.Rebars, MOD_3D_Project.Project3D.GeneralInfo)
         Call ResetDefaultMaterialsIfRequired(MOD_3D_Project.GeneralInfo.UnitSystem)
 
-        If GFRP_Materials Is Nothing Then
-            GFRP_Material.SetStandardMaterials(GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
-        ElseIf GFRP_Materials.Count = 0 Then
-            GFRP_Material.SetStandardMaterials(GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+        If CountryLookup.Project3D.GFRP_Materials Is Nothing Then
+            MaterialLibrary.Laminate.SetStandardMaterials(CountryLookup.Project3D.GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+        ElseIf CountryLookup.Project3D.GFRP_Materials.Count = 0 Then
+            MaterialLibrary.Laminate.SetStandardMaterials(CountryLookup.Project3D.GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         End If
 
         ' This guarantees at least one non-helical section after loading.
