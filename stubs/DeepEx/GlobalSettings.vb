@@ -6,7 +6,8 @@
 '   role WallBeta.DELIMITER_Length (2, vbCrLf) plays in the reader's repeat in WallDesign.18.vb.
 ' - oIni.oProVer / oIni.oPreProVer are the file versions the readers test, each the number its name
 '   carries, as the same repeat writes them out (If Version >= 280 ...).
-' - N0, N1 and N180 are the numbers their names say.
+' - N0, N1 and N180 are the numbers their names say; qNAN is the quiet not-a-number (Double.NaN) a
+'   result that an element does not have is given.
 
 Namespace Global.DeepEx
 
@@ -68,6 +69,7 @@ Namespace Global.DeepEx
         Public Const N0 As Integer = 0
         Public Const N1 As Integer = 1
         Public Const N180 As Integer = 180
+        Public Const qNAN As Double = Double.NaN
     End Module
 
 End Namespace
