@@ -600,7 +600,7 @@ Partial Module MOD_DesignSection
             Dim v1, v3 As Double
             v1 = Y3Dmin_Local
             v3 = Y3Dmax_Local
-            DrawHelicalPileResults.DrawLateralAnalysisResultsPileCaps(g, MyN, DrawMyResults, MyG, Xo, Zo, 100, 50, DS, v1, v3, DrawHelicalPileResults.ShowYYaxisType)
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, MyN, DrawMyResults, MyG, Xo, Zo, 100, 50, DS, v1, v3, LateralPileDrawing.DrawingSettings.ShowYYaxisType)
 
         End If
 
@@ -738,7 +738,7 @@ Partial Module MOD_DesignSection
                                 Case Is = 3
                                     Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
                             End Select
-                            ModBorings.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
+                            SurfaceLineModule.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
                         End If
                     End If
 

@@ -145,7 +145,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If DS.Stages(MyN).HelicalSettings.DownDragSettings.ANALYSIS_TYPE > 0 Then KUP += 1
             ' Disturbance effects add "Bearing disturb reduce" in every case. They add "PL install
             ' E factors" only when settlement analysis is also on.
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 KUP += 1
                 If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis = True Then KUP += 1
             End If
@@ -272,10 +272,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 S(1, L) = "Soil E, rM= " & Math.Round(DS.Stages(MyN).HelicalSettings.Settlement_Shaft_RM, 3)
                 If DS.Stages(MyN).HelicalSettings.Settlement_Shaft_EXP <> 1.0# Then S(1, L) = S(1, L) & ", mS= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Shaft_EXP, 3)
                 If DS.Stages(MyN).HelicalSettings.Settlement_Aeffect <> 1.0# Then S(1, L) = S(1, L) & ", Aeff= " & Math.Round(DS.Stages(0).HelicalSettings.Settlement_Aeffect, 1) & "%"
-                If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+                If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                     L += 1
                     S(0, L) = "PL install E factors"
-                    S(1, L) = PlateInstallationDisturb.Return_String_Elastic
+                    S(1, L) = CodeTables.PileHandler.Return_String_Elastic
                 End If
 
                 If DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves > 0 Then
@@ -338,7 +338,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' If the steel code lookup fails, the row is still used and shows "Not found", or
             ' "N/A" in Italian.
             Try
-                S(1, L) = SteelCodes(DS.MySteelCode).Name
+                S(1, L) = SteelCodes.CodeRecords(DS.MySteelCode).Name
                 If DS.DoNotPerformStructuralDesign = True Then S(1, L) = S(1, L) & " (NO structural Design)"
 
             Catch ex As Exception
@@ -346,7 +346,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If LangNumber = 1 Then S(1, L) = "N/A"
             End Try
 
-            If SteelCodes(DS.SteelCodeIndex).IsLRFD = True Or SteelCodes(DS.SteelCodeIndex).IsEC3code = True Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD = True Or SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEC3code = True Then
                 If DS.Stages(MyN).FS_STR_Wall > 1 And DS.Stages(MyN).UseWallFS = True Then
                     S(1, L) = S(1, L) & "/ FS= " & Math.Round(DS.Stages(MyN).FS_STR_Wall, 3)
                 End If
@@ -700,10 +700,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 End Select
             End If
 
-            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not PlateInstallationDisturb Is Nothing Then
+            If DS.Stages(MyN).HelicalSettings.ConsiderDisturbanceEffects = True AndAlso Not CodeTables.PileHandler Is Nothing Then
                 L += 1
                 S(0, L) = "Bearing disturb reduce"
-                S(1, L) = PlateInstallationDisturb.Return_String_Bearing
+                S(1, L) = CodeTables.PileHandler.Return_String_Bearing
             End If
 
             L += 1

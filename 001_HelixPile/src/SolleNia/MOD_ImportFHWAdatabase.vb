@@ -3,7 +3,7 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Text.RegularExpressions
 
-Namespace Global.SolleNia
+Namespace Global.HelixPile
 Partial Module MOD_ImportFHWAdatabase
 
 #Region "FHWA Data Retriever"
@@ -13,12 +13,6 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Retrieves project and pile data from FHWA database using documented schema structure
     ''' </summary>
     Partial Public Class FHWADataRetriever
-
-        ''' <summary>
-        ''' Each public method opens and disposes its own connection through this object.
-        ''' GetProjectInfo is the only one that borrows an open connection from its caller.
-        ''' </summary>
-        Private dbConnection As UniversalDatabaseConnection
 
         ''' <summary>
         ''' Check if project has SPT data
