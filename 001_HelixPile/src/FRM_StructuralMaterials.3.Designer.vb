@@ -58,4 +58,6 @@ Partial Class FRM_StructuralMaterials
     Friend WithEvents CancelButton As Elegant.Ui.Button
     Friend WithEvents OkButton As Elegant.Ui.Button
     Friend WithEvents ApplyButton As Elegant.Ui.Button
+    Friend WithEvents NewMaterialButton As Elegant.Ui.Button
+    Friend WithEvents DeleteMaterialButton As Elegant.Ui.Button
 End Class

@@ -111,7 +111,7 @@ Partial Public Class FRM_StructuralMaterials
         CustomNameTextBox.Text = mat.Name
         _elasticityBox.Text = mat.ElasticModulus
         FctpTextBox.Text = mat.SecondaryStrength
-        ConcreteFcTextBox.Text = mat.CompressiveStrength
+        ConcreteStrengthTextBox.Text = mat.CompressiveStrength
         ConcreteTextBox.Text = mat.UnitWeight
         ConcVInput.Text = mat.PoissonRatio
     End Sub

@@ -24,8 +24,8 @@ Partial Class FRM_StructuralMaterials
         Me.SteelColumn4 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.SteelList = New System.Windows.Forms.ListBox()
         Me.ConcreteUnitLabel = New System.Windows.Forms.Label()
-        Me.ConcreteNameBox = New System.Windows.Forms.TextBox()
-        Me.ConcreteValueBox = New System.Windows.Forms.TextBox()
+        Me.SteelNameTextBox = New System.Windows.Forms.TextBox()
+        Me.SteelModulusTextBox = New System.Windows.Forms.TextBox()
         Me.ConcreteSymbolLabel = New System.Windows.Forms.Label()
         Me.ConcreteHeaderLabel = New System.Windows.Forms.Label()
         Me.ConcreteFactorLabel = New System.Windows.Forms.Label()
@@ -36,23 +36,23 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteNameLabel = New System.Windows.Forms.Label()
         Me.ConcreteStrengthLabel = New System.Windows.Forms.Label()
         Me.ConcreteCodeLabel = New System.Windows.Forms.Label()
-        Me.ConcreteAreaBox = New System.Windows.Forms.TextBox()
+        Me.SteelUnitWeightTextBox = New System.Windows.Forms.TextBox()
         Me.ConcreteAreaLabel = New System.Windows.Forms.Label()
         Me.ConcreteGroup = New System.Windows.Forms.GroupBox()
         Me.ConcreteDeleteButton = New System.Windows.Forms.Button()
         Me.ConcreteDefinedLabel = New System.Windows.Forms.Label()
         Me.MaterialComboBox = New System.Windows.Forms.ComboBox()
-        Me.ConcreteAddButton = New System.Windows.Forms.Button()
+        Me.ImportSteelButton = New System.Windows.Forms.Button()
         Me.ConcreteStandardLabel = New System.Windows.Forms.Label()
         Me.StandardComboBox = New System.Windows.Forms.ComboBox()
         Me.SteelTab = New System.Windows.Forms.TabPage()
         Me.ConcVInput = New System.Windows.Forms.TextBox()
         Me.ConcVLabel = New System.Windows.Forms.Label()
         Me.SteelGroup = New System.Windows.Forms.GroupBox()
-        Me.SteelDeleteButton = New System.Windows.Forms.Button()
+        Me.AddConcreteButton = New System.Windows.Forms.Button()
         Me.SteelDefinedLabel = New System.Windows.Forms.Label()
         Me.ConcreteGradeBox = New System.Windows.Forms.ComboBox()
-        Me.SteelAddButton = New System.Windows.Forms.Button()
+        Me.ImportConcreteButton = New System.Windows.Forms.Button()
         Me.SteelStandardLabel = New System.Windows.Forms.Label()
         Me.ConcreteStandardBox = New System.Windows.Forms.ComboBox()
         Me.SteelPictureBox = New System.Windows.Forms.PictureBox()
@@ -67,7 +67,7 @@ Partial Class FRM_StructuralMaterials
         Me.SteelHeaderLabel = New System.Windows.Forms.Label()
         Me._elasticityBox = New System.Windows.Forms.TextBox()
         Me.SteelNoteLabel = New System.Windows.Forms.Label()
-        Me.SteelValueBox = New System.Windows.Forms.TextBox()
+        Me.ConcreteStrengthTextBox = New System.Windows.Forms.TextBox()
         Me.SteelFactorLabel = New System.Windows.Forms.Label()
         Me.FctpTextBox = New System.Windows.Forms.TextBox()
         Me.FctpLabel = New System.Windows.Forms.Label()
@@ -145,6 +145,8 @@ Partial Class FRM_StructuralMaterials
         Me.OkButton = New Elegant.Ui.Button()
         Me.ApplyButton = New Elegant.Ui.Button()
         Me.AddButton = New Elegant.Ui.Button()
+        Me.NewMaterialButton = New Elegant.Ui.Button()
+        Me.DeleteMaterialButton = New Elegant.Ui.Button()
         Me.FrameSkin = New Elegant.Ui.FormFrameSkinner()
         Me.ValidationErrors = New System.Windows.Forms.ErrorProvider(Me._components)
         Me.HeaderPanel = New System.Windows.Forms.Panel()
@@ -201,8 +203,8 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteTab.Controls.Add(Me.SteelGrid)
         Me.ConcreteTab.Controls.Add(Me.SteelList)
         Me.ConcreteTab.Controls.Add(Me.ConcreteUnitLabel)
-        Me.ConcreteTab.Controls.Add(Me.ConcreteNameBox)
-        Me.ConcreteTab.Controls.Add(Me.ConcreteValueBox)
+        Me.ConcreteTab.Controls.Add(Me.SteelNameTextBox)
+        Me.ConcreteTab.Controls.Add(Me.SteelModulusTextBox)
         Me.ConcreteTab.Controls.Add(Me.ConcreteSymbolLabel)
         Me.ConcreteTab.Controls.Add(Me.ConcreteHeaderLabel)
         Me.ConcreteTab.Controls.Add(Me.ConcreteFactorLabel)
@@ -213,7 +215,7 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteTab.Controls.Add(Me.ConcreteNameLabel)
         Me.ConcreteTab.Controls.Add(Me.ConcreteStrengthLabel)
         Me.ConcreteTab.Controls.Add(Me.ConcreteCodeLabel)
-        Me.ConcreteTab.Controls.Add(Me.ConcreteAreaBox)
+        Me.ConcreteTab.Controls.Add(Me.SteelUnitWeightTextBox)
         Me.ConcreteTab.Controls.Add(Me.ConcreteAreaLabel)
         Me.ConcreteTab.Controls.Add(Me.ConcreteGroup)
         Me.ConcreteTab.Location = New System.Drawing.Point(4, 68)
@@ -332,19 +334,19 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteUnitLabel.TabIndex = 26
         Me.ConcreteUnitLabel.Text = "Electrodes Diameter ["
         '
-        'ConcreteNameBox
+        'SteelNameTextBox
         '
-        Me.ConcreteNameBox.Location = New System.Drawing.Point(44, 18)
-        Me.ConcreteNameBox.Name = "Textbox_diameter"
-        Me.ConcreteNameBox.Size = New System.Drawing.Size(377, 42)
-        Me.ConcreteNameBox.TabIndex = 0
+        Me.SteelNameTextBox.Location = New System.Drawing.Point(44, 18)
+        Me.SteelNameTextBox.Name = "Textbox_diameter"
+        Me.SteelNameTextBox.Size = New System.Drawing.Size(377, 42)
+        Me.SteelNameTextBox.TabIndex = 0
         '
-        'ConcreteValueBox
+        'SteelModulusTextBox
         '
-        Me.ConcreteValueBox.Location = New System.Drawing.Point(44, 376)
-        Me.ConcreteValueBox.Name = "TextBoxRadius"
-        Me.ConcreteValueBox.Size = New System.Drawing.Size(379, 42)
-        Me.ConcreteValueBox.TabIndex = 16
+        Me.SteelModulusTextBox.Location = New System.Drawing.Point(44, 376)
+        Me.SteelModulusTextBox.Name = "TextBoxRadius"
+        Me.SteelModulusTextBox.Size = New System.Drawing.Size(379, 42)
+        Me.SteelModulusTextBox.TabIndex = 16
         '
         'ConcreteSymbolLabel
         '
@@ -432,12 +434,12 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteCodeLabel.TabIndex = 22
         Me.ConcreteCodeLabel.Text = "Electrodes section ["
         '
-        'ConcreteAreaBox
+        'SteelUnitWeightTextBox
         '
-        Me.ConcreteAreaBox.Location = New System.Drawing.Point(44, 45)
-        Me.ConcreteAreaBox.Name = "Textbox_area"
-        Me.ConcreteAreaBox.Size = New System.Drawing.Size(379, 42)
-        Me.ConcreteAreaBox.TabIndex = 20
+        Me.SteelUnitWeightTextBox.Location = New System.Drawing.Point(44, 45)
+        Me.SteelUnitWeightTextBox.Name = "Textbox_area"
+        Me.SteelUnitWeightTextBox.Size = New System.Drawing.Size(379, 42)
+        Me.SteelUnitWeightTextBox.TabIndex = 20
         '
         'ConcreteAreaLabel
         '
@@ -453,7 +455,7 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteGroup.Controls.Add(Me.ConcreteDeleteButton)
         Me.ConcreteGroup.Controls.Add(Me.ConcreteDefinedLabel)
         Me.ConcreteGroup.Controls.Add(Me.MaterialComboBox)
-        Me.ConcreteGroup.Controls.Add(Me.ConcreteAddButton)
+        Me.ConcreteGroup.Controls.Add(Me.ImportSteelButton)
         Me.ConcreteGroup.Controls.Add(Me.ConcreteStandardLabel)
         Me.ConcreteGroup.Controls.Add(Me.StandardComboBox)
         Me.ConcreteGroup.Dock = System.Windows.Forms.DockStyle.Right
@@ -494,14 +496,14 @@ Partial Class FRM_StructuralMaterials
         Me.MaterialComboBox.Size = New System.Drawing.Size(434, 67)
         Me.MaterialComboBox.TabIndex = 2
         '
-        'ConcreteAddButton
+        'ImportSteelButton
         '
-        Me.ConcreteAddButton.Location = New System.Drawing.Point(24, 1100)
-        Me.ConcreteAddButton.Name = "Button_add"
-        Me.ConcreteAddButton.Size = New System.Drawing.Size(31, 39)
-        Me.ConcreteAddButton.TabIndex = 15
-        Me.ConcreteAddButton.Text = "+"
-        Me.ConcreteAddButton.UseVisualStyleBackColor = True
+        Me.ImportSteelButton.Location = New System.Drawing.Point(24, 1100)
+        Me.ImportSteelButton.Name = "Button_add"
+        Me.ImportSteelButton.Size = New System.Drawing.Size(31, 39)
+        Me.ImportSteelButton.TabIndex = 15
+        Me.ImportSteelButton.Text = "+"
+        Me.ImportSteelButton.UseVisualStyleBackColor = True
         '
         'ConcreteStandardLabel
         '
@@ -537,7 +539,7 @@ Partial Class FRM_StructuralMaterials
         Me.SteelTab.Controls.Add(Me.SteelHeaderLabel)
         Me.SteelTab.Controls.Add(Me._elasticityBox)
         Me.SteelTab.Controls.Add(Me.SteelNoteLabel)
-        Me.SteelTab.Controls.Add(Me.SteelValueBox)
+        Me.SteelTab.Controls.Add(Me.ConcreteStrengthTextBox)
         Me.SteelTab.Controls.Add(Me.SteelFactorLabel)
         Me.SteelTab.Controls.Add(Me.FctpTextBox)
         Me.SteelTab.Controls.Add(Me.FctpLabel)
@@ -571,10 +573,10 @@ Partial Class FRM_StructuralMaterials
         '
         'SteelGroup
         '
-        Me.SteelGroup.Controls.Add(Me.SteelDeleteButton)
+        Me.SteelGroup.Controls.Add(Me.AddConcreteButton)
         Me.SteelGroup.Controls.Add(Me.SteelDefinedLabel)
         Me.SteelGroup.Controls.Add(Me.ConcreteGradeBox)
-        Me.SteelGroup.Controls.Add(Me.SteelAddButton)
+        Me.SteelGroup.Controls.Add(Me.ImportConcreteButton)
         Me.SteelGroup.Controls.Add(Me.SteelStandardLabel)
         Me.SteelGroup.Controls.Add(Me.ConcreteStandardBox)
         Me.SteelGroup.Dock = System.Windows.Forms.DockStyle.Right
@@ -586,14 +588,14 @@ Partial Class FRM_StructuralMaterials
         Me.SteelGroup.TabStop = False
         Me.SteelGroup.Text = "Add Section "
         '
-        'SteelDeleteButton
+        'AddConcreteButton
         '
-        Me.SteelDeleteButton.Location = New System.Drawing.Point(21, 308)
-        Me.SteelDeleteButton.Name = "Btn_delete"
-        Me.SteelDeleteButton.Size = New System.Drawing.Size(303, 39)
-        Me.SteelDeleteButton.TabIndex = 16
-        Me.SteelDeleteButton.Text = "Delete"
-        Me.SteelDeleteButton.UseVisualStyleBackColor = True
+        Me.AddConcreteButton.Location = New System.Drawing.Point(21, 308)
+        Me.AddConcreteButton.Name = "Btn_delete"
+        Me.AddConcreteButton.Size = New System.Drawing.Size(303, 39)
+        Me.AddConcreteButton.TabIndex = 16
+        Me.AddConcreteButton.Text = "Delete"
+        Me.AddConcreteButton.UseVisualStyleBackColor = True
         '
         'SteelDefinedLabel
         '
@@ -614,14 +616,14 @@ Partial Class FRM_StructuralMaterials
         Me.ConcreteGradeBox.Size = New System.Drawing.Size(434, 67)
         Me.ConcreteGradeBox.TabIndex = 2
         '
-        'SteelAddButton
+        'ImportConcreteButton
         '
-        Me.SteelAddButton.Location = New System.Drawing.Point(20, 30)
-        Me.SteelAddButton.Name = "BtnAddRect"
-        Me.SteelAddButton.Size = New System.Drawing.Size(31, 39)
-        Me.SteelAddButton.TabIndex = 15
-        Me.SteelAddButton.Text = "+"
-        Me.SteelAddButton.UseVisualStyleBackColor = True
+        Me.ImportConcreteButton.Location = New System.Drawing.Point(20, 30)
+        Me.ImportConcreteButton.Name = "BtnAddRect"
+        Me.ImportConcreteButton.Size = New System.Drawing.Size(31, 39)
+        Me.ImportConcreteButton.TabIndex = 15
+        Me.ImportConcreteButton.Text = "+"
+        Me.ImportConcreteButton.UseVisualStyleBackColor = True
         '
         'SteelStandardLabel
         '
@@ -743,12 +745,12 @@ Partial Class FRM_StructuralMaterials
         Me.SteelNoteLabel.Text = ""
         Me.SteelNoteLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'SteelValueBox
+        'ConcreteStrengthTextBox
         '
-        Me.SteelValueBox.Location = New System.Drawing.Point(44, 78)
-        Me.SteelValueBox.Name = ""
-        Me.SteelValueBox.Size = New System.Drawing.Size(379, 42)
-        Me.SteelValueBox.TabIndex = 3
+        Me.ConcreteStrengthTextBox.Location = New System.Drawing.Point(44, 78)
+        Me.ConcreteStrengthTextBox.Name = ""
+        Me.ConcreteStrengthTextBox.Size = New System.Drawing.Size(379, 42)
+        Me.ConcreteStrengthTextBox.TabIndex = 3
         '
         'SteelFactorLabel
         '
@@ -1477,6 +1479,22 @@ Partial Class FRM_StructuralMaterials
         Me.AddButton.TabIndex = 39
         Me.AddButton.Text = "Add Section [-mm]"
         '
+        'NewMaterialButton
+        '
+        Me.NewMaterialButton.Location = New System.Drawing.Point(1476, 2)
+        Me.NewMaterialButton.Name = "NewMaterialButton"
+        Me.NewMaterialButton.Size = New System.Drawing.Size(379, 69)
+        Me.NewMaterialButton.TabIndex = 259
+        Me.NewMaterialButton.Text = "New"
+        '
+        'DeleteMaterialButton
+        '
+        Me.DeleteMaterialButton.Location = New System.Drawing.Point(1857, 2)
+        Me.DeleteMaterialButton.Name = "DeleteMaterialButton"
+        Me.DeleteMaterialButton.Size = New System.Drawing.Size(379, 69)
+        Me.DeleteMaterialButton.TabIndex = 260
+        Me.DeleteMaterialButton.Text = "Delete"
+        '
         'FrameSkin
         '
         Me.FrameSkin.Form = Me
@@ -1491,6 +1509,8 @@ Partial Class FRM_StructuralMaterials
         Me.HeaderPanel.Controls.Add(Me.ApplyButton)
         Me.HeaderPanel.Controls.Add(Me.OkButton)
         Me.HeaderPanel.Controls.Add(Me.CancelButton)
+        Me.HeaderPanel.Controls.Add(Me.NewMaterialButton)
+        Me.HeaderPanel.Controls.Add(Me.DeleteMaterialButton)
         Me.HeaderPanel.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.HeaderPanel.Location = New System.Drawing.Point(0, 1541)
         Me.HeaderPanel.Name = "Panel3"

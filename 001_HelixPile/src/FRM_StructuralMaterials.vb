@@ -21,43 +21,43 @@ Partial Public Class FRM_StructuralMaterials
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents ActionButton As System.Windows.Forms.Button
-    Friend WithEvents MaterialLabel As System.Windows.Forms.Label
+    Friend WithEvents ConcreteDeleteButton As System.Windows.Forms.Button
+    Friend WithEvents ConcreteSymbolLabel As System.Windows.Forms.Label
     Friend WithEvents ImportSteelButton As System.Windows.Forms.Button
-    Friend WithEvents MaterialTypeLabel As System.Windows.Forms.Label
-    Friend WithEvents MaterialNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialUnitColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents MaterialNoteColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionDepthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionWidthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents SectionThicknessColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents NameTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents SteelEntryTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents SteelLabel1 As System.Windows.Forms.Label
-    Friend WithEvents SteelLabel2 As System.Windows.Forms.Label
-    Friend WithEvents NoteLabel As System.Windows.Forms.Label
-    Friend WithEvents MaterialPictureBox As System.Windows.Forms.PictureBox
-    Friend WithEvents DensityLabel As System.Windows.Forms.Label
+    Friend WithEvents ConcreteHeaderLabel As System.Windows.Forms.Label
+    Friend WithEvents SectionColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SectionColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SteelModulusTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ConcreteFactorLabel As System.Windows.Forms.Label
+    Friend WithEvents ConcreteNameLabel As System.Windows.Forms.Label
+    Friend WithEvents ConcreteAreaLabel As System.Windows.Forms.Label
+    Friend WithEvents SteelPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents ConcreteDefinedLabel As System.Windows.Forms.Label
     Friend WithEvents ConcreteStrengthLabel As System.Windows.Forms.Label
-    Friend WithEvents DensityTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents SteelDensityLabel As System.Windows.Forms.Label
+    Friend WithEvents SteelUnitWeightTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SteelDefinedLabel As System.Windows.Forms.Label
     Friend WithEvents AddConcreteButton As System.Windows.Forms.Button
-    Friend WithEvents ConcreteLabel1 As System.Windows.Forms.Label
+    Friend WithEvents SteelStandardLabel As System.Windows.Forms.Label
     Friend WithEvents ImportConcreteButton As System.Windows.Forms.Button
     Friend WithEvents ConcreteStandardLabel As System.Windows.Forms.Label
     Friend WithEvents ConcretePictureBox As System.Windows.Forms.PictureBox
-    Friend WithEvents ConcreteGridColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents CodeColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ConcreteGridColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents AreaLabel As System.Windows.Forms.Label
-    Friend WithEvents ConcreteLabel2 As System.Windows.Forms.Label
-    Friend WithEvents ConcreteEntryLabel As System.Windows.Forms.Label
+    Friend WithEvents ConcreteColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ConcreteColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents SteelDiameterLabel As System.Windows.Forms.Label
+    Friend WithEvents SteelHeaderLabel As System.Windows.Forms.Label
+    Friend WithEvents SteelNoteLabel As System.Windows.Forms.Label
     Friend WithEvents ConcreteStrengthTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents StrengthEntryLabel As System.Windows.Forms.Label
+    Friend WithEvents SteelFactorLabel As System.Windows.Forms.Label
     Friend WithEvents AddButton As Elegant.Ui.Button
     Friend WithEvents FrameSkin As Elegant.Ui.FormFrameSkinner
     Friend WithEvents ValidationErrors As System.Windows.Forms.ErrorProvider

@@ -6,25 +6,25 @@ Partial Class SettingsForm2
     ''' the assembly can reach the standard controls but not these. Widening their access would
     ''' expose them as well.
     ''' </summary>
-    Private WithEvents firstElegantButton As Elegant.Ui.Button
-    Private WithEvents resetButton As Elegant.Ui.Button
-    Private WithEvents closeButton As Elegant.Ui.Button
-    Private WithEvents fourthElegantButton As Elegant.Ui.Button
-    Private WithEvents dropDown As Elegant.Ui.DropDown
-    Private WithEvents fifthElegantButton As Elegant.Ui.Button
-    Private WithEvents exportButton As Elegant.Ui.Button
-    Private WithEvents importButton As Elegant.Ui.Button
-    Private WithEvents copyButton As Elegant.Ui.Button
-    Private WithEvents ninthElegantButton As Elegant.Ui.Button
-    Private WithEvents boldToggle As Elegant.Ui.ToggleButton
-    Private WithEvents italicToggle As Elegant.Ui.ToggleButton
-    Private WithEvents thirdToggleButton As Elegant.Ui.ToggleButton
-    Private WithEvents saveButton As Elegant.Ui.Button
-    Private WithEvents deleteButton As Elegant.Ui.Button
-    Private WithEvents addButton As Elegant.Ui.Button
-    Private WithEvents editButton As Elegant.Ui.Button
-    Private WithEvents fourteenthElegantButton As Elegant.Ui.Button
-    Private WithEvents fifteenthElegantButton As Elegant.Ui.Button
-    Private WithEvents refreshButton As Elegant.Ui.Button
-    Private WithEvents browseButton As Elegant.Ui.Button
+    Private WithEvents ResetViewButton As Elegant.Ui.Button
+    Private WithEvents UpdateButton As Elegant.Ui.Button
+    Private WithEvents MenuButton1 As Elegant.Ui.Button
+    Private WithEvents MenuButton2 As Elegant.Ui.Button
+    Private WithEvents ActionsDropDown As Elegant.Ui.DropDown
+    Private WithEvents MenuButton3 As Elegant.Ui.Button
+    Private WithEvents MenuButton4 As Elegant.Ui.Button
+    Private WithEvents MenuButton5 As Elegant.Ui.Button
+    Private WithEvents MenuButton6 As Elegant.Ui.Button
+    Private WithEvents MenuButton7 As Elegant.Ui.Button
+    Private WithEvents FirstToggle As Elegant.Ui.ToggleButton
+    Private WithEvents SecondToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ThirdToggle As Elegant.Ui.ToggleButton
+    Private WithEvents MenuButton8 As Elegant.Ui.Button
+    Private WithEvents NavigationButton As Elegant.Ui.Button
+    Private WithEvents FooterButton As Elegant.Ui.Button
+    Private WithEvents GroupsResetButton As Elegant.Ui.Button
+    Private WithEvents GroupsAddButton As Elegant.Ui.Button
+    Private WithEvents ListsUpdateButton As Elegant.Ui.Button
+    Private WithEvents ListsAddButton As Elegant.Ui.Button
+    Private WithEvents NotesUpdateButton As Elegant.Ui.Button
 End Class
