@@ -438,7 +438,7 @@ Partial Public Class FRM_Reports
         End If
     End Sub
 
-    Private Sub brep111_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep111.ButtonClick, brep111Menu.Click
+    Private Sub brep111_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrepSplitButton.ButtonClick, FirstReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportQuickSummary(CURRENT_DESIGN_SECTION, True, True)
@@ -453,7 +453,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep121_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep121.Click
+    Private Sub brep121_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FourthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportQuickSummaryAllDS()
@@ -468,7 +468,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep131.Click
+    Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(CURRENT_DESIGN_SECTION, CountryLookup.DesignSections(CURRENT_DESIGN_SECTION).results)
@@ -484,7 +484,7 @@ Partial Public Class FRM_Reports
     End Sub
 
 
-    Private Sub brep211_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep211.ButtonClick, brep211Menu.Click
+    Private Sub brep211_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReportSplitButton.ButtonClick, EighthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportFromTemplate(template, CURRENT_DESIGN_SECTION, True, True, OptionIncludeWallElementsB)
@@ -500,7 +500,7 @@ Partial Public Class FRM_Reports
 
     End Sub
 
-    Private Sub brep221_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep221.Click, brep221Button.Click
+    Private Sub brep221_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ThirteenthReportButton.Click, NineteenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
@@ -515,7 +515,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep231_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep231.Click
+    Private Sub brep231_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SixteenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rp As XtraReport = ReportModule.createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)

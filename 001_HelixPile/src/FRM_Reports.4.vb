@@ -48,74 +48,74 @@ Partial Public Class FRM_Reports
 
 
     'CREATE REPORT
-    Private Sub brep112_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep112.Click
+    Private Sub brep112_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SecondReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummary(UnitConversions.SelectedLoadCase, True, True)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep113_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep113.Click
+    Private Sub brep113_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ThirdReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummary(UnitConversions.SelectedLoadCase, True, True)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep122_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep122.Click
+    Private Sub brep122_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FifthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummaryAllDS
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep123_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep123.Click
+    Private Sub brep123_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SixthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummaryAllDS
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep132_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep132.Click
+    Private Sub brep132_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).graphics)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep133_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep133.Click
+    Private Sub brep133_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EleventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).graphics)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep212_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep212.Click
+    Private Sub brep212_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NinthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportFromTemplate(template, UnitConversions.SelectedLoadCase, True, True, OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep213_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep213.Click
+    Private Sub brep213_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TwelfthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As XtraReport = ReportModule.createReportFromTemplate(template, UnitConversions.SelectedLoadCase, True, True, OptionIncludeWallElementsB)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep222_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep222.Click, brep222Alt.Click
+    Private Sub brep222_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FourteenthReportButton.Click, TwentiethReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rep As XtraReport = ReportModule.createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep223_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep223.Click, brep223Alt.Click
+    Private Sub brep223_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FifteenthReportButton.Click, ActionButton.Click
         Me.Cursor = Cursors.WaitCursor
         askExportWordSelDS(template)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep232_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep232.Click
+    Private Sub brep232_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeventeenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rep As XtraReport = ReportModule.createReportFromTemplateAllDS(template, OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
-    Private Sub brep233_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep233.Click
+    Private Sub brep233_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EighteenthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
         Dim rep As XtraReport = ReportModule.createReportFromTemplateAllDS(template, OptionIncludeWallElementsB)
