@@ -373,7 +373,7 @@ Partial Public Class FRM_Helical
 
     End Sub
 
-    Private Sub InchKt10ftToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles InchKt10ftMenuItem.Click, KtMenuItem2.Click, KtMenuItem3.Click, KtMenuItem4.Click, KtMenuItem5.Click, KtMenuItem6.Click, KtMenuItem7.Click, KtMenuItem8.Click
+    Private Sub InchKt10ftToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles InchKt10ftMenuItem.Click, MetricMenuItem.Click, ImperialMenuItem.Click, ExportMenuItem.Click, ImportMenuItem.Click, SettingsMenuItem.Click, HelpMenuItem.Click, AboutMenuItem.Click
         _currentAnchorIndex = SectionList.SelectedIndex
 
         Try

@@ -25,7 +25,7 @@ Partial Public Class FRM_Helical
 
     End Sub
     'new
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles klg.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActionButton.Click
 
         ReDim Preserve _sections(0)
         Me.SectionList.Items.Clear()

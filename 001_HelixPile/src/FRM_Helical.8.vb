@@ -52,7 +52,7 @@ Partial Class FRM_Helical
         PileTypeComboBox.SelectedIndex = selectIndex
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As Object, e As System.EventArgs) Handles ApplyButton.Click
         Dim index As Integer = SectionList.SelectedIndex
         Dim configIndex As Integer = PileTypeComboBox.SelectedIndex
         If configIndex >= NumericConstants.GetInt(0) Then
