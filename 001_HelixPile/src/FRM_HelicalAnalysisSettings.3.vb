@@ -454,7 +454,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         LoadGroup.Enabled = DepthAnalysisCheck.Checked
     End Sub
 
-    Private Sub Button1_Click(a As System.Object, b As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(a As System.Object, b As System.EventArgs) Handles CalculateButton.Click
         Dim f As New FRM_PileCriteria
         If f.GetVals Then
             Call SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)

@@ -101,7 +101,7 @@ Partial Public Class FRM_SeismicNew
 
         End Try
     End Sub
-    Private Sub S_CatA_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CatAMenuItem1.Click, CatAMenuItem2.Click, CatAMenuItem3.Click, CatAMenuItem4.Click, CatAMenuItem5.Click, CatAMenuItem6.Click
+    Private Sub S_CatA_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CatAItemOne.Click, CatAItemTwo.Click, CatAMenuItem.Click, CatCMenuItem.Click, CatAItemThree.Click, CatBMenuItem.Click
         Try
             Dim Fact As Double = CDbl(sender.Tag)
             Me.ParameterFourBox.Text = Fact
