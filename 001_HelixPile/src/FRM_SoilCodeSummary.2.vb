@@ -49,7 +49,7 @@ Partial Public Class FRM_SoilCodeSummary
       End Try
    End Sub
 
-   Private Sub BTNok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mu.Click
+   Private Sub BTNok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportTextButton.Click
       _confirmed = True
       Me.Hide()
    End Sub

@@ -1,7 +1,7 @@
 Partial Public Class FRM_SoilCodeSummary
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_SaveDatabase_Click(sender As Object, e As EventArgs) Handles BTN_SaveDatabase.Click
+    Private Sub BTN_SaveDatabase_Click(sender As Object, e As EventArgs) Handles ImportCombinationButton.Click
         Dim databasePath As String = UnitConversions.ProjectFolder + PublicVariables.xmlNameSoilsDatabaseFile
 
         Dim btn As Integer

@@ -26,7 +26,7 @@ Partial Public Class FRM_SoilCodeSummary
         _selectionMatrix(cnt, iselect) = True
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ns.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ExtraButton.Click
         Dim sfd As New SaveFileDialog
         sfd.Title = "Choose Excel file"
         sfd.Filter = "Excel files |*.xlsx*"

@@ -111,7 +111,7 @@ Partial Public Class FRM_SoilCodeSummary
 
         End Try
     End Sub
-    Private Sub BTN_Exit_Click(sender As Object, e As EventArgs) Handles BTN_Exit.Click
+    Private Sub BTN_Exit_Click(sender As Object, e As EventArgs) Handles AddCombinationButton.Click
         Hide()
     End Sub
     Private Sub DGV1_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles CaseGrid.CellContentClick, CaseGrid.CellEnter

@@ -169,7 +169,7 @@ Partial Public Class LayerData
     ''' <summary>
     ''' Thêm một lớp mới vào vị trí đang chọn
     ''' </summary>
-    Private Sub BTNinsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNinsert.Click
+    Private Sub BTNinsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditButton.Click
         Dim IndexN As Integer = LayerGrid2.CurrentRow.Index
         Dim IndexB As Integer = BoringListBox.SelectedIndex + 1
         Dim LN As Integer = LayerGrid2.Rows.Count
