@@ -194,10 +194,10 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub TOG_ADD_PILE_Click(sender As Object, e As EventArgs) Handles AddPileToggle.Click
-        DeepCommandManager.PushButton(btn_addpile.Tag, sender.Pressed)
+        DeepCommandManager.PushButton(AddPileToggle.Tag, sender.Pressed)
     End Sub
     Private Sub TOG_PILECAP_DRAW_Click(sender As Object, e As EventArgs) Handles PileCapDrawToggle.Click
-        DeepCommandManager.PushButton(btn_addCap.Tag, sender.Pressed)
+        DeepCommandManager.PushButton(PileCapDrawToggle.Tag, sender.Pressed)
     End Sub
     Private Sub CHK_UsePileAnalysisProfiles_Click(sender As Object, e As EventArgs) Handles UsePileAnalysisProfilesCheck.Click
         Try
