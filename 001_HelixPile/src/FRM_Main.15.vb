@@ -121,9 +121,9 @@ Partial Public Class FRM_Main
                                                     End Try
                                                 End If
                                             Case = 2
-                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).a.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(0)
+                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(0)
                                             Case = 3
-                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).a.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(1)
+                                                zF.Piles(a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(15))).Element.Pile.IsActive(zDS.CurrentStage) = BinaryResources.GetInt(1)
                                         End Select
                                 End Select
                         End Select

@@ -165,16 +165,16 @@ Partial Public Class FRM_ModSupport
 
                 spacing = STextBox.Text
                 'get angle at support
-                support.Footing.Block.Pile.X = support.BaseOffset
-                support.Footing.Block.Pile.Z = support.Elevation
+                support.Footing.Element.Pile.X = support.BaseOffset
+                support.Footing.Element.Pile.Z = support.Elevation
                 support.Angle = angle
-                support.Footing.Block.Pile.Angle = support.Angle
+                support.Footing.Element.Pile.Angle = support.Angle
                 'get length at support
 
-                support.Footing.Block.Pile.Li(0).Lf = support.Lfix + support.Lfree
-                support.Footing.Block.Pile.Lfree = lFree
-                support.Footing.Block.Pile.Lfix = lFix
-                support.Footing.Block.Pile.Index = support.Index
+                support.Footing.Element.Pile.Li(0).Lf = support.Lfix + support.Lfree
+                support.Footing.Element.Pile.Lfree = lFree
+                support.Footing.Element.Pile.Lfix = lFix
+                support.Footing.Element.Pile.Index = support.Index
 
         End Select
         support.AnglePlane = ValueTextBox.Text
@@ -375,11 +375,11 @@ Partial Public Class FRM_ModSupport
 
 
         'Heel block pile
-        support.Footing.Block.Pile.Type = 0
-        support.Footing.Block.Pile.PileInstallMethod = PileTypeCombo.SelectedIndex + 1
-        support.Footing.Block.Pile.PrecastTypeDriven = ReactionTypeCombo.SelectedIndex
-        support.Footing.Block.Pile.PileTipPlugCondition = 0
-        If ReactionCheckBox.Checked Then support.Footing.Block.Pile.PileTipPlugCondition = 1
+        support.Footing.Element.Pile.Type = 0
+        support.Footing.Element.Pile.PileInstallMethod = PileTypeCombo.SelectedIndex + 1
+        support.Footing.Element.Pile.PrecastTypeDriven = ReactionTypeCombo.SelectedIndex
+        support.Footing.Element.Pile.PileTipPlugCondition = 0
+        If ReactionCheckBox.Checked Then support.Footing.Element.Pile.PileTipPlugCondition = 1
         UnitConversions.GetTextBox(PileTextBox, BinaryResources.GetDouble(8), 1, support.AnchorLimit, 1)
 
 

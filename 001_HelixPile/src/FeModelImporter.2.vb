@@ -38,22 +38,22 @@ Partial Friend Class FeModelImporter
             Dim beamelements As List(Of FEbeamEuler3D)
             Dim beamSections As List(Of Lsection)
             'beam euler------------
-            If pilegroup.Piles(kp).Renderer.Pile.IsHelical = True Then
-                Dim helAnchors As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Renderer.Pile.Index)
-                beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Renderer.Pile, beamSections)
+            If pilegroup.Piles(kp).Element.Pile.IsHelical = True Then
+                Dim helAnchors As CodeTables.HelicalAnchor = CountryLookup.HelicalAnchors(pilegroup.Piles(kp).Element.Pile.Index)
+                beamelements = ListOfPileElementsHelical(helAnchors, segmentSecs, pilegroup.Piles(kp).Element.Pile, beamSections)
             Else
-                beamelements = ListOfPileElements(pilegroup.Piles(kp).Renderer.Pile) 'list of pile elements ..divided by sections
-                beamSections = pilegroup.Piles(kp).Renderer.Pile.Sections
+                beamelements = ListOfPileElements(pilegroup.Piles(kp).Element.Pile) 'list of pile elements ..divided by sections
+                beamSections = pilegroup.Piles(kp).Element.Pile.Sections
                 For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Renderer.Pile.Sections(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
+                    segmentSecs.Add(getPileGraphicOjbject(CountryLookup.Project3D.NonHelicalSections(pilegroup.Piles(kp).Element.Pile.Sections(i).NonHelicalIndex), System.Drawing.Color.IndianRed))
                 Next
             End If
 
             For i As Integer = BinaryResources.GetInt(1) To beamelements.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Dim Sp As FEnode3D = pilegroup.Piles(kp).Renderer.Pile.getNodeAtL(beamSections(i).LowerBound)
-                Dim Ep As FEnode3D = pilegroup.Piles(kp).Renderer.Pile.getNodeAtL(beamSections(i).UpperBound)
-                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Renderer.Pile.CoordZ
-                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Renderer.Pile.CoordZ
+                Dim Sp As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).LowerBound)
+                Dim Ep As FEnode3D = pilegroup.Piles(kp).Element.Pile.getNodeAtL(beamSections(i).UpperBound)
+                Sp.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.CoordZ
+                Ep.z += pilegroup.BaseElevation - pilegroup.Piles(kp).Element.Pile.CoordZ
 
                 Dim S As Graphics3DbeamSection = segmentSecs(i)
                 Dim segment As New FEgenericBeam3D(TextDecoder.Decode("", 62597) & kp & TextDecoder.Decode("", 61367) & i, BinaryResources.GetInt(0), Math.Round(Sp.x, dgt), Math.Round(Sp.y, dgt), Math.Round(Sp.z, dgt), Math.Round(Ep.x, dgt), Math.Round(Ep.y, dgt), Math.Round(Ep.z, dgt), pilegroup.IsActive, S, BinaryResources.GetInt(0) <> 0)
@@ -132,7 +132,7 @@ Partial Friend Class FeModelImporter
     End Function
     Friend Sub ImportPilegroupProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pilegroup As FootingModule.Footing)
         For kp As Integer = BinaryResources.GetInt(1) To pilegroup.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Renderer.Results.PYmodels(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
+            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.PYmodels(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
         Next
     End Sub
     Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As CylinderDrawings.PileRenderer)

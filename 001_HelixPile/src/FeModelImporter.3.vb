@@ -326,18 +326,18 @@ Partial Friend Class FeModelImporter
         'B5. REDIM NULL RESULT MATRICES TO ALLOW IMPORT OF RESULTS OUTSIDE OF DeepEX2
         Dim StagesNlist As Integer = Nstages
         For i = 0 To Fo.Piles.Count() - 1
-            Fo.Piles(i).a.b.bh.RedimStages(StagesNlist) 'multiple stages
-            Fo.Piles(i).a.oen.Redim_InputDataNstages(StagesNlist, True)
-            Fo.Piles(i).a.oen.IsNotRedundant = True
-            Dim NPlates As Integer = Fo.Piles(i).a.nPlates()
+            Fo.Piles(i).Element.Results.bh.RedimStages(StagesNlist) 'multiple stages
+            Fo.Piles(i).Element.Pile.Redim_InputDataNstages(StagesNlist, True)
+            Fo.Piles(i).Element.Pile.IsNotRedundant = True
+            Dim NPlates As Integer = Fo.Piles(i).Element.nPlates()
             ' NPlates is read before the resize so the results arrays are sized for this pile's
             ' plates.
-            Fo.Piles(i).a.b.Redim_ResultsNstages(StagesNlist, False, NPlates)
+            Fo.Piles(i).Element.Results.Redim_ResultsNstages(StagesNlist, False, NPlates)
             ' The loop runs from 0 to Nstages inclusive, so Fo.IsActive and the pile's IsActive
             ' must both accept index Nstages. The flags are copied after the resize so they land
             ' in the resized arrays.
             For stage1 = 0 To StagesNlist
-                Fo.Piles(i).a.b.IsActive(stage1) = Fo.IsActive(stage1)
+                Fo.Piles(i).Element.Results.IsActive(stage1) = Fo.IsActive(stage1)
             Next
         Next
     End Sub

@@ -127,7 +127,7 @@ Partial Public Class FormMainNew
                             iPCpile = -1
                             iPCpile = PathDetection.DetectPileCapandFootingPilePixel(CountryLookup.Project3D.DesignSections(DSmodel).Footings, AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged, nPile)
                             If iPCpile >= 0 And nPile >= 0 AndAlso (HelicalPending And HelicalEnabled) Then
-                                Dim APileLoads As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Renderer.Pile, nSection, DSmodel, SelectedItemChanged, CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Renderer.Results)
+                                Dim APileLoads As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.Pile, nSection, DSmodel, SelectedItemChanged, CountryLookup.Project3D.DesignSections(DSmodel).Footings(iPCpile).Piles(nPile).Element.Results)
                                 UnitConversions.ShowNews = True
                                 HelicalPending = False
                                 GoTo UpdateStatus

@@ -2288,11 +2288,11 @@ Module ProjectExportHelpers
             If fdHolo.Piles.Count > 0 Then
                 For vpoles As Integer = 0 To fdHolo.Piles.Count - 1
                     Dim polItem As New WallItemDx
-                    polItem.Dimension.x = fdHolo.Piles(vpoles).a.oen.GetDiameterBasic(0, CountryLookup.Project3D)
+                    polItem.Dimension.x = fdHolo.Piles(vpoles).Element.Pile.GetDiameterBasic(0, CountryLookup.Project3D)
                     polItem.Dimension.y = polItem.Dimension.x
-                    polItem.Dimension.z = fdHolo.Piles(vpoles).a.GetLength()
+                    polItem.Dimension.z = fdHolo.Piles(vpoles).Element.GetLength()
                     polItem.useLocalDef = True
-                    polItem.Transform.Position = New Vertex(fdHolo.Piles(vpoles).localX, fdHolo.Piles(vpoles).localY, -fdHolo.Piles(vpoles).a.GetLength() - fdHolo.Thickness)
+                    polItem.Transform.Position = New Vertex(fdHolo.Piles(vpoles).localX, fdHolo.Piles(vpoles).localY, -fdHolo.Piles(vpoles).Element.GetLength() - fdHolo.Thickness)
                     FootDX.Columns.Add(polItem)
 
                 Next

@@ -405,22 +405,22 @@ Partial Module SoilReinforcement
         If target.Type = BinaryResources.GetInt(18) Then
             Dim totalLength As Double = target.Lfix + target.Lfree
             Dim section As New HelixPile.Lsection(totalLength, 0)
-            target.Footing.Model.Pile.GeneralType = 0
-            target.Footing.Model.Pile.Lfree = target.Lfree
-            target.Footing.Model.Pile.Lfix = target.Lfix
-            target.Footing.Model.Pile.Angle = target.Angle
-            target.Footing.Model.Pile.Sections.Add(section)
+            target.Footing.Element.Pile.GeneralType = 0
+            target.Footing.Element.Pile.Lfree = target.Lfree
+            target.Footing.Element.Pile.Lfix = target.Lfix
+            target.Footing.Element.Pile.Angle = target.Angle
+            target.Footing.Element.Pile.Sections.Add(section)
 
             target.Footing.ResetDetailedSection(CountryLookup.Project3D)
 
         End If
         If version >= 225 Then
-            target.Footing.Model.Pile.PileInstallMethod = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
-            target.Footing.Model.Pile.PrecastTypeDriven = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
+            target.Footing.Element.Pile.PileInstallMethod = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
+            target.Footing.Element.Pile.PrecastTypeDriven = UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))
             If CBool(UnitConversions.GetTextToCharNew(text, position, ChrW(BinaryResources.GetInt(24)))) Then
-                target.Footing.Model.Pile.PileTipPlugCondition = 1
+                target.Footing.Element.Pile.PileTipPlugCondition = 1
             Else
-                target.Footing.Model.Pile.PileTipPlugCondition = 0
+                target.Footing.Element.Pile.PileTipPlugCondition = 0
             End If
         End If
         If version >= 226 Then

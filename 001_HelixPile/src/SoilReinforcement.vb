@@ -138,9 +138,9 @@ Partial Module SoilReinforcement
             line += Support.BaseSpringMethod & mysplit & Support.BaseSubgradeReaction & vbTab
         End If
         If Saveversion >= 225 Then
-            line += Support.Footing.Model2.PileSettings.PileInstallMethod & vbTab
-            line += Support.Footing.Model2.PileSettings.PrecastTypeDriven & vbTab
-            line += Support.Footing.Model2.PileSettings.PileTipIsPlugged() & vbTab
+            line += Support.Footing.Element.Pile.PileInstallMethod & vbTab
+            line += Support.Footing.Element.Pile.PrecastTypeDriven & vbTab
+            line += Support.Footing.Element.Pile.PileTipIsPlugged() & vbTab
         End If
         If Saveversion >= 226 Then
             line += Support.ReleaseSlabVerticalEnds & vbTab

@@ -302,7 +302,7 @@ Module SupportGroupUtils
                                     If myCheckStage >= 0 Then
                                         Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.[as](myCheckStage).PYpileRES(0).b ^ 2 + element.Results.[as](myCheckStage).PYpileRES(0).f ^ 2))
                                         Dim Tmax As Double = BinaryResources.GetDouble(1)
-                                        Dim myAngle As Double = element.Footing.a.Angle()
+                                        Dim myAngle As Double = element.Footing.Element.Angle()
                                         myMax = myV + Tmax * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(myAngle)) * element.Results.[as](myCheckStage).PYpileRES(0).Paxial)
                                     End If
                                 End If
