@@ -64,20 +64,20 @@ Partial Public Class FRM_Main
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
             unit = MeasurementUnitsComboBox.SelectedIndex + 1
             Try
-                If MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem = unit Then
+                If MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.UnitSystem = unit Then
 
                 Else
                     Dim hg As MsgBoxResult = MsgBox(frm_MainPilePy.Messages(87) & frm_MainPilePy.Messages(168), MsgBoxStyle.YesNo, frm_MainPilePy.Messages(83))
                     If Not hg = vbYes Then
-                        MeasurementUnitsComboBox.SelectedIndex = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem - 1
+                        MeasurementUnitsComboBox.SelectedIndex = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.UnitSystem - 1
                         GoTo RefreshOnly
                     Else
-                        UnitConversions.ModifyUnitsNew(MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem - 1, unit - 1, MaterialTable, True, MOD_3D_Project.Project3D.DesignSections, True)
+                        UnitConversions.ModifyUnitsNew(MOD_3D_Project.Project3D.DesignSections(index).ProjectInfo.UnitSystem - 1, unit - 1, MaterialTable, True, MOD_3D_Project.Project3D.DesignSections, True)
                     End If
 
-                    SlabDesign.SetUpUSrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem)
+                    SlabDesign.SetUpUSrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).ProjectInfo.UnitSystem)
 
-                    SlabDesign.SetUpMETRICrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem)
+                    SlabDesign.SetUpMETRICrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).ProjectInfo.UnitSystem)
 
                 End If
             Catch ex As Exception
@@ -152,7 +152,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 0
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -171,7 +171,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 1
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -189,7 +189,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 3
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -274,7 +274,7 @@ RefreshOnly:
             SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
 
-            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(ik), MOD_3D_Project.Project3D.DesignSections(ik).Stages(MOD_3D_Project.Project3D.DesignSections(ik).b))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(ik), MOD_3D_Project.Project3D.DesignSections(ik).Stages(MOD_3D_Project.Project3D.DesignSections(ik).StageCur))
 
         Catch ex As Exception
 
@@ -312,7 +312,7 @@ RefreshOnly:
 
                 DesignSectionTabs.TabPages.Add(newTabPage)
                 DesignSectionTabs.SelectTab(newTabPage)
-                MOD_3D_Project.Project3D.DesignSections(d2).al = newTabPage
+                MOD_3D_Project.Project3D.DesignSections(d2).BaseTab = newTabPage
 
                 tabFormHash.Add(newTabPage, fm)
             End If
@@ -334,7 +334,7 @@ RefreshOnly:
 
             Call SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
-            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(d2), MOD_3D_Project.Project3D.DesignSections(d2).Stages(MOD_3D_Project.Project3D.DesignSections(d2).b))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(d2), MOD_3D_Project.Project3D.DesignSections(d2).Stages(MOD_3D_Project.Project3D.DesignSections(d2).StageCur))
 
         Catch ex As Exception
 

@@ -58,7 +58,7 @@ Partial Public Class DesignSection
     Public STRmax As Double             'maximum available MC value
     Public ControlESP As Boolean        'True if esp is considered
     Public UseSoilBonds As Boolean      'If true than anchor bonds are soil bonds
-    Public TabContainer As TabPage      'Viewer Tab page
+    Public BaseTab As TabPage      'Viewer Tab page
     Public SizeStandard As Integer            'Steel Shape Standard 0= USA; 1= Canada; 2=Italy
     Public CopyParatieDirectory As Boolean 'True if the Analysis directory of Paratie is copied
     Public UpdateBitmapsNow As Boolean  'Update bitmaps immediately after reading inputs parameters of section
