@@ -33,75 +33,75 @@ Public Class InterfaceGroupFE3D
                     SAPmodel.Nodes2.Add(newnode)
                     soilnodesN2.Add(newnode)
                     For k = 0 To SAPmodel.TetraElements.Count - 1
-                        If SAPmodel.TetraElements(k).N1.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N1 = newnode
+                        If SAPmodel.TetraElements(k).Node1.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node1 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N1 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node1 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N2.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N2 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node2.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node2 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N2 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node2 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N3.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N3 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node3.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node3 = newnode
                             Else
 
-                                SAPmodel.TetraElements(k).N3 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node3 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N4.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N4 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node4.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node4 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N4 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node4 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N5.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N5 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node5.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node5 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N5 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node5 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N6.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N6 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node6.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node6 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N6 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node6 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N7.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N7 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node7.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node7 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N7 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node7 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N8.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N8 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node8.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node8 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N8 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node8 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N9.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N9 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node9.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node9 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N9 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node9 = SAPmodel.Nodes2(i)
                             End If
 
-                        ElseIf SAPmodel.TetraElements(k).N10.id = SAPmodel.Nodes2(i).id Then
-                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).xc, SAPmodel.TetraElements(k).yc) Then
-                                SAPmodel.TetraElements(k).N10 = newnode
+                        ElseIf SAPmodel.TetraElements(k).Node10.id = SAPmodel.Nodes2(i).id Then
+                            If perimeter.withinperimeterHorizontal(SAPmodel.TetraElements(k).CentroidX, SAPmodel.TetraElements(k).CentroidY) Then
+                                SAPmodel.TetraElements(k).Node10 = newnode
                             Else
-                                SAPmodel.TetraElements(k).N10 = SAPmodel.Nodes2(i)
+                                SAPmodel.TetraElements(k).Node10 = SAPmodel.Nodes2(i)
                             End If
 
                         End If

@@ -496,21 +496,21 @@ Public Class systematicFEMmodel3D
         For i = 0 To Mesh3D.TetraLinearElements.Count - 1
             Dim notRejected As Boolean = False
             For j = 0 To StageSurfaces.Count - 1
-                If StageSurfaces(j).pointaboveSurface(Mesh3D.TetraLinearElements(i).xc, Mesh3D.TetraLinearElements(i).yc, Mesh3D.TetraLinearElements(i).zc) = False Then
+                If StageSurfaces(j).pointaboveSurface(Mesh3D.TetraLinearElements(i).CentroidX, Mesh3D.TetraLinearElements(i).CentroidY, Mesh3D.TetraLinearElements(i).CentroidZ) = False Then
                     notRejected = True
                     Exit For
                 End If
             Next
 
             If notRejected = True Then
-                soilElements.Add(New FElinearTetrahedral3D(Mesh3D.TetraLinearElements(i).N1.copyme, Mesh3D.TetraLinearElements(i).N2.copyme, Mesh3D.TetraLinearElements(i).N3.copyme, Mesh3D.TetraLinearElements(i).N4.copyme))
+                soilElements.Add(New FElinearTetrahedral3D(Mesh3D.TetraLinearElements(i).Node1.copyme, Mesh3D.TetraLinearElements(i).Node2.copyme, Mesh3D.TetraLinearElements(i).Node3.copyme, Mesh3D.TetraLinearElements(i).Node4.copyme))
                 ' Gmsh ids are 1-based: subtract 1 to index SoilMeshBinary, then add 1 back to get
                 ' the compact soil id. An element is kept by its centroid, so its corner nodes are
                 ' expected to have been kept as well.
-                soilElements.Last.N1.id = SoilMeshBinary(soilElements.Last.N1.id - 1) + 1
-                soilElements.Last.N2.id = SoilMeshBinary(soilElements.Last.N2.id - 1) + 1
-                soilElements.Last.N3.id = SoilMeshBinary(soilElements.Last.N3.id - 1) + 1
-                soilElements.Last.N4.id = SoilMeshBinary(soilElements.Last.N4.id - 1) + 1
+                soilElements.Last.Node1.id = SoilMeshBinary(soilElements.Last.Node1.id - 1) + 1
+                soilElements.Last.Node2.id = SoilMeshBinary(soilElements.Last.Node2.id - 1) + 1
+                soilElements.Last.Node3.id = SoilMeshBinary(soilElements.Last.Node3.id - 1) + 1
+                soilElements.Last.Node4.id = SoilMeshBinary(soilElements.Last.Node4.id - 1) + 1
                 ' now allocate the specific properties for the soil
 
                 Dim matId As Integer = -1
@@ -520,27 +520,27 @@ Public Class systematicFEMmodel3D
                 ' starts at 1.
                 For std = 0 To DS.Nstages
                     Dim TheBoring As BoringHelpers.Boring
-                    TheBoring = DS.BoringAtX(soilElements.Last.xc, std, MOD_3D_Project.Project3D.Soils)
+                    TheBoring = DS.BoringAtX(soilElements.Last.CentroidX, std, MOD_3D_Project.Project3D.Soils)
 
 
 
-                    matId = ModMain.soilIDAt_XYZ(std, soilElements.Last.xc, soilElements.Last.zc, DS.Stages(std), TheBoring, DS, False)
+                    matId = ModMain.soilIDAt_XYZ(std, soilElements.Last.CentroidX, soilElements.Last.CentroidZ, DS.Stages(std), TheBoring, DS, False)
                     If matId > 0 Then Exit For
                 Next
 
                 Dim prop As Soil = MOD_3D_Project.Project3D.Soils(matId)
 
-                soilElements.Last.matId = matId
+                soilElements.Last.MaterialId = matId
                 ' The body force per unit volume points down the z axis, hence the minus sign.
-                soilElements.Last.wz = -prop.gt * MOD_3D_Project.GeneralInfo.ConvG
+                soilElements.Last.WeightZ = -prop.gt * MOD_3D_Project.GeneralInfo.ConvG
                 ' Permeabilities are multiplied by 86400 (3600 × 24), turning a per-second value
                 ' into a per-day one. Ky takes Kx, so both horizontal directions share one value.
-                soilElements.Last.Kx = prop.Kx * 3600 * 24
-                soilElements.Last.Ky = prop.Kx * 3600 * 24
-                soilElements.Last.Kz = prop.Kz * 3600 * 24
+                soilElements.Last.StiffnessX = prop.StiffnessX * 3600 * 24
+                soilElements.Last.StiffnessY = prop.Kx * 3600 * 24
+                soilElements.Last.StiffnessZ = prop.StiffnessZ * 3600 * 24
                 ' eleId equals the list count, which gives consecutive 1-based ids. The stress
                 ' recorder loop walks them from first to last.
-                soilElements.Last.eleId = soilElements.Count
+                soilElements.Last.ElementId = soilElements.Count
 
             End If
         Next
@@ -570,7 +570,7 @@ Public Class systematicFEMmodel3D
         Next
         For istage = 0 To DS.Nstages
             For i = 0 To soilElements.Count - 1
-                If StageSurfaces(istage).pointaboveSurface(soilElements(i).xc, soilElements(i).yc, soilElements(i).zc) Then
+                If StageSurfaces(istage).pointaboveSurface(soilElements(i).CentroidX, soilElements(i).CentroidY, soilElements(i).CentroidZ) Then
                     soilElements(i).Active(istage) = False
                 Else
                     soilElements(i).Active(istage) = True
@@ -793,18 +793,18 @@ Public Class systematicFEMmodel3D
         soilgraphics.indices = New Integer((12 * soilElements.Count) - 1) {}
         ii = 0
         For i = 0 To soilElements.Count - 1
-            soilgraphics.indices(ii) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 1) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 2) = idboest(soilElements(i).N3.id)
-            soilgraphics.indices(ii + 3) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 4) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 5) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 6) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 7) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 8) = idboest(soilElements(i).N3.id)
-            soilgraphics.indices(ii + 9) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 10) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 11) = idboest(soilElements(i).N3.id)
+            soilgraphics.indices(ii) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 1) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 2) = idboest(soilElements(i).Node3.id)
+            soilgraphics.indices(ii + 3) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 4) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 5) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 6) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 7) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 8) = idboest(soilElements(i).Node3.id)
+            soilgraphics.indices(ii + 9) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 10) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 11) = idboest(soilElements(i).Node3.id)
             ii += 12
         Next
 
@@ -815,18 +815,18 @@ Public Class systematicFEMmodel3D
         ii = 0
         For i = 0 To soilElements.Count - 1
 
-            soilgraphics.Wireindices(ii) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 1) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 2) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 3) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 4) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 5) = idboest(soilElements(i).N4.id)
-            soilgraphics.Wireindices(ii + 6) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 7) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 8) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 9) = idboest(soilElements(i).N4.id)
-            soilgraphics.Wireindices(ii + 10) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 11) = idboest(soilElements(i).N4.id)
+            soilgraphics.Wireindices(ii) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 1) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 2) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 3) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 4) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 5) = idboest(soilElements(i).Node4.id)
+            soilgraphics.Wireindices(ii + 6) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 7) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 8) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 9) = idboest(soilElements(i).Node4.id)
+            soilgraphics.Wireindices(ii + 10) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 11) = idboest(soilElements(i).Node4.id)
             ii += 12
         Next
         graphicObjects3dSoil.Add(soilgraphics)
@@ -937,36 +937,36 @@ Public Class systematicFEMmodel3D
         soilgraphics.indices = New Integer((12 * soilElements.Count) - 1) {}
         ii = 0
         For i = 0 To soilElements.Count - 1
-            soilgraphics.indices(ii) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 1) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 2) = idboest(soilElements(i).N3.id)
-            soilgraphics.indices(ii + 3) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 4) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 5) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 6) = idboest(soilElements(i).N1.id)
-            soilgraphics.indices(ii + 7) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 8) = idboest(soilElements(i).N3.id)
-            soilgraphics.indices(ii + 9) = idboest(soilElements(i).N4.id)
-            soilgraphics.indices(ii + 10) = idboest(soilElements(i).N2.id)
-            soilgraphics.indices(ii + 11) = idboest(soilElements(i).N3.id)
+            soilgraphics.indices(ii) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 1) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 2) = idboest(soilElements(i).Node3.id)
+            soilgraphics.indices(ii + 3) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 4) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 5) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 6) = idboest(soilElements(i).Node1.id)
+            soilgraphics.indices(ii + 7) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 8) = idboest(soilElements(i).Node3.id)
+            soilgraphics.indices(ii + 9) = idboest(soilElements(i).Node4.id)
+            soilgraphics.indices(ii + 10) = idboest(soilElements(i).Node2.id)
+            soilgraphics.indices(ii + 11) = idboest(soilElements(i).Node3.id)
             ii += 12
         Next
         soilgraphics.Wirecolors = New Single(3 * soilNodes.Count - 1) {}
         soilgraphics.Wireindices = New Integer((12 * soilElements.Count) - 1) {}
         ii = 0
         For i = 0 To soilElements.Count - 1
-            soilgraphics.Wireindices(ii) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 1) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 2) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 3) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 4) = idboest(soilElements(i).N1.id)
-            soilgraphics.Wireindices(ii + 5) = idboest(soilElements(i).N4.id)
-            soilgraphics.Wireindices(ii + 6) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 7) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 8) = idboest(soilElements(i).N2.id)
-            soilgraphics.Wireindices(ii + 9) = idboest(soilElements(i).N4.id)
-            soilgraphics.Wireindices(ii + 10) = idboest(soilElements(i).N3.id)
-            soilgraphics.Wireindices(ii + 11) = idboest(soilElements(i).N4.id)
+            soilgraphics.Wireindices(ii) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 1) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 2) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 3) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 4) = idboest(soilElements(i).Node1.id)
+            soilgraphics.Wireindices(ii + 5) = idboest(soilElements(i).Node4.id)
+            soilgraphics.Wireindices(ii + 6) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 7) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 8) = idboest(soilElements(i).Node2.id)
+            soilgraphics.Wireindices(ii + 9) = idboest(soilElements(i).Node4.id)
+            soilgraphics.Wireindices(ii + 10) = idboest(soilElements(i).Node3.id)
+            soilgraphics.Wireindices(ii + 11) = idboest(soilElements(i).Node4.id)
             ii += 12
         Next
         graphicObjects3dSoil.Add(soilgraphics)
@@ -1312,7 +1312,7 @@ Public Class systematicFEMmodel3D
         PrintLine(1, "set stress  [ open " & Chr(34) & tclsaveDir.Replace("\", "/") & "stressSoilFEM" & stgId & ".txt" & Chr(34) & " w+]")
         ' The same no-gap rule applies to element ids; each line holds one element's stress
         ' response.
-        PrintLine(1, "for {set i " & soilElements(0).eleId & "} {$i < " & soilElements.Last.eleId + 1 & "} {incr i} {")
+        PrintLine(1, "for {set i " & soilElements(0).ElementId & "} {$i < " & soilElements.Last.ElementId + 1 & "} {incr i} {")
 
         PrintLine(1, "puts $stress [eleResponse $i  stresses]")
         PrintLine(1, "}")
@@ -1575,13 +1575,13 @@ Public Class systematicFEMmodel3D
             ' Only the first integration point is read, as six components per line in the order
             ' xx, yy, zz, xy, yz, zx. Stresses are not unit-converted.
             For j = 0 To 0
-                soilElements(ii).Sxx(j) = CDbl(line(6 * j))
-                soilElements(ii).Syy(j) = CDbl(line(6 * j + 1))
-                soilElements(ii).Szz(j) = CDbl(line(6 * j + 2))
+                soilElements(ii).StressXX(j) = CDbl(line(6 * j))
+                soilElements(ii).StressYY(j) = CDbl(line(6 * j + 1))
+                soilElements(ii).StressZZ(j) = CDbl(line(6 * j + 2))
 
-                soilElements(ii).Sxy(j) = CDbl(line(6 * j + 3))
-                soilElements(ii).Syz(j) = CDbl(line(6 * j + 4))
-                soilElements(ii).Szx(j) = CDbl(line(6 * j + 5))
+                soilElements(ii).StressXY(j) = CDbl(line(6 * j + 3))
+                soilElements(ii).StressYZ(j) = CDbl(line(6 * j + 4))
+                soilElements(ii).StressZX(j) = CDbl(line(6 * j + 5))
 
             Next
 
