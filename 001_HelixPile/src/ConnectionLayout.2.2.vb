@@ -196,7 +196,7 @@ Partial Module ConnectionLayout
                 Case 0
                     Select Case conn.ConnectionBeamType
                         Case 0
-                            strutBeam = mainModel.Corners(strutItem.SP_Index).BM
+                            strutBeam = mainModel.Corners(strutItem.SP_Index).BeamData
                         Case 1
                             If conn.Beam.D <= strutWidth + conn.ConnectorWeld * BinaryResources.GetDouble(85) Then
                                 conn.Beam.D = Math.Round(strutWidth + conn.ConnectorWeld * BinaryResources.GetDouble(85), generalInfo.Alignment - BinaryResources.GetInt(0))

@@ -176,7 +176,7 @@ Partial Module ConnectionLayout
         End Function
         Public Function HasStubConnection(ByRef A As StrutHelpers.Strut, ByRef AA As CountryLookup.ProjectModel) As Boolean
             ' Do We Have a Stub Connection?
-            Select Case AA.Corners(A.SP_Index).BM.Type
+            Select Case AA.Corners(A.SP_Index).BeamData.Type
                 Case bm.a.GT_WalingStub, bm.a.GT_NONE
                     Return True
                 Case Else

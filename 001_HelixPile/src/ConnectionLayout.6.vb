@@ -23,7 +23,7 @@ Partial Module ConnectionLayout
                     ' BinaryResources.GetInt(0), so the flat/non-flat branch below no longer
                     ' follows the section's stored flag.
                     If CBool(sup.ConnectionBeamType = 0) Then
-                        spB = project.Corners(sp.SP_Index).BM
+                        spB = project.Corners(sp.SP_Index).BeamData
                     Else
                         spB = sup.Beam
                         spB.IsFlat = CBool(BinaryResources.GetInt(0))

@@ -388,7 +388,7 @@ Partial Module ConnectionLayout
                 Dim StrutObj As StrutHelpers.Strut = StrutHelpers.Strut.ReturnFromTag(PropertiesSummary.Struts, ConnObj.STRUT_TAG)
                 If StrutObj.GENERALTYPE = 0 Then 'strut line
                     If ConnObj.ConnectionBeamType <= 0 Then
-                        Dim W_Strut As SteelBeamXml.SteelBeamSection = PropertiesSummary.Corners(StrutObj.SP_Index).BM
+                        Dim W_Strut As SteelBeamXml.SteelBeamSection = PropertiesSummary.Corners(StrutObj.SP_Index).BeamData
 
                         Dim StrutHor, StrutVer As Double
                         Dim PlateSizes As Double = 6 / 32

@@ -14,7 +14,7 @@ Partial Friend Module ConnectionLayout
                 Dim s = StrutHelpers.Strut.ReturnFromTag(project.Struts, connection.STRUT_TAG)
 
                 'get profile
-                Dim j = project.Corners(s.SP_Index).BM
+                Dim j = project.Corners(s.SP_Index).BeamData
                 Dim p1 As Double
                 Dim p2 As Double
 
@@ -582,7 +582,7 @@ line1:
                     tilt.X = cp2.X + gap * Math.Cos(GeometryHelpers.ToRadians(connection.AngHOR))
                     tilt.Y = cp2.Y + gap * Math.Sin(GeometryHelpers.ToRadians(connection.AngHOR))
 
-                    Dim p4 = project.Corners(st.SP_Index).BM
+                    Dim p4 = project.Corners(st.SP_Index).BeamData
 
                     'draw strut full
                     PlanRenderer2.DrawPlan_Beam(gr, p4, originX, originY, settings, scale, unitscale, cp2, tilt, BinaryResources.GetDouble(198), BinaryResources.GetDouble(8), BinaryResources.GetInt(1) <> 0, angleRAD, BinaryResources.GetDouble(8), pat, bru, BinaryResources.GetInt(1) <> 0)

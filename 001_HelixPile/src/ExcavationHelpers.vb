@@ -600,13 +600,13 @@ Module ExcavationHelpers
                 If st.Count > 1 Then
                     Dim Num As Integer, nam1(st.Count - 1) As String, nam2(st.Count - 1) As String
                     For i = 1 To st.Count - 1
-                        nam1(i) = F_SP(st(i).SP_Index).BM.Section
+                        nam1(i) = F_SP(st(i).SP_Index).BeamData.Section
                     Next
 
                     StrutHelpers.Strut.OptimizeAllStruts(st, F_SP, FT.DesignSections(1).AnalysisSettings, Excav_F_Data, FT)
 
                     For i = 1 To st.Count - 1
-                        nam2(i) = F_SP(st(i).SP_Index).BM.Section
+                        nam2(i) = F_SP(st(i).SP_Index).BeamData.Section
                     Next
 
                     Num = st.Count - 1

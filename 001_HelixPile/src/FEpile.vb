@@ -148,7 +148,7 @@ Public Class FEpile3D
 End Class
 Public Class FEpilegroup3D
     Friend Segments As New List(Of FEgenericBeam3D)
-    Public slab As FEslab3D
+    Public slab As FEfoundationslab3D
     Public pilesarefixed As Boolean
     Public Sub New(ByVal pilesarefixed As Boolean)
         Me.pilesarefixed = pilesarefixed

@@ -263,10 +263,10 @@ Partial Friend Class FeModelImporter
 
         Select Case Type
             Case 0
-                Return getStrutSteelBeam(Me.Project.Corners(i).BM, Color.IndianRed)
+                Return getStrutSteelBeam(Me.Project.Corners(i).BeamData, Color.IndianRed)
 
             Case 1
-                Return getStrutSteelBeam(Me.Project.Hangers(i).MainStrutSection.BM, Me.Project.Hangers(i).MainStrutSection.MyColor)
+                Return getStrutSteelBeam(Me.Project.Hangers(i).MainStrutSection.BeamData, Me.Project.Hangers(i).MainStrutSection.MyColor)
             Case 2
                 Return GetTimberSectionGraphics(CountryLookup.Project3D.Stiffeners(i), Color.SaddleBrown)
             Case 3

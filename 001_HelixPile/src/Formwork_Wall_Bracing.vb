@@ -33,7 +33,7 @@ Partial Public Class ConnectionRegenerator
             Case 0
                 Dim section As SteelBeamXml.SteelBeamSection
                 If form.ConnectionBeamType = 0 Then
-                    section = Fence.Corners(bm.SP_Index).BM
+                    section = Fence.Corners(bm.SP_Index).BeamData
                 Else
                     section = form.Beam
                     section.IsFlat = True
@@ -167,7 +167,7 @@ Partial Public Class ConnectionRegenerator
                 Select Case form.ConnectionBeamType
                     Case 0
                         Dim l As Double
-                        Dim section = Fence.Corners(SP.SP_Index).BM
+                        Dim section = Fence.Corners(SP.SP_Index).BeamData
                         Select Case section.Type
                             Case 1
                                 l = Math.PI * section.D / Abs(Math.Cos(Ang))
@@ -324,7 +324,7 @@ Partial Public Class ConnectionRegenerator
             Case 0
                 Dim section As SteelBeamXml.SteelBeamSection
                 If form.ConnectionBeamType = 0 Then
-                    section = Fence.Corners(SP.SP_Index).BM
+                    section = Fence.Corners(SP.SP_Index).BeamData
                 Else
                     section = form.Beam
                     section.IsFlat = True

@@ -365,15 +365,15 @@ Module ProjectExportHelpers
                 Dim hydraulicDX As New HydraulicSectionDx
                 hydraulicDX.Tag = sectionTAG
 
-                Dim mainDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
-                Dim innerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim mainDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
+                Dim innerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 'Inner Compartment Dimensions
                 innerDX.H = kickHolo.DhydInner * MyI().Span
                 innerDX.Bf = innerDX.H
-                Dim outerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim outerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 outerDX.H = kickHolo.Dhydraulic * MyI().Span
                 outerDX.Bf = outerDX.H
-                Dim transDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim transDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 mainDX.Tag = "BeamMain" : innerDX.Tag = "BeamInner"
                 outerDX.Tag = "BeamOuter" : transDX.Tag = "BeamTransition"
                 hydraulicDX.BeamMain = mainDX : hydraulicDX.BeamInner = innerDX
@@ -393,7 +393,7 @@ Module ProjectExportHelpers
 
         Public Shared Sub ExportBeamSectionsToProject(ByRef dxPro As DeepExProject, ByRef deepMain As ProjectModel)
             For bi As Integer = 0 To deepMain.Corners.Count - 1
-                Dim beamHolo As SteelBeamXml.SteelBeamSection = deepMain.Corners(bi).BM
+                Dim beamHolo As SteelBeamXml.SteelBeamSection = deepMain.Corners(bi).BeamData
                 Dim tag As String = LegacyProjectImporter.ProjectHelpers.GetBeamSectionTag(bi, 1)
                 Dim _BeamSecDx As BeamSectionDx = DeepEXBeamToHoloBeamSection(beamHolo)
                 _BeamSecDx.Tag = tag

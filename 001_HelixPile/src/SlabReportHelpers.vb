@@ -744,7 +744,7 @@ Module SlabReportHelpers
             scaleX = settings.XScale
             scaledFactor = scaleX * unitFactor
 
-            rotation = model.Corners(beamIndex).BM.Rotation
+            rotation = model.Corners(beamIndex).BeamData.Rotation
             p1.X = posX + support.Lfree * Math.Cos(planAngle) * Math.Cos(support.Angle * Math.PI / 180)
             p1.Y = symbolicDepth + support.Lfree * Math.Sin(planAngle) * Math.Cos(support.Angle * Math.PI / 180)
 

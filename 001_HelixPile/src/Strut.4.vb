@@ -118,18 +118,18 @@ Partial Module StrutHelpers
             Alpha = BinaryResources.GetDouble(8)
             Select Case StrutSectionType
                 Case 0
-                    A_ST = Pr.Corners(SP_Index).BM.A
+                    A_ST = Pr.Corners(SP_Index).BeamData.A
                     If Pr.Corners(SP_Index).IsDoubleMember Then
                         ' A double member doubles the area only, not Ixx, Iyy or J.
                         A_ST = A_ST * 2.0
                     End If
                     E_ST = Pr.Steel(Pr.Corners(SP_Index).SteelMatIndex).E
-                    Ixx_ST = Pr.Corners(SP_Index).BM.Ixx
-                    Iyy_ST = Pr.Corners(SP_Index).BM.Iyy
-                    J_ST = Pr.Corners(SP_Index).BM.J
+                    Ixx_ST = Pr.Corners(SP_Index).BeamData.Ixx
+                    Iyy_ST = Pr.Corners(SP_Index).BeamData.Iyy
+                    J_ST = Pr.Corners(SP_Index).BeamData.J
                     Nu_ST = Pr.Steel(Pr.Corners(SP_Index).SteelMatIndex).v
                     If Nu_ST <= BinaryResources.GetDouble(8) Then Nu_ST = BinaryResources.GetDouble(286)
-                    Select Case Pr.Corners(Me.SP_Index).BM.Type
+                    Select Case Pr.Corners(Me.SP_Index).BeamData.Type
                         Case 1, BinaryResources.GetInt(16)
 
                         Case Else
@@ -138,13 +138,13 @@ Partial Module StrutHelpers
                     End Select
 
                 Case 1
-                    A_ST = Pr.Hangers(SP_Index).MainStrutSection.BM.A
-                    Pr.Hangers(Me.SP_Index).ReturnEquivalenArea(myLength, Pr.Hangers(SP_Index).MainStrutSection.BM.E)
-                    E_ST = Pr.Hangers(SP_Index).MainStrutSection.BM.E
+                    A_ST = Pr.Hangers(SP_Index).MainStrutSection.BeamData.A
+                    Pr.Hangers(Me.SP_Index).ReturnEquivalenArea(myLength, Pr.Hangers(SP_Index).MainStrutSection.BeamData.E)
+                    E_ST = Pr.Hangers(SP_Index).MainStrutSection.BeamData.E
 
-                    Ixx_ST = Pr.Hangers(SP_Index).MainStrutSection.BM.Ixx
-                    Iyy_ST = Pr.Hangers(SP_Index).MainStrutSection.BM.Iyy
-                    J_ST = Pr.Hangers(SP_Index).MainStrutSection.BM.J
+                    Ixx_ST = Pr.Hangers(SP_Index).MainStrutSection.BeamData.Ixx
+                    Iyy_ST = Pr.Hangers(SP_Index).MainStrutSection.BeamData.Iyy
+                    J_ST = Pr.Hangers(SP_Index).MainStrutSection.BeamData.J
                     Nu_ST = Pr.Steel(0).v
                     If Nu_ST <= BinaryResources.GetDouble(8) Then Nu_ST = BinaryResources.GetDouble(286)
 

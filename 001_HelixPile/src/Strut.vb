@@ -383,15 +383,15 @@ Partial Module StrutHelpers
             Try
                 Select Case StrutSectionType
                     Case 0
-                        ProfDim = PRS.Corners(Me.SP_Index).BM.bf
+                        ProfDim = PRS.Corners(Me.SP_Index).BeamData.bf
                         ' Type 1 profiles always use D. Other types use bf unless the profile is
                         ' flat, in which case they use D.
-                        If PRS.Corners(SP_Index).BM.Type <> 1 Then
-                            If PRS.Corners(SP_Index).BM.IsFlat Then
-                                ProfDim = PRS.Corners(SP_Index).BM.D
+                        If PRS.Corners(SP_Index).BeamData.Type <> 1 Then
+                            If PRS.Corners(SP_Index).BeamData.IsFlat Then
+                                ProfDim = PRS.Corners(SP_Index).BeamData.D
                             End If
                         Else
-                            ProfDim = PRS.Corners(SP_Index).BM.D
+                            ProfDim = PRS.Corners(SP_Index).BeamData.D
                         End If
                         ProfDim *= PRS.GeneralInfo.Span
                         ' For double members, Hspace is added after scaling, so it is not
@@ -401,12 +401,12 @@ Partial Module StrutHelpers
 
                         End If
                     Case 1
-                        If PRS.Hangers(Me.SP_Index).MainStrutSection.BM.Type <> 1 Then
-                            If PRS.Hangers(Me.SP_Index).MainStrutSection.BM.IsFlat Then
-                                ProfDim = PRS.Hangers(SP_Index).MainStrutSection.BM.D
+                        If PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.Type <> 1 Then
+                            If PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.IsFlat Then
+                                ProfDim = PRS.Hangers(SP_Index).MainStrutSection.BeamData.D
                             End If
                         Else
-                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BM.D
+                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.D
                         End If
                         ProfDim *= PRS.GeneralInfo.Span
                         If PRS.Hangers(SP_Index).MainStrutSection.IsDoubleMember Then
@@ -430,26 +430,26 @@ Partial Module StrutHelpers
             Try
                 Select Case StrutSectionType
                     Case 0
-                        ProfDim = PRS.Corners(Me.SP_Index).BM.D
-                        If PRS.Corners(Me.SP_Index).BM.Type <> 1 Then
-                            If PRS.Corners(Me.SP_Index).BM.IsFlat Then
-                                ProfDim = PRS.Corners(Me.SP_Index).BM.bf
+                        ProfDim = PRS.Corners(Me.SP_Index).BeamData.D
+                        If PRS.Corners(Me.SP_Index).BeamData.Type <> 1 Then
+                            If PRS.Corners(Me.SP_Index).BeamData.IsFlat Then
+                                ProfDim = PRS.Corners(Me.SP_Index).BeamData.bf
 
                             End If
                         Else
-                            ProfDim = PRS.Corners(Me.SP_Index).BM.D
+                            ProfDim = PRS.Corners(Me.SP_Index).BeamData.D
                         End If
 
                         ProfDim *= PRS.GeneralInfo.Span
                     Case 1
-                        If PRS.Hangers(Me.SP_Index).MainStrutSection.BM.Type <> 1 Then
-                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BM.D
+                        If PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.Type <> 1 Then
+                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.D
 
-                            If PRS.Hangers(Me.SP_Index).MainStrutSection.BM.IsFlat Then
-                                ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BM.bf
+                            If PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.IsFlat Then
+                                ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.bf
                             End If
                         Else
-                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BM.D
+                            ProfDim = PRS.Hangers(Me.SP_Index).MainStrutSection.BeamData.D
                         End If
 
                         ProfDim *= PRS.GeneralInfo.Span

@@ -181,15 +181,15 @@ Partial Module StrutHelpers
             'get overall Axial cross section and E modulus
             Select Case Me.StrutSectionType
                 Case 0
-                    Section_Area = myparent.Corners(Me.SP_Index).BM.A
+                    Section_Area = myparent.Corners(Me.SP_Index).BeamData.A
                     If myparent.Corners(Me.SP_Index).IsDoubleMember Then
                         Section_Area = 2 * Section_Area
                     End If
                     E = myparent.Steel(myparent.Corners(Me.SP_Index).SteelMatIndex).E
 
                 Case 1
-                    Section_Area = myparent.Hangers(Me.SP_Index).MainStrutSection.BM.A
-                    E = myparent.Hangers(Me.SP_Index).MainStrutSection.BM.E
+                    Section_Area = myparent.Hangers(Me.SP_Index).MainStrutSection.BeamData.A
+                    E = myparent.Hangers(Me.SP_Index).MainStrutSection.BeamData.E
                 Case 2
                     Section_Area = myparent.Stiffeners(Me.SP_Index).A
                     E = myparent.Stiffeners(Me.SP_Index).ReturnE(myparent.GeneralInfo, myparent.StructuralMaterials)

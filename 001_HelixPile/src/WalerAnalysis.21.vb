@@ -68,7 +68,7 @@ Partial Module WalerAnalysis
             Select Case WalerSectionType
 
                 Case ag.CONCRETESECTION
-                    Return Project.Hangers(WL_Index).MainStrutSection.BM.A * Project.Hangers(WL_Index).MainStrutSection.BM.E * GeneralInfo.Ratio
+                    Return Project.Hangers(WL_Index).MainStrutSection.BeamData.A * Project.Hangers(WL_Index).MainStrutSection.BeamData.E * GeneralInfo.Ratio
                 Case ag.STEELSECTION
                     Return WaleSectionModule.WaleSection_EA(Project.DesignLoads(WL_Index), GeneralInfo, Project)
                 Case ag.TIMBERSECTION

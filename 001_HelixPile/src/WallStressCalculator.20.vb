@@ -214,7 +214,7 @@ Partial Module WallStressCalculator
         ReDim PsI(dD + BinaryResources.GetInt(0) - 1), CYH(dD + BinaryResources.GetInt(0) - 1), d2(dD + BinaryResources.GetInt(0) - 1), EB(dD + BinaryResources.GetInt(0) - 1), XC(dD + BinaryResources.GetInt(0) - 1), d1(dD + BinaryResources.GetInt(0) - 1), FX(dD + BinaryResources.GetInt(0) - 1), FXt(dD + BinaryResources.GetInt(0) - 1)
         For i = BinaryResources.GetInt(1) To dD Step BinaryResources.GetInt(0)
             dA = PSB(i) : PsI(i) = S(dA).BaseOffset : d1(i) = S(dA).Spacing : d2(i) = S(dA).Lfree
-            CYH(i) = Model.Corners(S(dA).Index).BM.A : EB(i) = Model.Corners(S(dA).Index).BM.E
+            CYH(i) = Model.Corners(S(dA).Index).BeamData.A : EB(i) = Model.Corners(S(dA).Index).BeamData.E
             XC(i) = (BinaryResources.GetDouble(198) - S(dA).Angle) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             FX(i) = CYH(i) * EB(i) * Math.Cos(XC(i)) / (d2(i) * d1(i))
         Next i
@@ -328,27 +328,27 @@ Partial Module WallStressCalculator
         Dim WebIndex As Integer = Support.Index
         Dim Zf As Double = Math.Pow(Z, BinaryResources.GetDouble(15))
         If Support.Type = BinaryResources.GetInt(3) Then
-            If Model.Corners(WebIndex).BM.Type = 0 Then
-                If Model.Corners(WebIndex).BM.IsFlat = True Then
-                    S = Model.Corners(WebIndex).BM.bf / Z
-                    d = Model.Corners(WebIndex).BM.D / Z
-                    Ix = Model.Corners(WebIndex).BM.Iyy / Zf
+            If Model.Corners(WebIndex).BeamData.Type = 0 Then
+                If Model.Corners(WebIndex).BeamData.IsFlat = True Then
+                    S = Model.Corners(WebIndex).BeamData.bf / Z
+                    d = Model.Corners(WebIndex).BeamData.D / Z
+                    Ix = Model.Corners(WebIndex).BeamData.Iyy / Zf
                 Else
-                    S = Model.Corners(WebIndex).BM.D / Z
-                    d = Model.Corners(WebIndex).BM.bf / Z
-                    Ix = Model.Corners(WebIndex).BM.Ixx / Zf
+                    S = Model.Corners(WebIndex).BeamData.D / Z
+                    d = Model.Corners(WebIndex).BeamData.bf / Z
+                    Ix = Model.Corners(WebIndex).BeamData.Ixx / Zf
                 End If
             End If
-            If Model.Corners(WebIndex).BM.Type = 0 Then
-                S = Model.Corners(WebIndex).BM.D / Z
+            If Model.Corners(WebIndex).BeamData.Type = 0 Then
+                S = Model.Corners(WebIndex).BeamData.D / Z
                 d = S
-                Ix = Model.Corners(WebIndex).BM.Ixx / Zf
+                Ix = Model.Corners(WebIndex).BeamData.Ixx / Zf
             End If
 
             If Units = BinaryResources.GetInt(0) Then
-                e = Model.Corners(WebIndex).BM.E * Math.Pow(Z, BinaryResources.GetDouble(11))
+                e = Model.Corners(WebIndex).BeamData.E * Math.Pow(Z, BinaryResources.GetDouble(11))
             ElseIf Units >= BinaryResources.GetInt(3) Then
-                e = Model.Corners(WebIndex).BM.E * Model.GeneralInfo.ForceFactor * Model.GeneralInfo.UnitFactor / Math.Pow(Z, BinaryResources.GetDouble(11))
+                e = Model.Corners(WebIndex).BeamData.E * Model.GeneralInfo.ForceFactor * Model.GeneralInfo.UnitFactor / Math.Pow(Z, BinaryResources.GetDouble(11))
             End If
         End If
     End Sub
