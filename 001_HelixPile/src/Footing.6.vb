@@ -68,10 +68,10 @@ Partial Module MOD_Footings
                 IX += 1
                 ' Labels are 1-based, since the first strip sits in column 2.
                 rtn(0, IX) = "Strip " & IX - 1
-                rtn(1, IX) = CStr(Math.Round(SS.N1.X, 3))
-                rtn(2, IX) = CStr(Math.Round(SS.N1.Y, 3))
-                rtn(3, IX) = CStr(Math.Round(SS.N2.X, 3))
-                rtn(4, IX) = CStr(Math.Round(SS.N2.Y, 3))
+                rtn(1, IX) = CStr(Math.Round(SS.StartNode.X, 3))
+                rtn(2, IX) = CStr(Math.Round(SS.StartNode.Y, 3))
+                rtn(3, IX) = CStr(Math.Round(SS.EndNode.X, 3))
+                rtn(4, IX) = CStr(Math.Round(SS.EndNode.Y, 3))
 
                 rtn(5, IX) = CStr(Math.Round(SS.ReturnMaxMomentPerWidth, MyI.RoundM))
                 rtn(6, IX) = CStr(Math.Round(SS.ReturnMinMomentPerWidth, MyI.RoundM))

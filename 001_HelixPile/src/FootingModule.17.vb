@@ -502,12 +502,12 @@ Partial Module FootingModule
                 Dim countminStrip As Integer = Math.Min(SlabStrips(j).Strips.Count - 1, vpileCap.SlabStrips(j).Strips.Count - 1)
                 'now compari values
                 For k = 0 To countminStrip
-                    SlabStrips(j).Strips(k).f = Math.Max(SlabStrips(j).Strips(k).f, vpileCap.SlabStrips(j).Strips(k).f)
-                    vpileCap.SlabStrips(j).Strips(k).f = SlabStrips(j).Strips(k).f
-                    SlabStrips(j).Strips(k).g = Math.Min(SlabStrips(j).Strips(k).g, vpileCap.SlabStrips(j).Strips(k).g)
-                    vpileCap.SlabStrips(j).Strips(k).g = SlabStrips(j).Strips(k).g
-                    SlabStrips(j).Strips(k).h = Math.Max(SlabStrips(j).Strips(k).h, vpileCap.SlabStrips(j).Strips(k).h)
-                    vpileCap.SlabStrips(j).Strips(k).h = SlabStrips(j).Strips(k).h
+                    SlabStrips(j).Strips(k).MmaxUglobal = Math.Max(SlabStrips(j).Strips(k).MmaxUglobal, vpileCap.SlabStrips(j).Strips(k).MmaxUglobal)
+                    vpileCap.SlabStrips(j).Strips(k).MmaxUglobal = SlabStrips(j).Strips(k).MmaxUglobal
+                    SlabStrips(j).Strips(k).MminUglobal = Math.Min(SlabStrips(j).Strips(k).MminUglobal, vpileCap.SlabStrips(j).Strips(k).MminUglobal)
+                    vpileCap.SlabStrips(j).Strips(k).MminUglobal = SlabStrips(j).Strips(k).MminUglobal
+                    SlabStrips(j).Strips(k).VmaxUglobal = Math.Max(SlabStrips(j).Strips(k).VmaxUglobal, vpileCap.SlabStrips(j).Strips(k).VmaxUglobal)
+                    vpileCap.SlabStrips(j).Strips(k).VmaxUglobal = SlabStrips(j).Strips(k).VmaxUglobal
                 Next
             Next
 

@@ -438,7 +438,7 @@ Partial Module MOD_Footings
 
             Dim tmpList As New List(Of Double)
             For Each PL As SlabStrip In L
-                Dim TH As Double = FindAnglefromX(PL.N1, PL.N2)
+                Dim TH As Double = FindAnglefromX(PL.StartNode, PL.EndNode)
                 If (iR > 0) Then TH = Math.Round(TH, iR)
 
                 tmpList.Add(TH)

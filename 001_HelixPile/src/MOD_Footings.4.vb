@@ -360,7 +360,7 @@ Partial Module MOD_Footings
         Public Sub DrawBotRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
-                    For Each R3 In SLS.RPLACEDbot
+                    For Each R3 In SLS.PlacedBottom
                         DrawRebar3D(R3, g, MyG, Xo, Yo, MyColor)
                     Next
                 Next
@@ -369,7 +369,7 @@ Partial Module MOD_Footings
         Public Sub DrawTopRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
-                    For Each R3 In SLS.RPLACEDtop
+                    For Each R3 In SLS.PlacedTop
                         DrawRebar3D(R3, g, MyG, Xo, Yo, MyColor)
                     Next
                 Next
@@ -425,7 +425,7 @@ Partial Module MOD_Footings
         Public Sub DrawBotRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
-                    For Each R3 In SLS.RPLACEDbot
+                    For Each R3 In SLS.PlacedBottom
                         ' Bottom labels go 10 px to one side and top labels (+10) to the other, so
                         ' the two sets do not overlap.
                         DrawRebar3Dname(R3, g, MyG, Xo, Yo, MyBrush, -10)
@@ -438,7 +438,7 @@ Partial Module MOD_Footings
         Public Sub DrawTopRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
-                    For Each R3 In SLS.RPLACEDtop
+                    For Each R3 In SLS.PlacedTop
                         DrawRebar3Dname(R3, g, MyG, Xo, Yo, MyBrush, 10)
                         Exit For
                     Next

@@ -66,7 +66,7 @@ Partial Module MOD_Footings
             If Footing.ShowTopReinforcementBars Then
                 For Each ss In Me.SlabStrips
                     For Each SL In ss.Strips
-                        updateRebarSet3D(SL.RPLACEDtop)
+                        updateRebarSet3D(SL.PlacedTop)
                     Next
                 Next
             End If
@@ -74,7 +74,7 @@ Partial Module MOD_Footings
             If Footing.ShowBottomReinforcementBars Then
                 For Each ss In Me.SlabStrips
                     For Each SL In ss.Strips
-                        updateRebarSet3D(SL.RPLACEDbot)
+                        updateRebarSet3D(SL.PlacedBottom)
                     Next
                 Next
             End If

@@ -116,8 +116,8 @@ Module MOD_SlabStripGenerator
                     ' The For limit is read once, so fill strips appended inside the loop are not
                     ' compared as neighbours. Only consecutive column strips are tested.
                     For IC = 0 To myStrips.Count - 2
-                        x1 = myStrips(IC).N1.X + myStrips(IC).Width / 2
-                        x2 = myStrips(IC + 1).N1.X - myStrips(IC + 1).Width / 2
+                        x1 = myStrips(IC).StartNode.X + myStrips(IC).Width / 2
+                        x2 = myStrips(IC + 1).StartNode.X - myStrips(IC + 1).Width / 2
                         ' Gaps wider than a quarter of W are filled. Example: W 0.8 fills gaps
                         ' wider than 0.2.
                         If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtXintervals(x1, x2, FT.By / 2, -FT.By / 2, W))
@@ -126,7 +126,7 @@ Module MOD_SlabStripGenerator
 
                 If myStrips.Count > 0 Then  'We need a strip from (-bx/2) to (a2(0)-width(0)/2)
                     x1 = -f.BX / 2
-                    x2 = myStrips(0).N1.X - myStrips(0).Width / 2
+                    x2 = myStrips(0).StartNode.X - myStrips(0).Width / 2
                     ' The edge strip is skipped when the footing edge already falls inside a
                     ' strip.
                     If Not XCoordinateAlreadyInStrips(myStrips, x1) Then
@@ -135,11 +135,11 @@ Module MOD_SlabStripGenerator
                     End If
 
 
-                    x1 = myStrips(0).N1.X + myStrips(0).Width / 2
+                    x1 = myStrips(0).StartNode.X + myStrips(0).Width / 2
 
                     ' The right edge starts after the rightmost strip edge, fill strips included.
                     For j = 0 To myStrips.Count - 1
-                        x1 = Math.Max(x1, myStrips(j).N1.X + myStrips(j).Width / 2)
+                        x1 = Math.Max(x1, myStrips(j).StartNode.X + myStrips(j).Width / 2)
                     Next
                     x2 = FT.BX / 2
                     If Not XCoordinateAlreadyInStrips(myStrips, x2) Then
@@ -187,8 +187,8 @@ Module MOD_SlabStripGenerator
 
                 If myHorStrips.Count > 1 Then
                     For IC = 0 To myHorStrips.Count - 2
-                        x1 = myHorStrips(IC).N1.Y + myHorStrips(IC).Width / 2
-                        x2 = myHorStrips(IC + 1).N1.Y - myHorStrips(IC + 1).Width / 2
+                        x1 = myHorStrips(IC).StartNode.Y + myHorStrips(IC).Width / 2
+                        x2 = myHorStrips(IC + 1).StartNode.Y - myHorStrips(IC + 1).Width / 2
                         ' Fill strips between rows go straight into myStrips. The edge checks
                         ' below look only at myHorStrips.
                         If (x2 - x1 > dMin_X_Between_Strips) Then myStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BX / 2, FT.BX / 2, W))
@@ -197,15 +197,15 @@ Module MOD_SlabStripGenerator
 
                 If myHorStrips.Count > 0 Then  'We need a strip from (-by/2) to (a2(0)-width(0)/2)
                     x1 = -FT.By / 2
-                    x2 = myHorStrips(0).N1.Y - myHorStrips(0).Width / 2
+                    x2 = myHorStrips(0).StartNode.Y - myHorStrips(0).Width / 2
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x1) Then
                         If (x2 - x1 > MyTolProj) Then myHorStrips.AddRange(GenerateStripsAtYintervals(x1, x2, -FT.BX / 2, FT.BX / 2, W))
                     End If
 
-                    x1 = myHorStrips(0).N1.Y + myHorStrips(0).Width / 2
+                    x1 = myHorStrips(0).StartNode.Y + myHorStrips(0).Width / 2
 
                     For j = 0 To myHorStrips.Count - 1
-                        x1 = Math.Max(x1, myHorStrips(j).N1.Y + myHorStrips(j).Width / 2)
+                        x1 = Math.Max(x1, myHorStrips(j).StartNode.Y + myHorStrips(j).Width / 2)
                     Next
                     x2 = FT.By / 2
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x2) Then
@@ -246,14 +246,14 @@ Module MOD_SlabStripGenerator
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
             ls.LocalRefDirectionRad = Math.PI / 2
-            ls.N1.Y = Ytop
+            ls.StartNode.Y = Ytop
             ' Centre and width come from the x range. Example: -1 to 0.5 gives a centre of -0.25
             ' and a width of 1.5.
-            ls.N1.X = 0.5 * (xmin + xMax)
-            ls.N2.Y = YBot
-            ls.N2.X = ls.N1.X
+            ls.StartNode.X = 0.5 * (xmin + xMax)
+            ls.EndNode.Y = YBot
+            ls.EndNode.X = ls.StartNode.X
             ls.Width = xMax - xmin
-            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.StartNode, ls.EndNode, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -306,12 +306,12 @@ Module MOD_SlabStripGenerator
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
             ls.LocalRefDirectionRad = 0.0#
-            ls.N1.Y = 0.5 * (Ymin + Ymax)
-            ls.N1.X = xLEFT
-            ls.N2.Y = ls.N1.Y
-            ls.N2.X = xRIGHT
+            ls.StartNode.Y = 0.5 * (Ymin + Ymax)
+            ls.StartNode.X = xLEFT
+            ls.EndNode.Y = ls.StartNode.Y
+            ls.EndNode.X = xRIGHT
             ls.Width = Ymax - Ymin
-            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.StartNode, ls.EndNode, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -335,7 +335,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function XCoordinateAlreadyInStrips(ByRef v As List(Of SlabStrip), ByRef xLocal As Double) As Boolean
             For Each st In v
                 ' Both edges are inclusive, so a coordinate on a strip edge counts as covered.
-                If (st.N1.X - st.Width / 2 <= xLocal And xLocal <= st.N1.X + st.Width / 2) Then
+                If (st.StartNode.X - st.Width / 2 <= xLocal And xLocal <= st.StartNode.X + st.Width / 2) Then
                     Return True
                 End If
             Next
@@ -343,7 +343,7 @@ Module MOD_SlabStripGenerator
         End Function
         Public Shared Function YCoordinateAlreadyInStrips(ByRef v As List(Of SlabStrip), ByRef yLocal As Double) As Boolean
             For Each st In v
-                If (st.N1.Y - st.Width / 2 <= yLocal And yLocal <= st.N1.Y + st.Width / 2) Then
+                If (st.StartNode.Y - st.Width / 2 <= yLocal And yLocal <= st.StartNode.Y + st.Width / 2) Then
                     Return True
                 End If
             Next
@@ -464,8 +464,8 @@ Module MOD_SlabStripGenerator
                 If MOD_3D_Project.GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
                 If myStrips.Count > 1 Then
                     For IC = 0 To myStrips.Count - 2
-                        x1 = myStrips(IC).N1.X + myStrips(IC).Width / 2
-                        x2 = myStrips(IC + 1).N1.X - myStrips(IC + 1).Width / 2
+                        x1 = myStrips(IC).StartNode.X + myStrips(IC).Width / 2
+                        x2 = myStrips(IC + 1).StartNode.X - myStrips(IC + 1).Width / 2
                         If (x2 - x1 > dMin_X_Between_Strips) Then
                             myStrips.AddRange(GenerateStripsAtXintervalsWithPath(x1, x2, Ymax, Ymin, MyBaseWidth, xrec, yrect))
                         End If
@@ -475,7 +475,7 @@ Module MOD_SlabStripGenerator
 
                 If myStrips.Count > 0 Then  'We need a strip from (xmin) to (a2(0)-width(0)/2)
                     x1 = Xmin
-                    x2 = myStrips(0).N1.X - myStrips(0).Width / 2
+                    x2 = myStrips(0).StartNode.X - myStrips(0).Width / 2
                     If Not XCoordinateAlreadyInStrips(myStrips, x1) Then
 
                         If (x2 - x1 > MyTolProj) Then
@@ -484,10 +484,10 @@ Module MOD_SlabStripGenerator
                     End If
 
 
-                    x1 = myStrips(0).N1.X + myStrips(0).Width / 2
+                    x1 = myStrips(0).StartNode.X + myStrips(0).Width / 2
 
                     For j = 0 To myStrips.Count - 1
-                        x1 = Math.Max(x1, myStrips(j).N1.X + myStrips(j).Width / 2)
+                        x1 = Math.Max(x1, myStrips(j).StartNode.X + myStrips(j).Width / 2)
                     Next
                     x2 = Xmax
                     If Not XCoordinateAlreadyInStrips(myStrips, x2) Then
@@ -543,8 +543,8 @@ Module MOD_SlabStripGenerator
 
                 If myHorStrips.Count > 1 Then
                     For IC = 0 To myHorStrips.Count - 2
-                        x1 = myHorStrips(IC).N1.Y + myHorStrips(IC).Width / 2
-                        x2 = myHorStrips(IC + 1).N1.Y - myHorStrips(IC + 1).Width / 2
+                        x1 = myHorStrips(IC).StartNode.Y + myHorStrips(IC).Width / 2
+                        x2 = myHorStrips(IC + 1).StartNode.Y - myHorStrips(IC + 1).Width / 2
                         If (x2 - x1 > dMin_X_Between_Strips) Then
                             myStrips.AddRange(GenerateStripsAtYintervalsWithPath(x1, x2, Xmin, Xmax, MyBaseWidth, xrec, yrect))
                         End If
@@ -553,17 +553,17 @@ Module MOD_SlabStripGenerator
 
                 If myHorStrips.Count > 0 Then  'We need a strip from (ymin) to (a2(0)-width(0)/2)
                     x1 = Ymin
-                    x2 = myHorStrips(0).N1.Y - myHorStrips(0).Width / 2
+                    x2 = myHorStrips(0).StartNode.Y - myHorStrips(0).Width / 2
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x1) Then
                         If (x2 - x1 > MyTolProj) Then
                             myHorStrips.AddRange(GenerateStripsAtYintervalsWithPath(x1, x2, Xmin, Xmax, MyBaseWidth, xrec, yrect))
                         End If
                     End If
 
-                    x1 = myHorStrips(0).N1.Y + myHorStrips(0).Width / 2
+                    x1 = myHorStrips(0).StartNode.Y + myHorStrips(0).Width / 2
 
                     For j = 0 To myHorStrips.Count - 1
-                        x1 = Math.Max(x1, myHorStrips(j).N1.Y + myHorStrips(j).Width / 2)
+                        x1 = Math.Max(x1, myHorStrips(j).StartNode.Y + myHorStrips(j).Width / 2)
                     Next
                     x2 = Ymax
                     If Not YCoordinateAlreadyInStrips(myHorStrips, x2) Then
@@ -655,10 +655,10 @@ Module MOD_SlabStripGenerator
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
             ls.LocalRefDirectionRad = Math.PI / 2
-            ls.N1.Y = YT1
-            ls.N1.X = xIntercept1
-            ls.N2.Y = YB1
-            ls.N2.X = ls.N1.X
+            ls.StartNode.Y = YT1
+            ls.StartNode.X = xIntercept1
+            ls.EndNode.Y = YB1
+            ls.EndNode.X = ls.StartNode.X
             ls.Width = xMax - xmin
 
             ' The first crossing is raised to YT1 and the last lowered to YB1. This assumes a1y
@@ -684,9 +684,9 @@ Module MOD_SlabStripGenerator
                     .Y = a1y(i + 1)
                 End With
                 ' After the loop, N1 and N2 hold the last pair rather than YT1 and YB1.
-                ls.N1 = N1.Clone
-                ls.N2 = N2.Clone
-                Dim myseg As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
+                ls.StartNode = N1.Clone
+                ls.EndNode = N2.Clone
+                Dim myseg As New StripModel.StripSegment(ls.StartNode, ls.EndNode, ls.Width)
                 ls.Strips.Add(myseg)
 
             Next
@@ -762,10 +762,10 @@ Module MOD_SlabStripGenerator
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
             ls.LocalRefDirectionRad = 0.0#
-            ls.N1.Y = yIntercept1
-            ls.N1.X = XL1
-            ls.N2.Y = yIntercept1
-            ls.N2.X = ls.N1.X
+            ls.StartNode.Y = yIntercept1
+            ls.StartNode.X = XL1
+            ls.EndNode.Y = yIntercept1
+            ls.EndNode.X = ls.StartNode.X
             ls.Width = yMax - yMin
             a1x(0) = Math.Max(a1x(0), XR1)
             a1x(a1x.GetUpperBound(0)) = Math.Min(a1x(a1x.GetUpperBound(0)), XL1)
@@ -783,9 +783,9 @@ Module MOD_SlabStripGenerator
                     .X = a1x(i + 1)
                     .Y = yIntercept1
                 End With
-                ls.N1 = N1.Clone
-                ls.N2 = N2.Clone
-                Dim myS As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
+                ls.StartNode = N1.Clone
+                ls.EndNode = N2.Clone
+                Dim myS As New StripModel.StripSegment(ls.StartNode, ls.EndNode, ls.Width)
                 ls.Strips.Add(myS)
 
             Next
@@ -856,7 +856,7 @@ Module MOD_SlabStripGenerator
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
             Dim myL As Double
-            myL = Node_DistancePlan(o.N1, o.N2)
+            myL = Node_DistancePlan(o.StartNode, o.EndNode)
             Dim DX As Double = 0.25
             ' n sets the number of result points along the segment: length / 0.25, rounded, at
             ' least 4. Example: a length of 2.6 gives 10.
@@ -891,7 +891,7 @@ Module MOD_SlabStripGenerator
             '*************************************************************************************************
 
             Dim myL As Double
-            myL = Node_DistancePlan(o.N1, o.N2)
+            myL = Node_DistancePlan(o.StartNode, o.EndNode)
             Dim DX As Double = 0.25
             Dim n As Integer = CType(myL / DX, Integer)
             n = Math.Max(n, 4)
@@ -1216,7 +1216,7 @@ Module MOD_SlabStripGenerator
                     x.RBOT.Clear()
                     x.RTOP.Clear()
 
-                    Dim myAngle As Double = FindAnglefromX(x.N1, x.N2)
+                    Dim myAngle As Double = FindAnglefromX(x.StartNode, x.EndNode)
 
                     Dim R_Bot As New SectionModule.RebarGroup
                     Dim R_Top As New SectionModule.RebarGroup
@@ -1402,10 +1402,10 @@ Module MOD_SlabStripGenerator
 
                     For Each w In s.Strips
                         ' Trimming can only move a bar's end nodes; it never removes a bar.
-                        For Each rb In w.RPLACEDbot
+                        For Each rb In w.PlacedBottom
                             TrimRebarBar3DInteresected(xrebar, yrebar, rb)
                         Next
-                        For Each rb1 In w.RPLACEDtop
+                        For Each rb1 In w.PlacedTop
                             TrimRebarBar3DInteresected(xrebar, yrebar, rb1)
                         Next
                     Next
@@ -1419,8 +1419,8 @@ Module MOD_SlabStripGenerator
             '********************************************************
             '* Generates the reinforcement bars   with coordindates along the slabstrip or the strip segment
             '**************************************************************
-            o.RPLACEDbot.Clear()
-            o.RPLACEDtop.Clear()
+            o.PlacedBottom.Clear()
+            o.PlacedTop.Clear()
             Dim AngT As Double
             AngT = FindAnglefromX(o.N1global, o.N2global)
             Dim ANgB As Double
@@ -1473,8 +1473,8 @@ Module MOD_SlabStripGenerator
                                     N2 = N1.Clone
 
 
-                                    N1 = OffSetNode3DRad(N1, o.L1, AngT, 0.0)
-                                    N2 = OffSetNode3DRad(N2, o.L2, AngT, 0.0)
+                                    N1 = OffSetNode3DRad(N1, o.Length1, AngT, 0.0)
+                                    N2 = OffSetNode3DRad(N2, o.Length2, AngT, 0.0)
 
 
                                 Case Else
@@ -1498,7 +1498,7 @@ Module MOD_SlabStripGenerator
                             'ok assign to the bar the nodes at two extremes 
                             myrebar.N.Add(N1.Clone)
                             myrebar.N.Add(N2.Clone)
-                            o.RPLACEDbot.Add(myrebar)
+                            o.PlacedBottom.Add(myrebar)
 
                         Next
                     End If
@@ -1541,8 +1541,8 @@ Module MOD_SlabStripGenerator
                                     N2 = N1.Clone
 
 
-                                    N1 = OffSetNode3DRad(N1, o.L1, AngT, 0.0)
-                                    N2 = OffSetNode3DRad(N2, o.L2, AngT, 0.0)
+                                    N1 = OffSetNode3DRad(N1, o.Length1, AngT, 0.0)
+                                    N2 = OffSetNode3DRad(N2, o.Length2, AngT, 0.0)
 
 
                                 Case Else
@@ -1565,7 +1565,7 @@ Module MOD_SlabStripGenerator
                             myrebar.N.Add(N1.Clone)
                             myrebar.N.Add(N2.Clone)
                             myrebar.offset = YT
-                            o.RPLACEDtop.Add(myrebar)
+                            o.PlacedTop.Add(myrebar)
 
                         Next
                     End If
@@ -1621,7 +1621,7 @@ Module MOD_SlabStripGenerator
                             'ok assign to the bar the nodes at two extremes 
                             myrebar.N.Add(N1.Clone)
                             myrebar.N.Add(N2.Clone)
-                            o.RPLACEDbot.Add(myrebar)
+                            o.PlacedBottom.Add(myrebar)
 
                         Next
                     End If
@@ -1669,7 +1669,7 @@ Module MOD_SlabStripGenerator
                             'ok assign to the bar the nodes at two extremes 
                             myrebar.N.Add(N1.Clone)
                             myrebar.N.Add(N2.Clone)
-                            o.RPLACEDtop.Add(myrebar)
+                            o.PlacedTop.Add(myrebar)
 
                         Next
                     End If
@@ -1692,7 +1692,7 @@ Module MOD_SlabStripGenerator
             Dim ANgB As Double
             ANgB = AngT + Math.PI / 2
 
-            For Each rb In o.RPLACEDbot
+            For Each rb In o.PlacedBottom
                 Dim YT As Double
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint
@@ -1709,7 +1709,7 @@ Module MOD_SlabStripGenerator
             Next
 
 
-            For Each rb In o.RPLACEDtop
+            For Each rb In o.PlacedTop
                 Dim YT As Double
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint

@@ -52,6 +52,10 @@ Module StripModel
         ''' </summary>
         Public IsPileStrip As Boolean
 
+        '''<summary>Largest moment and shear ratios (demand / capacity) of the strip's segments.</summary>
+        Public RAT_STR_MCAP As Double
+        Public RAT_STR_VCAP As Double
+
 
         ''' <summary>
         ''' Clones this object and returns to the user with a brand new Object.
@@ -168,21 +172,21 @@ Module StripModel
         Public Function ReturnMaxMomentPerWidth() As Double
             Dim r As Double
             For Each l In Strips
-                r = Math.Max(r, l.ExtraC / l.Width)
+                r = Math.Max(r, l.MmaxU / l.Width)
             Next
             Return r
         End Function
         Public Function ReturnMinMomentPerWidth() As Double
             Dim r As Double
             For Each l In Strips
-                r = Math.Min(r, l.ExtraD / l.Width)
+                r = Math.Min(r, l.MminU / l.Width)
             Next
             Return r
         End Function
         Public Function ReturnMaxShearPerWidth() As Double
             Dim r As Double
             For Each l In Strips
-                r = Math.Max(r, Math.Abs(l.ExtraE) / l.Width)
+                r = Math.Max(r, Math.Abs(l.VmaxU) / l.Width)
             Next
             Return r
         End Function
@@ -369,14 +373,14 @@ ModifyCoordinates:
         Public RPLACED_RIGHT As New List(Of PlacedRebar)
 
 
-        Public ExtraC As Double = 0
-        Public ExtraD As Double = 0
-        Public ExtraE As Double = 0
-        Public ExtraF As Double = 0
-        Public ExtraG As Double = 0
-        Public ExtraH As Double = 0
-        Public ExtraI As Double = 0
-        Public ExtraJ As Double = 0
+        Public MmaxU As Double = 0
+        Public MminU As Double = 0
+        Public VmaxU As Double = 0
+        Public MmaxUglobal As Double = 0
+        Public MminUglobal As Double = 0
+        Public VmaxUglobal As Double = 0
+        Public RSTR_MAX_M As Double = 0
+        Public RSTR_MAX_V As Double = 0
 
         Public PlacementType As Integer = PlacementNone
         Public Const PlacementNone As Integer = 0
