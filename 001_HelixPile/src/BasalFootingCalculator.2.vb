@@ -177,8 +177,8 @@ columnEnd:
 			Y_w_lx_base = CurrentSlice.X
 			Y_w_rx_base = CurrentSlice.X + CurrentSlice.WallWidth()
 			If CurrentSlice.UseRT_Wall Then
-				Y_w_lx_base = GeometryHelpers.Array_FindMin(SFP.Walls(Ind).TieRods.x)
-				Y_w_rx_base = GeometryHelpers.Array_FindMax(SFP.Walls(Ind).TieRods.x)
+				Y_w_lx_base = GeometryHelpers.Array_FindMin(SFP.Walls(Ind).TieRods.NodeX)
+				Y_w_rx_base = GeometryHelpers.Array_FindMax(SFP.Walls(Ind).TieRods.NodeX)
 			End If
 			If cont_index >= 0 Then
 				zwmax = BinaryResources.GetDouble(8)

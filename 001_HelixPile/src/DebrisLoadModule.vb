@@ -43,7 +43,7 @@ Partial Module DebrisLoadModule
                     VesselSoe = 1
             End Select
             If StageSoeRet.Walls(SoeIndexSL).MyWall.UseRT_Wall Then
-                WallX = GeometryHelpers.Array_FindMin(StageSoeRet.Walls(SoeIndexSL).TieRods.x)
+                WallX = GeometryHelpers.Array_FindMin(StageSoeRet.Walls(SoeIndexSL).TieRods.NodeX)
             End If
             Dim ELWaterLeft As Double, ELWaterRight As Double
             StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).GetLeftRightWaterElev(ELWaterLeft, ELWaterRight, WallX)

@@ -227,8 +227,8 @@ Partial Module SlopeStability2
 
                         If isRctaMethod = True Then
                             '   only true for RCTA method
-                            Dim pathStartX As Double = section.Walls(wallIndex).TieRods.x(0)
-                            Dim pathMaxX As Double = GeometryHelpers.Array_FindMax(section.Walls(wallIndex).TieRods.x)
+                            Dim pathStartX As Double = section.Walls(wallIndex).TieRods.NodeX(0)
+                            Dim pathMaxX As Double = GeometryHelpers.Array_FindMax(section.Walls(wallIndex).TieRods.NodeX)
                             For sliceIndex = 0 To Slices.GetUpperBound(0) - 1
                                 ' Only slices lying wholly between the polygon's first x and its
                                 ' largest x are tested.
@@ -236,7 +236,7 @@ Partial Module SlopeStability2
                                     Dim rightInside As Boolean = section.Walls(wallIndex).TieRods.PointIsWithin(Slices(sliceIndex).RightX, Slices(sliceIndex).BottomLevel)
                                     If rightInside = False Then leftInside = section.Walls(wallIndex).TieRods.PointIsWithin(Slices(sliceIndex).LeftX, Slices(sliceIndex).BottomLeftY)
                                     If rightInside = True And leftInside = True Then
-                                        crossesPath = GeometryHelpers.Path_Segment_Intersect_Array(section.Walls(wallIndex).TieRods.x, section.Walls(wallIndex).TieRods.y, Slices(sliceIndex).LeftX, Slices(sliceIndex).BottomLeftY, Slices(sliceIndex).RightX, Slices(sliceIndex).BottomLevel, pointX, pointY)
+                                        crossesPath = GeometryHelpers.Path_Segment_Intersect_Array(section.Walls(wallIndex).TieRods.NodeX, section.Walls(wallIndex).TieRods.NodeY, Slices(sliceIndex).LeftX, Slices(sliceIndex).BottomLeftY, Slices(sliceIndex).RightX, Slices(sliceIndex).BottomLevel, pointX, pointY)
                                     End If
 
                                     ' A slice counts when either base end lies inside the wall
@@ -357,12 +357,12 @@ Partial Module SlopeStability2
                 Dim rightEdge As New List(Of GraphDrawing2.DataPoint)
                 ' leftEdge collects the polygon's first point and the points after it that share
                 ' its x after rounding. It stops at the first point that differs.
-                leftEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.x(0), .Y = section.Walls(wallIndex).TieRods.y(0)})
-                Dim lastPoint As Integer = section.Walls(wallIndex).TieRods.x.GetUpperBound(0) - 1
+                leftEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.NodeX(0), .Y = section.Walls(wallIndex).TieRods.NodeY(0)})
+                Dim lastPoint As Integer = section.Walls(wallIndex).TieRods.NodeX.GetUpperBound(0) - 1
                 Dim pointIndex As Integer
                 For pointIndex = 1 To lastPoint - 1
-                    If Math.Round(section.Walls(wallIndex).TieRods.x(pointIndex), BinaryResources.GetInt(17)) = Math.Round(section.Walls(wallIndex).TieRods.x(0), BinaryResources.GetInt(17)) Then
-                        leftEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.x(pointIndex), .Y = section.Walls(wallIndex).TieRods.y(pointIndex)})
+                    If Math.Round(section.Walls(wallIndex).TieRods.NodeX(pointIndex), BinaryResources.GetInt(17)) = Math.Round(section.Walls(wallIndex).TieRods.NodeX(0), BinaryResources.GetInt(17)) Then
+                        leftEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.NodeX(pointIndex), .Y = section.Walls(wallIndex).TieRods.NodeY(pointIndex)})
                     Else
                         Exit For
                     End If
@@ -370,24 +370,24 @@ Partial Module SlopeStability2
                 Dim found As Boolean = False
                 '   get the points greater than right of wall
                 For pointIndex = lastPoint - 1 To 1 Step -1
-                    If Math.Round(section.Walls(wallIndex).TieRods.x(pointIndex), BinaryResources.GetInt(17)) = Math.Round(maxX, BinaryResources.GetInt(17)) Then
-                        rightEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.x(pointIndex), .Y = section.Walls(wallIndex).TieRods.y(pointIndex)})
+                    If Math.Round(section.Walls(wallIndex).TieRods.NodeX(pointIndex), BinaryResources.GetInt(17)) = Math.Round(maxX, BinaryResources.GetInt(17)) Then
+                        rightEdge.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.NodeX(pointIndex), .Y = section.Walls(wallIndex).TieRods.NodeY(pointIndex)})
                         found = True
                     Else
                         If found Then Exit For
                     End If
                 Next
                 For firstIndex As Integer = BinaryResources.GetInt(3) To lastPoint - 1
-                    If Math.Round(section.Walls(wallIndex).TieRods.x(firstIndex), BinaryResources.GetInt(17)) = Math.Round(section.Walls(wallIndex).TieRods.x(firstIndex + 1), BinaryResources.GetInt(17)) Then
+                    If Math.Round(section.Walls(wallIndex).TieRods.NodeX(firstIndex), BinaryResources.GetInt(17)) = Math.Round(section.Walls(wallIndex).TieRods.NodeX(firstIndex + 1), BinaryResources.GetInt(17)) Then
                         Dim lastIndex As Integer = firstIndex + 1
                         Dim scanStart As Integer = firstIndex + 1
                         For scanIndex As Integer = scanStart To lastPoint
-                            If Math.Round(section.Walls(wallIndex).TieRods.x(firstIndex), BinaryResources.GetInt(17)) <> Math.Round(section.Walls(wallIndex).TieRods.x(firstIndex + 1), BinaryResources.GetInt(17)) Then
+                            If Math.Round(section.Walls(wallIndex).TieRods.NodeX(firstIndex), BinaryResources.GetInt(17)) <> Math.Round(section.Walls(wallIndex).TieRods.NodeX(firstIndex + 1), BinaryResources.GetInt(17)) Then
                                 lastIndex = scanIndex
                             End If
                         Next
-                        innerPoints.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.x(firstIndex), .Y = section.Walls(wallIndex).TieRods.y(firstIndex)})
-                        outerPoints.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.x(lastIndex), .Y = section.Walls(wallIndex).TieRods.y(lastIndex)})
+                        innerPoints.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.NodeX(firstIndex), .Y = section.Walls(wallIndex).TieRods.NodeY(firstIndex)})
+                        outerPoints.Add(New GraphDrawing2.DataPoint With {.X = section.Walls(wallIndex).TieRods.NodeX(lastIndex), .Y = section.Walls(wallIndex).TieRods.NodeY(lastIndex)})
                         firstIndex = lastIndex
                     End If
                 Next

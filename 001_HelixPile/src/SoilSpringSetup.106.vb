@@ -330,17 +330,17 @@ CodesChecked:
 
 
                         Dim indexx As Integer = S_line.Count - 1
-                        If S_line(indexx).X <= MyProject.Walls(wall_iw).TieRods.x(0) Then
+                        If S_line(indexx).X <= MyProject.Walls(wall_iw).TieRods.NodeX(0) Then
                             Exit Do
                         End If
                         S_line.RemoveAt(indexx)
                     Loop
                     Dim indexT As Integer = S_line.Count - 1
 
-                    If MyProject.Walls(wall_iw).TieRods.x(0) > S_line(indexT).X Then
+                    If MyProject.Walls(wall_iw).TieRods.NodeX(0) > S_line(indexT).X Then
 
                         Dim nc3 As New GraphDrawing2.DataPoint
-                        nc3.X = MyProject.Walls(wall_iw).TieRods.x(0)
+                        nc3.X = MyProject.Walls(wall_iw).TieRods.NodeX(0)
                         nc3.Y = SurfaceCalculations.Y_SurfaceGeneral(st, nc3.X, MyProject, d_i)
                         S_line.Add(nc3)
                     End If

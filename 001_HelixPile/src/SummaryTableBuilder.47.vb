@@ -343,10 +343,10 @@ Partial Module SummaryTableBuilder
                             If wall.BetaWall < BinaryResources.GetDouble(8) Then
                                 ReturnActiveWallBottom += Me.Walls(wallIndex).TieRods.ReturnWallBase(angle) * Math.Sin(angle) - BinaryResources.GetDouble(240)
                             End If
-                            ReturnActiveWallBottom = GeometryHelpers.Array_FindMin(Me.Walls(wallIndex).TieRods.YCoordinate)
+                            ReturnActiveWallBottom = GeometryHelpers.Array_FindMin(Me.Walls(wallIndex).TieRods.NodeY)
                             If Me.Walls(wallIndex).TieRods.Type = BinaryResources.GetInt(24) Then
                                 If Me.Walls(wallIndex).TieRods.UserHasKey Then
-                                    ReturnActiveWallBottom = Me.Walls(wallIndex).TieRods.YCoordinate(BinaryResources.GetInt(1))
+                                    ReturnActiveWallBottom = Me.Walls(wallIndex).TieRods.NodeY(BinaryResources.GetInt(1))
                                 End If
                             End If
                         End If

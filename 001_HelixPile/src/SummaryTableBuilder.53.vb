@@ -330,7 +330,7 @@ nextw:
         If WallR.UseRT_Wall Then
             ' The elevation of the diaphragm bottom is the first tie rod level plus the smaller of
             ' Th and Tt. For example, y(0) = -3, Th = 0.8 and Tt = 0.6 give -2.4.
-            Dim elevbottomdiaf As Double = Walls(w).TieRods.y(0) + Math.Min(Walls(w).TieRods.Th, Walls(w).TieRods.Tt)
+            Dim elevbottomdiaf As Double = Walls(w).TieRods.NodeY(0) + Math.Min(Walls(w).TieRods.Th, Walls(w).TieRods.Tt)
             iAtELbottomDiafram = Find_iAtEL(D, elevbottomdiaf)
         Else
             ' Walls that are not RT walls return GetNd.
@@ -347,7 +347,7 @@ nextw:
             ' stored elevations would be flipped.
             Array_Copy(Walls(w).Settings.RES.EL, EL_Dblegc, 0)
             Array.Reverse(EL_Dblegc)
-            Dim elevbottomdiaf As Double = Walls(w).TieRods.y(0) + Math.Min(Walls(w).TieRods.Th, Walls(w).TieRods.Tt)
+            Dim elevbottomdiaf As Double = Walls(w).TieRods.NodeY(0) + Math.Min(Walls(w).TieRods.Th, Walls(w).TieRods.Tt)
             iAtELbottomDiafram = Find_iAtEL(EL_Dblegc, elevbottomdiaf)
         Else
             iAtELbottomDiafram = D.GetNd

@@ -154,7 +154,7 @@ Partial Module SummaryTableBuilder
             'Boolean NOT the wall from the resultPaths
             If SetXLimit = True Then
                 If Me.Walls(0).MyWall.UseRT_Wall = True Then
-                    Dim WallPath = CreateWallPolygon(Me.Walls(0).TieRods.x, Me.Walls(0).TieRods.y)
+                    Dim WallPath = CreateWallPolygon(Me.Walls(0).TieRods.NodeX, Me.Walls(0).TieRods.NodeY)
                     If WallPath IsNot Nothing AndAlso WallPath.Count > 0 Then
 
                         Dim WallPaths = New PathsD(0) From {WallPath}
