@@ -133,7 +133,7 @@ Partial Module StrutHelpers
                         Case 1, BinaryResources.GetInt(16)
 
                         Case Else
-                            If Pr.Corners(SP_Index).BM.IsFlat Then Alpha = BinaryResources.GetDouble(12)
+                            If Pr.Corners(SP_Index).BeamData.IsFlat Then Alpha = BinaryResources.GetDouble(12)
 
                     End Select
 

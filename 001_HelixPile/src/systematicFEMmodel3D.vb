@@ -535,9 +535,9 @@ Public Class systematicFEMmodel3D
                 soilElements.Last.WeightZ = -prop.gt * MOD_3D_Project.GeneralInfo.ConvG
                 ' Permeabilities are multiplied by 86400 (3600 × 24), turning a per-second value
                 ' into a per-day one. Ky takes Kx, so both horizontal directions share one value.
-                soilElements.Last.StiffnessX = prop.StiffnessX * 3600 * 24
+                soilElements.Last.StiffnessX = prop.Kx * 3600 * 24
                 soilElements.Last.StiffnessY = prop.Kx * 3600 * 24
-                soilElements.Last.StiffnessZ = prop.StiffnessZ * 3600 * 24
+                soilElements.Last.StiffnessZ = prop.Kz * 3600 * 24
                 ' eleId equals the list count, which gives consecutive 1-based ids. The stress
                 ' recorder loop walks them from first to last.
                 soilElements.Last.ElementId = soilElements.Count
