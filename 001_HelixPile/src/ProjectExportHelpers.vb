@@ -365,15 +365,15 @@ Module ProjectExportHelpers
                 Dim hydraulicDX As New HydraulicSectionDx
                 hydraulicDX.Tag = sectionTAG
 
-                Dim mainDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
-                Dim innerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim mainDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
+                Dim innerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 'Inner Compartment Dimensions
                 innerDX.H = kickHolo.DhydInner * MyI().Span
                 innerDX.Bf = innerDX.H
-                Dim outerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim outerDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 outerDX.H = kickHolo.Dhydraulic * MyI().Span
                 outerDX.Bf = outerDX.H
-                Dim transDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BM)
+                Dim transDX As BeamSectionDx = DeepEXBeamToHoloBeamSection(kickHolo.MainStrutSection.BeamData)
                 mainDX.Tag = "BeamMain" : innerDX.Tag = "BeamInner"
                 outerDX.Tag = "BeamOuter" : transDX.Tag = "BeamTransition"
                 hydraulicDX.BeamMain = mainDX : hydraulicDX.BeamInner = innerDX
@@ -393,7 +393,7 @@ Module ProjectExportHelpers
 
         Public Shared Sub ExportBeamSectionsToProject(ByRef dxPro As DeepExProject, ByRef deepMain As ProjectModel)
             For bi As Integer = 0 To deepMain.Corners.Count - 1
-                Dim beamHolo As SteelBeamXml.SteelBeamSection = deepMain.Corners(bi).BM
+                Dim beamHolo As SteelBeamXml.SteelBeamSection = deepMain.Corners(bi).BeamData
                 Dim tag As String = LegacyProjectImporter.ProjectHelpers.GetBeamSectionTag(bi, 1)
                 Dim _BeamSecDx As BeamSectionDx = DeepEXBeamToHoloBeamSection(beamHolo)
                 _BeamSecDx.Tag = tag
@@ -2288,11 +2288,11 @@ Module ProjectExportHelpers
             If fdHolo.Piles.Count > 0 Then
                 For vpoles As Integer = 0 To fdHolo.Piles.Count - 1
                     Dim polItem As New WallItemDx
-                    polItem.Dimension.x = fdHolo.Piles(vpoles).a.oen.GetDiameterBasic(0, CountryLookup.Project3D)
+                    polItem.Dimension.x = fdHolo.Piles(vpoles).Element.Pile.GetDiameterBasic(0, CountryLookup.Project3D)
                     polItem.Dimension.y = polItem.Dimension.x
-                    polItem.Dimension.z = fdHolo.Piles(vpoles).a.GetLength()
+                    polItem.Dimension.z = fdHolo.Piles(vpoles).Element.GetLength()
                     polItem.useLocalDef = True
-                    polItem.Transform.Position = New Vertex(fdHolo.Piles(vpoles).localX, fdHolo.Piles(vpoles).localY, -fdHolo.Piles(vpoles).a.GetLength() - fdHolo.Thickness)
+                    polItem.Transform.Position = New Vertex(fdHolo.Piles(vpoles).localX, fdHolo.Piles(vpoles).localY, -fdHolo.Piles(vpoles).Element.GetLength() - fdHolo.Thickness)
                     FootDX.Columns.Add(polItem)
 
                 Next
