@@ -69,7 +69,7 @@ Partial Public Class SoilData
     Public Sub Link_Trackbars(ByRef N As Double)
     End Sub
 
-    Private Sub Soil_ToTrackbars(ByRef layer As MODsoils.SoilLayer2, ByRef index As Integer)
+    Private Sub Soil_ToTrackbars(ByRef layer As EarthPressure.SoilLayer2, ByRef index As Integer)
         SuTrackBar.Value = layer.UndrainedShearStrength
         CTrackBar.Value = layer.Cohesion
         FrTrackBar.Value = layer.FrictionAngle

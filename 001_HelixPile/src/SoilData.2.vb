@@ -12,7 +12,7 @@ Partial Public Class SoilData
     Private _columnCount As Integer = -1
 
     ' We need to make a copy of the pile classes - if the user hits cancel this allows us to revert back to the previous state
-    Private _layers As New List(Of MODsoils.SoilLayer2)
+    Private _layers As New List(Of EarthPressure.SoilLayer2)
 
     Dim _copiedIndex As Integer = -1
     Private _indexList As New List(Of Integer)
@@ -241,7 +241,7 @@ Partial Public Class SoilData
             For i = 1 To _layerCount2
 
                 If CountryLookup.Project3D.Materials(i) Is Nothing Then
-                    CountryLookup.Project3D.Materials(i) = New MODsoils.SoilLayer2(True)
+                    CountryLookup.Project3D.Materials(i) = New EarthPressure.SoilLayer2(True)
                 End If
                 _indexList.Add(i)
                 _layers.Add(CountryLookup.Project3D.Materials(i).Clone(True, True)) 'make a copy en-masse'

@@ -165,7 +165,7 @@ Partial Module StageArrayUtils
     ''' stageIndex is passed ByRef but is not changed here. Both stageIndex and the stage before it
     ''' must already exist in wall.Stages.
     ''' </summary>
-    Public Sub AddStageWall(ByRef wall As WallModel, ByRef stageIndex As Integer)
+    Public Sub AddStageWall(ByRef wall As StageHelpers.WallModel, ByRef stageIndex As Integer)
         wall.Stages(stageIndex).fa = wall.Stages(stageIndex - BinaryResources.GetInt(0)).fa
     End Sub
 End Module

@@ -248,7 +248,7 @@ Partial Public Class FRM_StructuralMaterials
 
 
     End Sub
-    Private Sub BTN_Add_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConcreteAddButton.Click
+    Private Sub BTN_Add_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddConcreteButton.Click
         Dim tmpM As String
         Dim ind As Integer
         Dim Fc_OBJ As Integer
