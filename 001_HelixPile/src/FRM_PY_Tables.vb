@@ -90,10 +90,10 @@ Partial Public Class FRM_PY_Tables
 #End Region 'Methods
 
     Private Sub CHK_ShowAllDS_CheckedChanged(sender As Object, e As EventArgs) Handles ShowAllSectionsCheckBox.Click
-        UpdateMyGraph(ModelInfo.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
+        UpdateMyGraph(CountryLookup.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
     End Sub
     Private Sub CHK_AllStages_CheckedChanged(sender As Object, e As EventArgs) Handles AllStagesCheckBox.Click
-        UpdateMyGraph(ModelInfo.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
+        UpdateMyGraph(CountryLookup.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
     End Sub
     Private Sub BTN_Copy_Click(sender As Object, e As EventArgs) Handles CopyButton.Click
         Try
@@ -104,7 +104,7 @@ Partial Public Class FRM_PY_Tables
         End Try
     End Sub
     Private Sub CHK_ShowLoadTests_CheckedChanged(sender As Object, e As EventArgs) Handles ShowLoadTestsCheckBox.CheckedChanged
-        UpdateMyGraph(ModelInfo.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
+        UpdateMyGraph(CountryLookup.DesignSections(SectionComboBox.SelectedIndex), StageComboBox.SelectedIndex)
     End Sub
 
 

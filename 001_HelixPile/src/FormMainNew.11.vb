@@ -32,7 +32,7 @@ Partial Public Class FormMainNew
             Dim nParent As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
             Dim nStageCurPrev As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
             Dim maxc() As Integer
-            Call SummaryTableBuilder.FindAllChildrenIndexes(maxc, nSectionCur, ModelInfo.Project3D)
+            Call SummaryTableBuilder.FindAllChildrenIndexes(maxc, nSectionCur, CountryLookup.Project3D)
             If maxc Is Nothing Then
             Else
                 For iChild As Integer = 0 To maxc.GetUpperBound(0)

@@ -41,7 +41,7 @@ Friend Class Form_CompVisualizer
                 bridgeModelRef.ChartTHperformance(Chart2, Mlocation(0), Mlocation(1), Me.analysisurl, 0, Me.dt) 'show the chart
 
             End If
-            ChartSubroutines.NewPointChart(Chart2) 'change the point based on the mouse
+            ChartHelpers.NewPointChart(Chart2) 'change the point based on the mouse
             Dim propertiesObj = bridgeModelRef.drawPerformanceComponent(PictureBox1, PictureBox1.CreateGraphics, Mlocation(0), Mlocation(1)) ' draw component based on location info 
             DamageText.Text = propertiesObj.maintext
         End If
@@ -71,7 +71,7 @@ Friend Class Form_CompVisualizer
         ' Skipped when the chart has no series yet.
         If Chart2.Series.Count > 0 Then
             Chart2.Series(Chart2.Series.Count - 1).Points.Clear()
-            ChartSubroutines.ChartaddLine(Chart2, Chart2.Series.Count - 1, time_point, 0) 'add the point
+            ChartHelpers.ChartaddLine(Chart2, Chart2.Series.Count - 1, time_point, 0) 'add the point
         End If
 
     End Sub

@@ -240,7 +240,7 @@ Partial Module MOD_ImportDingo
                     Else
                         ' Reached only for points that passed the filter with qt from the file, so
                         ' qc is derived from the file qt and the u2 chosen above.
-                        myCPT.Samples(i).MyData.qc = CPTlogPoint.Calculate_qc(myCPT.Samples(i).MyData.qt, myCPT.Samples(i).MyData.u2, 0.775)
+                        myCPT.Samples(i).MyData.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.Samples(i).MyData.qt, myCPT.Samples(i).MyData.u2, 0.775)
                     End If
 
                     ' Set depth
@@ -270,7 +270,7 @@ Partial Module MOD_ImportDingo
                     If Not point.QtValue.HasValue Then
                         ' Reached only when qc came from the file, so qt is derived from the
                         ' converted qc and u2.
-                        myCPT.Samples(i).MyData.qt = CPTlogPoint.Calculate_qt(myCPT.Samples(i).MyData.qc, myCPT.Samples(i).MyData.u2, 0.775)
+                        myCPT.Samples(i).MyData.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.Samples(i).MyData.qc, myCPT.Samples(i).MyData.u2, 0.775)
                     End If
 
                     ' Process the data point to calculate soil properties

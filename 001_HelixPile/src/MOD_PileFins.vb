@@ -70,7 +70,7 @@ Module MOD_PileFins
             R.D = D
             R.Bf = Bf
             R.SECTION_TYPE = SECTION_TYPE
-            R.PT = Node3D.CloneList(PT)
+            R.PT = SlabReinforcement.SlabPoint.CloneList(PT)
             Return R
         End Function
         Public Shared Sub WriteListXML(ByRef w As Xml.XmlWriter, ByRef L As List(Of PileFinConfiguration), ByRef ID As String, Optional GENNAME As String = "PileFinConfigurationList")
@@ -120,7 +120,7 @@ Module MOD_PileFins
             w.WriteElementString("SECTION_TYPE", SECTION_TYPE)
             ' When PT is Nothing, no PT element is written. On reading, PT then keeps the empty
             ' list from its field initialiser.
-            If Not (PT Is Nothing) Then Node3D.WriteListToXML(w, PT, "PT", "Node3D")
+            If Not (PT Is Nothing) Then SlabReinforcement.SlabPoint.WriteListToXML(w, PT, "PT", "Node3D")
             'END CODE
             w.WriteEndElement()
         End Sub
@@ -142,7 +142,7 @@ Module MOD_PileFins
                     Case "D" : D = CDbl(ne.InnerText)
                     Case "Bf" : Bf = CDbl(ne.InnerText)
                     Case "SECTION_TYPE" : SECTION_TYPE = CInt(ne.InnerText)
-                    Case "PT" : Node3D.ReadXMLlist(ne.ChildNodes, PT)
+                    Case "PT" : SlabReinforcement.SlabPoint.ReadXMLlist(ne.ChildNodes, PT)
 
                         'END CODE
                 End Select
