@@ -283,7 +283,7 @@ Partial Module AlignmentModule
             Next
             p4.Add(a.Points(a.Points.Count - 1).Clone())
             a2.Points = p4
-            AngleSmoother.CalculateForInduvidualPoints(a, c, b, BinaryResources.GetDouble(324), BinaryResources.GetDouble(1642))
+            FRM_RadiusAnalysis.CalculateForInduvidualPoints(a, c, b, BinaryResources.GetDouble(324), BinaryResources.GetDouble(1642))
         End Sub
         Public Shared Function createeveryaligment(ByRef a As List(Of Alignment), ByRef b As Alignment, Optional c As Double = 100)
             Dim a2 As New List(Of Alignment)

@@ -116,7 +116,7 @@ Class BridgeAnalysis
 
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
             ' Gives one stratified angle in [0, 2π) per sample, drawn fresh for each bucket.
-            Dim lhs = StatisticFunctions.LHSUniformDistribution(N, 0, 2 * Math.PI)
+            Dim lhs = LatinHypercubeSampler.LHSUniformDistribution(N, 0, 2 * Math.PI)
             Dim eqs = repeatedEQs(N, GroundMotionSelection.GMbuckets(i))
             ' All scripts and motion files are written here on one thread before any worker
             ' starts, because writing goes through file number 1. The workers only launch solver
@@ -171,7 +171,7 @@ Class BridgeAnalysis
 
 
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
-            Dim lhs = StatisticFunctions.LHSUniformDistribution(N, 0, 2 * Math.PI)
+            Dim lhs = LatinHypercubeSampler.LHSUniformDistribution(N, 0, 2 * Math.PI)
             Dim eqs = repeatedEQs(N, GroundMotionSelection.GMbuckets(i))
             Bridgemodel.TclModelCreation(analysisPath, False)
             For j = 0 To N - 1

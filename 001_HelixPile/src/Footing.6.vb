@@ -488,7 +488,7 @@ Partial Module MOD_Footings
             Dim ISCOMPOSITE As Boolean
             Dim Sect1 As New ConcreteSection(1)
             Dim MyH As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
-            Call MOD_ConcreteSections.CopySections(ModMain.NonHelicalSections(MyH).getConcreteSection, Sect1)
+            Call SectionModule.CopySections(ModMain.NonHelicalSections(MyH).getConcreteSection, Sect1)
             ' Section type 7 is treated as composite.
             If (Sect1.Type = 7) Then ISCOMPOSITE = True
             Me.DET.SetFromConcreteSection(Sect1, 0, True, ISCOMPOSITE, False, 0, False, 0, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
@@ -519,7 +519,7 @@ Partial Module MOD_Footings
                 'get a detailed section
                 Dim CSP1 As New ConcreteSection(1)
                 Dim cc As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
-                Call MOD_ConcreteSections.CopySections(ModMain.NonHelicalSections(cc).getConcreteSection, CSP1)
+                Call SectionModule.CopySections(ModMain.NonHelicalSections(cc).getConcreteSection, CSP1)
                 DET.GRP = New Drawing2D.GraphicsPath
                 Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel

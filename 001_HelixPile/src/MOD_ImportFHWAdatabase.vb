@@ -92,7 +92,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' without asking. Any answer except No also runs it.
             If Not (P3.Borings.Count > 2 And askForOptimization) OrElse MsgBox("Would you like for DeepFND to investigate which borings and exploration methods better fit load tests?",
                           vbYesNo, MyProgName & ": Examine best boring fitness?") <> vbNo Then  ' added warning to evaluate processing data (May 22, 2023)
-                FHWAcleanupMethodsForBorings.ReassignBoringsOnFittness(P3, False)
+                BoringReassignment.ReassignmentEngine.ReassignBoringsOnFittness(P3, False)
             End If  ' May 23, 2023
         End If
 

@@ -21,7 +21,7 @@ Partial Module MOD_PileSettlementAnalysis
             If C.IsAS3600_2018 = True AndAlso LoadType >= 0 Then IsAS3600_2018 = True
             C.ReturnDesignFyFc(CSEC.ConcreteStrength, f, CSEC.SteelYieldStrength, fgsteel, False, 6, IsAS3600_2018)
             If C.IsAS3600_2018 = True Then
-                Dim myAlpha1 As Double = RCsolver.AS3600_2018_ReturnAlpha1(CSEC.ConcreteStrength, MyI)
+                Dim myAlpha1 As Double = ShearDesign.ShearCalculator.AS3600_2018_ReturnAlpha1(CSEC.ConcreteStrength, MyI)
                 f = f * myAlpha1
             End If
             ' Concrete counts only when LoadType is zero or above.

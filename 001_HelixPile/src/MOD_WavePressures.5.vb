@@ -345,7 +345,7 @@ Partial Module MOD_WavePressures
                     Dim H1 As Double = d + 0.2 * Hmo
                     ' The reported p1_max is whatever this call leaves in it. This branch never
                     ' sets pu_base_seaward, so the incoming value stays.
-                    TrapezoidalLoadCalc.loadReturn(HO_MO, Hmo, QWH_L, M_BASE, H1, p2_L, p1_max)
+                    LinearSolver.loadReturn(HO_MO, Hmo, QWH_L, M_BASE, H1, p2_L, p1_max)
                     EL_TOP = ELW + p2_L
                     EL_MAX = ELW + 0.2 * Hmo
 

@@ -364,7 +364,7 @@ Partial Module MOD_WavePressures
                     'FEM approach
                     'Calc trapezoidal load
                     'recalc p1 and q here using function to preserve original values
-                    Call TrapezoidalLoadCalc.loadReturn(arm1, Hmo, Q_total, arm3, DEPTH + 0.2 * Hmo, arm_resultant, p1_max)
+                    Call LinearSolver.loadReturn(arm1, Hmo, Q_total, arm3, DEPTH + 0.2 * Hmo, arm_resultant, p1_max)
                     ' p1_max in this branch comes only from loadReturn, after SetSainFlouValues.
                     EL_TOP = ELW + arm_resultant
                     EL_MAX = ELW + 0.2 * Hmo             'extend vertical section to bottom of deck slab

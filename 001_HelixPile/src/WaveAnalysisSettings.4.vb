@@ -315,7 +315,7 @@ Partial Module MOD_WavePressures
                     End If
                     'Integrate trapazoidal pressure distribution due to FI Total load located at lh centroid of the trapazoid
                     'Use Pmax for d + 0.2 Hmo
-                    TrapezoidalLoadCalc.loadReturn(lh, Hmo, FI, Pressure_Triangle_Area, d + 0.2 * Hmo, Pressure_Location_above_water_Level, p1_max)
+                    LinearSolver.loadReturn(lh, Hmo, FI, Pressure_Triangle_Area, d + 0.2 * Hmo, Pressure_Location_above_water_Level, p1_max)
                     EL_TOP = ELW + Pressure_Location_above_water_Level
                     EL_MAX = ELW + 0.2 * Hmo
 
