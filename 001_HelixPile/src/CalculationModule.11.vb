@@ -459,7 +459,7 @@ Partial Module CalculationModule
 
             Next
 
-            WallBuilder.ADD_WALL_TO_RIGHT(MyDS, x)
+            Me.ADD_WALL_TO_RIGHT(MyDS, x)
             nStages = MyDS.GetNumberOfStages
             nWalls = MyDS.GetNumberOfWalls
 

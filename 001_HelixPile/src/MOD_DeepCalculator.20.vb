@@ -65,7 +65,7 @@ Partial Module MOD_DeepCalculator
             ' index of -1 means none.
             If DS.UseLoadCombination And (DS.LoadCombinationIndex >= 0) Then 'do only if applicable
                 Try
-                    n = MOD_LoadCombinations.LoadCombinations.GetUpperBound(0)
+                    n = FootingLoadFactors.LoadCombinations.GetUpperBound(0)
                     LoadComb = DS.LoadCombinationIndex 'store for easier reference
                     ' A combination index above the upper bound skips the Select and uses
                     ' automatic selection, the same as a failed lookup.
@@ -76,7 +76,7 @@ Partial Module MOD_DeepCalculator
                     End If
                     ' MyIndex selects this surcharge's entry in the combination's
                     ' SurchargeFactors.
-                    KeusSurchargex = MOD_LoadCombinations.LoadCombinations(LoadComb).SurchargeFactors(MyIndex).Behave
+                    KeusSurchargex = FootingLoadFactors.LoadCombinations(LoadComb).SurchargeFactors(MyIndex).Behave
                     Select Case KeusSurchargex
                         Case LoadFactorEnum.Favorable
                             LoadFactor = TempFavourLoadFactor 'overrule automatic selection

@@ -309,7 +309,7 @@ Partial Module MOD_ImportFHWAdatabase
                     'Assign CPT index
                     If P3.Borings(CurrentSection.BoringIndex).Name.StartsWith("CPT") Then
                         If CurrentSection.CPTindex < 0 Then
-                            Dim iCPTindex As Integer = CPTlog.ReturnIndexFromName(P3.CPTlogs, P3.Borings(CurrentSection.BoringIndex).Name, True)
+                            Dim iCPTindex As Integer = CptAnalysis.CptSounding.ReturnIndexFromName(P3.CPTlogs, P3.Borings(CurrentSection.BoringIndex).Name, True)
                             CurrentSection.CPTindex = iCPTindex
                         End If
                     End If
