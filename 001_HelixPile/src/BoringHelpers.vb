@@ -20,10 +20,10 @@ Module BoringHelpers
         project.Borings(1).Y = 0
         project.Borings(1).Z = 88 '86 'Prev VAl
 
-        project.Borings(1).MyLayers(1).EL = 88 '86
-        project.Borings(1).MyLayers(1).SoilTypeIndex = 1
-        project.Borings(1).MyLayers(1).OCR = 1
-        project.Borings(1).MyLayers(1).Ko = 0.5
+        project.Borings(1).Layers(1).EL = 88 '86
+        project.Borings(1).Layers(1).SoilTypeIndex = 1
+        project.Borings(1).Layers(1).OCR = 1
+        project.Borings(1).Layers(1).Ko = 0.5
     End Sub
 
 
@@ -33,7 +33,7 @@ Module BoringHelpers
         Next
     End Sub
     Public Sub CheckBoringsZeroKoClays(ByRef boringItem As Boring, ByRef soilTypes As List(Of EarthPressure.SoilLayer2))
-        For Each sL As SoilLayer In boringItem.MyLayers
+        For Each sL As SoilLayer In boringItem.Layers
             If sL.Ko = 0 And sL.SoilTypeIndex > 0 Then
                 Try
                     If soilTypes(sL.SoilTypeIndex).SoilType = 1 Then
@@ -56,7 +56,7 @@ Module BoringHelpers
         Public X As Double
         Public Y As Double
         Public Z As Double
-        Public MyLayers As New List(Of SoilLayer)
+        Public Layers As New List(Of SoilLayer)
         Public TotalDepth
         Public DateStarted
         Public DateCompleted
@@ -109,8 +109,8 @@ Module BoringHelpers
         Public Shared TagCounter As Integer = -1
         Public Sub New(Optional withoutLayers As Boolean = False, Optional unusedFlag As Boolean = False)
             If withoutLayers = False Then
-                Me.MyLayers.Add(New SoilLayer)
-                Me.MyLayers.Add(New SoilLayer)
+                Me.Layers.Add(New SoilLayer)
+                Me.Layers.Add(New SoilLayer)
             End If
 
         End Sub
@@ -119,7 +119,7 @@ Module BoringHelpers
             Return "Boring-" & CStr(Boring.TagCounter)
         End Function
         Public Function MyLayerIndex(ByRef layerIndex As Integer) As Integer
-            MyLayerIndex = Me.MyLayers(layerIndex).SoilTypeIndex
+            MyLayerIndex = Me.Layers(layerIndex).SoilTypeIndex
         End Function
 
         Public Sub SetNewBoring()
@@ -127,10 +127,10 @@ Module BoringHelpers
             Me.Y = 0
             Me.Z = 88 '86 'Prev VAl
 
-            Me.MyLayers(1).EL = 88 '86
-            Me.MyLayers(1).Ko = 0.5
-            Me.MyLayers(1).OCR = 1
-            Me.MyLayers(1).SoilTypeIndex = 1
+            Me.Layers(1).EL = 88 '86
+            Me.Layers(1).Ko = 0.5
+            Me.Layers(1).OCR = 1
+            Me.Layers(1).SoilTypeIndex = 1
         End Sub
         Public Sub ResetBoringLayersToSoilType1Boring(ByRef borings As List(Of Boring), ByRef soilTypes As List(Of EarthPressure.SoilLayer2))
             For i = 0 To (borings.Count - 1)
@@ -138,12 +138,12 @@ Module BoringHelpers
             Next
         End Sub
         Public Sub ResetBoringLayersToSoilType1(ByRef soilTypes As List(Of EarthPressure.SoilLayer2), Optional soilIndex As Integer = 1)
-            Me.MyLayers.Clear()
-            Me.MyLayers.Add(New SoilLayer)
-            Me.MyLayers.Add(New SoilLayer)
-            Me.MyLayers(1).OCR = 1
-            Me.MyLayers(1).SoilTypeIndex = soilIndex
-            Me.MyLayers(1).Ko = soilTypes(soilIndex).KoNormallyConsolidated
+            Me.Layers.Clear()
+            Me.Layers.Add(New SoilLayer)
+            Me.Layers.Add(New SoilLayer)
+            Me.Layers(1).OCR = 1
+            Me.Layers(1).SoilTypeIndex = soilIndex
+            Me.Layers(1).Ko = soilTypes(soilIndex).KoNormallyConsolidated
         End Sub
         Public Overloads Function Clone(Optional ByRef copyIds As Boolean = False, Optional ByRef copyTags As Boolean = False) As Boring
             Dim clone_Boring As New Boring(False, False)
@@ -168,7 +168,7 @@ Module BoringHelpers
             B2.X = X
             B2.Y = Y
             B2.Z = Z
-            B2.MyLayers.Clear()
+            B2.Layers.Clear()
             B2.SPTindex = SPTindex
             B2.TotalDepth = TotalDepth
             B2.DateStarted = DateStarted
@@ -190,10 +190,10 @@ Module BoringHelpers
             B2.SPT_TYPE = SPT_TYPE
             B2.FigureName = FigureName
 
-            B2.MyLayers.Clear()
-            For i As Integer = 0 To (MyLayers.Count - 1)
-                B2.MyLayers.Add(New SoilLayer)
-                MyLayers(i).Copy(B2.MyLayers(i))
+            B2.Layers.Clear()
+            For i As Integer = 0 To (Layers.Count - 1)
+                B2.Layers.Add(New SoilLayer)
+                Layers(i).Copy(B2.Layers(i))
             Next
 
             B2.Samplers.Clear()
@@ -256,8 +256,8 @@ Module BoringHelpers
             End If
 
             For ia As Integer = 1 To Me.Nlayers
-                text &= Me.MyLayers(ia).EL & separator & Me.MyLayers(ia).SoilTypeIndex & separator & soilTypes(Me.MyLayers(ia).SoilTypeIndex).Name & separator
-                text += Me.MyLayers(ia).Ko & separator & Me.MyLayers(ia).OCR
+                text &= Me.Layers(ia).EL & separator & Me.Layers(ia).SoilTypeIndex & separator & soilTypes(Me.Layers(ia).SoilTypeIndex).Name & separator
+                text += Me.Layers(ia).Ko & separator & Me.Layers(ia).OCR
                 text += "" 'next ia
             Next ia
 
@@ -288,34 +288,34 @@ Module BoringHelpers
             tx = Ib.ToString
             Ic = Ic + tx.Length + 2
 
-            Me.MyLayers.Clear()
-            Me.MyLayers.Add(New SoilLayer)
+            Me.Layers.Clear()
+            Me.Layers.Add(New SoilLayer)
             If version >= 746 Then
                 Me.SPTindex = UnitConversions.GetTextToCharNew(text, Ic, CChar(vbCr))
             Else
                 Me.SPTindex = -1
             End If
             For Ia = 1 To Ib
-                Me.MyLayers.Add(New SoilLayer)
+                Me.Layers.Add(New SoilLayer)
                 part = UnitConversions.GetTextToChar(text, Ic, Icount, separator, True)
-                Me.MyLayers(Ia).EL = part
+                Me.Layers(Ia).EL = part
                 tx = part.ToString
                 Ic = Ic + tx.Length + 1
 
                 part = UnitConversions.GetTextToChar(text, Ic, Icount, separator, True)
-                Me.MyLayers(Ia).SoilTypeIndex = part
+                Me.Layers(Ia).SoilTypeIndex = part
                 tx = part.ToString
                 Ic = Ic + tx.Length + 1
 
                 tx = UnitConversions.GetTextToChar(text, Ic, Icount, separator, True)
                 Ic = Ic + tx.Length + 1
 
-                Me.MyLayers(Ia).Ko = UnitConversions.GetTextToChar(text, Ic, Icount, separator, True)
-                tx = Me.MyLayers(Ia).Ko.ToString
+                Me.Layers(Ia).Ko = UnitConversions.GetTextToChar(text, Ic, Icount, separator, True)
+                tx = Me.Layers(Ia).Ko.ToString
                 Ic = Ic + tx.Length + 1
 
-                Me.MyLayers(Ia).OCR = UnitConversions.GetTextToChar(text, Ic, Icount, "", True)
-                tx = Me.MyLayers(Ia).OCR.ToString
+                Me.Layers(Ia).OCR = UnitConversions.GetTextToChar(text, Ic, Icount, "", True)
+                tx = Me.Layers(Ia).OCR.ToString
                 Ic = Ic + tx.Length + 2
 
             Next
@@ -335,8 +335,8 @@ Module BoringHelpers
             Next
         End Sub
         Public Sub ReadXmlGeobase(ByRef nodes As XmlNodeList)
-            MyLayers.Clear()
-            Me.MyLayers.Add(New SoilLayer)
+            Layers.Clear()
+            Me.Layers.Add(New SoilLayer)
             Samplers.Clear()
             GeologicalUnits.Clear()
             Remarks.Clear()
@@ -398,7 +398,7 @@ Module BoringHelpers
                     Case "SoilLayer"
                         Dim bw As New SoilLayer
                         bw.ReadXML(Ac.ChildNodes)
-                        Me.MyLayers.Add(bw)
+                        Me.Layers.Add(bw)
                     Case "SampleObject"
                         Dim ab As New SoilSampleModule.SoilSample
                         ab.ReadFromXML(Ac.ChildNodes)
@@ -450,14 +450,14 @@ Module BoringHelpers
             End If
         End Sub
         Public Function SortLayersBasedOnElevation() As Boolean
-            If MyLayers.Count > 1 Then
-                For Ia = 1 To (MyLayers.Count - 2)
-                    For Ib = (Ia + 1) To (MyLayers.Count - 1)
-                        If MyLayers(Ia).EL < MyLayers(Ib).EL Then
+            If Layers.Count > 1 Then
+                For Ia = 1 To (Layers.Count - 2)
+                    For Ib = (Ia + 1) To (Layers.Count - 1)
+                        If Layers(Ia).EL < Layers(Ib).EL Then
                             Dim ba As New SoilLayer
-                            MyLayers(Ia).Copy(ba)
-                            MyLayers(Ib).Copy(MyLayers(Ia))
-                            ba.Copy(MyLayers(Ib))
+                            Layers(Ia).Copy(ba)
+                            Layers(Ib).Copy(Layers(Ia))
+                            ba.Copy(Layers(Ib))
                             SortLayersBasedOnElevation = True
                         End If
                     Next
@@ -466,79 +466,79 @@ Module BoringHelpers
         End Function
 
         Public Function Nlayers() As Integer
-            Nlayers = MyLayers.Count - 1
+            Nlayers = Layers.Count - 1
         End Function
         Public Function OCR(ByVal layerIndex As Integer) As Double
-            OCR = MyLayers(layerIndex).OCR
+            OCR = Layers(layerIndex).OCR
         End Function
         Public Function EL(ByVal layerIndex As Integer) As Double
-            EL = MyLayers(layerIndex).EL
+            EL = Layers(layerIndex).EL
         End Function
         Public Function Ko(ByVal layerIndex As Integer) As Double
-            Ko = MyLayers(layerIndex).Ko
+            Ko = Layers(layerIndex).Ko
         End Function
         Public Sub AdjustBoringForSurfaceElevation(ByRef surfaceElevation As Double)
             If Nlayers() = 1 Then
-                MyLayers(1).EL = surfaceElevation
+                Layers(1).EL = surfaceElevation
                 Exit Sub
             End If
-            If surfaceElevation >= MyLayers(1).EL Then
-                MyLayers(1).EL = surfaceElevation
+            If surfaceElevation >= Layers(1).EL Then
+                Layers(1).EL = surfaceElevation
                 Exit Sub
             End If
             Dim Ila = LayerIndexAtEL(surfaceElevation)
-            MyLayers(Ila).EL = surfaceElevation
+            Layers(Ila).EL = surfaceElevation
             If Ila > 1 Then
                 For Ilu = (Ila - 1) To 1 Step -1
-                    MyLayers.RemoveAt(Ilu)
+                    Layers.RemoveAt(Ilu)
                 Next
 
             End If
         End Sub
         Public Sub BoringInsertLayer(ByRef layerIndex As Integer, ByRef elevation As Double, ByRef soilIndex As Integer)
             If layerIndex < (Nlayers() - 1) Then
-                MyLayers.Insert(layerIndex, New SoilLayer)
-                MyLayers(layerIndex + 1).Copy(MyLayers(layerIndex))
-                MyLayers(layerIndex).EL = elevation
-                MyLayers(layerIndex).SoilTypeIndex = soilIndex
+                Layers.Insert(layerIndex, New SoilLayer)
+                Layers(layerIndex + 1).Copy(Layers(layerIndex))
+                Layers(layerIndex).EL = elevation
+                Layers(layerIndex).SoilTypeIndex = soilIndex
             Else
                 Dim [iN] As Integer = Nlayers()
                 Dim bb As New SoilLayer
-                If [iN] >= 1 Then MyLayers([iN]).Copy(bb)
-                MyLayers.Add(bb)
+                If [iN] >= 1 Then Layers([iN]).Copy(bb)
+                Layers.Add(bb)
                 Dim ii As Integer = Nlayers()
-                MyLayers(ii).EL = elevation
-                MyLayers(ii).OCR = 1
-                MyLayers(ii).SoilTypeIndex = soilIndex
+                Layers(ii).EL = elevation
+                Layers(ii).OCR = 1
+                Layers(ii).SoilTypeIndex = soilIndex
             End If
         End Sub
         Public Sub InsertLayerAtElevation(ByRef elevation As Double)
             Dim iEach As Integer
-            Dim Nl As Integer = MyLayers.Count - 1
+            Dim Nl As Integer = Layers.Count - 1
             For iEach = 1 To Nl
-                If MyLayers(iEach).EL = elevation Then
+                If Layers(iEach).EL = elevation Then
                     Exit Sub
                 End If
             Next iEach
 
-            If elevation > MyLayers(1).EL Then
+            If elevation > Layers(1).EL Then
                 Dim bb As New SoilLayer
-                MyLayers(1).Copy(bb)
+                Layers(1).Copy(bb)
                 bb.EL = elevation
-                MyLayers.Insert(1, bb)
-            ElseIf elevation < MyLayers(Nl).EL Then
+                Layers.Insert(1, bb)
+            ElseIf elevation < Layers(Nl).EL Then
                 Dim bb As New SoilLayer
-                MyLayers(Nl).Copy(bb)
+                Layers(Nl).Copy(bb)
                 bb.EL = elevation
-                MyLayers.Add(bb)
+                Layers.Add(bb)
 
             Else
                 For iEach = 2 To Nl
-                    If elevation > MyLayers(iEach).EL Then
+                    If elevation > Layers(iEach).EL Then
                         Dim bb As New SoilLayer
-                        MyLayers(iEach - 1).Copy(bb)
+                        Layers(iEach - 1).Copy(bb)
                         bb.EL = elevation
-                        MyLayers.Insert(iEach, bb)
+                        Layers.Insert(iEach, bb)
                         Exit Sub
                     End If
                 Next
@@ -550,14 +550,14 @@ Module BoringHelpers
             Dim N As Integer = Nlayers()
             If N > 1 Then
                 For iEach = 1 To N
-                    If elevation = MyLayers(iEach).EL Then Is_At_LayerChange = iEach
+                    If elevation = Layers(iEach).EL Then Is_At_LayerChange = iEach
                 Next iEach
             End If
         End Function
         Public Sub MoveToElevation(ByRef elevation As Double)
-            If MyLayers IsNot Nothing Then
-                If MyLayers.Count >= 2 Then
-                    Dim oldEl = MyLayers(1).EL
+            If Layers IsNot Nothing Then
+                If Layers.Count >= 2 Then
+                    Dim oldEl = Layers(1).EL
                     Move(0, elevation - oldEl)
                 End If
             End If
@@ -568,7 +568,7 @@ Module BoringHelpers
             Z += dz
             X += dx
             For j = 1 To [iN]
-                MyLayers(j).EL += dz
+                Layers(j).EL += dz
             Next
         End Sub
         Public Sub Move_Borings(ByVal dx As Double,
@@ -588,11 +588,11 @@ Module BoringHelpers
             TotalDepth *= U.L
             HoleSize *= U.D
             For ia = 1 To Iln
-                MyLayers(ia).EL *= U.L
+                Layers(ia).EL *= U.L
             Next
             If DoRound Then
                 For ia = 1 To Iln
-                    MyLayers(ia).EL = Math.Round(MyLayers(ia).EL, 3)
+                    Layers(ia).EL = Math.Round(Layers(ia).EL, 3)
                 Next
                 X = Math.Round(X, 3)
                 Y = Math.Round(Y, 3)
@@ -601,8 +601,8 @@ Module BoringHelpers
         End Sub
         Public Sub AddSoilTypesToSoilList(ByRef soilList As List(Of Integer))
             For ia = 1 To (Nlayers)
-                If Not soilList.Contains(MyLayers(ia).SoilTypeIndex) Then
-                    soilList.Add(Me.MyLayers(ia).SoilTypeIndex)
+                If Not soilList.Contains(Layers(ia).SoilTypeIndex) Then
+                    soilList.Add(Me.Layers(ia).SoilTypeIndex)
                 End If
             Next
         End Sub
@@ -611,7 +611,7 @@ Module BoringHelpers
                                                       ByRef soilTypes As List(Of EarthPressure.SoilLayer2),
                                                       ByRef independentSoilTypes As List(Of EarthPressure.SoilLayer2)) As Boring
             Dim NewBoring As New Boring(True, False)
-            NewBoring.MyLayers.Add(New SoilLayer)
+            NewBoring.Layers.Add(New SoilLayer)
 
             Dim BoringSoilTypes As New List(Of EarthPressure.SoilLayer2)
             Dim id As Integer = soilTypes.Count - 1
@@ -623,11 +623,11 @@ Module BoringHelpers
             For j As Integer = 1 To Nlayers()
                 id += 1
                 EarthPressure.SoilLayer2.RedimPreserve(independentSoilTypes, id)
-                independentSoilTypes(id) = soilTypes(MyLayers(j).SoilTypeIndex)
+                independentSoilTypes(id) = soilTypes(Layers(j).SoilTypeIndex)
                 Dim NewLayer As New SoilLayer
-                MyLayers(j).Copy(NewLayer)
+                Layers(j).Copy(NewLayer)
                 NewLayer.SoilTypeIndex = id
-                NewBoring.MyLayers.Add(NewLayer)
+                NewBoring.Layers.Add(NewLayer)
             Next
             SetBoringWithIndependentLayers = NewBoring
         End Function
@@ -635,8 +635,8 @@ Module BoringHelpers
         Public Function LayerIndexAtEL(ByRef elevation As Double) As Integer
             Dim i As Integer
             Dim ji As Integer = 1
-            For i = MyLayers.Count - 1 To 1 Step -1
-                If elevation <= MyLayers(i).EL Then
+            For i = Layers.Count - 1 To 1 Step -1
+                If elevation <= Layers(i).EL Then
                     LayerIndexAtEL = i
                     Exit Function
                 End If
@@ -1032,9 +1032,9 @@ Module BoringHelpers
             If info.UnitSystem > 0 Then
                 dMinDepth = 2
             End If
-            Dim bz As Double = Me.MyLayers(0).EL
-            Dim iLastIndex As Integer = Me.MyLayers.Count - 1
-            Dim dLastLayerElevationTD As Double = Me.MyLayers(iLastIndex).EL - dMinDepth
+            Dim bz As Double = Me.Layers(0).EL
+            Dim iLastIndex As Integer = Me.Layers.Count - 1
+            Dim dLastLayerElevationTD As Double = Me.Layers(iLastIndex).EL - dMinDepth
             Return bz - dLastLayerElevationTD
         End Function
         Public Shared Function ReturnFromTag(ByRef borings As List(Of Boring),
@@ -1097,8 +1097,8 @@ Module BoringHelpers
             If Me.FigureName IsNot Nothing Then
                 w.WriteElementString("FigureName", Me.FigureName)
             End If
-            For iEach = 0 To MyLayers.Count - 1
-                Me.MyLayers(iEach).WriteToXML(w, iEach)
+            For iEach = 0 To Layers.Count - 1
+                Me.Layers(iEach).WriteToXML(w, iEach)
             Next iEach
             Dim index = -1
             For Each wa In Me.Samplers
@@ -1166,7 +1166,7 @@ Module BoringHelpers
         End Sub
         Public Sub ReadXML(ByRef nodes As Xml.XmlNodeList)
             Dim ab As Integer
-            MyLayers.Clear()
+            Layers.Clear()
             Samplers.Clear()
             GeologicalUnits.Clear()
             Me.Remarks.Clear()
@@ -1228,7 +1228,7 @@ Module BoringHelpers
                     Case "SoilLayer"
                         Dim bw As New SoilLayer
                         bw.ReadXML(Ac.ChildNodes)
-                        MyLayers.Add(bw)
+                        Layers.Add(bw)
                     Case "SampleObject"
                         Dim bw As SoilSampleModule.SoilSample = New SoilSampleModule.SoilSample
                         bw.ReadFromXML(Ac.ChildNodes)
@@ -1265,25 +1265,25 @@ Module BoringHelpers
 
                 End Select
             Next
-            If MyLayers.Count = 0 Then
-                MyLayers.Add(New SoilLayer)
+            If Layers.Count = 0 Then
+                Layers.Add(New SoilLayer)
             End If
         End Sub
         Public Sub SplitClayLayers(ByRef maxThickness As Double,
                                    ByRef bottomElevation As Double,
                                    ByRef soilTypes As List(Of EarthPressure.SoilLayer2))
             If maxThickness > 0 Then
-                Dim la As Integer = MyLayers.Count - 1
+                Dim la As Integer = Layers.Count - 1
                 Dim ElNew = bottomElevation
                 Dim ib As Integer
                 Dim ia = la
-                If soilTypes(MyLayers(ia).SoilTypeIndex).SoilType = 1 Then
-                    If MyLayers(ia).EL - bottomElevation > maxThickness Then
-                        Dim ClayLayer = MyLayers(ia)
-                        ElNew = Math.Round(MyLayers(ia).EL - maxThickness, 3)
+                If soilTypes(Layers(ia).SoilTypeIndex).SoilType = 1 Then
+                    If Layers(ia).EL - bottomElevation > maxThickness Then
+                        Dim ClayLayer = Layers(ia)
+                        ElNew = Math.Round(Layers(ia).EL - maxThickness, 3)
                         While ElNew > bottomElevation
                             Dim ClayCloneLayer As New SoilLayer With {.EL = ElNew, .Ko = ClayLayer.Ko, .OCR = ClayLayer.OCR, .SoilTypeIndex = ClayLayer.SoilTypeIndex}
-                            MyLayers.Add(ClayCloneLayer)
+                            Layers.Add(ClayCloneLayer)
                             ElNew = ElNew - maxThickness
                         End While
 
@@ -1292,17 +1292,17 @@ Module BoringHelpers
                 End If
                 If la > 1 Then
                     For ib = (la - 1) To 1 Step -1
-                        If soilTypes(MyLayers(ib).SoilTypeIndex).SoilType = 1 Then
-                            ElNew = MyLayers(ib + 1).EL
-                            If MyLayers(ib).EL - ElNew > maxThickness Then
-                                Dim ClayLayer = MyLayers(ib)
-                                Dim bc = CInt(Int((MyLayers(ib).EL - ElNew) / maxThickness) + 1)
-                                Dim bd As Double = (MyLayers(ib).EL - ElNew) / bc
+                        If soilTypes(Layers(ib).SoilTypeIndex).SoilType = 1 Then
+                            ElNew = Layers(ib + 1).EL
+                            If Layers(ib).EL - ElNew > maxThickness Then
+                                Dim ClayLayer = Layers(ib)
+                                Dim bc = CInt(Int((Layers(ib).EL - ElNew) / maxThickness) + 1)
+                                Dim bd As Double = (Layers(ib).EL - ElNew) / bc
                                 ElNew = ElNew
                                 For i As Integer = 0 To bc - 1
                                     ElNew = ElNew + bd
                                     Dim ClayCloneLayer As New SoilLayer With {.EL = ElNew, .Ko = ClayLayer.Ko, .OCR = ClayLayer.OCR, .SoilTypeIndex = ClayLayer.SoilTypeIndex}
-                                    MyLayers.Insert(ib + 1, ClayCloneLayer)
+                                    Layers.Insert(ib + 1, ClayCloneLayer)
 
                                 Next
                             End If
@@ -1421,13 +1421,13 @@ Module BoringHelpers
         End Function
 
         Public Function ReturnBottomElevation(ByRef defaultElevation As Double) As Double
-            If Me.MyLayers Is Nothing Then
+            If Me.Layers Is Nothing Then
                 Return defaultElevation
-            ElseIf Me.MyLayers.Count <= 0 Then
+            ElseIf Me.Layers.Count <= 0 Then
                 Return defaultElevation
             Else
-                Dim ia As Integer = Me.MyLayers.Count - 1
-                ReturnBottomElevation = Me.MyLayers(ia).EL
+                Dim ia As Integer = Me.Layers.Count - 1
+                ReturnBottomElevation = Me.Layers(ia).EL
             End If
         End Function
         Public Shared Function ReturnIndexFromNameMatch(ByRef borings As List(Of Boring),
@@ -1448,12 +1448,12 @@ Module BoringHelpers
         End Function
 
         Public Function TopElevation() As Double
-            If Me.MyLayers Is Nothing Then
+            If Me.Layers Is Nothing Then
                 TopElevation = Me.Z
-            ElseIf Me.MyLayers.Count <= 0 Then
+            ElseIf Me.Layers.Count <= 0 Then
                 TopElevation = Me.Z
             Else
-                TopElevation = Me.MyLayers(1).EL
+                TopElevation = Me.Layers(1).EL
             End If
         End Function
 
@@ -1466,12 +1466,12 @@ Module BoringHelpers
 
                 elevations.Add(startElevation)
 
-                For j As Integer = 0 To (MyLayers.Count - 1)
+                For j As Integer = 0 To (Layers.Count - 1)
                     Try
-                        Dim layerTop = MyLayers(j).EL
+                        Dim layerTop = Layers(j).EL
                         Dim layerBottom As Double
-                        If j < (MyLayers.Count - 1) Then
-                            layerBottom = MyLayers(j + 1).EL
+                        If j < (Layers.Count - 1) Then
+                            layerBottom = Layers(j + 1).EL
                         Else
                             layerBottom = Math.Min(bottomLimit, layerTop - 8.5)
                         End If
@@ -1521,19 +1521,19 @@ Module BoringHelpers
 
 
         Public Sub ExplodeBoringLayers(ByRef soilTypes As List(Of EarthPressure.SoilLayer2))
-            If MyLayers.Count > 2 Then
+            If Layers.Count > 2 Then
                 Dim qu As New List(Of Integer)
-                For i = 1 To (MyLayers.Count - 2)
-                    Dim u = MyLayers(i).SoilTypeIndex
-                    For i2 = i + 1 To (MyLayers.Count - 1)
-                        Dim u2 = MyLayers(i2).SoilTypeIndex
+                For i = 1 To (Layers.Count - 2)
+                    Dim u = Layers(i).SoilTypeIndex
+                    For i2 = i + 1 To (Layers.Count - 1)
+                        Dim u2 = Layers(i2).SoilTypeIndex
                         If u2 = u Then
                             Dim nb As New EarthPressure.SoilLayer2(False)
                             nb = soilTypes(u2).Clone(False, False)
                             nb.TAG = EarthPressure.SoilLayer2.GetNextTag()
                             nb.Name = nb.Name & "-" & CStr(soilTypes.Count)
                             soilTypes.Add(nb)
-                            MyLayers(i2).SoilTypeIndex = soilTypes.Count - 1
+                            Layers(i2).SoilTypeIndex = soilTypes.Count - 1
                         End If
                     Next
                 Next

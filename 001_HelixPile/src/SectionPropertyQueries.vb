@@ -383,31 +383,31 @@ Partial Module SectionPropertyQueries
 
         For i = 1 To clsADC.Borings.Count - 1
             Dim newBoring As BoringHelpers.Boring = clsADC.Borings(i)
-            If newBoring.MyLayers.Count = 0 Then
-                newBoring.MyLayers.Add(New BoringHelpers.SoilLayer())
-                newBoring.MyLayers.Add(New BoringHelpers.SoilLayer())
-                newBoring.MyLayers(1).SoilTypeIndex = 1
-                newBoring.MyLayers(1).EL = newBoring.Z
-                newBoring.MyLayers(1).OCR = 1.0
-                newBoring.MyLayers(1).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
-            ElseIf newBoring.MyLayers.Count = 1 Then
-                newBoring.MyLayers.Add(New BoringHelpers.SoilLayer())
-                newBoring.MyLayers(1).SoilTypeIndex = 1
-                newBoring.MyLayers(1).EL = newBoring.Z
-                newBoring.MyLayers(1).OCR = 1.0
-                newBoring.MyLayers(1).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
+            If newBoring.Layers.Count = 0 Then
+                newBoring.Layers.Add(New BoringHelpers.SoilLayer())
+                newBoring.Layers.Add(New BoringHelpers.SoilLayer())
+                newBoring.Layers(1).SoilTypeIndex = 1
+                newBoring.Layers(1).EL = newBoring.Z
+                newBoring.Layers(1).OCR = 1.0
+                newBoring.Layers(1).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
+            ElseIf newBoring.Layers.Count = 1 Then
+                newBoring.Layers.Add(New BoringHelpers.SoilLayer())
+                newBoring.Layers(1).SoilTypeIndex = 1
+                newBoring.Layers(1).EL = newBoring.Z
+                newBoring.Layers(1).OCR = 1.0
+                newBoring.Layers(1).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
             End If
-            For k = 1 To newBoring.MyLayers.Count - 1
+            For k = 1 To newBoring.Layers.Count - 1
                 'fix undefined soil classifications
-                If newBoring.MyLayers(k).SoilTypeIndex <= 0 Then
-                    newBoring.MyLayers(k).SoilTypeIndex = 1
-                    newBoring.MyLayers(k).OCR = 1.0
-                    newBoring.MyLayers(k).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
+                If newBoring.Layers(k).SoilTypeIndex <= 0 Then
+                    newBoring.Layers(k).SoilTypeIndex = 1
+                    newBoring.Layers(k).OCR = 1.0
+                    newBoring.Layers(k).Ko = clsADC.Sleeves(1).KoNormallyConsolidated
                 End If
                 'fix OCR/Ko data if missing
-                If newBoring.MyLayers(k).Ko <= 0 Then
-                    newBoring.MyLayers(k).OCR = 1.0
-                    newBoring.MyLayers(k).Ko = clsADC.Sleeves(newBoring.MyLayers(k).SoilTypeIndex).KoNormallyConsolidated
+                If newBoring.Layers(k).Ko <= 0 Then
+                    newBoring.Layers(k).OCR = 1.0
+                    newBoring.Layers(k).Ko = clsADC.Sleeves(newBoring.Layers(k).SoilTypeIndex).KoNormallyConsolidated
                 End If
             Next
         Next

@@ -89,17 +89,17 @@ Partial Friend Module SoilCodeDefaults
 
     Public Class SoilCodeSet
         Public Name As String
-        Public S As New List(Of SoilCodeCase)
-        Public PileR As New List(Of PileResistanceFactors)
-        Public HasAASHTOdefs As Boolean
-        Public PileR_AASHTO As New List(Of PileResistanceFactor)
+        Public Cases As New List(Of SoilCodeCase)
+        Public PileResistanceCases As New List(Of PileResistanceFactors)
+        Public IsActive6 As Boolean
+        Public Reinforcements As New List(Of PileResistanceFactor)
         Public HasGeneralCodeMode As Boolean
         Public GeneralCodeMode As Integer
         Public DefaultCaseIndex As Integer = 0
         Public Const ModeNone As Integer = 0
         Public Const ModeFirst As Integer = 1
         Public Const ModeAll As Integer = 2
-        Public ConsequenceFactors As New List(Of AdditionalLoad)
+        Public Factors As New List(Of AdditionalLoad)
         Public UseDefaultFactor As Boolean = False
         Public CodeItems As New List(Of CodeItem)
         Public Options As New GammaFactors
@@ -114,16 +114,16 @@ Partial Friend Module SoilCodeDefaults
         End Sub
 
         Public Sub ResetCases(ByRef CaseCount As Integer)
-            S.Clear()
+            Cases.Clear()
             For I As Integer = 0 To CaseCount
-                S.Add(New SoilCodeCase)
+                Cases.Add(New SoilCodeCase)
             Next
         End Sub
 
         Public Sub RedimPileResistanceCases(ByVal CaseCount As Integer, ByRef LayerCount As Integer)
-            PileR.Clear()
+            PileResistanceCases.Clear()
             For I As Integer = 0 To CaseCount
-                PileR.Add(New PileResistanceFactors(LayerCount))
+                PileResistanceCases.Add(New PileResistanceFactors(LayerCount))
             Next
         End Sub
 
@@ -131,20 +131,20 @@ Partial Friend Module SoilCodeDefaults
             Dim SCR2 As New SoilCodeSet
             With SCR2
                 .Name = Name
-                .HasAASHTOdefs = Me.HasAASHTOdefs
+                .IsActive6 = Me.IsActive6
                 .HasGeneralCodeMode = HasGeneralCodeMode
                 .GeneralCodeMode = Me.GeneralCodeMode
-                For Each CASE_ In S
-                    .S.Add(CASE_.Clone)
+                For Each CASE_ In Cases
+                    .Cases.Add(CASE_.Clone)
                 Next
-                For Each CASE_ In PileR
-                    .PileR.Add(CASE_.Clone)
+                For Each CASE_ In PileResistanceCases
+                    .PileResistanceCases.Add(CASE_.Clone)
                 Next
-                For Each CASE_ In Me.PileR_AASHTO
-                    .PileR_AASHTO.Add(CASE_.Clone)
+                For Each CASE_ In Me.Reinforcements
+                    .Reinforcements.Add(CASE_.Clone)
                 Next
-                For Each LOAD In Me.ConsequenceFactors
-                    .ConsequenceFactors.Add(LOAD.Clone)
+                For Each LOAD In Me.Factors
+                    .Factors.Add(LOAD.Clone)
                 Next
             End With
             Return SCR2

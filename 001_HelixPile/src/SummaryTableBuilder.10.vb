@@ -10,14 +10,14 @@ Partial Module SummaryTableBuilder
             Dim alls As Boolean
             alls = 1
             AutoCADprofile = Nothing
-            If dev.DesignIndex >= 0 AndAlso proj.ConsequenceFactors IsNot Nothing Then
-                If (dev.DesignIndex <= (proj.ConsequenceFactors.Count - 1)) Then
-                    AutoCADprofile = proj.ConsequenceFactors.Item(dev.DesignIndex).Clone
+            If dev.DesignIndex >= 0 AndAlso proj.Factors IsNot Nothing Then
+                If (dev.DesignIndex <= (proj.Factors.Count - 1)) Then
+                    AutoCADprofile = proj.Factors.Item(dev.DesignIndex).Clone
                 End If
             End If
 
-            If proj.S(side).UseExtendedAASHTOdefinitions = False And proj.HasAASHTOdefs = False Then
-                SoilCodeDefaults.GenerateSoilCodeCaseTableVertical(table, proj.S(side), CType(1, Boolean), proj.Name, show_units, alls, show_headers, CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), AutoCADprofile)
+            If proj.Cases(side).UseExtendedAASHTOdefinitions = False And proj.IsActive6 = False Then
+                SoilCodeDefaults.GenerateSoilCodeCaseTableVertical(table, proj.Cases(side), CType(1, Boolean), proj.Name, show_units, alls, show_headers, CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), CType(0, Boolean), AutoCADprofile)
             Else
                 Dim pileTypeAASHTO As Integer = dev.Anchors3(0).Pile.ReturnAASHTOpileType()
                 Dim showOEdata As Boolean
@@ -26,7 +26,7 @@ Partial Module SummaryTableBuilder
                     Case 1 : If dev.Footings(0).q.Count = 1 Then showOEdata = 1
                     Case 2
                 End Select
-                SoilCodeDefaults.GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(table, proj.S(side), 1, proj.Name, UnitConversions.IsReadOnly, dev.Anchors3(0).MyLoads, Settings_Stage0, proj.PileR_AASHTO(pileTypeAASHTO), pileTypeAASHTO, dev.Stages(Settings_Stage0).GeneralInfo.Shaft_Friction_Method, showOEdata)
+                SoilCodeDefaults.GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(table, proj.Cases(side), 1, proj.Name, UnitConversions.IsReadOnly, dev.Anchors3(0).MyLoads, Settings_Stage0, proj.Reinforcements(pileTypeAASHTO), pileTypeAASHTO, dev.Stages(Settings_Stage0).GeneralInfo.Shaft_Friction_Method, showOEdata)
             End If
             GraphDrawing2.DrawTableGR(g, 1, 0, table.GetUpperBound(1), 0, s, y0, table, 0, "", hpainttable, bord, noteFontTahoma, bodyfont, show_title, titlecolor)
 
