@@ -75,13 +75,13 @@ Partial Module ShearDesign
         Public Sub pass_reinf_to_compressed_section(ByRef beam As SectionXmlHelper.ConcreteElement)
             For i As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 If beam.Flags(i) Then
-                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).R = beam.CornerRebar
-                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).R = beam.SideRebar
-                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).N = beam.ConcreteSections(i).N_stirrup_legs
+                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar = beam.CornerRebar
+                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar = beam.SideRebar
+                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Position2 = beam.ConcreteSections(i).N_stirrup_legs
                 Else
-                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).R = beam.SideRebar
-                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).R = beam.CornerRebar
-                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).N = beam.ConcreteSections(i).N_stirrup_legs
+                    beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar = beam.SideRebar
+                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar = beam.CornerRebar
+                    beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Position2 = beam.ConcreteSections(i).N_stirrup_legs
                 End If
             Next
         End Sub
@@ -92,11 +92,11 @@ Partial Module ShearDesign
             Dim min_dia As Double
             Dim max_dia As Double
             For i As Integer = BinaryResources.GetInt(1) To BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
-                If beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).R.D > beam.CornerRebar.D Then
-                    beam.CornerRebar = beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).R
+                If beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar.D > beam.CornerRebar.D Then
+                    beam.CornerRebar = beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar
                 End If
-                If beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).R.D > beam.SideRebar.D Then
-                    beam.SideRebar = beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).R
+                If beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar.D > beam.SideRebar.D Then
+                    beam.SideRebar = beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar
                 End If
             Next
             max_dia = Math.Max(beam.SideRebar.D, beam.CornerRebar.D)
@@ -108,13 +108,13 @@ Partial Module ShearDesign
         Public Sub Recheck_All_Sections_And_Pass_Minimum_Diameter_if_less_than_Minimum(ByRef beam As SectionXmlHelper.ConcreteElement)
             For i As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 For j As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections(i).RStop.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    If beam.ConcreteSections(i).RStop(j).R.D < beam.Rmin.D Then
-                        beam.ConcreteSections(i).RStop(j).R = beam.Rmin
+                    If beam.ConcreteSections(i).RStop(j).Bar.D < beam.Rmin.D Then
+                        beam.ConcreteSections(i).RStop(j).Bar = beam.Rmin
                     End If
                 Next
                 For j As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections(i).RSbot.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    If beam.ConcreteSections(i).RSbot(j).R.D < beam.Rmin.D Then
-                        beam.ConcreteSections(i).RSbot(j).R = beam.Rmin
+                    If beam.ConcreteSections(i).RSbot(j).Bar.D < beam.Rmin.D Then
+                        beam.ConcreteSections(i).RSbot(j).Bar = beam.Rmin
                     End If
                 Next
             Next

@@ -1620,7 +1620,7 @@ EndOfCalc:
             ' with D. If it starts with D, the range begins there. This keeps the search inside
             ' one block of the catalogue. A blank name makes Substring throw; the outer Catch
             ' shows it and the result is False.
-            If S.RStop(0).R.Name.Substring(0, 1) = "#" Then
+            If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
                 nzcviz = N2
                 For i = 0 To nzcviz
                     If R(i).Name.Substring(0, 1) = "D" Then
@@ -1630,7 +1630,7 @@ EndOfCalc:
                 Next i
             End If
 
-            If S.RStop(0).R.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
+            If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
                 nzcviz = N2
                 For i = 0 To nzcviz
                     If R(i).Name.Substring(0, 1) = "D" Then
@@ -1648,11 +1648,11 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RSbot(0).R = R(i)
+                        SL_P.RSbot(0).Bar = R(i)
                         ' Area over width Bf at spacing Smini. A bar of 0.2 at spacing 6 with Bf =
                         ' 12 gives Ast = 0.4 and N = 2.
-                        SL_P.RSbot(0).Ast = SL_P.RSbot(0).R.Ast * SL_P.Bf / Smini
-                        SL_P.RSbot(0).N = SL_P.Bf / Smini
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.Bf / Smini
+                        SL_P.RSbot(0).Position2 = SL_P.Bf / Smini
                         nzcviz += 1
                         ' The result arrays grow by one per candidate. nzcviz restarts at -1 for
                         ' each thickness, so entries beyond it from an earlier pass are never read
@@ -1663,22 +1663,22 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
                         ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RSbot(0).N
-                        TempRebars(nzcviz) = SL_P.RSbot(0).R
+                        p3cptemp(nzcviz) = SL_P.RSbot(0).Position2
+                        TempRebars(nzcviz) = SL_P.RSbot(0).Bar
                         ' Spacing below 2.5 bar diameters rejects the candidate, so a bar of
                         ' diameter 1.0 needs a spacing of at least 2.5.
-                        If Smini < SL_P.RSbot(0).R.D * 2.5 Then
+                        If Smini < SL_P.RSbot(0).Bar.D * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
-                            If SL_P.RSbot(0).Ast < AsMin Then
+                            If SL_P.RSbot(0).SteelArea < AsMin Then
                                 ' Below the minimum steel, the candidate is kept but flagged, and
                                 ' its moment demand is checked at 4/3: a factored M of 30 is
                                 ' compared as 40.
                                 TempXR3cp(nzcviz) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
-                            If SL_P.RSbot(0).Ast + SL_P.RStop(0).Ast > AsMax Then
+                            If SL_P.RSbot(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
                                 isOK(nzcviz) = False
                             Else
                                 Try
@@ -1720,7 +1720,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     isOK(nzcviz) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RSbot(0).Ast
+                                AsRequired(nzcviz) = SL_P.RSbot(0).SteelArea
                                 RatiosAchieved(nzcviz) = Ratio
                             End If
                         End If
@@ -1732,9 +1732,9 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RSbot(0).R = TempRebars(i)
-                            SL_P.RSbot(0).Ast = AsRequired(i)
-                            SL_P.RSbot(0).N = p3cptemp(i)
+                            SL_P.RSbot(0).Bar = TempRebars(i)
+                            SL_P.RSbot(0).SteelArea = AsRequired(i)
+                            SL_P.RSbot(0).Position2 = p3cptemp(i)
                             FoundOption = True
                             Ratio = AsRequired(i)
                             BestN = i
@@ -1780,28 +1780,28 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RSbot(0).R = R(i)
-                        SL_P.RSbot(0).Ast = SL_P.RSbot(0).R.Ast * SL_P.Bf / Smini
-                        SL_P.RSbot(0).N = SL_P.Bf / Smini
+                        SL_P.RSbot(0).Bar = R(i)
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.Bf / Smini
+                        SL_P.RSbot(0).Position2 = SL_P.Bf / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
                         ReDim Preserve RatiosAchieved(nzcviz)
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RSbot(0).N
-                        TempRebars(nzcviz) = SL_P.RSbot(0).R
-                        If Smini < SL_P.RSbot(0).R.D * 2.5 Then
+                        p3cptemp(nzcviz) = SL_P.RSbot(0).Position2
+                        TempRebars(nzcviz) = SL_P.RSbot(0).Bar
+                        If Smini < SL_P.RSbot(0).Bar.D * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
-                            If SL_P.RSbot(0).Ast < AsMin Then
+                            If SL_P.RSbot(0).SteelArea < AsMin Then
                                 ' This path rejects a layout below the minimum outright instead of
                                 ' checking 4/3 of the moment.
                                 isOK(nzcviz) = False
                             Else
                                 AsMax = Concrete_Asmax_Comp(0, SL_P)
-                                If SL_P.RSbot(0).Ast + SL_P.RStop(0).Ast > AsMax Then
+                                If SL_P.RSbot(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
                                     isOK(nzcviz) = False
                                 Else
                                     Try
@@ -1836,7 +1836,7 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                                         isOK(nzcviz) = False
                                         Ratio = 100000
                                     End Try
-                                    AsRequired(nzcviz) = SL_P.RSbot(0).Ast
+                                    AsRequired(nzcviz) = SL_P.RSbot(0).SteelArea
                                     RatiosAchieved(nzcviz) = Ratio
                                 End If
                             End If
@@ -1847,9 +1847,9 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RSbot(0).R = TempRebars(i)
-                            SL_P.RSbot(0).Ast = AsRequired(i)
-                            SL_P.RSbot(0).N = p3cptemp(i)
+                            SL_P.RSbot(0).Bar = TempRebars(i)
+                            SL_P.RSbot(0).SteelArea = AsRequired(i)
+                            SL_P.RSbot(0).Position2 = p3cptemp(i)
                             FoundOption = True
                             Ratio = AsRequired(i)
                         End If
@@ -1939,7 +1939,7 @@ EndOfFunction:
 
             N2 = R.GetUpperBound(0)
 
-            If S.RStop(0).R.Name.Substring(0, 1) = "#" Then
+            If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
                 nzcviz = N2
                 For i = 0 To nzcviz
                     If R(i).Name.Substring(0, 1) = "D" Then
@@ -1949,7 +1949,7 @@ EndOfFunction:
                 Next i
             End If
 
-            If S.RStop(0).R.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
+            If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
                 nzcviz = N2
                 For i = 0 To nzcviz
                     If R(i).Name.Substring(0, 1) = "D" Then
@@ -1967,9 +1967,9 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RStop(0).R = R(i)
-                        SL_P.RStop(0).Ast = SL_P.RStop(0).R.Ast * SL_P.Bf / Smini
-                        SL_P.RStop(0).N = SL_P.Bf / Smini
+                        SL_P.RStop(0).Bar = R(i)
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.Bf / Smini
+                        SL_P.RStop(0).Position2 = SL_P.Bf / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
@@ -1977,17 +1977,17 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
                         ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).N
-                        TempRebars(nzcviz) = SL_P.RStop(0).R
-                        If Smini < SL_P.RStop(0).R.D * 2.5 Then
+                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
+                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        If Smini < SL_P.RStop(0).Bar.D * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
-                            If SL_P.RStop(0).Ast < AsMin Then
+                            If SL_P.RStop(0).SteelArea < AsMin Then
                                 TempXR3cp(nzcviz) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
-                            If SL_P.RStop(0).Ast + SL_P.RStop(0).Ast > AsMax Then
+                            If SL_P.RStop(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
                                 isOK(nzcviz) = False
                             Else
                                 Try
@@ -2021,7 +2021,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     isOK(nzcviz) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).Ast
+                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
                                 RatiosAchieved(nzcviz) = Ratio
                             End If
                         End If
@@ -2031,11 +2031,11 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RStop(0).R = TempRebars(i)
+                            SL_P.RStop(0).Bar = TempRebars(i)
                             ' The chosen area and bar count are rounded to 3 decimals when
                             ' written.
-                            SL_P.RStop(0).Ast = Round(AsRequired(i), 3)
-                            SL_P.RStop(0).N = Round(p3cptemp(i), 3)
+                            SL_P.RStop(0).SteelArea = Round(AsRequired(i), 3)
+                            SL_P.RStop(0).Position2 = Round(p3cptemp(i), 3)
                             FoundOption = True
                             Ratio = AsRequired(i)
                             BestN = i
@@ -2076,23 +2076,23 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RStop(0).R = R(i)
-                        SL_P.RStop(0).Ast = SL_P.RStop(0).R.Ast * SL_P.Bf / Smini
-                        SL_P.RStop(0).N = SL_P.Bf / Smini
+                        SL_P.RStop(0).Bar = R(i)
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.Bf / Smini
+                        SL_P.RStop(0).Position2 = SL_P.Bf / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
                         ReDim Preserve RatiosAchieved(nzcviz)
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).N
-                        TempRebars(nzcviz) = SL_P.RStop(0).R
+                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
+                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
                         AsMin = Concrete_Amin(0, SL_P)
-                        If SL_P.RStop(0).Ast < AsMin Then
+                        If SL_P.RStop(0).SteelArea < AsMin Then
                             isOK(nzcviz) = False
                         Else
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
-                            If SL_P.RStop(0).Ast + SL_P.RStop(0).Ast > AsMax Then
+                            If SL_P.RStop(0).SteelArea + SL_P.RStop(0).SteelArea > AsMax Then
                                 isOK(nzcviz) = False
                             Else
                                 Try
@@ -2123,7 +2123,7 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                                     isOK(nzcviz) = False
                                     Ratio = 100000.0
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).Ast
+                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
                                 RatiosAchieved(nzcviz) = Ratio
                             End If
                         End If
@@ -2133,9 +2133,9 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RStop(0).R = TempRebars(i)
-                            SL_P.RStop(0).Ast = Round(AsRequired(i), 3)
-                            SL_P.RStop(0).N = Round(p3cptemp(i), 3)
+                            SL_P.RStop(0).Bar = TempRebars(i)
+                            SL_P.RStop(0).SteelArea = Round(AsRequired(i), 3)
+                            SL_P.RStop(0).Position2 = Round(p3cptemp(i), 3)
                             FoundOption = True
                             Ratio = AsRequired(i)
                         End If
@@ -2220,7 +2220,7 @@ EndOfFunction:
         WTS = MCONC(S.ConcMatIndex).g
         Eprd = MREB(S.RebarMatIndex).E
         ' This bar-name test runs before the Try, so a blank top bar name throws to the caller.
-        If S.RStop(0).R.Name.Substring(0, 1) = "#" Then
+        If S.RStop(0).Bar.Name.Substring(0, 1) = "#" Then
             Mkuu = N2
             For i = 0 To Mkuu
                 If R(i).Name.Substring(0, 1) = "D" Then
@@ -2229,7 +2229,7 @@ EndOfFunction:
                 End If
             Next i
         End If
-        If S.RStop(0).R.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
+        If S.RStop(0).Bar.Name.Substring(0, 1) = "D" Then   'Stops at the first Horizontal block of Imperial USCS rebars
             Mkuu = N2
             For i = 0 To Mkuu
                 If R(i).Name.Substring(0, 1) = "D" Then
@@ -2249,16 +2249,16 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 DividedM = M * MyFS
                 ' Circumference of the bar circle. H = 24 and C = 3 give pi*18, about 56.5, and
                 ' Smini = 6 then gives N = 9 bars.
-                asreq = ((SL_P.H - 2 * SL_P.RStop(0).C) * PI)
+                asreq = ((SL_P.H - 2 * SL_P.RStop(0).CentreCoord) * PI)
                 nzcviz = -1
                 'Examine moment for discrete rebar selections
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RStop(0).R = R(i)
-                        SL_P.RStop(0).N = Round(asreq / Smini, 0)
-                        SL_P.RStop(0).Ast = SL_P.RStop(0).R.Ast * SL_P.RStop(0).N
+                        SL_P.RStop(0).Bar = R(i)
+                        SL_P.RStop(0).Position2 = Round(asreq / Smini, 0)
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.RStop(0).Position2
                         ' All bars are carried in RStop, and the bottom layer is cleared.
-                        SL_P.RSbot(0).Ast = 0
+                        SL_P.RSbot(0).SteelArea = 0
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
@@ -2266,17 +2266,17 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
                         ReDim Preserve TempXR3cp(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).N
-                        TempRebars(nzcviz) = SL_P.RStop(0).R
-                        If Smini < SL_P.RStop(0).R.D * 2.5 Then   'Most common aggregate
+                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
+                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
+                        If Smini < SL_P.RStop(0).Bar.D * 2.5 Then   'Most common aggregate
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
-                            If SL_P.RStop(0).Ast < AsMin Then
+                            If SL_P.RStop(0).SteelArea < AsMin Then
                                 TempXR3cp(nzcviz) = True
                             End If
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
-                            If SL_P.RStop(0).Ast > AsMax Then
+                            If SL_P.RStop(0).SteelArea > AsMax Then
                                 isOK(nzcviz) = False
                             Else
                                 Try
@@ -2313,7 +2313,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     isOK(nzcviz) = False
                                     Ratio = 100000
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).Ast
+                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
                                 RatiosAchieved(nzcviz) = Ratio
                             End If
                         End If
@@ -2323,9 +2323,9 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RStop(0).R = TempRebars(i)
-                            SL_P.RStop(0).Ast = Round(AsRequired(i), 3)
-                            SL_P.RStop(0).N = Round(p3cptemp(i), 3)
+                            SL_P.RStop(0).Bar = TempRebars(i)
+                            SL_P.RStop(0).SteelArea = Round(AsRequired(i), 3)
+                            SL_P.RStop(0).Position2 = Round(p3cptemp(i), 3)
                             FoundOption = True
                             Ratio = AsRequired(i)
                             BestN = i
@@ -2367,30 +2367,30 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 
 ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 DividedM = M * MyFS
-                asreq = (SL_P.H - 2 * SL_P.RStop(0).C) * PI
+                asreq = (SL_P.H - 2 * SL_P.RStop(0).CentreCoord) * PI
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
-                        SL_P.RStop(0).R = R(i)
-                        SL_P.RStop(0).N = Round(asreq / Smini, 0)
+                        SL_P.RStop(0).Bar = R(i)
+                        SL_P.RStop(0).Position2 = Round(asreq / Smini, 0)
                         'Smini is actually distance between rebars
-                        SL_P.RStop(0).Ast = SL_P.RStop(0).R.Ast * SL_P.RStop(0).N
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.RStop(0).Position2
                         'Amount will be determined at the end
-                        SL_P.RSbot(0).Ast = 0
+                        SL_P.RSbot(0).SteelArea = 0
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
                         ReDim Preserve RatiosAchieved(nzcviz)
                         ReDim Preserve p3cptemp(nzcviz)
                         ReDim Preserve TempRebars(nzcviz)
-                        p3cptemp(nzcviz) = SL_P.RStop(0).N
-                        TempRebars(nzcviz) = SL_P.RStop(0).R
+                        p3cptemp(nzcviz) = SL_P.RStop(0).Position2
+                        TempRebars(nzcviz) = SL_P.RStop(0).Bar
                         AsMin = Concrete_Amin(0, SL_P)
-                        If SL_P.RStop(0).Ast < AsMin Then
+                        If SL_P.RStop(0).SteelArea < AsMin Then
                             isOK(nzcviz) = False
                         Else
                             AsMax = Concrete_Asmax_Comp(0, SL_P)
-                            If SL_P.RStop(0).Ast > AsMax Then
+                            If SL_P.RStop(0).SteelArea > AsMax Then
                                 isOK(nzcviz) = False
                             Else
                                 Try
@@ -2418,7 +2418,7 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                                     isOK(nzcviz) = False
                                     Ratio = 100000.0
                                 End Try
-                                AsRequired(nzcviz) = SL_P.RStop(0).Ast
+                                AsRequired(nzcviz) = SL_P.RStop(0).SteelArea
                                 RatiosAchieved(nzcviz) = Ratio
 
                             End If
@@ -2429,9 +2429,9 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 For i = 0 To nzcviz
                     If isOK(i) And RatiosAchieved(i) <= 1.0# Then
                         If AsRequired(i) < Ratio Then
-                            SL_P.RStop(0).R = TempRebars(i)
-                            SL_P.RStop(0).Ast = Round(AsRequired(i), 3)
-                            SL_P.RStop(0).N = Round(p3cptemp(i), 3)
+                            SL_P.RStop(0).Bar = TempRebars(i)
+                            SL_P.RStop(0).SteelArea = Round(AsRequired(i), 3)
+                            SL_P.RStop(0).Position2 = Round(p3cptemp(i), 3)
                             FoundOption = True
                             Ratio = AsRequired(i)
                         End If
@@ -2544,14 +2544,14 @@ EndOfFunction:
                     PEN.Width = RR
                     DISHR = S.Sh
                     nBarH = 0.5 * S.Bf - 0.5 * DISHR + S.Rv.D / 2
-                    X1 = Xo - SCL * (0.5 * S.H - S.RStop(0).C)
-                    x2 = Xo + SCL * (0.5 * S.H - S.RSbot(0).C)
+                    X1 = Xo - SCL * (0.5 * S.H - S.RStop(0).CentreCoord)
+                    x2 = Xo + SCL * (0.5 * S.H - S.RSbot(0).CentreCoord)
                     While nBarH > -0.5 * S.Bf
                         Y1 = Yo + SCL * nBarH
-                        XX2(0) = -(0.5 * S.H - S.RStop(0).C)
+                        XX2(0) = -(0.5 * S.H - S.RStop(0).CentreCoord)
                         YY2(0) = nBarH
                         y2 = Yo + nBarH * SCL
-                        XX2(1) = 0.5 * S.H - S.RSbot(0).C
+                        XX2(1) = 0.5 * S.H - S.RSbot(0).CentreCoord
                         YY2(1) = nBarH
                         If THETA <> 0 Then
                             Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
@@ -2572,20 +2572,20 @@ EndOfFunction:
         For i = 0 To S.RStop.GetUpperBound(0)
             ' Bars are spaced Bf/N, with the first half a space in from the edge: Bf = 12 and N =
             ' 4 give offsets 4.5, 1.5, -1.5 and -4.5. A layer with N of 200 or more is not drawn.
-            If S.RStop(i).N > 0.0# And S.Bf > 0.0# And S.RStop(i).N < 200 Then
-                DISHR = S.Bf / S.RStop(i).N
+            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# And S.RStop(i).Position2 < 200 Then
+                DISHR = S.Bf / S.RStop(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
-                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).C)
+                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).CentreCoord)
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).C)
+                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
                         x2 = Xo + XX2(0) * SCL
                         y2 = Yo + YY2(0) * SCL
                     End If
-                    Draw_Rebar(g, S.RStop(i).R, x2, y2, SCL, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RStop(i).Bar, x2, y2, SCL, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2593,15 +2593,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).N > 0.0# And S.Bf > 0.0# And S.RSbot(i).N < 200 Then
-                DISHR = S.Bf / S.RSbot(i).N
+            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# And S.RSbot(i).Position2 < 200 Then
+                DISHR = S.Bf / S.RSbot(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
 
-                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).C)
+                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).CentreCoord)
 
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).C
+                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2609,7 +2609,7 @@ EndOfFunction:
                         X1 = Xo + XX2(0) * SCL
                         y2 = Yo + YY2(0) * SCL
                     End If
-                    Draw_Rebar(g, S.RSbot(i).R, X1, y2, SCL, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RSbot(i).Bar, X1, y2, SCL, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2683,21 +2683,21 @@ EndOfFunction:
 
         'FIRST STEEL BARS
         For i = 0 To S.RStop.GetUpperBound(0)
-            If S.RStop(i).N > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RStop(i).N
+            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# Then
+                DISHR = S.Bf / S.RStop(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
 
-                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).C)
+                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).CentreCoord)
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).C)
+                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
                         x2 = Xo + XX2(0) * SCL
                         y2 = Yo + YY2(0) * SCL
                     End If
-                    Draw_Rebar(g, S.RStop(i).R, x2, y2, SCL, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RStop(i).Bar, x2, y2, SCL, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2705,15 +2705,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).N > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RSbot(i).N
+            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# Then
+                DISHR = S.Bf / S.RSbot(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
 
-                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).C)
+                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).CentreCoord)
 
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).C
+                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2721,7 +2721,7 @@ EndOfFunction:
                         X1 = Xo + XX2(0) * SCL
                         y2 = Yo + YY2(0) * SCL
                     End If
-                    Draw_Rebar(g, S.RSbot(i).R, X1, y2, SCL, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RSbot(i).Bar, X1, y2, SCL, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2794,21 +2794,21 @@ EndOfFunction:
 
         'FIRST STEEL BARS
         For i = 0 To S.RStop.GetUpperBound(0)
-            If S.RStop(i).N > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RStop(i).N
+            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# Then
+                DISHR = S.Bf / S.RStop(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
 
-                x2 = Xo - SCLX * (0.5 * S.H - S.RStop(i).C)
+                x2 = Xo - SCLX * (0.5 * S.H - S.RStop(i).CentreCoord)
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCLY * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).C)
+                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
                         x2 = Xo + XX2(0) * SCLX
                         y2 = Yo + YY2(0) * SCLY
                     End If
-                    Draw_Rebar(g, S.RStop(i).R, x2, y2, SCLX, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RStop(i).Bar, x2, y2, SCLX, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2816,15 +2816,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).N > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RSbot(i).N
+            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# Then
+                DISHR = S.Bf / S.RSbot(i).Position2
                 nBarH = 0.5 * S.Bf - 0.5 * DISHR
 
-                X1 = Xo + SCLX * (0.5 * S.H - S.RSbot(i).C)
+                X1 = Xo + SCLX * (0.5 * S.H - S.RSbot(i).CentreCoord)
 
                 While nBarH > -0.5 * S.Bf
                     y2 = Yo + SCLY * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).C
+                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2832,7 +2832,7 @@ EndOfFunction:
                         X1 = Xo + XX2(0) * SCLX
                         y2 = Yo + YY2(0) * SCLY
                     End If
-                    Draw_Rebar(g, S.RSbot(i).R, X1, y2, SCLX, System.Drawing.Color.Black)
+                    Draw_Rebar(g, S.RSbot(i).Bar, X1, y2, SCLX, System.Drawing.Color.Black)
                     nBarH += -DISHR
                 End While
             End If
@@ -2911,14 +2911,14 @@ EndOfFunction:
         'Draw REINFORCEMENT
         For i = 0 To S.RStop.GetUpperBound(0)
             '2nd Layer are Tsection_InnerFlange1,3,5,...
-            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).C, S.Bf, Xo, Yo,
-                                           THETA, THETAR, SCL, 0, S.RStop(i).N)
+            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).CentreCoord, S.Bf, Xo, Yo,
+                                           THETA, THETAR, SCL, 0, S.RStop(i).Position2)
         Next
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).C, S.Tw, Xo, Yo,
-                                           THETA, THETAR, SCL, 0, S.RSbot(i).N)
+            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).CentreCoord, S.Tw, Xo, Yo,
+                                           THETA, THETAR, SCL, 0, S.RSbot(i).Position2)
 
             'even layers Tsection_Web2ndLayer , which can be on 1 layer only
         Next
@@ -2928,16 +2928,16 @@ EndOfFunction:
         If S.Tsection_HasInnerFlangeReinf Then
             'Draw first 1st layer inner flange reinf along X+ (left) then along X-(right)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                -0.5 * S.H + S.Tf - S.RStop(0).C,
-                                                                (S.Bf - S.Tw) / 2 - S.RStop(0).C,
+                                                                -0.5 * S.H + S.Tf - S.RStop(0).CentreCoord,
+                                                                (S.Bf - S.Tw) / 2 - S.RStop(0).CentreCoord,
                                                                    Xo, Yo, THETA, THETAR, SCL,
-                                                                   S.Bf / 2 - S.Tw / 2 - S.RStop(0).C,
+                                                                   S.Bf / 2 - S.Tw / 2 - S.RStop(0).CentreCoord,
                                                                    S.Tsection_InnerFlange.nBars / 2)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                            -0.5 * S.H + S.Tf - S.RStop(0).C,
-                                                            (S.Bf - S.Tw) / 2 - S.RStop(0).C,
+                                                            -0.5 * S.H + S.Tf - S.RStop(0).CentreCoord,
+                                                            (S.Bf - S.Tw) / 2 - S.RStop(0).CentreCoord,
                                                                Xo, Yo, THETA, THETAR, SCL,
-                                                               -S.Bf / 2 + S.Tw / 2 + S.RStop(0).C,
+                                                               -S.Bf / 2 + S.Tw / 2 + S.RStop(0).CentreCoord,
                                                                S.Tsection_InnerFlange.nBars / 2)
         End If
 
@@ -2945,7 +2945,7 @@ EndOfFunction:
         ' by the stirrup, bottom bar and own bar diameters.
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                0.5 * S.H - S.RSbot(0).C - S.Rv.D - S.RSbot(0).R.D - S.Tsection_Web2ndLayer.R.D,
+                                                                0.5 * S.H - S.RSbot(0).CentreCoord - S.Rv.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D,
                                                                 S.Tw,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -2954,13 +2954,13 @@ EndOfFunction:
         If S.Tsection_DefineSideBars And S.Tsection_RBspace > 0 Then
             Dim NumBarSets As Integer
             Dim L As Double = S.H - S.Tf  'Distance to place side bars. In most cases its half of H
-            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).C  'first side bar position is distance
+            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
 
             If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = 0.5 * S.H - S.RSbot(0).C - S.Rv.D - S.RSbot(0).R.D - S.Tsection_Web2ndLayer.R.D
+                firstBarY = 0.5 * S.H - S.RSbot(0).CentreCoord - S.Rv.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D
 
 
             End If
@@ -2970,9 +2970,9 @@ EndOfFunction:
             ' The number of side-bar sets is the whole number of spacings in L, made positive.
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RSbot(0).C, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RSbot(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RSbot(0).C, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RSbot(0).CentreCoord, NumBarSets)
 
         End If
     End Sub
@@ -2984,9 +2984,9 @@ EndOfFunction:
                                        ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                            ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                            ByRef Yinit As Double, ByRef nBar As Integer)
-        If nBar > 0 And Twidth - 2 * RS.C > 0 And nBar < 200 Then
-            Dim HBARSPACE As Double = (Twidth - 2 * RS.C) / (nBar - 1)
-            Dim nBarH As Double = -(0.5 * Twidth - RS.C) + Yinit
+        If nBar > 0 And Twidth - 2 * RS.CentreCoord > 0 And nBar < 200 Then
+            Dim HBARSPACE As Double = (Twidth - 2 * RS.CentreCoord) / (nBar - 1)
+            Dim nBarH As Double = -(0.5 * Twidth - RS.CentreCoord) + Yinit
             Dim barX As Double
             Dim x2 As Integer
             Dim barY As Double
@@ -2995,14 +2995,14 @@ EndOfFunction:
             x2 = Xo + xDraw * SCL
             For i% = 1 To nBar
                 y2 = Yo + nBarH * SCL + (i - 1) * HBARSPACE * SCL
-                barX = 0.5 * Twidth - RS.C
+                barX = 0.5 * Twidth - RS.CentreCoord
                 barY = nBarH
                 If THETA <> 0 Then
                     Rotate_Coordinates(barX, barY, 0, 0, THETArad)
                     x2 = Xo + barX * SCL
                     y2 = Yo + barY * SCL
                 End If
-                Draw_Rebar(g, RS.R, x2, y2, SCL, System.Drawing.Color.Black)
+                Draw_Rebar(g, RS.Bar, x2, y2, SCL, System.Drawing.Color.Black)
             Next
         End If
     End Sub
@@ -3135,14 +3135,14 @@ EndOfFunction:
         'Draw REINFORCEMENT
         For i = 0 To S.RStop.GetUpperBound(0)
             '2nd Layer are Tsection_InnerFlange1,3,5,...
-            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).C, S.Tw, Xo, Yo,
-                                           THETA, THETAR, SCL, 0, S.RStop(i).N)
+            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).CentreCoord, S.Tw, Xo, Yo,
+                                           THETA, THETAR, SCL, 0, S.RStop(i).Position2)
         Next
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).C, S.Bf, Xo, Yo,
-                                           THETA, THETAR, SCL, 0, S.RSbot(i).N)
+            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).CentreCoord, S.Bf, Xo, Yo,
+                                           THETA, THETAR, SCL, 0, S.RSbot(i).Position2)
 
             'even layers Tsection_Web2ndLayer , which can be on 1 layer only
         Next
@@ -3150,22 +3150,22 @@ EndOfFunction:
         If S.Tsection_HasInnerFlangeReinf Then
             'Draw first 1st layer inner flange reinf along X+ (left) then along X-(right)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                0.5 * S.H - S.Tf + S.RSbot(0).C,
-                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).C,
+                                                                0.5 * S.H - S.Tf + S.RSbot(0).CentreCoord,
+                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).CentreCoord,
                                                                    Xo, Yo, THETA, THETAR, SCL,
-                                                                   S.Bf / 2 - S.Tw / 2 - S.RSbot(0).C,
+                                                                   S.Bf / 2 - S.Tw / 2 - S.RSbot(0).CentreCoord,
                                                                    S.Tsection_InnerFlange.nBars / 2)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                0.5 * S.H - S.Tf + S.RStop(0).C,
-                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).C,
+                                                                0.5 * S.H - S.Tf + S.RStop(0).CentreCoord,
+                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).CentreCoord,
                                                                Xo, Yo, THETA, THETAR, SCL,
-                                                               -S.Bf / 2 + S.Tw / 2 + S.RSbot(0).C,
+                                                               -S.Bf / 2 + S.Tw / 2 + S.RSbot(0).CentreCoord,
                                                                S.Tsection_InnerFlange.nBars / 2)
         End If
 
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                  -0.5 * S.H + S.RStop(0).C + S.Rv.D + S.RStop(0).R.D + S.Tsection_Web2ndLayer.R.D,
+                                                                  -0.5 * S.H + S.RStop(0).CentreCoord + S.Rv.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D,
                                                                 S.Tw,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -3174,13 +3174,13 @@ EndOfFunction:
         If S.Tsection_DefineSideBars And S.Tsection_RBspace > 0 Then
             Dim NumBarSets As Integer
             Dim L As Double = S.H - S.Tf  'Distance to place side bars. In most cases its half of H
-            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).C  'first side bar position is distance
+            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
 
             If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = -0.5 * S.H + S.RStop(0).C + S.Rv.D + S.RStop(0).R.D + S.Tsection_Web2ndLayer.R.D
+                firstBarY = -0.5 * S.H + S.RStop(0).CentreCoord + S.Rv.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D
 
 
             End If
@@ -3189,9 +3189,9 @@ EndOfFunction:
 
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RStop(0).C, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RStop(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RStop(0).C, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RStop(0).CentreCoord, NumBarSets)
 
         End If
     End Sub

@@ -93,7 +93,7 @@ Partial Module ShearDesign
             element.SetBarsFromAutoDesign(True, maxAs, element.ConcreteSections(1), Me, project)
             Dim numberOfBars% = element.ConcreteSections(0).ReturnNumberOfBars()
             Dim barArea# = element.ConcreteSections(0).ReturnTotalLongBarArea() : barArea = Math.Round(barArea, 3)
-            Dim sd$ = element.ConcreteSections(0).RStop(0).R.Name
+            Dim sd$ = element.ConcreteSections(0).RStop(0).Bar.Name
             report = report & TextDecoder.Decode("", 61008) & numberOfBars & sd & TextDecoder.Decode("", 62747) & barArea & TextDecoder.Decode("", 63639) & project.Texture & TextDecoder.Decode("", 63568)
             Dim br$
             br = TextDecoder.Decode("", 58599) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2845)) & numberOfBars & sd & TextDecoder.Decode("", 62747) & barArea & TextDecoder.Decode("", 63223)
@@ -160,7 +160,7 @@ Partial Module ShearDesign
             Dim dMax#
             Dim dMin#
             For i = 0 To 1
-                If element.ConcreteSections(i).RStop(0).R.D > element.CornerRebar.D Then element.CornerRebar = element.ConcreteSections(i).RStop(0).R
+                If element.ConcreteSections(i).RStop(0).Bar.D > element.CornerRebar.D Then element.CornerRebar = element.ConcreteSections(i).RStop(0).Bar
             Next
             dMax = element.CornerRebar.D
             dMin = dMax - BinaryResources.GetDouble(82)
@@ -174,7 +174,7 @@ Partial Module ShearDesign
         Public Sub Recheck_All_Sections_And_Pass_Minimum_Diameter_if_less_than_Minimum_Columns(ByRef element As SectionXmlHelper.ConcreteElement)
             For i = 0 To element.ConcreteSections.GetUpperBound(0)
                 For j = 0 To element.ConcreteSections(i).RStop.GetUpperBound(0)
-                    If element.ConcreteSections(i).RStop(j).R.D < element.Rmin.D Then element.ConcreteSections(i).RStop(j).R = element.Rmin
+                    If element.ConcreteSections(i).RStop(j).Bar.D < element.Rmin.D Then element.ConcreteSections(i).RStop(j).Bar = element.Rmin
                 Next
             Next
 

@@ -77,11 +77,11 @@ Partial Module ShearDesign
             aa_element.SideRebar.D = BinaryResources.GetDouble(8)
 
             For count = BinaryResources.GetInt(1) To BinaryResources.GetInt(3)
-                If aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).R.D > aa_element.CornerRebar.D Then
-                    aa_element.CornerRebar = aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).R
+                If aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).Bar.D > aa_element.CornerRebar.D Then
+                    aa_element.CornerRebar = aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).Bar
                 End If
-                If aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).R.D > aa_element.SideRebar.D Then
-                    aa_element.SideRebar = aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).R
+                If aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).Bar.D > aa_element.SideRebar.D Then
+                    aa_element.SideRebar = aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).Bar
                 End If
             Next
 

@@ -80,7 +80,7 @@ Partial Module ShearDesign
 
             d = Return_D(Rv, m) ' mm
             h = Rv.ConcreteSections(m).H
-            db2 = Rv.ConcreteSections(m).RSbot(0).R.D
+            db2 = Rv.ConcreteSections(m).RSbot(0).Bar.D
             bs = Rv.ConcreteSections(m).Rv.D
 
             ' minimalni prurez stremena:

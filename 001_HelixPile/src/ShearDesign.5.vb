@@ -215,11 +215,11 @@ Partial Friend Module ShearDesign
                                       ByRef code_type As ProjectInfoHelper.ProjectInfo2)
             beam_in_data.Flags(i_combo) = Get_If_Top_Reinforcement(beam_in_data.TopLoads(i_combo).Mxx)
             If beam_in_data.Flags(i_combo) = False Then
-                Ft = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).R.Ast
-                BarName = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).R.Name
+                Ft = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar.Ast
+                BarName = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar.Name
             Else
-                Ft = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).R.Ast
-                BarName = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).R.Name
+                Ft = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar.Ast
+                BarName = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar.Name
             End If
             Dim rest As Double = calc_as / Ft
             If Int(rest) = rest Then
@@ -231,11 +231,11 @@ Partial Friend Module ShearDesign
                 'CUMPLEN CON LA SEPARACION
                 Dim r_c, ACI_S As Double
                 If beam_in_data.Flags(i_combo) = False Then
-                    r_c = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).C
-                    ACI_S = ACI_MaxTensileBarSpacing(beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, r_c, beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).R, instancias, code_type)
+                    r_c = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).CentreCoord
+                    ACI_S = ACI_MaxTensileBarSpacing(beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, r_c, beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar, instancias, code_type)
                 Else
-                    r_c = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).C
-                    ACI_S = ACI_MaxTensileBarSpacing(beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, r_c, beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).R, instancias, code_type)
+                    r_c = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).CentreCoord
+                    ACI_S = ACI_MaxTensileBarSpacing(beam_in_data.ConcreteSections(i_combo).SteelYieldStrength, r_c, beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar, instancias, code_type)
                 End If
                 'primer calculo
                 Dim rest2 As Double = (beam_in_data.ConcreteSections(i_combo).WebThickness - BinaryResources.GetDouble(DepthDivisor) * r_c) / ACI_S
@@ -249,9 +249,9 @@ Partial Friend Module ShearDesign
                 bar_num = beam_in_data.ConcreteSections(i_combo).N_stirrup_legs
             End If
             If beam_in_data.Flags(i_combo) = False Then
-                beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).N = bar_num
+                beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Position2 = bar_num
             Else
-                beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).N = bar_num
+                beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Position2 = bar_num
             End If
         End Sub
 

@@ -1233,10 +1233,10 @@ Module MOD_SlabStripGenerator
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
                     ' gets the same count.
-                    R_Top.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Top.Space
-                    R_Top.Ast = R_Top.N * R_Top.R.Ast
-                    R_Bot.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Bot.Space
-                    R_Bot.Ast = R_Bot.N * R_Bot.R.Ast
+                    R_Top.Position2 = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Top.Space
+                    R_Top.SteelArea = R_Top.Position2 * R_Top.Bar.Ast
+                    R_Bot.Position2 = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Bot.Space
+                    R_Bot.SteelArea = R_Bot.Position2 * R_Bot.Bar.Ast
                     x.RTOP.Add(R_Top)
                     x.RBOT.Add(R_Bot)
 
@@ -1270,7 +1270,7 @@ Module MOD_SlabStripGenerator
                     RR = o.RTOP(j).clone
                     ' N is rebuilt from the section width and spacing, at least 1. Example: Bf
                     ' 1200 with spacing 150 gives 8.
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
+                    RR.Position2 = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RStop(j) = RR.clone
 
 
@@ -1284,7 +1284,7 @@ Module MOD_SlabStripGenerator
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = New SectionModule.RebarGroup
                     Dim RR As SectionModule.RebarGroup
                     RR = o.RBOT(j).clone
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
+                    RR.Position2 = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = RR.clone
 
                 Next
@@ -1432,8 +1432,8 @@ Module MOD_SlabStripGenerator
 
                 For Each R In o.RBOT
                     Dim NN As Integer
-                    NN = R.N
-                    If R.R.D > 0.0 Then
+                    NN = R.Position2
+                    If R.Bar.D > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             ' With UseSpacing, the count is the larger of R.N and width / spacing,
@@ -1457,15 +1457,15 @@ Module MOD_SlabStripGenerator
                             'Now offset
                             Dim N1 As New SlabReinforcement.SlabPoint
                             Dim N2 As New SlabReinforcement.SlabPoint
-                            N1.Z = ELref + R.C * MyI.ConvDX
-                            N2.Z = ELref + R.C * MyI.ConvDX
+                            N1.Z = ELref + R.CentreCoord * MyI.ConvDX
+                            N2.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
 
                             N2 = OffSetNode3DRad(st.N2global, YT, ANgB, 0.0)
 
                             ' YB is the cover, and each end is pulled in by it: N1 by +YB and N2
                             ' by -YB along the strip direction.
-                            YB = R.C * MyI.ConvDX
+                            YB = R.CentreCoord * MyI.ConvDX
                             Select Case o.PlacementType
                                 Case ePlacemenType.Leader
                                     ' Leader bars start from the same point and end at distances
@@ -1487,10 +1487,10 @@ Module MOD_SlabStripGenerator
                             End Select
                             ' Z is set here because the OffSetNode3DRad calls above replace N1 and
                             ' N2.
-                            N1.Z = ELref + R.C * MyI.ConvDX
+                            N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.R
+                            myrebar.R = R.Bar
                             ' The offset and cover are stored on the bar so it can be placed again
                             ' from the strip nodes.
                             myrebar.offset = YT
@@ -1508,8 +1508,8 @@ Module MOD_SlabStripGenerator
 
                 For Each R In o.RTOP
                     Dim NN As Integer
-                    NN = R.N
-                    If R.R.D > 0.0 Then
+                    NN = R.Position2
+                    If R.Bar.D > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)
@@ -1529,13 +1529,13 @@ Module MOD_SlabStripGenerator
                             'Now offset
                             Dim N1 As New SlabReinforcement.SlabPoint
                             Dim N2 As New SlabReinforcement.SlabPoint
-                            N1.Z = ELref + t - R.C * MyI.ConvDX
-                            N2.Z = ELref + t - R.C * MyI.ConvDX
+                            N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
+                            N2.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
 
                             N2 = OffSetNode3DRad(st.N2global, YT, ANgB, 0.0)
 
-                            YB = R.C * MyI.ConvDX
+                            YB = R.CentreCoord * MyI.ConvDX
                             Select Case o.PlacementType
                                 Case ePlacemenType.Leader
                                     N2 = N1.Clone
@@ -1555,10 +1555,10 @@ Module MOD_SlabStripGenerator
                             End Select
                             ' Top bars sit at ELref + t minus the cover, bottom bars at ELref plus
                             ' the cover.
-                            N1.Z = ELref + t - R.C * MyI.ConvDX
+                            N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.R
+                            myrebar.R = R.Bar
 
                             myrebar.c = YB
                             'ok assign to the bar the nodes at two extremes 
@@ -1576,8 +1576,8 @@ Module MOD_SlabStripGenerator
             Else
                 For Each R In o.RBOT
                     Dim NN As Integer
-                    NN = R.N
-                    If R.R.D > 0.0 Then
+                    NN = R.Position2
+                    If R.Bar.D > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)
@@ -1596,15 +1596,15 @@ Module MOD_SlabStripGenerator
                             'Now offset
                             Dim N1 As New SlabReinforcement.SlabPoint
                             Dim N2 As New SlabReinforcement.SlabPoint
-                            N1.Z = ELref + R.C * MyI.ConvDX
-                            N2.Z = ELref + R.C * MyI.ConvDX
+                            N1.Z = ELref + R.CentreCoord * MyI.ConvDX
+                            N2.Z = ELref + R.CentreCoord * MyI.ConvDX
                             ' Bars of non-pile strips follow this segment's own nodes, so they
                             ' span only the segment.
                             N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
 
                             N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
 
-                            YB = R.C * MyI.ConvDX
+                            YB = R.CentreCoord * MyI.ConvDX
                             N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
 
 
@@ -1612,10 +1612,10 @@ Module MOD_SlabStripGenerator
 
 
 
-                            N1.Z = ELref + R.C * MyI.ConvDX
+                            N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.R
+                            myrebar.R = R.Bar
                             myrebar.c = YB
                             myrebar.offset = YT
                             'ok assign to the bar the nodes at two extremes 
@@ -1632,8 +1632,8 @@ Module MOD_SlabStripGenerator
 
                 For Each R In o.RTOP
                     Dim NN As Integer
-                    NN = R.N
-                    If R.R.D > 0.0 Then
+                    NN = R.Position2
+                    If R.Bar.D > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)
@@ -1653,17 +1653,17 @@ Module MOD_SlabStripGenerator
                             'Now offset
                             Dim N1 As New SlabReinforcement.SlabPoint
                             Dim N2 As New SlabReinforcement.SlabPoint
-                            N1.Z = ELref + t - R.C * MyI.ConvDX
-                            N2.Z = ELref + t - R.C * MyI.ConvDX
+                            N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
+                            N2.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
                             N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
-                            YB = R.C * MyI.ConvDX
+                            YB = R.CentreCoord * MyI.ConvDX
                             N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
                             N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
-                            N1.Z = ELref + t - R.C * MyI.ConvDX
+                            N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.R
+                            myrebar.R = R.Bar
                             myrebar.offset = YT
                             myrebar.c = YB
                             'ok assign to the bar the nodes at two extremes 
@@ -2050,8 +2050,8 @@ Module MOD_SlabStripGenerator
                     ' Spacing is derived from the section's bar count, and N is then rebuilt from
                     ' it. Example: width·ConvLD 1200 with N = 8 gives spacing 150, and N comes
                     ' back as 8. N must be non-zero.
-                    R.Space = o.Width * MyI.ConvLD / R.N
-                    R.N = o.Width * MyI.ConvLD / R.Space
+                    R.Space = o.Width * MyI.ConvLD / R.Position2
+                    R.Position2 = o.Width * MyI.ConvLD / R.Space
 
                     o.RBOT.Add(R)
                 Next
@@ -2062,8 +2062,8 @@ Module MOD_SlabStripGenerator
                     Dim R As New SectionModule.RebarGroup
                     R = C.RStop(i).clone
                     R.UseSpacing = True
-                    R.Space = o.Width * MyI.ConvLD / R.N
-                    R.N = o.Width * MyI.ConvLD / R.Space
+                    R.Space = o.Width * MyI.ConvLD / R.Position2
+                    R.Position2 = o.Width * MyI.ConvLD / R.Space
                     o.RTOP.Add(R)
                 Next
             End If
