@@ -58,10 +58,10 @@ Module MOD_CPTprofiler
             Dim B1(u) As BoringHelpers.Boring
             For i As Integer = 0 To u
                 B1(i) = New BoringHelpers.Boring(False)
-                B1(i).MyLayers.Clear()
+                B1(i).Layers.Clear()
                 B1(i).Name = c(i).Name
                 ' Placeholder top layer at the ground elevation, ahead of the CPT layers.
-                B1(i).MyLayers.Add(New SoilLayer With {.EL = c(i).z})
+                B1(i).Layers.Add(New SoilLayer With {.EL = c(i).z})
                 B1(i).Z = c(i).z
                 B1(i).TotalDepth = c(i).Samples(c(i).Samples.GetUpperBound(0)).EndDepth
             Next
@@ -195,7 +195,7 @@ Module MOD_CPTprofiler
                     ' 10 and a start of 2.5 the layer begins at 7.5. Layers are added in group
                     ' order, so the boring is sorted afterwards.
                     myLayerC.EL = B1(l.CPT_Index).Z - C1(l.CPT_Index).c(l.ProfileIndex).StartDepth
-                    B1(l.CPT_Index).MyLayers.Add(myLayerC)
+                    B1(l.CPT_Index).Layers.Add(myLayerC)
                 Next
             Next
             '

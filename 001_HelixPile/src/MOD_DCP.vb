@@ -712,7 +712,7 @@ L0:
                             SetFrictionAtElevation = MODsoils.Estimate_IGM_FrictionAngle_FHWA_1999(N60_NoDepthCorr, MySVE, MOD_3D_Project.Project3D.GeneralInfo, Not IsRad)
                     End Select
                     'user code check to modify friction angle
-                    If tempUserCode.S(0).F_Fr <> 1.0# And tempUserCode.S(0).F_Fr > 0.0# Then
+                    If tempUserCode.Cases(0).F_Fr <> 1.0# And tempUserCode.Cases(0).F_Fr > 0.0# Then
                         Dim fr As Double = SetFrictionAtElevation 'friction angle
                         Dim RADCF As Double = 1.0#
                         If IsRad = False Then 'need radians
@@ -720,7 +720,7 @@ L0:
                             RADCF = 180.0# / Math.PI
                         End If
                         Dim tanfr As Double = Math.Tan(fr)
-                        SetFrictionAtElevation = Math.Atan(tanfr / tempUserCode.S(0).F_Fr) * RADCF
+                        SetFrictionAtElevation = Math.Atan(tanfr / tempUserCode.Cases(0).F_Fr) * RADCF
                     End If
 
                 End If
@@ -746,11 +746,11 @@ L0:
 
                 SetUndrainedStrengthAtElevation = MODsoils.Soil_EST_Su_Nspt_KSF(N101, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, MyXL)
 
-                If tempUserCode.S(0).F_Su <> 1.0# Then
+                If tempUserCode.Cases(0).F_Su <> 1.0# Then
                     Dim SU As Double = SetUndrainedStrengthAtElevation
                     ' F_Su divides the base strength, and the step is logged with both values.
-                    SetUndrainedStrengthAtElevation /= tempUserCode.S(0).F_Su
-                    MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(SetUndrainedStrengthAtElevation, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(SU, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
+                    SetUndrainedStrengthAtElevation /= tempUserCode.Cases(0).F_Su
+                    MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(SetUndrainedStrengthAtElevation, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(SU, 3), 0, 0, Math.Round(tempUserCode.Cases(0).F_Su, 3))
                 End If
             End If
         End Function

@@ -428,9 +428,9 @@ Partial Module MOD_DeepCalculator
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
         Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
-            Dim LF_Kp As Double = tempUserCode.S(0).F_RES
+            Dim LF_Kp As Double = tempUserCode.Cases(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
-            Dim LF_Ka As Double = tempUserCode.S(0).F_DriveEarth
+            Dim LF_Ka As Double = tempUserCode.Cases(0).F_DriveEarth
             If LF_Ka <> 1.0 Then AdjustActiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
             If LF_Ka <> 1.0 Then AdjustAtRestSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
         End Sub

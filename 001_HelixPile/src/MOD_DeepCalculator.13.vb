@@ -235,10 +235,10 @@ Partial Module MOD_DeepCalculator
                         ' applied twice. For example, Qz = 10, LF = 1.5 and F_DriveEarth = 1.25
                         ' give 10 x 1.5 / 1.25 = 12. A zero load factor leaves F at 1, so the
                         ' applied load is 0.
-                        If LoadFactor <> 0.0 AndAlso TempUserCode.S(0).F_DriveEarth <> 1.0 Then
+                        If LoadFactor <> 0.0 AndAlso TempUserCode.Cases(0).F_DriveEarth <> 1.0 Then
                             'LOAD FACTOR FOR DRIVING EARTH PRESSURES
                             'for WMATA 2018 the actual safety factor needs to be removed from the load factor?
-                            F = TempUserCode.S(0).F_DriveEarth
+                            F = TempUserCode.Cases(0).F_DriveEarth
                             If OptRecordXML = True Then
                                 MyXML.Add_SimpleText("Standardize load factor as safety factor is to be included on driving earth pressures:")
                                 MyXML.Add_TwoParameterFractionExtended("LF", "stand", "LF", "load." & iSur.ToString, "", "LF", "drive.Earth", "", Math.Round(LoadFactor / F, 3), " (standardized load factor)", Math.Round(LoadFactor, 3), 1, 1, Math.Round(F, 3))

@@ -162,8 +162,8 @@ Partial Module MOD_DeepCalculator
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
-            Dim Nl As Integer = MyBL.MyLayers.Count + 1
-            Dim NR As Integer = MyBR.MyLayers.Count + 1
+            Dim Nl As Integer = MyBL.Layers.Count + 1
+            Dim NR As Integer = MyBR.Layers.Count + 1
 
             'find water level
             Dim yl As Double
@@ -270,32 +270,32 @@ Partial Module MOD_DeepCalculator
                 ' no-flow branch further down sets every pressure.
                 L1 = MyBL.Nlayers
                 For i = 1 To L1 - 1
-                    If yw <= MyBL.MyLayers(i).EL And yw >= MyBL.MyLayers(i + 1).EL Then
+                    If yw <= MyBL.Layers(i).EL And yw >= MyBL.Layers(i + 1).EL Then
                         iL = i
                     End If
                     ' The left level is capped at the ground surface, so ponded water above ground
                     ' is not counted as soil path.
-                    If Math.Min(yl, Ysl) <= MyBL.MyLayers(i).EL And Math.Min(yl, Ysl) >= MyBL.MyLayers(i + 1).EL Then
+                    If Math.Min(yl, Ysl) <= MyBL.Layers(i).EL And Math.Min(yl, Ysl) >= MyBL.Layers(i + 1).EL Then
                         iL2 = i
                     End If
                 Next
 
                 i = L1
-                If yw <= MyBL.MyLayers(i).EL Then
+                If yw <= MyBL.Layers(i).EL Then
                     iL = i
                 End If
-                If Math.Min(yl, Ysl) < MyBL.MyLayers(i).EL Then iL2 = i
+                If Math.Min(yl, Ysl) < MyBL.Layers(i).EL Then iL2 = i
 
                 L2 = MyBR.Nlayers
                 For i = 1 To L2 - 1
-                    If Math.Min(yr, Ysr) <= MyBR.MyLayers(i).EL And Math.Min(yr, Ysr) > MyBR.MyLayers(i + 1).EL Then
+                    If Math.Min(yr, Ysr) <= MyBR.Layers(i).EL And Math.Min(yr, Ysr) > MyBR.Layers(i + 1).EL Then
                         iR2 = i
                     End If
                 Next
 
                 i = L2
 
-                If Math.Min(yr, Ysr) <= MyBR.MyLayers(i).EL Then iR2 = i
+                If Math.Min(yr, Ysr) <= MyBR.Layers(i).EL Then iR2 = i
 
                 If L1 = 1 Then
                     iL = 0
@@ -338,15 +338,15 @@ Partial Module MOD_DeepCalculator
                                 ' bottom counts its full thickness. A layer cut by the wall bottom
                                 ' runs from its top to the wall bottom. Layers wholly below the
                                 ' wall bottom keep the zero they were allocated with.
-                                If (yl <= MyBL.MyLayers(i + 1).EL) Then dhl(i) = 0.0 'boring is completely dry as seen from nose
-                                If (yl <= MyBL.MyLayers(i).EL) And (yl >= MyBL.MyLayers(i + 1).EL) And (yl >= yw) Then
-                                    dhl(i) = yl - Math.Max(MyBL.MyLayers(i + 1).EL, yw)
+                                If (yl <= MyBL.Layers(i + 1).EL) Then dhl(i) = 0.0 'boring is completely dry as seen from nose
+                                If (yl <= MyBL.Layers(i).EL) And (yl >= MyBL.Layers(i + 1).EL) And (yl >= yw) Then
+                                    dhl(i) = yl - Math.Max(MyBL.Layers(i + 1).EL, yw)
                                 End If
-                                If (yl > MyBL.MyLayers(i).EL) And (MyBL.MyLayers(i + 1).EL >= yw) Then
-                                    dhl(i) = MyBL.MyLayers(i).EL - MyBL.MyLayers(i + 1).EL
+                                If (yl > MyBL.Layers(i).EL) And (MyBL.Layers(i + 1).EL >= yw) Then
+                                    dhl(i) = MyBL.Layers(i).EL - MyBL.Layers(i + 1).EL
                                 End If
-                                If (yl > MyBL.MyLayers(i).EL) And (yw >= MyBL.MyLayers(i + 1).EL) And (yw <= MyBL.MyLayers(i).EL) Then
-                                    dhl(i) = MyBL.MyLayers(i).EL - yw
+                                If (yl > MyBL.Layers(i).EL) And (yw >= MyBL.Layers(i + 1).EL) And (yw <= MyBL.Layers(i).EL) Then
+                                    dhl(i) = MyBL.Layers(i).EL - yw
                                 End If
                             Else 'water table is bellow the bottom of the wall
                                 dhl(i) = dhl(i)
@@ -356,12 +356,12 @@ Partial Module MOD_DeepCalculator
                         If (yl > Ysl) Then
                             ' When water ponds above the ground, path lengths start at the ground
                             ' surface instead of the water level.
-                            If (MyBL.MyLayers(i + 1).EL < Ysl) And (MyBL.MyLayers(i).EL >= Ysl) And (yw < MyBL.MyLayers(i + 1).EL) Then dhl(i) = (Ysl - MyBL.MyLayers(i + 1).EL)
-                            If (MyBL.MyLayers(i + 1).EL < Ysl) And (MyBL.MyLayers(i).EL < Ysl) And (yw < MyBL.MyLayers(i + 1).EL) Then dhl(i) = (MyBL.MyLayers(i).EL - MyBL.MyLayers(i + 1).EL)
-                            If (MyBL.MyLayers(i + 1).EL < yw) And (MyBL.MyLayers(i).EL < Ysr) And (MyBL.MyLayers(i).EL > yw) Then dhl(i) = (MyBL.MyLayers(i).EL - yw)
+                            If (MyBL.Layers(i + 1).EL < Ysl) And (MyBL.Layers(i).EL >= Ysl) And (yw < MyBL.Layers(i + 1).EL) Then dhl(i) = (Ysl - MyBL.Layers(i + 1).EL)
+                            If (MyBL.Layers(i + 1).EL < Ysl) And (MyBL.Layers(i).EL < Ysl) And (yw < MyBL.Layers(i + 1).EL) Then dhl(i) = (MyBL.Layers(i).EL - MyBL.Layers(i + 1).EL)
+                            If (MyBL.Layers(i + 1).EL < yw) And (MyBL.Layers(i).EL < Ysr) And (MyBL.Layers(i).EL > yw) Then dhl(i) = (MyBL.Layers(i).EL - yw)
                             'If yl is inside the layer
-                            If (yl <= MyBL.MyLayers(i).EL) And (yl > MyBL.MyLayers(i + 1).EL) And (yl > yw) And (yw > MyBL.MyLayers(i + 1).EL) Then dhl(i) = (yl - yw)
-                            If (MyBL.MyLayers(i).EL >= Ysl) And (yw >= MyBL.MyLayers(i + 1).EL) Then dhl(i) = (Ysl - yw)
+                            If (yl <= MyBL.Layers(i).EL) And (yl > MyBL.Layers(i + 1).EL) And (yl > yw) And (yw > MyBL.Layers(i + 1).EL) Then dhl(i) = (yl - yw)
+                            If (MyBL.Layers(i).EL >= Ysl) And (yw >= MyBL.Layers(i + 1).EL) Then dhl(i) = (Ysl - yw)
                             ' On the left, negative lengths are only clipped in the ponded case;
                             ' the right side clips every layer.
                             dhl(i) = Math.Max(dhl(i), 0) 'keep the greater gradinets
@@ -371,7 +371,7 @@ Partial Module MOD_DeepCalculator
                     ' The last layer has no lower boundary in the table. Its length runs from the
                     ' lowest of its top, the water level and the ground down to the wall bottom.
                     If yl >= yw Then
-                        If yw < MyBL.MyLayers(L1).EL And yl > yw Then dhl(L1) = Math.Min(MyBL.MyLayers(L1).EL, Math.Min(yl, Ysl)) - yw
+                        If yw < MyBL.Layers(L1).EL And yl > yw Then dhl(L1) = Math.Min(MyBL.Layers(L1).EL, Math.Min(yl, Ysl)) - yw
                     End If
 
                     dhl(0) = 0.0
@@ -389,11 +389,11 @@ Partial Module MOD_DeepCalculator
                     For i = 1 To L2 - 1
                         If yr <= Ysr Then
                             If (yr >= yw) Then 'Right side has water
-                                If (yr <= MyBR.MyLayers(i).EL) And (yr >= MyBR.MyLayers(i + 1).EL) And (yr > yw) Then dhr(i) = yr - MyBR.MyLayers(i + 1).EL
-                                If (yr <= MyBR.MyLayers(i + 1).EL) Then dhr(i) = 0.0 'boring is completely dry as seen from nose
-                                If (yr > MyBR.MyLayers(i).EL) And (MyBR.MyLayers(i + 1).EL >= yw) Then dhr(i) = MyBR.MyLayers(i).EL - MyBR.MyLayers(i + 1).EL
-                                If (yr <= MyBR.MyLayers(i).EL) And (yr > MyBR.MyLayers(i + 1).EL) And (yr > yw) And (yw > MyBR.MyLayers(i + 1).EL) Then dhr(i) = (yr - yw)
-                                If (yr >= MyBR.MyLayers(i).EL) And (MyBR.MyLayers(i + 1).EL <= yw) Then dhr(i) = MyBR.MyLayers(i).EL - yw
+                                If (yr <= MyBR.Layers(i).EL) And (yr >= MyBR.Layers(i + 1).EL) And (yr > yw) Then dhr(i) = yr - MyBR.Layers(i + 1).EL
+                                If (yr <= MyBR.Layers(i + 1).EL) Then dhr(i) = 0.0 'boring is completely dry as seen from nose
+                                If (yr > MyBR.Layers(i).EL) And (MyBR.Layers(i + 1).EL >= yw) Then dhr(i) = MyBR.Layers(i).EL - MyBR.Layers(i + 1).EL
+                                If (yr <= MyBR.Layers(i).EL) And (yr > MyBR.Layers(i + 1).EL) And (yr > yw) And (yw > MyBR.Layers(i + 1).EL) Then dhr(i) = (yr - yw)
+                                If (yr >= MyBR.Layers(i).EL) And (MyBR.Layers(i + 1).EL <= yw) Then dhr(i) = MyBR.Layers(i).EL - yw
                             Else
                                 i = i
                             End If
@@ -401,11 +401,11 @@ Partial Module MOD_DeepCalculator
 
                         'Calculate flow distribution if water level is above the ground surface
                         If (yr > Ysr) Then
-                            If (MyBR.MyLayers(i + 1).EL < Ysr) And (MyBR.MyLayers(i).EL >= Ysr) And (yw < MyBR.MyLayers(i + 1).EL) Then dhr(i) = (Ysr - MyBR.MyLayers(i + 1).EL)
-                            If (MyBR.MyLayers(i + 1).EL < Ysr) And (MyBR.MyLayers(i).EL < Ysr) And (yw < MyBR.MyLayers(i + 1).EL) Then dhr(i) = (MyBR.MyLayers(i).EL - MyBR.MyLayers(i + 1).EL)
-                            If (MyBR.MyLayers(i + 1).EL < yw) And (MyBR.MyLayers(i).EL < Ysr) And (MyBR.MyLayers(i).EL > yw) Then dhr(i) = (MyBR.MyLayers(i).EL - yw)
-                            If (yr <= MyBR.MyLayers(i).EL) And (yr > MyBR.MyLayers(i + 1).EL) And (yr > yw) And (yw > MyBR.MyLayers(i + 1).EL) Then dhr(i) = yr - yw
-                            If (MyBR.MyLayers(i).EL >= Ysr) And (yw >= MyBR.MyLayers(i + 1).EL) Then dhr(i) = (Ysr - yw)
+                            If (MyBR.Layers(i + 1).EL < Ysr) And (MyBR.Layers(i).EL >= Ysr) And (yw < MyBR.Layers(i + 1).EL) Then dhr(i) = (Ysr - MyBR.Layers(i + 1).EL)
+                            If (MyBR.Layers(i + 1).EL < Ysr) And (MyBR.Layers(i).EL < Ysr) And (yw < MyBR.Layers(i + 1).EL) Then dhr(i) = (MyBR.Layers(i).EL - MyBR.Layers(i + 1).EL)
+                            If (MyBR.Layers(i + 1).EL < yw) And (MyBR.Layers(i).EL < Ysr) And (MyBR.Layers(i).EL > yw) Then dhr(i) = (MyBR.Layers(i).EL - yw)
+                            If (yr <= MyBR.Layers(i).EL) And (yr > MyBR.Layers(i + 1).EL) And (yr > yw) And (yw > MyBR.Layers(i + 1).EL) Then dhr(i) = yr - yw
+                            If (MyBR.Layers(i).EL >= Ysr) And (yw >= MyBR.Layers(i + 1).EL) Then dhr(i) = (Ysr - yw)
                         End If
 
 
@@ -413,10 +413,10 @@ Partial Module MOD_DeepCalculator
                     Next
 
                     If yl >= yw Then
-                        If yw < MyBL.MyLayers(L1).EL And yl > yw Then dhl(L1) = Math.Min(MyBL.MyLayers(L1).EL, Math.Min(yl, Ysl)) - yw
+                        If yw < MyBL.Layers(L1).EL And yl > yw Then dhl(L1) = Math.Min(MyBL.Layers(L1).EL, Math.Min(yl, Ysl)) - yw
                     End If
                     If yr >= yw Then
-                        If yw < MyBR.MyLayers(L2).EL And yr > yw Then dhr(L2) = Math.Min(MyBR.MyLayers(L2).EL, Math.Min(yr, Ysr)) - yw
+                        If yw < MyBR.Layers(L2).EL And yr > yw Then dhr(L2) = Math.Min(MyBR.Layers(L2).EL, Math.Min(yr, Ysr)) - yw
                     End If
                 End If
 
@@ -428,10 +428,10 @@ Partial Module MOD_DeepCalculator
                     ' This sums the series resistance of the whole path. Example: a left length of
                     ' 4 with Kz 2 and a right length of 6 with Kz 3 give SUM1 = 2 + 2 = 4; with
                     ' dhw = 2 the flow rate is 0.5.
-                    SUM1 += dhl(i) / MySoils(MyBL.MyLayers(i).LayerIndx).Kz
+                    SUM1 += dhl(i) / MySoils(MyBL.Layers(i).LayerIndx).Kz
                 Next
                 For i = 1 To L2
-                    SUM1 += dhr(i) / MySoils(MyBR.MyLayers(i).LayerIndx).Kz
+                    SUM1 += dhr(i) / MySoils(MyBR.Layers(i).LayerIndx).Kz
                 Next
 
                 yll = 0.0
@@ -526,7 +526,7 @@ Partial Module MOD_DeepCalculator
                         ' k moves down at most one layer per node. It tracks the layer correctly
                         ' only while no node spacing spans more than one layer boundary.
                         If k + 1 <= L1 Then
-                            If MyW.RES.EL(i) < MyBL.MyLayers(k + 1).EL Then k += 1
+                            If MyW.RES.EL(i) < MyBL.Layers(k + 1).EL Then k += 1
                         End If
                         If k > L1 Then k = L1
                         If yl <= MyW.RES.EL(i) Then
@@ -539,7 +539,7 @@ Partial Module MOD_DeepCalculator
                                     ' counts. Example: with yl = 10, nodes at 10 and 9, FlowRate
                                     ' 0.5, Kz 2 and S1 = -1, yll becomes 10 - 0.25 = 9.75, so the
                                     ' pressure head at 9 is 0.75 instead of 1.
-                                    yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.MyLayers(k).LayerIndx).Kz
+                                    yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.Layers(k).LayerIndx).Kz
                                     hp = yll - MyW.RES.EL(i)
                                     MyW.WpresL(i, MyN) = (hp * GW.g) / convert
                                 End If
@@ -585,7 +585,7 @@ Partial Module MOD_DeepCalculator
                     If yr >= yl Then S1 = -1 Else S1 = 1
                     For i = 1 To MyW.Nd
                         If k + 1 <= L2 Then
-                            If MyW.RES.EL(i) < MyBR.MyLayers(k + 1).EL Then k += 1
+                            If MyW.RES.EL(i) < MyBR.Layers(k + 1).EL Then k += 1
                         End If
                         If k > L2 Then k = L2
                         If yr <= MyW.RES.EL(i) Then
@@ -594,7 +594,7 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) >= yw Then
                             If MyW.RES.EL(i) < Ysr Then
                                 If yr > MyW.RES.EL(i) Then 'regular water
-                                    yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.MyLayers(k).LayerIndx).Kz
+                                    yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.Layers(k).LayerIndx).Kz
                                     hp = yrr - MyW.RES.EL(i)
                                     MyW.WpresR(i, MyN) = (hp * GW.g) / convert
 

@@ -49,9 +49,9 @@ Partial Module MOD_DeepCalculator
             ' SoilCase1 picks the entry of tempUserCode.S that supplies the unfavourable and
             ' favourable factors for this load type.
             If MyST.SoilCode_Use Then
-                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.S(SoilCase1), TempUnFavourLoadFactor, TempFavourLoadFactor, False, False)
+                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.Cases(SoilCase1), TempUnFavourLoadFactor, TempFavourLoadFactor, False, False)
             ElseIf MyST.UseMultipleCodes Then
-                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.S(SoilCase1), TempUnFavourLoadFactor, TempFavourLoadFactor, False, False)
+                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.Cases(SoilCase1), TempUnFavourLoadFactor, TempFavourLoadFactor, False, False)
             Else
                 ' With no soil code, both factors stay at 1. The favourable factor keeps its
                 ' initial value.

@@ -37,9 +37,9 @@ Partial Module MOD_DeepCalculator
             ' A single code and multiple codes both take the factors of soil case SoilCase1 for
             ' this load type.
             If MyST.SoilCode_Use Then
-                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.S(SoilCase1), tempFi, GammaFavorableD, False, False)
+                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.Cases(SoilCase1), tempFi, GammaFavorableD, False, False)
             ElseIf MyST.UseMultipleCodes Then
-                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.S(SoilCase1), tempFi, GammaFavorableD, False, False)
+                Call SetSoilCaseLoadFactors(MyL.Type, tempUserCode.Cases(SoilCase1), tempFi, GammaFavorableD, False, False)
             Else
                 tempFi = 1.0#
             End If
@@ -227,8 +227,8 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of BuildingModel.Building), ByRef FT As List(Of MOD_Footings.Footing), ByRef LL As List(Of LineLoads.LineLoad), ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
-            Dim lfMyN_N0k As Double = tempUserCode.S(0).F_LV
-            Dim lfMyN_NAk As Double = tempUserCode.S(0).F_LP
+            Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
+            Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
 
             Dim SZbuildings As Double
             Dim SZfooting As Double
@@ -257,12 +257,12 @@ Partial Module MOD_DeepCalculator
 
             'Surcharge load strips and point loads qz:
             Try
-                SZll = Calculate_SZ_LineLoads_AtPoint(MyN, LL, x, y, z, v, ST, DS, qPERMcalculated, tempUserCode.S(0))
+                SZll = Calculate_SZ_LineLoads_AtPoint(MyN, LL, x, y, z, v, ST, DS, qPERMcalculated, tempUserCode.Cases(0))
             Catch ex As Exception
                 SZll = 0.0#
             End Try
             Try
-                SZstrip = Calculate_SZ_StripLoads_AtPoint(MyN, SUR, x, y, z, v, ST, MyW, DS, qPERMcalculated, False, tempUserCode.S(0), P3)
+                SZstrip = Calculate_SZ_StripLoads_AtPoint(MyN, SUR, x, y, z, v, ST, MyW, DS, qPERMcalculated, False, tempUserCode.Cases(0), P3)
             Catch ex As Exception
                 SZstrip = 0.0#
             End Try
@@ -307,8 +307,8 @@ Partial Module MOD_DeepCalculator
             Dim SXneg As Double
             Dim SXll As Double
 
-            Dim lfMyN_N0k As Double = tempUserCode.S(0).F_LV
-            Dim lfMyN_NAk As Double = tempUserCode.S(0).F_LP
+            Dim lfMyN_N0k As Double = tempUserCode.Cases(0).F_LV
+            Dim lfMyN_NAk As Double = tempUserCode.Cases(0).F_LP
 
             ' The elastic-load factor of the stage is passed only to the line-load routine.
             Dim lfMyN_XEk As Double = (ST.mElasticLoads)
@@ -329,14 +329,14 @@ Partial Module MOD_DeepCalculator
 
             'Surcharge load strips and point loads qz:
             Try
-                SXll = Calculate_SH_LineLoads_AtPoint(MyN, LL, x, y, z, v, ST, MyW, DS, IgnoreSide, tempUserCode.S(0), lfMyN_XEk, P3)
+                SXll = Calculate_SH_LineLoads_AtPoint(MyN, LL, x, y, z, v, ST, MyW, DS, IgnoreSide, tempUserCode.Cases(0), lfMyN_XEk, P3)
 
             Catch ex As Exception
                 SXll = 0.0#
             End Try
 
             Try
-                SXstrip = Calculate_SH_StripLoads_AtPoint(MyN, SUR, x, y, z, v, ST, MyW, DS, UseRigidityEquations, tempUserCode.S(0), P3, IgnoreSideStripSurcharges)
+                SXstrip = Calculate_SH_StripLoads_AtPoint(MyN, SUR, x, y, z, v, ST, MyW, DS, UseRigidityEquations, tempUserCode.Cases(0), P3, IgnoreSideStripSurcharges)
             Catch ex As Exception
                 SXstrip = 0.0#
             End Try

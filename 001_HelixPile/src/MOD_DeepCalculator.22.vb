@@ -239,7 +239,7 @@ ffffffffff:
             If ST.SoilCode_Use Then
                 ' The load factor comes from the stage's soil code case. Without a soil code
                 ' it is 1.
-                LF = SoilCodeDefaults.Columns(ST.SoilCode_Index).S(ST.SoilCode_Case).F_LP
+                LF = SoilCodeDefaults.Columns(ST.SoilCode_Index).Cases(ST.SoilCode_Case).F_LP
             End If
 
             'если точка выше подошвы фундамента то 0

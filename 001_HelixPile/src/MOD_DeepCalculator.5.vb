@@ -198,17 +198,17 @@ Partial Module MOD_DeepCalculator
                             ' friction angle from Soils, and the unfactored branch reads it from
                             ' MySoils.
                             If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                                FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                                Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                                Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                                FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
+                                Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
+                                Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Phi is in radians and is factored on its tangent. For example,
                                 ' 30° with Fkp = 1.25 gives tan = 0.577 / 1.25 = 0.462, so Phi =
                                 ' 24.8°.
                                 Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                             ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
-                                FSu = UserSoilCode1.S(0).F_Su
-                                Fc = UserSoilCode1.S(0).F_C
-                                Fkp = UserSoilCode1.S(0).F_Fr
+                                FSu = UserSoilCode1.Cases(0).F_Su
+                                Fc = UserSoilCode1.Cases(0).F_C
+                                Fkp = UserSoilCode1.Cases(0).F_Fr
                                 Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                             Else
                                 Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
@@ -335,14 +335,14 @@ Partial Module MOD_DeepCalculator
                         Fkp = 1
                         CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
+                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
+                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
-                            FSu = UserSoilCode1.S(0).F_Su
-                            Fc = UserSoilCode1.S(0).F_C
-                            Fkp = UserSoilCode1.S(0).F_Fr
+                            FSu = UserSoilCode1.Cases(0).F_Su
+                            Fc = UserSoilCode1.Cases(0).F_C
+                            Fkp = UserSoilCode1.Cases(0).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         Else
                             Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
@@ -430,14 +430,14 @@ Partial Module MOD_DeepCalculator
                         Fkp = 1
                         CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
+                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
+                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
-                            FSu = UserSoilCode1.S(0).F_Su
-                            Fc = UserSoilCode1.S(0).F_C
-                            Fkp = UserSoilCode1.S(0).F_Fr
+                            FSu = UserSoilCode1.Cases(0).F_Su
+                            Fc = UserSoilCode1.Cases(0).F_C
+                            Fkp = UserSoilCode1.Cases(0).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
                         Else
                             Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180

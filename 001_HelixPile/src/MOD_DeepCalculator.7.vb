@@ -138,11 +138,11 @@ Partial Module MOD_DeepCalculator
                     If Not IsRAD Then MySP.Fr(MyN) *= Math.PI / 180
 
                     ' 26.x.2019 apply friction reduction factor
-                    If Not tempUserCode.S(0).F_Fr = 1 And tempUserCode.S(0).F_Fr > 0 Then
+                    If Not tempUserCode.Cases(0).F_Fr = 1 And tempUserCode.Cases(0).F_Fr > 0 Then
                         ' The reduction factor applies to tan of the friction angle, not to the
                         ' angle. For example, 30° with F_Fr 1.25 gives atan(0.577 / 1.25) = 24.8°.
                         ' A factor of 1, zero or a negative factor leaves the angle unchanged.
-                        MySP.Fr(MyN) = Math.Atan(Math.Tan(MySP.Fr(MyN)) / tempUserCode.S(0).F_Fr)
+                        MySP.Fr(MyN) = Math.Atan(Math.Tan(MySP.Fr(MyN)) / tempUserCode.Cases(0).F_Fr)
                     End If
 
                     If S.SoilType = 1 Then
@@ -154,10 +154,10 @@ Partial Module MOD_DeepCalculator
                         End If
                         ' Clay strength is divided by F_Su. For example, Su 60 with F_Su 1.5 gives
                         ' 40.
-                        If Not tempUserCode.S(0).F_Su = 1 Then MySP.c(MyN) *= 1 / tempUserCode.S(0).F_Su
+                        If Not tempUserCode.Cases(0).F_Su = 1 Then MySP.c(MyN) *= 1 / tempUserCode.Cases(0).F_Su
                     Else
                         ' Soil other than clay has its cohesion divided by F_C instead.
-                        If Not tempUserCode.S(0).F_C = 1 Then MySP.c(MyN) *= 1 / tempUserCode.S(0).F_C
+                        If Not tempUserCode.Cases(0).F_C = 1 Then MySP.c(MyN) *= 1 / tempUserCode.Cases(0).F_C
                     End If
                 End If
             End If
@@ -236,9 +236,9 @@ Partial Module MOD_DeepCalculator
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
             ' codes are used, and is 1 otherwise.
             If (MyST.SoilCode_Use And Not MyST.UseMultipleCodes) Then
-                F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
             ElseIf MyST.UseMultipleCodes Then
-                F_Su = UserSoilCode1.S(0).F_Su
+                F_Su = UserSoilCode1.Cases(0).F_Su
             Else
                 F_Su = 1
             End If

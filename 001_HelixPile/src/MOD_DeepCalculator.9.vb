@@ -57,44 +57,44 @@ Partial Module MOD_DeepCalculator
                             Scode = 1
                             SUcode = 1
                             FRcode = 1
-                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
-                            If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                                SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                                Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                            If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                                SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
+                                Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                                 ' Friction is reduced on its tangent, not on the angle itself. For
                                 ' example, phi = 30 deg with FRcode = 1.25 gives atan(0.577 /
                                 ' 1.25) = 24.8 deg, stored in radians.
-                                FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                                FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                                 'do not want to muliply undrained phi or undrained su!!
-                                Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
-                            ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
                                 'a batch, soil by soil code!
-                                SUcode = UserSoilCode1.S(0).F_Su
+                                SUcode = UserSoilCode1.Cases(0).F_Su
                                 ' This branch takes its factors from UserSoilCode1 and does not
                                 ' require SoilCode_Use.
-                                Scode = UserSoilCode1.S(0).F_C
-                                FRcode = UserSoilCode1.S(0).F_Fr
-                                Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                                Scode = UserSoilCode1.Cases(0).F_C
+                                FRcode = UserSoilCode1.Cases(0).F_Fr
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
                             Else
                                 ' With no code applied, all factors stay 1, so the later divisions
                                 ' by Scode leave c unchanged. Fr is in radians on every branch.
-                                Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
-                                c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                                Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
+                                c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
                             End If
 
-                            If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                            If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
                                 MyW.SpLI(iD).InitialUndrained(MyN) = False
                                 MyW.SpRI(iD).InitialUndrained(MyN) = False
                                 MyW.SpLJ(iD).InitialUndrained(MyN) = False
                                 MyW.SpRJ(iD).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
-                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
-                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
-                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
                             End If
 
-                            If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                            If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
                                 MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
                                 MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
                                 MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
@@ -109,15 +109,15 @@ Partial Module MOD_DeepCalculator
                                         Fr = 0.0#
                                         ' Su is factored and converted in one step. For example,
                                         ' Su = 50000 with cF = 1000 and SUcode = 1.5 gives 33.3.
-                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
                                     Case 2 'mixed
-                                        If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
-                                            c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                        If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
+                                            c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
                                             Fr = 0.0#
                                         End If
                                     Case 3 '3=undrained assuming internal phi
-                                        Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
-                                        c = MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF)
+                                        Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                        c = MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF)
                                 End Select
                             Else
                                 ' Non-clay soil always keeps its factored friction angle and has c
@@ -129,7 +129,7 @@ Partial Module MOD_DeepCalculator
                             inew = 0 'inew is the index for initial conditions. There's only one set for each element
                             ' SpLI is filled from the soil. The other three springs then copy
                             ' SpLI's density, e50, k and Ko, so SpLI must be written first.
-                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                             ' Fr and c are indexed by n, which still equals MyN at this point.
                             MyW.SpLI(iD).Fr(n) = Fr
                             MyW.SpLI(iD).c(n) = c
@@ -141,53 +141,53 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).Fr(n) = Fr
                             MyW.SpRI(iD).c(n) = c
                             'densities
-                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
-                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
+                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
 
                             'other stuff
-                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
+                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
                             ' With cF = 1000 and kF = 4, a kReese of 100 becomes 100 / 1000 * 4 =
                             ' 0.4.
-                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
                             ' OCR always goes to slot 0, not to the stage slot MyN, so every stage
                             ' call overwrites the same value.
-                            MyW.SpLI(iD).OCR(0) = MyB.MyLayers(J).OCR
-                            MyW.SpLI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+                            MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
+                            MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                             MyW.SpLJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpLJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpLJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
                             MyW.SpLJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpLJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpLJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                             MyW.SpRJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpRJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpRJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
                             MyW.SpRJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpRJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpRJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                             MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
                             MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                            MyW.SpRI(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpRI(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.nPoissonI(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
-                            MyW.nPoissonJ(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).LayerIndx).v
+                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).LayerIndx).v
 
-                            MyW.SpRI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                            MyW.SpLI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
 
-                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
-                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
                         Next iD
                     Catch ex As Exception
                         Dim mystr1 As String
@@ -200,7 +200,7 @@ Partial Module MOD_DeepCalculator
                     For iD = 0 To MyW.Nd
                         'get spring location index, soil type
                         If (J + 1) <= nsoils Then
-                            If MyW.RES.EL(iD) < MyB.MyLayers(J).EL And MyW.RES.EL(iD) > MyB.MyLayers(J + 1).EL Then
+                            If MyW.RES.EL(iD) < MyB.Layers(J).EL And MyW.RES.EL(iD) > MyB.Layers(J + 1).EL Then
                                 J = J
                             End If
 
@@ -208,7 +208,7 @@ Partial Module MOD_DeepCalculator
                             ' that layer for the J springs. J only moves down, by at most one
                             ' layer per node. So RES.EL must fall as iD rises, and the layers must
                             ' be listed from the top down.
-                            If MyW.RES.EL(iD) <= MyB.MyLayers(J + 1).EL Then
+                            If MyW.RES.EL(iD) <= MyB.Layers(J + 1).EL Then
                                 J = J + 1
                             End If
                         End If
@@ -218,34 +218,34 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
-                        If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                        c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
 
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
-                        ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
-                            SUcode = UserSoilCode1.S(0).F_Su
-                            Scode = UserSoilCode1.S(0).F_C
-                            FRcode = UserSoilCode1.S(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            SUcode = UserSoilCode1.Cases(0).F_Su
+                            Scode = UserSoilCode1.Cases(0).F_C
+                            FRcode = UserSoilCode1.Cases(0).F_Fr
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
-                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                            Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
+                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
                         End If
 
-                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
                             MyW.SpLJ(iD).InitialUndrained(MyN) = False
                             MyW.SpRJ(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
-                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
                         End If
 
-                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
                             MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
                             MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
 
@@ -254,15 +254,15 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
+                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
                                 Case 2 'mixed
-                                    If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
-                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
+                                    If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
+                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
                                         Fr = 0.0#
                                     End If
                                 Case 3 '3=undrained assuming internal phi
-                                    Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
-                                    c = MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF)
+                                    Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                    c = MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF)
                             End Select
                         Else
                             c = c / Scode
@@ -275,31 +275,31 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).Fr(n) = Fr
                         MyW.SpRJ(iD).c(n) = c
 
-                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
-                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
-                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
+                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
 
                         ' e50 is stored divided by 100, so 0.7 becomes 0.007.
-                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
-                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
+                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
 
-                        MyW.SpLJ(iD).OCR(0) = MyB.MyLayers(J).OCR
-                        MyW.SpLJ(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+                        MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.SpLJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
 
-                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                         MyW.SpRJ(iD).gT(MyN) = MyW.SpLJ(iD).gT(MyN)
                         MyW.SpRJ(iD).gD(MyN) = MyW.SpLJ(iD).gD(MyN)
                         MyW.SpRJ(iD).e50(MyN) = MyW.SpLJ(iD).e50(MyN)
                         MyW.SpRJ(iD).k(MyN) = MyW.SpLJ(iD).k(MyN)
-                        MyW.SpRJ(iD).OCR(0) = MyB.MyLayers(J).OCR
-                        MyW.SpRJ(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+                        MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.SpRJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.nPoissonJ(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
-                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).LayerIndx).v
+                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
                     Next iD
                     '=======================
                     J = 1
@@ -307,11 +307,11 @@ Partial Module MOD_DeepCalculator
                     For iD = 0 To MyW.Nd
                         'get spring location index, soil type
                         If (J + 1) <= nsoils Then
-                            If MyW.RES.EL(iD) < MyB.MyLayers(J).EL And MyW.RES.EL(iD) >= MyB.MyLayers(J + 1).EL Then
+                            If MyW.RES.EL(iD) < MyB.Layers(J).EL And MyW.RES.EL(iD) >= MyB.Layers(J + 1).EL Then
                                 J = J
                             End If
 
-                            If MyW.RES.EL(iD) < MyB.MyLayers(J + 1).EL Then
+                            If MyW.RES.EL(iD) < MyB.Layers(J + 1).EL Then
                                 J = J + 1
                             End If
                         End If
@@ -320,33 +320,33 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
-                        If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                        c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
-                        ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
-                            SUcode = UserSoilCode1.S(0).F_Su
-                            Scode = UserSoilCode1.S(0).F_C
-                            FRcode = UserSoilCode1.S(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            SUcode = UserSoilCode1.Cases(0).F_Su
+                            Scode = UserSoilCode1.Cases(0).F_C
+                            FRcode = UserSoilCode1.Cases(0).F_Fr
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
-                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                            Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
+                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
                         End If
 
-                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
                             MyW.SpLI(iD).InitialUndrained(MyN) = False
                             MyW.SpRI(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
-                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
                         End If
 
-                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
                             MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
                             MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
                             Select Case MyST.UndrainedAnalysis
@@ -354,15 +354,15 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
                                 Case 2 'mixed
-                                    If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
-                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                    If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
+                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
                                         Fr = 0.0#
                                     End If
                                 Case 3 'undrained with internal phi
-                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
-                                    Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
+                                    Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
                             End Select
                         Else
                             c = c / Scode
@@ -375,30 +375,30 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(iD).Fr(n) = Fr
                         MyW.SpRI(iD).c(n) = c
 
-                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
-                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
-                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
+                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
 
-                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
-                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
+                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
 
-                        MyW.SpLI(iD).OCR(0) = MyB.MyLayers(J).OCR
-                        MyW.SpLI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+                        MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
 
-                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
                         MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                         MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                         MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
                         MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
-                        MyW.SpRI(iD).OCR(0) = MyB.MyLayers(J).OCR
-                        MyW.SpRI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
-                        MyW.nPoissonI(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+                        MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
+                        MyW.SpRI(iD).Ko(MyN) = MyB.Layers(J).Ko
+                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).LayerIndx).v
 
-                        MyW.SpRI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
-                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
                     Next iD
 
             End Select

@@ -133,17 +133,17 @@ Partial Module MOD_DeepCalculator
                 ' the cursor to the next layer, capped at Nlayers. The single downward pass needs
                 ' layer elevations in descending order.
                 If MyB.Nlayers > 1 AndAlso (myStage < MyB.Nlayers And j2 + 1 < n) Then
-                    If MyB.MyLayers(myStage + 1).EL <= myWres.EL(j2) And MyB.MyLayers(myStage + 1).EL > myWres.EL(j2 + 1) Then
-                        DistanceAbove = Math.Abs(myWres.EL(j2) - MyB.MyLayers(myStage + 1).EL)
-                        DistanceBelow = Math.Abs(MyB.MyLayers(myStage + 1).EL - myWres.EL(j2 + 1))
+                    If MyB.Layers(myStage + 1).EL <= myWres.EL(j2) And MyB.Layers(myStage + 1).EL > myWres.EL(j2 + 1) Then
+                        DistanceAbove = Math.Abs(myWres.EL(j2) - MyB.Layers(myStage + 1).EL)
+                        DistanceBelow = Math.Abs(MyB.Layers(myStage + 1).EL - myWres.EL(j2 + 1))
                         ' Unlike the surface rule, a tie here goes to the upper point. Because
                         ' j2+1 < n, the last interval is never tested, so the toe EL(n) stays at
                         ' Top - L.
                         If DistanceAbove <= DistanceBelow Then
-                            myWres.EL(j2) = MyB.MyLayers(myStage + 1).EL
+                            myWres.EL(j2) = MyB.Layers(myStage + 1).EL
                         End If
                         If DistanceAbove > DistanceBelow Then
-                            myWres.EL(j2 + 1) = MyB.MyLayers(myStage + 1).EL
+                            myWres.EL(j2 + 1) = MyB.Layers(myStage + 1).EL
                         End If
                         myStage += 1
                         If myStage > MyB.Nlayers Then myStage = MyB.Nlayers

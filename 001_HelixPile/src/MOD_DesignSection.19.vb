@@ -536,7 +536,7 @@ Partial Module MOD_DesignSection
                             Dim jcase = Stages(i).SoilCode_Case
                             ' A soil code case with its own wall factor replaces the service
                             ' factor set just above with FS_ULT.
-                            If SoilCodeDefaults.Columns(jtype).S(jcase).UseWallFS Then Stages(i).FS_STR_Wall = FS_ULT
+                            If SoilCodeDefaults.Columns(jtype).Cases(jcase).UseWallFS Then Stages(i).FS_STR_Wall = FS_ULT
                         End If
 
                     Next
@@ -600,7 +600,7 @@ Partial Module MOD_DesignSection
                     Throw New Exception
                 End If
 
-                For j = 0 To SoilCodeDefaults.Columns(CodeIndex).S.Count - 1
+                For j = 0 To SoilCodeDefaults.Columns(CodeIndex).Cases.Count - 1
                     'create link
                     ndx = nDES + 1 + j
                     ADD_DesignSection(DS, nDES, True)
@@ -610,7 +610,7 @@ Partial Module MOD_DesignSection
                     AnalisysCodeSelection(CodeIndex, j, 6, True, False)
                     nDES = Nstill
                     ' Gives names such as "3: CodeName: CaseName".
-                    DS(ndx).Name = nDES & ": " & SoilCodeDefaults.Columns(CodeIndex).Name & ": " & SoilCodeDefaults.Columns(CodeIndex).S(j).Name
+                    DS(ndx).Name = nDES & ": " & SoilCodeDefaults.Columns(CodeIndex).Name & ": " & SoilCodeDefaults.Columns(CodeIndex).Cases(j).Name
                     DS(ndx).BoringIndex = DS(ndx).BoringIndex
                     DS(ndx).LinkToDesignSection = True
                     DS(ndx).LinkIndex = nDES
@@ -637,7 +637,7 @@ Partial Module MOD_DesignSection
 
                 ' In multiple-code mode, the first case of the user code must be a service case.
                 If Stages(0).UseMultipleCodes Then
-                    If Not SoilCodeDefaults.ColumnList(UserCodeIndex1).S(0).IsService Then
+                    If Not SoilCodeDefaults.ColumnList(UserCodeIndex1).Cases(0).IsService Then
                         Exit Function
                     End If
                 End If
@@ -668,8 +668,8 @@ Partial Module MOD_DesignSection
                 ' While a soil code is in use, the stage's own wall factor is never read. A case
                 ' without UseWallFS therefore returns 1.
                 If Stages(MyN).SoilCode_Use Then
-                    If SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).UseWallFS Then
-                        WallSafetyFactorUsed = SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).F_Wall
+                    If SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).Cases(Stages(MyN).SoilCode_Case).UseWallFS Then
+                        WallSafetyFactorUsed = SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).Cases(Stages(MyN).SoilCode_Case).F_Wall
                         IsUserDefined = False
                     End If
                 Else
@@ -682,13 +682,13 @@ Partial Module MOD_DesignSection
                 ' In multiple-code mode, the first case of the current user code overrides the
                 ' stage factor when it defines one.
                 Dim jj As Integer = Return_CurrentUserSoilCode()
-                If Not SoilCodeDefaults.ColumnList(jj).S(0).UseWallFS Then
+                If Not SoilCodeDefaults.ColumnList(jj).Cases(0).UseWallFS Then
                     If Stages(MyN).UseWallFS Then
                         WallSafetyFactorUsed = Stages(MyN).FS_STR_Wall
                         IsUserDefined = True
                     End If
                 Else
-                    WallSafetyFactorUsed = SoilCodeDefaults.ColumnList(jj).S(0).F_Wall
+                    WallSafetyFactorUsed = SoilCodeDefaults.ColumnList(jj).Cases(0).F_Wall
                     IsUserDefined = False
                 End If
             End If

@@ -14,23 +14,23 @@ Module MOD_DesignSection
             tempUserCode.ResetCases(0)
             ' Slot 0 starts as case 0 of the first soil code. This stays in place when the stage
             ' neither uses a soil code nor selects this user code in multiple-code mode.
-            tempUserCode.S(0) = SoilCodeDefaults.Columns(0).S(0).Clone()
+            tempUserCode.Cases(0) = SoilCodeDefaults.Columns(0).Cases(0).Clone()
             'check if using a soil code 
             If Me.Stages(i).SoilCode_Use = True And Me.Stages(i).UseMultipleCodes = False Then
                 tempUserCode.Name = SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Name
-                tempUserCode.HasAASHTOdefs = SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).HasAASHTOdefs
+                tempUserCode.IsActive6 = SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).IsActive6
 
                 ' The case chosen by SoilCode_Case goes into slot 0, so later steps read only
                 ' S(0).
-                tempUserCode.S(0) = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).S(Me.Stages(i).SoilCode_Case)
+                tempUserCode.Cases(0) = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).Cases(Me.Stages(i).SoilCode_Case)
                 tempUserCode.HasGeneralCodeMode = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).HasGeneralCodeMode
                 tempUserCode.GeneralCodeMode = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).GeneralCodeMode
                 ' Exceptions are swallowed, so PileR may be left partly filled or empty while the
                 ' remaining steps still run.
                 Try
-                    tempUserCode.PileR.Clear()
-                    For Each S In SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).PileR
-                        tempUserCode.PileR.Add(S.Clone())
+                    tempUserCode.PileResistanceCases.Clear()
+                    For Each S In SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).PileResistanceCases
+                        tempUserCode.PileResistanceCases.Add(S.Clone())
                     Next
                 Catch ex As Exception
 
@@ -38,55 +38,55 @@ Module MOD_DesignSection
 
 
                 Try
-                    tempUserCode.PileR_AASHTO.Clear()
-                    For j = 0 To SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).PileR_AASHTO.Count - 1
-                        tempUserCode.PileR_AASHTO.Add(New SoilCodeDefaults.PileResistanceFactor)
-                        SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).PileR_AASHTO(j).CopyTo(tempUserCode.PileR_AASHTO(j))
+                    tempUserCode.Reinforcements.Clear()
+                    For j = 0 To SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).Reinforcements.Count - 1
+                        tempUserCode.Reinforcements.Add(New SoilCodeDefaults.PileResistanceFactor)
+                        SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Reinforcements(j).CopyTo(tempUserCode.Reinforcements(j))
                     Next
                 Catch ex As Exception
 
                 End Try
-                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).ConsequenceFactors)
+                tempUserCode.Factors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Factors)
                 'check if we are using multiple codes
             ElseIf Me.Stages(i).UseMultipleCodes = True And Stages(i).Mult_Codes(SoilCodeIndex1) = True Then
-                tempUserCode.S(0) = SoilCodeDefaults.ColumnList(SoilCodeIndex1).S(0).Clone
-                tempUserCode.HasAASHTOdefs = SoilCodeDefaults.ColumnList(SoilCodeIndex1).HasAASHTOdefs
+                tempUserCode.Cases(0) = SoilCodeDefaults.ColumnList(SoilCodeIndex1).Cases(0).Clone
+                tempUserCode.IsActive6 = SoilCodeDefaults.ColumnList(SoilCodeIndex1).IsActive6
                 tempUserCode.HasGeneralCodeMode = SoilCodeDefaults.ColumnList(SoilCodeIndex1).HasGeneralCodeMode
                 tempUserCode.GeneralCodeMode = SoilCodeDefaults.ColumnList(SoilCodeIndex1).GeneralCodeMode
                 Try
                     ' F_LPfavor is forced to 1 only for user codes in multiple-code mode.
-                    tempUserCode.S(0).F_LPfavor = 1
-                    Dim imax1 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR.Count - 1
+                    tempUserCode.Cases(0).F_LPfavor = 1
+                    Dim imax1 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileResistanceCases.Count - 1
                     tempUserCode.Name = SoilCodeDefaults.ColumnList(SoilCodeIndex1).Name
-                    tempUserCode.PileR.Clear()
+                    tempUserCode.PileResistanceCases.Clear()
                     For k = 0 To imax1
-                        tempUserCode.PileR.Add(SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR(k).Clone)
+                        tempUserCode.PileResistanceCases.Add(SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileResistanceCases(k).Clone)
                     Next
                 Catch ex As Exception
                 End Try
 
                 Try
-                    Dim imax0 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR_AASHTO.Count - 1
-                    tempUserCode.PileR_AASHTO.Clear()
+                    Dim imax0 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).Reinforcements.Count - 1
+                    tempUserCode.Reinforcements.Clear()
                     For k = 0 To imax0
-                        tempUserCode.PileR_AASHTO.Add(New SoilCodeDefaults.PileResistanceFactor)
-                        SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR_AASHTO(k).CopyTo(tempUserCode.PileR_AASHTO(k))
+                        tempUserCode.Reinforcements.Add(New SoilCodeDefaults.PileResistanceFactor)
+                        SoilCodeDefaults.ColumnList(SoilCodeIndex1).Reinforcements(k).CopyTo(tempUserCode.Reinforcements(k))
                     Next
                 Catch ex As Exception
                 End Try
-                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.ColumnList(SoilCodeIndex1).ConsequenceFactors)
+                tempUserCode.Factors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.ColumnList(SoilCodeIndex1).Factors)
             End If
             If Me.ConsequenceIndex >= 0 Then
-                If tempUserCode.ConsequenceFactors Is Nothing = False Then
-                    If Me.ConsequenceIndex <= tempUserCode.ConsequenceFactors.Count - 1 Then
+                If tempUserCode.Factors Is Nothing = False Then
+                    If Me.ConsequenceIndex <= tempUserCode.Factors.Count - 1 Then
                         Dim c As Double
-                        c = tempUserCode.ConsequenceFactors(Me.ConsequenceIndex).PhiFactor
+                        c = tempUserCode.Factors(Me.ConsequenceIndex).PhiFactor
                         ' S(0) and the AASHTO factors are adjusted by c, while PileR is multiplied
                         ' by 1 / c. A PhiFactor of zero makes 1 / c infinite. An index outside the
                         ' list, or no list, leaves all factors unadjusted.
-                        SoilCodeDefaults.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
-                        SoilCodeDefaults.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
-                        SoilCodeDefaults.PileResistanceFactor.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
+                        SoilCodeDefaults.SoilCodeCaseAdjustPHIresistances(tempUserCode.Cases(0), c)
+                        SoilCodeDefaults.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileResistanceCases, 1 / c)
+                        SoilCodeDefaults.PileResistanceFactor.AdjustListFactors(tempUserCode.Reinforcements, c)
                     End If
                 End If
 

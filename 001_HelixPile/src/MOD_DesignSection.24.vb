@@ -45,14 +45,14 @@ Partial Module MOD_DesignSection
             End If
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
-                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(2).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
                     Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     ' The temporary user code is read at case 0 and combination 0 only.
-                    FS = TMP_SC.PileR(2).GammaB(0)
+                    FS = TMP_SC.PileResistanceCases(2).GammaB(0)
                 End If
             Catch ex As Exception
 
@@ -77,15 +77,15 @@ Partial Module MOD_DesignSection
             F_Skin = FS
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
-                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
-                    F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
+                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(2).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                    F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_Qskin
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
                     Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
-                    FS = TMP_SC.PileR(2).GammaST(0)
-                    F_Skin = TMP_SC.S(0).F_Qskin
+                    FS = TMP_SC.PileResistanceCases(2).GammaST(0)
+                    F_Skin = TMP_SC.Cases(0).F_Qskin
                 End If
             Catch ex As Exception
             End Try
@@ -114,14 +114,14 @@ Partial Module MOD_DesignSection
                     Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, -1)
                 End If
                 If DS.Stages(MyN).SoilCode_Use Then
-                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then
                         'risk factor already defined in the soil code
-                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity)
+                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity)
                     Else
                         ' Non-AASHTO codes map pile types -1, 1, 3 and 4 to index 1, type 2 to
                         ' index 0, and types 5 and 6 to index 2. Any other type keeps the index
                         ' already set.
-                        If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                        If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).IsActive6 Then
                             Select Case PILE_TYPE
                                 Case -1, 1, 3, 4
                                     QCindex = 1
@@ -130,7 +130,7 @@ Partial Module MOD_DesignSection
                                 Case 5, 6
                                     QCindex = 2
                             End Select
-                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(QCindex).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         Else
                             ' Under AASHTO every type starts at index 1 (SPT), so -1, 5, 6 and
                             ' unlisted types use it. Only type 4 goes to 2 and type 2 goes to 0.
@@ -147,7 +147,7 @@ Partial Module MOD_DesignSection
                             End Select
                             ' AASHTO codes store resistance factors, so FS is their reciprocal.
                             ' Example: phi 0.5 gives FS 2.
-                            FS = 1 / SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR_AASHTO(QCindex).Return_TipResist(SL.SoilType, QCindex)
+                            FS = 1 / SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Reinforcements(QCindex).Return_TipResist(SL.SoilType, QCindex)
                         End If
                     End If
                 End If
@@ -155,13 +155,13 @@ Partial Module MOD_DesignSection
                     Dim K As Integer = DS.Return_UserCodeIndex()
                     Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
-                    If TMP_SC.S(0).RiskBasedMethodForPileCapacity > 0 Then
-                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, TMP_SC.S(0).RiskBasedMethodForPileCapacity)
+                    If TMP_SC.Cases(0).RiskBasedMethodForPileCapacity > 0 Then
+                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, TMP_SC.Cases(0).RiskBasedMethodForPileCapacity)
                     End If
                     ' Both branches below overwrite this value. It stands only if a later lookup
                     ' throws.
-                    FS = TMP_SC.PileR(QCindex).GammaB(0)
-                    If Not TMP_SC.HasAASHTOdefs Then
+                    FS = TMP_SC.PileResistanceCases(QCindex).GammaB(0)
+                    If Not TMP_SC.IsActive6 Then
                         Select Case PILE_TYPE
                             Case -1, 1, 3, 4
                                 QCindex = 1
@@ -170,7 +170,7 @@ Partial Module MOD_DesignSection
                             Case 5, 6
                                 QCindex = 2
                         End Select
-                        FS = TMP_SC.PileR(QCindex).GammaB(TMP_SC.S(0).RcombPiles)
+                        FS = TMP_SC.PileResistanceCases(QCindex).GammaB(TMP_SC.Cases(0).RcombPiles)
                     Else
                         'AASHTO
                         QCindex = 1
@@ -186,7 +186,7 @@ Partial Module MOD_DesignSection
                             Case 5
                                 QCindex = 1
                         End Select
-                        FS = 1 / TMP_SC.PileR_AASHTO(QCindex).Return_TipResist(SL.SoilType, QCindex)
+                        FS = 1 / TMP_SC.Reinforcements(QCindex).Return_TipResist(SL.SoilType, QCindex)
                     End If
                 End If
             Catch ex As Exception
@@ -215,7 +215,7 @@ Partial Module MOD_DesignSection
                 If DS.Stages(MyN).SoilCode_Use Then
                     ' No shaft factor is read from AASHTO codes, so for them FS and F_Skin keep
                     ' the user or custom value.
-                    If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                    If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).IsActive6 Then
                         Select Case PILE_TYPE
                             Case -1, 1, 3, 4
                                 QCindex = 1
@@ -225,18 +225,18 @@ Partial Module MOD_DesignSection
                                 QCindex = 2
                         End Select
                         If OptIsTension = False Then
-                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaS(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(QCindex).GammaS(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         Else
-                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(QCindex).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         End If
-                        F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
+                        F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_Qskin
                     End If
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
                     Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
-                    If Not TMP_SC.HasAASHTOdefs Then
+                    If Not TMP_SC.IsActive6 Then
                         Select Case PILE_TYPE
                             Case -1, 1, 3, 4
                                 QCindex = 1
@@ -246,14 +246,14 @@ Partial Module MOD_DesignSection
                                 QCindex = 2
                         End Select
                         If OptIsTension = False Then
-                            FS = TMP_SC.PileR(QCindex).GammaS(0)
+                            FS = TMP_SC.PileResistanceCases(QCindex).GammaS(0)
                         Else
-                            FS = TMP_SC.PileR(QCindex).GammaST(0)
+                            FS = TMP_SC.PileResistanceCases(QCindex).GammaST(0)
                         End If
                     End If
                     ' This is taken even when the user code has AASHTO definitions, unlike the
                     ' soil-code branch.
-                    F_Skin = TMP_SC.S(0).F_Qskin
+                    F_Skin = TMP_SC.Cases(0).F_Qskin
                 End If
             Catch ex As Exception
             End Try
@@ -271,7 +271,7 @@ Partial Module MOD_DesignSection
         Public Function Return_SoilCodePileType(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer) As Integer
             Dim QCindex As Integer = 2
             If DS.Stages(MyN).SoilCode_Use Then
-                If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).IsActive6 Then
                     Select Case PILE_TYPE
                         Case -1, 1, 3, 4
                             QCindex = 1
@@ -298,7 +298,7 @@ Partial Module MOD_DesignSection
                 Dim K As Integer = DS.Return_UserCodeIndex()
                 Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                 DS.Return_TempUserCode(MyN, K, TMP_SC)
-                If Not TMP_SC.HasAASHTOdefs Then
+                If Not TMP_SC.IsActive6 Then
                     Select Case PILE_TYPE
                         Case -1, 1, 3, 4
                             QCindex = 1

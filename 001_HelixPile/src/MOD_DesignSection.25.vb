@@ -275,15 +275,15 @@ Partial Module MOD_DesignSection
                 ' Entry 0 always takes the surface elevation Z. With one layer, the top of layer 1
                 ' moves to Z as well.
                 If Baux.Nlayers = 1 Then
-                    Baux.MyLayers(1).EL = Z
-                    Baux.MyLayers(0).EL = Z
+                    Baux.Layers(1).EL = Z
+                    Baux.Layers(0).EL = Z
                     Return Baux
                 Else
                     ' A surface above the top of layer 2 lies within layer 1, so only the top of
                     ' layer 1 is moved.
-                    If Z > Baux.MyLayers(2).EL Then
-                        Baux.MyLayers(1).EL = Z
-                        Baux.MyLayers(0).EL = Z
+                    If Z > Baux.Layers(2).EL Then
+                        Baux.Layers(1).EL = Z
+                        Baux.Layers(0).EL = Z
                         Return Baux
                     Else
                         ' Scans from the last layer upward. The first layer whose top is at or
@@ -291,12 +291,12 @@ Partial Module MOD_DesignSection
                         ' layer is removed.
                         For j = Baux.Nlayers To 2 Step -1
                             If Z <= Baux.EL(j) Then
-                                Baux.MyLayers(j).EL = Z
-                                Baux.MyLayers(0).EL = Z
+                                Baux.Layers(j).EL = Z
+                                Baux.Layers(0).EL = Z
                                 ' Removing from the highest index down keeps the indices still to
                                 ' be removed valid.
                                 For k = j - 1 To 1 Step -1
-                                    Baux.MyLayers.RemoveAt(k)
+                                    Baux.Layers.RemoveAt(k)
                                 Next 'k
                                 Return Baux
                             End If
@@ -544,7 +544,7 @@ L0:
                 ' in use.
                 If MyST.UseMultipleCodes = True OrElse UseSlopeSearchCode = False Then
                     If MySoil.UseInVariation And MyST.SoilCode_Use And MyST.UseMultipleCodes = False Then
-                        F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                        F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                     Else
                         GoTo L2
                     End If
@@ -569,7 +569,7 @@ L2:
                 If MySoil.UseInVariation And MyST.UseMultipleCodes = True Then
                     FsuModfactor = 1
                     ' With multiple codes, the factor is read from the first case of tempUserCode.
-                    F_Su = tempUserCode.S(0).F_Su
+                    F_Su = tempUserCode.Cases(0).F_Su
                     If MySoil.SoilType = SoilClass.Clay Then
                         Select Case MyST.UndrainedAnalysis
                             Case UstrengthOption.UseTopOFlayerSu

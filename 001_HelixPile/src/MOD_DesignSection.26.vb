@@ -350,9 +350,9 @@ Partial Module MOD_DesignSection
 
             ' Only the first soil-code entry is read. AASHTO definitions replace F_EQ with
             ' FS_EQ.ValMax. The Y and Z versions follow the same rule.
-            Myfactor = tempUserCode.S(0).F_EQ
-            If tempUserCode.HasAASHTOdefs Then
-                Myfactor = tempUserCode.S(0).FS_EQ.ValMax
+            Myfactor = tempUserCode.Cases(0).F_EQ
+            If tempUserCode.IsActive6 Then
+                Myfactor = tempUserCode.Cases(0).FS_EQ.ValMax
             End If
             Return_EQx = Stages(MyN).EQ_ax * Myfactor
         End Function
@@ -363,9 +363,9 @@ Partial Module MOD_DesignSection
                 Exit Function
             End If
 
-            Myfactor = tempUserCode.S(0).F_EQ
-            If tempUserCode.HasAASHTOdefs Then
-                Myfactor = tempUserCode.S(0).FS_EQ.ValMax
+            Myfactor = tempUserCode.Cases(0).F_EQ
+            If tempUserCode.IsActive6 Then
+                Myfactor = tempUserCode.Cases(0).FS_EQ.ValMax
             End If
             Return_EQy = Stages(MyN).EQ_ay * Myfactor
         End Function
@@ -376,9 +376,9 @@ Partial Module MOD_DesignSection
                 Exit Function
 
             End If
-            Myfactor = tempUserCode.S(0).F_EQ
-            If tempUserCode.HasAASHTOdefs Then
-                Myfactor = tempUserCode.S(0).FS_EQ.ValMax
+            Myfactor = tempUserCode.Cases(0).F_EQ
+            If tempUserCode.IsActive6 Then
+                Myfactor = tempUserCode.Cases(0).FS_EQ.ValMax
             End If
             Return_EQz = Stages(MyN).EQ_az * Myfactor
         End Function

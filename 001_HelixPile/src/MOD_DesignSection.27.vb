@@ -129,7 +129,7 @@ Partial Module MOD_DesignSection
                     'looping in stages
                     .Return_TempUserCode(i, nCase, TempCode)
                     ' Only the first soil code case, S(0), of each stage's code is used.
-                    calculateLoadFactors(i, TempCode.S(0), DS, iPile)
+                    calculateLoadFactors(i, TempCode.Cases(0), DS, iPile)
                 Next
             End With
 

@@ -382,7 +382,7 @@ Partial Module MOD_DesignSection
         ' This runs outside the Try blocks, so an exception here, such as a boring with no layer
         ' 1, reaches the caller.
         If Show_Soil_CF = True Then
-            MOD_DrawWallResults.DrawDeepEX2D.DrawSuGraphs(g, MyI, MyG.YScale, MyB(DS.BoringIndex).MyLayers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
+            MOD_DrawWallResults.DrawDeepEX2D.DrawSuGraphs(g, MyI, MyG.YScale, MyB(DS.BoringIndex).Layers(1).EL, MyXo, MyYo, MyFontMedium, MyFontSmall, 100, MyG, DS, 40, MOD_3D_Project.Project3D)
         End If
         ' The caller receives the local flag, which starts False and is handed only to the
         ' table-format call.
@@ -487,7 +487,7 @@ Partial Module MOD_DesignSection
                     MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
 
-                    MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(Ltot).LayerIndx).Color
+                    MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(Ltot).LayerIndx).Color
 
                     If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                     g.FillPath(MySB, MyGpath)
@@ -567,7 +567,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         ' Layers are filled in order 1 to Ltot. Without transparency, a later fill
                         ' paints over any overlap.
@@ -597,7 +597,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -620,7 +620,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb0, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -637,7 +637,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Ya1, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -681,7 +681,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         g.FillPath(MySB, MyGpath)
 
@@ -703,7 +703,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -723,7 +723,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -739,7 +739,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).MyLayers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 

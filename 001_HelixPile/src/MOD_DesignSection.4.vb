@@ -435,7 +435,7 @@ Partial Module MOD_DesignSection
 
                         If (CodeIndex >= 0) Then
                             S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
-                            S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
+                            S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Cases(CaseIndex).Name
                         Else
                             S(2, iStage_cur) = "Service Design"
                             S(3, iStage_cur) = "Service"
@@ -461,7 +461,7 @@ Partial Module MOD_DesignSection
                             End If
                             If (CodeIndex >= 0) Then
                                 S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
-                                S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
+                                S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Cases(CaseIndex).Name
                             Else
                                 S(2, iStage_cur) = "Service Design"
                                 S(3, iStage_cur) = "Service"
@@ -602,9 +602,9 @@ Partial Module MOD_DesignSection
             ' CF is taken only when the section's consequence index lies within
             ' SC.ConsequenceFactors, otherwise Nothing is passed on.
             If (DS.ConsequenceIndex >= 0) Then
-                If Not (SC.ConsequenceFactors Is Nothing) Then
-                    If (DS.ConsequenceIndex <= SC.ConsequenceFactors.Count - 1) Then
-                        CF = SC.ConsequenceFactors(DS.ConsequenceIndex).Clone()
+                If Not (SC.Factors Is Nothing) Then
+                    If (DS.ConsequenceIndex <= SC.Factors.Count - 1) Then
+                        CF = SC.Factors(DS.ConsequenceIndex).Clone()
                     End If
                 End If
             End If
@@ -612,8 +612,8 @@ Partial Module MOD_DesignSection
 
             ' The plain table is used only when neither the case nor the code carries AASHTO
             ' definitions.
-            If Not (SC.S(CaseIndex).UseExtendedAASHTOdefinitions) And Not (SC.HasAASHTOdefs) Then
-                GenerateSoilCodeCaseTableVertical(tmpS, SC.S(CaseIndex), True, SC.Name, HideAASHTO, UseAASHTOdefs, HideEurocode, False, False, False, False, CF)
+            If Not (SC.Cases(CaseIndex).UseExtendedAASHTOdefinitions) And Not (SC.IsActive6) Then
+                GenerateSoilCodeCaseTableVertical(tmpS, SC.Cases(CaseIndex), True, SC.Name, HideAASHTO, UseAASHTOdefs, HideEurocode, False, False, False, False, CF)
             Else
                 ' Pile type and loads always come from the first support.
                 pileType_In_GTswo = DS.Supports(0).MyPile.ReturnAASHTOpileType()
@@ -629,7 +629,7 @@ Partial Module MOD_DesignSection
                     Case 2
                 End Select
 
-                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.S(CaseIndex), True, SC.Name, ShowAllFactors, DS.Supports(0).MyLoads, MyN, SC.PileR_AASHTO(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).HelicalSettings.Shaft_Friction_Method, RedundencyCases)
+                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.Cases(CaseIndex), True, SC.Name, ShowAllFactors, DS.Supports(0).MyLoads, MyN, SC.Reinforcements(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).HelicalSettings.Shaft_Friction_Method, RedundencyCases)
             End If
 
 

@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
         ' Nothing is drawn unless the code is switched on and both indices are non-negative. The
         ' indices must also lie within SoilCodes and its S list for the lookups below.
         If ST.SoilCode_Use And ScodeIndex >= 0 And ScodeCaseIndex >= 0 Then
-            s = SoilCodeDefaults.Columns(ScodeIndex).Name & ", Case: " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).Name & vbCrLf
+            s = SoilCodeDefaults.Columns(ScodeIndex).Name & ", Case: " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).Name & vbCrLf
             If AllignFromRightB Then
                 Dim MyLength As Integer
 
@@ -169,11 +169,11 @@ Partial Module MOD_DesignSection
                 MyLength = s.Length * 6
                 ComputeXo = ComputeXo - MyLength - 10
             End If
-            s = s & "Soil 'M': FS(tanFR)= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_Fr & ", FS c'= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_C & ", FS Su= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_Su & vbCrLf
-            s = s & "gStab= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_gSTAB & ", gDstab= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_gDSTAB & ", FSres= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_RES & ", FSdriveE= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_DriveEarth & vbCrLf
-            s = s & "Actions 'A': Temp= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_LV & ", Perm= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_LP & ", EQ= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_EQ & vbCrLf
-            s = s & "Water: FS_Drive= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_WaterDR & ", FS_Res= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_WaterRES & ", HYDgDstab = " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_HYDgDST & ", HYDgStab = " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_HYDgSTAB & vbCrLf
-            s = s & "Supports 'R': Temp= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_ANCH_T & ", Perm= " & SoilCodeDefaults.Columns(ScodeIndex).S(ScodeCaseIndex).F_ANCH_P & vbCrLf
+            s = s & "Soil 'M': FS(tanFR)= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_Fr & ", FS c'= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_C & ", FS Su= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_Su & vbCrLf
+            s = s & "gStab= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_gSTAB & ", gDstab= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_gDSTAB & ", FSres= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_RES & ", FSdriveE= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_DriveEarth & vbCrLf
+            s = s & "Actions 'A': Temp= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_LV & ", Perm= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_LP & ", EQ= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_EQ & vbCrLf
+            s = s & "Water: FS_Drive= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_WaterDR & ", FS_Res= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_WaterRES & ", HYDgDstab = " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_HYDgDST & ", HYDgStab = " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_HYDgSTAB & vbCrLf
+            s = s & "Supports 'R': Temp= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_ANCH_T & ", Perm= " & SoilCodeDefaults.Columns(ScodeIndex).Cases(ScodeCaseIndex).F_ANCH_P & vbCrLf
             ' One DrawString call; the vbCrLf breaks give one line per factor group.
             g.DrawString(s, MyFont, MyBrushB, ComputeXo, YPos)
         End If

@@ -497,7 +497,7 @@ Partial Module MOD_DesignSection
             ST(i).SurfaceL(0).X = DS.ProjectInfo.Left
             ' All four surface points start level at the elevation of MyLayers(1) in the section's
             ' boring, so BoringIndex and that layer must exist.
-            ST(i).SurfaceL(0).Y = MOD_3D_Project.Project3D.Borings(DS.BoringIndex).MyLayers(1).EL
+            ST(i).SurfaceL(0).Y = MOD_3D_Project.Project3D.Borings(DS.BoringIndex).Layers(1).EL
             ' The intermediate points split the section into thirds, rounded to 2 decimals. With
             ' Left -30 and Right 30, the X values are -30, -10, 10 and 30.
             ST(i).SurfaceL(1).X = Math.Round((DS.ProjectInfo.Right - ST(i).SurfaceL(0).X) / 3 + ST(i).SurfaceL(0).X, 2)

@@ -529,7 +529,7 @@ L0:
                 Throw New System.Exception
             End If
 
-            For i = 0 To SoilCodeDefaults.Columns(CodeIndex).S.Count - 1
+            For i = 0 To SoilCodeDefaults.Columns(CodeIndex).Cases.Count - 1
                 ' ADD_DesignSection always appends at the end, so n is the new section only when
                 ' nDES is the last index before the loop. For example, nDES = 2 with three cases
                 ' gives new sections 3, 4 and 5.
@@ -538,7 +538,7 @@ L0:
                 nDES = n0
                 MOD_DesignSection.AnalisysCodeSelection(CodeIndex, i, 6, True, False, n)
                 nDES = n0
-                DS(n).Name = nDES & ": " & SoilCodeDefaults.Columns(CodeIndex).Name & ": " & SoilCodeDefaults.Columns(CodeIndex).S(i).Name
+                DS(n).Name = nDES & ": " & SoilCodeDefaults.Columns(CodeIndex).Name & ": " & SoilCodeDefaults.Columns(CodeIndex).Cases(i).Name
                 DS(n).BoringIndex = DS(n).BoringIndex
                 DS(n).LinkToDesignSection = True
                 DS(n).LinkIndex = nDES

@@ -324,7 +324,7 @@ Module MOD_DownDrag
 
             ' This first run has no downdrag. It supplies the shaft resistance that
             ' PassDownDragFromShaftResistance converts.
-            PA.PerformLateralAnalysisOneStage(MyN,0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.S(0).F_RES, Nothing,-1,False,Nothing,P3, True)
+            PA.PerformLateralAnalysisOneStage(MyN,0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.Cases(0).F_RES, Nothing,-1,False,Nothing,P3, True)
 
 
 
@@ -348,7 +348,7 @@ Module MOD_DownDrag
                 End If
 
 
-                PA.PerformLateralAnalysisOneStage(MyN,0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.S(0).F_RES, DDtrap,iGuess,False,Nothing,P3, True)
+                PA.PerformLateralAnalysisOneStage(MyN,0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.Cases(0).F_RES, DDtrap,iGuess,False,Nothing,P3, True)
 
                 Dim Pzpt As Double
                 Pzpt = (HRES.StressPoints(MyN).PYpileRES(iGuess).DZ - HRES.StressPoints(MyN).PYpileRES(myN1).DZ)

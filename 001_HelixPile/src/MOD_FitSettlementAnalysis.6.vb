@@ -491,7 +491,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Dim lyr As Integer = ModMain.LayerAt_XYZ_Simple(stageNum, 0, ElevW, MyB, DS)
                 If lyr > 0 Then
                     ' Get the soil index for this specific layer
-                    Dim LayerSoilIndx As Integer = MyB.MyLayers(lyr).LayerIndx
+                    Dim LayerSoilIndx As Integer = MyB.Layers(lyr).LayerIndx
                     ' Only add each layer index once
                     If LayerSoilIndx >= 0 AndAlso LayerSoilIndx < individual.Count AndAlso individual(LayerSoilIndx).UseInVariation Then
                         ' Keyed by soil index, so a soil shared by several layers is varied once.
@@ -534,7 +534,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Dim CurSoil As MODsoils.Soil = individual(soilIndex)
 
                 ' set OCR
-                CurSoil.OCR = MyB.MyLayers(layerNum).OCR
+                CurSoil.OCR = MyB.Layers(layerNum).OCR
 
                 Dim undrainedAnalysis As Integer = DS.Stages(stageNum).UndrainedAnalysis
 

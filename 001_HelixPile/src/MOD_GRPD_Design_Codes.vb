@@ -195,7 +195,7 @@ Module MOD_GRPD_Design_Codes
 
             ' Only the first entry of S decides service versus strength, so S must hold at least
             ' one entry.
-            If tempUserCode.S(0).IsService = True Then IsSLS = True
+            If tempUserCode.Cases(0).IsService = True Then IsSLS = True
 
             Return Return_PHI_MAT(IsSLS, IsInGround)
 

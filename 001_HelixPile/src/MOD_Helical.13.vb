@@ -345,14 +345,14 @@ Partial Module MOD_Helical
                 ' AASHTO definitions override both with the dead-load maximum and minimum.
                 ' Otherwise FS_SHAFT applies to both directions.
                 If .SoilCode_Use Or .UseMultipleCodes Then
-                    DESQ = tempUserCode.S(0).F_LP
-                    FQ_SHAFT_COMP = tempUserCode.S(0).F_LP
-                    FQ_SHAFT_TENS = tempUserCode.S(0).F_LPfavor
+                    DESQ = tempUserCode.Cases(0).F_LP
+                    FQ_SHAFT_COMP = tempUserCode.Cases(0).F_LP
+                    FQ_SHAFT_TENS = tempUserCode.Cases(0).F_LPfavor
 
-                    If tempUserCode.HasAASHTOdefs Then
-                        DESQ = tempUserCode.S(0).FS_DeadLoad.ValMax
+                    If tempUserCode.IsActive6 Then
+                        DESQ = tempUserCode.Cases(0).FS_DeadLoad.ValMax
                         FQ_SHAFT_COMP = DESQ
-                        FQ_SHAFT_TENS = tempUserCode.S(0).FS_DeadLoad.ValMin
+                        FQ_SHAFT_TENS = tempUserCode.Cases(0).FS_DeadLoad.ValMin
                     End If
                 End If
             End With

@@ -19,8 +19,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
             UsesEC7pileRfactors = False
 
             If DS.Stages(MyN).SoilCode_Use Then
-                If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
-                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).IsService = False Then
+                If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).IsActive6 = False Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).IsService = False Then
                         Return True
                     End If
                 End If
@@ -30,8 +30,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Dim SCO As New SoilCodeDefaults.SoilCodeSet
                 SCO.ResetCases()
                 DS.Return_TempUserCode(MyN, mycode, SCO)
-                If SCO.HasAASHTOdefs = False Then
-                    If SCO.S(0).IsService = False Then
+                If SCO.IsActive6 = False Then
+                    If SCO.Cases(0).IsService = False Then
                         Return True
                     End If
                 End If
@@ -55,7 +55,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
 
-                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).IsActive6 = False Then
                         Select Case PILE_TYPE
                             Case Is = 5, 6
                                 RFind = 2
@@ -64,21 +64,21 @@ Partial Module MOD_HelicalPileAnalysisSettings
                             Case Is = 2
                                 RFind = 0
                         End Select
-                        Rcomb = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles
+                        Rcomb = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).RcombPiles
                         ' i is moved on before each write, so it always points at the last filled
                         ' row. s must have room for up to eight more rows when both branches run.
                         i += 1
                         s(0, i) = "EC7 R.shaft"
-                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaS(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(RFind).GammaS(Rcomb), 3)
                         i += 1
                         s(0, i) = "EC7 R.shaft.Tens"
-                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaST(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(RFind).GammaST(Rcomb), 3)
                         i += 1
                         s(0, i) = "EC7 R.bond"
-                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin, 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_Qskin, 3)
                         i += 1
                         s(0, i) = "EC7 R.bearing"
-                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaB(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileResistanceCases(RFind).GammaB(Rcomb), 3)
 
                     End If
                 End If
@@ -90,7 +90,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     ' The temporary code is read at case 0 and factor combination 0, not at the
                     ' stage's selected case and RcombPiles.
                     DS.Return_TempUserCode(MyN, mycode, SC)
-                    If SC.HasAASHTOdefs = False Then
+                    If SC.IsActive6 = False Then
                         Select Case PILE_TYPE
                             Case Is = 5, 6
                                 RFind = 2
@@ -102,16 +102,16 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
                         i += 1
                         s(0, i) = "EC7 R.shaft"
-                        s(1, i) = Math.Round(SC.PileR(RFind).GammaS(0), 3)
+                        s(1, i) = Math.Round(SC.PileResistanceCases(RFind).GammaS(0), 3)
                         i += 1
                         s(0, i) = "EC7 R.shaft.Tens"
-                        s(1, i) = Math.Round(SC.PileR(RFind).GammaST(0), 3)
+                        s(1, i) = Math.Round(SC.PileResistanceCases(RFind).GammaST(0), 3)
                         i += 1
                         s(0, i) = "EC7 R.bond"
-                        s(1, i) = Math.Round(SC.S(0).F_Qskin, 3)
+                        s(1, i) = Math.Round(SC.Cases(0).F_Qskin, 3)
                         i += 1
                         s(0, i) = "EC7 R.bearing"
-                        s(1, i) = Math.Round(SC.PileR(RFind).GammaB(0), 3)
+                        s(1, i) = Math.Round(SC.PileResistanceCases(RFind).GammaB(0), 3)
                     End If
                 End If
 

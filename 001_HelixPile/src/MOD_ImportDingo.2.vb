@@ -40,7 +40,7 @@ Partial Friend Module MOD_ImportDingo
                 'we need to create a new
                 Dim MyBor = New BoringHelpers.Boring(False)
                 MyBor.Name = "B1"
-                MyBor.MyLayers(1).Ko = 0.5
+                MyBor.Layers(1).Ko = 0.5
                 P3.Borings.Add(MyBor)
             End If
 

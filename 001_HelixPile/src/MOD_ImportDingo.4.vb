@@ -65,7 +65,7 @@ Partial Module MOD_ImportDingo
 
                     'remove default layer - it should start at El 0
                     bor.Name = ID
-                    bor.MyLayers.RemoveAt(1)
+                    bor.Layers.RemoveAt(1)
                     bor.X = 0
                     bor.Y = 0
                     bor.Z = referentElevation 'mora da bude z top, za import lokacija na top
@@ -83,23 +83,23 @@ Partial Module MOD_ImportDingo
                             sl.SoilTypeIndex = ix
                             sl.OCR = Math.Max(1, P3.Soils(ix).OCR)
                             sl.Ko = MODsoils.Ko_nOCR(P3.Soils(ix), sl.OCR)
-                            bor.MyLayers.Add(sl)
+                            bor.Layers.Add(sl)
                         End If
                     Next
 
-                    If bor.MyLayers.Count > 1 Then
+                    If bor.Layers.Count > 1 Then
                         ' Index 0 is the surface layer and takes the elevation of the first soil
                         ' layer.
-                        bor.MyLayers(0).EL = bor.MyLayers(1).EL 'add surface layer
+                        bor.Layers(0).EL = bor.Layers(1).EL 'add surface layer
 
                         ' When the first layer lands on 0 and a reference exists, every layer,
                         ' including the surface one, is raised by the reference.
-                        If bor.MyLayers(1).EL = 0 Then 'ako je rpva na 0, olecica referentElevation, sad je projekat na top
+                        If bor.Layers(1).EL = 0 Then 'ako je rpva na 0, olecica referentElevation, sad je projekat na top
 
                             If d.ProjectInfo.Reference <> "" Then 'ako postoji top, onda referentElevation ide u koti
                                 Try
                                     Dim rel As Double = d.ProjectInfo.Reference
-                                    For Each l In bor.MyLayers
+                                    For Each l In bor.Layers
                                         l.EL += rel
                                     Next
                                 Catch ex As Exception
@@ -119,7 +119,7 @@ Partial Module MOD_ImportDingo
             'iBoringName je broj
             If P3.Borings.Count = 1 Then
                 Dim dummyBor As New BoringHelpers.Boring(False)
-                dummyBor.MyLayers.Add(New SoilLayer With {.EL = 0, .LayerIndx = 1, .Ko = 0.5, .OCR = 1})
+                dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .LayerIndx = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string
             SimplifyLongSoilNames(P3.Soils)

@@ -42,8 +42,8 @@ Partial Module MOD_ImportFHWAdatabase
                 newBoring.Name = explorationGroup.Key
                 ' Only layer 0 is kept as the surface entry, so imported layer bottoms occupy
                 ' index 1 onward. The shift below relies on that.
-                If newBoring.MyLayers.Count > 1 Then
-                    newBoring.MyLayers.RemoveAt(1)
+                If newBoring.Layers.Count > 1 Then
+                    newBoring.Layers.RemoveAt(1)
                 End If
 
                 ' Set boring properties from FHWA data with proper unit conversions
@@ -168,22 +168,22 @@ Partial Module MOD_ImportFHWAdatabase
                         ' shifted values are not rounded again.
                         layer.EL = Math.Round(layer.EL, 2)
 
-                        newBoring.MyLayers.Add(layer)
+                        newBoring.Layers.Add(layer)
 
                     End If
                 Next
 
-                If newBoring.MyLayers.Count > 1 Then
+                If newBoring.Layers.Count > 1 Then
                     ' This shifts all imported layers so that the first layer bottom lands on the
                     ' reference elevation. Example: reference 100, first bottom 99 gives offset
                     ' +1, and every layer moves up 1. Layer 0 is then set to the boring's own
                     ' ground level.
-                    Dim offset = referenceElevation - newBoring.MyLayers(1).EL
+                    Dim offset = referenceElevation - newBoring.Layers(1).EL
                     newBoring.ReturnBottomElevation(referenceElevation)
-                    For i As Integer = 1 To newBoring.MyLayers.Count - 1
-                        newBoring.MyLayers(i).EL += offset
+                    For i As Integer = 1 To newBoring.Layers.Count - 1
+                        newBoring.Layers(i).EL += offset
                     Next
-                    newBoring.MyLayers(0).EL = newBoring.Z
+                    newBoring.Layers(0).EL = newBoring.Z
                     ' Only borings with at least one imported layer are added.
                     P3.Borings.Add(newBoring)
                 End If

@@ -535,13 +535,13 @@ Partial Module MOD_ImportFHWAdatabase
             defaultLayer.SoilTypeIndex = 1  ' Use first soil type (index 1 after default sand at 0)
             defaultLayer.OCR = 1.0      ' No overconsolidation
             defaultLayer.Ko = 0.5       ' Default lateral earth pressure coefficient
-            defaultBoring.MyLayers.Add(defaultLayer)
+            defaultBoring.Layers.Add(defaultLayer)
         End If
-        defaultBoring.MyLayers(1).LayerIndx = 1
-        defaultBoring.MyLayers(1).EL = groundElevation
-        defaultBoring.MyLayers(1).LayerIndx = 1
-        defaultBoring.MyLayers(1).OCR = 1.0
-        defaultBoring.MyLayers(1).Ko = 0.5
+        defaultBoring.Layers(1).LayerIndx = 1
+        defaultBoring.Layers(1).EL = groundElevation
+        defaultBoring.Layers(1).LayerIndx = 1
+        defaultBoring.Layers(1).OCR = 1.0
+        defaultBoring.Layers(1).Ko = 0.5
 
         P3.Borings.Add(defaultBoring)
 

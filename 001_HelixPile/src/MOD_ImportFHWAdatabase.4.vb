@@ -99,7 +99,7 @@ Partial Module MOD_ImportFHWAdatabase
                 NewBoring.Name = "B1"
                 ' Layers are also read from index 1, so Ko is set only when a first real layer
                 ' exists.
-                If NewBoring.MyLayers.Count > 1 Then NewBoring.MyLayers(1).Ko = 0.5
+                If NewBoring.Layers.Count > 1 Then NewBoring.Layers(1).Ko = 0.5
                 P3.Borings.Add(NewBoring)
             End If
 
@@ -315,11 +315,11 @@ Partial Module MOD_ImportFHWAdatabase
                     End If
 
                     'Review top soil to be coherent with pile Zi
-                    If CurrentSection.Stages(0).SurfaceL(0).Y <> P3.Borings(CurrentSection.BoringIndex).MyLayers(1).EL Then
+                    If CurrentSection.Stages(0).SurfaceL(0).Y <> P3.Borings(CurrentSection.BoringIndex).Layers(1).EL Then
                         ' Moves the boring vertically so its top layer elevation matches the
                         ' stage-0 surface. A surface at -1.5 with a layer top at 0 gives a shift
                         ' of -1.5.
-                        Dim dShift = CurrentSection.Stages(0).SurfaceL(0).Y - P3.Borings(CurrentSection.BoringIndex).MyLayers(1).EL
+                        Dim dShift = CurrentSection.Stages(0).SurfaceL(0).Y - P3.Borings(CurrentSection.BoringIndex).Layers(1).EL
                         MOD_DesignSection.Move_Boring(P3.Borings(CurrentSection.BoringIndex), 0, dShift)
                     End If
 

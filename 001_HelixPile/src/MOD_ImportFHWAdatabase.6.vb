@@ -272,7 +272,7 @@ Partial Module MOD_ImportFHWAdatabase
             If Not ListdsBor.Contains(i) Then
                 ' MyLayers(1) requires at least two layers. An elevation of exactly 0 is taken as
                 ' a boring with no elevation set.
-                If P3.Borings(i).MyLayers(1).EL = 0 Then
+                If P3.Borings(i).Layers(1).EL = 0 Then
 
                     P3.Borings(i).Move(0, zedElev)
                 End If

@@ -432,35 +432,35 @@ Partial Module MOD_ImportFHWAdatabase
             Dim boring As BoringHelpers.Boring = P3.Borings(i)
             ' Layer 0 is a placeholder. Every boring ends up with at least a layer 1 at the boring
             ' top Z, using soil 1.
-            If boring.MyLayers.Count = 0 Then
-                boring.MyLayers.Add(New SoilLayer)
-                boring.MyLayers.Add(New SoilLayer)
-                boring.MyLayers(1).LayerIndx = 1
-                boring.MyLayers(1).EL = boring.Z
-                boring.MyLayers(1).OCR = 1.0
-                boring.MyLayers(1).Ko = P3.Soils(1).KoNC
-            ElseIf boring.MyLayers.Count = 1 Then
-                boring.MyLayers.Add(New SoilLayer)
-                boring.MyLayers(1).LayerIndx = 1
-                boring.MyLayers(1).EL = boring.Z
-                boring.MyLayers(1).OCR = 1.0
-                boring.MyLayers(1).Ko = P3.Soils(1).KoNC
+            If boring.Layers.Count = 0 Then
+                boring.Layers.Add(New SoilLayer)
+                boring.Layers.Add(New SoilLayer)
+                boring.Layers(1).LayerIndx = 1
+                boring.Layers(1).EL = boring.Z
+                boring.Layers(1).OCR = 1.0
+                boring.Layers(1).Ko = P3.Soils(1).KoNC
+            ElseIf boring.Layers.Count = 1 Then
+                boring.Layers.Add(New SoilLayer)
+                boring.Layers(1).LayerIndx = 1
+                boring.Layers(1).EL = boring.Z
+                boring.Layers(1).OCR = 1.0
+                boring.Layers(1).Ko = P3.Soils(1).KoNC
             End If
 
-            For j = 1 To boring.MyLayers.Count - 1
+            For j = 1 To boring.Layers.Count - 1
                 ' A layer with no valid soil index is pointed at soil 1 and reset to normal
                 ' consolidation.
-                If boring.MyLayers(j).LayerIndx <= 0 Then
-                    boring.MyLayers(j).LayerIndx = 1
-                    boring.MyLayers(j).OCR = 1.0
-                    boring.MyLayers(j).Ko = P3.Soils(1).KoNC
+                If boring.Layers(j).LayerIndx <= 0 Then
+                    boring.Layers(j).LayerIndx = 1
+                    boring.Layers(j).OCR = 1.0
+                    boring.Layers(j).Ko = P3.Soils(1).KoNC
                 End If
 
                 ' A missing Ko is taken from the KoNC of the layer's own soil, which the loop
                 ' above has already filled.
-                If boring.MyLayers(j).Ko <= 0 Then
-                    boring.MyLayers(j).OCR = 1.0
-                    boring.MyLayers(j).Ko = P3.Soils(boring.MyLayers(j).LayerIndx).KoNC
+                If boring.Layers(j).Ko <= 0 Then
+                    boring.Layers(j).OCR = 1.0
+                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).LayerIndx).KoNC
                 End If
             Next
         Next

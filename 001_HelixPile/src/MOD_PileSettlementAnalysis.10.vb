@@ -316,12 +316,12 @@ Partial Module MOD_PileSettlementAnalysis
             ' resistance factors rather than from division by FS_Shaft. This overwrites the
             ' FS-based design results above. hplate is passed so the factor for the cylinder shaft
             ' can depend on that length.
-            If tempUserCode.HasAASHTOdefs Then
+            If tempUserCode.IsActive6 Then
                 PFMFAil = 1
                 mHpl = HP.MyPlates.GetUpperBound(0)
-                ReturnEquivalentPhi_AASHTOtype(tPhiCYL1, tPhiCYL1_Tension, STRP, tempUserCode.PileR_AASHTO(PFMFAil), PFMFAil, 0)
-                ReturnEquivalentPhi_AASHTOtype(tPhiSteel2, tPhiSteel2_Tension, STRP, tempUserCode.PileR_AASHTO(PFMFAil), PFMFAil, 0, hplate)
-                ReturnEquivalentPhi_AASHTOtype(tPhiSteel3, tPhiSteel3_Tension, STRP, tempUserCode.PileR_AASHTO(PFMFAil), PFMFAil, 0, hplate)
+                ReturnEquivalentPhi_AASHTOtype(tPhiCYL1, tPhiCYL1_Tension, STRP, tempUserCode.Reinforcements(PFMFAil), PFMFAil, 0)
+                ReturnEquivalentPhi_AASHTOtype(tPhiSteel2, tPhiSteel2_Tension, STRP, tempUserCode.Reinforcements(PFMFAil), PFMFAil, 0, hplate)
+                ReturnEquivalentPhi_AASHTOtype(tPhiSteel3, tPhiSteel3_Tension, STRP, tempUserCode.Reinforcements(PFMFAil), PFMFAil, 0, hplate)
 
                 ' The cylinder-mode shaft takes the factor computed with hplate. The plate-mode
                 ' shaft below takes tPhiCYL1, the same factor as the cylinder body.

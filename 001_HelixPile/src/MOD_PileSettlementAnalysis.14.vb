@@ -390,10 +390,10 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Sub AdjustDesignShearForNonRedundantPiles(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder)
             If HP.IsNotRedundant = False Then Exit Sub
-            If tempUserCode.S(0).HasAdditionalPHIforNonRedundantPiles = False Then Exit Sub
+            If tempUserCode.Cases(0).HasAdditionalPHIforNonRedundantPiles = False Then Exit Sub
 
             ' Only the first entry of the soil code supplies the factor.
-            Dim PHImult As Double = tempUserCode.S(0).PHI_NON_REDUNDANT_PILES
+            Dim PHImult As Double = tempUserCode.Cases(0).PHI_NON_REDUNDANT_PILES
             With MyXL
                 .Add_SimpleEqual(GREEK_PHI, "non-redundant", Math.Round(PHImult, 3), " applied on top of other factors for nonredundant pile.")
             End With

@@ -105,8 +105,8 @@ Partial Module MOD_PileSettlementAnalysis
                     ' GammaGeneral is the reciprocal of the AASHTO resistance factor, so dividing
                     ' by it applies the factor. Example: 0.5 gives 2. The value carries on into
                     ' the plate loop.
-                    If tempUserCode.HasAASHTOdefs Then
-                        GammaGeneral = 1 / tempUserCode.PileR_AASHTO(1).Return_TipResist(MyTempSoil.SoilType, 1)
+                    If tempUserCode.IsActive6 Then
+                        GammaGeneral = 1 / tempUserCode.Reinforcements(1).Return_TipResist(MyTempSoil.SoilType, 1)
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaGeneral, 3), " soil " & MyTempSoil.Name)
                     End If
                     HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / GammaGeneral
@@ -347,7 +347,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         ' Without AASHTO definitions, GammaGeneral keeps its value from the tip
                         ' step or from GammaBearing.
-                        If tempUserCode.HasAASHTOdefs Then GammaGeneral = 1 / tempUserCode.PileR_AASHTO(1).Return_TipResist(MyTempSoil.SoilType, 1)
+                        If tempUserCode.IsActive6 Then GammaGeneral = 1 / tempUserCode.Reinforcements(1).Return_TipResist(MyTempSoil.SoilType, 1)
 
                         ' Design equals ultimate divided by gamma. Example: 40000 / 2 gives 20000.
                         ' Only compression is added to QDES; tension stays per plate.

@@ -154,13 +154,13 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.MyTipPlate.CAPGEOULT(MyN) = CalculatePlateCapGEO_ULT(HRES.MyTipPlate, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, QT, HRES.MyTipPlate.MyXML(MyN), "TIP", HA, SP, Nothing, 1, P3)
 
                 'SOIL BEARING
-                If tempUserCode.HasAASHTOdefs Then
+                If tempUserCode.IsActive6 Then
                     PileIn = DS1.Return_SoilCodePileType(MyN, DS1, SP.PileInstallMethod)
                     ' The AASHTO table gives a resistance factor, and its reciprocal becomes the
                     ' divisor at the design step. For example, a factor of 0.5 gives GammaNEW = 2,
                     ' so 1000 ultimate becomes 500 design. A factor of 0 gives an infinite divisor
                     ' and a design value of 0.
-                    GammaNEW = 1 / tempUserCode.PileR_AASHTO(PileIn).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, PileIn)
+                    GammaNEW = 1 / tempUserCode.Reinforcements(PileIn).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, PileIn)
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
                 End If
 

@@ -239,10 +239,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Divides the bearing FS by the non-redundancy phi. For example, BFS 2.0 with phi
                 ' 0.8 becomes 2.5. A zero phi would divide by zero.
                 If SP.IsNotRedundant Then
-                    If tSoilCase.S(0).HasAdditionalPHIforNonRedundantPiles Then
+                    If tSoilCase.Cases(0).HasAdditionalPHIforNonRedundantPiles Then
                         MyXL.Add_SimpleText("Pile is nonredundant")
-                        MyXL.Add_SimpleEqual(GREEK_PHI, "non-redundant", Math.Round(tSoilCase.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
-                        BFS = BFS * (1 / tSoilCase.S(0).PHI_NON_REDUNDANT_PILES)
+                        MyXL.Add_SimpleEqual(GREEK_PHI, "non-redundant", Math.Round(tSoilCase.Cases(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
+                        BFS = BFS * (1 / tSoilCase.Cases(0).PHI_NON_REDUNDANT_PILES)
                         MyXL.Add_SimpleEqual("FS", "BEARING.RESISTANCE", Math.Round(BFS, 3), " (geotechnical)")
                     End If
 

@@ -67,7 +67,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim QcompFromOutSoil As Double
             Dim EsoilNewC1 As Double
             Dim CuNew As Double
-            Dim BoringTipEL As Double = P3.Borings(DS1.BoringIndex).MyLayers(1).EL
+            Dim BoringTipEL As Double = P3.Borings(DS1.BoringIndex).Layers(1).EL
             Dim PileTipel As Double = P.Z
             Dim z As Double
             Dim ElevDepth8D As Double

@@ -113,13 +113,13 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'nonredundant...
                 If SP.IsNotRedundant Then
-                    If SoilsToUseNeg.S(0).HasAdditionalPHIforNonRedundantPiles Then
+                    If SoilsToUseNeg.Cases(0).HasAdditionalPHIforNonRedundantPiles Then
                         MyXL.Add_SimpleText("Pile is nonredundant")
-                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
+                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.Cases(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
                         ' Dividing by the factor raises the bearing FS. With
                         ' PHI_NON_REDUNDANT_PILES = 0.8, an FS of 2.0 becomes 2.5. It must happen
                         ' before the tip and stress point calls, which take FS_Bearing.
-                        FS_Bearing *= (1 / SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES)
+                        FS_Bearing *= (1 / SoilsToUseNeg.Cases(0).PHI_NON_REDUNDANT_PILES)
                         MyXL.Add_SimpleEqual("FS", "BEARING.RESISTANCE", Math.Round(FS_Bearing, 3), " (geotechnical)")
                     End If
                 End If
@@ -287,10 +287,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'nonredundant...
                 If SP.IsNotRedundant Then
-                    If SoilsToUseNeg.S(0).HasAdditionalPHIforNonRedundantPiles Then
+                    If SoilsToUseNeg.Cases(0).HasAdditionalPHIforNonRedundantPiles Then
                         MyXL.Add_SimpleText("Pile is nonredundant")
-                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
-                        FS_Bearing *= (1 / SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES)
+                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.Cases(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
+                        FS_Bearing *= (1 / SoilsToUseNeg.Cases(0).PHI_NON_REDUNDANT_PILES)
                         MyXL.Add_SimpleEqual("FS", "BEARING.RESISTANCE", Math.Round(FS_Bearing, 3), " (geotechnical)")
                     End If
                 End If

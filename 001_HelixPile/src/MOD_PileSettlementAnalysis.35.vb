@@ -48,7 +48,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim EL_surf As Double = ModMain.Y_SurfaceGeneral(MyN, HP.X, DS)
             ' Depths are measured from the top elevation of layer 1 of the section's boring, not
             ' from the section surface.
-            EL_surf = P3.Borings(DS.BoringIndex).MyLayers(1).EL
+            EL_surf = P3.Borings(DS.BoringIndex).Layers(1).EL
 
             Dim DepthSample As Double
             Dim j As Integer
@@ -73,12 +73,12 @@ Partial Module MOD_PileSettlementAnalysis
                         ' The factor divides tan(phi), not phi. 30° with F_Fr 1.25 gives
                         ' atan(0.577 / 1.25) ≈ 24.8°. A factor of 1 or a non-positive factor is
                         ' skipped.
-                        If tempUserCode.S(0).F_Fr <> 1.0# And tempUserCode.S(0).F_Fr > 0 Then
+                        If tempUserCode.Cases(0).F_Fr <> 1.0# And tempUserCode.Cases(0).F_Fr > 0 Then
                             Dim PHI As Double = STRP.fr(i)
                             Dim FACTOR As Double = 1.0#
                             PHI = STRP.fr(i) * PI / 180.0#
                             FACTOR = 180.0# / PI
-                            STRP.fr(i) = Atan(Tan(PHI) / tempUserCode.S(0).F_Fr) * FACTOR
+                            STRP.fr(i) = Atan(Tan(PHI) / tempUserCode.Cases(0).F_Fr) * FACTOR
                             STRP.SL(i).FR = STRP.fr(i)
                         End If
 
@@ -90,15 +90,15 @@ Partial Module MOD_PileSettlementAnalysis
                                 STRP.c(i) = STRP.SL(i).Su
                             End If
 
-                            If tempUserCode.S(0).F_Su <> 1.0# Then
+                            If tempUserCode.Cases(0).F_Su <> 1.0# Then
                                 ' Su 50 with F_Su 1.4 gives c ≈ 35.7.
-                                STRP.c(i) *= (1.0# / tempUserCode.S(0).F_Su)
+                                STRP.c(i) *= (1.0# / tempUserCode.Cases(0).F_Su)
                             End If
                         Else 'sand
                             ' Every soil type other than clay uses the cohesion factor F_C instead
                             ' of F_Su.
-                            If tempUserCode.S(0).F_C <> 1.0# Then
-                                STRP.c(i) *= (1.0# / tempUserCode.S(0).F_C)
+                            If tempUserCode.Cases(0).F_C <> 1.0# Then
+                                STRP.c(i) *= (1.0# / tempUserCode.Cases(0).F_C)
                             End If
                         End If
 

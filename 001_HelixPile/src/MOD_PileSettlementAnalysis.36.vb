@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Layers are 1-based. The last layer has no lower boundary, so it is given a
                 ' bottom at -100000 to reach any pile tip.
                 If ii = B.Nlayers Then Elf = -100000 Else Elf = B.EL(ii + 1)
-                PY.addSoilLayer(P3.Soils(B.MyLayers(ii).LayerIndx), ELi, Elf)
+                PY.addSoilLayer(P3.Soils(B.Layers(ii).LayerIndx), ELi, Elf)
             Next
 
             With HA.LateralAssume
@@ -63,7 +63,7 @@ Partial Module MOD_PileSettlementAnalysis
                     DefaultLog.WriteMSG("d2. Add Georgiadis correction")
                     ' The Georgiadis correction is referenced to the top elevation of the first
                     ' layer.
-                    PY.ImplementGeorgiadisCorrection(B.MyLayers(1).EL)
+                    PY.ImplementGeorgiadisCorrection(B.Layers(1).EL)
                 End If
             End With
             DefaultLog.WriteMSG("e. Add pile properties")

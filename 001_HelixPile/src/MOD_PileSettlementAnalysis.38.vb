@@ -241,7 +241,7 @@ Partial Module MOD_PileSettlementAnalysis
                         E2 = Bor.EL(k + 1)
                     End If
 
-                    MyP.addSoilLayer(MySoils(Bor.MyLayers(k).LayerIndx), E1, E2)
+                    MyP.addSoilLayer(MySoils(Bor.Layers(k).LayerIndx), E1, E2)
 
                 Next
                 If HA(i).LateralAssume.IgnoreGeorgiadisCorrect = False Then
@@ -326,9 +326,9 @@ Partial Module MOD_PileSettlementAnalysis
             ' This is the larger of F_LV and F_LP of the first code set. With AASHTO
             ' definitions it is the larger of the live and dead maxima. For example, 1.6 and
             ' 1.2 give 1.6.
-            Dim LoadFactorMax As Double = Max(MyCode1.S(0).F_LV, MyCode1.S(0).F_LP)
-            If MyCode1.HasAASHTOdefs Then
-                LoadFactorMax = Max(MyCode1.S(0).FS_LiveLoad.ValMax, MyCode1.S(0).FS_DeadLoad.ValMax)
+            Dim LoadFactorMax As Double = Max(MyCode1.Cases(0).F_LV, MyCode1.Cases(0).F_LP)
+            If MyCode1.IsActive6 Then
+                LoadFactorMax = Max(MyCode1.Cases(0).FS_LiveLoad.ValMax, MyCode1.Cases(0).FS_DeadLoad.ValMax)
             End If
             Call PassPointLoadsToPileCapGroup(F, iST, pg, LoadFactorMax)
 
@@ -414,7 +414,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The model is written under the OpenSees directory with the fixed name, so each
             ' call replaces the previous group model.
-            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.CapMeshResultsDyn(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.S(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.CapMeshResultsDyn(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
             ' Runs after the model is created, because it reads the slab springs for this
             ' stage.
             Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)

@@ -204,9 +204,9 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             ' Uses the larger of the two load factors from the first code set. When AASHTO
             ' definitions exist, their live and dead maxima replace them.
-            Dim Pfs As Double = Math.Max(PCSs.S(0).F_LV, PCSs.S(0).F_LP)
-            If PCSs.HasAASHTOdefs = True Then
-                Pfs = Math.Max(PCSs.S(0).FS_LiveLoad.ValMax, PCSs.S(0).FS_DeadLoad.ValMax)
+            Dim Pfs As Double = Math.Max(PCSs.Cases(0).F_LV, PCSs.Cases(0).F_LP)
+            If PCSs.IsActive6 = True Then
+                Pfs = Math.Max(PCSs.Cases(0).FS_LiveLoad.ValMax, PCSs.Cases(0).FS_DeadLoad.ValMax)
             End If
             ' Loads are recomputed for every stage before the cap loads are read.
             If F.LoadingMode = LoadingModeType.DetermineFromLoads Then
@@ -265,7 +265,7 @@ Partial Module MOD_PileSettlementAnalysis
             'record tcl model
             Dim OPENdirTemp As String = OpenSeesDIR
             ' The resistance factor comes from the first code set, S(0).
-            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.soilMeshResults(iST), F.TreatAsPileRaft, PCSs.S(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.soilMeshResults(iST), F.TreatAsPileRaft, PCSs.Cases(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
 
         End Sub
 

@@ -215,7 +215,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' layers stay contiguous. MyBoring layers are indexed from 1.
                         myELb = MyBoring.EL(n + 1)
                     End If
-                    myPyPile.addSoilLayer(MySoils(MyBoring.MyLayers(n).LayerIndx), myELz, myELb)
+                    myPyPile.addSoilLayer(MySoils(MyBoring.Layers(n).LayerIndx), myELz, myELb)
 
                 Next
                 If HA(i).LateralAssume.IgnoreGeorgiadisCorrect = False Then
@@ -271,10 +271,10 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The larger of the two live-load factors is used. When AASHTO definitions exist, the
             ' larger of the live-load and dead-load ValMax replaces it.
-            Dim MinLLstress As Double = Math.Max(EqCode.S(0).F_LV, EqCode.S(0).F_LP)
+            Dim MinLLstress As Double = Math.Max(EqCode.Cases(0).F_LV, EqCode.Cases(0).F_LP)
 
-            If EqCode.HasAASHTOdefs Then
-                MinLLstress = Math.Max(EqCode.S(0).FS_LiveLoad.ValMax, EqCode.S(0).FS_DeadLoad.ValMax)
+            If EqCode.IsActive6 Then
+                MinLLstress = Math.Max(EqCode.Cases(0).FS_LiveLoad.ValMax, EqCode.Cases(0).FS_DeadLoad.ValMax)
             End If
 
             ' In loading mode 1 the area loads are recalculated for every stage before they are
@@ -440,7 +440,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                     bentid,
                                                     F.CapMeshResults(iST),
                                                     F.TreatAsPileRaft,
-                                                    EqCode.S(0).F_RES,
+                                                    EqCode.Cases(0).F_RES,
                                                     NodeIndex,
                                                     ElementIndex,
                                                     sectionIndex,

@@ -456,14 +456,14 @@ Partial Module MOD_PileSettlementAnalysis
                     For stage As Integer = 0 To DS1.GetNumberOfStages()
                         Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                         DS1.Return_TempUserCode(stage, stageCode)
-                        trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, False, stageCode.S(0)), trapComp)
-                        trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, True, stageCode.S(0)), trapTen)
+                        trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, False, stageCode.Cases(0)), trapComp)
+                        trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, True, stageCode.Cases(0)), trapTen)
                     Next
                 Else
                     Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                     DS1.Return_TempUserCode(MyN1, stageCode)
-                    trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, False, stageCode.S(0)), trapComp)
-                    trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, True, stageCode.S(0)), trapTen)
+                    trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, False, stageCode.Cases(0)), trapComp)
+                    trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, True, stageCode.Cases(0)), trapTen)
                 End If
 
                 reqLOAD = reqLOAD + trapComp

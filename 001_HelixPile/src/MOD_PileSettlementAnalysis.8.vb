@@ -196,14 +196,14 @@ Partial Module MOD_PileSettlementAnalysis
             Phi_T_ult = 1
             ' With AASHTO definitions, resistance factors multiply the ultimate values instead of
             ' dividing by FS_Shaft, e.g. 300 x 0.45 = 135.
-            If tempUserCode.HasAASHTOdefs Then
+            If tempUserCode.IsActive6 Then
                 Dim PileType As Integer = HP.ReturnAASHTOpileType()
                 Dim ShaftMethod As Integer = HA.Shaft_Friction_Method
                 ' This first call supplies PhiT for compression shaft and Phi_T_ult for tension
                 ' shaft; the later calls fill the other phi variables and pass PlateShaft.
-                ReturnEquivalentPhi_AASHTOtype(PhiT, Phi_T_ult, STRP, tempUserCode.PileR_AASHTO(PileType), PileType, ShaftMethod)
-                ReturnEquivalentPhi_AASHTOtype(PhiShaft_Comp, PhiTip_Comp, STRP, tempUserCode.PileR_AASHTO(PileType), PileType, ShaftMethod, PlateShaft)
-                ReturnEquivalentPhi_AASHTOtype(phi_tension, x, STRP, tempUserCode.PileR_AASHTO(PileType), PileType, ShaftMethod, PlateShaft)
+                ReturnEquivalentPhi_AASHTOtype(PhiT, Phi_T_ult, STRP, tempUserCode.Reinforcements(PileType), PileType, ShaftMethod)
+                ReturnEquivalentPhi_AASHTOtype(PhiShaft_Comp, PhiTip_Comp, STRP, tempUserCode.Reinforcements(PileType), PileType, ShaftMethod, PlateShaft)
+                ReturnEquivalentPhi_AASHTOtype(phi_tension, x, STRP, tempUserCode.Reinforcements(PileType), PileType, ShaftMethod, PlateShaft)
                 HRES.FXshaftGEO(MyN) = HRES.FXshaftGEO_ULT(MyN) * PhiT
                 ' Tension uses the second factor from the first call, so tension and compression
                 ' shaft can differ at the same point.
@@ -276,12 +276,12 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim Fsweight = FS_Shaft
                 If DS.Stages(MyN).SoilCode_Use = True Or DS.Stages(MyN).UseMultipleCodes = True Then
 
-                    Dim LRFD_phiP = tempUserCode.S(0).F_LP
-                    Dim LRFD_phiPtens = tempUserCode.S(0).F_LPfavor
+                    Dim LRFD_phiP = tempUserCode.Cases(0).F_LP
+                    Dim LRFD_phiPtens = tempUserCode.Cases(0).F_LPfavor
                     Fsweight = LRFD_phiPtens
-                    If tempUserCode.HasAASHTOdefs Then
-                        Dim AASHTO_Phi_P = tempUserCode.S(0).FS_DeadLoad.ValMax
-                        Dim AASHTO_Phi_Ten = tempUserCode.S(0).FS_DeadLoad.ValMin
+                    If tempUserCode.IsActive6 Then
+                        Dim AASHTO_Phi_P = tempUserCode.Cases(0).FS_DeadLoad.ValMax
+                        Dim AASHTO_Phi_Ten = tempUserCode.Cases(0).FS_DeadLoad.ValMin
                         Fsweight = AASHTO_Phi_Ten
 
                     End If

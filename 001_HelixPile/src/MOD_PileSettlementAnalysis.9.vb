@@ -258,13 +258,13 @@ Partial Module MOD_PileSettlementAnalysis
             ' The factors default to FS_SHAFT and are replaced only when the stage uses soil
             ' codes.
             If DS.Stages(MyN).SoilCode_Use Or DS.Stages(MyN).UseMultipleCodes Then
-                zF_tension = tempUserCode.S(0).F_LP
-                zF_compression = tempUserCode.S(0).F_LPfavor
+                zF_tension = tempUserCode.Cases(0).F_LP
+                zF_compression = tempUserCode.Cases(0).F_LPfavor
                 ' AASHTO definitions replace the code factors with the dead-load maximum and
                 ' minimum.
-                If tempUserCode.HasAASHTOdefs Then
-                    zF_tension = tempUserCode.S(0).FS_DeadLoad.ValMax
-                    zF_compression = tempUserCode.S(0).FS_DeadLoad.ValMin
+                If tempUserCode.IsActive6 Then
+                    zF_tension = tempUserCode.Cases(0).FS_DeadLoad.ValMax
+                    zF_compression = tempUserCode.Cases(0).FS_DeadLoad.ValMin
                 End If
             End If
 

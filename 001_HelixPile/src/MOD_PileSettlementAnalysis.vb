@@ -172,14 +172,14 @@ Partial Module MOD_PileSettlementAnalysis
                         If HA(MyN).LateralAssume.AnalysisType = 1 Then
                             FileUtilities.DefaultLog.WriteMSG("6.2 Perform push over lateral pile analysis.")
                             ULStype = 1
-                            PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, False, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, False, Mywaveloads, P3, flag_positive_forces)
                             FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ULStype = 0
-                            PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
                         Else
                             FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ' For other types the analysis type itself is passed as ULStype.
-                            PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
                         End If
                         ' Restores the analysis type read before the lateral runs, so the stage
                         ' keeps its setting for the next run even if those runs change it.

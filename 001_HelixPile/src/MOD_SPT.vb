@@ -1127,9 +1127,9 @@ L0:
 
 
                     ' align friction based on user:
-                    If tempUserCode.S(0).F_Fr = 1 Then
+                    If tempUserCode.Cases(0).F_Fr = 1 Then
                         'do nothing 
-                    ElseIf tempUserCode.S(0).F_Fr > 0 Then
+                    ElseIf tempUserCode.Cases(0).F_Fr > 0 Then
                         Dim FT As Double = FR
                         Dim convert_DEGRAD As Double = 1
                         If Not IsRad Then
@@ -1140,7 +1140,7 @@ L0:
                         ' The user factor divides tan(phi). Example: 30 degrees with F_Fr 1.25
                         ' gives atan(0.577 / 1.25), about 24.8 degrees. A factor of 1 or below
                         ' zero leaves FR as is.
-                        FR = Math.Atan(Math.Tan(FT) / tempUserCode.S(0).F_Fr) * convert_DEGRAD
+                        FR = Math.Atan(Math.Tan(FT) / tempUserCode.Cases(0).F_Fr) * convert_DEGRAD
 
                     End If
                 End If
@@ -1175,8 +1175,8 @@ L0:
                 End If
 
 
-                If tempuserCode.S(0).F_C <> 1 Then
-                    SV *= 1 / tempuserCode.S(0).F_C
+                If tempuserCode.Cases(0).F_C <> 1 Then
+                    SV *= 1 / tempuserCode.Cases(0).F_C
                 End If
 
 
@@ -1207,11 +1207,11 @@ L0:
 
             Sout = MODsoils.Soil_EST_Su_Nspt_KSF(N60, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, MyXL)
 
-            If tempUserCode.S(0).F_Su <> 1 Then
+            If tempUserCode.Cases(0).F_Su <> 1 Then
                 Dim S4 As Double = Sout
-                Sout = Sout / tempUserCode.S(0).F_Su
+                Sout = Sout / tempUserCode.Cases(0).F_Su
 
-                MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(Sout, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(S4, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
+                MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(Sout, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(S4, 3), 0, 0, Math.Round(tempUserCode.Cases(0).F_Su, 3))
             End If
             Return Sout
         End Function

@@ -278,7 +278,7 @@ Partial Module MOD_Seismic
                     ' The factor comes from the first entry of the soil code only. It scales both
                     ' soil and hydrodynamic results. If this read throws, the whole block is
                     ' skipped and nothing is added to the wall arrays.
-                    tempFSeq = tempUserCode.S(0).F_EQ 'η σεισμική πίεση αλλάζει κατά τον ίδιο παράγοντα που αλλάζει και η ενεργητική πίεση
+                    tempFSeq = tempUserCode.Cases(0).F_EQ 'η σεισμική πίεση αλλάζει κατά τον ίδιο παράγοντα που αλλάζει και η ενεργητική πίεση
                     N = PS.GetUpperBound(0)
                     ' The last node closes no segment below it. Zeroing PW(N) keeps anything there
                     ' out of EQJw and EQJ at node N. The sums never read PW(N).

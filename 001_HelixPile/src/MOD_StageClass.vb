@@ -347,10 +347,10 @@ Module MOD_StageClass
         Function SoilCodesUseRisk(ByRef DS As MOD_DesignSection.DesignSection) As Boolean
             If UseMultipleCodes Then
                 Dim index As Integer = DS.Return_CurrentUserSoilCode()
-                If SoilCodeDefaults.ColumnList(index).S(0).RiskBasedMethodForPileCapacity > 0 Then Return True
+                If SoilCodeDefaults.ColumnList(index).Cases(0).RiskBasedMethodForPileCapacity > 0 Then Return True
             Else
                 If SoilCode_Use Then
-                    If SoilCodeDefaults.Columns(SoilCode_Index).S(SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then Return True
+                    If SoilCodeDefaults.Columns(SoilCode_Index).Cases(SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then Return True
                 End If
             End If
             Return False
@@ -363,10 +363,10 @@ Module MOD_StageClass
             Dim k As Integer = 0
             If UseMultipleCodes Then
                 Dim index As Integer = DS.Return_CurrentUserSoilCode()
-                Return SoilCodeDefaults.ColumnList(index).S(0).RiskBasedMethodForPileCapacity
+                Return SoilCodeDefaults.ColumnList(index).Cases(0).RiskBasedMethodForPileCapacity
             Else
                 If SoilCode_Use Then
-                    Return SoilCodeDefaults.Columns(SoilCode_Index).S(SoilCode_Case).RiskBasedMethodForPileCapacity
+                    Return SoilCodeDefaults.Columns(SoilCode_Index).Cases(SoilCode_Case).RiskBasedMethodForPileCapacity
                 Else
                     Return k
                 End If

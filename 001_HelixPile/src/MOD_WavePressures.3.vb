@@ -546,7 +546,7 @@ Partial Module MOD_WavePressures
             ' Part 3 apply amplification factor
             If AmplifyWavePressures = True Then
                 ' The factor comes from the first soil code set, so tempUserCode.S(0) must exist.
-                Dim MyFactor As Double = tempUserCode.S(0).ReturnWaveFactorUnfavorable(False, True)
+                Dim MyFactor As Double = tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True)
                 Dim MyFactor2 As Double = MyFactor
                 If UseStandardFactor = True Then ' Standard specification method
                     ' Example: a factor of 1.5 with StandardFactor 1.25 gives 1.5 / 1.25 = 1.2.

@@ -185,7 +185,7 @@ Partial Module MOD_WavePressures
                 If AmplifyWavePressures Then
                     ' The factor is taken from the first entry of S, so S must hold at least one
                     ' entry.
-                    Dim mult As Double = tempUserCode.S(0).ReturnWaveFactorUnfavorable(False, True)
+                    Dim mult As Double = tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True)
                     Dim mult_extra As Double = mult
                     If UseStandardFactor Then
                         ' Dividing by StandardFactor scales the factor to it, e.g. 1.5 with a

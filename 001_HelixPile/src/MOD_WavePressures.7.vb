@@ -242,7 +242,7 @@ Partial Module MOD_WavePressures
 
                 ' The unfavourable factor is also used as the favourable one, so both directions
                 ' are scaled alike.
-                Dim LF_waveUnFav = tempUserCode.S(0).ReturnWaveFactorUnfavorable(False, True)
+                Dim LF_waveUnFav = tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True)
                 Dim LF_waveFav = LF_waveUnFav
                 If UseStandardFactor Then
                     ' Amplify back to characteristic value

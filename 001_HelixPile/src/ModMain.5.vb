@@ -90,9 +90,9 @@ Partial Module ModMain
             Dim RSu As Double = 1
             'must exclude the soils that are not included in the variation
             'MUST MODIFY PROFILE PROPERTIES BASED ON FS
-            RFr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
-            RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-            RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+            RFr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
+            RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
+            RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
             'DETERMINES THE UNDRINED SHEAR STRENGTH
             If MySoils(MyB.MyLayerIndex(L)).SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
                 Select Case MyST.UndrainedAnalysis
@@ -132,9 +132,9 @@ Partial Module ModMain
                 Dim RFr As Double = 1
                 Dim RSu As Double = 1
 
-                RFr = tempUserCode.S(0).F_Fr
-                RC = tempUserCode.S(0).F_C
-                RSu = tempUserCode.S(0).F_Su
+                RFr = tempUserCode.Cases(0).F_Fr
+                RC = tempUserCode.Cases(0).F_C
+                RSu = tempUserCode.Cases(0).F_Su
                 'DETERMINES THE UNDRINED SHEAR STRENGTH
                 If MySoils(MyB.MyLayerIndex(L)).SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
                     Select Case MyST.UndrainedAnalysis
@@ -195,9 +195,9 @@ Partial Module ModMain
             Dim RC As Double = 1
             Dim RFr As Double = 1
             Dim RSu As Double = 1
-            RFr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
-            RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-            RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+            RFr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
+            RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
+            RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
             'DETERMINES THE UNDRINED SHEAR STRENGTH
             If MySoil.SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
                 Select Case MyST.UndrainedAnalysis
@@ -226,9 +226,9 @@ Partial Module ModMain
                 Dim RFr As Double = 1
                 Dim RSu As Double = 1
 
-                RFr = tempUserCode.S(0).F_Fr
-                RC = tempUserCode.S(0).F_C
-                RSu = tempUserCode.S(0).F_Su
+                RFr = tempUserCode.Cases(0).F_Fr
+                RC = tempUserCode.Cases(0).F_C
+                RSu = tempUserCode.Cases(0).F_Su
                 'DETERMINES THE UNDRINED SHEAR STRENGTH
                 If MySoil.SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
                     Select Case MyST.UndrainedAnalysis

@@ -1691,8 +1691,8 @@ Module MOD_3D_Project
                     newBoring.Name = "B1"
                     ' Layer 1 of the placeholder boring is given OCR 1 and Ko 0.5 before it is
                     ' used as the copy source.
-                    newBoring.MyLayers(1).OCR = 1
-                    newBoring.MyLayers(1).Ko = 0.5
+                    newBoring.Layers(1).OCR = 1
+                    newBoring.Layers(1).Ko = 0.5
                     Borings.Add(newBoring)
 
                 End If

@@ -68,25 +68,25 @@ Partial Module Reports
                     For s As Integer = 0 To uppIndex
                         TXT(0, s + 2) = "ALL"
                         TXT(1, s + 2) = SoilCodeDefaults.ColumnList.Item(s).Name
-                        TXT(2, s + 2) = SoilCodeDefaults.ColumnList.Item(s).S(0).Name
+                        TXT(2, s + 2) = SoilCodeDefaults.ColumnList.Item(s).Cases(0).Name
                         ' By default Math.Round rounds halves to the even digit, so 1.125 becomes
                         ' 1.12. ToString then uses the current culture's decimal separator.
-                        TXT(3, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_Fr, 2).ToString
-                        TXT(4, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_C, 2).ToString
-                        TXT(5, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_Su, 2).ToString
-                        TXT(6, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_EQ, 2).ToString
-                        TXT(7, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_LP, 2).ToString
-                        TXT(8, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_LV, 2).ToString
-                        TXT(9, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_ANCH_P, 2).ToString
-                        TXT(10, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_ANCH_T, 2).ToString
-                        TXT(11, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_DriveEarth, 2).ToString
-                        TXT(12, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_RES, 2).ToString
-                        TXT(13, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_WaterDR, 2).ToString
-                        TXT(14, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_WaterRES, 2).ToString
-                        TXT(15, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_HYDgDST, 2).ToString
-                        TXT(16, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_HYDgSTAB, 2).ToString
-                        TXT(17, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_gDSTAB, 2).ToString
-                        TXT(18, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).S(0).F_gSTAB, 2).ToString
+                        TXT(3, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_Fr, 2).ToString
+                        TXT(4, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_C, 2).ToString
+                        TXT(5, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_Su, 2).ToString
+                        TXT(6, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_EQ, 2).ToString
+                        TXT(7, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_LP, 2).ToString
+                        TXT(8, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_LV, 2).ToString
+                        TXT(9, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_ANCH_P, 2).ToString
+                        TXT(10, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_ANCH_T, 2).ToString
+                        TXT(11, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_DriveEarth, 2).ToString
+                        TXT(12, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_RES, 2).ToString
+                        TXT(13, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_WaterDR, 2).ToString
+                        TXT(14, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_WaterRES, 2).ToString
+                        TXT(15, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_HYDgDST, 2).ToString
+                        TXT(16, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_HYDgSTAB, 2).ToString
+                        TXT(17, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_gDSTAB, 2).ToString
+                        TXT(18, s + 2) = Math.Round(SoilCodeDefaults.ColumnList.Item(s).Cases(0).F_gSTAB, 2).ToString
                     Next
                 Else
                     For s As Integer = 0 To uppIndex

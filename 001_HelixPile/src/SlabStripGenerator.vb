@@ -1167,7 +1167,7 @@ Module MOD_SlabStripGenerator
                 Dim F As Double = 1.0
                 If DS.Stages(myIndex).UseWallFS Then F = DS.Stages(i).FS_STR_Wall
                 ' The soil code wall factor, when enabled, replaces the stage factor.
-                If MYSOIL.S(0).UseWallFS Then F = MYSOIL.S(0).F_Wall
+                If MYSOIL.Cases(0).UseWallFS Then F = MYSOIL.Cases(0).F_Wall
 
                 o.MmaxU = Math.Max(o.MmaxU, F * o.RES(i).Mmax)
                 o.MminU = Math.Min(o.MminU, F * o.RES(i).Mmin)
@@ -2964,7 +2964,7 @@ Module MOD_SlabStripGenerator
                     If DS.Stages(MyN2).UseWallFS Then F_WALL = DS.Stages(MyN).FS_STR_Wall
                     ' When the soil code enables its wall factor, that factor replaces the stage
                     ' factor.
-                    If soilC.S(0).UseWallFS Then F_WALL = soilC.S(0).F_Wall
+                    If soilC.Cases(0).UseWallFS Then F_WALL = soilC.Cases(0).F_Wall
                     If MyCode.IsACI() = False Then
                         Dim C_E As Double = 1.0
                         Dim v_rdx As Double
@@ -3001,7 +3001,7 @@ Module MOD_SlabStripGenerator
                     DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, soilC)
                     Dim F_WALL As Double = 1.0
                     If DS.Stages(MyN2).UseWallFS Then F_WALL = DS.Stages(MyN).FS_STR_Wall
-                    If soilC.S(0).UseWallFS Then F_WALL = soilC.S(0).F_Wall
+                    If soilC.Cases(0).UseWallFS Then F_WALL = soilC.Cases(0).F_Wall
                     If MyCode.IsACI() = False Then
                         Dim C_E As Double = 1.0
                         Dim v_rdx As Double

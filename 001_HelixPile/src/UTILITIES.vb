@@ -114,7 +114,7 @@ Module MOD_AreaLoad
         End Function
         Public Function ReturnDesignPressure(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef POS_DIR As Integer) As Double
             ' Only the first case, S(0), of the code's cases is used to pick the factors.
-            Return CalculateStageLoad(Me.q(MyN), tempUserCode.S(0), POS_DIR)
+            Return CalculateStageLoad(Me.q(MyN), tempUserCode.Cases(0), POS_DIR)
         End Function
         Public Function IsActive(ByRef MyN As Integer) As Boolean
             If Me.Load.Count = 0 Then Return False

@@ -290,15 +290,15 @@ Partial Module ModMain
 
         ElseIf BoringIndex = 1 Then 'there is only one layer overlying actual point Y
             ' Single layer: the thickness from the surface to Y times that layer's gt.
-            TotalWeight = (Column_B - Y) * MySoils(MyB.MyLayers(1).LayerIndx).gt * F
+            TotalWeight = (Column_B - Y) * MySoils(MyB.Layers(1).LayerIndx).gt * F
 
             If ELW < Column_B And Y < ELW Then
-                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.MyLayers(1).LayerIndx).gt - MySoils(MyB.MyLayers(1).LayerIndx).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd) * F)
             End If
 
             If ELW < Y Then
                 ' With ELW below Y, the whole column down to Y counts at gd.
-                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.MyLayers(1).LayerIndx).gt - MySoils(MyB.MyLayers(1).LayerIndx).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd) * F)
             End If
 
             TotalWeight = TotalWeight - u
@@ -327,18 +327,18 @@ Partial Module ModMain
             'total weight for column below Column_B
             If LayerYabove > 1 Then
                 For layer2 = 1 To LayerYabove - 1
-                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.MyLayers(layer2).LayerIndx).gt)
+                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).LayerIndx).gt)
                 Next
 
                 ''then layer containing Y
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.MyLayers(LayerYabove).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).LayerIndx).gt)
             Else
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.MyLayers(LayerYabove).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).LayerIndx).gt)
             End If
 
 
             If Column_B > MyB.EL(1) Then 'ground surface above the top layer
-                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.MyLayers(1).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.Layers(1).LayerIndx).gt)
             End If
 
             'total weight for column above Column_B
@@ -349,11 +349,11 @@ Partial Module ModMain
                 'first layer containing Column_B
                 If Layer1Above > 1 Then
                     For layer2 = 1 To Layer1Above - 1
-                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.MyLayers(layer2).LayerIndx).gt)
+                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).LayerIndx).gt)
                     Next layer2
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.MyLayers(Layer1Above).LayerIndx).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).LayerIndx).gt)
                 Else
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.MyLayers(Layer1Above).LayerIndx).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).LayerIndx).gt)
                 End If
                 TotalWeight = TotalWeight - ColumnWeight
             End If
@@ -380,12 +380,12 @@ Partial Module ModMain
                     cellwidth = Math.Max(cellwidth, 0.0#)
                     ' Taking gt - gd off per unit of cell height leaves submerged soil counted at
                     ' gd instead of gt.
-                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.MyLayers(layer2).LayerIndx).gt - MySoils(MyB.MyLayers(layer2).LayerIndx).gd))
+                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.Layers(layer2).LayerIndx).gt - MySoils(MyB.Layers(layer2).LayerIndx).gd))
                 Next
 
                 'ground surface above the top layer
                 If Column_B > MyB.EL(1) Then
-                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.MyLayers(1).LayerIndx).gt - MySoils(MyB.MyLayers(1).LayerIndx).gd))
+                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd))
                 End If
 
             End If
@@ -488,7 +488,7 @@ Partial Module ModMain
                     ' The Su profile adjustment applies only when Z lies in a boring layer, index
                     ' above 0, and the soil is undrained for the stage's mode.
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -532,7 +532,7 @@ Partial Module ModMain
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -676,39 +676,39 @@ Partial Module ModMain
             If Z < MyB.EL(Layer1) Then ff = Layer1
         Next Layer1
 
-        tempSoil = MySoils(MyB.MyLayers(ff).LayerIndx).Clone(False)
+        tempSoil = MySoils(MyB.Layers(ff).LayerIndx).Clone(False)
 
-        If MySoils(MyB.MyLayers(ff).LayerIndx).SoilType = 1 Then
+        If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
             'means clays are present
             Select Case DS.Stages(MyN).UndrainedAnalysis
                 ' Modes: 0 keeps c and FR. 1 makes every clay φ = 0 with c = Su. 2 does that only
                 ' for clays flagged IsUndrained. 3 uses FRu with Su.
                 Case 0
-                    tempSoil.c = MySoils(MyB.MyLayers(ff).LayerIndx).c
-                    tempSoil.FR = MySoils(MyB.MyLayers(ff).LayerIndx).FR
+                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).c
+                    tempSoil.FR = MySoils(MyB.Layers(ff).LayerIndx).FR
                 Case 1
                     tempSoil.FR = 0.0
-                    tempSoil.c = MySoils(MyB.MyLayers(ff).LayerIndx).Su
+                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
                     UndrainedSoil = True
                 Case 2
-                    If MySoils(MyB.MyLayers(ff).LayerIndx).IsUndrained Then
+                    If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
                         'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                         tempSoil.FR = 0.0
-                        tempSoil.c = MySoils(MyB.MyLayers(ff).LayerIndx).Su
+                        tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
                         UndrainedSoil = True
                     Else
                         ' tempfr & tempc remain as they are
                     End If
                 Case 3
-                    tempSoil.FR = MySoils(MyB.MyLayers(ff).LayerIndx).FRu
-                    tempSoil.c = MySoils(MyB.MyLayers(ff).LayerIndx).Su
+                    tempSoil.FR = MySoils(MyB.Layers(ff).LayerIndx).FRu
+                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
             End Select
 
             ' Su profiles adjust only soils made undrained by modes 1 or 2. Mode 3 values are left
             ' as set.
             If DS.SuProfileTags.Count > 0 Then
                 If UndrainedSoil Then
-                    AdjustForSoilSuProfiles(tempSoil, MyB.MyLayers(ff).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(tempSoil, MyB.Layers(ff).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                 End If
             End If
 
@@ -729,21 +729,21 @@ Partial Module ModMain
                 tempCu = 1.0#
 
                 If Not UseSoilNailMassB Then
-                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Fr
-                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_C
-                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Su
-                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
+                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_Fr
+                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_C
+                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_Su
+                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_PL
                 Else
-                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_FrNailM
-                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_CnailM
-                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_SuNailM
-                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
+                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_FrNailM
+                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_CnailM
+                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_SuNailM
+                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).Cases(DS.Stages(MyN).SoilCode_Case).F_PL
                 End If
             End If
 
             ' The mode here is read from stage 0. tempCu stays 1, leaving c undivided, for mode 3
             ' and for drained clays in mode 2.
-            If MySoils(MyB.MyLayers(ff).LayerIndx).SoilType = 1 Then
+            If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
                 'means clays are present
                 Select Case DS.Stages(0).UndrainedAnalysis
                     Case 0
@@ -751,7 +751,7 @@ Partial Module ModMain
                     Case 1
                         tempCu = F_Su
                     Case 2
-                        If MySoils(MyB.MyLayers(ff).LayerIndx).IsUndrained Then
+                        If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
                             'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                             tempCu = F_Su
                         End If
@@ -786,16 +786,16 @@ Partial Module ModMain
                 tempCu = 1.0#
 
                 If Not UseSoilNailMassB Then
-                    F_Fr = tempUserCode.S(0).F_Fr
-                    F_c = tempUserCode.S(0).F_C
-                    F_Su = tempUserCode.S(0).F_Su
+                    F_Fr = tempUserCode.Cases(0).F_Fr
+                    F_c = tempUserCode.Cases(0).F_C
+                    F_Su = tempUserCode.Cases(0).F_Su
                 Else
-                    F_Fr = tempUserCode.S(0).F_FrNailM
-                    F_c = tempUserCode.S(0).F_CnailM
-                    F_Su = tempUserCode.S(0).F_SuNailM
+                    F_Fr = tempUserCode.Cases(0).F_FrNailM
+                    F_c = tempUserCode.Cases(0).F_CnailM
+                    F_Su = tempUserCode.Cases(0).F_SuNailM
                 End If
 
-                If MySoils(MyB.MyLayers(ff).LayerIndx).SoilType = 1 Then
+                If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
                     'means clays are present
                     Select Case DS.Stages(0).UndrainedAnalysis
                         Case 0
@@ -803,7 +803,7 @@ Partial Module ModMain
                         Case 1
                             tempCu = F_Su
                         Case 2
-                            If MySoils(MyB.MyLayers(ff).LayerIndx).IsUndrained Then
+                            If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
                                 'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                                 tempCu = F_Su
                             End If

@@ -141,9 +141,9 @@ Public Class systematicFEMmodel3D
             DS.Return_TempUserCode(iST1, DS.Return_UserCodeIndex, Tempusercode)
             ' The load factor is the larger of the live and permanent factors. With AASHTO
             ' definitions, it is the larger of their maximum values.
-            Dim FS_A As Double = Math.Max(Tempusercode.S(0).F_LV, Tempusercode.S(0).F_LP)
-            If Tempusercode.HasAASHTOdefs Then
-                FS_A = Math.Max(Tempusercode.S(0).FS_LiveLoad.ValMax, Tempusercode.S(0).FS_DeadLoad.ValMax)
+            Dim FS_A As Double = Math.Max(Tempusercode.Cases(0).F_LV, Tempusercode.Cases(0).F_LP)
+            If Tempusercode.IsActive6 Then
+                FS_A = Math.Max(Tempusercode.Cases(0).FS_LiveLoad.ValMax, Tempusercode.Cases(0).FS_DeadLoad.ValMax)
             End If
             ' Full-loading loads are recalculated for all stages before the point loads read them.
             If F.LoadingMode = enumLoading.FullLoading Then
@@ -206,8 +206,8 @@ Public Class systematicFEMmodel3D
         Next
         ' Only the excess over a factor of 1 is added as a full-area pressure, and only when
         ' downward loading is positive. A weight pressure of 12 with F_LP 1.25 adds 3.
-        If tempUserCode.S(0).F_LP > 1.0 AndAlso POZ_DIRZ = 1 Then
-            Dim Load As Double = F.returnWeightPressure * (tempUserCode.S(0).F_LP - 1.0)
+        If tempUserCode.Cases(0).F_LP > 1.0 AndAlso POZ_DIRZ = 1 Then
+            Dim Load As Double = F.returnWeightPressure * (tempUserCode.Cases(0).F_LP - 1.0)
             pilegroup.slab.addSAreaLoad(iST1, Load, True)
         End If
 

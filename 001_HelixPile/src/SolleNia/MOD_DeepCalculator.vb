@@ -39,7 +39,7 @@ Partial Module MOD_DeepCalculator
             Dim LinearWaveLoadOptimizationMode As Boolean = False
             ' The optimization mode turns on whenever the unfavourable wave factor of the first
             ' soil code entry is anything other than exactly 1.
-            If tempUserCode.S(0).ReturnWaveFactorUnfavorable(False, True) <> 1 Then LinearWaveLoadOptimizationMode = True
+            If tempUserCode.Cases(0).ReturnWaveFactorUnfavorable(False, True) <> 1 Then LinearWaveLoadOptimizationMode = True
 
             For Each PW As PerimeterWall In F.SideWalls
                 i += 1
@@ -223,7 +223,7 @@ Partial Module MOD_DeepCalculator
                             Dim xRESULT As New MyXML_Result
                             Try
 
-                                MOD_FloodLoads.FloodLoadCalculatorASCE7.CalculateFloodPressuresOnWallResults(DS, MyN, R, tempUserCode.S(0), UseStandardFactor, StandardFactor, False, True, xRESULT, Shape, Bs, Lp, dirAlpha, LinearWaveLoadOptimizationMode)
+                                MOD_FloodLoads.FloodLoadCalculatorASCE7.CalculateFloodPressuresOnWallResults(DS, MyN, R, tempUserCode.Cases(0), UseStandardFactor, StandardFactor, False, True, xRESULT, Shape, Bs, Lp, dirAlpha, LinearWaveLoadOptimizationMode)
                             Catch ex As Exception
                                 Dim exx As Exception = ex
                                 i = i
