@@ -334,9 +334,9 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = hc
 
-        SectionConcreteSection.Rv.Ast = Atrans
-        SectionConcreteSection.Rv.Name = nameTrans
-        SectionConcreteSection.Rv.D = Math.Sqrt(4 * Atrans / Math.PI)
+        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.Name = nameTrans
+        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Atrans / Math.PI)
 
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -370,8 +370,8 @@ Friend Class ConcreteCirHoSec
         Along = concretesection.RStop(0).Bar.SteelArea
         Nlong = concretesection.RStop(0).Position2
         nameLong = concretesection.RStop(0).Bar.Name
-        Atrans = concretesection.Rv.Ast
-        nameTrans = concretesection.Rv.Name
+        Atrans = concretesection.ShearRebar.Ast
+        nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
         hcClear = concretesection.RStop(0).Cclear

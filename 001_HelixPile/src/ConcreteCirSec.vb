@@ -552,10 +552,10 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
-        SectionConcreteSection.Rv.Ast = Atrans
-        SectionConcreteSection.Rv.Name = nameTrans
+        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.Name = nameTrans
         ' Tie diameter from tie area, √(4·Atrans/π).
-        SectionConcreteSection.Rv.D = Math.Sqrt((4 * Atrans) / Math.PI)
+        SectionConcreteSection.ShearRebar.D = Math.Sqrt((4 * Atrans) / Math.PI)
         SectionConcreteSection.ShearSpacingVertical = ShearSpace
 
         SectionConcreteSection.ShearSpacingHorizontal = sh
@@ -596,8 +596,8 @@ Friend Class ConcreteCirSec
 
         nameLong = concretesection.RStop(0).Bar.Name
 
-        Atrans = concretesection.Rv.Ast
-        nameTrans = concretesection.Rv.Name
+        Atrans = concretesection.ShearRebar.Ast
+        nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
 

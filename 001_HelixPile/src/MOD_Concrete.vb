@@ -1488,9 +1488,9 @@ EndOfCalc:
         Select Case nC
             Case 0  'ACI 318-08
                 'Based on 318-05 Section: 10.5.1
-                Dim a1 As Double = 3.0 * Sqrt(S.Fc * 1000) * S.A / (S.Fy * 1000)
+                Dim a1 As Double = 3.0 * Sqrt(S.ConcreteStrength * 1000) * S.Area / (S.SteelYieldStrength * 1000)
                 'Alternative approach: if one layer, As >= 1.6Bw*dstrand/fy
-                Dim a2 As Double = 200 * S.A / (1000.0 * S.Fy)
+                Dim a2 As Double = 200 * S.Area / (1000.0 * S.SteelYieldStrength)
 
                 ' Fc = 4, Fy = 60 and A = 144 give a1 = 3*63.25*144/60000, about 0.455, and a2 =
                 ' 200*144/60000 = 0.48, so 0.48 controls. Both use the gross area S.A.
@@ -1508,7 +1508,7 @@ EndOfCalc:
 
         Select Case nC
             Case 0 'ACI 318-08, 10.9.12
-                Concrete_Asmax_Comp = 0.06 * S.A
+                Concrete_Asmax_Comp = 0.06 * S.Area
             Case 1  '318-14
         End Select
     End Function
@@ -1643,7 +1643,7 @@ EndOfCalc:
                 S.Copy(SL_P)
 ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 AAmp = 0.0
-                Art = SL_P.Bf / 12 'deflection   'Ratio to Obtain MOMENT
+                Art = SL_P.FlangeWidth / 12 'deflection   'Ratio to Obtain MOMENT
                 DividedM = M * MyFS
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
@@ -1651,8 +1651,8 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         SL_P.RSbot(0).Bar = R(i)
                         ' Area over width Bf at spacing Smini. A bar of 0.2 at spacing 6 with Bf =
                         ' 12 gives Ast = 0.4 and N = 2.
-                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.Bf / Smini
-                        SL_P.RSbot(0).Position2 = SL_P.Bf / Smini
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ' The result arrays grow by one per candidate. nzcviz restarts at -1 for
                         ' each thickness, so entries beyond it from an earlier pass are never read
@@ -1743,8 +1743,8 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 Next i
                 ' The search is rerun with SL_P at its new thickness.
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < Dmax Then
-                        SL_P.H = SL_P.H + DSslab
+                    If SL_P.Height < Dmax Then
+                        SL_P.Height = SL_P.Height + DSslab
                         GoTo ITERATE
                     End If
                 End If
@@ -1781,8 +1781,8 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RSbot(0).Bar = R(i)
-                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.Bf / Smini
-                        SL_P.RSbot(0).Position2 = SL_P.Bf / Smini
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
@@ -1856,8 +1856,8 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                     End If
                 Next i
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < DmaxUC Then
-                        SL_P.H += RatioUC
+                    If SL_P.Height < DmaxUC Then
+                        SL_P.Height += RatioUC
                         GoTo ITERATE2
                     End If
                 End If
@@ -1962,14 +1962,14 @@ EndOfFunction:
                 S.Copy(SL_P)
 ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 AAmp = 0.0
-                Art = SL_P.Bf / 12 'deflection   'Ratio to Obtain MOMENT
+                Art = SL_P.FlangeWidth / 12 'deflection   'Ratio to Obtain MOMENT
                 DividedM = M * MyFS
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.Bf / Smini
-                        SL_P.RStop(0).Position2 = SL_P.Bf / Smini
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
@@ -2043,8 +2043,8 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                     End If
                 Next i
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < Dmax Then
-                        SL_P.H = SL_P.H + DSslab
+                    If SL_P.Height < Dmax Then
+                        SL_P.Height = SL_P.Height + DSslab
                         GoTo ITERATE
                     End If
                 End If
@@ -2077,8 +2077,8 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.Bf / Smini
-                        SL_P.RStop(0).Position2 = SL_P.Bf / Smini
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
                         ReDim Preserve isOK(nzcviz)
@@ -2142,8 +2142,8 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                     End If
                 Next i
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < DmaxUC Then
-                        SL_P.H += RatioUC
+                    If SL_P.Height < DmaxUC Then
+                        SL_P.Height += RatioUC
                         GoTo ITERATE2
                     End If
                 End If
@@ -2245,11 +2245,11 @@ EndOfFunction:
                 S.Copy(SL_P)
 ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 AAmp = 0.0
-                Art = SL_P.Bf / 12 'deflection   'Ratio to Obtain MOMENT
+                Art = SL_P.FlangeWidth / 12 'deflection   'Ratio to Obtain MOMENT
                 DividedM = M * MyFS
                 ' Circumference of the bar circle. H = 24 and C = 3 give pi*18, about 56.5, and
                 ' Smini = 6 then gives N = 9 bars.
-                asreq = ((SL_P.H - 2 * SL_P.RStop(0).CentreCoord) * PI)
+                asreq = ((SL_P.Height - 2 * SL_P.RStop(0).CentreCoord) * PI)
                 nzcviz = -1
                 'Examine moment for discrete rebar selections
                 For Smini = Smin To Smax Step DS
@@ -2283,10 +2283,10 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     If SL_P.Type <> ConcType.CircCol Then
                                     Else
                                         If PP <> 0 Then
-                                            Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.Fy, SL_P.Rv.Ast, Eprd, MyI)
+                                            Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, MyI)
                                             Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                         Else
-                                            Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.Fy, SL_P.Rv.Ast, Eprd, MyI)
+                                            Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, MyI)
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
@@ -2333,11 +2333,11 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                     End If
                 Next i
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < Dmax Then
-                        SL_P.H = SL_P.H + DSslab
+                    If SL_P.Height < Dmax Then
+                        SL_P.Height = SL_P.Height + DSslab
                         ' The area follows the new diameter because the minimum and maximum steel
                         ' checks read S.A.
-                        SL_P.A = PI * SL_P.H ^ 2 / 4
+                        SL_P.Area = PI * SL_P.Height ^ 2 / 4
                         GoTo ITERATE
                     End If
                 End If
@@ -2367,7 +2367,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 
 ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 DividedM = M * MyFS
-                asreq = (SL_P.H - 2 * SL_P.RStop(0).CentreCoord) * PI
+                asreq = (SL_P.Height - 2 * SL_P.RStop(0).CentreCoord) * PI
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
@@ -2395,10 +2395,10 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                             Else
                                 Try
                                     If PP <> 0 Then
-                                        Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.Fy, SL_P.Rv.Ast, Eprd, TMyI)
+                                        Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, TMyI)
                                         Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                     Else
-                                        Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.Fy, SL_P.Rv.Ast, Eprd, TMyI)
+                                        Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, TMyI)
                                         Pu = 1.0
                                     End If
                                     If PP >= 0 Then
@@ -2438,9 +2438,9 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                     End If
                 Next i
                 If FoundOption = False And IncreaseThickness Then
-                    If SL_P.H < DmaxUC Then
-                        SL_P.H += RatioUC
-                        SL_P.A = PI * SL_P.H ^ 2 / 4
+                    If SL_P.Height < DmaxUC Then
+                        SL_P.Height += RatioUC
+                        SL_P.Area = PI * SL_P.Height ^ 2 / 4
                         GoTo ITERATE_II
                     End If
                 End If
@@ -2500,13 +2500,13 @@ EndOfFunction:
 
         Dim THETAR As Double, XX2(3) As Double, YY2(3) As Double
 
-        XX2(0) = -0.5 * S.H
-        XX2(1) = 0.5 * S.H
+        XX2(0) = -0.5 * S.Height
+        XX2(1) = 0.5 * S.Height
         XX2(2) = XX2(1)
         XX2(3) = XX2(0)
-        YY2(0) = -0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
         YY2(1) = YY2(0)
-        YY2(2) = 0.5 * S.Bf
+        YY2(2) = 0.5 * S.FlangeWidth
         YY2(3) = YY2(2)
 
         If THETA <> 0 Then
@@ -2518,8 +2518,8 @@ EndOfFunction:
         ' Assigning a Double to an Integer rounds to the nearest pixel.
         X(i) = Xo + XX2(i) * SCL
         Y(i) = Yo + YY2(i) * SCL
-        X1 = S.Bf * SCL
-        Y1 = S.H * SCL
+        X1 = S.FlangeWidth * SCL
+        Y1 = S.Height * SCL
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 3
@@ -2534,24 +2534,24 @@ EndOfFunction:
         g.DrawPath(PEN, grp)
 
         'Then reinforcement
-        If S.Sh > 0.0# And S.Rv.Ast > 0.0# Then
+        If S.ShearSpacingHorizontal > 0.0# And S.ShearRebar.Ast > 0.0# Then
             ' Legs are drawn only when Sh exceeds 3 leg diameters, with the pen width equal to the
             ' leg diameter in pixels.
-            If S.Sh > 3.0# * S.Rv.D Then
-                RR = S.Rv.D * SCL
+            If S.ShearSpacingHorizontal > 3.0# * S.ShearRebar.D Then
+                RR = S.ShearRebar.D * SCL
                 If RR > 0 Then
                     PEN.Color = System.Drawing.Color.DarkGray
                     PEN.Width = RR
-                    DISHR = S.Sh
-                    nBarH = 0.5 * S.Bf - 0.5 * DISHR + S.Rv.D / 2
-                    X1 = Xo - SCL * (0.5 * S.H - S.RStop(0).CentreCoord)
-                    x2 = Xo + SCL * (0.5 * S.H - S.RSbot(0).CentreCoord)
-                    While nBarH > -0.5 * S.Bf
+                    DISHR = S.ShearSpacingHorizontal
+                    nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR + S.ShearRebar.D / 2
+                    X1 = Xo - SCL * (0.5 * S.Height - S.RStop(0).CentreCoord)
+                    x2 = Xo + SCL * (0.5 * S.Height - S.RSbot(0).CentreCoord)
+                    While nBarH > -0.5 * S.FlangeWidth
                         Y1 = Yo + SCL * nBarH
-                        XX2(0) = -(0.5 * S.H - S.RStop(0).CentreCoord)
+                        XX2(0) = -(0.5 * S.Height - S.RStop(0).CentreCoord)
                         YY2(0) = nBarH
                         y2 = Yo + nBarH * SCL
-                        XX2(1) = 0.5 * S.H - S.RSbot(0).CentreCoord
+                        XX2(1) = 0.5 * S.Height - S.RSbot(0).CentreCoord
                         YY2(1) = nBarH
                         If THETA <> 0 Then
                             Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
@@ -2572,13 +2572,13 @@ EndOfFunction:
         For i = 0 To S.RStop.GetUpperBound(0)
             ' Bars are spaced Bf/N, with the first half a space in from the edge: Bf = 12 and N =
             ' 4 give offsets 4.5, 1.5, -1.5 and -4.5. A layer with N of 200 or more is not drawn.
-            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# And S.RStop(i).Position2 < 200 Then
-                DISHR = S.Bf / S.RStop(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
-                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).CentreCoord)
-                While nBarH > -0.5 * S.Bf
+            If S.RStop(i).Position2 > 0.0# And S.FlangeWidth > 0.0# And S.RStop(i).Position2 < 200 Then
+                DISHR = S.FlangeWidth / S.RStop(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
+                x2 = Xo - SCL * (0.5 * S.Height - S.RStop(i).CentreCoord)
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
+                    XX2(0) = -(0.5 * S.Height - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
@@ -2593,15 +2593,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# And S.RSbot(i).Position2 < 200 Then
-                DISHR = S.Bf / S.RSbot(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
+            If S.RSbot(i).Position2 > 0.0# And S.FlangeWidth > 0.0# And S.RSbot(i).Position2 < 200 Then
+                DISHR = S.FlangeWidth / S.RSbot(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
 
-                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).CentreCoord)
+                X1 = Xo + SCL * (0.5 * S.Height - S.RSbot(i).CentreCoord)
 
-                While nBarH > -0.5 * S.Bf
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
+                    XX2(0) = 0.5 * S.Height - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2649,13 +2649,13 @@ EndOfFunction:
 
         SHINE = SCL / Lp
 
-        XX2(0) = -0.5 * S.H
-        XX2(1) = 0.5 * S.H
+        XX2(0) = -0.5 * S.Height
+        XX2(1) = 0.5 * S.Height
         XX2(2) = XX2(1)
         XX2(3) = XX2(0)
-        YY2(0) = -0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
         YY2(1) = YY2(0)
-        YY2(2) = 0.5 * S.Bf
+        YY2(2) = 0.5 * S.FlangeWidth
         YY2(3) = YY2(2)
 
         If THETA <> 0 Then
@@ -2666,8 +2666,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCL
         Y(i) = Yo + YY2(i) * SCL
-        X1 = S.Bf * SCL
-        Y1 = S.H * SCL
+        X1 = S.FlangeWidth * SCL
+        Y1 = S.Height * SCL
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 3
@@ -2683,14 +2683,14 @@ EndOfFunction:
 
         'FIRST STEEL BARS
         For i = 0 To S.RStop.GetUpperBound(0)
-            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RStop(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
+            If S.RStop(i).Position2 > 0.0# And S.FlangeWidth > 0.0# Then
+                DISHR = S.FlangeWidth / S.RStop(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
 
-                x2 = Xo - SCL * (0.5 * S.H - S.RStop(i).CentreCoord)
-                While nBarH > -0.5 * S.Bf
+                x2 = Xo - SCL * (0.5 * S.Height - S.RStop(i).CentreCoord)
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
+                    XX2(0) = -(0.5 * S.Height - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
@@ -2705,15 +2705,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RSbot(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
+            If S.RSbot(i).Position2 > 0.0# And S.FlangeWidth > 0.0# Then
+                DISHR = S.FlangeWidth / S.RSbot(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
 
-                X1 = Xo + SCL * (0.5 * S.H - S.RSbot(i).CentreCoord)
+                X1 = Xo + SCL * (0.5 * S.Height - S.RSbot(i).CentreCoord)
 
-                While nBarH > -0.5 * S.Bf
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCL * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
+                    XX2(0) = 0.5 * S.Height - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2760,13 +2760,13 @@ EndOfFunction:
 
         SHINE = SCLX / Lp
 
-        XX2(0) = -0.5 * S.H
-        XX2(1) = 0.5 * S.H
+        XX2(0) = -0.5 * S.Height
+        XX2(1) = 0.5 * S.Height
         XX2(2) = XX2(1)
         XX2(3) = XX2(0)
-        YY2(0) = -0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
         YY2(1) = YY2(0)
-        YY2(2) = 0.5 * S.Bf
+        YY2(2) = 0.5 * S.FlangeWidth
         YY2(3) = YY2(2)
 
         If THETA <> 0 Then
@@ -2777,8 +2777,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCLX
         Y(i) = Yo + YY2(i) * SCLY
-        X1 = S.Bf * SCLX
-        Y1 = S.H * SCLY
+        X1 = S.FlangeWidth * SCLX
+        Y1 = S.Height * SCLY
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 3
@@ -2794,14 +2794,14 @@ EndOfFunction:
 
         'FIRST STEEL BARS
         For i = 0 To S.RStop.GetUpperBound(0)
-            If S.RStop(i).Position2 > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RStop(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
+            If S.RStop(i).Position2 > 0.0# And S.FlangeWidth > 0.0# Then
+                DISHR = S.FlangeWidth / S.RStop(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
 
-                x2 = Xo - SCLX * (0.5 * S.H - S.RStop(i).CentreCoord)
-                While nBarH > -0.5 * S.Bf
+                x2 = Xo - SCLX * (0.5 * S.Height - S.RStop(i).CentreCoord)
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCLY * nBarH
-                    XX2(0) = -(0.5 * S.H - S.RStop(i).CentreCoord)
+                    XX2(0) = -(0.5 * S.Height - S.RStop(i).CentreCoord)
                     YY2(0) = nBarH
                     If THETA <> 0 Then
                         Rotate_Coordinates(XX2(0), YY2(0), 0, 0, THETAR)
@@ -2816,15 +2816,15 @@ EndOfFunction:
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            If S.RSbot(i).Position2 > 0.0# And S.Bf > 0.0# Then
-                DISHR = S.Bf / S.RSbot(i).Position2
-                nBarH = 0.5 * S.Bf - 0.5 * DISHR
+            If S.RSbot(i).Position2 > 0.0# And S.FlangeWidth > 0.0# Then
+                DISHR = S.FlangeWidth / S.RSbot(i).Position2
+                nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR
 
-                X1 = Xo + SCLX * (0.5 * S.H - S.RSbot(i).CentreCoord)
+                X1 = Xo + SCLX * (0.5 * S.Height - S.RSbot(i).CentreCoord)
 
-                While nBarH > -0.5 * S.Bf
+                While nBarH > -0.5 * S.FlangeWidth
                     y2 = Yo + SCLY * nBarH
-                    XX2(0) = 0.5 * S.H - S.RSbot(i).CentreCoord
+                    XX2(0) = 0.5 * S.Height - S.RSbot(i).CentreCoord
                     YY2(0) = nBarH
 
                     If THETA <> 0 Then
@@ -2868,20 +2868,20 @@ EndOfFunction:
         SHINE = SCL / Lp
         Dim THETAR As Double, XX2(7) As Double, YY2(7) As Double
 
-        XX2(0) = -0.5 * S.H
+        XX2(0) = -0.5 * S.Height
         XX2(1) = XX2(0)
-        XX2(2) = XX2(1) + S.Tf
+        XX2(2) = XX2(1) + S.FlangeThickness
         XX2(3) = XX2(2)
-        XX2(4) = 0.5 * S.H
+        XX2(4) = 0.5 * S.Height
         XX2(5) = XX2(4)
         XX2(6) = XX2(3)
         XX2(7) = XX2(3)
-        YY2(0) = -0.5 * S.Bf
-        YY2(1) = 0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
+        YY2(1) = 0.5 * S.FlangeWidth
         YY2(2) = YY2(1)
-        YY2(3) = 0.5 * S.Tw
+        YY2(3) = 0.5 * S.WebThickness
         YY2(4) = YY2(3)
-        YY2(5) = -0.5 * S.Tw
+        YY2(5) = -0.5 * S.WebThickness
         YY2(6) = YY2(5)
         YY2(7) = YY2(0)
 
@@ -2893,8 +2893,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCL
         Y(i) = Yo + YY2(i) * SCL
-        X1 = S.Bf * SCL
-        Y1 = S.H * SCL
+        X1 = S.FlangeWidth * SCL
+        Y1 = S.Height * SCL
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 7
@@ -2911,13 +2911,13 @@ EndOfFunction:
         'Draw REINFORCEMENT
         For i = 0 To S.RStop.GetUpperBound(0)
             '2nd Layer are Tsection_InnerFlange1,3,5,...
-            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).CentreCoord, S.Bf, Xo, Yo,
+            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.Height + S.RStop(i).CentreCoord, S.FlangeWidth, Xo, Yo,
                                            THETA, THETAR, SCL, 0, S.RStop(i).Position2)
         Next
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).CentreCoord, S.Tw, Xo, Yo,
+            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.Height - S.RSbot(i).CentreCoord, S.WebThickness, Xo, Yo,
                                            THETA, THETAR, SCL, 0, S.RSbot(i).Position2)
 
             'even layers Tsection_Web2ndLayer , which can be on 1 layer only
@@ -2928,16 +2928,16 @@ EndOfFunction:
         If S.Tsection_HasInnerFlangeReinf Then
             'Draw first 1st layer inner flange reinf along X+ (left) then along X-(right)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                -0.5 * S.H + S.Tf - S.RStop(0).CentreCoord,
-                                                                (S.Bf - S.Tw) / 2 - S.RStop(0).CentreCoord,
+                                                                -0.5 * S.Height + S.FlangeThickness - S.RStop(0).CentreCoord,
+                                                                (S.FlangeWidth - S.WebThickness) / 2 - S.RStop(0).CentreCoord,
                                                                    Xo, Yo, THETA, THETAR, SCL,
-                                                                   S.Bf / 2 - S.Tw / 2 - S.RStop(0).CentreCoord,
+                                                                   S.FlangeWidth / 2 - S.WebThickness / 2 - S.RStop(0).CentreCoord,
                                                                    S.Tsection_InnerFlange.nBars / 2)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                            -0.5 * S.H + S.Tf - S.RStop(0).CentreCoord,
-                                                            (S.Bf - S.Tw) / 2 - S.RStop(0).CentreCoord,
+                                                            -0.5 * S.Height + S.FlangeThickness - S.RStop(0).CentreCoord,
+                                                            (S.FlangeWidth - S.WebThickness) / 2 - S.RStop(0).CentreCoord,
                                                                Xo, Yo, THETA, THETAR, SCL,
-                                                               -S.Bf / 2 + S.Tw / 2 + S.RStop(0).CentreCoord,
+                                                               -S.FlangeWidth / 2 + S.WebThickness / 2 + S.RStop(0).CentreCoord,
                                                                S.Tsection_InnerFlange.nBars / 2)
         End If
 
@@ -2945,34 +2945,34 @@ EndOfFunction:
         ' by the stirrup, bottom bar and own bar diameters.
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                0.5 * S.H - S.RSbot(0).CentreCoord - S.Rv.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D,
-                                                                S.Tw,
+                                                                0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D,
+                                                                S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
         End If
 
         If S.Tsection_DefineSideBars And S.Tsection_RBspace > 0 Then
             Dim NumBarSets As Integer
-            Dim L As Double = S.H - S.Tf  'Distance to place side bars. In most cases its half of H
-            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
+            Dim L As Double = S.Height - S.FlangeThickness  'Distance to place side bars. In most cases its half of H
+            Dim firstBarY As Double = 0.5 * S.Height - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
 
             If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = 0.5 * S.H - S.RSbot(0).CentreCoord - S.Rv.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D
+                firstBarY = 0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D
 
 
             End If
-            L = S.H - S.Tf
+            L = S.Height - S.FlangeThickness
             L -= firstBarY
 
             ' The number of side-bar sets is the whole number of spacings in L, made positive.
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RSbot(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.FlangeThickness / 2 + S.RSbot(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RSbot(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.FlangeThickness / 2 - S.RSbot(0).CentreCoord, NumBarSets)
 
         End If
     End Sub
@@ -3092,20 +3092,20 @@ EndOfFunction:
         SHINE = SCL / Lp
         Dim THETAR As Double, XX2(7) As Double, YY2(7) As Double
 
-        XX2(0) = -0.5 * S.H
+        XX2(0) = -0.5 * S.Height
         XX2(1) = XX2(0)
-        XX2(2) = 0.5 * S.H - S.Tf
+        XX2(2) = 0.5 * S.Height - S.FlangeThickness
         XX2(3) = XX2(2)
-        XX2(4) = 0.5 * S.H
+        XX2(4) = 0.5 * S.Height
         XX2(5) = XX2(4)
         XX2(6) = XX2(3)
         XX2(7) = XX2(3)
-        YY2(0) = -0.5 * S.Tw
-        YY2(1) = 0.5 * S.Tw
+        YY2(0) = -0.5 * S.WebThickness
+        YY2(1) = 0.5 * S.WebThickness
         YY2(2) = YY2(1)
-        YY2(3) = 0.5 * S.Bf
+        YY2(3) = 0.5 * S.FlangeWidth
         YY2(4) = YY2(3)
-        YY2(5) = -0.5 * S.Bf
+        YY2(5) = -0.5 * S.FlangeWidth
         YY2(6) = YY2(5)
         YY2(7) = YY2(0)
 
@@ -3117,8 +3117,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCL
         Y(i) = Yo + YY2(i) * SCL
-        X1 = S.Bf * SCL
-        Y1 = S.H * SCL
+        X1 = S.FlangeWidth * SCL
+        Y1 = S.Height * SCL
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 7
@@ -3135,13 +3135,13 @@ EndOfFunction:
         'Draw REINFORCEMENT
         For i = 0 To S.RStop.GetUpperBound(0)
             '2nd Layer are Tsection_InnerFlange1,3,5,...
-            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.H + S.RStop(i).CentreCoord, S.Tw, Xo, Yo,
+            DrawHorizontalReinforcementSet(g, S.RStop(i), -0.5 * S.Height + S.RStop(i).CentreCoord, S.WebThickness, Xo, Yo,
                                            THETA, THETAR, SCL, 0, S.RStop(i).Position2)
         Next
 
         'NOW DO FOR SEL BOTTOM REINFORCEMENT
         For i = 0 To S.RSbot.GetUpperBound(0)
-            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.H - S.RSbot(i).CentreCoord, S.Bf, Xo, Yo,
+            DrawHorizontalReinforcementSet(g, S.RSbot(i), 0.5 * S.Height - S.RSbot(i).CentreCoord, S.FlangeWidth, Xo, Yo,
                                            THETA, THETAR, SCL, 0, S.RSbot(i).Position2)
 
             'even layers Tsection_Web2ndLayer , which can be on 1 layer only
@@ -3150,48 +3150,48 @@ EndOfFunction:
         If S.Tsection_HasInnerFlangeReinf Then
             'Draw first 1st layer inner flange reinf along X+ (left) then along X-(right)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                0.5 * S.H - S.Tf + S.RSbot(0).CentreCoord,
-                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).CentreCoord,
+                                                                0.5 * S.Height - S.FlangeThickness + S.RSbot(0).CentreCoord,
+                                                                (S.FlangeWidth - S.WebThickness) / 2 - S.RSbot(0).CentreCoord,
                                                                    Xo, Yo, THETA, THETAR, SCL,
-                                                                   S.Bf / 2 - S.Tw / 2 - S.RSbot(0).CentreCoord,
+                                                                   S.FlangeWidth / 2 - S.WebThickness / 2 - S.RSbot(0).CentreCoord,
                                                                    S.Tsection_InnerFlange.nBars / 2)
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange,
-                                                                0.5 * S.H - S.Tf + S.RStop(0).CentreCoord,
-                                                                (S.Bf - S.Tw) / 2 - S.RSbot(0).CentreCoord,
+                                                                0.5 * S.Height - S.FlangeThickness + S.RStop(0).CentreCoord,
+                                                                (S.FlangeWidth - S.WebThickness) / 2 - S.RSbot(0).CentreCoord,
                                                                Xo, Yo, THETA, THETAR, SCL,
-                                                               -S.Bf / 2 + S.Tw / 2 + S.RSbot(0).CentreCoord,
+                                                               -S.FlangeWidth / 2 + S.WebThickness / 2 + S.RSbot(0).CentreCoord,
                                                                S.Tsection_InnerFlange.nBars / 2)
         End If
 
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                  -0.5 * S.H + S.RStop(0).CentreCoord + S.Rv.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D,
-                                                                S.Tw,
+                                                                  -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D,
+                                                                S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
         End If
 
         If S.Tsection_DefineSideBars And S.Tsection_RBspace > 0 Then
             Dim NumBarSets As Integer
-            Dim L As Double = S.H - S.Tf  'Distance to place side bars. In most cases its half of H
-            Dim firstBarY As Double = 0.5 * S.H - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
+            Dim L As Double = S.Height - S.FlangeThickness  'Distance to place side bars. In most cases its half of H
+            Dim firstBarY As Double = 0.5 * S.Height - S.RSbot(S.RSbot.GetUpperBound(0)).CentreCoord  'first side bar position is distance
 
             If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = -0.5 * S.H + S.RStop(0).CentreCoord + S.Rv.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D
+                firstBarY = -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D
 
 
             End If
-            L = S.H - S.Tf
+            L = S.Height - S.FlangeThickness
             L -= firstBarY
 
             NumBarSets = Math.Abs(Int(L / S.Tsection_RBspace))
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.Tf / 2 + S.RStop(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, -S.FlangeThickness / 2 + S.RStop(0).CentreCoord, NumBarSets)
 
-            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.Tf / 2 - S.RStop(0).CentreCoord, NumBarSets)
+            DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, firstBarY, L, Xo, Yo, THETA, THETAR, SCL, S.FlangeThickness / 2 - S.RStop(0).CentreCoord, NumBarSets)
 
         End If
     End Sub
@@ -3220,13 +3220,13 @@ EndOfFunction:
 
         Dim THETAR As Double, XX2(3) As Double, YY2(3) As Double
 
-        XX2(0) = -0.5 * S.H
-        XX2(1) = 0.5 * S.H
+        XX2(0) = -0.5 * S.Height
+        XX2(1) = 0.5 * S.Height
         XX2(2) = XX2(1)
         XX2(3) = XX2(0)
-        YY2(0) = -0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
         YY2(1) = YY2(0)
-        YY2(2) = 0.5 * S.Bf
+        YY2(2) = 0.5 * S.FlangeWidth
         YY2(3) = YY2(2)
 
         If THETA <> 0 Then
@@ -3237,8 +3237,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCL
         Y(i) = Yo + YY2(i) * SCL
-        X1 = S.Bf * SCL
-        Y1 = S.H * SCL
+        X1 = S.FlangeWidth * SCL
+        Y1 = S.Height * SCL
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 3
@@ -3274,13 +3274,13 @@ EndOfFunction:
 
         Dim THETAR As Double, XX2(3) As Double, YY2(3) As Double
 
-        XX2(0) = -0.5 * S.H
-        XX2(1) = 0.5 * S.H
+        XX2(0) = -0.5 * S.Height
+        XX2(1) = 0.5 * S.Height
         XX2(2) = XX2(1)
         XX2(3) = XX2(0)
-        YY2(0) = -0.5 * S.Bf
+        YY2(0) = -0.5 * S.FlangeWidth
         YY2(1) = YY2(0)
-        YY2(2) = 0.5 * S.Bf
+        YY2(2) = 0.5 * S.FlangeWidth
         YY2(3) = YY2(2)
 
         If THETA <> 0 Then
@@ -3291,8 +3291,8 @@ EndOfFunction:
         i = 0
         X(i) = Xo + XX2(i) * SCLX
         Y(i) = Yo + YY2(i) * SCLY
-        X1 = S.Bf * SCLX
-        Y1 = S.H * SCLY
+        X1 = S.FlangeWidth * SCLX
+        Y1 = S.Height * SCLY
         Xoo = X(i)
         Yoo = Y(i)
         For i = 1 To 3
@@ -3646,7 +3646,7 @@ EndOfFunction:
             ST.ModifyUnits(UC, False)
             EyREB *= UC.E
             Paxial *= UC.F
-            FspyConv = ST.Fy
+            FspyConv = ST.SteelYieldStrength
         End If
         Call ResetProjectInfo(MM, 1)
         If Paxial > PMAX Then
@@ -3874,7 +3874,7 @@ firstExit:
 
         SL.Copy(SL1)
         ' Two legs of the transverse bar count toward Av.
-        Av = SL.Rv.Ast * 2 '9Jul14 Av for shear. RT is used for torsion.
+        Av = SL.ShearRebar.Ast * 2 '9Jul14 Av for shear. RT is used for torsion.
         If MyU >= 2 Then
             UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
             SL1.ModifyUnits(UC, False)
@@ -4127,7 +4127,7 @@ exhand:
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
-            Av = SL.Rv.Ast * SL.FlangeWidth / SL.ShearSpacingHorizontal
+            Av = SL.ShearRebar.Ast * SL.FlangeWidth / SL.ShearSpacingHorizontal
         Catch ex As Exception
             Av = 0.0#
         End Try

@@ -247,7 +247,7 @@ Partial Module MOD_DesignSection
                 Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).Dp)
                 If MySP.ShaftIsGrouted Then Dpile = Math.Max(Dpile, MySP.ShaftGroutDiameter)
                 If ModMain.HelicalAnchors(MySP.Index).HasExternalPipe Then Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).ExternalPipe.Dp)
-                If ModMain.HelicalAnchors(MySP.Index).HasExternalRC Then Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).RC.H)
+                If ModMain.HelicalAnchors(MySP.Index).HasExternalRC Then Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).RC.Height)
             Else
                 Dpile = 0
                 For i = 1 To MySP.Li.Count

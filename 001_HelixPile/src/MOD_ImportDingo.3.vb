@@ -170,7 +170,7 @@ Partial Module MOD_ImportDingo
                             cs.Height = p.Dimension * 100
                             cs.Type = secType
                             cs.ShearSpacingVertical = 15
-                            cs.Rv = MOD_Concrete.Rebars(2)
+                            cs.ShearRebar = MOD_Concrete.Rebars(2)
                             ' Any positive wall thickness turns the section into hollow type 7,
                             ' whatever shape was set. For example, H = 60 and a 0.1 m wall give
                             ' Dinside = 40.

@@ -138,7 +138,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.ShearSpacingVertical = 20 ' 20 cm spacing
-            myConc.Rv = MOD_Concrete.Rebars(2) ' Spiral bars
+            myConc.ShearRebar = MOD_Concrete.Rebars(2) ' Spiral bars
 
             ' The material is set before the rebar data is read. This call may advance iConc.
             myConc.ConcMatIndex = SetFHWAPolyconcreteMarerialFixed(foundation, iConc)
@@ -333,7 +333,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.ShearSpacingVertical = 15 ' 15 cm spacing
-            myConc.Rv = MOD_Concrete.Rebars(2) ' Spiral bars
+            myConc.ShearRebar = MOD_Concrete.Rebars(2) ' Spiral bars
 
             myConc.ConcMatIndex = SetFHWAConcreteMaterialFixed(foundation, iConc)
 

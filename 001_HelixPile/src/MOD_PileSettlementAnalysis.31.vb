@@ -537,7 +537,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim Ad As Double = CS.SteelSection_ExternalConcreteArea()
                         Ac = CS.SteelSection_InternalConcreteArea()
                         Atot = Ad + Ac
-                        C.ReturnDesignFyFc(CS.Fc, Fcd, CS.Fy, Fyd, False, 6, False)
+                        C.ReturnDesignFyFc(CS.ConcreteStrength, Fcd, CS.SteelYieldStrength, Fyd, False, 6, False)
                         Pst += (Atot * Fcd) * MyI.ConvFY
                     End If
                 End If

@@ -1214,7 +1214,7 @@ L0:
         End Select
 
         If DoRedesignShear = True Then
-            Dim Vl As Double = bi.Diaphragm(0).Rv.SteelArea 'Cm2 Or IN2
+            Dim Vl As Double = bi.Diaphragm(0).ShearRebar.SteelArea 'Cm2 Or IN2
             Dim Vtotal As Double = wL.RES.bl
             Select Case bi.WallType
 
@@ -1319,7 +1319,7 @@ L0:
                 Dim mindesign As Integer = OptionIndex(Select_Frm.MyVAL)
                 If mindesign >= 0 Then
                     AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).ShearSpacingVertical = OptBarDT(mindesign)
-                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).Rv = OptRebars(mindesign)
+                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).ShearRebar = OptRebars(mindesign)
                     RedesignMessage &= Vn & "Wall with index """ & CurrentSection.MyWallIndex(StageIndex) & """ and Name =  """ & AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Name & """  Had been optimized: "
                     RedesignMessage &= Vn & Math.Round(OptBarDT(mindesign), 2) & AllProjectInfo.GeneralInfo.Finish & Npa(105) & OptRebars(mindesign).Name & Npa(106)
                 End If

@@ -123,9 +123,9 @@ Partial Module ShearDesign
 
             Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(2), ReportSecondary, new_oa_load_Platform, PPN, e_femOut_el, NEd(2), True, Return_Ned(Span_i, 2), Return_VED(Span_i, 2), Return_VE1(Span_i, 2), Span_i.Type, Return_MedZ(Span_i, 2))
 
-            Span_i.ConcreteSections(0).Shear_Spacing = Int(Span_i.ConcreteSections(0).Sv)
+            Span_i.ConcreteSections(0).Shear_Spacing = Int(Span_i.ConcreteSections(0).ShearSpacingVertical)
             Span_i.ConcreteSections(0).Shear_Spacing_Critical = Int(Span_i.ConcreteSections(0).Sv_crit)
-            Span_i.ConcreteSections(2).Shear_Spacing = Int(Span_i.ConcreteSections(2).Sv)
+            Span_i.ConcreteSections(2).Shear_Spacing = Int(Span_i.ConcreteSections(2).ShearSpacingVertical)
             Span_i.ConcreteSections(2).Shear_Spacing_Critical = Int(Span_i.ConcreteSections(2).Sv_crit)
 
             'Split Shear Reinf Force in Left, Right Part
@@ -139,7 +139,7 @@ Partial Module ShearDesign
 
                 Calculate_Shear_Reinforcement_for_Beam_Section(Span_i.ConcreteSections(1), ReportCritical, new_oa_load_Platform, PPN, e_femOut_el, NEd(1), False, NEdC, VEc, 0, Span_i.Type, Return_MedZ(Span_i, 1))
 
-                Span_i.ConcreteSections(1).Shear_Spacing = Int(Span_i.ConcreteSections(1).Sv)
+                Span_i.ConcreteSections(1).Shear_Spacing = Int(Span_i.ConcreteSections(1).ShearSpacingVertical)
             Else
                 Span_i.ConcreteSections(1).Shear_Spacing = Math.Min(Span_i.ConcreteSections(0).Shear_Spacing, Span_i.ConcreteSections(2).Shear_Spacing)
                 NEd(1) = True

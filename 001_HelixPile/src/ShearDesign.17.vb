@@ -49,9 +49,9 @@ Partial Module ShearDesign
 
             Select Case element.ConcreteSections(BinaryResources.GetInt(1)).Type
                 Case 0
-                    builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2888)) & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).Bf) & "" & info.Panel & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).H) & "" & info.Panel & "")
+                    builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2888)) & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).FlangeWidth) & "" & info.Panel & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).Height) & "" & info.Panel & "")
                 Case BinaryResources.GetInt(15)
-                    builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2889)) & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).H) & "" & info.Panel & "")
+                    builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2889)) & "" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).Height) & "" & info.Panel & "")
             End Select
 
             builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2890)) & "")
@@ -59,15 +59,15 @@ Partial Module ShearDesign
             builder.Formulas.Add("" & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2892)) & "" & CStr(element.TopLoads(BinaryResources.GetInt(1)).Myy) & "" & info.Packaging & "" & CStr(element.TopLoads(BinaryResources.GetInt(1)).Mxx) & "" & info.Packaging & "" & CStr(element.TopLoads(BinaryResources.GetInt(1)).c) & "" & info.Material & "" & CStr(element.TopLoads(BinaryResources.GetInt(1)).odj) & "" & info.Material & "" & CStr(element.TopLoads(BinaryResources.GetInt(1)).N) & "" & info.Material & "")
 
             If code.IsEC2() Then
-                builder.Formulas.Add("" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).Fc) & "")
+                builder.Formulas.Add("" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).ConcreteStrength) & "")
                 Return_Fcd_with_string(element, BinaryResources.GetInt(1), code.gConc, code.TensionStrength, kt, builder)
-                builder.Formulas.Add("" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).Fy) & "")
+                builder.Formulas.Add("" & CStr(element.ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength) & "")
                 Return_Fyd_with_string(code, element, BinaryResources.GetInt(1), code.gSteel, builder, info)
             End If
 
             If code.IsACI() Then
-                builder.Add_SimpleEqual("", "", CStr(Math.Round(element.ConcreteSections(BinaryResources.GetInt(1)).Fc, info.Style)), info.Solvent)
-                builder.Add_SimpleEqual("", "", CStr(Math.Round(element.ConcreteSections(BinaryResources.GetInt(1)).Fy, info.Style)), info.Solvent)
+                builder.Add_SimpleEqual("", "", CStr(Math.Round(element.ConcreteSections(BinaryResources.GetInt(1)).ConcreteStrength, info.Style)), info.Solvent)
+                builder.Add_SimpleEqual("", "", CStr(Math.Round(element.ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength, info.Style)), info.Solvent)
             End If
 
             builder.Formulas.Add("")

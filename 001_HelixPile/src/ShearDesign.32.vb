@@ -25,7 +25,7 @@ Partial Module ShearDesign
                 f_zat = Int(Sw)
                 StahovatELCN.Formulas.Add(TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2859)) & TextDecoder.Decode("", 57466) & Math.Round(Sw, 3) & TextDecoder.Decode("", 59768))
 
-                strese = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2860)) & Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 59965) & f_zat & TextDecoder.Decode("", 61357)
+                strese = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2860)) & Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 59965) & f_zat & TextDecoder.Decode("", 61357)
                 StahovatELCN.Formulas.Add(strese)
             End If
 
@@ -33,25 +33,25 @@ Partial Module ShearDesign
 
                 Call Minimum_shear_reinf_String_and_value_Beams_EC8(Rv, m, Sw_max, Sw_prev, fi_w, Rebar_dist, QCA, BeamSW)
                 Rv.ConcreteSections(m).Sv_crit = Math.Min(f_zat, Sw_prev)
-                Rv.ConcreteSections(m).Sv = Math.Min(f_zat, Sw_max)
+                Rv.ConcreteSections(m).ShearSpacingVertical = Math.Min(f_zat, Sw_max)
                 If IsActive = True Then
-                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2945)) & Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv_crit * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
+                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2945)) & Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv_crit * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
                     StahovatELCN.Formulas.Add(text)
-                    text = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2946)) & Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
+                    text = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2946)) & Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).ShearSpacingVertical * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
                     StahovatELCN.Formulas.Add(text)
                 End If
 
 
             Else
                 Dim prut_Sv_min As Double
-                prut_Sv_min = Math.Min(Rv.ConcreteSections(0).Sv, Rv.ConcreteSections(2).Sv)
-                Rv.ConcreteSections(m).Sv = Math.Min(f_zat, prut_Sv_min)
+                prut_Sv_min = Math.Min(Rv.ConcreteSections(0).ShearSpacingVertical, Rv.ConcreteSections(2).ShearSpacingVertical)
+                Rv.ConcreteSections(m).ShearSpacingVertical = Math.Min(f_zat, prut_Sv_min)
 
             End If
 
             If m <> BinaryResources.GetDouble(9) Then
                 If IsActive = True Then
-                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2867)) & Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv_crit * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
+                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2867)) & Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv_crit * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
                     StahovatELCN.Formulas.Add(text)
                 End If
                 pw = Return_pw(Rv.ConcreteSections(m), fi_w, Rv.ConcreteSections(m).Sv_crit, Hclear, Rebar_dist, QCA, BeamSW, StahovatELCN)
@@ -60,10 +60,10 @@ Partial Module ShearDesign
                 End If
             Else
                 If IsActive = True Then
-                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2867)) & Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).Sv * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
+                    Dim text As String = TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2867)) & Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 59965) & Rv.ConcreteSections(m).ShearSpacingVertical * BinaryResources.GetDouble(85) & TextDecoder.Decode("", 62296)
                     StahovatELCN.Formulas.Add(text)
                 End If
-                pw = Return_pw(Rv.ConcreteSections(m), fi_w, Rv.ConcreteSections(m).Sv, Hclear, Rebar_dist, QCA, BeamSW, StahovatELCN)
+                pw = Return_pw(Rv.ConcreteSections(m), fi_w, Rv.ConcreteSections(m).ShearSpacingVertical, Hclear, Rebar_dist, QCA, BeamSW, StahovatELCN)
                 If IsActive = True Then
                     StahovatELCN.Formulas.Add(TextDecoder.Decode("", 57857) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2947)) & Math.Round(pw, 4) & TextDecoder.Decode("", 61357))
                 End If
@@ -79,9 +79,9 @@ Partial Module ShearDesign
             Dim Sw_max_text, Sw_text As String
 
             d = Return_D(Rv, m) ' mm
-            h = Rv.ConcreteSections(m).H
+            h = Rv.ConcreteSections(m).Height
             db2 = Rv.ConcreteSections(m).RSbot(0).Bar.D
-            bs = Rv.ConcreteSections(m).Rv.D
+            bs = Rv.ConcreteSections(m).ShearRebar.D
 
             ' minimalni prurez stremena:
             Sw_max = BinaryResources.GetDouble(234) * d
@@ -105,8 +105,8 @@ Partial Module ShearDesign
             Sw_max = Int(Sw_max)
             Sw_prev = Int(Sw_prev)
 
-            Sw_text = Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 62297) & Sw_max * BinaryResources.GetDouble(85)
-            Sw_max_text = Rv.ConcreteSections(m).Rv.Name & TextDecoder.Decode("", 62297) & Sw_prev * BinaryResources.GetDouble(85)
+            Sw_text = Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 62297) & Sw_max * BinaryResources.GetDouble(85)
+            Sw_max_text = Rv.ConcreteSections(m).ShearRebar.Name & TextDecoder.Decode("", 62297) & Sw_prev * BinaryResources.GetDouble(85)
             QCA = QCA & TextDecoder.Decode("", 59830) & Sw_max_text & TextDecoder.Decode("", 58949)
             QCA = QCA & TextDecoder.Decode("", 58725) & Sw_text & TextDecoder.Decode("", 58949)
         End Sub
@@ -180,7 +180,7 @@ Partial Module ShearDesign
                         If SectionModule.ConcreteGrades(Rc.Node_index2).odo(z).a = Rv(k).Grade Then
                             l = l + 1
                             ReDim Preserve Hy(l)
-                            Hy(l) = Rv(k).ConcreteSections(0).H
+                            Hy(l) = Rv(k).ConcreteSections(0).Height
                         End If
                     Next
                 Next

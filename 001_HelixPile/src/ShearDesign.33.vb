@@ -31,9 +31,9 @@ Partial Module ShearDesign
 
             d_col = Return_Asw(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)), txt, Utot, r)
 
-            tS_fl = Return_Fcd(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Fc, Mater.gConc, Mater.TensionStrength, Mater.ShearLimit)
-            Fyd_steel = Return_Fyd(Mater, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Fy, Mater.gSteel, Utot)
-            tS_w = Return_Fyd(Mater, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Fy, Mater.gSteel, Utot)
+            tS_fl = Return_Fcd(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ConcreteStrength, Mater.gConc, Mater.TensionStrength, Mater.ShearLimit)
+            Fyd_steel = Return_Fyd(Mater, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength, Mater.gSteel, Utot)
+            tS_w = Return_Fyd(Mater, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength, Mater.gSteel, Utot)
 
             'Clear distance between two RC columns
             Hclear = Return_Hclear(Lines(n1), n_b_sorted, u)
@@ -46,15 +46,15 @@ Partial Module ShearDesign
             Lines(n1).Lcrit_End = Lines(n1).Lcrit_Start
 
             If Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Type = BinaryResources.GetInt(IndexFifteen) Then
-                Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).H / BinaryResources.GetDouble(DepthDivisor)
+                Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Height / BinaryResources.GetDouble(DepthDivisor)
                 tNode_start = Column_small_side
             Else
                 If Math.Round(Lines(n1).Rotation, BinaryResources.GetInt(IndexFifteen)) = BinaryResources.GetDouble(8) Then
-                    Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Tw
-                    tNode_start = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).H
+                    Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).WebThickness
+                    tNode_start = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Height
                 Else
-                    Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).H
-                    tNode_start = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Tw
+                    Column_small_side = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Height
+                    tNode_start = Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).WebThickness
                 End If
             End If
 
@@ -95,9 +95,9 @@ Partial Module ShearDesign
 
             s_L = Return_mf_EC8(td)
             e_L = Return_vd_col_EC8(Lines(n1), tNode_start, Column_small_side, tS_fl, u)
-            e_syd = Return_esyd_EC8(Fyd_steel, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).E)
-            Lw = Return_Section_Length_in_stirrups(Lines(n1), tNode_start, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
-            sq = Return_Section_Length_in_stirrups(Lines(n1), Column_small_side, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSleft(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
+            e_syd = Return_esyd_EC8(Fyd_steel, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ElasticModulus)
+            Lw = Return_Section_Length_in_stirrups(Lines(n1), tNode_start, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
+            sq = Return_Section_Length_in_stirrups(Lines(n1), Column_small_side, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSleft(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
             a_w_req = Return_a_w_required_EC8(s_L, e_L, e_syd, Column_small_side, sq)
             Dim y As Double = Return_L_wd(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs, sq, Lw)
             Atemp2 = Return_temp_A2_parameter_Shear_EC8(Lines(n1), y, d_col, Fyd_steel, sq, Lw, tS_fl)
@@ -124,9 +124,9 @@ Partial Module ShearDesign
 
             Calc_Smax_Column_EC8(Lines(n1), Sc, Smax, sq, Lw, u)
 
-            txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2945)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.Name & TextDecoder.Decode("", 62562) & Smax * BinaryResources.GetDouble(85) & " mm"
+            txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2945)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Name & TextDecoder.Decode("", 62562) & Smax * BinaryResources.GetDouble(85) & " mm"
             r.Formulas.Add(txt1)
-            txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2946)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.Name & TextDecoder.Decode("", 62562) & Sc * BinaryResources.GetDouble(85) & " mm"
+            txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2946)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Name & TextDecoder.Decode("", 62562) & Sc * BinaryResources.GetDouble(85) & " mm"
             r.Formulas.Add(txt1)
             Vmax = Math.Max(Math.Abs(babi), Math.Abs(bm))
             Calc_Req_shear_reinf_col_from_loads_EC8(Lines(n1), BinaryResources.GetDouble(8), pw_req, Vmax, Sh_req, tNode_start, Column_small_side, Mater, d_col, Utot, tS_w, txt, r)
@@ -135,12 +135,12 @@ Partial Module ShearDesign
             x1 = Math.Min(x1, Sc)
             x2 = Math.Min(Sv, Sh_req)
             x2 = Math.Min(x2, Smax)
-            Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Sh = x1
+            Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).ShearSpacingHorizontal = x1
             Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Sh_crit = x2
-            Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh = x1
+            Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearSpacingHorizontal = x1
             Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh_crit = x2
             If IsActive Then
-                txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2865)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.Name & TextDecoder.Decode("", 62562) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh_crit & " mm"
+                txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2865)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Name & TextDecoder.Decode("", 62562) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh_crit & " mm"
                 r.Formulas.Add(txt1)
             End If
 
@@ -150,22 +150,22 @@ Partial Module ShearDesign
             End If
 
             If IsActive Then
-                txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2866)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Rv.Name & TextDecoder.Decode("", 62562) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh * BinaryResources.GetDouble(85) & " mm"
+                txt1 = TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2866)) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Name & TextDecoder.Decode("", 62562) & Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearSpacingHorizontal * BinaryResources.GetDouble(85) & " mm"
                 r.Formulas.Add(txt1)
             End If
 
-            Sd_col = Return_pw(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)), d_col, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh, Column_small_side, q_RD_Start, txt, Utot, r)
+            Sd_col = Return_pw(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)), d_col, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearSpacingHorizontal, Column_small_side, q_RD_Start, txt, Utot, r)
             If IsActive Then
                 r.Formulas.Add(TextDecoder.Decode("", 60167) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2947)) & Math.Round(Sd_col * BinaryResources.GetDouble(88), BinaryResources.GetInt(3)) & " cm2/m")
             End If
 
-            Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Shear_Spacing = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Sh)
+            Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Shear_Spacing = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).ShearSpacingHorizontal)
             Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Shear_Spacing_Critical = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Sh_crit)
-            Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Shear_Spacing = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh)
+            Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Shear_Spacing = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearSpacingHorizontal)
             Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Shear_Spacing_Critical = Int(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).Sh_crit)
 
             'define spacing value for columns
-            Lines(n1).SpacingValue = Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).Sh
+            Lines(n1).SpacingValue = Lines(n1).ConcreteSections(BinaryResources.GetInt(0)).ShearSpacingHorizontal
             'define starting and end transverse reinforcements
             Define_Reinf_Drawing_Lengths_for_Column(Lines(n1), n_b_sorted, u)
 
@@ -189,7 +189,7 @@ Partial Module ShearDesign
                 If l.Node_index2 = Lines(i).Node_index1 Or l.Node_index2 = Lines(i).Node_index2 Then
                     n = n + BinaryResources.GetInt(0)
                     ReDim Preserve H_list(n)
-                    H_list(n) = Lines(i).ConcreteSections(BinaryResources.GetInt(1)).H
+                    H_list(n) = Lines(i).ConcreteSections(BinaryResources.GetInt(1)).Height
                 End If
             Next
             If n >= BinaryResources.GetInt(1) Then
@@ -247,7 +247,7 @@ Partial Module ShearDesign
             If IsActive Then
                 Shnow = Int(tSimax)
                 r.Formulas.Add("            " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2859)) & TextDecoder.Decode("", 63562) & Math.Round(tSimax, BinaryResources.GetInt(2)) & " <= ")
-                msg = "            " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2860)) & l.ConcreteSections(node_start).Rv.Name & "  o " & Shnow & " mm "
+                msg = "            " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2860)) & l.ConcreteSections(node_start).ShearRebar.Name & "  o " & Shnow & " mm "
                 r.Formulas.Add(msg)
             End If
 
@@ -327,12 +327,12 @@ Partial Module ShearDesign
 
             Select Case BarCount
                 Case 0 To BinaryResources.GetInt(0)
-                    q = Math.Max(l.ConcreteSections(BinaryResources.GetInt(1)).H * u.Span, l.ConcreteSections(BinaryResources.GetInt(1)).Tw * u.Span)
+                    q = Math.Max(l.ConcreteSections(BinaryResources.GetInt(1)).Height * u.Span, l.ConcreteSections(BinaryResources.GetInt(1)).WebThickness * u.Span)
                     q = Math.Max(q, tS_fl)
                     q = Math.Max(q, Hclear / BinaryResources.GetDouble(60))
                 Case BinaryResources.GetInt(3)
 
-                    q = Math.Max(BinaryResources.GetDouble(83) * l.ConcreteSections(BinaryResources.GetInt(1)).H * u.Span, BinaryResources.GetDouble(83) * l.ConcreteSections(BinaryResources.GetInt(1)).Tw * u.Span)
+                    q = Math.Max(BinaryResources.GetDouble(83) * l.ConcreteSections(BinaryResources.GetInt(1)).Height * u.Span, BinaryResources.GetDouble(83) * l.ConcreteSections(BinaryResources.GetInt(1)).WebThickness * u.Span)
                     q = Math.Max(q, s_L)
                     q = Math.Max(q, Hclear / BinaryResources.GetDouble(60))
 

@@ -435,7 +435,7 @@ Class SteelVarSec
         SectionConcreteSection.Type = 9
         SectionConcreteSection.ConcMatIndex = ConcreteId
         ' H carries the grout diameter D.
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
         SectionConcreteSection.HasSteelBeams = True
         SectionConcreteSection.SteelSecHasConc = HasConcrete
         SectionConcreteSection.SteelBMS.Clear()
@@ -445,7 +445,7 @@ Class SteelVarSec
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As SectionModule.ConcreteSection)
         Name = concretesection.Name
-        D = concretesection.H
+        D = concretesection.Height
         HasConcrete = concretesection.SteelSecHasConc
         ConcreteId = concretesection.ConcMatIndex
         ' Only the first steel beam of the concrete section is taken over.

@@ -134,7 +134,7 @@ Partial Module SummaryTableBuilder
                 'Shear slabs
                 'Adjust the diaphragm reinforcement depending on the type of diaphragm
                 MyChoice = DialogResult.No
-                If myWall.Diaphragm(0).Rv.SteelArea = 0 Then
+                If myWall.Diaphragm(0).ShearRebar.SteelArea = 0 Then
                     msg = "Error: Diaphragm (Single slab)" & myWall.Name & " has no shear slab reinforcement."
                     msg &= ControlChars.NewLine & "Only basic strand reinforcement has been used in its place: " & ShearReinforcementRebar.Name & " at a spacing of " & ShearReinforcementSize & ControlChars.NewLine & "Please note that " & programName & " uses the materials menu default setting for basic reinforcements: " & Unitsystem.Finish & ControlChars.NewLine & ControlChars.NewLine & "Do you want to automatically adjust the shear slab using the basic strand option"
                     If show_warning_message Then
@@ -147,7 +147,7 @@ Partial Module SummaryTableBuilder
                         MyChoice = Windows.Forms.DialogResult.Yes
                     End If
                     If MyChoice = Windows.Forms.DialogResult.Yes Then
-                        myWall.Diaphragm(0).Rv = ShearReinforcementRebar
+                        myWall.Diaphragm(0).ShearRebar = ShearReinforcementRebar
                         myWall.Diaphragm(0).ShearSpacingVertical = ShearReinforcementSize
                     End If
                 End If
@@ -178,7 +178,7 @@ Partial Module SummaryTableBuilder
                     'Shear slabs
                     'Adjust the diaphragm reinforcement depending on the type of diaphragm
                     MyChoice = DialogResult.No
-                    If myWall.Diaphragm(i).Rv.SteelArea = 0 Then
+                    If myWall.Diaphragm(i).ShearRebar.SteelArea = 0 Then
                         msg = "Error: Diaphragm " & myWall.Name & " has no shear slab " & i.ToString & " reinforcement."
                         msg &= ControlChars.NewLine & "Only basic strand reinforcement has been used in its place: " & ShearReinforcementRebar.Name & " at a spacing of " & ShearReinforcementSize & ControlChars.NewLine & "Please note that " & programName & " uses the materials menu default setting for basic reinforcements: " & Unitsystem.Finish & ControlChars.NewLine & ControlChars.NewLine & "Do you want to automatically adjust the shear slab using the basic strand option"
                         If show_warning_message Then
@@ -191,7 +191,7 @@ Partial Module SummaryTableBuilder
                             MyChoice = Windows.Forms.DialogResult.Yes
                         End If
                         If MyChoice = Windows.Forms.DialogResult.Yes Then
-                            myWall.Diaphragm(i).Rv = ShearReinforcementRebar
+                            myWall.Diaphragm(i).ShearRebar = ShearReinforcementRebar
                             myWall.Diaphragm(i).ShearSpacingVertical = ShearReinforcementSize
                         End If
                     End If
