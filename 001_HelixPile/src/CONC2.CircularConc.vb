@@ -472,7 +472,7 @@ Friend Class ConcreteOctaSec
             Next
         End If
 
-        Me.PRS.Copy(Me.SectionConcreteSection.PRS)
+        Me.PRS.Copy(Me.SectionConcreteSection.Prestress)
 
     End Sub
 
@@ -514,7 +514,7 @@ Friend Class ConcreteOctaSec
             Next
         End If
 
-        concretesection.PRS.Copy(Me.PRS)
+        concretesection.Prestress.Copy(Me.PRS)
 
 
     End Sub

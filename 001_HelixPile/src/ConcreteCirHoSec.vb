@@ -355,7 +355,7 @@ Friend Class ConcreteCirHoSec
         End If
         ' Passes this section's prestress to the concrete section through Copy;
         ' ParametrizationFromConcreteSection calls it the other way round.
-        PRS.Copy(SectionConcreteSection.PRS)
+        PRS.Copy(SectionConcreteSection.Prestress)
 
     End Sub
     ''' <summary>
@@ -394,7 +394,7 @@ Friend Class ConcreteCirHoSec
                 Next
             End If
         End If
-        concretesection.PRS.Copy(PRS)
+        concretesection.Prestress.Copy(PRS)
     End Sub
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
         DetailedSection = New SectionAnalysis.SectionState

@@ -578,7 +578,7 @@ Friend Class ConcreteCirSec
                 SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
             Next
         End If
-        PRS.Copy(SectionConcreteSection.PRS)
+        PRS.Copy(SectionConcreteSection.Prestress)
 
     End Sub
 
@@ -643,7 +643,7 @@ Friend Class ConcreteCirSec
                 Next
             End If
         End If
-        concretesection.PRS.Copy(PRS)
+        concretesection.Prestress.Copy(PRS)
     End Sub
     ''' <summary>
     ''' Transverse steel is always reset to Rebars(0). With Nlong = 1, the bar becomes one

@@ -570,7 +570,7 @@ Friend Class ConcreteRecSec
             Next
 
         End If
-        Me.PRS.Copy(Me.SectionConcreteSection.PRS)
+        Me.PRS.Copy(Me.SectionConcreteSection.Prestress)
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
 
@@ -629,7 +629,7 @@ Friend Class ConcreteRecSec
             End If
 
         End If
-        concretesection.PRS.Copy(PRS)
+        concretesection.Prestress.Copy(PRS)
     End Sub
 
     Friend Sub WizardInput(H, hc, Dlong, Nlong, namelong, concreteId, steelrebarId)
