@@ -78,7 +78,7 @@ Public Class ESTform_EloadomDR
             Dim ff As Double = NumericConstants.GetDouble(9)
 
             If unitSystem <> NumericConstants.GetInt(3) Then
-                ff *= UnitConversions.MaterialTable(NumericConstants.GetInt(0)).S / UnitConversions.MaterialTable(unitSystem - NumericConstants.GetInt(0)).S
+                ff *= UnitConversions.MaterialTable(NumericConstants.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unitSystem - NumericConstants.GetInt(0)).SectionModulus
                 np = NumericConstants.GetInt(362)
             End If
 

@@ -71,7 +71,7 @@ Public Class ESTform_EsoilfromQc
             Dim myN As Integer = 362
 
             If myunit > 3 Then
-                StepSize *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(myunit - 1).S
+                StepSize *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(myunit - 1).SectionModulus
                 myN = 362
             End If
 

@@ -23,7 +23,7 @@ Partial Module EarthPressure
         Const K0 As Double = 1.3
         Dim s3_v As Double = K0
         If s1.UnitSystem <> 2 Then
-            s3_v *= (UnitConversions.MaterialTable(1).Stress / UnitConversions.MaterialTable(s1.UnitSystem - 1).Stress)
+            s3_v *= (UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(s1.UnitSystem - 1).SectionModulus)
         End If
         Dim phi_trans As Double = (N60 / (27.883 + 3.989 * Pa / s3_v)) ^ 0.346
 
@@ -40,7 +40,7 @@ Partial Module EarthPressure
         Const K0 As Double = 1.3
         Dim s3_v As Double = K0
         If s1.UnitSystem <> 2 Then
-            s3_v *= (UnitConversions.MaterialTable(1).Stress / UnitConversions.MaterialTable(s1.UnitSystem - 1).Stress)
+            s3_v *= (UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(s1.UnitSystem - 1).SectionModulus)
         End If
         Dim phi_trans As Double = (N60 / (27.883 + 3.989 * Pa / s3_v)) ^ 0.346
 
@@ -101,7 +101,7 @@ Partial Module EarthPressure
         'Kg/Cm2
         Dim Patma As Double = 307
         If s1.UnitSystem > 1 Then
-            Dim coeff As Double = UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(s1.UnitSystem - 1).Stress
+            Dim coeff As Double = UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(s1.UnitSystem - 1).SectionModulus
             Patma *= 1 / coeff
         End If
         EstimateFrictionFromSPT_Clays_Perry_1977 = 288 + 367 * Math.Sqrt(N60 / (Patma * SigCerm))
@@ -134,7 +134,7 @@ Partial Module EarthPressure
         Estimate_KreeseFromFrictionAngle = 61.69 * Math.Tan(fi_In_Degrees) - 92.69 'Kreise, R.L. (1990): Norfork Lake - South Abutment Settlements. Disc. Settlement of Shallow Foundations on Cohesionless Soils.  SM-ROLLA 1
         Estimate_KreeseFromFrictionAngle = Math.Max(Estimate_KreeseFromFrictionAngle, 85)  '85-100 MPA
 
-        If UnitSystem > 1 Then Estimate_KreeseFromFrictionAngle *= UnitConversions.MaterialTable(0).Elasticity / UnitConversions.MaterialTable(UnitSystem - 1).Elasticity
+        If UnitSystem > 1 Then Estimate_KreeseFromFrictionAngle *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(UnitSystem - 1).E
     End Function
     Public Function Estimate_e50_FromSu(ByRef Su As Double, ByRef UnitSystem As Integer) As Double
         'Very soft (Su<10kPa): e50=0.007-0.02
@@ -148,7 +148,7 @@ Partial Module EarthPressure
         ReDim aE50Array(7)
         Dim Su_kPa As Double = Su
         If UnitSystem > 1 Then
-            Su_kPa *= UnitConversions.MaterialTable(0).Cohesion / UnitConversions.MaterialTable(UnitSystem - 1).Cohesion
+            Su_kPa *= UnitConversions.MaterialTable(0).CohesionCoefficient / UnitConversions.MaterialTable(UnitSystem - 1).CohesionCoefficient
         End If
         aSuArray(0) = 0 : aE50Array(0) = 0.134
         aSuArray(1) = 0.137 : aE50Array(1) = 0.134
@@ -207,7 +207,7 @@ Partial Module EarthPressure
     Public Function Estimate_SigmaPast_FromSPT(ByRef N60 As Double, ByRef iSoilType As Integer) As Double
         Dim Patm As Double = 1
         If CountryLookup.GeneralInfo().UnitSystem <> 1 Then
-            Patm *= (UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Stress)
+            Patm *= (UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).SectionModulus)
         End If
         Dim m = 0.7
         If iSoilType = 2 Then
@@ -245,8 +245,8 @@ Partial Module EarthPressure
         If SoilBoring.SoilType = 1 Then m = 1
         Dim AvgDepth As Double = SoilBoring.UnitWeightDry * UnitSystem.Gap * 25 'Average DEPTH IN TONS
         If UnitSystem.UnitSystem <> 1 Then
-            Patm *= (UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).Stress)
-            AvgDepth *= (UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).Stress)
+            Patm *= (UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).SectionModulus)
+            AvgDepth *= (UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).SectionModulus)
         End If
         AvgDepth = Math.Max(AvgDepth, MyPa)
         SPT_N1_60 = nVAl * (Math.Sqrt(Patm / AvgDepth)) ^ m
@@ -263,8 +263,8 @@ Partial Module EarthPressure
         If SoilBoringSoilType = 1 Then m = 1
         Dim AvgDepth As Double = 1 * 25 'Average DEPTH IN TONS
         If UnitSystem.UnitSystem <> 1 Then
-            Patm *= (UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).Stress)
-            AvgDepth *= (UnitConversions.MaterialTable(0).Stress / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).Stress)
+            Patm *= (UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).SectionModulus)
+            AvgDepth *= (UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(UnitSystem.UnitSystem - 1).SectionModulus)
         End If
         AvgDepth = Math.Max(AvgDepth, MyPa)
         SPT_N1_60 = nVAl * (Math.Sqrt(Patm / AvgDepth)) ^ m

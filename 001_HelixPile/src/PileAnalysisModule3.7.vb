@@ -87,7 +87,7 @@ Partial Module PileAnalysisModule3
                 Next
                 If DoRound Then
                     For i = 0 To DX.GetUpperBound(0)
-                        DX(i) = Math.Round(DX(i), U.j)
+                        DX(i) = Math.Round(DX(i), U.rDx)
                     Next
                 End If
             End If
@@ -97,7 +97,7 @@ Partial Module PileAnalysisModule3
                 Next
                 If DoRound Then
                     For i = 0 To PYmult.GetUpperBound(0)
-                        PYmult(i).Diameter = Math.Round(PYmult(i).Diameter, U.h)
+                        PYmult(i).Diameter = Math.Round(PYmult(i).Diameter, U.rL)
                     Next
                 End If
             End If

@@ -17,12 +17,12 @@ Partial Friend Module ShearDesign
 
             If UnitLibrary.UnitSystem > BinaryResources.GetInt(0) Then
 
-                f_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress
-                Nu_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Force / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Force
-                Vu *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Force / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Force
+                f_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                Nu_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio
+                Vu *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio
 
                 A_g_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Area / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Area
-                d_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Length / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Length
+                d_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
 
                 Mu_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Moment / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Moment
 
@@ -110,7 +110,7 @@ Partial Friend Module ShearDesign
 
                 v_c *= BinaryResources.GetDouble(240)
                 v_c = Math.Max(v_c, BinaryResources.GetDouble(8))
-                v_c *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress / UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress
+                v_c *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
                 .Add_SimpleEqual(TextDecoder.Decode("", 59928), TextDecoder.Decode("", 63330), CStr(Math.Round(v_c, UnitLibrary.Style)), UnitLibrary.Solvent)
 
@@ -134,10 +134,10 @@ Partial Friend Module ShearDesign
 
             If UnitLibrary.UnitSystem > BinaryResources.GetInt(0) Then
 
-                F_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress
-                f_y_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress
-                s_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Length / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Length
-                b_w_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Length / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Length
+                F_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                f_y_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                s_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
+                b_w_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
 
             End If
 
@@ -205,10 +205,10 @@ Partial Friend Module ShearDesign
 
             If UnitLibrary.UnitSystem > BinaryResources.GetInt(0) Then
 
-                F_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress
-                f_y_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Stress / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Stress
-                s_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Length / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Length
-                b_w_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).Length / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).Length
+                F_c_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                f_y_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                s_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
+                b_w_Temp *= UnitConversions.MaterialTable(UnitLibrary.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
 
             End If
 

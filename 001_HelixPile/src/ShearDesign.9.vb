@@ -7,13 +7,13 @@ Partial Friend Module ShearDesign
                                ByRef Design_report As ProjectInfoHelper.ProjectInfo2,
                                ByRef ReportOutput As FormulaFormatting.FractionBuilder) As Double
             Dim Vmin As Double
-            Dim unitCoeff As Double = UnitConversions.MaterialTable(Design_report.UnitSystem - 1).Length / UnitConversions.MaterialTable(1).Length
+            Dim unitCoeff As Double = UnitConversions.MaterialTable(Design_report.UnitSystem - 1).L / UnitConversions.MaterialTable(1).L
 
             Dim z As Double = ksi2 * unitCoeff
             Vmin = 0.035 * ksi1 ^ 1.5 * z ^ 0.5
 
 
-            Vmin = Vmin * (UnitConversions.MaterialTable(1).Length / UnitConversions.MaterialTable(Design_report.UnitSystem - 1).Length)
+            Vmin = Vmin * (UnitConversions.MaterialTable(1).L / UnitConversions.MaterialTable(Design_report.UnitSystem - 1).L)
 
             ocr = ocr & "V<sub>min</sub>= " & Math.Round(Vmin, 3) & "" & Design_report.Solvent & " </br>"
 

@@ -248,7 +248,7 @@ Partial Module SlopeStability2
                                             ' The stored SI value is scaled by the ratio of table
                                             ' entry 1 to the entry for the project's unit system,
                                             ' so all three fields hold the same converted value.
-                                            Slices(sliceIndex).LeftC = BinaryResources.GetDouble(476) * UnitConversions.MaterialTable(1).c / UnitConversions.MaterialTable(section.ProjectInfo.UnitSystem - 1).c
+                                            Slices(sliceIndex).LeftC = BinaryResources.GetDouble(476) * UnitConversions.MaterialTable(1).CohesionCoefficient / UnitConversions.MaterialTable(section.ProjectInfo.UnitSystem - 1).CohesionCoefficient
                                             Slices(sliceIndex).Acceleration = Slices(sliceIndex).LeftC
                                             Slices(sliceIndex).Cohesion2 = Slices(sliceIndex).LeftC
                                         Else

@@ -1594,7 +1594,7 @@ Module SoilCalculations
 
             Dim Su1 As Double = su
             If UnitSystem > 1 Then
-                Su1 *= UnitConversions.MaterialTable(0).c / UnitConversions.MaterialTable(UnitSystem - 1).c
+                Su1 *= UnitConversions.MaterialTable(0).CohesionCoefficient / UnitConversions.MaterialTable(UnitSystem - 1).CohesionCoefficient
             End If
             Dim X(BinaryResources.GetInt(19) - 1) As Double
             Dim Y(BinaryResources.GetInt(19) - 1) As Double
@@ -1750,7 +1750,7 @@ Module SoilCalculations
             End If
 
             If pinfo.UnitSystem > 1 Then
-                VAl *= UnitConversions.MaterialTable(0).f / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).f
+                VAl *= UnitConversions.MaterialTable(0).PoissonRatio / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).PoissonRatio
                 myxml.Add_SimpleEqual("e5", "0.36", Math.Round(VAl, BinaryResources.GetInt(2)), pinfo.Additive)
             End If
 
@@ -1815,7 +1815,7 @@ Module SoilCalculations
             End If
 
             If pinfo.UnitSystem > 1 Then
-                VAL *= UnitConversions.MaterialTable(0).f / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).f
+                VAL *= UnitConversions.MaterialTable(0).PoissonRatio / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).PoissonRatio
                 myxml.Add_SimpleEqual("e5", "0.36", Math.Round(VAL, BinaryResources.GetInt(2)), pinfo.Additive)
             End If
 

@@ -134,7 +134,7 @@ Partial Public Class SoilData
 
                 If CountryLookup.GeneralInfo().UnitSystem >= 2 Then
                     mydValue = 60
-                    mydValue = mydValue * UnitConversions.MaterialTable(1).c / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).c
+                    mydValue = mydValue * UnitConversions.MaterialTable(1).CohesionCoefficient / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).CohesionCoefficient
                     mydValue = Math.Round(mydValue, 1)
                 End If
                 If d1 > mydValue Then

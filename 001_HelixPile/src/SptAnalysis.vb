@@ -316,8 +316,8 @@ Friend Module SptAnalysis
             End If
 
             If roundValues = True Then
-                Me.TopEL = Math.Round(Me.TopEL, conversion.h)
-                Me.WaterEL = Math.Round(Me.WaterEL, conversion.h)
+                Me.TopEL = Math.Round(Me.TopEL, conversion.rL)
+                Me.WaterEL = Math.Round(Me.WaterEL, conversion.rL)
             End If
         End Sub
 

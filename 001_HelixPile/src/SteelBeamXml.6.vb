@@ -33,7 +33,7 @@ Partial Module SteelBeamXml
 
             SectionWeight /= BinaryResources.GetDouble(665)
             SectionWeight /= Project.Scale ^ BinaryResources.GetDouble(11)
-            SectionWeight *= BinaryResources.GetDouble(1635) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).W / UnitConversions.MaterialTable(Project.UnitSystem - BinaryResources.GetInt(0)).W
+            SectionWeight *= BinaryResources.GetDouble(1635) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Weight / UnitConversions.MaterialTable(Project.UnitSystem - BinaryResources.GetInt(0)).Weight
         End If
 
 
