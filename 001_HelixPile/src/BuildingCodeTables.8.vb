@@ -327,7 +327,7 @@ Partial Module BuildingCodeTables
             If Me.HasFyLimit = True Then
 
                 tempFy = Me.FyLimit
-                If project.UnitSystem <> Me.UnitSystem Then tempFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor
+                If project.UnitSystem <> Me.UnitSystem Then tempFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
                 myDesignFtable.Add_SimpleEqual(TextDecoder.Decode("", 63652) & str_GeneralLimitStateTitle, str_GeneralDFDF & TextDecoder.Decode("", 61283), CStr(Math.Round(tempFy, project.Style + BinaryResources.GetInt(3))), project.Hardener)
 
@@ -339,7 +339,7 @@ Partial Module BuildingCodeTables
             If Me.HasSecondFyLimit = True Then
 
                 secondFy = Return_Fy
-                If project.UnitSystem <> Me.UnitSystem Then secondFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor
+                If project.UnitSystem <> Me.UnitSystem Then secondFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
                 myDesignFtable.Add_SimpleEqual(TextDecoder.Decode("", 60908) & str_GeneralLimitStateTitle, str_GeneralDFDF & TextDecoder.Decode("", 62087), CStr(Math.Round(secondFy, project.Style + BinaryResources.GetInt(3))), project.Hardener)
 
@@ -358,7 +358,7 @@ Partial Module BuildingCodeTables
 
             If If(Me.MinCoefficient = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
                 Dim extraFy As Double = Me.ExtraFyLimit
-                If project.UnitSystem <> Me.UnitSystem Then extraFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).StressUnitFactor
+                If project.UnitSystem <> Me.UnitSystem Then extraFy *= UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
                 myDesignFtable.Add_SimpleEqual(TextDecoder.Decode("", 59833) & str_GeneralLimitStateTitle, str_GeneralDFDF & TextDecoder.Decode("", 61619), CStr(Math.Round(extraFy, project.Style + BinaryResources.GetInt(3))), project.Hardener)
 

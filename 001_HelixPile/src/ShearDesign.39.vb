@@ -57,7 +57,7 @@ Partial Friend Module ShearDesign
             vc *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip
             Formula.Add_SimpleEqual("", "  = ", Math.Round(vc, MySettings.Style), MySettings.Solvent)
 
-            V2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).ForceFactor / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).ForceFactor
+            V2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio
             Formula.Add_TwoParameterMultiply("", "∑Q<sub>Loads</sub> <sub>required</sub> =", "", "", "", "", Math.Round(V2, BinaryResources.GetInt(2)), MySettings.Material)
             Return V2
 

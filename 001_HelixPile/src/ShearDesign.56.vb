@@ -87,7 +87,7 @@ Partial Module ShearDesign
             If Fpc.UnitSystem <> 3 Then
 
                 fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
-                bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
+                bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).PoissonRatio / UnitConversions.MaterialTable(1).PoissonRatio
                 dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
             End If
@@ -126,7 +126,7 @@ Partial Module ShearDesign
             If Fpc.UnitSystem <> 3 Then
 
                 fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).SectionModulus / UnitConversions.MaterialTable(1).SectionModulus
-                bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
+                bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).PoissonRatio / UnitConversions.MaterialTable(1).PoissonRatio
                 dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
             End If
