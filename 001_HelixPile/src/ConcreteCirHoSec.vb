@@ -334,9 +334,9 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = hc
 
-        SectionConcreteSection.Rv.Ast = Atrans
-        SectionConcreteSection.Rv.Name = nameTrans
-        SectionConcreteSection.Rv.D = Math.Sqrt(4 * Atrans / Math.PI)
+        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.Name = nameTrans
+        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Atrans / Math.PI)
 
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -355,7 +355,7 @@ Friend Class ConcreteCirHoSec
         End If
         ' Passes this section's prestress to the concrete section through Copy;
         ' ParametrizationFromConcreteSection calls it the other way round.
-        PRS.Copy(SectionConcreteSection.PRS)
+        PRS.Copy(SectionConcreteSection.Prestress)
 
     End Sub
     ''' <summary>
@@ -370,8 +370,8 @@ Friend Class ConcreteCirHoSec
         Along = concretesection.RStop(0).Bar.SteelArea
         Nlong = concretesection.RStop(0).Position2
         nameLong = concretesection.RStop(0).Bar.Name
-        Atrans = concretesection.Rv.Ast
-        nameTrans = concretesection.Rv.Name
+        Atrans = concretesection.ShearRebar.Ast
+        nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
         hcClear = concretesection.RStop(0).Cclear
@@ -394,7 +394,7 @@ Friend Class ConcreteCirHoSec
                 Next
             End If
         End If
-        concretesection.PRS.Copy(PRS)
+        concretesection.Prestress.Copy(PRS)
     End Sub
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
         DetailedSection = New SectionAnalysis.SectionState

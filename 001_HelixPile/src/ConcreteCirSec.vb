@@ -552,10 +552,10 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
-        SectionConcreteSection.Rv.Ast = Atrans
-        SectionConcreteSection.Rv.Name = nameTrans
+        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.Name = nameTrans
         ' Tie diameter from tie area, √(4·Atrans/π).
-        SectionConcreteSection.Rv.D = Math.Sqrt((4 * Atrans) / Math.PI)
+        SectionConcreteSection.ShearRebar.D = Math.Sqrt((4 * Atrans) / Math.PI)
         SectionConcreteSection.ShearSpacingVertical = ShearSpace
 
         SectionConcreteSection.ShearSpacingHorizontal = sh
@@ -578,7 +578,7 @@ Friend Class ConcreteCirSec
                 SectionConcreteSection.SteelBeams.Add(copyPositionedSteelBeam(PositionedBeams(i - 1)))
             Next
         End If
-        PRS.Copy(SectionConcreteSection.PRS)
+        PRS.Copy(SectionConcreteSection.Prestress)
 
     End Sub
 
@@ -596,8 +596,8 @@ Friend Class ConcreteCirSec
 
         nameLong = concretesection.RStop(0).Bar.Name
 
-        Atrans = concretesection.Rv.Ast
-        nameTrans = concretesection.Rv.Name
+        Atrans = concretesection.ShearRebar.Ast
+        nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
 
@@ -643,7 +643,7 @@ Friend Class ConcreteCirSec
                 Next
             End If
         End If
-        concretesection.PRS.Copy(PRS)
+        concretesection.Prestress.Copy(PRS)
     End Sub
     ''' <summary>
     ''' Transverse steel is always reset to Rebars(0). With Nlong = 1, the bar becomes one
