@@ -4,7 +4,11 @@
 ' The program reads its numbers by id from data that is not in this project. That data is absent
 ' on purpose and is not recovered here: every read returns the same value whatever the id, so
 ' none of the hidden data is carried.
-' Integer, Long and Double reads return 0.
+' Integer, Long and Double reads return 1, not 0: the start fails on 0. The main window's start
+' sizes arrays as ReDim a(GetInt(n) - 1) and then reads a(0), steps loops by Step GetInt(n)
+' (a step of 0 never ends), sets its buttons' Visible and Enabled to GetInt(n) <> 0 (0 hides
+' them all) and divides by factors read here (0 gives infinities). 1 is the neutral value for
+' all of these: one-element arrays, loops that advance, shown buttons, factors that change nothing.
 ' Single reads (GetFloat, GetSingle, php) return 8, not 0: the start fails on 0, because the
 ' module fields UnitConversions.ValueFont and MathReport.NormalFont are built as New Font(name,
 ' GetFloat(n)), and a font of size 0 throws, so those modules cannot load. 8 is chosen over 1
@@ -14,23 +18,23 @@
 Public Class BinaryResources
 
     Public Shared Function GetInt(id As Integer) As Integer
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function GetInt2(id As Integer) As Integer
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function GetLong(id As Integer) As Long
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function GetDouble(id As Integer) As Double
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function GetDouble2(id As Integer) As Double
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function GetFloat(id As Integer) As Single
@@ -42,7 +46,7 @@ Public Class BinaryResources
     End Function
 
     Public Shared Function phn(id As Integer) As Integer
-        Return 0
+        Return 1
     End Function
 
     Public Shared Function php(id As Integer) As Single
@@ -50,7 +54,7 @@ Public Class BinaryResources
     End Function
 
     Public Shared Function phq(id As Integer) As Double
-        Return 0
+        Return 1
     End Function
 
 End Class
