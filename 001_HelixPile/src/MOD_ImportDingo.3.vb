@@ -466,12 +466,12 @@ Partial Module MOD_ImportDingo
             ResetProjectInfo(MyI, 2)
             MyI.Name = d.ProjectInfo.Name
             MyI.MyYear = d.ProjectInfo.Year
-            MyI.MyCity = d.ProjectInfo.Location
+            MyI.Comments = d.ProjectInfo.Location
             ' Country defaults to UK and becomes USA only when the location contains "usa" in any
             ' case. Location must not be Nothing.
-            MyI.MyCountry = "UK"
-            If MyI.MyCity.ToLower.Contains("usa") Then
-                MyI.MyCountry = "USA"
+            MyI.Reference = "UK"
+            If MyI.Comments.ToLower.Contains("usa") Then
+                MyI.Reference = "USA"
             End If
             MyI.Description = d.ProjectInfo.Remarks
         End Sub
@@ -514,9 +514,9 @@ Partial Module MOD_ImportDingo
                 ' Only the first location whose easting and northing both parse is used. If none
                 ' do, m is left unchanged.
                 If Not loc Is Nothing AndAlso (loc.Easting <> "" And loc.Northing <> "") AndAlso (Double.TryParse(loc.Easting, easting) And Double.TryParse(loc.Northing, northing)) Then
-                    m.Address = MyI.MyAddress
-                    m.City = MyI.MyCity
-                    m.Country = MyI.MyCountry
+                    m.Address = MyI.Author
+                    m.City = MyI.Comments
+                    m.Country = MyI.Reference
                     Dim ConvertedCoord As OSGBToWGS84PreciseConverter.Coordinate = New OSGBToWGS84PreciseConverter().ConvertOSGBToWGS84(easting, northing)
 
                     m.RefLatitude = ConvertedCoord.Latitude

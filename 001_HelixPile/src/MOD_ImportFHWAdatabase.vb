@@ -113,14 +113,14 @@ Partial Module MOD_ImportFHWAdatabase
         MyI.Engineer = projectInfo.Engineer
 
         MyI.UnitSystem = projectInfo.UnitSystem
-        MyI.MyAddress = projectInfo.MyAddress
-        MyI.MyCity = projectInfo.MyCity
-        MyI.MyState = projectInfo.MyState
-        MyI.MyCountry = projectInfo.MyCountry
+        MyI.Author = projectInfo.MyAddress
+        MyI.Comments = projectInfo.MyCity
+        MyI.Remarks = projectInfo.MyState
+        MyI.Reference = projectInfo.MyCountry
         ' Only an empty string gets the USA default. Nothing is turned into an empty string
         ' further down instead.
-        If MyI.MyCountry = "" Then
-            MyI.MyCountry = "USA"
+        If MyI.Reference = "" Then
+            MyI.Reference = "USA"
         End If
 
         MyI.MyYear = projectInfo.MyYear
@@ -135,11 +135,11 @@ Partial Module MOD_ImportFHWAdatabase
 
         ' Ensure string properties are not Nothing
         If MyI.MyYear Is Nothing Then MyI.MyYear = ""
-        If MyI.MyCity Is Nothing Then MyI.MyCity = ""
-        If MyI.MyState Is Nothing Then MyI.MyState = ""
-        If MyI.MyCountry Is Nothing Then MyI.MyCountry = ""
+        If MyI.Comments Is Nothing Then MyI.Comments = ""
+        If MyI.Remarks Is Nothing Then MyI.Remarks = ""
+        If MyI.Reference Is Nothing Then MyI.Reference = ""
         If MyI.Description Is Nothing Then MyI.Description = ""
-        If MyI.MyAddress Is Nothing Then MyI.MyAddress = ""
+        If MyI.Author Is Nothing Then MyI.Author = ""
         If MyI.Company Is Nothing Then MyI.Company = ""
         If MyI.MyYear Is Nothing Then MyI.MyYear = ""
     End Sub

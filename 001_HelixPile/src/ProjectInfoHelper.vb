@@ -59,6 +59,502 @@ Module ProjectInfoHelper
         Dim Keywords As String
         Dim Reference As String
         Dim Author As String
+        Dim x As Double
+        Dim ConvLD As Double
+        Dim z As Double
+        Dim UnitName As String
+        Dim LengthUnit As String
+        Dim ai As Integer
+        Dim ah As Integer
+        Dim UnitFy As String
+        Dim SUM_OnlySoilIsConcernedAY As String
+        Dim s As Double
+        Dim StressUnit As String
+        Dim FractionDigits As Integer
+        Dim RadiusDigits As Integer
+        Dim m As String
+        Dim perM As String
+        Dim UnitDS As String
+        Dim DecimalPlaces As Integer
+        Dim SafetyFactor As String
+        Dim UnitA As String
+        Dim UnitC As String
+        Dim UnitForce As String
+        Dim DecimalNumbers As Integer
+        Dim InertiaDigits As Integer
+        Dim ModulusDigits As Integer
+        Dim TorsionDigits As Integer
+        Dim ModulusUnit As String
+        Dim ForceUnitDisplay As String
+        Dim Unit_Font As String
+        Dim SectionDigits As Integer
+        Dim f As String
+        Dim SectionDimUnit As String
+        Dim DisplacementDigits As Integer
+        Dim MomentDigits As Integer
+        Dim e As String
+        Dim UnitQ As String
+        Dim UnitsForceLengthComma As String
+        Dim DistanceLabelAbr As String
+        Dim ForceDecimals As Integer
+        Dim ResistanceFactor As Double
+        Dim q As String
+        Dim DepthUnit As String
+        Dim NDCL As Integer
+        Dim pressureUnit As String
+        Dim AreaDigits As Integer
+        Dim ShearFactor As Double
+        Dim UnitScale As Double
+        Dim aj As Integer
+        Dim LengthFactor As Double
+        Dim ac As Double
+        Dim DisplayUnit As String
+        Dim UnitWeightFactor As Double
+        Dim t As Double
+        Dim UnitFactor As Double
+        Dim UnitLabel As String
+        Dim DrawScaleFactor As Integer
+        Dim DiameterUnit As String
+        Dim LengthDigits As Integer
+        Dim [Decimal] As Integer
+        Dim DesignExponent As String
+        Dim UnitLength As String
+        Dim UnitDisplacement As String
+        Dim L3 As Integer
+        Dim UnitFL As String
+        Dim ConvAE As Double
+        Dim UnitI As String
+        Dim AreaUnit As String
+        Dim SectionFactor As Double
+        Dim h As String
+        Dim RatioDigits As Integer
+        Dim MaterialDeformationUnitDisplay As String
+        Dim TF As String
+        Dim LenUnit As String
+        Dim UnitsDisplay As String
+        Dim ConvEA As Double
+        Dim UnitE As String
+        Dim MyYear As String
+        Dim UnitWL As String
+        Dim Res_Dia As Integer
+        Dim InertiaDecimals As Integer
+        Dim pressureUnitchar As String
+        Dim SectionDimFactor As Double
+        Dim AngleDecim As Integer
+        Dim NextPerimeterIndex As String
+        Dim SuSymbol As String
+        Dim forcesUnits As String
+        Dim momentsUnits As String
+        Dim dispUnits As String
+        Dim L1 As Integer
+        Dim NDCM As Integer
+        Dim DIST_GEN_M As Double
+        Dim UnitPrefix As String
+        Dim ag As Integer
+        Dim ae As Integer
+        Dim Gravity As Double
+        Dim MomentRoundingDigits As Integer
+        Dim TemperatureUnit As String
+        Dim UnitFSUB As String
+        Dim BaseIndex As String
+        Dim GetRoundings As Integer
+        Dim SepChar As String
+        Dim ForcePerLengthUnit As String
+        Dim MomentUnit As String
+        Dim ModulusUnits As String
+        Dim TorqueUnit As String
+        Dim DensityUnit As String
+        Dim UnitWeightUnit As String
+        Dim UnitSxx As String
+        Dim g As String
+        Dim SUM_Layer_then As String
+        Dim SUM_Soil As String
+        Dim SUM_Sequential As String
+        Dim SUM_S As String
+        Dim F_kPa_2 As String
+        Dim SUM_N_M_OVER_M_2 As String
+        Dim SUM_Phi As String
+        Dim SUM_Phi_Res As String
+        Dim SUM_Ceff As String
+        Dim SUM_Gamma As String
+        Dim SUM_GammaRatio As String
+        Dim SUM_OnlyConsNonDr As String
+        Dim SUM_Cu_Tan As String
+        Dim SUM_Cu_Special As String
+        Dim SUM_Phi_Special As String
+        Dim SUM_OCR As String
+        Dim SUM_Su As String
+        Dim SUM_Kx As String
+        Dim SUM_Ky As String
+        Dim SUM_UD As String
+        Dim SUM_DR As String
+        Dim SUM_Permeability As String
+        Dim ThicknessDecimals As Integer
+        Dim AreaDecimals As Integer
+        Dim RadiusDecimals As Integer
+        Dim ForcepUnits As String
+        Dim SubgradeUnit As String
+        Dim bar As String
+        Dim TorqueDigits As Integer
+        Dim UnitRotation As String
+        Dim RotationDigits As Integer
+        Dim AngleUnit As String
+        Dim LengthUnitString As String
+        Dim uL As String
+        Dim CurrentUnitLunghezza As String
+        Dim L4 As Integer
+        Dim ProjectName As String
+        Dim NDCI As Integer
+        Dim Unit_Force As String
+        Dim SectionsUnit As String
+        Dim DetailPrecision As Integer
+        Dim unitTable As String
+        Dim Fx As String
+        Dim SecondUnitName As String
+        Dim af As Integer
+        Dim PileAdmissibleDeflection As String
+        Dim shearunits As String
+        Dim FootingName As String
+        Dim DefaultLoadUnit As String
+        Dim LTx As String
+        Dim ad As Double
+        Dim ForceUnitLabel As String
+        Dim LengthUnitFactor As Double
+        Dim StressUnitFactor As Double
+        Dim DisplacementUnit As String
+        Dim UnitWeightUnits As String
+        Dim StressUnits As String
+        Dim InertiaUnit As String
+        Dim DistDecimals As Integer
+        Dim ForceLabelInd As String
+        Dim SUMDIAGLOG As String
+        Dim SUMDIAWALLLOG As String
+        Dim Es As String
+        Dim Modulus As String
+        Dim ShearStrength As String
+        Dim ThicknessUnit As String
+        Dim StrengthUnit As String
+        Dim r_formula As String
+        Dim Unit_Deg As String
+        Dim UnitsScale As Double
+        Dim UnitsCoeff As Double
+        Dim LengthUnitConversionFactor As Double
+        Dim LengthUnitConversionFactorSquared As Double
+        Dim UnitsFactor As Double
+        Dim DeflectionUnit As String
+        Dim DISPLACEMENT_UNITS As String
+        Dim DECIMAL_DISPL As Integer
+        Dim ab As Double
+        Dim CohesionFactor As Double
+        Dim TorsionModulusDigits As Integer
+        Dim MeterConversion As Double
+        Dim Unit As String
+        Dim Angle As String
+        Dim GetUnitStrengthAbr As String
+        Dim GetUnitVolAbr As String
+        Dim MaterialDeformationUnitDecim As Integer
+        Dim PanUnitDisplay As String
+        Dim LengthUnitDisplay As String
+        Dim UnitStress As String
+        Dim UnitPressure As String
+        Dim L2 As Integer
+        Dim l As String
+        Dim DCP_Unit As String
+        Dim WidthUnit As String
+        Dim Abar As Double
+        Dim ndec As Integer
+        Dim NDCA As Integer
+        Dim PublicDistanceMeasureUnit As String
+        Dim unitMoment As String
+        Dim Unit_Length As String
+        Dim LengthRoundingDigits As Integer
+        Dim MominalTopSectionNumber As String
+        Dim HorizontalUnit As String
+        Dim TendonNumber As String
+        Dim AncorageMomentPrecision As Integer
+        Dim Decimals_delta As Integer
+        Dim Cx As String
+        Dim LengthUnit_Short As String
+        Dim ProjectTitle As String
+        Dim zelevation As Double
+        Dim unitWg As Double
+        Dim settlementunits As String
+        Dim baseunits As String
+        Dim MomentSignNotation As String
+        Dim ShearLabel As String
+        Dim ModelScale As Double
+        Dim UnitLoad As String
+        Dim ConvFSub As Double
+        Dim Res_Area As Integer
+        Dim Res_StructStress As Integer
+        Dim ReferencePressure As Double
+        Dim StressFactor As Double
+        Dim RatioUnit As String
+        Dim PileLoad As String
+        Dim SubgradeUnits As String
+        Dim BondUnits As String
+        Dim MomentDecimals As Integer
+        Dim MomentLabelInd As String
+        Dim DimensionUnit As String
+        Dim y As Double
+        Dim StressDecimals As Integer
+        Dim SUM_Phi_Phi_Ce As String
+        Dim SUM_OnlyCo As String
+        Dim SUM_NonDr_Cu As String
+        Dim SUM__Sa_Kx As String
+        Dim SUM__Sa_Ky As String
+        Dim SUMAPPEXIST As String
+        Dim SUMAPPDIA As String
+        Dim Density As String
+        Dim UnitWeight As String
+        Dim Length As String
+        Dim Molarity As String
+        Dim Pressure As String
+        Dim Unitsy As Double
+        Dim GroundLevel As Double
+        Dim GroundwaterLevel As Double
+        Dim DiameterDigits As Integer
+        Dim stress As String
+        Dim p As String
+        Dim LevelFactor As Double
+        Dim ForceFactor As Double
+
+        Property RoundF As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
+            End Set
+        End Property
+
+        Property ConvDX As Double
+            Get
+                Return Scale
+            End Get
+            Set(value As Double)
+                Scale = value
+            End Set
+        End Property
+
+        Property RoundingDigits As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
+            End Set
+        End Property
+
+        Property UnitL As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property pan As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property UnitS As String
+            Get
+                Return Solvent
+            End Get
+            Set(value As String)
+                Solvent = value
+            End Set
+        End Property
+
+        Property UnitF As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property b As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property UnitD As String
+            Get
+                Return Finish
+            End Get
+            Set(value As String)
+                Finish = value
+            End Set
+        End Property
+
+        Property ForceUnit As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property d As String
+            Get
+                Return Finish
+            End Get
+            Set(value As String)
+                Finish = value
+            End Set
+        End Property
+
+        Property c As String
+            Get
+                Return Solvent
+            End Get
+            Set(value As String)
+                Solvent = value
+            End Set
+        End Property
+
+        Property RoundDX As Integer
+            Get
+                Return Alignment
+            End Get
+            Set(value As Integer)
+                Alignment = value
+            End Set
+        End Property
+
+        Property w As Double
+            Get
+                Return Offset
+            End Get
+            Set(value As Double)
+                Offset = value
+            End Set
+        End Property
+
+        Property v As Double
+            Get
+                Return Gap
+            End Get
+            Set(value As Double)
+                Gap = value
+            End Set
+        End Property
+
+        Property ConvG As Double
+            Get
+                Return Gap
+            End Get
+            Set(value As Double)
+                Gap = value
+            End Set
+        End Property
+
+        Property ConvC As Double
+            Get
+                Return Offset
+            End Get
+            Set(value As Double)
+                Offset = value
+            End Set
+        End Property
+
+        Property UnitM As String
+            Get
+                Return Material
+            End Get
+            Set(value As String)
+                Material = value
+            End Set
+        End Property
+
+        Property RoundM As Integer
+            Get
+                Return Style
+            End Get
+            Set(value As Integer)
+                Style = value
+            End Set
+        End Property
+
+        Property ConvFY As Double
+            Get
+                Return Ratio
+            End Get
+            Set(value As Double)
+                Ratio = value
+            End Set
+        End Property
+
+        Property RoundA As Integer
+            Get
+                Return Precision
+            End Get
+            Set(value As Integer)
+                Precision = value
+            End Set
+        End Property
+
+        Property RoundSX As Integer
+            Get
+                Return Decimals
+            End Get
+            Set(value As Integer)
+                Decimals = value
+            End Set
+        End Property
+
+        Property ConvE As Double
+            Get
+                Return Width
+            End Get
+            Set(value As Double)
+                Width = value
+            End Set
+        End Property
+
+        Property RoundIX As Integer
+            Get
+                Return Rounding
+            End Get
+            Set(value As Integer)
+                Rounding = value
+            End Set
+        End Property
+
+        Property r As String
+            Get
+                Return Material
+            End Get
+            Set(value As String)
+                Material = value
+            End Set
+        End Property
+
+        Enum Enum_UnitSystem
+            units_USA = 1
+        End Enum
+
+        Function Language_MsgString_file(ByVal id As Integer) As String
+            Return TextDecoder.Decode("", id)
+        End Function
+
+        Function MultiLanguage_Access(ByVal text As String) As String
+            Return text
+        End Function
 
     End Structure
 
@@ -581,6 +1077,35 @@ Module ProjectInfoHelper
             ProjectInfoToXML(xmlW, projectInfoData, version)
             .WriteEndElement()
         End With
+
+    End Sub
+
+    Public Sub ProjectInfoFromXML(ByRef xmlNode As System.Xml.XmlNode, ByRef projectInfoData As ProjectInfo2)
+
+        For Each child As System.Xml.XmlNode In xmlNode.ChildNodes
+            With projectInfoData
+                Select Case child.LocalName
+                    Case "ProjectInfo" : ProjectInfoFromXML(child, projectInfoData)
+                    Case "Name" : .Name = child.InnerText
+                    Case "Engineer" : .Engineer = child.InnerText
+                    Case "FileNumber" : .FileNumber = child.InnerText
+                    Case "CalcDate" : .CalcDate = child.InnerText
+                    Case "Description" : .Description = child.InnerText
+                    Case "Company" : .Company = child.InnerText
+                    Case "Left" : .Left = child.InnerText
+                    Case "Right" : .Right = child.InnerText
+                    Case "Top" : .Top = child.InnerText
+                    Case "Bottom" : .Bottom = child.InnerText
+                    Case "UnitSystem" : .UnitSystem = child.InnerText
+                    Case "Street" : .Author = child.InnerText
+                    Case "City" : .Comments = child.InnerText
+                    Case "State" : .Remarks = child.InnerText
+                    Case "ZIPCode" : .Keywords = child.InnerText
+                    Case TextDecoder.Decode("", 57521) : .Reference = child.InnerText
+                End Select
+            End With
+        Next
+        ResetProjectInfo(projectInfoData, projectInfoData.UnitSystem)
 
     End Sub
 

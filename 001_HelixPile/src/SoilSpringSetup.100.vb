@@ -215,9 +215,9 @@ Partial Module SoilSpringSetup
         Data(0, 10) = "FSROT"
         Data(0, 11) = "FSbase"
         Data(0, 12) = "FSsoil"
-        Data(1, 3) = FE_DAM.ProjectInfo.Name & "" & vbLf & FE_DAM.ProjectInfo.Address & FE_DAM.ProjectInfo.Address
-        Data(1, 2) = FE_DAM.ProjectInfo.Name & "" & vbLf & FE_DAM.ProjectInfo.Address & FE_DAM.ProjectInfo.Address
-        Data(1, 4) = FE_DAM.ProjectInfo.Name & vbLf & FE_DAM.ProjectInfo.Address
+        Data(1, 3) = FE_DAM.ProjectInfo.Name & "" & vbLf & FE_DAM.ProjectInfo.Author & FE_DAM.ProjectInfo.Author
+        Data(1, 2) = FE_DAM.ProjectInfo.Name & "" & vbLf & FE_DAM.ProjectInfo.Author & FE_DAM.ProjectInfo.Author
+        Data(1, 4) = FE_DAM.ProjectInfo.Name & vbLf & FE_DAM.ProjectInfo.Author
         Data(1, 5) = FE_DAM.ProjectInfo.Author
         Data(1, 6) = FE_DAM.ProjectInfo.Author
         Data(1, 7) = FE_DAM.ProjectInfo.Author
