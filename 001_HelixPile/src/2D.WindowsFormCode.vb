@@ -56,7 +56,7 @@ Partial Module CodeTables
 
                 Case 0
                     x0 = Math.PI / 4 * (PipeDiameter ^ 2 - (PipeDiameter - 2 * PipeThickness) ^ 2)          'Xarea
-                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.Precision)
                     x0 = Math.PI * (PipeDiameter ^ 4.0R - (PipeDiameter - 2 * PipeThickness) ^ 4.0R) / 64.0R  'Ixx [in^4]
                     MomentOfInertia = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.SectionDigits)            'Ixx
                     x0 = System.Math.Sqrt(MomentOfInertia / CrossSectionArea)     'radio de giro
@@ -71,7 +71,7 @@ Partial Module CodeTables
 
                 Case 1
                     x0 = PipeDiameter ^ 2
-                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.Precision)
                     ShaftArea = CrossSectionArea
                     x0 = PipeDiameter ^ 4.0R / 12.0R
                     MomentOfInertia = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.SectionDigits)
@@ -88,7 +88,7 @@ Partial Module CodeTables
                 Case 2
                     x0 = PipeDiameter ^ 2 - (PipeDiameter - 2 * PipeThickness) ^ 2
                     x0 = Math.Max(x0, 0.0R)
-                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    CrossSectionArea = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.Precision)
                     ShaftArea = PipeDiameter ^ 2
                     x0 = PipeDiameter ^ 4.0R / 12.0R - (PipeDiameter - 2 * PipeThickness) ^ 4.0R / 12.0R
                     x0 = Math.Max(x0, 0.0R)
@@ -120,15 +120,15 @@ Partial Module CodeTables
 
 
                 Case 0
-                    Return Math.Round(Math.PI / 4 * Math.Pow(PipeDiameter, 2.0R), CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    Return Math.Round(Math.PI / 4 * Math.Pow(PipeDiameter, 2.0R), CountryLookup.Project3D.GeneralInfo.Precision)
 
 
                 Case 1
-                    Return Math.Round(Math.Pow(PipeDiameter, 2.0R), CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    Return Math.Round(Math.Pow(PipeDiameter, 2.0R), CountryLookup.Project3D.GeneralInfo.Precision)
 
 
                 Case 2
-                    Return Math.Round(Math.Max(Math.Pow(PipeDiameter, 2.0R), 0.0R), CountryLookup.Project3D.GeneralInfo.AreaDigits)
+                    Return Math.Round(Math.Max(Math.Pow(PipeDiameter, 2.0R), 0.0R), CountryLookup.Project3D.GeneralInfo.Precision)
 
 
             End Select
@@ -177,7 +177,7 @@ Partial Module CodeTables
 
 
             x0 = Math.PI / 4 * (ExternalPipe.OuterDiameter ^ 2 - (ExternalPipe.OuterDiameter - 2 * ExternalPipe.WallThickness) ^ 2)          'Xarea
-            ExternalPipe.Area = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.AreaDigits)
+            ExternalPipe.Area = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.Precision)
             x0 = Math.PI * (ExternalPipe.OuterDiameter ^ 4.0R - (ExternalPipe.OuterDiameter - 2 * ExternalPipe.WallThickness) ^ 4.0R) / 64.0R  'Ixx [in^4]
             ExternalPipe.MomentOfInertia = Math.Round(x0, CountryLookup.Project3D.GeneralInfo.SectionDigits)            'Ixx
             x0 = System.Math.Sqrt(ExternalPipe.MomentOfInertia / ExternalPipe.Area)     'radio de giro

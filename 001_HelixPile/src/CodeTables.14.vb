@@ -82,7 +82,7 @@ Partial Module CodeTables
             r = BinaryResources.GetInt(42) + PergGEOcolumn
             exStrings(r, BinaryResources.GetInt(1)) = TextDecoder.Decode("", 63001) & CountryLookup.GeneralInfo().ForceUnitDisplay & TextDecoder.Decode("", 58438)
             r = BinaryResources.GetInt(67) + PergGEOcolumn
-            exStrings(r, BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62230) & CountryLookup.GeneralInfo().LengthUnitDisplay & TextDecoder.Decode("", 58438)
+            exStrings(r, BinaryResources.GetInt(1)) = TextDecoder.Decode("", 62230) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 58438)
 
             For i = BinaryResources.GetInt(1) To NumberOfStages
                 i1 = i + BinaryResources.GetInt(0)

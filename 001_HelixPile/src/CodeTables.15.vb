@@ -34,11 +34,11 @@ Friend Partial Module CodeTables
                 j1 += 1
                 Table(j1, 0) = GeometryHelpers.ougkx & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
                 j1 += 1
-                Table(j1, 0) = GeometryHelpers.pge & CountryLookup.GeneralInfo().UnitDisplacement & GeometryHelpers.DumText.y
+                Table(j1, 0) = GeometryHelpers.pge & CountryLookup.GeneralInfo().Finish & GeometryHelpers.DumText.y
                 j1 += 1
                 Table(j1, 0) = GeometryHelpers.ougce & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
                 j1 += 1
-                Table(j1, 0) = GeometryHelpers.xry & CountryLookup.GeneralInfo().UnitDisplacement & GeometryHelpers.DumText.y
+                Table(j1, 0) = GeometryHelpers.xry & CountryLookup.GeneralInfo().Finish & GeometryHelpers.DumText.y
             End If
 
             j1 = 4 + ExtraRows
@@ -60,7 +60,7 @@ Friend Partial Module CodeTables
             j1 = 12 + ExtraRows
             Table(j1, 0) = GeometryHelpers.pqa
             j1 = 13 + ExtraRows
-            Table(j1, 0) = GeometryHelpers.paho & CountryLookup.GeneralInfo().UnitLength & GeometryHelpers.DumText.y
+            Table(j1, 0) = GeometryHelpers.paho & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
             j1 = 14 + ExtraRows
             Table(j1, 0) = GeometryHelpers.lbeo
             j1 = 15 + ExtraRows
@@ -73,7 +73,7 @@ Friend Partial Module CodeTables
             End If
 
             j1 = 16 + ExtraRows
-            Table(j1, 0) = GeometryHelpers.xrq & CountryLookup.GeneralInfo().UnitDisplacement & GeometryHelpers.DumText.y
+            Table(j1, 0) = GeometryHelpers.xrq & CountryLookup.GeneralInfo().Finish & GeometryHelpers.DumText.y
 
             j1 = 17 + ExtraRows
             Table(j1, 0) = GeometryHelpers.hqu
@@ -82,10 +82,10 @@ Friend Partial Module CodeTables
             Table(j1, 0) = GeometryHelpers.pgg
 
             j1 = 19 + ExtraRows
-            Table(j1, 0) = GeometryHelpers.yfu & CountryLookup.GeneralInfo().UnitDisplacement & GeometryHelpers.DumText.y
+            Table(j1, 0) = GeometryHelpers.yfu & CountryLookup.GeneralInfo().Finish & GeometryHelpers.DumText.y
 
             j1 = 20 + ExtraRows
-            Table(j1, 0) = GeometryHelpers.opkni & CountryLookup.GeneralInfo().UnitDisplacement & GeometryHelpers.DumText.y
+            Table(j1, 0) = GeometryHelpers.opkni & CountryLookup.GeneralInfo().Finish & GeometryHelpers.DumText.y
 
             j1 = 21 + ExtraRows
             Table(j1, 0) = GeometryHelpers.oubsqo & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y
@@ -226,13 +226,13 @@ Friend Partial Module CodeTables
             End If
 
             Table(1, 0) = GeometryHelpers.kpoi
-            Table(1, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitLength & GeometryHelpers.DumText.y
+            Table(1, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
 
             Table(2, 0) = GeometryHelpers.kiaf
-            Table(2, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitLength & GeometryHelpers.DumText.y
+            Table(2, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
 
             Table(3, 0) = GeometryHelpers.kubh
-            Table(3, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitLength & GeometryHelpers.DumText.y
+            Table(3, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Panel & GeometryHelpers.DumText.y
 
             Table(4, 0) = GeometryHelpers.kuaa
             Table(4, 1) = GeometryHelpers.sbii
@@ -247,7 +247,7 @@ Friend Partial Module CodeTables
             Table(7, 1) = ""
 
             Table(8, 0) = GeometryHelpers.ConfigTextFour & GeometryHelpers.unit_tujs
-            Table(8, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitPressure & GeometryHelpers.DumText.y
+            Table(8, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().Solvent & GeometryHelpers.DumText.y
 
             Table(9, 0) = GeometryHelpers.sbem
             Table(9, 1) = GeometryHelpers.iuhx & CountryLookup.GeneralInfo().UnitForce & GeometryHelpers.DumText.y

@@ -33,8 +33,8 @@ Public Class EST_DxPermissibleEC8_EQ
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
         InitFormLocale()
 
-        Me.UnitLabel.Text = CountryLookup.Project3D.GeneralInfo.LengthUnitString
-        Me.CorrelationPicker.YAxisTitle += " [" & CountryLookup.Project3D.GeneralInfo.LengthUnitString & "]"
+        Me.UnitLabel.Text = CountryLookup.Project3D.GeneralInfo.Panel
+        Me.CorrelationPicker.YAxisTitle += " [" & CountryLookup.Project3D.GeneralInfo.Panel & "]"
 
         Try
             Me.UpdateSelector(CountryLookup.Project3D.GeneralInfo.UnitSystem)

@@ -22,9 +22,9 @@ Public Class ESTform_EvcNspt
 
         InitFormLocale()
 
-        InfoLabel.Text = MOD_3D_Project.GeneralInfo.CurrentUnitLunghezza
+        InfoLabel.Text = MOD_3D_Project.GeneralInfo.Panel
 
-        CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & My.Resources.str49 & MOD_3D_Project.GeneralInfo.CurrentUnitLunghezza & ")"
+        CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & My.Resources.str49 & MOD_3D_Project.GeneralInfo.Panel & ")"
 
         Try
             Call UpdateSelector(MOD_3D_Project.GeneralInfo.UnitSystem)

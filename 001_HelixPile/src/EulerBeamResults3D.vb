@@ -128,23 +128,23 @@ Public Class EulerBeamResults3D
 
     Friend Function getDesctiption(ByRef a As Integer, ByRef b As CountryLookup.ProjectModel) As Object
         If a = 0 Then
-            Return "Axial force N " + b.GeneralInfo.forcesUnits + ""
+            Return "Axial force N " + b.GeneralInfo.Coating + ""
         ElseIf a = 1 Then
-            Return "Q_2 " + b.GeneralInfo.forcesUnits + ""
+            Return "Q_2 " + b.GeneralInfo.Coating + ""
         ElseIf a = 4 Then
-            Return "Q_1 " + b.GeneralInfo.forcesUnits + ""
+            Return "Q_1 " + b.GeneralInfo.Coating + ""
         ElseIf a = 3 Then
-            Return "Torsion " + b.GeneralInfo.momentsUnits + ""
+            Return "Torsion " + b.GeneralInfo.Material + ""
         ElseIf a = 16 Then
-            Return "M_1 " + b.GeneralInfo.momentsUnits + ""
+            Return "M_1 " + b.GeneralInfo.Material + ""
         ElseIf a = 17 Then
-            Return "M_2 " + b.GeneralInfo.momentsUnits + ""
+            Return "M_2 " + b.GeneralInfo.Material + ""
         ElseIf a = 18 Then
-            Return "Ux " + b.GeneralInfo.dispUnits + ""
+            Return "Ux " + b.GeneralInfo.Finish + ""
         ElseIf a = 19 Then
-            Return "Uy " + b.GeneralInfo.dispUnits + ""
+            Return "Uy " + b.GeneralInfo.Finish + ""
         ElseIf a = 20 Then
-            Return "Uz " + b.GeneralInfo.dispUnits + ""
+            Return "Uz " + b.GeneralInfo.Finish + ""
         ElseIf a = 21 Then
             Return "rotx"
         ElseIf a = 22 Then

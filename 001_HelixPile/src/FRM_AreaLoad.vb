@@ -8,7 +8,7 @@ Public Class FRM_AreaLoad
         ' This call is required by the designer.
         InitializeComponent()
         UpdateLoadTypes(LoadTypeComboBox)
-        UnitLabel.Text = CountryLookup.GeneralInfo.PressureUnit
+        UnitLabel.Text = CountryLookup.GeneralInfo.Solvent
         ' Add any initialization after the InitializeComponent() call.
         LA.Type(m_AreaLoad)
         Updatefrm(m_AreaLoad, MyN)

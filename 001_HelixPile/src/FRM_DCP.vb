@@ -24,7 +24,7 @@ Partial Public Class FRM_DCP
             End If
         End If
         EnableBoxes(Layers)
-        LabelTopElevationUnit.Text = CountryLookup.GeneralInfo().DCP_Unit
+        LabelTopElevationUnit.Text = CountryLookup.GeneralInfo().Panel
 
         ShowDialog()
 

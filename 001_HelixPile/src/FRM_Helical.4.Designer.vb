@@ -93,11 +93,11 @@ Partial Class FRM_Helical
         End Try
         SectionList.SelectedIndex = iHelix
         UpdateHelicalForm(_sections(_currentAnchorIndex), _pointIndex)
-        TopDepthColumn.HeaderText = TopDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().DepthUnit & TextDecoder.Decode("", 59718)
-        MidDepthColumn.HeaderText = MidDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().DepthUnit & TextDecoder.Decode("", 59718)
-        LowDepthColumn.HeaderText = LowDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().DepthUnit & TextDecoder.Decode("", 59718)
+        TopDepthColumn.HeaderText = TopDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 59718)
+        MidDepthColumn.HeaderText = MidDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 59718)
+        LowDepthColumn.HeaderText = LowDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 59718)
         TopPanColumn.HeaderText = TopPanColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 59718)
-        BottomDepthColumn.HeaderText = BottomDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().DepthUnit & TextDecoder.Decode("", 59718)
+        BottomDepthColumn.HeaderText = BottomDepthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 59718)
         BottomPanColumn.HeaderText = BottomPanColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().pan & TextDecoder.Decode("", 60454)
         WidthColumn.HeaderText = WidthColumn.HeaderText & TextDecoder.Decode("", 62994) & CountryLookup.GeneralInfo().WidthUnit & TextDecoder.Decode("", 59718)
         ShowDialog()

@@ -226,7 +226,7 @@ Public Class FRM_LEVEL
         If CountryLookup.Project3D.DesignSections(Me.nSelezione).Geometry.UnitSystem = NumericConstants.GetInt(0) Then
             Me.UnitLabel.Text = My.Resources.ZeroString
         Else
-            Me.UnitLabel.Text = CountryLookup.GeneralInfo.PublicDistanceMeasureUnit
+            Me.UnitLabel.Text = CountryLookup.GeneralInfo.Panel
         End If
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(1), NumericConstants.GetInt(0))
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(0), NumericConstants.GetInt(0))

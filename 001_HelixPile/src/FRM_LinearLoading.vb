@@ -145,9 +145,9 @@ Public Class FRM_LinearLoading
     End Sub
     Private Sub CBX_ForceType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ForceTypeCombo.SelectedIndexChanged
         If ForceTypeCombo.SelectedIndex < 3 Then
-            InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitRotation + ";" + MOD_3D_Project.GeneralInfo.unitLength
+            InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitRotation + ";" + MOD_3D_Project.GeneralInfo.Panel
         Else
-            InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitMoment + ";" + MOD_3D_Project.GeneralInfo.unitLength
+            InfoLabel.Text = MOD_3D_Project.GeneralInfo.Material + ";" + MOD_3D_Project.GeneralInfo.Panel
         End If
     End Sub
 

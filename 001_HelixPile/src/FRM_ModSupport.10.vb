@@ -385,9 +385,9 @@ Partial Public Class FRM_ModSupport
                 SummaryTableBuilder.DetermineSlabSupportCombinations(Me._currentSettings, Me._pageCount, SupportLeft, SupportRight, SupportCentre, SupportLeftSpan, SupportRightSpan, SupportCentreSpan, Loading,
                                                     VerticalSpacing, CountryLookup.Project3D.DesignSections(AppState.ActiveWallIndex).UseFE())
 
-                ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Force & " ]"
-                ModGrid.Columns(NumericConstants.GetInt(0)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Length & " ]"
-                ModGrid.Columns(NumericConstants.GetInt(3)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Force & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Coating & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(0)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Panel & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(3)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Coating & " ]"
 
                 Dim SlabSection As New StressCheckHelpers.SlabStressChecker
                 Dim uSlab As Integer = SupportLeft.GetUpperBound(NumericConstants.GetInt(1))

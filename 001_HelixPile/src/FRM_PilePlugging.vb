@@ -75,7 +75,7 @@ Public Class FRM_PilePlugging
         DepthModeComboBox.SelectedIndex = stage.PlugDepthMode
         UserDepthTextBox.Text = stage.PlugDepthUser
         KFactorTextBox.Text = stage.PlugKfactor
-        DepthUnitLabel.Text = CountryLookup.GeneralInfo.LengthUnit_Short
+        DepthUnitLabel.Text = CountryLookup.GeneralInfo.Panel
 
     End Sub
 

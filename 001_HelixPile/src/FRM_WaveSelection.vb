@@ -64,10 +64,10 @@ Public Class FRM_WaveSelection
     End Sub
 
     Private Sub UpdateForm(ByRef settings As WaveAnalysisModule.WaveAnalysisSettings)
-        HsUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
-        HUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
-        H13UnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
-        TlocUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
+        HsUnitLabel.Text = CountryLookup.GeneralInfo().Panel
+        HUnitLabel.Text = CountryLookup.GeneralInfo().Panel
+        H13UnitLabel.Text = CountryLookup.GeneralInfo().Panel
+        TlocUnitLabel.Text = CountryLookup.GeneralInfo().Panel
         HsBox.Text = CStr(settings.Hs)
         HBox.Text = CStr(settings.WaveHeight)
         TpBox.Text = CStr(settings.PeakPeriod)

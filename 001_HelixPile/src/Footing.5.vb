@@ -89,9 +89,9 @@ Partial Module FootingModule
                     returnarray(BinaryResources.GetInt(3), colnum) = CStr(Math.Round(Me.Pressures(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     returnarray(BinaryResources.GetInt(2), colnum) = CStr(Math.Round(Me.ShearX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     returnarray(BinaryResources.GetInt(15), colnum) = CStr(Math.Round(Me.ShearY(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
-                    returnarray(BinaryResources.GetInt(16), colnum) = CStr(Math.Round(Me.MomentX(i), CountryLookup.Project3D.GeneralInfo.MomentRoundingDigits))
-                    returnarray(BinaryResources.GetInt(17), colnum) = CStr(Math.Round(Me.MomentY(i), CountryLookup.Project3D.GeneralInfo.MomentRoundingDigits))
-                    returnarray(BinaryResources.GetInt(18), colnum) = CStr(Math.Round(Me.Torsion(i), CountryLookup.Project3D.GeneralInfo.MomentRoundingDigits))
+                    returnarray(BinaryResources.GetInt(16), colnum) = CStr(Math.Round(Me.MomentX(i), CountryLookup.Project3D.GeneralInfo.Style))
+                    returnarray(BinaryResources.GetInt(17), colnum) = CStr(Math.Round(Me.MomentY(i), CountryLookup.Project3D.GeneralInfo.Style))
+                    returnarray(BinaryResources.GetInt(18), colnum) = CStr(Math.Round(Me.Torsion(i), CountryLookup.Project3D.GeneralInfo.Style))
                 Else
                     returnarray(BinaryResources.GetInt(0), colnum) = TextDecoder.Decode("InActive", 61900)
                     returnarray(BinaryResources.GetInt(3), colnum) = TextDecoder.Decode("N/A", 62608)

@@ -225,7 +225,7 @@ Partial Public Class FormMainNew
                         End If
                     ElseIf PathDetection.DetectSurfaceLineAndPointPixel(CountryLookup.Project3D.DesignSections(DSmodel).AlternateSurfaceLines, AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged, P, PP) Then
                         strMouseOverObject = TextDecoder.Decode("E1311", 59167) & P(0) & TextDecoder.Decode("E1312", 59198) &
-                            Round(CountryLookup.Project3D.DesignSections(DSmodel).AlternateSurfaceLines(P(0)).Property1(nSection), 2) & TextDecoder.Decode("E1304", 58491) & CountryLookup.GeneralInfo().UnitLength
+                            Round(CountryLookup.Project3D.DesignSections(DSmodel).AlternateSurfaceLines(P(0)).Property1(nSection), 2) & TextDecoder.Decode("E1304", 58491) & CountryLookup.GeneralInfo().Panel
                         If PP(0) >= 0 Then
                             strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1285", 63060) & CountryLookup.Project3D.DesignSections(DSmodel).AlternateSurfaceLines(P(0)).Points(PP(0)).X & TextDecoder.Decode("E1256", 62431) & CountryLookup.Project3D.DesignSections(DSmodel).AlternateSurfaceLines(P(0)).Points(PP(0)).Y
                         End If

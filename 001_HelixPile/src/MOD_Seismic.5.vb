@@ -456,7 +456,7 @@ Partial Module MOD_Seismic
                 sumDU = sumDU + DU * Math.Max(PeqRDomain(i) + PeqLDomain(i + 1), 0) / 2
             Next
             'sumDU gives the total hydrodynamic soil force due to earthquake
-            tempECHO = tempECHO & MySpaceS & "*     " & "TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(sumDU, 3) & MyI.UnitWL & vbNewLine
+            tempECHO = tempECHO & MySpaceS & "*     " & "TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(sumDU, 3) & MyI.Pigment & vbNewLine
             If OptRecordXML = True Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(sumDU, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
                 MyXML.Add_SimpleEqual("H", "", Math.Round(xLM, 3), MyI.UnitL)

@@ -555,7 +555,7 @@ gotTopRockC:
                 ' 8 gives H = 2, and end values 10 and 14 add 2 * 24 / 2 = 24 to the thrust.
                 Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P += H * Max(Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sin(i) + Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Cos(i + 1), 0.0#) / 2
             Next
-            tempECHO &= MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Round(Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P, 3) & MyI.UnitWL & vbCrLf
+            tempECHO &= MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Round(Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P, 3) & MyI.Pigment & vbCrLf
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Round(Pseismic_for_ymax_in_SoilB_Based_On_SoilA_Sum_P, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
                 MyXML.Add_SimpleEqual("H", "", Round(rollerH, 3), MyI.UnitL)

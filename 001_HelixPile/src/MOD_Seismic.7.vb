@@ -374,7 +374,7 @@ Partial Module MOD_Seismic
                 FEQ_L += DeltaHI * Math.Max(UWEQ_L(i) + K_EQ_L(i + 1), 0.0#) / 2.0#
             Next
 
-            tempECHO &= MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(FEQ_L, 3) & MyI.UnitWL & vbCrLf
+            tempECHO &= MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(FEQ_L, 3) & MyI.Pigment & vbCrLf
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(FEQ_L, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
                 MyXML.Add_SimpleEqual("H", "", Math.Round(H, 3), MyI.UnitL)

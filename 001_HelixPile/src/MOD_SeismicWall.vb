@@ -287,7 +287,7 @@ Partial Module MOD_Seismic
                 For j = 1 To Nd
                     VDeqPositive = VDeqPositive + ((PEQ_B(j - 1) + PEQ_A(j)) * (MyW.RES.EL(j - 1) - MyW.RES.EL(j))) / 2
                 Next j
-                tempECHO = tempECHO & MySpaceS & "* Seismic force is averaged, total soil horizontal thrust = " & Math.Round(VDeqPositive, 3) & " " & MyI.UnitWL & vbNewLine
+                tempECHO = tempECHO & MySpaceS & "* Seismic force is averaged, total soil horizontal thrust = " & Math.Round(VDeqPositive, 3) & " " & MyI.Pigment & vbNewLine
                 Try
                     ' The thrust is spread uniformly over the height from the surface node to the
                     ' bottom. For example, 40 over 4 m gives 10.

@@ -134,7 +134,7 @@ DN:
 
             CHz = CHz + 1 : saHz(0, CHz) = "Cross-sectional area - As"
             Try
-                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).A, CountryLookup.Project3D.GeneralInfo.Res_Area) & "N/A" & CountryLookup.GeneralInfo.Texture
+                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).A, CountryLookup.Project3D.GeneralInfo.Precision) & "N/A" & CountryLookup.GeneralInfo.Texture
             Catch ex As Exception
                 saHz(1, CHz) = "Unknown"
             End Try

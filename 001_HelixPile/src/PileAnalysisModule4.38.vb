@@ -26,14 +26,14 @@ Partial Module PileAnalysisModule4
             If LoadComb.AxialPrimary(StageIndex) >= 0 Then
 
                 myXML.Add_SimpleText("Load Combination #" & StageIndex)
-                myXML.Add_SimpleEqual("PYpile (Q,D,L)", "", Round(LoadQDL, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.ForceUnitLabel)
+                myXML.Add_SimpleEqual("PYpile (Q,D,L)", "", Round(LoadQDL, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.Coating)
                 PassLoadToBeamLoad(LoadComb, BeamLoadComb, StageIndex, False)
 
                 BeamLoadComb.MomentX = PointResults.PYpileRES(StressPointIndex).MomentBottom
             Else
 
                 myXML.Add_SimpleText("Load Combination #" & StageIndex)
-                myXML.Add_SimpleEqual("PYpile (Q,D,L)", "", Round(-LoadQDL, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.ForceUnitLabel)
+                myXML.Add_SimpleEqual("PYpile (Q,D,L)", "", Round(-LoadQDL, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.Coating)
                 PassLoadToBeamLoad(LoadComb, BeamLoadComb, StageIndex, True)
 
                 BeamLoadComb.MomentX = PointResults.PYpileRES(StressPointIndex).MomentBottom

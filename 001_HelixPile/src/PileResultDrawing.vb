@@ -336,7 +336,7 @@ Module PileResultDrawing
                     If indexer >= 0 Then
                         DrawCrossHair(g, HorizontalShear.PixelX(indexer), HorizontalShear.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
 
-                        DrawAllignedVal(g, HorizontalShear.PixelX(indexer), HorizontalShear.PixelY(indexer), MeasureSize, Math.Round(HorizontalShear.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().ForcePerLengthUnit, HorizontalShear.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, HorizontalShear.PixelX(indexer), HorizontalShear.PixelY(indexer), MeasureSize, Math.Round(HorizontalShear.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Pigment, HorizontalShear.Values(indexer), UnitConversions.TitleFont)
                     End If
 
                 End If
@@ -359,7 +359,7 @@ Module PileResultDrawing
                     indexer = Moment.Return_IndexAtPixelXY(mx, my, 2)
                     If indexer >= 0 Then
                         DrawCrossHair(g, Moment.PixelX(indexer), Moment.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
-                        DrawAllignedVal(g, Moment.PixelX(indexer), Moment.PixelY(indexer), MeasureSize, Math.Round(Moment.Values(indexer), CountryLookup.Project3D.GeneralInfo.MomentDigits) & CountryLookup.GeneralInfo().MomentUnit, Moment.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, Moment.PixelX(indexer), Moment.PixelY(indexer), MeasureSize, Math.Round(Moment.Values(indexer), CountryLookup.Project3D.GeneralInfo.MomentDigits) & CountryLookup.GeneralInfo().Material, Moment.Values(indexer), UnitConversions.TitleFont)
                     End If
                 End If
             End If
@@ -380,7 +380,7 @@ Module PileResultDrawing
                     indexer = Me.DeflectionX.Return_IndexAtPixelXY(mx, my, 2)
                     If indexer >= 0 Then
                         DrawCrossHair(g, Me.DeflectionX.PixelX(indexer), Me.DeflectionX.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
-                        DrawAllignedVal(g, Me.DeflectionX.PixelX(indexer), Me.DeflectionX.PixelY(indexer), MeasureSize, Math.Round(Me.DeflectionX.Values(indexer), CountryLookup.Project3D.GeneralInfo.DisplacementDigits) & CountryLookup.GeneralInfo().DisplacementUnit, Me.DeflectionX.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, Me.DeflectionX.PixelX(indexer), Me.DeflectionX.PixelY(indexer), MeasureSize, Math.Round(Me.DeflectionX.Values(indexer), CountryLookup.Project3D.GeneralInfo.DisplacementDigits) & CountryLookup.GeneralInfo().Finish, Me.DeflectionX.Values(indexer), UnitConversions.TitleFont)
                     End If
                 End If
             End If
@@ -390,7 +390,7 @@ Module PileResultDrawing
                     indexer = Me.DeflectionY.Return_IndexAtPixelXY(mx, my, 2)
                     If indexer >= 0 Then
                         DrawCrossHair(g, Me.DeflectionY.PixelX(indexer), Me.DeflectionY.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
-                        DrawAllignedVal(g, Me.DeflectionY.PixelX(indexer), Me.DeflectionY.PixelY(indexer), MeasureSize, Math.Round(Me.DeflectionY.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().ForceUnit & "    " & Math.Round(-Me.DeflectionY.Positions(indexer), CountryLookup.Project3D.GeneralInfo.DisplacementDigits) & CountryLookup.GeneralInfo().DisplacementUnit, Me.DeflectionY.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, Me.DeflectionY.PixelX(indexer), Me.DeflectionY.PixelY(indexer), MeasureSize, Math.Round(Me.DeflectionY.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().ForceUnit & "    " & Math.Round(-Me.DeflectionY.Positions(indexer), CountryLookup.Project3D.GeneralInfo.DisplacementDigits) & CountryLookup.GeneralInfo().Finish, Me.DeflectionY.Values(indexer), UnitConversions.TitleFont)
                     End If
                 End If
             End If
@@ -423,7 +423,7 @@ Module PileResultDrawing
                     indexer = Me.Torque.Return_IndexAtPixelY(my)
                     If indexer >= 0 Then
                         DrawCrossHair(g, Me.Torque.PixelX(indexer), Me.Torque.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
-                        DrawAllignedVal(g, Me.Torque.PixelX(indexer), Me.Torque.PixelY(indexer), MeasureSize, Math.Round(Me.Torque.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().MomentUnit, Me.Torque.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, Me.Torque.PixelX(indexer), Me.Torque.PixelY(indexer), MeasureSize, Math.Round(Me.Torque.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material, Me.Torque.Values(indexer), UnitConversions.TitleFont)
                     End If
                 End If
             End If
@@ -434,7 +434,7 @@ Module PileResultDrawing
                     indexer = Me.SideShear.Return_IndexAtPixelY(my)
                     If indexer >= 0 Then
                         DrawCrossHair(g, Me.SideShear.PixelX(indexer), Me.SideShear.PixelY(indexer), MeasureSize, System.Drawing.Pens.Black)
-                        DrawAllignedVal(g, Me.SideShear.PixelX(indexer), Me.SideShear.PixelY(indexer), MeasureSize, Math.Round(Me.SideShear.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2) & CountryLookup.GeneralInfo().ForcePerLengthUnit, Me.SideShear.Values(indexer), UnitConversions.TitleFont)
+                        DrawAllignedVal(g, Me.SideShear.PixelX(indexer), Me.SideShear.PixelY(indexer), MeasureSize, Math.Round(Me.SideShear.Values(indexer), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2) & CountryLookup.GeneralInfo().Pigment, Me.SideShear.Values(indexer), UnitConversions.TitleFont)
                     End If
                 End If
             End If

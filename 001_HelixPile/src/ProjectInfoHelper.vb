@@ -63,10 +63,6 @@ Module ProjectInfoHelper
         Dim ConvLD As Double
         Dim z As Double
         Dim UnitName As String
-        Dim LengthUnit As String
-        Dim ai As Integer
-        Dim ah As Integer
-        Dim UnitFy As String
         Dim SUM_OnlySoilIsConcernedAY As String
         Dim s As Double
         Dim StressUnit As String
@@ -77,32 +73,19 @@ Module ProjectInfoHelper
         Dim UnitDS As String
         Dim DecimalPlaces As Integer
         Dim SafetyFactor As String
-        Dim UnitA As String
-        Dim UnitC As String
-        Dim UnitForce As String
         Dim DecimalNumbers As Integer
-        Dim InertiaDigits As Integer
         Dim ModulusDigits As Integer
         Dim TorsionDigits As Integer
         Dim ModulusUnit As String
-        Dim ForceUnitDisplay As String
         Dim Unit_Font As String
         Dim SectionDigits As Integer
         Dim f As String
-        Dim SectionDimUnit As String
-        Dim DisplacementDigits As Integer
-        Dim MomentDigits As Integer
         Dim e As String
         Dim UnitQ As String
         Dim UnitsForceLengthComma As String
-        Dim DistanceLabelAbr As String
-        Dim ForceDecimals As Integer
         Dim ResistanceFactor As Double
         Dim q As String
-        Dim DepthUnit As String
         Dim NDCL As Integer
-        Dim pressureUnit As String
-        Dim AreaDigits As Integer
         Dim ShearFactor As Double
         Dim UnitScale As Double
         Dim aj As Integer
@@ -114,12 +97,9 @@ Module ProjectInfoHelper
         Dim UnitFactor As Double
         Dim UnitLabel As String
         Dim DrawScaleFactor As Integer
-        Dim DiameterUnit As String
         Dim LengthDigits As Integer
         Dim [Decimal] As Integer
         Dim DesignExponent As String
-        Dim UnitLength As String
-        Dim UnitDisplacement As String
         Dim L3 As Integer
         Dim UnitFL As String
         Dim ConvAE As Double
@@ -130,22 +110,16 @@ Module ProjectInfoHelper
         Dim RatioDigits As Integer
         Dim MaterialDeformationUnitDisplay As String
         Dim TF As String
-        Dim LenUnit As String
         Dim UnitsDisplay As String
         Dim ConvEA As Double
         Dim UnitE As String
         Dim MyYear As String
-        Dim UnitWL As String
         Dim Res_Dia As Integer
-        Dim InertiaDecimals As Integer
         Dim pressureUnitchar As String
         Dim SectionDimFactor As Double
         Dim AngleDecim As Integer
         Dim NextPerimeterIndex As String
         Dim SuSymbol As String
-        Dim forcesUnits As String
-        Dim momentsUnits As String
-        Dim dispUnits As String
         Dim L1 As Integer
         Dim NDCM As Integer
         Dim DIST_GEN_M As Double
@@ -153,16 +127,12 @@ Module ProjectInfoHelper
         Dim ag As Integer
         Dim ae As Integer
         Dim Gravity As Double
-        Dim MomentRoundingDigits As Integer
         Dim TemperatureUnit As String
         Dim UnitFSUB As String
         Dim BaseIndex As String
         Dim GetRoundings As Integer
         Dim SepChar As String
-        Dim ForcePerLengthUnit As String
-        Dim MomentUnit As String
         Dim ModulusUnits As String
-        Dim TorqueUnit As String
         Dim DensityUnit As String
         Dim UnitWeightUnit As String
         Dim UnitSxx As String
@@ -190,7 +160,6 @@ Module ProjectInfoHelper
         Dim SUM_DR As String
         Dim SUM_Permeability As String
         Dim ThicknessDecimals As Integer
-        Dim AreaDecimals As Integer
         Dim RadiusDecimals As Integer
         Dim ForcepUnits As String
         Dim SubgradeUnit As String
@@ -199,13 +168,10 @@ Module ProjectInfoHelper
         Dim UnitRotation As String
         Dim RotationDigits As Integer
         Dim AngleUnit As String
-        Dim LengthUnitString As String
         Dim uL As String
-        Dim CurrentUnitLunghezza As String
         Dim L4 As Integer
         Dim ProjectName As String
         Dim NDCI As Integer
-        Dim Unit_Force As String
         Dim SectionsUnit As String
         Dim DetailPrecision As Integer
         Dim unitTable As String
@@ -218,15 +184,12 @@ Module ProjectInfoHelper
         Dim DefaultLoadUnit As String
         Dim LTx As String
         Dim ad As Double
-        Dim ForceUnitLabel As String
         Dim LengthUnitFactor As Double
         Dim StressUnitFactor As Double
-        Dim DisplacementUnit As String
         Dim UnitWeightUnits As String
         Dim StressUnits As String
         Dim InertiaUnit As String
         Dim DistDecimals As Integer
-        Dim ForceLabelInd As String
         Dim SUMDIAGLOG As String
         Dim SUMDIAWALLLOG As String
         Dim Es As String
@@ -241,9 +204,6 @@ Module ProjectInfoHelper
         Dim LengthUnitConversionFactor As Double
         Dim LengthUnitConversionFactorSquared As Double
         Dim UnitsFactor As Double
-        Dim DeflectionUnit As String
-        Dim DISPLACEMENT_UNITS As String
-        Dim DECIMAL_DISPL As Integer
         Dim ab As Double
         Dim CohesionFactor As Double
         Dim TorsionModulusDigits As Integer
@@ -254,19 +214,13 @@ Module ProjectInfoHelper
         Dim GetUnitVolAbr As String
         Dim MaterialDeformationUnitDecim As Integer
         Dim PanUnitDisplay As String
-        Dim LengthUnitDisplay As String
         Dim UnitStress As String
-        Dim UnitPressure As String
         Dim L2 As Integer
         Dim l As String
-        Dim DCP_Unit As String
         Dim WidthUnit As String
         Dim Abar As Double
         Dim ndec As Integer
         Dim NDCA As Integer
-        Dim PublicDistanceMeasureUnit As String
-        Dim unitMoment As String
-        Dim Unit_Length As String
         Dim LengthRoundingDigits As Integer
         Dim MominalTopSectionNumber As String
         Dim HorizontalUnit As String
@@ -274,7 +228,6 @@ Module ProjectInfoHelper
         Dim AncorageMomentPrecision As Integer
         Dim Decimals_delta As Integer
         Dim Cx As String
-        Dim LengthUnit_Short As String
         Dim ProjectTitle As String
         Dim zelevation As Double
         Dim unitWg As Double
@@ -285,7 +238,6 @@ Module ProjectInfoHelper
         Dim ModelScale As Double
         Dim UnitLoad As String
         Dim ConvFSub As Double
-        Dim Res_Area As Integer
         Dim Res_StructStress As Integer
         Dim ReferencePressure As Double
         Dim StressFactor As Double
@@ -293,8 +245,6 @@ Module ProjectInfoHelper
         Dim PileLoad As String
         Dim SubgradeUnits As String
         Dim BondUnits As String
-        Dim MomentDecimals As Integer
-        Dim MomentLabelInd As String
         Dim DimensionUnit As String
         Dim y As Double
         Dim StressDecimals As Integer
@@ -481,6 +431,24 @@ Module ProjectInfoHelper
             End Set
         End Property
 
+        Property LengthUnit As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property ai As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
+            End Set
+        End Property
+
         Property RoundM As Integer
             Get
                 Return Style
@@ -490,12 +458,30 @@ Module ProjectInfoHelper
             End Set
         End Property
 
+        Property ah As Integer
+            Get
+                Return Alignment
+            End Get
+            Set(value As Integer)
+                Alignment = value
+            End Set
+        End Property
+
         Property ConvFY As Double
             Get
                 Return Ratio
             End Get
             Set(value As Double)
                 Ratio = value
+            End Set
+        End Property
+
+        Property UnitFy As String
+            Get
+                Return Grade
+            End Get
+            Set(value As String)
+                Grade = value
             End Set
         End Property
 
@@ -541,6 +527,96 @@ Module ProjectInfoHelper
             End Get
             Set(value As String)
                 Material = value
+            End Set
+        End Property
+
+        Property UnitA As String
+            Get
+                Return Texture
+            End Get
+            Set(value As String)
+                Texture = value
+            End Set
+        End Property
+
+        Property UnitC As String
+            Get
+                Return Hardener
+            End Get
+            Set(value As String)
+                Hardener = value
+            End Set
+        End Property
+
+        Property UnitForce As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property InertiaDigits As Integer
+            Get
+                Return Rounding
+            End Get
+            Set(value As Integer)
+                Rounding = value
+            End Set
+        End Property
+
+        Property ForceUnitDisplay As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property SectionDimUnit As String
+            Get
+                Return Finish
+            End Get
+            Set(value As String)
+                Finish = value
+            End Set
+        End Property
+
+        Property DisplacementDigits As Integer
+            Get
+                Return Alignment
+            End Get
+            Set(value As Integer)
+                Alignment = value
+            End Set
+        End Property
+
+        Property MomentDigits As Integer
+            Get
+                Return Style
+            End Get
+            Set(value As Integer)
+                Style = value
+            End Set
+        End Property
+
+        Property DistanceLabelAbr As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property ForceDecimals As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
             End Set
         End Property
 

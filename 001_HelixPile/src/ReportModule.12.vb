@@ -73,16 +73,16 @@ Partial Module ReportModule
                 table(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62402)
                 table(BinaryResources.GetInt(0), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().StressUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(3), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().StressUnit & TextDecoder.Decode("", 62795)
-                table(BinaryResources.GetInt(2), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
-                table(BinaryResources.GetInt(15), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
+                table(BinaryResources.GetInt(2), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
+                table(BinaryResources.GetInt(15), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(16), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().AreaUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(17), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().InertiaUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(18), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().ModulusUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(19), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().ModulusUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(RowHeight), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().InertiaUnit & TextDecoder.Decode("", 62795)
-                table(BinaryResources.GetInt(21), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
-                table(BinaryResources.GetInt(22), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().TorqueUnit & TextDecoder.Decode("", 62795)
-                table(BinaryResources.GetInt(23), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().TorqueUnit & TextDecoder.Decode("", 62795)
+                table(BinaryResources.GetInt(21), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
+                table(BinaryResources.GetInt(22), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62795)
+                table(BinaryResources.GetInt(23), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(HeaderRowHeight), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().ForceUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(25), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().ForceUnit & TextDecoder.Decode("", 62795)
                 table(BinaryResources.GetInt(26), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62646)
@@ -144,12 +144,12 @@ Partial Module ReportModule
                     table(BinaryResources.GetInt(17), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 58187)
                     table(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62079)
 
-                    table(BinaryResources.GetInt(0), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
+                    table(BinaryResources.GetInt(0), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
                     table(BinaryResources.GetInt(3), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 62795)
                     table(BinaryResources.GetInt(2), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 59097)
                     table(BinaryResources.GetInt(15), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().ForceUnit & TextDecoder.Decode("", 62795)
-                    table(BinaryResources.GetInt(16), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
-                    table(BinaryResources.GetInt(17), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().DiameterUnit & TextDecoder.Decode("", 62795)
+                    table(BinaryResources.GetInt(16), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
+                    table(BinaryResources.GetInt(17), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 57371) & CountryLookup.GeneralInfo().Finish & TextDecoder.Decode("", 62795)
 
 
                     For plateNo As Integer = BinaryResources.GetInt(1) To plateCount
@@ -185,7 +185,7 @@ Partial Module ReportModule
                     report.addLines(BinaryResources.GetInt(1), TextDecoder.Decode("", 57583), BodyFont)
                     report.addLines(BinaryResources.GetInt(1), TextDecoder.Decode("", 60095) &
                              Math.Round(CountryLookup.HelicalAnchors(anchorIndex).TorqueRating, BinaryResources.GetInt(2)) &
-                             TextDecoder.Decode("", 59275) & CountryLookup.GeneralInfo().TorqueUnit, BodyFont)
+                             TextDecoder.Decode("", 59275) & CountryLookup.GeneralInfo().Material, BodyFont)
                 Next
 
                 report.addLines(BinaryResources.GetInt(1), TextBlocks.getBlock(TextDecoder.Decode("", 59716), TextDecoder.Decode("", 63237)), BodyFont)

@@ -26,9 +26,9 @@ Partial Module ReportModule
                 If Math.Abs(PileGroup.Anchors3(0).MyLoads.AxialSecondary(LoadingNum)) > Math.Abs(P) Then P = PileGroup.Anchors3(0).MyLoads.AxialSecondary(LoadingNum)
                 Dim MZ As Double = PileGroup.Anchors3(0).MyLoads.MomentResults(LoadingNum)
                 R.addLine(0, TextStart_Load & expandnumoutput & TextMid_Load & LoadingNum, SectionFont)
-                R.addText(0, m_MaximumStressPointLoads & Math.Round(m, PileGroup.ProjectInfo.DistDecimals) & PileGroup.ProjectInfo.ForceLabelInd, BodyFont)
-                R.addText(0, m_CorrespondingResultantStress & Math.Round(P, PileGroup.ProjectInfo.DistDecimals) & PileGroup.ProjectInfo.ForceLabelInd, BodyFont)
-                R.addText(0, m_CorrespondingResultantMoment & System.Math.Round(MZ, PileGroup.ProjectInfo.MomentDecimals) & PileGroup.ProjectInfo.MomentLabelInd, BodyFont)
+                R.addText(0, m_MaximumStressPointLoads & Math.Round(m, PileGroup.ProjectInfo.DistDecimals) & PileGroup.ProjectInfo.Coating, BodyFont)
+                R.addText(0, m_CorrespondingResultantStress & Math.Round(P, PileGroup.ProjectInfo.DistDecimals) & PileGroup.ProjectInfo.Coating, BodyFont)
+                R.addText(0, m_CorrespondingResultantMoment & System.Math.Round(MZ, PileGroup.ProjectInfo.Style) & PileGroup.ProjectInfo.Material, BodyFont)
                 R.addLine(27, TextStart_Load & expandnumoutput & TextMid_Load & LoadingNum, SectionFont)
                 R.addTable(0, ColWidthsData, Tbl, 26, TableFont, BorderThickness, False)
                 Return R.getReport

@@ -175,7 +175,7 @@ Partial Module ReportModule
                     StrataHeading(BinaryResources.GetInt(19), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62573) & CountryLookup.GeneralInfo().StressUnit & TextDecoder.Decode("", 63465)
                     StrataHeading(BinaryResources.GetInt(20), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62573) & CountryLookup.GeneralInfo().StressUnit & TextDecoder.Decode("", 63465)
                     StrataHeading(BinaryResources.GetInt(21), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62573) & CountryLookup.GeneralInfo().ForceUnit & TextDecoder.Decode("", 62366) & CountryLookup.GeneralInfo().LengthUnit & TextDecoder.Decode("", 63274)
-                    StrataHeading(BinaryResources.GetInt(22), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62573) & CountryLookup.GeneralInfo().ForcePerLengthUnit & TextDecoder.Decode("", 63465)
+                    StrataHeading(BinaryResources.GetInt(22), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62573) & CountryLookup.GeneralInfo().Pigment & TextDecoder.Decode("", 63465)
 
                     For i = BinaryResources.GetInt(1) To nbStrato
                         idStrato = StratoNum(i)

@@ -72,12 +72,12 @@ Partial Module SoilReinforcement
                         thicknessLoss = exposureLife * section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.CorrosionRateSoil
                         builder.Add_TwoParameterMultiply(TextDecoder.Decode("", 61629), TextDecoder.Decode("", 63323), TextDecoder.Decode("", 58104), TextDecoder.Decode("", 58379), TextDecoder.Decode("", 62791), TextDecoder.Decode("", 61380), CStr(Math.Round(thicknessLoss, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 62147))
                         areaWithLoss = project.Strips(Index).GetAreaWithLoss(thicknessLoss, builder, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(0))
-                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(areaWithLoss, section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58973))
+                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(areaWithLoss, section.ProjectInfo.Precision)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58973))
                         resistance = factorOfSafety * project.Strips(Index).Fy * areaWithLoss * section.ProjectInfo.UnitFactor
                         builder.Add_ThreeParameterMultiply(TextDecoder.Decode("", 57597), TextDecoder.Decode("", 61894), GeometryHelpers.ConfigTextTwo, "", TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(resistance, section.ProjectInfo.ForceDecimals)), section.ProjectInfo.ForceUnit & TextDecoder.Decode("", 60814))
                     Else
                         resistance = factorOfSafety * project.Strips(Index).Fy * project.Strips(Index).GetArea() * section.ProjectInfo.UnitFactor
-                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(project.Strips(Index).GetArea(), section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58955))
+                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(project.Strips(Index).GetArea(), section.ProjectInfo.Precision)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58955))
                         builder.Add_ThreeParameterMultiply(TextDecoder.Decode("", 57597), TextDecoder.Decode("", 61894), GeometryHelpers.ConfigTextTwo, "", TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(resistance, section.ProjectInfo.ForceDecimals)), section.ProjectInfo.ForceUnit & TextDecoder.Decode("", 60814))
                     End If
                 Case 1

@@ -493,13 +493,13 @@ Partial Module SoilSpringSetup
                         diffB *= BinaryResources.GetInt(1) - Iteration
                         ReportBuilder.Add_SimpleText(TextDecoder.Decode("", 58749))
 
-                        ReportBuilder.Add_SimpleEqual(TextDecoder.Decode("", 58529), TextDecoder.Decode("", 61148), CStr(Math.Round(Math.Abs(diffB), BinaryResources.GetInt(2))), Project.GeneralInfo.DeflectionUnit)
+                        ReportBuilder.Add_SimpleEqual(TextDecoder.Decode("", 58529), TextDecoder.Decode("", 61148), CStr(Math.Round(Math.Abs(diffB), BinaryResources.GetInt(2))), Project.GeneralInfo.Finish)
 
                         Dim LoadDeflectionConstant As Double = -diffB * SelectedConstructionStage.WedgeSettings.MomentRedistributionPercentage / BinaryResources.GetDouble(88)
 
                         ReportBuilder.Add_TwoParameterMultiply(TextDecoder.Decode("", 61755), TextDecoder.Decode("", 57955), TextDecoder.Decode("", 60721), TextDecoder.Decode("", 61148),
                                                                Math.Round(SelectedConstructionStage.WedgeSettings.MomentRedistributionPercentage, BinaryResources.GetInt(3)) & TextDecoder.Decode("", 59784), "",
-                                                               CStr(Math.Round(Math.Abs(LoadDeflectionConstant), BinaryResources.GetInt(2))), Project.GeneralInfo.DeflectionUnit)
+                                                               CStr(Math.Round(Math.Abs(LoadDeflectionConstant), BinaryResources.GetInt(2))), Project.GeneralInfo.Finish)
                         Reallign_DX(StageIndex, BC, PP, Iteration_Position_Z(Iteration_Position_Z_Final), Deflection, LoadDeflectionConstant, -LoadDeflectionConstant, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
                     End If
 

@@ -246,18 +246,18 @@ Friend Module SteelBeamHelpers
         beam.tP = t
 
         Dim gg As Double = BinaryResources.GetDouble(231) * (beam.D ^ BinaryResources.GetDouble(11) - (beam.D - BinaryResources.GetDouble(11) * beam.tP) ^ BinaryResources.GetDouble(11))
-        beam.A = Math.Round(gg, MOD_3D_Project.GeneralInfo.AreaDecimals)
+        beam.A = Math.Round(gg, MOD_3D_Project.GeneralInfo.Precision)
         gg = (BinaryResources.GetDouble(10) * (beam.D ^ BinaryResources.GetDouble(15) - (beam.D - BinaryResources.GetDouble(11) * beam.tP) ^ BinaryResources.GetDouble(15))) / BinaryResources.GetDouble(244)
-        beam.Ixx = Math.Round(gg, MOD_3D_Project.GeneralInfo.InertiaDecimals)
-        beam.Iyy = Math.Round(gg, MOD_3D_Project.GeneralInfo.InertiaDecimals)
+        beam.Ixx = Math.Round(gg, MOD_3D_Project.GeneralInfo.Rounding)
+        beam.Iyy = Math.Round(gg, MOD_3D_Project.GeneralInfo.Rounding)
 
         gg = Math.Round(Math.Sqrt(beam.Ixx / beam.A), MOD_3D_Project.GeneralInfo.RadiusDecimals)
         beam.rX = gg
         beam.rY = gg
 
         gg = (BinaryResources.GetDouble(10) * (beam.D ^ BinaryResources.GetDouble(15) - (beam.D - BinaryResources.GetDouble(11) * beam.tP) ^ BinaryResources.GetDouble(15))) / (BinaryResources.GetDouble(135) * beam.D)
-        beam.Sxx = Math.Round(gg, MOD_3D_Project.GeneralInfo.InertiaDecimals)
-        beam.Syy = Math.Round(gg, MOD_3D_Project.GeneralInfo.InertiaDecimals)
+        beam.Sxx = Math.Round(gg, MOD_3D_Project.GeneralInfo.Rounding)
+        beam.Syy = Math.Round(gg, MOD_3D_Project.GeneralInfo.Rounding)
 
         gg = ((beam.D ^ BinaryResources.GetDouble(43) - (beam.D - BinaryResources.GetDouble(11) * beam.tP) ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
         beam.Zxx = Math.Round(gg, MOD_3D_Project.GeneralInfo.RadiusDecimals)

@@ -133,15 +133,15 @@ Partial Module SummaryTableBuilder
         Table(6, 0) = "Hor. Disp (" & CountryLookup.GeneralInfo.ForceUnit & ")"
         Table(7, 0) = "FS (-)"
         Table(8, 0) = "Anchor Length (" & CountryLookup.GeneralInfo.LengthUnit & ")"
-        Table(9, 0) = "Anchor Diameter (" & CountryLookup.GeneralInfo.DepthUnit & ")"
+        Table(9, 0) = "Anchor Diameter (" & CountryLookup.GeneralInfo.Panel & ")"
         Table(10, 0) = "Anchor Information"
         Table(11, 0) = "Max. Shear (" & CountryLookup.GeneralInfo.ForceUnit & ")"
-        Table(12, 0) = "Depth Max. Shear (" & CountryLookup.GeneralInfo.DepthUnit & ")"
+        Table(12, 0) = "Depth Max. Shear (" & CountryLookup.GeneralInfo.Panel & ")"
         Table(13, 0) = "Max. Bending Moment (" & CountryLookup.GeneralInfo.ForceUnit & ")"
-        Table(14, 0) = "Depth Max. Bending Moment (" & CountryLookup.GeneralInfo.DepthUnit & ")"
-        Table(15, 0) = "DX soil reaction (" & CountryLookup.GeneralInfo.DepthUnit & ")"
+        Table(14, 0) = "Depth Max. Bending Moment (" & CountryLookup.GeneralInfo.Panel & ")"
+        Table(15, 0) = "DX soil reaction (" & CountryLookup.GeneralInfo.Panel & ")"
         Table(16, 0) = "Fx soil reaction (" & CountryLookup.GeneralInfo.ForceUnit & ")"
-        Table(17, 0) = "M soil reaction (" & CountryLookup.GeneralInfo.MomentUnit & ")"
+        Table(17, 0) = "M soil reaction (" & CountryLookup.GeneralInfo.Material & ")"
 
         Dim st1 As String
 

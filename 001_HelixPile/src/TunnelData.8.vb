@@ -46,13 +46,13 @@ Partial Module TunnelData
                         D(3, pc) = Math.Round(SEC.crackEXT(k) * fact, 3)
                     Next
                 Else
-                    D(1, 0) = "Cracking External<br />" & PROJ.ProjectInfo.DISPLACEMENT_UNITS & ""
-                    D(3, 0) = "Crakcing Internal<br />" & PROJ.ProjectInfo.DISPLACEMENT_UNITS & ""
+                    D(1, 0) = "Cracking External<br />" & PROJ.ProjectInfo.Finish & ""
+                    D(3, 0) = "Crakcing Internal<br />" & PROJ.ProjectInfo.Finish & ""
                     For p = 0 To PROJ.GetNumberOfStages()
                         pc += 1
                         D(0, pc) = PROJ.Walls(0).Stages(p).Name
-                        D(1, pc) = Math.Round(SEC.crackINT(p), PROJ.ProjectInfo.DECIMAL_DISPL + 3)
-                        D(3, pc) = Math.Round(SEC.crackEXT(p), PROJ.ProjectInfo.DECIMAL_DISPL + 3)
+                        D(1, pc) = Math.Round(SEC.crackINT(p), PROJ.ProjectInfo.Alignment + 3)
+                        D(3, pc) = Math.Round(SEC.crackEXT(p), PROJ.ProjectInfo.Alignment + 3)
                     Next
                 End If
                 Return D

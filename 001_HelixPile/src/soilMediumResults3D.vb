@@ -311,20 +311,20 @@ Public Class soilMediumResults3D
 
 
         Select Case resultIndex
-            Case 0 : Return ChrW(963) + ChrW(8339) + ChrW(8339) + " [" & model.GeneralInfo.pressureUnit & "]"
-            Case 1 : Return ChrW(963) + ChrW(8340) + ChrW(8340) + " [" & model.GeneralInfo.pressureUnit & "]"
-            Case 2 : Return ChrW(963) + ChrW(8341) + ChrW(8341) + " [" & model.GeneralInfo.pressureUnit & "]"
+            Case 0 : Return ChrW(963) + ChrW(8339) + ChrW(8339) + " [" & model.GeneralInfo.Solvent & "]"
+            Case 1 : Return ChrW(963) + ChrW(8340) + ChrW(8340) + " [" & model.GeneralInfo.Solvent & "]"
+            Case 2 : Return ChrW(963) + ChrW(8341) + ChrW(8341) + " [" & model.GeneralInfo.Solvent & "]"
 
-            Case 3 : Return ChrW(964) + ChrW(8339) + ChrW(8340) + " [" & model.GeneralInfo.pressureUnit & "]"
-            Case 4 : Return ChrW(964) + ChrW(8339) + ChrW(8341) + " [" & model.GeneralInfo.pressureUnit & "]"
-            Case 5 : Return ChrW(964) + ChrW(8340) + ChrW(8341) + " [" & model.GeneralInfo.pressureUnit & "]"
+            Case 3 : Return ChrW(964) + ChrW(8339) + ChrW(8340) + " [" & model.GeneralInfo.Solvent & "]"
+            Case 4 : Return ChrW(964) + ChrW(8339) + ChrW(8341) + " [" & model.GeneralInfo.Solvent & "]"
+            Case 5 : Return ChrW(964) + ChrW(8340) + ChrW(8341) + " [" & model.GeneralInfo.Solvent & "]"
 
             Case 6 : Return "Dx" + " [" & model.GeneralInfo.LengthUnit & "]"
             Case 7 : Return "Dz" + " [" & model.GeneralInfo.LengthUnit & "]"
             Case 8 : Return "Dy" + " [" & model.GeneralInfo.LengthUnit & "]"
 
-            Case 9 : Return "Steady p Water pressure [" & model.GeneralInfo.pressureUnit & "]" 'Fluid pressure 
-            Case 10 : Return "Pexcess Fluid pressure" + " [" & model.GeneralInfo.pressureUnit & "]"
+            Case 9 : Return "Steady p Water pressure [" & model.GeneralInfo.Solvent & "]" 'Fluid pressure 
+            Case 10 : Return "Pexcess Fluid pressure" + " [" & model.GeneralInfo.Solvent & "]"
             Case 11 : Return "qtotabs" + " [" & model.GeneralInfo.pressureUnitchar & "]" 'Darcys velocity 
 
             Case 12 : Return "qx" + " [" & model.GeneralInfo.pressureUnitchar & "]" 'Darcys velocity 
