@@ -59,10 +59,10 @@ Module ProjectInfoHelper
         Dim Keywords As String
         Dim Reference As String
         Dim Author As String
+
         Dim x As Double
         Dim ConvLD As Double
         Dim z As Double
-        Dim UnitName As String
         Dim SUM_OnlySoilIsConcernedAY As String
         Dim s As Double
         Dim StressUnit As String
@@ -79,7 +79,6 @@ Module ProjectInfoHelper
         Dim ModulusUnit As String
         Dim Unit_Font As String
         Dim SectionDigits As Integer
-        Dim f As String
         Dim e As String
         Dim UnitQ As String
         Dim UnitsForceLengthComma As String
@@ -269,57 +268,30 @@ Module ProjectInfoHelper
         Dim LevelFactor As Double
         Dim ForceFactor As Double
 
-        Property RoundF As Integer
+        Property RoundDX As Integer
             Get
-                Return Flags
+                Return Alignment
             End Get
             Set(value As Integer)
-                Flags = value
+                Alignment = value
             End Set
         End Property
 
-        Property ConvDX As Double
+        Property ah As Integer
             Get
-                Return Scale
-            End Get
-            Set(value As Double)
-                Scale = value
-            End Set
-        End Property
-
-        Property RoundingDigits As Integer
-            Get
-                Return Flags
+                Return Alignment
             End Get
             Set(value As Integer)
-                Flags = value
+                Alignment = value
             End Set
         End Property
 
-        Property UnitL As String
+        Property DisplacementDigits As Integer
             Get
-                Return Panel
+                Return Alignment
             End Get
-            Set(value As String)
-                Panel = value
-            End Set
-        End Property
-
-        Property pan As String
-            Get
-                Return Panel
-            End Get
-            Set(value As String)
-                Panel = value
-            End Set
-        End Property
-
-        Property UnitS As String
-            Get
-                Return Solvent
-            End Get
-            Set(value As String)
-                Solvent = value
+            Set(value As Integer)
+                Alignment = value
             End Set
         End Property
 
@@ -341,21 +313,48 @@ Module ProjectInfoHelper
             End Set
         End Property
 
-        Property UnitD As String
-            Get
-                Return Finish
-            End Get
-            Set(value As String)
-                Finish = value
-            End Set
-        End Property
-
         Property ForceUnit As String
             Get
                 Return Coating
             End Get
             Set(value As String)
                 Coating = value
+            End Set
+        End Property
+
+        Property UnitForce As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property ForceUnitDisplay As String
+            Get
+                Return Coating
+            End Get
+            Set(value As String)
+                Coating = value
+            End Set
+        End Property
+
+        Property RoundSX As Integer
+            Get
+                Return Decimals
+            End Get
+            Set(value As Integer)
+                Decimals = value
+            End Set
+        End Property
+
+        Property UnitD As String
+            Get
+                Return Finish
+            End Get
+            Set(value As String)
+                Finish = value
             End Set
         End Property
 
@@ -368,30 +367,48 @@ Module ProjectInfoHelper
             End Set
         End Property
 
-        Property c As String
+        Property SectionDimUnit As String
             Get
-                Return Solvent
+                Return Finish
             End Get
             Set(value As String)
-                Solvent = value
+                Finish = value
             End Set
         End Property
 
-        Property RoundDX As Integer
+        Property RoundF As Integer
             Get
-                Return Alignment
+                Return Flags
             End Get
             Set(value As Integer)
-                Alignment = value
+                Flags = value
             End Set
         End Property
 
-        Property w As Double
+        Property RoundingDigits As Integer
             Get
-                Return Offset
+                Return Flags
             End Get
-            Set(value As Double)
-                Offset = value
+            Set(value As Integer)
+                Flags = value
+            End Set
+        End Property
+
+        Property ai As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
+            End Set
+        End Property
+
+        Property ForceDecimals As Integer
+            Get
+                Return Flags
+            End Get
+            Set(value As Integer)
+                Flags = value
             End Set
         End Property
 
@@ -413,129 +430,12 @@ Module ProjectInfoHelper
             End Set
         End Property
 
-        Property ConvC As Double
-            Get
-                Return Offset
-            End Get
-            Set(value As Double)
-                Offset = value
-            End Set
-        End Property
-
-        Property UnitM As String
-            Get
-                Return Material
-            End Get
-            Set(value As String)
-                Material = value
-            End Set
-        End Property
-
-        Property LengthUnit As String
-            Get
-                Return Panel
-            End Get
-            Set(value As String)
-                Panel = value
-            End Set
-        End Property
-
-        Property ai As Integer
-            Get
-                Return Flags
-            End Get
-            Set(value As Integer)
-                Flags = value
-            End Set
-        End Property
-
-        Property RoundM As Integer
-            Get
-                Return Style
-            End Get
-            Set(value As Integer)
-                Style = value
-            End Set
-        End Property
-
-        Property ah As Integer
-            Get
-                Return Alignment
-            End Get
-            Set(value As Integer)
-                Alignment = value
-            End Set
-        End Property
-
-        Property ConvFY As Double
-            Get
-                Return Ratio
-            End Get
-            Set(value As Double)
-                Ratio = value
-            End Set
-        End Property
-
         Property UnitFy As String
             Get
                 Return Grade
             End Get
             Set(value As String)
                 Grade = value
-            End Set
-        End Property
-
-        Property RoundA As Integer
-            Get
-                Return Precision
-            End Get
-            Set(value As Integer)
-                Precision = value
-            End Set
-        End Property
-
-        Property RoundSX As Integer
-            Get
-                Return Decimals
-            End Get
-            Set(value As Integer)
-                Decimals = value
-            End Set
-        End Property
-
-        Property ConvE As Double
-            Get
-                Return Width
-            End Get
-            Set(value As Double)
-                Width = value
-            End Set
-        End Property
-
-        Property RoundIX As Integer
-            Get
-                Return Rounding
-            End Get
-            Set(value As Integer)
-                Rounding = value
-            End Set
-        End Property
-
-        Property r As String
-            Get
-                Return Material
-            End Get
-            Set(value As String)
-                Material = value
-            End Set
-        End Property
-
-        Property UnitA As String
-            Get
-                Return Texture
-            End Get
-            Set(value As String)
-                Texture = value
             End Set
         End Property
 
@@ -548,57 +448,75 @@ Module ProjectInfoHelper
             End Set
         End Property
 
-        Property UnitForce As String
+        Property f As String
             Get
-                Return Coating
+                Return Hardener
             End Get
             Set(value As String)
-                Coating = value
+                Hardener = value
             End Set
         End Property
 
-        Property InertiaDigits As Integer
+        Property UnitM As String
             Get
-                Return Rounding
-            End Get
-            Set(value As Integer)
-                Rounding = value
-            End Set
-        End Property
-
-        Property ForceUnitDisplay As String
-            Get
-                Return Coating
+                Return Material
             End Get
             Set(value As String)
-                Coating = value
+                Material = value
             End Set
         End Property
 
-        Property SectionDimUnit As String
+        Property r As String
             Get
-                Return Finish
+                Return Material
             End Get
             Set(value As String)
-                Finish = value
+                Material = value
             End Set
         End Property
 
-        Property DisplacementDigits As Integer
+        Property w As Double
             Get
-                Return Alignment
+                Return Offset
             End Get
-            Set(value As Integer)
-                Alignment = value
+            Set(value As Double)
+                Offset = value
             End Set
         End Property
 
-        Property MomentDigits As Integer
+        Property ConvC As Double
             Get
-                Return Style
+                Return Offset
             End Get
-            Set(value As Integer)
-                Style = value
+            Set(value As Double)
+                Offset = value
+            End Set
+        End Property
+
+        Property UnitL As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property pan As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
+            End Set
+        End Property
+
+        Property LengthUnit As String
+            Get
+                Return Panel
+            End Get
+            Set(value As String)
+                Panel = value
             End Set
         End Property
 
@@ -611,12 +529,111 @@ Module ProjectInfoHelper
             End Set
         End Property
 
-        Property ForceDecimals As Integer
+        Property RoundA As Integer
             Get
-                Return Flags
+                Return Precision
             End Get
             Set(value As Integer)
-                Flags = value
+                Precision = value
+            End Set
+        End Property
+
+        Property ConvFY As Double
+            Get
+                Return Ratio
+            End Get
+            Set(value As Double)
+                Ratio = value
+            End Set
+        End Property
+
+        Property RoundIX As Integer
+            Get
+                Return Rounding
+            End Get
+            Set(value As Integer)
+                Rounding = value
+            End Set
+        End Property
+
+        Property InertiaDigits As Integer
+            Get
+                Return Rounding
+            End Get
+            Set(value As Integer)
+                Rounding = value
+            End Set
+        End Property
+
+        Property ConvDX As Double
+            Get
+                Return Scale
+            End Get
+            Set(value As Double)
+                Scale = value
+            End Set
+        End Property
+
+        Property UnitS As String
+            Get
+                Return Solvent
+            End Get
+            Set(value As String)
+                Solvent = value
+            End Set
+        End Property
+
+        Property c As String
+            Get
+                Return Solvent
+            End Get
+            Set(value As String)
+                Solvent = value
+            End Set
+        End Property
+
+        Property UnitName As String
+            Get
+                Return Solvent
+            End Get
+            Set(value As String)
+                Solvent = value
+            End Set
+        End Property
+
+        Property RoundM As Integer
+            Get
+                Return Style
+            End Get
+            Set(value As Integer)
+                Style = value
+            End Set
+        End Property
+
+        Property MomentDigits As Integer
+            Get
+                Return Style
+            End Get
+            Set(value As Integer)
+                Style = value
+            End Set
+        End Property
+
+        Property UnitA As String
+            Get
+                Return Texture
+            End Get
+            Set(value As String)
+                Texture = value
+            End Set
+        End Property
+
+        Property ConvE As Double
+            Get
+                Return Width
+            End Get
+            Set(value As Double)
+                Width = value
             End Set
         End Property
 
