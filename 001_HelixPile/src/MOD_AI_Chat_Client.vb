@@ -558,7 +558,7 @@ Public Class MOD_AI_Chat_Client
         AppendMessage(mesgs, TextDecoder.Decode("", 63082), message.Content, DateTime.Now)
         ' Wrap conversation for JSON
         Dim messagesList As New List(Of Object)
-        For Each msg In mesgs
+        For Each msg As GPT_Message In mesgs
             messagesList.Add(New With {
         .role = msg.Role,
         .content = msg.Content
