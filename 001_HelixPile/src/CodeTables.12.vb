@@ -83,10 +83,10 @@ Partial Module CodeTables
 
             Dim ExtraLines As Integer = 0
             Dim LoadPileAssignmentExist As Boolean
-            If bz.Anchors3(LC).Results.bs IsNot Nothing Then
+            If bz.Anchors3(LC).Results.StageResults IsNot Nothing Then
                 Dim unextb As Integer = bz.Anchors3(LC).Pile.IsActive.GetUpperBound(0)
                 For j As Integer = 0 To unextb
-                    If bz.Anchors3(LC).Results.bs(j).PallGEO > 0 Then
+                    If bz.Anchors3(LC).Results.StageResults(j).PallGEO > 0 Then
                         LoadPileAssignmentExist = True
                         ExtraLines = 4
                         Exit For
@@ -174,15 +174,15 @@ Partial Module CodeTables
                 NLg = 9
                 TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bb(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If LoadPileAssignmentExist Then
-                    If bz.Anchors3(LC).Results.bs(CP).PultGEO > 0 Then
+                    If bz.Anchors3(LC).Results.StageResults(CP).PultGEO > 0 Then
                         NLg = 10
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 12
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 13
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
                     End If
                 End If
             Next CP
@@ -277,15 +277,15 @@ Partial Module CodeTables
                 NLg = 7
                 TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bc(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If LoadPileAssignmentExist Then
-                    If bz.Anchors3(LC).Results.bs(CP).PultGEO > 0 Then
+                    If bz.Anchors3(LC).Results.StageResults(CP).PultGEO > 0 Then
                         NLg = 8
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 9
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 10
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.bs(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
 
                     End If
                 End If

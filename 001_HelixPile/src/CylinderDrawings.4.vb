@@ -218,10 +218,10 @@ Partial Module CylinderDrawings
         ''' </summary>
         Public Function getDispScale(ByVal index As Object) As Object
             Dim maxValue As Double = BinaryResources.GetDouble(8)
-            For i As Integer = 0 To Me.Results.[as](index).PYpileRES.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.[as](index).PYpileRES(i).DX))
-                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.[as](index).PYpileRES(i).DY))
-                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.[as](index).PYpileRES(i).DZ))
+            For i As Integer = 0 To Me.Results.StressPoints(index).PYpileRES.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.StressPoints(index).PYpileRES(i).DX))
+                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.StressPoints(index).PYpileRES(i).DY))
+                maxValue = Math.Max(maxValue, Math.Abs(Me.Results.StressPoints(index).PYpileRES(i).DZ))
             Next
             If maxValue = BinaryResources.GetDouble(8) Then
                 Return 0

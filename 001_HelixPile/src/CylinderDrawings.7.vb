@@ -6,8 +6,8 @@ Partial Module CylinderDrawings
         Public Function FunDrawRecDeformed(ByVal pileIndex, ByVal scale, ByVal sectionWidth, ByVal sectionHeight, ByVal extra, ByVal centerX, ByVal centerY, ByVal centerZ, ByVal minDistance, ByVal maxDistance, ByVal drawMode)
             Dim IncludeNode As New List(Of Integer)
             'draw only the beams within the specified range
-            For cont = 0 To Results.[as](pileIndex).al.Count - 1
-                Dim DebugDist As Double = Sqrt((Results.[as](pileIndex).al(cont) - centerX) ^ 2 + (Results.[as](pileIndex).am(cont) - centerY) ^ 2 + (Results.[as](pileIndex).an(cont) - centerZ) ^ 2)
+            For cont = 0 To Results.StressPoints(pileIndex).al.Count - 1
+                Dim DebugDist As Double = Sqrt((Results.StressPoints(pileIndex).al(cont) - centerX) ^ 2 + (Results.StressPoints(pileIndex).am(cont) - centerY) ^ 2 + (Results.StressPoints(pileIndex).an(cont) - centerZ) ^ 2)
 
                 If Round(DebugDist, BinaryResources.GetInt(18)) >= Round(minDistance, BinaryResources.GetInt(18)) And Round(DebugDist, BinaryResources.GetInt(18)) <= Round(maxDistance, BinaryResources.GetInt(18)) Then
                     IncludeNode.Add(cont)
@@ -32,20 +32,20 @@ Partial Module CylinderDrawings
             Dim k2 As Integer = 0
             Dim k6 As Integer = 0
             Dim k7 As Integer = 0
-            Dim DX As Double = Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).DX
-            Dim DY As Double = Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).DY
-            Dim DZ As Double = Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).DZ
+            Dim DX As Double = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).DX
+            Dim DY As Double = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).DY
+            Dim DZ As Double = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).DZ
 
             If Angle() <> 45 Then
                 PlotRenderer.rotatePoint(DX, DY, DZ, 0, 0, 0, 0, (Pile.Angle - 45) / 180 * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
             End If
 
-            Dim G As Double = Results.[as](pileIndex).al(IncludeNode(0)) + scale * DX
-            Dim H As Double = Results.[as](pileIndex).am(IncludeNode(0)) + scale * DY
-            Dim M As Double = Results.[as](pileIndex).an(IncludeNode(0)) + scale * DZ
-            Dim D1 As Double = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).w
-            Dim D2 As Double = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).x
-            Dim D3 As Double = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(0)).y
+            Dim G As Double = Results.StressPoints(pileIndex).al(IncludeNode(0)) + scale * DX
+            Dim H As Double = Results.StressPoints(pileIndex).am(IncludeNode(0)) + scale * DY
+            Dim M As Double = Results.StressPoints(pileIndex).an(IncludeNode(0)) + scale * DZ
+            Dim D1 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).w
+            Dim D2 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).x
+            Dim D3 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).y
             Dim An As HelixPile.SectionGraphicsStorage = PlotRenderer.DrawSection3Dhsquare(sectionWidth, sectionHeight, G, H, M, 0, False, D1, D2, D3, drawMode, 0)
             Sec.renderingStyle = An.renderingstyle
             For i1 = 0 To An.Sectionvertices.Count - 1
@@ -67,21 +67,21 @@ Partial Module CylinderDrawings
 
             For cont = 0 To IncludeNode.Count - 1
 
-                DX = Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).DX
-                DY = Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).DY
-                DZ = Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).DZ
+                DX = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).DX
+                DY = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).DY
+                DZ = Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).DZ
 
                 If Angle() <> 45 Then
                     PlotRenderer.rotatePoint(DX, DY, DZ, 0, 0, 0, 0, (Pile.Angle - 45) / 180 * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
                 End If
 
-                G = Results.[as](pileIndex).al(IncludeNode(cont)) + scale * DX
-                H = Results.[as](pileIndex).am(IncludeNode(cont)) + scale * DY
-                M = Results.[as](pileIndex).an(IncludeNode(cont)) + scale * DZ
+                G = Results.StressPoints(pileIndex).al(IncludeNode(cont)) + scale * DX
+                H = Results.StressPoints(pileIndex).am(IncludeNode(cont)) + scale * DY
+                M = Results.StressPoints(pileIndex).an(IncludeNode(cont)) + scale * DZ
 
-                D1 = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).w
-                D2 = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).x
-                D3 = scale * Results.[as](pileIndex).PYpileRES3D(IncludeNode(cont)).y
+                D1 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).w
+                D2 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).x
+                D3 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).y
 
                 An = PlotRenderer.DrawSection3Dhsquare(sectionWidth, sectionHeight, G, H, M, nsec / 7 + nsec / 7 * (cont - 1), True, D1, D2, D3, drawMode, 0)
 

@@ -297,7 +297,7 @@ Partial Module DebrisLoadModule
                 GetDragCoefficientPileType = Cd
             Else
                 'find the appropriate drag coefficient if the pile is a non-helical pile
-                Dim shp As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(bm.[as](Beam_i).ab(spanInd)), TextDecoder.Decode("", 57633), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}), SectionModule.ConcreteSection)
+                Dim shp As SectionModule.ConcreteSection = CType(CallByName(CountryLookup.NonHelicalSections(bm.StressPoints(Beam_i).ab(spanInd)), TextDecoder.Decode("", 57633), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}), SectionModule.ConcreteSection)
 
                 Dim endseg = BinaryResources.GetInt(1) <> 0
                 Cd = DragCoefficientConcreteShape(shp.Type, BinaryResources.GetInt(1) <> 0, endseg)

@@ -161,7 +161,7 @@ Partial Friend Class FeModelImporter
     Public Sub ParseFEgenericBeamToHelicalPileResults(ByRef Pile3D As FEpile3D, ByRef nfi As Integer, ByRef DeepWaSoilMesh As PileResultCopier.PileAnalysis, ByRef NPLATE As Integer)
         Dim PileBeamElementsKountaktou = Pile3D.pileSegments(0).beamNodes.Count - 1
         If DeepWaSoilMesh Is Nothing Then DeepWaSoilMesh = New PileResultCopier.PileAnalysis
-        If nfi = 0 Then DeepWaSoilMesh.RedimStressPoints(DeepWaSoilMesh.[as], PileBeamElementsKountaktou)
+        If nfi = 0 Then DeepWaSoilMesh.RedimStressPoints(DeepWaSoilMesh.StressPoints, PileBeamElementsKountaktou)
         Dim lkatw = 0
         Dim ypsos = PileBeamElementsKountaktou
         Dim reversi = 1
@@ -173,9 +173,9 @@ Partial Friend Class FeModelImporter
         Dim indice = -1
         For i = lkatw To ypsos Step reversi
             indice = indice + 1
-            DeepWaSoilMesh.[as](nfi).X(indice) = Pile3D.pileSegments(0).beamNodes(i).x
-            DeepWaSoilMesh.[as](nfi).Y(indice) = Pile3D.pileSegments(0).beamNodes(i).y
-            DeepWaSoilMesh.[as](nfi).Z(indice) = Pile3D.pileSegments(0).beamNodes(i).z
+            DeepWaSoilMesh.StressPoints(nfi).X(indice) = Pile3D.pileSegments(0).beamNodes(i).x
+            DeepWaSoilMesh.StressPoints(nfi).Y(indice) = Pile3D.pileSegments(0).beamNodes(i).y
+            DeepWaSoilMesh.StressPoints(nfi).Z(indice) = Pile3D.pileSegments(0).beamNodes(i).z
         Next
         If DeepWaSoilMesh.IsActive(nfi) Then
             indice = -1
@@ -184,30 +184,30 @@ Partial Friend Class FeModelImporter
                 indice = indice + 1
                 L = Math.Sqrt((Pile3D.pileSegments(0).beamNodes(0).x - Pile3D.pileSegments(0).beamNodes(i).x) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).y - Pile3D.pileSegments(0).beamNodes(i).y) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).z - Pile3D.pileSegments(0).beamNodes(i).z) ^ 2)
 
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).Paxial = -Pile3D.pileSegments(0).GetN(L - MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).ag = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).MTOP_XX = Pile3D.pileSegments(0).GetM1(L - MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).MomentBottom = Pile3D.pileSegments(0).GetM1(L + MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).MomentYYTop = Pile3D.pileSegments(0).GetM2(L - MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).MomentYYBottom = Pile3D.pileSegments(0).GetM2(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).Paxial = -Pile3D.pileSegments(0).GetN(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ag = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MTOP_XX = Pile3D.pileSegments(0).GetM1(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentBottom = Pile3D.pileSegments(0).GetM1(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentYYTop = Pile3D.pileSegments(0).GetM2(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentYYBottom = Pile3D.pileSegments(0).GetM2(L + MeshTolerance)
 
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).DX = Pile3D.pileSegments(0).GetDX(L) * reduceToGroundWaterFactor
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).DY = Pile3D.pileSegments(0).GetDY(L) * reduceToGroundWaterFactor
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).DZ = Pile3D.pileSegments(0).GetDZ(L) * reduceToGroundWaterFactor
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DX = Pile3D.pileSegments(0).GetDX(L) * reduceToGroundWaterFactor
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DY = Pile3D.pileSegments(0).GetDY(L) * reduceToGroundWaterFactor
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).DZ = Pile3D.pileSegments(0).GetDZ(L) * reduceToGroundWaterFactor
 
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).ShearTop = Pile3D.pileSegments(0).GetQ1(L - MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).ShearBottom = Pile3D.pileSegments(0).GetQ1(L + MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).ShearYYTop = Pile3D.pileSegments(0).GetQ2(L - MeshTolerance)
-                DeepWaSoilMesh.[as](nfi).PYpileRES(indice).ShearYYBottom = Pile3D.pileSegments(0).GetQ2(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearTop = Pile3D.pileSegments(0).GetQ1(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearBottom = Pile3D.pileSegments(0).GetQ1(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYTop = Pile3D.pileSegments(0).GetQ2(L - MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYBottom = Pile3D.pileSegments(0).GetQ2(L + MeshTolerance)
             Next
-            DeepWaSoilMesh.[as](nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.[as](nfi).PYpileRES(0).ag
-            DeepWaSoilMesh.Fx(nfi) = Math.Max(DeepWaSoilMesh.[as](nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
-            DeepWaSoilMesh.Deflection(nfi) = Math.Min(DeepWaSoilMesh.[as](nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
+            DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ag
+            DeepWaSoilMesh.Fx(nfi) = Math.Max(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
+            DeepWaSoilMesh.Deflection(nfi) = Math.Min(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
 
-            DeepWaSoilMesh.Stiffness(nfi) = DeepWaSoilMesh.[as](nfi).PYpileRES(0).ShearBottom
-            DeepWaSoilMesh.ShearScale(nfi) = DeepWaSoilMesh.[as](nfi).PYpileRES(0).ShearYYBottom
-            DeepWaSoilMesh.ForceScale(nfi) = DeepWaSoilMesh.[as](nfi).PYpileRES(0).MomentBottom
-            DeepWaSoilMesh.MomentScale(nfi) = DeepWaSoilMesh.[as](nfi).PYpileRES(0).MomentYYBottom
+            DeepWaSoilMesh.Stiffness(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ShearBottom
+            DeepWaSoilMesh.ShearScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ShearYYBottom
+            DeepWaSoilMesh.ForceScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MomentBottom
+            DeepWaSoilMesh.MomentScale(nfi) = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).MomentYYBottom
         End If
     End Sub
     Public Sub ParseResizeDKfootingPileResults(ByRef NfazaTotal As Integer)

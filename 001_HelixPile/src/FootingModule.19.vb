@@ -233,7 +233,7 @@ Partial Module FootingModule
         End Sub
 
         Sub DrawPlanShearReaction(ByRef gr As Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
-            With Element.Results.[as](stage).PYpileRES3D(BinaryResources.GetInt(1))
+            With Element.Results.StressPoints(stage).PYpileRES3D(BinaryResources.GetInt(1))
             End With
         End Sub
 

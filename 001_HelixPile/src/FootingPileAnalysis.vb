@@ -516,26 +516,26 @@ Friend Module FootingPileAnalysis
             'd is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If q.IsActive(r) = False Then Exit Sub
-            Dim w As Double = q.[as](r).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim w As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(w) Step BinaryResources.GetInt(0)
-                Dim x As Double = q.[as](r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - q.[as](r).PYpileRES(z).Paxial
+                Dim x As Double = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - q.StressPoints(r).PYpileRES(z).Paxial
                 If (If(Not (x >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = w Then
                     Dim y As New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)
                     y.RedimStages(d, BinaryResources.GetInt(1) <> 0)
 
                     y.IsActive(d) = BinaryResources.GetInt(0) <> 0
-                    y.CenterX = q.[as](r).X(z)
-                    y.BaseElevation = q.[as](r).Z(z)
+                    y.CenterX = q.StressPoints(r).X(z)
+                    y.BaseElevation = q.StressPoints(r).Z(z)
                     y.IsSurface = BinaryResources.GetInt(0) <> 0
                     y.DepthX = BinaryResources.GetDouble(17)
                     y.DepthY = BinaryResources.GetDouble(17)
                     y.ElasticityEquation = a.ElasticityEquation
-                    Dim dd As Double = q.[as](r).PER(z) / BinaryResources.GetDouble(10)
+                    Dim dd As Double = q.StressPoints(r).PER(z) / BinaryResources.GetDouble(10)
                     Dim aa As Double = BinaryResources.GetDouble(231) * dd ^ BinaryResources.GetDouble(11)
                     If z = w Then
                         'Last pile is considered a point load
                         aa = q.bh.a
-                        x = q.[as](r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
+                        x = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim ch As Double = Math.Sqrt(aa)
                     y.BaseWidthX = ch
@@ -569,15 +569,15 @@ Friend Module FootingPileAnalysis
             'CALCULATELOADFACTOR
 
             If q.IsActive(r) = False Then Exit Sub
-            Dim Zn As Double = q.[as](r).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim Zn As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
             Dim iSur As Integer = FindIsurPile(q, r)
             Dim Ysurf As Double
             If iSur >= BinaryResources.GetInt(1) Then
-                Ysurf = q.[as](r).Z(iSur)
+                Ysurf = q.StressPoints(r).Z(iSur)
             Else
                 Ysurf = SurfaceCalculations.Y_SurfaceGeneral(d, s.CoordX, e, t)
             End If
-            Dim ac As Double = q.[as](r).PYpileRES(BinaryResources.GetInt(1)).b
+            Dim ac As Double = q.StressPoints(r).PYpileRES(BinaryResources.GetInt(1)).b
             Dim v, aa, ab, af, ad, ae As Double
             Dim ZZ As Double = BinaryResources.GetDouble(8)
             Dim yy As Double = BinaryResources.GetDouble(8)
@@ -589,15 +589,15 @@ Friend Module FootingPileAnalysis
 
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
-                If q.[as](d).SVeff(z) > BinaryResources.GetDouble(8) Then
-                    v = q.[as](r).PYpileRES(z).b
+                If q.StressPoints(d).SVeff(z) > BinaryResources.GetDouble(8) Then
+                    v = q.StressPoints(r).PYpileRES(z).b
                     aa = ac - v
 
                     If aa <> BinaryResources.GetDouble(8) Then
 
-                        Dim x As Double = q.[as](r).X(z) + q.[as](r).i(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim x As Double = q.StressPoints(r).X(z) + q.StressPoints(r).i(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
                         Dim ab1 As Double = s.CoordY
-                        Dim z1 As Double = q.[as](r).Z(z)
+                        Dim z1 As Double = q.StressPoints(r).Z(z)
                         ab = aa * Math.Cos(ad)
                         af = aa * Math.Sin(ad)
 
@@ -614,8 +614,8 @@ Friend Module FootingPileAnalysis
 
         Public Shared Function FindIsurPile(ByRef a As PileResultCopier.PileAnalysis, ByRef b As Integer) As Integer
             '1 is first soil above surface
-            For z = BinaryResources.GetInt(1) To a.[as](b).Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If a.[as](b).SL(z).c > BinaryResources.GetDouble(8) Or a.[as](b).fr(z) > BinaryResources.GetDouble(8) Then
+            For z = BinaryResources.GetInt(1) To a.StressPoints(b).Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If a.StressPoints(b).SL(z).c > BinaryResources.GetDouble(8) Or a.StressPoints(b).fr(z) > BinaryResources.GetDouble(8) Then
                     Return z
                 End If
             Next
@@ -751,26 +751,26 @@ Friend Module FootingPileAnalysis
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If n.IsActive(o) = False Then Exit Sub
-            Dim s As Double = n.[as](o).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim s As Double = n.StressPoints(o).Z.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(s) Step BinaryResources.GetInt(0)
-                Dim t As Double = n.[as](o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - n.[as](o).PYpileRES(z).Paxial
+                Dim t As Double = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - n.StressPoints(o).PYpileRES(z).Paxial
                 If (If(Not (t >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = s Then
                     Dim u As New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)
                     u.RedimStages(c, BinaryResources.GetInt(1) <> 0)
 
                     u.IsActive(c) = BinaryResources.GetInt(0) <> 0
-                    u.CenterX = n.[as](o).X(z)
-                    u.BaseElevation = n.[as](o).Z(z)
+                    u.CenterX = n.StressPoints(o).X(z)
+                    u.BaseElevation = n.StressPoints(o).Z(z)
                     u.IsSurface = BinaryResources.GetInt(0) <> 0
                     u.DepthX = BinaryResources.GetDouble(17)
                     u.DepthY = BinaryResources.GetDouble(17)
                     u.ElasticityEquation = BinaryResources.GetInt(1)
-                    Dim v1 As Double = n.[as](o).PER(z) / BinaryResources.GetDouble(10)
+                    Dim v1 As Double = n.StressPoints(o).PER(z) / BinaryResources.GetDouble(10)
                     Dim v As Double = BinaryResources.GetDouble(231) * v1 ^ BinaryResources.GetDouble(11)
                     If z = s Then
                         'Last pile is considered a point load
                         v = n.bh.a
-                        t = n.[as](o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
+                        t = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim v2 As Double = Math.Sqrt(v)
                     u.BaseWidthX = v2
@@ -803,30 +803,30 @@ Friend Module FootingPileAnalysis
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR
             If w.IsActive(x) = False Then Exit Sub
-            Dim ac As Double = w.[as](x).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim ac As Double = w.StressPoints(x).Z.GetUpperBound(BinaryResources.GetInt(1))
             Dim y As Integer = FindIsurPile(w, x)
 
             Dim z As Double
             If y >= BinaryResources.GetInt(1) Then
-                z = w.[as](x).Z(y)
+                z = w.StressPoints(x).Z(y)
             Else
                 z = SurfaceCalculations.Y_SurfaceGeneral(c, ad.CoordX, d, ft)
             End If
 
-            Dim aa As Double = w.[as](x).PYpileRES(BinaryResources.GetInt(1)).b
+            Dim aa As Double = w.StressPoints(x).PYpileRES(BinaryResources.GetInt(1)).b
             Dim ab, ag, ah As Double
             Dim ai As Double = BinaryResources.GetDouble(8)
             Dim am As Double = BinaryResources.GetDouble(9)
             For j As Integer = BinaryResources.GetInt(0) To CInt(ac) Step BinaryResources.GetInt(0)
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
-                If w.[as](c).SVeff(j) > BinaryResources.GetDouble(8) Then
-                    ab = w.[as](x).PYpileRES(j).b
+                If w.StressPoints(c).SVeff(j) > BinaryResources.GetDouble(8) Then
+                    ab = w.StressPoints(x).PYpileRES(j).b
                     ag = -(aa - ab)
                     If ag <> BinaryResources.GetDouble(8) Then
-                        Dim aj As Double = w.[as](x).X(j) + w.[as](x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim aj As Double = w.StressPoints(x).X(j) + w.StressPoints(x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
                         Dim ak As Double = ad.CoordY
-                        Dim al As Double = w.[as](x).Z(j)
+                        Dim al As Double = w.StressPoints(x).Z(j)
                         ah = ag * Math.Cos(ai)
                         ag *= Math.Sin(ai)
 

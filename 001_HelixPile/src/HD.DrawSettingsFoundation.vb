@@ -63,7 +63,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinHreact(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                            ReturnMaxMinHreact(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -72,7 +72,7 @@ Partial Module LateralPileDrawing
                         For Each fnd As FootingModule.Footing In ofoots
                             For Each fpile As FootingModule.FootingPile In fnd.Piles
                                 Dim XminT As Double, XmaxT As Double
-                                ReturnMaxMinUwave(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                                ReturnMaxMinUwave(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
                                 gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                                 gs.Xmin = Math.Max(gs.Xmin, XminT)
                             Next
@@ -82,7 +82,7 @@ Partial Module LateralPileDrawing
                         For Each fnd As FootingModule.Footing In ofoots
                             For Each fpile As FootingModule.FootingPile In fnd.Piles
                                 Dim XminT As Double, XmaxT As Double
-                                ReturnMaxMinUflow(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                                ReturnMaxMinUflow(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
                                 gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                                 gs.Xmin = Math.Max(gs.Xmin, XminT)
                             Next
@@ -92,7 +92,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinMoment(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), UnitConversions.ForceRecalc, rescat)
+                            ReturnMaxMinMoment(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), UnitConversions.ForceRecalc, rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -101,7 +101,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinShear(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                            ReturnMaxMinShear(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), rescat)
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -110,7 +110,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinDX(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj))
+                            ReturnMaxMinDX(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj))
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -119,7 +119,7 @@ Partial Module LateralPileDrawing
                     For Each fnd As FootingModule.Footing In ofoots
                         For Each fpile As FootingModule.FootingPile In fnd.Piles
                             Dim XminT As Double, XmaxT As Double
-                            ReturnMaxMinP(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), nodedrawingoptions(BinaryResources.GetInt(82)))
+                            ReturnMaxMinP(leftadj, XminT, XmaxT, fpile.Element.Results.StressPoints(leftadj), nodedrawingoptions(BinaryResources.GetInt(82)))
                             gs.Xmax = Math.Max(gs.Xmax, XmaxT)
                             gs.Xmin = Math.Max(gs.Xmin, XminT)
                         Next
@@ -213,20 +213,20 @@ Partial Module LateralPileDrawing
             End If
             'Soil Stress at Pile Cap
             If nodedrawingoptions(BinaryResources.GetInt(71)) Then
-                Dim tempint2 As Integer = apileres.[as](loadcase).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                Dim xtemp As Integer = leftadj + (apileres.[as](loadcase).XCoord(tempint2) - gs.Xmin) * gs.XScale
-                Dim ytemp As Integer = topadj + (gs.Ymax - apileres.[as](loadcase).ZCoord(tempint2)) * gs.YScale + BinaryResources.GetDouble(60)
+                Dim tempint2 As Integer = apileres.StressPoints(loadcase).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                Dim xtemp As Integer = leftadj + (apileres.StressPoints(loadcase).XCoord(tempint2) - gs.Xmin) * gs.XScale
+                Dim ytemp As Integer = topadj + (gs.Ymax - apileres.StressPoints(loadcase).ZCoord(tempint2)) * gs.YScale + BinaryResources.GetDouble(60)
                 Draw_StressRatioGEONotes(g, apileres, loadcase, fpile, xtemp, ytemp, UnitConversions.TitleFont, Brushes.Black)
             End If
             If nodedrawingoptions(BinaryResources.GetInt(1)) Then 'HCap
-                ReturnMaxMinHreact(loadcase, fxmin, fx, apileres.[as](loadcase), rescat)
+                ReturnMaxMinHreact(loadcase, fxmin, fx, apileres.StressPoints(loadcase), rescat)
                 AdjustXaxisLimsForGraphSetting(fxmin, fx, gsf, xtypef, BinaryResources.GetInt(1))
                 If fx - fxmin <> BinaryResources.GetDouble(8) Then
                     fxMult = -tmpheight / (fx - fxmin)
                 Else
                     fxMult = BinaryResources.GetDouble(3)
                 End If
-                Draw_Pile_LateralSoilReactions(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, yadd, rescat)
+                Draw_Pile_LateralSoilReactions(g, loadcase, apileres.StressPoints(loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -245,7 +245,7 @@ Partial Module LateralPileDrawing
                     fxmin = waveMin
                     AdjustXaxisLimsForGraphSetting(waveMin, waveMax, gsf, xtypef, BinaryResources.GetInt(1))
                 End If
-                Draw_Pile_LateralWaveLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                Draw_Pile_LateralWaveLoads(g, loadcase, apileres.StressPoints(loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -264,7 +264,7 @@ Partial Module LateralPileDrawing
                     fxmin = flowMin
                     AdjustXaxisLimsForGraphSetting(flowMin, flowMax, gsf, xtypef, BinaryResources.GetInt(1))
                 End If
-                Draw_Pile_LateralFlowLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                Draw_Pile_LateralFlowLoads(g, loadcase, apileres.StressPoints(loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -272,7 +272,7 @@ Partial Module LateralPileDrawing
             'Moment
             If nodedrawingoptions(BinaryResources.GetInt(19)) Then 'Moment
                 Dim momMin As Double, momMax As Double
-                ReturnMaxMinMoment(loadcase, momMin, momMax, apileres.[as](loadcase), UnitConversions.ForceRecalc, rescat)
+                ReturnMaxMinMoment(loadcase, momMin, momMax, apileres.StressPoints(loadcase), UnitConversions.ForceRecalc, rescat)
                 AdjustXaxisLimsForGraphSetting(momMin, momMax, gsf, xtypef, BinaryResources.GetInt(0))
                 If momMax - momMin <> BinaryResources.GetDouble(8) Then
                     momentMult = -tmpheight / (momMax - momMin)
@@ -282,9 +282,9 @@ Partial Module LateralPileDrawing
                 If nodedrawingoptions(BinaryResources.GetInt(1)) Then
                     yadd += Math.Abs(momMax * momentMult / gs.XScale)
                 End If
-                Draw_Pile_Moments(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, yadd, rescat)
+                Draw_Pile_Moments(g, loadcase, apileres.StressPoints(loadcase), gs, momentMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, yadd, rescat)
                 If UnitConversions.ForceRecalc And If(UseGlobalEnvelope, 1, 0) = BinaryResources.GetInt(1) Then
-                    Draw_PileCap_Moment(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, Brushes.Red, yadd, rescat)
+                    Draw_PileCap_Moment(g, loadcase, apileres.StressPoints(loadcase), gs, momentMult, leftadj, topadj, Brushes.Red, yadd, rescat)
                 End If
                 yadd += momMin * momentMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
@@ -294,10 +294,10 @@ Partial Module LateralPileDrawing
             'top and bottom reverse
             If nodedrawingoptions(BinaryResources.GetInt(20)) Then 'VCapTOP
                 Dim shearMin As Double, shearMax As Double
-                ReturnMaxMinShear(loadcase, shearMin, shearMax, apileres.[as](loadcase), rescat)
+                ReturnMaxMinShear(loadcase, shearMin, shearMax, apileres.StressPoints(loadcase), rescat)
                 If UnitConversions.UseLiveUpdate Then
-                    shearMax = Math.Max(apileres.[as](loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMax)
-                    shearMin = Math.Min(-apileres.[as](loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMin)
+                    shearMax = Math.Max(apileres.StressPoints(loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMax)
+                    shearMin = Math.Min(-apileres.StressPoints(loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMin)
                 End If
                 AdjustXaxisLimsForGraphSetting(shearMin, shearMax, gsf, xtypef, BinaryResources.GetInt(3))
                 If shearMax - shearMin <> BinaryResources.GetDouble(8) Then
@@ -306,7 +306,7 @@ Partial Module LateralPileDrawing
                     shearMult = BinaryResources.GetDouble(3)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(shearMax) * shearMult / gs.XScale + fxaddl
-                Draw_Pile_Shears(g, loadcase, apileres.[as](loadcase), gs, shearMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, yadd, rescat)
+                Draw_Pile_Shears(g, loadcase, apileres.StressPoints(loadcase), gs, shearMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, yadd, rescat)
                 yadd += shearMin * shearMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
             End If
@@ -314,11 +314,11 @@ Partial Module LateralPileDrawing
                 Dim dispMin As Double, dispMax As Double
                 Select Case rescat
                     Case 0
-                        ReturnMaxMinDX(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                        ReturnMaxMinDX(loadcase, dispMin, dispMax, apileres.StressPoints(loadcase))
                     Case 1
-                        ReturnMaxMinDY(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                        ReturnMaxMinDY(loadcase, dispMin, dispMax, apileres.StressPoints(loadcase))
                     Case 2
-                        ReturnMaxMinComb(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                        ReturnMaxMinComb(loadcase, dispMin, dispMax, apileres.StressPoints(loadcase))
                 End Select
                 AdjustXaxisLimsForGraphSetting(dispMin, dispMax, gsf, xtypef, BinaryResources.GetInt(15))
                 If dispMax - dispMin <> BinaryResources.GetDouble(8) Then
@@ -327,7 +327,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dispMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_LateralDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, yadd, rescat)
+                Draw_Pile_LateralDisplacements(g, loadcase, apileres.StressPoints(loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, yadd, rescat)
                 yadd += dispMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -335,7 +335,7 @@ Partial Module LateralPileDrawing
             '(Z displacement)
             If nodedrawingoptions(BinaryResources.GetInt(262)) Then 'DZ
                 Dim dzMin As Double, dzMax As Double
-                ReturnMaxMinDZ(loadcase, dzMin, dzMax, apileres.[as](loadcase))
+                ReturnMaxMinDZ(loadcase, dzMin, dzMax, apileres.StressPoints(loadcase))
                 AdjustXaxisLimsForGraphSetting(dzMin, dzMax, gsf, xtypef, BinaryResources.GetInt(15))
                 If dzMax - dzMin <> BinaryResources.GetDouble(8) Then
                     dispMult = -tmpheight / (dzMax - dzMin)
@@ -343,7 +343,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dzMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_VerticalDisplacement(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).l, yadd, rescat)
+                Draw_Pile_VerticalDisplacement(g, loadcase, apileres.StressPoints(loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).l, yadd, rescat)
                 yadd += dzMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -352,11 +352,11 @@ Partial Module LateralPileDrawing
                 Dim rotMin As Double, rotMax As Double
                 Select Case rescat
                     Case 0
-                        ReturnMaxMinRX(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                        ReturnMaxMinRX(loadcase, rotMin, rotMax, apileres.StressPoints(loadcase))
                     Case 1
-                        ReturnMaxMinRY(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                        ReturnMaxMinRY(loadcase, rotMin, rotMax, apileres.StressPoints(loadcase))
                     Case 2
-                        ReturnMaxMinCombR(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                        ReturnMaxMinCombR(loadcase, rotMin, rotMax, apileres.StressPoints(loadcase))
                 End Select
                 AdjustXaxisLimsForGraphSetting(rotMin, rotMax, gsf, xtypef, BinaryResources.GetInt(15))
                 If rotMax - rotMin <> BinaryResources.GetDouble(8) Then
@@ -365,7 +365,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(rotMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_RotationDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).l, yadd, rescat)
+                Draw_Pile_RotationDisplacements(g, loadcase, apileres.StressPoints(loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).l, yadd, rescat)
                 yadd += rotMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -373,7 +373,7 @@ Partial Module LateralPileDrawing
 
             If nodedrawingoptions(BinaryResources.GetInt(172)) Then 'Paxial
                 Dim axMin As Double, axMax As Double, axialMult As Double
-                ReturnMaxMinP(loadcase, axMin, axMax, apileres.[as](loadcase), nodedrawingoptions(BinaryResources.GetInt(82)))
+                ReturnMaxMinP(loadcase, axMin, axMax, apileres.StressPoints(loadcase), nodedrawingoptions(BinaryResources.GetInt(82)))
                 AdjustXaxisLimsForGraphSetting(axMin, axMax, gsf, xtypef, BinaryResources.GetInt(2))
                 If axMax - axMin <> BinaryResources.GetDouble(8) Then
                     axialMult = -tmpheight / (axMax - axMin)
@@ -381,19 +381,19 @@ Partial Module LateralPileDrawing
                     axialMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(axMax) * axialMult / gs.XScale + fxaddl
-                Draw_Pile_AxialLoadDistribution(g, loadcase, apileres.[as](loadcase), gs, axialMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).l, yadd, nodedrawingoptions(BinaryResources.GetInt(82)))
+                Draw_Pile_AxialLoadDistribution(g, loadcase, apileres.StressPoints(loadcase), gs, axialMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).l, yadd, nodedrawingoptions(BinaryResources.GetInt(82)))
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
             End If
             If nodedrawingoptions(BinaryResources.GetInt(259)) Or nodedrawingoptions(BinaryResources.GetInt(174)) Then 'Side Shear and SuOrc
                 Dim ssMin As Double, ssMax As Double, xMult As Double
                 If nodedrawingoptions(BinaryResources.GetInt(259)) Then
-                    ReturnMaxMinSideShear(loadcase, ssMin, ssMax, apileres.[as](loadcase))
+                    ReturnMaxMinSideShear(loadcase, ssMin, ssMax, apileres.StressPoints(loadcase))
                 End If
                 If nodedrawingoptions(BinaryResources.GetInt(174)) Then
                     Dim lastmin As Double = ssMin
                     Dim lastmax As Double = ssMax
-                    ReturnMaxMinSuOrC(loadcase, ssMin, ssMax, apileres.[as](loadcase))
+                    ReturnMaxMinSuOrC(loadcase, ssMin, ssMax, apileres.StressPoints(loadcase))
                     'keep for tendancy to limit the Scale of load values in the range of qult values
                     ssMin = Math.Min(ssMin, lastmin)
                     ssMax = Math.Max(ssMax, lastmax)
@@ -405,8 +405,8 @@ Partial Module LateralPileDrawing
                     xMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += fxaddl
-                If nodedrawingoptions(BinaryResources.GetInt(174)) Then Draw_Pile_SuOrC(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).l, yadd)
-                If nodedrawingoptions(BinaryResources.GetInt(259)) Then Draw_Pile_SideShear(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).l, yadd)
+                If nodedrawingoptions(BinaryResources.GetInt(174)) Then Draw_Pile_SuOrC(g, loadcase, apileres.StressPoints(loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).l, yadd)
+                If nodedrawingoptions(BinaryResources.GetInt(259)) Then Draw_Pile_SideShear(g, loadcase, apileres.StressPoints(loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).l, yadd)
                 yadd += Math.Abs(ssMax - ssMin) * xMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
             End If
@@ -432,44 +432,44 @@ Partial Module LateralPileDrawing
             Select Case momentfullload
                 Case 0
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinDX(rchi, resMin, resMax, apileres.[as](rchi))
+                    ReturnMaxMinDX(rchi, resMin, resMax, apileres.StressPoints(rchi))
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
                         drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(9)
                     End If
-                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, md_def, gridid)
+                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, md_def, gridid)
                 Case 1
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinMoment(rchi, resMin, resMax, apileres.[as](rchi), UnitConversions.ForceRecalc, gridid)
+                    ReturnMaxMinMoment(rchi, resMin, resMax, apileres.StressPoints(rchi), UnitConversions.ForceRecalc, gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
                         drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Moments(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, md_def, gridid)
+                    Draw_Pile_Moments(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, md_def, gridid)
                 Case 2
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinShear(rchi, resMin, resMax, apileres.[as](rchi), gridid)
+                    ReturnMaxMinShear(rchi, resMin, resMax, apileres.StressPoints(rchi), gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
                         drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Shears(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, md_def, gridid)
+                    Draw_Pile_Shears(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, md_def, gridid)
                 Case 3
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinHreact(rchi, resMin, resMax, apileres.[as](rchi), gridid)
+                    ReturnMaxMinHreact(rchi, resMin, resMax, apileres.StressPoints(rchi), gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
                         drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, md_def, gridid)
+                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, md_def, gridid)
 
             End Select
             If UnitConversions.IsCalibrated Then 'draw dimensions
@@ -507,11 +507,11 @@ Partial Module LateralPileDrawing
         Public Shared Sub SetMaxMinWaveAndFlowPressures(ByRef drawhweave As Boolean, ByRef drawhflow As Boolean, ByRef ch As Integer, ByRef fx As Double, ByRef fxaddl As Double, ByRef Apileres As PileResultCopier.PileAnalysis, ByRef megaloadcase As Integer)
             Dim fxWave As Double, fxWaveA As Double
             If drawhweave Then
-                ReturnMaxMinUwave(ch, fxWave, fxWaveA, Apileres.[as](ch), megaloadcase)
+                ReturnMaxMinUwave(ch, fxWave, fxWaveA, Apileres.StressPoints(ch), megaloadcase)
             End If
             Dim fxLU As Double, fxLUA As Double
             If drawhflow Then
-                ReturnMaxMinUflow(ch, fxLU, fxLUA, Apileres.[as](ch), megaloadcase)
+                ReturnMaxMinUflow(ch, fxLU, fxLUA, Apileres.StressPoints(ch), megaloadcase)
             End If
             fx = Math.Min(fxLU, fxWave)
             fxaddl = Math.Max(fxLUA, fxWaveA)
@@ -535,9 +535,9 @@ Partial Module LateralPileDrawing
         End Sub
         Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As PileResultCopier.PileAnalysis) As Double
             Dim hmax As Double = BinaryResources.GetDouble(15)
-            If apileres.bs IsNot Nothing Then
-                For i As Integer = BinaryResources.GetInt(1) To apileres.bs(rchi).a.GetUpperBound(BinaryResources.GetInt(1))
-                    If apileres.bs(rchi).a IsNot Nothing Then hmax = Math.Max(hmax, apileres.bs(rchi).a(i).y(BinaryResources.GetInt(0)))
+            If apileres.StageResults IsNot Nothing Then
+                For i As Integer = BinaryResources.GetInt(1) To apileres.StageResults(rchi).a.GetUpperBound(BinaryResources.GetInt(1))
+                    If apileres.StageResults(rchi).a IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).a(i).y(BinaryResources.GetInt(0)))
                 Next
             End If
 
@@ -546,8 +546,8 @@ Partial Module LateralPileDrawing
         Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef oen As CodeTables.PileModel, ByRef apileres As PileResultCopier.PileAnalysis)
             td = Nothing
             Dim phiValue As Double
-            If apileres.bq IsNot Nothing Then
-                Dim tdcap As Integer = apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+            If apileres.Depths IsNot Nothing Then
+                Dim tdcap As Integer = apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
                 tdcap += BinaryResources.GetInt(3)
                 If oen.IsHelical() Then
                     ReDim td(BinaryResources.GetInt(17) - 1, tdcap)
@@ -572,27 +572,27 @@ Partial Module LateralPileDrawing
                     td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 63031)
                     td(BinaryResources.GetInt(16), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Packaging & TextDecoder.Decode("", 62067)
 
-                    For i As Integer = BinaryResources.GetInt(1) To apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
                         ri = i + BinaryResources.GetInt(3)
-                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.bq(i), BinaryResources.GetInt(2))
-                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.bm(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.bo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.bn(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.bp(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        If GeometryHelpers.Find_VALatX(apileres.bu, apileres.bv, apileres.bq(i), phiValue, BinaryResources.GetInt(1)) Then
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Depths(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.DepthCapacity1(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.DepthCapacity3(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.DepthCapacity2(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.DepthCapacity4(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        If GeometryHelpers.Find_VALatX(apileres.TorqueDepths, apileres.TorqueValues, apileres.Depths(i), phiValue, BinaryResources.GetInt(1)) Then
                             td(BinaryResources.GetInt(16), ri) = Math.Round(phiValue, CountryLookup.Project3D.GeneralInfo.aj)
                         Else
                             td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 59880)
                         End If
                     Next
                 Else
-                    For i As Integer = BinaryResources.GetInt(1) To apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.Depths.GetUpperBound(BinaryResources.GetInt(1))
                         ri = i + BinaryResources.GetInt(3)
-                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.bq(i), BinaryResources.GetInt(2))
-                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.bm(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.bo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.bn(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.bp(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.Depths(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.DepthCapacity1(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.DepthCapacity3(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.DepthCapacity2(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.DepthCapacity4(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     Next
 
                 End If
@@ -1310,20 +1310,20 @@ Partial Module LateralPileDrawing
                 ShearAngle = Math.Asin(Math.Sin(ShearAngle) * Math.Cos(GeometryHelpers.ToRadians(fpile.AnglePlan)))
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).ZCoord(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).ZCoord(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).ZCoord(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.[as](rchi).XCoord(dkx), Apileres.[as](rchi).ZCoord(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).XCoord(dkx), Apileres.StressPoints(rchi).ZCoord(dkx), ShearAngle)
                     End If
                     Try
-                        stressratio = Math.Round(Apileres.[as](rchi).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
+                        stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
                         sb.Color = UnitConversions.interpolatedColor(stressratio)
                     Catch ex As Exception
                         sb.Color = Color.Red
@@ -1333,14 +1333,14 @@ Partial Module LateralPileDrawing
                 Next
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.[as](rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(rchi).ZCoord(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                        If Apileres.[as](rchi).PYpileRES(dkx).StressCheck > Maxcheck Then
-                            Maxz = Apileres.[as](rchi).ZCoord(dkx)
-                            Maxxtw = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                            Maxcheck = Apileres.[as](rchi).PYpileRES(dkx).StressCheck
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck > Maxcheck Then
+                            Maxz = Apileres.StressPoints(rchi).ZCoord(dkx)
+                            Maxxtw = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck
                         End If
                     Next
                     Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
@@ -1365,20 +1365,20 @@ Partial Module LateralPileDrawing
                 Dim ShearAngle As Double = GeometryHelpers.ToRadians(PAngle)
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).ZCoord(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).XCoord(dkx) - Apileres.StressPoints(rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).ZCoord(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).ZCoord(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.[as](rchi).XCoord(dkx), Apileres.[as](rchi).ZCoord(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).XCoord(dkx), Apileres.StressPoints(rchi).ZCoord(dkx), ShearAngle)
                     End If
                     Try
-                        stressratio = Math.Round(Apileres.[as](rchi).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
+                        stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
                         sb.Color = UnitConversions.interpolatedColor(stressratio)
                     Catch ex As Exception
                         sb.Color = Color.Red
@@ -1389,14 +1389,14 @@ Partial Module LateralPileDrawing
 
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.[as](rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(rchi).ZCoord(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
-                        If Apileres.[as](rchi).PYpileRES(dkx).StressCheckV > Maxcheck Then
-                            Maxz = Apileres.[as](rchi).ZCoord(dkx)
-                            Maxxtw = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
-                            Maxcheck = Apileres.[as](rchi).PYpileRES(dkx).StressCheckV
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV > Maxcheck Then
+                            Maxz = Apileres.StressPoints(rchi).ZCoord(dkx)
+                            Maxxtw = Apileres.StressPoints(rchi).XCoord(dkx) + Apileres.StressPoints(rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV
                         End If
                     Next
                     Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
@@ -1408,7 +1408,7 @@ Partial Module LateralPileDrawing
 
         End Sub
         Public Shared Sub Draw_StressRatioGEONotes(ByRef g As Graphics, ByRef apileres As PileResultCopier.PileAnalysis, ByRef loadcase As Integer, ByRef fpile As CodeTables.PileModel, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef afont As Font, ByRef purebrush As Brush)
-            Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.k(loadcase), BinaryResources.GetInt(2))
+            Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.CompressionCheck(loadcase), BinaryResources.GetInt(2))
             If UnitConversions.IsMetric Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CriticalCompression, BinaryResources.GetInt(2))
             If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.af, BinaryResources.GetInt(2))
             'Massage values for text

@@ -601,7 +601,7 @@ Friend Class Pile
             foot.renderpilegraphics()
             If foot.PileSprings.Count > 0 And CountryLookup.DesignSections(secID).IsCalculated = True Then
                 For j As Integer = 0 To foot.Piles.Count - 1
-                    If foot.Piles(j).Element.Results.[as] Is Nothing Then
+                    If foot.Piles(j).Element.Results.StressPoints Is Nothing Then
                         Exit For
                     End If
                     Dim TotalPileLength As Double = foot.Piles(j).Element.Pile.Sections(foot.Piles(j).Element.Pile.Sections.Count() - 1).Lf

@@ -64,7 +64,7 @@ Module PileAnalysisModule
                 section.MySupport.PultSTR(i) = section.Results.PultSTR(i)
                 section.MySupport.PallSTR(i) = section.Results.PallSTR(i)
                 section.MySupport.StressCheck(i) = section.Results.StressCheck(i)
-                section.MySupport.SubgradeReactions(i) = section.Results.k(i)
+                section.MySupport.SubgradeReactions(i) = section.Results.CompressionCheck(i)
                 section.MySupport.UtilizationStr(i) = section.Results.n(i)
                 section.MySupport.ResultsExist(i) = section.Results.ResultsExist(i)
 

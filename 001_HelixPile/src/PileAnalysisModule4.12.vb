@@ -98,8 +98,8 @@ Partial Module PileAnalysisModule4
         ''' </summary>
         Public Function CapacityForTorqueInstallation(ByRef stageIndex As Integer, ByRef anchor As CodeTables.HelicalAnchor, ByRef section As SummaryTableBuilder.DesignSection, ByRef points As PileResultCopier.StressPoint, ByRef analysis As PileResultCopier.PileAnalysis, ByRef pile As CodeTables.PileModel, ByVal capacityMode As Integer)
             analysis.bt = CBool(BinaryResources.GetInt(1))
-            analysis.bu = Nothing
-            analysis.bq = Nothing
+            analysis.TorqueDepths = Nothing
+            analysis.Depths = Nothing
             Dim capacityToDepth As Double
             Dim fullCapacity, shaftToDepth As Double
             Dim shaftCapacity As Double = Return_ShaftForTorqueGEO(anchor, section, points)

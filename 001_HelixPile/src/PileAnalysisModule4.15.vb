@@ -302,7 +302,7 @@ Partial Module PileAnalysisModule4
                 PileResults.FS_GEO(index_StressPoint) = MaxSafetyFactor
             End If
 
-            SetCylinderStrenghtToZero(PileResults.[as](index_StressPoint), PileProperties)
+            SetCylinderStrenghtToZero(PileResults.StressPoints(index_StressPoint), PileProperties)
 
         End Sub
 

@@ -61,23 +61,23 @@ Partial Module PileAnalysisModule4
         ''' </summary>
         Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef bh As PileResultCopier.PileAnalysis, ByRef Mypiles As List(Of PileAnalysisModule3.PileAnalysisSettings))
             bh.ck = BinaryResources.GetDouble(3) : bh.cm = BinaryResources.GetDouble(3) : bh.cn = BinaryResources.GetDouble(8) : bh.cl = BinaryResources.GetDouble(8)
-            If bh.bs IsNot Nothing Then
+            If bh.StageResults IsNot Nothing Then
                 Dim FirstRun As Boolean
                 For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If Mypiles(c).PerformSettlementAnalysis = True Then
-                        If bh.bs(c).b IsNot Nothing Then
-                            For A As Integer = BinaryResources.GetInt(1) To bh.bs(c).b.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If bh.StageResults(c).b IsNot Nothing Then
+                            For A As Integer = BinaryResources.GetInt(1) To bh.StageResults(c).b.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                 ' Both the section flag in b and the global criterion flag must be
                                 ' set.
-                                If bh.bs(c).b(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
+                                If bh.StageResults(c).b(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
                                     If FirstRun = False Then
-                                        bh.ck = bh.bs(c).Pult(A) : bh.cl = bh.bs(c).c(A) : bh.cm = bh.bs(c).Pall(A) : bh.cn = bh.bs(c).d(A)
+                                        bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).c(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).d(A)
                                         FirstRun = CBool(BinaryResources.GetInt(0))
                                     Else
                                         ' With strict less-than, a tie keeps the entry found
                                         ' first.
-                                        If bh.bs(c).Pult(A) < bh.ck Then
-                                            bh.ck = bh.bs(c).Pult(A) : bh.cl = bh.bs(c).c(A) : bh.cm = bh.bs(c).Pall(A) : bh.cn = bh.bs(c).d(A)
+                                        If bh.StageResults(c).Pult(A) < bh.ck Then
+                                            bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).c(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).d(A)
                                         End If
                                     End If
                                 End If
@@ -194,9 +194,9 @@ Partial Module PileAnalysisModule4
             ' instead of the diameter-based one.
             If If(L.ShaftIsGrouted, 1, 0) = BinaryResources.GetInt(1) And Au.SectionType > BinaryResources.GetInt(1) Then Perimeter = Au.PerimeterUser * AL.ProjectInfo.Span
 
-            Dim ShaftPY(bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As PileResultCopier.PYCurve
+            Dim ShaftPY(bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As PileResultCopier.PYCurve
             Dim LI As Integer = -1
-            Dim KAi(bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
+            Dim KAi(bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
             Dim AXIAL As Double = BinaryResources.GetDouble(8)        'Axial Force
             Dim CVAXIAL As Double = BinaryResources.GetDouble(8)          'Axial Force
             Dim ShaftAXIAL, CylAXIAL As Double
@@ -211,12 +211,12 @@ Partial Module PileAnalysisModule4
             If L.GeneralType = 0 Then If L.MyFins IsNot Nothing Then If L.MyFins.Count > BinaryResources.GetInt(1) Then GroutVer = CBool(BinaryResources.GetInt(0))
             ' The loop walks stress points from last to first while LI counts up. This means
             ' ShaftPY and KAi run in reverse order to ZCoord.
-            For m = bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
+            For m = bh.StressPoints(i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
                 LI += BinaryResources.GetInt(0)
                 Dim SL As Double = BinaryResources.GetDouble(8)
                 Dim Sc As Double = BinaryResources.GetDouble(8)        'Local shear at a point 
 
-                ShaftPY(LI).POS = Math.Sqrt((bh.[as](i).XCoord(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.[as](i).ZCoord(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.[as](i).YCoord(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
+                ShaftPY(LI).POS = Math.Sqrt((bh.StressPoints(i).XCoord(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).ZCoord(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.StressPoints(i).YCoord(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
 
 
                 Dim OUTOFGROUTARE As Boolean = CBool(BinaryResources.GetInt(1))
@@ -227,12 +227,12 @@ Partial Module PileAnalysisModule4
                     SL = BinaryResources.GetDouble(8)
                     ' Perimeter is not reset per segment, so without GroutVer the value from above
                     ' is kept.
-                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
-                    SL = IntegrateStressPointsShaftFriction(bh.[as](i), m - BinaryResources.GetInt(0), m, Perimeter, Sc)
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsShaftFriction(bh.StressPoints(i), m - BinaryResources.GetInt(0), m, Perimeter, Sc)
                     ShaftAXIAL += SL
                 Else
-                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
-                    SL = IntegrateStressPointsCylinderFriction(bh.[as](i), m - BinaryResources.GetInt(0), m, Sc, AL.ProjectInfo) : CylAXIAL += SL
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.StressPoints(i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsCylinderFriction(bh.StressPoints(i), m - BinaryResources.GetInt(0), m, Sc, AL.ProjectInfo) : CylAXIAL += SL
                     OUTOFGROUTARE = CBool(BinaryResources.GetInt(0))
                 End If
                 AXIAL += SL
@@ -244,28 +244,28 @@ Partial Module PileAnalysisModule4
                 If SL > BinaryResources.GetDouble(8) Then
                     ' Model is derived from the layer's E at the effective vertical stress and its
                     ' Poisson ratio v.
-                    Model = EarthPressure.SoilModel_ReturnE(bh.[as](i).SoilLayers(m), bh.[as](i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.[as](i).SoilLayers(m).v)
+                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SoilLayers(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SoilLayers(m).v)
                     'Create PY response for the pile
                     If OUTOFGROUTARE = 0 Then
                         If GroutVer Then
-                            Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(bh.[as](i), m, Au, AL, L, Tens)
+                            Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(bh.StressPoints(i), m, Au, AL, L, Tens)
                             ' The grout diameter is never taken below the value in j at this
                             ' point.
-                            Dia1 = Math.Max(Dia1, bh.[as](i).j(m))
+                            Dia1 = Math.Max(Dia1, bh.StressPoints(i).j(m))
                             Dim Perimeter1 = Dia1 / AL.ProjectInfo.Span
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Perimeter1, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), Perimeter1, AD, L)
                         Else
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Dia, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), Dia, AD, L)
                         End If
                     Else
-                        Dim myP As Double = bh.[as](i).l(LI)
+                        Dim myP As Double = bh.StressPoints(i).l(LI)
                         Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * AL.ProjectInfo.Span
-                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), myP, AD, L)
+                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.StressPoints(i).SoilLayers(m).Model, bh.StressPoints(i).SoilLayers(m).UseStrainSoftening, bh.StressPoints(i).SoilLayers(m), myP, AD, L)
                     End If
                 End If
 
                 ' KAi entries for segments with Sc not above the threshold stay at zero.
-                If Sc > BinaryResources.GetDouble(8) Then KAi(LI) = Kaxial_Shaft(i, Au, Sc, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, StressPointDistanceFromPileStart(L, bh.[as](i), m - BinaryResources.GetInt(0)), L, bh)
+                If Sc > BinaryResources.GetDouble(8) Then KAi(LI) = Kaxial_Shaft(i, Au, Sc, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, StressPointDistanceFromPileStart(L, bh.StressPoints(i), m - BinaryResources.GetInt(0)), L, bh)
             Next
             'Shaft Axialspring - End Bearing
             Dim KA As Double = Kaxial_Shaft(i, Au, L.Lfree, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, L.Lfree - BinaryResources.GetDouble(9), L, bh)

@@ -99,7 +99,7 @@ Partial Module PileAnalysisModule4
                 Dim pDepth As Double = DeepestProb_mAH - Pile.ZCoord(i)
 
                 If PileIndex > 0 Then
-                    Friction_Resistance(i) = S.SetFrictionAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.[as](FirstActiveHelix).SVeff(i), TopW, PileIndex, False, CountryLookup.GeneralInfo, Pile.MyXML(i), Pile.SptN60(i), Pile.x(i), Pile.w(i), theAnalysisPrefs.Shaft_Friction_Method)
+                    Friction_Resistance(i) = S.SetFrictionAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), TopW, PileIndex, False, CountryLookup.GeneralInfo, Pile.MyXML(i), Pile.SptN60(i), Pile.x(i), Pile.w(i), theAnalysisPrefs.Shaft_Friction_Method)
 
                     Pile.FrictionResistance(i) = Friction_Resistance(i)
                     Pile.SoilLayers(i).FrictionAngle = Friction_Resistance(i)
@@ -108,13 +108,13 @@ Partial Module PileAnalysisModule4
                 End If
 
                 If Pile.SoilLayers(i).SoilType = 0 AndAlso theAnalysisPrefs.Soil_EstimateSu_FromSPT = True AndAlso Pile.SoilLayers(i).FrictionAngle = 0 Then
-                    Pile.SoilLayers(i).Cohesion = S.SetUndrainedStrengthAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.[as](FirstActiveHelix).SVeff(i), TopW, Pile.MyXML(i), BH.ProjectInfo)
+                    Pile.SoilLayers(i).Cohesion = S.SetUndrainedStrengthAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), TopW, Pile.MyXML(i), BH.ProjectInfo)
                     Pile.c(i) = Pile.SoilLayers(i).Cohesion
                 End If
 
                 If Pile.SoilLayers(i).SoilType <> BinaryResources.GetInt(16) AndAlso theAnalysisPrefs.Soil_EstimateE_FromSPT = True Then
 
-                    Pile.SoilLayers(i).ElasticModulus = S.SetElasticityAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.[as](FirstActiveHelix).SVeff(i), TopW)
+                    Pile.SoilLayers(i).ElasticModulus = S.SetElasticityAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), TopW)
                 End If
             Next
 
@@ -144,7 +144,7 @@ Partial Module PileAnalysisModule4
 
 
                     If Pile.SoilLayers(i).SoilType = 0 Or Pile.SoilLayers(i).SoilType = 2 Or Pile.SoilLayers(i).SoilType = 3 Then
-                        Pile.OverConsolidationRatio(i) = S.SetOCRatElevation(pDepth, Pile.SoilLayers(i), PileSTR.[as](FirstActiveHelix).SVeff(i), Pile.SptN60(i), PileSTR.[as](GWTindex).SVeff(i), CountryLookup.Project3D.GeneralInfo)
+                        Pile.OverConsolidationRatio(i) = S.SetOCRatElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), Pile.SptN60(i), PileSTR.StressPoints(GWTindex).SVeff(i), CountryLookup.Project3D.GeneralInfo)
                     End If
                 Next
             End If

@@ -135,15 +135,15 @@ Partial Friend Module PileAnalysisModule4
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
                     ' Overwritten after Analyze, so whatever Analyze left in cb for DX, M and Fx
                     ' is not kept.
-                    footingData.Piles(pileIndex).Element.Results.cb.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.cb.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.cb.Fx = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Fx = BinaryResources.GetDouble(8)
                     ' Preserve keeps existing per-stage entries of bx. by is not resized here, so
                     ' it must already hold an entry for every stageIndex used below.
-                    ReDim Preserve footingData.Piles(pileIndex).Element.Results.bx(nStages + BinaryResources.GetInt(0) - 1)
+                    ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.bx(stageIndex), stageAssumptions(stageIndex))
-                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.by(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsX(stageIndex), stageAssumptions(stageIndex))
+                        footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsY(stageIndex), stageAssumptions(stageIndex))
                     Next
                 Next
                 PileAnalysisModule4.LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
@@ -254,18 +254,18 @@ Partial Friend Module PileAnalysisModule4
                     Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
                     Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
-                    footingData.Piles(pileIndex).Element.Results.cb.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.cb.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.cb.Fx = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.DX = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.M = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Fx = BinaryResources.GetDouble(8)
                     If stage = 0 Then
-                        ReDim Preserve footingData.Piles(pileIndex).Element.Results.bx(nStages + BinaryResources.GetInt(0) - 1)
+                        ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
                     End If
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.bx(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsX(stageIndex), stageAssumptions(stageIndex))
                         End If
                         If stage = 0 Then
-                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.by(stageIndex), stageAssumptions(stageIndex))
+                            footingData.Piles(pileIndex).Element.Results.Redim_LateralStageResults(footingData.Piles(pileIndex).Element.Results.LateralResultsY(stageIndex), stageAssumptions(stageIndex))
                         End If
                     Next
                 Next
@@ -313,7 +313,7 @@ Partial Friend Module PileAnalysisModule4
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' Uses this pile's stage entry from b.as, so that entry must exist for the
                     ' given stage.
-                    Dim trapLoads As SummaryTableBuilder.LoadCalculator = GenerateWaveTrapLoadForLateralAnalysis(footingData.Piles(pileIndex).Element.Results.[as](stage), footingData.Piles(pileIndex).Element.Pile, section, stage)
+                    Dim trapLoads As SummaryTableBuilder.LoadCalculator = GenerateWaveTrapLoadForLateralAnalysis(footingData.Piles(pileIndex).Element.Results.StressPoints(stage), footingData.Piles(pileIndex).Element.Pile, section, stage)
                     ' Segments are appended, not replaced. Calling this twice for the same stage
                     ' adds the trap loads twice.
                     combinations(pileIndex).Segments.AddRange(trapLoads.Segments)

@@ -52,9 +52,9 @@ Partial Module PileAnalysisModule4
                 ' A valid N22 series puts the constant divided by the stage value into the third
                 ' slot. Otherwise the raw stage value goes into the second slot.
                 If N22(mpi).IsValid = True Then
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.[as](g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.StressPoints(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / N22(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.[as](g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(MyPiles(mpi).Element.Results.StressPoints(g), N22(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 If MyPiles(mpi).Element.Results.ar IsNot Nothing Then
@@ -205,10 +205,10 @@ Partial Module PileAnalysisModule4
 
                 ' Each call appends one entry per pile, so these lists grow with every call and
                 ' stage.
-                Struc.Piles(id).Element.Results.cp.Values.Add(T22(id).Values(g))
-                Struc.Piles(id).Element.Results.cq.Values.Add(T12(id).Values(g))
-                Struc.Piles(id).Element.Results.cr.Values.Add(N22(id).Values(g))
-                Struc.Piles(id).Element.Results.cs.Values.Add(T11(id).Values(g))
+                Struc.Piles(id).Element.Results.LoadSeries1.Values.Add(T22(id).Values(g))
+                Struc.Piles(id).Element.Results.LoadSeries2.Values.Add(T12(id).Values(g))
+                Struc.Piles(id).Element.Results.LoadSeries3.Values.Add(N22(id).Values(g))
+                Struc.Piles(id).Element.Results.LoadSeries4.Values.Add(T11(id).Values(g))
 
             Next
 

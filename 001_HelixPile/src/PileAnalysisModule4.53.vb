@@ -307,8 +307,8 @@ Partial Module PileAnalysisModule4
 
                 Dim b6 As Integer = 0
 
-                For iy = 1 To stp.[as](np).ZCoord.GetUpperBound(0)
-                    Dim dd = StressPointDistanceFromPileStart(p0, stp.[as](np), iy)
+                For iy = 1 To stp.StressPoints(np).ZCoord.GetUpperBound(0)
+                    Dim dd = StressPointDistanceFromPileStart(p0, stp.StressPoints(np), iy)
 
                     If Math.Round(dd, 3) >= Math.Round(L, 3) Then
                         b6 = iy
@@ -320,7 +320,7 @@ Partial Module PileAnalysisModule4
                 Dim Q0 = stp.ar(a0).g(np)
                 Dim qr = (stp.ar(a0).g(np) / stp.ar(a0).f(np))
 
-                Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.[as](np), b6, np, hpnx, prjInfo, piledsgn0)
+                Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.StressPoints(np), b6, np, hpnx, prjInfo, piledsgn0)
 
                 If x < Q0 Then
 

@@ -84,7 +84,7 @@ Partial Module PileAnalysisModule4
                 Results.bh.g(StageIndex) = BinaryResources.GetDouble(8)
                 Results.bh.f(StageIndex) = BinaryResources.GetDouble(8)
                 Dim PointLabel As String
-                SetAllStressPointsNH(U, StageIndex, SoilBoring, D_PY, SoilLayers, SoilCodes, d, AnalysisSettings.UseSoilBonds, d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), PointLabel, Results.[as](StageIndex), FS_GEO, FS_PB, Report, Pile, AnalysisSettings, Results, ByOverStress0, TotalMultiplier, CBool(BinaryResources.GetInt(1)))
+                SetAllStressPointsNH(U, StageIndex, SoilBoring, D_PY, SoilLayers, SoilCodes, d, AnalysisSettings.UseSoilBonds, d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), PointLabel, Results.StressPoints(StageIndex), FS_GEO, FS_PB, Report, Pile, AnalysisSettings, Results, ByOverStress0, TotalMultiplier, CBool(BinaryResources.GetInt(1)))
 
                 Dim NegativePull As Integer = BinaryResources.GetInt(0)
                 If Results.Fx(StageIndex) < BinaryResources.GetDouble(8) Then NegativePull = -1

@@ -78,16 +78,16 @@ LREFDPileResults.PallGEO(i), projSt.UseCustomLineMode, BinaryResources.GetInt(1)
                 LREFDPileResults.bh.g(i) = BinaryResources.GetDouble(8)
                 LREFDPileResults.bh.f(i) = BinaryResources.GetDouble(8)
                 SetAllStressPointsNH(p_Project, i, p_Boring, NplotPointY, ListOfSoilLayers, codeSet, projSt, LREFDpileInfo.UseSoilBonds, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PulloutV,
-LREFDPileResults.[as](i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpileInfo, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
+LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpileInfo, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
                 Dim Settlement_ConfiningPressure As Double = BinaryResources.GetDouble(92)
                 If p_Project.GeneralInfo.UnitSystem > BinaryResources.GetInt(0) Then Settlement_ConfiningPressure = ListOfSoilLayers(BinaryResources.GetInt(0)).Pref * BinaryResources.GetDouble(43)
                 Dim Steps As Double = BinaryResources.GetDouble(103)
                 Dim cwf As New SettlementCalculations.ColumnSettlementCalculator
                 Select Case BinaryResources.GetInt(1)
                     Case 0
-                        cwf.ColumnSettlementForStressPoints_DK(i, LREFDPileResults.[as](i), projSt.ProjectInfo, Steps, Settlement_ConfiningPressure, ListOfSoilLayers)
+                        cwf.ColumnSettlementForStressPoints_DK(i, LREFDPileResults.StressPoints(i), projSt.ProjectInfo, Steps, Settlement_ConfiningPressure, ListOfSoilLayers)
                     Case BinaryResources.GetInt(0)
-                        cwf.ColumnSettlementForStressPoints(i, LREFDPileResults.[as](i), projSt.ProjectInfo, Steps, Settlement_ConfiningPressure, ListOfSoilLayers)
+                        cwf.ColumnSettlementForStressPoints(i, LREFDPileResults.StressPoints(i), projSt.ProjectInfo, Steps, Settlement_ConfiningPressure, ListOfSoilLayers)
                 End Select
 
                 Dim TimberIndex As Integer = BinaryResources.GetInt(0)

@@ -75,7 +75,7 @@ Partial Module PileJsonExport
                             End If
 
                             If designSection.Stages(stageIndex).GeneralInfo.Multipliers.AnalysisType = 1 Then
-                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.Results.bx(stageIndex), "Settlement response (no liq.)")
+                                Dim lateralData = GenerateLateralPYResponseJSON(pileRenderer.Results.LateralResultsX(stageIndex), "Settlement response (no liq.)")
                                 stageData.Add("LateralResponse", lateralData)
                             End If
                         End If

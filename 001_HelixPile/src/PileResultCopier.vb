@@ -255,10 +255,10 @@ Module PileResultCopier
         Public StageValue5() As Double
         Public StressCheck() As Double
         Public CompressionCheck() As Double
-        Public UpliftCheck() As Double
-        Public TensionCheck() As Double
-        Public StructuralCheck() As Double
-        Public StageValue6() As Double
+        Public l() As Double
+        Public m() As Double
+        Public n() As Double
+        Public o() As Double
         Public StageValue7() As Double
         Public StressCheckMax As Double
         Public CriticalStructural As Double
@@ -271,12 +271,12 @@ Module PileResultCopier
         Public PallGEO() As Double
         Public PultSTR() As Double
         Public PultGEO() As Double
-        Public PallTension() As Double
-        Public PultTension() As Double
-        Public StageValue8() As Double
-        Public StageValue9() As Double
-        Public StageValue10() As Double
-        Public StageValue11() As Double
+        Public u() As Double
+        Public v() As Double
+        Public w() As Double
+        Public x() As Double
+        Public y() As Double
+        Public z() As Double
         Public MaxCheck As Double
         Public Rmax As Double
         Public Rmin As Double
@@ -298,35 +298,35 @@ Module PileResultCopier
         Public StageValue13() As Double
         Public StageValue14() As Double
         Public StageValue15() As Double
-        Public PileStageList() As CodeTables.PileStages
+        Public ar() As CodeTables.PileStages
         Public StressPoints() As StressPoint
-        Public StageValue16() As Double
-        Public StageValue17() As Double
-        Public StageValue18() As Double
-        Public StageValue19() As Double
-        Public StageValue20() As Double
-        Public StageValue21() As Double
-        Public StageValue22() As Double
-        Public StageValue23() As Double
-        Public StageValue24() As Double
-        Public StageValue25() As Double
-        Public StageValue26() As Double
-        Public StageValue27() As Double
-        Public StageValue28() As Double
-        Public StageValue29() As Double
-        Public PileStagesTotal As New CodeTables.PileStages
-        Public StageValue30() As Double
-        Public StageValue31() As Double
-        Public StageValue32() As Double
+        Public at() As Double
+        Public au() As Double
+        Public av() As Double
+        Public aw() As Double
+        Public ax() As Double
+        Public ay() As Double
+        Public az() As Double
+        Public ba() As Double
+        Public bb() As Double
+        Public bc() As Double
+        Public bd() As Double
+        Public be() As Double
+        Public bf() As Double
+        Public bg() As Double
+        Public bh As New CodeTables.PileStages
+        Public bi() As Double
+        Public bj() As Double
+        Public bk() As Double
         Public StageValue33() As Double
         Public DepthCapacity1() As Double
         Public DepthCapacity2() As Double
         Public DepthCapacity3() As Double
         Public DepthCapacity4() As Double
         Public Depths() As Double
-        Public PYCurves() As PYCurve
+        Public br() As PYCurve
         Public StageResults() As PileStageResult
-        Public HasTorqueResults As Boolean
+        Public bt As Boolean
         Public TorqueDepths() As Double
         Public TorqueValues() As Double
         Public ExtraValue3 As Double
@@ -344,10 +344,10 @@ Module PileResultCopier
         Public MaxCompressionCheck As Double
         Public CriticalCompressionStage As Integer
         Public CriticalTensionStage As Integer
-        Public CriticalValue1 As Double
-        Public CriticalValue2 As Double
-        Public ExtraValue4 As Double
-        Public ExtraValue5 As Double
+        Public ck As Double
+        Public cl As Double
+        Public cm As Double
+        Public cn As Double
         Public CheckStatus As Integer
         Public LoadSeries1 As New LoadAnalysis.LoadSeries
         Public LoadSeries2 As New LoadAnalysis.LoadSeries
@@ -597,22 +597,22 @@ Module PileResultCopier
             ReDim Pult(lastStage)
             ReDim PallSTR(lastStage)
             ReDim PallGEO(lastStage)
-            ReDim PallTension(lastStage)
+            ReDim u(lastStage)
             ReDim PultSTR(lastStage)
             ReDim PultGEO(lastStage)
-            ReDim PultTension(lastStage)
+            ReDim v(lastStage)
             ReDim PallGEO(lastStage)
             ReDim PultSTR(lastStage)
-            ReDim StageValue9(lastStage)
-            ReDim StageValue8(lastStage)
-            ReDim StageValue10(lastStage)
-            ReDim StageValue11(lastStage)
+            ReDim x(lastStage)
+            ReDim w(lastStage)
+            ReDim y(lastStage)
+            ReDim z(lastStage)
             ReDim ResultsExist(lastStage)
             ReDim CompressionCheck(lastStage)
-            ReDim UpliftCheck(lastStage)
-            ReDim TensionCheck(lastStage)
-            ReDim StructuralCheck(lastStage)
-            ReDim StageValue6(lastStage)
+            ReDim l(lastStage)
+            ReDim m(lastStage)
+            ReDim n(lastStage)
+            ReDim o(lastStage)
             ReDim StageValue7(lastStage)
             ReDim StressCheck(lastStage)
             ReDim CompressionCheck(lastStage)
@@ -623,36 +623,36 @@ Module PileResultCopier
             ReDim StageValue15(lastStage)
             ReDim StageValue14(lastStage)
             ReDim StressPoints(lastStage)
-            ReDim StageValue16(lastStage)
-            ReDim StageValue17(lastStage)
-            ReDim StageValue18(lastStage)
-            ReDim StageValue19(lastStage)
-            ReDim StageValue20(lastStage)
-            ReDim StageValue21(lastStage)
-            ReDim StageValue22(lastStage)
-            ReDim StageValue23(lastStage)
-            ReDim StageValue24(lastStage)
-            ReDim StageValue25(lastStage)
-            ReDim StageValue26(lastStage)
-            ReDim StageValue27(lastStage)
-            ReDim StageValue28(lastStage)
-            ReDim StageValue29(lastStage)
-            ReDim StageValue30(lastStage)
-            ReDim StageValue31(lastStage)
-            ReDim StageValue32(lastStage)
+            ReDim at(lastStage)
+            ReDim au(lastStage)
+            ReDim av(lastStage)
+            ReDim aw(lastStage)
+            ReDim ax(lastStage)
+            ReDim ay(lastStage)
+            ReDim az(lastStage)
+            ReDim ba(lastStage)
+            ReDim bb(lastStage)
+            ReDim bc(lastStage)
+            ReDim bd(lastStage)
+            ReDim be(lastStage)
+            ReDim bf(lastStage)
+            ReDim bg(lastStage)
+            ReDim bi(lastStage)
+            ReDim bj(lastStage)
+            ReDim bk(lastStage)
             ReDim StageValue33(lastStage)
-            ReDim PYCurves(lastStage)
+            ReDim br(lastStage)
             ReDim MyXML(lastStage)
             For i = 0 To lastStage
                 MyXML(i) = New FormulaFormatting.FractionBuilder
             Next
-            PileStagesTotal = New CodeTables.PileStages
-            PileStagesTotal.RedimStages(lastStage)
+            bh = New CodeTables.PileStages
+            bh.RedimStages(lastStage)
             If pileCount >= 0 Then
-                ReDim PileStageList(pileCount)
+                ReDim ar(pileCount)
                 For i = 0 To pileCount
-                    PileStageList(i) = New CodeTables.PileStages
-                    PileStageList(i).RedimStages(lastStage)
+                    ar(i) = New CodeTables.PileStages
+                    ar(i).RedimStages(lastStage)
                 Next
             End If
             ReDim StageResults(lastStage)
@@ -741,17 +741,17 @@ Module PileResultCopier
             maxStructural = 0
             CriticalCompressionStage = 0
             CriticalTensionStage = 0
-            CriticalValue1 = BinaryResources.GetDouble(3)
-            CriticalValue2 = 0
+            ck = BinaryResources.GetDouble(3)
+            cl = 0
             MaxCheck = 0
             For stage As Integer = 0 To IsActive.GetUpperBound(0)
-                If TensionCheck(stage) >= MaxTensionCheck Then
+                If m(stage) >= MaxTensionCheck Then
                     CriticalTensionStage = stage
-                    MaxTensionCheck = TensionCheck(stage)
-                    CriticalTensionCapacity = PallTension(stage)
+                    MaxTensionCheck = m(stage)
+                    CriticalTensionCapacity = u(stage)
                     CriticalTensionDeflection = Math.Abs(Math.Min(Deflection(stage), 0))
                 End If
-                If UpliftCheck(stage) >= MaxCompressionCheck Then
+                If l(stage) >= MaxCompressionCheck Then
                     CriticalCompressionStage = stage
                     MaxCompressionCheck = CompressionCheck(stage)
                     CriticalCompressionCapacity = PallGEO(stage)
@@ -771,13 +771,13 @@ Module PileResultCopier
 
         Public Sub DetermineCriticalStructuralCheck(ByRef stage As Integer)
             If IsActive(stage) Then
-                CriticalStructural = Math.Max(CriticalStructural, StructuralCheck(stage))
+                CriticalStructural = Math.Max(CriticalStructural, n(stage))
             End If
         End Sub
 
         Public Function CriticalStageIsTension(ByRef stage As Integer) As Boolean
             Dim result As Boolean
-            If UpliftCheck(stage) > TensionCheck(stage) Then
+            If l(stage) > m(stage) Then
                 result = False
             Else
                 result = True
@@ -801,9 +801,9 @@ Module PileResultCopier
             Dim criticalStage As Integer = 0
             Dim maxValue As Double = 0
             For stage As Integer = 0 To CompressionCheck.GetUpperBound(0)
-                If TensionCheck(stage) > maxValue Then
+                If m(stage) > maxValue Then
                     criticalStage = stage
-                    maxValue = Math.Max(maxValue, TensionCheck(stage))
+                    maxValue = Math.Max(maxValue, m(stage))
                 End If
             Next
             Return criticalStage
@@ -1475,7 +1475,7 @@ Module PileResultCopier
 
         Public Sub GenerateTorqueInstallationTable(ByRef table(,) As String)
             Dim lastRow As Integer, lastTorque As Integer
-            If Not HasTorqueResults Then
+            If Not bt Then
                 lastTorque = -1
             Else
                 lastTorque = TorqueDepths.GetUpperBound(0)
@@ -1673,7 +1673,7 @@ Module PileResultCopier
                     Case 1
                         Select Case scope
                             Case 0
-                                ratio = StructuralCheck(stage)
+                                ratio = n(stage)
                             Case 1
                                 ratio = CriticalStructural
                             Case 2

@@ -51,7 +51,7 @@ Module PileSlabAnalysis
                 If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.be(loadCase) < piles(i1).Element.Results.bc(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.Results.[as](loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
+                PileGroups(i1).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
                 If slab.RigidPerimeterConnection = True Then
                     Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, NodeID, EndSection, sectionIndex, headOffset)
                     For i2 As Integer = 0 To slab.Nodes.Count - 1
@@ -86,10 +86,10 @@ Module PileSlabAnalysis
 
                 For n1 = 0 To PileGroups.Count - 1
                     'strength degradation stress points
-                    For i1 As Integer = 0 To piles(n1).Element.Results.[as](loadCase).PYpileRES.GetUpperBound(0)
-                        ReDim piles(n1).Element.Results.[as](loadCase).PYpileRES(i1).ProfileT(settings.ExtraLoadCount - 1)
-                        ReDim piles(n1).Element.Results.[as](loadCase).PYpileRES(i1).ProfileU(settings.ExtraLoadCount - 1)
-                        ReDim piles(n1).Element.Results.[as](loadCase).PYpileRES(i1).ProfileV(settings.ExtraLoadCount - 1)
+                    For i1 As Integer = 0 To piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileT(settings.ExtraLoadCount - 1)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileU(settings.ExtraLoadCount - 1)
+                        ReDim piles(n1).Element.Results.StressPoints(loadCase).PYpileRES(i1).ProfileV(settings.ExtraLoadCount - 1)
                     Next
                 Next
 
@@ -132,7 +132,7 @@ Module PileSlabAnalysis
 
             analysisResultsPilegroupSLab(plot, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.[as](loadCase), path, piles(n1).Element.Results.bx(loadCase).a)
+                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
             Next
             Me.analysisResultsSprings(path, loadCase, springs)
 
@@ -142,7 +142,7 @@ Module PileSlabAnalysis
                 For n1 = 1 To settings.ExtraLoadCount
                     analysisResultsPilegroupSLabEigen(plot, n1, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
                     For n2 = 0 To PileGroups.Count - 1
-                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.[as](loadCase), path, piles(n2).Element.Results.bx(loadCase).a)
+                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralResultsX(loadCase).a)
                     Next
                 Next
 
@@ -157,10 +157,10 @@ Module PileSlabAnalysis
                     dynamicPlots(n1).DynamicMaxValues(dynamicPlots)
                 Next
                 For n1 = 0 To PileGroups.Count - 1
-                    piles(n1).Element.Results.[as](loadCase).PYpileResultLists = New List(Of PileResultCopier.PileResult())
+                    piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists = New List(Of PileResultCopier.PileResult())
                     For n2 = 0 To settings.DYN_N - 1
-                        piles(n1).Element.Results.[as](loadCase).PYpileResultLists.Add(New PileResultCopier.PileResult(piles(n1).Element.Results.[as](loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
-                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.[as](loadCase), path, piles(n1).Element.Results.bx(loadCase).a)
+                        piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists.Add(New PileResultCopier.PileResult(piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
+                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
                     Next
                 Next
             End If
@@ -199,7 +199,7 @@ Module PileSlabAnalysis
                 If piles(i1).Element.IsHelical AndAlso piles(i1).Element.Results.be(loadCase) < piles(i1).Element.Results.bc(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.Results.[as](loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
+                PileGroups(i1).ParseMeshPilegroup(endMaterial, nodeID, endElem, endSection, piles(i1).Element.Results.StressPoints(loadCase), loadCase, piles(i1).Element.Results.bh, piles(i1).Element.Results.ar, helicalToe)
                 Dim m1 = PileGroups(i1).ModelTclPilegroup(piles(i1).Element.Pile, nodeID, endSection, sectionIndex, headOffset)
                 If PileGroups(i1).PrimaryResults.HeadIsFixedForRotation Then
                     PrintLine(1, "equalDOF" & " " & slab.getNode(Me.PileX(i1), PileY(i1)) & " " & m1 & " " & 1 & " " & 2 & " " & 3 & " " & 4 & " " & 5 & " " & 6)
@@ -228,7 +228,7 @@ Module PileSlabAnalysis
         Public Sub getresultsLORNETIA(ByRef footing As FootingModule.Footing, ByVal path As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef readReactions As Boolean)
             analysisResultsPilegroupSLab(plot, path, readReactions, False, footing.id)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.[as](loadCase), path, piles(n1).Element.Results.bx(loadCase).a)
+                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
             Next
         End Sub
         Public Sub analysisResultsPilegroupSLab(ByRef plot As DeformationPlotHelpers.DeformationPlot, ByVal path As String, ByRef readReactions As Boolean, ByRef readCalibration As Boolean, Optional ByRef suffix As String = "")
@@ -627,7 +627,7 @@ Module PileSlabAnalysis
                 If piles(n).Element.IsHelical AndAlso piles(n).Element.Results.be(loadCase) < piles(n).Element.Results.bc(loadCase) Then
                     helicalToe = False
                 End If
-                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.Results.[as](loadCase), loadCase, piles(n).Element.Results.bh, piles(n).Element.Results.ar, helicalToe)
+                PileGroups(n).ParseMeshPilegroup(EndMaterial, NodeID, EndElem, EndSection, piles(n).Element.Results.StressPoints(loadCase), loadCase, piles(n).Element.Results.bh, piles(n).Element.Results.ar, helicalToe)
             Next
 
             Dim Gausspoints As Integer = 2
@@ -712,9 +712,9 @@ Module PileSlabAnalysis
                 'if model is calculated then:
                 pilegroupFEM.readResults(lengthElements)
                 For n1 = 0 To piles.Count - 1
-                    PileGroups(n1).ParsePilePropertiesToStressPoint(piles(n1).Element.Results.[as](loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
+                    PileGroups(n1).ParsePilePropertiesToStressPoint(piles(n1).Element.Results.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
                     'this is for storing the springs
-                    PileGroups(n1).ParsePYspringPropertiesToStressPoint(piles(n1).Element.Results.[as](loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
+                    PileGroups(n1).ParsePYspringPropertiesToStressPoint(piles(n1).Element.Results.StressPoints(loadCase), pilegroupFEM.Foundations(0).piles(n1), projectInfo)
                 Next
 
                 footing.FeSlabs.Add(pilegroupFEM.Foundations(0).slab)

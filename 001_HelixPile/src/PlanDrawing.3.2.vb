@@ -179,7 +179,7 @@ Partial Friend Module PlanDrawing
             For Each grp In M.Excavations
                 For Each ele In grp.Items
                     If ele.Type = 4 AndAlso ele.IsActive(stage) Then
-                        LateralPileDrawing.DrawingSettings.DrawShearsOnPlan(g, stage, ele.Results.[as](stage), d30, X0, Y0, ele.Footing, FS29, HJ, vh, M.GeneralInfo, LateralPileDrawing.DrawingSettings.UseMetricUnits)
+                        LateralPileDrawing.DrawingSettings.DrawShearsOnPlan(g, stage, ele.Results.StressPoints(stage), d30, X0, Y0, ele.Footing, FS29, HJ, vh, M.GeneralInfo, LateralPileDrawing.DrawingSettings.UseMetricUnits)
                     End If
                 Next
             Next

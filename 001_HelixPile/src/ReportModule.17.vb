@@ -56,7 +56,7 @@ Partial Module ReportModule
                     If pileData.IsActive(stage) Then
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.StressCheck(stage), BinaryResources.GetInt(2)).ToString)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.n(stage), BinaryResources.GetInt(2))).ToString
-                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.k(stage), BinaryResources.GetInt(2))).ToString
+                        table(BinaryResources.GetInt(2), stage + BinaryResources.GetInt(0)) = (Math.Round(pileData.Results.CompressionCheck(stage), BinaryResources.GetInt(2))).ToString
                     Else
                         table(BinaryResources.GetInt(0), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)
                         table(BinaryResources.GetInt(3), stage + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 58199)

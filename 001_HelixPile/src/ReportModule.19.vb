@@ -190,7 +190,7 @@ Partial Module ReportModule
 
                 Dim x(,) As String
 
-                renderer.Pile.GenerateStressPointTable(renderer.Results.[as](stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
+                renderer.Pile.GenerateStressPointTable(renderer.Results.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
                 Dim y As Integer = x.GetUpperBound(BinaryResources.GetInt(1))
                 Dim k(y + BinaryResources.GetInt(0)) As Integer
                 Dim l As Integer
@@ -244,7 +244,7 @@ Partial Module ReportModule
 
                 Dim x(,) As String
 
-                renderer.Pile.GenerateStressPointTableLateral(renderer.Results.[as](stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
+                renderer.Pile.GenerateStressPointTableLateral(renderer.Results.StressPoints(stage), x, BinaryResources.GetInt(0), CountryLookup.Project3D.GeneralInfo)
                 Dim y As Integer = x.GetUpperBound(BinaryResources.GetInt(1))
                 Dim k(y + BinaryResources.GetInt(0)) As Integer
                 Dim l As Integer

@@ -123,18 +123,18 @@ Partial Module SlopeStability2
                 Dim VcapAtDepth As Double = dummyPushOver.GetVcapAtDepth(s, eITProjectLoading)
                 Dim McapAtDepth As Double = dummyPushOver.GetMcapAtDepth(s, eITProjectLoading, DistributedLoadIndex)
 
-                Dim nmaxPushIndto = dummyPushOver.bx(eITProjectLoading).LateralPoints.GetUpperBound(0)
+                Dim nmaxPushIndto = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints.GetUpperBound(0)
                 ReDim singleSliceSectionsShearProfile.Nodes(i).LateralPoints(nmaxPushIndto)
                 For j = 0 To nmaxPushIndto
 
                     ' Moments are made absolute in the pushover result itself, before
                     ' ReturnLateralFxAtMoment reads it below. Keep this order.
-                    dummyPushOver.bx(eITProjectLoading).LateralPoints(j).MomentValue = System.Math.Abs(dummyPushOver.bx(eITProjectLoading).LateralPoints(j).MomentValue)
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).MomentValue = dummyPushOver.bx(eITProjectLoading).LateralPoints(j).MomentValue
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).Displacement = dummyPushOver.bx(eITProjectLoading).LateralPoints(j).Displacement
-                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).ForceValue = dummyPushOver.bx(eITProjectLoading).LateralPoints(j).ForceValue
+                    dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue = System.Math.Abs(dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue)
+                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).MomentValue = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).MomentValue
+                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).Displacement = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).Displacement
+                    singleSliceSectionsShearProfile.Nodes(i).LateralPoints(j).ForceValue = dummyPushOver.LateralResultsX(eITProjectLoading).LateralPoints(j).ForceValue
                 Next
-                Dim FxatM As Double = dummyPushOver.ReturnLateralFxAtMoment(dummyPushOver.bx(eITProjectLoading), McapAtDepth)
+                Dim FxatM As Double = dummyPushOver.ReturnLateralFxAtMoment(dummyPushOver.LateralResultsX(eITProjectLoading), McapAtDepth)
                 ' The governing value is the smaller of the shear capacity and the lateral force
                 ' that reaches the moment capacity. It is divided by Spacing to give a value per
                 ' unit width.

@@ -259,21 +259,21 @@ Partial Module SoilReinforcement
                 Case 7
                     If Me.AnchorData IsNot Nothing Then
                         Dim best As Integer = 0
-                        Dim maxStress As Double = Me.AnchorData.[as](i).PYpileRES(0).StressCheck
+                        Dim maxStress As Double = Me.AnchorData.StressPoints(i).PYpileRES(0).StressCheck
 
-                        For y_i As Integer = 0 To Me.AnchorData.[as](i).PYpileRES.GetUpperBound(0)
+                        For y_i As Integer = 0 To Me.AnchorData.StressPoints(i).PYpileRES.GetUpperBound(0)
 
-                            If Me.AnchorData.[as](i).PYpileRES(y_i).StressCheck > maxStress Then
+                            If Me.AnchorData.StressPoints(i).PYpileRES(y_i).StressCheck > maxStress Then
 
                                 best = y_i
 
-                                maxStress = Me.AnchorData.[as](i).PYpileRES(y_i).StressCheck
+                                maxStress = Me.AnchorData.StressPoints(i).PYpileRES(y_i).StressCheck
 
                             End If
 
                         Next
 
-                        Return Me.AnchorData.[as](i).MyXML(best)
+                        Return Me.AnchorData.StressPoints(i).MyXML(best)
                     Else
                         Return Nothing
                     End If

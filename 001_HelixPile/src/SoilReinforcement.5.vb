@@ -148,7 +148,7 @@ Partial Module SoilReinforcement
                     sup.PultSTR(j) = LAP.PultSTR(j)
                     sup.PallSTR(j) = LAP.PallSTR(j)
                     sup.StressCheck(j) = LAP.StressCheck(j)
-                    sup.SubgradeReactions(j) = LAP.k(j)
+                    sup.SubgradeReactions(j) = LAP.CompressionCheck(j)
                     sup.UtilizationStr(j) = LAP.n(j)
                     sup.ResultsExist(j) = LAP.ResultsExist(j)
 

@@ -295,7 +295,7 @@ Partial Module SummaryTableBuilder
                     End If
                     If renderer.Results.l(i) >= Me.BendingStress Then
                         Me.CriticalShearIndex = i
-                        Me.BendingStress = renderer.Results.k(i)
+                        Me.BendingStress = renderer.Results.CompressionCheck(i)
                         Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                         Me.BaseLevel = renderer.Results.Fx(i)
                     End If
@@ -348,7 +348,7 @@ Partial Module SummaryTableBuilder
                         End If
                         If renderer.Results.l(i) >= Me.BendingStress Then
                             Me.CriticalShearIndex = i
-                            Me.BendingStress = renderer.Results.k(i)
+                            Me.BendingStress = renderer.Results.CompressionCheck(i)
                             Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                             Me.BaseLevel = renderer.Results.Fx(i)
                         End If

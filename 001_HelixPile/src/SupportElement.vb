@@ -1464,7 +1464,7 @@ Module SupportElements
             Dim ListArray As New List(Of String(,))
             For Each cel In FEMT
 
-                If cel.Results.[as] IsNot Nothing Then
+                If cel.Results.StressPoints IsNot Nothing Then
                     Dim SxFORM_Start = cel.Footing.Element.Name() & " (Global element index = )"
                     Dim A1 = cel.Results.GenerateEnvelopeCustomTable(ia, ib, UY, showagain, f, SxFORM_Start)
                     ListArray.Add(A1)

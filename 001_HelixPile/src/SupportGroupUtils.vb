@@ -297,13 +297,13 @@ Module SupportGroupUtils
                     If element.IsActive(Stage) Then
                         Select Case element.Type
                             Case 4
-                                If element.Results.[as] IsNot Nothing Then
-                                    Dim myCheckStage As Integer = Math.Min(Stage, element.Results.[as].GetUpperBound(0))
+                                If element.Results.StressPoints IsNot Nothing Then
+                                    Dim myCheckStage As Integer = Math.Min(Stage, element.Results.StressPoints.GetUpperBound(0))
                                     If myCheckStage >= 0 Then
-                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.[as](myCheckStage).PYpileRES(0).b ^ 2 + element.Results.[as](myCheckStage).PYpileRES(0).f ^ 2))
+                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.StressPoints(myCheckStage).PYpileRES(0).b ^ 2 + element.Results.StressPoints(myCheckStage).PYpileRES(0).f ^ 2))
                                         Dim Tmax As Double = BinaryResources.GetDouble(1)
                                         Dim myAngle As Double = element.Footing.Element.Angle()
-                                        myMax = myV + Tmax * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(myAngle)) * element.Results.[as](myCheckStage).PYpileRES(0).Paxial)
+                                        myMax = myV + Tmax * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(myAngle)) * element.Results.StressPoints(myCheckStage).PYpileRES(0).Paxial)
                                     End If
                                 End If
 
@@ -467,7 +467,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.cc, myMax)
+                    myMax = Math.Max(SE.Results.CriticalCompressionLoad, myMax)
                 End If
             Next
             Return myMax
@@ -485,7 +485,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.ce, myMax)
+                    myMax = Math.Max(SE.Results.CriticalTensionDeflection, myMax)
                 End If
             Next
             Return myMax
@@ -503,7 +503,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.cy, myMax)
+                    myMax = Math.Max(SE.Results.MaxMomentXX, myMax)
                 End If
             Next
             Return myMax
@@ -521,7 +521,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.cz, myMax)
+                    myMax = Math.Max(SE.Results.MaxMomentYY, myMax)
                 End If
             Next
             Return myMax
@@ -539,7 +539,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.da, myMax)
+                    myMax = Math.Max(SE.Results.MaxMomentComb, myMax)
                 End If
             Next
             Return myMax
@@ -575,7 +575,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.db, myMax)
+                    myMax = Math.Max(SE.Results.MaxDxy, myMax)
                 End If
             Next
             Return myMax
@@ -593,7 +593,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.dc, myMax)
+                    myMax = Math.Max(SE.Results.MaxDz, myMax)
                 End If
             Next
             Return myMax
@@ -609,7 +609,7 @@ Module SupportGroupUtils
             Dim myMin As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMin = Math.Min(SE.Results.dd, myMin)
+                    myMin = Math.Min(SE.Results.MinDz, myMin)
                 End If
             Next
             Return myMin
@@ -775,7 +775,7 @@ Module SupportGroupUtils
                 myStrings(10, column) = Math.Round(SE.Results.GetReportDZ(Stage), UnitStr.Alignment)
                 myStrings(11, column) = Math.Round(SE.Results.GetMaxAbsShearXY(Stage), UnitStr.Alignment)
                 myStrings(12, column) = Math.Round(SE.Results.StressCheck(Stage), 2)
-                myStrings(13, column) = Math.Round(SE.Results.k(Stage), 2)
+                myStrings(13, column) = Math.Round(SE.Results.CompressionCheck(Stage), 2)
                 myStrings(14, column) = Math.Round(SE.Results.n(Stage), 2)
                 Exit Sub
             End If
@@ -791,15 +791,15 @@ Module SupportGroupUtils
             Dim PileCount As Integer = Me.GetNumberOfPiles
             myStrings(1, column) = indx & " - " & SE.Name
 
-            myStrings(3, column) = Math.Round(SE.Results.cc, UnitStr.Style)
-            myStrings(2, column) = Math.Round(SE.Results.ce, UnitStr.Style)
-            myStrings(4, column) = Math.Round(SE.Results.cd, UnitStr.Style)
-            myStrings(5, column) = Math.Round(SE.Results.cf, UnitStr.Style)
+            myStrings(3, column) = Math.Round(SE.Results.CriticalCompressionLoad, UnitStr.Style)
+            myStrings(2, column) = Math.Round(SE.Results.CriticalTensionDeflection, UnitStr.Style)
+            myStrings(4, column) = Math.Round(SE.Results.CriticalCompressionCapacity, UnitStr.Style)
+            myStrings(5, column) = Math.Round(SE.Results.CriticalTensionCapacity, UnitStr.Style)
 
-            myStrings(6, column) = Math.Round(SE.Results.cy, UnitStr.Flags)
-            myStrings(7, column) = Math.Round(SE.Results.cz, UnitStr.Flags)
-            myStrings(8, column) = Math.Round(SE.Results.da, UnitStr.Flags)
-            myStrings(9, column) = Math.Round(SE.Results.db, UnitStr.Alignment)
+            myStrings(6, column) = Math.Round(SE.Results.MaxMomentXX, UnitStr.Flags)
+            myStrings(7, column) = Math.Round(SE.Results.MaxMomentYY, UnitStr.Flags)
+            myStrings(8, column) = Math.Round(SE.Results.MaxMomentComb, UnitStr.Flags)
+            myStrings(9, column) = Math.Round(SE.Results.MaxDxy, UnitStr.Alignment)
             myStrings(10, column) = Math.Round(SE.Results.GetReportDZ(), UnitStr.Alignment)
             myStrings(11, column) = Math.Round(SE.Results.GetMaxAbsShearXY(), UnitStr.Alignment)
             myStrings(12, column) = Math.Round(SE.Results.StressCheckMax, 2)

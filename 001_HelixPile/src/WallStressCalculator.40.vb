@@ -57,7 +57,7 @@ Partial Module WallStressCalculator
                 M(10, yk) = Math.Round(Analysis.Junctions(i).GetMaxAbsMomentXX(ikh), PR.Flags)
                 M(11, yk) = Math.Round(Analysis.Junctions(i).GetMaxAbsShearXX(ikh), PR.Style)
                 M(12, yk) = Math.Round(Analysis.Junctions(i).n(ikh), 3)
-                M(13, yk) = Math.Round(Analysis.Junctions(i).k(ikh), 3)
+                M(13, yk) = Math.Round(Analysis.Junctions(i).CompressionCheck(ikh), 3)
 
             Next i
 
@@ -240,8 +240,8 @@ Partial Module WallStressCalculator
             For i = 0 To FootingPiles.Count - 1
                 For j = 0 To FootingPiles(i).Element.Pile.IsActive.GetUpperBound(0)
                     If FootingPiles(i).Element.IsActive(j) Then
-                        zMin = Math.Min(Analysis.Junctions(i).[as](j).PYpileRES(0).DZ, zMin)
-                        zMax = Math.Max(Analysis.Junctions(i).[as](j).PYpileRES(0).DZ, zMax)
+                        zMin = Math.Min(Analysis.Junctions(i).StressPoints(j).PYpileRES(0).DZ, zMin)
+                        zMax = Math.Max(Analysis.Junctions(i).StressPoints(j).PYpileRES(0).DZ, zMax)
                     End If
                 Next j
             Next i
