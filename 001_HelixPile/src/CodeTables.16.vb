@@ -308,8 +308,8 @@ Partial Module CodeTables
                     stressTab(BinaryResources.GetInt(3), j) = strPYCurve
 
                     If bPYCurve3 Then
-                        stressTab(BinaryResources.GetInt(2), j) = CStr(Math.Round(gamx.u(ir), BinaryResources.GetInt(2)))
-                        stressTab(BinaryResources.GetInt(15), j) = CStr(Math.Round(gamx.v(ir), BinaryResources.GetInt(2)))
+                        stressTab(BinaryResources.GetInt(2), j) = CStr(Math.Round(gamx.LateralValue2(ir), BinaryResources.GetInt(2)))
+                        stressTab(BinaryResources.GetInt(15), j) = CStr(Math.Round(gamx.LateralValue3(ir), BinaryResources.GetInt(2)))
                         stressTab(BinaryResources.GetInt(16), j) = CStr(Math.Round(gamx.SoilLayers(ir).kReese, BinaryResources.GetInt(2)))
                     Else
                         stressTab(BinaryResources.GetInt(2), j) = TextDecoder.Decode("", 58580)

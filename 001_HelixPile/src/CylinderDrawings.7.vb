@@ -6,8 +6,8 @@ Partial Module CylinderDrawings
         Public Function FunDrawRecDeformed(ByVal pileIndex, ByVal scale, ByVal sectionWidth, ByVal sectionHeight, ByVal extra, ByVal centerX, ByVal centerY, ByVal centerZ, ByVal minDistance, ByVal maxDistance, ByVal drawMode)
             Dim IncludeNode As New List(Of Integer)
             'draw only the beams within the specified range
-            For cont = 0 To Results.StressPoints(pileIndex).al.Count - 1
-                Dim DebugDist As Double = Sqrt((Results.StressPoints(pileIndex).al(cont) - centerX) ^ 2 + (Results.StressPoints(pileIndex).am(cont) - centerY) ^ 2 + (Results.StressPoints(pileIndex).an(cont) - centerZ) ^ 2)
+            For cont = 0 To Results.StressPoints(pileIndex).X3D.Count - 1
+                Dim DebugDist As Double = Sqrt((Results.StressPoints(pileIndex).X3D(cont) - centerX) ^ 2 + (Results.StressPoints(pileIndex).Y3D(cont) - centerY) ^ 2 + (Results.StressPoints(pileIndex).Z3D(cont) - centerZ) ^ 2)
 
                 If Round(DebugDist, BinaryResources.GetInt(18)) >= Round(minDistance, BinaryResources.GetInt(18)) And Round(DebugDist, BinaryResources.GetInt(18)) <= Round(maxDistance, BinaryResources.GetInt(18)) Then
                     IncludeNode.Add(cont)
@@ -40,9 +40,9 @@ Partial Module CylinderDrawings
                 PlotRenderer.rotatePoint(DX, DY, DZ, 0, 0, 0, 0, (Pile.Angle - 45) / 180 * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
             End If
 
-            Dim G As Double = Results.StressPoints(pileIndex).al(IncludeNode(0)) + scale * DX
-            Dim H As Double = Results.StressPoints(pileIndex).am(IncludeNode(0)) + scale * DY
-            Dim M As Double = Results.StressPoints(pileIndex).an(IncludeNode(0)) + scale * DZ
+            Dim G As Double = Results.StressPoints(pileIndex).X3D(IncludeNode(0)) + scale * DX
+            Dim H As Double = Results.StressPoints(pileIndex).Y3D(IncludeNode(0)) + scale * DY
+            Dim M As Double = Results.StressPoints(pileIndex).Z3D(IncludeNode(0)) + scale * DZ
             Dim D1 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).w
             Dim D2 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).x
             Dim D3 As Double = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(0)).y
@@ -75,9 +75,9 @@ Partial Module CylinderDrawings
                     PlotRenderer.rotatePoint(DX, DY, DZ, 0, 0, 0, 0, (Pile.Angle - 45) / 180 * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
                 End If
 
-                G = Results.StressPoints(pileIndex).al(IncludeNode(cont)) + scale * DX
-                H = Results.StressPoints(pileIndex).am(IncludeNode(cont)) + scale * DY
-                M = Results.StressPoints(pileIndex).an(IncludeNode(cont)) + scale * DZ
+                G = Results.StressPoints(pileIndex).X3D(IncludeNode(cont)) + scale * DX
+                H = Results.StressPoints(pileIndex).Y3D(IncludeNode(cont)) + scale * DY
+                M = Results.StressPoints(pileIndex).Z3D(IncludeNode(cont)) + scale * DZ
 
                 D1 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).w
                 D2 = scale * Results.StressPoints(pileIndex).PYpileRES3D(IncludeNode(cont)).x

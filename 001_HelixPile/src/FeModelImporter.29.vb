@@ -173,9 +173,9 @@ Partial Friend Class FeModelImporter
         Dim indice = -1
         For i = lkatw To ypsos Step reversi
             indice = indice + 1
-            DeepWaSoilMesh.StressPoints(nfi).X(indice) = Pile3D.pileSegments(0).beamNodes(i).x
-            DeepWaSoilMesh.StressPoints(nfi).Y(indice) = Pile3D.pileSegments(0).beamNodes(i).y
-            DeepWaSoilMesh.StressPoints(nfi).Z(indice) = Pile3D.pileSegments(0).beamNodes(i).z
+            DeepWaSoilMesh.StressPoints(nfi).XCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).x
+            DeepWaSoilMesh.StressPoints(nfi).YCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).y
+            DeepWaSoilMesh.StressPoints(nfi).ZCoord(indice) = Pile3D.pileSegments(0).beamNodes(i).z
         Next
         If DeepWaSoilMesh.IsActive(nfi) Then
             indice = -1

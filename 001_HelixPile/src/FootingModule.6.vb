@@ -289,8 +289,8 @@ Partial Module FootingModule
                 For i1 = 0 To Piles.Count - 1
                     ' sectionIndex must be a valid index into each pile's [as] list. Every am
                     ' entry of that section is set to the pile's localY.
-                    For i2 = 0 To Piles(i1).Element.Results.StressPoints(sectionIndex).am.Count - 1
-                        Piles(i1).Element.Results.StressPoints(sectionIndex).am(i2) = Piles(i1).localY
+                    For i2 = 0 To Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D.Count - 1
+                        Piles(i1).Element.Results.StressPoints(sectionIndex).Y3D(i2) = Piles(i1).localY
                     Next
                     Dim q1 As Double = Piles(i1).Element.Pile.Li(Piles(i1).Element.Pile.Li.Count - 1).Lf
 

@@ -516,7 +516,7 @@ Friend Module FootingPileAnalysis
             'd is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If q.IsActive(r) = False Then Exit Sub
-            Dim w As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim w As Double = q.StressPoints(r).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(w) Step BinaryResources.GetInt(0)
                 Dim x As Double = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - q.StressPoints(r).PYpileRES(z).Paxial
                 If (If(Not (x >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = w Then
@@ -524,13 +524,13 @@ Friend Module FootingPileAnalysis
                     y.RedimStages(d, BinaryResources.GetInt(1) <> 0)
 
                     y.IsActive(d) = BinaryResources.GetInt(0) <> 0
-                    y.CenterX = q.StressPoints(r).X(z)
-                    y.BaseElevation = q.StressPoints(r).Z(z)
+                    y.CenterX = q.StressPoints(r).XCoord(z)
+                    y.BaseElevation = q.StressPoints(r).ZCoord(z)
                     y.IsSurface = BinaryResources.GetInt(0) <> 0
                     y.DepthX = BinaryResources.GetDouble(17)
                     y.DepthY = BinaryResources.GetDouble(17)
                     y.ElasticityEquation = a.ElasticityEquation
-                    Dim dd As Double = q.StressPoints(r).PER(z) / BinaryResources.GetDouble(10)
+                    Dim dd As Double = q.StressPoints(r).PileEccentricityRatio(z) / BinaryResources.GetDouble(10)
                     Dim aa As Double = BinaryResources.GetDouble(231) * dd ^ BinaryResources.GetDouble(11)
                     If z = w Then
                         'Last pile is considered a point load
@@ -569,11 +569,11 @@ Friend Module FootingPileAnalysis
             'CALCULATELOADFACTOR
 
             If q.IsActive(r) = False Then Exit Sub
-            Dim Zn As Double = q.StressPoints(r).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim Zn As Double = q.StressPoints(r).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
             Dim iSur As Integer = FindIsurPile(q, r)
             Dim Ysurf As Double
             If iSur >= BinaryResources.GetInt(1) Then
-                Ysurf = q.StressPoints(r).Z(iSur)
+                Ysurf = q.StressPoints(r).ZCoord(iSur)
             Else
                 Ysurf = SurfaceCalculations.Y_SurfaceGeneral(d, s.CoordX, e, t)
             End If
@@ -595,9 +595,9 @@ Friend Module FootingPileAnalysis
 
                     If aa <> BinaryResources.GetDouble(8) Then
 
-                        Dim x As Double = q.StressPoints(r).X(z) + q.StressPoints(r).i(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim x As Double = q.StressPoints(r).XCoord(z) + q.StressPoints(r).i(z) * e.ProjectInfo.x / BinaryResources.GetDouble(11)
                         Dim ab1 As Double = s.CoordY
-                        Dim z1 As Double = q.StressPoints(r).Z(z)
+                        Dim z1 As Double = q.StressPoints(r).ZCoord(z)
                         ab = aa * Math.Cos(ad)
                         af = aa * Math.Sin(ad)
 
@@ -614,8 +614,8 @@ Friend Module FootingPileAnalysis
 
         Public Shared Function FindIsurPile(ByRef a As PileResultCopier.PileAnalysis, ByRef b As Integer) As Integer
             '1 is first soil above surface
-            For z = BinaryResources.GetInt(1) To a.StressPoints(b).Z.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If a.StressPoints(b).SL(z).c > BinaryResources.GetDouble(8) Or a.StressPoints(b).fr(z) > BinaryResources.GetDouble(8) Then
+            For z = BinaryResources.GetInt(1) To a.StressPoints(b).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If a.StressPoints(b).SoilLayers(z).c > BinaryResources.GetDouble(8) Or a.StressPoints(b).FrictionResistance(z) > BinaryResources.GetDouble(8) Then
                     Return z
                 End If
             Next
@@ -751,7 +751,7 @@ Friend Module FootingPileAnalysis
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR. GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
             If n.IsActive(o) = False Then Exit Sub
-            Dim s As Double = n.StressPoints(o).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim s As Double = n.StressPoints(o).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
             For z As Integer = BinaryResources.GetInt(0) To CInt(s) Step BinaryResources.GetInt(0)
                 Dim t As Double = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial - n.StressPoints(o).PYpileRES(z).Paxial
                 If (If(Not (t >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Or z = s Then
@@ -759,13 +759,13 @@ Friend Module FootingPileAnalysis
                     u.RedimStages(c, BinaryResources.GetInt(1) <> 0)
 
                     u.IsActive(c) = BinaryResources.GetInt(0) <> 0
-                    u.CenterX = n.StressPoints(o).X(z)
-                    u.BaseElevation = n.StressPoints(o).Z(z)
+                    u.CenterX = n.StressPoints(o).XCoord(z)
+                    u.BaseElevation = n.StressPoints(o).ZCoord(z)
                     u.IsSurface = BinaryResources.GetInt(0) <> 0
                     u.DepthX = BinaryResources.GetDouble(17)
                     u.DepthY = BinaryResources.GetDouble(17)
                     u.ElasticityEquation = BinaryResources.GetInt(1)
-                    Dim v1 As Double = n.StressPoints(o).PER(z) / BinaryResources.GetDouble(10)
+                    Dim v1 As Double = n.StressPoints(o).PileEccentricityRatio(z) / BinaryResources.GetDouble(10)
                     Dim v As Double = BinaryResources.GetDouble(231) * v1 ^ BinaryResources.GetDouble(11)
                     If z = s Then
                         'Last pile is considered a point load
@@ -803,12 +803,12 @@ Friend Module FootingPileAnalysis
             'c is index of wall in "ps", space plane file
             'CALCULATELOADFACTOR
             If w.IsActive(x) = False Then Exit Sub
-            Dim ac As Double = w.StressPoints(x).Z.GetUpperBound(BinaryResources.GetInt(1))
+            Dim ac As Double = w.StressPoints(x).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
             Dim y As Integer = FindIsurPile(w, x)
 
             Dim z As Double
             If y >= BinaryResources.GetInt(1) Then
-                z = w.StressPoints(x).Z(y)
+                z = w.StressPoints(x).ZCoord(y)
             Else
                 z = SurfaceCalculations.Y_SurfaceGeneral(c, ad.CoordX, d, ft)
             End If
@@ -824,9 +824,9 @@ Friend Module FootingPileAnalysis
                     ab = w.StressPoints(x).PYpileRES(j).b
                     ag = -(aa - ab)
                     If ag <> BinaryResources.GetDouble(8) Then
-                        Dim aj As Double = w.StressPoints(x).X(j) + w.StressPoints(x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
+                        Dim aj As Double = w.StressPoints(x).XCoord(j) + w.StressPoints(x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)
                         Dim ak As Double = ad.CoordY
-                        Dim al As Double = w.StressPoints(x).Z(j)
+                        Dim al As Double = w.StressPoints(x).ZCoord(j)
                         ah = ag * Math.Cos(ai)
                         ag *= Math.Sin(ai)
 

@@ -1410,12 +1410,12 @@ Partial Module LateralPileDrawing
         Public Shared Sub Draw_StressRatioGEONotes(ByRef g As Graphics, ByRef apileres As PileResultCopier.PileAnalysis, ByRef loadcase As Integer, ByRef fpile As CodeTables.PileModel, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef afont As Font, ByRef purebrush As Brush)
             Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.CompressionCheck(loadcase), BinaryResources.GetInt(2))
             If UnitConversions.IsMetric Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CriticalCompression, BinaryResources.GetInt(2))
-            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.af, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CompressionCheckAll, BinaryResources.GetInt(2))
             'Massage values for text
             GeomtricSTRESSRATIOSIDE = TextDecoder.Decode("", 60562) & GeomtricSTRESSRATIOSIDE
             Dim GeomtricSTRESSRATIOEND As String = Math.Round(apileres.n(loadcase), BinaryResources.GetInt(2))
             If UnitConversions.IsMetric Then GeomtricSTRESSRATIOEND = Math.Round(apileres.CriticalStructural, BinaryResources.GetInt(2))
-            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOEND = Math.Round(apileres.ae, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOEND = Math.Round(apileres.StructuralCheckAll, BinaryResources.GetInt(2))
             GeomtricSTRESSRATIOEND = TextDecoder.Decode("", 63202) & GeomtricSTRESSRATIOEND
             'PEAK UPDRAG AND TIP RESISTANCE
 

@@ -250,7 +250,7 @@ Partial Module PileAnalysisModule2
                 Dim a1 As New GeotextileStoneCol(i & TextDecoder.Decode("", 60238))
                 a1.SectionId = _layerSections(i - BinaryResources.GetInt(0)).NonHelicalIndex
                 a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).D * CountryLookup.Project3D.GeneralInfo.z
-                Dim X As PileResultCopier.PYCurve = analysis.StressPoints(BinaryResources.GetInt(1)).s(i)
+                Dim X As PileResultCopier.PYCurve = analysis.StressPoints(BinaryResources.GetInt(1)).PYResponsesS(i)
                 Dim myAddition As New PileResultCopier.PYCurve
                 With myAddition
                     .Pressure = {BinaryResources.GetDouble(85), BinaryResources.GetDouble(127)}

@@ -99,7 +99,7 @@ Partial Module PileAnalysisModule4
                 Dim pDepth As Double = DeepestProb_mAH - Pile.ZCoord(i)
 
                 If PileIndex > 0 Then
-                    Friction_Resistance(i) = S.SetFrictionAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), TopW, PileIndex, False, CountryLookup.GeneralInfo, Pile.MyXML(i), Pile.SptN60(i), Pile.x(i), Pile.w(i), theAnalysisPrefs.Shaft_Friction_Method)
+                    Friction_Resistance(i) = S.SetFrictionAtElevation(pDepth, Pile.SoilLayers(i), PileSTR.StressPoints(FirstActiveHelix).SVeff(i), TopW, PileIndex, False, CountryLookup.GeneralInfo, Pile.MyXML(i), Pile.SptN60(i), Pile.PointValue14(i), Pile.w(i), theAnalysisPrefs.Shaft_Friction_Method)
 
                     Pile.FrictionResistance(i) = Friction_Resistance(i)
                     Pile.SoilLayers(i).FrictionAngle = Friction_Resistance(i)

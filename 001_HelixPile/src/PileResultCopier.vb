@@ -5,35 +5,35 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.XCoord, target.XCoord)
         GeometryHelpers.Array_Copy(source.YCoord, target.YCoord)
         GeometryHelpers.Array_Copy(source.SVeff, target.SVeff)
-        GeometryHelpers.Array_Copy(source.PointStress, target.PointStress)
+        GeometryHelpers.Array_Copy(source.a, target.a)
         GeometryHelpers.Array_Copy(source.OverburdenIntensity, target.OverburdenIntensity)
         GeometryHelpers.Array_Copy(source.SVtot, target.SVtot)
         GeometryHelpers.Array_Copy(source.PorePressure, target.PorePressure)
         GeometryHelpers.Array_Copy(source.FrictionResistance, target.FrictionResistance)
         GeometryHelpers.Array_Copy(source.q, target.q)
         GeometryHelpers.Array_Copy(source.c, target.c)
-        GeometryHelpers.Array_Copy(source.PointValue3, target.PointValue3)
+        GeometryHelpers.Array_Copy(source.d, target.d)
         GeometryHelpers.Array_Copy(source.PointValue4, target.PointValue4)
         GeometryHelpers.Array_Copy(source.PointValue5, target.PointValue5)
         GeometryHelpers.Array_Copy(source.PointValue6, target.PointValue6)
-        GeometryHelpers.Array_Copy(source.PointValue7, target.PointValue7)
-        GeometryHelpers.Array_Copy(source.PileDiameter, target.PileDiameter)
-        GeometryHelpers.Array_Copy(source.PointValue8, target.PointValue8)
-        GeometryHelpers.Array_Copy(source.PointValue9, target.PointValue9)
-        GeometryHelpers.Array_Copy(source.PointValue10, target.PointValue10)
-        GeometryHelpers.Array_Copy(source.PointValue11, target.PointValue11)
-        GeometryHelpers.Array_Copy(source.PointValue12, target.PointValue12)
+        GeometryHelpers.Array_Copy(source.h, target.h)
+        GeometryHelpers.Array_Copy(source.i, target.i)
+        GeometryHelpers.Array_Copy(source.j, target.j)
+        GeometryHelpers.Array_Copy(source.k, target.k)
+        GeometryHelpers.Array_Copy(source.l, target.l)
+        GeometryHelpers.Array_Copy(source.m, target.m)
+        GeometryHelpers.Array_Copy(source.n, target.n)
         GeometryHelpers.Array_Copy(source.OverConsolidationRatio, target.OverConsolidationRatio)
         GeometryHelpers.Array_Copy(source.LateralValue1, target.LateralValue1)
         GeometryHelpers.Array_Copy(source.LateralValue2, target.LateralValue2)
         GeometryHelpers.Array_Copy(source.LateralValue3, target.LateralValue3)
         GeometryHelpers.Array_Copy(source.SptN60, target.SptN60)
-        GeometryHelpers.Array_Copy(source.PointValue13, target.PointValue13)
+        GeometryHelpers.Array_Copy(source.w, target.w)
         GeometryHelpers.Array_Copy(source.PointValue14, target.PointValue14)
         GeometryHelpers.Array_Copy(source.PointValue15, target.PointValue15)
-        GeometryHelpers.Array_Copy(source.AdvancedValue1, target.AdvancedValue1)
-        GeometryHelpers.Array_Copy(source.AdvancedValue2, target.AdvancedValue2)
-        GeometryHelpers.Array_Copy(source.NumberOfEquivalentLayers, target.NumberOfEquivalentLayers)
+        GeometryHelpers.Array_Copy(source.z, target.z)
+        GeometryHelpers.Array_Copy(source.aa, target.aa)
+        GeometryHelpers.Array_Copy(source.ab, target.ab)
         GeometryHelpers.Array_Copy(source.ThicknessOfEquivalentLayer, target.ThicknessOfEquivalentLayer)
         GeometryHelpers.Array_Copy(source.UpperLayerIndex, target.UpperLayerIndex)
         GeometryHelpers.Array_Copy(source.PileEccentricityRatio, target.PileEccentricityRatio)
@@ -41,10 +41,10 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.Y3D, target.Y3D)
         GeometryHelpers.Array_Copy(source.Z3D, target.Z3D)
         GeometryHelpers.Array_Copy(source.LateralResult4, target.LateralResult4)
-        GeometryHelpers.Array_Copy(source.LateralResult5, target.LateralResult5)
-        GeometryHelpers.Array_Copy(source.LateralResult6, target.LateralResult6)
-        GeometryHelpers.Array_Copy(source.LateralResult7, target.LateralResult7)
-        GeometryHelpers.Array_Copy(source.LateralResult8, target.LateralResult8)
+        GeometryHelpers.Array_Copy(source.ap, target.ap)
+        GeometryHelpers.Array_Copy(source.aq, target.aq)
+        GeometryHelpers.Array_Copy(source.ar, target.ar)
+        GeometryHelpers.Array_Copy(source.[as], target.[as])
         target.PYpileRES = CopyPYpileResult(source.PYpileRES)
         target.PYpileResultLists = CopyPYpileResult(source.PYpileResultLists)
         CopyPYresponse(source.PYResponsesP, target.PYResponsesP)
@@ -297,7 +297,7 @@ Module PileResultCopier
         Public StageValue12() As Double
         Public StageValue13() As Double
         Public StageValue14() As Double
-        Public StageValue15() As Double
+        Public aq() As Double
         Public ar() As CodeTables.PileStages
         Public StressPoints() As StressPoint
         Public at() As Double
@@ -620,7 +620,7 @@ Module PileResultCopier
             ReDim StageLabels1(lastStage)
             ReDim StageValue12(lastStage)
             ReDim StageValue13(lastStage)
-            ReDim StageValue15(lastStage)
+            ReDim aq(lastStage)
             ReDim StageValue14(lastStage)
             ReDim StressPoints(lastStage)
             ReDim at(lastStage)
@@ -697,25 +697,25 @@ Module PileResultCopier
             ReDim point.XCoord(pointCount)
             ReDim point.YCoord(pointCount)
             ReDim point.ZCoord(pointCount)
-            ReDim point.AdvancedValue1(pointCount)
-            ReDim point.AdvancedValue2(pointCount)
-            ReDim point.NumberOfEquivalentLayers(pointCount)
+            ReDim point.z(pointCount)
+            ReDim point.aa(pointCount)
+            ReDim point.ab(pointCount)
             ReDim point.ThicknessOfEquivalentLayer(pointCount)
             ReDim point.UpperLayerIndex(pointCount)
             ReDim point.PileEccentricityRatio(pointCount)
-            ReDim point.PointStress(pointCount)
+            ReDim point.a(pointCount)
             ReDim point.SVeff(pointCount)
             ReDim point.SVtot(pointCount)
             ReDim point.FrictionResistance(pointCount)
-            ReDim point.PointValue3(pointCount)
-            ReDim point.PointValue7(pointCount)
-            ReDim point.PointValue9(pointCount)
+            ReDim point.d(pointCount)
+            ReDim point.h(pointCount)
+            ReDim point.k(pointCount)
             ReDim point.q(pointCount)
             ReDim point.PorePressure(pointCount)
             ReDim point.SoilLayers(pointCount)
             ReDim point.OverConsolidationRatio(pointCount)
-            ReDim Preserve point.PileDiameter(pointCount)
-            ReDim Preserve point.PointValue10(pointCount)
+            ReDim Preserve point.i(pointCount)
+            ReDim Preserve point.l(pointCount)
             ReDim point.MyXML(pointCount)
             ReDim point.PYpileRES(pointCount)
             ReDim point.PYResponsesP(pointCount)
@@ -726,7 +726,7 @@ Module PileResultCopier
             ReDim point.LateralValue3(pointCount)
             ReDim point.SptN60(pointCount)
             ReDim point.SptN60(pointCount)
-            ReDim point.PointValue13(pointCount)
+            ReDim point.w(pointCount)
             ReDim point.PointValue14(pointCount)
         End Sub
 
@@ -1274,17 +1274,17 @@ Module PileResultCopier
                         table(0, row) = CStr(Math.Round(point.ZCoord(i), 3))
                         table(1, row) = CStr(Math.Round(point.XCoord(i), 3))
                         table(2, row) = CStr(Math.Round(point.SVeff(i), 3))
-                        table(3, row) = CStr(Math.Round(point.PointStress(i), 3))
+                        table(3, row) = CStr(Math.Round(point.a(i), 3))
                         table(4, row) = CStr(Math.Round(point.SVtot(i), 3))
                         table(5, row) = CStr(Math.Round(point.PorePressure(i), 3))
                         table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
                         table(7, row) = CStr(Math.Round(point.q(i), 3))
                         table(8, row) = CStr(Math.Round(point.c(i), 3))
-                        table(9, row) = CStr(Math.Round(point.PointValue3(i), 3))
-                        table(10, row) = CStr(Math.Round(point.PointValue7(i), 3))
-                        table(11, row) = CStr(Math.Round(point.PileDiameter(i), info.Alignment))
-                        table(12, row) = CStr(Math.Round(point.PointValue9(i), 3))
-                        table(13, row) = CStr(Math.Round(point.PointValue10(i), info.Alignment))
+                        table(9, row) = CStr(Math.Round(point.d(i), 3))
+                        table(10, row) = CStr(Math.Round(point.h(i), 3))
+                        table(11, row) = CStr(Math.Round(point.i(i), info.Alignment))
+                        table(12, row) = CStr(Math.Round(point.k(i), 3))
+                        table(13, row) = CStr(Math.Round(point.l(i), info.Alignment))
                     Next
                     Return
                 End If
@@ -1293,7 +1293,7 @@ Module PileResultCopier
                     table(0, row) = CStr(Math.Round(point.ZCoord(i), 3))
                     table(1, row) = CStr(Math.Round(point.XCoord(i), 3))
                     table(2, row) = CStr(Math.Round(point.SVeff(i), 3))
-                    table(3, row) = CStr(Math.Round(point.PointStress(i), 3))
+                    table(3, row) = CStr(Math.Round(point.a(i), 3))
                     table(4, row) = CStr(Math.Round(point.SVtot(i), 3))
                     table(5, row) = CStr(Math.Round(point.PorePressure(i), 3))
                     table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
@@ -1301,10 +1301,10 @@ Module PileResultCopier
                     table(8, row) = CStr(Math.Round(point.OverburdenIntensity(i), 3))
                     table(9, row) = CStr(Math.Round(point.q(i), 3))
                     table(10, row) = CStr(Math.Round(point.c(i), 3))
-                    table(11, row) = CStr(Math.Round(point.AdvancedValue2(i), 3))
-                    table(12, row) = CStr(Math.Round(point.AdvancedValue1(i), info.Alignment + 2))
-                    table(13, row) = CStr(Math.Round(point.PointValue3(i), 3))
-                    table(14, row) = CStr(Math.Round(point.PileDiameter(i), info.Alignment))
+                    table(11, row) = CStr(Math.Round(point.aa(i), 3))
+                    table(12, row) = CStr(Math.Round(point.z(i), info.Alignment + 2))
+                    table(13, row) = CStr(Math.Round(point.d(i), 3))
+                    table(14, row) = CStr(Math.Round(point.i(i), info.Alignment))
                     table(15, row) = CStr(Math.Round(point.PileEccentricityRatio(i), 3))
                 Next
             End If
@@ -1467,7 +1467,7 @@ Module PileResultCopier
                     table(6, row) = CStr(Math.Round(point.SVtot(i), info.Style))
                     table(7, row) = CStr(Math.Round(point.PYpileRES(i).Stiffness * info.Scale ^ 2, info.Alignment))
                     table(8, row) = CStr(Math.Round(point.PYpileRES(i).SoilReactionX, info.Style))
-                    table(9, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce / point.PileDiameter(i), info.Style + 1))
+                    table(9, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce / point.i(i), info.Style + 1))
                     table(10, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce, info.Style + 1))
                 Next
             End If
@@ -1713,8 +1713,8 @@ Module PileResultCopier
 
         Public Function GetNHpileDmax() As Double
             Dim maxValue As Double = 0
-            For i As Integer = 0 To StressPoints(0).PileDiameter.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, StressPoints(0).PileDiameter(i))
+            For i As Integer = 0 To StressPoints(0).i.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, StressPoints(0).i(i))
             Next
             Return maxValue
         End Function
@@ -2317,24 +2317,24 @@ Module PileResultCopier
         Public XCoord() As Double
         Public YCoord() As Double
         Public SVeff() As Double
-        Public PointStress() As Double
+        Public a() As Double
         Public OverburdenIntensity() As Double
         Public SVtot() As Double
         Public PorePressure() As Double
         Public FrictionResistance() As Double
         Public q() As Double
         Public c() As Double
-        Public PointValue3() As Double
+        Public d() As Double
         Public PointValue4() As Double
         Public PointValue5() As Double
         Public PointValue6() As Double
-        Public PointValue7() As Double
-        Public PileDiameter() As Double
-        Public PointValue8() As Double
-        Public PointValue9() As Double
-        Public PointValue10() As Double
-        Public PointValue11() As Double
-        Public PointValue12() As Double
+        Public h() As Double
+        Public i() As Double
+        Public j() As Double
+        Public k() As Double
+        Public l() As Double
+        Public m() As Double
+        Public n() As Double
         Public SoilLayers() As EarthPressure.SoilLayer2
         Public OverConsolidationRatio() As Double
         Public PYpileRES() As PileResult
@@ -2346,13 +2346,13 @@ Module PileResultCopier
         Public LateralValue2() As Double
         Public LateralValue3() As Double
         Public SptN60() As Double
-        Public PointValue13() As Double
+        Public w() As Double
         Public PointValue14() As Double
         Public PointValue15() As Double
         Public MyXML() As FormulaFormatting.FractionBuilder
-        Public AdvancedValue1() As Double
-        Public AdvancedValue2() As Double
-        Public NumberOfEquivalentLayers() As Integer
+        Public z() As Double
+        Public aa() As Double
+        Public ab() As Integer
         Public ThicknessOfEquivalentLayer() As Double
         Public UpperLayerIndex() As Integer
         Public PileEccentricityRatio() As Double
@@ -2370,10 +2370,10 @@ Module PileResultCopier
         Public Y3D() As Double
         Public Z3D() As Double
         Public LateralResult4() As Double
-        Public LateralResult5() As Double
-        Public LateralResult6() As Double
-        Public LateralResult7() As Double
-        Public LateralResult8() As Double
+        Public ap() As Double
+        Public aq() As Double
+        Public ar() As Double
+        Public [as]() As Double
         Public PYResponsesAt() As PYCurve
     End Structure
 

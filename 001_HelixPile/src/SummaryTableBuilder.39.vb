@@ -299,7 +299,7 @@ Partial Module SummaryTableBuilder
                         Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                         Me.BaseLevel = renderer.Results.Fx(i)
                     End If
-                    maxRatio = Math.Max(maxRatio, renderer.Results.q)
+                    maxRatio = Math.Max(maxRatio, renderer.Results.CriticalStructural)
                 Next
             Next
             Me.MaxDemand = Math.Max(Me.BendingStress, Me.CriticalMoment)
@@ -352,7 +352,7 @@ Partial Module SummaryTableBuilder
                             Me.CriticalPullGeo = renderer.Results.PallGEO(i)
                             Me.BaseLevel = renderer.Results.Fx(i)
                         End If
-                        maxRatio = Math.Max(maxRatio, renderer.Results.q)
+                        maxRatio = Math.Max(maxRatio, renderer.Results.CriticalStructural)
                         If Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio) > maxValue Then
                             maxValue = Math.Max(Math.Max(Me.CriticalMoment, Me.BendingStress), maxRatio)
                             Me.ActiveStage = footingIndex
@@ -374,7 +374,7 @@ Partial Module SummaryTableBuilder
         Public Sub DetermineCriticalStructuralCheck(ByRef index As Int32)
             For i As Integer = 0 To Me.Anchors3.Count - 1
                 If Me.Anchors3(i).Pile.IsActive(index) Then
-                    Me.Anchors3(i).Results.q = Math.Max(Me.Anchors3(i).Results.q, Me.Anchors3(i).Results.n(index))
+                    Me.Anchors3(i).Results.CriticalStructural = Math.Max(Me.Anchors3(i).Results.CriticalStructural, Me.Anchors3(i).Results.n(index))
                 End If
             Next
         End Sub

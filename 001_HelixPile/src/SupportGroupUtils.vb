@@ -645,7 +645,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Max(SE.Results.aa, myMax)
+                    myMax = Math.Max(SE.Results.MaxCheck, myMax)
                 End If
             Next
             Return myMax
@@ -803,8 +803,8 @@ Module SupportGroupUtils
             myStrings(10, column) = Math.Round(SE.Results.GetReportDZ(), UnitStr.Alignment)
             myStrings(11, column) = Math.Round(SE.Results.GetMaxAbsShearXY(), UnitStr.Alignment)
             myStrings(12, column) = Math.Round(SE.Results.StressCheckMax, 2)
-            myStrings(13, column) = Math.Round(SE.Results.r, 2)
-            myStrings(14, column) = Math.Round(SE.Results.q, 2)
+            myStrings(13, column) = Math.Round(SE.Results.CriticalCompression, 2)
+            myStrings(14, column) = Math.Round(SE.Results.CriticalStructural, 2)
 
         End Sub
 

@@ -178,13 +178,13 @@ Partial Module WallStressCalculator
         Public Function ReturnMaxPileCheckGEO() As Double
             ReturnMaxPileCheckGEO = 0
             For i = 1 To Me.Analysis.Junctions.GetUpperBound(0)
-                ReturnMaxPileCheckGEO = Math.Max(ReturnMaxPileCheckGEO, Me.Analysis.Junctions(i).r)
+                ReturnMaxPileCheckGEO = Math.Max(ReturnMaxPileCheckGEO, Me.Analysis.Junctions(i).CriticalCompression)
             Next
         End Function
         Public Function ReturnMaxPileCheckSTR() As Double
             ReturnMaxPileCheckSTR = 0
             For i = 1 To Me.Analysis.Junctions.GetUpperBound(0)
-                ReturnMaxPileCheckSTR = Math.Max(ReturnMaxPileCheckSTR, Me.Analysis.Junctions(i).q)
+                ReturnMaxPileCheckSTR = Math.Max(ReturnMaxPileCheckSTR, Me.Analysis.Junctions(i).CriticalStructural)
             Next
         End Function
 
