@@ -5,35 +5,35 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.XCoord, target.XCoord)
         GeometryHelpers.Array_Copy(source.YCoord, target.YCoord)
         GeometryHelpers.Array_Copy(source.SVeff, target.SVeff)
-        GeometryHelpers.Array_Copy(source.PointStress, target.PointStress)
+        GeometryHelpers.Array_Copy(source.a, target.a)
         GeometryHelpers.Array_Copy(source.OverburdenIntensity, target.OverburdenIntensity)
         GeometryHelpers.Array_Copy(source.SVtot, target.SVtot)
         GeometryHelpers.Array_Copy(source.PorePressure, target.PorePressure)
         GeometryHelpers.Array_Copy(source.FrictionResistance, target.FrictionResistance)
         GeometryHelpers.Array_Copy(source.q, target.q)
         GeometryHelpers.Array_Copy(source.c, target.c)
-        GeometryHelpers.Array_Copy(source.PointValue3, target.PointValue3)
+        GeometryHelpers.Array_Copy(source.d, target.d)
         GeometryHelpers.Array_Copy(source.PointValue4, target.PointValue4)
         GeometryHelpers.Array_Copy(source.PointValue5, target.PointValue5)
         GeometryHelpers.Array_Copy(source.PointValue6, target.PointValue6)
-        GeometryHelpers.Array_Copy(source.PointValue7, target.PointValue7)
-        GeometryHelpers.Array_Copy(source.PileDiameter, target.PileDiameter)
-        GeometryHelpers.Array_Copy(source.PointValue8, target.PointValue8)
-        GeometryHelpers.Array_Copy(source.PointValue9, target.PointValue9)
-        GeometryHelpers.Array_Copy(source.PointValue10, target.PointValue10)
-        GeometryHelpers.Array_Copy(source.PointValue11, target.PointValue11)
-        GeometryHelpers.Array_Copy(source.PointValue12, target.PointValue12)
+        GeometryHelpers.Array_Copy(source.h, target.h)
+        GeometryHelpers.Array_Copy(source.i, target.i)
+        GeometryHelpers.Array_Copy(source.j, target.j)
+        GeometryHelpers.Array_Copy(source.k, target.k)
+        GeometryHelpers.Array_Copy(source.l, target.l)
+        GeometryHelpers.Array_Copy(source.m, target.m)
+        GeometryHelpers.Array_Copy(source.n, target.n)
         GeometryHelpers.Array_Copy(source.OverConsolidationRatio, target.OverConsolidationRatio)
         GeometryHelpers.Array_Copy(source.LateralValue1, target.LateralValue1)
         GeometryHelpers.Array_Copy(source.LateralValue2, target.LateralValue2)
         GeometryHelpers.Array_Copy(source.LateralValue3, target.LateralValue3)
         GeometryHelpers.Array_Copy(source.SptN60, target.SptN60)
-        GeometryHelpers.Array_Copy(source.PointValue13, target.PointValue13)
+        GeometryHelpers.Array_Copy(source.w, target.w)
         GeometryHelpers.Array_Copy(source.PointValue14, target.PointValue14)
         GeometryHelpers.Array_Copy(source.PointValue15, target.PointValue15)
-        GeometryHelpers.Array_Copy(source.AdvancedValue1, target.AdvancedValue1)
-        GeometryHelpers.Array_Copy(source.AdvancedValue2, target.AdvancedValue2)
-        GeometryHelpers.Array_Copy(source.NumberOfEquivalentLayers, target.NumberOfEquivalentLayers)
+        GeometryHelpers.Array_Copy(source.z, target.z)
+        GeometryHelpers.Array_Copy(source.aa, target.aa)
+        GeometryHelpers.Array_Copy(source.ab, target.ab)
         GeometryHelpers.Array_Copy(source.ThicknessOfEquivalentLayer, target.ThicknessOfEquivalentLayer)
         GeometryHelpers.Array_Copy(source.UpperLayerIndex, target.UpperLayerIndex)
         GeometryHelpers.Array_Copy(source.PileEccentricityRatio, target.PileEccentricityRatio)
@@ -41,10 +41,10 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.Y3D, target.Y3D)
         GeometryHelpers.Array_Copy(source.Z3D, target.Z3D)
         GeometryHelpers.Array_Copy(source.LateralResult4, target.LateralResult4)
-        GeometryHelpers.Array_Copy(source.LateralResult5, target.LateralResult5)
-        GeometryHelpers.Array_Copy(source.LateralResult6, target.LateralResult6)
-        GeometryHelpers.Array_Copy(source.LateralResult7, target.LateralResult7)
-        GeometryHelpers.Array_Copy(source.LateralResult8, target.LateralResult8)
+        GeometryHelpers.Array_Copy(source.ap, target.ap)
+        GeometryHelpers.Array_Copy(source.aq, target.aq)
+        GeometryHelpers.Array_Copy(source.ar, target.ar)
+        GeometryHelpers.Array_Copy(source.[as], target.[as])
         target.PYpileRES = CopyPYpileResult(source.PYpileRES)
         target.PYpileResultLists = CopyPYpileResult(source.PYpileResultLists)
         CopyPYresponse(source.PYResponsesP, target.PYResponsesP)
@@ -255,10 +255,10 @@ Module PileResultCopier
         Public StageValue5() As Double
         Public StressCheck() As Double
         Public CompressionCheck() As Double
-        Public UpliftCheck() As Double
-        Public TensionCheck() As Double
-        Public StructuralCheck() As Double
-        Public StageValue6() As Double
+        Public l() As Double
+        Public m() As Double
+        Public n() As Double
+        Public o() As Double
         Public StageValue7() As Double
         Public StressCheckMax As Double
         Public CriticalStructural As Double
@@ -271,12 +271,12 @@ Module PileResultCopier
         Public PallGEO() As Double
         Public PultSTR() As Double
         Public PultGEO() As Double
-        Public PallTension() As Double
-        Public PultTension() As Double
-        Public StageValue8() As Double
-        Public StageValue9() As Double
-        Public StageValue10() As Double
-        Public StageValue11() As Double
+        Public u() As Double
+        Public v() As Double
+        Public w() As Double
+        Public x() As Double
+        Public y() As Double
+        Public z() As Double
         Public MaxCheck As Double
         Public Rmax As Double
         Public Rmin As Double
@@ -297,36 +297,36 @@ Module PileResultCopier
         Public StageValue12() As Double
         Public StageValue13() As Double
         Public StageValue14() As Double
-        Public StageValue15() As Double
-        Public PileStageList() As CodeTables.PileStages
+        Public aq() As Double
+        Public ar() As CodeTables.PileStages
         Public StressPoints() As StressPoint
-        Public StageValue16() As Double
-        Public StageValue17() As Double
-        Public StageValue18() As Double
-        Public StageValue19() As Double
-        Public StageValue20() As Double
-        Public StageValue21() As Double
-        Public StageValue22() As Double
-        Public StageValue23() As Double
-        Public StageValue24() As Double
-        Public StageValue25() As Double
-        Public StageValue26() As Double
-        Public StageValue27() As Double
-        Public StageValue28() As Double
-        Public StageValue29() As Double
-        Public PileStagesTotal As New CodeTables.PileStages
-        Public StageValue30() As Double
-        Public StageValue31() As Double
-        Public StageValue32() As Double
+        Public at() As Double
+        Public au() As Double
+        Public av() As Double
+        Public aw() As Double
+        Public ax() As Double
+        Public ay() As Double
+        Public az() As Double
+        Public ba() As Double
+        Public bb() As Double
+        Public bc() As Double
+        Public bd() As Double
+        Public be() As Double
+        Public bf() As Double
+        Public bg() As Double
+        Public bh As New CodeTables.PileStages
+        Public bi() As Double
+        Public bj() As Double
+        Public bk() As Double
         Public StageValue33() As Double
         Public DepthCapacity1() As Double
         Public DepthCapacity2() As Double
         Public DepthCapacity3() As Double
         Public DepthCapacity4() As Double
         Public Depths() As Double
-        Public PYCurves() As PYCurve
+        Public br() As PYCurve
         Public StageResults() As PileStageResult
-        Public HasTorqueResults As Boolean
+        Public bt As Boolean
         Public TorqueDepths() As Double
         Public TorqueValues() As Double
         Public ExtraValue3 As Double
@@ -344,10 +344,10 @@ Module PileResultCopier
         Public MaxCompressionCheck As Double
         Public CriticalCompressionStage As Integer
         Public CriticalTensionStage As Integer
-        Public CriticalValue1 As Double
-        Public CriticalValue2 As Double
-        Public ExtraValue4 As Double
-        Public ExtraValue5 As Double
+        Public ck As Double
+        Public cl As Double
+        Public cm As Double
+        Public cn As Double
         Public CheckStatus As Integer
         Public LoadSeries1 As New LoadAnalysis.LoadSeries
         Public LoadSeries2 As New LoadAnalysis.LoadSeries
@@ -597,22 +597,22 @@ Module PileResultCopier
             ReDim Pult(lastStage)
             ReDim PallSTR(lastStage)
             ReDim PallGEO(lastStage)
-            ReDim PallTension(lastStage)
+            ReDim u(lastStage)
             ReDim PultSTR(lastStage)
             ReDim PultGEO(lastStage)
-            ReDim PultTension(lastStage)
+            ReDim v(lastStage)
             ReDim PallGEO(lastStage)
             ReDim PultSTR(lastStage)
-            ReDim StageValue9(lastStage)
-            ReDim StageValue8(lastStage)
-            ReDim StageValue10(lastStage)
-            ReDim StageValue11(lastStage)
+            ReDim x(lastStage)
+            ReDim w(lastStage)
+            ReDim y(lastStage)
+            ReDim z(lastStage)
             ReDim ResultsExist(lastStage)
             ReDim CompressionCheck(lastStage)
-            ReDim UpliftCheck(lastStage)
-            ReDim TensionCheck(lastStage)
-            ReDim StructuralCheck(lastStage)
-            ReDim StageValue6(lastStage)
+            ReDim l(lastStage)
+            ReDim m(lastStage)
+            ReDim n(lastStage)
+            ReDim o(lastStage)
             ReDim StageValue7(lastStage)
             ReDim StressCheck(lastStage)
             ReDim CompressionCheck(lastStage)
@@ -620,39 +620,39 @@ Module PileResultCopier
             ReDim StageLabels1(lastStage)
             ReDim StageValue12(lastStage)
             ReDim StageValue13(lastStage)
-            ReDim StageValue15(lastStage)
+            ReDim aq(lastStage)
             ReDim StageValue14(lastStage)
             ReDim StressPoints(lastStage)
-            ReDim StageValue16(lastStage)
-            ReDim StageValue17(lastStage)
-            ReDim StageValue18(lastStage)
-            ReDim StageValue19(lastStage)
-            ReDim StageValue20(lastStage)
-            ReDim StageValue21(lastStage)
-            ReDim StageValue22(lastStage)
-            ReDim StageValue23(lastStage)
-            ReDim StageValue24(lastStage)
-            ReDim StageValue25(lastStage)
-            ReDim StageValue26(lastStage)
-            ReDim StageValue27(lastStage)
-            ReDim StageValue28(lastStage)
-            ReDim StageValue29(lastStage)
-            ReDim StageValue30(lastStage)
-            ReDim StageValue31(lastStage)
-            ReDim StageValue32(lastStage)
+            ReDim at(lastStage)
+            ReDim au(lastStage)
+            ReDim av(lastStage)
+            ReDim aw(lastStage)
+            ReDim ax(lastStage)
+            ReDim ay(lastStage)
+            ReDim az(lastStage)
+            ReDim ba(lastStage)
+            ReDim bb(lastStage)
+            ReDim bc(lastStage)
+            ReDim bd(lastStage)
+            ReDim be(lastStage)
+            ReDim bf(lastStage)
+            ReDim bg(lastStage)
+            ReDim bi(lastStage)
+            ReDim bj(lastStage)
+            ReDim bk(lastStage)
             ReDim StageValue33(lastStage)
-            ReDim PYCurves(lastStage)
+            ReDim br(lastStage)
             ReDim MyXML(lastStage)
             For i = 0 To lastStage
                 MyXML(i) = New FormulaFormatting.FractionBuilder
             Next
-            PileStagesTotal = New CodeTables.PileStages
-            PileStagesTotal.RedimStages(lastStage)
+            bh = New CodeTables.PileStages
+            bh.RedimStages(lastStage)
             If pileCount >= 0 Then
-                ReDim PileStageList(pileCount)
+                ReDim ar(pileCount)
                 For i = 0 To pileCount
-                    PileStageList(i) = New CodeTables.PileStages
-                    PileStageList(i).RedimStages(lastStage)
+                    ar(i) = New CodeTables.PileStages
+                    ar(i).RedimStages(lastStage)
                 Next
             End If
             ReDim StageResults(lastStage)
@@ -697,25 +697,25 @@ Module PileResultCopier
             ReDim point.XCoord(pointCount)
             ReDim point.YCoord(pointCount)
             ReDim point.ZCoord(pointCount)
-            ReDim point.AdvancedValue1(pointCount)
-            ReDim point.AdvancedValue2(pointCount)
-            ReDim point.NumberOfEquivalentLayers(pointCount)
+            ReDim point.z(pointCount)
+            ReDim point.aa(pointCount)
+            ReDim point.ab(pointCount)
             ReDim point.ThicknessOfEquivalentLayer(pointCount)
             ReDim point.UpperLayerIndex(pointCount)
             ReDim point.PileEccentricityRatio(pointCount)
-            ReDim point.PointStress(pointCount)
+            ReDim point.a(pointCount)
             ReDim point.SVeff(pointCount)
             ReDim point.SVtot(pointCount)
             ReDim point.FrictionResistance(pointCount)
-            ReDim point.PointValue3(pointCount)
-            ReDim point.PointValue7(pointCount)
-            ReDim point.PointValue9(pointCount)
+            ReDim point.d(pointCount)
+            ReDim point.h(pointCount)
+            ReDim point.k(pointCount)
             ReDim point.q(pointCount)
             ReDim point.PorePressure(pointCount)
             ReDim point.SoilLayers(pointCount)
             ReDim point.OverConsolidationRatio(pointCount)
-            ReDim Preserve point.PileDiameter(pointCount)
-            ReDim Preserve point.PointValue10(pointCount)
+            ReDim Preserve point.i(pointCount)
+            ReDim Preserve point.l(pointCount)
             ReDim point.MyXML(pointCount)
             ReDim point.PYpileRES(pointCount)
             ReDim point.PYResponsesP(pointCount)
@@ -726,7 +726,7 @@ Module PileResultCopier
             ReDim point.LateralValue3(pointCount)
             ReDim point.SptN60(pointCount)
             ReDim point.SptN60(pointCount)
-            ReDim point.PointValue13(pointCount)
+            ReDim point.w(pointCount)
             ReDim point.PointValue14(pointCount)
         End Sub
 
@@ -741,17 +741,17 @@ Module PileResultCopier
             maxStructural = 0
             CriticalCompressionStage = 0
             CriticalTensionStage = 0
-            CriticalValue1 = BinaryResources.GetDouble(3)
-            CriticalValue2 = 0
+            ck = BinaryResources.GetDouble(3)
+            cl = 0
             MaxCheck = 0
             For stage As Integer = 0 To IsActive.GetUpperBound(0)
-                If TensionCheck(stage) >= MaxTensionCheck Then
+                If m(stage) >= MaxTensionCheck Then
                     CriticalTensionStage = stage
-                    MaxTensionCheck = TensionCheck(stage)
-                    CriticalTensionCapacity = PallTension(stage)
+                    MaxTensionCheck = m(stage)
+                    CriticalTensionCapacity = u(stage)
                     CriticalTensionDeflection = Math.Abs(Math.Min(Deflection(stage), 0))
                 End If
-                If UpliftCheck(stage) >= MaxCompressionCheck Then
+                If l(stage) >= MaxCompressionCheck Then
                     CriticalCompressionStage = stage
                     MaxCompressionCheck = CompressionCheck(stage)
                     CriticalCompressionCapacity = PallGEO(stage)
@@ -771,13 +771,13 @@ Module PileResultCopier
 
         Public Sub DetermineCriticalStructuralCheck(ByRef stage As Integer)
             If IsActive(stage) Then
-                CriticalStructural = Math.Max(CriticalStructural, StructuralCheck(stage))
+                CriticalStructural = Math.Max(CriticalStructural, n(stage))
             End If
         End Sub
 
         Public Function CriticalStageIsTension(ByRef stage As Integer) As Boolean
             Dim result As Boolean
-            If UpliftCheck(stage) > TensionCheck(stage) Then
+            If l(stage) > m(stage) Then
                 result = False
             Else
                 result = True
@@ -801,9 +801,9 @@ Module PileResultCopier
             Dim criticalStage As Integer = 0
             Dim maxValue As Double = 0
             For stage As Integer = 0 To CompressionCheck.GetUpperBound(0)
-                If TensionCheck(stage) > maxValue Then
+                If m(stage) > maxValue Then
                     criticalStage = stage
-                    maxValue = Math.Max(maxValue, TensionCheck(stage))
+                    maxValue = Math.Max(maxValue, m(stage))
                 End If
             Next
             Return criticalStage
@@ -1274,17 +1274,17 @@ Module PileResultCopier
                         table(0, row) = CStr(Math.Round(point.ZCoord(i), 3))
                         table(1, row) = CStr(Math.Round(point.XCoord(i), 3))
                         table(2, row) = CStr(Math.Round(point.SVeff(i), 3))
-                        table(3, row) = CStr(Math.Round(point.PointStress(i), 3))
+                        table(3, row) = CStr(Math.Round(point.a(i), 3))
                         table(4, row) = CStr(Math.Round(point.SVtot(i), 3))
                         table(5, row) = CStr(Math.Round(point.PorePressure(i), 3))
                         table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
                         table(7, row) = CStr(Math.Round(point.q(i), 3))
                         table(8, row) = CStr(Math.Round(point.c(i), 3))
-                        table(9, row) = CStr(Math.Round(point.PointValue3(i), 3))
-                        table(10, row) = CStr(Math.Round(point.PointValue7(i), 3))
-                        table(11, row) = CStr(Math.Round(point.PileDiameter(i), info.Alignment))
-                        table(12, row) = CStr(Math.Round(point.PointValue9(i), 3))
-                        table(13, row) = CStr(Math.Round(point.PointValue10(i), info.Alignment))
+                        table(9, row) = CStr(Math.Round(point.d(i), 3))
+                        table(10, row) = CStr(Math.Round(point.h(i), 3))
+                        table(11, row) = CStr(Math.Round(point.i(i), info.Alignment))
+                        table(12, row) = CStr(Math.Round(point.k(i), 3))
+                        table(13, row) = CStr(Math.Round(point.l(i), info.Alignment))
                     Next
                     Return
                 End If
@@ -1293,7 +1293,7 @@ Module PileResultCopier
                     table(0, row) = CStr(Math.Round(point.ZCoord(i), 3))
                     table(1, row) = CStr(Math.Round(point.XCoord(i), 3))
                     table(2, row) = CStr(Math.Round(point.SVeff(i), 3))
-                    table(3, row) = CStr(Math.Round(point.PointStress(i), 3))
+                    table(3, row) = CStr(Math.Round(point.a(i), 3))
                     table(4, row) = CStr(Math.Round(point.SVtot(i), 3))
                     table(5, row) = CStr(Math.Round(point.PorePressure(i), 3))
                     table(6, row) = CStr(Math.Round(point.FrictionResistance(i), 3))
@@ -1301,10 +1301,10 @@ Module PileResultCopier
                     table(8, row) = CStr(Math.Round(point.OverburdenIntensity(i), 3))
                     table(9, row) = CStr(Math.Round(point.q(i), 3))
                     table(10, row) = CStr(Math.Round(point.c(i), 3))
-                    table(11, row) = CStr(Math.Round(point.AdvancedValue2(i), 3))
-                    table(12, row) = CStr(Math.Round(point.AdvancedValue1(i), info.Alignment + 2))
-                    table(13, row) = CStr(Math.Round(point.PointValue3(i), 3))
-                    table(14, row) = CStr(Math.Round(point.PileDiameter(i), info.Alignment))
+                    table(11, row) = CStr(Math.Round(point.aa(i), 3))
+                    table(12, row) = CStr(Math.Round(point.z(i), info.Alignment + 2))
+                    table(13, row) = CStr(Math.Round(point.d(i), 3))
+                    table(14, row) = CStr(Math.Round(point.i(i), info.Alignment))
                     table(15, row) = CStr(Math.Round(point.PileEccentricityRatio(i), 3))
                 Next
             End If
@@ -1467,7 +1467,7 @@ Module PileResultCopier
                     table(6, row) = CStr(Math.Round(point.SVtot(i), info.Style))
                     table(7, row) = CStr(Math.Round(point.PYpileRES(i).Stiffness * info.Scale ^ 2, info.Alignment))
                     table(8, row) = CStr(Math.Round(point.PYpileRES(i).SoilReactionX, info.Style))
-                    table(9, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce / point.PileDiameter(i), info.Style + 1))
+                    table(9, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce / point.i(i), info.Style + 1))
                     table(10, row) = CStr(Math.Round(point.PYpileRES(i).SoilForce, info.Style + 1))
                 Next
             End If
@@ -1475,7 +1475,7 @@ Module PileResultCopier
 
         Public Sub GenerateTorqueInstallationTable(ByRef table(,) As String)
             Dim lastRow As Integer, lastTorque As Integer
-            If Not HasTorqueResults Then
+            If Not bt Then
                 lastTorque = -1
             Else
                 lastTorque = TorqueDepths.GetUpperBound(0)
@@ -1673,7 +1673,7 @@ Module PileResultCopier
                     Case 1
                         Select Case scope
                             Case 0
-                                ratio = StructuralCheck(stage)
+                                ratio = n(stage)
                             Case 1
                                 ratio = CriticalStructural
                             Case 2
@@ -1713,8 +1713,8 @@ Module PileResultCopier
 
         Public Function GetNHpileDmax() As Double
             Dim maxValue As Double = 0
-            For i As Integer = 0 To StressPoints(0).PileDiameter.GetUpperBound(0)
-                maxValue = Math.Max(maxValue, StressPoints(0).PileDiameter(i))
+            For i As Integer = 0 To StressPoints(0).i.GetUpperBound(0)
+                maxValue = Math.Max(maxValue, StressPoints(0).i(i))
             Next
             Return maxValue
         End Function
@@ -2317,24 +2317,24 @@ Module PileResultCopier
         Public XCoord() As Double
         Public YCoord() As Double
         Public SVeff() As Double
-        Public PointStress() As Double
+        Public a() As Double
         Public OverburdenIntensity() As Double
         Public SVtot() As Double
         Public PorePressure() As Double
         Public FrictionResistance() As Double
         Public q() As Double
         Public c() As Double
-        Public PointValue3() As Double
+        Public d() As Double
         Public PointValue4() As Double
         Public PointValue5() As Double
         Public PointValue6() As Double
-        Public PointValue7() As Double
-        Public PileDiameter() As Double
-        Public PointValue8() As Double
-        Public PointValue9() As Double
-        Public PointValue10() As Double
-        Public PointValue11() As Double
-        Public PointValue12() As Double
+        Public h() As Double
+        Public i() As Double
+        Public j() As Double
+        Public k() As Double
+        Public l() As Double
+        Public m() As Double
+        Public n() As Double
         Public SoilLayers() As EarthPressure.SoilLayer2
         Public OverConsolidationRatio() As Double
         Public PYpileRES() As PileResult
@@ -2346,13 +2346,13 @@ Module PileResultCopier
         Public LateralValue2() As Double
         Public LateralValue3() As Double
         Public SptN60() As Double
-        Public PointValue13() As Double
+        Public w() As Double
         Public PointValue14() As Double
         Public PointValue15() As Double
         Public MyXML() As FormulaFormatting.FractionBuilder
-        Public AdvancedValue1() As Double
-        Public AdvancedValue2() As Double
-        Public NumberOfEquivalentLayers() As Integer
+        Public z() As Double
+        Public aa() As Double
+        Public ab() As Integer
         Public ThicknessOfEquivalentLayer() As Double
         Public UpperLayerIndex() As Integer
         Public PileEccentricityRatio() As Double
@@ -2370,10 +2370,10 @@ Module PileResultCopier
         Public Y3D() As Double
         Public Z3D() As Double
         Public LateralResult4() As Double
-        Public LateralResult5() As Double
-        Public LateralResult6() As Double
-        Public LateralResult7() As Double
-        Public LateralResult8() As Double
+        Public ap() As Double
+        Public aq() As Double
+        Public ar() As Double
+        Public [as]() As Double
         Public PYResponsesAt() As PYCurve
     End Structure
 
