@@ -37,7 +37,7 @@ Partial Public Class FRM_LoadGroup
                     End If
                     MyLOADGROUP.CopyTo(CountryLookup.DesignSections(i).Anchors3(0).MyLoads)
                     For j = 0 To CountryLookup.DesignSections(i).Stages.Count - 1
-                        CountryLookup.DesignSections(i).Stages(j).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+                        CountryLookup.DesignSections(i).Stages(j).GeneralInfo.IncludePileWeight = CBX_PileWeight.SelectedIndex
                     Next
                     CountryLookup.DesignSections(i).CalculateAllLoads()
 

@@ -525,11 +525,11 @@ Partial Module ArchingCalculator
             Dim AxyReduce() As Double
             Dim AkReduce As Double
             If k = -1 Or k = 0 Then
-                YMin = Math.Min(y.Walls(0).Stages(i).nqu(y.Walls(0).Stages(i).nqu.GetUpperBound(0)).Y, y.Walls(0).Stages(i).b(0).Y)
-                YMax = Math.Max(y.Walls(0).Stages(i).nqu(y.Walls(0).Stages(i).nqu.GetUpperBound(0)).Y, y.Walls(0).Stages(i).b(0).Y)
+                YMin = Math.Min(y.Walls(0).Stages(i).LeftSurface(y.Walls(0).Stages(i).LeftSurface.GetUpperBound(0)).Y, y.Walls(0).Stages(i).RightSurface(0).Y)
+                YMax = Math.Max(y.Walls(0).Stages(i).LeftSurface(y.Walls(0).Stages(i).LeftSurface.GetUpperBound(0)).Y, y.Walls(0).Stages(i).RightSurface(0).Y)
             Else
-                YMin = Math.Min(y.Walls(k).Stages(i).nqu(y.Walls(k).Stages(i).nqu.GetUpperBound(0)).Y, y.Walls(k).Stages(i).b(0).Y)
-                YMax = Math.Max(y.Walls(k).Stages(i).nqu(y.Walls(k).Stages(i).nqu.GetUpperBound(0)).Y, y.Walls(k).Stages(i).b(0).Y)
+                YMin = Math.Min(y.Walls(k).Stages(i).LeftSurface(y.Walls(k).Stages(i).LeftSurface.GetUpperBound(0)).Y, y.Walls(k).Stages(i).RightSurface(0).Y)
+                YMax = Math.Max(y.Walls(k).Stages(i).LeftSurface(y.Walls(k).Stages(i).LeftSurface.GetUpperBound(0)).Y, y.Walls(k).Stages(i).RightSurface(0).Y)
             End If
             If Math.Round(YMin, BinaryResources.GetInt(2)) = Math.Round(YMax, BinaryResources.GetInt(2)) Then Exit Sub
             TopSup = SoilSpringSetup.GetActiveSupportsOnWall(k, i, y.Supports2, ActiveSupports, True, YMin, ActiveElev)

@@ -289,7 +289,7 @@ columnEnd:
 					SumContr.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 63120), CStr(Math.Round(Pore_V, 3)), PS.Grade)
 					SumContr.Add_SimpleEqual(TextDecoder.Decode("", 59826), TextDecoder.Decode("", 60885), CStr(Math.Round(B_index, 3)), PS.Grade & TextDecoder.Decode("", 63207))
 				End If
-				If SFP.Walls(0).Stages(Vertic_i).c.UseLining Then
+				If SFP.Walls(0).Stages(Vertic_i).WaterData.UseLining Then
 					cb = BinaryResources.GetDouble(8)
 				End If
 				If summation Then

@@ -60,7 +60,7 @@ Partial Module BeamDesignHelpers
                 If DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                     DIST_RIGHT = DS.ProjectInfo.Right - SP.BaseOffset
                 Else
-                    DIST_RIGHT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                    DIST_RIGHT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
                 End If
 
                 If DS.GetNumberOfWalls > BinaryResources.GetInt(1) Then
@@ -68,11 +68,11 @@ Partial Module BeamDesignHelpers
                     If DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                         DIST_LEFT = DS.ProjectInfo.Right - SP.BaseOffset
                     Else
-                        DIST_LEFT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                        DIST_LEFT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
                     End If
 
                     If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
-                        B_Override = Math.Abs(DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X)
+                        B_Override = Math.Abs(DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).RightSurface(BinaryResources.GetInt(1)).X)
                     End If
                 End If
 
@@ -93,7 +93,7 @@ Partial Module BeamDesignHelpers
             If DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                 DistR = DS.ProjectInfo.Right - SP.BaseOffset
             Else
-                DistR = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                DistR = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
             End If
 
             If DS.GetNumberOfWalls > BinaryResources.GetInt(1) Then
@@ -101,11 +101,11 @@ Partial Module BeamDesignHelpers
                 If DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                     DistL = DS.ProjectInfo.Right - SP.BaseOffset
                 Else
-                    DistL = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                    DistL = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
                 End If
 
                 If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
-                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
+                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).RightSurface(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
                     Select Case SP.WallIndex
                         Case 0
                             DistR = Math.Abs(PD_X - SP.BaseOffset)
@@ -114,7 +114,7 @@ Partial Module BeamDesignHelpers
                     End Select
                 End If
                 If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) Then
-                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
+                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).RightSurface(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
                     Select Case SP.WallIndex
                         Case 0
                             DistR = Math.Abs(PD_X - SP.BaseOffset)

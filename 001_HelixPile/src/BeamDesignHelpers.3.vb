@@ -89,7 +89,7 @@ Partial Module BeamDesignHelpers
                     If design.Beams(newIndex).Wallindex = 0 Then
                         design.Beams(newIndex).PositionX = design.Walls(design.Beams(newIndex).Wallindex).MyWall.X
                     Else
-                        design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).b(0).X
+                        design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).RightSurface(0).X
                     End If
                 End If
             Case 1, 3
@@ -98,9 +98,9 @@ Partial Module BeamDesignHelpers
                     design.Supports2(supportIndex).WaleBeamIndex = newIndex
                     If design.Supports2(supportIndex).Angle > BinaryResources.GetDouble(198) Then
                         If design.Beams(newIndex).Wallindex = 0 Then
-                            design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).b(0).X
+                            design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).RightSurface(0).X
                         Else
-                            design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).b(0).X
+                            design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).RightSurface(0).X
                         End If
                     End If
                 Else
@@ -112,7 +112,7 @@ Partial Module BeamDesignHelpers
                         design.Supports2(supportIndex).WaleBeamIndex = newIndex
                     End If
                     If design.Beams(newIndex).Wallindex = 0 Then
-                        design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).b(0).X
+                        design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).RightSurface(0).X
                     Else
                         design.Beams(newIndex).PositionX = design.Walls(1).MyWall.X
                     End If
@@ -122,18 +122,18 @@ Partial Module BeamDesignHelpers
                 design.Supports2(supportIndex).WaleBeamIndex = newIndex
                 If design.Supports2(supportIndex).Angle > BinaryResources.GetDouble(198) Then
                     If design.Beams(newIndex).Wallindex = 0 Then
-                        design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).b(0).X
+                        design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).RightSurface(0).X
                     Else
-                        design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).b(0).X
+                        design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).RightSurface(0).X
                     End If
                 End If
             Case 4, 5
                 design.Beams(newIndex).Wallindex = design.Supports2(supportIndex).WallIndex
                 design.Supports2(supportIndex).WaleBeamIndex = newIndex
                 If design.Beams(newIndex).Wallindex = 0 Then
-                    design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).b(0).X
+                    design.Beams(newIndex).PositionX = design.Walls(0).Stages(stageIndex).RightSurface(0).X
                 Else
-                    design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).b(0).X
+                    design.Beams(newIndex).PositionX = design.Walls(1).Stages(stageIndex).RightSurface(0).X
                 End If
         End Select
         design.Beams(newIndex).PositionZ = design.Supports2(supportIndex).Elevation

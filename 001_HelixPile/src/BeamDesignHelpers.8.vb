@@ -65,11 +65,11 @@ Partial Module BeamDesignHelpers
                     End If
                 Case 2
             End Select
-            Dim tmpWL As GraphDrawing2.DataPoint = st.Walls(0).Stages(stageindex).b(0)
+            Dim tmpWL As GraphDrawing2.DataPoint = st.Walls(0).Stages(stageindex).RightSurface(0)
             Dim tmpWR As GraphDrawing2.DataPoint
             Dim xOB As Double
             If st.UseRightWall Then
-                tmpWR = st.Walls(1).Stages(stageindex).b(0)
+                tmpWR = st.Walls(1).Stages(stageindex).RightSurface(0)
             End If
             xOB = st.Walls(Wallindex).MyWall.X
             If st.Supports2(Supportindex).IsSlave Then

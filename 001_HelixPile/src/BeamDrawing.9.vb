@@ -56,13 +56,13 @@ Partial Module BeamDrawing
 
             Select Case Me.WallIndex
                 Case 0
-                    El_2 = mydata.Walls(0).Stages(BoundingIndex).nqu(mydata.Walls(0).Stages(BoundingIndex).nqu.GetUpperBound(0)).Y
-                    El_1 = mydata.Walls(0).Stages(BoundingIndex).b(0).Y
+                    El_2 = mydata.Walls(0).Stages(BoundingIndex).LeftSurface(mydata.Walls(0).Stages(BoundingIndex).LeftSurface.GetUpperBound(0)).Y
+                    El_1 = mydata.Walls(0).Stages(BoundingIndex).RightSurface(0).Y
                     Side = mydata.Walls(0).Stages(BoundingIndex).DR_Side
 
                 Case 1
-                    El_2 = mydata.Walls(1).Stages(BoundingIndex).nqu(mydata.Walls(1).Stages(BoundingIndex).nqu.GetUpperBound(0)).Y
-                    El_1 = mydata.Walls(1).Stages(BoundingIndex).b(0).Y
+                    El_2 = mydata.Walls(1).Stages(BoundingIndex).LeftSurface(mydata.Walls(1).Stages(BoundingIndex).LeftSurface.GetUpperBound(0)).Y
+                    El_1 = mydata.Walls(1).Stages(BoundingIndex).RightSurface(0).Y
                     Side = mydata.Walls(1).Stages(BoundingIndex).DR_Side
             End Select
             Dim dz As Double = 0.02

@@ -165,7 +165,7 @@ Partial Module BeamDrawing
     Sub WallElementClassicalWarning(ByVal section As SummaryTableBuilder.DesignSection)
         If Not SoilSpringSetup.MseCalculator.IsEnabled AndAlso section.Anchors.Count <> 0 AndAlso ClassicalWarningDisabled Then
             Dim stageCount As Integer = section.GetNumberOfStages()
-            If section.Walls(BinaryResources.GetInt(1)).Stages(stageCount).h <> BinaryResources.GetInt(28) Then
+            If section.Walls(BinaryResources.GetInt(1)).Stages(stageCount).DriveMethod <> BinaryResources.GetInt(28) Then
                 Try
                     Dim lastIndex As Integer = section.Anchors.Count - BinaryResources.GetInt(0)
                     If section.UseConventional And If(section.UseSprings, 1, 0) = BinaryResources.GetInt(1) AndAlso MsgBox(TextDecoder.Decode("", 61794) & TextDecoder.Decode("", 58939) & TextDecoder.Decode("", 61479) & TextDecoder.Decode("", 62356), BinaryResources.GetInt(15), TextDecoder.Decode("", 60538)) = BinaryResources.GetInt(18) Then ClassicalWarningDisabled = CBool(BinaryResources.GetInt(1))

@@ -95,29 +95,29 @@ Partial Module CalculationModule
                         If (ItemUpdateOption < 0) = False And (ItemUpdateOption > 6) = False Or ItemUpdateOption = BinaryResources.GetInt(295) Or ItemUpdateOption = BinaryResources.GetInt(379) Or ItemUpdateOption = BinaryResources.GetInt(405) Then
                             Select Case ItemUpdateOption
                                 Case 0
-                                    x.Walls(iWall).Stages(iStage).h = 0
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = 0
                                 Case 1
-                                    x.Walls(iWall).Stages(iStage).h = 1
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = 1
                                 Case 2
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(3)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(3)
                                 Case 3
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(2)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(2)
                                 Case 4
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(16)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(16)
                                 Case 5
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(15)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(15)
                                 Case 6
-                                    x.Walls(iWall).Stages(iStage).h = 6
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = 6
                                 Case BinaryResources.GetInt(295)
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(19)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(19)
                                 Case BinaryResources.GetInt(379)
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(20)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(20)
                                 Case BinaryResources.GetInt(405)
-                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(23)
+                                    x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(23)
                             End Select
                         End If
                         If ItemUpdateOption = BinaryResources.GetInt(290) Then
-                            x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(18)
+                            x.Walls(iWall).Stages(iStage).DriveMethod = BinaryResources.GetInt(18)
                         End If
                         If ItemUpdateOption = BinaryResources.GetInt(18) Then
                             x.Walls(iWall).Stages(iStage).UseWallFRA = Lock_or_Unlock
@@ -126,18 +126,18 @@ Partial Module CalculationModule
                         If (ItemUpdateOption < BinaryResources.GetInt(19)) = False And (ItemUpdateOption > BinaryResources.GetInt(22)) = False Then
                             Select Case ItemUpdateOption
                                 Case BinaryResources.GetInt(19)
-                                    x.Walls(iWall).Stages(iStage).ao = 1
+                                    x.Walls(iWall).Stages(iStage).PassiveMethod = 1
                                 Case BinaryResources.GetInt(19) + 1
-                                    x.Walls(iWall).Stages(iStage).ao = 0
+                                    x.Walls(iWall).Stages(iStage).PassiveMethod = 0
                                 Case BinaryResources.GetInt(19) + 2
-                                    x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(3)
+                                    x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(3)
                                 Case BinaryResources.GetInt(19) + 3
-                                    x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(2)
+                                    x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(2)
                             End Select
                         End If
 
-                        If ItemUpdateOption = BinaryResources.GetInt(342) Then x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(15)
-                        If ItemUpdateOption = BinaryResources.GetInt(288) Then x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(16)
+                        If ItemUpdateOption = BinaryResources.GetInt(342) Then x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(15)
+                        If ItemUpdateOption = BinaryResources.GetInt(288) Then x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(16)
                         If ItemUpdateOption = BinaryResources.GetInt(286) Then x.Walls(iWall).Stages(iStage).fx.ConsiderArching = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(291) Then x.Walls(iWall).Stages(iStage).aw = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(285) Then x.Walls(iWall).Stages(iStage).ak = Lock_or_Unlock
@@ -145,18 +145,18 @@ Partial Module CalculationModule
                         If ItemUpdateOption = BinaryResources.GetInt(23) Then x.Walls(iWall).Stages(iStage).UseWallFRP = Lock_or_Unlock
                         If (ItemUpdateOption < BinaryResources.GetInt(24)) = False And (ItemUpdateOption > BinaryResources.GetInt(27)) = False Or ItemUpdateOption = BinaryResources.GetInt(331) Or ItemUpdateOption = BinaryResources.GetInt(376) Or ItemUpdateOption = BinaryResources.GetInt(344) Or ItemUpdateOption = BinaryResources.GetInt(305) Then
                             Select Case ItemUpdateOption
-                                Case BinaryResources.GetInt(24) : x.Walls(0).Stages(iStage).c.Mode = 1
-                                Case BinaryResources.GetInt(24) + 1 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(3)
-                                Case BinaryResources.GetInt(24) + 2 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(2)
-                                Case BinaryResources.GetInt(24) + 3 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(15)
-                                Case BinaryResources.GetInt(331) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(16)
-                                Case BinaryResources.GetInt(376) : x.Walls(0).Stages(iStage).c.Mode = 6
-                                Case BinaryResources.GetInt(344) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(18)
-                                Case BinaryResources.GetInt(305) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(19)
+                                Case BinaryResources.GetInt(24) : x.Walls(0).Stages(iStage).WaterData.Mode = 1
+                                Case BinaryResources.GetInt(24) + 1 : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(3)
+                                Case BinaryResources.GetInt(24) + 2 : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(2)
+                                Case BinaryResources.GetInt(24) + 3 : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(15)
+                                Case BinaryResources.GetInt(331) : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(16)
+                                Case BinaryResources.GetInt(376) : x.Walls(0).Stages(iStage).WaterData.Mode = 6
+                                Case BinaryResources.GetInt(344) : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(18)
+                                Case BinaryResources.GetInt(305) : x.Walls(0).Stages(iStage).WaterData.Mode = BinaryResources.GetInt(19)
                             End Select
                             If x.GetNumberOfWalls > 0 Then
                                 For i = 1 To x.GetNumberOfWalls
-                                    x.Walls(i).Stages(iStage).c.Mode = x.Walls(0).Stages(iStage).c.Mode
+                                    x.Walls(i).Stages(iStage).WaterData.Mode = x.Walls(0).Stages(iStage).WaterData.Mode
                                 Next
                             End If
                         End If
@@ -258,15 +258,15 @@ Partial Module CalculationModule
                         End If
                     End If
                     If ItemUpdateOption = BinaryResources.GetInt(77) Then
-                        x.Walls(iWall).Stages(iStage).fc.UseWedgeOptimization = Lock_or_Unlock
+                        x.Walls(iWall).Stages(iStage).WedgeSettingsData.UseWedgeOptimization = Lock_or_Unlock
                     End If
                     If ItemUpdateOption = BinaryResources.GetInt(80) Then
-                        x.Walls(iWall).Stages(iStage).c.UseLining = Lock_or_Unlock
+                        x.Walls(iWall).Stages(iStage).WaterData.UseLining = Lock_or_Unlock
 
-                        K = Math.Max(x.Walls(iWall).Stages(iStage).c.a, x.Walls(iWall).Stages(iStage).c.Z)
-                        x.Walls(iWall).Stages(iStage).c.a = K
-                        x.Walls(iWall).Stages(iStage).c.Z = K
-                        x.Walls(iWall).Stages(iStage).c.Type = BinaryResources.GetInt(3)
+                        K = Math.Max(x.Walls(iWall).Stages(iStage).WaterData.a, x.Walls(iWall).Stages(iStage).WaterData.Z)
+                        x.Walls(iWall).Stages(iStage).WaterData.a = K
+                        x.Walls(iWall).Stages(iStage).WaterData.Z = K
+                        x.Walls(iWall).Stages(iStage).WaterData.Type = BinaryResources.GetInt(3)
 
                     End If
 
@@ -409,7 +409,7 @@ Partial Module CalculationModule
 
             Dim nStages As Integer = MyDS.GetNumberOfStages
             Dim nWalls = MyDS.GetNumberOfWalls
-            Dim L_UpperPhreaticLevel = MyDS.Walls(nWalls).Stages(nStages).b(MyDS.Walls(nWalls).Stages(nStages).b.GetUpperBound(0)).Y - STA
+            Dim L_UpperPhreaticLevel = MyDS.Walls(nWalls).Stages(nStages).RightSurface(MyDS.Walls(nWalls).Stages(nStages).RightSurface.GetUpperBound(0)).Y - STA
 
             Dim WaterRangeElev As New List(Of Double)
             Dim ELColorThisRange, ELFilteredIRange As New List(Of Double)
@@ -454,8 +454,8 @@ Partial Module CalculationModule
             Dim imax As Integer
             Dim pi As Integer
             For iStage = 0 To nStages
-                imax = MyDS.Walls(nWalls).Stages(iStage).b.GetUpperBound(0)
-                MyDS.Walls(nWalls).Stages(iStage).b(imax).X = MyDS.Walls(nWalls).MyWall.X + Phreaticlevel
+                imax = MyDS.Walls(nWalls).Stages(iStage).RightSurface.GetUpperBound(0)
+                MyDS.Walls(nWalls).Stages(iStage).RightSurface(imax).X = MyDS.Walls(nWalls).MyWall.X + Phreaticlevel
 
             Next
 
@@ -470,8 +470,8 @@ Partial Module CalculationModule
                 SetSurfaceLevelRight(MyDS, MyDS.Walls(nWalls).Stages(pi).GetSurfaceELleft, pi, nWalls, x, True)
             Next
             For pi = 0 To nStages
-                MyDS.Walls(nWalls).Stages(pi).c.Z = MyDS.Walls(nWalls - 1).Stages(pi).c.a
-                MyDS.Walls(nWalls).Stages(pi).c.a = MyDS.Walls(nWalls - 1).Stages(pi).c.a
+                MyDS.Walls(nWalls).Stages(pi).WaterData.Z = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.a
+                MyDS.Walls(nWalls).Stages(pi).WaterData.a = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.a
             Next
 
             AddTiebacksAndStagesToWall(x, MyDS, iWall, nWalls, STA _
@@ -481,7 +481,7 @@ Partial Module CalculationModule
                 MyDS.Walls(nWalls).Stages(iStage).fa = False
             Next
             'set water table on every column
-            SetWaterTablesTieredWalls(MyDS, MyDS.Walls(0).Stages(0).c.Z)
+            SetWaterTablesTieredWalls(MyDS, MyDS.Walls(0).Stages(0).WaterData.Z)
 
         End Sub
 
@@ -496,15 +496,15 @@ Partial Module CalculationModule
             If Not SurfBarrierRangeElev.Count = 0 Then 'no stages added if no barrier ranges are added
                 Dim kF As Integer = -1
                 Dim ub = SurfBarrierRangeElev.Count - 1
-                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).Stages(nMyStages).c.a
+                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.a
                 For ip = 0 To ELFilteredIRange.Count - 1
                     MyDS.AddStage(x, "")
                     nMyStages = MyDS.GetNumberOfStages
                     If NumberOfTiebacks = 1 Then
                         SetSurfaceLevelRight(MyDS, ELFilteredIRange(ip), nMyStages, nWalls, x, True)
                         SetWaterLevelMultWalls(MyDS, -1, nMyStages, SimulationElev, False, nWalls)
-                        MyDS.Walls(nWalls).Stages(nMyStages).c.Z = SimulationElev
-                        MyDS.Walls(nWalls - 1).Stages(nMyStages).c.a = SimulationElev
+                        MyDS.Walls(nWalls).Stages(nMyStages).WaterData.Z = SimulationElev
+                        MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.a = SimulationElev
                     End If
                     kF = kF + 1
                     If kF <= ub Then
@@ -526,8 +526,8 @@ Partial Module CalculationModule
                 For iWall = 1 To MyDS.GetNumberOfWalls
                     Dim Ek = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELleft
                     Dim Ep = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELright
-                    MyDS.Walls(iWall).Stages(iStage).c.Z = Math.Min(Ek, STA)
-                    MyDS.Walls(iWall).Stages(iStage).c.a = Math.Min(Ep, STA)
+                    MyDS.Walls(iWall).Stages(iStage).WaterData.Z = Math.Min(Ek, STA)
+                    MyDS.Walls(iWall).Stages(iStage).WaterData.a = Math.Min(Ep, STA)
 
                 Next
             Next

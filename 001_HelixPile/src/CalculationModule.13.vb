@@ -69,7 +69,7 @@ Partial Module CalculationModule
                     CurDS.ProjectInfo.Left = CurDS.Walls(0).MyWall.X - ExWidthNew
                     CurDS.Geometry.Left = CurDS.ProjectInfo.Left
                 ElseIf ExcavationFlag = 1 Then
-                    CurDS.ProjectInfo.Right = CurDS.Walls(0).Stages(LastStageIndex).b(0).X + ExWidthNew
+                    CurDS.ProjectInfo.Right = CurDS.Walls(0).Stages(LastStageIndex).RightSurface(0).X + ExWidthNew
                     CurDS.Geometry.Right = CurDS.ProjectInfo.Right
                 End If
 

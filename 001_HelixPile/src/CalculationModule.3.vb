@@ -175,7 +175,7 @@ Partial Module CalculationModule
                     sL = aDS(cD).MyWall(nW).Top - aDS(cD).MyWall(nW).L / BinaryResources.GetDouble(11)
                     dX = BinaryResources.GetDouble(11)
                     If aDS(cD).ProjectInfo.UnitSystem > 1 Then dX = BinaryResources.GetDouble(17)
-                    sL = Math.Min(aDS(cD).Walls(nW).Stages(wD).ExcavationPoints(aDS(cD).Walls(nW).Stages(wD).ExcavationPoints.GetUpperBound(0)).Y, aDS(cD).Walls(nW).Stages(wD).SurfacePoints(0).Y)
+                    sL = Math.Min(aDS(cD).Walls(nW).Stages(wD).LeftSurface(aDS(cD).Walls(nW).Stages(wD).LeftSurface.GetUpperBound(0)).Y, aDS(cD).Walls(nW).Stages(wD).RightSurface(0).Y)
                     sL += dX
                     bG = False
                 End If
@@ -244,13 +244,13 @@ Partial Module CalculationModule
 
             Select Case driving_side
                 Case Is = -1
-                    X = aDS.Walls(iWu).Stages(0).SurfacePoints(0).X
+                    X = aDS.Walls(iWu).Stages(0).RightSurface(0).X
                 Case Is = 1
                     X = aDS.MyWall(iWu).X
             End Select
 
             If iW2 >= 0 And iW2 <> iWu Then
-                X = aDS.Stages(iWu).ExcavationPoints(aDS.Stages(iWu).ExcavationPoints.GetUpperBound(0)).X
+                X = aDS.Stages(iWu).LeftSurface(aDS.Stages(iWu).LeftSurface.GetUpperBound(0)).X
                 dXe = aDS.MyWall(iW2).X + aDS.GetWallSection(iW2, aDC).MyBarLength
                 dYe = Y
                 t = BinaryResources.GetDouble(8)
@@ -368,7 +368,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            dX1 = aDS.Walls(0).Stages(0).SurfacePoints(0).X
+                            dX1 = aDS.Walls(0).Stages(0).RightSurface(0).X
                         Case Is = 1
                             dX1 = aDS.Walls(0).MyWall.X
                     End Select
@@ -377,7 +377,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            dX1 = aDS.Walls(1).Stages(0).SurfacePoints(0).X
+                            dX1 = aDS.Walls(1).Stages(0).RightSurface(0).X
                         Case Is = 1
                             dX1 = aDS.Walls(1).MyWall.X
                     End Select
@@ -497,7 +497,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            d_W1 = aDS.Walls(0).Stages(0).SurfacePoints(0).X
+                            d_W1 = aDS.Walls(0).Stages(0).RightSurface(0).X
                         Case Is = 1
                             d_W1 = aDS.Walls(0).MyWall.X
                     End Select
@@ -506,7 +506,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            d_W1 = aDS.Walls(1).Stages(0).SurfacePoints(0).X
+                            d_W1 = aDS.Walls(1).Stages(0).RightSurface(0).X
                         Case Is = 1
                             d_W1 = aDS.Walls(1).MyWall.X
                     End Select

@@ -67,9 +67,9 @@ Partial Module CalculationModule
             If Math.Cos(su_syz_s(n).Angle * Math.PI / 180) > BSM Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).MyWall(side).X
             ElseIf side = 0 Then
-                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).b(1).X
+                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).RightSurface(1).X
             ElseIf side = 1 Then
-                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).StagesR(stageIndex).b(1).X
+                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).StagesR(stageIndex).RightSurface(1).X
             End If
             SummaryTableBuilder.SetSupportEndFix(su_syz_s(n), True, True, 1, k, k)
             UpdateBitmapsNow(pr.DesignSections, True, stageIndex)
@@ -184,9 +184,9 @@ Partial Module CalculationModule
             If Math.Cos(su_syz_s(n).Angle * Math.PI / 180) > BSM Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).MyWall(side).X
             ElseIf side = 0 Then
-                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).b(1).X
+                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).RightSurface(1).X
             ElseIf side = 1 Then
-                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).StagesR(stageIndex).b(1).X
+                su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).StagesR(stageIndex).RightSurface(1).X
             End If
             SummaryTableBuilder.SetSupportEndFix(su_syz_s(n), True, True, 1, k, k)
             UpdateBitmapsNow(pr.DesignSections, True, stageIndex)
@@ -220,14 +220,14 @@ Partial Module CalculationModule
                 Case 0
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(1).Stages(1).b(1).X
+                            Rx = pr.Walls(1).Stages(1).RightSurface(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(1).MyWall.X
                     End Select
                 Case 1
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(0).Stages(1).b(1).X
+                            Rx = pr.Walls(0).Stages(1).RightSurface(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(0).MyWall.X
                     End Select
@@ -315,9 +315,9 @@ Partial Module CalculationModule
             Ry = he
             Select Case Ri
                 Case DRIVeLeftSide
-                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).Stages(1).b(1).X) * 0.5
+                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).Stages(1).RightSurface(1).X) * 0.5
                 Case DRIVeRightSide
-                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).Stages(1).b(1).X) * 0.5
+                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).Stages(1).RightSurface(1).X) * 0.5
             End Select
             nlsT = side
             AddNewFixity(fo, pr.Supports2, dist, Ry, supp, stageIndex, nlsT, pr)

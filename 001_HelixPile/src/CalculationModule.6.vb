@@ -93,19 +93,19 @@ Partial Module CalculationModule
 
             Select Case Soil
                 Case -1
-                    If section.Water(BinaryResources.GetInt(1), myWall).Z > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).PassivePoints) Then section.Water(BinaryResources.GetInt(1), myWall).Z = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).PassivePoints)
+                    If section.Water(BinaryResources.GetInt(1), myWall).Z > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).RightSurface) Then section.Water(BinaryResources.GetInt(1), myWall).Z = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).RightSurface)
                 Case 0
-                    If section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).ActivePoints) Then
-                        section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).ActivePoints)
+                    If section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).LeftSurface) Then
+                        section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).LeftSurface)
                         If section.UseRightWall Then
                             section.Water(BinaryResources.GetInt(0), myWall).Z = section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue
                         End If
                     End If
                 Case 1
                     If section.UseRightWall Then
-                        If section.Water(BinaryResources.GetInt(0), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(myWall).ActivePoints) Then section.Water(BinaryResources.GetInt(0), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(myWall).ActivePoints)
+                        If section.Water(BinaryResources.GetInt(0), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(myWall).LeftSurface) Then section.Water(BinaryResources.GetInt(0), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(myWall).LeftSurface)
                     Else
-                        If section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).ActivePoints) Then section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).ActivePoints)
+                        If section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).LeftSurface) Then section.Water(BinaryResources.GetInt(1), myWall).PrimaryValue = FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(myWall).LeftSurface)
                     End If
             End Select
         End Sub
@@ -113,19 +113,19 @@ Partial Module CalculationModule
         Public Function DredgeScenarioStageZero(ByRef section As SummaryTableBuilder.DesignSection, ByRef Soil As Integer) As Boolean
             Select Case Soil
                 Case -1
-                    If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Z > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).PassivePoints) Then
+                    If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Z > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).RightSurface) Then
                         Return BinaryResources.GetInt(0)
                     End If
                 Case 0
-                    If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).ActivePoints) Then
+                    If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface) Then
                         Return BinaryResources.GetInt(0)
                     End If
 
                 Case Else
                     If section.UseRightWall Then
-                        If section.Water(BinaryResources.GetInt(0), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(BinaryResources.GetInt(1)).ActivePoints) Then Return BinaryResources.GetInt(0)
+                        If section.Water(BinaryResources.GetInt(0), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(0)).Stages(BinaryResources.GetInt(1)).LeftSurface) Then Return BinaryResources.GetInt(0)
                     Else
-                        If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).ActivePoints) Then Return BinaryResources.GetInt(0)
+                        If section.Water(BinaryResources.GetInt(1), BinaryResources.GetInt(1)).PrimaryValue > FindMinElevForSurface(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).LeftSurface) Then Return BinaryResources.GetInt(0)
                     End If
             End Select
         End Function
@@ -249,7 +249,7 @@ l0:
                     myX = myProject.Walls(BinaryResources.GetInt(1)).MyWall.X - Offset
                     X2 = myX - Width
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    X2 = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).ActivePoints(BinaryResources.GetInt(1)).X + Offset
+                    X2 = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
                     myX = X2 + Width
                     If myProject.UseRightWall Then
                         myX = Math.Min(myX, myProject.Walls(BinaryResources.GetInt(0)).MyWall.X)
@@ -260,7 +260,7 @@ l0:
                     myX = myProject.Walls(BinaryResources.GetInt(0)).MyWall.X - Offset
                     X2 = myX - Width
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    X2 = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).ActivePoints(BinaryResources.GetInt(1)).X + Offset
+                    X2 = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
                     myX = X2 + Width
                     myX = Math.Min(myX, myProject.ProjectInfo.Right)
 
@@ -355,7 +355,7 @@ l0:
                 If DrivingSide = -1 Then
                     myX = myProject.Walls(BinaryResources.GetInt(1)).MyWall.X
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    myX = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).ActivePoints(BinaryResources.GetInt(1)).X + Length
+                    myX = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
                     Radius *= BinaryResources.GetDouble(3)
                     Width *= BinaryResources.GetDouble(3)
                 End If
@@ -363,7 +363,7 @@ l0:
                 If DrivingSide = -1 Then
                     myX = myProject.Walls(BinaryResources.GetInt(0)).MyWall.X
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    myX = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).ActivePoints(BinaryResources.GetInt(1)).X + Length
+                    myX = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
                     Radius *= BinaryResources.GetDouble(3)
                     Width *= BinaryResources.GetDouble(3)
                 End If

@@ -294,41 +294,41 @@ apply_water_unW:
         Public Sub Apply_DrivingPressureMethods(ByRef p_spa As StageListHelpers.StageSettings, ByRef method_id As Integer)
             Select Case method_id
                 Case BinaryResources.GetInt(1381)
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(1)
+                    p_spa.DriveMethod = BinaryResources.GetInt(1)
                 Case BinaryResources.GetInt(1381) + 1
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(0)
+                    p_spa.DriveMethod = BinaryResources.GetInt(0)
                 Case BinaryResources.GetInt(1381) + 2
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(3)
+                    p_spa.DriveMethod = BinaryResources.GetInt(3)
                 Case BinaryResources.GetInt(1381) + 3
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(2)
+                    p_spa.DriveMethod = BinaryResources.GetInt(2)
                 Case BinaryResources.GetInt(1381) + 4
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(16)
+                    p_spa.DriveMethod = BinaryResources.GetInt(16)
                 Case BinaryResources.GetInt(1381) + 5
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(15)
+                    p_spa.DriveMethod = BinaryResources.GetInt(15)
                 Case BinaryResources.GetInt(1381) + 6
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(17)
+                    p_spa.DriveMethod = BinaryResources.GetInt(17)
                 Case BinaryResources.GetInt(1381) + 12
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(25)
+                    p_spa.DriveMethod = BinaryResources.GetInt(25)
                 Case BinaryResources.GetInt(1381) + 13
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(14)
+                    p_spa.DriveMethod = BinaryResources.GetInt(14)
                 Case BinaryResources.GetInt(3348)
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(18)
+                    p_spa.DriveMethod = BinaryResources.GetInt(18)
                 Case BinaryResources.GetInt(3364)
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(19)
+                    p_spa.DriveMethod = BinaryResources.GetInt(19)
                 Case BinaryResources.GetInt(3364) + 5
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(20)
+                    p_spa.DriveMethod = BinaryResources.GetInt(20)
                 Case BinaryResources.GetInt(3364) + 8
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(21)
+                    p_spa.DriveMethod = BinaryResources.GetInt(21)
                 Case BinaryResources.GetInt(3364) + 9
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(22)
+                    p_spa.DriveMethod = BinaryResources.GetInt(22)
                 Case BinaryResources.GetInt(3364) + 10
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(24)
+                    p_spa.DriveMethod = BinaryResources.GetInt(24)
                 Case BinaryResources.GetInt(3364) + 11
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(26)
+                    p_spa.DriveMethod = BinaryResources.GetInt(26)
                 Case BinaryResources.GetInt(3364) + 12
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(27)
+                    p_spa.DriveMethod = BinaryResources.GetInt(27)
                 Case BinaryResources.GetInt(3364) + 13
-                    p_spa.DrivingPressureMethod = BinaryResources.GetInt(28)
+                    p_spa.DriveMethod = BinaryResources.GetInt(28)
             End Select
         End Sub
         Public Sub Apply_MinDrivingPressureMethod(ByRef fn As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer, ByRef id_wall As Integer)
@@ -424,19 +424,19 @@ apply_water_unW:
         Public Sub Apply_ResistingPressureMethods(ByRef p_spa As StageListHelpers.StageSettings, ByRef method_id As Integer)
             Select Case method_id
                 Case BinaryResources.GetInt(3286) + 1
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(1)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(1)
                 Case BinaryResources.GetInt(3286) + 2
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(3)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(3)
                 Case BinaryResources.GetInt(3286)
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(0)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(0)
                 Case BinaryResources.GetInt(3286) + 3
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(2)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(2)
                 Case BinaryResources.GetInt(3349) + 1
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(16)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(16)
                 Case BinaryResources.GetInt(3349)
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(15)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(15)
                 Case BinaryResources.GetInt(3349) + 2
-                    p_spa.ResistingPressureMethod = BinaryResources.GetInt(2)
+                    p_spa.PassiveMethod = BinaryResources.GetInt(2)
                     p_spa.Resist_KpDIV = BinaryResources.GetDouble(83)
             End Select
         End Sub

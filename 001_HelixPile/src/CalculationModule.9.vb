@@ -49,22 +49,22 @@ Partial Module CalculationModule
                             ' Wall type "h" is written by this Select and also by the separate
                             ' checks for ids GetInt(290) and GetInt(297). Whichever command
                             ' arrives last decides the wall type.
-                            Case 0 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(1)
-                            Case 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(0)
-                            Case 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(3)
-                            Case 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(2)
-                            Case 4 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(16)
-                            Case 5 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(15)
-                            Case 6 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(17)
+                            Case 0 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(1)
+                            Case 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(0)
+                            Case 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(3)
+                            Case 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(2)
+                            Case 4 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(16)
+                            Case 5 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(15)
+                            Case 6 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(17)
                                 'anchored bulkhead wall 
-                            Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(19)
+                            Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(19)
                                 'double sheet pile wall
-                            Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(20)
+                            Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(20)
                         End Select
                     End If
 
                     If commandId = BinaryResources.GetInt(290) Then
-                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(18)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(18)
                     End If
 
                     If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallFRA = enabled
@@ -73,18 +73,18 @@ Partial Module CalculationModule
                         Select Case commandId
                             ' "ao" is also set by ids GetInt(342) and GetInt(288) outside this
                             ' range check, so those ids need their own If blocks.
-                            Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(0)
-                            Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(1)
-                            Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(3)
-                            Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(2)
+                            Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(0)
+                            Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(1)
+                            Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(3)
+                            Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(2)
                         End Select
                     End If
                     If commandId = BinaryResources.GetInt(342) Then
-                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(15)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(15)
                     End If
 
                     If commandId = BinaryResources.GetInt(288) Then
-                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(16)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).PassiveMethod = BinaryResources.GetInt(16)
                     End If
 
                     If commandId = BinaryResources.GetInt(286) Then
@@ -146,7 +146,7 @@ Partial Module CalculationModule
                     End If
 
                     If commandId = BinaryResources.GetInt(297) Then
-                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(26)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).DriveMethod = BinaryResources.GetInt(26)
                     End If
 
                     If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).gq = enabled
@@ -277,7 +277,7 @@ Partial Module CalculationModule
                 ' Wedge optimization, lining, clay wall friction and slope setting sit outside the
                 ' designSide test, so they reach this wall for any designSide.
                 If commandId = BinaryResources.GetInt(77) Then
-                    section.Walls(BinaryResources.GetInt(1)).Stages(stage).fc.UseWedgeOptimization = enabled
+                    section.Walls(BinaryResources.GetInt(1)).Stages(stage).WedgeSettingsData.UseWedgeOptimization = enabled
                 End If
 
                 ' The lining level is the larger of PrimaryValue and Z, and both are set to it so
@@ -329,40 +329,40 @@ Partial Module CalculationModule
                         If (commandId >= BinaryResources.GetInt(1)) = True And (commandId <= BinaryResources.GetInt(17)) = True Or commandId = BinaryResources.GetInt(295) Or commandId = BinaryResources.GetInt(379) Then
                             'DETERMINE THE STRUCTURE WALL TYOE
                             Select Case commandId
-                                Case 0 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(1)
-                                Case 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(0)
-                                Case 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(3)
-                                Case 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(2)
-                                Case 4 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(16)
-                                Case 5 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(15)
-                                Case 6 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(17)
+                                Case 0 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(1)
+                                Case 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(0)
+                                Case 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(3)
+                                Case 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(2)
+                                Case 4 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(16)
+                                Case 5 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(15)
+                                Case 6 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(17)
                                     'anchored bulkhead wall 
-                                Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(19)
+                                Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(19)
                                     'double sheet pile wall
-                                Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(20)
+                                Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(20)
                             End Select
                         End If
 
                         If commandId = BinaryResources.GetInt(290) Then
-                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(18)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(18)
                         End If
 
                         If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallFRA = enabled
 
                         If (commandId >= BinaryResources.GetInt(19)) = True And (commandId <= BinaryResources.GetInt(22)) = True Then
                             Select Case commandId
-                                Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(0)
-                                Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(1)
-                                Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(3)
-                                Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(2)
+                                Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(0)
+                                Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(1)
+                                Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(3)
+                                Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(2)
                             End Select
                         End If
                         If commandId = BinaryResources.GetInt(342) Then
-                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(15)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(15)
                         End If
 
                         If commandId = BinaryResources.GetInt(288) Then
-                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(16)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).PassiveMethod = BinaryResources.GetInt(16)
                         End If
 
                         If commandId = BinaryResources.GetInt(286) Then
@@ -419,7 +419,7 @@ Partial Module CalculationModule
                         If commandId = BinaryResources.GetInt(364) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).ft.e = enabled
 
                         If commandId = BinaryResources.GetInt(297) Then
-                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(26)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).DriveMethod = BinaryResources.GetInt(26)
                         End If
 
                         If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).gq = enabled
@@ -493,7 +493,7 @@ Partial Module CalculationModule
                     End If
 
                     If commandId = BinaryResources.GetInt(77) Then
-                        section.Walls(BinaryResources.GetInt(0)).Stages(stage).fc.UseWedgeOptimization = enabled
+                        section.Walls(BinaryResources.GetInt(0)).Stages(stage).WedgeSettingsData.UseWedgeOptimization = enabled
                     End If
 
                     ' The lining on side GetInt(0) is first made consistent on its own. The larger
@@ -618,7 +618,7 @@ Partial Module CalculationModule
                     Dim hasWallType As Boolean
                     For i = BinaryResources.GetInt(1) To section.GetNumberOfWalls()
                         For j As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages()
-                            If section.Walls(i).Stages(j).h = BinaryResources.GetInt(25) Then
+                            If section.Walls(i).Stages(j).DriveMethod = BinaryResources.GetInt(25) Then
                                 hasWallType = True
                                 ' Exit For leaves only the stage loop. The wall loop goes on to
                                 ' the friction check for this wall.

@@ -284,7 +284,7 @@ Partial Module CodeTables
             j = 3
             CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
-            If (Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing And ProjectID.Stages(MaxL).Settings.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
+            If (Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing And ProjectID.Stages(MaxL).GeneralInfo.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
                 CompiledData(3, 0) = "Hel. anch. settlement"
                 CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             End If
@@ -355,9 +355,9 @@ Partial Module CodeTables
                 k = i + 2
                 CompiledData(0, k) = ProjectID.Stages(i).Name
 
-                If ProjectID.Stages(i).Settings.ExamineDesignLife And IsActive(i) Then
+                If ProjectID.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
                     'write design life
-                    CompiledData(1, k) = ProjectID.Stages(i).Settings.TimeDesign
+                    CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
                     CompiledData(2, k) = Math.Round(LoadingStageCorrosion.CumulativeLoss(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
                     CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength

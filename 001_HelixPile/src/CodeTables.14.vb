@@ -124,9 +124,9 @@ Partial Module CodeTables
                     exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).PileDesignParameters.KFactor(i), BinaryResources.GetInt(2)))
                     r = BinaryResources.GetInt(24) + PergGEOcolumn
                     exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).PileDesignParameters.Bpan(i), BinaryResources.GetInt(2)))
-                    If Stratigraphy.Stages(i).LSettings.ExamineDesignLife And Stratigraphy.Anchors3(cStage).PileDesignParameters.IsActive(i) Then
+                    If Stratigraphy.Stages(i).GeneralInfo.ExamineDesignLife And Stratigraphy.Anchors3(cStage).PileDesignParameters.IsActive(i) Then
                         r = BinaryResources.GetInt(25) + PergGEOcolumn
-                        exStrings(r, i1) = CStr(Stratigraphy.Stages(i).LSettings.TimeDesign)
+                        exStrings(r, i1) = CStr(Stratigraphy.Stages(i).GeneralInfo.TimeDesign)
                         r = r + BinaryResources.GetInt(0)
                         exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).PileDesignParameters.yi(i), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)

@@ -166,9 +166,9 @@ Friend Partial Module CodeTables
                     j1 = 13 + ExtraRows
                     Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CriticalLength(n1), 3)
 
-                    If Design.Stages(n1).Settings.ExamineDesignLife And Renderer.Results.IsActive(n1) Then
+                    If Design.Stages(n1).GeneralInfo.ExamineDesignLife And Renderer.Results.IsActive(n1) Then
                         j1 = 14 + ExtraRows
-                        Table(j1, iStageCounter) = Design.Stages(n1).Settings.TimeDesign
+                        Table(j1, iStageCounter) = Design.Stages(n1).GeneralInfo.TimeDesign
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CorrosionRate(n1), 2)
                         j1 += 1
@@ -213,7 +213,7 @@ Friend Partial Module CodeTables
 
             If Me.HelixPlates IsNot Nothing Then LastPlate = Me.HelixPlates.GetUpperBound(0)
             Dim LastColumn As Integer = LastPlate + 2
-            If Design.Stages(StageIndex).Settings.IncludeTipResistance Then
+            If Design.Stages(StageIndex).GeneralInfo.IncludeTipResistance Then
                 LastColumn += 1
             End If
             ReDim Table(10, LastColumn)
@@ -275,7 +275,7 @@ Friend Partial Module CodeTables
                 Table(10, n1) = System.Math.Round(Analysis.PlateResults(i).AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             Next
 
-            If Design.Stages(StageIndex).Settings.IncludeTipResistance Then
+            If Design.Stages(StageIndex).GeneralInfo.IncludeTipResistance Then
                 n1 = LastColumn
                 Table(0, n1) = GeometryHelpers.awyu
                 Table(1, n1) = System.Math.Round(Me.Section.Allowance, 3)

@@ -349,12 +349,12 @@ DeleteDoubles:
         L_L = Stages(0).RightSurface(u).X + s.WallWidth()
         Dim X_Elevation As Double
         Dim QR_Elevation As Double
-        X_Elevation = Stages(s_P).c.Z
-        QR_Elevation = Stages(s_P).c.a
+        X_Elevation = Stages(s_P).WaterData.Z
+        QR_Elevation = Stages(s_P).WaterData.a
         Dim X_Elevation_V As Double
         Dim QR_Elevation_V As Double
-        X_Elevation_V = Stages(s_n).c.Z
-        QR_Elevation_V = Stages(s_n).c.a
+        X_Elevation_V = Stages(s_n).WaterData.Z
+        QR_Elevation_V = Stages(s_n).WaterData.a
         ' A flag is set when stage s_n sits below stage s_P for that elevation.
         If X_Elevation_V < X_Elevation Then
             blDifference_R = True

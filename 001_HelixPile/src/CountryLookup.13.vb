@@ -16,10 +16,10 @@ Partial Module CountryLookup
                 .Y = section.Walls(0).MyWall.Y
             }
             Dim angle As Double = section.AngleFromY
-            Dim startOffset As Double = section.Walls(wallIndex).Stages(0).b(0).X - section.Walls(wallIndex).MyWall.X
-            Dim startX As Double = section.Walls(0).Stages(wallIndex).b(0).X
+            Dim startOffset As Double = section.Walls(wallIndex).Stages(0).RightSurface(0).X - section.Walls(wallIndex).MyWall.X
+            Dim startX As Double = section.Walls(0).Stages(wallIndex).RightSurface(0).X
             Dim endNode As NodeTools.Node = New NodeTools.Node(False)
-            Dim sectionLength As Double = section.Walls(wallIndex).Stages(0).GetRightXLimit() - section.Walls(0).Stages(0).b(0).X
+            Dim sectionLength As Double = section.Walls(wallIndex).Stages(0).GetRightXLimit() - section.Walls(0).Stages(0).RightSurface(0).X
             Dim offsetFactor As Double = 8.0
             GeometryHelpers.OffSetNode(startNode, startOffset, angle, offsetFactor)
             GeometryHelpers.Copy_Node3D(startNode, endNode)
@@ -96,26 +96,26 @@ Partial Module CountryLookup
                 ' A one-point profile would empty the array in SetSurfaceArrayFromList, so the
                 ' single level is written over every existing point of every stage instead.
                 If points.Count = 1 Then
-                    Dim lastIndex As Integer = section.Walls(wallIndex).Stages(0).b.GetUpperBound(0)
+                    Dim lastIndex As Integer = section.Walls(wallIndex).Stages(0).RightSurface.GetUpperBound(0)
                     For k As Integer = 0 To lastIndex
-                        section.Walls(wallIndex).Stages(0).b(k).Y = points(0).Y
+                        section.Walls(wallIndex).Stages(0).RightSurface(k).Y = points(0).Y
                     Next
 
                     Dim lastStage As Integer = section.GetNumberOfStages()
                     For stageIndex As Integer = 1 To lastStage
-                        For k As Integer = 0 To section.Walls(wallIndex).Stages(stageIndex).b.GetUpperBound(0)
-                            section.Walls(wallIndex).Stages(stageIndex).b(k).Y = points(0).Y
+                        For k As Integer = 0 To section.Walls(wallIndex).Stages(stageIndex).RightSurface.GetUpperBound(0)
+                            section.Walls(wallIndex).Stages(stageIndex).RightSurface(k).Y = points(0).Y
                         Next
                     Next
 
                 Else
-                    Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(0).b, points)
+                    Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(0).RightSurface, points)
 
                     For stageIndex As Integer = 1 To section.GetNumberOfStages()
                         Dim stagePoints As List(Of GraphDrawing2.DataPoint) = New List(Of GraphDrawing2.DataPoint)
                         ' Read before this stage's array is replaced below, so the clip uses the
                         ' stage's previous first-point level, not the new terrain.
-                        Dim stageTop As Double = section.Walls(0).Stages(stageIndex).b(0).Y
+                        Dim stageTop As Double = section.Walls(0).Stages(stageIndex).RightSurface(0).Y
 
                         For k As Integer = 0 To points.Count - 1
                             ' The terrain is capped at the stage level, so excavation never rises
@@ -127,7 +127,7 @@ Partial Module CountryLookup
                             })
                         Next
 
-                        Call ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).b, stagePoints)
+                        Call ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).RightSurface, stagePoints)
                     Next
 
                 End If
@@ -135,10 +135,10 @@ Partial Module CountryLookup
                 ' The first point of the ground surface is reset to the left surface level, and
                 ' each stage's first point is kept at or below it.
                 Dim surfaceLevel As Double = section.Walls(0).Stages(0).GetSurfaceELleft()
-                section.Walls(0).Stages(0).b(0).Y = surfaceLevel
+                section.Walls(0).Stages(0).RightSurface(0).Y = surfaceLevel
 
                 For stageIndex As Integer = 1 To section.GetNumberOfStages()
-                    section.Walls(0).Stages(stageIndex).b(0).Y = Math.Min(section.Walls(0).Stages(stageIndex).b(0).Y, surfaceLevel)
+                    section.Walls(0).Stages(stageIndex).RightSurface(0).Y = Math.Min(section.Walls(0).Stages(stageIndex).RightSurface(0).Y, surfaceLevel)
                 Next
 
             End If
@@ -154,10 +154,10 @@ Partial Module CountryLookup
                 .Y = section.Walls(0).MyWall.Y
             }
             Dim angle As Double = section.AngleFromY
-            Dim startOffset As Double = section.Walls(wallIndex).Stages(0).b(0).X - section.Walls(wallIndex).MyWall.X
-            Dim startX As Double = section.Walls(0).Stages(wallIndex).b(0).X
+            Dim startOffset As Double = section.Walls(wallIndex).Stages(0).RightSurface(0).X - section.Walls(wallIndex).MyWall.X
+            Dim startX As Double = section.Walls(0).Stages(wallIndex).RightSurface(0).X
             Dim endNode As NodeTools.Node = New NodeTools.Node(False)
-            Dim sectionLength As Double = section.Walls(wallIndex).Stages(0).GetRightXLimit() - section.Walls(0).Stages(0).b(0).X
+            Dim sectionLength As Double = section.Walls(wallIndex).Stages(0).GetRightXLimit() - section.Walls(0).Stages(0).RightSurface(0).X
             Dim offsetFactor As Double = 8.0
             GeometryHelpers.OffSetNode(startNode, startOffset, angle, offsetFactor)
             GeometryHelpers.Copy_Node3D(startNode, endNode)
@@ -192,7 +192,7 @@ Partial Module CountryLookup
                 End If
 
                 If stage < 0 Then
-                    ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(0).b, points)
+                    ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(0).RightSurface, points)
 
                     For stageIndex As Integer = 1 To section.GetNumberOfStages()
                         Dim stagePoints As List(Of GraphDrawing2.DataPoint) = New List(Of GraphDrawing2.DataPoint)
@@ -204,27 +204,27 @@ Partial Module CountryLookup
                             })
                         Next
 
-                        Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stageIndex).b, stagePoints)
+                        Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stageIndex).RightSurface, stagePoints)
                     Next
 
                     Dim surfaceLevel As Double = section.Walls(0).Stages(0).GetSurfaceELleft()
-                    section.Walls(wallIndex).Stages(0).b(0).Y = surfaceLevel
+                    section.Walls(wallIndex).Stages(0).RightSurface(0).Y = surfaceLevel
 
                     For stageIndex As Integer = 1 To section.GetNumberOfStages()
-                        section.Walls(wallIndex).Stages(stageIndex).b(0).Y = Math.Min(section.Walls(wallIndex).Stages(stageIndex).b(0).Y, surfaceLevel)
+                        section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).Y = Math.Min(section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).Y, surfaceLevel)
                     Next
 
                     ' The right-side surface of this wall is copied into nqu of the next wall, so
                     ' adjacent walls share one ground line.
                     If wallIndex < section.GetNumberOfWalls() Then
                         For stageIndex As Integer = 0 To section.GetNumberOfStages()
-                            StageArrayUtils.Copy_Surface(section.Walls(wallIndex).Stages(stageIndex).b, section.Walls(wallIndex + 1).Stages(stageIndex).nqu)
+                            StageArrayUtils.Copy_Surface(section.Walls(wallIndex).Stages(stageIndex).RightSurface, section.Walls(wallIndex + 1).Stages(stageIndex).LeftSurface)
                         Next
 
                     End If
 
                 Else
-                    ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stage).b, points)
+                    ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stage).RightSurface, points)
                     Dim stageIndex As Integer = stage
                     Dim stagePoints As List(Of GraphDrawing2.DataPoint) = New List(Of GraphDrawing2.DataPoint)
                     Dim lastPoint As Integer = points.Count - 1
@@ -236,13 +236,13 @@ Partial Module CountryLookup
                         })
                     Next
 
-                    Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stageIndex).b, stagePoints)
+                    Call ProjectModel.SetSurfaceArrayFromList(section.Walls(wallIndex).Stages(stageIndex).RightSurface, stagePoints)
 
                     Dim surfaceLevel As Double = section.Walls(0).Stages(0).GetSurfaceELleft()
-                    section.Walls(wallIndex).Stages(0).b(0).Y = surfaceLevel
-                    section.Walls(wallIndex).Stages(stageIndex).b(0).Y = Math.Min(section.Walls(wallIndex).Stages(stageIndex).b(0).Y, surfaceLevel)
+                    section.Walls(wallIndex).Stages(0).RightSurface(0).Y = surfaceLevel
+                    section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).Y = Math.Min(section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).Y, surfaceLevel)
                     If wallIndex < section.GetNumberOfWalls() Then
-                        Call StageArrayUtils.Copy_Surface(section.Walls(wallIndex).Stages(stageIndex).b, section.Walls(wallIndex + 1).Stages(stageIndex).nqu)
+                        Call StageArrayUtils.Copy_Surface(section.Walls(wallIndex).Stages(stageIndex).RightSurface, section.Walls(wallIndex + 1).Stages(stageIndex).LeftSurface)
                     End If
                 End If
             End If
@@ -338,34 +338,34 @@ Partial Module CountryLookup
                         Dim lastStage As Integer = section.GetNumberOfStages()
 
                         For stageIndex As Integer = 0 To lastStage
-                            ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).nqu, points)
+                            ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).LeftSurface, points)
                         Next
 
                     Else
                         ' Stage is clamped to the last stage, so a larger value writes the final
                         ' stage rather than failing.
                         Dim stageIndex As Integer = Math.Min(stage, section.GetNumberOfStages())
-                        ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).nqu, points)
+                        ProjectModel.SetSurfaceArrayFromList(section.Walls(0).Stages(stageIndex).LeftSurface, points)
                     End If
 
                 ElseIf stage < 0 Then
                     Dim lastStage As Integer = section.GetNumberOfStages()
 
                     For stageIndex As Integer = 0 To lastStage
-                        Dim lastIndex As Integer = section.Walls(0).Stages(stageIndex).nqu.GetUpperBound(0)
+                        Dim lastIndex As Integer = section.Walls(0).Stages(stageIndex).LeftSurface.GetUpperBound(0)
 
                         For k As Integer = 0 To lastIndex
-                            section.Walls(0).Stages(stageIndex).nqu(k).Y = points(0).Y
+                            section.Walls(0).Stages(stageIndex).LeftSurface(k).Y = points(0).Y
                         Next
 
                     Next
 
                 Else
                     Dim stageIndex As Integer = Math.Min(stage, section.GetNumberOfStages())
-                    Dim lastIndex As Integer = section.Walls(0).Stages(stageIndex).nqu.GetUpperBound(0)
+                    Dim lastIndex As Integer = section.Walls(0).Stages(stageIndex).LeftSurface.GetUpperBound(0)
 
                     For k As Integer = 0 To lastIndex
-                        section.Walls(0).Stages(stageIndex).nqu(k).Y = points(0).Y
+                        section.Walls(0).Stages(stageIndex).LeftSurface(k).Y = points(0).Y
                     Next
 
                 End If

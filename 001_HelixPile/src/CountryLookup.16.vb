@@ -244,7 +244,7 @@ Partial Module CountryLookup
 
             If Modelstage IsNot Nothing Then
                 Dim usr As Integer = Math.Min(SR, Modelstage.GetNumberOfStages)
-                km = Modelstage.Walls(0).Stages(usr).c.Z
+                km = Modelstage.Walls(0).Stages(usr).WaterData.Z
             End If
 
 

@@ -46,7 +46,7 @@ Partial Public Class CptForm
             Call EnableCPTforms(False)
         End If
 
-        NameTextBox2.Text = CStr(prj.DesignSections(uBa).Stages(0).nqu(0).Y)
+        NameTextBox2.Text = CStr(prj.DesignSections(uBa).Stages(0).LeftSurface(0).Y)
 
         Me.ShowDialog()
 

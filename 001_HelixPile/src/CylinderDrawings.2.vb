@@ -142,8 +142,8 @@ Partial Friend Module CylinderDrawings
             If cout.IsCalculated And Results.ResultsExist(i) AndAlso (Results.bh.StageLoads(i) > BinaryResources.GetDouble(8) And If(alltypesp, 1, 0) = BinaryResources.GetInt(1)) Then Results.bh.DrawResult(i, g2D, Pile, midX, midY, sM, ef, Pens.OrangeRed, muESt, BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(0)), f2)
             alltypesk = BinaryResources.GetInt(1)
             If allTypesI Then
-                If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, alltypesk, f2, cout.Stages(i).d.IncludeShaftFriction, alltypesp) : Return
-                Pile.DrawSideArrowNH(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, alltypesk, f2, cout.Stages(i).d.IncludeShaftFriction, alltypesp)
+                If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, alltypesk, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, alltypesp) : Return
+                Pile.DrawSideArrowNH(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, alltypesk, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, alltypesp)
             End If
         End Sub
 
@@ -199,15 +199,15 @@ Partial Friend Module CylinderDrawings
             allTypesI = BinaryResources.GetInt(1)
             If radK Then
                 If If(cout.IsCalculated, 1, 0) = BinaryResources.GetInt(1) Or If(Results.ResultsExist(i), 1, 0) = BinaryResources.GetInt(1) Then
-                    If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).d.IncludeShaftFriction, allTypesK) : Return
-                    Pile.DrawSideArrowNH(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).d.IncludeShaftFriction, allTypesK)
+                    If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, allTypesK) : Return
+                    Pile.DrawSideArrowNH(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, allTypesK)
                     Return
 
                 End If
                 If elSMlen Or If(elSlen, 1, 0) = BinaryResources.GetInt(1) Then
-                    If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).d.IncludeShaftFriction, allTypesK) : Return
+                    If IsHelical() Then Pile.DrawSideArrow(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, allTypesK) : Return
                 ElseIf IsHelical() Then
-                    Pile.DrawSideArrowBeyondPlates(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).d.IncludeShaftFriction, allTypesK)
+                    Pile.DrawSideArrowBeyondPlates(g2D, codes, i, midX, midY, sM, ef, bIsColored, gr, FolStatus, allTypesI, f2, cout.Stages(i).GeneralInfo.IncludeShaftFriction, allTypesK)
                 End If
             End If
         End Sub

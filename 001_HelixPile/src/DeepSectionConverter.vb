@@ -10,21 +10,21 @@ Friend Module DeepSectionConverter
 
         For g As Integer = 0 To section.GetNumberOfStages
             Dim left As New sPolylineType("left-boundary", "55")
-            For Each p In section.Walls(0).Stages(g).nqu
+            For Each p In section.Walls(0).Stages(g).LeftSurface
                 left.addVertex(New sVertexType(p.X, p.Y, 8))
             Next
             generator.surfacesLeft.Add(left)
 
 
             Dim center As New sPolylineType("CenterBD", "55")
-            For Each p In section.Walls(0).Stages(g).b
+            For Each p In section.Walls(0).Stages(g).RightSurface
                 center.addVertex(New sVertexType(p.X, p.Y, 8))
             Next
             generator.surfacesMid.Add(center)
 
             Dim right As New sPolylineType("right-boundary", "55")
             If section.UseRightWall Then
-                For Each p In section.Walls(1).Stages(g).b
+                For Each p In section.Walls(1).Stages(g).RightSurface
                     right.addVertex(New sVertexType(p.X, p.Y, 8))
                 Next
                 generator.surfacesRight.Add(right)

@@ -1070,7 +1070,7 @@ Public Class FEM_Plotter
         For j = 0 To TriangleList.Count - 1
             DrawTriangle(TriangleList(j), pen, g, d, X0, Y0, myAnalysis, MESH_VISIBLE)
         Next
-        If a.Stages(i).c.Mode = 7 Then
+        If a.Stages(i).WaterData.Mode = 7 Then
             For j = 0 To TriangleList.Count - 1
                 DrawWatertable(TriangleList(j), pen, g, d, X0, Y0, myAnalysis, True)
             Next

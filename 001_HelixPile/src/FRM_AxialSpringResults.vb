@@ -204,7 +204,7 @@ Partial Public Class FRM_AxialSpringResults
                 StageChart.GraphControl.GraphPane.YAxis.Scale.MaxAuto = True
                 StageChart.GraphControl.GraphPane.XAxis.Scale.MaxAuto = False
                 StageChart.GraphControl.GraphPane.XAxis.Scale.Min = 0
-                StageChart.GraphControl.GraphPane.XAxis.Scale.Max = a(MyDesign).Stages(MyStage).d.Settlement_Ymax
+                StageChart.GraphControl.GraphPane.XAxis.Scale.Max = a(MyDesign).Stages(MyStage).GeneralInfo.Settlement_Ymax
 
             Else
 
@@ -219,7 +219,7 @@ Partial Public Class FRM_AxialSpringResults
                 StageChart.GraphControl.GraphPane.XAxis.Scale.MaxAuto = True
                 StageChart.GraphControl.GraphPane.YAxis.Scale.MaxAuto = False
                 StageChart.GraphControl.GraphPane.YAxis.Scale.Min = 0
-                StageChart.GraphControl.GraphPane.YAxis.Scale.Max = a(MyDesign).Stages(MyStage).d.Settlement_Ymax
+                StageChart.GraphControl.GraphPane.YAxis.Scale.Max = a(MyDesign).Stages(MyStage).GeneralInfo.Settlement_Ymax
                 StageChart.GraphControl.GraphPane.YAxis.Scale.MajorUnit = ZedGraph.DateUnit.Month
                 StageChart.GraphControl.GraphPane.YAxis.Scale.MinorUnit = ZedGraph.DateUnit.Year
 
@@ -554,7 +554,7 @@ Partial Public Class FRM_AxialSpringResults
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.MaxAuto = False
                 PlatesChart.GraphControl.GraphPane.XAxis.Scale.MaxAuto = True
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.Min = 0
-                PlatesChart.GraphControl.GraphPane.YAxis.Scale.Max = a(MyDesign).Stages(MyStage).d.Settlement_Ymax
+                PlatesChart.GraphControl.GraphPane.YAxis.Scale.Max = a(MyDesign).Stages(MyStage).GeneralInfo.Settlement_Ymax
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
 
             Else
@@ -587,7 +587,7 @@ Partial Public Class FRM_AxialSpringResults
                 PlatesChart.GraphControl.GraphPane.XAxis.Scale.MaxAuto = False
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.MaxAuto = True
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.Min = 0
-                PlatesChart.GraphControl.GraphPane.XAxis.Scale.Max = a(MyDesign).Stages(MyStage).d.Settlement_Ymax
+                PlatesChart.GraphControl.GraphPane.XAxis.Scale.Max = a(MyDesign).Stages(MyStage).GeneralInfo.Settlement_Ymax
                 PlatesChart.GraphControl.GraphPane.XAxis.Scale.MajorUnit = ZedGraph.DateUnit.Month
                 PlatesChart.GraphControl.GraphPane.XAxis.Scale.MinorUnit = ZedGraph.DateUnit.Year
                 PlatesChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = False

@@ -4,7 +4,7 @@ Public Class FRM_CPT_AdvancedTipMethods
 
     Sub New(ByRef nD As Integer, ByRef MyN As Integer)
         InitializeComponent()
-        UpdateFRM(CountryLookup.DesignSections(nD).Stages(MyN).d)
+        UpdateFRM(CountryLookup.DesignSections(nD).Stages(MyN).GeneralInfo)
         Me.ShowDialog()
         If getVals Then
             Dim iiIndexStart As Integer = MyN
@@ -14,7 +14,7 @@ Public Class FRM_CPT_AdvancedTipMethods
                 iiIndexEnd = CountryLookup.DesignSections(nD).Stages.Count - 1
             End If
             For iiIndex As Integer = iiIndexStart To iiIndexEnd Step 1
-                GetFRM(CountryLookup.DesignSections(nD).Stages(iiIndex).d)
+                GetFRM(CountryLookup.DesignSections(nD).Stages(iiIndex).GeneralInfo)
             Next
         End If
 

@@ -75,8 +75,8 @@ Partial Public Class FRM_HelicalWizard
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then
             DescriptionTextBox.Text = NumericConstants.GetInt2(15)
         End If
-        ChkLimitTension.Checked = CountryLookup.DesignSections(0).Stages(0).Design.UseMaximumUpliftQultAsPercentageOfSVE
-        RiskTextBox.Text = CountryLookup.DesignSections(0).Stages(0).Design.PercentMaxUpliftSVE
+        ChkLimitTension.Checked = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.UseMaximumUpliftQultAsPercentageOfSVE
+        RiskTextBox.Text = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.PercentMaxUpliftSVE
         _settingsSource.Pile.IsActive = New Boolean(0) {}
         _settingsSource.Pile.IsActive(0) = True
         _settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
@@ -187,8 +187,8 @@ Partial Public Class FRM_HelicalWizard
     Private Sub UpdateInitialParametersWiz()
         '1) Analysis paramters
         PipeNameTextBox.Text = CountryLookup.DesignSections(0).Anchors3(0).Lfix() + CountryLookup.DesignSections(0).Anchors3(0).Lfree()
-        DepthUpDown.Value = CountryLookup.DesignSections(0).Stages(0).Design.MaxDepth
-        WidthUpDown.Value = CountryLookup.DesignSections(0).Stages(0).Design.DeltaDepth
+        DepthUpDown.Value = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.MaxDepth
+        WidthUpDown.Value = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.DeltaDepth
         CodeCombo.SelectedIndex = 0
         ExamineCorrosionCheckBox.Checked = True
         CodeComboBox.SelectedIndex = 1

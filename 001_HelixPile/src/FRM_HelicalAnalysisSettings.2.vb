@@ -28,7 +28,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         If GetValues = True Then
             If nDES >= 0 Then
                 _currentPageIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.DesignSections(), nDES)
-                GetFormValues(CountryLookup.DesignSections(_currentPageIndex), CountryLookup.DesignSections(_currentPageIndex).Stages(iST).d)
+                GetFormValues(CountryLookup.DesignSections(_currentPageIndex), CountryLookup.DesignSections(_currentPageIndex).Stages(iST).GeneralInfo)
                 Call SummaryTableBuilder.ExamineAllLinks(_currentPageIndex, CountryLookup.DesignSections())
             End If
 

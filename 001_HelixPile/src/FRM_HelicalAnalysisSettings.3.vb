@@ -104,7 +104,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         If RockOptionCheck.Checked Then
             For p = 0 To S.GetNumberOfWalls
                 For q = 0 To HI
-                    _analysisSettings.CopyTo(S.Walls(p).Stages(q).Settings, S.ProjectInfo)
+                    _analysisSettings.CopyTo(S.Walls(p).Stages(q).GeneralInfo, S.ProjectInfo)
                 Next
             Next
         End If

@@ -50,13 +50,13 @@ Public Class FRM_LEVEL
             If Me.nBoring = 0 Then
                 If Me.nSoil <= NumericConstants.GetInt(1) Then
                     For myN = applicavariazioneafrom To elementi
-                        For myM = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections(n2).Stages(myN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                            CountryLookup.Project3D.DesignSections(n2).Stages(myN).nqu(myM).Y = tmpEL
+                        For myM = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections(n2).Stages(myN).LeftSurface.GetUpperBound(NumericConstants.GetInt(1))
+                            CountryLookup.Project3D.DesignSections(n2).Stages(myN).LeftSurface(myM).Y = tmpEL
                         Next
                     Next
                 End If
                 If Me.nSoil = NumericConstants.GetInt(3) Then
-                    UNDO_givenY = CountryLookup.Project3D.DesignSections(n2).Stages(NumericConstants.GetInt(1)).nqu(NumericConstants.GetInt(1)).Y
+                    UNDO_givenY = CountryLookup.Project3D.DesignSections(n2).Stages(NumericConstants.GetInt(1)).LeftSurface(NumericConstants.GetInt(1)).Y
                     If tmpEL <> UNDO_givenY Then
                         applicavariazioneafrom = MsgBox("E' possibile applicare la modifica a tutto lo scavo." & vbNewLine & "La modifica si può fare anche su ogni singolo cedimento." & vbNewLine & "Si desidera regolare la quota di scavo di " & CStr(Math.Round(tmpEL - UNDO_givenY, NumericConstants.GetInt(3))) & "?" & vbNewLine & "ATTENZIONE: tutte le eventuali perforazioni fuori sezione non verranno modificate.", NumericConstants.GetInt(0), "Applicare Variazioni?")
                         If applicavariazioneafrom = NumericConstants.GetInt(0) Then
@@ -250,14 +250,14 @@ Public Class FRM_LEVEL
             Dim tmpY As Double
             Select Case Me.nSoil
                 Case 0
-                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
-                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                        tmpY = Math.Max(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
+                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface(NumericConstants.GetInt(1)).Y
+                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface.GetUpperBound(NumericConstants.GetInt(1))
+                        tmpY = Math.Max(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface(nP).Y, tmpY)
                     Next
                 Case -1
-                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
-                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                        tmpY = Math.Min(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
+                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface(NumericConstants.GetInt(1)).Y
+                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface.GetUpperBound(NumericConstants.GetInt(1))
+                        tmpY = Math.Min(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).LeftSurface(nP).Y, tmpY)
                     Next
                 Case 2
                     Me.RadioAll.Checked = NumericConstants.GetInt(0)

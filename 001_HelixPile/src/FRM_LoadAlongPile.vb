@@ -40,7 +40,7 @@ Partial Public Class FRM_LoadAlongPile
                     If CountryLookup.DesignSections(j).U(0).MyLoads Is Nothing Then CountryLookup.DesignSections(j).U(0).MyLoads = New LoadGroup
                     Me.L_edit.CopyTo(CountryLookup.DesignSections(j).U(0).MyLoads)
                     For StageCounter As Integer = 0 To CountryLookup.DesignSections(j).Stages.Count - 1
-                        CountryLookup.DesignSections(j).Stages(StageCounter).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+                        CountryLookup.DesignSections(j).Stages(StageCounter).GeneralInfo.IncludePileWeight = CmbPileWeight.SelectedIndex
                     Next
                     CountryLookup.DesignSections(j).CalculateAllLoads()
                 Next

@@ -43,7 +43,7 @@ Partial Public Class FRM_Main
             'write it
             Try
                 For it = startIndex To bb Step BinaryResources.GetInt(0)
-                    CountryLookup.Project3D.DesignSections(parentSectionIndex).Stages(it).d.UseMobAxialForSTRcheckAxial = UseMobAxialsForSTR
+                    CountryLookup.Project3D.DesignSections(parentSectionIndex).Stages(it).GeneralInfo.UseMobAxialForSTRcheckAxial = UseMobAxialsForSTR
                 Next
             Catch ex As Exception
 

@@ -84,23 +84,23 @@ Partial Public Class FRM_Main
             dsm = UnitConversions.SelectedLoadCase
             dsm = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, dsm)
             stm = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Count = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left.GetUpperBound(0)
+            Count = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).LeftSurface.GetUpperBound(0)
 
             Z = NquTipInput.Value
             Z = a.Text
-            Dim ELevation As Double = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y
+            Dim ELevation As Double = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).LeftSurface(Count).Y
             If Z = ELevation Then
                 Exit Sub
             End If
 
 
-            SurfaceLIsLevel = CheckSurfaceIsLevel(CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left)
+            SurfaceLIsLevel = CheckSurfaceIsLevel(CountryLookup.Project3D.DesignSections(dsm).Stages(stm).LeftSurface)
 
 
             If SurfaceLIsLevel = True Then
                 CountryLookup.Project3D.DesignSections(dsm).SetLevelSurface(Z, 0, stm, stm)
             Else
-                CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y = Z
+                CountryLookup.Project3D.DesignSections(dsm).Stages(stm).LeftSurface(Count).Y = Z
             End If
 
             Try
@@ -124,9 +124,9 @@ Partial Public Class FRM_Main
         End Try
         Try
             If CountryLookup.Project3D.DesignSections(dsm).UseRightWall = False Then
-                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
+                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).WaterData.Z
             Else
-                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
+                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).WaterData.Z
             End If
 
         Catch ex As Exception
@@ -179,14 +179,14 @@ Partial Public Class FRM_Main
             my_stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
 
-            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
-            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Y_Input_mode = CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z
+            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).WaterData.Z = WallLevelInput.Value
+            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).WaterData.Y_Input_mode = CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).WaterData.Z
 
             Dim DSused As Integer = UnitConversions.SelectedLoadCase
             DSused = CheckLinkedDS_Limitations(CountryLookup.Project3D.DesignSections, MYDS, my_stage, 0, AlterLinked, My.Resources.aye_Lateral_Earth_Pressure_map_will_be_Linked_between_these_two_sections__Should_we_alter_the_Water_Level_on_dependent_Section_too_, True, False)
             If AlterLinked = True Then
-                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
-                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Y_Input_mode = CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z
+                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).WaterData.Z = WallLevelInput.Value
+                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).WaterData.Y_Input_mode = CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).WaterData.Z
 
             End If
             SummaryTableBuilder.Update_GenTreeStageAssumptions(MYDS, my_stage, CountryLookup.Project3D.DesignSections, SectionTree)
@@ -262,7 +262,7 @@ Partial Public Class FRM_Main
 
 
                 For III = I To II Step 1
-                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalBearing = newFs
+                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).GeneralInfo.FS_HelicalBearing = newFs
                 Next
             Catch ex As Exception
             End Try
@@ -346,7 +346,7 @@ Partial Public Class FRM_Main
 
 
                 For III = I To II Step 1
-                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalShaft = newFs
+                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).GeneralInfo.FS_HelicalShaft = newFs
                 Next
             Catch ex As Exception
             End Try
@@ -356,7 +356,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
             Try
 
-                FsShaftTextBox.Text = CountryLookup.Project3D.DesignSections(DSparent).Stages(t).FSCheck.FS_HelicalShaft
+                FsShaftTextBox.Text = CountryLookup.Project3D.DesignSections(DSparent).Stages(t).GeneralInfo.FS_HelicalShaft
             Catch exx As Exception
 
                 FsShaftTextBox.Text = 1

@@ -10,7 +10,7 @@ Partial Public Class FRM_Main
             n = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages.Count - 1
         End If
         For si = StartStageIndex To n
-            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).PileData.UseShaftDisturbanceFactor = ShaftDisturbBox.Checked
+            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).GeneralInfo.UseShaftDisturbanceFactor = ShaftDisturbBox.Checked
         Next
         SummaryTableBuilder.ExamineAllLinks(ParentDSIndex, CountryLookup.Project3D.DesignSections)
         refreshViews()
@@ -35,7 +35,7 @@ Partial Public Class FRM_Main
             n = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages.Count - 1
         End If
         For si = StartStageIndex To n
-            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).PileData.IncludeShaftFriction = IncludeShaftFrictionBox.Checked
+            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).GeneralInfo.IncludeShaftFriction = IncludeShaftFrictionBox.Checked
         Next
         SummaryTableBuilder.ExamineAllLinks(ParentDSIndex, CountryLookup.Project3D.DesignSections)
         refreshViews()
@@ -50,7 +50,7 @@ Partial Public Class FRM_Main
             n = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages.Count - 1
         End If
         For si = StartStageIndex To n
-            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).PileData.IgnoreStemResistance = DepthOptionCheck.Checked
+            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).GeneralInfo.IgnoreStemResistance = DepthOptionCheck.Checked
         Next
         SummaryTableBuilder.ExamineAllLinks(ParentDSIndex, CountryLookup.Project3D.DesignSections)
         refreshViews()
@@ -72,7 +72,7 @@ Partial Public Class FRM_Main
 
             DFRC = Math.Max(DFRC, 8)
             DFRC = Math.Min(DFRC, 88)
-            If DFRC = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.DFRC Then
+            If DFRC = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRC Then
                 Exit Sub
             End If
             Dim StartStageIndex As Integer = n
@@ -83,7 +83,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.DFRC = DFRC
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DFRC = DFRC
                 Next
             Catch ex As Exception
 
@@ -91,7 +91,7 @@ Partial Public Class FRM_Main
             DfrcBox.Text = DFRC
         Catch ex As Exception
             Try
-                DfrcBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.DFRC
+                DfrcBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRC
             Catch ex2 As Exception
                 DfrcBox.Text = 321 'would be an error!
             End Try
@@ -118,7 +118,7 @@ Partial Public Class FRM_Main
 
             DFRP = Math.Max(DFRP, 8)
             DFRP = Math.Min(DFRP, 88)
-            If DFRP = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.DFRP Then Exit Sub
+            If DFRP = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRP Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -127,7 +127,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.DFRP = DFRP
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.DFRP = DFRP
                 Next
             Catch ex As Exception
 
@@ -135,7 +135,7 @@ Partial Public Class FRM_Main
             DfrpBox.Text = DFRP
         Catch ex As Exception
             Try
-                DfrpBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.DFRP
+                DfrpBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.DFRP
             Catch ex2 As Exception
                 DfrpBox.Text = 54
             End Try
@@ -158,7 +158,7 @@ Partial Public Class FRM_Main
             n = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages.Count - 1
         End If
         For si = StartStageIndex To n
-            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).PileData.Use_AdditionalMultipliersOnShaft = AdditionalMultCheckBox.Checked
+            CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(si).GeneralInfo.Use_AdditionalMultipliersOnShaft = AdditionalMultCheckBox.Checked
         Next
         AdditionalMultipliersPanel.Visible = AdditionalMultCheckBox.Checked
         SummaryTableBuilder.ExamineAllLinks(ParentDSIndex, CountryLookup.Project3D.DesignSections)
@@ -176,7 +176,7 @@ Partial Public Class FRM_Main
 
             MULT_Shaft_Cohesion = Math.Max(MULT_Shaft_Cohesion, 8)
             MULT_Shaft_Cohesion = Math.Min(MULT_Shaft_Cohesion, 97)
-            If MULT_Shaft_Cohesion = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.MULT_Shaft_Cohesion Then Exit Sub
+            If MULT_Shaft_Cohesion = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MULT_Shaft_Cohesion Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -185,7 +185,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.MULT_Shaft_Cohesion = MULT_Shaft_Cohesion
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.MULT_Shaft_Cohesion = MULT_Shaft_Cohesion
                 Next
             Catch ex As Exception
 
@@ -193,7 +193,7 @@ Partial Public Class FRM_Main
             MultCTextBox.Text = MULT_Shaft_Cohesion
         Catch ex As Exception
             Try
-                MultCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.MULT_Shaft_Cohesion
+                MultCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MULT_Shaft_Cohesion
             Catch ex2 As Exception
                 MultCTextBox.Text = 1
             End Try
@@ -219,7 +219,7 @@ Partial Public Class FRM_Main
 
             MULT_SHAFT_FR = Math.Max(MULT_SHAFT_FR, 8)
             MULT_SHAFT_FR = Math.Min(MULT_SHAFT_FR, 97)
-            If MULT_SHAFT_FR = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.MULT_Shaft_Friction Then Exit Sub
+            If MULT_SHAFT_FR = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MULT_Shaft_Friction Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -228,7 +228,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.MULT_Shaft_Friction = MULT_SHAFT_FR
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.MULT_Shaft_Friction = MULT_SHAFT_FR
                 Next
             Catch ex As Exception
 
@@ -236,7 +236,7 @@ Partial Public Class FRM_Main
             MultFrTextBox.Text = MULT_SHAFT_FR
         Catch ex As Exception
             Try
-                MultFrTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.MULT_Shaft_Friction
+                MultFrTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.MULT_Shaft_Friction
             Catch ex2 As Exception
                 MultFrTextBox.Text = 1
             End Try
@@ -262,7 +262,7 @@ Partial Public Class FRM_Main
 
             Cmult = Math.Max(Cmult, 8)
             Cmult = Math.Min(Cmult, 88)
-            If Cmult = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.oef.Cmult Then Exit Sub
+            If Cmult = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.oef.Cmult Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -271,7 +271,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.oef.Cmult = Cmult
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.oef.Cmult = Cmult
                 Next
             Catch ex As Exception
 
@@ -279,7 +279,7 @@ Partial Public Class FRM_Main
             CdensTextBox.Text = Cmult
         Catch ex As Exception
             Try
-                CdensTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.oef.Cmult
+                CdensTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.oef.Cmult
             Catch ex2 As Exception
                 CdensTextBox.Text = 54
             End Try
@@ -305,7 +305,7 @@ Partial Public Class FRM_Main
 
             ShaftDisturbFactor = Math.Max(ShaftDisturbFactor, 8)
             ShaftDisturbFactor = Math.Min(ShaftDisturbFactor, 9)
-            If ShaftDisturbFactor = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.ShaftDisturbFactor Then Exit Sub
+            If ShaftDisturbFactor = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ShaftDisturbFactor Then Exit Sub
             Dim StartStageIndex As Integer = n
             Dim n2 As Integer = StartStageIndex
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ParentDSIndex)) Then
@@ -314,7 +314,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i = StartStageIndex To n2
-                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).PileData.ShaftDisturbFactor = ShaftDisturbFactor
+                    CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(i).GeneralInfo.ShaftDisturbFactor = ShaftDisturbFactor
                 Next
             Catch ex As Exception
 
@@ -322,7 +322,7 @@ Partial Public Class FRM_Main
             ShaftDisturbCTextBox.Text = ShaftDisturbFactor
         Catch ex As Exception
             Try
-                ShaftDisturbCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).PileData.ShaftDisturbFactor
+                ShaftDisturbCTextBox.Text = CountryLookup.Project3D.DesignSections(ParentDSIndex).Stages(n).GeneralInfo.ShaftDisturbFactor
             Catch ex2 As Exception
                 ShaftDisturbCTextBox.Text = 54
             End Try
@@ -344,7 +344,7 @@ Partial Public Class FRM_Main
             Dim n As Integer
             Dim DSIndex As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             Dim StartStageIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            n = CountryLookup.Project3D.DesignSections(DSIndex).Stages(StartStageIndex).PileData.BearingCapEquation
+            n = CountryLookup.Project3D.DesignSections(DSIndex).Stages(StartStageIndex).GeneralInfo.BearingCapEquation
             index = BearingMethodBox.SelectedIndex
             If n = index Then Exit Sub
 
@@ -354,14 +354,14 @@ Partial Public Class FRM_Main
                 n2 = CountryLookup.Project3D.DesignSections(DSIndex).Stages.Count - 1
             End If
             For i = StartStageIndex To n2
-                CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).PileData.BearingCapEquation = index
+                CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.BearingCapEquation = index
             Next
             If index = 22 Then
                 If MsgBox("Bearing Equation #22 Is best used with Frictional Resistance in Static Calculations.", MsgBoxStyle.YesNo, UnitConversions.AppTitle & " - Bearing Method") = MsgBoxResult.Yes Then
                     For i = StartStageIndex To n2
-                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).PileData.BearingCapacityFormulation = 22
-                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).PileData.Shaft_Friction_Method = 20
-                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).PileData.oef.Adhesion_Mode = 25
+                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.BearingCapacityFormulation = 22
+                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.Shaft_Friction_Method = 20
+                        CountryLookup.Project3D.DesignSections(DSIndex).Stages(i).GeneralInfo.oef.Adhesion_Mode = 25
                     Next
                 End If
             End If

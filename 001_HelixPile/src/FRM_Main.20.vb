@@ -48,7 +48,7 @@ Partial Public Class FRM_Main
             Try
                 Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
                 Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.BearingCapacityFormulation
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.BearingCapacityFormulation
 
                 Dim index2 = Me.BearingFormulaBox.SelectedIndex
 
@@ -60,7 +60,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.BearingCapacityFormulation = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.BearingCapacityFormulation = CInt(index2)
                     Next
                     Dim kl = CStr(Me.BearingFormulaBox.Items(index2))
                     Me.BearingFormulaBox.Text = kl
@@ -79,7 +79,7 @@ Partial Public Class FRM_Main
             Try
                 Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
                 Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.Shaft_Friction_Method
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.Shaft_Friction_Method
 
                 Dim index2 = Me.CylinderMethodBox.SelectedIndex
 
@@ -91,7 +91,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.Shaft_Friction_Method = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.Shaft_Friction_Method = CInt(index2)
                     Next
                     Dim kl = CStr(Me.CylinderMethodBox.Items(index2))
                     Me.CylinderMethodBox.Text = kl
@@ -110,7 +110,7 @@ Partial Public Class FRM_Main
             Try
                 Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
                 Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.DrilledPile_MethodSideRock
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.DrilledPile_MethodSideRock
 
                 Dim index2 = Me.DrilledPileSideRockComboBox.SelectedIndex
 
@@ -124,7 +124,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.DrilledPile_MethodSideRock = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.DrilledPile_MethodSideRock = CInt(index2)
                     Next
                     Dim kl = CStr(Me.DrilledPileSideRockComboBox.Items(index2))
                     Me.DrilledPileSideRockComboBox.Text = kl
@@ -147,7 +147,7 @@ Partial Public Class FRM_Main
 
                 Dim index2 = Me.AdhesionModeBox.SelectedIndex
 
-                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.oef.Adhesion_Mode <> index2 Then
+                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.oef.Adhesion_Mode <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
                     If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
@@ -155,7 +155,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.oef.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.oef.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
                     Next
                     Dim kl = CStr(Me.AdhesionModeBox.Items(index2))
                     Me.AdhesionModeBox.SelectedItem = kl
@@ -182,7 +182,7 @@ Partial Public Class FRM_Main
 
             Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = ExamineCorrosionCheck.Checked
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.ExamineDesignLife Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.ExamineDesignLife Then
                 Return
             End If
 
@@ -196,7 +196,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.ExamineDesignLife = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.ExamineDesignLife = kl
 
                 Next
             Catch ex As Exception
@@ -215,7 +215,7 @@ Partial Public Class FRM_Main
             Try
                 Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
                 Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.PileSTRcode
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.PileSTRcode
 
                 Dim index2 = Me.PileStrMethodBox.SelectedIndex - 1
 
@@ -227,7 +227,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.PileSTRcode = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.PileSTRcode = CInt(index2)
                     Next
                     Dim kl = CStr(Me.PileStrMethodBox.Items(index2 + 1))
                     Me.PileStrMethodBox.Text = kl
@@ -249,7 +249,7 @@ Partial Public Class FRM_Main
                 Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
                 Dim index2 = Me.CorMethodComboBox.SelectedIndex
 
-                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.CorrosionApproach <> index2 Then
+                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).GeneralInfo.CorrosionApproach <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
                     If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
@@ -257,7 +257,7 @@ Partial Public Class FRM_Main
                         st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.CorrosionApproach = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).GeneralInfo.CorrosionApproach = CInt(index2)
                     Next
                     Dim kl = CStr(Me.CorMethodComboBox.Items(index2))
                     Me.CorMethodComboBox.Text = kl
@@ -282,7 +282,7 @@ Partial Public Class FRM_Main
 
             Dim kl As Double = a.Text
             kl = Math.Max(kl, BinaryResources.GetDouble(8))
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.TimeDesign Then
                 Return
             End If
 
@@ -299,7 +299,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.TimeDesign = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.TimeDesign = kl
 
 
                 Next
@@ -310,7 +310,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                DesignTimeTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign
+                DesignTimeTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.TimeDesign
             Catch exEE As Exception
                 DesignTimeTextBox.Text = BinaryResources.GetInt(54)
             End Try
@@ -355,7 +355,7 @@ Partial Public Class FRM_Main
 
             Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = PerformSettlementCheck.Checked
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.PerformSettlementAnalysis Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.PerformSettlementAnalysis Then
                 Return
             End If
 
@@ -369,7 +369,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.PerformSettlementAnalysis = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.PerformSettlementAnalysis = kl
                 Next
             Catch ex As Exception
             End Try
@@ -389,7 +389,7 @@ Partial Public Class FRM_Main
 
             Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = SettleUseOptCheckBox.Checked
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_UseForOptimization Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.Settlement_UseForOptimization Then
                 Return
             End If
 
@@ -400,7 +400,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_UseForOptimization = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.Settlement_UseForOptimization = kl
                 Next
             Catch ex As Exception
             End Try
@@ -420,7 +420,7 @@ Partial Public Class FRM_Main
 
             Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = DefineCapFromPyCheck.Checked
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.DefineCapFromSettlement Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.DefineCapFromSettlement Then
                 Return
             End If
 
@@ -434,7 +434,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.DefineCapFromSettlement = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.DefineCapFromSettlement = kl
                 Next
             Catch ex As Exception
             End Try
@@ -454,7 +454,7 @@ Partial Public Class FRM_Main
 
             Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = SettlementCorrosionCheck.Checked
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_IncludeCorrosion Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.Settlement_IncludeCorrosion Then
                 Return
             End If
 
@@ -468,7 +468,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_IncludeCorrosion = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.Settlement_IncludeCorrosion = kl
                 Next
             Catch ex As Exception
             End Try
@@ -505,7 +505,7 @@ Partial Public Class FRM_Main
             Dim kl As Double = a.Text
             kl = Math.Max(kl, BinaryResources.GetDouble(102))
             kl = Math.Min(kl, BinaryResources.GetDouble(93))
-            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.Settlement_Shaft_RM Then
                 Return
             End If
 
@@ -521,7 +521,7 @@ Partial Public Class FRM_Main
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_Shaft_RM = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).GeneralInfo.Settlement_Shaft_RM = kl
 
                 Next
             Catch ex As Exception
@@ -530,7 +530,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                RmTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM
+                RmTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).GeneralInfo.Settlement_Shaft_RM
             Catch exEE As Exception
                 RmTextBox.Text = BinaryResources.GetInt(15)
             End Try

@@ -13,7 +13,7 @@ Partial Public Class FRM_Main
             myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = OcrKoFromSptCheckBox.Checked
-            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateOCR_FromSPT Then Exit Sub
+            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateOCR_FromSPT Then Exit Sub
             CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateOCR_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
@@ -21,7 +21,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i As Integer = lower To upper
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateOCR_FromSPT = val
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).GeneralInfo.Soil_EstimateOCR_FromSPT = val
                 Next
             Catch ex As Exception
             End Try
@@ -38,7 +38,7 @@ Partial Public Class FRM_Main
             myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = SuFromSptCheckBox.Checked
-            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateSu_FromSPT Then Exit Sub
+            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateSu_FromSPT Then Exit Sub
             CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateSu_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
@@ -46,7 +46,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For i As Integer = lower To upper
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateSu_FromSPT = val
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).GeneralInfo.Soil_EstimateSu_FromSPT = val
                 Next
             Catch ex As Exception
             End Try
@@ -62,9 +62,9 @@ Partial Public Class FRM_Main
         Try
             myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT
+            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.SoilFrictionFromSPT
             Dim newindex As Integer = Max(SptFrictionComboBox.SelectedIndex, 0)
-            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT Then Exit Sub
+            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.SoilFrictionFromSPT Then Exit Sub
             Dim lower As Integer = Stg
             Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
@@ -74,7 +74,7 @@ Partial Public Class FRM_Main
             Try
                 CountryLookup.Project3D.DesignSections(myDS).Options.SoilFrictionFromSPTL = newindex
                 For i As Integer = lower To upper
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.SoilFrictionFromSPT = newindex
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).GeneralInfo.SoilFrictionFromSPT = newindex
                 Next
             Catch ex As Exception
             End Try
@@ -92,16 +92,16 @@ Partial Public Class FRM_Main
         Try
             myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord
+            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateRQD_FromRecord
             Dim newindex As Integer = Max(SoilEstRqdComboBox.SelectedIndex, 0)
-            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord Then Exit Sub
+            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateRQD_FromRecord Then Exit Sub
             Dim lower As Integer = Stg : Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
                 For i As Integer = lower To upper
-                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateRQD_FromRecord = newindex
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).GeneralInfo.Soil_EstimateRQD_FromRecord = newindex
                 Next
             Catch ex As Exception
             End Try

@@ -62,9 +62,9 @@ Partial Public Class FRM_Main
         Try
             ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.PileRiskRating.RiskMethod
+            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.PileRiskRating.RiskMethod
             Dim new_val = Math.Max(RiskMethodComboBox.SelectedIndex, 0)
-            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.PileRiskRating.RiskMethod Then Exit Sub
+            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.PileRiskRating.RiskMethod Then Exit Sub
             Dim i As Integer = stage
             Dim j As Integer = i
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ds)) Then
@@ -73,7 +73,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For s = i To j
-                    CountryLookup.Project3D.DesignSections(ds).Stages(s).d.PileRiskRating.RiskMethod = new_val
+                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.PileRiskRating.RiskMethod = new_val
                 Next
             Catch ex As Exception
             End Try
@@ -104,9 +104,9 @@ Partial Public Class FRM_Main
         Try
             ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.ExposureClassification
+            Dim old_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.ExposureClassification
             Dim new_val As Integer = sender.Tag
-            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).d.ExposureClassification Then Exit Sub
+            If new_val = CountryLookup.Project3D.DesignSections(ds).Stages(stage).GeneralInfo.ExposureClassification Then Exit Sub
             Dim i As Integer = stage
             Dim j As Integer = i
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ds)) Then
@@ -115,7 +115,7 @@ Partial Public Class FRM_Main
             End If
             Try
                 For s = i To j
-                    CountryLookup.Project3D.DesignSections(ds).Stages(s).d.ExposureClassification = new_val
+                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.ExposureClassification = new_val
                 Next
             Catch ex As Exception
             End Try
@@ -239,12 +239,12 @@ Partial Public Class FRM_Main
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim message = "Warning: This will also apply to all stages for this design section.!!!"
-        CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).d.SettlementAnalysisCurves = sender.Tag
+        CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).GeneralInfo.SettlementAnalysisCurves = sender.Tag
         If CountryLookup.Project3D.DesignSections(ds).Stages.Count > 0 Then
             Dim ans = MsgBox(message, vbOKCancel, UnitConversions.AppTitle & "Warning Before Proceeding!!!")
             If ans = vbOK Then
                 For s = 0 To CountryLookup.Project3D.DesignSections(ds).Stages.Count - 1
-                    CountryLookup.Project3D.DesignSections(ds).Stages(s).d.SettlementAnalysisCurves = sender.Tag
+                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.SettlementAnalysisCurves = sender.Tag
                 Next
             End If
         End If
@@ -261,10 +261,10 @@ Partial Public Class FRM_Main
             Dim STAGE As Integer
             DS = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
             STAGE = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Dim old_val = CountryLookup.Project3D.DesignSections(DS).Stages(STAGE).d.LimitShaftResistanceMode
+            Dim old_val = CountryLookup.Project3D.DesignSections(DS).Stages(STAGE).GeneralInfo.LimitShaftResistanceMode
             Dim new_val As Integer = LimitShaftBox.SelectedIndex
             If old_val <> new_val Then
-                CountryLookup.Project3D.DesignSections(DS).Stages(STAGE).d.LimitShaftResistanceMode = new_val
+                CountryLookup.Project3D.DesignSections(DS).Stages(STAGE).GeneralInfo.LimitShaftResistanceMode = new_val
                 Dim msg As String = LimitShaftBox.Items(new_val)
                 LimitShaftBox.Text = msg
 
@@ -273,7 +273,7 @@ Partial Public Class FRM_Main
 
                     If MsgBox(msg, vbOKCancel, UnitConversions.AppTitle & "Warning!") = vbOK Then
                         For s = 1 To CountryLookup.Project3D.DesignSections(DS).Stages.Count - 1
-                            CountryLookup.Project3D.DesignSections(DS).Stages(s).d.LimitShaftResistanceMode = new_val
+                            CountryLookup.Project3D.DesignSections(DS).Stages(s).GeneralInfo.LimitShaftResistanceMode = new_val
                         Next
                     End If
                     SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.Project3D.DesignSections(DS), True)
@@ -289,7 +289,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_TORQUE_METHOD_ADVANCED_PressedChanged(sender As Object, e As EventArgs) Handles TorqueMethodAdvancedToggle.Click, AdvancedMethodToggle.Click, AdvancedMethodAltToggle.Click
         Dim ds As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         For s = 1 To CountryLookup.Project3D.DesignSections(ds).Stages.Count - 1
-            CountryLookup.Project3D.DesignSections(ds).Stages(s).d.TorqueMethod = sender.Tag
+            CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.TorqueMethod = sender.Tag
         Next
         SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.Project3D.DesignSections(ds), True)
         refreshViews()
@@ -303,17 +303,17 @@ Partial Public Class FRM_Main
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim message = "Warning: This will also apply to all stages for this design section.!!!"
-        CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).d.DownDragSettings.ANALYSIS_TYPE = sender.Tag
+        CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE = sender.Tag
         If CountryLookup.Project3D.DesignSections(ds).Stages.Count > 0 Then
             Dim ans = MsgBox(message, vbOKCancel, UnitConversions.AppTitle & "Warning Before Proceeding!!!")
             If ans = vbOK Then
                 For s = 0 To CountryLookup.Project3D.DesignSections(ds).Stages.Count - 1
-                    CountryLookup.Project3D.DesignSections(ds).Stages(s).d.DownDragSettings.ANALYSIS_TYPE = sender.Tag
+                    CountryLookup.Project3D.DesignSections(ds).Stages(s).GeneralInfo.DownDragSettings.ANALYSIS_TYPE = sender.Tag
                 Next
             End If
         End If
 
-        UpdateDragMethodButton(CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).d.DownDragSettings.ANALYSIS_TYPE)
+        UpdateDragMethodButton(CountryLookup.Project3D.DesignSections(ds).Stages(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE)
 
         refreshViews()
         Invalidate()

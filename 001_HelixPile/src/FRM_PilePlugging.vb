@@ -11,18 +11,18 @@ Public Class FRM_PilePlugging
         Dim parentDS = GetMyDSparent(CountryLookup.Project3D.DesignSections, DSnumb)
 
 
-        updateFRM(CountryLookup.DesignSections(parentDS).Stages(stage).d)
+        updateFRM(CountryLookup.DesignSections(parentDS).Stages(stage).GeneralInfo)
         Me.ShowDialog()
 
         'GetData
         If Me.GetVals Then
 
-            GetForm(CountryLookup.DesignSections(parentDS).Stages(stage).d)
+            GetForm(CountryLookup.DesignSections(parentDS).Stages(stage).GeneralInfo)
 
             'APPLY to ALL Stages
             If ApplyToAllStagesCheckBox.Checked Then
                 For staNO = 0 To CountryLookup.DesignSections(parentDS).Stages.Count - 1
-                    GetForm(CountryLookup.DesignSections(parentDS).Stages(staNO).d)
+                    GetForm(CountryLookup.DesignSections(parentDS).Stages(staNO).GeneralInfo)
                 Next
                 ResetCalculatedDesignSection(CountryLookup.DesignSections(parentDS), False)
                 MOD_DesignSection.ExamineAllLinks(parentDS, CountryLookup.DesignSections)
@@ -31,7 +31,7 @@ Public Class FRM_PilePlugging
             If ApplyToAllSectionsCheckBox.Checked Then
                 For ip = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                     For staNO = 0 To CountryLookup.DesignSections(ip).Stages.Count - 1
-                        GetForm(CountryLookup.DesignSections(ip).Stages(staNO).d)
+                        GetForm(CountryLookup.DesignSections(ip).Stages(staNO).GeneralInfo)
                     Next
                     ResetCalculatedDesignSection(CountryLookup.DesignSections(ip), False)
                 Next

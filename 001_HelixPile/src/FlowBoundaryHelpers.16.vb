@@ -189,7 +189,7 @@ Partial Module FlowBoundaryHelpers
         Y_Surface_Right = SO.PrimaryValue
         Dim WallXL, WallXR, WallWidth As Double
         WallXL = MyWall.X
-        WallXR = ProjInfo.Walls(iSurcharge).Stages(Layer).b(0).X
+        WallXR = ProjInfo.Walls(iSurcharge).Stages(Layer).RightSurface(0).X
         If SO.UseWaterLine = True Then
             Y_Surface_Left = SO.CustomSurface.Y_Surface(MyWall.X)
             Y_Surface_Right = SO.CustomSurface.Y_Surface(WallXR)
@@ -293,7 +293,7 @@ Partial Module FlowBoundaryHelpers
             End If
 
         Next
-        Ys_GW1 = ProjInfo.Walls(0).Stages(Layer).nqu(ProjInfo.Walls(0).Stages(Layer).nqu.GetUpperBound(0)).Y
+        Ys_GW1 = ProjInfo.Walls(0).Stages(Layer).LeftSurface(ProjInfo.Walls(0).Stages(Layer).LeftSurface.GetUpperBound(0)).Y
 
         ' Above the last nqu point the grid is not used. Nodes there get hydrostatic pressure from
         ' the left surface, clipped at 0, and this overwrites the values set from the grid.
@@ -335,10 +335,10 @@ Partial Module FlowBoundaryHelpers
         Next
 
         ' Same for the right face, bounded by the Y of b(0) of wall 0.
-        If Y_Surface_Right > ProjInfo.Walls(0).Stages(Layer).b(0).Y Then
+        If Y_Surface_Right > ProjInfo.Walls(0).Stages(Layer).RightSurface(0).Y Then
             Y_GW1 = Y_Surface_Right
             For I = 0 To NNC.NodeCount()
-                If NNC.RES.EL(I) < ProjInfo.Walls(0).Stages(Layer).b(0).Y Then Exit For
+                If NNC.RES.EL(I) < ProjInfo.Walls(0).Stages(Layer).RightSurface(0).Y Then Exit For
                 NNC.WaterPressureP(I, Layer) = Math.Max((Lining.Height * (Y_GW1 - NNC.RES.EL(I)) / r), 0)
             Next
 
@@ -386,9 +386,9 @@ Partial Module FlowBoundaryHelpers
                 dx = Math.Round(CS.Points(iY).X, 2)
                 ' Surface points within a wall's footprint are skipped. X is rounded to 0.01
                 ' before it is matched against columns.
-                If dx >= ProjInfo.Walls(0).MyWall.X And dx <= ProjInfo.Walls(0).Stages(iLayer).b(0).X Then Continue For
+                If dx >= ProjInfo.Walls(0).MyWall.X And dx <= ProjInfo.Walls(0).Stages(iLayer).RightSurface(0).X Then Continue For
                 If ProjInfo.UseRightWall = True Then
-                    If dx >= ProjInfo.Walls(1).MyWall.X And dx <= ProjInfo.Walls(1).Stages(iLayer).b(1).X Then Continue For
+                    If dx >= ProjInfo.Walls(1).MyWall.X And dx <= ProjInfo.Walls(1).Stages(iLayer).RightSurface(1).X Then Continue For
                 End If
                 For i = 0 To nX - 3
                     If Math.Round(GW(i, 0).X, 2) = dx Then Exit For

@@ -97,7 +97,7 @@ Partial Module FlowBoundaryHelpers
                     nsy = nn(j, i).Y
                     nSu = n.CustomSurface.Y_Surface(nsx)
 
-                    If nsx >= oe.Walls(0).Stages(0).b(0).X Then
+                    If nsx >= oe.Walls(0).Stages(0).RightSurface(0).X Then
                         j = j
                     End If
 

@@ -44,12 +44,12 @@ Partial Module PileAnalysisModule3
             End If
 
             Dim IncludeIndServiceRows As Boolean = CBool(BinaryResources.GetInt(1))
-            If Not Sect.Stages(Stage).SoilCode_Use AndAlso Sect.Stages(Stage).d.PileRiskRating.RiskMethod > BinaryResources.GetInt(1) Then
+            If Not Sect.Stages(Stage).SoilCode_Use AndAlso Sect.Stages(Stage).GeneralInfo.PileRiskRating.RiskMethod > BinaryResources.GetInt(1) Then
                 IncludeIndServiceRows = CBool(BinaryResources.GetInt(0))
             End If
 
             Dim IncludeIndStrengthRows As Boolean = False
-            If Sect.Stages(Stage).d.PileRiskRating.RiskMethod > BinaryResources.GetInt(1) Then
+            If Sect.Stages(Stage).GeneralInfo.PileRiskRating.RiskMethod > BinaryResources.GetInt(1) Then
                 IncludeIndStrengthRows = CBool(BinaryResources.GetInt(0))
             End If
             If Sect.Stages(Stage).SoilCodesUseRisk(Sect) Then
@@ -72,12 +72,12 @@ Partial Module PileAnalysisModule3
             If IncludeIndStrengthRows Then Rows += BinaryResources.GetInt(2)
             If IncludeIndStrengthRows Then Rows += BinaryResources.GetInt(21)
 
-            If Sect.Stages(Stage).c.Mode = BinaryResources.GetInt(15) Then
+            If Sect.Stages(Stage).WaterData.Mode = BinaryResources.GetInt(15) Then
                 Rows = Rows + BinaryResources.GetInt(0)
             End If
 
 
-            If Sect.Stages(Stage).d.PileSTRcode >= BinaryResources.GetInt(1) Then
+            If Sect.Stages(Stage).GeneralInfo.PileSTRcode >= BinaryResources.GetInt(1) Then
                 Rows = Rows + BinaryResources.GetInt(0)
             End If
 
@@ -124,11 +124,11 @@ Partial Module PileAnalysisModule3
 
             Rows = Rows + BinaryResources.GetInt(0)
             Rows = Rows + BinaryResources.GetInt(0)
-            If Sect.Stages(BinaryResources.GetInt(1)).d.PerformDepthAnalysis Then
+            If Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.PerformDepthAnalysis Then
                 Rows = Rows + BinaryResources.GetInt(0)
             End If
 
-            If Sect.Stages(Stage).d.PerformSettlementAnalysis Then
+            If Sect.Stages(Stage).GeneralInfo.PerformSettlementAnalysis Then
                 Rows = Rows + BinaryResources.GetInt(0) 'exponent
                 If ShaftDraw.Pile.IsHelical() Then
                     If ShaftDraw.Pile.ShaftIsGrouted Then
@@ -137,27 +137,27 @@ Partial Module PileAnalysisModule3
                         End If
                     End If
                 End If
-                If Sect.Stages(Stage).d.SettlementAnalysisCurves > BinaryResources.GetInt(1) Then
+                If Sect.Stages(Stage).GeneralInfo.SettlementAnalysisCurves > BinaryResources.GetInt(1) Then
                     Rows = Rows + BinaryResources.GetInt(0)
                 End If
 
             End If
-            If Sect.Stages(Stage).d.DownDragSettings.ANALYSIS_TYPE > BinaryResources.GetInt(1) Then
+            If Sect.Stages(Stage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE > BinaryResources.GetInt(1) Then
                 Rows = Rows + BinaryResources.GetInt(0)
             End If
 
-            If Sect.Stages(Stage).d.ConsiderDisturbanceEffects Then
+            If Sect.Stages(Stage).GeneralInfo.ConsiderDisturbanceEffects Then
                 If CodeTables.PileHandler IsNot Nothing Then
                     Rows = Rows + BinaryResources.GetInt(0) 'heading
-                    If Sect.Stages(Stage).d.PerformSettlementAnalysis Then
+                    If Sect.Stages(Stage).GeneralInfo.PerformSettlementAnalysis Then
                         Rows = Rows + BinaryResources.GetInt(0) 'Elastic Assigned Value
                     End If
                 End If
             End If
 
-            If Sect.Stages(Stage).d.ConsiderCustomTipResponse Then
+            If Sect.Stages(Stage).GeneralInfo.ConsiderCustomTipResponse Then
                 Rows = Rows + BinaryResources.GetInt(0) 'heading
-                If Sect.Stages(Stage).d.PerformSettlementAnalysis Then
+                If Sect.Stages(Stage).GeneralInfo.PerformSettlementAnalysis Then
                     Rows = Rows + BinaryResources.GetInt(0) 'Elastic Assigned Value
                 End If
             End If
@@ -219,10 +219,10 @@ Partial Module PileAnalysisModule3
             End If
 
 
-            If Sect.LateralAnalysisToBePerformed() AndAlso (Sect.LateralAnalysisToBePerformed(Stage) Or Sect.Stages(Stage).d.Multipliers.AnalysisType = BinaryResources.GetInt(0)) Then
+            If Sect.LateralAnalysisToBePerformed() AndAlso (Sect.LateralAnalysisToBePerformed(Stage) Or Sect.Stages(Stage).GeneralInfo.Multipliers.AnalysisType = BinaryResources.GetInt(0)) Then
                 IncludeLateralRows = CBool(BinaryResources.GetInt(0))
                 Rows = Rows + BinaryResources.GetInt(15) 'Load Induced Lateral
-                If Sect.Stages(Stage).d.Multipliers.UsePYmultipliers Then
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.UsePYmultipliers Then
                     Rows = Rows + BinaryResources.GetInt(0)
                 End If
                 If If(ShaftDraw.MyLoads.EV_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.V_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
@@ -256,41 +256,41 @@ Partial Module PileAnalysisModule3
                 Table_AsData(BinaryResources.GetInt(0), Row) = EndBearingDescription
             End If
 
-            If Sect.Stages(Stage).c.Mode = BinaryResources.GetInt(15) Then
+            If Sect.Stages(Stage).WaterData.Mode = BinaryResources.GetInt(15) Then
 
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Failure Criteria"
                 Table_AsData(BinaryResources.GetInt(0), Row) = "cEq.15 Pile Friction"
             End If
 
-            If Sect.Stages(Stage).d.PileSTRcode >= BinaryResources.GetInt(1) Then
+            If Sect.Stages(Stage).GeneralInfo.PileSTRcode >= BinaryResources.GetInt(1) Then
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Pile Code Equation"
-                Table_AsData(BinaryResources.GetInt(0), Row) = BuildingCodeTables.Standards(Sect.Stages(Stage).d.PileSTRcode).Name
+                Table_AsData(BinaryResources.GetInt(0), Row) = BuildingCodeTables.Standards(Sect.Stages(Stage).GeneralInfo.PileSTRcode).Name
             End If
 
-            If Sect.Stages(BinaryResources.GetInt(1)).d.PerformDepthAnalysis Then
+            If Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.PerformDepthAnalysis Then
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Analysis Schedule"
-                Table_AsData(BinaryResources.GetInt(0), Row) = "Max Analysis Depth = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).d.MaxDepth, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & ", Analysis Interval = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).d.DeltaDepth, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan
+                Table_AsData(BinaryResources.GetInt(0), Row) = "Max Analysis Depth = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.MaxDepth, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan & ", Analysis Interval = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.DeltaDepth, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().pan
             End If
 
 
-            If Sect.Stages(Stage).d.PerformSettlementAnalysis Then
+            If Sect.Stages(Stage).GeneralInfo.PerformSettlementAnalysis Then
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Passive Deflection Analysis"
 
-                Table_AsData(BinaryResources.GetInt(0), Row) = "R-Shaft = " & CStr(Math.Round(Sect.Stages(Stage).d.Settlement_Shaft_RM, BinaryResources.GetInt(2)))
+                Table_AsData(BinaryResources.GetInt(0), Row) = "R-Shaft = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.Settlement_Shaft_RM, BinaryResources.GetInt(2)))
 
 
-                If Not Sect.Stages(Stage).d.Settlement_Shaft_EXP = BinaryResources.GetDouble(9) Then ' SHAFT EXP
-                    Table_AsData(BinaryResources.GetInt(0), Row) = Table_AsData(BinaryResources.GetInt(0), Row) & ", Exp-Shaft = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).d.Settlement_Shaft_EXP, BinaryResources.GetInt(2)))
+                If Not Sect.Stages(Stage).GeneralInfo.Settlement_Shaft_EXP = BinaryResources.GetDouble(9) Then ' SHAFT EXP
+                    Table_AsData(BinaryResources.GetInt(0), Row) = Table_AsData(BinaryResources.GetInt(0), Row) & ", Exp-Shaft = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.Settlement_Shaft_EXP, BinaryResources.GetInt(2)))
                 End If
-                If Not Sect.Stages(Stage).d.Settlement_Aeffect = BinaryResources.GetDouble(9) Then ' a- effect
-                    Table_AsData(BinaryResources.GetInt(0), Row) = Table_AsData(BinaryResources.GetInt(0), Row) & ", Aeff = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).d.Settlement_Aeffect, BinaryResources.GetInt(0))) & " *D"
+                If Not Sect.Stages(Stage).GeneralInfo.Settlement_Aeffect = BinaryResources.GetDouble(9) Then ' a- effect
+                    Table_AsData(BinaryResources.GetInt(0), Row) = Table_AsData(BinaryResources.GetInt(0), Row) & ", Aeff = " & CStr(Math.Round(Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.Settlement_Aeffect, BinaryResources.GetInt(0))) & " *D"
                 End If
 
-                If Sect.Stages(Stage).d.ConsiderDisturbanceEffects Then
+                If Sect.Stages(Stage).GeneralInfo.ConsiderDisturbanceEffects Then
 
                     If Not CodeTables.PileHandler Is Nothing Then
                         Row = Row + BinaryResources.GetInt(0)
@@ -300,10 +300,10 @@ Partial Module PileAnalysisModule3
 
                 End If
 
-                If Not Sect.Stages(Stage).d.SettlementAnalysisCurves <= BinaryResources.GetInt(1) Then
+                If Not Sect.Stages(Stage).GeneralInfo.SettlementAnalysisCurves <= BinaryResources.GetInt(1) Then
                     Row = Row + BinaryResources.GetInt(0)
                     Table_AsData(BinaryResources.GetInt(1), Row) = "Capacity Curve"
-                    Select Case Sect.Stages(Stage).d.SettlementAnalysisCurves
+                    Select Case Sect.Stages(Stage).GeneralInfo.SettlementAnalysisCurves
                         Case Is = BinaryResources.GetInt(0) 'Chen and Kulhawy
                             Table_AsData(BinaryResources.GetInt(0), Row) = "Based on Chen and Kulhawy Proposed Power Law Method"
                     End Select
@@ -311,20 +311,20 @@ Partial Module PileAnalysisModule3
 
             End If
 
-            If Sect.Stages(Stage).d.ConsiderCustomTipResponse Then
+            If Sect.Stages(Stage).GeneralInfo.ConsiderCustomTipResponse Then
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Tip Response"
-                Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Sect.Stages(Stage).d.mTipBaseResistance, BinaryResources.GetInt(2)))
-                If Sect.Stages(Stage).d.PerformSettlementAnalysis Then
+                Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.mTipBaseResistance, BinaryResources.GetInt(2)))
+                If Sect.Stages(Stage).GeneralInfo.PerformSettlementAnalysis Then
                     Row = Row + BinaryResources.GetInt(0)
                     Table_AsData(BinaryResources.GetInt(1), Row) = "Elastic Tip Response"
-                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Sect.Stages(Stage).d.mTipElasticResponse, BinaryResources.GetInt(2)))
+                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.mTipElasticResponse, BinaryResources.GetInt(2)))
                 End If
             End If
-            If Sect.Stages(Stage).d.DownDragSettings.ANALYSIS_TYPE > BinaryResources.GetInt(1) Then 'TORSION
+            If Sect.Stages(Stage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE > BinaryResources.GetInt(1) Then 'TORSION
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Torsional Schedule"
-                Select Case Sect.Stages(Stage).d.DownDragSettings.ANALYSIS_TYPE
+                Select Case Sect.Stages(Stage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE
                     Case Is = BinaryResources.GetInt(0)
                         Select Case Sect.Stages(Stage).d.DownDragSettings.NeutralZoneDefinition
                             Case Is = 1
@@ -344,7 +344,7 @@ Partial Module PileAnalysisModule3
             If Sect.Stages(Stage).Use_UserTiebackSTRFS Then
                 Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).FS_TiebackSTR, BinaryResources.GetInt(2)))
             Else
-                Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).d.Adhesion.AllSTR, BinaryResources.GetInt(2)))
+                Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.Adhesion.AllSTR, BinaryResources.GetInt(2)))
             End If
 
             If UnitConversions.StageCount = BinaryResources.GetInt(0) Then Table_AsData(BinaryResources.GetInt(1), Row) = " --> Only Apply Structural Factor if Limit State Controls"
@@ -399,7 +399,7 @@ Partial Module PileAnalysisModule3
                 If Sect.Stages(Stage).Use_UserTiebackSTRFS Then
                     Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).FS_TiebackSTR, BinaryResources.GetInt(2)))
                 Else
-                    Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).d.Adhesion.AllSTR, BinaryResources.GetInt(2)))
+                    Table_AsData(BinaryResources.GetInt(1), Row) = Table_AsData(BinaryResources.GetInt(1), Row) & " (User Tieback STR FS = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.Adhesion.AllSTR, BinaryResources.GetInt(2)))
                 End If
                 Table_AsData(BinaryResources.GetInt(0), Row) = TimberDesignModule.TimberDesignCodes(Sect.ConcCodeUlt).Name
                 If Not TimberDesignModule.TimberDesignCodes(Sect.ConcCodeUlt).IsService Then
@@ -677,7 +677,7 @@ Partial Module PileAnalysisModule3
 
             End If
 
-            If Sect.Stages(Stage).d.ConsiderDisturbanceEffects Then
+            If Sect.Stages(Stage).GeneralInfo.ConsiderDisturbanceEffects Then
                 If CodeTables.PileHandler IsNot Nothing Then
                     Row = Row + BinaryResources.GetInt(0)
                     Table_AsData(BinaryResources.GetInt(1), Row) = "Soil Disturbance Effects"    'heading
@@ -1011,22 +1011,22 @@ Partial Module PileAnalysisModule3
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "P-Y Curves"
                 Table_Strix = "No-Based on P-Y Curves"
-                If Sect.Stages(Stage).d.Multipliers.AnalysisType = BinaryResources.GetInt(0) Then Table_Strix = "No-Based on User Defined P-Y Curves"
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.AnalysisType = BinaryResources.GetInt(0) Then Table_Strix = "No-Based on User Defined P-Y Curves"
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix
 
                 Row = Row + BinaryResources.GetInt(0)
                 Table_Strix = "Not Modeled as Fixed for Rotation"
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Rotation at Pile Head"
-                If Sect.Stages(Stage).d.Multipliers.HeadIsFixedForRotation Then Table_Strix = "Modeled as Fixed for Rotation"
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.HeadIsFixedForRotation Then Table_Strix = "Modeled as Fixed for Rotation"
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix
 
                 Row = Row + BinaryResources.GetInt(0)
                 Table_Strix = "Not Included"
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Cyclic Loading"
-                If Sect.Stages(Stage).d.Multipliers.IsCyclicLoading Then Table_Strix = CStr(Sect.Stages(Stage).d.Multipliers.NoCycles) & " cycles"
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.IsCyclicLoading Then Table_Strix = CStr(Sect.Stages(Stage).GeneralInfo.Multipliers.NoCycles) & " cycles"
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix
 
-                If Sect.Stages(Stage).d.Multipliers.UsePYmultipliers Then
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.UsePYmultipliers Then
                     Row = Row + BinaryResources.GetInt(0)
                     Table_AsData(BinaryResources.GetInt(1), Row) = "Multipliers to PY Curves"
                     Table_AsData(BinaryResources.GetInt(0), Row) = "Ability to impose multipliers on existing PY parameters. "
@@ -1035,7 +1035,7 @@ Partial Module PileAnalysisModule3
                 Row = Row + BinaryResources.GetInt(0)
                 Table_Strix = "No"
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Nonlinear Stiffness"
-                If Sect.Stages(Stage).d.Multipliers.NonLinearPile Then Table_Strix = "Yes, Considers Variation in EI bending stiffness"
+                If Sect.Stages(Stage).GeneralInfo.Multipliers.NonLinearPile Then Table_Strix = "Yes, Considers Variation in EI bending stiffness"
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix
 
                 If If(ShaftDraw.MyLoads.EV_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.V_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then

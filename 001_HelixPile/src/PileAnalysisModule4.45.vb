@@ -193,7 +193,7 @@ Partial Module PileAnalysisModule4
                     stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
                     stResults.Options = New PileAnalysisModule3.PileAnalysisSettings(P.ProjectInfo)
                     stResults.MethodCodes.Add(Capi.Piles(i).Element.Pile.PileInstallMethod)
-                    P.Stages(BinaryResources.GetInt(1)).PileSettings.CopyTo(stResults.Options, P.ProjectInfo)
+                    P.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(stResults.Options, P.ProjectInfo)
                 End If
                 stResults.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                 stResults.Options.Multipliers.HeadIsFixedForRotation = Capi.PilesAreFixed
@@ -274,13 +274,13 @@ Partial Module PileAnalysisModule4
                     SetTrapLoadsForPileWavesGroupAnalysis(Capi, P, i, BeamElementloadlist)
                     Select Case P.ModelType
                         Case 0
-                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).PileSettings.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
+                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).GeneralInfo.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
                                     BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D, LoadFactors)
                     End Select
                 End If
             Next i
             If P.ModelType = BinaryResources.GetInt(0) Then
-                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).PileSettings.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
+                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).GeneralInfo.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
             End If
             Call SetPileCombinedDXallStages(Capi.Piles)
 

@@ -84,7 +84,7 @@ Partial Friend Module PileAnalysisModule4
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
-                        section.Stages(BinaryResources.GetInt(1)).d.CopyTo(profile.Options, project.GeneralInfo)
+                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
                     End If
                     ' These overrides apply to whichever profile was chosen, looked up or freshly
                     ' built.
@@ -220,7 +220,7 @@ Partial Friend Module PileAnalysisModule4
                         profile = New PileProfileModule.AnalysisProfile(section.ProjectInfo)
                         profile.Options = New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
                         profile.MethodCodes.Add(footingData.Piles(pileIndex).Element.Pile.PileInstallMethod)
-                        section.Stages(BinaryResources.GetInt(1)).d.CopyTo(profile.Options, project.GeneralInfo)
+                        section.Stages(BinaryResources.GetInt(1)).GeneralInfo.CopyTo(profile.Options, project.GeneralInfo)
                     End If
                     profile.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                     profile.Options.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
@@ -341,7 +341,7 @@ Partial Friend Module PileAnalysisModule4
                 profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
                     Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
-                    section.Stages(stageIndex).d.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
                     stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
@@ -360,7 +360,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
                     Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
-                    section.Stages(stageIndex).d.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
                     stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.Multipliers.g = BinaryResources.GetInt(0) <> 0
@@ -388,7 +388,7 @@ Partial Friend Module PileAnalysisModule4
                     profile.Options.Multipliers.SetDefaultDX(section.ProjectInfo)
                     profile.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
                     Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
-                    section.Stages(stage).d.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
                     stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
@@ -406,7 +406,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim stageSettings As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
-                    section.Stages(stage).d.CopyTo(stageSettings, section.ProjectInfo)
+                    section.Stages(stage).GeneralInfo.CopyTo(stageSettings, section.ProjectInfo)
                     stageSettings.Multipliers.AnalysisType = BinaryResources.GetInt(1)
                     stageSettings.Multipliers.HeadIsFixedForRotation = footingData.PilesAreFixed
                     stageSettings.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0

@@ -62,7 +62,7 @@ Partial Friend Module CylinderDrawings
                             End If
                         End If
 
-                        If Results.SettlementResults IsNot Nothing AndAlso (Results.SettlementResults(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).Parameters.DefineCapFromSettlement And Project3D.Stages(i).Parameters.PerformSettlementAnalysis) Then
+                        If Results.SettlementResults IsNot Nothing AndAlso (Results.SettlementResults(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).GeneralInfo.DefineCapFromSettlement And Project3D.Stages(i).GeneralInfo.PerformSettlementAnalysis) Then
                             settlemntCap = "Pall_s=" & Math.Round(Results.SettlementResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
@@ -203,7 +203,7 @@ Partial Friend Module CylinderDrawings
 
         Function SettlementPY_ReturnYmax(ByRef Ccomb As Integer, ByRef Project3D As SummaryTableBuilder.DesignSection) As Double
 
-            Dim YminPY As Double = Project3D.Stages(Ccomb).Parameters.Settlement_Ymax
+            Dim YminPY As Double = Project3D.Stages(Ccomb).GeneralInfo.Settlement_Ymax
 
             If Results.SettlementResults IsNot Nothing Then
                 For j As Integer = 0 To Results.SettlementResults(Ccomb).Points.GetUpperBound(0)

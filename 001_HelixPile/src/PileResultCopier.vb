@@ -1749,17 +1749,17 @@ Module PileResultCopier
                 row = stage + 2
                 table(0, row) = section.Stages(stage).Name
                 text = TextDecoder.Decode("", 59504)
-                If section.Stages(stage).d.Multipliers.HeadIsFixedForRotation Then
+                If section.Stages(stage).GeneralInfo.Multipliers.HeadIsFixedForRotation Then
                     text = TextDecoder.Decode("", 61981)
                 End If
                 table(1, row) = text
                 text = TextDecoder.Decode("", 59436)
-                If section.Stages(stage).d.Multipliers.IsCyclicLoading Then
-                    text = CStr(section.Stages(stage).d.Multipliers.NoCycles) & TextDecoder.Decode("", 60500)
+                If section.Stages(stage).GeneralInfo.Multipliers.IsCyclicLoading Then
+                    text = CStr(section.Stages(stage).GeneralInfo.Multipliers.NoCycles) & TextDecoder.Decode("", 60500)
                 End If
                 table(2, row) = text
                 text = TextDecoder.Decode("", 57853)
-                If section.Stages(stage).d.Multipliers.NonLinearPile Then
+                If section.Stages(stage).GeneralInfo.Multipliers.NonLinearPile Then
                     text = TextDecoder.Decode("", 59820)
                 End If
                 table(3, row) = text
@@ -1929,7 +1929,7 @@ Module PileResultCopier
                             CriticalX.MomentValue = ReturnMaxLatMoment(stage)
                         End If
                     Else
-                        Select Case section.Stages(stage).d.Multipliers.AnalysisType
+                        Select Case section.Stages(stage).GeneralInfo.Multipliers.AnalysisType
                             Case 0
                                 If Math.Abs(CriticalX.Displacement) < Math.Abs(StressPoints(stage).PYpileRES(0).DX) Then
                                     CriticalX.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DX)
@@ -1999,7 +1999,7 @@ Module PileResultCopier
                             CriticalY.MomentValue = ReturnMaxLatMomentYY(stage)
                         End If
                     Else
-                        Select Case section.Stages(stage).d.Multipliers.AnalysisType
+                        Select Case section.Stages(stage).GeneralInfo.Multipliers.AnalysisType
                             Case 0
                                 If Math.Abs(CriticalY.Displacement) < Math.Abs(StressPoints(stage).PYpileRES(0).DY) Then
                                     CriticalY.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DY)

@@ -80,7 +80,7 @@ Module PileSlabAnalysis
             Next
             PrintLine(1, "puts" & " " & Chr(34) & "setUpAnalysis" & Chr(34))
 
-            Dim analysisSettings As PileAnalysisModule3.DepthMultiplierTable = CountryLookup.DesignSections(0).Stages(0).d.cc
+            Dim analysisSettings As PileAnalysisModule3.DepthMultiplierTable = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.cc
             If settings.UseOriginalPY = True Then
                 plot.allocateEigenResults(settings.ExtraLoadCount)
 

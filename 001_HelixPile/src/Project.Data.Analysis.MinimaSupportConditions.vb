@@ -211,7 +211,7 @@ Friend Module WallPressureModule
 
             Dim i As Integer = iAtGW
             With [Object]
-                Select Case .h
+                Select Case .DriveMethod
                     Case 0, 1
                         'nothing
                     Case Is = 4

@@ -392,15 +392,15 @@ Module RailwayModel
                     If Me.CenterX <= PS.Walls(iWallIndexes(0)).MyWall.X Then
                         NonUsed = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(X1, Y1, slope, pThisSide.X, pThisSide.Y, UGSSR_X, UGSSR_Y, True, xia, xie)
                         If NonUsed = False Then
-                            pThisSide.X = PS.Walls(iWallIndexes(0)).Stages(iStage).b(0).X
-                            pThisSide.Y = PS.Walls(iWallIndexes(0)).Stages(iStage).b(0).Y
+                            pThisSide.X = PS.Walls(iWallIndexes(0)).Stages(iStage).RightSurface(0).X
+                            pThisSide.Y = PS.Walls(iWallIndexes(0)).Stages(iStage).RightSurface(0).Y
                         End If
                     Else
                         Dim DirectedSlope As Double = -slope
                         NonUsed = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(X1, Y1, DirectedSlope, pThisSide.X, pThisSide.Y, UGSSR_X, UGSSR_Y, False, xia, xie)
                         If NonUsed = False Then
-                            pThisSide.X = PS.Walls(iWallIndexes(0)).Stages(iStage).b(0).X
-                            pThisSide.Y = PS.Walls(iWallIndexes(0)).Stages(iStage).b(0).Y
+                            pThisSide.X = PS.Walls(iWallIndexes(0)).Stages(iStage).RightSurface(0).X
+                            pThisSide.Y = PS.Walls(iWallIndexes(0)).Stages(iStage).RightSurface(0).Y
                         End If
                     End If
                 End If

@@ -204,7 +204,7 @@ Partial Module ReportModule
             Try
                 Dim hasSettlement As Boolean = False
                 For intStageIndex = BinaryResources.GetInt(1) To DF.Stages.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    If DF.Stages(intStageIndex).d.PerformSettlementAnalysis Then hasSettlement = (BinaryResources.GetInt(0) And &HFF) <> 0
+                    If DF.Stages(intStageIndex).GeneralInfo.PerformSettlementAnalysis Then hasSettlement = (BinaryResources.GetInt(0) And &HFF) <> 0
                 Next
                 If hasSettlement = False Then Throw New Exception
                 Dim Pline As New Reports.XtraReportBuilder
@@ -231,7 +231,7 @@ Partial Module ReportModule
 
         Private Shared Function InsertPYresponse(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer, ByRef DF As SummaryTableBuilder.DesignSection, intStageIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                If DF.Stages(intStageIndex).d.PerformSettlementAnalysis = False Then Throw New Exception
+                If DF.Stages(intStageIndex).GeneralInfo.PerformSettlementAnalysis = False Then Throw New Exception
                 Dim Pline As New Reports.XtraReportBuilder
                 Pline.addLine(BinaryResources.GetInt(27), TextDecoder.Decode("", 63314) & DF.Stages(intStageIndex).Name, SectionFont)
 

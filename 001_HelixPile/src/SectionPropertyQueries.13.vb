@@ -249,25 +249,25 @@ Partial Module SectionPropertyQueries
     Private Sub ApplyFHWAConstructionEffects(ByRef b As SummaryTableBuilder.DesignSection, ByVal ConstructionEffect As String)
         Dim effect = ConstructionEffect.ToLower
         If effect.Contains("uncased") Then
-            b.Stages(0).d.ConsiderDisturbanceEffects = False
-            b.Stages(0).d.ConsiderCustomTipResponse = True
-            b.Stages(0).d.mTipBaseResistance = 17 * 144
-            b.Stages(0).d.mTipElasticResponse = 0.6
+            b.Stages(0).GeneralInfo.ConsiderDisturbanceEffects = False
+            b.Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
+            b.Stages(0).GeneralInfo.mTipBaseResistance = 17 * 144
+            b.Stages(0).GeneralInfo.mTipElasticResponse = 0.6
             b.Name &= " (Uncased)"
             Return
         End If
         If effect.Contains("cased") Then
-            b.Stages(0).d.ConsiderDisturbanceEffects = True
-            b.Stages(0).d.ConsiderCustomTipResponse = False
-            b.Stages(0).d.mTipBaseResistance = 0.1
-            b.Stages(0).d.mTipElasticResponse = 0.1
+            b.Stages(0).GeneralInfo.ConsiderDisturbanceEffects = True
+            b.Stages(0).GeneralInfo.ConsiderCustomTipResponse = False
+            b.Stages(0).GeneralInfo.mTipBaseResistance = 0.1
+            b.Stages(0).GeneralInfo.mTipElasticResponse = 0.1
             Return
         End If
         If effect.Contains("drilled") And effect.Contains("shaft") Then
-            b.Stages(0).d.BearingCapacityFormulation = 17
-            b.Stages(0).d.ConsiderCustomTipResponse = True
-            b.Stages(0).d.mTipBaseResistance = 25.0 * 144
-            b.Stages(0).d.mTipElasticResponse = 0.1
+            b.Stages(0).GeneralInfo.BearingCapacityFormulation = 17
+            b.Stages(0).GeneralInfo.ConsiderCustomTipResponse = True
+            b.Stages(0).GeneralInfo.mTipBaseResistance = 25.0 * 144
+            b.Stages(0).GeneralInfo.mTipElasticResponse = 0.1
             b.Name &= " (Pressuremeter)"
         End If
     End Sub

@@ -291,7 +291,7 @@ Partial Module SectionPropertyQueries
 
     Private Sub AdjustBoringsAtZeroFromDS0(ByRef DS As CountryLookup.ProjectModel)
         With DS.DesignSections(BinaryResources.GetInt(1))
-            Dim Elevation As Double = .Stages(BinaryResources.GetInt(1)).SurfacePoints(BinaryResources.GetInt(1)).Y
+            Dim Elevation As Double = .Stages(BinaryResources.GetInt(1)).RightSurface(BinaryResources.GetInt(1)).Y
             Dim BoringsMasterList As New List(Of Integer)
             For i As Integer = BinaryResources.GetInt(1) To CType(DS.DesignSections.GetUpperBound(BinaryResources.GetInt(1)), Integer)
                 If BoringsMasterList.Contains(DS.DesignSections(i).BoringIndex) = False Then BoringsMasterList.Add(DS.DesignSections(i).BoringIndex)

@@ -245,7 +245,7 @@ Partial Class SectionRenderer
             WidthArray(BinaryResources.GetInt(0)) = thisSection.Walls(BinaryResources.GetInt(0)).MyWall.WallWidth()
             rightWallMinHeight = theSectionWallProperties2.ExcavationSection.Top
         End If
-        Dim tempStageParams As GraphDrawing2.DataPoint = thisSection.Stages(theStage).b(BinaryResources.GetInt(1))
+        Dim tempStageParams As GraphDrawing2.DataPoint = thisSection.Stages(theStage).RightSurface(BinaryResources.GetInt(1))
         Dim rightTopWallPt As New HelixPile.ObbeNia.sVertexType(tempStageParams.X, tempStageParams.Y, BinaryResources.GetDouble(8))
         Dim xArrowDimension As Double = BinaryResources.GetDouble(43) * txtHt
         Dim visualOffsetElev As Double = BinaryResources.GetDouble(9)
@@ -631,7 +631,7 @@ Partial Class SectionRenderer
         Dim groundPlan As New HelixPile.ObbeNia.sPolylineType(_surfaceLayer, TextDecoder.Decode("", 62839))
         Dim element As GraphDrawing2.DataPoint
         Dim topOfGround As Double
-        For Each element In thisSection.Stages(theStage).nqu
+        For Each element In thisSection.Stages(theStage).LeftSurface
             groundPlan.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
 
@@ -651,12 +651,12 @@ Partial Class SectionRenderer
         Dim groupEntities As HelixPile.ObbeNia.classEntitiesCollection = theCollection.Entities
         Dim tempReturn As New List(Of HelixPile.ObbeNia.sPolylineType)
         Dim rightSurface As New HelixPile.ObbeNia.sPolylineType(Me._surfaceLayer, TextDecoder.Decode("", 63015))
-        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).nqu
+        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).LeftSurface
             rightSurface.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
 
         Dim leftSurface As New HelixPile.ObbeNia.sPolylineType(Me._surfaceLayer, TextDecoder.Decode("", 63015))
-        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).b
+        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).RightSurface
             leftSurface.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
         If theCollection.Settings.b Then tempReturn.Add(rightSurface)
@@ -664,7 +664,7 @@ Partial Class SectionRenderer
 
         If thisSection.UseRightWall And theCollection.Settings.a Then
             Dim leftSurfaceImbedded As New HelixPile.ObbeNia.sPolylineType(Me._surfaceLayer, TextDecoder.Decode("", 63015))
-            For Each element As GraphDrawing2.DataPoint In thisSection.StagesR(theStage).b
+            For Each element As GraphDrawing2.DataPoint In thisSection.StagesR(theStage).RightSurface
                 leftSurfaceImbedded.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
             Next
             tempReturn.Add(leftSurfaceImbedded)
@@ -853,24 +853,24 @@ Partial Class SectionRenderer
     Friend Function renderGround(theCollection As HelixPile.ObbeNia.classEntitiesCollection, theStage As Integer) As HelixPile.ObbeNia.sHatchType
         Dim theGroundHatch As HelixPile.ObbeNia.sHatchType
         theGroundHatch = New HelixPile.ObbeNia.sHatchType(Me._groundHatchLayer, TextDecoder.Decode("", 63728))
-        theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Stages(theStage).nqu(BinaryResources.GetInt(1)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
-        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).nqu
+        theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Stages(theStage).LeftSurface(BinaryResources.GetInt(1)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
+        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).LeftSurface
             theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
         theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Walls(BinaryResources.GetInt(1)).MyWall.X, thisSection.Walls(BinaryResources.GetInt(1)).MyWall.Top - thisSection.Walls(BinaryResources.GetInt(1)).MyWall.L, BinaryResources.GetDouble(8)))
         theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Walls(BinaryResources.GetInt(1)).MyWall.X + thisSection.Walls(BinaryResources.GetInt(1)).MyWall.WallWidth(), thisSection.Walls(BinaryResources.GetInt(1)).MyWall.Top - thisSection.Walls(BinaryResources.GetInt(1)).MyWall.L, BinaryResources.GetDouble(8)))
-        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).b
+        For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).RightSurface
             theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
         If thisSection.UseRightWall Then
             theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Walls(BinaryResources.GetInt(0)).MyWall.X, thisSection.Walls(BinaryResources.GetInt(0)).MyWall.Top - thisSection.Walls(BinaryResources.GetInt(0)).MyWall.L, BinaryResources.GetDouble(8)))
             theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Walls(BinaryResources.GetInt(0)).MyWall.X + thisSection.Walls(BinaryResources.GetInt(0)).MyWall.WallWidth(), thisSection.Walls(BinaryResources.GetInt(0)).MyWall.Top - thisSection.Walls(BinaryResources.GetInt(0)).MyWall.L, BinaryResources.GetDouble(8)))
-            For Each element As GraphDrawing2.DataPoint In thisSection.StagesR(theStage).b
+            For Each element As GraphDrawing2.DataPoint In thisSection.StagesR(theStage).RightSurface
                 theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
             Next
-            theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.StagesR(theStage).b(thisSection.StagesR(theStage).b.Length - BinaryResources.GetInt(0)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
+            theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.StagesR(theStage).RightSurface(thisSection.StagesR(theStage).RightSurface.Length - BinaryResources.GetInt(0)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
         Else
-            theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Stages(theStage).b(thisSection.Stages(theStage).b.Length - BinaryResources.GetInt(0)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
+            theGroundHatch.addVertex(New HelixPile.ObbeNia.sVertexType(thisSection.Stages(theStage).RightSurface(thisSection.Stages(theStage).RightSurface.Length - BinaryResources.GetInt(0)).X, Me._bottomLevel, BinaryResources.GetDouble(8)))
         End If
         theGroundHatch.closed = BinaryResources.GetInt(0)
         theGroundHatch.ShowBorder = BinaryResources.GetInt(1)

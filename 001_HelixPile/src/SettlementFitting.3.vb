@@ -292,7 +292,7 @@ Partial Module SettlementFitting
                 '=============================
 
                 'Asignar resistencia de punta
-                section.Stages(stratum).d.TimberPileFactor = input.Values(stratum)
+                section.Stages(stratum).GeneralInfo.TimberPileFactor = input.Values(stratum)
 
                 'Copiar capas de suelo
                 '=============================
@@ -309,7 +309,7 @@ Partial Module SettlementFitting
                 For stageIndex As Integer = 1 To stageCount
                     'Pilas
                     Dim stageSetting As New PileAnalysisModule3.PileAnalysisSettings(section.ProjectInfo)
-                    section.Stages(stageIndex).d.CopyTo(stageSetting, section.ProjectInfo)
+                    section.Stages(stageIndex).GeneralInfo.CopyTo(stageSetting, section.ProjectInfo)
                     stageSetting.ApplyPileWeightCorrection = True
                     stageSetting.TorqueFactorProfile = 1
                     stageSetting.PerformDepthAnalysis = True

@@ -10,7 +10,7 @@ Partial Friend Module SettlementFitting
         Private Function ApplySPTParameters(ByVal mSoilParams As OptimizationInput,
                                ByVal pSoilLayers As List(Of EarthPressure.SoilLayer2), ByVal mPile As SummaryTableBuilder.DesignSection, ByVal iStage As Integer, ByVal mResults As CodeTables.PileModel, ByVal pSettlementInfoBACKUP As PileAnalysisModule3.PileAnalysisSettings) As List(Of EarthPressure.SoilLayer2)
 
-            mPile.Stages(iStage).d.TimberPileFactor = mSoilParams.Values(iStage)
+            mPile.Stages(iStage).GeneralInfo.TimberPileFactor = mSoilParams.Values(iStage)
 
             'create a new soil params object with the sptResults.
             pSettlementInfoBACKUP.mTipBaseResistance = mSoilParams.mTipBaseResistance
@@ -61,7 +61,7 @@ Partial Friend Module SettlementFitting
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
             Dim StageBACKUP As New PileAnalysisModule3.PileAnalysisSettings
-            pPile.Stages(iStage).d.CopyTo(StageBACKUP, pPile.ProjectInfo)
+            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
             StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.Displacement)
@@ -111,7 +111,7 @@ Partial Friend Module SettlementFitting
 
             Dim analysis As New PileAnalysisModule4.PileAnalyzer
             Dim StageBACKUP As New PileAnalysisModule3.PileAnalysisSettings
-            pPile.Stages(iStage).d.CopyTo(StageBACKUP, pPile.ProjectInfo)
+            pPile.Stages(iStage).GeneralInfo.CopyTo(StageBACKUP, pPile.ProjectInfo)
 
             StageBACKUP.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
             StageBACKUP.Settlement_Ymax = GeometryHelpers.Array_FindMax(sptSPTMM.Displacement)

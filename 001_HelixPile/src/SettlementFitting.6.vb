@@ -259,10 +259,10 @@ Partial Module SettlementFitting
             Dim nStages As Integer = Project.GetNumberOfStages
             Dim OuterStagesList As New List(Of PileAnalysisModule3.PileAnalysisSettings)
 
-            If Project.Stages(0).d.SoilFrictionFromSPT > 0 Then Project.Options.SptCount = Project.Stages(0).d.SoilFrictionFromSPT
-            If Project.Stages(0).d.Soil_EstimateE_FromSPT Then Project.Options.IsActive = True
-            If Project.Stages(0).d.Soil_EstimateSu_FromSPT Then Project.Options.IsActive = True
-            If Project.Stages(0).d.Soil_EstimateOCR_FromSPT Then Project.Options.IsCohesive = True
+            If Project.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then Project.Options.SptCount = Project.Stages(0).GeneralInfo.SoilFrictionFromSPT
+            If Project.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT Then Project.Options.IsActive = True
+            If Project.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT Then Project.Options.IsActive = True
+            If Project.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT Then Project.Options.IsCohesive = True
 
             Dim SettlementImposedYmax As Double = BinaryResources.GetDouble(60)
             If Project.ProjectInfo.UnitSystem > 1 Then SettlementImposedYmax = BinaryResources.GetDouble(286) * Project.ProjectInfo.Scale
@@ -270,7 +270,7 @@ Partial Module SettlementFitting
             ' For each Stage
             For j As Integer = 0 To nStages
                 Dim ohu As New PileAnalysisModule3.PileAnalysisSettings(Project.ProjectInfo)
-                Project.Stages(j).d.CopyTo(ohu, Project.ProjectInfo)
+                Project.Stages(j).GeneralInfo.CopyTo(ohu, Project.ProjectInfo)
                 ohu.ApplyPileWeightCorrection = False
                 ohu.TorqueFactorProfile = 0
                 ohu.PerformDepthAnalysis = False

@@ -325,8 +325,8 @@ Partial Module SettlementFitting
                                             StageIndex As Integer) As List(Of EarthPressure.SoilLayer2)
             Dim newlist As New List(Of EarthPressure.SoilLayer2)
             ' Apply CPT settings to the model structure
-            [structure].Stages(StageIndex).d.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
-            [structure].Stages(StageIndex).d.TimberPileFactor = PopulationMember.Values(StageIndex)
+            [structure].Stages(StageIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
+            [structure].Stages(StageIndex).GeneralInfo.TimberPileFactor = PopulationMember.Values(StageIndex)
 
             ' Copy the soil layers for the settlement calculation
             EarthPressure.SoilLayer2.CopyArray(CptPredictiveModel, newlist, True, True)
@@ -337,8 +337,8 @@ Partial Module SettlementFitting
 
         Private Function EvaluateCPTFitness(ByRef _SupportedStructureSoilParams As CountryLookup.ProjectModel, PopulationMember As CptCandidate, _SupportSystemModel As PileResultCopier.PYCurve, XMLResults As CodeTables.PileModel, ByRef _StructureModel As SummaryTableBuilder.DesignSection, stressBarTable1 As PileAnalysisModule3.PileAnalysisSettings, _PredictiveModel As PileResultCopier.PileAnalysis, BoringIndex As Integer, ByRef resul As PileAnalysisModule4.PileAnalyzer, plist As List(Of EarthPressure.SoilLayer2), ByRef PredictionValue As Double, ByVal Terminate As Boolean) As Double
             Try
-                _StructureModel.Stages(BoringIndex).d.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
-                _StructureModel.Stages(BoringIndex).d.TimberPileFactor = PopulationMember.Values(BoringIndex)
+                _StructureModel.Stages(BoringIndex).GeneralInfo.CPT_fs_PercentToUpper = PopulationMember.CPT_fs_PercentToUpper
+                _StructureModel.Stages(BoringIndex).GeneralInfo.TimberPileFactor = PopulationMember.Values(BoringIndex)
                 Dim idn As New List(Of Double)
                 For i = 0 To _StructureModel.Stages.Count - 1
                     idn.Add(PopulationMember.Values(i))
@@ -352,7 +352,7 @@ Partial Module SettlementFitting
                 Dim __StressBarTable As New List(Of PileAnalysisModule3.PileAnalysisSettings)
                 For _nodeID = 0 To NumberOfNodes
                     Dim _StressBarTable As New PileAnalysisModule3.PileAnalysisSettings(_StructureModel.ProjectInfo)
-                    _StructureModel.Stages(_nodeID).d.CopyTo(_StressBarTable, _StructureModel.ProjectInfo)
+                    _StructureModel.Stages(_nodeID).GeneralInfo.CopyTo(_StressBarTable, _StructureModel.ProjectInfo)
                     _StressBarTable.ApplyPileWeightCorrection = False
                     _StressBarTable.TorqueFactorProfile = 0
                     _StressBarTable.PerformDepthAnalysis = False

@@ -201,11 +201,11 @@ Partial Module SlopeStability2
 
         For i = 1 To GeoS.GetNumberOfStages
             str = str & "Stage " & i & "|" & vbCrLf
-            Dim n As Integer = GeoS.Walls(1).Stages(i).CustomSlopeSurfaces.Count - 1
+            Dim n As Integer = GeoS.Walls(1).Stages(i).SurfaceLineList.Count - 1
             str = str & n & "|" & vbCrLf
             If n < 1 Then Continue For
             For j = 1 To n
-                Dim s As String = GeoS.Walls(1).Stages(i).CustomSlopeSurfaces(j).ToString(F, Version)
+                Dim s As String = GeoS.Walls(1).Stages(i).SurfaceLineList(j).ToString(F, Version)
                 str = str & s
             Next
         Next
@@ -223,7 +223,7 @@ Partial Module SlopeStability2
         Dim x As Integer
         Dim str As String
         Dim n As Integer = g.GetNumberOfStages
-        g.Walls(1).Stages(i).CustomSlopeSurfaces.Clear()
+        g.Walls(1).Stages(i).SurfaceLineList.Clear()
         If ver <= 3.238 Then Exit Sub
         'Comment
         x = A.IndexOf("|", k) : str = A.Substring(k, x - k) : k += str.Length + 3
@@ -233,8 +233,8 @@ Partial Module SlopeStability2
             x = A.IndexOf("|", k) : str = A.Substring(k, x - k) : j = CInt(str) : k += str.Length + 3
             If j >= 1 Then
                 For l = 1 To j
-                    g.Walls(1).Stages(i).CustomSlopeSurfaces.Add(New SurfaceLineModule.SurfaceLine)
-                    g.Walls(1).Stages(i).CustomSlopeSurfaces(l).FromString(A, DecimalSeparator, k, ver)
+                    g.Walls(1).Stages(i).SurfaceLineList.Add(New SurfaceLineModule.SurfaceLine)
+                    g.Walls(1).Stages(i).SurfaceLineList(l).FromString(A, DecimalSeparator, k, ver)
                 Next
             End If
         Next

@@ -114,7 +114,7 @@ Partial Friend Module SlopeStability2
       If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
         'Floor: used for Sweep Analysis
         iCCR_Max = (iZ + 1) * (iPts + 1) * (pPts + 1) * (nSweep_Act + 1) * (nSweep_Pas + 1) - 1
-        ReDim myRESULT.Walls(0).Stages(iD).ct(iCCR_Max)
+        ReDim myRESULT.Walls(0).Stages(iD).SurfaceLines(iCCR_Max)
       End If
 
       ptCount = -1
@@ -166,12 +166,12 @@ Partial Friend Module SlopeStability2
 
                 If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
                   ptCount += 1
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property2(0) = X
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property3(0) = Y
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).MyName = "Xc= " & Math.Round(X, 3) & " Yc=" & Math.Round(Y, 3) & " R=" & Math.Round(R, 3)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount) = New SurfaceLineModule.SurfaceLine
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).ResetPropertyNamesIndexST(0)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property1(0) = BinaryResources.GetDouble(3)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property2(0) = X
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property3(0) = Y
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).MyName = "Xc= " & Math.Round(X, 3) & " Yc=" & Math.Round(Y, 3) & " R=" & Math.Round(R, 3)
                 End If
 
                 Try
@@ -192,7 +192,7 @@ Partial Friend Module SlopeStability2
                     End If
                     tmpX = FactorOfSafety
                     myRESULT.Walls(0).Stages(iD).co = True
-                    If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).ct(ptCount), tmpX)
+                    If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount), tmpX)
 
                     Call CallSoilNailMobilization(iD, myRESULT, p_XY_Dir, lDR_SIDE, myBoring, lSweepLines,
                                                   lSlope, iPt, R, iR, iT, xRef, yRef, doPrintAll,
@@ -239,7 +239,7 @@ Partial Friend Module SlopeStability2
         For ialX = 0 To iZ
           For jalY = 0 To iPts
             If CS(ialX, jalY).IsSelected AndAlso CS(ialX, jalY).Offset < tmpX Then
-              myRESULT.Walls(0).Stages(iD).cs = CS(ialX, jalY)
+              myRESULT.Walls(0).Stages(iD).WallSpacing = CS(ialX, jalY)
               tmpX = CS(ialX, jalY).Offset
             End If
           Next
@@ -377,7 +377,7 @@ Partial Friend Module SlopeStability2
           Next
         Next
         Index = (Index + 1) * (nSweep_Act + 1) * (nSweep_Pas + 1) - 1
-        ReDim myRESULT.Walls(0).Stages(iD).ct(Index)
+        ReDim myRESULT.Walls(0).Stages(iD).SurfaceLines(Index)
       End If
 
       ptCount = -1
@@ -406,12 +406,12 @@ Partial Friend Module SlopeStability2
                 iPt = CS(ialX, jalY)
                 If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
                   ptCount += 1
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property2(0) = X
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property3(0) = Y
-                  myRESULT.Walls(0).Stages(iD).ct(ptCount).MyName = "(B1(x,y)=(" & Math.Round(dir1.X, 3) & "," & Math.Round(dir1.Y, 3) & ")) B2(x,y)=(" & Math.Round(dir2.X, 3) & "," & Math.Round(dir2.Y, 3)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount) = New SurfaceLineModule.SurfaceLine
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).ResetPropertyNamesIndexST(0)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property1(0) = BinaryResources.GetDouble(3)
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property2(0) = X
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).Property3(0) = Y
+                  myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount).MyName = "(B1(x,y)=(" & Math.Round(dir1.X, 3) & "," & Math.Round(dir1.Y, 3) & ")) B2(x,y)=(" & Math.Round(dir2.X, 3) & "," & Math.Round(dir2.Y, 3)
                 End If
 
                 Me.StartPoint = dir1
@@ -427,7 +427,7 @@ Partial Friend Module SlopeStability2
                 If HasResult Then
                   tmpX = FactorOfSafety
                   myRESULT.Walls(0).Stages(iD).co = True
-                  If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).ct(ptCount), tmpX)
+                  If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).SurfaceLines(ptCount), tmpX)
 
                   Call CallSoilNailMobilization(iD, myRESULT, p_XY_Dir, lDR_SIDE, myBoring, lSweepLines,
                                                 lSlope, iPt, R, iR, iT, xRef, yRef, doPrintAll,
@@ -473,7 +473,7 @@ Partial Friend Module SlopeStability2
         For ialX = 0 To iZ
           For jalY = 0 To iPts
             If CS(ialX, jalY).IsSelected AndAlso CS(ialX, jalY).Offset < tmpX Then
-              myRESULT.Walls(0).Stages(iD).cs = CS(ialX, jalY)
+              myRESULT.Walls(0).Stages(iD).WallSpacing = CS(ialX, jalY)
               tmpX = CS(ialX, jalY).Offset
             End If
           Next

@@ -78,8 +78,8 @@ Partial Module SlopeStability2
             Gamma(i, j).IsSelected = BinaryResources.GetInt(1) <> 0
 
             If PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).OptionStoreIntermediateSlopes = True Then
-                NumOfIntermediateSlopes = PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).cu.Count - BinaryResources.GetInt(0)
-                ReDim PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(NumOfIntermediateSlopes + BinaryResources.GetInt(0) - 1)
+                NumOfIntermediateSlopes = PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLineList.Count - BinaryResources.GetInt(0)
+                ReDim PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(NumOfIntermediateSlopes + BinaryResources.GetInt(0) - 1)
             End If
 
             ThrughSlopesNumber = -1
@@ -91,25 +91,25 @@ Partial Module SlopeStability2
                     tmpRect_pt2c_Myview_Z0Class = Gamma(i, j)
 
                     If PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).OptionStoreIntermediateSlopes = True Then
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber) = New SurfaceLineModule.SurfaceLine
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber).ResetPropertyNamesIndexST(BinaryResources.GetInt(1))
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber) = New SurfaceLineModule.SurfaceLine
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber).ResetPropertyNamesIndexST(BinaryResources.GetInt(1))
 
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber).Property1(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(3)
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber).Property2(BinaryResources.GetInt(1)) = ia
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber).Property3(BinaryResources.GetInt(1)) = ib
-                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber).MyName = "CriticalSurface" & ThrughSlopesNumber
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber).Property1(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(3)
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber).Property2(BinaryResources.GetInt(1)) = ia
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber).Property3(BinaryResources.GetInt(1)) = ib
+                        PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber).MyName = "CriticalSurface" & ThrughSlopesNumber
                     End If
 
                     InterconnectionLine = BinaryResources.GetInt(1) <> 0
 
-                    AnalyzeSlopeStabilityCase(CS, PJ, SurfaceLineClass1, IP, PRV, CLC, DTP, tmpRect_pt2c_Myview_Z0Class, prBottom, H, CB, ZV, ZV2, GTRan, dPT1, dPT2, SA_act, SA_pass, PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).cu(ThrughSlopesNumber), OptimimizationCase, QY, QQ, BinaryResources.GetDouble(9), InterconnectionLine, dPTB, Converge, BinaryResources.GetInt(1) <> 0, Shotcrete, PrintOnlineOutputs, Log.Walls, Log)
+                    AnalyzeSlopeStabilityCase(CS, PJ, SurfaceLineClass1, IP, PRV, CLC, DTP, tmpRect_pt2c_Myview_Z0Class, prBottom, H, CB, ZV, ZV2, GTRan, dPT1, dPT2, SA_act, SA_pass, PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLineList(ThrughSlopesNumber), OptimimizationCase, QY, QQ, BinaryResources.GetDouble(9), InterconnectionLine, dPTB, Converge, BinaryResources.GetInt(1) <> 0, Shotcrete, PrintOnlineOutputs, Log.Walls, Log)
 
                     If tmpRect_pt2c_Myview_Z0Class.X < Slices(BinaryResources.GetInt(1)).LeftX Then tmpRect_pt2c_Myview_Z0Class.X = BinaryResources.GetDouble(17) * (Slices(BinaryResources.GetInt(1)).LeftX + Slices(Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX)
                     If HasResult Then
 
                         S_aIs1 = FactorOfSafety
                         PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).co = BinaryResources.GetInt(0) <> 0
-                        If PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).OptionStoreIntermediateSlopes = True Then PassSlicesToTemporarySurface(Me, PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).ct(ThrughSlopesNumber), S_aIs1)
+                        If PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).OptionStoreIntermediateSlopes = True Then PassSlicesToTemporarySurface(Me, PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).SurfaceLines(ThrughSlopesNumber), S_aIs1)
 
                         CallSoilNailMobilization(CS, PJ, SurfaceLineClass1, IP, PRV, CLC, DTP, tmpRect_pt2c_Myview_Z0Class, prBottom, H, CB, ZV, ZV2, GTRan, PT1, PT2, SA_act, SA_pass, SurfaceLineClass2, OptimimizationCase, QY, QQ, InterconnectionLine, dPTB, Converge, Shotcrete, PrintOnlineOutputs, Log)
 
@@ -166,7 +166,7 @@ Partial Module SlopeStability2
                             Gamma(i, j).X = tmpRect_pt2c_Myview_Z0Class.X
                             Gamma(i, j).Y = Math.Min(Gamma(i, j).Y, PJ.ProjectInfo.Top)
                             If Gamma(i, j).Offset < S_aIs Then
-                                PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).cs = Gamma(i, j)
+                                PJ.Walls(BinaryResources.GetInt(1)).Stages(CS).WallSpacing = Gamma(i, j)
                                 S_aIs = Gamma(i, j).Offset
                             End If
                         End If

@@ -469,11 +469,11 @@ Partial Friend Module SlopeStability2
 
             Select Case Me.DR_Side
                 Case -1
-                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
-                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
                 Case BinaryResources.GetInt(0)
-                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = Me.Slices(BinaryResources.GetInt(1)).LeftX + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
-                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.X = Me.Slices(BinaryResources.GetInt(1)).LeftX + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
             End Select
 
 
@@ -601,18 +601,18 @@ Partial Friend Module SlopeStability2
 
                 If a.Walls(BinaryResources.GetInt(1)).Stages(b).co = True Then
 
-                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Offset = d.FactorOfSafety
-                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.IsSelected = (BinaryResources.GetInt(0) <> 0)
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.Offset = d.FactorOfSafety
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.IsSelected = (BinaryResources.GetInt(0) <> 0)
 
-                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = c.CenterX
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.X = c.CenterX
 
-                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = c.CenterY
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.Y = c.CenterY
                     a.Walls(BinaryResources.GetInt(1)).Stages(b).cr = CType(d.MemberwiseClone(), SlopeAnalysis)
 
                     If Not d.Slices Is Nothing Then
                         If d.Slices.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
-                            a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = BinaryResources.GetDouble(17) * (d.Slices(BinaryResources.GetInt(1)).LeftX + d.Slices(d.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX)
-                            a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = BinaryResources.GetDouble(17) * (Math.Max(a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELleft(), a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELright()) + a.ProjectInfo.Top)
+                            a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.X = BinaryResources.GetDouble(17) * (d.Slices(BinaryResources.GetInt(1)).LeftX + d.Slices(d.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX)
+                            a.Walls(BinaryResources.GetInt(1)).Stages(b).WallSpacing.Y = BinaryResources.GetDouble(17) * (Math.Max(a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELleft(), a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELright()) + a.ProjectInfo.Top)
 
                         End If
                     End If

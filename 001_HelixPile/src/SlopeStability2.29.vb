@@ -212,7 +212,7 @@ NextStep2:
                     If section.Walls(wallIndex).Stages(stage).fb Then
 
                         'Determine whether active wall entered correctly
-                        firstPointX = section.Walls(wallIndex).Stages(stage).b(0).X
+                        firstPointX = section.Walls(wallIndex).Stages(stage).RightSurface(0).X
                         ' Both the wall and its first b point must lie within the horizontal span
                         ' of the slip mass. Otherwise the wall does not act on this surface.
                         If section.Walls(wallIndex).MyWall.X < leftX Then Continue For

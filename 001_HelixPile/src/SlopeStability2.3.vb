@@ -182,10 +182,10 @@ Partial Module SlopeStability2
         Dim uU2 As Integer
         If SurfaceType <= 0 Then
 
-            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).b(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = MyProject.Walls(0).Stages(n).b(0).X
-            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).b(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).b(0).X, BinaryResources.GetInt(2))
+            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = MyProject.Walls(0).Stages(n).RightSurface(0).X
+            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
             Else
                 yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
                 uU2 = SearchR_x.GetUpperBound(0)
@@ -273,10 +273,10 @@ exitt:
         Dim uU2 As Integer
         If SurfaceType <= 0 Then
 
-            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).b(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = MyProject.Walls(0).Stages(n).b(0).X
-            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).b(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).b(0).X, BinaryResources.GetInt(2))
+            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = MyProject.Walls(0).Stages(n).RightSurface(0).X
+            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
             Else
                 yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
                 uU2 = SearchR_x.GetUpperBound(0)

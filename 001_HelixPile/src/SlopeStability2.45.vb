@@ -553,7 +553,7 @@ CheckPointIntersections:        'Modified around 20.7.2018
             For i = BinaryResources.GetInt(1) To Section.GetNumberOfWalls()
                 If Not Section.Walls(i).MyWall.UseRT_Wall Then
                     If Section.Walls(i).Stages(StageID).fb Then
-                        If TestPoint.X > Section.Walls(i).Stages(StageID).GetSurfaceELleftX() And TestPoint.X < Section.Walls(i).Stages(StageID).b(BinaryResources.GetInt(1)).X Then
+                        If TestPoint.X > Section.Walls(i).Stages(StageID).GetSurfaceELleftX() And TestPoint.X < Section.Walls(i).Stages(StageID).RightSurface(BinaryResources.GetInt(1)).X Then
                             If TestPoint.Y > Section.Walls(i).Stages(StageID).WallBottomActive Then
                                 Return BinaryResources.GetInt(0) <> 0
                             End If

@@ -456,7 +456,7 @@ Partial Module SlopeStability2
                 ' Walls that are not active at stage iNDG are skipped altogether.
                 If acad.Walls(i).Stages(iNDG).fb Then  ' Wall is active
                     Dim WallX As Double = acad.Walls(i).MyWall.X
-                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).b(0).X  ' Active wall bottom coordinate
+                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).RightSurface(0).X  ' Active wall bottom coordinate
                     Dim WallBottomElev As Double = acad.Walls(i).Stages(iNDG).WallBottomActive
 
                     ' Calculate affected region for this wall
@@ -584,7 +584,7 @@ Partial Module SlopeStability2
             For i As Integer = 0 To acad.GetNumberOfWalls()
                 If acad.Walls(i).Stages(iNDG).fb Then
                     Dim WallX As Double = acad.Walls(i).MyWall.X
-                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).b(0).X
+                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).RightSurface(0).X
                     Dim WallBottomElev As Double = acad.Walls(i).Stages(iNDG).WallBottomActive
 
                     Dim LeftBound As Double = System.Math.Min(WallX, WallBottomX)

@@ -60,7 +60,7 @@ RecheckWall:
         Tpp = XUniverse.GetUpperBound(0)
         Xmax = XUniverse(Tpp)
         Call InsertSurface_PointsPT(XUniverse, YUniverse, ZUniverse, MyMesh, XtSoilProfile, YtSoilProfile, Angle, ln, XSection, analysis_2D, Truss, AddpointsForCustomSoilLayers, wc_X, wc_Y,
-                                    XSection.Walls(0).Stages(StageNo).SurfacePoints, False, False) 'We are looking at the surface in the left
+                                    XSection.Walls(0).Stages(StageNo).RightSurface, False, False) 'We are looking at the surface in the left
         'To insert point on the bottom
         Call InsertSurface_PointsPT(XUniverse, YUniverse, ZUniverse, MyMesh, XtSoilProfile, YtSoilProfile, Angle, ln, XSection, analysis_2D, Truss, AddpointsForCustomSoilLayers, wc_X, wc_Y,
                                     XSection.Walls(0).Stages(StageNo).BottomPoints, False, False) 'We are looking at bottom in the left
@@ -94,8 +94,8 @@ RecheckWall:
             If InsertPointsForBoring(XUniverse, YUniverse, ZUniverse, borings, xsect.ProjectInfo) Then ReturnValue = True
         End If
 
-        If xsect.Walls(0).Stages(PhaseNo).Water.UseWaterLine Then
-            If InsertPointsForSurfaceLineWater(XUniverse, YUniverse, ZUniverse, xsect.Walls(0).Stages(PhaseNo).Water.WaterLine) Then ReturnValue = True
+        If xsect.Walls(0).Stages(PhaseNo).WaterData.UseWaterLine Then
+            If InsertPointsForSurfaceLineWater(XUniverse, YUniverse, ZUniverse, xsect.Walls(0).Stages(PhaseNo).WaterData.WaterLine) Then ReturnValue = True
         End If
         For i = 0 To xsect.GetNumberOfWalls
             If xsect.Walls(i).Stages(PhaseNo).IsActive Then

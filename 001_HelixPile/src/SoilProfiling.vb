@@ -156,8 +156,8 @@ Module SoilProfiling
                         If eq_DesignSection(thisS).CPTindex = k Then
                             eq_DesignSection(thisS).BoringIndex = BoringStart + 1 + k
                             eq_DesignSection(thisS).CPTindex = k
-                            eq_DesignSection(thisS).Stages(0).c.Z = SoilLog(k).CoordinateZ - SoilLog(k).WaterDepth
-                            eq_DesignSection(thisS).Stages(0).c.PrimaryValue = eq_DesignSection(thisS).Stages(0).c.Z
+                            eq_DesignSection(thisS).Stages(0).WaterData.Z = SoilLog(k).CoordinateZ - SoilLog(k).WaterDepth
+                            eq_DesignSection(thisS).Stages(0).WaterData.PrimaryValue = eq_DesignSection(thisS).Stages(0).WaterData.Z
                             SectionFound = True
                             Exit For
                         End If
@@ -167,8 +167,8 @@ Module SoilProfiling
                         With eq_DesignSection(eq_DesignSection.GetUpperBound(0))
                             .BoringIndex = BoringStart + 1 + k
                             .CPTindex = k
-                            .Stages(0).c.Z = SoilLog(k).CoordinateZ - SoilLog(k).WaterDepth
-                            .Stages(0).c.PrimaryValue = .Stages(0).c.Z
+                            .Stages(0).WaterData.Z = SoilLog(k).CoordinateZ - SoilLog(k).WaterDepth
+                            .Stages(0).WaterData.PrimaryValue = .Stages(0).WaterData.Z
                             .SetLevelSurface(SoilLog(k).CoordinateZ, -1, 0, .GetNumberOfStages)
                             .Name = SoilLog(k).Name
                         End With

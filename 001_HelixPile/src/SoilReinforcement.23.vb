@@ -170,8 +170,8 @@ Partial Module SoilReinforcement
 
                         If DeepExcavation.Walls(0).Stages(k).SoilCode_Use = False And DeepExcavation.Walls(0).Stages(k).UseMultipleCodes = False Then
 
-                            IS1 = DeepExcavation.Walls(0).Stages(k).HelicalSettings.FS_HelicalShaft
-                            PsoilSTR = DeepExcavation.Walls(0).Stages(k).HelicalSettings.FS_HelicalBearing
+                            IS1 = DeepExcavation.Walls(0).Stages(k).GeneralInfo.FS_HelicalShaft
+                            PsoilSTR = DeepExcavation.Walls(0).Stages(k).GeneralInfo.FS_HelicalBearing
 
                             Combo_TAG_INFO_Main &= Combo_TAG_Main & "Sliding FS = " & Math.Round(IS1, 3) & "  |  Bearing FS = " & Math.Round(PsoilSTR, 3) & vbCrLf
 

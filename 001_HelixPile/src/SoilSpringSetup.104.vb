@@ -31,10 +31,10 @@ Partial Module SoilSpringSetup
 
 
             For pointindex = BinaryResources.GetInt(1) To uppercsneg Step BinaryResources.GetInt(0)
-                uppercs = Crossec.Stages(pointindex).nqu.GetUpperBound(BinaryResources.GetInt(1))
+                uppercs = Crossec.Stages(pointindex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
                 ' The stage level is the Y of the point at the upper bound of that stage's nqu
                 ' array.
-                maxy = Crossec.Stages(pointindex).nqu(uppercs).Y
+                maxy = Crossec.Stages(pointindex).LeftSurface(uppercs).Y
 
 
                 For indexj = BinaryResources.GetInt(0) To ipoints2 Step BinaryResources.GetInt(0)

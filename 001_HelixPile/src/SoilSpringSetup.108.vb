@@ -399,7 +399,7 @@ Partial Module SoilSpringSetup
                                     MSEbuilder.Add_SimpleText(TextDecoder.Decode("", 60863))
 
                                     SideFlag = BinaryResources.GetInt(0)
-                                    If bd.h = BinaryResources.GetInt(0) Then
+                                    If bd.DriveMethod = BinaryResources.GetInt(0) Then
                                         SideFlag = BinaryResources.GetInt(1)
                                     End If
 

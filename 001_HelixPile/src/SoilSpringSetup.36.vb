@@ -34,7 +34,7 @@ Partial Module SoilSpringSetup
                     sbP.Add_TwoParameterFraction(TextDecoder.Decode("", 61026), TextDecoder.Decode("", 60151), TextDecoder.Decode("", 60971), "", TextDecoder.Decode("", 61026), TextDecoder.Decode("", 60208), CStr(Math.Round(Kp_A, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58061))
                 End If
             End If
-            If spE.ao = BinaryResources.GetInt(0) Then
+            If spE.PassiveMethod = BinaryResources.GetInt(0) Then
                 Kp_A = EarthPressure.Kp_CaquotKerisel(spG.VoidRatio(s), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
             End If
             spG.Flow(s) = Kp_A * kc + BinaryResources.GetDouble(11) * spG.Cohesion(s) * ((Kp_A * (BinaryResources.GetDouble(9) + pp)) ^ BinaryResources.GetDouble(17))

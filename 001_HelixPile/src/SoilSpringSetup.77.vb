@@ -217,7 +217,7 @@ Partial Module SoilSpringSetup
     Public Function ReturnIgnorePointForFHWAwater(ByRef Wall As StageListHelpers.StageSettings, ByRef Model As WallAnalysis.WallSolver, ByRef iStage As Integer) As Integer
         Dim iPoint As Integer
 
-        If Wall.h <> BinaryResources.GetInt(17) Then
+        If Wall.DriveMethod <> BinaryResources.GetInt(17) Then
             iPoint = -1
         ElseIf Not Wall.ShearCheckFlag Then
             iPoint = -1

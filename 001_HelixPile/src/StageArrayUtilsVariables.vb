@@ -227,8 +227,8 @@ Partial Module StageArrayUtils
         stage.EQ_Method = BinaryResources.GetInt(16)
         stage.EQ_WallIsRigid = False
         ' h is replaced only when it equals that one stored value. Other values are kept.
-        If stage.h = BinaryResources.GetInt(18) Then
-            stage.h = BinaryResources.GetInt(17)
+        If stage.DriveMethod = BinaryResources.GetInt(18) Then
+            stage.DriveMethod = BinaryResources.GetInt(17)
         End If
         stage.WedgeSettingsData.a = 0
         stage.Calculate_AxialGEO = False

@@ -11,31 +11,31 @@ Partial Module SummaryTableBuilder
             ExamineDSnlSameSurfaceZeroStage = ""
             Dim msg As String = ""
             If UseSprings Then
-                Dim k As Integer = Walls(0).Stages(0).nqu.GetUpperBound(0)
-                If Walls(0).Stages(0).nqu(k).Y <> Walls(0).Stages(0).b(0).Y Then
+                Dim k As Integer = Walls(0).Stages(0).LeftSurface.GetUpperBound(0)
+                If Walls(0).Stages(0).LeftSurface(k).Y <> Walls(0).Stages(0).RightSurface(0).Y Then
                     ExamineDSnlSameSurfaceZeroStage &= "" & vbCrLf
-                    msg = "Stages 0 do not have the same surface:" & Math.Round(Walls(0).Stages(0).nqu(k).Y, 3) & "<>" & Math.Round(Walls(0).Stages(0).b(0).Y, 3)
+                    msg = "Stages 0 do not have the same surface:" & Math.Round(Walls(0).Stages(0).LeftSurface(k).Y, 3) & "<>" & Math.Round(Walls(0).Stages(0).RightSurface(0).Y, 3)
                     Select Case MsgBox(ExamineDSnlSameSurfaceZeroStage & msg, MsgBoxStyle.YesNoCancel, "DSnl Stages 0 are checked")
                         Case MsgBoxResult.Yes
-                            Walls(0).Stages(0).b(0).Y = Walls(0).Stages(0).nqu(k).Y
-                            ExamineDSnlSameSurfaceZeroStage &= "Upper link coordinate Y accepted : " & Math.Round(Walls(0).Stages(0).nqu(k).Y, 3) & " m" & vbCrLf
+                            Walls(0).Stages(0).RightSurface(0).Y = Walls(0).Stages(0).LeftSurface(k).Y
+                            ExamineDSnlSameSurfaceZeroStage &= "Upper link coordinate Y accepted : " & Math.Round(Walls(0).Stages(0).LeftSurface(k).Y, 3) & " m" & vbCrLf
                         Case MsgBoxResult.No
-                            Walls(0).Stages(0).nqu(k).Y = Walls(0).Stages(0).b(0).Y
-                            ExamineDSnlSameSurfaceZeroStage &= "Down link coordinate Y accepted : " & Math.Round(Walls(0).Stages(0).b(0).Y, 3) & " m" & vbCrLf
+                            Walls(0).Stages(0).LeftSurface(k).Y = Walls(0).Stages(0).RightSurface(0).Y
+                            ExamineDSnlSameSurfaceZeroStage &= "Down link coordinate Y accepted : " & Math.Round(Walls(0).Stages(0).RightSurface(0).Y, 3) & " m" & vbCrLf
                     End Select
                 End If
 
                 If UseRightWall Then
-                    If Walls(1).Stages(0).nqu(k).Y <> Walls(1).Stages(0).b(0).Y Then
+                    If Walls(1).Stages(0).LeftSurface(k).Y <> Walls(1).Stages(0).RightSurface(0).Y Then
                         ExamineDSnlSameSurfaceZeroStage &= "" & vbCrLf
-                        msg = "Stages 0 do not have the same surface:" & Math.Round(Walls(1).Stages(0).nqu(k).Y, 3) & "<>" & Math.Round(Walls(1).Stages(0).b(0).Y, 3)
+                        msg = "Stages 0 do not have the same surface:" & Math.Round(Walls(1).Stages(0).LeftSurface(k).Y, 3) & "<>" & Math.Round(Walls(1).Stages(0).RightSurface(0).Y, 3)
                         Select Case MsgBox(ExamineDSnlSameSurfaceZeroStage & msg, MsgBoxStyle.YesNoCancel, "DSnl Stages 0 are checked")
                             Case MsgBoxResult.Yes
-                                Walls(1).Stages(0).b(0).Y = Walls(1).Stages(0).nqu(k).Y
-                                ExamineDSnlSameSurfaceZeroStage &= "Wall Upper link coordinate Y accepted : " & Math.Round(Walls(1).Stages(0).nqu(k).Y, 3) & " m" & vbCrLf
+                                Walls(1).Stages(0).RightSurface(0).Y = Walls(1).Stages(0).LeftSurface(k).Y
+                                ExamineDSnlSameSurfaceZeroStage &= "Wall Upper link coordinate Y accepted : " & Math.Round(Walls(1).Stages(0).LeftSurface(k).Y, 3) & " m" & vbCrLf
                             Case MsgBoxResult.No
-                                Walls(1).Stages(0).nqu(k).Y = Walls(1).Stages(0).b(0).Y
-                                ExamineDSnlSameSurfaceZeroStage &= "Wall Lower link coordinate Y accepted : " & Math.Round(Walls(1).Stages(0).b(0).Y, 3) & " m" & vbCrLf
+                                Walls(1).Stages(0).LeftSurface(k).Y = Walls(1).Stages(0).RightSurface(0).Y
+                                ExamineDSnlSameSurfaceZeroStage &= "Wall Lower link coordinate Y accepted : " & Math.Round(Walls(1).Stages(0).RightSurface(0).Y, 3) & " m" & vbCrLf
                         End Select
                     End If
                 End If
@@ -133,14 +133,14 @@ Partial Module SummaryTableBuilder
             ExamineSameSurfaceZeroStage = True
             msg = ""
             If UseSprings Then
-                Dim k As Integer = Walls(0).Stages(0).nqu.GetUpperBound(0)
-                If Walls(0).Stages(0).nqu(k).Y <> Walls(0).Stages(0).b(0).Y Then
+                Dim k As Integer = Walls(0).Stages(0).LeftSurface.GetUpperBound(0)
+                If Walls(0).Stages(0).LeftSurface(k).Y <> Walls(0).Stages(0).RightSurface(0).Y Then
                     msg &= "Stages 0 do not have the same surface!" & vbCrLf
                     ExamineSameSurfaceZeroStage = False
                 End If
                 If UseRightWall Then
-                    k = Walls(1).Stages(0).nqu.GetUpperBound(0)
-                    If Walls(1).Stages(0).nqu(k).Y <> Walls(1).Stages(0).b(0).Y Then
+                    k = Walls(1).Stages(0).LeftSurface.GetUpperBound(0)
+                    If Walls(1).Stages(0).LeftSurface(k).Y <> Walls(1).Stages(0).RightSurface(0).Y Then
                         msg &= "Stages 0 do not have the same surface!" & vbCrLf
                         ExamineSameSurfaceZeroStage = False
                     End If

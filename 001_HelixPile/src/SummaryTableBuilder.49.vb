@@ -94,17 +94,17 @@ Partial Friend Module SummaryTableBuilder
                 Dim stn As Integer = st + 3
                 TextTable(0, stn) = Stages(st).Name
                 If Not Stages(st).SoilCode_Use Then
-                    TextTable(1, stn) = Math.Round(Stages(st).d.FS_HelicalBearing, 2)
-                    TextTable(3, stn) = Math.Round(Stages(st).d.FS_HelicalShaft, 2)
+                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.FS_HelicalBearing, 2)
+                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.FS_HelicalShaft, 2)
                 Else
                     TextTable(1, stn) = "ND"
                     TextTable(3, stn) = "ND"
                 End If
 
-                If Stages(st).d.ExamineDesignLife Then
-                    TextTable(2, stn) = Stages(st).d.TimeDesign
+                If Stages(st).GeneralInfo.ExamineDesignLife Then
+                    TextTable(2, stn) = Stages(st).GeneralInfo.TimeDesign
                     Dim crpprch = "ND"
-                    Select Case Stages(st).d.CorrosionApproach
+                    Select Case Stages(st).GeneralInfo.CorrosionApproach
                         Case CorrosionRateApproach.High
                             crpprch = "High (Eq. 2.2)"
                         Case CorrosionRateApproach.Median
@@ -116,22 +116,22 @@ Partial Friend Module SummaryTableBuilder
                     TextTable(19, stn) = "ND"
                 End If
 
-                If Stages(st).d.IncludeTipResistance Then
+                If Stages(st).GeneralInfo.IncludeTipResistance Then
                     TextTable(15, stn) = "True"
                 Else
                     TextTable(15, stn) = "False"
                 End If
 
-                If Stages(st).d.UseLimitingEffectiveStress Then
-                    TextTable(16, stn) = Math.Round(Stages(st).d.LimitSVE, 3) & " " & CountryLookup.GeneralInfo.ForcepUnits
+                If Stages(st).GeneralInfo.UseLimitingEffectiveStress Then
+                    TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.LimitSVE, 3) & " " & CountryLookup.GeneralInfo.ForcepUnits
                 Else
                     TextTable(16, stn) = "ND"
                 End If
 
-                If Stages(st).d.IncludeShaftFriction Then
+                If Stages(st).GeneralInfo.IncludeShaftFriction Then
                     TextTable(17, stn) = "True"
                     If Anchors3(0).Pile.ShaftIsGrouted Then
-                        If Not Stages(st).d.UseSoilBonds Then
+                        If Not Stages(st).GeneralInfo.UseSoilBonds Then
                             TextTable(18, stn) = "soil-to-helix surrogate"
                         Else
                             If Anchors3(0).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Anchors3(0).Pile.Index).Dp Then
@@ -150,7 +150,7 @@ Partial Friend Module SummaryTableBuilder
 
                 Dim CapEqn As String = " "
 
-                Select Case Stages(st).d.BearingCapEquation
+                Select Case Stages(st).GeneralInfo.BearingCapEquation
                     Case AxialBCEquation.Meyerhof_1976
                         CapEqn = "Meyerhof (1976)"
                     Case AxialBCEquation.Terzaghi_1943
@@ -177,7 +177,7 @@ Partial Friend Module SummaryTableBuilder
                         CapEqn = "CDGSB(ED6180-Type)"
                 End Select
 
-                If Stages(st).d.PerformSettlementAnalysis() And Stages(st).d.DefineCapFromSettlement Then
+                If Stages(st).GeneralInfo.PerformSettlementAnalysis() And Stages(st).GeneralInfo.DefineCapFromSettlement Then
                     CapEqn = CapEqn & " Verified by Settlement Analysis"
                 End If
 
@@ -212,24 +212,24 @@ Partial Friend Module SummaryTableBuilder
             For st = 0 To SCount
                 Dim stn As Integer = st + 3
                 TextTable(0, stn) = Stages(st).Name
-                If Stages(st).d.IncludeShaftFriction And Stages(st).d.UseSoilBonds = False Then
-                    TextTable(1, stn) = Math.Round(Stages(st).d.DFRP, 3)
-                    TextTable(3, stn) = Math.Round(Stages(st).d.DFRC, 3)
-                    If Stages(st).d.oef.Adhesion_Mode = 1 Then
-                        TextTable(2, stn) = Math.Round(Stages(st).d.oef.Cmult, 2)
+                If Stages(st).GeneralInfo.IncludeShaftFriction And Stages(st).GeneralInfo.UseSoilBonds = False Then
+                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.DFRP, 3)
+                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.DFRC, 3)
+                    If Stages(st).GeneralInfo.oef.Adhesion_Mode = 1 Then
+                        TextTable(2, stn) = Math.Round(Stages(st).GeneralInfo.oef.Cmult, 2)
                     Else
                         TextTable(2, stn) = "N/A"
                     End If
-                    If Stages(st).d.oef.Adhesion_Mode <> 0 Then
+                    If Stages(st).GeneralInfo.oef.Adhesion_Mode <> 0 Then
                         TextTable(15, stn) = "N/A"
                         TextTable(16, stn) = "N/A"
                         TextTable(17, stn) = "N/A"
                         TextTable(18, stn) = "N/A"
                     Else
-                        TextTable(15, stn) = Math.Round(Stages(st).d.oef.Clim1, 2)
-                        TextTable(16, stn) = Math.Round(Stages(st).d.oef.aC1, 2)
-                        TextTable(17, stn) = Math.Round(Stages(st).d.oef.Clim2, 2)
-                        TextTable(18, stn) = Math.Round(Stages(st).d.oef.aC2, 2)
+                        TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.oef.Clim1, 2)
+                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.oef.aC1, 2)
+                        TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.oef.Clim2, 2)
+                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.oef.aC2, 2)
                     End If
                 Else
                     TextTable(1, stn) = "N/A"
@@ -247,12 +247,12 @@ Partial Friend Module SummaryTableBuilder
 #End Region
 
         Public Sub GenerateSurfaceArray(ByRef st As Integer, ByRef XAry As Double(), ByRef Yary As Double())
-            Dim ub As Integer = Stages(st).nqu.GetUpperBound(0)
+            Dim ub As Integer = Stages(st).LeftSurface.GetUpperBound(0)
             ReDim XAry(ub)
             ReDim Yary(ub)
             For i As Integer = 0 To ub
-                XAry(i) = Stages(st).nqu(i).X
-                Yary(i) = Stages(st).nqu(i).Y
+                XAry(i) = Stages(st).LeftSurface(i).X
+                Yary(i) = Stages(st).LeftSurface(i).Y
             Next
         End Sub
         Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef os As Integer, ByRef og As CylinderDrawings.PileRenderer, ByRef ptnShow As Boolean(), ByRef goj As GraphDrawing2.GraphSettings, ByRef xo As Integer, ByRef yo As Integer, ByRef xhwm As Integer)

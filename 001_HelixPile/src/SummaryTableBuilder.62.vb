@@ -32,10 +32,10 @@ Partial Module SummaryTableBuilder
 
                 For j = 1 To GetNumberOfWalls()
 
-                    If Me.Walls.Item(j).Stages(i).GroundWater.Mode = enuWATER.POINTS Then
+                    If Me.Walls.Item(j).Stages(i).WaterData.Mode = enuWATER.POINTS Then
 
-                        Dim El As Double = Me.Walls.Item(j).Stages(i).GroundWater.Z
-                        Dim El2 As Double = Me.Walls.Item(j).Stages(i).GroundWater.a
+                        Dim El As Double = Me.Walls.Item(j).Stages(i).WaterData.Z
+                        Dim El2 As Double = Me.Walls.Item(j).Stages(i).WaterData.a
 
                         For k = 1 To Me.Walls.Item(j).Settings.Nd
                             If Me.Walls.Item(j).Settings.RES.EL(k) < El Then

@@ -113,14 +113,14 @@ Partial Module SummaryTableBuilder
                 saveasu.Walls(i).MyWall.L = 0.5
                 For j As Integer = 0 To saveasu.GetNumberOfStages
 
-                    ReDim Preserve saveasu.Walls(i).Stages(j).LeftPoints(1)
-                    ReDim Preserve saveasu.Walls(i).Stages(j).RightPoints(1)
+                    ReDim Preserve saveasu.Walls(i).Stages(j).LeftSurface(1)
+                    ReDim Preserve saveasu.Walls(i).Stages(j).RightSurface(1)
 
-                    saveasu.Walls(i).Stages(j).LeftPoints(0).X = ListX(index)
-                    saveasu.Walls(i).Stages(j).LeftPoints(1).X = ListX(index + 1)
+                    saveasu.Walls(i).Stages(j).LeftSurface(0).X = ListX(index)
+                    saveasu.Walls(i).Stages(j).LeftSurface(1).X = ListX(index + 1)
 
-                    saveasu.Walls(i).Stages(j).RightPoints(0).X = ListX(index + 2)
-                    saveasu.Walls(i).Stages(j).RightPoints(1).X = ListX(index + 3)
+                    saveasu.Walls(i).Stages(j).RightSurface(0).X = ListX(index + 2)
+                    saveasu.Walls(i).Stages(j).RightSurface(1).X = ListX(index + 3)
                     saveasu.Walls(i).Stages(j).FirstAnalysisDone = False
                 Next
                 index += 2
@@ -240,7 +240,7 @@ Partial Module SummaryTableBuilder
 
                                         saveasu.Walls(0).MyWall.L = Math.Round(saveasu.Walls(0).MyWall.Top - WallBotEL)
                                         saveasu.Walls(0).MyWall.MyWallIndex = sl.WallSectionIndex
-                                        saveasu.Walls(0).Stages(k).RightPoints(0).X = Math.Round(saveasu.Walls(0).MyWall.X + _3DModel.Walls(sl.WallSectionIndex).GetSectionWidth, 3)
+                                        saveasu.Walls(0).Stages(k).RightSurface(0).X = Math.Round(saveasu.Walls(0).MyWall.X + _3DModel.Walls(sl.WallSectionIndex).GetSectionWidth, 3)
                                     End If
 
 
@@ -346,7 +346,7 @@ Partial Module SummaryTableBuilder
                                                         Dim CCSLLine As New SurfaceLineModule.SurfaceLine
                                                         ReDim CCSLLine.Points(3)
 
-                                                        CCSLLine.Points(0).X = saveasu.Walls(0).Stages(k).LeftPoints(0).X
+                                                        CCSLLine.Points(0).X = saveasu.Walls(0).Stages(k).LeftSurface(0).X
                                                         CCSLLine.Points(0).Y = Zmax
 
                                                         CCSLLine.Points(1).X = GeometryHelpers.Find_xVALinBetweenY(Zmax, LA(0), LA(1))
@@ -375,7 +375,7 @@ Partial Module SummaryTableBuilder
                                                     Dim CCSLLine As New SurfaceLineModule.SurfaceLine
                                                     ReDim CCSLLine.Points(3)
 
-                                                    CCSLLine.Points(0).X = saveasu.Walls(0).Stages(k).LeftPoints(0).X
+                                                    CCSLLine.Points(0).X = saveasu.Walls(0).Stages(k).LeftSurface(0).X
                                                     If Zmax <= LA(1).Y And Zmax >= LA(0).Y Then
                                                         CCSLLine.Points(0).Y = Zmax
 
@@ -414,7 +414,7 @@ Partial Module SummaryTableBuilder
 
                                                 If k = 1 Then
 
-                                                    Dim tempx As Double = saveasu.MyWall(0).X + (saveasu.Walls(0).Stages(0).RightPoints(0).X - saveasu.MyWall(0).X) / 2
+                                                    Dim tempx As Double = saveasu.MyWall(0).X + (saveasu.Walls(0).Stages(0).RightSurface(0).X - saveasu.MyWall(0).X) / 2
 
                                                     CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.L, k, False, sl.STONEC_SPACING, LA(0).X, sl.StoneColumnData)
                                                     CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx + sl.STONEC_SPACING, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.L, k, False, sl.STONEC_SPACING, LA(LA.Count - 1).X, sl.StoneColumnData)

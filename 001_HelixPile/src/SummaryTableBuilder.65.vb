@@ -65,17 +65,17 @@ Partial Module SummaryTableBuilder
                 ProjectInfo.Walls(i).MyWall.Y = CInt(ProjectInfo.Walls(i).MyWall.L = BinaryResources.GetDouble(17))
                 For ii = 0 To ProjectInfo.GetNumberOfStages
 
-                    ReDim Preserve ProjectInfo.Walls(i).Stages(ii).nqu(1)
-                    ReDim Preserve ProjectInfo.Walls(i).Stages(ii).b(1)
+                    ReDim Preserve ProjectInfo.Walls(i).Stages(ii).LeftSurface(1)
+                    ReDim Preserve ProjectInfo.Walls(i).Stages(ii).RightSurface(1)
 
-                    ProjectInfo.Walls(i).Stages(ii).nqu(0).X = WallPos(j)
-                    ProjectInfo.Walls(i).Stages(ii).nqu(1).X = WallPos(j + 1)
-                    ProjectInfo.Walls(i).Stages(ii).b(0).X = WallPos(j + 2)
-                    ProjectInfo.Walls(i).Stages(ii).b(1).X = WallPos(j + 3)
+                    ProjectInfo.Walls(i).Stages(ii).LeftSurface(0).X = WallPos(j)
+                    ProjectInfo.Walls(i).Stages(ii).LeftSurface(1).X = WallPos(j + 1)
+                    ProjectInfo.Walls(i).Stages(ii).RightSurface(0).X = WallPos(j + 2)
+                    ProjectInfo.Walls(i).Stages(ii).RightSurface(1).X = WallPos(j + 3)
 
                     ProjectInfo.Walls(i).Stages(ii).fa = False
-                    ProjectInfo.Walls(i).Stages(ii).fc.m = True
-                    ProjectInfo.Walls(i).Stages(ii).fc.n = True
+                    ProjectInfo.Walls(i).Stages(ii).WedgeSettingsData.m = True
+                    ProjectInfo.Walls(i).Stages(ii).WedgeSettingsData.n = True
 
                 Next
                 j = j + 2
@@ -151,7 +151,7 @@ Partial Module SummaryTableBuilder
                             End If
                             ProjectInfo.Walls(0).MyWall.L = Math.Round(ProjectInfo.Walls(0).MyWall.Top - WallBottom)
                             ProjectInfo.Walls(0).MyWall.MyWallIndex = EMB.WallSectionIndex
-                            ProjectInfo.Walls(0).Stages(js).b(0).X = Math.Round(ProjectInfo.Walls(0).MyWall.X + Template.Walls(EMB.WallSectionIndex).GetSectionWidth, 3)
+                            ProjectInfo.Walls(0).Stages(js).RightSurface(0).X = Math.Round(ProjectInfo.Walls(0).MyWall.X + Template.Walls(EMB.WallSectionIndex).GetSectionWidth, 3)
                         Else
                             ProjectInfo.Walls(0).MyWall.L = BinaryResources.GetDouble(9)
                             ProjectInfo.Walls(0).Stages(js).fa = False
@@ -226,23 +226,23 @@ Partial Module SummaryTableBuilder
                                 F_GEN_NEW_LINE = True
 
                                 If UseCalculatedBC Then
-                                    ProjectInfo.Walls(0).Stages(js).c.f = False
-                                    ProjectInfo.Walls(0).Stages(js).c.Z = BC_ActiveEarthPressure
-                                    ProjectInfo.Walls(0).Stages(js).c.a = PC_Passive
+                                    ProjectInfo.Walls(0).Stages(js).WaterData.f = False
+                                    ProjectInfo.Walls(0).Stages(js).WaterData.Z = BC_ActiveEarthPressure
+                                    ProjectInfo.Walls(0).Stages(js).WaterData.a = PC_Passive
                                     If (EMB.UseWall = True) Then
-                                        ProjectInfo.Walls(0).Stages(js).c.Type = 2
-                                        ProjectInfo.Walls(0).Stages(js).c.Mode = 3
+                                        ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
+                                        ProjectInfo.Walls(0).Stages(js).WaterData.Mode = 3
                                         If (BC_ActiveEarthPressure > PC_Passive) Then
-                                            ProjectInfo.Walls(0).Stages(js).c.a = Math.Max(ProjectInfo.Walls(0).Stages(js).c.a, TempNewEmbSurface(3).Y)
+                                            ProjectInfo.Walls(0).Stages(js).WaterData.a = Math.Max(ProjectInfo.Walls(0).Stages(js).WaterData.a, TempNewEmbSurface(3).Y)
                                         Else
-                                            ProjectInfo.Walls(0).Stages(js).c.Z = Math.Max(ProjectInfo.Walls(0).Stages(js).c.Z, TempNewEmbSurface(0).Y)
+                                            ProjectInfo.Walls(0).Stages(js).WaterData.Z = Math.Max(ProjectInfo.Walls(0).Stages(js).WaterData.Z, TempNewEmbSurface(0).Y)
                                         End If
                                     Else
                                         If (BC_ActiveEarthPressure > PC_Passive) = True Then
                                             If (BC_ActiveEarthPressure <= TempNewEmbSurface(0).Y) = True And (BC_ActiveEarthPressure >= TempNewEmbSurface(1).Y) = True Then
                                                 Dim PS As New SurfaceLineModule.SurfaceLine
                                                 ReDim PS.Points(BinaryResources.GetInt(15) - 1)
-                                                PS.Points(0).X = ProjectInfo.Walls(0).Stages(js).nqu(0).X : PS.Points(0).Y = BC_ActiveEarthPressure
+                                                PS.Points(0).X = ProjectInfo.Walls(0).Stages(js).LeftSurface(0).X : PS.Points(0).Y = BC_ActiveEarthPressure
                                                 PS.Points(1).X = GeometryHelpers.Find_xVALinBetweenY(BC_ActiveEarthPressure, TempNewEmbSurface(0), TempNewEmbSurface(1)) : PS.Points(1).Y = BC_ActiveEarthPressure
                                                 If (PC_Passive <= TempNewEmbSurface(2).Y) = True And (BC_ActiveEarthPressure >= TempNewEmbSurface(3).Y) = True Then
                                                     PS.Points(2).X = GeometryHelpers.Find_xVALinBetweenY(PC_Passive, TempNewEmbSurface(2), TempNewEmbSurface(3)) : PS.Points(2).Y = PC_Passive
@@ -253,15 +253,15 @@ Partial Module SummaryTableBuilder
                                                     PS.Points(3).X = ProjectInfo.Walls(0).Stages(js).GetRightXLimit() : PS.Points(3).Y = Math.Max(PC_Passive, TempNewEmbSurface(3).Y)
                                                 End If
                                                 PS.MyName = ""
-                                                PS.Copy(ProjectInfo.Walls(0).Stages(js).c.e)
-                                                ProjectInfo.Walls(0).Stages(js).c.f = True
-                                                ProjectInfo.Walls(0).Stages(js).c.Type = 2
+                                                PS.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.e)
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.f = True
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
                                             End If
                                         Else
                                             If (PC_Passive <= TempNewEmbSurface(2).Y) = True And (BC_ActiveEarthPressure >= TempNewEmbSurface(3).Y) = True Then
                                                 Dim PS2 As New SurfaceLineModule.SurfaceLine
                                                 ReDim PS2.Points(BinaryResources.GetInt(15) - 1)
-                                                PS2.Points(0).X = ProjectInfo.Walls(0).Stages(js).nqu(0).X
+                                                PS2.Points(0).X = ProjectInfo.Walls(0).Stages(js).LeftSurface(0).X
                                                 If (BC_ActiveEarthPressure <= TempNewEmbSurface(0).Y) = True And (BC_ActiveEarthPressure >= TempNewEmbSurface(1).Y) = True Then
                                                     PS2.Points(0).Y = BC_ActiveEarthPressure
                                                     PS2.Points(1).Y = BC_ActiveEarthPressure
@@ -276,9 +276,9 @@ Partial Module SummaryTableBuilder
                                                 PS2.Points(2).X = GeometryHelpers.Find_xVALinBetweenY(PC_Passive, TempNewEmbSurface(2), TempNewEmbSurface(3)) : PS2.Points(2).Y = PC_Passive
                                                 PS2.Points(3).X = ProjectInfo.Walls(0).Stages(js).GetRightXLimit() : PS2.Points(3).Y = PC_Passive
                                                 PS2.MyName = ""
-                                                PS2.Copy(ProjectInfo.Walls(0).Stages(js).c.e)
-                                                ProjectInfo.Walls(0).Stages(js).c.f = True
-                                                ProjectInfo.Walls(0).Stages(js).c.Type = 2
+                                                PS2.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.e)
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.f = True
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
                                             End If
                                         End If
 
@@ -288,7 +288,7 @@ Partial Module SummaryTableBuilder
                                 If EMB.UseStoneColumns Then
 
                                     If (js = 1) Then
-                                        Dim STC_LEFT_BOX_Xnodrive = ProjectInfo.MyWall(0).X + (ProjectInfo.Walls(0).Stages(0).b(0).X - ProjectInfo.MyWall(0).X) / 2
+                                        Dim STC_LEFT_BOX_Xnodrive = ProjectInfo.MyWall(0).X + (ProjectInfo.Walls(0).Stages(0).RightSurface(0).X - ProjectInfo.MyWall(0).X) / 2
                                         CalculationModule.DefaultHandler.AddNewStoneColumnGroup(ProjectInfo, STC_LEFT_BOX_Xnodrive, EMB.StoneColumnData.CenterY, EMB.StoneColumnData.CenterY - EMB.StoneColumnData.Length, js, 0 = 1, EMB.STONEC_SPACING, TempNewEmbSurface(0).X, EMB.StoneColumnData)
                                         CalculationModule.DefaultHandler.AddNewStoneColumnGroup(ProjectInfo, STC_LEFT_BOX_Xnodrive + EMB.STONEC_SPACING, EMB.StoneColumnData.CenterY, EMB.StoneColumnData.CenterY - EMB.StoneColumnData.Length, js, 0 = 1, EMB.STONEC_SPACING, TempNewEmbSurface(TempNewEmbSurface.Count - 1).X, EMB.StoneColumnData)
                                     End If
@@ -338,13 +338,13 @@ Partial Module SummaryTableBuilder
                         Index += 1
                         ProjectInfo.ControlPoints(Index).SetEndPoint()
 
-                        Dim a1 As Integer = ProjectInfo.Walls(0).Stages(i).nqu.GetUpperBound(0)
-                        ProjectInfo.Walls(0).Stages(i).nqu(a1).Y = ProjectInfo.ControlPoints(Index).HeadZ
-                        ProjectInfo.Walls(0).Stages(i).nqu(a1 - 1).Y = ProjectInfo.ControlPoints(Index).HeadZ
-                        ProjectInfo.Walls(0).Stages(i).nqu(a1 - 1).X = ProjectInfo.ControlPoints(Index).EndPointX
-                        ProjectInfo.Walls(0).Stages(i).b(0).Y = ProjectInfo.ControlPoints(Index).HeadZ
-                        ProjectInfo.Walls(0).Stages(i).b(1).Y = ProjectInfo.ControlPoints(Index).HeadZ
-                        ProjectInfo.Walls(0).Stages(i).b(1).X = ProjectInfo.ControlPoints(Index).FirstPointX
+                        Dim a1 As Integer = ProjectInfo.Walls(0).Stages(i).LeftSurface.GetUpperBound(0)
+                        ProjectInfo.Walls(0).Stages(i).LeftSurface(a1).Y = ProjectInfo.ControlPoints(Index).HeadZ
+                        ProjectInfo.Walls(0).Stages(i).LeftSurface(a1 - 1).Y = ProjectInfo.ControlPoints(Index).HeadZ
+                        ProjectInfo.Walls(0).Stages(i).LeftSurface(a1 - 1).X = ProjectInfo.ControlPoints(Index).EndPointX
+                        ProjectInfo.Walls(0).Stages(i).RightSurface(0).Y = ProjectInfo.ControlPoints(Index).HeadZ
+                        ProjectInfo.Walls(0).Stages(i).RightSurface(1).Y = ProjectInfo.ControlPoints(Index).HeadZ
+                        ProjectInfo.Walls(0).Stages(i).RightSurface(1).X = ProjectInfo.ControlPoints(Index).FirstPointX
 
                         ProjectInfo.ControlPoints(Index).SetActiveFrom(myIndex, i, False, False)
 
@@ -354,8 +354,8 @@ Partial Module SummaryTableBuilder
 
                     'Define 1 Logspiral Rotation at back of final stage
                     Dim Nstages = ProjectInfo.GetNumberOfStages
-                    ProjectInfo.Supports(0).RPstart.X = ProjectInfo.Walls(0).Stages(Nstages).b(2).X
-                    ProjectInfo.Supports(0).RPstart.Y = ProjectInfo.Walls(0).Stages(Nstages).b(2).Y
+                    ProjectInfo.Supports(0).RPstart.X = ProjectInfo.Walls(0).Stages(Nstages).RightSurface(2).X
+                    ProjectInfo.Supports(0).RPstart.Y = ProjectInfo.Walls(0).Stages(Nstages).RightSurface(2).Y
                     ProjectInfo.Supports(0).RPfinish.X = ProjectInfo.Supports(0).RPstart.X
                     ProjectInfo.Supports(0).RPfinish.Y = ProjectInfo.ProjectInfo.Bottom
                     ProjectInfo.Supports(0).LeftX = 0 + ProjectInfo.Supports(0).RPstart.X / 2
@@ -366,8 +366,8 @@ Partial Module SummaryTableBuilder
 
                     Dim Nstages = ProjectInfo.GetNumberOfStages
 
-                    ProjectInfo.Supports(0).RPstart.X = ProjectInfo.Walls(0).Stages(Nstages).b(2).X
-                    ProjectInfo.Supports(0).RPstart.Y = ProjectInfo.Walls(0).Stages(Nstages).b(2).Y
+                    ProjectInfo.Supports(0).RPstart.X = ProjectInfo.Walls(0).Stages(Nstages).RightSurface(2).X
+                    ProjectInfo.Supports(0).RPstart.Y = ProjectInfo.Walls(0).Stages(Nstages).RightSurface(2).Y
                     ProjectInfo.Supports(0).RPfinish.X = ProjectInfo.Supports(0).RPstart.X
                     ProjectInfo.Supports(0).RPfinish.Y = ProjectInfo.ProjectInfo.Bottom
                     ProjectInfo.Supports(0).LeftX = 0 + ProjectInfo.Supports(0).RPstart.X / 2
@@ -385,9 +385,9 @@ Partial Module SummaryTableBuilder
                     Dim S_Index As Integer = ProjectInfo.GetNumberOfStages
                     Dim delaxd As Double = BinaryResources.GetDouble(9)
                     If (ProjectInfo.ProjectInfo.UnitSystem > 1) Then delaxd = BinaryResources.GetDouble(17)
-                    Dim Last_Surface_Sur1 = ProjectInfo.Walls(0).Stages(S_Index).nqu(ProjectInfo.Walls(0).Stages(S_Index).nqu.GetUpperBound(0) - 1)
+                    Dim Last_Surface_Sur1 = ProjectInfo.Walls(0).Stages(S_Index).LeftSurface(ProjectInfo.Walls(0).Stages(S_Index).LeftSurface.GetUpperBound(0) - 1)
                     Last_Surface_Sur1.X += delaxd
-                    Dim Last_Surface_Sur2 = ProjectInfo.Walls(0).Stages(S_Index).b(1)
+                    Dim Last_Surface_Sur2 = ProjectInfo.Walls(0).Stages(S_Index).RightSurface(1)
                     Last_Surface_Sur2.X += -delaxd
                     Select Case EMB.SurchargeType
                         Case 1 'uniform surcharge
@@ -418,7 +418,7 @@ Partial Module SummaryTableBuilder
         End Function
         Public Sub GenerateInclinedSoilZones(ByRef ZoneThickness As Double, ByRef InclinationAngle As Double, ByRef delaxd As Double, ByRef ZoneDensity As Integer, ByRef Template As CountryLookup.ProjectModel)
 
-            Dim zTopRight As Double = Walls(0).Stages(0).nqu(0).Y
+            Dim zTopRight As Double = Walls(0).Stages(0).LeftSurface(0).Y
             Dim zBottomRight As Double = ProjectInfo.Bottom
             Dim ANGr As Double = GeometryHelpers.ToRadians(InclinationAngle)
             Dim LeftMargin As Double = ProjectInfo.Left - (zTopRight - zBottomRight) / Math.Abs(Math.Tan(ANGr))

@@ -81,10 +81,10 @@ Partial Module SummaryTableBuilder
                     Else
                         objWallDescription.Add(TurkishText.JSON_ShapeType, If(shapeDescription <> "", shapeDescription, TurkishText.JSON_ExcavationFree))
                     End If
-                    objWallDescription.Add(TextDecoder.Decode("", 61618), Math.Min(Walls(0).Stages(ns).c.Z, Walls(0).Stages(ns).c.a))
+                    objWallDescription.Add(TextDecoder.Decode("", 61618), Math.Min(Walls(0).Stages(ns).WaterData.Z, Walls(0).Stages(ns).WaterData.a))
                     If ShapeType = 0 Then
                         If type(0) = 1 OrElse type(0) = 19 Then
-                            If Walls(0).Stages(ns).c.a > Walls(0).Stages(ns).b(0).Y Then
+                            If Walls(0).Stages(ns).WaterData.a > Walls(0).Stages(ns).RightSurface(0).Y Then
                                 objWallDescription.Add(TextDecoder.Decode("", 60338), TextDecoder.Decode("", 61547))
                             End If
                         End If
@@ -165,11 +165,11 @@ Partial Module SummaryTableBuilder
                         objWallDescription.Add(TurkishText.JSON_WallTopCoordZ, Walls(0).MyWall.Top)
                         objWallDescription.Add(TurkishText.JSON_LeftWallLocationX, Math.Round(Walls(0).MyWall.X, 2))
                         objWallDescription.Add(TurkishText.JSON_RightWallLocationX, Math.Round(Walls(1).MyWall.X, 2))
-                        objWallDescription.Add(TurkishText.JSON_WallDistance2WallsX, Math.Round(Walls(1).MyWall.X - Walls(0).Stages(ns).b(0).X, 2))
+                        objWallDescription.Add(TurkishText.JSON_WallDistance2WallsX, Math.Round(Walls(1).MyWall.X - Walls(0).Stages(ns).RightSurface(0).X, 2))
                     End If
                     objWallDescription.Add(TurkishText.JSON_ExcavationCount, nw + 1)
 
-                    objWallDescription.Add(TurkishText.JSON_WaterLevel, Walls(0).Stages(0).c.Z)
+                    objWallDescription.Add(TurkishText.JSON_WaterLevel, Walls(0).Stages(0).WaterData.Z)
                     Dim WallMainArray As New List(Of Dictionary(Of String, Object))
                     For i = 0 To nw
                         WallMainArray.Add(New Dictionary(Of String, Object) From {
@@ -179,7 +179,7 @@ Partial Module SummaryTableBuilder
                     Next
 
                     objWallDescription.Add(TurkishText.JSON_Objects, WallMainArray)
-                    objWallDescription.Add(TurkishText.JSON_ExcavationZ, Math.Min(Walls(1).Stages(ns).c.Z, Walls(1).Stages(ns).c.a))
+                    objWallDescription.Add(TurkishText.JSON_ExcavationZ, Math.Min(Walls(1).Stages(ns).WaterData.Z, Walls(1).Stages(ns).WaterData.a))
 
                     Dim ExcavationArray As New List(Of Dictionary(Of String, Object))
                     For i = 0 To nw

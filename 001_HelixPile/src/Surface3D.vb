@@ -217,7 +217,7 @@ Partial Module SurfaceModel
             S3D.UserZ = False
             For j = 0 To Z.GetNumberOfStages
                 S3D.IsActive(j) = True
-                S3D.Zuser(j) = Z.Walls(0).Stages(j).nqu(0).Y
+                S3D.Zuser(j) = Z.Walls(0).Stages(j).LeftSurface(0).Y
             Next
 
             Return S3D
@@ -238,9 +238,9 @@ Partial Module SurfaceModel
                 S3D.IsActive(j) = True
                 Select Case ISDTM
                     Case -1 'EX VOLUME DTM
-                        S3D.Zuser(j) = Z.Walls(0).Stages(j).nqu(0).Y
+                        S3D.Zuser(j) = Z.Walls(0).Stages(j).LeftSurface(0).Y
                     Case 1 'EX FLOOR DTM
-                        S3D.Zuser(j) = Z.Walls(0).Stages(j).b(0).Y
+                        S3D.Zuser(j) = Z.Walls(0).Stages(j).RightSurface(0).Y
                 End Select
             Next
             Try
@@ -271,9 +271,9 @@ Partial Module SurfaceModel
                 IsActive(j) = True
                 Select Case ISDTM
                     Case -1 'EX VOLUME DTM
-                        Zuser(j) = Z.Walls(0).Stages(j).nqu(0).Y
+                        Zuser(j) = Z.Walls(0).Stages(j).LeftSurface(0).Y
                     Case 1 'EX FLOOR DTM
-                        Zuser(j) = Z.Walls(0).Stages(j).b(0).Y
+                        Zuser(j) = Z.Walls(0).Stages(j).RightSurface(0).Y
                 End Select
             Next
 

@@ -200,7 +200,7 @@ Partial Module SurfaceLineModule
 
         Dim allh(Nlayers + BinaryResources.GetInt(0) - 1) As Integer
         Dim DrawBond As Boolean = False
-        If Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftIsGrouted AndAlso (Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Settings.Anchors3(BinaryResources.GetInt(1)).Pile.Index).Dp) AndAlso Settings.Stages(StgI).d.UseSoilBonds Then DrawBond = True
+        If Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftIsGrouted AndAlso (Settings.Anchors3(BinaryResources.GetInt(1)).Pile.ShaftGroutDiameter > CountryLookup.HelicalAnchors(Settings.Anchors3(BinaryResources.GetInt(1)).Pile.Index).Dp) AndAlso Settings.Stages(StgI).GeneralInfo.UseSoilBonds Then DrawBond = True
 
         If Info.DrawCurve = True Then
 
@@ -274,7 +274,7 @@ Partial Module SurfaceLineModule
                 If UnitConversions.HasUnsavedChanges Then allh(i) += BinaryResources.GetInt(3) * rdx
 
 
-                If UnitConversions.HasUnsavedChanges And Settings.Stages(StgI).d.PerformSettlementAnalysis Then
+                If UnitConversions.HasUnsavedChanges And Settings.Stages(StgI).GeneralInfo.PerformSettlementAnalysis Then
                     allh(i) += rdx
 
                     Select Case Soils.Item(boring.Layers(i).SoilTypeIndex).Model
@@ -367,7 +367,7 @@ Partial Module SurfaceLineModule
                             ix1 = ix1 + rdx
                         End If
 
-                        If Settings.Stages(StgI).d.PerformSettlementAnalysis Then
+                        If Settings.Stages(StgI).GeneralInfo.PerformSettlementAnalysis Then
                             g.DrawString(ModulusStr(i), SmallFont, bw, x1 + lw / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * g.MeasureString(ModulusStr(i), SmallFont).Width, ix1)
                             ix1 = ix1 + BinaryResources.GetInt(3) * rdx
                         End If

@@ -17,8 +17,8 @@ Partial Module SurfaceLineModule
         MyNdec = 2
 
         Ncol = 4
-        If FEAWS.Stages(0).d.PerformSettlementAnalysis Then Ncol = Ncol + 1
-        If FEAWS.Stages(Stage).d.UseSoilBonds Then Ncol = Ncol + 1
+        If FEAWS.Stages(0).GeneralInfo.PerformSettlementAnalysis Then Ncol = Ncol + 1
+        If FEAWS.Stages(Stage).GeneralInfo.UseSoilBonds Then Ncol = Ncol + 1
         N = BoringList(FEAWS.BoringIndex).Layers.Count
         Ncol = Ncol + 1
 
@@ -43,7 +43,7 @@ Partial Module SurfaceLineModule
         CellText(2, MyInt) = vbCr & "(" & FEAWS.ProjectInfo.f & ")"    'cohesion
         CellText(3, MyInt) = vbCr & "(" & FEAWS.ProjectInfo.f & ")"    'undrained shear strength
         CellText(4, MyInt) = vbCr & "(deg)"    'friction angle
-        If FEAWS.Stages(Stage).d.UseSoilBonds Then
+        If FEAWS.Stages(Stage).GeneralInfo.UseSoilBonds Then
             CellText(5, 0) = "Bond"
             CellText(5, MyInt) = vbCr & "(" & FEAWS.ProjectInfo.q & ")"
         End If
@@ -93,17 +93,17 @@ Partial Module SurfaceLineModule
             CellText(2, MyInt) = tmpText   'cohesion
             CellText(3, MyInt) = tmpText2  'undrained shear strength
             CellText(4, MyInt) = tmpText1  'friction angle
-            If FEAWS.Stages(Stage).d.UseSoilBonds Then
+            If FEAWS.Stages(Stage).GeneralInfo.UseSoilBonds Then
                 CellText(5, MyInt) = Math.Round(FellinusSoilLayerCollection(SoilIndex).Bond, 2)
             End If
         Next
 
-        If FEAWS.Stages(Stage).d.UseSoilBonds Then
+        If FEAWS.Stages(Stage).GeneralInfo.UseSoilBonds Then
             N = 6
         Else
             N = 5
         End If
-        If (FEAWS.Stages(Stage).d.BearingCapacityFormulation = 6) Then
+        If (FEAWS.Stages(Stage).GeneralInfo.BearingCapacityFormulation = 6) Then
             CellText(N, 0) = "qult"
             CellText(N, 1) = vbCr & "(" & FEAWS.ProjectInfo.c & ")"
             For ii = 1 To BoringList(FEAWS.BoringIndex).Nlayers
@@ -114,7 +114,7 @@ Partial Module SurfaceLineModule
             N = N + 1
         End If
         Dim TMPrirow As Integer = N
-        If FEAWS.Stages(0).d.PerformSettlementAnalysis Then
+        If FEAWS.Stages(0).GeneralInfo.PerformSettlementAnalysis Then
             MyInt = 0
             CellText(N, MyInt) = "Calculated modulus"
             MyInt = 1

@@ -310,7 +310,7 @@ Partial Friend Module SurfaceLineModule
             Dim SG As Integer
             Dim Adder As Integer
             With MyProject
-                SG = .Stages(SP).nqu.GetUpperBound(0)
+                SG = .Stages(SP).LeftSurface.GetUpperBound(0)
                 ' With HubExtraPoints, the line is extended flat by 5% of the project width on
                 ' each side. For example, Left = 0 and Right = 100 add points at X = -5 and X =
                 ' 105.
@@ -321,12 +321,12 @@ Partial Friend Module SurfaceLineModule
                 ReDim YCUT(SG + Adder)
                 If HubExtraPoints Then
                     XCUT(0) = .ProjectInfo.Left - 0.05 * (.ProjectInfo.Right - .ProjectInfo.Left)
-                    YCUT(0) = .Stages(SP).nqu(0).Y
+                    YCUT(0) = .Stages(SP).LeftSurface(0).Y
                 End If
                 For k = Adder To SG + Adder
 
-                    XCUT(k) = .Stages(SP).nqu(k - Adder).X
-                    YCUT(k) = .Stages(SP).nqu(k - Adder).Y
+                    XCUT(k) = .Stages(SP).LeftSurface(k - Adder).X
+                    YCUT(k) = .Stages(SP).LeftSurface(k - Adder).Y
 
                 Next
                 ' SG now indexes the last copied point, so the right-hand extension goes into the
@@ -358,8 +358,8 @@ Partial Friend Module SurfaceLineModule
             Dim AdderBotW As Integer
             Dim AdderBotR As Integer
             With MyProject
-                SG = .Walls(0).Stages(SP).nqu.GetUpperBound(0)
-                AdderRight = .Walls(0).Stages(SP).b.GetUpperBound(0)
+                SG = .Walls(0).Stages(SP).LeftSurface.GetUpperBound(0)
+                AdderRight = .Walls(0).Stages(SP).RightSurface.GetUpperBound(0)
                 If HubExtraPoints Then
                     Adder = 1
                 End If
@@ -367,12 +367,12 @@ Partial Friend Module SurfaceLineModule
                 ReDim YCUT(SG + Adder)
                 If HubExtraPoints Then
                     XCUT(0) = .ProjectInfo.Left - 0.05 * (.ProjectInfo.Right - .ProjectInfo.Left)
-                    YCUT(0) = .Walls(0).Stages(SP).nqu(0).Y
+                    YCUT(0) = .Walls(0).Stages(SP).LeftSurface(0).Y
                 End If
                 For k = Adder To SG + Adder
 
-                    XCUT(k) = .Walls(0).Stages(SP).nqu(k - Adder).X
-                    YCUT(k) = .Walls(0).Stages(SP).nqu(k - Adder).Y
+                    XCUT(k) = .Walls(0).Stages(SP).LeftSurface(k - Adder).X
+                    YCUT(k) = .Walls(0).Stages(SP).LeftSurface(k - Adder).Y
 
                 Next
                 ' The drops are added only when the wall is not UseRT_Wall and fa is set. Each
@@ -389,11 +389,11 @@ Partial Friend Module SurfaceLineModule
                         YCUT(SG) = .Walls(0).Stages(SP).WallBottomActive
                     End If
                     'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B IZQUIERDO
-                    If .Walls(0).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).b(0).Y Then
+                    If .Walls(0).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).RightSurface(0).Y Then
                         'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 2 IZQUIERDO
                         SG = SG + 1
                         ReDim Preserve XCUT(SG), YCUT(SG)
-                        XCUT(SG) = .Walls(0).Stages(SP).b(0).X
+                        XCUT(SG) = .Walls(0).Stages(SP).RightSurface(0).X
                         YCUT(SG) = .Walls(0).Stages(SP).WallBottomActive
                     End If
                 End If
@@ -407,19 +407,19 @@ Partial Friend Module SurfaceLineModule
                 For k = 0 To AdderRight
 
                     j = AdderBotW + k
-                    XCUT(j) = .Walls(0).Stages(SP).b(k).X
-                    YCUT(j) = .Walls(0).Stages(SP).b(k).Y
+                    XCUT(j) = .Walls(0).Stages(SP).RightSurface(k).X
+                    YCUT(j) = .Walls(0).Stages(SP).RightSurface(k).Y
 
                 Next
                 'FINISH LEFT BOTTOM RECTA*******************************************************************************
                 If .UseRightWall Then
                     ' Wall 1's first drop is compared with the last b point of wall 0, which was
                     ' just appended. That drop reuses that point's X, so the edge is vertical.
-                    AdderBotR = .Walls(1).Stages(SP).b.GetUpperBound(0)
+                    AdderBotR = .Walls(1).Stages(SP).RightSurface.GetUpperBound(0)
                     'RT BOTTOM RECTA
                     If .Walls(1).MyWall.UseRT_Wall = False And .Walls(1).Stages(SP).fa Then
                         'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B DERECHO
-                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).b(AdderRight).Y Then
+                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).RightSurface(AdderRight).Y Then
                             'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 2 DERECHO
                             SG = SG + 1
                             ReDim Preserve XCUT(SG), YCUT(SG)
@@ -427,11 +427,11 @@ Partial Friend Module SurfaceLineModule
                             YCUT(SG) = .Walls(1).Stages(SP).WallBottomActive
                         End If
                         'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B DERECHO
-                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(1).Stages(SP).b(0).Y Then
+                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(1).Stages(SP).RightSurface(0).Y Then
                             'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 1 DERECHO
                             SG = SG + 1
                             ReDim Preserve XCUT(SG), YCUT(SG)
-                            XCUT(SG) = .Walls(1).Stages(SP).b(0).X
+                            XCUT(SG) = .Walls(1).Stages(SP).RightSurface(0).X
                             YCUT(SG) = .Walls(1).Stages(SP).WallBottomActive
                         End If
                     End If
@@ -442,8 +442,8 @@ Partial Friend Module SurfaceLineModule
                     For k = 0 To AdderBotR
 
                         j = AdderBotW + k
-                        XCUT(j) = .Walls(1).Stages(SP).b(k).X
-                        YCUT(j) = .Walls(1).Stages(SP).b(k).Y
+                        XCUT(j) = .Walls(1).Stages(SP).RightSurface(k).X
+                        YCUT(j) = .Walls(1).Stages(SP).RightSurface(k).Y
 
                     Next
                 End If

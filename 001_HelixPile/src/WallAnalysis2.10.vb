@@ -12,11 +12,11 @@ Partial Module WallAnalysis2
                     RTFind = BinaryResources.GetInt(0) <> 0
                 End If
 
-                If SurfaceLsIsFixed AndAlso D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).cu(BinaryResources.GetInt(1)) IsNot Nothing Then
-                    Dim FixedForce As Double = EvaluatePassiveForce(SLTN, D, Window, ND, LND, B, D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).cu(BinaryResources.GetInt(1)), StageIDencounteredISsliceCrack, KetQuaFormat, ZTOP, Q, KHCR, Htu, HTUW, BinaryResources.GetInt(1) <> 0, RTFind, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, BinaryResources.GetDouble(9) - RC_Side, dlMgr)
+                If SurfaceLsIsFixed AndAlso D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).SurfaceLineList(BinaryResources.GetInt(1)) IsNot Nothing Then
+                    Dim FixedForce As Double = EvaluatePassiveForce(SLTN, D, Window, ND, LND, B, D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).SurfaceLineList(BinaryResources.GetInt(1)), StageIDencounteredISsliceCrack, KetQuaFormat, ZTOP, Q, KHCR, Htu, HTUW, BinaryResources.GetInt(1) <> 0, RTFind, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, BinaryResources.GetDouble(9) - RC_Side, dlMgr)
                     If Not Double.IsNaN(FixedForce) Then
                         FindInitialPassiveSurfaceForPSOEnhanced = New SurfaceLineModule.SurfaceLine
-                        D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).cu(BinaryResources.GetInt(1)).Copy(D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).cu(BinaryResources.GetInt(1)), FindInitialPassiveSurfaceForPSOEnhanced)
+                        D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).SurfaceLineList(BinaryResources.GetInt(1)).Copy(D.Walls(BinaryResources.GetInt(1)).Stages(SLTN).SurfaceLineList(BinaryResources.GetInt(1)), FindInitialPassiveSurfaceForPSOEnhanced)
                         KQ_stg = FixedForce
                         B_break = (BinaryResources.GetInt(0) And &HFF) <> 0
                         Dim FixedText As String = TextDecoder.Decode("", 61395) & CStr(Math.Round(KQ_stg, BinaryResources.GetInt(2))) & D.ProjectInfo.b

@@ -508,7 +508,7 @@ Partial Module WallAnalysis2
                 If xSoilSpringN <= BinaryResources.GetInt(1) Then
                     xBoringX = RES.RES.x - BinaryResources.GetDouble(241)
                 Else
-                    xBoringX = NUM.Walls(xPhase).Stages(xWallSlope).b(BinaryResources.GetInt(1)).X + BinaryResources.GetDouble(241)
+                    xBoringX = NUM.Walls(xPhase).Stages(xWallSlope).RightSurface(BinaryResources.GetInt(1)).X + BinaryResources.GetDouble(241)
                 End If
                 xBoring = NUM.BoringAtX(xBoringX, xWallSlope, GRID.Sleeves, GRID.Borings, GRID, BinaryResources.GetInt(0) <> 0)
                 xClayPresent = SlopeStability2.SlopeAnalysis.HasSoftLayersAtBoring(xBoring, RES, xNodeTop, xNodeBottom, NUM, GRID)

@@ -81,7 +81,7 @@ Partial Module WallAnalysis2
             Math.Round(x, BinaryResources.GetInt(15))
             For u As Integer = BinaryResources.GetInt(1) To MyWall.GetNumberOfWalls Step BinaryResources.GetInt(0)
                 If MyWall.Walls(u).Stages(j).fb Then
-                    If x > Math.Round(MyWall.Walls(u).Stages(j).nqu(MyWall.Walls(u).Stages(j).nqu.GetUpperBound(BinaryResources.GetInt(1))).X, BinaryResources.GetInt(15)) And x < Math.Round(MyWall.Walls(u).Stages(j).b(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(15)) Then Return u
+                    If x > Math.Round(MyWall.Walls(u).Stages(j).LeftSurface(MyWall.Walls(u).Stages(j).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, BinaryResources.GetInt(15)) And x < Math.Round(MyWall.Walls(u).Stages(j).RightSurface(BinaryResources.GetInt(1)).X, BinaryResources.GetInt(15)) Then Return u
                 End If
             Next
             Return -1
@@ -158,7 +158,7 @@ Partial Module WallAnalysis2
             ' BreakOnit decides the surface line: the wall's cu entry for this Index_Wall, or a
             ' new empty SurfaceLine.
             If BreakOnit Then
-                AnalyzePassiveSurfaceAutoIterationFull(Index_Wall, MyWall, MyCodes, SuccessCounter, op, CF, GI_Multiple, D, StatusBox, SoilCode, MyWall.UseCustomLineMode, Um, USL, AutoSearch, BottomY, CenterYValue, MyMain, UseCustomLine, iSide, aitr, BreakOnit, MyWall.Walls(BinaryResources.GetInt(1)).Stages(Index_Wall).cu(BinaryResources.GetInt(1)), MyErrors)
+                AnalyzePassiveSurfaceAutoIterationFull(Index_Wall, MyWall, MyCodes, SuccessCounter, op, CF, GI_Multiple, D, StatusBox, SoilCode, MyWall.UseCustomLineMode, Um, USL, AutoSearch, BottomY, CenterYValue, MyMain, UseCustomLine, iSide, aitr, BreakOnit, MyWall.Walls(BinaryResources.GetInt(1)).Stages(Index_Wall).SurfaceLineList(BinaryResources.GetInt(1)), MyErrors)
             Else
                 nSL = New SurfaceLineModule.SurfaceLine
                 AnalyzePassiveSurfaceAutoIterationFull(Index_Wall, MyWall, MyCodes, SuccessCounter, op, CF, GI_Multiple, D, StatusBox, SoilCode, MyWall.UseCustomLineMode, Um, USL, AutoSearch, BottomY, CenterYValue, MyMain, UseCustomLine, iSide, aitr, BreakOnit, nSL, MyErrors)

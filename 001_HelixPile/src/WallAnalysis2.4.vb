@@ -151,62 +151,62 @@ Partial Module WallAnalysis2
 
                 ' Limit the search range by the wall geometry
                 If loadcombo = BinaryResources.GetInt(0) Then
-                    For ii = BinaryResources.GetInt(0) To p2.Walls(PileInclude).Stages(calc_Step).b.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                        If p2.Walls(PileInclude).Stages(calc_Step).b(ii).X < AUTO_XRMin Then
-                            If Round(p2.Walls(PileInclude).Stages(calc_Step).b(ii).X, BinaryResources.GetInt(2)) = Round(p2.Walls(PileInclude).Stages(calc_Step).b(ii - BinaryResources.GetInt(0)).X, BinaryResources.GetInt(2)) Then
-                                If Not (p2.Walls(PileInclude).Stages(calc_Step).b(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).b(BinaryResources.GetInt(1)).Y) Then
+                    For ii = BinaryResources.GetInt(0) To p2.Walls(PileInclude).Stages(calc_Step).RightSurface.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X < AUTO_XRMin Then
+                            If Round(p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X, BinaryResources.GetInt(2)) = Round(p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii - BinaryResources.GetInt(0)).X, BinaryResources.GetInt(2)) Then
+                                If Not (p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).RightSurface(BinaryResources.GetInt(1)).Y) Then
                                     Continue For
                                 End If
                                 If ii > BinaryResources.GetInt(0) Then
-                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).b(ii).X
+                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X
                                     Exit For
                                 End If
-                                AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).b(ii).X
+                                AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X
                                 Exit For
                             End If
-                            If (p2.Walls(PileInclude).Stages(calc_Step).b(ii).Y - p2.Walls(PileInclude).Stages(calc_Step).b(ii - BinaryResources.GetInt(0)).Y) / (p2.Walls(PileInclude).Stages(calc_Step).b(ii).X - p2.Walls(PileInclude).Stages(calc_Step).b(ii - BinaryResources.GetInt(0)).X) < BinaryResources.GetDouble(673) Then
+                            If (p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).Y - p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii - BinaryResources.GetInt(0)).Y) / (p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X - p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii - BinaryResources.GetInt(0)).X) < BinaryResources.GetDouble(673) Then
                                 If ii > BinaryResources.GetInt(0) Then
-                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).b(ii).X
-                                    If Not (p2.Walls(PileInclude).Stages(calc_Step).b(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).WallBottomActive) Then
+                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X
+                                    If Not (p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).WallBottomActive) Then
                                         Exit For
                                     End If
-                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).b(ii - BinaryResources.GetInt(0)).X
-                                    AUTO_XRMax = p2.Walls(PileInclude).Stages(calc_Step).b(ii).X
+                                    AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii - BinaryResources.GetInt(0)).X
+                                    AUTO_XRMax = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X
                                     DXR = BinaryResources.GetDouble(16) * (AUTO_XRMax - AUTO_XRMin)
                                     Exit For
                                 End If
-                                AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).b(ii).X
+                                AUTO_XRMin = p2.Walls(PileInclude).Stages(calc_Step).RightSurface(ii).X
                                 Exit For
                             End If
                         End If
                     Next
                 ElseIf loadcombo = -1 Then
-                    LastUpper = p2.Walls(PileInclude).Stages(calc_Step).nqu.GetUpperBound(BinaryResources.GetInt(1))
-                    For ii = p2.Walls(PileInclude).Stages(calc_Step).nqu.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
-                        If p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X < AUTO_XRMax Then
-                            If Round(p2.Walls(PileInclude).Stages(calc_Step).nqu(ii + BinaryResources.GetInt(0)).X, BinaryResources.GetInt(2)) = Round(p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X, BinaryResources.GetInt(2)) Then
-                                If Not (p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).nqu(LastUpper).Y) Then
+                    LastUpper = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+                    For ii = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0) To BinaryResources.GetInt(1) Step -1
+                        If p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X < AUTO_XRMax Then
+                            If Round(p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii + BinaryResources.GetInt(0)).X, BinaryResources.GetInt(2)) = Round(p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X, BinaryResources.GetInt(2)) Then
+                                If Not (p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(LastUpper).Y) Then
                                     Continue For
                                 End If
                                 If ii < LastUpper Then
-                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X
+                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X
                                     Exit For
                                 End If
-                                AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X
+                                AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X
                                 Exit For
                             End If
-                            If (p2.Walls(PileInclude).Stages(calc_Step).nqu(ii + BinaryResources.GetInt(0)).Y - p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).Y) / (p2.Walls(PileInclude).Stages(calc_Step).nqu(ii + BinaryResources.GetInt(0)).X - p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X) > BinaryResources.GetDouble(2) Then
+                            If (p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii + BinaryResources.GetInt(0)).Y - p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).Y) / (p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii + BinaryResources.GetInt(0)).X - p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X) > BinaryResources.GetDouble(2) Then
                                 If ii < LastUpper Then
-                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).nqu(ii + BinaryResources.GetInt(0)).X
-                                    If Not (p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).WallBottomActive) Then
+                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii + BinaryResources.GetInt(0)).X
+                                    If Not (p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).Y < p2.Walls(PileInclude).Stages(calc_Step).WallBottomActive) Then
                                         Exit For
                                     End If
-                                    AUTO_XLMin = p2.Walls(PileInclude).Stages(calc_Step).nqu(ii - BinaryResources.GetInt(0)).X
-                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).nqu(ii).X
+                                    AUTO_XLMin = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii - BinaryResources.GetInt(0)).X
+                                    AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(ii).X
                                     DXL = BinaryResources.GetDouble(16) * (AUTO_XRMax - AUTO_XRMin)
                                     Exit For
                                 End If
-                                AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).nqu(LastUpper).X
+                                AUTO_XLMax = p2.Walls(PileInclude).Stages(calc_Step).LeftSurface(LastUpper).X
                                 Exit For
                             End If
                         End If
@@ -423,11 +423,11 @@ Partial Module WallAnalysis2
                                     End If
                                     Select Case loadcombo
                                         Case -1
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).WallSpacing.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).WallSpacing.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
                                         Case BinaryResources.GetInt(0)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(BinaryResources.GetInt(1)).b + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).WallSpacing.X = Me.Slices(BinaryResources.GetInt(1)).b + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).WallSpacing.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
                                     End Select
                                     If F2 IsNot Nothing Then
                                         F2.Refresh()

@@ -65,7 +65,7 @@ ByRef ActiveCH As Double, ByRef ActiveCV As Double, ByRef AnalysisForm As HelixP
                 Dim AUTO_HorizontalLoadLimit As Double = BinaryResources.GetDouble(8)
                 Dim FailureAngleByLimit As Boolean = BinaryResources.GetInt(0) <> 0
                 FXEvaluated = CustomSurface_HorizontalForce(ConsiderFloatPressure, FailureAngleByLimit, ConsiderD_WL, nSoil, Soil, nSlices, RC_line, SoilLayers, SearchLimits, Ksc, AUTO_HorizontalLoadLimit, nIterations, iLoadCombination, i3, l3,
-                    BinaryResources.GetInt(0) <> 0, Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).cu(BinaryResources.GetInt(1)), Converge3, ActiveCH, ActiveCV, ConsiderCoh,
+                    BinaryResources.GetInt(0) <> 0, Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).SurfaceLineList(BinaryResources.GetInt(1)), Converge3, ActiveCH, ActiveCV, ConsiderCoh,
                     BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), ConsiderDC, BinaryResources.GetInt(0) <> 0,
                     Is3D, Width3D, ApplyCorrection, CenterRadius, Top_RC_Level, IncludeNailsInRes, pSurface)
                 If Not Double.IsNaN(FXEvaluated) Then
@@ -73,8 +73,8 @@ ByRef ActiveCH As Double, ByRef ActiveCV As Double, ByRef AnalysisForm As HelixP
                     FXMin = FXEvaluated
                     FXMinPrevious = FXEvaluated
                     'Assign the surface line found
-                    Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).cu(BinaryResources.GetInt(1)).Copy(Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).cu(BinaryResources.GetInt(1)), ActiveSlidingSurface)
-                    Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).cu(BinaryResources.GetInt(1)).Copy(Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).cu(BinaryResources.GetInt(1)), LastSurface)
+                    Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).SurfaceLineList(BinaryResources.GetInt(1)).Copy(Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).SurfaceLineList(BinaryResources.GetInt(1)), ActiveSlidingSurface)
+                    Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).SurfaceLineList(BinaryResources.GetInt(1)).Copy(Soil.Walls(BinaryResources.GetInt(1)).Stages(nSoil).SurfaceLineList(BinaryResources.GetInt(1)), LastSurface)
                     InterimConverge = (BinaryResources.GetInt(0) And 255) <> 0
                     OutVal = "Active force (Initial surface) Fa:=" & Math.Round(FXEvaluated, BinaryResources.GetInt(2)) & Soil.ProjectInfo.b & ""
                     UnitConversions.Update_TXTbox(txt, OutVal)

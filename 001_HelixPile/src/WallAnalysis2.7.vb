@@ -77,14 +77,14 @@ Partial Module WallAnalysis2
             Dim SlipFactor As Double = GetDouble(9)
 
             If bMC Then
-                Pbest = CustomSurface_HorizontalForce(IsRightSide, CBool(GetInt(1)), originalVerticalPassiveSide, SurfaceNo, BE, PF_SP, PO, BH, SearchLimits, SlipPt, SlipFactor, XTASK, XPN, SLX, SLY, BE.UseCustomLineMode, BE.Walls(GetInt(1)).Stages(SurfaceNo).cu(GetInt(1)), picrtialHead, NailObes, NailAxial, CalculateStiffness, CBool(GetInt(1)), CBool(GetInt(1)), GetDouble(8), GetDouble(8), GetDouble(8), Is3DOnPassive, CBool(GetInt(0)), Is3D, Width3D, ApplyCorrection, CenterRadius, SideOffset, IncludeNailsInRes, IM)
+                Pbest = CustomSurface_HorizontalForce(IsRightSide, CBool(GetInt(1)), originalVerticalPassiveSide, SurfaceNo, BE, PF_SP, PO, BH, SearchLimits, SlipPt, SlipFactor, XTASK, XPN, SLX, SLY, BE.UseCustomLineMode, BE.Walls(GetInt(1)).Stages(SurfaceNo).SurfaceLineList(GetInt(1)), picrtialHead, NailObes, NailAxial, CalculateStiffness, CBool(GetInt(1)), CBool(GetInt(1)), GetDouble(8), GetDouble(8), GetDouble(8), Is3DOnPassive, CBool(GetInt(0)), Is3D, Width3D, ApplyCorrection, CenterRadius, SideOffset, IncludeNailsInRes, IM)
 
                 If Not Double.IsNaN(Pbest) Then
                     CurrentPBest = Pbest
                     PreviousPbest = Pbest
 
-                    BE.Walls(GetInt(1)).Stages(SurfaceNo).cu(GetInt(1)).Copy(BE.Walls(GetInt(1)).Stages(SurfaceNo).cu(GetInt(1)), Tmp_SurfaceLine)
-                    BE.Walls(GetInt(1)).Stages(SurfaceNo).cu(GetInt(1)).Copy(BE.Walls(GetInt(1)).Stages(SurfaceNo).cu(GetInt(1)), Tmp_SL)
+                    BE.Walls(GetInt(1)).Stages(SurfaceNo).SurfaceLineList(GetInt(1)).Copy(BE.Walls(GetInt(1)).Stages(SurfaceNo).SurfaceLineList(GetInt(1)), Tmp_SurfaceLine)
+                    BE.Walls(GetInt(1)).Stages(SurfaceNo).SurfaceLineList(GetInt(1)).Copy(BE.Walls(GetInt(1)).Stages(SurfaceNo).SurfaceLineList(GetInt(1)), Tmp_SL)
                     SurfaceFound = CBool(GetInt(0))
                     UnitConversions.Update_TXTbox(Yazi, "B/B Used for initial surface. Activated " & Round(Pbest, GetInt(2)) & BE.ProjectInfo.b & ".")
                 End If

@@ -182,12 +182,12 @@ Partial Module WallAnalysis2
 
             Try
                 ' ===== APPROACH 1: USE EXISTING SURFACE IF AVAILABLE =====
-                If useExistingSurface AndAlso design.Walls(0).Stages(waterTableIndex).cu(0) IsNot Nothing Then
+                If useExistingSurface AndAlso design.Walls(0).Stages(waterTableIndex).SurfaceLineList(0) IsNot Nothing Then
                     ' Use pre-positioned initial surface if available
-                    Dim initialForce As Double = EvaluateActiveForce(waterTableIndex, design, codeSet, boring, soilLayers, searchSettings, design.Walls(0).Stages(waterTableIndex).cu(0), wedgeIndex, stageIndex, angleLimitsLow, angleLimitsHigh, useWater, factorA, factorB, False, (DR_Side > 0) = False, BinaryResources.GetDouble(8), True, BinaryResources.GetDouble(9) - Me.RC_Side, project)
+                    Dim initialForce As Double = EvaluateActiveForce(waterTableIndex, design, codeSet, boring, soilLayers, searchSettings, design.Walls(0).Stages(waterTableIndex).SurfaceLineList(0), wedgeIndex, stageIndex, angleLimitsLow, angleLimitsHigh, useWater, factorA, factorB, False, (DR_Side > 0) = False, BinaryResources.GetDouble(8), True, BinaryResources.GetDouble(9) - Me.RC_Side, project)
                     If Not Double.IsNaN(initialForce) Then
                         bestCandidate = New SurfaceLineModule.SurfaceLine()
-                        design.Walls(0).Stages(waterTableIndex).cu(0).Copy(design.Walls(0).Stages(waterTableIndex).cu(0), bestCandidate)
+                        design.Walls(0).Stages(waterTableIndex).SurfaceLineList(0).Copy(design.Walls(0).Stages(waterTableIndex).SurfaceLineList(0), bestCandidate)
                         bestForce = initialForce
                         found = True
 

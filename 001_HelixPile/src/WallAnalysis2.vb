@@ -169,7 +169,7 @@ Partial Module WallAnalysis2
 			If a.ProjectInfo.UnitSystem > 1 Then ys = BinaryResources.GetDouble(60)
 			Dim Max_Excav_Depth As Double = 0
 			For i = 0 To a.GetNumberOfStages
-				Max_Excav_Depth = Math.Max(Max_Excav_Depth, Math.Abs(a.Walls(0).Stages(i).ExcavationPoints(a.Walls(0).Stages(i).ExcavationPoints.GetUpperBound(0)).Y - a.Walls(0).Stages(i).GroundPoints(0).Y))
+				Max_Excav_Depth = Math.Max(Max_Excav_Depth, Math.Abs(a.Walls(0).Stages(i).LeftSurface(a.Walls(0).Stages(i).LeftSurface.GetUpperBound(0)).Y - a.Walls(0).Stages(i).RightSurface(0).Y))
 			Next
 			If Max_Excav_Depth > ys Then
 				Counter = Counter + 1

@@ -179,7 +179,7 @@ Partial Module WallDesign
 
         ' Add Dredge Depth Nodes to Wall Node Elevation array
         For m = 0 To wallModel.Stages.Count - 1
-            If wallModel.Stages(m).ao = BinaryResources.GetInt(16) _
+            If wallModel.Stages(m).PassiveMethod = BinaryResources.GetInt(16) _
             AndAlso wallModel.Stages(m).[as].nof > BinaryResources.GetDouble(8) Then
                 ' The dredge point is measured down from the lower of the two ground surfaces. For
                 ' example, surfaces at 5 and 2 with nof 1.5 give a node at 0.5.
@@ -191,7 +191,7 @@ Partial Module WallDesign
 
         ' Add Dredge Height Nodes to Wall Node Elevation array
         For m = 0 To wallModel.Stages.Count - 1
-            If (wallModel.Stages(m).ao = BinaryResources.GetInt(16)) = False And wallModel.Stages(m).ap Then
+            If (wallModel.Stages(m).PassiveMethod = BinaryResources.GetInt(16)) = False And wallModel.Stages(m).ap Then
                 If wallModel.Stages(m).aq > BinaryResources.GetDouble(8) Then
                     yPt = Math.Min(wallModel.Stages(m).LeftSurface(wallModel.Stages(m).LeftSurface.GetUpperBound(0)).Y, wallModel.Stages(m).RightSurface(0).Y)
                     yPt -= wallModel.Stages(m).aq

@@ -297,13 +297,13 @@ Partial Module WallModel
             For E = 0 To NumberOfStages
                 If DS.UseRightWall Then
                     If Me.W_Index = 0 Then
-                        EX_srf.Zuser(E) = Math.Min(DS.Walls(0).Stages(E).b(0).Y, DS.Walls(0).Stages(E).nqu(DS.Walls(0).Stages(E).nqu.GetUpperBound(0)).Y)
+                        EX_srf.Zuser(E) = Math.Min(DS.Walls(0).Stages(E).RightSurface(0).Y, DS.Walls(0).Stages(E).LeftSurface(DS.Walls(0).Stages(E).LeftSurface.GetUpperBound(0)).Y)
                     ElseIf Me.W_Index = 1 Then
-                        EX_srf.Zuser(E) = Math.Min(DS.Walls(1).Stages(E).b(0).Y, DS.Walls(1).Stages(E).nqu(DS.Walls(1).Stages(E).nqu.GetUpperBound(0)).Y)
+                        EX_srf.Zuser(E) = Math.Min(DS.Walls(1).Stages(E).RightSurface(0).Y, DS.Walls(1).Stages(E).LeftSurface(DS.Walls(1).Stages(E).LeftSurface.GetUpperBound(0)).Y)
                     End If
 
                 Else
-                    EX_srf.Zuser(E) = Math.Min(DS.Walls(0).Stages(E).b(0).Y, DS.Walls(0).Stages(E).nqu(DS.Walls(0).Stages(E).nqu.GetUpperBound(0)).Y)
+                    EX_srf.Zuser(E) = Math.Min(DS.Walls(0).Stages(E).RightSurface(0).Y, DS.Walls(0).Stages(E).LeftSurface(DS.Walls(0).Stages(E).LeftSurface.GetUpperBound(0)).Y)
                 End If
             Next
 

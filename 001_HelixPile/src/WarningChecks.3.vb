@@ -146,7 +146,7 @@ Partial Friend Module WarningChecks
             wallText = TextDecoder.Decode("", 61112) + CStr(wallIndex) + TextDecoder.Decode("", 60509)
         End If
 
-        If stageSettings.h = BinaryResources.GetInt(2) Then
+        If stageSettings.DriveMethod = BinaryResources.GetInt(2) Then
             checkIndex = BinaryResources.GetInt(304)
             checkValue = stageSettings.Drive_Ka_Mult
             isFlagged = standardWarnings(checkIndex).CompareToValue(standardWarnings(checkIndex), checkValue)
@@ -181,7 +181,7 @@ Partial Friend Module WarningChecks
             If isFlagged Then
                 standardWarnings(checkIndex).AddFromStandardWarning(warnings, standardWarnings(checkIndex), warningCount, wallIndex, stage, stage, wallText, checkValue, wallText)
             End If
-        ElseIf stageSettings.h = BinaryResources.GetInt(17) Then
+        ElseIf stageSettings.DriveMethod = BinaryResources.GetInt(17) Then
             checkIndex = BinaryResources.GetInt(298)
             checkValue = stageSettings.Drive_Ka_Mult
             isFlagged = standardWarnings(checkIndex).CompareToValue(standardWarnings(checkIndex), checkValue)
@@ -201,11 +201,11 @@ Partial Friend Module WarningChecks
                 checkIndex = BinaryResources.GetInt(294)
                 standardWarnings(checkIndex).AddFromStandardWarning(warnings, standardWarnings(checkIndex), warningCount, wallIndex, stage, stage, wallText, checkValue, wallText)
             End If
-        ElseIf stageSettings.h = BinaryResources.GetInt(0) Then
+        ElseIf stageSettings.DriveMethod = BinaryResources.GetInt(0) Then
             checkIndex = BinaryResources.GetInt(342)
             checkValue = TextDecoder.Decode("", 57713)
             standardWarnings(checkIndex).AddFromStandardWarning(warnings, standardWarnings(checkIndex), warningCount, wallIndex, stage, stage, wallText, checkValue, wallText)
-        ElseIf stageSettings.h <> BinaryResources.GetInt(15) Then
+        ElseIf stageSettings.DriveMethod <> BinaryResources.GetInt(15) Then
             Try
                 lastSupport = section.Supports2.Count - BinaryResources.GetInt(0)
             Catch ex As Exception
@@ -238,14 +238,14 @@ Partial Friend Module WarningChecks
             standardWarnings(checkIndex).AddFromStandardWarning(warnings, standardWarnings(checkIndex), warningCount, wallIndex, stage, stage, wallText, checkValue, wallText)
         End If
 
-        If stageSettings.ao = BinaryResources.GetInt(3) Then
+        If stageSettings.PassiveMethod = BinaryResources.GetInt(3) Then
             checkIndex = BinaryResources.GetInt(286)
             checkValue = stageSettings.Resist_Ko_M
             isFlagged = standardWarnings(checkIndex).CompareToValue(standardWarnings(checkIndex), checkValue)
             If isFlagged Then
                 standardWarnings(checkIndex).AddFromStandardWarning(warnings, standardWarnings(checkIndex), warningCount, wallIndex, stage, stage, wallText, checkValue, wallText)
             End If
-        ElseIf stageSettings.ao = BinaryResources.GetInt(2) Then
+        ElseIf stageSettings.PassiveMethod = BinaryResources.GetInt(2) Then
             checkIndex = BinaryResources.GetInt(291)
             checkValue = stageSettings.Resist_KpDIV
             isFlagged = standardWarnings(checkIndex).CompareToValue(standardWarnings(checkIndex), checkValue)

@@ -186,7 +186,7 @@ Partial Module WarningChecks
 
             For i = 0 To iStage
                 Dim FSmin As Double = GlobalParameters.FS_GW_max_Rec
-                If Supports.Walls(0).Stages(i).c.Mode = SeismicModes.PseudoStaticNonPermanentPWPEqDistr Then
+                If Supports.Walls(0).Stages(i).WaterData.Mode = SeismicModes.PseudoStaticNonPermanentPWPEqDistr Then
                     Try
                         For j = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(0)
                             For v = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(1)

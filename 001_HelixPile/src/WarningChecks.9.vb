@@ -399,10 +399,10 @@ Partial Module WarningChecks
                     End If
                     ap.IsResolved = True
                 Case 60
-                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).h = 2
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).DriveMethod = 2
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).h = 2
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).DriveMethod = 2
                         Next
                     End If
                     ap.IsResolved = True

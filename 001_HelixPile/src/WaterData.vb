@@ -172,7 +172,7 @@ Public Class WaterData
 
 	Private Sub UpdateMyWaterForm(ByVal nStage As Integer, ByVal isWorking As Boolean, ByVal nWork As Integer, ByRef section As SummaryTableBuilder.DesignSection)
 		NoneModeRadio.Checked = True
-		Select Case section.Stages(nStage).WaterOptions.Mode
+		Select Case section.Stages(nStage).WaterData.Mode
 			Case 1
 				NoneModeRadio.Checked = True
 			Case 2
@@ -183,23 +183,23 @@ Public Class WaterData
 				UserRadio.Checked = True
 		End Select
 		GatewayTextBox.Text = CStr(section.Water().GroundwaterLevel)
-		HydrostaticTextBox.Text = CStr(section.Stages(nStage).WaterOptions.Z)
-		If section.Stages(nStage).WaterOptions.Type = 0 Then
+		HydrostaticTextBox.Text = CStr(section.Stages(nStage).WaterData.Z)
+		If section.Stages(nStage).WaterData.Type = 0 Then
 			SubgradeRadio.Checked = True
 		End If
-		If section.Stages(nStage).WaterOptions.Type = 1 Then
+		If section.Stages(nStage).WaterData.Type = 1 Then
 			DewaterRadio.Checked = True
 		End If
-		If section.Stages(nStage).WaterOptions.Type = 2 Then
+		If section.Stages(nStage).WaterData.Type = 2 Then
 			GeneralGwtRadio.Checked = True
 		End If
-		UpdatePressuresCheck.Checked = section.Stages(nStage).WaterOptions.UpdatePressures
-		UseLiningCheck.Checked = section.Stages(nStage).WaterOptions.UseLining
+		UpdatePressuresCheck.Checked = section.Stages(nStage).WaterData.UpdatePressures
+		UseLiningCheck.Checked = section.Stages(nStage).WaterData.UseLining
 		If Not section.Stages(0).UseSprings Then
 			UpdatePressuresCheck.Visible = False
 			SpringsCheck.Visible = False
 		End If
-		ConstantHeadCheck.Checked = section.Stages(nStage).WaterOptions.ConstantHead
+		ConstantHeadCheck.Checked = section.Stages(nStage).WaterData.ConstantHead
 		NoteLabel.Text = CStr(nStage) & "" & section.Stages(nStage).Name
 	End Sub
 
@@ -224,7 +224,7 @@ Public Class WaterData
 			section.Walls(iWall).GroundWater.GroundwaterLevel = CDbl(frm.GatewayTextBox.Text)
 		Next
 		For i = firstStage To lastStage
-			Dim opts As FlowBoundaryHelpers.AnalysisOptions = section.Stages(i).WaterOptions
+			Dim opts As FlowBoundaryHelpers.AnalysisOptions = section.Stages(i).WaterData
 			If frm.NoneModeRadio.Checked Then
 				opts.Mode = 1
 			End If

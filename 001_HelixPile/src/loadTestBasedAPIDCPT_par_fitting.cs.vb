@@ -88,14 +88,14 @@ Partial Module SettlementFitting
             Dim result As List(Of EarthPressure.SoilLayer2)
             Dim useCpt As Boolean = False
             Dim useSpt As Boolean = False
-            section.Stages(stageIndex).d.cw = BinaryResources.GetDouble(9)
-            If section.CPTindex >= 0 AndAlso section.Stages(stageIndex).d.CPT_fsSideMethod > 0 Then
+            section.Stages(stageIndex).GeneralInfo.cw = BinaryResources.GetDouble(9)
+            If section.CPTindex >= 0 AndAlso section.Stages(stageIndex).GeneralInfo.CPT_fsSideMethod > 0 Then
                 useCpt = True
-                If section.Stages(stageIndex).d.IgnoreCPTsoilStrengths Then
+                If section.Stages(stageIndex).GeneralInfo.IgnoreCPTsoilStrengths Then
                     useCpt = False
                 End If
             End If
-            If section.SPTindex >= 0 AndAlso section.Stages(stageIndex).d.UsesSPTestimations() Then
+            If section.SPTindex >= 0 AndAlso section.Stages(stageIndex).GeneralInfo.UsesSPTestimations() Then
                 useSpt = True
             End If
             If useCpt Then
@@ -133,7 +133,7 @@ Partial Module SettlementFitting
 
             Dim analyzer As New PileAnalysisModule4.PileAnalyzer()
             Dim settings As New PileAnalysisModule3.PileAnalysisSettings()
-            section.Stages(stageIndex).d.CopyTo(settings, project.GeneralInfo)
+            section.Stages(stageIndex).GeneralInfo.CopyTo(settings, project.GeneralInfo)
             settings.PerformSettlementAnalysis = True
             settings.Settlement_Ymax = GeometryHelpers.Array_FindMax(curve.Displacement)
             Dim analysis As New PileResultCopier.PileAnalysis()
