@@ -86,7 +86,7 @@ Partial Module BasalFootingCalculator
 
             If Soil(SoilLayers).OCR_Choice = True Then
                 temp(BinaryResources.GetInt(2), TableColumn) = "Tresoil Method"
-                temp(BinaryResources.GetInt(15), TableColumn) = Math.Round(Soil(SoilLayers).SurfaceLineList, BinaryResources.GetInt(0))
+                temp(BinaryResources.GetInt(15), TableColumn) = Math.Round(Soil(SoilLayers).Cu, BinaryResources.GetInt(0))
                 temp(BinaryResources.GetInt(16), TableColumn) = Math.Round(Soil(SoilLayers).OCR, BinaryResources.GetInt(2))
                 temp(BinaryResources.GetInt(17), TableColumn) = Math.Round(Soil(SoilLayers).SkemptonA, BinaryResources.GetInt(2))
             Else

@@ -138,7 +138,7 @@ Partial Module CalculationModule
 
                         If ItemUpdateOption = BinaryResources.GetInt(342) Then x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(15)
                         If ItemUpdateOption = BinaryResources.GetInt(288) Then x.Walls(iWall).Stages(iStage).PassiveMethod = BinaryResources.GetInt(16)
-                        If ItemUpdateOption = BinaryResources.GetInt(286) Then x.Walls(iWall).Stages(iStage).fx.ConsiderArching = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(286) Then x.Walls(iWall).Stages(iStage).FactorSet.ConsiderArching = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(291) Then x.Walls(iWall).Stages(iStage).aw = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(285) Then x.Walls(iWall).Stages(iStage).ak = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(363) Then x.Walls(iWall).Stages(iStage).at = Lock_or_Unlock

@@ -88,7 +88,7 @@ Partial Module CalculationModule
                     End If
 
                     If commandId = BinaryResources.GetInt(286) Then
-                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).fx.ConsiderArching = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).FactorSet.ConsiderArching = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(291) Then
@@ -366,7 +366,7 @@ Partial Module CalculationModule
                         End If
 
                         If commandId = BinaryResources.GetInt(286) Then
-                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).fx.ConsiderArching = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).FactorSet.ConsiderArching = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(291) Then

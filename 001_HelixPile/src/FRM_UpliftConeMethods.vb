@@ -5,18 +5,18 @@ Public Class FRM_UpliftConeMethods
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
-        UpdateFRM(DS.Stages(StageNum).UpliftCone)
+        UpdateFRM(DS.Stages(StageNum).GeneralInfo)
         ShowDialog()
 
         If GetVals Then
-            GetFRM(DS.Stages(StageNum).UpliftCone)
+            GetFRM(DS.Stages(StageNum).GeneralInfo)
             If ApplyToSectionsCheckBox.Checked And CountryLookup.DesignSections().GetUpperBound(0) <> 0 Then
 
                 For i = 0 To CountryLookup.DesignSections().GetUpperBound(0)
                     If i <> index Then
                         Dim StgNum = StageNum
                         StgNum = Math.Min(StgNum, CountryLookup.DesignSections(i).GetNumberOfStages())
-                        GetFRM(CountryLookup.DesignSections(i).Stages(StgNum).UpliftCone)
+                        GetFRM(CountryLookup.DesignSections(i).Stages(StgNum).GeneralInfo)
                     End If
                 Next
             End If
@@ -26,20 +26,20 @@ Public Class FRM_UpliftConeMethods
     Private Sub GetFRMDS(ByRef DS As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer)
         If ApplyToAllCheckBox.Checked Then
             For i = 0 To DS.GetNumberOfStages()
-                GetFRM(DS.Stages(i).UpliftCone)
+                GetFRM(DS.Stages(i).GeneralInfo)
             Next
         Else
-            GetFRM(DS.Stages(StageIndex).UpliftCone)
+            GetFRM(DS.Stages(StageIndex).GeneralInfo)
         End If
         ResetCalculatedDesignSection(DS, False)
 
     End Sub
-    Private Sub UpdateFRM(ByRef LIC As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+    Private Sub UpdateFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
         MethodComboBox.SelectedIndex = LIC.UpliftConeMethod + 1
         DiameterMethodComboBox.SelectedIndex = LIC.UpliftDiameterMethod
         DiameterLimitTextBox.Text = LIC.UpliftDiameterLimit
     End Sub
-    Private Sub GetFRM(ByRef LIC As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+    Private Sub GetFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
         LIC.UpliftConeMethod = MethodComboBox.SelectedIndex - 1
         LIC.UpliftDiameterMethod = DiameterMethodComboBox.SelectedIndex
         LIC.UpliftDiameterLimit = CDbl(DiameterLimitTextBox.Text)

@@ -59,7 +59,7 @@ Partial Public Class FRM_WaveOptions
         Dim nBlocks As Integer = System.Math.Max(NumericConstants.GetInt(1), Windex)
 
 
-        UpdateFRM(CountryLookup.DesignSections(iDS).Stages(iST).WaveAnalysisOptions)
+        UpdateFRM(CountryLookup.DesignSections(iDS).Stages(iST).WaveSettings)
 
         'set the combo box
         StageComboBox.Items.Add(StringResources.Decode("", 58481))

@@ -33,7 +33,7 @@ Partial Friend Class FeModelImporter
 
             PassLineLoadsToPileCapGroup(footing, i, foundation, TempSoil, x, y, teta)
             Dim IncludeUplift As Boolean
-            If footing.UseSideWalls Then IncludeUplift = design.Stages(i).gj.FootingIncludeUplift
+            If footing.UseSideWalls Then IncludeUplift = design.Stages(i).WaveSettings.FootingIncludeUplift
             PassAreaLoadsToPileCapGroup(footing, i, foundation, TempSoil, design, teta)
             If design.HasWaves(i, True) Or design.Stages(i).FloodSettings.CalculationMode > 1 Then
                 For Each pile In footing.Piles
@@ -65,7 +65,7 @@ Partial Friend Class FeModelImporter
 
         PassLineLoadsToPileCapGroupPY(footing, stage, slab, TempSoil, x, y, teta)
         Dim IncludeUplift As Boolean
-        If footing.UseSideWalls Then IncludeUplift = design.Stages(stage).gj.FootingIncludeUplift
+        If footing.UseSideWalls Then IncludeUplift = design.Stages(stage).WaveSettings.FootingIncludeUplift
         PassAreaLoadsToPileCapGroupPY(footing, stage, slab, TempSoil, design, teta)
         If design.HasWaves(stage, True) Or design.Stages(stage).FloodSettings.CalculationMode > 1 Then
             For Each pile In footing.Piles

@@ -326,7 +326,7 @@ Partial Module PileAnalysisModule3
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Torsional Schedule"
                 Select Case Sect.Stages(Stage).GeneralInfo.DownDragSettings.ANALYSIS_TYPE
                     Case Is = BinaryResources.GetInt(0)
-                        Select Case Sect.Stages(Stage).d.DownDragSettings.NeutralZoneDefinition
+                        Select Case Sect.Stages(Stage).GeneralInfo.DownDragSettings.NeutralZoneDefinition
                             Case Is = 1
                                 Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Depth = " & CStr(Math.Round(Sect.Stages(Stage).d.DownDragSettings.Depth, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
                             Case Is = 0

@@ -120,7 +120,7 @@ Partial Friend Module PileAnalysisModule4
 
                     End If
 
-                    If soilParams.Stages(j).DesignSettings.DesignMethod > 0 Or soilParams.Stages(j).FloodSettings.CalculationMode > 0 Then
+                    If soilParams.Stages(j).WaveSettings.DesignMethod > 0 Or soilParams.Stages(j).FloodSettings.CalculationMode > 0 Then
                         waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(j), api_layers, soilParams, j)
                     End If
 
@@ -291,7 +291,7 @@ Partial Friend Module PileAnalysisModule4
 
                             End If
 
-                            If soilParams.Stages(i).DesignSettings.DesignMethod > 0 Or soilParams.Stages(i).FloodSettings.CalculationMode > 0 Then
+                            If soilParams.Stages(i).WaveSettings.DesignMethod > 0 Or soilParams.Stages(i).FloodSettings.CalculationMode > 0 Then
                                 waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(i), api_layers, soilParams, i)
                             End If
 

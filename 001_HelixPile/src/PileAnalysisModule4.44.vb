@@ -74,7 +74,7 @@ Partial Friend Module PileAnalysisModule4
                     ElseIf CLateralFoundation.SoilLayers(i).SoilType = 1 Then
                         isCohesive = True
                     End If
-                    CLateralFoundation.GeneralInfo(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SoilLayers(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
+                    CLateralFoundation.d(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SoilLayers(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
                 End If
             Next
 

@@ -309,7 +309,7 @@ Partial Friend Module PileAnalysisModule4
         ''' exceeds the threshold. combinations must hold one entry per pile, in pile order.
         ''' </summary>
         Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef footingData As FootingModule.Footing, ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As Integer, ByRef combinations As List(Of SummaryTableBuilder.LoadCalculator))
-            If section.Stages(stage).gj.DesignMethod > BinaryResources.GetInt(1) Or section.Stages(stage).FloodSettings.CalculationMode > BinaryResources.GetInt(1) Then
+            If section.Stages(stage).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Or section.Stages(stage).FloodSettings.CalculationMode > BinaryResources.GetInt(1) Then
                 For pileIndex As Integer = BinaryResources.GetInt(1) To footingData.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     ' Uses this pile's stage entry from b.as, so that entry must exist for the
                     ' given stage.

@@ -210,7 +210,7 @@ Partial Module PileAnalysisModule4
             ' Cleared before the sidewall and raft steps, so springs from an earlier call are not
             ' carried into allSprings.
             footing.SlabSprings.Clear()
-            includeUplift = section.Stages(stage).FootingOptions.FootingIncludeUplift
+            includeUplift = section.Stages(stage).WaveSettings.FootingIncludeUplift
             'Add sidewall loads
             If footing.UseSideWalls Then
                 Call PassSideWallLoadsToPileCapGroup(footing, stage, section, slabModel, includeUplift)

@@ -243,7 +243,7 @@ Partial Module PileAnalysisModule4
             ' CInt rounds xpos and xneg to the nearest Integer, with ties going to the even
             ' integer.
             PassLineLoadsToPileCapGroup(theFooting, SerialKey, theFooting.SoilProfile, myCode, CInt(xpos), CInt(xneg), ypos)
-            If theFooting.UseSideWalls Then PassSideWallLoadsToPileCapGroup(theFooting, SerialKey, GeotechProject, theFooting.SoilProfile, GeotechProject.Stages(SerialKey).Options.FootingIncludeUplift)
+            If theFooting.UseSideWalls Then PassSideWallLoadsToPileCapGroup(theFooting, SerialKey, GeotechProject, theFooting.SoilProfile, GeotechProject.Stages(SerialKey).WaveSettings.FootingIncludeUplift)
 
             If (If(eqx = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Or (If(eqy = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Or (If(eqz = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Then
                 PassearthquakeLoadsToPileCapGroup(theFooting, theFooting.SoilProfile, eqx, eqy, eqz)

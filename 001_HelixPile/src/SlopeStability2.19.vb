@@ -117,7 +117,7 @@ Partial Module SlopeStability2
 
             If designSection.Walls(0).Stages(boreholeIndex).cv Then
 
-                vSurf2 = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(0).Stages(boreholeIndex).cw, designSection, boreholeIndex, DR_Side)
+                vSurf2 = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(0).Stages(boreholeIndex).MainSurfaceLine, designSection, boreholeIndex, DR_Side)
                 If vSurf2 IsNot Nothing Then
                     ok = AnalyzeSlopeStabilityCase(boreholeIndex, designSection, codeSet, DR_Side, SPH, soilLayers, slope, vNotch, notchValue, stage, co, no_slip, no, cancel, P3, P4, a_act, a_pas, vSurf2, point_geometry_invalid, notch_dxt_, notch_dzt_, BinaryResources.GetDouble(9),
                                                notchFlag, XM, middleFlag, True, state_, _UseXDirection, sa.Walls, sa)

@@ -29,7 +29,7 @@ Partial Module SlopeStability2
                 Dim Msg As String
 
                 If PrjDeepex.Walls(0).Stages(WallNo).cv Then
-                    PrototypeSurface = GenerateSlidingSurfaceFromInitialLine(PrjDeepex.Walls(0).Stages(WallNo).cw, PrjDeepex, WallNo, DR_Side)
+                    PrototypeSurface = GenerateSlidingSurfaceFromInitialLine(PrjDeepex.Walls(0).Stages(WallNo).MainSurfaceLine, PrjDeepex, WallNo, DR_Side)
                     If PrototypeSurface IsNot Nothing Then
                         If Me.AnalyzeSlopeStabilityCase(WallNo, PrjDeepex, AnPrj, DR_Side, trP, PTs1, SSA, Kh, ForceTol, OS_ZoneType, TLsecNo, XG, YG, ProgressOK, AuxPoint1, AuxPoint2, AreaAct, AreaPas, PrototypeSurface, InitialSurfaceFound, A_act, A_pas, BinaryResources.GetDouble(9), AuxFlag1, AuxPoint3, AuxFlag2, True, GFG2Far, FullIterationOver, FG2.Walls, FG2) >= 0 AndAlso Me.HasResult = True Then
                             MinSF = Me.FactorOfSafety

@@ -123,7 +123,7 @@ Partial Module SlopeStability2
 
                 If DS.Walls(BinaryResources.GetInt(1)).Stages(Index).UseInitialSearch Then
                     'ADD AT LEAST 1 SLIDE FROM THE POLYLINE
-                    ctx.GroundSurface = GenerateSlidingSurfaceFromInitialLine(DS.Walls(BinaryResources.GetInt(1)).Stages(Index).InitialLine, DS, Index, Side)
+                    ctx.GroundSurface = GenerateSlidingSurfaceFromInitialLine(DS.Walls(BinaryResources.GetInt(1)).Stages(Index).MainSurfaceLine, DS, Index, Side)
                     If ctx.GroundSurface IsNot Nothing Then
                         Result = AnalyzeSlopeStabilityCase(Index, DS, Codes, Side, vGp, Layer, SL, pivotPoint, dist, Windex, GroupNo, Strengths, Weights, Co, A2, A3, A_act, A_pas, ctx.GroundSurface, UseFlag, MinFactor, MaxFactor, BinaryResources.GetDouble(9), lockFlag, ptoriginal, auxFlag, CBool(BinaryResources.GetInt(0)), Logger, Reverse_Curvature_Rule, ProjectSettings.Walls, ProjectSettings)
                         If Result < BinaryResources.GetInt(1) Then Result = Result

@@ -80,7 +80,7 @@ Partial Friend Module SlopeStability2
 
             If SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).user_surf_input Then
 
-                sliding_surface = GenerateSlidingSurfaceFromInitialLine(SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).sl, SLIDE_Project_NEW, case_no, AnalysisNo)
+                sliding_surface = GenerateSlidingSurfaceFromInitialLine(SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).MainSurfaceLine, SLIDE_Project_NEW, case_no, AnalysisNo)
                 If Not (sliding_surface Is Nothing) Then
 
                     AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,

@@ -113,7 +113,7 @@ Partial Module SlopeStability2
 
                 'Update elite population with deep search solution
 
-                Dim DS_SURFACE As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).DS_initial_surface, Design, CURRENT_SRF_ID, DR_SIDE_ID)
+                Dim DS_SURFACE As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).MainSurfaceLine, Design, CURRENT_SRF_ID, DR_SIDE_ID)
 
                 If DS_SURFACE IsNot Nothing Then
 

@@ -68,7 +68,7 @@ Partial Module SlopeStability2
 
             If project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cv Then
                 Try
-                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cw, project, ActivePhaseNumber, sideIndex)
+                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).MainSurfaceLine, project, ActivePhaseNumber, sideIndex)
                     If initialCustomSlidingSurface IsNot Nothing Then
                         AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                         If Me.HasResult Then

@@ -57,7 +57,7 @@ Partial Module SoilReinforcement
                 Case 0
                     builder.Add_SimpleText(TextDecoder.Decode("", 58398) & project.Strips(Index).Name)
                     builder.Add_SimpleEqual(TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), CStr(Math.Round(project.Strips(Index).Fy, section.ProjectInfo.ForceDecimals + BinaryResources.GetInt(0))), section.ProjectInfo.StressUnit & TextDecoder.Decode("", 62836))
-                    If section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.ExamineCorrosion Then
+                    If section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).ShearSettings.ExamineCorrosion Then
                         builder.Add_SimpleEqual(TextDecoder.Decode("", 58985), TextDecoder.Decode("", 63206), CStr(Math.Round(parameters.ZincDesignLife, BinaryResources.GetInt(0))), TextDecoder.Decode("", 57944))
                         zincLife = BinaryResources.GetDouble(8)
                         If parameters.UseZincProtection Then
@@ -66,10 +66,10 @@ Partial Module SoilReinforcement
                         Else
                             builder.Add_SimpleEqual(TextDecoder.Decode("", 58985), TextDecoder.Decode("", 63206), zincLife, TextDecoder.Decode("", 62813))
                         End If
-                        exposureLife = CDbl(CBool(BinaryResources.GetInt(1)) > section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.ExamineCorrosion) - zincLife
+                        exposureLife = CDbl(CBool(BinaryResources.GetInt(1)) > section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).ShearSettings.ExamineCorrosion) - zincLife
                         builder.Add_TwoParameterSubtract(TextDecoder.Decode("", 62514), TextDecoder.Decode("", 58379), TextDecoder.Decode("", 60847), TextDecoder.Decode("", 62641), TextDecoder.Decode("", 58985), TextDecoder.Decode("", 63206), CStr(Math.Round(exposureLife, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59890))
-                        builder.Add_SimpleEqual(TextDecoder.Decode("", 61516), TextDecoder.Decode("", 61380), CStr(Math.Round(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.CorrosionRateSoil, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 59511))
-                        thicknessLoss = exposureLife * section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.CorrosionRateSoil
+                        builder.Add_SimpleEqual(TextDecoder.Decode("", 61516), TextDecoder.Decode("", 61380), CStr(Math.Round(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).ShearSettings.CorrosionRateSoil, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 59511))
+                        thicknessLoss = exposureLife * section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).ShearSettings.CorrosionRateSoil
                         builder.Add_TwoParameterMultiply(TextDecoder.Decode("", 61629), TextDecoder.Decode("", 63323), TextDecoder.Decode("", 58104), TextDecoder.Decode("", 58379), TextDecoder.Decode("", 62791), TextDecoder.Decode("", 61380), CStr(Math.Round(thicknessLoss, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 62147))
                         areaWithLoss = project.Strips(Index).GetAreaWithLoss(thicknessLoss, builder, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(0))
                         builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(areaWithLoss, section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58973))

@@ -44,12 +44,12 @@ Partial Module SoilSpringSetup
             Dim ka As Double = SurchargeOnSpringFromKaSV(soil, layerIndex, verticalStress, stage)
             Dim ko As Double = SurchargeOnSpringFromKoSV(soil, layerIndex, verticalStress, solver)
             ' Example: ka = 10, ko = 20, j = 0.25 gives 10 + 10 * 0.25 = 12.5.
-            SurchargeOnSpringFromKaKoSV = ka + (ko - ka) * stage.j
+            SurchargeOnSpringFromKaKoSV = ka + (ko - ka) * stage.KaKoRatio
         End Function
         Public Shared Function SurchargeOnSpringFromKaKoSV(ByRef soil As SoilMath.SoilData2, ByRef layerIndex As Integer, ByRef verticalStress As Double, ByRef wall As WallAnalysis.RetainingWall, ByRef stage As StageListHelpers.StageSettings) As Double
             Dim ka As Double = SurchargeOnSpringFromKaSV(soil, layerIndex, verticalStress, wall)
             Dim ko As Double = SurchargeOnSpringFromKoSV(soil, layerIndex, verticalStress, wall)
-            SurchargeOnSpringFromKaKoSV = ka + (ko - ka) * stage.j
+            SurchargeOnSpringFromKaKoSV = ka + (ko - ka) * stage.KaKoRatio
         End Function
     End Class
 End Module

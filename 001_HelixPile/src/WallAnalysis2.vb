@@ -301,7 +301,7 @@ Partial Module WallAnalysis2
 			SearchLimits.Type = 1
 			Dim AUTOIterJob As New SurfaceLineModule.SurfaceLine
 			If DoInitialSearch Then
-				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, project.Walls(0).Stages(stageIndex).AllSlopeSurfaces(0), log, refineSearch, BoringData, True, True)
+				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, project.Walls(0).Stages(stageIndex).SurfaceLines(0), log, refineSearch, BoringData, True, True)
 			Else
 				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, AUTOIterJob, log, refineSearch, BoringData, True, True)
 			End If

@@ -188,10 +188,10 @@ Partial Module WarningChecks
                 Dim FSmin As Double = GlobalParameters.FS_GW_max_Rec
                 If Supports.Walls(0).Stages(i).WaterData.Mode = SeismicModes.PseudoStaticNonPermanentPWPEqDistr Then
                     Try
-                        For j = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(0)
-                            For v = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(1)
-                                If Supports.Walls(0).Stages(i).cj(j, v).IsActive = True And Supports.Walls(0).Stages(i).cj(j, v).FS > GlobalParameters.eps Then
-                                    FSmin = Math.Min(Supports.Walls(0).Stages(i).cj(j, v).FS, FSmin)
+                        For j = 0 To Supports.Walls(0).Stages(i).ReferenceFactors.GetUpperBound(0)
+                            For v = 0 To Supports.Walls(0).Stages(i).ReferenceFactors.GetUpperBound(1)
+                                If Supports.Walls(0).Stages(i).ReferenceFactors(j, v).IsActive = True And Supports.Walls(0).Stages(i).ReferenceFactors(j, v).FS > GlobalParameters.eps Then
+                                    FSmin = Math.Min(Supports.Walls(0).Stages(i).ReferenceFactors(j, v).FS, FSmin)
                                 End If
                             Next
                         Next j

@@ -23,7 +23,7 @@ Module WallAnalysisHelpers
                                                         ApproachingDistance05h)
 
             If SoilProfile.y = 3 Then
-                Call SoilSpringSetup.Drive_KaKo(iPhase, d1, iCase, SoilProfile.j)
+                Call SoilSpringSetup.Drive_KaKo(iPhase, d1, iCase, SoilProfile.KaKoRatio)
             Else
                 Call SoilSpringSetup.Drive_Ka(iPhase, d1, iCase)
             End If
