@@ -328,9 +328,9 @@ Partial Module PileAnalysisModule3
                     Case Is = BinaryResources.GetInt(0)
                         Select Case Sect.Stages(Stage).GeneralInfo.DownDragSettings.NeutralZoneDefinition
                             Case Is = 1
-                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Depth = " & CStr(Math.Round(Sect.Stages(Stage).d.DownDragSettings.Depth, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
+                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Depth = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.DownDragSettings.Depth, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
                             Case Is = 0
-                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Elevation = " & CStr(Math.Round(Sect.Stages(Stage).d.DownDragSettings.EL, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
+                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Elevation = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.DownDragSettings.EL, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
                             Case Is = 2
                                 Table_AsData(BinaryResources.GetInt(0), Row) = "Pile Tip Elevation"
                         End Select

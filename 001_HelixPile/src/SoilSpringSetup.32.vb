@@ -135,9 +135,9 @@ Partial Module SoilSpringSetup
 
                 Case 3
                     report.Add_SimpleText(TextDecoder.Decode("", 61129))
-                    report.Add_TwoParameterAdd(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 63286), CStr(Math.Round(BinaryResources.GetDouble(9) - stageSettings.j, BinaryResources.GetInt(3))) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 60762), CStr(Math.Round(stageSettings.j, BinaryResources.GetInt(3))) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57959), TextDecoder.Decode("", 62129), TextDecoder.Decode("", 63294))
+                    report.Add_TwoParameterAdd(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 63286), CStr(Math.Round(BinaryResources.GetDouble(9) - stageSettings.KaKoRatio, BinaryResources.GetInt(3))) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 60762), CStr(Math.Round(stageSettings.KaKoRatio, BinaryResources.GetInt(3))) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57959), TextDecoder.Decode("", 62129), TextDecoder.Decode("", 63294))
                     MODIFY_WALLsprings_ChangeKa(stage, solver, wallIndex, design.SoilChanges, stageSettings, design.ProjectInfo.UnitSystem, soilLayers, design.ProjectInfo, BinaryResources.GetInt(1) <> 0, wall, BinaryResources.GetDouble(9))
-                    Drive_KaKo(wallIndex, solver, Side, stageSettings.j)
+                    Drive_KaKo(wallIndex, solver, Side, stageSettings.KaKoRatio)
                     stageSettings.EquationSettings.SetMinActivePressures(solver, wallIndex, Side, stageSettings, design, stage, -1)
                     stageSettings.EquationSettings.SetSpringMinR(solver, wallIndex, Side, stageSettings, design, stage)
                     ActiveForce = Integrate_PressuresR(solver, wallIndex, BinaryResources.GetInt(1), BottomNode, Side)

@@ -1055,13 +1055,13 @@ Partial Module SoilSpringSetup
                                 FEM_Solution_Fixed(project, stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, effectFS, soilLayers, retWall, False)
                             Case 2
                                 fsText = TextDecoder.Decode("", 60476) & indent & TextDecoder.Decode("", 58263) & stage & TextDecoder.Decode("", 59733)
-                                FEM_Solution_Fixed_SimpleSpanToZeroNetShear(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, stg.MyXML, effectFS, soilLayers, retWall, project)
+                                FEM_Solution_Fixed_SimpleSpanToZeroNetShear(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, stg.SpanSettings, effectFS, soilLayers, retWall, project)
                             Case 1
                                 fsText = TextDecoder.Decode("", 60476) & indent & TextDecoder.Decode("", 58263) & stage & TextDecoder.Decode("", 58344)
                                 FEM_Solution_Fixed_SimpleSpan(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, effectFS, soilLayers, retWall, project)
                             Case 3
                                 fsText = TextDecoder.Decode("", 60476) & indent & TextDecoder.Decode("", 58263) & stage & TextDecoder.Decode("", 61276)
-                                FEM_Solution_Fixed_SimpleSpanCT_ShoringManual(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, stg.MyXML, effectFS, soilLayers, retWall, project)
+                                FEM_Solution_Fixed_SimpleSpanCT_ShoringManual(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, stg.SpanSettings, effectFS, soilLayers, retWall, project)
                             Case 4
                                 fsText = TextDecoder.Decode("", 60476) & indent & TextDecoder.Decode("", 58263) & stage & TextDecoder.Decode("", 58684)
                                 FEM_Solution_WMATA(stage, solver, stg, supports, options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, section, codeSet, 0, False, BinaryResources.GetDouble(9), message, indent, True, report, effectFS, soilLayers, retWall, project)

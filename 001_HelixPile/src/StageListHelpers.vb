@@ -1012,6 +1012,8 @@ Module StageListHelpers
         Public ab As Double
         Public MStar As Double
         Public PeckSettings As Integer
+        Public SpanSettings As Double
+        Public Cu As Double
 
         Sub SetDefaultStageMethods(ByRef project As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, Optional ByVal wallIndex As Integer = 0)
 
