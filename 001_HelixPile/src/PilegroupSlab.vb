@@ -129,7 +129,7 @@ Friend Class PilegroupSlab
         ''correct slab if to form raft properties
         raftfixedNodes.Clear()
         For ii = 0 To slabnodes.Count - 1
-            raftfixedNodes.Add(slabnodes(ii).copy())
+            raftfixedNodes.Add(slabnodes(ii).Clone())
             ' Fixed nodes are numbered directly after the slab nodes (N+1 to 2N for N slab nodes).
             ' ModelTCL later shifts both sets by the same offset, so this must run after meshing
             ' and before ModelTCL.
@@ -222,7 +222,7 @@ Friend Class PilegroupSlab
         ''correct slab if to form raft properties
         raftfixedNodes.Clear()
         For ii = 0 To slabnodes.Count - 1
-            raftfixedNodes.Add(slabnodes(ii).copy())
+            raftfixedNodes.Add(slabnodes(ii).Clone())
             raftfixedNodes(ii).id = ii + slabnodes.Count + 1
         Next
 

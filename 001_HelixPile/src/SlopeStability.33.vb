@@ -33,8 +33,8 @@ Partial Friend Module SlopeStability
         ' test, so it is never read while unset.
         If Lim_target.WedgeSettingsData.UseWedgeOptimization = True Then
 
-            GammaDrive1 = Lim_target.WedgeSettingsData.f
-            gamma = Lim_target.WedgeSettingsData.g
+            GammaDrive1 = Lim_target.WedgeSettingsData.MaxSpacing
+            gamma = Lim_target.WedgeSettingsData.MaxSpacingFactor
             SoilCh_ds = UnitConversions.SoilAt_XYZ_DS(iStage, Xw, Ze, DesignSec, Refine, PerMatLine, OptLim, CBool(BinaryResources.GetInt(0)), DrawSlip, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Z.Slabs, Z, BinaryResources.GetDouble(8))
         End If
         Dim RightWaterElev, LeftWaterElev As Double

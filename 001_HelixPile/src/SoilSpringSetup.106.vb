@@ -455,7 +455,7 @@ CodesChecked:
         Public Shared Sub CalculateVerticalImpactStressesWithLogic(ByRef Wall As WallAnalysis.WallSolver, ByRef S As StageListHelpers.StageSettings, ByRef st As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef iw As Integer, ByRef title As String, ByRef rewrite As Integer, ByRef nojump As Boolean, ByRef pix As Double, ByRef foot_belongs_on_wall As Integer, ByRef Results1 As List(Of EarthPressure.SoilLayer2), ByRef OwnerWall As WallAnalysis.RetainingWall, ByRef BOR As BoringHelpers.Boring, ByRef IndexForce As Integer, ByVal IsAnchor As Boolean, ByRef uwL As Boolean, ByRef MyWall As WallAnalysis.RetainingWall, ByRef FormReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
 
             Dim UsePositive As Boolean = True
-            If uwL = True And S.WedgeSettingsData.l = False AndAlso S.WedgeSettingsData.a = 1 Then
+            If uwL = True And S.WedgeSettingsData.UseFixedStep = False AndAlso S.WedgeSettingsData.Index = 1 Then
                 UsePositive = False
             End If
             Dim NoTitle As String = Nothing

@@ -46,8 +46,8 @@ Partial Module SoilSpringSetup
         Dim Ratio As Double
 
         'factors for the start and end distance of the wedge search
-        StartFactor = Stage.WedgeSettingsData.SearchStartFactor
-        EndFactor = Stage.WedgeSettingsData.SearchEndFactor
+        StartFactor = Stage.WedgeSettingsData.MaxDepth
+        EndFactor = Stage.WedgeSettingsData.MaxDepthFactor
         ' A start factor left at this value is replaced by the default, so the search never starts
         ' from a zero factor.
         If StartFactor = BinaryResources.GetDouble(8) Then

@@ -301,7 +301,7 @@ Partial Friend Module SoilSpringSetup
 
         ' The k flag picks between two exclusive adjustment paths; the rescale and smoothing run
         ' only on the net-method path.
-        If wLeft.WedgeSettingsData.k Then
+        If wLeft.WedgeSettingsData.UseWedgeOptimization Then
 
             PassiveP_Slope_AdjustSoilPressures(iSubSoil, cProf, iUb, i, Pt_arr, CumulDeltaForce, wLeft, El_arr, Stones, LoadList)
 
@@ -368,8 +368,8 @@ Partial Friend Module SoilSpringSetup
 
         Dim SF_To_RM As Double = BinaryResources.GetDouble(97)
 
-        SearchUp = wAnalysisOverride.WedgeSettingsData.f
-        SearchDown = wAnalysisOverride.WedgeSettingsData.g
+        SearchUp = wAnalysisOverride.WedgeSettingsData.MaxSpacing
+        SearchDown = wAnalysisOverride.WedgeSettingsData.MaxSpacingFactor
 
         If SearchUp = BinaryResources.GetDouble(8) Then
             SearchUp = BinaryResources.GetDouble(234)

@@ -368,7 +368,7 @@ Retry_:
                     End If
                     ' CheckFlat is called per node because slopeFactor(ktop) changes with ktop.
                     NEQDAW = CheckFlat(Ks, tempWall, kSide, slopeFactor(ktop), Ris, inputGeotech)
-                    If tempWall.WedgeSettingsData.b Then NEQDAW = CBool(BinaryResources.GetInt(1))
+                    If tempWall.WedgeSettingsData.Flag Then NEQDAW = CBool(BinaryResources.GetInt(1))
                     If NEQDAW = False Then
                         'adjust based of act/pass ratio
                         WALL.ActiveSpringsA(ktop).Flow(Ks) *= ratioMultiplyer
@@ -412,7 +412,7 @@ Retry_:
                         End If
                     End If
                     NEQDAW_ = CheckFlat(Ks, tempWall, kSide, slopeFactor(ktop), Ris, inputGeotech)
-                    If tempWall.WedgeSettingsData.b Then NEQDAW_ = CBool(BinaryResources.GetInt(1))
+                    If tempWall.WedgeSettingsData.Flag Then NEQDAW_ = CBool(BinaryResources.GetInt(1))
                     If NEQDAW_ = False Then
                         WALL.PassiveSpringsA(ktop).Flow(Ks) *= MULTI
                         WALL.PassiveSpringsB(ktop).Flow(Ks) *= MULTI

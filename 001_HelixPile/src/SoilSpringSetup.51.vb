@@ -13,8 +13,8 @@ Partial Friend Module SoilSpringSetup
             Dim CountOFDEL As Integer = BinaryResources.GetInt(21)
             Dim CA_fc As Double = BinaryResources.GetDouble(234)
             Dim SA_fc As Double = BinaryResources.GetDouble(50)
-            CA_fc = LayerAboveSlopeFace.WedgeSettingsData.d
-            SA_fc = LayerAboveSlopeFace.WedgeSettingsData.e
+            CA_fc = LayerAboveSlopeFace.WedgeSettingsData.MaxDepth
+            SA_fc = LayerAboveSlopeFace.WedgeSettingsData.MaxDepthFactor
             If CA_fc = BinaryResources.GetDouble(8) Then
                 CA_fc = BinaryResources.GetDouble(234)
             End If
@@ -88,7 +88,7 @@ Search:
                                 End If
                             End If
                         Next
-                        If LayerAboveSlopeFace.WedgeSettingsData.j = True Then
+                        If LayerAboveSlopeFace.WedgeSettingsData.UsePolygon = True Then
                             If Math.Round(ActiveT_Prev_S, BinaryResources.GetInt(17)) = Math.Abs(Math.Round(JdistSLimitWH2, BinaryResources.GetInt(17))) Then
                                 CA_fc = CA_fc + BinaryResources.GetDouble(1) : SA_fc = SA_fc + BinaryResources.GetDouble(17)
                                 If SA_fc >= BinaryResources.GetDouble(60) Then Continue For
@@ -181,7 +181,7 @@ Search2:
                                 TxtBxERR.Text = ""
                             End If
                         Next
-                        If LayerAboveSlopeFace.WedgeSettingsData.j = True Then
+                        If LayerAboveSlopeFace.WedgeSettingsData.UsePolygon = True Then
                             If Math.Round(ActiveT_Prev_S, BinaryResources.GetInt(17)) = Math.Abs(Math.Round(JdistSLimitWH2, BinaryResources.GetInt(17))) And ActiveP_S(i) > BinaryResources.GetDouble(8) Then
                                 If SA_fc >= BinaryResources.GetDouble(60) Then Continue For
                                 CA_fc = CA_fc + BinaryResources.GetDouble(1) : SA_fc = SA_fc + BinaryResources.GetDouble(17)
@@ -372,7 +372,7 @@ Search2:
             Dim LimitWaterPressure As Double = BinaryResources.GetDouble(43)
             If LayerAboveSlopeFace.WedgeSettingsData.m = False Then
                 'PERFORM ACTIVE TOE SURCHARGE ADJUST
-                If LayerAboveSlopeFace.WedgeSettingsData.k = True Then
+                If LayerAboveSlopeFace.WedgeSettingsData.UseWedgeOptimization = True Then
                     If Mode = -1 Then
                         For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                             If Wi(i) > BinaryResources.GetDouble(8) Then

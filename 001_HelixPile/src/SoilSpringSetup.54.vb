@@ -28,8 +28,8 @@ Partial Module SoilSpringSetup
             Dim MinKsai As Double = LB_SLOPE_KSAI0
             Dim MaxKsai As Double = UB_SLOPE_KSAI0
 
-            MinKsai = RankineActiveWedgeState.WedgeSettingsData.d
-            MaxKsai = RankineActiveWedgeState.WedgeSettingsData.e
+            MinKsai = RankineActiveWedgeState.WedgeSettingsData.MaxDepth
+            MaxKsai = RankineActiveWedgeState.WedgeSettingsData.MaxDepthFactor
             If (MinKsai = 0.0) Then MinKsai = LB_SLOPE_KSAI0
             MaxKsai = Math.Max(MaxKsai, MinKsai)
 
@@ -159,7 +159,7 @@ Partial Module SoilSpringSetup
                                     If (iCur = ksam_Set) Then Exit For
                                 End If
                             Next
-                            If (RankineActiveWedgeState.WedgeSettingsData.j = True) Then
+                            If (RankineActiveWedgeState.WedgeSettingsData.UsePolygon = True) Then
                                 If (Math.Round(BestX_Kdi, 6) = Math.Abs(Math.Round(ka0, 6))) Then
                                     MinKsai = MinKsai + 1.0
                                     MaxKsai = MaxKsai + 0.5
@@ -277,7 +277,7 @@ Partial Module SoilSpringSetup
                             Next
 
 
-                            If (RankineActiveWedgeState.WedgeSettingsData.j = True) Then
+                            If (RankineActiveWedgeState.WedgeSettingsData.UsePolygon = True) Then
 
 
                                 If (Math.Round(BestX_Kdi, 6) = Math.Abs(Math.Round(ka0, 6)) And iBestWedgeX(i) > 0.0) Then
@@ -491,7 +491,7 @@ Partial Module SoilSpringSetup
             Dim JSA_Spring_o As Boolean = RankineActiveWedgeState.WedgeSettingsData.m
             Dim Min_Nra_v As Double = DEFAULT_MIN_RATIO_JSOIL.v
             If (JSA_Spring_o = False) Then
-                If (RankineActiveWedgeState.WedgeSettingsData.k = True) Then
+                If (RankineActiveWedgeState.WedgeSettingsData.UseWedgeOptimization = True) Then
 
 
                     If (Direction = -1) Then

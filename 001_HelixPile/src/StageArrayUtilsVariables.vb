@@ -230,7 +230,7 @@ Partial Module StageArrayUtils
         If stage.DriveMethod = BinaryResources.GetInt(18) Then
             stage.DriveMethod = BinaryResources.GetInt(17)
         End If
-        stage.WedgeSettingsData.a = 0
+        stage.WedgeSettingsData.Index = 0
         stage.Calculate_AxialGEO = False
         stage.UseWallAxial = False
     End Sub

@@ -2264,6 +2264,11 @@ REDO:
 
         Public StepCount As Integer
         Public IncludeSafetyPortion As Boolean
+        Public m, n, q As Boolean
+        Public WedgeMethod, AnalysisMode As Integer
+        Public UseKaApproach, UseSurchargeWedge, UsePassiveWedge, UseActiveWedge, RefineSolution As Boolean
+        Public UseSmoothing, UseSlopeAdjust, ExtendSearch, ScaleToWedgeForce, DistributeByIncrements, ForceWedgeAnalysis As Boolean
+        Public MinRatio, MaxRatio As Double
     End Structure
 
 End Module

@@ -462,6 +462,14 @@ Partial Module SteelConnection
         Public ShearLag As Double
         Public DepthFactor As Double
         Public WeldThroat As Double
+        Public BoltDiameter As Double
+        Public BoltGrade As Integer
+        Public BoltDistance As Double
+        Public BoltGauge As Double
+        Public BoltPitch As Double
+        Public PlateLayout As Integer
+        Public AnchorsOK As Boolean
+        Public GaugeDLR As Double
 
 
         Sub New()

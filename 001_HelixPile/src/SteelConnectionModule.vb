@@ -593,7 +593,7 @@ Module SteelConnectionModule
                     NF1.PlateMaterial.W = BP1.Btop
                     NF1.PlateMaterial.Fy = BCs.Steel(BP1.SteelMatIndex).Ft(0)
                     NF1.PlateMaterial.Weld = lc.BasePlateWeld
-                    NF1.PlateMaterial.a = lc.BasePlateWeld
+                    NF1.PlateMaterial.Weld = lc.BasePlateWeld
                     NF1.PlateMaterial.Fu = NF1.PlateMaterial.Fy * BinaryResources.GetDouble(661) / BinaryResources.GetDouble(325)
                     NF1.PlateMaterial.Fu = Math.Min(NF1.PlateMaterial.Fu, BCs.Steel(BP1.SteelMatIndex).E * BinaryResources.GetDouble(3077))
                     CON.RES.HasBasePlateResults = True

@@ -97,30 +97,30 @@ Partial Module StiffenerDesignModule
                         VuStar = componentforces.MomentX
                     End If
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(0)) Then 'check/design for end plate geometry
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(0)) Then 'check/design for end plate geometry
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Auto Design for End Plate Geometry
                                 AutoDesignWeldedEndPlateASD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, input)
                             Case BinaryResources.GetInt(3) 'Check for inputted nominal end plate dimensions
-                                CheckEndPlateWeldASD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.a, input)
+                                CheckEndPlateWeldASD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Weld, input)
                         End Select
                     End If
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(3) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(3) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Design for bolt diameter and number
-                                AutoDesign4TensionBasePlateBoltsASD(noded, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
+                                AutoDesign4TensionBasePlateBoltsASD(noded, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
                             Case BinaryResources.GetInt(3) 'Check nominated bolt diameter and number
-                                Check4TensionBasePlateBoltsASD(noded, noded.PlateMaterial.i, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
+                                Check4TensionBasePlateBoltsASD(noded, noded.PlateMaterial.BoltDiameter, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
                         End Select
                     End If
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(2) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(2) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Design for bolt diameter and number
-                                AutoDesign8TensionBasePlateBoltsASD(noded, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
+                                AutoDesign8TensionBasePlateBoltsASD(noded, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
                             Case BinaryResources.GetInt(3) 'Check nominated bolt diameter and number
-                                Check8TensionBasePlateBoltsASD(noded, noded.PlateMaterial.i, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
+                                Check8TensionBasePlateBoltsASD(noded, noded.PlateMaterial.BoltDiameter, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, input)
                         End Select
                     End If
 
@@ -157,31 +157,31 @@ Partial Module StiffenerDesignModule
                         VuStar = componentforces.MomentX
                     End If
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(0)) Then 'check/design for end plate geometry
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(0)) Then 'check/design for end plate geometry
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Auto Design for End Plate Geometry
                                 AutoDesignWeldedEndPlateLRFD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, input, SidewayIs)
                             Case BinaryResources.GetInt(3) 'Check for inputted nominal end plate dimensions
-                                CheckEndPlateWeldLRFD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.a, input, CBool(BinaryResources.GetInt(1)))
+                                CheckEndPlateWeldLRFD(noded, MuStar, VuStar, componentforces.ShearY, componentforces.ShearX, componentforces.AxialForce, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Weld, input, CBool(BinaryResources.GetInt(1)))
                         End Select
                     End If
 
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(3) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(3) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Design for bolt diameter and number
-                                AutoDesign4TensionBasePlateBoltslRFD(noded, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
+                                AutoDesign4TensionBasePlateBoltslRFD(noded, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
                             Case BinaryResources.GetInt(3) 'Check nominated bolt diameter and number
-                                Check4TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.i, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
+                                Check4TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.BoltDiameter, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
                         End Select
                     End If
 
-                    If (noded.PlateMaterial.e = BinaryResources.GetInt(2) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
+                    If (noded.PlateMaterial.PlateLayout = BinaryResources.GetInt(2) And noded.SectionIndex = BinaryResources.GetInt(0)) Then
                         Select Case noded.PlateMaterial.b
                             Case BinaryResources.GetInt(0) 'Design for bolt diameter and number
-                                AutoDesign8TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
+                                AutoDesign8TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
                             Case BinaryResources.GetInt(3) 'Check nominated bolt diameter and number
-                                Check8TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.i, noded.PlateMaterial.j, noded.PlateMaterial.o, noded.PlateMaterial.n, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
+                                Check8TensionBasePlateBoltsLRFD(noded, noded.PlateMaterial.BoltDiameter, noded.PlateMaterial.BoltGrade, noded.PlateMaterial.BoltDistance, noded.PlateMaterial.BoltGauge, noded.PlateMaterial.W, noded.PlateMaterial.B, noded.PlateMaterial.T, noded.PlateMaterial.Fy, noded.Beam.bf, hcfl, tcfl, hcfs, tcfs, noded.ThroatThickness, MuStar, VuStar, componentforces.ShearX, componentforces.ShearY, componentforces.AxialForce, noded.SecondaryBeam.Fy, input)
                         End Select
                     End If
 
@@ -213,11 +213,11 @@ Partial Module StiffenerDesignModule
                 CheckEndPlateWeldASD(noded, Mo, Mi, Vo, Vi, P, W, B, t, alimit, input)
 
                 If (noded.PlateMaterial.WeldsOK = True) Then
-                    texta = TextDecoder.Decode("", 59046) & Math.Round(noded.PlateMaterial.a, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59465)
+                    texta = TextDecoder.Decode("", 59046) & Math.Round(noded.PlateMaterial.Weld, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59465)
                     texta = texta & TextDecoder.Decode("", 60970)
                     i = BinaryResources.GetInt(21)
                 Else
-                    texta = TextDecoder.Decode("", 61326) & Math.Round(noded.PlateMaterial.a, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59465)
+                    texta = TextDecoder.Decode("", 61326) & Math.Round(noded.PlateMaterial.Weld, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59465)
                     texta = texta & TextDecoder.Decode("", 60970)
                     textb = TextDecoder.Decode("", 58202)
                     textb = textb & TextDecoder.Decode("", 60970)
@@ -229,7 +229,7 @@ Partial Module StiffenerDesignModule
                 noded.PlateMaterial.T = t
                 For i = BinaryResources.GetInt(1) To BinaryResources.GetInt(76) Step 1
                     noded.PlateMaterial.T = noded.PlateMaterial.T + BinaryResources.GetDouble(490)
-                    CheckEndPlateWeldASD(noded, Mo, Mi, Vo, Vi, P, W, B, noded.PlateMaterial.T, noded.PlateMaterial.a, input)
+                    CheckEndPlateWeldASD(noded, Mo, Mi, Vo, Vi, P, W, B, noded.PlateMaterial.T, noded.PlateMaterial.Weld, input)
 
                     If (noded.PlateMaterial.OK = True) Then
                         textb = TextDecoder.Decode("", 60582) & Math.Round(noded.PlateMaterial.T, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59465)

@@ -42,10 +42,10 @@ Partial Module StiffenerDesignModule
                 CheckEndPlateWeldLRFD(Bolt, tf, twc, d0, x, y, FyCol, FyBeam, Dpmin, Dp, Column, OKDesigned)
 
                 If Bolt.PlateMaterial.WeldsOK Then
-                    TextPlate1 = "  Âçâàðêè øàãîì " & System.Math.Round(Bolt.PlateMaterial.a, 3) & " äþéìà.  "
+                    TextPlate1 = "  Âçâàðêè øàãîì " & System.Math.Round(Bolt.PlateMaterial.Weld, 3) & " äþéìà.  "
                     Exit For
                 Else
-                    TextPlate1 = "  Äëÿ âûáðàííîãî øàãà ñâàðêè " & System.Math.Round(Bolt.PlateMaterial.a, 3) & " äþéìà.  "
+                    TextPlate1 = "  Äëÿ âûáðàííîãî øàãà ñâàðêè " & System.Math.Round(Bolt.PlateMaterial.Weld, 3) & " äþéìà.  "
                     TextPlate2 = "  Ïðèìåìòå áîëüøóþ ñâàðêó äâóìÿ ñëîÿìè. "
                 End If
 
@@ -59,7 +59,7 @@ Partial Module StiffenerDesignModule
                 For na = 0 To 60
                     Bolt.PlateMaterial.T = Bolt.PlateMaterial.T + 0.125 / 24 * 12
 
-                    CheckEndPlateWeldLRFD(Bolt, tf, twc, d0, x, y, FyCol, FyBeam, Bolt.PlateMaterial.T, Bolt.PlateMaterial.a, Column, OKDesigned)
+                    CheckEndPlateWeldLRFD(Bolt, tf, twc, d0, x, y, FyCol, FyBeam, Bolt.PlateMaterial.T, Bolt.PlateMaterial.Weld, Column, OKDesigned)
                     If Bolt.PlateMaterial.OK Then
                         TextPlate2 = "  Òîëùèíà ïëàñòèíû  " & System.Math.Round(Bolt.PlateMaterial.T, 3) & " äþéìà.  "
                         Exit For

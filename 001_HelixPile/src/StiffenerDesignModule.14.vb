@@ -126,7 +126,7 @@ Partial Module StiffenerDesignModule
         Public Function NbearBasePlate(ByRef CON As SteelConnection.ConnectionInput, ByVal BLP As Double) As Double
             Dim Nbearint As Double
             If CON.SectionIndex = 0 Then
-                Select Case CON.PlateMaterial.e
+                Select Case CON.PlateMaterial.PlateLayout
                     Case 0, 1
                         Nbearint = CON.Beam.tf / Cos(CInt(CON.HasWebStiffener) * CON.PlateGap * PI / 180)
                         Nbearint += 2 * 5.5 * BLP
@@ -136,7 +136,7 @@ Partial Module StiffenerDesignModule
                 End Select
             End If
             If CON.SectionIndex = 3 Then
-                Select Case CON.PlateMaterial.e
+                Select Case CON.PlateMaterial.PlateLayout
                     Case 0, 1
                         Nbearint = CON.Beam.bf / (6 * Cos(CInt(CON.HasFlangeStiffener) * CON.PlateOffset * PI / 180))
                         Nbearint += BLP
@@ -209,11 +209,11 @@ Partial Module StiffenerDesignModule
             Dim AsBPL As String = ""
 
             'Check if the selected bolt is OK
-            If CON.PlateMaterial.l = False Then
+            If CON.PlateMaterial.AnchorsOK = False Then
                 For i = 0 To 19
                     j1 = j1 + 0.125
                     Check4TensionBasePlateBoltsASD(CON, tbpt, tmin, Fv, Pu, Mu, Vu, j1, Tu, tf, tw, bft, tf, phiW, d, Ix, Iy, bft1, bft2, y1, Res)
-                    If CON.PlateMaterial.l = True Then
+                    If CON.PlateMaterial.AnchorsOK = True Then
                         AsBPL = ""
                         i = 20
                     Else
@@ -222,7 +222,7 @@ Partial Module StiffenerDesignModule
                 Next
             End If
             CON.PlateMaterial.T = j1
-            CON.PlateMaterial.i = tbpt
+            CON.PlateMaterial.BoltDiameter = tbpt
             AsTB = AsTB & As4TB & As5TB & tBase & AsBPL
             Res.TextWarnings.Add(AsTB)
             Check4TensionBasePlateBoltsASD(CON, tbpt, tmin, Fv, Pu, Mu, Vu, j1, Tu, tf, tw, bft, tf, phiW, d, Ix, Iy, bft1, bft2, y1, Res)

@@ -125,7 +125,7 @@ Partial Module StiffenerDesignModule
                 parts(BinaryResources.GetInt(2)) = CStr(Math.Round(shearDemand, BinaryResources.GetInt(3)))
                 parts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 57827)
                 results.TextWarnings.Add(String.Concat(parts))
-                connection.PlateMaterial.l = BinaryResources.GetInt(0) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(0) <> 0
             Else
                 Dim parts As String() = New String(BinaryResources.GetInt(16) - 1) {}
                 parts(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 57423)
@@ -134,7 +134,7 @@ Partial Module StiffenerDesignModule
                 parts(BinaryResources.GetInt(2)) = CStr(Math.Round(shearDemand, BinaryResources.GetInt(3)))
                 parts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 57827)
                 results.TextWarnings.Add(String.Concat(parts))
-                connection.PlateMaterial.l = BinaryResources.GetInt(1) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(1) <> 0
             End If
             results.BasePlateRes.Shear = shearDemand
             results.BasePlateRes.ShearMax = shearCapacity
@@ -155,7 +155,7 @@ Partial Module StiffenerDesignModule
                 parts(BinaryResources.GetInt(2)) = CStr(Math.Round(bearingCapacity, BinaryResources.GetInt(3)))
                 parts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 63231)
                 results.TextWarnings.Add(String.Concat(parts))
-                connection.PlateMaterial.l = BinaryResources.GetInt(1) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(1) <> 0
                 Return
             End If
             Dim bearingParts As String() = New String(BinaryResources.GetInt(16) - 1) {}
@@ -165,7 +165,7 @@ Partial Module StiffenerDesignModule
             bearingParts(BinaryResources.GetInt(2)) = CStr(Math.Round(bearingCapacity, BinaryResources.GetInt(3)))
             bearingParts(BinaryResources.GetInt(15)) = TextDecoder.Decode("", 63231)
             results.TextWarnings.Add(String.Concat(bearingParts))
-            connection.PlateMaterial.l = BinaryResources.GetInt(0) <> 0
+            connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(0) <> 0
         End Sub
 
         Public Function FTensionBoltASD(boltGrade As Integer, shearStress As Double) As Double

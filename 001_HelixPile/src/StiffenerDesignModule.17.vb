@@ -137,18 +137,18 @@ Partial Module StiffenerDesignModule
             Dim shearCapacity As Double
             Dim resultantShear As Double = (shearX ^ BinaryResources.GetDouble(11) + shearY ^ BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(17)
 
-            shearCapacity = RshearEndPlate8TBoltASD(plateWidth, plateHeight, plateThickness, boltDiameter, BinaryResources.GetDouble(490), boltToFlange, gage, plateFy, connection.PlateMaterial.Fu, beamDepth, flangeThickness, shearX, shearY, connection.PlateMaterial.p)
+            shearCapacity = RshearEndPlate8TBoltASD(plateWidth, plateHeight, plateThickness, boltDiameter, BinaryResources.GetDouble(490), boltToFlange, gage, plateFy, connection.PlateMaterial.Fu, beamDepth, flangeThickness, shearX, shearY, connection.PlateMaterial.BoltPitch)
 
             If shearCapacity >= resultantShear Then
                 results.TextWarnings.Add(TextDecoder.Decode("", 61135) & CStr(Math.Round(shearCapacity, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 62172) & CStr(Math.Round(resultantShear, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 60252))
-                connection.PlateMaterial.l = BinaryResources.GetInt(0) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(0) <> 0
             Else
                 results.TextWarnings.Add(TextDecoder.Decode("", 61454) & CStr(Math.Round(shearCapacity, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 62777) & CStr(Math.Round(resultantShear, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 60252))
-                connection.PlateMaterial.l = BinaryResources.GetInt(1) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(1) <> 0
             End If
 
             results.BasePlateRes.Shear = resultantShear
@@ -156,13 +156,13 @@ Partial Module StiffenerDesignModule
 
             'Check bearing strength of bolt and base plate
             Dim bearingCapacity As Double
-            Dim clearDistance As Double = (plateHeight - beamDepth) / BinaryResources.GetDouble(11) - boltToFlange - connection.PlateMaterial.p
+            Dim clearDistance As Double = (plateHeight - beamDepth) / BinaryResources.GetDouble(11) - boltToFlange - connection.PlateMaterial.BoltPitch
 
             clearDistance = Math.Min(clearDistance, BinaryResources.GetDouble(11) * boltToFlange)
 
-            clearDistance = Math.Min(clearDistance, connection.PlateMaterial.p)
+            clearDistance = Math.Min(clearDistance, connection.PlateMaterial.BoltPitch)
 
-            clearDistance = Math.Min(clearDistance, Math.Abs(beamDepth - BinaryResources.GetDouble(11) * (boltToFlange + connection.PlateMaterial.p)))
+            clearDistance = Math.Min(clearDistance, Math.Abs(beamDepth - BinaryResources.GetDouble(11) * (boltToFlange + connection.PlateMaterial.BoltPitch)))
 
             Dim edgeWidth As Double = plateWidth - gage
 
@@ -177,12 +177,12 @@ Partial Module StiffenerDesignModule
                 results.TextWarnings.Add(TextDecoder.Decode("", 58264) & CStr(Math.Round(demand, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 60670) & CStr(Math.Round(bearingCapacity, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 57445))
-                connection.PlateMaterial.l = BinaryResources.GetInt(1) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(1) <> 0
             Else
                 results.TextWarnings.Add(TextDecoder.Decode("", 59618) & CStr(Math.Round(demand, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 63156) & CStr(Math.Round(bearingCapacity, BinaryResources.GetInt(3))) &
                                          TextDecoder.Decode("", 57445))
-                connection.PlateMaterial.l = BinaryResources.GetInt(0) <> 0
+                connection.PlateMaterial.AnchorsOK = BinaryResources.GetInt(0) <> 0
             End If
         End Sub
 

@@ -58,11 +58,11 @@ Partial Module StiffenerDesignModule
             ByRefcd2.TweldsMin = Math.Max(ByRefcd2.TweldsMin, TweldsMin)
 
             Dim FinalWarning As String = ""
-            If Not sflags.PlateMaterial.l Then
+            If Not sflags.PlateMaterial.AnchorsOK Then
                 For e = 0 To BinaryResources.GetInt(19) ' Increase total width of outer counter plate by +1 validate if accepted
                     p += BinaryResources.GetDouble(1)
                     Check4TensionBasePlateBoltsASD(sflags, NoofBoltRows, FixationType, d, t, b1, s0, p, s1, dh, x1, hef, dh, ds, DV4secondaryMoments, ak, bk, alpha, z, StirrupArea, ByRefcd2)
-                    If sflags.PlateMaterial.l Then
+                    If sflags.PlateMaterial.AnchorsOK Then
                         FinalWarning = ""
                         e = BinaryResources.GetInt(20)
                     Else
@@ -72,7 +72,7 @@ Partial Module StiffenerDesignModule
             End If
 
             sflags.PlateMaterial.T = p ' final width in y direction
-            sflags.PlateMaterial.i = NoofBoltRows
+            sflags.PlateMaterial.BoltDiameter = NoofBoltRows
 
             Textcache = Textcache & Textcache2 & Textcache4 & FixationType3 & FinalWarning
             ByRefcd2.TextWarnings.Add(Textcache)

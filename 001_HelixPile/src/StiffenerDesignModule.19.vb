@@ -102,10 +102,10 @@ Partial Friend Module StiffenerDesignModule
             Dim RNbrg_End# = Me.RshearEndPlate4TBoltLRFD(plateLength, plateWidth, allowedDeflection, boltDiameter, BinaryResources.GetDouble(490), edgeDistance, flangeWidth, plateThickness, input.PlateMaterial.Fu, sectionDepth, flangeThickness, shearX, shearY)
             If RNbrg_End >= Vg Then
                 results.TextWarnings.Add("Allowed shear, Vn, " & Math.Round(RNbrg_End, 2) & " >= applied shear stress, " & Math.Round(Vg, 2) & ".")
-                input.PlateMaterial.l = True
+                input.PlateMaterial.AnchorsOK = True
             Else
                 results.TextWarnings.Add("Allowed shear, Vn, " & Math.Round(RNbrg_End, 2) & " =< applied shear stress, " & Math.Round(Vg, 2) & ".")
-                input.PlateMaterial.l = False
+                input.PlateMaterial.AnchorsOK = False
 
             End If
             results.BasePlateRes.Shear = Vg
@@ -124,12 +124,12 @@ Partial Friend Module StiffenerDesignModule
 
             If RNbrg_End2 < TT Then
                 results.TextWarnings.Add("The allowed bearing, " & Math.Round(TT, 2) & ", is smaller allowed bearing of bolt, " & Math.Round(RNbrg_End2, 2) & " of the stiffener plate or base plate.")
-                input.PlateMaterial.l = False
+                input.PlateMaterial.AnchorsOK = False
                 Exit Sub
             Else
                 results.TextWarnings.Add("The allowed bearing, " & Math.Round(TT, 2) & ", is larger allowed bearing, " & Math.Round(RNbrg_End2, 2) & " of the stiffener plate or base plate.")
             End If
-            input.PlateMaterial.l = True
+            input.PlateMaterial.AnchorsOK = True
 
         End Sub
 

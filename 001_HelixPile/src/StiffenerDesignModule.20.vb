@@ -209,11 +209,11 @@ Partial Friend Module StiffenerDesignModule
             Chk.TweldsMin = M.Max(Chk.TweldsMin, weldMin)
 
             sn4 = ""
-            If Not con.PlateMaterial.l Then
+            If Not con.PlateMaterial.AnchorsOK Then
                 For i = BinaryResources.GetInt(1) To BinaryResources.GetInt(19)
                     tp += BinaryResources.GetDouble(1)
                     Check8TensionBasePlateBoltsLRFD(con, Nd, alternative, db, concreteCapA1, dbo, Ldt, tp, ecc, twangleeff, dCol, tfangleeff, twangleeff, wc, p8, sshelper, pbot, Dbot, LrQ, ar, br, Chk)
-                    If con.PlateMaterial.l Then
+                    If con.PlateMaterial.AnchorsOK Then
                         sn4 = ""
                         i = BinaryResources.GetInt(20)
                     Else
@@ -225,7 +225,7 @@ Partial Friend Module StiffenerDesignModule
             sn = sn & sn1 & sn2 & sn3 & sn4
             Chk.TextWarnings.Add(sn)
             con.PlateMaterial.T = tp
-            con.PlateMaterial.i = Nd
+            con.PlateMaterial.BoltDiameter = Nd
             Check8TensionBasePlateBoltsLRFD(con, Nd, alternative, db, concreteCapA1, dbo, Ldt, tp, ecc, twangleeff, dCol, tfangleeff, twangleeff, wc, p8, sshelper, pbot, Dbot, LrQ, ar, br, Chk)
             Chk.Nbear = tfangleeff + tp
         End Sub

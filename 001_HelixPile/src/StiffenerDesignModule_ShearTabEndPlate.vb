@@ -89,23 +89,23 @@ Partial Module StiffenerDesignModule
             'Calculate the shear capacity of the 8T connection
             Dim Vymin As Double, Vscap As Double = (Vx ^ BinaryResources.GetDouble(11) + Vy ^ BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(17)
 
-            Vymin = RshearEndPlate8TBoltLRFD(hs, bf, tp, d1, BinaryResources.GetDouble(490), gauge, eh, Fyp, W1.PlateMaterial.Fu, Lp, edge, Vx, Vy, W1.PlateMaterial.p)
+            Vymin = RshearEndPlate8TBoltLRFD(hs, bf, tp, d1, BinaryResources.GetDouble(490), gauge, eh, Fyp, W1.PlateMaterial.Fu, Lp, edge, Vx, Vy, W1.PlateMaterial.BoltPitch)
             'check the capacity
             If Vymin >= Vscap Then
                 Res.TextWarnings.Add("The bearing strength of the bolts (" & Math.Round(Vymin, 2) & ") is greater than the required shear (" & Math.Round(Vscap, 2) & ")")
-                W1.PlateMaterial.l = True
+                W1.PlateMaterial.AnchorsOK = True
             Else
                 Res.TextWarnings.Add("The bearing strength of the bolts (" & Math.Round(Vymin, 2) & ") is less than the required shear (" & Math.Round(Vscap, 2) & ")")
-                W1.PlateMaterial.l = False
+                W1.PlateMaterial.AnchorsOK = False
             End If
             Res.BasePlateRes.Shear = Vscap : Res.BasePlateRes.ShearMax = Vymin
             'next check the bearing on the bolt holes
             '************************************************************
             Dim Pbrg8TEnd As Double
-            Dim lc As Double = (bf - Lp) / BinaryResources.GetDouble(11) - gauge - W1.PlateMaterial.p
+            Dim lc As Double = (bf - Lp) / BinaryResources.GetDouble(11) - gauge - W1.PlateMaterial.BoltPitch
             lc = Math.Min(lc, BinaryResources.GetDouble(11) * gauge)
-            lc = Math.Min(lc, W1.PlateMaterial.p)
-            lc = Math.Min(lc, Math.Abs(Lp - BinaryResources.GetDouble(11) * (gauge + W1.PlateMaterial.p)))
+            lc = Math.Min(lc, W1.PlateMaterial.BoltPitch)
+            lc = Math.Min(lc, Math.Abs(Lp - BinaryResources.GetDouble(11) * (gauge + W1.PlateMaterial.BoltPitch)))
             Dim Sbolt8 As Double = hs - eh
 
             Pbrg8TEnd = RBearingBoltLRFD(lc, Sbolt8, tp, d1, Fyp, W1.PlateMaterial.Fu, Vx / BinaryResources.GetDouble(487), Vy / BinaryResources.GetDouble(487))
@@ -118,10 +118,10 @@ Partial Module StiffenerDesignModule
 
             If Pbrg8TEnd < Pinc8 Then
                 Res.TextWarnings.Add("The bearing strength of the bolts (" & Math.Round(Pinc8, 2) & ") is less than the required strength (" & Math.Round(Pbrg8TEnd, 2) & ")")
-                W1.PlateMaterial.l = False
+                W1.PlateMaterial.AnchorsOK = False
             Else
                 Res.TextWarnings.Add("The bearing strength of the bolts (" & Math.Round(Pinc8, 2) & ") is greater than the required strength (" & Math.Round(Pbrg8TEnd, 2) & ")")
-                W1.PlateMaterial.l = True
+                W1.PlateMaterial.AnchorsOK = True
             End If
         End Sub
 

@@ -456,31 +456,31 @@ Partial Module WallStressCalculator
             If IsMax Then
                 Wedge = BinaryResources.GetDouble(393) - Soil.FrictionAngle / BinaryResources.GetDouble(11)
                 AngleMid = BinaryResources.GetDouble(231) - Soil.FrictionAngle / BinaryResources.GetDouble(11)
-                AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.d * Tan(AngleMid))
-                AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.e * Tan(AngleMid))
+                AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepth * Tan(AngleMid))
+                AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepthFactor * Tan(AngleMid))
                 AngleStart = AngleStart + BinaryResources.GetDouble(12)
                 AngleEnd = AngleEnd + BinaryResources.GetDouble(12)
             Else
                 Wedge = BinaryResources.GetDouble(393) + Soil.FrictionAngle / BinaryResources.GetDouble(11)
                 AngleMid = BinaryResources.GetDouble(231) + Soil.FrictionAngle / BinaryResources.GetDouble(11)
-                AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.d * Tan(AngleMid))
-                AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.e * Tan(AngleMid))
+                AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepth * Tan(AngleMid))
+                AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepthFactor * Tan(AngleMid))
                 AngleStart = AngleStart + BinaryResources.GetDouble(12)
                 AngleEnd = AngleEnd + BinaryResources.GetDouble(12)
             End If
         ElseIf IsMax Then
             Wedge = BinaryResources.GetDouble(231) + Soil.FrictionAngle / BinaryResources.GetDouble(11)
             AngleMid = BinaryResources.GetDouble(231) - Soil.FrictionAngle / BinaryResources.GetDouble(11)
-            AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.d * Tan(AngleMid))
-            AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.e * Tan(AngleMid))
+            AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepth * Tan(AngleMid))
+            AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepthFactor * Tan(AngleMid))
             AngleStart = BinaryResources.GetDouble(12) - AngleStart
             AngleEnd = BinaryResources.GetDouble(12) - AngleEnd
         Else
             Wedge = BinaryResources.GetDouble(231) - Soil.FrictionAngle / BinaryResources.GetDouble(11)
             AngleMid = BinaryResources.GetDouble(231) + Soil.FrictionAngle / BinaryResources.GetDouble(11)
             ActiveSide = BinaryResources.GetInt(0) <> 0
-            AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.d * Tan(AngleMid))
-            AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.e * Tan(AngleMid))
+            AngleStart = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepth * Tan(AngleMid))
+            AngleEnd = Atan(Ord.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WedgeSettingsData.MaxDepthFactor * Tan(AngleMid))
             AngleStart = BinaryResources.GetDouble(12) - AngleStart
             AngleEnd = BinaryResources.GetDouble(12) - AngleEnd
         End If

@@ -19,6 +19,9 @@ Public Class meshNodePY
     Public DeflectionY As Single
     Public ProjectionLength As Single
     Public LfromTOP As Double
+    Public D As Double 'pile width at the node
+    Public Dx As Double
+    Public Dy As Double
 
     Public Sub New(ByVal id As Object, ByVal x As Object, ByVal y As Object, ByVal z As Object)
         Me.id = id
