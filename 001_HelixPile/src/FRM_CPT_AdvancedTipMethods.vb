@@ -4,7 +4,7 @@ Public Class FRM_CPT_AdvancedTipMethods
 
     Sub New(ByRef nD As Integer, ByRef MyN As Integer)
         InitializeComponent()
-        UpdateFRM(CountryLookup.DesignSections(nD).Stages(MyN).d)
+        UpdateFRM(CountryLookup.DesignSections(nD).Stages(MyN).GeneralInfo)
         Me.ShowDialog()
         If getVals Then
             Dim iiIndexStart As Integer = MyN
@@ -14,20 +14,20 @@ Public Class FRM_CPT_AdvancedTipMethods
                 iiIndexEnd = CountryLookup.DesignSections(nD).Stages.Count - 1
             End If
             For iiIndex As Integer = iiIndexStart To iiIndexEnd Step 1
-                GetFRM(CountryLookup.DesignSections(nD).Stages(iiIndex).d)
+                GetFRM(CountryLookup.DesignSections(nD).Stages(iiIndex).GeneralInfo)
             Next
         End If
 
     End Sub
 
-    Private Sub UpdateFRM(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+    Private Sub UpdateFRM(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
         TipSearchComboBox.SelectedIndex = settings.CPT_TipSearchMethod
         AboveTipTextBox.Text = settings.CPT_SearchD_aboveTip
         BelowTipTextBox.Text = settings.CPT_SearchD_belowTip
         GeometricAverageCheckBox.Checked = settings.CPT_TipUseGeometricAverage
     End Sub
 
-    Private Sub GetFRM(ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+    Private Sub GetFRM(ByRef settings As PileAnalysisModule3.PileAnalysisSettings)
         settings.CPT_TipSearchMethod = TipSearchComboBox.SelectedIndex
         settings.CPT_SearchD_aboveTip = AboveTipTextBox.Text
         settings.CPT_SearchD_belowTip = BelowTipTextBox.Text
