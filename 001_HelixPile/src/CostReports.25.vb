@@ -215,6 +215,22 @@ Partial Module CostReports
         Dim Factor118 As Double
 
 
+        ' durations, quantities and costs the schedule and the cost tables set and read
+        Dim TransvRFTsDurNeeded, InclDurNeeded, BarsDurNeeded, StraightDurNeeded, MeshDurNeeded, PanelsDurNeeded As Double
+        Dim ShotcreteDurNeeded, SprayDurNeeded, TotalDurNeeded, HorizontalDrainsDuration, Duration_HorizDrains As Double
+        Dim HorizontalDrainsPrepDuration, VerticalDrainsDuration, Duration_VerticalDrains, VerticalDrainsPrepDuration As Double
+        Dim Duration_Perimetra, OnLandsldeBodyDuration, PerimetreDurNeeded, Duration_Extremities, ExtremitiesPrepDuration As Double
+        Dim SupportInclLength, SupportStrLength, HorizontalDrainsVolume, VerticalDrainsVolume, SupportPerimLength As Double
+        Dim cj, cn, cg, cl, cf, ch, ci, ck, cm, bw, by, ca, bz, cb, cd, bx, cc, ce, co, cr, cp, ct, ax, aw As Double
+        Dim ao, ap, bd, bs, bn, o, g, h, i, j, w, x, y, z, aa, ab, ac, ad, ae, af, ag, ah, ai, aj, ak, b As Double
+        Dim nru, Rounding, Flags, Style, Alignment, Precision, Decimals, Tolerance, Weight, Pattern, Revision As Double
+        Dim Texture, Width, Spacing, Pigment, Binder, Material, Labor, HHB_Cost, BS_Concrete_Total_Volume As Double
+        Dim BS_Formwork_Total_Area, BS_Shoring_Total_Cost, BS_CableDucts_Total_Cost, BS_RebarCage_Total_Weight As Double
+        Dim BS_RebarCage_Total_Cost, BS_ExcComp_Total_Cost, DW_Total_Pump_Cost, DW_Gravel_Crushing_Cost As Double
+        Dim DW_Plinth_Fine_Material_Cost, BS_FineMaterial_Total_Volume, Joints_Total_Quantity, StructExc_Total_Quantity As Double
+        Dim ENV_Dewatering_Quantity, ENV_CrushracGravel_Quantity, ENV_SLean_Concrete_Quantity, ENV_Filter_Quantity As Double
+        Dim ENV_DrainPipes_Quantity, ENV_GeonetJute_Quantity, ENV_FilterSandGravel_Quantity, ENV_WheelFrontBulldozers_Quantity As Double
+        Dim ENV_Repg_Quantity, EndingSteps_Quantity, dn As Double
     End Structure
 
     Public Structure CostInputs

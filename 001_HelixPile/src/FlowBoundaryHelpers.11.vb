@@ -337,7 +337,7 @@ Partial Module FlowBoundaryHelpers
                             ' bottom and the slab elevation; otherwise the result stays 0.
                             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
                                 RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
-                                U_Below_Slab_Plug = myPitModel.Walls(0).Settings.o(RetainingiSectionWallU, SlabI)
+                                U_Below_Slab_Plug = myPitModel.Walls(0).Settings.WaterPressureO(RetainingiSectionWallU, SlabI)
                             End If
 
                         End If
@@ -347,7 +347,7 @@ Partial Module FlowBoundaryHelpers
                         RetainingWallEL = myPitModel.Walls(0).Stages(SlabI).RightSurface(0).Y
                         If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
                             RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
-                            U_Below_Slab_Plug = myPitModel.Walls(0).Settings.p(RetainingiSectionWallU, SlabI)
+                            U_Below_Slab_Plug = myPitModel.Walls(0).Settings.WaterPressureP(RetainingiSectionWallU, SlabI)
                         End If
 
                     End If
@@ -363,7 +363,7 @@ Partial Module FlowBoundaryHelpers
 
                                 RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
 
-                                U_Below_Slab_Plug = myPitModel.Walls(1).Settings.o(RetainingWallEnd, SlabI)
+                                U_Below_Slab_Plug = myPitModel.Walls(1).Settings.WaterPressureO(RetainingWallEnd, SlabI)
                             End If
                         End If
 
@@ -372,7 +372,7 @@ Partial Module FlowBoundaryHelpers
                         RetainingWallEL = myPitModel.Walls(1).Stages(SlabI).RightSurface(0).Y
                         If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
                             RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
-                            U_Below_Slab_Plug = myPitModel.Walls(1).Settings.p(RetainingWallEnd, SlabI)
+                            U_Below_Slab_Plug = myPitModel.Walls(1).Settings.WaterPressureP(RetainingWallEnd, SlabI)
                         End If
                     End If
             End Select
@@ -385,13 +385,13 @@ Partial Module FlowBoundaryHelpers
             Dim LtWallIndex As Integer
             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
                 RtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
-                U_Below_Slab_Plug_Rt = myPitModel.Walls(0).Settings.p(RtWallIndex, SlabI)
+                U_Below_Slab_Plug_Rt = myPitModel.Walls(0).Settings.WaterPressureP(RtWallIndex, SlabI)
             End If
             Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).MyWall.X, myPitModel, RtWallIndex, myPitModel.Walls(0).Stages(SlabI))
             RetainingWallEL = myPitModel.Walls(1).Stages(SlabI).LeftSurface(myPitModel.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
                 LtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
-                U_Below_Slab_Plug_Lt = myPitModel.Walls(1).Settings.o(LtWallIndex, SlabI)
+                U_Below_Slab_Plug_Lt = myPitModel.Walls(1).Settings.WaterPressureO(LtWallIndex, SlabI)
             End If
             ' Both faces are averaged even when one elevation test failed and left its term at 0,
             ' so 40 and 0 give 20.

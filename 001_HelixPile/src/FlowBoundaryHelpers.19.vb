@@ -342,9 +342,9 @@ donegwt:
                     ' 20.
                     Headdwn = nodes(QCC, rr).Cross
                     '--------------------------
-                    For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(0).Settings.GetNd()
                         If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(0).Settings.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
+                            Soils.Walls(0).Settings.WaterPressureO(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
                         End If
                         If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then
                             ' Stepping back one element lets an element on the shared boundary be
@@ -357,14 +357,14 @@ donegwt:
                     ' the profile ends on it even when the last EL falls just outside the
                     ' interval.
                     If rr + 1 = QCYu Then
-                        Soils.Walls(0).Settings.LeftPressure(Soils.Walls(0).Settings.Nd(), pn) = nodes(QCC, rr + 1).Cross
+                        Soils.Walls(0).Settings.WaterPressureO(Soils.Walls(0).Settings.GetNd(), pn) = nodes(QCC, rr + 1).Cross
                     End If
 
                 Else
                     ' Wall elements beside an inactive interval get the default value.
-                    For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(0).Settings.GetNd()
                         If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(0).Settings.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
+                            Soils.Walls(0).Settings.WaterPressureO(ss, pn) = BinaryResources.GetDouble(8)
                         End If
                         If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then Exit For
                     Next
@@ -376,9 +376,9 @@ donegwt:
             MaxV = Wall_s2w_u.LeftSurface(Wall_s2w_u.LeftSurface.GetUpperBound(0)).Y
             If NCL_U.Z > MaxV Then
                 GWRootY = NCL_U.Z
-                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                For cc = 0 To Soils.Walls(0).Settings.GetNd()
                     If Soils.Walls(0).Settings.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(0).Settings.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)), BinaryResources.GetDouble(8))
+                    Soils.Walls(0).Settings.WaterPressureO(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)), BinaryResources.GetDouble(8))
                 Next
             End If
         End If
@@ -398,9 +398,9 @@ donegwt:
             If nodes(QCD, rr).IsActive And nodes(QCD, rr + 1).IsActive Then
                 slopeY = (nodes(QCD, rr + 1).Cross - nodes(QCD, rr).Cross) / (YHDown - YHU)
                 Headdwn = nodes(QCD, rr).Cross
-                For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                For ss = QCYd To Soils.Walls(0).Settings.GetNd()
                     If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
-                        Soils.Walls(0).Settings.RightPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
+                        Soils.Walls(0).Settings.WaterPressureP(ss, pn) = Headdwn + slopeY * (Soils.Walls(0).Settings.RES.EL(ss) - YHU)
                     End If
                     If Soils.Walls(0).Settings.RES.EL(ss) < YHDown Then
                         Exit For
@@ -408,13 +408,13 @@ donegwt:
                 Next ss
                 '**************************************************************************************************
                 If rr + 1 = QCYu Then 'this is very important or u'll introduce an error
-                    Soils.Walls(0).Settings.RightPressure(Soils.Walls(0).Settings.Nd(), pn) = nodes(QCD, rr + 1).Cross
+                    Soils.Walls(0).Settings.WaterPressureP(Soils.Walls(0).Settings.GetNd(), pn) = nodes(QCD, rr + 1).Cross
                 End If
                 '***************************************************************************************************
             Else
-                For ss = QCYd To Soils.Walls(0).Settings.Nd()
+                For ss = QCYd To Soils.Walls(0).Settings.GetNd()
                     If Soils.Walls(0).Settings.RES.EL(ss) <= YHU And Soils.Walls(0).Settings.RES.EL(ss) >= YHDown Then
-                        Soils.Walls(0).Settings.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
+                        Soils.Walls(0).Settings.WaterPressureP(ss, pn) = BinaryResources.GetDouble(8)
                     End If
                     ' On the right face QCYd moves forward only from an inactive interval, and
                     ' only the first time.
@@ -430,9 +430,9 @@ donegwt:
         ' are overwritten with unit weight * depth / steep, floored at the default.
         If NCL_U.AlternateLevel > Wall_s2w_u.RightSurface(0).Y Then
             GWRootY = NCL_U.AlternateLevel
-            For cc = 0 To Soils.Walls(0).Settings.Nd()
+            For cc = 0 To Soils.Walls(0).Settings.GetNd()
                 If Soils.Walls(0).Settings.RES.EL(cc) < Wall_s2w_u.RightSurface(0).Y Then Exit For
-                Soils.Walls(0).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                Soils.Walls(0).Settings.WaterPressureP(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
             Next
         End If
         'END OF U_WALL FLOWNET
@@ -502,9 +502,9 @@ donegwt:
                     slopeY = (nodes(QCC, rr + 1).Cross - nodes(QCC, rr).Cross) / (YHDown - YHU)
                     Headdwn = nodes(QCC, rr).Cross
 
-                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(1).Settings.GetNd()
                         If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Settings.LeftPressure(ss, pn) = Headdwn + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
+                            Soils.Walls(1).Settings.WaterPressureO(ss, pn) = Headdwn + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
                         End If
                         If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             QCYd = System.Math.Max(0, ss - 1)
@@ -512,13 +512,13 @@ donegwt:
                         End If
                     Next ss
                     If rr + 1 = QCYu Then
-                        Soils.Walls(1).Settings.LeftPressure(Soils.Walls(1).Settings.Nd(), pn) = nodes(QCC, rr + 1).Cross
+                        Soils.Walls(1).Settings.WaterPressureO(Soils.Walls(1).Settings.GetNd(), pn) = nodes(QCC, rr + 1).Cross
                     End If
 
                 Else
-                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(1).Settings.GetNd()
                         If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Settings.LeftPressure(ss, pn) = BinaryResources.GetDouble(8)
+                            Soils.Walls(1).Settings.WaterPressureO(ss, pn) = BinaryResources.GetDouble(8)
                         End If
                         If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             Exit For
@@ -531,9 +531,9 @@ donegwt:
             ' The hydrostatic cap here divides by steep, as the right-face caps do.
             If NCL_D.Z > MaxV Then
                 GWRootY = NCL_D.Z
-                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                For cc = 0 To Soils.Walls(1).Settings.GetNd()
                     If Soils.Walls(1).Settings.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(1).Settings.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                    Soils.Walls(1).Settings.WaterPressureO(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             '************************************************************************************************************************
@@ -550,23 +550,23 @@ donegwt:
                 If nodes(QCD, rr).IsActive And nodes(QCD, rr + 1).IsActive Then
                     slopeY = (nodes(QCD, rr + 1).Cross - nodes(QCD, rr).Cross) / (YHDown - YHU)
                     GWRootY = nodes(QCD, rr).Cross
-                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(1).Settings.GetNd()
                         'Set the values for the nodes within the code
                         If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Settings.RightPressure(ss, pn) = GWRootY + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
+                            Soils.Walls(1).Settings.WaterPressureP(ss, pn) = GWRootY + slopeY * (Soils.Walls(1).Settings.RES.EL(ss) - YHU)
                         End If
                         If Soils.Walls(1).Settings.RES.EL(ss) < YHDown Then
                             Exit For
                         End If
                     Next ss
                     If rr + 1 = QCYu Then
-                        Soils.Walls(1).Settings.RightPressure(Soils.Walls(1).Settings.Nd(), pn) = nodes(QCD, rr + 1).Cross
+                        Soils.Walls(1).Settings.WaterPressureP(Soils.Walls(1).Settings.GetNd(), pn) = nodes(QCD, rr + 1).Cross
                     End If
 
                 Else
-                    For ss = QCYd To Soils.Walls(1).Settings.Nd()
+                    For ss = QCYd To Soils.Walls(1).Settings.GetNd()
                         If Soils.Walls(1).Settings.RES.EL(ss) <= YHU And Soils.Walls(1).Settings.RES.EL(ss) >= YHDown Then
-                            Soils.Walls(1).Settings.RightPressure(ss, pn) = BinaryResources.GetDouble(8)
+                            Soils.Walls(1).Settings.WaterPressureP(ss, pn) = BinaryResources.GetDouble(8)
                         End If
                         If Soils.Walls(1).Settings.RES.EL(ss) < YHDown And QCYd = 0 Then
                             QCYd = System.Math.Max(0, ss - 1)
@@ -579,9 +579,9 @@ donegwt:
             Next rr
             If NCL_D.AlternateLevel > Wall_s2w_d.RightSurface(0).Y Then
                 GWRootY = NCL_D.AlternateLevel
-                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                For cc = 0 To Soils.Walls(1).Settings.GetNd()
                     If Soils.Walls(1).Settings.RES.EL(cc) < Wall_s2w_d.RightSurface(0).Y Then Exit For
-                    Soils.Walls(1).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                    Soils.Walls(1).Settings.WaterPressureP(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             'END OF THE D/S WALL
@@ -603,16 +603,16 @@ donegwt:
                 NCL_U.SurfaceCurve.Y_Surface(XD)
             End If
             If Wall_s2w_u.LeftLined Then
-                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                For cc = 0 To Soils.Walls(0).Settings.GetNd()
                     If Soils.Walls(0).Settings.RES.EL(cc) > TopLeft Then
-                        Soils.Walls(0).Settings.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
+                        Soils.Walls(0).Settings.WaterPressureO(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
             If Wall_s2w_u.RightLined Then
-                For cc = 0 To Soils.Walls(0).Settings.Nd()
+                For cc = 0 To Soils.Walls(0).Settings.GetNd()
                     If Soils.Walls(0).Settings.RES.EL(cc) > TopRight Then
-                        Soils.Walls(0).Settings.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
+                        Soils.Walls(0).Settings.WaterPressureP(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
@@ -629,16 +629,16 @@ donegwt:
             ' D/S lining is applied only when NCL_U.UseLining is set, because this whole block
             ' depends on that flag.
             If Wall_s2w_d.LeftLined Then
-                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                For cc = 0 To Soils.Walls(1).Settings.GetNd()
                     If Soils.Walls(1).Settings.RES.EL(cc) > TopLeft Then
-                        Soils.Walls(1).Settings.LeftPressure(cc, pn) = BinaryResources.GetDouble(8)
+                        Soils.Walls(1).Settings.WaterPressureO(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If
             If Wall_s2w_d.RightLined Then
-                For cc = 0 To Soils.Walls(1).Settings.Nd()
+                For cc = 0 To Soils.Walls(1).Settings.GetNd()
                     If Soils.Walls(1).Settings.RES.EL(cc) > TopRight Then
-                        Soils.Walls(1).Settings.RightPressure(cc, pn) = BinaryResources.GetDouble(8)
+                        Soils.Walls(1).Settings.WaterPressureP(cc, pn) = BinaryResources.GetDouble(8)
                     End If
                 Next
             End If

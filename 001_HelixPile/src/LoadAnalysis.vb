@@ -2,6 +2,16 @@ Module LoadAnalysis
     Public Class LoadSeries
         Public Values As New List(Of Double)
         Public IsValid As Boolean
+        Public IsYreduction As Boolean
+        ' the reduction factors per stage, as the pile-group analyses name them
+        Public Property Pred As List(Of Double)
+            Get
+                Return Values
+            End Get
+            Set(value As List(Of Double))
+                Values = value
+            End Set
+        End Property
         Sub New()
         End Sub
         Sub Copy(ByRef P2 As LoadSeries)

@@ -5,6 +5,37 @@ Public Class Lsection
     Public NonHelicalIndex As Integer
     Public IsTampered As Boolean
     Public PreviousSection As Integer 'Section inde (in the array) of the leader of the tamper 
+    ' the start, end and length of the section under the names its callers use (as in New(li, lf, dl, secindex))
+    Public Property Li As Single
+        Get
+            Return LowerBound
+        End Get
+        Set(value As Single)
+            LowerBound = value
+        End Set
+    End Property
+    Public Property Lf As Single
+        Get
+            Return UpperBound
+        End Get
+        Set(value As Single)
+            UpperBound = value
+        End Set
+    End Property
+    Public Property dL As Single
+        Get
+            Return Increment
+        End Get
+        Set(value As Single)
+            Increment = value
+        End Set
+    End Property
+    ' the arc length along the pile to the section's far end, from which a taper is measured back
+    Public ReadOnly Property ArcLength As Single
+        Get
+            Return UpperBound
+        End Get
+    End Property
     Sub New(Optional ByVal h = 3, Optional ByVal SecIndex = 0)
         LowerBound = NumericConstants.GetFloat(20)
         UpperBound = h

@@ -389,9 +389,9 @@ EndSub:
                     If L(f).IsActive(MyN) = True And L(f).IsOnWall = False Then
 
                         ' DZ is positive when the point lies below the load elevation.
-                        LinePointZGeneral = L(f).Z(MyN) - z
-                        LinePointXGeneral = L(f).X - x
-                        S1 = SZ_LineLoad(L(f).Px(MyN), L(f).Pz(MyN), v, LinePointZGeneral, LinePointXGeneral, L(f).IsSurface)
+                        LinePointZGeneral = L(f).ZPositions(MyN) - z
+                        LinePointXGeneral = L(f).XPosition - x
+                        S1 = SZ_LineLoad(L(f).PxLoads(MyN), L(f).PzLoads(MyN), v, LinePointZGeneral, LinePointXGeneral, L(f).IsSurface)
                         SetSoilCaseLoadFactors(L(f).Type, s, LoadFactor, PsiFactor, False, False)
                         ' Both branches apply the same LoadFactor. Only loads whose type is not
                         ' permanent also go into qPermCalc, which is added to and never reset
@@ -453,13 +453,13 @@ EndSub:
                 For f = 0 To L.Count - 1
                     If L(f).IsActive(MyN) = True And L(f).IsOnWall = False Then
 
-                        If L(f).X <= MyW.x Then
+                        If L(f).XPosition <= MyW.x Then
                             HwallActive = ZGWS
                         Else
                             HwallActive = SurfaceZ
                         End If
-                        LinePointZGeneral = L(f).Z(MyN) - z
-                        LinePointXGeneral = L(f).X - x
+                        LinePointZGeneral = L(f).ZPositions(MyN) - z
+                        LinePointXGeneral = L(f).XPosition - x
 
                         'X ist die position der last und z ist die Höhe über Errechnungsniveau
 
@@ -468,16 +468,16 @@ EndSub:
                             ' have a positive DX.
                             Case -1
                                 'ignore pressures left of x (used for wallpile right)
-                                If L(f).X <= x Then Continue For
+                                If L(f).XPosition <= x Then Continue For
                             Case 0
                                 'no side def... usedefault according to system side
                                 '(no action) 
                             Case 1
                                 'ignore pressures right of x (used for wall pile left)
-                                If L(f).X >= x Then Continue For
+                                If L(f).XPosition >= x Then Continue For
                                 ' DX is flipped so loads on the left also enter with a positive
                                 ' distance. E.g. x = 0 and a load at -3 give DX = 3.
-                                LinePointXGeneral = x - L(f).X
+                                LinePointXGeneral = x - L(f).XPosition
                         End Select
 
                         Dim HorizontalDistance As Double
@@ -485,7 +485,7 @@ EndSub:
                         If L(f).IsSurface = False Then
                             ' DS.LineLoads must be index-aligned with L. Tempd is the load's depth
                             ' below the ground at its own X.
-                            Tempd = ModMain.Y_SurfaceGeneral(MyN, L(f).X, DS) - DS.LineLoads(f).Z(MyN)
+                            Tempd = ModMain.Y_SurfaceGeneral(MyN, L(f).XPosition, DS) - DS.LineLoads(f).ZPositions(MyN)
                         End If
 
                         Dim LineisSurface As Boolean = L(f).IsSurface
@@ -495,14 +495,14 @@ EndSub:
                             ' Caps the wall height at the span from the load elevation to the
                             ' active wall bottom, then floors it at 1. E.g. Z = 10 and a bottom of
                             ' 4 give at most 6.
-                            HwallActive = Min(HwallActive, L(f).Z(MyN) - ST.WallBottomActive)
+                            HwallActive = Min(HwallActive, L(f).ZPositions(MyN) - ST.WallBottomActive)
                             HwallActive = Max(HwallActive, 1)
-                            Tempd = Min(Tempd, L(f).Z(MyN))
+                            Tempd = Min(Tempd, L(f).ZPositions(MyN))
 
                             ' Without this skip, a point above the load would get a negative
                             ' Poulos value, zero from the Terzaghi m <= 0.4 branch, or a positive
                             ' DB33 value. Purely vertical loads are dropped there instead.
-                            If L(f).Px(MyN) = 0 AndAlso z > L(f).Z(MyN) Then
+                            If L(f).PxLoads(MyN) = 0 AndAlso z > L(f).ZPositions(MyN) Then
                                 'this load has no effect on calculation
                                 Continue For
                             End If
@@ -510,7 +510,7 @@ EndSub:
 
                         ' HasHorizontalLoads is always False, so surface loads use the Terzaghi
                         ' branch only when ElasticityEquation selects it.
-                        S1 = SH_LineLoad(L(f).Px(MyN), L(f).Pz(MyN), v, LinePointZGeneral, LinePointXGeneral, LineisSurface, Tempd, HwallActive, HasHorizontalLoads, L(f).ElasticityEquation, DS.ProjectInfo)
+                        S1 = SH_LineLoad(L(f).PxLoads(MyN), L(f).PzLoads(MyN), v, LinePointZGeneral, LinePointXGeneral, LineisSurface, Tempd, HwallActive, HasHorizontalLoads, L(f).ElasticityEquation, DS.ProjectInfo)
                         SetSoilCaseLoadFactors(L(f).Type, S, mh, mv, False, False)
                         Calculate_SH_LineLoads_AtPoint += (S1 * mh * mElastic)
 

@@ -587,17 +587,17 @@ Partial Module MOD_DeepCalculator
             Dim Alpha As Double = 0.5
             If P3.GeneralInfo.UnitSystem > 1 Then Alpha = 0.2
             S1.RedimPreserveStages(MyN)
-            S1.X1 = L.X - Alpha / 2
-            S1.X2 = L.X + Alpha / 2
+            S1.X1 = L.XPosition - Alpha / 2
+            S1.X2 = L.XPosition + Alpha / 2
             S1.Q(MyN).IsActive = True
             ' A strip that would cross the wall is shifted to lie against it on the load's side,
             ' keeping width Alpha. A load exactly at the wall x stays centred on it.
-            If L.X < MyW.RES.x Then
+            If L.XPosition < MyW.RES.x Then
                 If S1.x(1) > MyW.RES.x Then
                     S1.X2 = MyW.RES.x
                     S1.X1 = MyW.RES.x - Alpha
                 End If
-            ElseIf L.X > MyW.RES.x Then
+            ElseIf L.XPosition > MyW.RES.x Then
                 If S1.x(0) < MyW.RES.x Then
                     S1.X1 = MyW.RES.x
                     S1.X2 = MyW.RES.x + Alpha
@@ -606,7 +606,7 @@ Partial Module MOD_DeepCalculator
 
             ' The line load becomes a uniform pressure over width Alpha so the total force stays
             ' Pz. Example: Pz 10 over 0.5 gives 20; qZ2 equals qZ1.
-            S1.Q(MyN).qZ1 = L.Pz(MyN) / Alpha
+            S1.Q(MyN).qZ1 = L.PzLoads(MyN) / Alpha
             S1.Q(MyN).qZ2 = S1.Qz(0, MyN)
 
             StripSurcharges_ApplyFromVerticalStressAndKa(S1, MyW, ST, DS, MyN, THETAdegV,

@@ -312,7 +312,7 @@ Partial Module MOD_DeepCalculator
 
             Dim M1, M2 As Double
             If OptConsiderSoilPHI <> 0.0# Then
-                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.X, L.Z(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR
+                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR
             End If
             M1 = -System.Math.Tan(THETAdeg)
             ' The pressure band lies between two rays from the load: the upper at THETAdeg, the
@@ -322,13 +322,13 @@ Partial Module MOD_DeepCalculator
 
             ' A load left of the wall uses the left springs and adds positive pressure; a load
             ' right of it adds negative pressure. A load exactly at the wall's x adds nothing.
-            If L.X < MyW.RES.x Then
-                tempELw = L.Z(MyN) + M1 * (MyW.RES.x - L.X)
-                tempELv = L.Z(MyN) + M2 * (MyW.RES.x - L.X)
+            If L.XPosition < MyW.RES.x Then
+                tempELw = L.ZPositions(MyN) + M1 * (MyW.RES.x - L.XPosition)
+                tempELv = L.ZPositions(MyN) + M2 * (MyW.RES.x - L.XPosition)
                 TRIG = -1.0#
-            ElseIf L.X > MyW.RES.x Then
-                tempELw = L.Z(MyN) - M1 * (MyW.RES.x - L.X)
-                tempELv = L.Z(MyN) - M2 * (MyW.RES.x - L.X)
+            ElseIf L.XPosition > MyW.RES.x Then
+                tempELw = L.ZPositions(MyN) - M1 * (MyW.RES.x - L.XPosition)
+                tempELv = L.ZPositions(MyN) - M2 * (MyW.RES.x - L.XPosition)
                 TRIG = 1.0#
             Else
                 Exit Sub
@@ -359,13 +359,13 @@ Partial Module MOD_DeepCalculator
             Zmid = 0.5 * (tempELw + tempELv)
             If TRIG < 0.0# Then
                 For jj = j1 To j2 'pressure is applied in the uninterrupted length and only above surface
-                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.Pz(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLI(jj), MyN, MyW, ST)
-                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.Pz(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLJ(jj), MyN, MyW, ST)
+                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLI(jj), MyN, MyW, ST)
+                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpLJ(jj), MyN, MyW, ST)
                 Next
             Else
                 For jj = j1 To j2 'pressure is applied in the uninterrupted length and only above surface
-                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.Pz(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRI(jj), MyN, MyW, ST)
-                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.Pz(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRJ(jj), MyN, MyW, ST)
+                    MyW.QpresI(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRI(jj), MyN, MyW, ST)
+                    MyW.QpresJ(jj, MyN) += -TRIG * MyLF * LineLoad_TrigPressSpring(L.PzLoads(MyN), tempELw, tempELv, MyW.RES.EL(jj), MyW.SpRJ(jj), MyN, MyW, ST)
                 Next
 
             End If

@@ -639,12 +639,12 @@ Partial Module MOD_DesignSection
         Dim J As Integer
         ' The loop bound comes from Pz while the values shifted are in Z, so Z must have at least
         ' as many entries as Pz.
-        Dim N As Integer = MyL.Pz.GetUpperBound(0)
+        Dim N As Integer = MyL.PzLoads.GetUpperBound(0)
 
         ' The line load has one X but a Z value per point, so X shifts once and every Z shifts.
-        MyL.X = MyL.X + DX
+        MyL.XPosition = MyL.XPosition + DX
         For J = 0 To N
-            MyL.Z(J) = MyL.Z(J) + DZ
+            MyL.ZPositions(J) = MyL.ZPositions(J) + DZ
 
         Next
 

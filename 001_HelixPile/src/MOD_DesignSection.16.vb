@@ -551,13 +551,13 @@ Partial Module MOD_DesignSection
         Dim b As String
         If i1 = 0 Then
             If DS(i).LineLoads(i6).IsActive(i1) = True Then
-                b = "ADD Line Load: " + CStr(i6) + ", Pz= " + CStr(Math.Round(DS(i).LineLoads(i6).Pz(i1), 3)) + " Px= " + CStr(Math.Round(DS(i).LineLoads(i6).Px(i1), 3))
+                b = "ADD Line Load: " + CStr(i6) + ", Pz= " + CStr(Math.Round(DS(i).LineLoads(i6).PzLoads(i1), 3)) + " Px= " + CStr(Math.Round(DS(i).LineLoads(i6).PxLoads(i1), 3))
             End If
         Else
             b = ""
             If DS(i).LineLoads(i6).IsActive(i1) <> DS(i).LineLoads(i6).IsActive(i1 - 1) Then
                 If DS(i).LineLoads(i6).IsActive(i1) = True Then
-                    b = "ADD Line Load: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).LineLoads(i6).Pz(i1), 3)) + " qX= " + CStr(Math.Round(DS(i).LineLoads(i6).Px(i1), 3))
+                    b = "ADD Line Load: " + CStr(i6) + ", qZ= " + CStr(Math.Round(DS(i).LineLoads(i6).PzLoads(i1), 3)) + " qX= " + CStr(Math.Round(DS(i).LineLoads(i6).PxLoads(i1), 3))
                 Else
                     b = "REMOVE Line Load: " + CStr(i6)
                 End If

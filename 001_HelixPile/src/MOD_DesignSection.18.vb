@@ -186,13 +186,13 @@ Partial Module MOD_DesignSection
             N1 = MyN - 1
             For i As Integer = 0 To MyL.Count - 1
                 ReDim Preserve MyL(i).IsActive(MyN)
-                ReDim Preserve MyL(i).Z(MyN)
-                ReDim Preserve MyL(i).Px(MyN)
-                ReDim Preserve MyL(i).Pz(MyN)
+                ReDim Preserve MyL(i).ZPositions(MyN)
+                ReDim Preserve MyL(i).PxLoads(MyN)
+                ReDim Preserve MyL(i).PzLoads(MyN)
                 MyL(i).IsActive(MyN) = MyL(i).IsActive(N1)
-                MyL(i).Z(MyN) = MyL(i).Z(N1)
-                MyL(i).Px(MyN) = MyL(i).Px(N1)
-                MyL(i).Pz(MyN) = MyL(i).Pz(N1)
+                MyL(i).ZPositions(MyN) = MyL(i).ZPositions(N1)
+                MyL(i).PxLoads(MyN) = MyL(i).PxLoads(N1)
+                MyL(i).PzLoads(MyN) = MyL(i).PzLoads(N1)
             Next
         End Sub
 
@@ -330,17 +330,17 @@ Partial Module MOD_DesignSection
                     For i = MyN To nST - 1
                         k = i + 1
                         L(j).IsActive(i) = L(j).IsActive(k)
-                        L(j).Px(i) = L(j).Px(k)
-                        L(j).Pz(i) = L(j).Pz(k)
-                        L(j).Z(i) = L(j).Z(k)
+                        L(j).PxLoads(i) = L(j).PxLoads(k)
+                        L(j).PzLoads(i) = L(j).PzLoads(k)
+                        L(j).ZPositions(i) = L(j).ZPositions(k)
                     Next i
 
                     'Dimension last stage to nST -1
                     i = nST - 1
                     ReDim Preserve L(j).IsActive(i)
-                    ReDim Preserve L(j).Px(i)
-                    ReDim Preserve L(j).Pz(i)
-                    ReDim Preserve L(j).Z(i)
+                    ReDim Preserve L(j).PxLoads(i)
+                    ReDim Preserve L(j).PzLoads(i)
+                    ReDim Preserve L(j).ZPositions(i)
 
                 Next j
             End If
@@ -519,9 +519,9 @@ Partial Module MOD_DesignSection
             For j = 0 To N1
                 ' No resizing is done, so every array must already reach MyN2.
                 L(j).IsActive(j2) = L(j).IsActive(j1)
-                L(j).Px(j2) = L(j).Px(j1)
-                L(j).Pz(j2) = L(j).Pz(j1)
-                L(j).Z(j2) = L(j).Z(j1)
+                L(j).PxLoads(j2) = L(j).PxLoads(j1)
+                L(j).PzLoads(j2) = L(j).PzLoads(j1)
+                L(j).ZPositions(j2) = L(j).ZPositions(j1)
             Next j
         End Sub
 

@@ -284,17 +284,17 @@ Partial Module MOD_DesignSection
         Dim H As Double
         MyP.Width = 1
 
-        x0 = CInt(Xo + (MyL.X - Xmin) * xSign * ScaleX)
+        x0 = CInt(Xo + (MyL.XPosition - Xmin) * xSign * ScaleX)
         ' The load's X is the same in every stage; only its elevation is looked up per stage.
         ' MyStage must be a valid index into Z, Px, Pz and IsActive.
-        y0 = CInt(Yo + (MyL.Z(MyStage) - Ymin) * ySign * ScaleY)
+        y0 = CInt(Yo + (MyL.ZPositions(MyStage) - Ymin) * ySign * ScaleY)
 
         MyP.Color = Color.Red
         Dim Alfa As Double
         Dim MarkerDs As GraphDrawing2.SeriesStyle
         ' If FindAnglefromX throws, Alfa stays 0 and the arrow is drawn at angle 0.
         Try
-            Alfa = GeometryHelpers.FindAnglefromX(MyL.Px(MyStage), MyL.Pz(MyStage), 0, 0)
+            Alfa = GeometryHelpers.FindAnglefromX(MyL.PxLoads(MyStage), MyL.PzLoads(MyStage), 0, 0)
         Catch ex As Exception
 
         End Try
@@ -329,7 +329,7 @@ Partial Module MOD_DesignSection
             MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
         End If
 
-        H = Math.Round((MyL.Px(MyStage) ^ 2 + MyL.Pz(MyStage) ^ 2) ^ 0.5, 3)
+        H = Math.Round((MyL.PxLoads(MyStage) ^ 2 + MyL.PzLoads(MyStage) ^ 2) ^ 0.5, 3)
 
         ' Alfa is passed to DrawLeader as returned, without the π/2 conversion used for
         ' surcharges.

@@ -131,7 +131,7 @@ Partial Module MOD_DesignSection
             inew = MyL.Count - 1
             ' The name is the load's index in the list at the time it is added.
             MyL(inew).name = CStr(inew)
-            MyL(inew).X = MyX1
+            MyL(inew).XPosition = MyX1
 
             MyL(inew).IsSurface = True
             MyL(inew).IsElastic = True
@@ -141,12 +141,12 @@ Partial Module MOD_DesignSection
             ' IsActive is sized without Preserve so every stage starts inactive. Z, Px and Pz get
             ' one entry per stage, 0 to nStages1.
             ReDim MyL(inew).IsActive(nStages1)
-            ReDim Preserve MyL(inew).Z(nStages1)
-            ReDim Preserve MyL(inew).Px(nStages1)
-            ReDim Preserve MyL(inew).Pz(nStages1)
+            ReDim Preserve MyL(inew).ZPositions(nStages1)
+            ReDim Preserve MyL(inew).PxLoads(nStages1)
+            ReDim Preserve MyL(inew).PzLoads(nStages1)
             For idot = 0 To nStages1
-                MyL(inew).Px(idot) = MyQx
-                MyL(inew).Pz(idot) = MyQz
+                MyL(inew).PxLoads(idot) = MyQx
+                MyL(inew).PzLoads(idot) = MyQz
                 MyL(inew).IsActive(idot) = False
                 AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
             Next idot
@@ -285,7 +285,7 @@ Partial Module MOD_DesignSection
         nStages1 = MyST.GetUpperBound(0)
         If MyL.IsSurface Then
             For JS = 0 To nStages1
-                MyL.Z(JS) = SurfaceElevationAtX(DS.Stages(JS).SurfaceL, MyL.X)
+                MyL.ZPositions(JS) = SurfaceElevationAtX(DS.Stages(JS).SurfaceL, MyL.XPosition)
         Next JS
         End If
     End Sub
@@ -360,9 +360,9 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Public Sub RedimLineLoad(ByRef L As LineLoads.LineLoad, ByRef nSTages1 As Integer)
         ReDim Preserve L.IsActive(nSTages1)
-        ReDim Preserve L.Z(nSTages1)
-        ReDim Preserve L.Px(nSTages1)
-        ReDim Preserve L.Pz(nSTages1)
+        ReDim Preserve L.ZPositions(nSTages1)
+        ReDim Preserve L.PxLoads(nSTages1)
+        ReDim Preserve L.PzLoads(nSTages1)
     End Sub
 
     ''' <summary>
@@ -395,12 +395,12 @@ Partial Module MOD_DesignSection
             MySP(i).IsSurface = MySP(i + 1).IsSurface
             MySP(i).KeepBehindWall = MySP(i + 1).KeepBehindWall
             MySP(i).name = MySP(i + 1).name
-            MySP(i).Xkeepback = MySP(i + 1).Xkeepback
+            MySP(i).KeepBackX = MySP(i + 1).KeepBackX
             MySP(i).WallIndex = MySP(i + 1).WallIndex
-            MySP(i).Z = MySP(i + 1).Z
-            MySP(i).X = MySP(i + 1).X
-            MySP(i).Px = MySP(i + 1).Px
-            MySP(i).Pz = MySP(i + 1).Pz
+            MySP(i).ZPositions = MySP(i + 1).ZPositions
+            MySP(i).XPosition = MySP(i + 1).XPosition
+            MySP(i).PxLoads = MySP(i + 1).PxLoads
+            MySP(i).PzLoads = MySP(i + 1).PzLoads
             MySP(i).CutOffAboveElevation = MySP(i + 1).CutOffAboveElevation
             For j = 0 To nStages1
                 MySP(i).IsActive(j) = MySP(i + 1).IsActive(j)

@@ -256,8 +256,8 @@ Module MOD_DetectItems
         Dim DY As Double = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
         Dim IsFound As Boolean = False
         Dim Xo, YO As Double
-        YO = MyL.Z(MyStage)
-        Xo = MyL.X
+        YO = MyL.ZPositions(MyStage)
+        Xo = MyL.XPosition
         If X <= Xo + DY And X >= Xo - DY Then
             If Y >= YO - DY And Y <= YO + DY Then
                 IsFound = True

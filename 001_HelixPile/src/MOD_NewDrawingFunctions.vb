@@ -1577,21 +1577,21 @@ Module MOD_NewDrawingFunctions
             Dim Ratio_Y As Double = MyG.YScale
             Dim RSLT As Double
             myP.Width = 1
-            x1 = Xo + (MyL.X - MyG.Xmin) * Ratio_X
-            y1 = Yo + (MyG.Ymax - MyL.Z(MyStage)) * Ratio_Y
+            x1 = Xo + (MyL.XPosition - MyG.Xmin) * Ratio_X
+            y1 = Yo + (MyG.Ymax - MyL.ZPositions(MyStage)) * Ratio_Y
             Dim XYZ As Object
             myP.Color = Color.Red
             Dim angle_force As Double
             Try
-                angle_force = FindAnglefromX(MyL.Px(MyStage), MyL.Pz(MyStage), 0, 0)
+                angle_force = FindAnglefromX(MyL.PxLoads(MyStage), MyL.PzLoads(MyStage), 0, 0)
             Catch ex As Exception
             End Try
-            If MyL.Pz(MyStage) = 0 Then
-                XYZ = MyL.Px(MyStage)
+            If MyL.PzLoads(MyStage) = 0 Then
+                XYZ = MyL.PxLoads(MyStage)
             End If
-            RSLT = Math.Round(((MyL.Px(MyStage)) ^ 2 + (MyL.Pz(MyStage)) ^ 2) ^ 0.5, 3)
-            DP.ActualX = MyL.X
-            DP.ActualY = MyL.Z(MyStage)
+            RSLT = Math.Round(((MyL.PxLoads(MyStage)) ^ 2 + (MyL.PzLoads(MyStage)) ^ 2) ^ 0.5, 3)
+            DP.ActualX = MyL.XPosition
+            DP.ActualY = MyL.ZPositions(MyStage)
             DP.Handle.X = x1
             DP.Handle.Y = y1
             GenerateFromLeader(g, x1, y1, RSLT * Qload, angle_force, Qlength, 0, RSLT, DP)

@@ -348,8 +348,8 @@ Module MOD_WMATA
             If DQy = 0.0 Then Exit Sub
 
 
-            Dim Xload As Double = S.X
-            Dim Yload As Double = S.Z(MyN)
+            Dim Xload As Double = S.XPosition
+            Dim Yload As Double = S.ZPositions(MyN)
             Dim X_FROM_WALL_LINEARLOAD As Double
 
             X_FROM_WALL_LINEARLOAD = Math.Abs(XX - Xload)

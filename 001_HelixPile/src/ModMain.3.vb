@@ -489,20 +489,20 @@ Partial Module ModMain
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         For J = 0 To UB
             ' Line loads are force per length. For example, 5 with U.F = 4 and U.L = 2 becomes 10.
-            L.Px(J) *= U.F / U.L
-            L.Pz(J) *= U.F / U.L
-            L.Z(J) *= U.L
+            L.PxLoads(J) *= U.F / U.L
+            L.PzLoads(J) *= U.F / U.L
+            L.ZPositions(J) *= U.L
         Next
 
-        L.X *= U.L
+        L.XPosition *= U.L
         If DoRound = True Then
             For J = 0 To UB
-                L.Px(J) = Math.Round(L.Px(J), 3)
-                L.Pz(J) = Math.Round(L.Pz(J), 3)
-                L.Z(J) = Math.Round(L.Z(J), U.rL + 1)
+                L.PxLoads(J) = Math.Round(L.PxLoads(J), 3)
+                L.PzLoads(J) = Math.Round(L.PzLoads(J), 3)
+                L.ZPositions(J) = Math.Round(L.ZPositions(J), U.rL + 1)
 
             Next
-            L.X = Math.Round(L.X, U.rL)
+            L.XPosition = Math.Round(L.XPosition, U.rL)
 
         End If
     End Sub

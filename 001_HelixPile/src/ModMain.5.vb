@@ -860,10 +860,10 @@ Partial Module ModMain
         If IncludeLineLoadsB Then
             Try
                 For i = 0 To DS.LineLoads.Count - 1
-                    Pmax = Math.Max(Pmax, DS.LineLoads.Item(i).Px(MyN))
-                    Qmax = Math.Max(Qmax, DS.LineLoads.Item(i).Pz(MyN))
-                    Pmin = Math.Min(Pmin, DS.LineLoads.Item(i).Px(MyN))
-                    Qmin = Math.Min(Qmin, DS.LineLoads.Item(i).Pz(MyN))
+                    Pmax = Math.Max(Pmax, DS.LineLoads.Item(i).PxLoads(MyN))
+                    Qmax = Math.Max(Qmax, DS.LineLoads.Item(i).PzLoads(MyN))
+                    Pmin = Math.Min(Pmin, DS.LineLoads.Item(i).PxLoads(MyN))
+                    Qmin = Math.Min(Qmin, DS.LineLoads.Item(i).PzLoads(MyN))
                 Next i
             Catch ex As Exception
 

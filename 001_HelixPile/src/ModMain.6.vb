@@ -16,10 +16,10 @@ Partial Module ModMain
             ' groups are still scanned.
             Try
                 For k = 0 To DS.LineLoads.Count - 1
-                    MaxPx = Max(MaxPx, DS.LineLoads(k).Px(MyN))
-                    MaxPz = Max(MaxPz, DS.LineLoads(k).Pz(MyN))
-                    MinPx = Min(MinPx, DS.LineLoads(k).Px(MyN))
-                    MinPz = Min(MinPz, DS.LineLoads(k).Pz(MyN))
+                    MaxPx = Max(MaxPx, DS.LineLoads(k).PxLoads(MyN))
+                    MaxPz = Max(MaxPz, DS.LineLoads(k).PzLoads(MyN))
+                    MinPx = Min(MinPx, DS.LineLoads(k).PxLoads(MyN))
+                    MinPz = Min(MinPz, DS.LineLoads(k).PzLoads(MyN))
                 Next
             Catch ex As Exception
             End Try
@@ -288,7 +288,7 @@ Partial Module ModMain
         End Try
         ' Line loads that sit exactly on a boundary are kept.
         For i = MyU To 0 Step -1
-            If L(i).X < xMinS Or L(i).X > xMaxS Then
+            If L(i).XPosition < xMinS Or L(i).XPosition > xMaxS Then
                 L.RemoveAt(i)
                 GoTo 1
             End If

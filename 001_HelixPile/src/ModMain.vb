@@ -425,9 +425,9 @@ Partial Module ModMain
         Dim i As Integer
         For i = 0 To L.GetUpperBound(0)
             L(i).IsActive(MyN2) = L(i).IsActive(MyN1)
-            L(i).Px(MyN2) = L(i).Px(MyN1)
-            L(i).Pz(MyN2) = L(i).Pz(MyN1)
-            L(i).Z(MyN2) = L(i).Z(MyN1)
+            L(i).PxLoads(MyN2) = L(i).PxLoads(MyN1)
+            L(i).PzLoads(MyN2) = L(i).PzLoads(MyN1)
+            L(i).ZPositions(MyN2) = L(i).ZPositions(MyN1)
         Next i
     End Sub
 

@@ -206,7 +206,7 @@ Partial Module Reports
 
                 Dim top = 0
                 Dim line = New XRLabel()
-                line.Text = strings.SelectSingleNode("Str259").InnerText & index & ": X = " & load.X
+                line.Text = strings.SelectSingleNode("Str259").InnerText & index & ": X = " & load.XPosition
                 line.Top = top
                 line.Left = 16
                 line.Height = 16
@@ -275,10 +275,10 @@ Partial Module Reports
                     cells(1, i + 2) = IIf(load.IsActive(i), valida, invalida)
                     ' Raw values go into the string cells without rounding, unlike the seismic
                     ' table.
-                    cells(2, i + 2) = load.X
-                    cells(3, i + 2) = load.Z(i)
-                    cells(4, i + 2) = load.Px(i)
-                    cells(5, i + 2) = load.Pz(i)
+                    cells(2, i + 2) = load.XPosition
+                    cells(3, i + 2) = load.ZPositions(i)
+                    cells(4, i + 2) = load.PxLoads(i)
+                    cells(5, i + 2) = load.PzLoads(i)
                 Next
                 ' The row count passed here must equal the second dimension of cells, which is
                 ' stages plus the two header rows.

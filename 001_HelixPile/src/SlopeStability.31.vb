@@ -332,65 +332,65 @@ Partial Module SlopeStability
 		If WallCase = -1 Then
 
 			s = ms
-			h.al(s).n(ij) = eps1 * h.v(s, ij) - BinaryResources.GetDouble(11) * h.al(s).c(ij) * Math.Sqrt(eps1) * o
+			h.ActiveSpringsB(s).n(ij) = eps1 * h.AtRestV(s, ij) - BinaryResources.GetDouble(11) * h.ActiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * o
 
 			For s = ms + BinaryResources.GetInt(0) To (ms2 - BinaryResources.GetInt(0))
 
-				h.ak(s).n(ij) = eps1 * h.v(s, ij) - BinaryResources.GetDouble(11) * h.ak(s).c(ij) * Math.Sqrt(eps1) * o
+				h.ActiveSpringsA(s).n(ij) = eps1 * h.AtRestV(s, ij) - BinaryResources.GetDouble(11) * h.ActiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * o
 
-				h.al(s).n(ij) = eps1 * h.v(s, ij) - BinaryResources.GetDouble(11) * h.al(s).c(ij) * Math.Sqrt(eps1) * o
+				h.ActiveSpringsB(s).n(ij) = eps1 * h.AtRestV(s, ij) - BinaryResources.GetDouble(11) * h.ActiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * o
 			Next
 
 			s = ms2
-			h.ak(s).n(ij) = eps1 * h.v(s, ij) - BinaryResources.GetDouble(11) * h.ak(s).c(ij) * Math.Sqrt(eps1) * o
+			h.ActiveSpringsA(s).n(ij) = eps1 * h.AtRestV(s, ij) - BinaryResources.GetDouble(11) * h.ActiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * o
 		End If
 
 		If WallCase = BinaryResources.GetInt(0) Then
 
 			s = ms
-			h.ao(s).n(ij) = eps1 * h.nra(s, ij) - BinaryResources.GetDouble(11) * h.ao(s).c(ij) * Math.Sqrt(eps1) * o
+			h.PassiveSpringsB(s).n(ij) = eps1 * h.ResultsRa(s, ij) - BinaryResources.GetDouble(11) * h.PassiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * o
 
 			For s = ms + BinaryResources.GetInt(0) To ms2 - BinaryResources.GetInt(0)
-				h.am(s).n(ij) = eps1 * h.nra(s, ij) - BinaryResources.GetDouble(11) * h.am(s).c(ij) * Math.Sqrt(eps1) * o
+				h.PassiveSpringsA(s).n(ij) = eps1 * h.ResultsRa(s, ij) - BinaryResources.GetDouble(11) * h.PassiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * o
 
-				h.ao(s).n(ij) = eps1 * h.nra(s, ij) - BinaryResources.GetDouble(11) * h.ao(s).c(ij) * Math.Sqrt(eps1) * o
+				h.PassiveSpringsB(s).n(ij) = eps1 * h.ResultsRa(s, ij) - BinaryResources.GetDouble(11) * h.PassiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * o
 			Next
 
 			s = ms2
-			h.am(s).n(ij) = eps1 * h.nra(s, ij) - BinaryResources.GetDouble(11) * h.am(s).c(ij) * Math.Sqrt(eps1)
+			h.PassiveSpringsA(s).n(ij) = eps1 * h.ResultsRa(s, ij) - BinaryResources.GetDouble(11) * h.PassiveSpringsA(s).c(ij) * Math.Sqrt(eps1)
 		End If
 
 		If ExceptAtWt1Top = True Then
 			If WallCase = -1 Then
 
 				s = ms
-				h.al(s).n(ij) = Math.Max(h.al(s).n(ij), BinaryResources.GetDouble(8))
+				h.ActiveSpringsB(s).n(ij) = Math.Max(h.ActiveSpringsB(s).n(ij), BinaryResources.GetDouble(8))
 
 				For s = ms + BinaryResources.GetInt(0) To ms2 - BinaryResources.GetInt(0)
 
-					h.ak(s).n(ij) = Math.Max(h.ak(s).n(ij), BinaryResources.GetDouble(8))
+					h.ActiveSpringsA(s).n(ij) = Math.Max(h.ActiveSpringsA(s).n(ij), BinaryResources.GetDouble(8))
 
-					h.al(s).n(ij) = Math.Max(h.al(s).n(ij), BinaryResources.GetDouble(8))
+					h.ActiveSpringsB(s).n(ij) = Math.Max(h.ActiveSpringsB(s).n(ij), BinaryResources.GetDouble(8))
 				Next
 
 				s = ms2
-				h.ak(s).n(ij) = Math.Max(h.ak(s).n(ij), BinaryResources.GetDouble(8))
+				h.ActiveSpringsA(s).n(ij) = Math.Max(h.ActiveSpringsA(s).n(ij), BinaryResources.GetDouble(8))
 			End If
 
 			If WallCase = BinaryResources.GetInt(0) Then
 
 				s = ms
-				h.ao(s).n(ij) = Math.Max(h.ao(s).n(ij), BinaryResources.GetDouble(8))
+				h.PassiveSpringsB(s).n(ij) = Math.Max(h.PassiveSpringsB(s).n(ij), BinaryResources.GetDouble(8))
 
 				For s = ms + BinaryResources.GetInt(0) To ms2 - BinaryResources.GetInt(0)
 
-					h.am(s).n(ij) = Math.Max(h.am(s).n(ij), BinaryResources.GetDouble(8))
+					h.PassiveSpringsA(s).n(ij) = Math.Max(h.PassiveSpringsA(s).n(ij), BinaryResources.GetDouble(8))
 
-					h.ao(s).n(ij) = Math.Max(h.ao(s).n(ij), BinaryResources.GetDouble(8))
+					h.PassiveSpringsB(s).n(ij) = Math.Max(h.PassiveSpringsB(s).n(ij), BinaryResources.GetDouble(8))
 				Next
 
 				s = ms2
-				h.am(s).n(ij) = Math.Max(h.am(s).n(ij), BinaryResources.GetDouble(8))
+				h.PassiveSpringsA(s).n(ij) = Math.Max(h.PassiveSpringsA(s).n(ij), BinaryResources.GetDouble(8))
 			End If
 		End If
 
@@ -414,13 +414,13 @@ Partial Module SlopeStability
 		Dim KpIteration As Integer = BinaryResources.GetInt(1)
 
 		If WallCase = -1 Then
-			RankineKp = EarthPressure.Rankine_Kp(h.ak(s).e(ij), CBool(BinaryResources.GetInt(0)))
+			RankineKp = EarthPressure.Rankine_Kp(h.ActiveSpringsA(s).e(ij), CBool(BinaryResources.GetInt(0)))
 
-			ui = h.ak(s).c(ij)
+			ui = h.ActiveSpringsA(s).c(ij)
 		Else
-			RankineKp = EarthPressure.Rankine_Kp(h.am(s).e(ij), CBool(BinaryResources.GetInt(0)))
+			RankineKp = EarthPressure.Rankine_Kp(h.PassiveSpringsA(s).e(ij), CBool(BinaryResources.GetInt(0)))
 
-			ui = h.am(s).c(ij)
+			ui = h.PassiveSpringsA(s).c(ij)
 		End If
 
 		RankineAtRest = ui
@@ -480,32 +480,32 @@ Partial Module SlopeStability
 		If WallCase = -1 Then
 
 			s = ms
-			h.al(s).q(ij) = eps1 * h.v(s, ij) + BinaryResources.GetDouble(11) * h.al(s).c(ij) * Math.Sqrt(eps1) * xc
+			h.ActiveSpringsB(s).q(ij) = eps1 * h.AtRestV(s, ij) + BinaryResources.GetDouble(11) * h.ActiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * xc
 
 			For s = ms + BinaryResources.GetInt(0) To ms2 - BinaryResources.GetInt(0)
-				h.ak(s).q(ij) = eps1 * h.v(s, ij) + BinaryResources.GetDouble(11) * h.ak(s).c(ij) * Math.Sqrt(eps1) * xc
+				h.ActiveSpringsA(s).q(ij) = eps1 * h.AtRestV(s, ij) + BinaryResources.GetDouble(11) * h.ActiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * xc
 
-				h.al(s).q(ij) = eps1 * h.v(s, ij) + BinaryResources.GetDouble(11) * h.al(s).c(ij) * Math.Sqrt(eps1) * xc
+				h.ActiveSpringsB(s).q(ij) = eps1 * h.AtRestV(s, ij) + BinaryResources.GetDouble(11) * h.ActiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * xc
 			Next
 
 			s = ms2
-			h.ak(s).q(ij) = eps1 * h.v(s, ij) + BinaryResources.GetDouble(11) * h.ak(s).c(ij) * Math.Sqrt(eps1) * xc
+			h.ActiveSpringsA(s).q(ij) = eps1 * h.AtRestV(s, ij) + BinaryResources.GetDouble(11) * h.ActiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * xc
 		End If
 
 		If WallCase = BinaryResources.GetInt(0) Then
 
 			s = ms
-			h.ao(s).q(ij) = eps1 * h.nra(s, ij) + BinaryResources.GetDouble(11) * h.ao(s).c(ij) * Math.Sqrt(eps1) * xc
+			h.PassiveSpringsB(s).q(ij) = eps1 * h.ResultsRa(s, ij) + BinaryResources.GetDouble(11) * h.PassiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * xc
 
 			For s = ms + BinaryResources.GetInt(0) To ms2 - BinaryResources.GetInt(0)
 
-				h.am(s).q(ij) = eps1 * h.nra(s, ij) + BinaryResources.GetDouble(11) * h.am(s).c(ij) * Math.Sqrt(eps1) * xc
+				h.PassiveSpringsA(s).q(ij) = eps1 * h.ResultsRa(s, ij) + BinaryResources.GetDouble(11) * h.PassiveSpringsA(s).c(ij) * Math.Sqrt(eps1) * xc
 
-				h.ao(s).q(ij) = eps1 * h.nra(s, ij) + BinaryResources.GetDouble(11) * h.ao(s).c(ij) * Math.Sqrt(eps1) * xc
+				h.PassiveSpringsB(s).q(ij) = eps1 * h.ResultsRa(s, ij) + BinaryResources.GetDouble(11) * h.PassiveSpringsB(s).c(ij) * Math.Sqrt(eps1) * xc
 			Next
 
 			s = ms2
-			h.am(s).q(ij) = eps1 * h.nra(s, ij) + BinaryResources.GetDouble(11) * h.am(s).c(ij) * Math.Sqrt(eps1)
+			h.PassiveSpringsA(s).q(ij) = eps1 * h.ResultsRa(s, ij) + BinaryResources.GetDouble(11) * h.PassiveSpringsA(s).c(ij) * Math.Sqrt(eps1)
 		End If
 
 	End Sub

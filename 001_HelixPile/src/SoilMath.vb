@@ -75,6 +75,23 @@ Module SoilMath
         Public Kx() As Double
         Public Tension() As Double
         Public Compression() As Double
+        ' per-point values the spring setups and solvers set and read
+        Public c(), e(), n(), q(), p(), k(), f(), g(), b(), bA(), bP(), x(), x0(), Fr(), gT(), gD() As Double
+        Public Kur(), Kpy(), R0(), Sa(), SaNoFriction(), So(), Sp(), Sht(), tf(), tfDES(), tfTension() As Double
+        Public tfTensionDES(), Tshear_A(), Tshear_P(), Phi(), delta(), ActivePressure(), KoPressure() As Double
+        Public UnitWeightTotal(), UnitWeightDry(), GammaTotal(), GammaDry() As Double
+        Public d(), LayerIndex() As Integer
+        Public v(), nqq(), IsSubmerged(), InitialUndrained(), IsUndrained(), Undrained(), IsPresent() As Boolean
+        Public IsAboveSurface(), IsWaterLoaded() As Boolean
+        Public fDM7, i, InterfaceFriction As Double
+        ''' <summary>
+        ''' The active (Ka) pressure per point, as set in ActivePressure.
+        ''' </summary>
+        Public ReadOnly Property KaPressure As Double()
+            Get
+                Return ActivePressure
+            End Get
+        End Property
     End Structure
 
 End Module

@@ -33,8 +33,8 @@ Partial Module SummaryTableBuilder
                 Else
                     nDS += 1
                     Dim MomentMax2 As Double = 0
-                    For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.dx.GetUpperBound(0)
-                        If Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.dx(Jsa, i)) > Math.Abs(MomentMax2) Then MomentMax2 = MySoil.Walls(CurrentWallIndex).Settings.dx(Jsa, i)
+                    For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.DisplacementDx.GetUpperBound(0)
+                        If Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.DisplacementDx(Jsa, i)) > Math.Abs(MomentMax2) Then MomentMax2 = MySoil.Walls(CurrentWallIndex).Settings.DisplacementDx(Jsa, i)
                     Next
                     MomentMax2 = Math.Round(MomentMax2, 3)
                     MySoilArray(nDS, i) = MomentMax2

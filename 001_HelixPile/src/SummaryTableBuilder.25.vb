@@ -215,13 +215,13 @@ Partial Module SummaryTableBuilder
         Dim myText As String
         If stgI = 0 Then
             If mySTGarray(rowI).LineLoads(LineLoadI).IsActive(stgI) = True Then
-                myText = CStr(LineLoadI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).Pz(stgI), 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).Px(stgI), 3))
+                myText = CStr(LineLoadI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).PzLoads(stgI), 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).PxLoads(stgI), 3))
             End If
         Else
             myText = ""
             If mySTGarray(rowI).LineLoads(LineLoadI).IsActive(stgI) <> mySTGarray(rowI).LineLoads(LineLoadI).IsActive(stgI - 1) Then
                 If mySTGarray(rowI).LineLoads(LineLoadI).IsActive(stgI) = True Then
-                    myText = CStr(LineLoadI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).Pz(stgI), 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).Px(stgI), 3))
+                    myText = CStr(LineLoadI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).PzLoads(stgI), 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).LineLoads(LineLoadI).PxLoads(stgI), 3))
                 Else
                     myText = "Surcharge " & CStr(LineLoadI) & " DISABLED..."
                 End If

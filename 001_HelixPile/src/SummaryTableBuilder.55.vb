@@ -343,12 +343,12 @@ Partial Module SummaryTableBuilder
                 End If
                 wallIndex = wallList(0)
             End If
-            If Me.Walls(wallIndex).Settings.WaveProfiles Is Nothing Then
+            If Me.Walls(wallIndex).Settings.SurfaceLinesCj Is Nothing Then
                 Return Nothing
-            ElseIf Me.Walls(wallIndex).Settings.WaveProfiles.GetUpperBound(0) < stage Then
+            ElseIf Me.Walls(wallIndex).Settings.SurfaceLinesCj.GetUpperBound(0) < stage Then
                 Return Nothing
             Else
-                Return Me.Walls(wallIndex).Settings.WaveProfiles(stage)
+                Return Me.Walls(wallIndex).Settings.SurfaceLinesCj(stage)
             End If
         End Function
 
@@ -365,12 +365,12 @@ Partial Module SummaryTableBuilder
                 End If
                 wallIndex = wallList(0)
             End If
-            If Me.Walls(wallIndex).Settings.WaveSaturationProfiles Is Nothing Then
+            If Me.Walls(wallIndex).Settings.SurfaceLinesCk Is Nothing Then
                 Return Nothing
-            ElseIf Me.Walls(wallIndex).Settings.WaveSaturationProfiles.GetUpperBound(0) < stage Then
+            ElseIf Me.Walls(wallIndex).Settings.SurfaceLinesCk.GetUpperBound(0) < stage Then
                 Return Nothing
             Else
-                Return Me.Walls(wallIndex).Settings.WaveSaturationProfiles(stage)
+                Return Me.Walls(wallIndex).Settings.SurfaceLinesCk(stage)
             End If
         End Function
     End Class

@@ -37,9 +37,9 @@ Partial Module SummaryTableBuilder
                         Dim El As Double = Me.Walls.Item(j).Stages(i).GroundWater.Z
                         Dim El2 As Double = Me.Walls.Item(j).Stages(i).GroundWater.a
 
-                        For k = 1 To Me.Walls.Item(j).Settings.Nd
+                        For k = 1 To Me.Walls.Item(j).Settings.GetNd
                             If Me.Walls.Item(j).Settings.RES.EL(k) < El Then
-                                If Me.Walls.Item(j).Settings.o(k, i) = KernelWaterType.PLANE_GW Then
+                                If Me.Walls.Item(j).Settings.WaterPressureO(k, i) = KernelWaterType.PLANE_GW Then
                                     If Z_Pr_SEL.Contains(i) Then Exit For
                                     Z_Pr_SEL.Add(i)
                                     Exit For
@@ -47,7 +47,7 @@ Partial Module SummaryTableBuilder
                             End If
 
                             If Me.Walls.Item(j).Settings.RES.EL(k) < El2 Then
-                                If Me.Walls.Item(j).Settings.p(k, i) = KernelWaterType.PLANE_GW Then
+                                If Me.Walls.Item(j).Settings.WaterPressureP(k, i) = KernelWaterType.PLANE_GW Then
                                     If Z_Pr_SEL.Contains(i) Then Exit For
                                     Z_Pr_SEL.Add(i)
                                     Exit For

@@ -377,12 +377,12 @@ Partial Module TunnelData
                     Exit For
                 End If
             Next
-            GeometryHelpers.ArraySetVal(LL.Stages.Z, BaseElevation + LL.Magnitude)
-            If GeometryHelpers.Path_Segment_Intersect_List(myr.Cuts(1).Points, CenterX - 1000, LL.Stages.Z(1), CenterX + 1000, BaseElevation, Xd, Yd) Then
+            GeometryHelpers.ArraySetVal(LL.Stages.ZPositions, BaseElevation + LL.Magnitude)
+            If GeometryHelpers.Path_Segment_Intersect_List(myr.Cuts(1).Points, CenterX - 1000, LL.Stages.ZPositions(1), CenterX + 1000, BaseElevation, Xd, Yd) Then
                 If LL.IsEnabled Then
-                    LL.Stages.X = GeometryHelpers.Array_FindMin(Xd)
+                    LL.Stages.XPosition = GeometryHelpers.Array_FindMin(Xd)
                 Else
-                    LL.Stages.X = GeometryHelpers.Array_FindMax(Xd)
+                    LL.Stages.XPosition = GeometryHelpers.Array_FindMax(Xd)
                 End If
 
             End If

@@ -493,10 +493,10 @@ Partial Friend Module UnitConversions
 
             Try
                 For i = 0 To Stage.LineLoads.Count - 1
-                    MaxX = Math.Max(MaxX, Stage.LineLoads(i).Px(Stg_i))
-                    MaxZ = Math.Max(MaxZ, Stage.LineLoads(i).Pz(Stg_i))
-                    MinX = Math.Min(MinX, Stage.LineLoads(i).Px(Stg_i))
-                    MinZ = Math.Min(MinZ, Stage.LineLoads(i).Pz(Stg_i))
+                    MaxX = Math.Max(MaxX, Stage.LineLoads(i).PxLoads(Stg_i))
+                    MaxZ = Math.Max(MaxZ, Stage.LineLoads(i).PzLoads(Stg_i))
+                    MinX = Math.Min(MinX, Stage.LineLoads(i).PxLoads(Stg_i))
+                    MinZ = Math.Min(MinZ, Stage.LineLoads(i).PzLoads(Stg_i))
                 Next i
             Catch ex As Exception
 

@@ -594,6 +594,16 @@ Module WallAnalysis
             Return Result
         End Function
 
+        ' the largest and smallest wall displacement over all nodes and stages
+        Public Function DXMax() As Double
+            If DisplacementDx Is Nothing Then Return 0
+            Return DisplacementDx.Cast(Of Double).Max()
+        End Function
+
+        Public Function DXMin() As Double
+            If DisplacementDx Is Nothing Then Return 0
+            Return DisplacementDx.Cast(Of Double).Min()
+        End Function
         Public Function Top() As Double
             Dim Result = RES.Top
             Return Result

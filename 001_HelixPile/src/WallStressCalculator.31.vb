@@ -158,44 +158,44 @@ Partial Module WallStressCalculator
                                     End If
                                 End If
 
-                                For Y = 0 To K.Walls(t).Settings.Nd()
+                                For Y = 0 To K.Walls(t).Settings.GetNd()
                                     If UnitConversions.MemberFlags(0) = True Then
-                                        zm1 = K.Walls(t).Settings.ak(Y).R(B)
+                                        zm1 = K.Walls(t).Settings.ActiveSpringsA(Y).R(B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm1 = K.Walls(t).Settings.al(Y).R(B)
+                                        zm1 = K.Walls(t).Settings.ActiveSpringsB(Y).R(B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.am(Y).R(B)
+                                        zm2 = K.Walls(t).Settings.PassiveSpringsA(Y).R(B)
                                         _Min = Math.Max(zm2, _Min)
 
-                                        zm2 = K.Walls(t).Settings.ao(Y).R(B)
+                                        zm2 = K.Walls(t).Settings.PassiveSpringsB(Y).R(B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(1) = True Then
-                                        zm1 = K.Walls(t).Settings.t(Y, B)
+                                        zm1 = K.Walls(t).Settings.AtRestT(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.u(Y, B)
+                                        zm2 = K.Walls(t).Settings.AtRestU(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(2) = True Then
-                                        zm1 = K.Walls(t).Settings.v(Y, B)
+                                        zm1 = K.Walls(t).Settings.AtRestV(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.nra(Y, B)
+                                        zm2 = K.Walls(t).Settings.ResultsRa(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(17)) = True Then
-                                        zm1 = K.Walls(t).Settings.o(Y, B)
+                                        zm1 = K.Walls(t).Settings.WaterPressureO(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.p(Y, B)
+                                        zm2 = K.Walls(t).Settings.WaterPressureP(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(18)) = True Then
-                                        zm1 = K.Walls(t).Settings.k(Y, B)
-                                        zm2 = K.Walls(t).Settings.l(Y, B)
+                                        zm1 = K.Walls(t).Settings.SurchargeK(Y, B)
+                                        zm2 = K.Walls(t).Settings.SurchargeL(Y, B)
 
                                         _Max = Math.Max((System.Math.Abs(-zm1)), _Max)
                                         _Max = Math.Max((System.Math.Abs(-zm2)), _Max)
@@ -204,8 +204,8 @@ Partial Module WallStressCalculator
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(69)) = True Then
-                                        zm1 = K.Walls(t).Settings.ac(Y, B)
-                                        zm2 = K.Walls(t).Settings.ad(Y, B)
+                                        zm1 = K.Walls(t).Settings.EarthquakeAc(Y, B)
+                                        zm2 = K.Walls(t).Settings.EarthquakeAd(Y, B)
 
                                         _Max = Math.Max(Math.Abs(-zm1), _Max)
                                         _Max = Math.Max(Math.Abs(-zm2), _Max)
@@ -214,16 +214,16 @@ Partial Module WallStressCalculator
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(262)) = True Then
-                                        zm1 = K.Walls(t).Settings.nrc(Y, B)
+                                        zm1 = K.Walls(t).Settings.WaveLoad(Y, B)
                                         _Max = Math.Min(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.nrc(Y, B)
+                                        zm2 = K.Walls(t).Settings.WaveLoad(Y, B)
                                         _Min = Math.Max(zm2, _Min)
 
-                                        zm1 = K.Walls(t).Settings.z(Y, B)
+                                        zm1 = K.Walls(t).Settings.LoadZ(Y, B)
                                         _Max = Math.Min(zm1, _Max)
 
-                                        zm2 = K.Walls(t).Settings.z(Y, B)
+                                        zm2 = K.Walls(t).Settings.LoadZ(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                 Next
@@ -267,23 +267,23 @@ Partial Module WallStressCalculator
                                 End If
                                 C(CST).AutoScale = True
 
-                                For Y = 0 To K.Walls(t).Settings.Nd()
-                                    zm1 = -((K.Walls(t).Settings.RES.M(Y, B) / K.Walls(t).Settings.S))
+                                For Y = 0 To K.Walls(t).Settings.GetNd()
+                                    zm1 = -((K.Walls(t).Settings.RES.M(Y, B) / K.Walls(t).Settings.Spacing))
                                     _Max = Math.Min(zm1, _Max)
 
                                     If UnitConversions.ForceRecalc = True Then
                                         If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
-                                            _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.d(Y, B) / K.Walls(t).Settings.S)))
+                                            _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.d(Y, B) / K.Walls(t).Settings.Spacing)))
                                             _Min = Math.Max(zm1, _Min)
-                                            _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.e(Y, B) / K.Walls(t).Settings.S)))
+                                            _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.e(Y, B) / K.Walls(t).Settings.Spacing)))
                                         End If
                                     End If
                                 Next
 
 
                                 If UnitConversions.IsMetric = True Then
-                                    _Max = (-K.Walls(t).Settings.RES.ar / K.Walls(t).Settings.S)
-                                    _Min = (-K.Walls(t).Settings.RES.[as] / K.Walls(t).Settings.S)
+                                    _Max = (-K.Walls(t).Settings.RES.ar / K.Walls(t).Settings.Spacing)
+                                    _Min = (-K.Walls(t).Settings.RES.[as] / K.Walls(t).Settings.Spacing)
                                 End If
 
                                 If UnitConversions.StageCount <> 0 Then
@@ -312,31 +312,31 @@ Partial Module WallStressCalculator
                                     End Select
                                 End If
 
-                                zm1 = K.Walls(t).Settings.RES.cy(B) / K.Walls(t).Settings.S
+                                zm1 = K.Walls(t).Settings.RES.cy(B) / K.Walls(t).Settings.Spacing
                                 _Max = Math.Min(zm1, _Max)
                                 _Min = Math.Max(zm1, _Min)
 
-                                zm2 = K.Walls(t).Settings.RES.cz(B) / K.Walls(t).Settings.S
+                                zm2 = K.Walls(t).Settings.RES.cz(B) / K.Walls(t).Settings.Spacing
                                 _Max = Math.Min(zm2, _Max)
                                 _Min = Math.Max(zm2, _Min)
 
                                 If UnitConversions.IsMetric = True Then
-                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.ay / K.Walls(t).Settings.S)
-                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ax / K.Walls(t).Settings.S)
+                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.ay / K.Walls(t).Settings.Spacing)
+                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ax / K.Walls(t).Settings.Spacing)
                                 End If
 
                                 If UnitConversions.IsSolving = True Then
-                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.an / K.Walls(t).Settings.S)
-                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ao / K.Walls(t).Settings.S)
+                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.an / K.Walls(t).Settings.Spacing)
+                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ao / K.Walls(t).Settings.Spacing)
                                 End If
 
                                 If UnitConversions.UseLiveUpdate = True Then
                                     If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
                                         For Y = 0 To K.Walls(t).Settings.RES.f.GetUpperBound(0)
                                             If Not Double.IsNaN(K.Walls(t).Settings.RES.f(Y, B)) Then
-                                                _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.f(Y, B) / K.Walls(t).Settings.S)))
+                                                _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.f(Y, B) / K.Walls(t).Settings.Spacing)))
                                                 _Min = Math.Max(zm1, _Min)
-                                                _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.g(Y, B) / K.Walls(t).Settings.S)))
+                                                _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.g(Y, B) / K.Walls(t).Settings.Spacing)))
                                             End If
                                         Next
                                     End If
@@ -367,8 +367,8 @@ Partial Module WallStressCalculator
                                     End Select
                                 End If
 
-                                For Y = 0 To K.Walls(t).Settings.dx.GetUpperBound(0)
-                                    zm1 = K.Walls(t).Settings.dx(Y, B)
+                                For Y = 0 To K.Walls(t).Settings.DisplacementDx.GetUpperBound(0)
+                                    zm1 = K.Walls(t).Settings.DisplacementDx(Y, B)
                                     _Max = Math.Min(zm1, _Max)
                                     _Min = Math.Max(zm1, _Min)
                                 Next
@@ -422,10 +422,10 @@ Partial Module WallStressCalculator
 
                                 End If
 
-                                zm1 = K.Walls(t).Settings.RES.t(B) / K.Walls(t).Settings.S
+                                zm1 = K.Walls(t).Settings.RES.t(B) / K.Walls(t).Settings.Spacing
 
                                 _Max = Math.Min(zm1, _Max)
-                                zm2 = K.Walls(t).Settings.RES.s(B) / K.Walls(t).Settings.S
+                                zm2 = K.Walls(t).Settings.RES.s(B) / K.Walls(t).Settings.Spacing
                                 _Min = Math.Max(zm2, _Min)
 
 
@@ -434,8 +434,8 @@ Partial Module WallStressCalculator
 
                                 If UnitConversions.IsMetric = True Then
 
-                                    _Min = K.Walls(t).Settings.RES.Pmax / K.Walls(t).Settings.S
-                                    _Max = K.Walls(t).Settings.RES.ae / K.Walls(t).Settings.S
+                                    _Min = K.Walls(t).Settings.RES.Pmax / K.Walls(t).Settings.Spacing
+                                    _Max = K.Walls(t).Settings.RES.ae / K.Walls(t).Settings.Spacing
 
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(80)) And K.ShapeType = WallShapeTypes._With_BoundaryElement Then
                                         _Min = Math.Max(K.Walls(t).Settings.RES.aa, _Min)
@@ -445,8 +445,8 @@ Partial Module WallStressCalculator
 
                                 If K.Walls(t).Stages(B).fo Then
 
-                                    _Min = System.Math.Max(_Min, K.Walls(t).Settings.bb(K.Walls(t).Settings.bb.GetUpperBound(0), B) / K.Walls(t).Settings.S)
-                                    _Max = System.Math.Min(_Max, -K.Walls(t).Settings.bd(0, B) / K.Walls(t).Settings.S)
+                                    _Min = System.Math.Max(_Min, K.Walls(t).Settings.StressBb(K.Walls(t).Settings.StressBb.GetUpperBound(0), B) / K.Walls(t).Settings.Spacing)
+                                    _Max = System.Math.Min(_Max, -K.Walls(t).Settings.StressBd(0, B) / K.Walls(t).Settings.Spacing)
 
                                 End If
 
