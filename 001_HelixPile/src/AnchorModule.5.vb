@@ -274,8 +274,8 @@ Partial Module AnchorModule
             End If
 
             Index = analysis.Slices.GetUpperBound(0)
-            If analysis.Slices(0).n > analysis.Slices(0).e And analysis.DR_Side = -1 Then
-                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(0).b, analysis.Slices(0).e, analysis.Slices(0).b, analysis.Slices(0).n, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
+            If analysis.Slices(0).Eta > analysis.Slices(0).BottomLeftY And analysis.DR_Side = -1 Then
+                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(0).LeftX, analysis.Slices(0).BottomLeftY, analysis.Slices(0).LeftX, analysis.Slices(0).Eta, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
                 If IntersectionBranch_1 Then
                     CrossX = IntX
                     CrossY = IntY
@@ -285,8 +285,8 @@ Partial Module AnchorModule
                 End If
             End If
 
-            If analysis.Slices(Index).o > analysis.Slices(Index).ood And analysis.DR_Side = 1 Then
-                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(Index).d, analysis.Slices(Index).ood, analysis.Slices(Index).d, analysis.Slices(Index).o, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
+            If analysis.Slices(Index).RightSurfaceY > analysis.Slices(Index).BottomLevel And analysis.DR_Side = 1 Then
+                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(Index).RightX, analysis.Slices(Index).BottomLevel, analysis.Slices(Index).RightX, analysis.Slices(Index).RightSurfaceY, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
                 If IntersectionBranch_1 Then
                     CrossX = IntX
                     CrossY = IntY
@@ -307,7 +307,7 @@ Partial Module AnchorModule
             End If
 
             For j = s1 To s2 Step s3
-                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(j).b, analysis.Slices(j).e, analysis.Slices(j).d, analysis.Slices(j).ood, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
+                IntersectionBranch_1 = GeometryHelpers.LineSegmentsIntesect(analysis.Slices(j).LeftX, analysis.Slices(j).BottomLeftY, analysis.Slices(j).RightX, analysis.Slices(j).BottomLevel, Wall_X1, Wall_Y1, Wall_X2, Wall_Y2, IntX, IntY)
                 If IntersectionBranch_1 Then
                     CrossX = IntX
                     CrossY = IntY

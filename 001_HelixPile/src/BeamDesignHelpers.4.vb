@@ -194,7 +194,7 @@ Partial Friend Module BeamDesignHelpers
             Dim ReactionYPLoad0 As Double
 
             Dim WallSectionNumber As Double = x.Supports2(Supportindex).Spacing
-            Dim WallSection As Double = x.Walls(Wallindex).MyWall.S()
+            Dim WallSection As Double = x.Walls(Wallindex).MyWall.WallSpacing()
 
             Dim CurrentF As Double
             If x.UseRightWall = False Then

@@ -75,7 +75,7 @@ Partial Module BeamDesignHelpers
         Case 0
           SetMyUnbracedLy = Wall.Supports2(Supportindex).Spacing
         Case 1
-          SetMyUnbracedLy = Wall.Walls(Wallindex).MyWall.S()
+          SetMyUnbracedLy = Wall.Walls(Wallindex).MyWall.WallSpacing()
         Case 2
           SetMyUnbracedLy = LuserY
       End Select

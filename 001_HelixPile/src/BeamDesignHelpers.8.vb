@@ -183,7 +183,7 @@ Partial Module BeamDesignHelpers
             If WalerSectionType = 0 Then
                 If BeamList(Index).Type = 1 And BeamList(Index).Auto_Internal Then
                     If st.Walls(Wallindex).MyWall.WallType = 15 Then 'Secant Pile
-                        Me.PositionX = st.Walls(Wallindex).MyWall.X + (st.Walls(Wallindex).MyWall.W / 11)
+                        Me.PositionX = st.Walls(Wallindex).MyWall.X + (st.Walls(Wallindex).MyWall.WallWidth / 11)
                     End If
                 End If
             End If
@@ -204,8 +204,8 @@ Partial Module BeamDesignHelpers
             Catch ex As Exception
             End Try
             If st.Walls(Wallindex).MyWall.WallType = 0 Then
-                If Math.Round(st.Walls(Wallindex).MyWall.W, 3) > Math.Round(st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x, 3) Then
-                    Dim addDiaphrn As Double = (st.Walls(Wallindex).MyWall.W - st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x) * 14
+                If Math.Round(st.Walls(Wallindex).MyWall.WallWidth, 3) > Math.Round(st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x, 3) Then
+                    Dim addDiaphrn As Double = (st.Walls(Wallindex).MyWall.WallWidth - st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x) * 14
                     If st.Supports2(Supportindex).Type > 3 = 0 Or st.Supports2(Supportindex).Type = 17 Then
                         Dim sprtangle As Double = st.Supports2(Supportindex).Angle * Math.PI / 180
                         Me.PositionX += addDiaphrn * System.Math.Cos(sprtangle) / System.Math.Abs(System.Math.Cos(sprtangle)) * System.Math.Cos(Angle) / System.Math.Abs(System.Math.Cos(Angle))

@@ -152,7 +152,7 @@ Partial Module SlopeStability2
                 VRD = BinaryResources.GetDouble(15) * Math.Sqrt(Fck) * sigmacp
                 VRD *= BinaryResources.GetDouble(240)
                 VRD *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(u - BinaryResources.GetInt(0)).PoissonRatio
-                VRD *= SlabDesign.MaterialCodes(BinaryResources.GetInt(1)).ShearStrength
+                VRD *= SlabDesign.MaterialCodes(BinaryResources.GetInt(1)).AllowShear
                 full &= g & g & TextDecoder.Decode("", 63600) & Math.Round(VRD, BP.ProjectInfo.Style) & BP.ProjectInfo.Material & TextDecoder.Decode("", 61631)
             Else
                 full &= g & TextDecoder.Decode("", 57620)

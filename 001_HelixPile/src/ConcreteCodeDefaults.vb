@@ -60,6 +60,17 @@ Module ConcreteCodeDefaults
         Public Const TypeAs3600Revised As Integer = 4
         Public Const TypeCsa As Integer = 5
 
+        Public g As Boolean
+        Public HasRelevantOppositeCode As Boolean
+        Public RelevantCodeIndex As Integer
+        Public HasServiceCode As Boolean
+        Public IsServiceCode As Boolean
+        Public ServiceCodeIndex As Integer
+
+        ' an allowable-stress code is one that does not use strength design
+        Public Function IsAllowable() As Boolean
+            Return Not UsesStrengthDesign
+        End Function
         Public Sub New()
             Name = TextDecoder.Decode("", 57890)
             Description = TextDecoder.Decode("", 58645)

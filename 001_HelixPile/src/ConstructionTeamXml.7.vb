@@ -279,8 +279,8 @@ Partial Module ConstructionTeamXml
         'Get Geometry for avg size
         Select Case group
             Case 0
-                factorF = costs.C_WALL.f
-                factorM = costs.C_WALL.m
+                factorF = costs.C_WALL.FactorF
+                factorM = costs.C_WALL.FactorM
                 useSizeFactors = costs.C_WALL.Use_SizeFactors
                 noLessThanOne = costs.C_WALL.DoNotAllowLessThan1
                 Select Case wall.WallType
@@ -346,8 +346,8 @@ Partial Module ConstructionTeamXml
                 End Select
             Case Is = 1
                 If subGroup <= 1 Then
-                    factorF = costs.C_EXC.f
-                    factorM = costs.C_EXC.m
+                    factorF = costs.C_EXC.FrictionFactor
+                    factorM = costs.C_EXC.MassFactor
                     size = excavationSize
                     standardSize = costs.C_EXC.ST_D
                     useSizeFactors = costs.C_EXC.Use_Sizefactors

@@ -44,10 +44,10 @@ Partial Friend Module CostReports
         aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)) = aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)) * FACT
 
         'Transversal Bracing Cost
-        aa_Type.C_STR.a = aa_Type.C_STR.a * FACT
+        aa_Type.C_STR.StrutRateA = aa_Type.C_STR.StrutRateA * FACT
         aa_Type.C_STR.INST = aa_Type.C_STR.INST * FACT
 
-        aa_Type.C_STR.b = aa_Type.C_STR.b * FACT
+        aa_Type.C_STR.StrutRateB = aa_Type.C_STR.StrutRateB * FACT
         aa_Type.C_STR.INST = aa_Type.C_STR.INST * FACT
 
         'Concrete Slab Cost
@@ -58,10 +58,10 @@ Partial Friend Module CostReports
         aa_Type.C_SLB.R_INST = aa_Type.C_SLB.R_INST * FACT
 
         'Wale Cost
-        aa_Type.C_WALE.a = aa_Type.C_WALE.a * FACT
+        aa_Type.C_WALE.WaleRateA = aa_Type.C_WALE.WaleRateA * FACT
         aa_Type.C_WALE.INST = aa_Type.C_WALE.INST * FACT
 
-        aa_Type.C_WALE.b = aa_Type.C_WALE.b * FACT
+        aa_Type.C_WALE.WaleRateB = aa_Type.C_WALE.WaleRateB * FACT
         'Excavation cost
         aa_Type.C_EXC.B_M = aa_Type.C_EXC.B_M * FACT
         aa_Type.C_EXC.B_L = aa_Type.C_EXC.B_L * FACT
@@ -199,9 +199,9 @@ Partial Friend Module CostReports
         aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)) = aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)) * fact_stress
 
         'Transversal Bracing Cost
-        aa_Type.C_STR.a = aa_Type.C_STR.a * fact_Lin_Reinf
+        aa_Type.C_STR.StrutRateA = aa_Type.C_STR.StrutRateA * fact_Lin_Reinf
         aa_Type.C_STR.INST = aa_Type.C_STR.INST * fact_Lin_Reinf
-        aa_Type.C_STR.b = aa_Type.C_STR.b * fact_Lin_Reinf
+        aa_Type.C_STR.StrutRateB = aa_Type.C_STR.StrutRateB * fact_Lin_Reinf
         aa_Type.C_STR.INST = aa_Type.C_STR.INST * fact_Lin_Reinf
 
         'Concrete Slab Cost
@@ -212,9 +212,9 @@ Partial Friend Module CostReports
         aa_Type.C_SLB.R_INST = aa_Type.C_SLB.R_INST * fact_Lin_Reinf
 
         'Wale Cost
-        aa_Type.C_WALE.a = aa_Type.C_WALE.a * fact_Lin_Reinf
+        aa_Type.C_WALE.WaleRateA = aa_Type.C_WALE.WaleRateA * fact_Lin_Reinf
         aa_Type.C_WALE.INST = aa_Type.C_WALE.INST * fact_Lin_Reinf
-        aa_Type.C_WALE.b = aa_Type.C_WALE.b * fact_Lin_Reinf
+        aa_Type.C_WALE.WaleRateB = aa_Type.C_WALE.WaleRateB * fact_Lin_Reinf
 
         'Excavation cost
         aa_Type.C_EXC.B_M = aa_Type.C_EXC.B_M * fact_CUB
@@ -239,7 +239,7 @@ Partial Friend Module CostReports
 
         ' Wale d is the only field scaled by facum_vol_lin. Outside the two cross-system branches,
         ' that factor is just the base constant.
-        aa_Type.C_WALE.d = aa_Type.C_WALE.d * facum_vol_lin
+        aa_Type.C_WALE.WaleRateD = aa_Type.C_WALE.WaleRateD * facum_vol_lin
 
         aa_Type.C_WTR.Wells_SP = aa_Type.C_WTR.Wells_SP * Lengthfact
 
@@ -291,17 +291,17 @@ Partial Friend Module CostReports
         aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(0)) = Math.Round(aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(0)), roundValue)
         aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(3)) = Math.Round(aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(3)), roundValue)
         aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)) = Math.Round(aa_Type.C_TB.Strand_MAT(BinaryResources.GetInt(2)), roundValue)
-        aa_Type.C_STR.a = Math.Round(aa_Type.C_STR.a, roundValue)
+        aa_Type.C_STR.StrutRateA = Math.Round(aa_Type.C_STR.StrutRateA, roundValue)
         aa_Type.C_STR.INST = Math.Round(aa_Type.C_STR.INST, roundValue)
-        aa_Type.C_STR.b = Math.Round(aa_Type.C_STR.b, roundValue)
+        aa_Type.C_STR.StrutRateB = Math.Round(aa_Type.C_STR.StrutRateB, roundValue)
         aa_Type.C_STR.INST = Math.Round(aa_Type.C_STR.INST, roundValue)
         aa_Type.C_SLB.C_MAT = Math.Round(aa_Type.C_SLB.C_MAT, roundValue)
         aa_Type.C_SLB.C_INST = Math.Round(aa_Type.C_SLB.C_INST, roundValue)
         aa_Type.C_SLB.R_MAT = Math.Round(aa_Type.C_SLB.R_MAT, roundValue)
         aa_Type.C_SLB.R_INST = Math.Round(aa_Type.C_SLB.R_INST, roundValue)
-        aa_Type.C_WALE.a = Math.Round(aa_Type.C_WALE.a, roundValue)
+        aa_Type.C_WALE.WaleRateA = Math.Round(aa_Type.C_WALE.WaleRateA, roundValue)
         aa_Type.C_WALE.INST = Math.Round(aa_Type.C_WALE.INST, roundValue)
-        aa_Type.C_WALE.b = Math.Round(aa_Type.C_WALE.b, roundValue)
+        aa_Type.C_WALE.WaleRateB = Math.Round(aa_Type.C_WALE.WaleRateB, roundValue)
         aa_Type.C_EXC.B_M = Math.Round(aa_Type.C_EXC.B_M, roundValue)
         aa_Type.C_EXC.B_L = Math.Round(aa_Type.C_EXC.B_L, roundValue)
         aa_Type.C_EXC.C_M = Math.Round(aa_Type.C_EXC.C_M, roundValue)
@@ -317,7 +317,7 @@ Partial Friend Module CostReports
         aa_Type.C_WALL.SP_Lagging_I = Math.Round(aa_Type.C_WALL.SP_Lagging_I, roundValue)
         aa_Type.C_WALL.SW_Tremie_MAT = Math.Round(aa_Type.C_WALL.SW_Tremie_MAT, roundValue)
         aa_Type.C_WALL.SW_Tremie_INST = Math.Round(aa_Type.C_WALL.SW_Tremie_INST, roundValue)
-        aa_Type.C_WALE.d = Math.Round(aa_Type.C_WALE.d, roundValue)
+        aa_Type.C_WALE.WaleRateD = Math.Round(aa_Type.C_WALE.WaleRateD, roundValue)
         aa_Type.C_WTR.Wells_SP = Math.Round(aa_Type.C_WTR.Wells_SP, roundValue)
         aa_Type.C_EXC.D1 = Math.Round(aa_Type.C_EXC.D1, roundValue)
         aa_Type.C_EXC.D2 = Math.Round(aa_Type.C_EXC.D2, roundValue)

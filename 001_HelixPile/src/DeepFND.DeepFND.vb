@@ -2261,20 +2261,20 @@ Module PathDetection
             Try
                 Dim i, x1, x2, y1, y2, y3, y4 As Integer
                 For i = BinaryResources.GetInt(1) To Analysis.Slices.GetUpperBound(BinaryResources.GetInt(1))
-                    Analysis.Slices(i).a = New PathShape(DsI, BinaryResources.GetInt(70), BinaryResources.GetInt(1), StageNumber)
-                    x1 = PX + (Analysis.Slices(i).b - SC.Xmin) * SC.XScale
-                    x2 = PX + (Analysis.Slices(i).d - SC.Xmin) * SC.XScale
-                    y1 = PY + (SC.Ymax - Analysis.Slices(i).e) * SC.YScale
-                    y2 = PY + (SC.Ymax - Analysis.Slices(i).ood) * SC.YScale
-                    y3 = PY + (SC.Ymax - Analysis.Slices(i).o) * SC.YScale
-                    y4 = PY + (SC.Ymax - Analysis.Slices(i).n) * SC.YScale
-                    Analysis.Slices(i).a.Path = New Drawing2D.GraphicsPath()
-                    Analysis.Slices(i).a.Path.Reset()
-                    Analysis.Slices(i).a.Path.AddLine(x1, y1, x2, y2)
-                    Analysis.Slices(i).a.Path.AddLine(x2, y2, x2, y3)
-                    Analysis.Slices(i).a.Path.AddLine(x2, y3, x1, y4)
-                    Analysis.Slices(i).a.Path.CloseFigure()
-                    Analysis.Slices(i).a.Index = i
+                    Analysis.Slices(i).Material = New PathShape(DsI, BinaryResources.GetInt(70), BinaryResources.GetInt(1), StageNumber)
+                    x1 = PX + (Analysis.Slices(i).LeftX - SC.Xmin) * SC.XScale
+                    x2 = PX + (Analysis.Slices(i).RightX - SC.Xmin) * SC.XScale
+                    y1 = PY + (SC.Ymax - Analysis.Slices(i).BottomLeftY) * SC.YScale
+                    y2 = PY + (SC.Ymax - Analysis.Slices(i).BottomLevel) * SC.YScale
+                    y3 = PY + (SC.Ymax - Analysis.Slices(i).RightSurfaceY) * SC.YScale
+                    y4 = PY + (SC.Ymax - Analysis.Slices(i).Eta) * SC.YScale
+                    Analysis.Slices(i).Material.Path = New Drawing2D.GraphicsPath()
+                    Analysis.Slices(i).Material.Path.Reset()
+                    Analysis.Slices(i).Material.Path.AddLine(x1, y1, x2, y2)
+                    Analysis.Slices(i).Material.Path.AddLine(x2, y2, x2, y3)
+                    Analysis.Slices(i).Material.Path.AddLine(x2, y3, x1, y4)
+                    Analysis.Slices(i).Material.Path.CloseFigure()
+                    Analysis.Slices(i).Material.Index = i
                 Next
             Catch ex As Exception
 
@@ -2288,17 +2288,17 @@ Module PathDetection
                 DPath.Path.Reset()
                 Dim x1, x2, y1, y2 As Integer
                 For i = BinaryResources.GetInt(1) To last
-                    x1 = PX + (Analysis.Slices(i).b - SC.Xmin) * SC.XScale
-                    x2 = PX + (Analysis.Slices(i).d - SC.Xmin) * SC.XScale
-                    y1 = PY + (SC.Ymax - Analysis.Slices(i).e) * SC.YScale - BinaryResources.GetDouble(9)
-                    y2 = PY + (SC.Ymax - Analysis.Slices(i).ood) * SC.YScale - BinaryResources.GetDouble(9)
+                    x1 = PX + (Analysis.Slices(i).LeftX - SC.Xmin) * SC.XScale
+                    x2 = PX + (Analysis.Slices(i).RightX - SC.Xmin) * SC.XScale
+                    y1 = PY + (SC.Ymax - Analysis.Slices(i).BottomLeftY) * SC.YScale - BinaryResources.GetDouble(9)
+                    y2 = PY + (SC.Ymax - Analysis.Slices(i).BottomLevel) * SC.YScale - BinaryResources.GetDouble(9)
                     DPath.Path.AddLine(x1, y1, x2, y2)
                 Next
                 For i = last To BinaryResources.GetInt(1) Step -1
-                    x1 = PX + (Analysis.Slices(i).b - SC.Xmin) * SC.XScale
-                    x2 = PX + (Analysis.Slices(i).d - SC.Xmin) * SC.XScale
-                    y1 = PY + (SC.Ymax - Analysis.Slices(i).e) * SC.YScale + BinaryResources.GetDouble(9)
-                    y2 = PY + (SC.Ymax - Analysis.Slices(i).ood) * SC.YScale + BinaryResources.GetDouble(9)
+                    x1 = PX + (Analysis.Slices(i).LeftX - SC.Xmin) * SC.XScale
+                    x2 = PX + (Analysis.Slices(i).RightX - SC.Xmin) * SC.XScale
+                    y1 = PY + (SC.Ymax - Analysis.Slices(i).BottomLeftY) * SC.YScale + BinaryResources.GetDouble(9)
+                    y2 = PY + (SC.Ymax - Analysis.Slices(i).BottomLevel) * SC.YScale + BinaryResources.GetDouble(9)
                     DPath.Path.AddLine(x2, y2, x1, y1)
                 Next
                 DPath.Path.CloseFigure()

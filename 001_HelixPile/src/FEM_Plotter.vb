@@ -1083,7 +1083,7 @@ Public Class FEM_Plotter
 
             For k = 0 To a.ExtraData.i.n - 1
                 Dim myWall = a.Walls(a.ExtraData.i(k).Index).Settings
-                Dim myX0 = a.Walls(a.ExtraData.i(k).Index).MyWall.W / 2.0R
+                Dim myX0 = a.Walls(a.ExtraData.i(k).Index).MyWall.WallWidth / 2.0R
                 DrawWall(myWall, myX0, i, pen, g, d, X0, Y0, myAnalysis)
             Next
         End If

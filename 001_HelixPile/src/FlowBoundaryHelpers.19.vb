@@ -286,7 +286,7 @@ Partial Friend Module FlowBoundaryHelpers
                 ' QCC is the column at the wall's left face and QCD the one at its right face
                 ' (RES.x + W). With no Exit, the last exact match wins.
                 If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Settings.RES.x, BinaryResources.GetInt(15)) Then QCC = cc
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W(), BinaryResources.GetInt(15)) Then QCD = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(15)) = Math.Round(Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.WallWidth(), BinaryResources.GetInt(15)) Then QCD = cc
             Next
             ' Zero doubles as "not found", so a face at column 0 also re-runs this tolerance
             ' search. The tolerance search keeps the first column within ±GetDouble(1).
@@ -301,8 +301,8 @@ Partial Friend Module FlowBoundaryHelpers
             End If
             If QCD = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W() - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.W() + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.WallWidth() - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(0).Settings.RES.x + Soils.Walls(0).MyWall.WallWidth() + BinaryResources.GetDouble(1) Then
                         QCD = cc
                         Exit For
                     End If
@@ -449,7 +449,7 @@ donegwt:
             QCYd = 0
             For cc = 0 To CHI
                 If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Settings.RES.x, BinaryResources.GetInt(3)) Then QCC = cc
-                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W(), BinaryResources.GetInt(3)) Then QCD = cc
+                If Math.Round(nodes(cc, 0).X, BinaryResources.GetInt(3)) = Math.Round(Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.WallWidth(), BinaryResources.GetInt(3)) Then QCD = cc
             Next
             If QCC = 0 Then
                 For cc = 0 To CHI
@@ -463,8 +463,8 @@ donegwt:
 
             If QCD = 0 Then
                 For cc = 0 To CHI
-                    If nodes(cc, 0).X >= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W() - BinaryResources.GetDouble(1) _
-                    And nodes(cc, 0).X <= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.W() + BinaryResources.GetDouble(1) Then
+                    If nodes(cc, 0).X >= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.WallWidth() - BinaryResources.GetDouble(1) _
+                    And nodes(cc, 0).X <= Soils.Walls(1).Settings.RES.x + Soils.Walls(1).MyWall.WallWidth() + BinaryResources.GetDouble(1) Then
                         QCD = cc
                         Exit For
                     End If

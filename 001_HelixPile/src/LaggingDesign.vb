@@ -189,7 +189,7 @@ For j = 0 To 2
     a(j).Section.RSbot(0).SteelArea = a(j).Section.RSbot(0).Position2 * a(j).Section.RSbot(0).Bar.SteelArea
     a(j).Section.Fmax = Math.Round(SlabDesign.Pu_RectSlab(a(j).Section, 0, 0, 0, U.UnitSystem), 1)
     a(j).Section.Fall = Math.Round(a(j).Section.Fmax / BinaryResources.GetDouble(475), 1)
-    a(j).Section.Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(a(j).Section, False, SlabDesign.MaterialCodes(V.DesignSections(0).ConcCodeIndex).Fb, U.UnitSystem), 1)
+    a(j).Section.Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(a(j).Section, False, SlabDesign.MaterialCodes(V.DesignSections(0).ConcCodeIndex).AllowBending, U.UnitSystem), 1)
     a(j).Section.ConcMatIndex = 0
     a(j).Section.RebarMatIndex = 0
 Next j
@@ -286,7 +286,7 @@ Select Case i.LagType
         End If
         Dim Fb As Double
         Dim AcRect As Double
-        Fb = SlabDesign.MaterialCodes(j.DesignSections(0).ConcCodeIndex).Fb
+        Fb = SlabDesign.MaterialCodes(j.DesignSections(0).ConcCodeIndex).AllowBending
         AcRect = j.bp(i.LagIndex_Conc).Section.FlangeWidth * f.Span
         Mcap = SlabDesign.Mu_RectConc(j.bp(i.LagIndex_Conc).Section, 0, fd, f.UnitSystem, Fb)
         Mcap = Mcap / AcRect
@@ -894,7 +894,7 @@ Try
             End If
             Dim FrFixed As Integer
             Dim Fb As Double
-            Fb = SlabDesign.MaterialCodes(l.DesignSections(0).ConcCodeIndex).Fb
+            Fb = SlabDesign.MaterialCodes(l.DesignSections(0).ConcCodeIndex).AllowBending
             FrFixed = 0
             SlabDesign.ShearStrengthAci318(FrFixed, l.bp(b(WhereIs).LagIndex_Conc).Section.ConcreteStrength, BinaryResources.GetDouble(251), h.UnitSystem, h, True, False)
             Mcap = SlabDesign.Mu_RectConc(l.bp(b(WhereIs).LagIndex_Conc).Section, 0, fd, h.UnitSystem, Fb)

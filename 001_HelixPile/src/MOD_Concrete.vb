@@ -1689,10 +1689,10 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                         ' With no axial load, Pu is set to 1 so the P/Pu term is 0
                                         ' and pure flexural capacity governs.
                                         If PP <> 0 Then
-                                            Mu = Mu_RectConc(SL_P, PP * MyFS, True, 1, ConcreteCodes(ConcIndex).Fb)
+                                            Mu = Mu_RectConc(SL_P, PP * MyFS, True, 1, ConcreteCodes(ConcIndex).AllowBending)
                                             Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                         Else
-                                            Mu = Mn_Conc_Rect(SL_P, False, ConcreteCodes(ConcIndex).Fb, 1)
+                                            Mu = Mn_Conc_Rect(SL_P, False, ConcreteCodes(ConcIndex).AllowBending, 1)
                                             Pu = 1.0
                                         End If
                                         ' Axial compression must be matched by a non-negative
@@ -1808,10 +1808,10 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                                         If SL_P.Type <> ConcType.Simple Then
                                         Else
                                             If PP <> 0 Then
-                                                Mu = Mu_RectConc(SL_P, PP * MyFS, True, 1, ConcreteCodes(ConcIndex).Fb)
+                                                Mu = Mu_RectConc(SL_P, PP * MyFS, True, 1, ConcreteCodes(ConcIndex).AllowBending)
                                                 Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                             Else
-                                                Mu = Mn_Conc_Rect(SL_P, False, ConcreteCodes(ConcIndex).Fb, 1)
+                                                Mu = Mn_Conc_Rect(SL_P, False, ConcreteCodes(ConcIndex).AllowBending, 1)
                                                 Pu = 1.0
                                             End If
                                             If PP >= 0 Then
@@ -1994,10 +1994,10 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     If SL_P.Type <> ConcType.Simple Then
                                     Else
                                         If PP <> 0 Then
-                                            Mu = Mu_RectConc(SL_P, PP * MyFS, False, 1, ConcreteCodes(ConcIndex).Fb)
+                                            Mu = Mu_RectConc(SL_P, PP * MyFS, False, 1, ConcreteCodes(ConcIndex).AllowBending)
                                             Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                         Else
-                                            Mu = Mn_Conc_Rect(SL_P, True, ConcreteCodes(ConcIndex).Fb, 1)
+                                            Mu = Mn_Conc_Rect(SL_P, True, ConcreteCodes(ConcIndex).AllowBending, 1)
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
@@ -2099,10 +2099,10 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                                     If SL_P.Type <> ConcType.Simple Then
                                     Else
                                         If PP <> 0 Then
-                                            Mu = Mu_RectConc(SL_P, PP * MyFS, False, 1, ConcreteCodes(ConcIndex).Fb)
+                                            Mu = Mu_RectConc(SL_P, PP * MyFS, False, 1, ConcreteCodes(ConcIndex).AllowBending)
                                             Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                         Else
-                                            Mu = Mn_Conc_Rect(SL_P, True, ConcreteCodes(ConcIndex).Fb, 1)
+                                            Mu = Mn_Conc_Rect(SL_P, True, ConcreteCodes(ConcIndex).AllowBending, 1)
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
@@ -3885,7 +3885,7 @@ firstExit:
             Av *= UC.A
         End If
         'get verticals contribution
-        PHI_V = CC.Fv
+        PHI_V = CC.AllowShear
 
         FY_1 = SL1.SteelYieldStrength
         ' The transverse steel yield is limited to 60 ksi.

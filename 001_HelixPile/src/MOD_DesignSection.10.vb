@@ -600,7 +600,7 @@ Partial Module MOD_DesignSection
             Dim v1, v3 As Double
             v1 = Y3Dmin_Local
             v3 = Y3Dmax_Local
-            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, MyN, DrawMyResults, MyG, Xo, Zo, 100, 50, DS, v1, v3, LateralPileDrawing.DrawingSettings.ShowYYaxisType)
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, MyN, DrawMyResults, MyG, Xo, Zo, 100, 50, DS, v1, v3, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
         End If
 

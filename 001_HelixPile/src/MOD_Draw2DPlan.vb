@@ -42,7 +42,7 @@ Module MOD_Draw2DPlan
                     ' Only project footings whose insertion point lies inside the window are
                     ' drawn. Design-section footings below are drawn unconditionally.
                     If myXP >= MyG.Xmin And myXP <= MyG.Xmax And myYP <= MyG.Ymax And myYP >= MyG.Ymin Then
-                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
+                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
                     End If
                 Next
             End If
@@ -54,7 +54,7 @@ Module MOD_Draw2DPlan
             If DS.Footings IsNot Nothing Then
                 For I = 0 To DS.Footings.Count - 1
                     myXP = DS.Footings(I).X : myYP = DS.Footings(I).Y
-                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
+                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
                 Next
             End If
         Catch ex As Exception
@@ -581,7 +581,7 @@ Module MOD_Draw2DPlan
             Dim I As Integer, myXP As Double, myYP As Double
             For I = 0 To F.Count - 1
                 myXP = F(I).X : myYP = F(I).Y
-                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
+                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, LateralPileDrawing.DrawingSettings.ShowEnvelope, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, LateralPileDrawing.DrawingSettings.NoSelection, MOD_Footings.Footing.ShowReinforcementNames, LateralPileDrawing.DrawingSettings.UseMetricUnits)
             Next
         Catch ex As Exception
 

@@ -395,7 +395,7 @@ Partial Module MOD_Footings
 
             MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
             DrawPlan(g, System.Drawing.Color.LightGray, MyN, MyGraph, 0, 0, NewScale, True, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
-                    False, False, False, 0, False, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
+                    False, False, False, 0, False, LateralPileDrawing.DrawingSettings.UseMetricUnits)
         End Sub
         Public Sub DrawReportPlanReinforcements(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0,
@@ -424,7 +424,7 @@ Partial Module MOD_Footings
             MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
             DrawPlan(g, System.Drawing.Color.LightYellow, MyN, MyGraph, 0, 0, NewScale, False, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
                      ShowStrips, ShowBotR, ShowTopR, SlabResultVis, ShowRnames,
-                     LateralPileDrawing.DrawingSettings.ShowLocalReactions
+                     LateralPileDrawing.DrawingSettings.UseMetricUnits
                      )
         End Sub
 

@@ -444,7 +444,7 @@ Partial Module MOD_Footings
                 ' The reaction scale is computed for the displayed stage.
                 Dim ReactionSCale As Double = ReturnPlanReactScale(MyN)
                 Dim Cpen As New Pen(Brushes.Black, 2)
-                DrawAllPlanReactions(g, MyN, MyG, MyXo, MyYo, LAT_RES, Cpen, ReactionSCale, MyI, LateralPileDrawing.DrawingSettings.ShowLocalReactions)
+                DrawAllPlanReactions(g, MyN, MyG, MyXo, MyYo, LAT_RES, Cpen, ReactionSCale, MyI, LateralPileDrawing.DrawingSettings.UseMetricUnits)
             End If
 
             If OptShowStrips Then

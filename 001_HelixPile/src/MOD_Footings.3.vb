@@ -194,7 +194,7 @@ Partial Module MOD_Footings
 
                     ' Outlines are drawn after the contours so they stay on top of the fills. The
                     ' deformed mesh is drawn last of all.
-                    If LateralPileDrawing.DrawingSettings.ShowOriginalMesh = True Then
+                    If LateralPileDrawing.DrawingSettings.ShowStressRatios = True Then
                         For i As Integer = 0 To .SlabQuads.Count - 1
 
                             CapMeshResults(MyN).SlabQuads(i).PlotOriginal(MyXo, MyYo, MyG, SCLP, g)
@@ -238,7 +238,7 @@ Partial Module MOD_Footings
             If MySlabFEMResults > 0 Then
                 DS.systematicFEMmodel.pilegroups(id).slab.Plot(MyXo, MyYo, MyG, SCLP, g, MySlabFEMResults)
             End If
-            If LateralPileDrawing.DrawingSettings.ShowOriginalMesh = True Then
+            If LateralPileDrawing.DrawingSettings.ShowStressRatios = True Then
                 DS.systematicFEMmodel.pilegroups(id).slab.PlotOriginal(MyXo, MyYo, MyG, SCLP, g)
             End If
             If SlabDeformedMeshIsVisible = True Then

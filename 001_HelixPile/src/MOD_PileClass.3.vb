@@ -532,7 +532,7 @@ Partial Module MOD_PileClass
                 Case 0
                     ' The global flag is shared drawing state read at draw time. It switches
                     ' between the global-axis and local-axis component fields.
-                    If LateralPileDrawing.DrawingSettings.ShowGlobalsAxes Then
+                    If LateralPileDrawing.DrawingSettings.UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
                             Pline(i) = W.PYpileRES(i).MTOP_XX_global
 
@@ -549,7 +549,7 @@ Partial Module MOD_PileClass
                     End If
 
                 Case 1
-                    If LateralPileDrawing.DrawingSettings.ShowGlobalsAxes Then
+                    If LateralPileDrawing.DrawingSettings.UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
                             Pline(i) = W.PYpileRES(i).MTOP_YY_global
 
@@ -670,7 +670,7 @@ L0:
             ReDim PlineBot(W.PYpileRES.GetUpperBound(0))
             Select Case OptAxisType
                 Case 1
-                    If LateralPileDrawing.DrawingSettings.ShowGlobalsAxes Then
+                    If LateralPileDrawing.DrawingSettings.UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
                             Pline(i) = W.PYpileRES(i).VTOP_YY_global
 
@@ -687,7 +687,7 @@ L0:
                     End If
 
                 Case 0
-                    If LateralPileDrawing.DrawingSettings.ShowGlobalsAxes Then
+                    If LateralPileDrawing.DrawingSettings.UseGlobalEnvelope Then
                         For i = 0 To W.PYpileRES.GetUpperBound(0)
                             Pline(i) = W.PYpileRES(i).VTOP_XX
 

@@ -61,14 +61,14 @@ Partial Module MOD_PileSettlementAnalysis
                     If SP.Type = Helical_Type.Anchor Then 'Soil Anchor
                         ' Without gamma factors the capacity is multiplied by C.Ft; with them
                         ' it is divided by C.gSteel.
-                        If C.UsesGamma = False Then
-                            Vt = Vt + CSEC.ReturnTotalprestressTensionCap * C.Ft
+                        If C.UsesStrengthDesign = False Then
+                            Vt = Vt + CSEC.ReturnTotalprestressTensionCap * C.AllowTension
                         Else
                             Vt = Vt + CSEC.ReturnTotalprestressTensionCap / C.gSteel
                         End If
                     Else
-                        If C.UsesGamma = False Then
-                            Vt = Vt + CSEC.ReturnTotalprestressTensionCap * C.Ft
+                        If C.UsesStrengthDesign = False Then
+                            Vt = Vt + CSEC.ReturnTotalprestressTensionCap * C.AllowTension
                         Else
                             Vt = Vt + CSEC.ReturnTotalprestressTensionCap / C.gSteel
                         End If

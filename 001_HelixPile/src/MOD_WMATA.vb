@@ -294,7 +294,7 @@ Module MOD_WMATA
             Dim XX As Double = MyW.x
 
             ' DQy is the strip's vertical force inside the zone slice.
-            Dim DQy As Double = inS.Qy_StripLoad(MyN, S, inS.Slices(0).Xs1, inS.Slices(0).Zs1, inS.Slices(0).Xs2, inS.Slices(0).Zs2, inS.Slices(0).ZT1, inS.Slices(0).ZT2, DS, y3Dmin, y3Dmax, LF, P3)
+            Dim DQy As Double = inS.Qy_StripLoad(MyN, S, inS.Slices(0).LeftX, inS.Slices(0).BottomLeftY, inS.Slices(0).RightX, inS.Slices(0).BottomLevel, inS.Slices(0).Eta, inS.Slices(0).RightSurfaceY, DS, y3Dmin, y3Dmax, LF, P3)
             If DQy = 0.0 Then Exit Sub
 
             Dim Xload As Double
@@ -365,7 +365,7 @@ Module MOD_WMATA
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             ' DQy is the footing load inside the slice, already multiplied by LF.
-            Dim DQy As Double = LF * MOD_Footings.P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).Xs1, A3.Slices(0).Xs2, DS, A3.Slices(0).Zs1, A3.Slices(0).Zs2, P3)
+            Dim DQy As Double = LF * MOD_Footings.P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).LeftX, A3.Slices(0).RightX, DS, A3.Slices(0).BottomLeftY, A3.Slices(0).BottomLevel, P3)
 
             If DQy = 0.0 Then Exit Sub
 
@@ -419,20 +419,20 @@ Module MOD_WMATA
             End If
 
             If DR_SIDE <= 0 Then
-                A3.Slices(0).Xs1 = xmax
-                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).LeftX = xmax
+                A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, xmax, ST)
                 Dim ITOP As Integer = ST.SurfaceL.GetUpperBound(0)
-                A3.Slices(0).Xs2 = MyW.x
-                A3.Slices(0).ZT1 = A3.Slices(0).Zs1
-                A3.Slices(0).ZT2 = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).RightX = MyW.x
+                A3.Slices(0).Eta = A3.Slices(0).BottomLeftY
+                A3.Slices(0).RightSurfaceY = ModMain.Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).BottomLevel = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
             Else
-                A3.Slices(0).Xs2 = xmax
-                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, xmax, ST)
-                A3.Slices(0).ZT2 = A3.Slices(0).Zs2
-                A3.Slices(0).Xs1 = MyW.x
-                A3.Slices(0).ZT1 = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).RightX = xmax
+                A3.Slices(0).BottomLevel = ModMain.Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).RightSurfaceY = A3.Slices(0).BottomLevel
+                A3.Slices(0).LeftX = MyW.x
+                A3.Slices(0).Eta = ModMain.Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).BottomLeftY = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
             End If
             XlimSearch = xmax
             Return A3

@@ -390,16 +390,16 @@ Partial Module PlanDrawing
                             If Not (required_X_Wall_Angle >= BinaryResources.GetDouble(8) And required_X_Wall_Angle <= BinaryResources.GetDouble(10)) Then
                                 iStart = iStart * -1
                             End If
-                            myX = (ActiveDS.Walls(0).MyWall.X + (ActiveDS.Walls(0).MyWall.W() * Math.Cos(sng_Upper_Angle)))
-                            mY = (ActiveDS.Walls(0).MyWall.Y + (ActiveDS.Walls(0).MyWall.W() * Math.Sin(sng_Upper_Angle)))
+                            myX = (ActiveDS.Walls(0).MyWall.X + (ActiveDS.Walls(0).MyWall.WallWidth() * Math.Cos(sng_Upper_Angle)))
+                            mY = (ActiveDS.Walls(0).MyWall.Y + (ActiveDS.Walls(0).MyWall.WallWidth() * Math.Sin(sng_Upper_Angle)))
 
                             required_X_Wall_Angle = GeometryHelpers.FindAnglefromX(X1, Y1, myX, mY)
                             If Not (required_X_Wall_Angle >= BinaryResources.GetDouble(8) And required_X_Wall_Angle <= BinaryResources.GetDouble(10)) Then
                                 iEnd = iEnd * -1
                             End If
 
-                            myX = (ActiveDS.Walls(0).MyWall.X + (ActiveDS.Walls(0).MyWall.W() * Math.Cos(sng_Upper_Angle)))
-                            mY = (ActiveDS.Walls(0).MyWall.Y + (ActiveDS.Walls(0).MyWall.W() * Math.Sin(sng_Upper_Angle)))
+                            myX = (ActiveDS.Walls(0).MyWall.X + (ActiveDS.Walls(0).MyWall.WallWidth() * Math.Cos(sng_Upper_Angle)))
+                            mY = (ActiveDS.Walls(0).MyWall.Y + (ActiveDS.Walls(0).MyWall.WallWidth() * Math.Sin(sng_Upper_Angle)))
 
                         ElseIf MySupports(i).WallIndex = 1 Then
                             If Not bIsActiveSP Then Continue For
@@ -420,7 +420,7 @@ Partial Module PlanDrawing
                         End If
 
                         mRotation = ActiveDS.AngleFromY * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) + BinaryResources.GetDouble(10)
-                        myX = myX + (ActiveDS.Walls(0).MyWall.W() * Math.Sin(sng_Upper_Angle))
+                        myX = myX + (ActiveDS.Walls(0).MyWall.WallWidth() * Math.Sin(sng_Upper_Angle))
                         ' The loop runs from the smaller index to the larger, whichever crossing
                         ' point each came from.
                         For p = Math.Min(iEnd, iStart) To Math.Max(iStart, iEnd)

@@ -2060,7 +2060,7 @@ Module ProjectExportHelpers
                 Try
                     Dim WP_ind As Integer = deepMain.WallPerimeters(waleHolo.WP_Index).SEGS(waleHolo.WS_Index).DSindex
                     Dim DS_ind As Integer = deepMain.WallPerimeters(waleHolo.WP_Index).SEGS(waleHolo.WS_Index).WallIndex
-                    topoffsetDistance = deepMain.DesignSections(WP_ind).Walls(DS_ind).MyWall.W() / 2.0
+                    topoffsetDistance = deepMain.DesignSections(WP_ind).Walls(DS_ind).MyWall.WallWidth() / 2.0
                 Catch ex As Exception
 
                 End Try

@@ -164,7 +164,7 @@ Partial Module SlabReinforcement
 
             For i = 0 To UpperLimit
                 Me.BarGroups(i) = New SectionAnalysis.SectionState
-                Me.Sections(i).DesignConcreteStrength = RCS.Return_Fcd(MySEC(Me.Group).ConcreteStrength, SlabDesign.MaterialCodes(CurrentConcreteCode).gConc, SlabDesign.MaterialCodes(CurrentConcreteCode).ConcreteCoefficient, ktFactor)
+                Me.Sections(i).DesignConcreteStrength = RCS.Return_Fcd(MySEC(Me.Group).ConcreteStrength, SlabDesign.MaterialCodes(CurrentConcreteCode).gConc, SlabDesign.MaterialCodes(CurrentConcreteCode).TensionStrength, ktFactor)
                 Me.Sections(i).DesignSteelYield = RCS.Return_Fyd(SlabDesign.MaterialCodes(CurrentConcreteCode), MySEC(Me.Group).SteelYield, SlabDesign.MaterialCodes(CurrentConcreteCode).gSteel, CountryLookup.Project3D.GeneralInfo)
                 Me.Sections(i).ConcMatIndex = MySEC(Me.Group).ConcMatIndex
                 Me.Sections(i).RebarMatIndex = MySEC(Me.Group).RebarMatIndex

@@ -414,7 +414,7 @@ points_done_1:
         Dim distNext As Double
 
         For w = 0 To wallCount
-            If section.Walls(w).MyWall.WallType() <> BinaryResources.GetInt(18) AndAlso (section.Walls(w).MyWall.X >= xMin And section.Walls(w).MyWall.X + section.Walls(w).MyWall.W() <= xMax) Then
+            If section.Walls(w).MyWall.WallType() <> BinaryResources.GetInt(18) AndAlso (section.Walls(w).MyWall.X >= xMin And section.Walls(w).MyWall.X + section.Walls(w).MyWall.WallWidth() <= xMax) Then
                 crossed(w) = True
             End If
         Next
@@ -423,7 +423,7 @@ points_done_1:
             If crossed(w) Then
                 inserted = True
                 wallLeft = Math.Round(section.Walls(w).MyWall.X, 2)
-                wallRight = Math.Round(section.Walls(w).MyWall.X + section.Walls(w).MyWall.W(), 2)
+                wallRight = Math.Round(section.Walls(w).MyWall.X + section.Walls(w).MyWall.WallWidth(), 2)
                 addLeft = True
                 addRight = True
                 leftPos = -1
@@ -500,7 +500,7 @@ points_done_1:
             For w = 1 To wallCount
                 If crossed(w) Then
                     wallLeft = Math.Round(section.Walls(w).MyWall.X, 2)
-                    wallRight = Math.Round(section.Walls(w).MyWall.X + section.Walls(w).MyWall.W(), 2)
+                    wallRight = Math.Round(section.Walls(w).MyWall.X + section.Walls(w).MyWall.WallWidth(), 2)
                     For n = slipX.GetUpperBound(0) To 0 Step -1
                         If Math.Round(slipX(n), 2) > wallLeft And Math.Round(slipX(n), 2) < wallRight Then
                             GeometryHelpers.Array_RemoveItem(slipX, n)

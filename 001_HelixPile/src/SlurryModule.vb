@@ -1341,7 +1341,7 @@ Friend Module SlurryModule
                     Analysis.Qy_Slice(MyStageLocal, MYSB.Y - MYSB.Ls / BinaryResources.GetDouble(11), MYSB.Y + MYSB.Ls / BinaryResources.GetDouble(11), Analysis, SearchSettings, Bor, SUclass, -1, BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), CBool(BinaryResources.GetInt(1)), Pivot, project)
 
                     For s = BinaryResources.GetInt(1) To Analysis.Slices.GetUpperBound(BinaryResources.GetInt(1))
-                        Analysis.Slices(s).be += Analysis.Slices(s).DX * Q
+                        Analysis.Slices(s).be += Analysis.Slices(s).DeltaX * Q
                         Analysis.Slices(s).ct = BinaryResources.GetDouble(8)
                         Analysis.Slices(s).SetSumFy()
                     Next
@@ -1363,7 +1363,7 @@ Friend Module SlurryModule
                     NormalSum = Analysis.IntergrateAndCalculateNormalReactions(Ls)
                     BaseFriction = Analysis.IntegrateBaseFrictionalResistance(Ls)
                     DrivingForce = Analysis.IntegrateDrivingForcesInSliceDirection(Ls)
-                    DrivingForce += (WaterForceCos - SlurryForce) * Math.Cos(Analysis.Slices(BinaryResources.GetInt(1)).an)
+                    DrivingForce += (WaterForceCos - SlurryForce) * Math.Cos(Analysis.Slices(BinaryResources.GetInt(1)).BaseAngle)
 
                     Resistance = BinaryResources.GetDouble(11) * SideCohesion + BinaryResources.GetDouble(11) * SideSurcharge + BinaryResources.GetDouble(11) * SideFriction + BaseFriction + BaseCohesion
                     Dim BaseResistance As Double = BaseFriction + BaseCohesion

@@ -392,10 +392,10 @@ Partial Module SoilSpringSetup
                         If LineLoadsList.Item(i).IsOnWall = False Then
                             If LineLoadsList.Item(i).XPosition <= thisProjectInfo.Walls(0).MyWall.X Then
                                 LineLoadsList.Item(i).WallIndex = 0
-                            ElseIf LineLoadsList.Item(i).XPosition > thisProjectInfo.Walls(0).MyWall.X + thisProjectInfo.Walls(0).MyWall.W() And LineLoadsList.Item(i).XPosition <= thisProjectInfo.Walls(1).MyWall.X = True Then
+                            ElseIf LineLoadsList.Item(i).XPosition > thisProjectInfo.Walls(0).MyWall.X + thisProjectInfo.Walls(0).MyWall.WallWidth() And LineLoadsList.Item(i).XPosition <= thisProjectInfo.Walls(1).MyWall.X = True Then
                                 LineLoadsList.Item(i).WallIndex = -1
-                            ElseIf LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.W() _
-                                And LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.W() = True Then
+                            ElseIf LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.WallWidth() _
+                                And LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.WallWidth() = True Then
                                 LineLoadsList.Item(i).WallIndex = 1
                             End If
                         End If

@@ -105,7 +105,7 @@ Partial Module SoilSpringSetup
                                 ' lastDepth. For example, nACT 2, ActiveUntil 10 and lastDepth 6
                                 ' give depths 2 to 6. When nACT is above the cut, nothing is
                                 ' written.
-                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                     ' TYPE and Modifierd_Actives together pick the spring set.
                                     ' TYPE 0 always writes both sets, and a level depth (0) writes
                                     ' both for every TYPE. At -1, TYPE -1 writes the active set
@@ -157,7 +157,7 @@ PRDACH:
                                 Else
                                     If Change(changeIdx).nLayer <> wall.ActiveSpringsB(springIdx).d(nodeIdx) Then Continue For
                                 End If
-                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                     Select Case Change(changeIdx).TYPE
                                         Case -1
                                             Select Case Modifierd_Actives(depthIdx)
@@ -215,7 +215,7 @@ PRDACH:
                                 Else
                                     If Change(changeIdx).nLayer <> wall.ActiveSpringsA(springIdx).d(nodeIdx) Then GoTo PRDACH2
                                 End If
-                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                     Select Case Change(changeIdx).TYPE
                                         Case -1
                                             Select Case Modifierd_Actives(depthIdx)
@@ -248,7 +248,7 @@ PRDACH2:
                                 Else
                                     If Change(changeIdx).nLayer <> wall.ActiveSpringsB(springIdx).d(nodeIdx) Then Continue For
                                 End If
-                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                                For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                     Select Case Change(changeIdx).TYPE
                                         Case -1
                                             Select Case Modifierd_Actives(depthIdx)
@@ -329,7 +329,7 @@ PRDACH2:
 
                             ' Uses the same clamped depth range as passes one and two. The flags
                             ' set here are read by the recompute loop for the same depths.
-                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                 Select Case Change(changeIdx).TYPE
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)
@@ -400,7 +400,7 @@ PRDACH2:
                             If Change(changeIdx).VAR = BinaryResources.GetInt(22) Then PosFixOnActive_Sign1 = False
                             If Change(changeIdx).VAR = BinaryResources.GetInt(23) Then PosFixOnActive_Sign1 = True
 
-                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                 Select Case Change(changeIdx).TYPE
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)
@@ -609,7 +609,7 @@ PRDACH2:
 SoilFound1:
                             ' Inside the range, each side is written only where its own SoilType 1
                             ' mark, soil match and flag all hold at that depth.
-                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                 Select Case Change(changeIdx).TYPE
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)
@@ -766,7 +766,7 @@ SoilFound1:
                             ' springIdx.
                             Continue For
 SoilFound2:
-                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).ActiveUntil, lastDepth)
+                            For depthIdx = Change(changeIdx).nACT To Math.Min(Change(changeIdx).nFIN, lastDepth)
                                 Select Case Change(changeIdx).TYPE
                                     Case -1
                                         Select Case Modifierd_Actives(depthIdx)

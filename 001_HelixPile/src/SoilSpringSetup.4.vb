@@ -69,7 +69,7 @@ Partial Module SoilSpringSetup
                     End If
                     'go only for links containing the soil which has been changeed
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).ActiveUntil Then
+                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
 
 
                         ' Reached only while WIN lies in the change's inclusive stage window; with
@@ -129,7 +129,7 @@ Partial Module SoilSpringSetup
                         If SOLLmoves(i).nLayer <> m.ActiveSpringsB(j).LayerIds(WIN) Then GoTo 456
                     End If
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).ActiveUntil Then
+                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
 
                         Dim theVal As Double
                         theVal = SOLLmoves(i).VAL
@@ -237,7 +237,7 @@ Partial Module SoilSpringSetup
                         If SOLLmoves(i).nLayer <> m.ActiveSpringsA(j).LayerIds(WIN) Then GoTo 455
                     End If
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).ActiveUntil Then
+                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
 
                         Dim theVal As Double
                         theVal = SOLLmoves(i).VAL
@@ -289,7 +289,7 @@ Partial Module SoilSpringSetup
                     End If
 
 
-                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).ActiveUntil Then
+                    If WIN >= SOLLmoves(i).nACT And WIN <= SOLLmoves(i).nFIN Then
 
                         Dim theVal As Double
                         theVal = SOLLmoves(i).VAL

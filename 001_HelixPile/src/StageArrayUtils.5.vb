@@ -346,6 +346,14 @@ Partial Module StageArrayUtils
     End Sub
 
 
+    ''' <summary>
+    ''' Rechecks the stages after the surface of one wall's stage was changed. Neighbouring walls
+    ''' share their surfaces, so the stages of every wall are rechecked, then the supports, loads,
+    ''' footings and ground water that rest on them.
+    ''' </summary>
+    Public Sub Recheck_StagesAndItems(ByRef MyFND As SummaryTableBuilder.DesignSection, ByVal WallIndex As Integer, ByRef myFoundation As ProjectModel)
+        Recheck_Stages(MyFND.ProjectInfo, MyFND, myFoundation)
+    End Sub
     Public Sub Recheck_Stages(ByRef JobSite As ProjectInfoHelper.ProjectInfo2, ByRef MyFND As SummaryTableBuilder.DesignSection, ByRef myFoundation As ProjectModel)
         Dim i As Integer
 

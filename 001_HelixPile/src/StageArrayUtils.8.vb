@@ -104,8 +104,8 @@ line1:
                 If (Surcharges(i).X1 < [When].Walls(SClosestFace).MyWall.X) And (Surcharges(i).GetX(0) > [When].Walls(SClosestFace).MyWall.X) Then
                     Surcharges(i).X2 = [When].Walls(SClosestFace).MyWall.X
                 End If
-                If (Surcharges(i).X1 > [When].Walls(SClosestFace).MyWall.X + [When].Walls(SClosestFace).MyWall.W) And (Surcharges(i).GetX(0) < [When].Walls(SClosestFace).MyWall.X) Then
-                    Surcharges(i).X1 = [When].Walls(SClosestFace).MyWall.X + [When].Walls(SClosestFace).MyWall.W
+                If (Surcharges(i).X1 > [When].Walls(SClosestFace).MyWall.X + [When].Walls(SClosestFace).MyWall.WallWidth) And (Surcharges(i).GetX(0) < [When].Walls(SClosestFace).MyWall.X) Then
+                    Surcharges(i).X1 = [When].Walls(SClosestFace).MyWall.X + [When].Walls(SClosestFace).MyWall.WallWidth
                 End If
             End If
         Next i
@@ -133,7 +133,7 @@ line1:
                     Continue For
                 End If
                 If LineLoads(i).XPosition < ProjectLeft Or LineLoads(i).XPosition > ProjectRight Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
-                If LineLoads(i).XPosition > [When].Walls(0).MyWall.X And LineLoads(i).XPosition < ([When].Walls(0).MyWall.X + [When].Walls(0).MyWall.W) Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
+                If LineLoads(i).XPosition > [When].Walls(0).MyWall.X And LineLoads(i).XPosition < ([When].Walls(0).MyWall.X + [When].Walls(0).MyWall.WallWidth) Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
             Next i
             Exit Sub
         End If
@@ -149,7 +149,7 @@ line1:
             End If
             If LineLoads(i).XPosition < ProjectLeft Or LineLoads(i).XPosition > ProjectRight Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
             For Q As Integer = 0 To [When].GetNumberOfWalls
-                If LineLoads(i).XPosition > [When].Walls(Q).MyWall.X And LineLoads(i).XPosition < ([When].Walls(Q).MyWall.X + [When].Walls(Q).MyWall.W) Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
+                If LineLoads(i).XPosition > [When].Walls(Q).MyWall.X And LineLoads(i).XPosition < ([When].Walls(Q).MyWall.X + [When].Walls(Q).MyWall.WallWidth) Then SummaryTableBuilder.Erase_LineLoad(i, LineLoads) : GoTo line1
             Next Q
 
         Next i

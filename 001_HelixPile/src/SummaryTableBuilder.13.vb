@@ -197,7 +197,7 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    SectionModulus = MyWallsArray(jjj).Walls(0).MyWall.S()
+                    SectionModulus = MyWallsArray(jjj).Walls(0).MyWall.WallSpacing()
 
                     If MyWallsArray(jjj).Walls(0).MyWall.UseRT_Wall Then
                         SectionModulus = 1
@@ -216,7 +216,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.WallSpacing()
 
                             tmpResultsMax = Math.Max(tmpResultsMax, ResultsTemp)
 
@@ -278,7 +278,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.WallSpacing()
 
                             tmpResults2 = Math.Max(tmpResults2, ResultsTemp)
 

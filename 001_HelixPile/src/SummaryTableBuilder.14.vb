@@ -50,7 +50,7 @@ Partial Module SummaryTableBuilder
                     End If
                     MySoilArray(nDS, i) = StringMinFS
                     nDS += 1
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cx(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cx(i))) / MySoil.Walls(CurrentWallIndex).MyWall.WallSpacing
                     ForceMax = 0
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 1, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, False, ME_GV)
@@ -70,7 +70,7 @@ Partial Module SummaryTableBuilder
                     nDS += 1
                     'Τέμνουσα
                     ForceMax = 0
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cz(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cz(i))) / MySoil.Walls(CurrentWallIndex).MyWall.WallSpacing
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 3, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, False, ME_GV)
                         MomentMax = Math.Max(MomentMax, Math.Abs(ForceMax))

@@ -321,7 +321,7 @@ Partial Module SummaryTableBuilder
                                                                                Project.ProjectInfo,
                                                                                SteelMatIndex, BinaryResources.GetDouble(9),
                                                                                MaterialString, RString, CorrosionLoss,
-                                                                               Project.Walls(CriticalSteelSection).MyWall.S(),
+                                                                               Project.Walls(CriticalSteelSection).MyWall.WallSpacing(),
                                                                                GF, ShowOptimizerMessages, Optimize)
                     Else
                         SectionFound = SheetOptimizer.Optimize_Steel_SheetPile(SheetSection, TypicalMember, SynchronizedLoadData, MessageString,
@@ -332,7 +332,7 @@ Partial Module SummaryTableBuilder
                                                                                Project.ProjectInfo,
                                                                                SteelMatIndex, BinaryResources.GetDouble(9),
                                                                                MaterialString, RString, CorrosionLoss,
-                                                                               Project.Walls(CriticalSteelSection).MyWall.S(),
+                                                                               Project.Walls(CriticalSteelSection).MyWall.WallSpacing(),
                                                                                GF, ShowOptimizerMessages, OptimizationSettings.SheetPileSections)
                     End If
 

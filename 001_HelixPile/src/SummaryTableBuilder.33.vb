@@ -19,7 +19,7 @@ Partial Module SummaryTableBuilder
         Dim H As Double
         Select Case MyProj.Walls(WallIndex).MyWall.WallType
             Case WallTypes.Cantilever, WallTypes.AnchoredWall, WallTypes.MSEW, WallTypes.ConfinedRetainedWall
-                H = MyProj.GetWallSection(WallIndex, myWallSection) * MyProj.Walls(WallIndex).MyWall.W
+                H = MyProj.GetWallSection(WallIndex, myWallSection) * MyProj.Walls(WallIndex).MyWall.WallWidth
             Case WallTypes.SupportedEmbeddedWall
                 'No adjustment necessary
             Case WallTypes.TwoTierWall
@@ -385,7 +385,7 @@ Partial Module SummaryTableBuilder
             SBs(i).RSbot(1).SteelArea = SBs(i).RSbot(1).Position2 * SBs(i).RSbot(1).Bar.SteelArea
             SBs(i).Fmax = Math.Round(SlabDesign.Pu_RectSlab(SBs(i), 1.5, 0.75, 1.5, UnitConversion.UnitSystem), 0)
             SBs(i).Fall = Math.Round(SBs(i).Fmax / (1.5 * 0.85 * 0.95), 0)
-            SBs(i).Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(SBs(i), True, SlabDesign.MaterialCodes(1).Fb, UnitConversion.UnitSystem), 0)
+            SBs(i).Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(SBs(i), True, SlabDesign.MaterialCodes(1).AllowBending, UnitConversion.UnitSystem), 0)
             SBs(i).ConcMatIndex = 1
             SBs(i).RebarMatIndex = 1
         Next i

@@ -40,7 +40,7 @@ Partial Module SummaryTableBuilder
 
             Dim xCL As Double = Options.GetSeaSideCrestX(yBP)
             Dim xCR As Double = Options.GetHarborSideCrestX(yBP)
-            Dim xSR As Double = Options.GetHarborSideSurfaceX0(yBP, Section.DesignSections(BinaryResources.GetInt(1)).MyWall(BinaryResources.GetInt(1)).W())
+            Dim xSR As Double = Options.GetHarborSideSurfaceX0(yBP, Section.DesignSections(BinaryResources.GetInt(1)).MyWall(BinaryResources.GetInt(1)).WallWidth())
             Dim yCL As Double = Options.GetSeasideTopElevation()
             Dim yCR As Double = Options.GetHarborSideTopElevation()
 

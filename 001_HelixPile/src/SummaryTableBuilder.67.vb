@@ -55,7 +55,7 @@ Partial Module SummaryTableBuilder
 
             Dim k As Integer
             Dim nps As Integer
-            If ProjInfo.Right > Walls(1).MyWall.X + Walls(1).MyWall.W() Then
+            If ProjInfo.Right > Walls(1).MyWall.X + Walls(1).MyWall.WallWidth() Then
                 For j = 0 To GetNumberOfStages()
                     nps = Walls(1).Stages(j).RightSurface.GetUpperBound(0)
                     Walls(1).Stages(j).RightSurface(nps).X = ProjInfo.Right
@@ -199,7 +199,7 @@ Begin0:
         Public Sub SetGlobalXYcoordinatesForAllWalls(ByRef ModTopo As CountryLookup.ProjectModel)
 
             For j = 0 To GetNumberOfWalls()
-                Walls(j).MyWall.b = GetGlobalWallCoordinates(j, ModTopo)
+                Walls(j).MyWall.ForcePoints = GetGlobalWallCoordinates(j, ModTopo)
             Next
 
         End Sub

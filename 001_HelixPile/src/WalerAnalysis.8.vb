@@ -52,7 +52,7 @@ Partial Module WalerAnalysis
                     If Me.IsCapBeam And NewSoldierPile_Levels(WLindex).Type = 1 Then
                         Dim i As Integer
                         i = AllWallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallIndex
-                        Dim W As Double = MyProj.DesignSections(DSindex).MyWall(i).W() / MyProj.GeneralInfo.Span
+                        Dim W As Double = MyProj.DesignSections(DSindex).MyWall(i).WallWidth() / MyProj.GeneralInfo.Span
                         ThisWaler_Length = -W / 2 + ThisWaler_Length / 2
                     End If
                 Case 1
@@ -391,7 +391,7 @@ Partial Module WalerAnalysis
                         Try
                             Dim DSindex As Integer = MyDeepExcavation.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DSindex
                             Dim WallIndex As Integer = MyDeepExcavation.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallIndex
-                            MyWidth = BinaryResources.GetDouble(392) * MyDeepExcavation.DesignSections(DSindex).Walls(WallIndex).MyWall.W() + MyWidth
+                            MyWidth = BinaryResources.GetDouble(392) * MyDeepExcavation.DesignSections(DSindex).Walls(WallIndex).MyWall.WallWidth() + MyWidth
                         Catch ex As Exception
                         End Try
                     End If

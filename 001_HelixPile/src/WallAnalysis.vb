@@ -32,6 +32,7 @@ Module WallAnalysis
         Public FIX_TR_bot As Boolean
         Public Anchorage As UnitConversions.ProfilePoint
         Public HasBaseFooting As Boolean
+        Public R_WgradientDepth As Double
         Public BaseFoot As New FootingHelpers.BaseFooting
 
         Public Sub New()

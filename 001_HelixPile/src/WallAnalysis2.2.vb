@@ -545,11 +545,11 @@ EvaluateSurface:
                                     End If
                                     Select Case Ax
                                         Case -1
-                                            WL.Walls(0).Stages(Jx).cs.X = Slices(Slices.GetUpperBound(0)).d - BinaryResources.GetDouble(1) * (Slices(Slices.GetUpperBound(0)).d - -Slices(0).b)
-                                            WL.Walls(0).Stages(Jx).cs.Y = Math.Max(Slices(Slices.GetUpperBound(0)).o, Slices(0).n) + Scope
+                                            WL.Walls(0).Stages(Jx).cs.X = Slices(Slices.GetUpperBound(0)).RightX - BinaryResources.GetDouble(1) * (Slices(Slices.GetUpperBound(0)).RightX - -Slices(0).LeftX)
+                                            WL.Walls(0).Stages(Jx).cs.Y = Math.Max(Slices(Slices.GetUpperBound(0)).RightSurfaceY, Slices(0).Eta) + Scope
                                         Case 1
-                                            WL.Walls(0).Stages(Jx).cs.X = Slices(0).b + BinaryResources.GetDouble(1) * (Slices(Slices.GetUpperBound(0)).d - -Slices(0).b)
-                                            WL.Walls(0).Stages(Jx).cs.Y = Math.Max(Slices(Slices.GetUpperBound(0)).o, Slices(0).n) + Scope
+                                            WL.Walls(0).Stages(Jx).cs.X = Slices(0).LeftX + BinaryResources.GetDouble(1) * (Slices(Slices.GetUpperBound(0)).RightX - -Slices(0).LeftX)
+                                            WL.Walls(0).Stages(Jx).cs.Y = Math.Max(Slices(Slices.GetUpperBound(0)).RightSurfaceY, Slices(0).Eta) + Scope
                                     End Select
                                     If SkipFPLim Then
                                         Me.ActiveForce2 = CustomSurface_HorizontalForce(IsPassiveSide, True, DeltaLat, Jx, WL, US, BLi, GeoL, SearchLimits, SlipPt, SlipValue, EQ_Ax, FV, AH, dAW, SkipAnalysis, Beta2, D_Lim, FELi_X, FELi_DX, False, False, False, 0, 0, 0, CheckFlag, True, Is3D, Width3D, ApplyCorrection, CenterRadius, SideOffset, IncludeNailsInRes, FS)

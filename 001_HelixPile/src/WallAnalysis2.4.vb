@@ -423,11 +423,11 @@ Partial Module WallAnalysis2
                                     End If
                                     Select Case loadcombo
                                         Case -1
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - -Me.Slices(BinaryResources.GetInt(1)).LeftX)
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightSurfaceY, Me.Slices(BinaryResources.GetInt(1)).Eta) + CenterOffsetY
                                         Case BinaryResources.GetInt(0)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(BinaryResources.GetInt(1)).b + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).d - -Me.Slices(BinaryResources.GetInt(1)).b)
-                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).o, Me.Slices(BinaryResources.GetInt(1)).n) + CenterOffsetY
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.X = Me.Slices(BinaryResources.GetInt(1)).LeftX + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - -Me.Slices(BinaryResources.GetInt(1)).LeftX)
+                                            p2.Walls(BinaryResources.GetInt(1)).Stages(calc_Step).cs.Y = Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightSurfaceY, Me.Slices(BinaryResources.GetInt(1)).Eta) + CenterOffsetY
                                     End Select
                                     If F2 IsNot Nothing Then
                                         F2.Refresh()

@@ -218,7 +218,7 @@ Partial Module WallDesign
             DiaphragmConcreteSection(i).RebarMatIndex = myWall.Diaphragm(i).RebarMatIndex
             DiaphragmConcreteSection(i).Type = TypeOfUsage
             DiaphragmConcreteSection(i).TreatAsSlab = TreatAsSlab
-            DiaphragmConcreteSection(i).ConcreteDesignStrength = myfoundation.Return_Fcd(DiaphragmConcreteSection(i).ConcreteStrength, SlabDesign.MaterialCodes(index_op).gConc, SlabDesign.MaterialCodes(index_op).ae, kt)
+            DiaphragmConcreteSection(i).ConcreteDesignStrength = myfoundation.Return_Fcd(DiaphragmConcreteSection(i).ConcreteStrength, SlabDesign.MaterialCodes(index_op).gConc, SlabDesign.MaterialCodes(index_op).TensionStrength, kt)
             DiaphragmConcreteSection(i).DesignSteelYield = myfoundation.Return_Fyd(SlabDesign.MaterialCodes(index_op), DiaphragmConcreteSection(i).SteelYieldStrength, SlabDesign.MaterialCodes(index_op).gSteel, MyReportSetup)
             If IsSecant Then
                 DiaphragmConcreteSection(i).UseUserRebars = BinaryResources.GetInt(0)

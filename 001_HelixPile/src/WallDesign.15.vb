@@ -339,7 +339,7 @@ Partial Module WallDesign
         Dim FORCE2 As BeamLoadFunctions.BeamLoad = New BeamLoadFunctions.BeamLoad()
         Dim COm As SectionModule.ConcreteSection = New SectionModule.ConcreteSection(0)
         wall.Diaphragm(0).Copy(COm)
-        Dim fyd = SlabDesign.MaterialCodes(project.DesignSections(0).ConcCodeIndex).Fb
+        Dim fyd = SlabDesign.MaterialCodes(project.DesignSections(0).ConcCodeIndex).AllowBending
 
         Dim windfactor1, windfactor2 As Double
         Dim G_Mat5, G_Gat6 As Boolean

@@ -31,7 +31,7 @@ Partial Module WallDesign
         ' The checks below read this section, which is unit-converted in the non-zero unit system,
         ' while the redesign works on its own copy.
         wall.Diaphragm(1).Copy(section)
-        strength = MaterialCodes(project.DesignSections(1).ConcCodeIndex).Fb
+        strength = MaterialCodes(project.DesignSections(1).ConcCodeIndex).AllowBending
 
         ' A stage that does not use the wall factor of safety gets 1, so its loads pass through
         ' unscaled.

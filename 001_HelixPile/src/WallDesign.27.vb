@@ -110,7 +110,7 @@ Partial Module WallDesign
         'Get Envelopes
         Dim pConcreteSectionEnv As New SectionAnalysis.SectionState
 
-        pWall.SecondaryPile.ConcreteDesignStrength = gP.Return_Fcd(pWall.SecondaryPile.ConcreteStrength, SlabDesign.MaterialCodes(PphiStruc_Comp).gConc, SlabDesign.MaterialCodes(PphiStruc_Comp).ae, gP.Return_kt(GeneralInfo.GeneralInfo, SlabDesign.MaterialCodes(PphiStruc_Comp)))
+        pWall.SecondaryPile.ConcreteDesignStrength = gP.Return_Fcd(pWall.SecondaryPile.ConcreteStrength, SlabDesign.MaterialCodes(PphiStruc_Comp).gConc, SlabDesign.MaterialCodes(PphiStruc_Comp).TensionStrength, gP.Return_kt(GeneralInfo.GeneralInfo, SlabDesign.MaterialCodes(PphiStruc_Comp)))
         pWall.SecondaryPile.DesignSteelYield = gP.Return_Fyd(SlabDesign.MaterialCodes(PphiStruc_Comp), pWall.SecondaryPile.SteelYieldStrength, SlabDesign.MaterialCodes(PphiStruc_Comp).gSteel, pSection.ProjectInfo)
 
         pConcreteSectionEnv.SetFromConcreteSection(pWall.SecondaryPile, 0.0#, True, True, True, 0, True, 1, aConcrete, aSteel, pSection.ProjectInfo)

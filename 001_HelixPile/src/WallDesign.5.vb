@@ -118,13 +118,13 @@ Partial Module WallDesign
 
         Dim Angle As Double = GeometryHelpers.FindAnglefromX(z2, z5, Yc, R0)
 
-        Dim c As Double = SlabDesign.MaterialCodes(Project.ConcCodeIndex).c * Model.Concrete(Wall.ConcMatIndex).Fc * Model.Concrete(Wall.ConcMatIndex).FcTP / 145.04
+        Dim c As Double = SlabDesign.MaterialCodes(Project.ConcCodeIndex).AllowCompression * Model.Concrete(Wall.ConcMatIndex).Fc * Model.Concrete(Wall.ConcMatIndex).FcTP / 145.04
 
-        Dim qo As Double = SlabDesign.MaterialCodes(Project.ConcCodeIndex).c * Model.Concrete(Wall.ConcMatIndex).Fc
+        Dim qo As Double = SlabDesign.MaterialCodes(Project.ConcCodeIndex).AllowCompression * Model.Concrete(Wall.ConcMatIndex).Fc
 
-        msg0 = "concrete capisity is " & Math.Round(SlabDesign.MaterialCodes(Project.ConcCodeIndex).c, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).Fc, 3) & " = " & Math.Round(qo, 3) & Project.ProjectInfo.m & vbCrLf
+        msg0 = "concrete capisity is " & Math.Round(SlabDesign.MaterialCodes(Project.ConcCodeIndex).AllowCompression, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).Fc, 3) & " = " & Math.Round(qo, 3) & Project.ProjectInfo.m & vbCrLf
 
-        msg0 += "Tension strength of the abandoned secant pile wall should be checked to predict how much load can be transferred across the arch to supporting pile." & vbCrLf & "f'c * FcTp * " & Math.Round(SlabDesign.MaterialCodes(Project.ConcCodeIndex).c, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).Fc, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).FcTP, 3) & " = " & Math.Round(c, 3) & Project.ProjectInfo.m & vbCrLf
+        msg0 += "Tension strength of the abandoned secant pile wall should be checked to predict how much load can be transferred across the arch to supporting pile." & vbCrLf & "f'c * FcTp * " & Math.Round(SlabDesign.MaterialCodes(Project.ConcCodeIndex).AllowCompression, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).Fc, 3) & "*" & Math.Round(Model.Concrete(Wall.ConcMatIndex).FcTP, 3) & " = " & Math.Round(c, 3) & Project.ProjectInfo.m & vbCrLf
 
         If Log IsNot Nothing Then Log.WriteMSG(msg0)
         Dim tmp As Double = SlabDesign.ShearStrengthAci318(0, Wall.Fc, 400, Project.ProjectInfo.UnitSystem, Project.ProjectInfo, True, True)

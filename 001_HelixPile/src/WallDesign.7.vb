@@ -67,10 +67,10 @@ Partial Module WallDesign
         message = message & "  Lateral Translation = " & Math.Round(innerFiber, 3) & section.ProjectInfo.pan
         If logWriter IsNot Nothing Then logWriter.WriteMSG(message)
         archAngle = GeometryHelpers.FindAnglefromX(rightX, rightY, centerX, centerY)
-        tensileStrength = SlabDesign.MaterialCodes(section.ConcCodeIndex).c * project.Concrete(wallData.ConcMatIndex).Fc * project.Concrete(wallData.ConcMatIndex).FcTP / BinaryResources.GetDouble(88)
-        compressiveStrength = SlabDesign.MaterialCodes(section.ConcCodeIndex).c * project.Concrete(wallData.ConcMatIndex).Fc
-        message = "" & Math.Round(SlabDesign.MaterialCodes(section.ConcCodeIndex).c, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).Fc, 3) & "" & Math.Round(compressiveStrength, 3) & section.ProjectInfo.m & " ft"
-        message = message & "" & Math.Round(SlabDesign.MaterialCodes(section.ConcCodeIndex).c, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).Fc, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).FcTP, 3) & "" & Math.Round(tensileStrength, 3) & section.ProjectInfo.m & " ft"
+        tensileStrength = SlabDesign.MaterialCodes(section.ConcCodeIndex).AllowCompression * project.Concrete(wallData.ConcMatIndex).Fc * project.Concrete(wallData.ConcMatIndex).FcTP / BinaryResources.GetDouble(88)
+        compressiveStrength = SlabDesign.MaterialCodes(section.ConcCodeIndex).AllowCompression * project.Concrete(wallData.ConcMatIndex).Fc
+        message = "" & Math.Round(SlabDesign.MaterialCodes(section.ConcCodeIndex).AllowCompression, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).Fc, 3) & "" & Math.Round(compressiveStrength, 3) & section.ProjectInfo.m & " ft"
+        message = message & "" & Math.Round(SlabDesign.MaterialCodes(section.ConcCodeIndex).AllowCompression, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).Fc, 3) & "" & Math.Round(project.Concrete(wallData.ConcMatIndex).FcTP, 3) & "" & Math.Round(tensileStrength, 3) & section.ProjectInfo.m & " ft"
         If logWriter IsNot Nothing Then logWriter.WriteMSG(message)
         shearStrength = SlabDesign.ShearStrengthAci318(0, wallData.Fc, BinaryResources.GetDouble(234), section.ProjectInfo.UnitSystem, section.ProjectInfo, True, True)
         message = "" & Math.Round(shearStrength, 3) & section.ProjectInfo.b & "" & section.ProjectInfo.d & ""

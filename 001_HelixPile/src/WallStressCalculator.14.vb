@@ -375,7 +375,7 @@ Partial Friend Module WallStressCalculator
                 End If
                 WL.FrictionAngles(nosc) = PoF.Inertia
 
-                PHI_MNheel = SlabDesign.Mn_Conc_Rect(MSlabSection, Is_ShearCheck, SlabDesign.MaterialCodes(Sect.ConcCodeIndex).Fb, Fb)
+                PHI_MNheel = SlabDesign.Mn_Conc_Rect(MSlabSection, Is_ShearCheck, SlabDesign.MaterialCodes(Sect.ConcCodeIndex).AllowBending, Fb)
                 WL.EffectiveStresses(nosc) = PHI_MNheel / GammaConc
             End If
 
@@ -398,7 +398,7 @@ Partial Friend Module WallStressCalculator
                 End If
                 WL.DepthLimits(nosc) = PoF.Inertia
 
-                PhiMTT = SlabDesign.Mn_Conc_Rect(MSlabSection, Is_ShearCheck, SlabDesign.MaterialCodes(Sect.ConcCodeIndex).Fb, Fb)
+                PhiMTT = SlabDesign.Mn_Conc_Rect(MSlabSection, Is_ShearCheck, SlabDesign.MaterialCodes(Sect.ConcCodeIndex).AllowBending, Fb)
                 PhiMTT *= 1 / GammaConc
                 WL.CohesionValues(nosc) = PhiMTT
             End If

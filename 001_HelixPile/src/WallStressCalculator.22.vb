@@ -220,30 +220,30 @@ Partial Module WallStressCalculator
             For j = BinaryResources.GetInt(1) To csect.GetElementUpperBound() Step BinaryResources.GetInt(0)
                 RT_Wall_GetSlabAtZ(asa, csect.ElementLengths(j), slab, p.ProjectInfo.UnitSystem, wall.Fc, wall.FyRebar, wall.Econc, wall.Esteel, p.ProjectInfo)
                 If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = False Then
-                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
+                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
                 End If
                 If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = True Then
-                    csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
-                    csect.CapacityPositive(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(1) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
+                    csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending)
+                    csect.CapacityPositive(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(1) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending)
                 End If
             Next
             For j = BinaryResources.GetInt(1) To csect.GetElementUpperBound() Step BinaryResources.GetInt(0)
                 RT_Wall_GetSlabAtZ(asa, csect.ElementLengths(j), slab, p.ProjectInfo.UnitSystem, wall.Fc, wall.FyRebar, wall.Econc, wall.Esteel, p.ProjectInfo)
                 If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = False Then
-                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
-                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
+                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
+                    csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending, aaba)
                 End If
                 If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = True Then
                     If wall.Diaphragm(BinaryResources.GetInt(1)).Type = Diaphragm.TypeOfDiaphragm.ElasticFrameMesh Then
-                        csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
+                        csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending)
                     End If
                     If wall.Diaphragm(BinaryResources.GetInt(1)).Type = Diaphragm.TypeOfDiaphragm.ElasticFrameMesh Then
-                        csect.CapacityPositive(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(1) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
+                        csect.CapacityPositive(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(1) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).AllowBending)
                     End If
                 End If
             Next
