@@ -301,24 +301,6 @@ Public Class Form_SpanSections
 
 #End Region
 
-    Friend Sub UpdateMaterialList(ByRef a As Object, ByRef b As MaterialRoutines.Material())
-        Try
-            a.Items.Clear()
-        Catch ex As Exception
-
-        End Try
-
-        Try
-            'Load material list
-            For i = 0 To b.GetUpperBound(0)
-                a.Items.Add(b(i).Name)
-            Next
-        Catch ex As Exception
-
-        End Try
-
-    End Sub
-
     Private Sub AddSection_Click(a As Object, b As EventArgs) Handles AddSectionButton.Click
         'Add new section
         sections.sections.Add(New boxgirderSection("Przęsło " & sections.sections.Count.ToString))

@@ -131,4 +131,187 @@ Module MaterialRoutines
         Public ChangeAmount As Double
     End Class
 
+
+    ''' <summary>Copies every value of a material into another; the arrays are copied, not shared.</summary>
+    Public Sub Copy_Material(ByRef Source As Material, ByRef Target As Material)
+        Target = Source
+        If Source.Stresses IsNot Nothing Then Target.Stresses = CType(Source.Stresses.Clone(), Double())
+        If Source.UltimateStresses IsNot Nothing Then Target.UltimateStresses = CType(Source.UltimateStresses.Clone(), Double())
+        If Source.ReferenceStresses IsNot Nothing Then Target.ReferenceStresses = CType(Source.ReferenceStresses.Clone(), Double())
+        If Source.Strains IsNot Nothing Then Target.Strains = CType(Source.Strains.Clone(), Double())
+    End Sub
+
+    Public Function CopyMaterialArray(ByRef Materials() As Material) As Material()
+        If Materials Is Nothing Then Return Nothing
+        Dim Result(Materials.GetUpperBound(0)) As Material
+        For i = 0 To Materials.GetUpperBound(0)
+            Copy_Material(Materials(i), Result(i))
+        Next
+        Return Result
+    End Function
+
+    ''' <summary>Removes the material at Index; the ones after it move up by one.</summary>
+    Public Sub Delete_Material(ByRef Materials() As Material, ByVal Index As Integer)
+        If Materials Is Nothing OrElse Index < 0 OrElse Index > Materials.GetUpperBound(0) Then Exit Sub
+        For i = Index To Materials.GetUpperBound(0) - 1
+            Materials(i) = Materials(i + 1)
+        Next
+        ReDim Preserve Materials(Materials.GetUpperBound(0) - 1)
+    End Sub
+
+    Public Sub ResetMat(ByRef M As Material)
+        M = New Material With {.Name = ""}
+    End Sub
+
+    ''' <summary>Fills a list or combo box with the names of the materials.</summary>
+    Public Sub UpdateMaterialList(ByRef a As Object, ByRef b As MaterialRoutines.Material())
+        Try
+            a.Items.Clear()
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            'Load material list
+            For i = 0 To b.GetUpperBound(0)
+                a.Items.Add(b(i).Name)
+            Next
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    ''' <summary>Lists the materials of one type: 0 steel, 1 concrete, 2 rebar, 3 timber.</summary>
+    Public Sub UpdateMaterialListFrom4Types(ByRef a As Object, ByVal MatType As Integer, ByRef Steel() As Material, ByRef Concrete() As Material, ByRef Rebar() As Material, ByRef Timber() As Material)
+        Select Case MatType
+            Case 0 : UpdateMaterialList(a, Steel)
+            Case 1 : UpdateMaterialList(a, Concrete)
+            Case 2 : UpdateMaterialList(a, Rebar)
+            Case Else : UpdateMaterialList(a, Timber)
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Converts the materials to other units: moduli by the modulus factor, strengths and the
+    ''' stress points by the stress factor, unit weights by the weight factor.
+    ''' </summary>
+    Public Sub ModifyUnits_Materials(ByRef Materials() As Material, ByVal U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
+        If Materials Is Nothing Then Exit Sub
+        For i = 0 To Materials.GetUpperBound(0)
+            With Materials(i)
+                .ElasticModulus *= U.E
+                .CompressiveStrength *= U.SectionModulus
+                .BaseStrength *= U.SectionModulus
+                .ShearStrength *= U.SectionModulus
+                .fckcube *= U.SectionModulus
+                .UnitWeight *= U.Weight
+                ScaleValues(.Stresses, U.SectionModulus)
+                ScaleValues(.UltimateStresses, U.SectionModulus)
+                ScaleValues(.ReferenceStresses, U.SectionModulus)
+            End With
+        Next
+    End Sub
+
+    Private Sub ScaleValues(ByRef Values() As Double, ByVal Factor As Double)
+        If Values Is Nothing Then Exit Sub
+        For i = 0 To Values.GetUpperBound(0)
+            Values(i) *= Factor
+        Next
+    End Sub
+
+    ''' <summary>Modulus of elasticity of normal-weight concrete, 57000 sqrt(f'c), f'c and E in psi.</summary>
+    Public Function ConcreteE(ByVal fc As Double) As Double
+        Return 57000 * Math.Sqrt(Math.Max(fc, 0))
+    End Function
+
+    Public Sub WriteStructuralMaterialToXML(ByRef M As Material, ByRef w As Xml.XmlWriter, ByVal ElementName As String, ByVal ID As String)
+        w.WriteStartElement(ElementName)
+        w.WriteAttributeString("ID", ID)
+        w.WriteElementString("Name", If(M.Name, ""))
+        w.WriteElementString("Type", M.Type)
+        w.WriteElementString("E", M.ElasticModulus)
+        w.WriteElementString("v", M.PoissonRatio)
+        w.WriteElementString("g", M.UnitWeight)
+        w.WriteElementString("Fc", M.CompressiveStrength)
+        w.WriteElementString("FcTP", M.SecondaryStrength)
+        w.WriteElementString("Fb", M.BaseStrength)
+        w.WriteElementString("Fv", M.ShearStrength)
+        w.WriteElementString("eps0", M.StrainAtPeakStress)
+        w.WriteElementString("epsY", M.StrainAtYield)
+        w.WriteElementString("eru", M.UltimateStrain)
+        w.WriteElementString("ey", M.YieldStrain)
+        w.WriteElementString("fckcube", M.fckcube)
+        If M.Stresses IsNot Nothing Then XmlStore.WriteDoubleArrayToXM(w, "Ft", M.Stresses)
+        If M.UltimateStresses IsNot Nothing Then XmlStore.WriteDoubleArrayToXM(w, "Fut", M.UltimateStresses)
+        If M.ReferenceStresses IsNot Nothing Then XmlStore.WriteDoubleArrayToXM(w, "Fref", M.ReferenceStresses)
+        If M.Strains IsNot Nothing Then XmlStore.WriteDoubleArrayToXM(w, "Strains", M.Strains)
+        w.WriteEndElement()
+    End Sub
+
+    Public Sub ReadStructuralMaterialXML(ByRef M As Material, ByRef Node As Xml.XmlNode)
+        For Each x As Xml.XmlNode In Node.ChildNodes
+            Select Case x.Name
+                Case "Name" : M.Name = x.InnerText
+                Case "Type" : M.Type = x.InnerText
+                Case "E" : M.ElasticModulus = x.InnerText
+                Case "v" : M.PoissonRatio = x.InnerText
+                Case "g" : M.UnitWeight = x.InnerText
+                Case "Fc" : M.CompressiveStrength = x.InnerText
+                Case "FcTP" : M.SecondaryStrength = x.InnerText
+                Case "Fb" : M.BaseStrength = x.InnerText
+                Case "Fv" : M.ShearStrength = x.InnerText
+                Case "eps0" : M.StrainAtPeakStress = x.InnerText
+                Case "epsY" : M.StrainAtYield = x.InnerText
+                Case "eru" : M.UltimateStrain = x.InnerText
+                Case "ey" : M.YieldStrain = x.InnerText
+                Case "fckcube" : M.fckcube = x.InnerText
+                Case "Ft" : XmlStore.ReadDoubleArrayFromXML(x, M.Stresses)
+                Case "Fut" : XmlStore.ReadDoubleArrayFromXML(x, M.UltimateStresses)
+                Case "Fref" : XmlStore.ReadDoubleArrayFromXML(x, M.ReferenceStresses)
+                Case "Strains" : XmlStore.ReadDoubleArrayFromXML(x, M.Strains)
+            End Select
+        Next
+    End Sub
+
+    Public Sub MaterialsToXML(ByRef w As Xml.XmlWriter, ByRef Materials() As Material, ByVal ElementName As String)
+        w.WriteStartElement(ElementName)
+        If Materials IsNot Nothing Then
+            For i = 0 To Materials.GetUpperBound(0)
+                WriteStructuralMaterialToXML(Materials(i), w, "MAT", CStr(i))
+            Next
+        End If
+        w.WriteEndElement()
+    End Sub
+
+    ''' <summary>
+    ''' One line: name, type, E, v, g, f'c, FcTP, Fb, Fv, ultimate strain, then the count of
+    ''' stress points and each stress with its strain, separated by Spacer and ended by vbCrLf.
+    ''' </summary>
+    Public Function Material_ToString(ByRef M As Material, ByVal Spacer As String, ByVal Version As Double) As String
+        Dim n As Integer = If(M.Stresses Is Nothing, -1, M.Stresses.GetUpperBound(0))
+        Dim S As String = M.Name & Spacer & M.Type & Spacer & M.ElasticModulus & Spacer & M.PoissonRatio & Spacer & M.UnitWeight & Spacer &
+            M.CompressiveStrength & Spacer & M.SecondaryStrength & Spacer & M.BaseStrength & Spacer & M.ShearStrength & Spacer & M.UltimateStrain & Spacer & n
+        For i = 0 To n
+            S &= Spacer & M.Stresses(i) & Spacer & If(M.Strains Is Nothing OrElse i > M.Strains.GetUpperBound(0), 0, M.Strains(i))
+        Next
+        Return S & vbCrLf
+    End Function
+
+    ''' <summary>Reads what Material_ToString wrote, from Index on; Index ends after the line.</summary>
+    Public Sub String_ToMaterial(ByRef M As Material, ByRef S As String, ByRef Index As Integer, ByVal Spacer As String, ByVal Version As Double)
+        Dim EndIndex As Integer = S.IndexOf(vbCrLf, Index)
+        Dim v() As String = S.Substring(Index, EndIndex - Index).Split({Spacer}, StringSplitOptions.None)
+        Index = EndIndex + 2
+        M.Name = v(0) : M.Type = CInt(v(1)) : M.ElasticModulus = CDbl(v(2)) : M.PoissonRatio = CDbl(v(3))
+        M.UnitWeight = CDbl(v(4)) : M.CompressiveStrength = CDbl(v(5)) : M.SecondaryStrength = CDbl(v(6))
+        M.BaseStrength = CDbl(v(7)) : M.ShearStrength = CDbl(v(8)) : M.UltimateStrain = CDbl(v(9))
+        Dim n As Integer = CInt(v(10))
+        If n < 0 Then M.Stresses = Nothing : M.Strains = Nothing : Exit Sub
+        ReDim M.Stresses(n) : ReDim M.Strains(n)
+        For i = 0 To n
+            M.Stresses(i) = CDbl(v(11 + 2 * i))
+            M.Strains(i) = CDbl(v(12 + 2 * i))
+        Next
+    End Sub
 End Module

@@ -3,6 +3,27 @@ Imports System.Math
 
 Partial Friend Module SegmentalJointTools
 
+    ' the codes the segment generators give a Panel2 (the values of Panel2's own constants where
+    ' it has them: shapes 0 straight / 2 tapered, taper 0 by angle / 1 by offset, category 3 honeycomb)
+    Public Enum eCategory
+        MAIN = 0
+        KEY = 1
+        COUNTERLeft = 2
+        COUNTERRight = 4
+    End Enum
+    Public Enum OPENING_SHAPE
+        RECT = 0
+        TRAPEZOID = 2
+    End Enum
+    Public Enum eRadiusType
+        CENTERLINE = 0
+    End Enum
+    Public Enum eTaperDefinition
+        AddRemoveFraction = 2
+    End Enum
+    Public Enum eUnitSystem
+        English = 0
+    End Enum
     ''' <summary>
     ''' Tunneling specific functions and procedures
     ''' </summary>

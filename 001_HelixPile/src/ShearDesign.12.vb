@@ -2,6 +2,11 @@ Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
 
+        ' the labels the shear report writes beside its values
+        Const TEXT_SHEAR As String = "Shear", TEXT_ShearSign As String = "V", TEXT_SUM As String = "Sum"
+        Const TEXT_AC318 As String = "ACI 318", TEXT_AS3600 As String = "AS 3600", TEXT_BS8110 As String = "BS 8110", TEXT_NCST As String = "Nominal shear reinforcement"
+        Const TEXT_ASSUMED As String = "Assumed spacing", TEXT_USETIE As String = "Use tie spacing", TEXT_CHOOSETIE As String = "Choose tie spacing"
+        Const TEXT_V_S_larger_V_S_max As String = "V_s > V_s,max: enlarge the section", TEXT_psi As String = "psi", TEXT_in2 As String = "in2"
         Public Sub Calculate_Shear_Reinforcement_for_Beam_Section(ByRef b As SectionModule.ConcreteSection, ByRef t As String, ByRef p As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef f As FormulaFormatting.FractionBuilder, ByRef ok As Boolean, ByRef CHECK_Asw As Boolean, ByRef Vu As Double, ByRef phi As Double, ByRef Av_max As Double, ByRef bar_size As Integer, ByRef Vc_acting_force As Double)
             If code.IsACI = True Then
                 Calculate_Shear_Reinforcement_for_Beam_Section_ACI(b, t, p, code, ok, f, BinaryResources.GetInt(1), phi, Av_max, Vu, Vc_acting_force, phi)

@@ -2,6 +2,41 @@
 ''' Processing of lithology descriptions and configuration of soil properties
 ''' </summary>
 Module SoilDescriptionModule
+    ' the codes the soil records hold (soil type, strength model, p-y model as MODsoils names them,
+    ' rock type as EarthPressure_Rock_Properties names them, sand grain shape)
+    Public Enum ClassificationType
+        Sand = 0
+        Clay = 1
+        Silt = 2
+        Gravel = 3
+        VeryStiffClay = 4
+        rock = 5
+    End Enum
+    Public Enum ShearStrengthModel
+        Cylindrical = 0
+        Undrained = 1
+    End Enum
+    Public Enum PYModelType
+        Sand = 1
+        Silt = 2
+        StiffClay = 3
+        Rock = 5
+        SoftClay = 6
+    End Enum
+    Public Enum RockClassificationType
+        UpperCretaceousChalk = 3
+        CretaceousSenonian = 3
+        Clay = 4
+        Querciolo = 8
+        Calcarenite = 8
+        Mudstone = 11
+        CarbonateCrystallineSchist = 15
+    End Enum
+    Public Enum SandCharacterType
+        Rounded = 0
+        Subangular = 1
+        Angular = 2
+    End Enum
     Public Class SoilFactory
 
         ''' <summary>
