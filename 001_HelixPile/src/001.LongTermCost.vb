@@ -21,7 +21,7 @@ Partial Module StationPlanning
 
         Public Shared Sub OptimizeTunnelAlignment(ByRef store As CountryLookup.ProjectModel, ByRef layername As String)
 
-            Dim TCL As AlignmentModule.Alignment = AlignmentModule.Alignment.ReturnFromTag(store.TunnelAlignments, layername)
+            Dim TCL As AlignmentModule.Alignment = AlignmentModule.Alignment.ReturnFromTag(store.Alignments, layername)
 
             If TCL Is Nothing Then Exit Sub
 
@@ -55,7 +55,7 @@ Partial Module StationPlanning
                     Dim aTunnelAlignment As New List(Of AlignmentModule.Alignment)
                     aTunnelAlignment.Add(TunnelAlignment)
 
-                    For Each mTunnelAlignment As AlignmentModule.Alignment In store.TunnelAlignments
+                    For Each mTunnelAlignment As AlignmentModule.Alignment In store.Alignments
                         If mTunnelAlignment.IsExisting Then aTunnelAlignment.Add(mTunnelAlignment)
                     Next
 

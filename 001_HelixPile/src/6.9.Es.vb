@@ -22,13 +22,13 @@ Friend Class CircularSection
 
     Public Overrides Function CheckMaterialIndexes()
 
-        TimberId = Math.Min(TimberId, CountryLookup.Project3D.Timbers.GetUpperBound(BinaryResources.GetInt(1)))
+        TimberId = Math.Min(TimberId, CountryLookup.Project3D.StructuralMaterials.GetUpperBound(BinaryResources.GetInt(1)))
 
     End Function
 
     Public Overrides Function getE()
 
-        Return CountryLookup.Project3D.Timbers(TimberId).E
+        Return CountryLookup.Project3D.StructuralMaterials(TimberId).E
 
     End Function
     Public Overrides Function getI(Optional ByVal t As Single = 1,
@@ -123,7 +123,7 @@ Friend Class CircularSection
     End Function
     Public Function getMass()
 
-        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * CountryLookup.Project3D.Timbers(TimberId).g / (MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).Water.g * MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
+        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * CountryLookup.Project3D.StructuralMaterials(TimberId).g / (MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).Water.g * MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
 
     End Function
 

@@ -26,8 +26,8 @@ Partial Module AlignmentModule
                 End If
             Next
             a = m.Clone(True)
-            For i0 = 0 To b.dr.Count - 1
-                If b.dr(i0).Name = "" Then
+            For i0 = 0 To b.Alignments.Count - 1
+                If b.Alignments(i0).Name = "" Then
                 Else : End If
 
             Next
@@ -36,8 +36,8 @@ Partial Module AlignmentModule
             Dim minPoint2 As New SlabReinforcement.SlabPoint
             Dim maxPoint2 As New SlabReinforcement.SlabPoint
             Dim AllPointsAreOutput As New List(Of Integer)
-            Dim w As Double = b.ew.MaxDistanceBetweenStations
-            Dim x As Double = b.ew.MinDistanceBetweenStations
+            Dim w As Double = b.StationSettings.MaxDistanceBetweenStations
+            Dim x As Double = b.StationSettings.MinDistanceBetweenStations
             Dim stationpoints As New List(Of StationPlanning.StationCandidate)
             Dim st1 As New List(Of StationPlanning.StationCandidate)
             Dim st2 As New List(Of StationPlanning.StationCandidate)
@@ -85,8 +85,8 @@ Partial Module AlignmentModule
                 maxPoint2 = alignments(no1).Points(alignments(no1).Points.Count - 1).Point
                 Dim listpoints As New List(Of List(Of Double))
                 Dim listpoints2 As New List(Of List(Of Double))
-                For no = 0 To b.ew.StationOptions.Count - 1
-                    Dim p5 = b.ew.StationOptions(no).Segments(0).PointOfRef
+                For no = 0 To b.StationSettings.StationOptions.Count - 1
+                    Dim p5 = b.StationSettings.StationOptions(no).Segments(0).PointOfRef
                     If GeometryHelpers.Node_Distance(minPoint2, p5) <= e Then
                         Dim d1 = GeometryHelpers.Node_Distance(minPoint2, p5)
                         Dim x1 = New List(Of Double)
@@ -129,8 +129,8 @@ Partial Module AlignmentModule
 
                     po1.Add(listpoints(0))
                     po2.Add(listpoints2(0))
-                    st1.Add(b.ew.StationOptions(CInt(listpoints(0)(0))))
-                    st2.Add(b.ew.StationOptions(CInt(listpoints2(0)(0))))
+                    st1.Add(b.StationSettings.StationOptions(CInt(listpoints(0)(0))))
+                    st2.Add(b.StationSettings.StationOptions(CInt(listpoints2(0)(0))))
                 End If
             Next
 
@@ -166,11 +166,11 @@ Partial Module AlignmentModule
                         staionBeforeDoAny = False
                         newpoints2.Add(st1(no22).Segments(0).PointOfRef)
 
-                        error2 = getnextpoint(b.ex.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
+                        error2 = getnextpoint(b.RoadProject.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
                         Dim dlj As Integer = 0
                         While error2
                             dlj = dlj + 1
-                            error2 = getnextpoint(b.ex.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
+                            error2 = getnextpoint(b.RoadProject.oib, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
                             If dlj >= BinaryResources.GetInt(41) Then error2 = False
 
                         End While
@@ -248,23 +248,23 @@ Partial Module AlignmentModule
                 Dim bb As New HelixPile.FRM_SubwayOptimizationGeneratedLines(removeinduvidualPoints, stationtrans, stationstransNode, AllPointsAreOutput2)
                 For i2 = 0 To bb.FRM_checked.Count - 1
                     If bb.FRM_checked(i2) Then
-                        b.dr.Add(printtheroad(i2).Clone(True))
+                        b.Alignments.Add(printtheroad(i2).Clone(True))
                         Select Case removeInts(i2)
                             Case 0
-                                b.dr(b.dr.Count - 1).MyColor = Color.Orange
+                                b.Alignments(b.Alignments.Count - 1).MyColor = Color.Orange
                             Case 1
-                                b.dr(b.dr.Count - 1).MyColor = Color.Yellow
+                                b.Alignments(b.Alignments.Count - 1).MyColor = Color.Yellow
                             Case 2
-                                b.dr(b.dr.Count - 1).MyColor = Color.Yellow
+                                b.Alignments(b.Alignments.Count - 1).MyColor = Color.Yellow
                         End Select
 
-                        b.dr(b.dr.Count - 1).Name = stationstransNode(i2)
-                        b.dr(b.dr.Count - 1).TAG = stationstransNode(i2)
+                        b.Alignments(b.Alignments.Count - 1).Name = stationstransNode(i2)
+                        b.Alignments(b.Alignments.Count - 1).TAG = stationstransNode(i2)
                     End If
                 Next
 
-                For i2 = 0 To b.dr.Count - 1
-                    If b.dr(i2).Name.Contains("") Then
+                For i2 = 0 To b.Alignments.Count - 1
+                    If b.Alignments(i2).Name.Contains("") Then
 
                     End If
                 Next

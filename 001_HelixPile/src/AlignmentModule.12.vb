@@ -46,8 +46,8 @@ Partial Module AlignmentModule
             firstp = bb.Points(0).Point
             lastp = bb.Points(bb.Points.Count - 1).Point
 
-            For w = 0 To wx.ew.StationOptions.Count - 1
-                Dim testp As SlabReinforcement.SlabPoint = wx.ew.StationOptions(w).Segments(0).PointOfRef
+            For w = 0 To wx.StationSettings.StationOptions.Count - 1
+                Dim testp As SlabReinforcement.SlabPoint = wx.StationSettings.StationOptions(w).Segments(0).PointOfRef
                 If GeometryHelpers.Node_Distance(firstp, testp) <= mypointhatch Then
                     Dim myvalue As Double = GeometryHelpers.Node_Distance(firstp, testp)
                     Dim myl As New List(Of Double)
@@ -92,18 +92,18 @@ Partial Module AlignmentModule
             Next
 
             For i = 0 To myV4.Count - 1
-                mystartstations.Add(wx.ew.StationOptions(CInt(myV4(i)(0))))
+                mystartstations.Add(wx.StationSettings.StationOptions(CInt(myV4(i)(0))))
             Next
 
             For i = 0 To myV3.Count - 1
-                myendstations.Add(wx.ew.StationOptions(CInt(myV3(i)(0))))
+                myendstations.Add(wx.StationSettings.StationOptions(CInt(myV3(i)(0))))
             Next
 
             For i = 1 To bb.Points.Count - 1
                 Dim thisp As SlabReinforcement.SlabPoint = bb.Points(i - 1).Point
                 Dim thisp2 As SlabReinforcement.SlabPoint = bb.Points(i).Point
 
-                For ww = 0 To wx.ew.StationOptions.Count - 1
+                For ww = 0 To wx.StationSettings.StationOptions.Count - 1
 
                     Dim p7 As Boolean = True
                     For Each pp As Integer In mystationshatches
@@ -114,13 +114,13 @@ Partial Module AlignmentModule
 
                     If p7 = True Then
 
-                        Dim thispointofref As SlabReinforcement.SlabPoint = wx.ew.StationOptions(ww).Segments(0).PointOfRef
+                        Dim thispointofref As SlabReinforcement.SlabPoint = wx.StationSettings.StationOptions(ww).Segments(0).PointOfRef
                         If GetAligmentsNearAligment(wx, thisp, thisp2, thispointofref, mymindistance, myrad, mystationminradiushatch) Then
                             Dim projectedp As SlabReinforcement.SlabPoint = ProjectPointToLine(thisp, thisp2, thispointofref)
                             Dim distanceprojected As Double = Math.Abs(GeometryHelpers.Node_Distance(thispointofref, projectedp))
                             Dim listV As New List(Of Double)
-                            For pdi = 0 To wx.ew.StationOptions(ww).Segments.Count - 1
-                                Dim b4 As Double = GeometryHelpers.FindAnglefromX(wx.ew.StationOptions(ww).Obstacles(pdi), wx.ew.StationOptions(ww).Nodes(pdi))
+                            For pdi = 0 To wx.StationSettings.StationOptions(ww).Segments.Count - 1
+                                Dim b4 As Double = GeometryHelpers.FindAnglefromX(wx.StationSettings.StationOptions(ww).Obstacles(pdi), wx.StationSettings.StationOptions(ww).Nodes(pdi))
                                 Dim a4 As Double = GeometryHelpers.FindAnglefromX(thisp, thisp2)
                                 listV.Add(AnglesDif(b4, a4))
                             Next
@@ -140,7 +140,7 @@ Partial Module AlignmentModule
                             mystationrow.Add(smallestAngleValue)
                             myV.Add(mystationrow)
 
-                            mystations.Add(wx.ew.StationOptions(ww))
+                            mystations.Add(wx.StationSettings.StationOptions(ww))
                             mystationshatches.Add(ww)
                         End If
 
@@ -161,7 +161,7 @@ Partial Module AlignmentModule
                             Exit For
                         End If
                         If myV(mRow1)(2) <= mysd Then
-                            Dim myProjection As Integer = ClearCloseStations(wx.ew.StationOptions(CInt(myV(myv1)(0))), wx.ew.StationOptions(CInt(myV(mRow1)(0))), myV(myv1)(2), myV(mRow1)(2), mysd)
+                            Dim myProjection As Integer = ClearCloseStations(wx.StationSettings.StationOptions(CInt(myV(myv1)(0))), wx.StationSettings.StationOptions(CInt(myV(mRow1)(0))), myV(myv1)(2), myV(mRow1)(2), mysd)
                             If myProjection = 3 Then
                                 mySolve = False
                                 Exit For
@@ -190,7 +190,7 @@ Partial Module AlignmentModule
             Next
 
             For i = 0 To myV2.Count - 1
-                wx.ew.StationOptions(CInt(myV2(i)(0))).Segments(CInt(myV2(i)(3))).MyColor = Color.Olive
+                wx.StationSettings.StationOptions(CInt(myV2(i)(0))).Segments(CInt(myV2(i)(3))).MyColor = Color.Olive
             Next
 
             Dim myoriginal As Double = 1500.0
@@ -243,7 +243,7 @@ Partial Module AlignmentModule
                         Dim mynewb As New AlignmentPoint
                         Dim myp As SlabReinforcement.SlabPoint
 
-                        myp = wx.ew.StationOptions(myStationsOption1(i)).Segments(0).PointOfRef
+                        myp = wx.StationSettings.StationOptions(myStationsOption1(i)).Segments(0).PointOfRef
 
                         mynewb.Point = myp.Clone
                         aa.Points.Add(mynewb)
@@ -264,8 +264,8 @@ Partial Module AlignmentModule
                         aa.MyColor = Color.DarkBlue
 
                         Dim myvrindices As New List(Of Boolean)
-                        For myj = 0 To wx.dr.Count - 1
-                            If wx.dr(myj).Name.Contains("VT" & costcolor) Then
+                        For myj = 0 To wx.Alignments.Count - 1
+                            If wx.Alignments(myj).Name.Contains("VT" & costcolor) Then
                                 myvrindices.Add(True)
                             Else
                                 myvrindices.Add(False)
@@ -273,11 +273,11 @@ Partial Module AlignmentModule
                         Next
                         For myj = myvrindices.Count - 1 To 0 Step -1
                             If myvrindices(myj) = True Then
-                                wx.dr.Remove(wx.dr(myj))
+                                wx.Alignments.Remove(wx.Alignments(myj))
                             End If
                         Next
 
-                        wx.dr.Add(aa)
+                        wx.Alignments.Add(aa)
                     End If
 
                 ElseIf multpcase = False Then
@@ -289,8 +289,8 @@ Partial Module AlignmentModule
 
             Dim newaligmentaacosts As Double = 8
             If aa.Points.Count > 0 Then
-                Dim mymindist As Double = wx.ew.MinDistanceBetweenStations
-                Dim mymaxdist As Double = wx.ew.MaxDistanceBetweenStations
+                Dim mymindist As Double = wx.StationSettings.MinDistanceBetweenStations
+                Dim mymaxdist As Double = wx.StationSettings.MaxDistanceBetweenStations
                 Dim mygenerated As List(Of Integer) = GenerateStationsForGivenLine2(wx, myV2, myV4(mystat1)(0), myV3(mystat2)(0), mymindist, mymaxdist)
                 Dim mynewstations As New List(Of StationPlanning.StationCandidate)
                 If mygenerated.Count = 0 Then
@@ -299,48 +299,48 @@ Partial Module AlignmentModule
                     For i = 0 To mygenerated.Count - 1
                         If mygenerated(i) > -1 Then
                             Dim mynewstation As New StationPlanning.StationCandidate
-                            mynewstation.Segments.Add(wx.ew.StationOptions(CInt(myV2(mygenerated(i))(0))).Segments(CInt(myV2(mygenerated(i))(3))).Clone)
-                            mynewstation.RoadRefs.Add(wx.ew.StationOptions(CInt(myV2(mygenerated(i))(0))).RoadRefs(CInt(myV2(mygenerated(i))(3))))
-                            mynewstation.Nodes.Add(wx.ew.StationOptions(CInt(myV2(mygenerated(i))(0))).Nodes(CInt(myV2(mygenerated(i))(3))).Clone)
-                            mynewstation.Obstacles.Add(wx.ew.StationOptions(CInt(myV2(mygenerated(i))(0))).Obstacles(CInt(myV2(mygenerated(i))(3))).Clone)
+                            mynewstation.Segments.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Segments(CInt(myV2(mygenerated(i))(3))).Clone)
+                            mynewstation.RoadRefs.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).RoadRefs(CInt(myV2(mygenerated(i))(3))))
+                            mynewstation.Nodes.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Nodes(CInt(myV2(mygenerated(i))(3))).Clone)
+                            mynewstation.Obstacles.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Obstacles(CInt(myV2(mygenerated(i))(3))).Clone)
                             mynewstations.Add(mynewstation)
                         End If
                     Next
                 End If
-                Dim mysettings As StationPlanning.StationSettings = wx.ew.Clone
-                generatestationsforaligment(wx.dr(wx.dr.Count - 1), mystartstations(mystat1), myendstations(mystat2), mynewstations)
+                Dim mysettings As StationPlanning.StationSettings = wx.StationSettings.Clone
+                generatestationsforaligment(wx.Alignments(wx.Alignments.Count - 1), mystartstations(mystat1), myendstations(mystat2), mynewstations)
                 mysettings.EndStations = myendstations
                 mysettings.StartStations = mystartstations
                 mysettings.StationOptions = mynewstations
-                Dim mycost As Double = StationPlanning.AlignmentOptimizer.ReturnWeightedCost(mysettings, wx.dr(wx.dr.Count - 1), wx, True, True)
+                Dim mycost As Double = StationPlanning.AlignmentOptimizer.ReturnWeightedCost(mysettings, wx.Alignments(wx.Alignments.Count - 1), wx, True, True)
                 MsgBox("ßßßßßß" & FormatCurrency(Math.Abs(mycost), 3))
-                wx.dr(wx.dr.Count - 1).Name = "VT" & costcolor
-                wx.dr(wx.dr.Count - 1).TAG = "VT" & costcolor
+                wx.Alignments(wx.Alignments.Count - 1).Name = "VT" & costcolor
+                wx.Alignments(wx.Alignments.Count - 1).TAG = "VT" & costcolor
                 Select Case costcolor
                     Case 0
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.SpringGreen
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.SpringGreen
                     Case 1
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.LightGoldenrodYellow
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.LightGoldenrodYellow
                     Case 2
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.IndianRed
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.IndianRed
                     Case 3
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.Yellow
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.Yellow
                     Case 4
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.Red
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.Red
                     Case 5
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkCyan
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkCyan
                     Case 6
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkBlue
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkBlue
                     Case 7
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkGray
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkGray
                     Case 8
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkGreen
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkGreen
                     Case 9
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkKhaki
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkKhaki
                     Case 10
-                        wx.dr(wx.dr.Count - 1).MyColor = Color.DarkOrange
+                        wx.Alignments(wx.Alignments.Count - 1).MyColor = Color.DarkOrange
                 End Select
-                mycost = StationPlanning.AlignmentOptimizer.ReturnWeightedCost(mysettings, wx.dr(wx.dr.Count - 1), wx, True, True)
+                mycost = StationPlanning.AlignmentOptimizer.ReturnWeightedCost(mysettings, wx.Alignments(wx.Alignments.Count - 1), wx, True, True)
                 If multpcase = False Then
                     newaligmentaacosts = mycost
                 End If

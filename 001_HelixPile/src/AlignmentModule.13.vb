@@ -27,7 +27,7 @@ Partial Module AlignmentModule
                 If branchopen = True Then
                     For I = 0 To AllAlignments.Count - 1
                         If AllAlignments(I)(AllAlignments(I).Count - 1) <> -1 Then
-                            ClosestStationDistance = GeometryHelpers.Node_Distance(A.ew.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef, A.ew.StationOptions(grE).Segments(0).PointOfRef)
+                            ClosestStationDistance = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef, A.StationSettings.StationOptions(grE).Segments(0).PointOfRef)
                             If ClosestStationDistance > ContinuityMinDistance And ClosestStationDistance < ContinuityMaxDistance Then
                                 AllAlignments(I).Add(grE)
                                 AllAlignments(I).Add(-1)
@@ -37,16 +37,16 @@ Partial Module AlignmentModule
                     Next
                     For I = 0 To AllAlignments.Count - 1
                         If AllAlignments(I)(AllAlignments(I).Count - 1) >= 0 Then
-                            ClosestStationDistance = GeometryHelpers.Node_Distance(A.ew.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef, A.ew.StationOptions(grE).Segments(0).PointOfRef)
+                            ClosestStationDistance = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef, A.StationSettings.StationOptions(grE).Segments(0).PointOfRef)
                             For K = 0 To StationsPerTreatmentLine.Count - 1
                                 ' we need to check that for the current potential alignment also
                                 ' calculate the closest station and exclude from the new station if the distance form the allignment is smaller
-                                Dim StationDistance As Double = GeometryHelpers.Node_Distance(A.ew.StationOptions(CInt(StationsPerTreatmentLine(K)(0))).Segments(0).PointOfRef, A.ew.StationOptions(grE).Segments(0).PointOfRef)
+                                Dim StationDistance As Double = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(CInt(StationsPerTreatmentLine(K)(0))).Segments(0).PointOfRef, A.StationSettings.StationOptions(grE).Segments(0).PointOfRef)
                                 If ClosestStationDistance > StationDistance Then
                                     ' in the iteration do not add stations that are more distant
                                     ' from the potential allignment
                                     If AllAlignments(I).Count = branchcount Then
-                                        Dim stationtostationdistance As Double = GeometryHelpers.Node_Distance(A.ew.StationOptions(CInt(StationsPerTreatmentLine(K)(0))).Segments(0).PointOfRef, A.ew.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef)
+                                        Dim stationtostationdistance As Double = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(CInt(StationsPerTreatmentLine(K)(0))).Segments(0).PointOfRef, A.StationSettings.StationOptions(AllAlignments(I)(AllAlignments(I).Count - 1)).Segments(0).PointOfRef)
                                         If stationtostationdistance > ContinuityMinDistance And stationtostationdistance < ContinuityMaxDistance Then
                                             Dim tmplist2 As New List(Of Integer), DoesExist As Boolean
                                             For Each station In AllAlignments(I)
@@ -130,7 +130,7 @@ Partial Module AlignmentModule
             tmp3List.Add(-1.0#)
             Do While branchcount >= 0 And branchcount < MaxBranchLen
                 branchcount += 1
-                ClosestStationDistance = GeometryHelpers.Node_Distance(A.ew.StationOptions(AllAlignments(AllAlignments.Count - 1)).Segments(0).PointOfRef, A.ew.StationOptions(grE).Segments(0).PointOfRef)
+                ClosestStationDistance = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(AllAlignments(AllAlignments.Count - 1)).Segments(0).PointOfRef, A.StationSettings.StationOptions(grE).Segments(0).PointOfRef)
                 If ClosestStationDistance >= ContinuityMinDistance And ClosestStationDistance < ContinuityMaxDistance Then
                     branchcount = -1
                     For I = 0 To Generatedstations.Count - 1
@@ -141,8 +141,8 @@ Partial Module AlignmentModule
                 End If
                 'if the point is blocked basicaly by the end we stop it.
                 For I = 0 To StationsPerTreatmentLine.Count - 1
-                    Dim MidDeadEndDistance As Double = GeometryHelpers.Node_Distance(A.ew.StationOptions(CInt(StationsPerTreatmentLine(I)(0))).Segments(0).PointOfRef, A.ew.StationOptions(grE).Segments(0).PointOfRef)
-                    Dim StationDistanceTopreviousCurrentStation As Double = GeometryHelpers.Node_Distance(A.ew.StationOptions(AllAlignments(AllAlignments.Count - 1)).Segments(0).PointOfRef, A.ew.StationOptions(CInt(StationsPerTreatmentLine(I)(0))).Segments(0).PointOfRef)
+                    Dim MidDeadEndDistance As Double = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(CInt(StationsPerTreatmentLine(I)(0))).Segments(0).PointOfRef, A.StationSettings.StationOptions(grE).Segments(0).PointOfRef)
+                    Dim StationDistanceTopreviousCurrentStation As Double = GeometryHelpers.Node_Distance(A.StationSettings.StationOptions(AllAlignments(AllAlignments.Count - 1)).Segments(0).PointOfRef, A.StationSettings.StationOptions(CInt(StationsPerTreatmentLine(I)(0))).Segments(0).PointOfRef)
 
                     If ClosestStationDistance > MidDeadEndDistance And StationDistanceTopreviousCurrentStation >= ContinuityMinDistance And StationDistanceTopreviousCurrentStation < ContinuityMaxDistance Then
                         If Math.Abs(Math.Abs(StationDistanceTopreviousCurrentStation) - Math.Abs(imeanidealdistance)) < tmp3List(1) Then
@@ -190,8 +190,8 @@ Partial Module AlignmentModule
             Dim st2 As StationPlanning.StationCandidate
             Dim Ste2 As StationPlanning.StationCandidate
             Dim startangles As New List(Of Double)
-            st2 = A.ew.StationOptions(grS)
-            Ste2 = A.ew.StationOptions(grE)
+            st2 = A.StationSettings.StationOptions(grS)
+            Ste2 = A.StationSettings.StationOptions(grE)
             For I = 0 To st2.Segments.Count - 1
                 startangles.Add(GeometryHelpers.FindAnglefromX(st2.Nodes(I), st2.Obstacles(I)))
             Next
@@ -207,7 +207,7 @@ Partial Module AlignmentModule
             Else
                 For K = 0 To AllAllignments.Count - 1
                     If AllAllignments(K)(0) = grS Then Continue For
-                    Dim othe2 = A.ew.StationOptions(CInt(AllAllignments(K)(0)))
+                    Dim othe2 = A.StationSettings.StationOptions(CInt(AllAllignments(K)(0)))
                     Dim distancebetweentwo = Math.Abs(GeometryHelpers.Node_Distance(st2.Segments(0).PointOfRef, othe2.Segments(0).PointOfRef))
                     If distancebetweentwo > minimumbreakdistance And distancebetweentwo < maxbreakdistance Then
                         ' now we need to check if the distance is smaller between the two allignemnts´than the potential allignment
@@ -256,8 +256,8 @@ Partial Module AlignmentModule
             Dim st2 As StationPlanning.StationCandidate
             Dim Ste2 As StationPlanning.StationCandidate
             Dim startangles As New List(Of Double)
-            st2 = A.ew.StationOptions(grS)
-            Ste2 = A.ew.StationOptions(grE)
+            st2 = A.StationSettings.StationOptions(grS)
+            Ste2 = A.StationSettings.StationOptions(grE)
             For I = 0 To st2.Segments.Count - 1
                 startangles.Add(GeometryHelpers.FindAnglefromX(st2.Nodes(I), st2.Obstacles(I)))
             Next
@@ -274,7 +274,7 @@ Partial Module AlignmentModule
 
                 For K = 0 To AllAllignments.Count - 1
                     If AllAllignments(K)(0) = grS Then Continue For
-                    Dim othe2 = A.ew.StationOptions(CInt(AllAllignments(K)(0)))
+                    Dim othe2 = A.StationSettings.StationOptions(CInt(AllAllignments(K)(0)))
                     Dim distancebetweentwo = Math.Abs(GeometryHelpers.Node_Distance(st2.Segments(0).PointOfRef, othe2.Segments(0).PointOfRef))
                     If AllAlignmentBreaks.Count > 0 AndAlso AllAllignments(K)(3) <= AllAlignmentBreaks(3) Then
                         incremental = False
@@ -348,7 +348,7 @@ Partial Module AlignmentModule
                 Dim CheckDistance As Double
                 For tmp0 = 0 To allstationsperLine.Count - 1
                     Dim sid = (CInt(allstationsperLine(tmp0)(0)))
-                    Dim constructedst As SlabReinforcement.SlabPoint = DesignRef.ew.StationOptions(sid).Segments(0).PointOfRef.Clone
+                    Dim constructedst As SlabReinforcement.SlabPoint = DesignRef.StationSettings.StationOptions(sid).Segments(0).PointOfRef.Clone
                     If GeometryHelpers.Node_Distance(constructedst, OldAlig.Stations(now).PointOfRef) > 11.0# Then
                         CheckDistance = GeometryHelpers.Node_Distance(constructedst, Station1Ref)
                         Dim CheckDistance2 As Double = GeometryHelpers.Node_Distance(constructedst, Station2Ref)
@@ -411,7 +411,7 @@ Partial Module AlignmentModule
                         Dim breakalignment As Alignment = OldAlig.Clone(True)
                         Dim newclone As Alignment = CleanAligment.Clone(True)
                         breakalignment.Points = newclone.Points
-                        breakalignment.Stations(CInt(pointtobreak(2))) = DesignRef.ew.StationOptions(CInt(pointtobreak(0))).Segments(CInt(pointtobreak(1))).Clone
+                        breakalignment.Stations(CInt(pointtobreak(2))) = DesignRef.StationSettings.StationOptions(CInt(pointtobreak(0))).Segments(CInt(pointtobreak(1))).Clone
                         recreateAligment(DesignRef, breakalignment, PavementWidth)
                         Dim costall As Double = FastcalculateCost(breakalignment, A, DesignRef)
                         If Math.Abs(costall) < Math.Abs(existingcost) Then
@@ -426,7 +426,7 @@ Partial Module AlignmentModule
                         Dim breakalignment As Alignment = OldAlig.Clone(True)
                         Dim newclone As Alignment = CleanAligment.Clone(True)
                         breakalignment.Points = newclone.Points
-                        breakalignment.Stations(CInt(pointtobreak(2))) = DesignRef.ew.StationOptions(CInt(pointtobreak(0))).Segments(CInt(pointtobreak(1))).Clone
+                        breakalignment.Stations(CInt(pointtobreak(2))) = DesignRef.StationSettings.StationOptions(CInt(pointtobreak(0))).Segments(CInt(pointtobreak(1))).Clone
                         recreateAligment(DesignRef, breakalignment, PavementWidth)
                         Dim costall As Double = FastcalculateCost(breakalignment, A, DesignRef)
                         If Math.Abs(costall) < Math.Abs(existingcost) Then

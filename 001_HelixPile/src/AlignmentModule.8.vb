@@ -65,8 +65,8 @@ Partial Module AlignmentModule
 
                 ' Both lists are emptied so that builders from an earlier run are not mixed with
                 ' the new set.
-                project.ex.c.Clear()
-                project.ez.Clear()
+                project.RoadProject.c.Clear()
+                project.AlignmentBuilders.Clear()
                 For i = 0 To candidates.Count - 1
                     For i2 = 0 To candidates.Count - 1
                         ' Self-pairs are skipped, but both orders of every other pair are tried.
@@ -96,7 +96,7 @@ Partial Module AlignmentModule
                                                 nw1.Weight = j
                                                 nw1.SecondPointIndex = j2
                                                 nw1.ArcPoints2 = tattr
-                                                project.ez.Add(nw1)
+                                                project.AlignmentBuilders.Add(nw1)
 
                                             End If
 
@@ -115,7 +115,7 @@ Partial Module AlignmentModule
                                                 nw1.Weight = j
                                                 nw1.SecondPointIndex = j2
                                                 nw1.ArcPoints2 = tattr
-                                                project.ez.Add(nw1)
+                                                project.AlignmentBuilders.Add(nw1)
 
                                             End If
 
@@ -149,7 +149,7 @@ Partial Module AlignmentModule
                                                 nw1.Weight = j
                                                 nw1.SecondPointIndex = j2
                                                 nw1.ArcPoints2 = tattr
-                                                project.ez.Add(nw1)
+                                                project.AlignmentBuilders.Add(nw1)
 
                                             End If
 
@@ -169,7 +169,7 @@ Partial Module AlignmentModule
                                                 nw1.Weight = j
                                                 nw1.SecondPointIndex = j2
                                                 nw1.ArcPoints2 = tattr
-                                                project.ez.Add(nw1)
+                                                project.AlignmentBuilders.Add(nw1)
 
                                             End If
 
@@ -185,7 +185,7 @@ Partial Module AlignmentModule
                 ' Within each pair, the (Obstacles, Nodes) pass adds its builders first. When a
                 ' type-0 builder matches a type-1 builder on the compared fields, the type-1
                 ' builder is kept.
-                project.ez = SimplyfyData(project.ez)
+                project.AlignmentBuilders = SimplyfyData(project.AlignmentBuilders)
 
 
             End If
@@ -211,7 +211,7 @@ Partial Module AlignmentModule
             Dim r4 As NodeTools.Node = end2.ToNode
             Dim ret As List(Of NodeTools.Node)
             Dim j As New List(Of SlabReinforcement.SlabPoint)
-            ret = project.ex.checkAndReturnSubwayRoutesInside(roads1, roads2, r1, r2, r3, r4, refPoint1, refPoint2)
+            ret = project.RoadProject.checkAndReturnSubwayRoutesInside(roads1, roads2, r1, r2, r3, r4, refPoint1, refPoint2)
             If ret IsNot Nothing Then
                 If ret.Count > 0 Then
 
@@ -262,11 +262,11 @@ Partial Module AlignmentModule
             Dim ret As New List(Of Alignment)
             Dim retr As New List(Of Alignment)
 
-            For i = 0 To project.ew.StationOptions.Count - 1
+            For i = 0 To project.StationSettings.StationOptions.Count - 1
                 ' arr(0) holds chains of indices into project.ez, and arr(1) holds station option
                 ' indices. This loop reads set2(j) for each position j in a chain, so set2 needs
                 ' at least as many entries as the longest chain.
-                Dim arr As List(Of List(Of List(Of Integer))) = FindPosibleConnectionsAndGenerateAlignments(project.ez, i)
+                Dim arr As List(Of List(Of List(Of Integer))) = FindPosibleConnectionsAndGenerateAlignments(project.AlignmentBuilders, i)
                 Dim set1 = arr(0)
                 Dim set2 = arr(1)
                 If set1 IsNot Nothing Then
@@ -275,10 +275,10 @@ Partial Module AlignmentModule
                             Dim fw As New Alignment
                             For j = 0 To f.Count - 1
                                 ' Adds every point except the last one.
-                                For j2 = 0 To project.ez(f(j)).ArcPoints2.Count - 2
+                                For j2 = 0 To project.AlignmentBuilders(f(j)).ArcPoints2.Count - 2
                                     Dim k As New AlignmentPoint
                                     k.Shape = 0
-                                    k.Point = project.ez(f(j)).ArcPoints2(j2).Clone
+                                    k.Point = project.AlignmentBuilders(f(j)).ArcPoints2(j2).Clone
                                     fw.Points.Add(k.Clone)
 
                                 Next
@@ -287,10 +287,10 @@ Partial Module AlignmentModule
                                     kll.Depth = depth
                                     ' Station geometry is always taken from the first segment of
                                     ' the station option.
-                                    kll.PointOfRef = project.ew.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).PointOfRef
-                                    kll.width = project.ew.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).width
-                                    kll.Length = project.ew.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Length
-                                    kll.Points = project.ew.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Points
+                                    kll.PointOfRef = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).PointOfRef
+                                    kll.width = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).width
+                                    kll.Length = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Length
+                                    kll.Points = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Points
                                     fw.Stations.Add(kll)
 
                                 Next
@@ -300,9 +300,9 @@ Partial Module AlignmentModule
                                 ' negative and throws. The point at Count-3 was already added by
                                 ' the loop above, so the filter below removes it again. Only the
                                 ' last point adds a new position.
-                                k1.Point = project.ez(f(j)).ArcPoints2(project.ez(f(j)).ArcPoints2.Count - 3).Clone
+                                k1.Point = project.AlignmentBuilders(f(j)).ArcPoints2(project.AlignmentBuilders(f(j)).ArcPoints2.Count - 3).Clone
                                 fw.Points.Add(k1.Clone)
-                                k1.Point = project.ez(f(j)).ArcPoints2(project.ez(f(j)).ArcPoints2.Count - 1).Clone
+                                k1.Point = project.AlignmentBuilders(f(j)).ArcPoints2(project.AlignmentBuilders(f(j)).ArcPoints2.Count - 1).Clone
 
                                 fw.Points.Add(k1.Clone)
                             Next
@@ -353,7 +353,7 @@ Partial Module AlignmentModule
             Dim ret As New List(Of Alignment)
             Dim retr As New List(Of Alignment)
 
-            Dim arr As List(Of List(Of List(Of Integer))) = FindPosibleConnectionsAndGenerateAlignments2(project.ez, stationIndex)
+            Dim arr As List(Of List(Of List(Of Integer))) = FindPosibleConnectionsAndGenerateAlignments2(project.AlignmentBuilders, stationIndex)
             Dim set1 = arr(0)
             Dim set2 = arr(1)
             If set1 IsNot Nothing Then
@@ -365,21 +365,21 @@ Partial Module AlignmentModule
                             Dim fw As New Alignment
                             ' Starts at 1, so the first point of each builder's list is left out.
                             ' The last point is kept.
-                            For j2 = 1 To project.ez(f(j1)).ArcPoints2.Count - 1
+                            For j2 = 1 To project.AlignmentBuilders(f(j1)).ArcPoints2.Count - 1
 
                                 Dim k As New AlignmentPoint
                                 k.Shape = 0
-                                k.Point = project.ez(f(j1)).ArcPoints2(j2).Clone
+                                k.Point = project.AlignmentBuilders(f(j1)).ArcPoints2(j2).Clone
                                 fw.Points.Add(k.Clone)
 
                             Next
                             For j2 = 0 To f2.Count - 1
                                 Dim kll As New Station
                                 kll.Depth = depth
-                                kll.PointOfRef = project.ew.StationOptions(f2(CInt(j2))).Segments(0).PointOfRef
-                                kll.width = project.ew.StationOptions(f2(CInt(j2))).Segments(0).width
-                                kll.Length = project.ew.StationOptions(f2(CInt(j2))).Segments(0).Length
-                                kll.Points = project.ew.StationOptions(f2(CInt(j2))).Segments(0).Points
+                                kll.PointOfRef = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).PointOfRef
+                                kll.width = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).width
+                                kll.Length = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Length
+                                kll.Points = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Points
                                 fw.Stations.Add(kll)
 
                             Next

@@ -331,11 +331,11 @@ Partial Module AlignmentModule
             Dim usedStations As New List(Of Integer)
             Dim usedAlignments As New List(Of Integer)
 
-            For i As Integer = BinaryResources.GetInt(1) To project.ew.StationOptions.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+            For i As Integer = BinaryResources.GetInt(1) To project.StationSettings.StationOptions.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 ' Station options without a PointOfRef are skipped, so they never reach the
                 ' distance test.
-                If project.ew.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef IsNot Nothing Then
-                    Dim refPoint As SlabReinforcement.SlabPoint = project.ew.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef
+                If project.StationSettings.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef IsNot Nothing Then
+                    Dim refPoint As SlabReinforcement.SlabPoint = project.StationSettings.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef
                     If Math.Sqrt(Math.Pow(startPoint.X - refPoint.X, BinaryResources.GetDouble(11)) + Math.Pow(startPoint.Y - refPoint.Y, BinaryResources.GetDouble(11))) <= searchRadius Then
                         nearbyStations.Add(i)
                     End If
@@ -345,7 +345,7 @@ Partial Module AlignmentModule
             For i As Integer = BinaryResources.GetInt(1) To nearbyStations.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 ' isFirst keeps its initial value only for the first nearby station and is changed
                 ' for every later call.
-                alignments = CType(GenerateAllAlignmentsFromCandidate(project, project.ew.StationOptions, nearbyStations(i), isFirst), List(Of Alignment))
+                alignments = CType(GenerateAllAlignmentsFromCandidate(project, project.StationSettings.StationOptions, nearbyStations(i), isFirst), List(Of Alignment))
                 isFirst = CBool(BinaryResources.GetInt(1))
                 If alignments.Count > BinaryResources.GetInt(1) Then
                     usedStations.Add(i)
@@ -404,7 +404,7 @@ Partial Module AlignmentModule
                             ' The points gathered above are the generated alignment's own
                             ' AlignmentPoint objects, added by reference. What project.dr receives
                             ' depends on the Clone call here.
-                            project.dr.Add(trimmed.Clone(CBool(BinaryResources.GetInt(0))))
+                            project.Alignments.Add(trimmed.Clone(CBool(BinaryResources.GetInt(0))))
                         End If
                     Next
                 End If
@@ -483,7 +483,7 @@ Partial Module AlignmentModule
                                     trimmed.Points.Add(alignments(j).Points(k))
                                 Next
                             End If
-                            project.dr.Add(trimmed.Clone(CBool(BinaryResources.GetInt(0))))
+                            project.Alignments.Add(trimmed.Clone(CBool(BinaryResources.GetInt(0))))
                         End If
                     Next
                 End If
@@ -505,8 +505,8 @@ Partial Module AlignmentModule
             Dim result As New Alignment
             Dim isFirst As Boolean = CBool(BinaryResources.GetInt(0))
 
-            For i As Integer = BinaryResources.GetInt(1) To project.ew.StationOptions.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Dim refPoint As SlabReinforcement.SlabPoint = project.ew.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef
+            For i As Integer = BinaryResources.GetInt(1) To project.StationSettings.StationOptions.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                Dim refPoint As SlabReinforcement.SlabPoint = project.StationSettings.StationOptions(i).Segments(BinaryResources.GetInt(1)).PointOfRef
                 Dim distance As Double = Math.Sqrt(Math.Pow(startPoint.X - refPoint.X, BinaryResources.GetDouble(11)) + Math.Pow(startPoint.Y - refPoint.Y, BinaryResources.GetDouble(11)))
                 ' Strict less-than keeps the first station when two are equally near.
                 If startDistance = BinaryResources.GetDouble(3) Or distance < startDistance Then
@@ -515,7 +515,7 @@ Partial Module AlignmentModule
                 End If
             Next
 
-            alignments = CType(GenerateAllAlignmentsFromCandidate(project, project.ew.StationOptions, startIndex, isFirst), List(Of Alignment))
+            alignments = CType(GenerateAllAlignmentsFromCandidate(project, project.StationSettings.StationOptions, startIndex, isFirst), List(Of Alignment))
             isFirst = CBool(BinaryResources.GetInt(1))
             ' From here on, startIndex is reused: it held a station index until now and holds a
             ' point index below.
@@ -563,7 +563,7 @@ Partial Module AlignmentModule
                 startMarker.Point = startPoint.Clone()
                 result.Points.Add(startMarker.Clone())
             End If
-            project.dr.Add(result)
+            project.Alignments.Add(result)
         End Sub
 
         ''' <summary>

@@ -35,11 +35,11 @@ Partial Module AnchorModule
             If IsActive(stage) Then
                 Select Case Type
                     Case 0
-                        If Not project.dg(Index).Is_SteelGrid() Then
+                        If Not project.SteelStrips(Index).Is_SteelGrid() Then
                             linePen.DashStyle = CType(BinaryResources.GetInt(1), DashStyle)
                             linePen.Color = Color.Crimson
                             linePen.Width = BinaryResources.GetFloat(1)
-                            linePen.Width = Math.Max(linePen.Width, project.dg(Index).Ec * info.Span * scaleX)
+                            linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).Ec * info.Span * scaleX)
                             If useAlpha Then linePen.Color = Color.FromArgb(alpha, linePen.Color.R, linePen.Color.G, linePen.Color.B)
                             g.DrawLine(linePen, endPx, endPy, freePx, freePy)
                         Else
@@ -54,7 +54,7 @@ Partial Module AnchorModule
                             linePen.DashStyle = CType(BinaryResources.GetInt(1), DashStyle)
                             linePen.Color = Color.Crimson
                             linePen.Width = BinaryResources.GetFloat(2)
-                            linePen.Width = Math.Max(linePen.Width, project.dg(Index).R.D * info.Span * scaleX)
+                            linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).R.D * info.Span * scaleX)
                             If useAlpha Then linePen.Color = Color.FromArgb(alpha, linePen.Color.R, linePen.Color.G, linePen.Color.B)
                             g.DrawLine(linePen, endPx, endPy, freePx, freePy)
                             linePen.Color = Color.Black
@@ -75,7 +75,7 @@ Partial Module AnchorModule
                         linePen.DashStyle = CType(BinaryResources.GetInt(1), DashStyle)
                         linePen.Color = Color.DarkGray
                         linePen.Width = BinaryResources.GetFloat(2)
-                        linePen.Width = Math.Max(linePen.Width, project.dg(Index).R.D * info.Span * scaleX)
+                        linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).R.D * info.Span * scaleX)
                         If useAlpha Then linePen.Color = Color.FromArgb(alpha, linePen.Color.R, linePen.Color.G, linePen.Color.B)
                         g.DrawLine(linePen, endPx, endPy, freePx, freePy)
                         linePen.Color = Color.Black

@@ -72,7 +72,7 @@ Partial Module AnchorModule
 
             If (OrderedListOfActiveReinforcement.Count > 0) Then
                 If [Type] = 0 Then
-                    If Spacing <= project.dg(Index).Width * pf.ProjectInfo.Span Then
+                    If Spacing <= project.SteelStrips(Index).Width * pf.ProjectInfo.Span Then
                         IsTaulimitedduetoUcap = True
                     End If
                 Else
@@ -96,7 +96,7 @@ Partial Module AnchorModule
                 End If
                 qminus = 0
                 If ([Type] = 0) Then
-                    ConstraintMatrix(j, IndexOfSoilReinforcement) = Fstar_Calc(project.dg(Index), NodeZ(j), FrictionRatios(j, IndexOfSoilReinforcement), Y_init, SkinUndrainedStrength(j, IndexOfSoilReinforcement), False)
+                    ConstraintMatrix(j, IndexOfSoilReinforcement) = Fstar_Calc(project.SteelStrips(Index), NodeZ(j), FrictionRatios(j, IndexOfSoilReinforcement), Y_init, SkinUndrainedStrength(j, IndexOfSoilReinforcement), False)
                 Else
                     ConstraintMatrix(j, IndexOfSoilReinforcement) = Fstar_Calc(FrictionRatios(j, IndexOfSoilReinforcement), False)
                 End If

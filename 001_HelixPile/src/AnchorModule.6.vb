@@ -141,10 +141,10 @@ Partial Module AnchorModule
                         Dim _CorrosionRate As Double
                         _CorrosionRate = (0 - (BinaryResources.GetInt(1) And (section.Walls(BinaryResources.GetInt(1)).Stages(stage).ShearSettings.ExamineCorrosion = True))) - _zz1 * section.Walls(BinaryResources.GetInt(1)).Stages(stage).ShearSettings.CorrosionRateSoil
 
-                        Dim tempFinalArea As Double = project.dg(reinf.Index).GetAreaWithLoss(_CorrosionRate)
-                        ResSTR = PHI * project.dg(reinf.Index).Fy * tempFinalArea * section.ProjectInfo.s * section.ProjectInfo.t
+                        Dim tempFinalArea As Double = project.SteelStrips(reinf.Index).GetAreaWithLoss(_CorrosionRate)
+                        ResSTR = PHI * project.SteelStrips(reinf.Index).Fy * tempFinalArea * section.ProjectInfo.s * section.ProjectInfo.t
                     Else
-                        ResSTR = PHI * project.dg(reinf.Index).Fy * project.dg(reinf.Index).GetArea * section.ProjectInfo.s * section.ProjectInfo.t
+                        ResSTR = PHI * project.SteelStrips(reinf.Index).Fy * project.SteelStrips(reinf.Index).GetArea * section.ProjectInfo.s * section.ProjectInfo.t
                     End If
                 Case 1
                     ResSTR = PHI * project.Connections(reinf.Index).ULS * b_Geo / (Rf_CCC * Rf_DDD * Rf_JJJ)
@@ -181,7 +181,7 @@ Partial Module AnchorModule
             Dim Bo As Double
             Select Case reinf.Type
                 Case 0
-                    Bo = project.dg(reinf.Index).b * section.ProjectInfo.x
+                    Bo = project.SteelStrips(reinf.Index).b * section.ProjectInfo.x
                     Bo = System.Math.Min(reinf.GeoFactor, reinf.Spacing)
                     If Bo = BinaryResources.GetDouble(8) Then Bo = reinf.Spacing
                 Case 1, 2
@@ -238,7 +238,7 @@ Partial Module AnchorModule
             If codes.Cases(BinaryResources.GetInt(1)).UseSoilReinf_FS = True Then
                 Select Case Type
                     Case 0
-                        If project.dg(Index).Is_SteelGrid() = False Then
+                        If project.SteelStrips(Index).Is_SteelGrid() = False Then
                             If section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use = False Then
                                 ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Static
                             Else
@@ -262,7 +262,7 @@ Partial Module AnchorModule
                 Select Case Type
                     Case 0
                         ResPhi = SteelCodes.CodeRecords(section.MySupportSteelCodeULT).Yield
-                        ResPhi = section.Walls(BinaryResources.GetInt(1)).Stages(stage).ReturnTiebackSTRfactor(IsPermanent, SteelCodes.CodeRecords(section.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Index).Fy, section.ProjectInfo)
+                        ResPhi = section.Walls(BinaryResources.GetInt(1)).Stages(stage).ReturnTiebackSTRfactor(IsPermanent, SteelCodes.CodeRecords(section.SteelCodeIndex), BinaryResources.GetInt(0), project.SteelStrips(Index).Fy, section.ProjectInfo)
                     Case 1, 2
                         ResPhi = section.Walls(BinaryResources.GetInt(1)).Stages(stage).ez
                 End Select

@@ -72,7 +72,7 @@ Partial Module AnchorModule2
         End Sub
 
         Public Sub New(ByVal SetTag As Boolean, ByRef FoundationProject As CountryLookup.ProjectModel)
-            If SetTag Then Me.SetTag(FoundationProject.Anchor3D)
+            If SetTag Then Me.SetTag(FoundationProject.AnchorCount)
         End Sub
 
         Public Sub SetTag(ByRef CurrentSetRef As Integer)

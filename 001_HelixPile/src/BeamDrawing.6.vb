@@ -246,7 +246,7 @@ Partial Module BeamDrawing
                         DrivingEarthFS = Math.Max(DrivingEarthFS, CS.Cases(0).F_DriveEarth)
                     End If
 
-                    Lagging_DesignWallElement(Me, Wall, MyExcavation.GetWallSection(WallIndex, MySeismicData), k, MyExcavation.Walls(0).Stages(k), MySeismicData.bo, MySeismicData.bp, MyExcavation.ProjectInfo, Seisfactor, DrivingEarthFS, MyExcavation.Walls(WallIndex).Settings, MySeismicData)
+                    Lagging_DesignWallElement(Me, Wall, MyExcavation.GetWallSection(WallIndex, MySeismicData), k, MyExcavation.Walls(0).Stages(k), MySeismicData.TimberLaggings, MySeismicData.ConcreteLaggings, MyExcavation.ProjectInfo, Seisfactor, DrivingEarthFS, MyExcavation.Walls(WallIndex).Settings, MySeismicData)
                 Next
             Catch ex As Exception
 

@@ -104,13 +104,13 @@ Partial Module CalculationModule
             If dWidth > BinaryResources.GetDouble(8) Then
                 dB = dWidth
             End If
-            Dim nT As Integer = aDC.RetainingWallTypes.Count - 1
+            Dim nT As Integer = aDC.WallDataItems.Count - 1
             Dim dX As Double = aDS.MyWall(0).X - dOffset
             Dim aWall As WallStressCalculator.WallData
             Dim aNew As WallStressCalculator.WallData
             If iType < 0 Then
                 aNew = New WallStressCalculator.WallData()
-                WallStressCalculator.Copy_RT_Wall(aDC.RetainingWallTypes(nT), aNew)
+                WallStressCalculator.Copy_RT_Wall(aDC.WallDataItems(nT), aNew)
                 aNew.Name = TextDecoder.Decode("", 57789) & CStr(nT + 1)
                 aNew.Type = 0
                 aNew.GeneralType = 0
@@ -124,12 +124,12 @@ Partial Module CalculationModule
                 aNew.UseFrontSlope = False
                 aNew.Xs = Math.Round(aNew.BaseWidth * BinaryResources.GetDouble(234) - dT, 1)
                 aNew.SetAllReinforcement(CountryLookup.Rebars(BinaryResources.GetInt(16)), 1)
-                aDC.RetainingWallTypes.Add(aNew)
-                nT = aDC.RetainingWallTypes.Count - 1
+                aDC.WallDataItems.Add(aNew)
+                nT = aDC.WallDataItems.Count - 1
             Else
                 nT = Math.Min(iType, nT)
             End If
-            aWall = aDC.RetainingWallTypes(nT)
+            aWall = aDC.WallDataItems(nT)
             Dim dXs As Double = BinaryResources.GetDouble(8)
             dH = aWall.WallHeight
             dB = aWall.BaseWidth

@@ -106,7 +106,7 @@ Partial Module CodeTables
                     Dim colUpperx As PointF
                     colUpperx.X = Math.Max(Lower_Left_Corner.X, Lower_Right_Corner.X)
                     Dim tt As StoneColumnCalculator.StoneColumn = CountryLookup.Project3D.StoneColumnSections(Sections(CInt(sectionIndex)).NonHelicalIndex)
-                    Dim soilidx As EarthPressure.SoilLayer2 = CountryLookup.Project3D.SoilLayers(tt.Zone.GetSoilIndexAtStage(BinaryResources.GetInt(1), BinaryResources.GetDouble(9)))
+                    Dim soilidx As EarthPressure.SoilLayer2 = CountryLookup.Project3D.Sleeves(tt.Zone.GetSoilIndexAtStage(BinaryResources.GetInt(1), BinaryResources.GetDouble(9)))
                     zHatch = New Drawing2D.HatchBrush(CType(BinaryResources.GetInt(259), Drawing2D.HatchStyle), soilidx.Color)
                     g.FillPath(zHatch, pppath)
                     g.DrawPath(Pens.DarkGray, pppath)

@@ -351,7 +351,7 @@ Partial Module CodeTables
 
 
         '------------------------------------------------------------------------------------
-        For i = BinaryResources.GetInt(1) To If(CountryLookup.Project3D.HelicalPiles IsNot Nothing, CountryLookup.Project3D.HelicalPiles.GetUpperBound(BinaryResources.GetInt(1)), BinaryResources.GetInt(15)) Step BinaryResources.GetInt(0)
+        For i = BinaryResources.GetInt(1) To If(CountryLookup.Project3D.ExtraSettings IsNot Nothing, CountryLookup.Project3D.ExtraSettings.GetUpperBound(BinaryResources.GetInt(1)), BinaryResources.GetInt(15)) Step BinaryResources.GetInt(0)
             With r(i)
                 .TipCapacity = .CrossSectionArea * .UltimateStrength : .ShaftCapacity = .CrossSectionArea * .YieldStrength : .Nhelix = BinaryResources.GetInt(0) : .Helices(BinaryResources.GetInt(1)).Pitch = BinaryResources.GetDouble(43) : .InitialOffset = BinaryResources.GetDouble(17) : .ElasticModulus = BinaryResources.GetDouble(624)
             End With

@@ -145,7 +145,7 @@ Partial Module CodeTables
                 Sections.Add(x)
             End If
 
-            Call GeneratePlatePositions(True, CountryLookup.Project3D.co)
+            Call GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
         End Sub
 
     End Class

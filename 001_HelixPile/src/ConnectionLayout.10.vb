@@ -128,7 +128,7 @@ Partial Friend Module ConnectionLayout
             Dim UPB As Integer = Connections.Count - 1
 
             If ONLY_LEVEL Then
-                UPB = M.bq.Count - 1
+                UPB = M.IndexListD.Count - 1
             End If
 
             If UPB >= 0 Then
@@ -157,11 +157,11 @@ Partial Friend Module ConnectionLayout
                     Next
 
                 ElseIf ONLY_LEVEL = True Then
-                    UPB = M.bq.Count - 1
+                    UPB = M.IndexListD.Count - 1
                     ReDim OLD_Detection_DETECT_FORCE_REPAIR(UPB)
 
                     For i = 0 To UPB
-                        Dim indW As Integer = M.bq.Item(i)
+                        Dim indW As Integer = M.IndexListD.Item(i)
                         Dim CON As SteelConnection = M.Ledgers.Item(indW)
 
                         If CON.Catalog Is Nothing Then

@@ -355,7 +355,7 @@ Partial Module ConnectionLayout
 
             ' Base-plate welds are set last. They receive the same DistanceFromStart value that
             ' drove the strut weld rotation above.
-            Call SetBasePlateWeldsAndPaths(sup, sp, wA, project.DesignLoads, Flat, DistanceFromStart, OnePer, StartNode4, project.cj)
+            Call SetBasePlateWeldsAndPaths(sup, sp, wA, project.DesignLoads, Flat, DistanceFromStart, OnePer, StartNode4, project.BearingPlates)
 
 
         End Sub

@@ -378,7 +378,7 @@ Partial Module ConnectionLayout
 
         Public Shared Sub AttachPlatesToAllStrutConnections(ByRef Connections As List(Of SteelConnection), ByRef PropertiesSummary As CountryLookup.ProjectModel)
             For Each ilCon In Connections
-                AttachPlateToStrutConnection(ilCon, CountryLookup.Project3D.GeneralInfo, PropertiesSummary.cj, PropertiesSummary, 0)
+                AttachPlateToStrutConnection(ilCon, CountryLookup.Project3D.GeneralInfo, PropertiesSummary.BearingPlates, PropertiesSummary, 0)
             Next
         End Sub
 

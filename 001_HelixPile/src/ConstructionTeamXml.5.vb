@@ -328,7 +328,7 @@ Partial Module ConstructionTeamXml
         For I_ = 1 To xrow - BinaryResources.GetInt(3)
             Crew_From_String(input__, ipos, rowCrew, "|")
             If UNITS_SYSTEM = BinaryResources.GetInt(3) Then
-                MODIFY_DatabaseCREW_UNITS(rowCrew, OPS.cp(0), UNITS_SYSTEM)
+                MODIFY_DatabaseCREW_UNITS(rowCrew, OPS.CostInputs(0), UNITS_SYSTEM)
             End If
             Crews_ADD_WorkRow(DT, rowCrew)
         Next

@@ -60,7 +60,7 @@ Partial Friend Module ConstructionTeamXml
         For i As Integer = 1 To flr - 1
             Crew_From_String(str, Start, A, ";")
             If idx_unit = 2 Then
-                MODIFY_DatabaseCREW_UNITS(A, AType.cp(0), idx_unit)
+                MODIFY_DatabaseCREW_UNITS(A, AType.CostInputs(0), idx_unit)
             End If
 
             Crews_ADD_WorkRow(dset, A)

@@ -251,7 +251,7 @@ Partial Module CostReports
         ' entries. Walls(0).S is passed as the stage list, so totals and per-wall sums share
         ' records.
         For ib = 0 To (section.GetNumberOfStages)
-            Call Calculate_StageCostDefinedWallSection0(ib, section.Walls(0).Stages, section.Supports2, section.Walls(0).GroundWater, project.Borings(section.BoringIndex), project.cp(0), section.ProjectInfo, section, False, 0.0, project, wall, strutSections, tiebacks)
+            Call Calculate_StageCostDefinedWallSection0(ib, section.Walls(0).Stages, section.Supports2, section.Walls(0).GroundWater, project.Borings(section.BoringIndex), project.CostInputs(0), section.ProjectInfo, section, False, 0.0, project, wall, strutSections, tiebacks)
 
             ' jh is set only after the stage has been fully costed.
             section.Walls(0).Stages(ib).jh = True

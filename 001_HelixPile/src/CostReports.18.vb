@@ -38,7 +38,7 @@ Partial Module CostReports
         Dim strtxt As String
 
 
-        Dim sw As String = EXCTl_FOrm.cp(0).CUR.DES
+        Dim sw As String = EXCTl_FOrm.CostInputs(0).CUR.DES
 
 
         If (a.jh) Then

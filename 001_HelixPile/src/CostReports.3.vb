@@ -483,7 +483,7 @@ out:
         Deep_Cost_Options_To_String(lin, C_RM, APO, UnitConversions.MyVersion)
         '2 - Default General Cost to String
         Dim NewFileName As String = ProjectFolder & DeepCostsFile
-        Default_GeneralCost_To_String(Data.cp(0), NewFileName, lin2, Data.GeneralInfo.UnitSystem, APO, UnitConversions.MyVersion, Data)
+        Default_GeneralCost_To_String(Data.CostInputs(0), NewFileName, lin2, Data.GeneralInfo.UnitSystem, APO, UnitConversions.MyVersion, Data)
         lin &= lin2
 
         Try

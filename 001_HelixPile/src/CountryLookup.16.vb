@@ -163,13 +163,13 @@ Partial Module CountryLookup
 
         Friend Sub UpdateStagePropertiesFEM()
 
-            If CountryLookup.Project3D.MaxNumberOfStages() > CountryLookup.Project3D.el.Count - 1 Then
-                For i As Integer = CountryLookup.Project3D.el.Count To CountryLookup.Project3D.MaxNumberOfStages()
-                    CountryLookup.Project3D.el.Add(New HelixPile.FEM3D_Stage_properties)
+            If CountryLookup.Project3D.MaxNumberOfStages() > CountryLookup.Project3D.StageProperties.Count - 1 Then
+                For i As Integer = CountryLookup.Project3D.StageProperties.Count To CountryLookup.Project3D.MaxNumberOfStages()
+                    CountryLookup.Project3D.StageProperties.Add(New HelixPile.FEM3D_Stage_properties)
                 Next
-            ElseIf CountryLookup.Project3D.MaxNumberOfStages() < CountryLookup.Project3D.el.Count - 1 Then
-                For i As Integer = 1 To CountryLookup.Project3D.el.Count - 1 - CountryLookup.Project3D.MaxNumberOfStages()
-                    CountryLookup.Project3D.el.RemoveAt(CountryLookup.Project3D.el.Count - 1)
+            ElseIf CountryLookup.Project3D.MaxNumberOfStages() < CountryLookup.Project3D.StageProperties.Count - 1 Then
+                For i As Integer = 1 To CountryLookup.Project3D.StageProperties.Count - 1 - CountryLookup.Project3D.MaxNumberOfStages()
+                    CountryLookup.Project3D.StageProperties.RemoveAt(CountryLookup.Project3D.StageProperties.Count - 1)
                 Next
             End If
 

@@ -374,7 +374,7 @@ Exit_label:
             If UseTagsMapping Then
                 For Each Item In Anchor3Ds
                     If Item.Tag = "" Then
-                        Item.SetTag(Project3D.Anchor3D)
+                        Item.SetTag(Project3D.AnchorCount)
                     End If
                     If Item.StartWalerTag <> "" Or Item.EndWalerTag <> "" Then
                         SetAnchor3DtagsFromIndexes(Item)
@@ -383,7 +383,7 @@ Exit_label:
             Else
                 For Each Item In Anchor3Ds
                     If Item.Tag = "" Then
-                        Item.SetTag(Project3D.Anchor3D)
+                        Item.SetTag(Project3D.AnchorCount)
                     End If
                     SetAnchor3DtagsFromIndexes(Item)
                 Next

@@ -53,10 +53,10 @@ Partial Module CountryLookup
         Return Project3D.LoadTestRecords
     End Function
     Public Function LoadTestRecordsLat(ByRef Index As Integer) As LoadTestModule.LoadTestData
-        Return Project3D.LateralLoadTests(Index)
+        Return Project3D.SecondaryLoadTests(Index)
     End Function
     Public Function LoadTestRecordsLat() As LoadTestModule.LoadTestData()
-        Return Project3D.LateralLoadTests
+        Return Project3D.SecondaryLoadTests
     End Function
 
 

@@ -50,7 +50,7 @@ Partial Public Class CptForm
                     CountryLookup.Project3D.Borings.Add(OriginBoring)
                 End If
                 CountryLookup.Project3D.Borings(I).CopyTo(NewBoring, False, True)
-                MWA.SetSoilTypesAndBoring(LimitValue, CountryLookup.Project3D.SoilTypes, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, CountryLookup.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
+                MWA.SetSoilTypesAndBoring(LimitValue, CountryLookup.Project3D.Sleeves, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, CountryLookup.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
 
                 If MsgBox(tmOutputMsg2, MsgBoxStyle.YesNo, "BoringData") = MsgBoxResult.Yes Then
                     CountryLookup.Project3D.Borings.Add(NewBoring)

@@ -174,7 +174,7 @@ Partial Module EarthPressure
                 FontPosition = CInt(X_Cor + CellWidth / BinaryResources.GetSingle(2) - SoilSummary(i, j).Length * BinaryResources.GetInt(2))
                 e.Graphics.DrawString(SoilSummary(i, j), font2, b, CSng(FontPosition), Y_Ind + BinaryResources.GetSingle(3))
                 If i = BinaryResources.GetInt(DefaultFrictionIndex) Then
-                    b.Color = CountryLookup.Project3D.SoilMaterials(j - BinaryResources.GetInt(0)).Color
+                    b.Color = CountryLookup.Project3D.Sleeves(j - BinaryResources.GetInt(0)).Color
                     e.Graphics.FillRectangle(b, X_Cor + BinaryResources.GetSingle(2), Y_Ind + BinaryResources.GetSingle(3), CellWidth - BinaryResources.GetSingle(3), BinaryResources.GetSingle(ColorSwatchHeight))
                 End If
 

@@ -232,7 +232,7 @@ Partial Module EarthPressure
             GroundLevel = 9
 
             MyDate = Today.ToString
-            Describer = CountryLookup.Project3D.by(0)
+            Describer = CountryLookup.Project3D.Sleeves(0)
         End Sub
 
         Public Function ToString(ByRef digits As String, ByRef separator As String) As String

@@ -19,19 +19,19 @@ Class ElementRecord2
         Index = b
     End Sub
     Public Function EquivalentModulus()
-        Return CountryLookup.Project3D.cc(Index).Eeq
+        Return CountryLookup.Project3D.LiningSections(Index).Eeq
     End Function
     Public Function EquivalentInertia()
-        Return CountryLookup.Project3D.cc(Index).Ieq
+        Return CountryLookup.Project3D.LiningSections(Index).Ieq
     End Function
     Public Function EquivalentArea()
-        Return CountryLookup.Project3D.cc(Index).Aeq
+        Return CountryLookup.Project3D.LiningSections(Index).Aeq
     End Function
     Public Function thickness()
-        Return CountryLookup.Project3D.cc(Index).heq
+        Return CountryLookup.Project3D.LiningSections(Index).heq
     End Function
     Public Function Weight()
-        Return CountryLookup.Project3D.cc(Index).Weq
+        Return CountryLookup.Project3D.LiningSections(Index).Weq
     End Function
 
 

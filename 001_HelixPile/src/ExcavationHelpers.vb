@@ -89,7 +89,7 @@ Module ExcavationHelpers
         Public Sub Analyze(ByRef F_OF() As SummaryTableBuilder.DesignSection, ByRef FT As CountryLookup.ProjectModel)
 
             FT.AllSectionsReset = True
-            FT.du = 0
+            FT.ExtraValue = 0
             Dim Faster As Boolean = False
 
             UnitConversions.ExamineDXchecks()
@@ -131,7 +131,7 @@ Module ExcavationHelpers
 
             SteelConnectionModule.ConnectionOptimizer.PerformCalculationsForAllStages(FT)
 
-            FT.du = PlanDrawing.PlanRenderer.DrawPlan_MaxSupportReaction(FT.Struts, FT.Anchors)
+            FT.ExtraValue = PlanDrawing.PlanRenderer.DrawPlan_MaxSupportReaction(FT.Struts, FT.Anchors)
 
             WarningChecks.CheckZalreRelStabilityChecks502(FT)
 

@@ -359,7 +359,7 @@ Public Class FEsoilzoneVolume3D
     End Sub
     Public Sub updateGraphics(ByRef stg As Integer)
         If MatChange(stg) Then
-            volume.updateGraphics(CountryLookup.Project3D.by(MatIdChange(stg)).Color)
+            volume.updateGraphics(CountryLookup.Project3D.Sleeves(MatIdChange(stg)).Color)
         End If
     End Sub
     Public Sub renderGraphics(ByRef stg As Integer)

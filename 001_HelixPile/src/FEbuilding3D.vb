@@ -535,11 +535,11 @@ Public Class FEbuilding3D
         Next
 
         For i = 0 To walls.Count - 1
-            If walls(i).isActive(stg) Then walls(i).updateGraphics_Post(stg, c1.Project.em.extrudeView, UnitConversions.ActiveLayer, c1.ShellResults, c1.ResultsReady, c1.DisplacementScale, c1)
+            If walls(i).isActive(stg) Then walls(i).updateGraphics_Post(stg, c1.Project.ModelProperties.extrudeView, UnitConversions.ActiveLayer, c1.ShellResults, c1.ResultsReady, c1.DisplacementScale, c1)
         Next
 
         For i = 0 To slabs.Count - 1
-            If slabs(i).isActive(stg) Then slabs(i).updateGraphics_Post(stg, c1.Project.em.extrudeView, UnitConversions.ActiveLayer, c1.ShellResults, c1.ResultsReady, c1.DisplacementScale, c1)
+            If slabs(i).isActive(stg) Then slabs(i).updateGraphics_Post(stg, c1.Project.ModelProperties.extrudeView, UnitConversions.ActiveLayer, c1.ShellResults, c1.ResultsReady, c1.DisplacementScale, c1)
         Next
 
         For i = 0 To foundations.Count - 1

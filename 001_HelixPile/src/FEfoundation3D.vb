@@ -329,7 +329,7 @@ Public Class FEfoundation3D
         If simType = simType_shell_beams Then
 
             If Me.slab.isActive(stage) Then
-                Me.slab.updateGraphics_Post(stage, importer.Project.em.extrudeView, importer.DeepfndTodEEPEXslabresults(UnitConversions.ActiveLayer), importer.ShellResults, importer.ResultsReady, importer.DisplacementScale, importer)
+                Me.slab.updateGraphics_Post(stage, importer.Project.ModelProperties.extrudeView, importer.DeepfndTodEEPEXslabresults(UnitConversions.ActiveLayer), importer.ShellResults, importer.ResultsReady, importer.DisplacementScale, importer)
             End If
 
 

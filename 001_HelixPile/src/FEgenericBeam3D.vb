@@ -546,7 +546,7 @@ Public Class FEgenericBeam3D
                                                                 beamElements(i).nodej.x + xoffF + def_0 * deformscale * beamElements(i).nodej.ux,
                                                                 beamElements(i).nodej.y + yoffF + def_0 * deformscale * beamElements(i).nodej.uy,
                                                                 beamElements(i).nodej.z + zoffF + def_0 * deformscale * beamElements(i).nodej.uz))
-            beamElements(i).MNQplotMultiPoints(GraphicsinternalForcesOpacity, beamResults, value1, value2, {xoffS, yoffS, zoffS}, {xoffF, yoffF, zoffF}, CountryLookup.Project3D.em.getLmnq() / beamResults.getMaxAbsValue(resultIndex),
+            beamElements(i).MNQplotMultiPoints(GraphicsinternalForcesOpacity, beamResults, value1, value2, {xoffS, yoffS, zoffS}, {xoffF, yoffF, zoffF}, CountryLookup.Project3D.ModelProperties.getLmnq() / beamResults.getMaxAbsValue(resultIndex),
                                                resultIndex, ex, ey, ez, beamResults.getColor(value1, resultIndex), beamResults.getColor(value2, resultIndex),
                                                labelsQ, labelsMNQ, font)
         Next

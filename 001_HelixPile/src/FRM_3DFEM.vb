@@ -82,25 +82,25 @@ Public Class FRM_3DFEM
         target.z = tarz
 
 
-        If IsNothing(CountryLookup.Project3D.meshes) Then
+        If IsNothing(CountryLookup.Project3D.FeModel) Then
             For i As Integer = 0 To CountryLookup.Project3D.MaxNumberOfStages()
-                CountryLookup.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
+                CountryLookup.Project3D.StageProperties.Add(New FEM3D_Stage_properties)
             Next
 
-        ElseIf CountryLookup.Project3D.MaxNumberOfStages() > CountryLookup.Project3D.FEM3D_Stages.Count - 1 Then
-            For i As Integer = CountryLookup.Project3D.FEM3D_Stages.Count To CountryLookup.Project3D.MaxNumberOfStages()
-                CountryLookup.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
+        ElseIf CountryLookup.Project3D.MaxNumberOfStages() > CountryLookup.Project3D.StageProperties.Count - 1 Then
+            For i As Integer = CountryLookup.Project3D.StageProperties.Count To CountryLookup.Project3D.MaxNumberOfStages()
+                CountryLookup.Project3D.StageProperties.Add(New FEM3D_Stage_properties)
             Next
-        ElseIf CountryLookup.Project3D.MaxNumberOfStages() < CountryLookup.Project3D.FEM3D_Stages.Count - 1 Then
-            For ix As Integer = 1 To CountryLookup.Project3D.FEM3D_Stages.Count - 1 - CountryLookup.Project3D.MaxNumberOfStages()
-                CountryLookup.Project3D.FEM3D_Stages.RemoveAt(CountryLookup.Project3D.FEM3D_Stages.Count - 1)
+        ElseIf CountryLookup.Project3D.MaxNumberOfStages() < CountryLookup.Project3D.StageProperties.Count - 1 Then
+            For ix As Integer = 1 To CountryLookup.Project3D.StageProperties.Count - 1 - CountryLookup.Project3D.MaxNumberOfStages()
+                CountryLookup.Project3D.StageProperties.RemoveAt(CountryLookup.Project3D.StageProperties.Count - 1)
             Next
         End If
 
-        If IsNothing(CountryLookup.Project3D.meshes) Then
+        If IsNothing(CountryLookup.Project3D.FeModel) Then
 
             CountryLookup.Project3D.FEM3D.AdjustBoundariesFromWorldPerimeter(CountryLookup.Project3D)
-            CountryLookup.Project3D.meshes = New FeModelImporter(CountryLookup.Project3D, False, False)
+            CountryLookup.Project3D.FeModel = New FeModelImporter(CountryLookup.Project3D, False, False)
         Else
             Dim SelIndex As Integer = StageTabs.SelectedIndex
             updateGraphics(SelIndex)
@@ -148,15 +148,15 @@ Public Class FRM_3DFEM
         GL.Enable(EnableCap.Texture2D)
         GL.EnableClientState(ArrayCap.VertexArray)
         GL.EnableClientState(ArrayCap.TextureCoordArray)
-        Select Case CountryLookup.Project3D.meshes.CurrentStage
+        Select Case CountryLookup.Project3D.FeModel.CurrentStage
             Case 0
-                CountryLookup.Project3D.meshes.render3DFEMpreprocessing(MySelectedIndex)
+                CountryLookup.Project3D.FeModel.render3DFEMpreprocessing(MySelectedIndex)
                 render2Dcomponents(False)
             Case 1
-                CountryLookup.Project3D.meshes.render3DFEMmesh(MySelectedIndex)
+                CountryLookup.Project3D.FeModel.render3DFEMmesh(MySelectedIndex)
                 render2Dcomponents(False)
             Case 2
-                CountryLookup.Project3D.meshes.render3DFEMpost(MySelectedIndex)
+                CountryLookup.Project3D.FeModel.render3DFEMpost(MySelectedIndex)
                 render2Dcomponents(True)
         End Select
 
@@ -177,23 +177,23 @@ Public Class FRM_3DFEM
         GL.Enable(EnableCap.Texture2D)
         GL.EnableClientState(ArrayCap.VertexArray)
         GL.EnableClientState(ArrayCap.TextureCoordArray)
-        Select Case CountryLookup.Project3D.meshes.CurrentStage
+        Select Case CountryLookup.Project3D.FeModel.CurrentStage
             Case 0
-                CountryLookup.Project3D.meshes.update3DFEMpreprocessing(MyN)
-                CountryLookup.Project3D.meshes.render3DFEMpreprocessing(MyN)
+                CountryLookup.Project3D.FeModel.update3DFEMpreprocessing(MyN)
+                CountryLookup.Project3D.FeModel.render3DFEMpreprocessing(MyN)
 
             Case 1
-                CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
-                CountryLookup.Project3D.meshes.render3DFEMmesh(MyN)
+                CountryLookup.Project3D.FeModel.update3DFEMmesh(MyN)
+                CountryLookup.Project3D.FeModel.render3DFEMmesh(MyN)
             Case 2
-                If CountryLookup.Project3D.meshes.IsCalculated(MyN) Then
-                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
-                    CountryLookup.Project3D.meshes.readResults(MyN)
-                    CountryLookup.Project3D.meshes.render3DFEMpost(MyN)
+                If CountryLookup.Project3D.FeModel.IsCalculated(MyN) Then
+                    CountryLookup.Project3D.FeModel.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.FeModel.readResults(MyN)
+                    CountryLookup.Project3D.FeModel.render3DFEMpost(MyN)
                     render2Dcomponents(g, MyN, colorBar, Arial14)
                 Else
-                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
-                    CountryLookup.Project3D.meshes.render3DFEMmesh(MyN)
+                    CountryLookup.Project3D.FeModel.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.FeModel.render3DFEMmesh(MyN)
 
                 End If
 
@@ -258,7 +258,7 @@ Public Class FRM_3DFEM
         Dim colorfrom As Double, colorto As Double, reverbar As Boolean, renderBar As Boolean
         If renderPost Then
 
-            CountryLookup.Project3D.meshes.getColorBarVars(StageTabs.SelectedIndex, BarTitle, colorfrom, colorto, reverbar, renderBar)
+            CountryLookup.Project3D.FeModel.getColorBarVars(StageTabs.SelectedIndex, BarTitle, colorfrom, colorto, reverbar, renderBar)
             If renderBar Then
 
                 Colorbar = New colorbarGraphics3D(Arial14, BarTitle, colorfrom, colorto, 0.69 * GraphicsView.Width,
@@ -275,7 +275,7 @@ Public Class FRM_3DFEM
                 Colorbar.rendertext()
             End If
 
-            CountryLookup.Project3D.meshes.RenderAdditionalInfoTopLeft(0, 0.69 * GraphicsView.Width, 0.248 * GraphicsView.Height)
+            CountryLookup.Project3D.FeModel.RenderAdditionalInfoTopLeft(0, 0.69 * GraphicsView.Width, 0.248 * GraphicsView.Height)
         End If
 
 
@@ -294,7 +294,7 @@ Public Class FRM_3DFEM
         Dim BarTitle As String = ""
         Dim colorfrom As Double, colorto As Double, reverbar As Boolean, renderBar As Boolean
 
-        CountryLookup.Project3D.meshes.getColorBarVars(MyN, BarTitle, colorfrom, colorto, reverbar, renderBar)
+        CountryLookup.Project3D.FeModel.getColorBarVars(MyN, BarTitle, colorfrom, colorto, reverbar, renderBar)
 
         If renderBar Then
 
@@ -344,22 +344,22 @@ Public Class FRM_3DFEM
             MyN = StageTabs.SelectedIndex
         End If
 
-        If Not IsNothing(CountryLookup.Project3D.meshes) Then
-            If CountryLookup.Project3D.meshes.CurrentStage = 0 Then
-                CountryLookup.Project3D.meshes.update3DFEMpreprocessing(MyN)
+        If Not IsNothing(CountryLookup.Project3D.FeModel) Then
+            If CountryLookup.Project3D.FeModel.CurrentStage = 0 Then
+                CountryLookup.Project3D.FeModel.update3DFEMpreprocessing(MyN)
 
-            ElseIf CountryLookup.Project3D.meshes.CurrentStage = 1 Then
+            ElseIf CountryLookup.Project3D.FeModel.CurrentStage = 1 Then
 
-                CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
+                CountryLookup.Project3D.FeModel.update3DFEMmesh(MyN)
 
-            ElseIf CountryLookup.Project3D.meshes.CurrentStage = 2 Then
+            ElseIf CountryLookup.Project3D.FeModel.CurrentStage = 2 Then
 
                 ' Analisi Estatic 3D.
-                If CountryLookup.Project3D.meshes.IsCalculated(MyN) Then
-                    CountryLookup.Project3D.meshes.readResults(MyN)
-                    CountryLookup.Project3D.meshes.update3DFEMpost(MyN)
+                If CountryLookup.Project3D.FeModel.IsCalculated(MyN) Then
+                    CountryLookup.Project3D.FeModel.readResults(MyN)
+                    CountryLookup.Project3D.FeModel.update3DFEMpost(MyN)
                 Else
-                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.FeModel.update3DFEMmesh(MyN)
                     MsgBox("Stage " & StageTabs.SelectedIndex & " has not been calculated yet.")
                 End If
 

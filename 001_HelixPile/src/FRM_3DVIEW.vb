@@ -621,7 +621,7 @@ Public Class FRM_3DVIEW
         BoxWidth = CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left - CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right
         Dim distlocal As Double = 0 * Math.Sqrt(Math.Pow(tarPos.x, 2) + Math.Pow(tarPos.y, 2) + Math.Pow(tarPos.z, 2))
 
-        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.SoilColor)
+        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.Sleeves)
             For jlayer = 1 To .Nlayers
                 Dim yt0 As Single = .EL(jlayer)
                 Dim yb0 As Single
@@ -631,7 +631,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.SoilColor(.Layers(jlayer).A).Color)
+                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).A).Color)
 
             Next
 
@@ -653,7 +653,7 @@ Public Class FRM_3DVIEW
         Dim BoxWidth As Double = (yR - yL) * 83
         Dim distlocal As Double = 0 * Math.Sqrt(Math.Pow(tarPos.x, 2) + Math.Pow(tarPos.y, 2) + Math.Pow(tarPos.z, 2))
 
-        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.SoilColor)
+        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.Sleeves)
             For jlayer = 1 To .Nlayers
                 Dim yt0 As Single = .EL(jlayer)
                 Dim yb0 As Single
@@ -663,7 +663,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.SoilColor(.Layers(jlayer).A).Color)
+                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.Sleeves(.Layers(jlayer).A).Color)
 
             Next
 

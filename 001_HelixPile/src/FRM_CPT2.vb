@@ -30,11 +30,11 @@ Public Class FRM_CPT2
 
         Dim cp As New CptAnalysis.CptSounding(1)
 
-        If CountryLookup.Project3D.CPTs IsNot Nothing Then
+        If CountryLookup.Project3D.CptRecords IsNot Nothing Then
 
-            If CountryLookup.Project3D.CPTs.Count > 0 Then
+            If CountryLookup.Project3D.CptRecords.Count > 0 Then
 
-                cp.copyCPTlogs(CountryLookup.Project3D.CPTs, FormCPTs)
+                cp.copyCPTlogs(CountryLookup.Project3D.CptRecords, FormCPTs)
                 UpdateCPTList(FormCPTs)
 
                 Try
@@ -55,7 +55,7 @@ Public Class FRM_CPT2
 
         Try
             If GetvaluesB Then
-                cp.copyCPTlogs(FormCPTs, CountryLookup.Project3D.CPTs)
+                cp.copyCPTlogs(FormCPTs, CountryLookup.Project3D.CptRecords)
                 Call MOD_DesignSection.ExamineAllLinks(myds, MOD_3D_Project.DesignSections)
             End If
 

@@ -416,7 +416,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
         End Try
         Try
-            MaterialRoutines.UpdateMaterialList(Me.TimberMatComboBox, CountryLookup.Project3D.bu)
+            MaterialRoutines.UpdateMaterialList(Me.TimberMatComboBox, CountryLookup.Project3D.StructuralMaterials)
         Catch ex As Exception
 
         End Try
@@ -437,7 +437,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         SlabDesign.UploadARebarCBX(Me.RightTopComboBox, CountryLookup.Rebars(), S1)
         SlabDesign.UploadARebarCBX(Me.ValidatedComboBox, CountryLookup.Rebars(), S1)
         Me.MaterialTypeComboBox.Items.Clear()
-        For Each ps1 In CountryLookup.Project3D.ei
+        For Each ps1 In CountryLookup.Project3D.RebarUnitEntries
             Me.MaterialTypeComboBox.Items.Add(ps1.Section.Name)
         Next
         Me.StirrupLegsComboBox.Items.Clear()

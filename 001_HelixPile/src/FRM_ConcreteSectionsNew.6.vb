@@ -430,7 +430,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             End If
 
             'SET A UNIQUE DIAMETER FOR EACH BAR:
-            Me._sections(i).Prestress.ResetUserBars(CountryLookup.Project3D.ei(Me._sections(i).Prestress.PrestressBarIndex))
+            Me._sections(i).Prestress.ResetUserBars(CountryLookup.Project3D.RebarUnitEntries(Me._sections(i).Prestress.PrestressBarIndex))
             ResetDetailedSection(i)
             Invalidate()
 
@@ -486,7 +486,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
             'ADD USER GRID ROW
             Dim bar = New SectionModule.ReinforcementLayer()
-            bar.Bar = CountryLookup.Project3D.ei(MaterialTypeComboBox.SelectedIndex).Section
+            bar.Bar = CountryLookup.Project3D.RebarUnitEntries(MaterialTypeComboBox.SelectedIndex).Section
             Me._sections(i).Prestress.Layers.Add(bar)
 
             UpdatePrestressUserGrid(Me._sections(i), PrestressBarsGrid)

@@ -15,28 +15,28 @@ Public Class FRM_FEM3D_soilStratigraphy
             BoringBox.Items.Add(CountryLookup.Project3D.Borings(i).Name)
         Next
 
-        BoringBox.SelectedIndex = CountryLookup.Project3D.ej.BoringIndex - 1
-        StratigraphyTypeBox.SelectedIndex = CountryLookup.Project3D.ej.StratigraphyType
-        RestructureTypeBox.SelectedIndex = CountryLookup.Project3D.ej.RestructureType
-        ExtrapolationTypeBox.SelectedIndex = CountryLookup.Project3D.ej.ExtrapolationType
+        BoringBox.SelectedIndex = CountryLookup.Project3D.SoilStratigraphy.BoringIndex - 1
+        StratigraphyTypeBox.SelectedIndex = CountryLookup.Project3D.SoilStratigraphy.StratigraphyType
+        RestructureTypeBox.SelectedIndex = CountryLookup.Project3D.SoilStratigraphy.RestructureType
+        ExtrapolationTypeBox.SelectedIndex = CountryLookup.Project3D.SoilStratigraphy.ExtrapolationType
 
     End Sub
 
     Private Sub BTN_ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         If StratigraphyTypeBox.SelectedIndex = 0 Then
-            CountryLookup.Project3D.ej.StratigraphyType = 0
-            CountryLookup.Project3D.ej.BoringIndex = BoringBox.SelectedIndex + 1
-            CountryLookup.Project3D.ej.AdjustBoringToMax()
+            CountryLookup.Project3D.SoilStratigraphy.StratigraphyType = 0
+            CountryLookup.Project3D.SoilStratigraphy.BoringIndex = BoringBox.SelectedIndex + 1
+            CountryLookup.Project3D.SoilStratigraphy.AdjustBoringToMax()
             CountryLookup.Project3D.update3DFEM(22)
 
         ElseIf StratigraphyTypeBox.SelectedIndex = 1 Then
-            CountryLookup.Project3D.ej.StratigraphyType = 1
+            CountryLookup.Project3D.SoilStratigraphy.StratigraphyType = 1
 
-            CountryLookup.Project3D.ej.GEOmodel = New geologicalModel3D(CountryLookup.Project3D, CountryLookup.Project3D.Borings, ExtrapolationTypeBox.SelectedIndex, RestructureTypeBox.SelectedIndex)
-            CountryLookup.Project3D.ej.RestructureType = RestructureTypeBox.SelectedIndex
-            CountryLookup.Project3D.ej.ExtrapolationType = ExtrapolationTypeBox.SelectedIndex
+            CountryLookup.Project3D.SoilStratigraphy.GEOmodel = New geologicalModel3D(CountryLookup.Project3D, CountryLookup.Project3D.Borings, ExtrapolationTypeBox.SelectedIndex, RestructureTypeBox.SelectedIndex)
+            CountryLookup.Project3D.SoilStratigraphy.RestructureType = RestructureTypeBox.SelectedIndex
+            CountryLookup.Project3D.SoilStratigraphy.ExtrapolationType = ExtrapolationTypeBox.SelectedIndex
 
-            CountryLookup.Project3D.ej.GEOmodel.CreateVolumes()
+            CountryLookup.Project3D.SoilStratigraphy.GEOmodel.CreateVolumes()
             CountryLookup.Project3D.update3DFEM(22)
 
         End If
@@ -46,7 +46,7 @@ Public Class FRM_FEM3D_soilStratigraphy
     End Sub
 
     Private Sub BTN_cancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
-        CountryLookup.Project3D.ej.AdjustBoringToMax()
+        CountryLookup.Project3D.SoilStratigraphy.AdjustBoringToMax()
         Me.Close()
     End Sub
 

@@ -97,10 +97,10 @@ Partial Public Class FRM_Helical
     Private Sub GetTiebackValues()
 
         Dim N As Integer = Me._sections.GetUpperBound(0)
-        ReDim Preserve CountryLookup.Project3D.HelicalAnchors(N)
+        ReDim Preserve CountryLookup.Project3D.ExtraSettings(N)
         Dim i As Integer
         For i = 0 To N
-            CountryLookup.Project3D.HelicalAnchors(i) = New CodeTables.HelicalAnchor
+            CountryLookup.Project3D.ExtraSettings(i) = New CodeTables.HelicalAnchor
             If Me._sections(i).UseDifferentPlates = True Then
                 Me._sections(i).Nhelix = Me._sections(i).Helices.GetUpperBound(0) + 1
             End If

@@ -161,7 +161,7 @@ Partial Public Class FRM_HelicalPileSupport
                     tHST.ShaftGroutDiameter = Math.Max(tHST.ShaftGroutDiameter, tLf)
                 End If
 
-                Call tHST.GeneratePlatePositions(True, CountryLookup.Project3D.commonOffset)
+                Call tHST.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
 
             Case PileType.TOWER
                 tHST.GeneralType = PileType.TOWER

@@ -497,7 +497,7 @@ Partial Public Class FRM_HelicalWizard
         Next
 
         If xx.SPTindex >= 0 Then
-            If CountryLookup.Project3D.ca(xx.SPTindex).IsTexasCone Then
+            If CountryLookup.Project3D.SptRecords(xx.SPTindex).IsTexasCone Then
                 For h = 0 To NumStages
                     Select Case CmbTxCone.SelectedIndex
                         Case -1

@@ -179,7 +179,7 @@ Partial Public Class FRM_HelicalWizard
         Dim UPF As New CptForm(L)
         If UPF.GetvaluesB = True Then
             SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.DesignSections())
-            Update_CPTListElegant(CmbCptList, CountryLookup.Project3D.CPTs)
+            Update_CPTListElegant(CmbCptList, CountryLookup.Project3D.CptRecords)
         End If
     End Sub
     Private Sub Update_CPTListElegant(ByRef cbx As Elegant.Ui.ComboBox, ByRef cpts As List(Of CptAnalysis.CptSounding))
@@ -254,7 +254,7 @@ Partial Public Class FRM_HelicalWizard
             ConeTypeCombo.SelectedIndex = 0
             Exit Sub
         End If
-        If CountryLookup.Project3D.CA(L0).IsTexasCone = True Then
+        If CountryLookup.Project3D.SptRecords(L0).IsTexasCone = True Then
             PanelTexasCone.Visible = True
             ConeTypeCombo.SelectedIndex = 18
         Else

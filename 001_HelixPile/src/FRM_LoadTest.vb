@@ -85,14 +85,14 @@ Public Class FRM_LoadTest
         If GetValues Then
             If BL Is Nothing = False Then
                 uBO = BL.GetUpperBound(0)
-                CountryLookup.Project3D.LoadTestRecordsLat = New LoadTestModule.LoadTestData(uBO) {}
+                CountryLookup.Project3D.SecondaryLoadTests = New LoadTestModule.LoadTestData(uBO) {}
                 For i = 0 To uBO
-                    CountryLookup.Project3D.LoadTestRecordsLat(i) = New LoadTestModule.LoadTestData
+                    CountryLookup.Project3D.SecondaryLoadTests(i) = New LoadTestModule.LoadTestData
                     BL(i).IsCompressionTest = True
-                    BL(i).CopyTo(CountryLookup.Project3D.LoadTestRecordsLat(i))
+                    BL(i).CopyTo(CountryLookup.Project3D.SecondaryLoadTests(i))
                 Next
             Else
-                CountryLookup.Project3D.LoadTestRecordsLat = Nothing
+                CountryLookup.Project3D.SecondaryLoadTests = Nothing
                 RecIndex = Nothing
             End If
             Dim DS = CountryLookup.DesignSections()

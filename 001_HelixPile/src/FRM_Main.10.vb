@@ -310,7 +310,7 @@ Partial Public Class FRM_Main
         clearTabs()
         CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).CurrentStage = BinaryResources.GetInt(1)
         newDesignSectionView(BinaryResources.GetInt(1))
-        SummaryTableBuilder.Update_GenTree(SectionTree, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.by, CountryLookup.Project3D.Borings,
+        SummaryTableBuilder.Update_GenTree(SectionTree, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D.Borings,
                                       BinaryResources.GetInt(0), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
         Me.Update_BoringListElegant(BoringBox,
                                     CountryLookup.Project3D.Borings)

@@ -172,8 +172,8 @@ Partial Public Class FRM_Main
                                 Select Case a_SelectedTree_TREE_ALL_Path(BinaryResources.GetInt(0))
                                     Case = 0
                                         zIex = CountryLookup.HelicalAnchors.GetUpperBound(BinaryResources.GetInt(1))
-                                        ReDim Preserve CountryLookup.Project3D.HelicalAnchors(zIex + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
-                                        CountryLookup.Project3D.HelicalAnchors(zIex + BinaryResources.GetInt(0)) = New CodeTables.HelicalAnchor
+                                        ReDim Preserve CountryLookup.Project3D.ExtraSettings(zIex + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
+                                        CountryLookup.Project3D.ExtraSettings(zIex + BinaryResources.GetInt(0)) = New CodeTables.HelicalAnchor
                                         CountryLookup.HelicalAnchors(zIex).Copy(CountryLookup.HelicalAnchors(zIex), CountryLookup.HelicalAnchors(zIex + BinaryResources.GetInt(0)))
                                         CountryLookup.HelicalAnchors(zIex + BinaryResources.GetInt(0)).Name = TextDecoder.Decode("Helical_Anchor_", 60677) & CStr(zIex + BinaryResources.GetInt(0))
                                         zIex += BinaryResources.GetInt(0)

@@ -174,15 +174,15 @@ Partial Public Class FRM_Main
         If (New FRM_SPT(UnitConversions.SelectedLoadCase, 0).GetValues) Then
             SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
         End If
-        Update_SPTListElegant(Me.DcpComboBox, CountryLookup.Project3D.SPTlist)
+        Update_SPTListElegant(Me.DcpComboBox, CountryLookup.Project3D.SptRecords)
         refreshViews()
     End Sub
 
     Private Sub BTN_SPT_Clone_DS_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles CloneDsSptButton.Click
         Dim ubound As Integer = CountryLookup.DesignSections.GetUpperBound(0)
         Dim NSPT As Integer = -1
-        If CountryLookup.Project3D.SPTlist Is Nothing Then Exit Sub
-        NSPT = CountryLookup.Project3D.SPTlist.Count - 1
+        If CountryLookup.Project3D.SptRecords Is Nothing Then Exit Sub
+        NSPT = CountryLookup.Project3D.SptRecords.Count - 1
         If NSPT < 0 Then Exit Sub
         Dim MySectionIndex As Integer = UnitConversions.SelectedLoadCase
         MySectionIndex = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, MySectionIndex)
@@ -196,9 +196,9 @@ Partial Public Class FRM_Main
                 SummaryTableBuilder.ADD_DesignSection(CountryLookup.Project3D.DesignSections, MySectionIndex, False)
                 ubound = CountryLookup.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(ubound).SPTindex = i
-                CountryLookup.Project3D.DesignSections(ubound).Name = CountryLookup.Project3D.DesignSections(MySectionIndex).Name & " - " & CountryLookup.Project3D.SPTlist(i).Name
+                CountryLookup.Project3D.DesignSections(ubound).Name = CountryLookup.Project3D.DesignSections(MySectionIndex).Name & " - " & CountryLookup.Project3D.SptRecords(i).Name
             Next
-            CountryLookup.Project3D.DesignSections(MySectionIndex).Name = CountryLookup.Project3D.DesignSections(0).Name & " - " & CountryLookup.Project3D.SPTlist(0).Name
+            CountryLookup.Project3D.DesignSections(MySectionIndex).Name = CountryLookup.Project3D.DesignSections(0).Name & " - " & CountryLookup.Project3D.SptRecords(0).Name
             Update_DesignSectionElegant(Me.DesignSectionList, CountryLookup.Project3D.DesignSections)
             Me.DesignSectionList.SelectedIndices.Clear()
             Me.DesignSectionList.SelectedIndices.Add(ubound)
@@ -209,7 +209,7 @@ Partial Public Class FRM_Main
 
             End Try
         End If
-        CountryLookup.Project3D.DesignSections(MySectionIndex).Name = CountryLookup.Project3D.DesignSections(0).Name & " - " & CountryLookup.Project3D.SPTlist(0).Name
+        CountryLookup.Project3D.DesignSections(MySectionIndex).Name = CountryLookup.Project3D.DesignSections(0).Name & " - " & CountryLookup.Project3D.SptRecords(0).Name
         refreshViews()
     End Sub
 

@@ -312,11 +312,11 @@ Partial Public Class FRM_Main
 
         Update_BoringListElegant(BoringBox, CountryLookup.Project3D.Borings)
 
-        Update_SPTListElegant(DcpComboBox, CountryLookup.Project3D.SPT_Records)
+        Update_SPTListElegant(DcpComboBox, CountryLookup.Project3D.SptRecords)
 
         Update_DCPListElegant(DcpCombo, CountryLookup.Project3D.DCP_Records)
 
-        Update_CPTListElegant(CptComboBox, CountryLookup.Project3D.CPT_Records)
+        Update_CPTListElegant(CptComboBox, CountryLookup.Project3D.CptRecords)
 
 
         Update_LoadTestListElegant(LoadTestComboBox, CountryLookup.LoadTestRecords)

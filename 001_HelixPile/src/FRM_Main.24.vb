@@ -191,7 +191,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_FEM_SHOW_SOIL_Clicked(sender As Object, e As EventArgs) Handles RotationToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
-        CountryLookup.Project3D.em.HideSoil = (RotationToggle.Pressed)
+        CountryLookup.Project3D.ModelProperties.HideSoil = (RotationToggle.Pressed)
     End Sub
     Private Sub TOG_ANALYSIS_WINKLER_Click(sender As Object, e As EventArgs) Handles AnalysisWinklerToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase

@@ -191,7 +191,7 @@ Partial Public Class FRM_Main
         If fittedLayers IsNot Nothing Then
             MsgBox(TextDecoder.Decode("", 57503), MsgBoxStyle.OkOnly, AppTitle & TextDecoder.Decode("", 58304))
             If MsgBox(TextDecoder.Decode("", 62327), CType(BinaryResources.GetInt(15), MsgBoxStyle), AppTitle & TextDecoder.Decode("", 57607)) = CType(BinaryResources.GetInt(17), MsgBoxResult) Then
-                Dim comparisonForm As New FRM_SoilComparison(CountryLookup.Project3D.by, fittedLayers)
+                Dim comparisonForm As New FRM_SoilComparison(CountryLookup.Project3D.Sleeves, fittedLayers)
             End If
         Else
             MsgBox(TextDecoder.Decode("", 62082), MsgBoxStyle.OkOnly, AppTitle & TextDecoder.Decode("", 60683))

@@ -304,14 +304,14 @@ Partial Public Class FRM_Main
 
         Try
             BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).SPTindex
-            Update_SPTListElegant(DcpComboBox, CountryLookup.Project3D.ca)
+            Update_SPTListElegant(DcpComboBox, CountryLookup.Project3D.SptRecords)
             DcpComboBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
         End Try
 
         Try
             BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CPTindex
-            Update_CPTListElegant(CptComboBox, CountryLookup.Project3D.bz)
+            Update_CPTListElegant(CptComboBox, CountryLookup.Project3D.CptRecords)
             CptComboBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
         End Try
@@ -508,7 +508,7 @@ Partial Public Class FRM_Main
                 CptComboBox.Text = newTXT
 
                 If newIND >= 0 Then
-                    Dim NewBotELEV As Double = CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(DS_i).BoringIndex).EL(1) - CountryLookup.Project3D.bz(newIND).Test_Depth
+                    Dim NewBotELEV As Double = CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(DS_i).BoringIndex).EL(1) - CountryLookup.Project3D.CptRecords(newIND).Test_Depth
                     If NewBotELEV < CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Bottom Then
                         Dim AutoBuffer As Double = ToMétric(8)
                         If CountryLookup.GeneralInfo().UnitSystem > 1 Then

@@ -247,7 +247,7 @@ Partial Public Class FRM_Main
             If CountryLookup.Project3D.DesignSections(DSindex).SurfaceLines Is Nothing Then
                 GenerateSurfaceLines(CountryLookup.Project3D.DesignSections(DSindex), BinaryResources.GetDouble(8))
             ElseIf val = False Then
-                CountryLookup.Project3D.DesignSections(DSindex).SurfaceLines(0).CheckBoringWhenCustomLayerIsDeselected(CountryLookup.Project3D.DesignSections(DSindex), CountryLookup.Project3D, CountryLookup.Project3D.by)
+                CountryLookup.Project3D.DesignSections(DSindex).SurfaceLines(0).CheckBoringWhenCustomLayerIsDeselected(CountryLookup.Project3D.DesignSections(DSindex), CountryLookup.Project3D, CountryLookup.Project3D.Sleeves)
             End If
 
         Catch ex As Exception

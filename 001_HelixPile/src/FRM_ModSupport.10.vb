@@ -50,13 +50,13 @@ Partial Public Class FRM_ModSupport
                 Case 0
                     'tieback or helical pile
                     If CodeTables.IsPileCheckEnabled = CBool(NumericConstants.GetInt(1)) Or Me.IsHelicalCheckBox.Checked = CBool(NumericConstants.GetInt(1)) Then
-                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)))
+                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1)))
                         Dim pl As New FRM_Tiebacks(_pageCount, _sectionIndex, CurrentIndex)
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Tiebacks(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1))
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slots(i).Name)
                         Next i
-                        If CurrentIndex <= CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)) Then
+                        If CurrentIndex <= CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1)) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -64,13 +64,13 @@ Partial Public Class FRM_ModSupport
                             IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
                         End If
                     Else
-                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)))
+                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.ExtraSettings.GetUpperBound(NumericConstants.GetInt(1)))
                         Dim ps As New FRM_Helical(CurrentIndex, _sectionIndex)
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.HelicalSections(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ExtraSettings.GetUpperBound(NumericConstants.GetInt(1))
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ExtraSettings(i).Name)
                         Next i
-                        If CurrentIndex <= CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)) Then
+                        If CurrentIndex <= CountryLookup.Project3D.ExtraSettings.GetUpperBound(NumericConstants.GetInt(1)) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -82,13 +82,13 @@ Partial Public Class FRM_ModSupport
                 Case 1, 2
                     Select Case SectionTypeCombo.SelectedIndex
                         Case 0  ' W or I profile 
-                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Corners.Count - NumericConstants.GetInt(0))
 
                             IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.IsectDataV.Item(i).name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Corners.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Corners.Item(i).name)
                             Next i
-                            If CurrentIndex <= CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.Corners.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -243,7 +243,7 @@ Partial Public Class FRM_ModSupport
     End Sub
 
     Private Sub CBX_MatType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles MatTypeComboBox.SelectedValueChanged
-        MaterialRoutines.UpdateMaterialListFrom4Types(Me.ElplMatIndexComboBox, Me.MatTypeComboBox.SelectedIndex, CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Timber)
+        MaterialRoutines.UpdateMaterialListFrom4Types(Me.ElplMatIndexComboBox, Me.MatTypeComboBox.SelectedIndex, CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.StructuralMaterials)
         ElplMatIndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
     End Sub
 
@@ -289,7 +289,7 @@ Partial Public Class FRM_ModSupport
             Dim SupSt As String = "?"
             Try
                 If CountryLookup.Project3D.DesignSections(_sectionIndex).UseSprings Then
-                    SupSt = SoilReinforcement.GetSupportBehaviorString(SupType, SupIndex, _currentSettings.WallIndex, _currentSettings.WallIndexEnd, Me.NonLinearCheckBox.Checked, CountryLookup.Project3D.Tiebacks, CountryLookup.Project3D.IsectDataV)
+                    SupSt = SoilReinforcement.GetSupportBehaviorString(SupType, SupIndex, _currentSettings.WallIndex, _currentSettings.WallIndexEnd, Me.NonLinearCheckBox.Checked, CountryLookup.Project3D.Slots, CountryLookup.Project3D.Corners)
 
                     Me.DetailLabel06.Text = Me.DetailLabel06.Tag & SupSt
 
@@ -445,14 +445,14 @@ Partial Public Class FRM_ModSupport
             If Me.ModeSelector.SelectedIndex = 0 Then
                 IndexComboBox.Items.Clear()
                 If (Me.IsHelicalCheckBox.Checked = True And CodeTables.IsPileCheckEnabled) Then
-                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
-                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.HelicalSections(i).Name)
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ExtraSettings.GetUpperBound(NumericConstants.GetInt(1))
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ExtraSettings(i).Name)
                     Next i
                     IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
                 Else
-                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
-                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Tiebacks(i).Name)
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1))
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slots(i).Name)
                     Next i
                 End If
             End If
@@ -481,8 +481,8 @@ Partial Public Class FRM_ModSupport
 
                     Case Else
                         'I section
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.IsectDataV.Item(i).name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Corners.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Corners.Item(i).name)
                         Next i
 
                 End Select

@@ -29,20 +29,20 @@ Partial Public Class FRM_ModSupport
 
                 Select Case SectionTypeCombo.SelectedIndex
                     Case 0
-                        TotalY = CountryLookup.Project3D.bl.Count - BinaryResources.GetInt(0)
+                        TotalY = CountryLookup.Project3D.Corners.Count - BinaryResources.GetInt(0)
                         For i = BinaryResources.GetInt(1) To TotalY Step BinaryResources.GetInt(0)
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.bl(i).name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Corners(i).name)
                         Next
                     Case 2
-                        TotalY = CountryLookup.Project3D.cm.Count - BinaryResources.GetInt(0)
+                        TotalY = CountryLookup.Project3D.Stiffeners.Count - BinaryResources.GetInt(0)
                         For i = BinaryResources.GetInt(1) To TotalY Step BinaryResources.GetInt(0)
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.cm(i).Name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Stiffeners(i).Name)
                         Next
 
                     Case 1
-                        TotalY = CountryLookup.Project3D.ck.Count - BinaryResources.GetInt(0)
+                        TotalY = CountryLookup.Project3D.Hangers.Count - BinaryResources.GetInt(0)
                         For i = BinaryResources.GetInt(1) To TotalY Step BinaryResources.GetInt(0)
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.ck(i).Name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Hangers(i).Name)
                         Next
                 End Select
                 If _modeIndex <= TotalY Then
@@ -405,15 +405,15 @@ Partial Public Class FRM_ModSupport
 
                 Case BinaryResources.GetInt(19)
 
-                    FistItem = CountryLookup.Project3D.dg.Count - BinaryResources.GetInt(0)
+                    FistItem = CountryLookup.Project3D.SteelStrips.Count - BinaryResources.GetInt(0)
                     For i = BinaryResources.GetInt(1) To FistItem Step BinaryResources.GetInt(0)
-                        IndexComboBox.Items.Add(CountryLookup.Project3D.dg(i).Name)
+                        IndexComboBox.Items.Add(CountryLookup.Project3D.SteelStrips(i).Name)
                     Next
                 Case BinaryResources.GetInt(19) + 1
 
-                    FistItem = CountryLookup.Project3D.dh.Count - BinaryResources.GetInt(0)
+                    FistItem = CountryLookup.Project3D.Connections.Count - BinaryResources.GetInt(0)
                     For i = BinaryResources.GetInt(1) To FistItem Step BinaryResources.GetInt(0)
-                        IndexComboBox.Items.Add(CountryLookup.Project3D.dh(i).Name)
+                        IndexComboBox.Items.Add(CountryLookup.Project3D.Connections(i).Name)
                     Next
                 Case BinaryResources.GetInt(19) + 2
 

@@ -15,16 +15,16 @@ Public Class FRM_SPT
       EnergyRatioColumn.Visible = False
 
       Dim i2, ic As Integer
-      If CountryLookup.Project3D.Xs IsNot Nothing Then
-         ic = CountryLookup.Project3D.Xs.Count - 1
+      If CountryLookup.Project3D.SptRecords IsNot Nothing Then
+         ic = CountryLookup.Project3D.SptRecords.Count - 1
          If ic >= 0 Then
             ReDim spt_db(ic)
             ReDim origIndex(ic)
-            For i As Integer = 0 To CountryLookup.Project3D.Xs.Count - 1
+            For i As Integer = 0 To CountryLookup.Project3D.SptRecords.Count - 1
                spt_db(i) = New SptAnalysis.BoringRecord
                origIndex(i) = i
-               CountryLookup.Project3D.Xs(i).CopyTo(spt_db(i))
-               BoringList.Items.Add(CountryLookup.Project3D.Xs(i).Name)
+               CountryLookup.Project3D.SptRecords(i).CopyTo(spt_db(i))
+               BoringList.Items.Add(CountryLookup.Project3D.SptRecords(i).Name)
             Next
             BoringList.SelectedIndex = Math.Max(iRec, 0)
          End If
@@ -38,13 +38,13 @@ Public Class FRM_SPT
       If GetValues Then
          If Me.spt_db IsNot Nothing Then
             i2 = Me.spt_db.GetUpperBound(0)
-            CountryLookup.Project3D.Xs.Clear()
+            CountryLookup.Project3D.SptRecords.Clear()
             For i As Integer = 0 To i2
-               CountryLookup.Project3D.Xs.Add(New SptAnalysis.BoringRecord)
-               Me.spt_db(i).CopyTo(CountryLookup.Project3D.Xs(i))
+               CountryLookup.Project3D.SptRecords.Add(New SptAnalysis.BoringRecord)
+               Me.spt_db(i).CopyTo(CountryLookup.Project3D.SptRecords(i))
             Next
          Else
-            CountryLookup.Project3D.Xs.Clear()
+            CountryLookup.Project3D.SptRecords.Clear()
          End If
          ExamineDSforSPT(CountryLookup.DesignSections(), origIndex)
       End If

@@ -69,11 +69,11 @@ Partial Public Class FRM_StructuralMaterials
         Next
 
         Try
-            ub = CountryLookup.Project3D.Wood.GetUpperBound(0)
+            ub = CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0)
             ReDim _secondaryMaterials(ub)
             ReDim _resultIndexes(ub)
             For ia = 0 To ub
-                Copy_Material(CountryLookup.Project3D.Wood(ia), _secondaryMaterials(ia))
+                Copy_Material(CountryLookup.Project3D.StructuralMaterials(ia), _secondaryMaterials(ia))
                 _resultIndexes(ia) = ia
             Next
         Catch ex As Exception
@@ -81,11 +81,11 @@ Partial Public Class FRM_StructuralMaterials
         End Try
 
         Try
-            ub = CountryLookup.Project3D.GFRP_Wood.GetUpperBound(0)
+            ub = CountryLookup.Project3D.SupplementaryMaterials.GetUpperBound(0)
             ReDim _otherMaterials(ub)
             ReDim _otherIndices(ub)
             For ia = 0 To ub
-                Copy_Material(CountryLookup.Project3D.GFRP_Wood(ia), _otherMaterials(ia))
+                Copy_Material(CountryLookup.Project3D.SupplementaryMaterials(ia), _otherMaterials(ia))
                 _otherIndices(ia) = ia
             Next
         Catch ex As Exception

@@ -63,22 +63,22 @@ Partial Public Class FRM_StructuralMaterials
         'Materials existing
         Try    'in case of older version 
             'Bolts
-            i1 = CountryLookup.Project3D.BoltCores.GetUpperBound(NumericConstants.GetInt(1))
+            i1 = CountryLookup.Project3D.StructuralMaterials.GetUpperBound(NumericConstants.GetInt(1))
             ReDim _secondaryMaterials(i1 + NumericConstants.GetInt(0) - 1)
             ReDim _resultIndexes(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(CountryLookup.Project3D.BoltCores(i3), _secondaryMaterials(i3))
+                MaterialRoutines.Copy_Material(CountryLookup.Project3D.StructuralMaterials(i3), _secondaryMaterials(i3))
                 _resultIndexes(i3) = i3
             Next i3
         Catch ex As Exception
         End Try
 
         Try    'in case of older version 
-            i1 = CountryLookup.Project3D.BoltSteel.GetUpperBound(NumericConstants.GetInt(1))
+            i1 = CountryLookup.Project3D.SupplementaryMaterials.GetUpperBound(NumericConstants.GetInt(1))
             ReDim _otherMaterials(i1 + NumericConstants.GetInt(0) - 1)
             ReDim _otherIndices(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(CountryLookup.Project3D.BoltSteel(i3), _otherMaterials(i3))
+                MaterialRoutines.Copy_Material(CountryLookup.Project3D.SupplementaryMaterials(i3), _otherMaterials(i3))
                 _otherIndices(i3) = i3
             Next i3
         Catch ex As Exception
@@ -310,9 +310,9 @@ Partial Public Class FRM_StructuralMaterials
 
         Try
             Dim i1 As Integer = _secondaryMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve CountryLookup.Project3D.BoltCores(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.StructuralMaterials(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_secondaryMaterials(i3), CountryLookup.Project3D.BoltCores(i3))
+                MaterialRoutines.Copy_Material(_secondaryMaterials(i3), CountryLookup.Project3D.StructuralMaterials(i3))
             Next i3
 
         Catch ex As Exception
@@ -320,9 +320,9 @@ Partial Public Class FRM_StructuralMaterials
 
         Try
             Dim i1 As Integer = _otherMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve CountryLookup.Project3D.BoltSteel(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.SupplementaryMaterials(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_otherMaterials(i3), CountryLookup.Project3D.BoltSteel(i3))
+                MaterialRoutines.Copy_Material(_otherMaterials(i3), CountryLookup.Project3D.SupplementaryMaterials(i3))
             Next i3
 
         Catch ex As Exception

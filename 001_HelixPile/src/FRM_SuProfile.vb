@@ -51,8 +51,8 @@ Public Class FRM_SuProfile
     End Sub
     Private Sub UpdateSoilComb(ByRef Comb As ComboBox)
         Comb.Items.Add("Homojen Zemin")
-        For j = 1 To CountryLookup.Project3D.Soil_Profiles.Count - 1
-            Comb.Items.Add(CountryLookup.Project3D.Soil_Profiles(j).Name)
+        For j = 1 To CountryLookup.Project3D.SuProfiles.Count - 1
+            Comb.Items.Add(CountryLookup.Project3D.SuProfiles(j).Name)
         Next
     End Sub
 

@@ -63,9 +63,9 @@ Partial Public Class FRM_Tiebacks
 
     Private Sub GetTiebackValues()
         Dim n As Integer = _tiebacks.GetUpperBound(0)
-        ReDim Preserve CountryLookup.Project3D.bk(n)
+        ReDim Preserve CountryLookup.Project3D.Slots(n)
         For i As Integer = 0 To n
-            CountryLookup.Project3D.bk(i) = _tiebacks(i)
+            CountryLookup.Project3D.Slots(i) = _tiebacks(i)
         Next
         Try
             Dim c As Integer = CountryLookup.DesignSections().GetUpperBound(0)

@@ -16,12 +16,12 @@ Partial Public Class FRM_Tiebacks
         InitFormLocale()
         _sectionIndex = nSectionCur1
         UpdateMaterials1()
-        Dim upper As Integer = CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
+        Dim upper As Integer = CountryLookup.Project3D.Slots.GetUpperBound(NumericConstants.GetInt(1))
         Dim i As Integer
         ReDim Preserve _tiebacks(upper + NumericConstants.GetInt(0) - 1)
-        _tiebacks(NumericConstants.GetInt(1)).Pressure = CountryLookup.Project3D.Tiebacks(NumericConstants.GetInt(1)).Pressure
+        _tiebacks(NumericConstants.GetInt(1)).Pressure = CountryLookup.Project3D.Slots(NumericConstants.GetInt(1)).Pressure
         For i = NumericConstants.GetInt(1) To upper Step NumericConstants.GetInt(0)
-            _tiebacks(i) = CountryLookup.Project3D.Tiebacks(i)
+            _tiebacks(i) = CountryLookup.Project3D.Slots(i)
         Next
         UpdateMyUnits(CountryLookup.DesignSections(_sectionIndex).Geometry)
         UpdateUnitLists(CountryLookup.DesignSections(_sectionIndex).Geometry)

@@ -58,7 +58,7 @@ Public Class FRM_femOn3D
         secondTarget.z = tarz
 
 
-        CountryLookup.Project3D.ek = New FeModelImporter(CountryLookup.Project3D, False, False)
+        CountryLookup.Project3D.FeModel = New FeModelImporter(CountryLookup.Project3D, False, False)
 
     End Sub
 
@@ -159,7 +159,7 @@ Public Class FRM_femOn3D
         Dim cblabel As String = ""
         Dim cbmin, cbmax As Double
         Dim reversebar, showbar As Boolean
-        CountryLookup.Project3D.ek.getColorBarVars(StageCombo.SelectedIndex, cblabel, cbmin, cbmax, reversebar, showbar)
+        CountryLookup.Project3D.FeModel.getColorBarVars(StageCombo.SelectedIndex, cblabel, cbmin, cbmax, reversebar, showbar)
         If showbar Then
             col = New colorbarGraphics3d(Arial14, cblabel, cbmin, cbmax, 0.069 * GraphicsCanvas.Width, 0.069 * GraphicsCanvas.Width, 364, 373)
             col.reversebarvalues = reversebar
@@ -266,29 +266,29 @@ Public Class FRM_femOn3D
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunButton.Click
 
-        CountryLookup.Project3D.ek.GenerateMesh()
-        CountryLookup.Project3D.ek.ConstructModel()
-        CountryLookup.Project3D.ek.update3DFEMmesh(StageCombo.SelectedIndex)
+        CountryLookup.Project3D.FeModel.GenerateMesh()
+        CountryLookup.Project3D.FeModel.ConstructModel()
+        CountryLookup.Project3D.FeModel.update3DFEMmesh(StageCombo.SelectedIndex)
         PostProcesstype = PostProcesstype_Mesh
 
     End Sub
 
     Private Sub Buttana_Click(sender As Object, e As EventArgs) Handles AnalysisButton.Click
-        CountryLookup.Project3D.ek.RecordModel_OS()
-        CountryLookup.Project3D.ek.RecordModel()
-        CountryLookup.Project3D.ek.RunAnalysis(False, False, False)
-        CountryLookup.Project3D.ek.readResults(StageCombo.SelectedIndex)
-        CountryLookup.Project3D.ek.update3DFEMpost(StageCombo.SelectedIndex)
+        CountryLookup.Project3D.FeModel.RecordModel_OS()
+        CountryLookup.Project3D.FeModel.RecordModel()
+        CountryLookup.Project3D.FeModel.RunAnalysis(False, False, False)
+        CountryLookup.Project3D.FeModel.readResults(StageCombo.SelectedIndex)
+        CountryLookup.Project3D.FeModel.update3DFEMpost(StageCombo.SelectedIndex)
         PostProcesstype = PostProcesstype_Results
     End Sub
 
     Sub updateGraphics()
         If PostProcesstype = PostProcesstype_preprocess Then
         ElseIf PostProcesstype = PostProcesstype_Mesh Then
-            CountryLookup.Project3D.ek.update3DFEMmesh(StageCombo.SelectedIndex)
+            CountryLookup.Project3D.FeModel.update3DFEMmesh(StageCombo.SelectedIndex)
         ElseIf PostProcesstype = PostProcesstype_Results Then
-            CountryLookup.Project3D.ek.readResults(StageCombo.SelectedIndex)
-            CountryLookup.Project3D.ek.update3DFEMpost(StageCombo.SelectedIndex)
+            CountryLookup.Project3D.FeModel.readResults(StageCombo.SelectedIndex)
+            CountryLookup.Project3D.FeModel.update3DFEMpost(StageCombo.SelectedIndex)
         End If
     End Sub
 
@@ -297,7 +297,7 @@ Public Class FRM_femOn3D
     End Sub
 
     Private Sub chk_hideSoil_CheckedChanged(sender As Object, e As EventArgs) Handles HideSoilCheck.CheckedChanged
-        CountryLookup.Project3D.em.HideSoil = HideSoilCheck.Checked
+        CountryLookup.Project3D.ModelProperties.HideSoil = HideSoilCheck.Checked
     End Sub
 
     Private Sub cbx_resultType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ResultTypeCombo.SelectedIndexChanged

@@ -49,8 +49,8 @@ Public Class FRM_projectProperties3DFEM
         Me.femProperties.FEMenableK0Conditions = EnableK0Check.Checked
         Me.femProperties.UseMinimumCohesion = Me.UseMinCohesionCheck.Checked
         Me.femProperties.MinCohesion = CDbl(Me.MinCohesionTextBox.Text)
-        CountryLookup.Project3D.ek = New FeModelImporter(CountryLookup.Project3D, False, False)
-        CountryLookup.Project3D.ek.CurrentStage = 0
+        CountryLookup.Project3D.FeModel = New FeModelImporter(CountryLookup.Project3D, False, False)
+        CountryLookup.Project3D.FeModel.CurrentStage = 0
         Me.femProperties.ModelWallSegmentsAsSingleItems = Me.WallSegmentsSingleCheck.Checked
 
         Me.Close()

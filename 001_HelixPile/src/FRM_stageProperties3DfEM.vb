@@ -57,8 +57,8 @@ Public Class FRM_stageProperties3DfEM
             DesiredMinIterationsBox.Enabled = True
         End If
 
-        UseMinCohesionCheck.Checked = CountryLookup.Project3D.em.UseMinimumCohesion
-        MinCohesionBox.Text = CountryLookup.Project3D.em.MinCohesion
+        UseMinCohesionCheck.Checked = CountryLookup.Project3D.ModelProperties.UseMinimumCohesion
+        MinCohesionBox.Text = CountryLookup.Project3D.ModelProperties.MinCohesion
         ProjectInfoLabel.Text = CountryLookup.Project3D.GeneralInfo.PileAdmissibleDeflection
 
     End Sub
@@ -84,8 +84,8 @@ Public Class FRM_stageProperties3DfEM
         props.max_iterations = MaxIterationsBox.Text
         props.over_relaxation = OverRelaxationBox.Text
 
-        CountryLookup.Project3D.em.UseMinimumCohesion = UseMinCohesionCheck.Checked
-        CountryLookup.Project3D.em.MinCohesion = MinCohesionBox.Text
+        CountryLookup.Project3D.ModelProperties.UseMinimumCohesion = UseMinCohesionCheck.Checked
+        CountryLookup.Project3D.ModelProperties.MinCohesion = MinCohesionBox.Text
         CountryLookup.Project3D.GeneralInfo.PileAdmissibleDeflection = ProjectInfoLabel.Text
 
     End Sub

@@ -294,9 +294,9 @@ Partial Friend Class FeModelImporter
 
         ' TO BE CALLED BY PROJECT3D ROUTINE
 
-        If CountryLookup.Project3D.ej.StratigraphyType = 1 Then
+        If CountryLookup.Project3D.SoilStratigraphy.StratigraphyType = 1 Then
 
-            CountryLookup.Project3D.ej.GEOmodel.updategraphics()
+            CountryLookup.Project3D.SoilStratigraphy.GEOmodel.updategraphics()
 
         End If
 
@@ -438,9 +438,9 @@ Partial Friend Class FeModelImporter
     Public Sub render3DFEMpreprocessing(ByRef stage As Integer)
 
         ' TO BE CALLED BY PROJECT3D ROUTINE
-        If CountryLookup.Project3D.ej.StratigraphyType = 1 Then
+        If CountryLookup.Project3D.SoilStratigraphy.StratigraphyType = 1 Then
 
-            CountryLookup.Project3D.ej.GEOmodel.rendergraphics()
+            CountryLookup.Project3D.SoilStratigraphy.GEOmodel.rendergraphics()
 
         End If
 

@@ -20,8 +20,8 @@ Partial Friend Class FeModelImporter
                 maxValue = SoilResults.getmaxValue(UnitConversions.SelectedNode)
                 minValue = SoilResults.getminValue(UnitConversions.SelectedNode)
                 If Project.ModelProperties.ViewMaxScalesAllStages Then
-                    Dim maxAll As Object = Project.ek.GlobalMaxima.getmaxSoilValue(UnitConversions.SelectedNode)
-                    Dim minAll As Object = Project.ek.GlobalMaxima.getminSoilValue(UnitConversions.SelectedNode)
+                    Dim maxAll As Object = Project.FeModel.GlobalMaxima.getmaxSoilValue(UnitConversions.SelectedNode)
+                    Dim minAll As Object = Project.FeModel.GlobalMaxima.getminSoilValue(UnitConversions.SelectedNode)
                     If maxAll IsNot Nothing And minAll IsNot Nothing Then
                         maxValue = Math.Max(CDbl(maxAll), maxValue)
                         minValue = Math.Min(CDbl(minAll), minValue)
@@ -34,8 +34,8 @@ Partial Friend Class FeModelImporter
                 maxValue = ShellResults.getmaxValue(shellIndex)
                 minValue = ShellResults.getminValue(shellIndex)
                 If Project.ModelProperties.ViewMaxScalesAllStages Then
-                    Dim maxAll As Object = Project.ek.GlobalMaxima.getmaxValueShell(shellIndex)
-                    Dim minAll As Object = Project.ek.GlobalMaxima.getminValueShell(shellIndex)
+                    Dim maxAll As Object = Project.FeModel.GlobalMaxima.getmaxValueShell(shellIndex)
+                    Dim minAll As Object = Project.FeModel.GlobalMaxima.getminValueShell(shellIndex)
                     If maxAll IsNot Nothing And minAll IsNot Nothing Then
                         maxValue = Math.Max(CDbl(maxAll), maxValue)
                         minValue = Math.Min(CDbl(minAll), minValue)
@@ -59,8 +59,8 @@ Partial Friend Class FeModelImporter
             maxValue = SoilResults.getmaxValue(index)
             minValue = SoilResults.getminValue(index)
             If Project.ModelProperties.ViewMaxScalesAllStages Then
-                Dim maxAll As Object = Project.ek.GlobalMaxima.getmaxSoilValue(index)
-                Dim minAll As Object = Project.ek.GlobalMaxima.getminSoilValue(index)
+                Dim maxAll As Object = Project.FeModel.GlobalMaxima.getmaxSoilValue(index)
+                Dim minAll As Object = Project.FeModel.GlobalMaxima.getminSoilValue(index)
                 If maxAll IsNot Nothing And minAll IsNot Nothing Then
                     maxValue = Math.Max(CDbl(maxAll), maxValue)
                     minValue = Math.Min(CDbl(minAll), minValue)
@@ -76,8 +76,8 @@ Partial Friend Class FeModelImporter
             min = coord.getminValue(index)
             If Not IsNothing(Project) Then
                 If Project.ModelProperties.ViewMaxScalesAllStages Then
-                    Dim maxAll As Object = Project.ek.GlobalMaxima.getmaxValueShell(index)
-                    Dim minAll As Object = Project.ek.GlobalMaxima.getminValueShell(index)
+                    Dim maxAll As Object = Project.FeModel.GlobalMaxima.getmaxValueShell(index)
+                    Dim minAll As Object = Project.FeModel.GlobalMaxima.getminValueShell(index)
                     If maxAll IsNot Nothing And minAll IsNot Nothing Then
                         max = Math.Max(CDbl(maxAll), max)
                         min = Math.Min(CDbl(minAll), min)

@@ -129,40 +129,40 @@ Partial Friend Class FeModelImporter
         Dim name As String = a & "THmultipliers.in"
 
         Using writer As New StreamWriter(name)
-            For i = 0 To Project.TimeHistories.Count - 1
+            For i = 0 To Project.TimeHistoryMultipliers.Count - 1
                 writer.WriteLine("SimpleSineWave     " & CStr(i) & ".in")
             Next
-            For i = 0 To Project.TimeHistories.Count - 1
+            For i = 0 To Project.TimeHistoryMultipliers.Count - 1
                 writer.WriteLine("CustomTimeHistory     " & CStr(i) & ".in")
             Next
-            For i = 0 To Project.TimeHistories.Count - 1
+            For i = 0 To Project.TimeHistoryMultipliers.Count - 1
                 writer.WriteLine("CustomRidgidBase  " & CStr(i) & ".in")
             Next
         End Using
         If System.IO.Directory.Exists(a & "THmultipliers") = False Then
             System.IO.Directory.CreateDirectory(a & "THmultipliers")
         End If
-        For i = 0 To Project.TimeHistories.Count - 1
+        For i = 0 To Project.TimeHistoryMultipliers.Count - 1
             name = a & "THmultipliers/filePattern" & CStr(i) & ".in"
             Using writer As New StreamWriter(name)
 
-                Project.TimeHistories(i).recordTH("/filePattern" & CStr(i) & ".in", i, writer)
+                Project.TimeHistoryMultipliers(i).recordTH("/filePattern" & CStr(i) & ".in", i, writer)
 
             End Using
         Next
-        For i = 0 To Project.TimeHistories.Count - 1
+        For i = 0 To Project.TimeHistoryMultipliers.Count - 1
             name = a & "THmultipliers/filePatternGeoFlow" & CStr(i) & ".in"
             Using writer As New StreamWriter(name)
 
-                Project.TimeHistories(i).recordTHdisp("/filePatternGeoFlow" & CStr(i) & ".in", i, writer)
+                Project.TimeHistoryMultipliers(i).recordTHdisp("/filePatternGeoFlow" & CStr(i) & ".in", i, writer)
 
             End Using
         Next
-        For i = 0 To Project.TimeHistories.Count - 1
+        For i = 0 To Project.TimeHistoryMultipliers.Count - 1
             name = a & "THmultipliers/filePatternVel" & CStr(i) & ".in"
             Using writer As New StreamWriter(name)
 
-                Project.TimeHistories(i).recordTHvel("/filePatternVel" & CStr(i) & ".in", i, writer)
+                Project.TimeHistoryMultipliers(i).recordTHvel("/filePatternVel" & CStr(i) & ".in", i, writer)
 
             End Using
         Next

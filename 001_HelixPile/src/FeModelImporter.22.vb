@@ -71,50 +71,50 @@ Friend Partial Class FeModelImporter
                 'Xmin
                 If Nodes2(i2).x = XMin Then
                     'is an zero pressure/atmospheric only on draining surface
-                    If Project.el(i).FlowBoundary_Xmin = 0 Then
+                    If Project.StageProperties(i).FlowBoundary_Xmin = 0 Then
                         'as long  not interior model boundary
                         ApplyOpenFlowBoundary(Nodes2(i2), i, flownodeInteriorcornerup(i2), nodeflowvalue(i2))
 
-                    ElseIf Project.el(i).FlowBoundary_Xmin = 1 Then
+                    ElseIf Project.StageProperties(i).FlowBoundary_Xmin = 1 Then
                         'not needed for natural boundary 
                         'no flux /no permeeability across the flow boundary (except at interior flow discontinuity) 
                         flownodeInteriorcornerup(i2) = 1
                     End If
 
                 ElseIf Nodes2(i2).x = XMax Then
-                    If Project.el(i).FlowBoundary_Xmax = 0 Then
+                    If Project.StageProperties(i).FlowBoundary_Xmax = 0 Then
                         'applyPressureatNodes or  move to atmospheric pressure
                         ApplyOpenFlowBoundary(Nodes2(i2), i, flownodeInteriorcornerup(i2), nodeflowvalue(i2))
 
-                    ElseIf Project.el(i).FlowBoundary_Xmax = 1 Then
+                    ElseIf Project.StageProperties(i).FlowBoundary_Xmax = 1 Then
                         flownodeInteriorcornerup(i2) = 1
 
 
                     End If
                 ElseIf Nodes2(i2).y = Width Then
-                    If Project.el(i).FlowBoundary_Ymin = 0 Then
+                    If Project.StageProperties(i).FlowBoundary_Ymin = 0 Then
                         ApplyOpenFlowBoundary(Nodes2(i2), i, flownodeInteriorcornerup(i2), nodeflowvalue(i2))
 
-                    ElseIf Project.el(i).FlowBoundary_Ymin = 1 Then
+                    ElseIf Project.StageProperties(i).FlowBoundary_Ymin = 1 Then
                         flownodeInteriorcornerup(i2) = 1
 
 
                     End If
                 ElseIf Nodes2(i2).y = YMax Then
-                    If Project.el(i).FlowBoundary_Ymax = 0 Then
+                    If Project.StageProperties(i).FlowBoundary_Ymax = 0 Then
 
                         ApplyOpenFlowBoundary(Nodes2(i2), i, flownodeInteriorcornerup(i2), nodeflowvalue(i2))
-                    ElseIf Project.el(i).FlowBoundary_Ymax = 1 Then
+                    ElseIf Project.StageProperties(i).FlowBoundary_Ymax = 1 Then
                         flownodeInteriorcornerup(i2) = 1
 
                     End If
                 End If
 
                 If Nodes2(i2).z = ZLevel Then
-                    If Project.el(i).FlowBoundary_Zmin = 0 Then
+                    If Project.StageProperties(i).FlowBoundary_Zmin = 0 Then
                         ApplyOpenFlowBoundary(Nodes2(i2), i, flownodeInteriorcornerup(i2), nodeflowvalue(i2))
 
-                    ElseIf Project.el(i).FlowBoundary_Zmin = 1 Then
+                    ElseIf Project.StageProperties(i).FlowBoundary_Zmin = 1 Then
                         flownodeInteriorcornerup(i2) = 1
 
                     End If
@@ -239,25 +239,25 @@ Friend Partial Class FeModelImporter
         Using fff As New System.IO.StreamWriter(findex)
 
 
-            fff.WriteLine("DofStartingIndex" + " " + 1.ToString + " " + "MaxIterFE" + " " + CStr(mindex.MaxFEMiteration) + " " + "SubstepRelTolerance" + " " + CStr(mindex.subSteppingStressRelAccuracy) + " " + "initialSubstepIncrement" + " " + CStr(mindex.InitialSubstepIncrement) + " " + "ParentAlgo" + " " + CStr(Project.el(0).Algorithm) + " " + "CombinedAlgos" + " " + CStr(Project.el(0).combineAlgos) + " " + "SubsteppingMthod" + " " + CStr(Project.el(0).substepMethod) + " " + "max_iterations" + " " + CStr(Project.el(0).max_iterations) + " " + "desired_min_it" + " " + CStr(Project.el(0).desired_min_it) + " " + "desired_max_it" + " " + CStr(Project.el(0).desired_max_it) + " " + "omegaAcceleration" + " " + CStr(Project.el(0).over_relaxation))
+            fff.WriteLine("DofStartingIndex" + " " + 1.ToString + " " + "MaxIterFE" + " " + CStr(mindex.MaxFEMiteration) + " " + "SubstepRelTolerance" + " " + CStr(mindex.subSteppingStressRelAccuracy) + " " + "initialSubstepIncrement" + " " + CStr(mindex.InitialSubstepIncrement) + " " + "ParentAlgo" + " " + CStr(Project.StageProperties(0).Algorithm) + " " + "CombinedAlgos" + " " + CStr(Project.StageProperties(0).combineAlgos) + " " + "SubsteppingMthod" + " " + CStr(Project.StageProperties(0).substepMethod) + " " + "max_iterations" + " " + CStr(Project.StageProperties(0).max_iterations) + " " + "desired_min_it" + " " + CStr(Project.StageProperties(0).desired_min_it) + " " + "desired_max_it" + " " + CStr(Project.StageProperties(0).desired_max_it) + " " + "omegaAcceleration" + " " + CStr(Project.StageProperties(0).over_relaxation))
             If Project.ModelProperties.FEMenableK0Conditions = True Then
                 imposeK0stressState(fff)
             End If
 
             recordStage(0, fff, True)
             For i = 0 To Nstages
-                fff.WriteLine("StartStage" + " " + CStr(i + 1) + " " + "MaxIterFE" + " " + CStr(mindex.MaxFEMiteration) + " " + "SubstepRelTolerance" + " " + CStr(Project.el(i).FE_SubStepRelativeTolerance) + " " + "initialSubstepIncrement" + " " + CStr(Project.el(i).FE_InitialSubStepIncrement) + " " + "ParentAlgo" + " " + CStr(Project.el(i).Algorithm) + " " + "CombinedAlgos" + " " + CStr(Project.el(i).combineAlgos) + " " + "SubsteppingMthod" + " " + CStr(Project.el(i).substepMethod) + " " + "max_iterations" + " " + CStr(Project.el(i).max_iterations) + " " + "desired_min_it" + " " + CStr(Project.el(i).desired_min_it) + " " + "desired_max_it" + " " + CStr(Project.el(i).desired_max_it) + " " + "omegaAcceleration" + " " + CStr(Project.el(i).over_relaxation))
-                If Project.el(i).AnalysisType = 1 Then
+                fff.WriteLine("StartStage" + " " + CStr(i + 1) + " " + "MaxIterFE" + " " + CStr(mindex.MaxFEMiteration) + " " + "SubstepRelTolerance" + " " + CStr(Project.StageProperties(i).FE_SubStepRelativeTolerance) + " " + "initialSubstepIncrement" + " " + CStr(Project.StageProperties(i).FE_InitialSubStepIncrement) + " " + "ParentAlgo" + " " + CStr(Project.StageProperties(i).Algorithm) + " " + "CombinedAlgos" + " " + CStr(Project.StageProperties(i).combineAlgos) + " " + "SubsteppingMthod" + " " + CStr(Project.StageProperties(i).substepMethod) + " " + "max_iterations" + " " + CStr(Project.StageProperties(i).max_iterations) + " " + "desired_min_it" + " " + CStr(Project.StageProperties(i).desired_min_it) + " " + "desired_max_it" + " " + CStr(Project.StageProperties(i).desired_max_it) + " " + "omegaAcceleration" + " " + CStr(Project.StageProperties(i).over_relaxation))
+                If Project.StageProperties(i).AnalysisType = 1 Then
                     'draining/incremental increasing SOP
                     Dim lstep = mindex.consolidationSteps
-                    Dim dt As Double = Project.el(i).Cons_Duration / lstep
+                    Dim dt As Double = Project.StageProperties(i).Cons_Duration / lstep
                     fff.WriteLine("Nsteps" + " " + CStr(lstep) + " " + "Dt" + " " + CStr(dt))
                     recordConsolidationboundaries(i, fff)
 
-                ElseIf Project.el(i).AnalysisType = 2 Then
+                ElseIf Project.StageProperties(i).AnalysisType = 2 Then
                     fff.WriteLine("staticEquilibrium")
-                ElseIf Project.el(i).AnalysisType = 3 Then
-                    fff.WriteLine("DynaN" + " " + CStr(Project.el(i).dynaN) + " " + "Dt" + " " + CStr(Project.el(i).dynaDt))
+                ElseIf Project.StageProperties(i).AnalysisType = 3 Then
+                    fff.WriteLine("DynaN" + " " + CStr(Project.StageProperties(i).dynaN) + " " + "Dt" + " " + CStr(Project.StageProperties(i).dynaDt))
 
 
                 End If

@@ -71,25 +71,25 @@ Partial Friend Class FeModelImporter
 
                 Continue For
             ElseIf (Me.Nodes(h).x = Me.XMin) Then
-                If Me.Project.el(stage).FlowBoundary_Xmin = 0 Then
+                If Me.Project.StageProperties(stage).FlowBoundary_Xmin = 0 Then
                     writer.WriteLine("nodeBC hydro On " & Me.Nodes(h).id & " " & 0)
                 End If
             ElseIf (Me.Nodes(h).x = Me.XMax) Then
-                If Me.Project.el(stage).FlowBoundary_Xmax = 0 Then
+                If Me.Project.StageProperties(stage).FlowBoundary_Xmax = 0 Then
                     writer.WriteLine("nodeBC hydro On " & Me.Nodes(h).id & " " & 0)
                 End If
 
             ElseIf (Me.Nodes(h).y = Me.Width) Then
-                If Me.Project.el(stage).FlowBoundary_Ymin = 0 Then
+                If Me.Project.StageProperties(stage).FlowBoundary_Ymin = 0 Then
                     writer.WriteLine("nodeBC hydro On " & Me.Nodes(h).id & " " & 0)
                 End If
 
             ElseIf (Me.Nodes(h).y = Me.YMax) Then
-                If Me.Project.el(stage).FlowBoundary_Ymax = 0 Then
+                If Me.Project.StageProperties(stage).FlowBoundary_Ymax = 0 Then
                     writer.WriteLine("nodeBC hydro On " & Me.Nodes(h).id & " " & 0)
                 End If
             ElseIf (Me.Nodes(h).z = Me.ZLevel) Then
-                If Me.Project.el(stage).FlowBoundary_Zmin = 0 Then
+                If Me.Project.StageProperties(stage).FlowBoundary_Zmin = 0 Then
                     writer.WriteLine("nodeBC hydro On " & Me.Nodes(h).id & " " & 0)
                 End If
             ElseIf Me.Surfaces(stage).pointOnSurface(Me.Nodes(h).x, Me.Nodes(h).y, Me.Nodes(h).z) Then

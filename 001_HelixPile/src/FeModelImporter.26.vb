@@ -215,7 +215,7 @@ Partial Friend Class FeModelImporter
             Dim minit As Integer = 0
 
             For i As Integer = 0 To s
-                If Project.el(i).FE_resetdisps = True Then
+                If Project.StageProperties(i).FE_resetdisps = True Then
                     minit = i + 1
                 End If
 
@@ -311,7 +311,7 @@ Partial Friend Class FeModelImporter
             For i As Integer = 0 To s
                 If IsEnabled = False Then
 
-                    If Project.el(i).FE_resetdisps = True Then
+                    If Project.StageProperties(i).FE_resetdisps = True Then
                         minit = i + 1
                     End If
                 End If

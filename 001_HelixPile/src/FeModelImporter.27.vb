@@ -69,7 +69,7 @@ Partial Class FeModelImporter
             importsoilLodeAngle(filec)
             ''smooth stresses
             'calculate total stresses
-            SoilResults.SmoothingStresses(Nodes2, TetraElements, filec, Project.el(filec).WaterAnalysis = 0)
+            SoilResults.SmoothingStresses(Nodes2, TetraElements, filec, Project.StageProperties(filec).WaterAnalysis = 0)
             'calculate min max of stresses of element nodes
             SoilResults.getStressMinMax()
             ' CALCULATE soilwater
@@ -113,7 +113,7 @@ Partial Class FeModelImporter
             importsoilLodeAngle(filec)
             ''smooth stresses
             'calculate total stresses
-            SoilResults.SmoothingStresses(Nodes2, TetraElements, filec, Project.el(filec).WaterAnalysis = 0)
+            SoilResults.SmoothingStresses(Nodes2, TetraElements, filec, Project.StageProperties(filec).WaterAnalysis = 0)
             'calculate min max of stresses of element nodes
             SoilResults.getStressMinMax()
 
@@ -179,9 +179,9 @@ Partial Class FeModelImporter
 
 
     Friend Sub importWater(ByRef filec As String)
-        If Project.el(filec).WaterAnalysis = 0 Then
+        If Project.StageProperties(filec).WaterAnalysis = 0 Then
             importWater_hydrostatic(filec)
-        ElseIf Project.el(filec).WaterAnalysis = 1 Then
+        ElseIf Project.StageProperties(filec).WaterAnalysis = 1 Then
             importWater_SteadyStateConfined(filec)
         End If
     End Sub
@@ -362,7 +362,7 @@ Partial Class FeModelImporter
     Friend Sub ReadLineResults3D(ByRef filec As Integer, ByRef vl As List(Of FEquadTetrahedral3D))
         Try
 
-            For Each a In CountryLookup.Project3D.ec
+            For Each a In CountryLookup.Project3D.OwnerResults
 
                 Try
 

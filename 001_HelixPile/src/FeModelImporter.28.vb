@@ -60,7 +60,7 @@ Partial Friend Class FeModelImporter
                 utilitylines(j).Node10.uz = DisplacementZ(utilitylines(j).Node10.id - 1)
             Next
 
-            If Project.el(i).FE_resetdisps = True Then
+            If Project.StageProperties(i).FE_resetdisps = True Then
                 For j = 0 To Nodes2.Count - 1
                     DisplacementX(j) = 0
                     DisplacementY(j) = 0
@@ -320,7 +320,7 @@ Partial Friend Class FeModelImporter
         ParseToWalers_DKclasses(pn)
         ParseToStruts_DKclasses(pn)
         ParseToAnchors3D_DKclasses(pn)
-        Project.du = PlanDrawing.PlanRenderer.DrawPlan_MaxSupportReaction(Project.Struts, Project.Anchors)
+        Project.ExtraValue = PlanDrawing.PlanRenderer.DrawPlan_MaxSupportReaction(Project.Struts, Project.Anchors)
         ParsePilesTo_DKsupportElementGroups(pn)
         ParseDKfootingPiles(Project.Footings, pn)
         ParseBuildingPiles(Project.FoundationElements, pn)

@@ -180,7 +180,7 @@ Partial Friend Class FeModelImporter
 
     Friend Sub LoadDisplacementsForDamageAssesments()
         Dim lastStage As Integer = IsCalculated.GetUpperBound(0)
-        Project.UtilityLines = New List(Of ResultModels.OwnerResult)()
+        Project.OwnerResults = New List(Of ResultModels.OwnerResult)()
         SetDamageAssementResults(Project, lastStage)
         Dim tetraCopies As New List(Of FEquadTetrahedral3D)()
         For i As Integer = 0 To TetraElements.Count - 1
@@ -251,7 +251,7 @@ Partial Friend Class FeModelImporter
     Public Sub ResetUtilityDisplacemenstForInitialStage(ByRef DamageAssement As CountryLookup.ProjectModel, ByRef IsCalculated() As Boolean)
         Dim MaxStages As Integer = DamageAssement.MaxNumberOfStages
 
-        For Each util In DamageAssement.UtilityLines
+        For Each util In DamageAssement.OwnerResults
             Dim tagger = AlignmentModule.Alignment.ReturnFromTag(DamageAssement.DamageProfiles, util.TAG_OWNER)
             If tagger Is Nothing Then
                 Continue For

@@ -109,11 +109,11 @@ Partial Friend Class FeModelImporter
         Import3DsoilLoad(Nstages)
         '2.3 import soil zones
 
-        If Project.ej.StratigraphyType = 0 Or Project.Borings.Count = BinaryResources.GetInt(3) Then
-            Call InputHorizontalLayers(Project.Borings(Project.ej.BoringIndex))
-        ElseIf Project.ej.StratigraphyType = BinaryResources.GetInt(3) Then
-            Call InputHorizontalLayers(Project.Borings(Project.ej.BoringIndex))
-        ElseIf Project.ej.StratigraphyType = 1 Then
+        If Project.SoilStratigraphy.StratigraphyType = 0 Or Project.Borings.Count = BinaryResources.GetInt(3) Then
+            Call InputHorizontalLayers(Project.Borings(Project.SoilStratigraphy.BoringIndex))
+        ElseIf Project.SoilStratigraphy.StratigraphyType = BinaryResources.GetInt(3) Then
+            Call InputHorizontalLayers(Project.Borings(Project.SoilStratigraphy.BoringIndex))
+        ElseIf Project.SoilStratigraphy.StratigraphyType = 1 Then
             Call InputMultiBoringLayers()
         End If
         ImportSoilZones3D(CountryLookup.Project3D.Pads, Nstages)
@@ -172,11 +172,11 @@ Partial Friend Class FeModelImporter
         '2.1 import landload
         Import3DsoilLoad(Nstages)
         '2.3 import soil zones
-        If Project.ej.StratigraphyType = 0 Or Project.Borings.Count = BinaryResources.GetInt(3) Then
-            Call InputHorizontalLayers(Project.Borings(Project.ej.BoringIndex))
-        ElseIf Project.ej.StratigraphyType = BinaryResources.GetInt(3) Then
-            Call InputHorizontalLayers(Project.Borings(Project.ej.BoringIndex))
-        ElseIf Project.ej.StratigraphyType = 1 Then
+        If Project.SoilStratigraphy.StratigraphyType = 0 Or Project.Borings.Count = BinaryResources.GetInt(3) Then
+            Call InputHorizontalLayers(Project.Borings(Project.SoilStratigraphy.BoringIndex))
+        ElseIf Project.SoilStratigraphy.StratigraphyType = BinaryResources.GetInt(3) Then
+            Call InputHorizontalLayers(Project.Borings(Project.SoilStratigraphy.BoringIndex))
+        ElseIf Project.SoilStratigraphy.StratigraphyType = 1 Then
             Call InputMultiBoringLayers()
         End If
         ImportSoilZones3D(Project.Pads, Nstages)
@@ -347,7 +347,7 @@ Partial Friend Class FeModelImporter
         Next
     End Sub
     Public Sub InputMultiBoringLayers()
-        For Each ppg In Project.ej.GEOmodel.Volumes
+        For Each ppg In Project.SoilStratigraphy.GEOmodel.Volumes
             Volumes.Add(ppg)
         Next
     End Sub
@@ -396,27 +396,27 @@ Partial Friend Class FeModelImporter
 
 #Region "3D - Load Generation and importing from Stage Model"
     Sub Import3DsoilLoad(ByRef Nstages As Integer) 'Import Landloads
-        If IsNothing(Project.ch) = False Then
-            For i = 0 To Project.ch.Count - 1
+        If IsNothing(Project.UniformSurcharges) = False Then
+            For i = 0 To Project.UniformSurcharges.Count - 1
                 Dim points As New List(Of FEnode3D)
 
-                For in1 = 0 To Project.ch(i).X.Count - 1
-                    points.Add(New FEnode3D(0, Project.ch(i).X(in1), Project.ch(i).Y(in1), Project.ch(i).Z(0), 0))
+                For in1 = 0 To Project.UniformSurcharges(i).X.Count - 1
+                    points.Add(New FEnode3D(0, Project.UniformSurcharges(i).X(in1), Project.UniformSurcharges(i).Y(in1), Project.UniformSurcharges(i).Z(0), 0))
                 Next
 
-                Dim Nstages1 As Integer = Project.ch(i).qZ.GetUpperBound(0)
+                Dim Nstages1 As Integer = Project.UniformSurcharges(i).qZ.GetUpperBound(0)
                 PlaneLoads.Add(New FEplaneloadSoil3D("Lala" & PlaneLoads.Count,
-                                             points, New Double(Nstages1) {}, New Double(Nstages1) {}, Project.ch(i).qZ, Project.ch(i).IsActive, BinaryResources.GetDouble(85),
+                                             points, New Double(Nstages1) {}, New Double(Nstages1) {}, Project.UniformSurcharges(i).qZ, Project.UniformSurcharges(i).IsActive, BinaryResources.GetDouble(85),
                                              Nstages))
             Next
         End If
-        If IsNothing(Project.fd) = False Then
-            For Each Line In Project.fd
+        If IsNothing(Project.LinearLoads) = False Then
+            For Each Line In Project.LinearLoads
                 Import3DLinearsoilLoad(Nstages, Line)
             Next
         End If
-        If IsNothing(Project.fe) = False Then
-            For Each Group In Project.fe
+        If IsNothing(Project.LoadGroups) = False Then
+            For Each Group In Project.LoadGroups
                 Import3DpointsoilLoad(Nstages, Group)
             Next
         End If

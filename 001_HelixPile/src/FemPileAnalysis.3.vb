@@ -467,7 +467,7 @@ Partial Module FemPileAnalysis
 
             ' A section found by tag overrides DiameterDX. When a drilling diameter is set,
             ' DECinfl switches to it and the pipe value moves to DECinfl_out.
-            Dim myTNL As PageCache.Entry = PageCache.Entry.ReturnFromTag(CountryLookup.Project3D.ff, a1.UtilitySectionTag)
+            Dim myTNL As PageCache.Entry = PageCache.Entry.ReturnFromTag(CountryLookup.Project3D.PageEntries, a1.UtilitySectionTag)
             If myTNL IsNot Nothing Then a1.DiameterDX = myTNL.Section.D
             Dim DECinfl As Double = a1.DiameterDX * BinaryResources.GetDouble(17) * MyCrossing.ProjectInfo.Span
             Dim DECinfl_out As Double = BinaryResources.GetDouble(3)

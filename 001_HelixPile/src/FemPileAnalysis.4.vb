@@ -139,7 +139,7 @@ Partial Module FemPileAnalysis
         Public Sub CalculateForHYDfractureProject3D(ByRef ProjectData As CountryLookup.ProjectModel)
 
 
-            ProjectData.HydResults = New List(Of LineResult)
+            ProjectData.LineResults = New List(Of LineResult)
 
 
             Dim StageCounter As Integer = -1
@@ -178,13 +178,13 @@ Partial Module FemPileAnalysis
                     res.ResultIndex = StageCounter
                     res.ItemName = Prj.Name
 
-                    Call ProjectData.HydResults.Add(res)
+                    Call ProjectData.LineResults.Add(res)
                 End If
 
             Next
 
             ' Every result shares the same TEMP_UserCodes copy made from Sleeves.
-            For Each RES In ProjectData.HydResults
+            For Each RES In ProjectData.LineResults
 
                 Me.CalculateForHYDfractureStageResultHolderProject3D(RES,
                                                                      ProjectData.DamageProfiles(RES.ResultIndex),
@@ -261,7 +261,7 @@ Partial Module FemPileAnalysis
 
             ' DiameterDX is replaced by the utility section diameter before DKR is derived from
             ' it.
-            Dim DU As PageCache.Entry = PageCache.Entry.ReturnFromTag(ProjectData.UtilityEntries, Prj.UtilitySectionTag)
+            Dim DU As PageCache.Entry = PageCache.Entry.ReturnFromTag(ProjectData.PageEntries, Prj.UtilitySectionTag)
 
             If DU IsNot Nothing Then
 
@@ -974,7 +974,7 @@ Partial Module FemPileAnalysis
 
 
             Dim DU As PageCache.Entry
-            DU = PageCache.Entry.ReturnFromTag(ProjectData.UtilityEntries,
+            DU = PageCache.Entry.ReturnFromTag(ProjectData.PageEntries,
                                                HYDprj.UtilitySectionTag)
             If DU IsNot Nothing Then
 
@@ -1001,12 +1001,12 @@ Partial Module FemPileAnalysis
                                                                                                ProjectData.Stages2)
                 If TUS IsNot Nothing Then
 
-                    PIPEWEIGHT = TUS.ReturnTotalWeigth(ProjectData.Linings)
+                    PIPEWEIGHT = TUS.ReturnTotalWeigth(ProjectData.LiningSections)
 
-                    Dim Ax As Double = TUS.ReturnCrossSectionArea(ProjectData.Linings)
-                    PIPEWEIGHT_Invert = TUS.ReturnOpeningArea(ProjectData.Linings)
+                    Dim Ax As Double = TUS.ReturnCrossSectionArea(ProjectData.LiningSections)
+                    PIPEWEIGHT_Invert = TUS.ReturnOpeningArea(ProjectData.LiningSections)
 
-                    PIPEWEIGHT_FULL_Invert = TUS.ReturnFullArea(ProjectData.Linings)
+                    PIPEWEIGHT_FULL_Invert = TUS.ReturnFullArea(ProjectData.LiningSections)
 
                 End If
 
@@ -1067,7 +1067,7 @@ Partial Module FemPileAnalysis
             Ps.D = Prj.DiameterDX
 
             Dim DU As PageCache.Entry
-            DU = PageCache.Entry.ReturnFromTag(ProjectData.UtilityEntries,
+            DU = PageCache.Entry.ReturnFromTag(ProjectData.PageEntries,
                                                Prj.UtilitySectionTag)
             If DU IsNot Nothing Then
 
@@ -1089,10 +1089,10 @@ Partial Module FemPileAnalysis
                                                                                                 ProjectData.Stages2)
 
                 Dim DL As Double = PIPE.Radius
-                Dim TSL As Double = PIPE.ReturnThickness(ProjectData.Linings)
+                Dim TSL As Double = PIPE.ReturnThickness(ProjectData.LiningSections)
                 Dim pjtd As String = SteelBeamXml.ConstructPipeDesignation(ProjectData.GeneralInfo, DL * BinaryResources.GetDouble(11), TSL)
 
-                Dim H As SteelBeamXml.SteelBeamSection = ProjectData.Linings(PIPE.LiningId_final).getSteelSection()
+                Dim H As SteelBeamXml.SteelBeamSection = ProjectData.LiningSections(PIPE.LiningId_final).getSteelSection()
                 Dim FTt, Ett As Double
 
                 FTt = H.Fy

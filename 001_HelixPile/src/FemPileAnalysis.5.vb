@@ -165,7 +165,7 @@ Partial Module FemPileAnalysis
                 Dim TheYoung As Double = CountryLookup.Project3D.Steel(0).E
                 ' With no matching section entry, the first steel E is used and Timeline stays 0,
                 ' the steel branch.
-                Dim pMB As PageCache.Entry = PageCache.Entry.ReturnFromTag(MyT.ff, MyALG.UtilitySectionTag)
+                Dim pMB As PageCache.Entry = PageCache.Entry.ReturnFromTag(MyT.PageEntries, MyALG.UtilitySectionTag)
                 '   set type of section
                 Dim Timeline As Integer = 0
                 If pMB IsNot Nothing Then
@@ -194,8 +194,8 @@ Partial Module FemPileAnalysis
 
                     Case 1
                         ' HDPE section
-                        Dim MatIndex As Integer = MaterialData.Material.ReturnIndexFromTag(MyT.fg, pMB.Reference)
-                        Dim p As MaterialData.Material = MyT.fg(MatIndex).Clone()
+                        Dim MatIndex As Integer = MaterialData.Material.ReturnIndexFromTag(MyT.Materials, pMB.Reference)
+                        Dim p As MaterialData.Material = MyT.Materials(MatIndex).Clone()
 
                         Dim MyStartingZero As Date = Nothing
                         MyStartingZero = MyStartingZero.AddYears(1969)
@@ -243,7 +243,7 @@ Partial Module FemPileAnalysis
         Public Sub PerformCombinedStressAnalysis(ByRef MyEL As StageResult, ByRef BorePipeECONDrePipeConduit As ProjectInfoHelper.ProjectInfo2,
                                                  ByRef MyALG As AlignmentModule.Alignment, ByRef MyM As CountryLookup.ProjectModel, ByRef CurrentStage As Integer, Optional TrueStressOverrideLimitedConstruction As Boolean = False)
             Dim bInst, bOpr As Boolean
-            Dim MyMB As PageCache.Entry = PageCache.Entry.ReturnFromTag(MyM.ff, MyALG.UtilitySectionTag)
+            Dim MyMB As PageCache.Entry = PageCache.Entry.ReturnFromTag(MyM.PageEntries, MyALG.UtilitySectionTag)
             '   set type of section
             Dim Timeline As Integer = 0
             If MyMB IsNot Nothing Then
@@ -826,8 +826,8 @@ Partial Module FemPileAnalysis
             ' GeneralInfo.Gap.
             Dim BPdipan As SummaryTableBuilder.DesignSection = MyM.DesignSections.Item(0)
             Dim Weight As Double = BPdipan.Water(0).g * MyM.GeneralInfo.Gap
-            Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(MyM.fg, MyMB.Reference)
-            Dim p As MaterialData.Material = MyM.fg(index).Clone()
+            Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(MyM.Materials, MyMB.Reference)
+            Dim p As MaterialData.Material = MyM.Materials(index).Clone()
             For Each BPi As AlignmentPoint In MyEL.Points
                 Me.SetHDPEstressChecksAtPT(BPi, MyMB, MyM.GeneralInfo, p, Weight, ShouldCheckFirstTerm, ShouldCheckSecondTerm)
             Next

@@ -290,8 +290,8 @@ Partial Friend Module FemPileAnalysis
 
                         Next
                     Case BinaryResources.GetInt(0)
-                        Dim IN_ID_1 = MaterialData.Material.ReturnIndexFromTag(PR.HDPEMaterials, CONCG.Reference)
-                        Dim mat = PR.HDPEMaterials(IN_ID_1).Clone
+                        Dim IN_ID_1 = MaterialData.Material.ReturnIndexFromTag(PR.Materials, CONCG.Reference)
+                        Dim mat = PR.Materials(IN_ID_1).Clone
 
                         Dim SHORT_TERM_DATE As Date = Nothing
                         SHORT_TERM_DATE = SHORT_TERM_DATE.AddYears(BinaryResources.GetInt(54))

@@ -98,7 +98,7 @@ Partial Friend Module FemPileAnalysis
                     Table(8, i) = Math.Round(Points(j).Gravity, info.Style)
 
                     Table(9, i) = "none"
-                    If Points(j).SoilIndex > 0 Then Table(9, i) = CountryLookup.Project3D.SoilLayers(Points(j).SoilIndex).Name
+                    If Points(j).SoilIndex > 0 Then Table(9, i) = CountryLookup.Project3D.Sleeves(Points(j).SoilIndex).Name
                     Table(10, i) = Math.Round(Points(j).Elevation, 1)
                     Table(11, i) = Math.Round(Points(j).Pressure, info.Style + 1)
                     Table(12, i) = Math.Round(Points(j).Moment, info.Style + 1)

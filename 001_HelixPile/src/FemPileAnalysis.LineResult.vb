@@ -273,7 +273,7 @@ Partial Module FemPileAnalysis
                 table(GetInt(18), i) = Math.Round(Points(ix).FrictionRatio, GetInt(0))
                 table(GetInt(19), i) = Math.Round(Points(ix).Gravity, info.Style)
                 table(GetInt(20), i) = Decode("", 60566)
-                If Points(ix).SoilIndex > GetInt(1) Then table(GetInt(20), i) = CountryLookup.Project3D.by(Points(ix).SoilIndex).Name
+                If Points(ix).SoilIndex > GetInt(1) Then table(GetInt(20), i) = CountryLookup.Project3D.Sleeves(Points(ix).SoilIndex).Name
                 table(GetInt(21), i) = Math.Round(Points(ix).Elevation, GetInt(0))
                 table(GetInt(22), i) = Math.Round(Points(ix).Pressure, info.Style + GetInt(0))
                 table(GetInt(23), i) = Math.Round(Points(ix).Moment, info.Style + GetInt(0))

@@ -237,11 +237,11 @@ Partial Module FlowBoundaryHelpers
         Catch ex As Exception
         End Try
         Try
-            For i = 0 To nj.VehicleSurcharges.GetUpperBound(0)
+            For i = 0 To nj.Vehicles.GetUpperBound(0)
                 ' The inner Try lets one failing vehicle be skipped while the rest are still
                 ' applied.
                 Try
-                    Calc_SZ3D_DueVehicleSurcharge(nw, nc, nn, nj.VehicleSurcharges(i), na, og, nj)
+                    Calc_SZ3D_DueVehicleSurcharge(nw, nc, nn, nj.Vehicles(i), na, og, nj)
                 Catch ex As Exception
                 End Try
             Next

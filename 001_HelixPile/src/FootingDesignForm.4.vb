@@ -325,7 +325,7 @@ Partial Friend Class FootingDesignForm
                 Me._footing.Piles(i).Copy(tempP)
                 thisFooting.Piles.Add(tempP)
                 If thisFooting.Piles(i).Element.IsHelical Then
-                    thisFooting.Piles(i).Element.Pile.GeneratePlatePositions(BinaryResources.GetInt(0), CountryLookup.Project3D.HelicalOptions)
+                    thisFooting.Piles(i).Element.Pile.GeneratePlatePositions(BinaryResources.GetInt(0), CountryLookup.Project3D.ExtraSettings)
                 End If
             Next
         End If

@@ -146,7 +146,7 @@ Partial Module FootingLoadFactors
             Catch ex As Exception
                 lastind = -1
             End Try
-            u = CountryLookup.Project3D.bw.Count - 1
+            u = CountryLookup.Project3D.FoundationElements.Count - 1
 
             'resize to new dimension
             If u >= 0 Then
@@ -155,12 +155,12 @@ Partial Module FootingLoadFactors
                 'reset values according to doreset option
                 If doreset = True Then
                     For cnt = 0 To u
-                        elem.BuildingFactors(cnt) = New LoadFactor(cnt, "building id: " & cnt & " - " & CountryLookup.Project3D.bw(cnt).Name, 3)
+                        elem.BuildingFactors(cnt) = New LoadFactor(cnt, "building id: " & cnt & " - " & CountryLookup.Project3D.FoundationElements(cnt).Name, 3)
                     Next
                 Else
                     If lastind < u Then
                         For cnt = lastind + 1 To u
-                            elem.BuildingFactors(cnt) = New LoadFactor(cnt, "building id: " & cnt & " - " & CountryLookup.Project3D.bw(cnt).Name, 3)
+                            elem.BuildingFactors(cnt) = New LoadFactor(cnt, "building id: " & cnt & " - " & CountryLookup.Project3D.FoundationElements(cnt).Name, 3)
                         Next
                     End If
 
@@ -178,7 +178,7 @@ Partial Module FootingLoadFactors
                 lastind = -1
             End Try
             Try
-                u = CountryLookup.Project3D.ch.Count - 1
+                u = CountryLookup.Project3D.UniformSurcharges.Count - 1
             Catch ex As Exception
                 u = -1
             End Try
@@ -190,12 +190,12 @@ Partial Module FootingLoadFactors
                 'reset values according to doreset option
                 If doreset = True Then
                     For cnt = 0 To u
-                        elem.AreaLoads(cnt) = New LoadFactor(cnt, "area load id: " & cnt & " - " & CountryLookup.Project3D.ch(cnt).Name, 3)
+                        elem.AreaLoads(cnt) = New LoadFactor(cnt, "area load id: " & cnt & " - " & CountryLookup.Project3D.UniformSurcharges(cnt).Name, 3)
                     Next
                 Else
                     If lastind < u Then
                         For cnt = lastind + 1 To u
-                            elem.AreaLoads(cnt) = New LoadFactor(cnt, "area load id: " & cnt & " - " & CountryLookup.Project3D.ch(cnt).Name, 3)
+                            elem.AreaLoads(cnt) = New LoadFactor(cnt, "area load id: " & cnt & " - " & CountryLookup.Project3D.UniformSurcharges(cnt).Name, 3)
                         Next
                     End If
                 End If
@@ -244,7 +244,7 @@ Partial Module FootingLoadFactors
                 lastind = -1
             End Try
             Try
-                u = CountryLookup.Project3D.ci.GetUpperBound(0)
+                u = CountryLookup.Project3D.Vehicles.GetUpperBound(0)
             Catch ex As Exception
                 u = -1
             End Try
@@ -256,12 +256,12 @@ Partial Module FootingLoadFactors
                 'reset values according to doreset option
                 If doreset = True Then
                     For cnt = 0 To u
-                        elem.VehicleFactors(cnt) = New LoadFactor(cnt, "Vehicle load id: " & cnt & " - " & CountryLookup.Project3D.ci(cnt).name, 3)
+                        elem.VehicleFactors(cnt) = New LoadFactor(cnt, "Vehicle load id: " & cnt & " - " & CountryLookup.Project3D.Vehicles(cnt).name, 3)
                     Next
                 Else
                     If lastind < u Then
                         For cnt = lastind + 1 To u
-                            elem.VehicleFactors(cnt) = New LoadFactor(cnt, "Vehicle load id: " & cnt & " - " & CountryLookup.Project3D.ci(cnt).name, 3)
+                            elem.VehicleFactors(cnt) = New LoadFactor(cnt, "Vehicle load id: " & cnt & " - " & CountryLookup.Project3D.Vehicles(cnt).name, 3)
                         Next
                     End If
                 End If

@@ -68,7 +68,7 @@ Partial Public Class FormMainNew
                         mPref = BinaryResources.GetDouble(88)
                     End If
 
-                    For Each BB As EarthPressure.SoilLayer2 In CountryLookup.Project3D.by
+                    For Each BB As EarthPressure.SoilLayer2 In CountryLookup.Project3D.Sleeves
                         If BB IsNot Nothing Then
                             BB.Pref = mPref
                         End If
@@ -273,12 +273,12 @@ Partial Public Class FormMainNew
 
                             MouseX = CDbl(StrTempX)
 
-                            i1t.GenerateEquivalentBoringAtX(MyCurrentStageLoc200, MouseX, CountryLookup.Project3D.DesignSections(nSectionCur), fpiSx, CountryLookup.Project3D.by, CountryLookup.Project3D)
+                            i1t.GenerateEquivalentBoringAtX(MyCurrentStageLoc200, MouseX, CountryLookup.Project3D.DesignSections(nSectionCur), fpiSx, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
 
 
                             StrTempX = ""
                             For i1x = 1 To fpiSx.Nlayers()
-                                StrTempX = StrTempX & "Soil layer  " & CStr(i1x) & " Elev  = " & CStr(Math.Round(fpiSx.EL(i1x), 3)) & " " & CountryLookup.Project3D.by(fpiSx.MyLayerIndex(i1x)).Name & "  "
+                                StrTempX = StrTempX & "Soil layer  " & CStr(i1x) & " Elev  = " & CStr(Math.Round(fpiSx.EL(i1x), 3)) & " " & CountryLookup.Project3D.Sleeves(fpiSx.MyLayerIndex(i1x)).Name & "  "
 
                             Next
 

@@ -277,22 +277,22 @@ Partial Public Class FormMainNew
                 Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                 If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
                 If CptAnalysis.UseLegacyFormat Then
-                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(260) Then
-                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(173) Then
-                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If UnitConversions.MemberFlags(261) Then
-                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                 End If
 
             End If
@@ -320,7 +320,7 @@ Partial Public Class FormMainNew
                 If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 2 Then
                     DrawSPT = True
                 End If
-                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
                     DrawSPT = True
                 End If
                 If DrawSPT = True Or UnitConversions.HasUnsavedChanges Then
@@ -328,8 +328,8 @@ Partial Public Class FormMainNew
                         Dim SPTrqdPosition As Integer = 0
                         Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                         If dSoilLayerLegendOffset < 91 Then SPTrqdPosition = 290
-                        CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
-                        If CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
+                        CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
+                        If CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptRecords(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
 
 
                     End If

@@ -249,11 +249,11 @@ goToExit:
             ''''
             ' define box (x dirs Left - Right)
             '''''''
-            FemModel.Project.FemStages.Clear()
+            FemModel.Project.StageProperties.Clear()
             For i = 0 To FemModel.StageProperties.Count() - 1
                 FemModel.StageProperties(i).Algorithm = FemModel.StageProperties(i).algorithm_krylov
                 FemModel.StageProperties(i).FE_SubStepRelativeTolerance = 0.0001
-                FemModel.Project.FemStages.Add(FemModel.StageProperties(i))
+                FemModel.Project.StageProperties.Add(FemModel.StageProperties(i))
             Next
 
             ReDim FemModel.Displacements(Nstages)
@@ -306,11 +306,11 @@ goToExit:
             ''''
             ' define box (x dirs Left - Right)
             '''''''
-            FemModel.Project.FemStages.Clear()
+            FemModel.Project.StageProperties.Clear()
             For i = 0 To FemModel.StageProperties.Count() - 1
                 FemModel.StageProperties(i).Algorithm = FemModel.StageProperties(i).algorithm_krylov
                 FemModel.StageProperties(i).FE_SubStepRelativeTolerance = 0.0001
-                FemModel.Project.FemStages.Add(FemModel.StageProperties(i))
+                FemModel.Project.StageProperties.Add(FemModel.StageProperties(i))
             Next
 
             ReDim FemModel.Displacements(Nstages)

@@ -1319,7 +1319,7 @@ Module ItemLineModel
             Dim deSection As TunnelData.TunnelSection = TunnelData.TunnelSection.ReturnBasedOnTag(CalcItemList(0).SECTION_TAG, CountryLookup.Project3D.Stages2)
             If deSection IsNot Nothing Then
                 Dim DEM As New TunnelData.TunnelModel
-                DEM.GenerateRegions(deSection, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.TunnelLiningSections)
+                DEM.GenerateRegions(deSection, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.LiningSections)
                 Dim MaxX As Double = DEM.GetMaxX
                 Dim MinX As Double = DEM.GetMinX
                 Dim MaxY As Double = DEM.GetMaxY

@@ -445,16 +445,16 @@ Partial Public Class LayerData
         Dim OldSelectedSPTIndex As Integer = SptCombo.SelectedIndex
         Dim SPTindex As Integer = -1
         Dim layerindex As Integer
-        If CountryLookup.Project3D.SPTs IsNot Nothing Then
+        If CountryLookup.Project3D.SptRecords IsNot Nothing Then
             SPTindex = SptCombo.SelectedIndex - 1
         End If
         If (New FRM_SPT(UnitConversions.SelectedLoadCase, SPTindex)).GetValues = True Then
-            UpdateSPTrecs(CountryLookup.Project3D.SPTs, SptCombo)
-            If (SPTindex < 0) And (CountryLookup.Project3D.SPTs.Count - 1 < 0) = False Then
+            UpdateSPTrecs(CountryLookup.Project3D.SptRecords, SptCombo)
+            If (SPTindex < 0) And (CountryLookup.Project3D.SptRecords.Count - 1 < 0) = False Then
                 SptCombo.SelectedIndex = 1
             Else
                 OldSelectedSPTIndex = Math.Max(0, OldSelectedSPTIndex)
-                OldSelectedSPTIndex = Math.Min(OldSelectedSPTIndex, CountryLookup.Project3D.SPTs.Count)
+                OldSelectedSPTIndex = Math.Min(OldSelectedSPTIndex, CountryLookup.Project3D.SptRecords.Count)
                 SptCombo.SelectedIndex = OldSelectedSPTIndex
             End If
             If OptionCheckBox.Checked = True Then

@@ -54,7 +54,7 @@ Friend Class LaggedSteelRibSection
             UnbracedLengthB = (92)
         End If
         Styp = Srib
-        ConcreteSlab.SetProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.bu(1))
+        ConcreteSlab.SetProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.StructuralMaterials(1))
         calculateStyp()
         CalculatePropertieS()
     End Sub

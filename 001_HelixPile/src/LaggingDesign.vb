@@ -102,7 +102,7 @@ If a(b).Walls(c).MyWall.WallType() = 0 AndAlso Not (a(b).GetWallSection(c, f).Se
     Next
     If i >= 0 And j >= 0 Then
         If a(i).GetWallSection(j, f).SectionType = 1 Then
-            f.bo(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).Settings, f.StructuralMaterials, f.bo)
+            f.TimberLaggings(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).Settings, f.StructuralMaterials, f.TimberLaggings)
         ElseIf a(i).GetWallSection(j, f).SectionType = 2 Then
             OptimizeSteelPlateLaggingThickness(e(a(i).MyWallIndex(j)), f.GeneralInfo, d, a(i).Walls(j).Settings)
         End If
@@ -132,10 +132,10 @@ If a.Walls(b).MyWall.WallType() = 0 AndAlso Not (a.GetWallSection(b, e).SectionT
         Dim SectionKind As Object = a.GetWallSection(j, e).SectionType
         If SectionKind = 1 Then
             If Not f Then
-                e.bo(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials, e.bo)
+                e.TimberLaggings(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials, e.TimberLaggings)
             Else
                 Dim Timber As TimberLagging = New TimberLagging("", 1, 0)
-                Timber = e.bo(d.LagIndex_Timber).Clone()
+                Timber = e.TimberLaggings(d.LagIndex_Timber).Clone()
                 Timber.OptimizeThickness(e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials)
                 d.EccentricityOffset = Timber.Thickness
             End If
@@ -270,12 +270,12 @@ End If
 Select Case i.LagType
     Case 0
         Dim SumPh As Double
-        SumPh = j.StructuralMaterials(j.bo(i.LagIndex_Timber).Kind).Stresses(0)
-        Sy = j.bo(i.LagIndex_Timber).CalcSxx(f)
-        j.bo(i.LagIndex_Timber).Sxx = Sy
-        Mcap = j.bo(i.LagIndex_Timber).MomentCapacity(j.bo(i.LagIndex_Timber), SumPh, f)
+        SumPh = j.StructuralMaterials(j.TimberLaggings(i.LagIndex_Timber).Kind).Stresses(0)
+        Sy = j.TimberLaggings(i.LagIndex_Timber).CalcSxx(f)
+        j.TimberLaggings(i.LagIndex_Timber).Sxx = Sy
+        Mcap = j.TimberLaggings(i.LagIndex_Timber).MomentCapacity(j.TimberLaggings(i.LagIndex_Timber), SumPh, f)
         Mcap *= BinaryResources.GetDouble(251)
-        Vcap = j.bo(i.LagIndex_Timber).ShearCap(j.bo(i.LagIndex_Timber), SumPh, f)
+        Vcap = j.TimberLaggings(i.LagIndex_Timber).ShearCap(j.TimberLaggings(i.LagIndex_Timber), SumPh, f)
         Vcap *= BinaryResources.GetDouble(251)
 
     Case 1
@@ -287,13 +287,13 @@ Select Case i.LagType
         Dim Fb As Double
         Dim AcRect As Double
         Fb = SlabDesign.MaterialCodes(j.DesignSections(0).ConcCodeIndex).Fb
-        AcRect = j.bp(i.LagIndex_Conc).Section.FlangeWidth * f.Span
-        Mcap = SlabDesign.Mu_RectConc(j.bp(i.LagIndex_Conc).Section, 0, fd, f.UnitSystem, Fb)
+        AcRect = j.ConcreteLaggings(i.LagIndex_Conc).Section.FlangeWidth * f.Span
+        Mcap = SlabDesign.Mu_RectConc(j.ConcreteLaggings(i.LagIndex_Conc).Section, 0, fd, f.UnitSystem, Fb)
         Mcap = Mcap / AcRect
-        Vcap = SlabDesign.Vconc_Cap_Slab(j.bp(i.LagIndex_Conc).Section, 0, 2, 0, f)
+        Vcap = SlabDesign.Vconc_Cap_Slab(j.ConcreteLaggings(i.LagIndex_Conc).Section, 0, 2, 0, f)
         Vcap = Vcap / AcRect
         Dim RR As New FormulaFormatting.FractionBuilder()
-        ConcreteLagging_CheckAsMinAsMax(a.ResultsBx, j.bp(i.LagIndex_Conc).Section, RR, f)
+        ConcreteLagging_CheckAsMinAsMax(a.ResultsBx, j.ConcreteLaggings(i.LagIndex_Conc).Section, RR, f)
     Case 2
         Sy = i.Lag_SteelFy
         Dim SteelLaggingSection As TimberLagging = New TimberLagging("", 0, 0)
@@ -508,19 +508,19 @@ For dd = 0 To a.RES.cr.GetUpperBound(0)
             Case 0
                 Select Case c.LagType
                     Case 0
-                        b(1, dd) = e.bo(c.LagIndex_Timber).Name
-                        b(2, dd) = Math.Round(e.bo(c.LagIndex_Timber).Thickness, 5)
-                        b(3, dd) = Math.Round(e.bo(c.LagIndex_Timber).Sxx, 5)
+                        b(1, dd) = e.TimberLaggings(c.LagIndex_Timber).Name
+                        b(2, dd) = Math.Round(e.TimberLaggings(c.LagIndex_Timber).Thickness, 5)
+                        b(3, dd) = Math.Round(e.TimberLaggings(c.LagIndex_Timber).Sxx, 5)
                         b(4, dd) = " "
-                        b(5, dd) = "Material: " & e.StructuralMaterials(e.bo(c.LagIndex_Timber).Kind).Name
+                        b(5, dd) = "Material: " & e.StructuralMaterials(e.TimberLaggings(c.LagIndex_Timber).Kind).Name
                         b(15, dd) = " "
                         b(16, dd) = " "
                     Case 1
-                        b(1, dd) = e.bp(c.LagIndex_Conc).Section.Name
-                        b(2, dd) = Math.Round(e.bp(c.LagIndex_Conc).Section.Height, 5)
+                        b(1, dd) = e.ConcreteLaggings(c.LagIndex_Conc).Section.Name
+                        b(2, dd) = Math.Round(e.ConcreteLaggings(c.LagIndex_Conc).Section.Height, 5)
                         b(3, dd) = " "
-                        b(4, dd) = e.bp(c.LagIndex_Conc).Depth
-                        b(5, dd) = "Material: " & e.Concrete(e.bp(c.LagIndex_Conc).Section.ConcMatIndex).Name
+                        b(4, dd) = e.ConcreteLaggings(c.LagIndex_Conc).Depth
+                        b(5, dd) = "Material: " & e.Concrete(e.ConcreteLaggings(c.LagIndex_Conc).Section.ConcMatIndex).Name
                         b(15, dd) = " "
                         b(16, dd) = " "
                     Case 2
@@ -637,7 +637,7 @@ For jj = 0 To d.RES.cr.GetUpperBound(0)
             b(2, ii) = " "
             b(3, ii) = " "
             b(4, ii) = " "
-            b(5, ii) = "Conc Mat'l: " & f.Concrete(f.bp(a.LagIndex_Conc).Section.ConcMatIndex).Name
+            b(5, ii) = "Conc Mat'l: " & f.Concrete(f.ConcreteLaggings(a.LagIndex_Conc).Section.ConcMatIndex).Name
 
             b(15, ii) = d.RES.bs(jj)
             b(16, ii) = d.RES.br(jj)
@@ -645,21 +645,21 @@ For jj = 0 To d.RES.cr.GetUpperBound(0)
         Else
             Select Case a.LagType
                 Case 0
-                    b(1, ii) = f.bo(a.LagIndex_Timber).Name
-                    b(2, ii) = Math.Round(f.bo(a.LagIndex_Timber).Thickness, 5)
-                    b(3, ii) = Math.Round(f.bo(a.LagIndex_Timber).Sxx, 5)
+                    b(1, ii) = f.TimberLaggings(a.LagIndex_Timber).Name
+                    b(2, ii) = Math.Round(f.TimberLaggings(a.LagIndex_Timber).Thickness, 5)
+                    b(3, ii) = Math.Round(f.TimberLaggings(a.LagIndex_Timber).Sxx, 5)
                     b(4, ii) = " "
-                    b(5, ii) = "Material: " & f.StructuralMaterials(f.bo(a.LagIndex_Timber).Kind).Name
+                    b(5, ii) = "Material: " & f.StructuralMaterials(f.TimberLaggings(a.LagIndex_Timber).Kind).Name
 
                     b(15, ii) = " " 'set empty for NOT conc/steel
                     b(16, ii) = " " 'set empty for NOT conc/steel
 
                 Case 1
-                    b(1, ii) = f.bp(a.LagIndex_Conc).Section.Name
-                    b(2, ii) = Math.Round(f.bp(a.LagIndex_Conc).Section.Height, 5)
+                    b(1, ii) = f.ConcreteLaggings(a.LagIndex_Conc).Section.Name
+                    b(2, ii) = Math.Round(f.ConcreteLaggings(a.LagIndex_Conc).Section.Height, 5)
                     b(3, ii) = " "
-                    b(4, ii) = f.bp(a.LagIndex_Conc).Depth
-                    b(5, ii) = "Conc Mat'l: " & f.Concrete(f.bp(a.LagIndex_Conc).Section.ConcMatIndex).Name
+                    b(4, ii) = f.ConcreteLaggings(a.LagIndex_Conc).Depth
+                    b(5, ii) = "Conc Mat'l: " & f.Concrete(f.ConcreteLaggings(a.LagIndex_Conc).Section.ConcMatIndex).Name
 
                     b(15, ii) = " " 'set empty for NOT conc/steel
                     b(16, ii) = " " 'set empty for NOT conc/steel
@@ -760,17 +760,17 @@ For jj = 0 To g.RES.cr.GetUpperBound(0)
     If h(jj).fa = True AndAlso a.WallType = 0 Then
         Select Case a.LagType
             Case 0
-                b(1, jj) = i.bo(a.LagIndex_Timber).Name
-                b(2, jj) = Math.Round(i.bo(a.LagIndex_Timber).Thickness, 5)
-                b(3, jj) = Math.Round(i.bo(a.LagIndex_Timber).Sxx, 5)
+                b(1, jj) = i.TimberLaggings(a.LagIndex_Timber).Name
+                b(2, jj) = Math.Round(i.TimberLaggings(a.LagIndex_Timber).Thickness, 5)
+                b(3, jj) = Math.Round(i.TimberLaggings(a.LagIndex_Timber).Sxx, 5)
                 b(4, jj) = " "
-                b(5, jj) = "Material: " & i.StructuralMaterials(i.bo(a.LagIndex_Timber).Kind).Name
+                b(5, jj) = "Material: " & i.StructuralMaterials(i.TimberLaggings(a.LagIndex_Timber).Kind).Name
             Case 1
-                b(1, jj) = i.bp(a.LagIndex_Conc).Section.Name
-                b(2, jj) = Math.Round(i.bp(a.LagIndex_Conc).Section.Height, 5)
+                b(1, jj) = i.ConcreteLaggings(a.LagIndex_Conc).Section.Name
+                b(2, jj) = Math.Round(i.ConcreteLaggings(a.LagIndex_Conc).Section.Height, 5)
                 b(3, jj) = " "
-                b(4, jj) = i.bp(a.LagIndex_Conc).Depth
-                b(5, jj) = "Conc Mat'l: " & i.Concrete(i.bp(a.LagIndex_Conc).Section.ConcMatIndex).Name
+                b(4, jj) = i.ConcreteLaggings(a.LagIndex_Conc).Depth
+                b(5, jj) = "Conc Mat'l: " & i.Concrete(i.ConcreteLaggings(a.LagIndex_Conc).Section.ConcMatIndex).Name
             Case 2
                 b(1, jj) = "Steel Plate"
                 b(2, jj) = Math.Round(a.Lag_SteelT, 5)
@@ -811,17 +811,17 @@ For jj = 0 To g.RES.cr.GetUpperBound(0)
 
                 Select Case a.LagType
                     Case 0
-                        b(1, jj) = i.bo(f(Where).LagIndex_Timber).Name
-                        b(2, jj) = Math.Round(i.bo(f(Where).LagIndex_Timber).Thickness, 5)
-                        b(3, jj) = Math.Round(i.bo(f(Where).LagIndex_Timber).Sxx, 5)
+                        b(1, jj) = i.TimberLaggings(f(Where).LagIndex_Timber).Name
+                        b(2, jj) = Math.Round(i.TimberLaggings(f(Where).LagIndex_Timber).Thickness, 5)
+                        b(3, jj) = Math.Round(i.TimberLaggings(f(Where).LagIndex_Timber).Sxx, 5)
                         b(4, jj) = " "
-                        b(5, jj) = "Material: " & i.StructuralMaterials(i.bo(a.LagIndex_Timber).Kind).Name
+                        b(5, jj) = "Material: " & i.StructuralMaterials(i.TimberLaggings(a.LagIndex_Timber).Kind).Name
                     Case 1
-                        b(1, jj) = i.bp(f(Where).LagIndex_Conc).Section.Name
-                        b(2, jj) = Math.Round(i.bp(f(Where).LagIndex_Conc).Section.Height, 5)
+                        b(1, jj) = i.ConcreteLaggings(f(Where).LagIndex_Conc).Section.Name
+                        b(2, jj) = Math.Round(i.ConcreteLaggings(f(Where).LagIndex_Conc).Section.Height, 5)
                         b(3, jj) = " "
-                        b(4, jj) = i.bp(f(Where).LagIndex_Conc).Depth
-                        b(5, jj) = "Conc Mat'l: " & i.Concrete(i.bp(f(Where).LagIndex_Conc).Section.ConcMatIndex).Name
+                        b(4, jj) = i.ConcreteLaggings(f(Where).LagIndex_Conc).Depth
+                        b(5, jj) = "Conc Mat'l: " & i.Concrete(i.ConcreteLaggings(f(Where).LagIndex_Conc).Section.ConcMatIndex).Name
                 End Select
                 LagCWL = c(ii).Bolts(jj)
                 LagMajorBm = c(ii).NodalValuesCk(jj)
@@ -878,12 +878,12 @@ Try
     Select Case b(WhereIs).LagType
         Case 0
             Dim SumPh As Double
-            SumPh = l.StructuralMaterials(l.bo(b(WhereIs).LagIndex_Timber).Kind).Stresses(0)
-            Sy = l.bo(b(WhereIs).LagIndex_Timber).CalcSxx(h)
-            l.bo(b(WhereIs).LagIndex_Timber).Sxx = Sy
-            Mcap = l.bo(b(WhereIs).LagIndex_Timber).MomentCapacity(l.bo(b(WhereIs).LagIndex_Timber), SumPh, h)
+            SumPh = l.StructuralMaterials(l.TimberLaggings(b(WhereIs).LagIndex_Timber).Kind).Stresses(0)
+            Sy = l.TimberLaggings(b(WhereIs).LagIndex_Timber).CalcSxx(h)
+            l.TimberLaggings(b(WhereIs).LagIndex_Timber).Sxx = Sy
+            Mcap = l.TimberLaggings(b(WhereIs).LagIndex_Timber).MomentCapacity(l.TimberLaggings(b(WhereIs).LagIndex_Timber), SumPh, h)
             Mcap *= BinaryResources.GetDouble(251)
-            Vcap = l.bo(b(WhereIs).LagIndex_Timber).ShearCap(l.bo(b(WhereIs).LagIndex_Timber), SumPh, h)
+            Vcap = l.TimberLaggings(b(WhereIs).LagIndex_Timber).ShearCap(l.TimberLaggings(b(WhereIs).LagIndex_Timber), SumPh, h)
             Vcap *= BinaryResources.GetDouble(251)
 
         Case 1
@@ -896,9 +896,9 @@ Try
             Dim Fb As Double
             Fb = SlabDesign.MaterialCodes(l.DesignSections(0).ConcCodeIndex).Fb
             FrFixed = 0
-            SlabDesign.ShearStrengthAci318(FrFixed, l.bp(b(WhereIs).LagIndex_Conc).Section.ConcreteStrength, BinaryResources.GetDouble(251), h.UnitSystem, h, True, False)
-            Mcap = SlabDesign.Mu_RectConc(l.bp(b(WhereIs).LagIndex_Conc).Section, 0, fd, h.UnitSystem, Fb)
-            Vcap = SlabDesign.Vconc_Cap_Slab(l.bp(b(WhereIs).LagIndex_Conc).Section, 0, 2, 0, h)
+            SlabDesign.ShearStrengthAci318(FrFixed, l.ConcreteLaggings(b(WhereIs).LagIndex_Conc).Section.ConcreteStrength, BinaryResources.GetDouble(251), h.UnitSystem, h, True, False)
+            Mcap = SlabDesign.Mu_RectConc(l.ConcreteLaggings(b(WhereIs).LagIndex_Conc).Section, 0, fd, h.UnitSystem, Fb)
+            Vcap = SlabDesign.Vconc_Cap_Slab(l.ConcreteLaggings(b(WhereIs).LagIndex_Conc).Section, 0, 2, 0, h)
 
         Case 2
             Sy = b(WhereIs).Lag_SteelFy

@@ -47,8 +47,8 @@ Partial Public Class LayerData
 
 
             UpdateMyUnits(CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).d)
-            UpdateSPTrecs(CountryLookup.Project3D.ca, SptCombo)
-            UpdateCPTrecs(CountryLookup.Project3D.bz, CptCombo)
+            UpdateSPTrecs(CountryLookup.Project3D.SptRecords, SptCombo)
+            UpdateCPTrecs(CountryLookup.Project3D.CptRecords, CptCombo)
             Try
                 SptCombo.SelectedIndex = CountryLookup.Project3D.DesignSections(_designSectionIndex).SPTindex + BinaryResources.GetInt(0)
             Catch ex As Exception
@@ -66,8 +66,8 @@ Partial Public Class LayerData
 
             CountryLookup.Project3D.Borings(BinaryResources.GetInt(1)).CopyTo(CountryLookup.Project3D.Borings, _boringList)
             Try
-                For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.by.Count - BinaryResources.GetInt(0)
-                    ProfileColumn.Items.Add(CountryLookup.Project3D.by(i).Name)
+                For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.Sleeves.Count - BinaryResources.GetInt(0)
+                    ProfileColumn.Items.Add(CountryLookup.Project3D.Sleeves(i).Name)
                 Next
             Catch ex As Exception
 

@@ -31,7 +31,7 @@ Partial Public Class LayerData
             Try
                 RP = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
                 CountryLookup.Project3D.DesignSections(RP).SPTindex = Me.SptCombo.SelectedIndex - 1
-                CountryLookup.Project3D.DesignSections(RP).SPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).SPTindex, CountryLookup.Project3D.ca.Count - 1)
+                CountryLookup.Project3D.DesignSections(RP).SPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).SPTindex, CountryLookup.Project3D.SptRecords.Count - 1)
 
                 For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                     If CountryLookup.Project3D.DesignSections(i).LinkToDesignSection And CountryLookup.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
@@ -52,7 +52,7 @@ Partial Public Class LayerData
             Try
                 RP = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
                 CountryLookup.Project3D.DesignSections(RP).CPTindex = Me.CptCombo.SelectedIndex - 1
-                CountryLookup.Project3D.DesignSections(RP).CPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).CPTindex, CountryLookup.Project3D.bz.Count - 1)
+                CountryLookup.Project3D.DesignSections(RP).CPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).CPTindex, CountryLookup.Project3D.CptRecords.Count - 1)
                 For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                     If CountryLookup.Project3D.DesignSections(i).LinkToDesignSection And CountryLookup.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
                         CountryLookup.Project3D.DesignSections(i).CPTindex = CountryLookup.Project3D.DesignSections(RP).CPTindex
@@ -136,7 +136,7 @@ Partial Public Class LayerData
         Me.YCoordinateTextBox.Text = _boringList(BoringNo).Y
         Me.MaxValueBox.Text = _boringList(BoringNo).Z
         For j As Integer = 1 To kd
-            AddLDATArow(_boringList(BoringNo).Layers(j).EL, CountryLookup.Project3D.by(_boringList(BoringNo).Layers(j).SoilTypeIndex).
+            AddLDATArow(_boringList(BoringNo).Layers(j).EL, CountryLookup.Project3D.Sleeves(_boringList(BoringNo).Layers(j).SoilTypeIndex).
                         Name, _boringList(BoringNo).Layers(j).OCR, _boringList(BoringNo).Layers(j).Ko)
             _layerTable.AcceptChanges()
         Next
@@ -144,8 +144,8 @@ Partial Public Class LayerData
         LayerGrid.ReadOnly = True
 
         LayerComboBox.Items.Clear()
-        For p As Integer = 1 To CountryLookup.Project3D.by.Count - 1
-            LayerComboBox.Items.Add(CountryLookup.Project3D.by(p).Name)
+        For p As Integer = 1 To CountryLookup.Project3D.Sleeves.Count - 1
+            LayerComboBox.Items.Add(CountryLookup.Project3D.Sleeves(p).Name)
         Next
         _layerIndex = 0
 
@@ -168,7 +168,7 @@ Partial Public Class LayerData
         Try
             For i = 1 To NumRows
                 _layerTable.BeginInit()
-                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, CountryLookup.Project3D.by(_boringList(BoreNo).Layers(i).SoilTypeIndex).
+                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, CountryLookup.Project3D.Sleeves(_boringList(BoreNo).Layers(i).SoilTypeIndex).
                             Name, _boringList(BoreNo).Layers(i).OCR, _boringList(BoreNo).Layers(i).Ko)
             Next
         Catch ex As Exception

@@ -28,7 +28,7 @@ Partial Public Class LayerData
         'CPTs here.
         Dim iniCPTI As Integer = CptCombo.SelectedIndex 'current cpt selected
         Dim IniCPT As Integer = -1
-        If CountryLookup.Project3D.CPT IsNot Nothing Then
+        If CountryLookup.Project3D.CptRecords IsNot Nothing Then
             IniCPT = CptCombo.SelectedIndex - BinaryResources.GetInt(0)
         End If
         Dim inicbrct As Integer = _boringList.Count 'current borings count
@@ -40,14 +40,14 @@ Partial Public Class LayerData
 
 
         If F.GetvaluesB = True Then
-            UpdateCPTrecs(CountryLookup.Project3D.CPT, CptCombo)
-            If IniCPT < BinaryResources.GetInt(1) And CountryLookup.Project3D.CPT.Count > BinaryResources.GetInt(1) Then
+            UpdateCPTrecs(CountryLookup.Project3D.CptRecords, CptCombo)
+            If IniCPT < BinaryResources.GetInt(1) And CountryLookup.Project3D.CptRecords.Count > BinaryResources.GetInt(1) Then
                 'pick the first cpt
                 CptCombo.SelectedIndex = BinaryResources.GetInt(0)
             Else
                 'give the previously selected cpt
                 iniCPTI = Math.Max(BinaryResources.GetInt(1), iniCPTI) 'make sure >=0
-                iniCPTI = Math.Min(iniCPTI, CountryLookup.Project3D.CPT.Count) 'make sure <= count
+                iniCPTI = Math.Min(iniCPTI, CountryLookup.Project3D.CptRecords.Count) 'make sure <= count
                 CptCombo.SelectedIndex = iniCPTI
             End If
 
@@ -63,8 +63,8 @@ Partial Public Class LayerData
         Try
             ProfileColumn.Items.Clear()
 
-            For i As Integer = BinaryResources.GetInt(0) To CountryLookup.Project3D.SoilProfiles.Count - BinaryResources.GetInt(0)
-                ProfileColumn.Items.Add(CountryLookup.Project3D.SoilProfiles(i).Name)
+            For i As Integer = BinaryResources.GetInt(0) To CountryLookup.Project3D.SuProfiles.Count - BinaryResources.GetInt(0)
+                ProfileColumn.Items.Add(CountryLookup.Project3D.SuProfiles(i).Name)
             Next
         Catch ex As Exception
             'do nothing

@@ -119,12 +119,12 @@ Partial Module LoadTestHelpers
 
             ' Update the LoadTestRecordsLat array if we have valid tests
             If newLoadTestsLat.Count > 0 Then
-                ReDim Project.LoadTestRecordsLat(newLoadTestsLat.Count - 1)
+                ReDim Project.SecondaryLoadTests(newLoadTestsLat.Count - 1)
                 For i = 0 To newLoadTestsLat.Count - 1
-                    Project.LoadTestRecordsLat(i) = newLoadTestsLat(i)
+                    Project.SecondaryLoadTests(i) = newLoadTestsLat(i)
                 Next
             Else
-                ReDim Project.LoadTestRecordsLat(-1)
+                ReDim Project.SecondaryLoadTests(-1)
             End If
 
             Console.WriteLine($"Cleaned up lateral load tests - kept {newLoadTestsLat.Count} valid tests")

@@ -260,13 +260,13 @@ Partial Module LoadTestHelpers
 
                 End If
 
-                If CountryLookup.project3D.et IsNot Nothing AndAlso MyBoring.et.Length > 0 Then
+                If CountryLookup.project3D.LoadTestRecords IsNot Nothing AndAlso MyBoring.LoadTestRecords.Length > 0 Then
                     Dim additionalLateraladditionalCompressionIndices As New List(Of Integer)
 
                     For ii As Integer = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
-                        If MyBoring.et(ii) IsNot Nothing Then
+                        If MyBoring.LoadTestRecords(ii) IsNot Nothing Then
                             'and the pile ID matches the current pile
-                            If CDbl(MyBoring.et(ii).d) = pileRecord.ID OrElse IsExactPileMatch(MyBoring.et(ii).Name, pileRecord.ID) Then
+                            If CDbl(MyBoring.LoadTestRecords(ii).d) = pileRecord.ID OrElse IsExactPileMatch(MyBoring.LoadTestRecords(ii).Name, pileRecord.ID) Then
                                 additionalLateraladditionalCompressionIndices.Add(ii)
                             End If
                         End If
@@ -282,7 +282,7 @@ Partial Module LoadTestHelpers
                                 MyProject.AddStage(MyProject.Stages(), stageIndex)
                             End If
                             MyProject.Stages(stageIndex).fz = additionalLateraladditionalCompressionIndices(ii)
-                            MyProject.Stages(stageIndex).Name = String.Format("{0}", MyBoring.et(additionalLateraladditionalCompressionIndices(ii)).Name)
+                            MyProject.Stages(stageIndex).Name = String.Format("{0}", MyBoring.LoadTestRecords(additionalLateraladditionalCompressionIndices(ii)).Name)
 
                             Console.WriteLine(String.Format("阶段{0}使用水平荷载试验 {1}", additionalLateraladditionalCompressionIndices(ii), stageIndex))
                         Next

@@ -51,7 +51,7 @@ Module NodeSupport
         Public Const HorLevel2 As Integer = 2
         Public Sub New(ByVal OptSetTag As Boolean)
             ID = ""
-            If OptSetTag Then SetTag(CountryLookup.Project3D.ANCHOR_TAG)
+            If OptSetTag Then SetTag(CountryLookup.Project3D.AnchorCount)
         End Sub
         Public Sub SetTag(ByRef itag As Integer)
             TAG = "" & itag
@@ -167,7 +167,7 @@ Module NodeSupport
             If APP_VERSION >= EXPORT_TAG Then
                 TAG = UnitConversions.GetTextToCharNew(org, DataCount, CNT_SPACE) '' 10
             Else
-                Me.SetTag(CountryLookup.Project3D.ANCHOR_TAG)
+                Me.SetTag(CountryLookup.Project3D.AnchorCount)
             End If
         End Sub
 

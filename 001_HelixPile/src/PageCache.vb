@@ -121,9 +121,9 @@ Module PageCache
                 Case 0
                     density = project.Steel(0).g
                 Case 1
-                    Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(project.fg, Me.Reference)
+                    Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(project.Materials, Me.Reference)
                     If index >= 0 Then
-                        density = project.fg(index).ReferenceValue
+                        density = project.Materials(index).ReferenceValue
                     Else
                         density = project.DesignSections(0).Water(0).g * project.GeneralInfo.v * BinaryResources.GetDouble(248)
                     End If

@@ -147,7 +147,7 @@ Partial Public Class DesignSection
             For iw = 0 To GetNumberOfWalls()
                 If UseRT_Wall(iw) = True Then
                     Dim id = MyRT_WallIndex(iw)
-                    Copy_RT_Wall(ds.cb(id), Walls(iw).TieRods)
+                    Copy_RT_Wall(ds.WallDataItems(id), Walls(iw).TieRods)
                     Set_RT_WallPath(Walls(iw).TieRods, Walls(iw).MyWall, ProjectInfo, ds)
                 End If
             Next

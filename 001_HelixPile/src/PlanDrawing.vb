@@ -50,21 +50,21 @@ Partial Module PlanDrawing
 
 
             Try
-                If MyDrawingFlag Then prj.VisibleSubwayLines = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.SubwayLines)
-                If prj.SubwayLines.Count > 0 Then
+                If MyDrawingFlag Then prj.VisibleSubwayLines = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.Alignments)
+                If prj.Alignments.Count > 0 Then
                     Dim drwpen As New Pen(Color.Blue, 1)
                     Dim agp As Integer
                     drwpen.DashStyle = DashStyle.Solid
 
                     If DrawObjectsFlagNow Then
                         For Each agp In prj.VisibleSubwayLines
-                            Dim drwPEn0 As New Pen(prj.SubwayLines(agp).MyColor, 1)
-                            prj.SubwayLines(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                            Dim drwPEn0 As New Pen(prj.Alignments(agp).MyColor, 1)
+                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
                         Next agp
                     Else
-                        For agp = 0 To prj.SubwayLines.Count - 1
-                            Dim drwPEn0 As New Pen(prj.SubwayLines(agp).MyColor, 1)
-                            prj.SubwayLines(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                        For agp = 0 To prj.Alignments.Count - 1
+                            Dim drwPEn0 As New Pen(prj.Alignments(agp).MyColor, 1)
+                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
                         Next agp
                     End If
                 End If

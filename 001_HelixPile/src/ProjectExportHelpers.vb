@@ -883,7 +883,7 @@ Module ProjectExportHelpers
         End Function
 
         Public Shared Sub ExportBearingPlateTypesToModel(ByRef model As SiteModelDx, ByRef DxMain As ProjectModel)
-            Dim bearTypes As List(Of SlopeStability2.BearingPlate) = DxMain.BearTypes
+            Dim bearTypes As List(Of SlopeStability2.BearingPlate) = DxMain.BearingPlates
             For Each brgHolo As SlopeStability2.BearingPlate In bearTypes
                 Dim bearDx As BearingPlateDX = GetBearingPlateTypeDXfromBearingPlate(brgHolo)
                 model.AddBearingPlate(bearDx)
@@ -1170,7 +1170,7 @@ Module ProjectExportHelpers
                     Return Nothing
 
                 Case 0
-                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(deepMain.TimberTypes(wallholo.LagIndex_Timber).ntb)
+                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(deepMain.TimberLaggings(wallholo.LagIndex_Timber).ntb)
 
                 Case 1
                     Dim concres As LaggingDesign.ConcreteLagging

@@ -10,14 +10,14 @@ Module RebarUnits
         Public Const KindImperial As Integer = 1
         Public Const KindCustom As Integer = 2
         Public Overloads Shared Sub SetDefault(ByRef UnitCoeff As Integer, ByRef DP As ProjectModel)
-            DP.UnitEntries.Clear()
+            DP.RebarUnitEntries.Clear()
 
-            SetDefaultUSunits(DP.UnitEntries)
+            SetDefaultUSunits(DP.RebarUnitEntries)
 
             If UnitCoeff > BinaryResources.GetInt(0) Then
                 Dim uu As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(
                     BinaryResources.GetInt(0), UnitCoeff)
-                For Each entry As UnitEntry In DP.UnitEntries
+                For Each entry As UnitEntry In DP.RebarUnitEntries
                     entry.ModifyUnits(uu, BinaryResources.GetInt(1) <> 0)
                 Next
             End If

@@ -81,7 +81,7 @@ Partial Friend Module ReportModule
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59122)
                         Case 1
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 60502)
-                            cells(BinaryResources.GetInt(RowHeight), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).m, BinaryResources.GetInt(2)))
+                            cells(BinaryResources.GetInt(RowHeight), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).m, BinaryResources.GetInt(2)))
                         Case 2
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 62099)
                         Case 3
@@ -151,27 +151,27 @@ Partial Friend Module ReportModule
                         Select Case CountryLookup.Project3D.Sleeves(soilIndex).PYmodel
                             Case 0
                                 modelName = TextDecoder.Decode("", 58782)
-                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                             Case 1
-                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                                 modelName = TextDecoder.Decode("", 58115)
                             Case 2
-                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                                lateralCells(BinaryResources.GetInt(3), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).kReese, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                                 modelName = TextDecoder.Decode("", 61623)
                             Case 6
-                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Soils(soilIndex).e50)
+                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Sleeves(soilIndex).e50)
                                 modelName = TextDecoder.Decode("", 62725)
                             Case 3
-                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Soils(soilIndex).e50)
+                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Sleeves(soilIndex).e50)
                                 modelName = TextDecoder.Decode("", 63228)
                             Case 4
-                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Soils(soilIndex).e50)
+                                lateralCells(BinaryResources.GetInt(2), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Sleeves(soilIndex).e50)
                                 modelName = TextDecoder.Decode("", 62404)
                             Case 5
                                 modelName = TextDecoder.Decode("", 62742)
-                                lateralCells(BinaryResources.GetInt(15), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Soils(soilIndex).RockQu, BinaryResources.GetInt(2)))
-                                lateralCells(BinaryResources.GetInt(16), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Soils(soilIndex).RQD)
-                                lateralCells(BinaryResources.GetInt(17), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Soils(soilIndex).Krm)
+                                lateralCells(BinaryResources.GetInt(15), lateralRow + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).RockQu, BinaryResources.GetInt(2)))
+                                lateralCells(BinaryResources.GetInt(16), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Sleeves(soilIndex).RQD)
+                                lateralCells(BinaryResources.GetInt(17), lateralRow + BinaryResources.GetInt(3)) = CStr(CountryLookup.Project3D.Sleeves(soilIndex).Krm)
                         End Select
                         lateralCells(BinaryResources.GetInt(0), lateralRow + BinaryResources.GetInt(3)) = modelName
                     Next

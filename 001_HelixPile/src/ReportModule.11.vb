@@ -6,7 +6,7 @@ Partial Friend Module ReportModule
             Dim creator As New Reports.XtraReportBuilder
             Try
                 Dim upperBound As Integer
-                upperBound = CountryLookup.Project3D.bk.GetUpperBound(BinaryResources.GetInt(1))
+                upperBound = CountryLookup.Project3D.Slots.GetUpperBound(BinaryResources.GetInt(1))
                 Dim maxTiebacks() As Integer
                 Dim maxL, maxR As String
                 Dim widths() As Integer
@@ -80,46 +80,46 @@ Partial Friend Module ReportModule
                 For index = BinaryResources.GetInt(1) To upperBound Step BinaryResources.GetInt(0)
                     tiebackIndex = maxTiebacks(index)
                     tabd(BinaryResources.GetInt(1), index + BinaryResources.GetInt(3)) =
-                        CountryLookup.Project3D.bk(tiebackIndex).Name
+                        CountryLookup.Project3D.Slots(tiebackIndex).Name
                     tabd(BinaryResources.GetInt(0), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Fy, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fy, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(3), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Fc, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fc, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(2), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Dfix, BinaryResources.GetInt(2)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Dfix, BinaryResources.GetInt(2)).ToString
                     tabd(BinaryResources.GetInt(15), index + BinaryResources.GetInt(3)) =
-                        CountryLookup.Project3D.bk(tiebackIndex).Nstrands.ToString
+                        CountryLookup.Project3D.Slots(tiebackIndex).Nstrands.ToString
                     tabd(BinaryResources.GetInt(16), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Dinternal, BinaryResources.GetInt(2)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Dinternal, BinaryResources.GetInt(2)).ToString
                     tabd(BinaryResources.GetInt(17), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Afree, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Afree, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(18), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Efree, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Efree, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(19), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Fall, BinaryResources.GetInt(0)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fall, BinaryResources.GetInt(0)).ToString
                     tabd(BinaryResources.GetInt(20), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Fmax, BinaryResources.GetInt(0)).ToString
-                    If CountryLookup.Project3D.bk(tiebackIndex).IsPressured Then
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fmax, BinaryResources.GetInt(0)).ToString
+                    If CountryLookup.Project3D.Slots(tiebackIndex).IsPressured Then
                         tabd(BinaryResources.GetInt(21), index + BinaryResources.GetInt(3)) =
-                            Math.Round(CountryLookup.Project3D.bk(tiebackIndex).Pressure, BinaryResources.GetInt(3)).ToString
+                            Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Pressure, BinaryResources.GetInt(3)).ToString
                     Else
                         tabd(BinaryResources.GetInt(21), index + BinaryResources.GetInt(3)) =
                             TextDecoder.Decode("", 60449)
                     End If
                     tabd(BinaryResources.GetInt(22), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.bk(tiebackIndex).FSgeo, BinaryResources.GetInt(0)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).FSgeo, BinaryResources.GetInt(0)).ToString
                     tabd(BinaryResources.GetInt(23), index + BinaryResources.GetInt(3)) =
-                        CountryLookup.Project3D.bk(tiebackIndex).UserGeoCap.ToString
-                    If CountryLookup.Project3D.bk(tiebackIndex).UserGeoCap Then
+                        CountryLookup.Project3D.Slots(tiebackIndex).UserGeoCap.ToString
+                    If CountryLookup.Project3D.Slots(tiebackIndex).UserGeoCap Then
                         tabd(BinaryResources.GetInt(24), index + BinaryResources.GetInt(3)) =
-                            Math.Round(CountryLookup.Project3D.bk(tiebackIndex).FallGEO, BinaryResources.GetInt(0)).ToString
+                            Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).FallGEO, BinaryResources.GetInt(0)).ToString
                         tabd(BinaryResources.GetInt(25), index + BinaryResources.GetInt(3)) =
-                            Math.Round(CountryLookup.Project3D.bk(tiebackIndex).FmaxGEO, BinaryResources.GetInt(0)).ToString
+                            Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).FmaxGEO, BinaryResources.GetInt(0)).ToString
                     Else
                         tabd(BinaryResources.GetInt(24), index + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 60449)
                         tabd(BinaryResources.GetInt(25), index + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 60449)
                     End If
-                    tabd(BinaryResources.GetInt(26), index + BinaryResources.GetInt(3)) = CStr(IIf(CountryLookup.Project3D.bk(tiebackIndex).UseWire, maxL, maxR))
+                    tabd(BinaryResources.GetInt(26), index + BinaryResources.GetInt(3)) = CStr(IIf(CountryLookup.Project3D.Slots(tiebackIndex).UseWire, maxL, maxR))
                 Next index
                 creator.addTable(BinaryResources.GetInt(1), widths, tabd, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), TableFont, BinaryResources.GetInt(3), BinaryResources.GetInt(0) <> 0)
                 creator.addLines(BinaryResources.GetInt(1), TextBlocks.getBlock(TextDecoder.Decode("", 59935), TextDecoder.Decode("", 60634)), BodyFont)

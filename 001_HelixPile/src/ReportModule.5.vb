@@ -178,8 +178,8 @@ Partial Module ReportModule
                 builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(1), CountryLookup.Project3D.Steel))
                 builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(0), CountryLookup.Project3D.Concrete))
                 builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(3), CountryLookup.Project3D.RebarSteel))
-                builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(15), CountryLookup.Project3D.Timber))
-                builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(2), CountryLookup.Project3D.OtherMaterials))
+                builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(15), CountryLookup.Project3D.StructuralMaterials))
+                builder.addSubreport(BinaryResources.GetInt(1), structuralMaterial(BinaryResources.GetInt(2), CountryLookup.Project3D.StructuralMaterials))
                 builder.addSpace(BinaryResources.GetInt(15))
                 builder.addLines(BinaryResources.GetInt(1),
                                       ReportModule.TextBlocks.getBlock(TextDecoder.Decode("", 58138), TextDecoder.Decode("", 62685)),

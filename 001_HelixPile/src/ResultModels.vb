@@ -291,7 +291,7 @@ Module ResultModels
             TB(4, Col) = "COMP "
             TB(5, Col) = "BUCK"
             TB(6, Col) = "T+C+B"
-            Dim myDEsCode As String = CountryLookup.Project3D.cp(0).CUR.DES
+            Dim myDEsCode As String = CountryLookup.Project3D.CostInputs(0).CUR.DES
             Col += 1
             TB(0, Col) = ""
             TB(1, Col) = ""

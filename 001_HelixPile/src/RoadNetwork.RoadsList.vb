@@ -225,7 +225,7 @@ NextStartList:
             Next
             For Each rs In xksk
 
-                Dim zld As List(Of SlabReinforcement.SlabPoint) = g1.ex.getNodesFromIntersections2(rs)
+                Dim zld As List(Of SlabReinforcement.SlabPoint) = g1.RoadProject.getNodesFromIntersections2(rs)
 
                 If zld IsNot Nothing Then
                     Dim aservices As New AlignmentModule.Alignment
@@ -234,7 +234,7 @@ NextStartList:
                         hj.Point = eg
                         aservices.Points.Add(hj)
                     Next eg
-                    g1.dr.Add(aservices)
+                    g1.Alignments.Add(aservices)
                 End If
             Next
 
@@ -260,7 +260,7 @@ NextStartList:
                                 Dim Angle2 As Double = GeometryHelpers.FindAnglefromX(teg2.Obstacles(h), teg2.Nodes(h))
                                 Dim fgdf As Integer = AnglesAreCompatibleInsideRoad(Angle1, Angle2, ecp.PointOfRef, ecp2.PointOfRef, angleRange)
                                 If fgdf > 0 Then
-                                    addIndex(ek.ex, fgdf, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, teg.RoadRefs(k), teg2.RoadRefs(h))
+                                    addIndex(ek.RoadProject, fgdf, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, teg.RoadRefs(k), teg2.RoadRefs(h))
                                 End If
                             Next
                         Next

@@ -32,7 +32,7 @@ Partial Module SectionAnalysis
             If SizeTop = 0 Then SizeTop = 15 : RefBeam.Prestress.PrestressSet_NbarsX = SizeTop
             Dim Xpos As Double = DimensionOfBeam
             If SizeTop > 1 Then
-                Add_CircularReinforcementPrestressed(Xpos, recX, recY, SizeTop, CountryLookup.Project3D.Prestress_Strands(RefBeam.Prestress.PrestressBarIndex), "", 0)
+                Add_CircularReinforcementPrestressed(Xpos, recX, recY, SizeTop, CountryLookup.Project3D.RebarUnitEntries(RefBeam.Prestress.PrestressBarIndex), "", 0)
             End If
         End Sub
 

@@ -152,11 +152,11 @@ Partial Module SectionAnalysis
                         SetPRSReinforcement_Circular(mysection, mysection.Prestress.e / BinaryResources.GetDouble(11), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
                     Case 1
                         Dim halfSide As Double = mysection.Prestress.e / BinaryResources.GetDouble(11)
-                        SetReinforcement_PrestressSquare(mysection, halfSide, halfSide, mysection.Prestress.PrestressSet_NbarsX, Math.Max(mysection.Prestress.PrestressSet_NbarsX - BinaryResources.GetInt(3), BinaryResources.GetInt(1)), Project.ei(mysection.Prestress.PrestressBarIndex))
+                        SetReinforcement_PrestressSquare(mysection, halfSide, halfSide, mysection.Prestress.PrestressSet_NbarsX, Math.Max(mysection.Prestress.PrestressSet_NbarsX - BinaryResources.GetInt(3), BinaryResources.GetInt(1)), Project.RebarUnitEntries(mysection.Prestress.PrestressBarIndex))
                     Case 2
                         Dim halfX As Double = mysection.Prestress.e / BinaryResources.GetDouble(11)
                         Dim halfY As Double = mysection.Prestress.f / BinaryResources.GetDouble(11)
-                        SetReinforcement_PrestressSquare(mysection, halfX, halfY, mysection.Prestress.PrestressSet_NbarsX, mysection.Prestress.PrestressSet_NbarsY, Project.ei(mysection.Prestress.PrestressBarIndex))
+                        SetReinforcement_PrestressSquare(mysection, halfX, halfY, mysection.Prestress.PrestressSet_NbarsX, mysection.Prestress.PrestressSet_NbarsY, Project.RebarUnitEntries(mysection.Prestress.PrestressBarIndex))
                     Case 3
                         SetBarsFromPrestressedUserLines(mysection, IsVertical, VertRebarVertCount, Project)
                 End Select
@@ -505,7 +505,7 @@ Partial Module SectionAnalysis
         Public Sub AddPrestressShearBars(ByRef mysection As SectionModule.ConcreteSection)
             If mysection.PrestressType() <> 0 Then
                 Dim HalfSize As Double = mysection.Prestress.e
-                Dim BarDiameter As Double = CountryLookup.Project3D.ei(mysection.Prestress.PrestressBarIndex).Section.Diameter
+                Dim BarDiameter As Double = CountryLookup.Project3D.RebarUnitEntries(mysection.Prestress.PrestressBarIndex).Section.Diameter
                 Select Case mysection.Prestress.PrestressBarLayout
                     Case 0
                         HalfSize += BarDiameter + mysection.ShearRebar.Diameter

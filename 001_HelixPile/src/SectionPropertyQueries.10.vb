@@ -129,43 +129,43 @@ Partial Friend Module SectionPropertyQueries
     Private Sub ModifyTimberForTimber(ByVal matIndex As Integer, context As PileRecord)
         'Materials for Timber
         Try
-            CountryLookup.Project3D.MatTimber(matIndex).Name = "Timber"
-            CountryLookup.Project3D.MatTimber(matIndex).Fc = BinaryResources.GetDouble(113)
-            CountryLookup.Project3D.MatTimber(matIndex).Fb = BinaryResources.GetDouble(316)
-            CountryLookup.Project3D.MatTimber(matIndex).Fv = BinaryResources.GetDouble(104)
-            CountryLookup.Project3D.MatTimber(matIndex).E = BinaryResources.GetDouble(949)
-            If CountryLookup.Project3D.MatTimber(matIndex).Ft IsNot Nothing Then
-                CountryLookup.Project3D.MatTimber(matIndex).Ft(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(359)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Name = "Timber"
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Fc = BinaryResources.GetDouble(113)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Fb = BinaryResources.GetDouble(316)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Fv = BinaryResources.GetDouble(104)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).E = BinaryResources.GetDouble(949)
+            If CountryLookup.Project3D.StructuralMaterials(matIndex).Ft IsNot Nothing Then
+                CountryLookup.Project3D.StructuralMaterials(matIndex).Ft(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(359)
             End If
-            CountryLookup.Project3D.MatTimber(matIndex).FcTP = BinaryResources.GetDouble(88)
-            CountryLookup.Project3D.MatTimber(matIndex).v = BinaryResources.GetDouble(103)
-            CountryLookup.Project3D.MatTimber(matIndex).g = BinaryResources.GetDouble(1602)
-            CountryLookup.Project3D.MatTimber(matIndex).eru = BinaryResources.GetDouble(241)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).FcTP = BinaryResources.GetDouble(88)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).v = BinaryResources.GetDouble(103)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).g = BinaryResources.GetDouble(1602)
+            CountryLookup.Project3D.StructuralMaterials(matIndex).eru = BinaryResources.GetDouble(241)
 
             If context.ExtraData IsNot Nothing Then
                 If context.ExtraData.ContainsKey("fc") Then
                     Dim fcResult As Double? = FieldConverter.ConvertFHWAFieldToDeepFND(CDbl(context.ExtraData("fc")), "DeckconcreteFoundation", "fc")
-                    If fcResult.HasValue AndAlso fcResult.Value > BinaryResources.GetDouble(8) Then CountryLookup.Project3D.MatTimber(matIndex).Fc = fcResult.Value
+                    If fcResult.HasValue AndAlso fcResult.Value > BinaryResources.GetDouble(8) Then CountryLookup.Project3D.StructuralMaterials(matIndex).Fc = fcResult.Value
                 End If
 
                 If context.ExtraData.ContainsKey("e") Then
                     Dim eResult As Double? = FieldConverter.ConvertFHWAFieldToDeepFND(CDbl(context.ExtraData("e")), "DeckconcreteFoundation", "kid")
-                    If eResult.HasValue AndAlso eResult.Value > BinaryResources.GetDouble(8) Then CountryLookup.Project3D.MatTimber(matIndex).E = eResult.Value
+                    If eResult.HasValue AndAlso eResult.Value > BinaryResources.GetDouble(8) Then CountryLookup.Project3D.StructuralMaterials(matIndex).E = eResult.Value
                 End If
 
                 If context.ExtraData.ContainsKey("density") Then
                     Dim gResult As Double? = FieldConverter.ConvertFHWAFieldToDeepFND(CDbl(context.ExtraData("density")), "DeckconcreteFoundation", "rid")
                     If gResult.HasValue AndAlso gResult.Value > BinaryResources.GetDouble(8) Then
-                        CountryLookup.Project3D.MatTimber(matIndex).g = gResult.Value
+                        CountryLookup.Project3D.StructuralMaterials(matIndex).g = gResult.Value
                         Console.WriteLine($"g Density Value Was Changed: {context.ExtraData("density")}, -> {gResult.Value}")
                     End If
                 End If
             End If
 
-            CountryLookup.Project3D.MatTimber(matIndex).Fb = CountryLookup.Project3D.MatTimber(matIndex).Fc
-            CountryLookup.Project3D.MatTimber(matIndex).Fv = BinaryResources.GetDouble(1) * CountryLookup.Project3D.MatTimber(matIndex).Fb
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Fb = CountryLookup.Project3D.StructuralMaterials(matIndex).Fc
+            CountryLookup.Project3D.StructuralMaterials(matIndex).Fv = BinaryResources.GetDouble(1) * CountryLookup.Project3D.StructuralMaterials(matIndex).Fb
 
-            Console.WriteLine($"Concrete material properties changed, Cylindrical Compressive Strength: {CountryLookup.Project3D.MatTimber(matIndex).Fc / BinaryResources.GetDouble(86)} t / m2, Elastic Modulus: {CountryLookup.Project3D.MatTimber(matIndex).E / BinaryResources.GetDouble(320)} t / m2, Specific Weight: {CountryLookup.Project3D.MatTimber(matIndex).g} t / m3")
+            Console.WriteLine($"Concrete material properties changed, Cylindrical Compressive Strength: {CountryLookup.Project3D.StructuralMaterials(matIndex).Fc / BinaryResources.GetDouble(86)} t / m2, Elastic Modulus: {CountryLookup.Project3D.StructuralMaterials(matIndex).E / BinaryResources.GetDouble(320)} t / m2, Specific Weight: {CountryLookup.Project3D.StructuralMaterials(matIndex).g} t / m3")
 
         Catch ex As Exception
             Console.WriteLine($"Error in ModifyConcreteForEvolution: {ex.Message}")

@@ -174,10 +174,10 @@ Partial Module SectionPropertyQueries
             Console.WriteLine($"Load Tests: {lf.Count}")
         End If
         If hf.Count > 0 Then
-            ReDim b.StaticLoadTestRecords(0 To hf.Count - 1)
+            ReDim b.LoadTestRecords(0 To hf.Count - 1)
             For i = 0 To hf.Count - 1
-                b.StaticLoadTestRecords(i) = hf(i)
-                b.StaticLoadTestRecords(i).IsCompressionTest = True
+                b.LoadTestRecords(i) = hf(i)
+                b.LoadTestRecords(i).IsCompressionTest = True
             Next
             Console.WriteLine($"Static Load Tests: {hf.Count}")
         End If

@@ -16,12 +16,12 @@ Partial Module SectionPropertyQueries
                     End If
                 Next
                 If keptTests.Count > 0 Then
-                    project.LateralLoadTests = New LoadTestModule.LoadTestData(keptTests.Count - 1) {}
+                    project.SecondaryLoadTests = New LoadTestModule.LoadTestData(keptTests.Count - 1) {}
                     For j As Integer = 0 To keptTests.Count - 1
-                        project.LateralLoadTests(j) = keptTests(j)
+                        project.SecondaryLoadTests(j) = keptTests(j)
                     Next
                 Else
-                    project.LateralLoadTests = New LoadTestModule.LoadTestData(-1) {}
+                    project.SecondaryLoadTests = New LoadTestModule.LoadTestData(-1) {}
                 End If
                 Console.WriteLine(String.Format(TextDecoder.Decode("", 60011), keptTests.Count))
             End If

@@ -295,7 +295,7 @@ Partial Module SectionPropertyQueries
 
                 ' Now work on getting the lateral load test data
                 ' Link FHWA to the lateral load test data
-                If CountryLookup.Project3D.et IsNot Nothing AndAlso CountryLookup.LoadTestRecordsLat().Length > BinaryResources.GetInt(1) Then
+                If CountryLookup.Project3D.LoadTestRecords IsNot Nothing AndAlso CountryLookup.LoadTestRecordsLat().Length > BinaryResources.GetInt(1) Then
                     ' Add to the lateral load test data
                     ' Find all of the matching piles
                     Dim vbsRecordTestIndexs As List(Of Integer) = New List(Of Integer)()

@@ -686,7 +686,7 @@ Module SheetPileDesign
             Dim NewBeamUnchanged = ReturnAdjustedSteelBeam(SPile, Tw, BSubLayerMatrix, Side, sa, LogFile, unitCon, BinaryResources.GetInt(1) <> 0)
 
             Dim tt As SteelBeamXml.SteelBeamSection
-            Dim bCorr = WallDesign.ReturnEquivalentBeamFromSheetPile(SC, DepthToExcavation, SheetCorrodeTop, BinaryResources.GetDouble(11) * SC.FlangeWidth * unitCon.Span, unitCon, CountryLookup.Project3D.fi)
+            Dim bCorr = WallDesign.ReturnEquivalentBeamFromSheetPile(SC, DepthToExcavation, SheetCorrodeTop, BinaryResources.GetDouble(11) * SC.FlangeWidth * unitCon.Span, unitCon, CountryLookup.Project3D.OptionFlagJ)
             tt = bCorr
 
             LogFile.Add_SimpleText("Adjusting sheet pile values to those after corrosion loss since it was calculated before corrosion loss.")

@@ -34,9 +34,9 @@ Partial Module SlopeStability
         'we need to figure out what type of reinf we have
         Select Case Ninput.Type
             Case 8 'strip
-                EA = Sections.Strips(Ninput.Index).GetArea * Sections.Strips(Ninput.Index).E / (Yo * ym)
+                EA = Sections.SteelStrips(Ninput.Index).GetArea * Sections.SteelStrips(Ninput.Index).E / (Yo * ym)
                 oBuilder &= indent & "EA=" & Math.Round(EA, uni.Precision)
-                actualSoilInteractionForceUnit = Sections.Strips(Ninput.Index).E
+                actualSoilInteractionForceUnit = Sections.SteelStrips(Ninput.Index).E
             Case 9 'rebar
                 Dim LbarCalibrated As Double
                 LbarCalibrated = System.Math.Min(Ninput.AnchorLimit, Ninput.Spacing)

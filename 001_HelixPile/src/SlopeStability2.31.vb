@@ -111,17 +111,17 @@ Partial Module SlopeStability2
 
             End Try
             Try
-                If myOptimization.VehicleLoads Is Nothing Then
+                If myOptimization.Vehicles Is Nothing Then
                 Else
-                    Find_Ylimits_VehicleLoads(SegmentNumber, Wall, myData.Supports2, myOptimization.VehicleLoads, Y_min, Y_max, mySlope)
+                    Find_Ylimits_VehicleLoads(SegmentNumber, Wall, myData.Supports2, myOptimization.Vehicles, Y_min, Y_max, mySlope)
                 End If
             Catch ex As Exception
 
             End Try
             Try
-                If myOptimization.AreaSurchages Is Nothing Then
+                If myOptimization.UniformSurcharges Is Nothing Then
                 Else
-                    Find_Ylimits_UniformAreaSurcharges(SegmentNumber, Wall, myData.Supports2, myOptimization.AreaSurchages, Y_min, Y_max, mySlope)
+                    Find_Ylimits_UniformAreaSurcharges(SegmentNumber, Wall, myData.Supports2, myOptimization.UniformSurcharges, Y_min, Y_max, mySlope)
                 End If
             Catch ex As Exception
 
@@ -539,16 +539,16 @@ Partial Module SlopeStability2
 
                 End If
 
-                If myOptimization.VehicleLoads IsNot Nothing Then
+                If myOptimization.Vehicles IsNot Nothing Then
 
                     Dim j As Integer
                     Dim sFlag_LoadFactor As String
                     Dim msLoadFactor As Double
                     Try
-                        For j = 0 To myOptimization.VehicleLoads.GetUpperBound(0)
+                        For j = 0 To myOptimization.Vehicles.GetUpperBound(0)
                             sFlag_LoadFactor = ""
-                            msLoadFactor = LoadFactorSlope_Vehicle(SegmentNumber, myOptimization.VehicleLoads(j), j, myData, Is_PassiveSlope, mySoilLayer, SlideRad, sFlag_LoadFactor, mySliceNumber, SurchargeOnSurfaceWithinCrack, pLoad, tmpSlicePointB.X)
-                            Qy_Vehicle(SegmentNumber, myOptimization.VehicleLoads(j), mySlope, myData, msLoadFactor, X, Y_Distance, myOptimization)
+                            msLoadFactor = LoadFactorSlope_Vehicle(SegmentNumber, myOptimization.Vehicles(j), j, myData, Is_PassiveSlope, mySoilLayer, SlideRad, sFlag_LoadFactor, mySliceNumber, SurchargeOnSurfaceWithinCrack, pLoad, tmpSlicePointB.X)
+                            Qy_Vehicle(SegmentNumber, myOptimization.Vehicles(j), mySlope, myData, msLoadFactor, X, Y_Distance, myOptimization)
                         Next
                     Catch ex As Exception
 
@@ -556,16 +556,16 @@ Partial Module SlopeStability2
 
                 End If
 
-                If myOptimization.AreaSurchages IsNot Nothing Then
+                If myOptimization.UniformSurcharges IsNot Nothing Then
 
                     Dim j As Integer
                     Dim sFlag_LoadFactor As String
                     Dim msLoadFactor As Double
                     Try
-                        For j = 0 To myOptimization.AreaSurchages.Count - 1
+                        For j = 0 To myOptimization.UniformSurcharges.Count - 1
                             sFlag_LoadFactor = ""
-                            msLoadFactor = LoadFactorSlope_UniformAreaSurcharge(SegmentNumber, myOptimization.AreaSurchages(j), j, myData, Is_PassiveSlope, mySoilLayer, SlideRad, sFlag_LoadFactor, mySliceNumber, SurchargeOnSurfaceWithinCrack, pLoad, tmpSlicePointB.X)
-                            Qy_UniformAreaSurcharge(SegmentNumber, myOptimization.AreaSurchages(j), mySlope, msLoadFactor, X, Y_Distance)
+                            msLoadFactor = LoadFactorSlope_UniformAreaSurcharge(SegmentNumber, myOptimization.UniformSurcharges(j), j, myData, Is_PassiveSlope, mySoilLayer, SlideRad, sFlag_LoadFactor, mySliceNumber, SurchargeOnSurfaceWithinCrack, pLoad, tmpSlicePointB.X)
+                            Qy_UniformAreaSurcharge(SegmentNumber, myOptimization.UniformSurcharges(j), mySlope, msLoadFactor, X, Y_Distance)
                         Next
                     Catch ex As Exception
 

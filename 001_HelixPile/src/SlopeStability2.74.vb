@@ -129,8 +129,8 @@ Partial Module SlopeStability2
 
                         MxFacingItem(i) = 2 * System.Math.Min(Me.CriticalSpacings(i, excitationIndex), Me.NailWidths(i, excitationIndex)) / BinaryResources.GetDouble(15)
 
-                        e2sv(i) = Me.CriticalSpacings(i, excitationIndex) - project.Plates(wpi.SoilNails(i).PlateIndex).Width * wpi.ProjectInfo.LengthFactor
-                        e2sh(i) = Me.NailWidths(i, excitationIndex) - project.Plates(wpi.SoilNails(i).PlateIndex).Width * wpi.ProjectInfo.LengthFactor
+                        e2sv(i) = Me.CriticalSpacings(i, excitationIndex) - project.BearingPlates(wpi.SoilNails(i).PlateIndex).Width * wpi.ProjectInfo.LengthFactor
+                        e2sh(i) = Me.NailWidths(i, excitationIndex) - project.BearingPlates(wpi.SoilNails(i).PlateIndex).Width * wpi.ProjectInfo.LengthFactor
 
                         e1sv(i) = Me.NailStresses(i, excitationIndex) * Me.NailWidths(i, excitationIndex) * e2sv(i) ^ 2 / BinaryResources.GetDouble(93) / Me.CompressionGrid(i, excitationIndex)
                         e3sh(i) = Me.NailStresses(i, excitationIndex) * Me.CriticalSpacings(i, excitationIndex) * e2sh(i) ^ 2 / BinaryResources.GetDouble(93) / Me.CompressionGrid(i, excitationIndex)
@@ -171,7 +171,7 @@ Partial Module SlopeStability2
                         If Not msg Is Nothing Then msg.WriteMSG("Bending Moment = " & i)
 
                         ''calculate the sectional moment
-                        wpi.SoilNails(i).Buckling(excitationIndex) = project.Plates(wpi.SoilNails(i).PlateIndex).PlateBendingFromR(Me.MomentGrid(i, excitationIndex), wpi.ProjectInfo, VarName) * FoS_STR_Wall
+                        wpi.SoilNails(i).Buckling(excitationIndex) = project.BearingPlates(wpi.SoilNails(i).PlateIndex).PlateBendingFromR(Me.MomentGrid(i, excitationIndex), wpi.ProjectInfo, VarName) * FoS_STR_Wall
 
                         If Not msg Is Nothing Then msg.WriteMSG(VarName)
 

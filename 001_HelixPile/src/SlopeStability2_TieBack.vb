@@ -293,7 +293,7 @@ Partial Module SlopeStability2
         End Sub
 
         Public Sub CalculatePlateBearingStrengths(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boring As BoringHelpers.Boring, ByRef useDesign As Boolean, ByRef log As FileUtilities.LogFile, ByRef project As CountryLookup.ProjectModel)
-            Dim plate As BearingPlate = project.cj(PlateIndex)
+            Dim plate As BearingPlate = project.BearingPlates(PlateIndex)
             Dim geoResistance As Double, connectionResistance As Double, plateStrength As Double, facingAngle As Double, connectionOffset As Double, punchingStress As Double, punchingForce As Double
             Dim message As String, details As String = Nothing
             Dim includeBending As Boolean = CBool(BinaryResources.GetInt(1))
@@ -323,7 +323,7 @@ Partial Module SlopeStability2
                         facingAngle = section.Nails(FacingIndex).AngleFromVerticalAtEL(AnchorZ)
                         connectionOffset = Math.Sqrt((PlateLocation.X - AnchorX) ^ BinaryResources.GetDouble(11) + (PlateLocation.Y - AnchorZ) ^ BinaryResources.GetDouble(11))
                         connectionOffset *= Math.Abs(Math.Cos(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) - facingAngle))
-                        Dim facingPlate As BearingPlate = project.cj(PlateIndex)
+                        Dim facingPlate As BearingPlate = project.BearingPlates(PlateIndex)
                         Dim label As String = TextDecoder.Decode("", 58979)
                         connectionResistance = facingPlate.PunchingStrengthConcrete(project.Slabs(FacingIndex), connectionOffset, section, punchingForce, punchingStress, message, label, project.Concrete)
                         If log IsNot Nothing Then
@@ -351,7 +351,7 @@ Partial Module SlopeStability2
             Dim firstFlag As Boolean = CBool(BinaryResources.GetInt(0))
             Dim secondFlag As Boolean = CBool(BinaryResources.GetInt(1))
             soil = UnitConversions.SoilAt_XYZ_DS(stage, pointX, pointZ, section, boring, soils, codeSet, firstFlag, section.UseCustomLineMode, useDesign, secondFlag, project.Slabs, project, BinaryResources.GetDouble(8))
-            plateArea = (project.cj(PlateIndex).Width * section.ProjectInfo.x) ^ BinaryResources.GetDouble(11)
+            plateArea = (project.BearingPlates(PlateIndex).Width * section.ProjectInfo.x) ^ BinaryResources.GetDouble(11)
             plateAngle = AnglePlate * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             If soil.SoilType = BinaryResources.GetInt(16) Then
                 bearing = plateArea * BinaryResources.GetDouble(690) * soil.Cohesion * section.ProjectInfo.w

@@ -86,12 +86,12 @@ Partial Module SoilCodeDefaults
             E_ton_sq *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(sections(0).ProjectInfo.UnitSystem - 1).E
             Try
 
-                For i As Integer = 0 To CountryLookup.Project3D.TBs.GetUpperBound(0)
-                    CountryLookup.Project3D.TBs(i).FSgeo = codeMode.FsGeo
-                    CountryLookup.Project3D.TBs(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY
-                    If CountryLookup.Project3D.TBs(i).Fy > E_ton_sq Then CountryLookup.Project3D.TBs(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY_Ex
-                    CountryLookup.Project3D.TBs(i).Fmax = Math.Round(CountryLookup.Project3D.TBs(i).TiebackFmax(sections(0).ProjectInfo, SteelCodes.CodeRecords(sections(0).MySupportSteelCodeULT).FY), 2)
-                    CountryLookup.Project3D.TBs(i).Fall = Math.Round(CountryLookup.Project3D.TBs(i).TiebackFmax(sections(0).ProjectInfo, CountryLookup.Project3D.TBs(i).AllSTR), 2)
+                For i As Integer = 0 To CountryLookup.Project3D.Slots.GetUpperBound(0)
+                    CountryLookup.Project3D.Slots(i).FSgeo = codeMode.FsGeo
+                    CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY
+                    If CountryLookup.Project3D.Slots(i).Fy > E_ton_sq Then CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY_Ex
+                    CountryLookup.Project3D.Slots(i).Fmax = Math.Round(CountryLookup.Project3D.Slots(i).TiebackFmax(sections(0).ProjectInfo, SteelCodes.CodeRecords(sections(0).MySupportSteelCodeULT).FY), 2)
+                    CountryLookup.Project3D.Slots(i).Fall = Math.Round(CountryLookup.Project3D.Slots(i).TiebackFmax(sections(0).ProjectInfo, CountryLookup.Project3D.Slots(i).AllSTR), 2)
                 Next
             Catch ex As Exception
 

@@ -15,11 +15,11 @@ Partial Public Class SoilData
 
         ' check if the soils are the same with original soils
         Try
-            If CountryLookup.Project3D.AllSoils.Count <> Me._layers.Count Then
+            If CountryLookup.Project3D.Sleeves.Count <> Me._layers.Count Then
                 IsSame = False
             Else
                 For i = 1 To EarthPressure.LayerCount
-                    If Not EarthPressure.CompareSoils(Me._layers(i), CountryLookup.Project3D.AllSoils(i)) Then
+                    If Not EarthPressure.CompareSoils(Me._layers(i), CountryLookup.Project3D.Sleeves(i)) Then
                         IsSame = False
                         Exit For
                     End If
@@ -60,11 +60,11 @@ Partial Public Class SoilData
             GetSoils(1)
 
             SurfaceLineModule.UpdateBoringsforNewSoils(Me._indexList, CountryLookup.Project3D)
-            SurfaceLineModule.UpdateLayerLinesforNewSoils(Me._indexList, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.AllSoils)
+            SurfaceLineModule.UpdateLayerLinesforNewSoils(Me._indexList, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.Sleeves)
         End If
 
         ' update reducing factor for clay
-        EarthPressure.SoilLayer2.ResetKoForClaysIfZero(CountryLookup.Project3D.AllSoils)
+        EarthPressure.SoilLayer2.ResetKoForClaysIfZero(CountryLookup.Project3D.Sleeves)
 
         UnitConversions.ShowSpringSymbols = ShowTestDataToggle.Pressed
         CountryLookup.Project3D.ResetALLDesignSections()

@@ -63,20 +63,20 @@ Partial Public Class SoilData
     End Sub
     Public Sub GetSoils(ByVal i As Integer)
         Dim j As Integer = LayerListBox.Items.Count
-        EarthPressure.SoilLayer2.RedimPreserve(CountryLookup.Project3D.Soil, j)
+        EarthPressure.SoilLayer2.RedimPreserve(CountryLookup.Project3D.Sleeves, j)
         EarthPressure.LayerCount = j
         Dim i2 = EarthPressure.LayerCount
         For j = 1 To i2
-            CountryLookup.Project3D.Soil(j) = New EarthPressure.SoilLayer2(False)
-            _layers(j).CopyTo(CountryLookup.Project3D.Soil(j), True, False)
-            CountryLookup.Project3D.Soil(j).SetNextDBIDNegative()
+            CountryLookup.Project3D.Sleeves(j) = New EarthPressure.SoilLayer2(False)
+            _layers(j).CopyTo(CountryLookup.Project3D.Sleeves(j), True, False)
+            CountryLookup.Project3D.Sleeves(j).SetNextDBIDNegative()
         Next
         'for backward compatibility, some code still refers to Project3d.Soil(0)
         'just set to default value.
-        If CountryLookup.Project3D.Soil(0) Is Nothing Then
-            CountryLookup.Project3D.Soil(0) = New EarthPressure.SoilLayer2(False)
+        If CountryLookup.Project3D.Sleeves(0) Is Nothing Then
+            CountryLookup.Project3D.Sleeves(0) = New EarthPressure.SoilLayer2(False)
         End If
-        CountryLookup.Project3D.Soil(0).Color = CountryLookup.Project3D.Soil(1).Color
+        CountryLookup.Project3D.Sleeves(0).Color = CountryLookup.Project3D.Sleeves(1).Color
     End Sub
     Private Sub BTNNewSoil_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewSoilButton.Click
         Dim i As Integer = _layers.Count - 1

@@ -160,7 +160,7 @@ Partial Public Class SoilData
     End Sub
 
     Public Sub UpdateSoilsForm(ByVal i As Integer)
-        EarthPressure.LayerCount = CountryLookup.Project3D.Layers.Count - 1
+        EarthPressure.LayerCount = CountryLookup.Project3D.Sleeves.Count - 1
         Dim k As Integer = EarthPressure.LayerCount
         LayerListBox.Items.Clear()
         EarthPressure.SoilLayer2.RedimPreserve(_layers, k)
@@ -168,8 +168,8 @@ Partial Public Class SoilData
         _layers(0) = New EarthPressure.SoilLayer2(False)
         For t = 1 To k
             _layers(t) = New EarthPressure.SoilLayer2(False)
-            LayerListBox.Items.Add(CountryLookup.Project3D.Layers(t).Name.ToString())
-            CountryLookup.Project3D.Layers(t).CopyTo(_layers(t), False, False)
+            LayerListBox.Items.Add(CountryLookup.Project3D.Sleeves(t).Name.ToString())
+            CountryLookup.Project3D.Sleeves(t).CopyTo(_layers(t), False, False)
         Next
     End Sub
 

@@ -187,7 +187,7 @@ Partial Module SoilReinforcement
             If soil_parameters.Cases(BinaryResources.GetInt(1)).UseSoilReinf_FS Then
                 Select Case Me.Type
                     Case BinaryResources.GetInt(19)
-                        If Not project.dg(Me.Index).Is_SteelGrid() Then
+                        If Not project.SteelStrips(Me.Index).Is_SteelGrid() Then
                             If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).EQ_Use Then
                                 FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Static
                             Else
@@ -211,7 +211,7 @@ Partial Module SoilReinforcement
                 Select Case Me.Type
                     Case BinaryResources.GetInt(19)
                         FS = SteelCodes.CodeRecords(ImBrokeP1.MySupportSteelCodeULT).Yield
-                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).ReturnTiebackSTRfactor(Me.IsPermanent, SteelCodes.CodeRecords(ImBrokeP1.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Me.Index).Fy, ImBrokeP1.ProjectInfo)
+                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).ReturnTiebackSTRfactor(Me.IsPermanent, SteelCodes.CodeRecords(ImBrokeP1.SteelCodeIndex), BinaryResources.GetInt(0), project.SteelStrips(Me.Index).Fy, ImBrokeP1.ProjectInfo)
 
                     Case BinaryResources.GetInt(20) To BinaryResources.GetInt(20) + BinaryResources.GetInt(0)
                         FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).ez

@@ -88,13 +88,13 @@ Partial Module SoilReinforcement
                 If node = BinaryResources.GetInt(3) Or node = lastNode Then
                     calc.Add_SimpleText(TextDecoder.Decode("", 60138) & Math.Round(arrays.XValues(node), BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61787) & Math.Round(arrays.Widths(node), BinaryResources.GetInt(2)))
                     If Type = BinaryResources.GetInt(19) Then
-                        arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_CalcWithCalc(project.dg(Index), arrays.Widths(node), arrays.Friction(node), surfaceY, arrays.UndrainedStrength(node), CBool(BinaryResources.GetInt(0)), calc)
+                        arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_CalcWithCalc(project.SteelStrips(Index), arrays.Widths(node), arrays.Friction(node), surfaceY, arrays.UndrainedStrength(node), CBool(BinaryResources.GetInt(0)), calc)
                     Else
                         arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_CalcWithCalc(arrays.Friction(node), CBool(BinaryResources.GetInt(0)), calc)
                     End If
                 Else
                     If Type = BinaryResources.GetInt(19) Then
-                        arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_Calc(project.dg(Index), arrays.Widths(node), arrays.Friction(node), surfaceY, arrays.UndrainedStrength(node), CBool(BinaryResources.GetInt(0)))
+                        arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_Calc(project.SteelStrips(Index), arrays.Widths(node), arrays.Friction(node), surfaceY, arrays.UndrainedStrength(node), CBool(BinaryResources.GetInt(0)))
                     Else
                         arrays.FStarValues(node) = AnchorModule.SoilReinforcement.Fstar_Calc(arrays.Friction(node), CBool(BinaryResources.GetInt(0)))
                     End If
@@ -160,7 +160,7 @@ Partial Module SoilReinforcement
                         Return_b_Geo = Spacing
                     End If
                 Case BinaryResources.GetInt(19)
-                    Return_b_Geo = project.dg(Index).Width * design.ProjectInfo.x
+                    Return_b_Geo = project.SteelStrips(Index).Width * design.ProjectInfo.x
                     Return_b_Geo = Math.Min(Return_b_Geo, Spacing)
                     If Return_b_Geo = BinaryResources.GetDouble(8) Then Return_b_Geo = Spacing
             End Select

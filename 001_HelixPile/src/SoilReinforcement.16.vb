@@ -55,8 +55,8 @@ Partial Module SoilReinforcement
 
             Select Case Type - BinaryResources.GetInt(19)
                 Case 0
-                    builder.Add_SimpleText(TextDecoder.Decode("", 58398) & project.Strips(Index).Name)
-                    builder.Add_SimpleEqual(TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), CStr(Math.Round(project.Strips(Index).Fy, section.ProjectInfo.ForceDecimals + BinaryResources.GetInt(0))), section.ProjectInfo.StressUnit & TextDecoder.Decode("", 62836))
+                    builder.Add_SimpleText(TextDecoder.Decode("", 58398) & project.SteelStrips(Index).Name)
+                    builder.Add_SimpleEqual(TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), CStr(Math.Round(project.SteelStrips(Index).Fy, section.ProjectInfo.ForceDecimals + BinaryResources.GetInt(0))), section.ProjectInfo.StressUnit & TextDecoder.Decode("", 62836))
                     If section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.ExamineCorrosion Then
                         builder.Add_SimpleEqual(TextDecoder.Decode("", 58985), TextDecoder.Decode("", 63206), CStr(Math.Round(parameters.ZincDesignLife, BinaryResources.GetInt(0))), TextDecoder.Decode("", 57944))
                         zincLife = BinaryResources.GetDouble(8)
@@ -71,13 +71,13 @@ Partial Module SoilReinforcement
                         builder.Add_SimpleEqual(TextDecoder.Decode("", 61516), TextDecoder.Decode("", 61380), CStr(Math.Round(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.CorrosionRateSoil, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 59511))
                         thicknessLoss = exposureLife * section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).Durability.CorrosionRateSoil
                         builder.Add_TwoParameterMultiply(TextDecoder.Decode("", 61629), TextDecoder.Decode("", 63323), TextDecoder.Decode("", 58104), TextDecoder.Decode("", 58379), TextDecoder.Decode("", 62791), TextDecoder.Decode("", 61380), CStr(Math.Round(thicknessLoss, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(2))), section.ProjectInfo.ThicknessUnit & TextDecoder.Decode("", 62147))
-                        areaWithLoss = project.Strips(Index).GetAreaWithLoss(thicknessLoss, builder, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(0))
+                        areaWithLoss = project.SteelStrips(Index).GetAreaWithLoss(thicknessLoss, builder, section.ProjectInfo.ThicknessDecimals + BinaryResources.GetInt(0))
                         builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(areaWithLoss, section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58973))
-                        resistance = factorOfSafety * project.Strips(Index).Fy * areaWithLoss * section.ProjectInfo.UnitFactor
+                        resistance = factorOfSafety * project.SteelStrips(Index).Fy * areaWithLoss * section.ProjectInfo.UnitFactor
                         builder.Add_ThreeParameterMultiply(TextDecoder.Decode("", 57597), TextDecoder.Decode("", 61894), GeometryHelpers.ConfigTextTwo, "", TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), TextDecoder.Decode("", 58803), TextDecoder.Decode("", 57441), CStr(Math.Round(resistance, section.ProjectInfo.ForceDecimals)), section.ProjectInfo.ForceUnit & TextDecoder.Decode("", 60814))
                     Else
-                        resistance = factorOfSafety * project.Strips(Index).Fy * project.Strips(Index).GetArea() * section.ProjectInfo.UnitFactor
-                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(project.Strips(Index).GetArea(), section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58955))
+                        resistance = factorOfSafety * project.SteelStrips(Index).Fy * project.SteelStrips(Index).GetArea() * section.ProjectInfo.UnitFactor
+                        builder.Add_SimpleEqual(TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(project.SteelStrips(Index).GetArea(), section.ProjectInfo.AreaDecimals)), section.ProjectInfo.AreaUnit & TextDecoder.Decode("", 58955))
                         builder.Add_ThreeParameterMultiply(TextDecoder.Decode("", 57597), TextDecoder.Decode("", 61894), GeometryHelpers.ConfigTextTwo, "", TextDecoder.Decode("", 59957), TextDecoder.Decode("", 58823), TextDecoder.Decode("", 58803), TextDecoder.Decode("", 59863), CStr(Math.Round(resistance, section.ProjectInfo.ForceDecimals)), section.ProjectInfo.ForceUnit & TextDecoder.Decode("", 60814))
                     End If
                 Case 1

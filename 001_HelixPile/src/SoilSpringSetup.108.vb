@@ -194,7 +194,7 @@ Partial Module SoilSpringSetup
                             DM.Supports2(IndexOfSection).AuxValue13(SupportIndex) = BinaryResources.GetDouble(3)
 
                             If DM.Supports2(IndexOfSection).Type = BinaryResources.GetInt(19) Then
-                                If stabilityInfo.dg(DM.Supports2(IndexOfSection).Index).Is_SteelGrid() Then
+                                If stabilityInfo.SteelStrips(DM.Supports2(IndexOfSection).Index).Is_SteelGrid() Then
                                     PressEnv = DM.Walls(StageIndex).Stages(SupportIndex).CurveSettingsC.Clone()
                                 Else
                                     PressEnv = DM.Walls(StageIndex).Stages(SupportIndex).CurveSettingsB.Clone()

@@ -271,8 +271,8 @@ Partial Module SoilSpringSetup
             Dim iType As Integer = sup.Type
             Select Case iType - BinaryResources.GetInt(19)
                 Case 0 'Strip Ribbed shape 
-                    If (cDEEPEXDLL.dg(index).E = BinaryResources.GetDouble(8)) Then cDEEPEXDLL.dg(index).E = cDEEPEXDLL.Steel(BinaryResources.GetInt(1)).E ' if E is not set get the data from the STEEL
-                    Rstiffness = cDEEPEXDLL.dg(index).E * (cDEEPEXDLL.dg(index).GetArea()) * cDEEPEXDLL.GeneralInfo.ac / sup.Spacing
+                    If (cDEEPEXDLL.SteelStrips(index).E = BinaryResources.GetDouble(8)) Then cDEEPEXDLL.SteelStrips(index).E = cDEEPEXDLL.Steel(BinaryResources.GetInt(1)).E ' if E is not set get the data from the STEEL
+                    Rstiffness = cDEEPEXDLL.SteelStrips(index).E * (cDEEPEXDLL.SteelStrips(index).GetArea()) * cDEEPEXDLL.GeneralInfo.ac / sup.Spacing
                     Rstiffness = Rstiffness / (sup.Lfix + sup.Lfree)
                     If P IsNot Nothing Then
                         P.Add_FractionTwoByTwo(
@@ -347,8 +347,8 @@ Partial Module SoilSpringSetup
             Dim index As Integer = reinf.Index
             Select Case reinf.Type
                 Case 0 'Strip Ribbed shape 
-                    If (cDEEPEXDLL.dg(index).E = BinaryResources.GetDouble(8)) Then cDEEPEXDLL.dg(index).E = cDEEPEXDLL.Steel(BinaryResources.GetInt(1)).E ' if E is not set get the data from the STEEL
-                    Rstiffness = cDEEPEXDLL.dg(index).E * (cDEEPEXDLL.dg(index).GetArea()) * cDEEPEXDLL.GeneralInfo.ac / reinf.Spacing / (reinf.Lfix + reinf.Lfree)
+                    If (cDEEPEXDLL.SteelStrips(index).E = BinaryResources.GetDouble(8)) Then cDEEPEXDLL.SteelStrips(index).E = cDEEPEXDLL.Steel(BinaryResources.GetInt(1)).E ' if E is not set get the data from the STEEL
+                    Rstiffness = cDEEPEXDLL.SteelStrips(index).E * (cDEEPEXDLL.SteelStrips(index).GetArea()) * cDEEPEXDLL.GeneralInfo.ac / reinf.Spacing / (reinf.Lfix + reinf.Lfree)
                 Case 1 'mesh
                     Rstiffness = cDEEPEXDLL.Connections(index).J * (l) / reinf.Spacing
                 Case 2 'GEOTEXTILE

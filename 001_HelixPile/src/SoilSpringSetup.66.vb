@@ -184,8 +184,8 @@ Partial Module SoilSpringSetup
         End Try
 
         Try
-            For iC = 0 To S3D.ch.Count - 1
-                UniformSurchargeTools.UniformSurcharge_PlaceToWall(Code, S3D.ch(iC), MyS, myU, iWall, MyInfo.UnitSystem, MC, WMS, iC, U_Ult, NCC, MyName, GWT_Exists, GWT_Elevation, S3D)
+            For iC = 0 To S3D.UniformSurcharges.Count - 1
+                UniformSurchargeTools.UniformSurcharge_PlaceToWall(Code, S3D.UniformSurcharges(iC), MyS, myU, iWall, MyInfo.UnitSystem, MC, WMS, iC, U_Ult, NCC, MyName, GWT_Exists, GWT_Elevation, S3D)
             Next
         Catch ex As Exception
         End Try
@@ -198,8 +198,8 @@ Partial Module SoilSpringSetup
         End Try
 
         Try
-            For iC = 0 To S3D.ci.GetUpperBound(0)
-                LoadCalculator.Vehicle_PlaceQxToWall(Code, S3D.ci(iC), MyS, myU, iWall, MyInfo.UnitSystem, MC, WMS, U_Ult, NCC, MyName, iC, GWT_Exists, GWT_Elevation, S3D)
+            For iC = 0 To S3D.Vehicles.GetUpperBound(0)
+                LoadCalculator.Vehicle_PlaceQxToWall(Code, S3D.Vehicles(iC), MyS, myU, iWall, MyInfo.UnitSystem, MC, WMS, U_Ult, NCC, MyName, iC, GWT_Exists, GWT_Elevation, S3D)
             Next
         Catch ex As Exception
         End Try

@@ -36,8 +36,8 @@ Friend Class StressGraphForm
         SlabTagCombo.Items.Clear()
 
 
-        For i = 0 To slab.ek.walls.Count - 1
-            SlabTagCombo.Items.Add(slab.ek.walls.Item(i).tag)
+        For i = 0 To slab.FeModel.walls.Count - 1
+            SlabTagCombo.Items.Add(slab.FeModel.walls.Item(i).tag)
         Next
     End Sub
     Private Sub CBX_slabTags_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SlabTagCombo.SelectedIndexChanged
@@ -46,7 +46,7 @@ Friend Class StressGraphForm
     Public Sub ExportStressGraph(ByRef tag As String)
 
 
-        Dim wall As HelixPile.FEslab3D = slab.ek.getComponent(tag) 'recupero muro
+        Dim wall As HelixPile.FEslab3D = slab.FeModel.getComponent(tag) 'recupero muro
         Dim j As Integer = 42
         ReDim slabM11Graph(0 + j)
         ReDim L(0 + j)

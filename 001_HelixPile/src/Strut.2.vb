@@ -228,7 +228,7 @@ Partial Module StrutHelpers
             If ver >= 385 Then
                 Me.Tag = UnitConversions.GetTextToCharNew(strstr, index, vbNewLine)
             Else
-                Me.SetTag(CountryLookup.Project3D.d)
+                Me.SetTag(CountryLookup.Project3D.SegmentCount)
             End If
 
             If ver >= 6 Then

@@ -167,9 +167,9 @@ Partial Module StrutHelpers
                                 Dim EndPlatePath As New GraphicsPath
 
                                 DrawStartPlate(mGraphics, PF, DomainX, DomainY, StartLineNode, Theta1Rad + BinaryResources.GetDouble(12),
-                                                      StartPlateWidth, StartPlatePath, InputData.Plate, InputData.GeneralInfo)
+                                                      StartPlateWidth, StartPlatePath, InputData.BearingPlates, InputData.GeneralInfo)
                                 DrawEndPlate(mGraphics, PF, DomainX, DomainY, EndLineNode, Theta2Rad + BinaryResources.GetDouble(12),
-                                                      EndPlateWidth, EndPlatePath, InputData.Plate, InputData.GeneralInfo)
+                                                      EndPlateWidth, EndPlatePath, InputData.BearingPlates, InputData.GeneralInfo)
 
                                 Dim AngX As Double = GeometryHelpers.FindAnglefromX(StartLineNode, EndLineNode)
 
@@ -225,7 +225,7 @@ Partial Module StrutHelpers
                                                   Theta1, BinaryResources.GetDouble(8), ConnectionPT.Catalog.Path, br__, BinaryResources.GetInt(1) <> 0)
 
                                     If ConnectionPT.ConnectionBeamType = BinaryResources.GetInt(2) Then
-                                        Dim mPL = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(InputData.Plate, ConnectionPT.CoverPlateTag)
+                                        Dim mPL = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(InputData.BearingPlates, ConnectionPT.CoverPlateTag)
                                         If mPL IsNot Nothing Then
                                             Dim PLTheta As Double = dimensions_Rotation + BinaryResources.GetDouble(12)
                                             Dim mPlatePath = New GraphicsPath
@@ -262,7 +262,7 @@ Partial Module StrutHelpers
                                                   Theta2, BinaryResources.GetDouble(8), ConnPT.Catalog.Path, br__, BinaryResources.GetInt(1) <> 0)
 
                                     If ConnPT.ConnectionBeamType = BinaryResources.GetInt(2) Then
-                                        Dim mPL = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(InputData.Plate, ConnPT.CoverPlateTag)
+                                        Dim mPL = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(InputData.BearingPlates, ConnPT.CoverPlateTag)
                                         If mPL IsNot Nothing Then
                                             Dim PLTheta As Double = dimensions_Rotation - BinaryResources.GetDouble(12)
                                             Dim mPlatePath = New GraphicsPath

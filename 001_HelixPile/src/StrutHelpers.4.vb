@@ -419,7 +419,7 @@ Partial Module StrutHelpers
                             Dim PlateWidth As Double = 0
                             If VSR(i1).ConnectionBeamType = 2 Then
 
-                                Dim Plate As SlopeStability2.BearingPlate = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(EE.Plates, VSR(i1).CoverPlateTag)
+                                Dim Plate As SlopeStability2.BearingPlate = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(EE.BearingPlates, VSR(i1).CoverPlateTag)
                                 If Plate IsNot Nothing Then
                                     PlateWidth = Plate.Thickness
                                 End If
@@ -444,7 +444,7 @@ Partial Module StrutHelpers
                             Dim PlateWidth2 As Double = 0
                             If VSR(i2).ConnectionBeamType = 2 Then
 
-                                Dim Plate2 As SlopeStability2.BearingPlate = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(EE.Plates, VSR(i2).CoverPlateTag)
+                                Dim Plate2 As SlopeStability2.BearingPlate = SlopeStability2.BearingPlate.ReturnPlateBasedOnTag(EE.BearingPlates, VSR(i2).CoverPlateTag)
                                 If Plate2 IsNot Nothing Then
                                     PlateWidth2 = Plate2.Thickness
                                 End If

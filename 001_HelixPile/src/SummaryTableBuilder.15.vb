@@ -367,7 +367,7 @@ Start:
         Dim surfaceLineL As SurfaceLineModule.SurfaceLine = New SurfaceLineModule.SurfaceLine
 
         Try
-            surfaceLineL.DrawRegionsFromLayers(g, stringer, vCustomAxis, LastX, LastY, s, CountryLookup.Project3D.LayerType, DrawPortalLine, segmentIctr)
+            surfaceLineL.DrawRegionsFromLayers(g, stringer, vCustomAxis, LastX, LastY, s, CountryLookup.Project3D.Sleeves, DrawPortalLine, segmentIctr)
         Catch ex As Exception
 
         End Try

@@ -69,7 +69,7 @@ Partial Module SummaryTableBuilder
     Public Sub Update_TreeALL(ByRef tree As TreeView, ByVal UDSB4Forms As Boolean, ByVal ProgCode As Integer, ByRef OnLoadingOfProgram As Boolean)
         Try
 
-            Update_GenTree(tree, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.RockInfo, CountryLookup.Project3D.Borings, UDSB4Forms, ProgCode, OnLoadingOfProgram)
+            Update_GenTree(tree, CountryLookup.Project3D.DesignSections, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D.Borings, UDSB4Forms, ProgCode, OnLoadingOfProgram)
 
         Catch ex As Exception
 

@@ -180,7 +180,7 @@ Partial Module SummaryTableBuilder
                     If Not b(j).Anchors3(j2).IsHelical Then
                         b(j).Anchors3(j2).Pile.GeneralType = 1
                         b(j).Anchors3(j2).Pile.Index = 0
-                        b(j).Anchors3(j2).Pile.GeneratePlatePositions(True, CountryLookup.Project3D.Footprints)
+                        b(j).Anchors3(j2).Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                     End If
                 Next
             Next

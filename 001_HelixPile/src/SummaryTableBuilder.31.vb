@@ -83,13 +83,13 @@ Partial Module SummaryTableBuilder
                 DetCriticalP(0) = New BeamLoadFunctions.BeamLoad
                 DetCriticalP(1) = New BeamLoadFunctions.BeamLoad
                 If vI(DetCriticalI2).Walls(DetCriticalS2).MyWall.UseRT_Wall = True Then
-                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.WallDataItems(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                 Else
                     RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), DetCriticalMx, DetCriticalMp, DetCriticalPx, DetCriticalPp, DetCriticaljjV, DetCriticalNodeX, DetCriticalSV, DetCriticalStageX, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
                 End If
                 If vI(DetCriticalI).Walls(DetCriticalS).MyWall.UseRT_Wall = True Then
                     If DetCriticalI <> DetCriticalI2 Then
-                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).Settings, vI(DetCriticalI), vI(DetCriticalI).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).Settings, vI(DetCriticalI), vI(DetCriticalI).Walls(i).TieRods, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.WallDataItems(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                     End If
                 Else
                     RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI).Walls(DetCriticalS).Settings, vI(DetCriticalI), DetCriticalMn, DetCriticalMx, DetCriticalPn, DetCriticalPx, DetCriticalNodeX, DetCriticalIV, DetCriticalStageX, DetCriticalIIV, DetCriticalIIII, DetCriticalS, vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), ExgenInfo.GeneralInfo)

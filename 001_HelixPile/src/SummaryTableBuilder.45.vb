@@ -204,7 +204,7 @@ Partial Module SummaryTableBuilder
                         Anchors3.Add(New CylinderDrawings.PileRenderer)
                         index = Anchors3.Count - BinaryResources.GetInt(0)
                         Anchors3(index).Pile.ReadFromXML(child)
-                        Anchors3(index).Pile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, CountryLookup.Project3D.co)
+                        Anchors3(index).Pile.GeneratePlatePositions(BinaryResources.GetInt(0) <> 0, CountryLookup.Project3D.ExtraSettings)
                 End Select
             Next child
         End Sub
@@ -279,14 +279,14 @@ Partial Module SummaryTableBuilder
             Dim count As Integer = -1
 
             writer.WriteStartElement(TextDecoder.Decode("", 61365))
-            If CountryLookup.Project3D.ca IsNot Nothing Then
-                count = CountryLookup.Project3D.ca.Count - BinaryResources.GetInt(0)
+            If CountryLookup.Project3D.SptRecords IsNot Nothing Then
+                count = CountryLookup.Project3D.SptRecords.Count - BinaryResources.GetInt(0)
             End If
             writer.WriteAttributeString(TextDecoder.Decode("", 61667), count)
             writer.WriteElementString(TextDecoder.Decode("", 61614), count)
             If count >= BinaryResources.GetInt(1) Then
                 For i As Integer = BinaryResources.GetInt(1) To count
-                    CountryLookup.Project3D.ca(i).WriteToXML(writer, i)
+                    CountryLookup.Project3D.SptRecords(i).WriteToXML(writer, i)
                 Next
             End If
             writer.WriteEndElement()
@@ -296,13 +296,13 @@ Partial Module SummaryTableBuilder
             Dim count As Integer = -1
 
             writer.WriteStartElement(TextDecoder.Decode("", 57538))
-            If CountryLookup.Project3D.bz IsNot Nothing Then
-                count = CountryLookup.Project3D.bz.Count - BinaryResources.GetInt(0)
+            If CountryLookup.Project3D.CptRecords IsNot Nothing Then
+                count = CountryLookup.Project3D.CptRecords.Count - BinaryResources.GetInt(0)
             End If
             writer.WriteElementString(TextDecoder.Decode("", 58583), count)
             If count >= BinaryResources.GetInt(1) Then
                 For i As Integer = BinaryResources.GetInt(1) To count
-                    CountryLookup.Project3D.bz(i).WriteToXML(writer, i)
+                    CountryLookup.Project3D.CptRecords(i).WriteToXML(writer, i)
                 Next
             End If
             writer.WriteEndElement()
@@ -330,15 +330,15 @@ Partial Module SummaryTableBuilder
 
             Dim index As Integer
 
-            CountryLookup.Project3D.ca.Clear()
+            CountryLookup.Project3D.SptRecords.Clear()
             For Each xmlNode As Xml.XmlNode In node.ChildNodes
                 Select Case xmlNode.LocalName
                     Case TextDecoder.Decode("", 61125)
                         Dim count As Integer = xmlNode.InnerText
                     Case TextDecoder.Decode("", 62846)
                         index = xmlNode.Attributes(TextDecoder.Decode("", 61800)).InnerText
-                        CountryLookup.Project3D.ca.Add(New SptAnalysis.BoringRecord)
-                        CountryLookup.Project3D.ca(index).ReadFromXML(xmlNode)
+                        CountryLookup.Project3D.SptRecords.Add(New SptAnalysis.BoringRecord)
+                        CountryLookup.Project3D.SptRecords(index).ReadFromXML(xmlNode)
                 End Select
 
             Next
@@ -346,12 +346,12 @@ Partial Module SummaryTableBuilder
 
         Public Sub ReadAllCPTrecords(ByRef node As Xml.XmlNode)
 
-            CountryLookup.Project3D.bz.Clear()
+            CountryLookup.Project3D.CptRecords.Clear()
             For Each xmlNode As Xml.XmlNode In node.ChildNodes
                 Select Case xmlNode.LocalName
                     Case TextDecoder.Decode("", 62892)
-                        CountryLookup.Project3D.bz.Add(New CptAnalysis.CptSounding(BinaryResources.GetInt(1)))
-                        CountryLookup.Project3D.bz(CountryLookup.Project3D.bz.Count - BinaryResources.GetInt(0)).ReadFromXML(xmlNode)
+                        CountryLookup.Project3D.CptRecords.Add(New CptAnalysis.CptSounding(BinaryResources.GetInt(1)))
+                        CountryLookup.Project3D.CptRecords(CountryLookup.Project3D.CptRecords.Count - BinaryResources.GetInt(0)).ReadFromXML(xmlNode)
                 End Select
             Next
 

@@ -59,13 +59,13 @@ Partial Friend Module SummaryTableBuilder
                                                 ByRef project As CountryLookup.ProjectModel)
             Dim upper As Integer = -1
             writer.WriteStartElement("LateralLoadTestRecords")
-            If Not project.LateralLoadTestRecords Is Nothing Then upper = project.LateralLoadTestRecords.GetUpperBound(0)
+            If Not project.SecondaryLoadTests Is Nothing Then upper = project.SecondaryLoadTests.GetUpperBound(0)
             writer.WriteAttributeString("NoOfRecords", upper)
             writer.WriteElementString("NoOfRecords", upper)
 
             If upper >= 0 Then
                 For i As Integer = 0 To upper
-                    project.LateralLoadTestRecords(i).WriteToXML(writer, i)
+                    project.SecondaryLoadTests(i).WriteToXML(writer, i)
                 Next
             End If
 
@@ -76,16 +76,16 @@ Partial Friend Module SummaryTableBuilder
         ''' </summary>
         Public Sub ReadAllLateralLoadTestRecords(ByRef node As Xml.XmlNode, ByRef project As CountryLookup.ProjectModel)
             Dim upper, index As Integer
-            project.LateralLoadTestRecords = Nothing
+            project.SecondaryLoadTests = Nothing
             For Each recordNode As Xml.XmlNode In node.ChildNodes
                 Select Case recordNode.LocalName
                     Case "NoOfRecords"
                         upper = recordNode.InnerText
-                        ReDim project.LateralLoadTestRecords(upper)
+                        ReDim project.SecondaryLoadTests(upper)
                     Case "LateralLoadTestRecord"
                         index = recordNode.Attributes("Round").InnerText
-                        project.LateralLoadTestRecords(index) = New LoadTestModule.LoadTestData
-                        project.LateralLoadTestRecords(index).ReadFromXML(recordNode)
+                        project.SecondaryLoadTests(index) = New LoadTestModule.LoadTestData
+                        project.SecondaryLoadTests(index).ReadFromXML(recordNode)
 
                 End Select
             Next

@@ -379,7 +379,7 @@ Partial Module SummaryTableBuilder
                     End Select
                 End If
             Case 1
-                If CountryLookup.Project3D.ShowPlasticModulus Then
+                If CountryLookup.Project3D.OptionFlagJ Then
                     If Wall.Sheet.Zxx <= GetDouble(8) Then
                         str_list = New String(GetInt(24) - 1) {}
                         str_list(GetInt(1)) = str

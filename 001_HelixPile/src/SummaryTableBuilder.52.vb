@@ -390,12 +390,12 @@ nextElement:
             For WallInd As Integer = 0 To NumOfWalls
                 Try
                     If UseRT_Wall(WallInd) = True Then
-                        Walls(WallInd).TieRods.GeneralType = MyResults.cb(Walls(WallInd).MyWall.MyRT_WallIndex).GeneralType
-                        If MyResults.cb(Walls(WallInd).MyWall.MyRT_WallIndex).Type = RTwall.PointLoad Then
+                        Walls(WallInd).TieRods.GeneralType = MyResults.WallDataItems(Walls(WallInd).MyWall.MyRT_WallIndex).GeneralType
+                        If MyResults.WallDataItems(Walls(WallInd).MyWall.MyRT_WallIndex).Type = RTwall.PointLoad Then
                             Try
-                                For BlockInd As Integer = 0 To MyResults.cb(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks.Count - 1
-                                    Walls(WallInd).TieRods.Blocks(BlockInd).ShearKeyCap = MyResults.cb(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks(BlockInd).ShearKeyCap
-                                    Walls(WallInd).TieRods.Blocks(BlockInd).PHI = MyResults.cb(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks(BlockInd).PHI
+                                For BlockInd As Integer = 0 To MyResults.WallDataItems(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks.Count - 1
+                                    Walls(WallInd).TieRods.Blocks(BlockInd).ShearKeyCap = MyResults.WallDataItems(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks(BlockInd).ShearKeyCap
+                                    Walls(WallInd).TieRods.Blocks(BlockInd).PHI = MyResults.WallDataItems(Walls(WallInd).MyWall.MyRT_WallIndex).Blocks(BlockInd).PHI
                                 Next
                             Catch exx As Exception
 

@@ -9,7 +9,7 @@ Partial Public Class DesignSection
 
         For w = 0 To Me.GetNumberOfWalls()
             If Walls(w).MyWall.UseRT_Wall Then
-                If project.RTWalls(MyRT_WallIndex(w)).UseGFRP Then Return True
+                If project.WallDataItems(MyRT_WallIndex(w)).UseGFRP Then Return True
             Else
                 If walldata(Walls(w).MyWall.MyWallIndex).UseGFRP Then Return True
             End If

@@ -310,22 +310,22 @@ Partial Module SummaryTableBuilder
                                 If BWproperties.UseRTwall Then
                                     If BWproperties.RT_WallIndex < 0 Then
                                         Dim rtWall As New WallStressCalculator.WallData
-                                        WallStressCalculator.Copy_RT_Wall(myGlobe.cb(0), rtWall)
-                                        rtWall.Name = "" & (myGlobe.cb.Count + 1)
+                                        WallStressCalculator.Copy_RT_Wall(myGlobe.WallDataItems(0), rtWall)
+                                        rtWall.Name = "" & (myGlobe.WallDataItems.Count + 1)
 
                                         rtWall.SetTypicalLwall(BWproperties.Wall_Height, BWproperties.Wall_BaseThick, BWproperties.WALL_BaseLength, BWproperties.WALL_Thick)
 
-                                        myGlobe.cb.Add(rtWall)
+                                        myGlobe.WallDataItems.Add(rtWall)
                                         OUT_BreakWater.Walls(0).MyWall.UseRT_Wall = True
                                         OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.WallTopEL
                                         OUT_BreakWater.Walls(0).MyWall.L = BWproperties.Wall_Height
-                                        OUT_BreakWater.Walls(0).MyWall.MyRT_WallIndex = myGlobe.cb.Count - 1
+                                        OUT_BreakWater.Walls(0).MyWall.MyRT_WallIndex = myGlobe.WallDataItems.Count - 1
                                         WallStressCalculator.Copy_RT_Wall(rtWall, OUT_BreakWater.Walls(0).TieRods)
                                         WallStressCalculator.Set_RT_WallPath(OUT_BreakWater.Walls(0).TieRods, OUT_BreakWater.Walls(0).MyWall, OUT_BreakWater.ProjectInfo, myGlobe)
                                     Else
                                         Dim rtWall As New WallStressCalculator.WallData
-                                        Dim indx As Integer = Math.Min(myGlobe.cb.Count - 1, BWproperties.RT_WallIndex)
-                                        WallStressCalculator.Copy_RT_Wall(myGlobe.cb(indx), OUT_BreakWater.Walls(0).TieRods)
+                                        Dim indx As Integer = Math.Min(myGlobe.WallDataItems.Count - 1, BWproperties.RT_WallIndex)
+                                        WallStressCalculator.Copy_RT_Wall(myGlobe.WallDataItems(indx), OUT_BreakWater.Walls(0).TieRods)
 
                                         OUT_BreakWater.Walls(0).MyWall.UseRT_Wall = True
                                         OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.WallTopEL

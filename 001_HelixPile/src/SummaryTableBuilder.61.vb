@@ -233,7 +233,7 @@ Partial Module SummaryTableBuilder
 
                     Case SupportType.Nailed
                         typeName = TextDecoder.Decode("", 57642)
-                        supportName = CountryLookup.Project3D.GeoGrids(Supports2(sup).Index).Name
+                        supportName = CountryLookup.Project3D.Connections(Supports2(sup).Index).Name
                         If Not geoGridIndexes.Contains(Supports2(sup).Index) Then geoGridIndexes.Add(Supports2(sup).Index)
 
 
@@ -419,10 +419,10 @@ Partial Module SummaryTableBuilder
 
                     Case SupportType.Nailed
                         Dim itemIndex As Integer = Supports2(sup).Index
-                        supportName = CountryLookup.Project3D.GeoGrids(Supports2(sup).Index).Name
+                        supportName = CountryLookup.Project3D.Connections(Supports2(sup).Index).Name
                         If Not geoGridIndexes.Contains(itemIndex) Then
                             geoGridIndexes.Add(itemIndex)
-                            GeoGridsList.Add(CountryLookup.Project3D.GeoGrids(itemIndex))
+                            GeoGridsList.Add(CountryLookup.Project3D.Connections(itemIndex))
                         End If
 
 

@@ -15,9 +15,9 @@ Partial Module SummaryTableBuilder
                                                             .Z = 0.5 * (StartingPoint.Z + EndingPoint.Z)}
 
             Dim IntersectionList As New List(Of ItemLineModel.IntersectionItem)
-            For i As Integer = 0 To _3DModel.Road.Count - 1
+            For i As Integer = 0 To _3DModel.ItemLineGroups.Count - 1
                 Dim TempListItemLineIntersections As New List(Of ItemLineModel.IntersectionItem)
-                TempListItemLineIntersections = _3DModel.Road(i).ListOfIntersectionPointsWithLineWithItmlList(StartingPoint, EndingPoint, i)
+                TempListItemLineIntersections = _3DModel.ItemLineGroups(i).ListOfIntersectionPointsWithLineWithItmlList(StartingPoint, EndingPoint, i)
                 If TempListItemLineIntersections.Count > 0 Then
                     IntersectionList.AddRange(TempListItemLineIntersections)
                 End If
@@ -161,7 +161,7 @@ Partial Module SummaryTableBuilder
                     SurfBorComLine = SectionGeometry2.CrossSectionLine.GetFromTag(IntersectionList(0).GeoSectionTag, _3DModel.Pipes)
 
                     If Not SurfBorComLine Is Nothing Then
-                        Dim ItemLineSegz As ItemLineModel.ItemLineSegment = _3DModel.Road(IntersectionList(0).ItemIndex).Items(IntersectionList(0).Points(0).ItemIndex)
+                        Dim ItemLineSegz As ItemLineModel.ItemLineSegment = _3DModel.ItemLineGroups(IntersectionList(0).ItemIndex).Items(IntersectionList(0).Points(0).ItemIndex)
 
                         Dim LocalDistancealongItem As Double = ItemLineSegz.GetPlanLengthAtPointIndex(IntersectionList(0).Points(0).ItemPointIndices(0))
 
@@ -214,10 +214,10 @@ Partial Module SummaryTableBuilder
 
                             Dim TheZele As Double = iLSplan.Nodes(I).Z
                             Dim TheXdistancefromStarting As Double = saveasu.ProjectInfo.Left + GeometryHelpers.Node_DistancePlan(iLSplan.Nodes(I), StartingPoint)
-                            Dim StrLyr As String = _3DModel.Road(ITemL.ItemIndex).Items(iLSplan.ItemIndex).GetSectionTagAtItemPoint(iLSplan.ItemPointIndices(I))
+                            Dim StrLyr As String = _3DModel.ItemLineGroups(ITemL.ItemIndex).Items(iLSplan.ItemIndex).GetSectionTagAtItemPoint(iLSplan.ItemPointIndices(I))
 
-                            Dim RefNode As ItemLineModel.ItemLinePoint = _3DModel.Road(ITemL.ItemIndex).Items(iLSplan.ItemIndex).Items(iLSplan.ItemPointIndices(I))
-                            Dim RefItmL As ItemLineModel.ItemLineSegment = _3DModel.Road(ITemL.ItemIndex).Items(iLSplan.ItemIndex)
+                            Dim RefNode As ItemLineModel.ItemLinePoint = _3DModel.ItemLineGroups(ITemL.ItemIndex).Items(iLSplan.ItemIndex).Items(iLSplan.ItemPointIndices(I))
+                            Dim RefItmL As ItemLineModel.ItemLineSegment = _3DModel.ItemLineGroups(ITemL.ItemIndex).Items(iLSplan.ItemIndex)
 
                             Dim sl As EmbankmentTemplateModule.EmbankmentTemplate = EmbankmentTemplateModule.EmbankmentTemplate.ReturnBasedOnTag(StrLyr, _3DModel.EmbankmentTemplates)
                             If sl Is Nothing Then

@@ -84,11 +84,11 @@ Partial Friend Module SupportDrawingModule
             If Support.IsActive(Stagecount) Then
                 Select Case Support.Type
                     Case 8      'Grid Anchor
-                        If Not SoilData.SoilReinforcements(Support.Index).Is_SteelGrid() Then
+                        If Not SoilData.SteelStrips(Support.Index).Is_SteelGrid() Then
                             SupportPen.DashStyle = DashStyle.Solid
                             SupportPen.Color = System.Drawing.Color.Crimson
                             SupportPen.Width = 1
-                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SoilReinforcements(Support.Index).Ec * Wall.Span * xS))
+                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).Ec * Wall.Span * xS))
                             If IsStagewise Then SupportPen.Color = System.Drawing.Color.FromArgb(DisplacementStage, SupportPen.Color.R, SupportPen.Color.G, SupportPen.Color.B)
                             graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                         Else
@@ -109,7 +109,7 @@ Partial Friend Module SupportDrawingModule
                             SupportPen.Color = System.Drawing.Color.Crimson
                             SupportPen.Width = 2
 
-                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SoilReinforcements(Support.Index).R.D * Wall.Span * xS))
+                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).R.D * Wall.Span * xS))
                             If IsStagewise Then SupportPen.Color = System.Drawing.Color.FromArgb(DisplacementStage, SupportPen.Color.R, SupportPen.Color.G, SupportPen.Color.B)
                             graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                             SupportPen.Color = System.Drawing.Color.Black
@@ -140,7 +140,7 @@ Partial Friend Module SupportDrawingModule
 
                         SupportPen.Width = 2
 
-                        SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SoilReinforcements(Support.Index).R.D * Wall.Span * xS))
+                        SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).R.D * Wall.Span * xS))
                         If IsStagewise Then SupportPen.Color = System.Drawing.Color.FromArgb(DisplacementStage, SupportPen.Color.R, SupportPen.Color.G, SupportPen.Color.B)
                         graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                         SupportPen.Color = System.Drawing.Color.Black

@@ -54,7 +54,7 @@ Friend Class TimberLaggingSection
             Me.SpanLengthB = 92
         End If
         Styp = Srib
-        Me.LiningDetail.SetProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.bu(0))
+        Me.LiningDetail.SetProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.StructuralMaterials(0))
         Me.calculateStyp()
         Me.CalculatePropertieS()
     End Sub

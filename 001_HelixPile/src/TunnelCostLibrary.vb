@@ -435,7 +435,7 @@ Module TunnelCostLibrary
                                             ByRef Project As CountryLookup.ProjectModel,
                                             ByRef AccSpacingMethod As Integer) As Double
             Dim VolFolder As Double, CostFolder As Double
-            CostReports.COST_SetInstallationMaterialFactors(Project.cp(BinaryResources.GetInt(1)), CostFolder, VolFolder)
+            CostReports.COST_SetInstallationMaterialFactors(Project.CostInputs(BinaryResources.GetInt(1)), CostFolder, VolFolder)
             Dim StationWallCharacteristics As WallDesign.Wall = GetStationWall(StationBase, Project)
             Dim StationBoring As New BoringHelpers.Boring(False, False)
             Project.Borings(BinaryResources.GetInt(0)).CopyTo(StationBoring, False, False)
@@ -455,15 +455,15 @@ Module TunnelCostLibrary
                 .Top = StationBase.TopElevation
                 .L = .Top - Rock_Depth
             End With
-            CostReports.Calculate_Wall_Quantities(StationWallCharacteristics, stationVolumes, Project.cp(BinaryResources.GetInt(1)),
+            CostReports.Calculate_Wall_Quantities(StationWallCharacteristics, stationVolumes, Project.CostInputs(BinaryResources.GetInt(1)),
                                                   StationBoring, False, Project.GeneralInfo, StationBase.Depth, Nothing, Rock_Depth, False,
                                                   True, StationPerimeter, stationLayer, Project)
 
             Dim Cost As Double = CostFolder
             Dim VolToUse As Double = VolFolder
 
-            CostReports.CalculateIndividualWallCosts(Cost, VolToUse, StationWallCharacteristics, Project.cp(BinaryResources.GetInt(1)), stationVolumes, Project.GeneralInfo, Nothing, False, Rock_Depth)
-            AddExcavationVolumes(BinaryResources.GetInt(1), StationBase, StationBoring, stationVolumes, Project.cp(BinaryResources.GetInt(1)), Project, CostFolder, VolFolder)
+            CostReports.CalculateIndividualWallCosts(Cost, VolToUse, StationWallCharacteristics, Project.CostInputs(BinaryResources.GetInt(1)), stationVolumes, Project.GeneralInfo, Nothing, False, Rock_Depth)
+            AddExcavationVolumes(BinaryResources.GetInt(1), StationBase, StationBoring, stationVolumes, Project.CostInputs(BinaryResources.GetInt(1)), Project, CostFolder, VolFolder)
 
             Dim Multiplier As Double = BinaryResources.GetDouble(9)
             Select Case AccSpacingMethod

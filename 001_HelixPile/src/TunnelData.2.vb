@@ -22,7 +22,7 @@ Partial Module TunnelData
 
         End If
 
-        Dim SecIndex As Integer = MC.cc(st.sectionId).type
+        Dim SecIndex As Integer = MC.LiningSections(st.sectionId).type
 
 
 
@@ -30,7 +30,7 @@ Partial Module TunnelData
             Case 0, 1
 
                 Dim IsDesignSection As Boolean = False
-                Dim ConcreteSection As SectionModule.ConcreteSection = MC.cc(st.sectionId).getconcreteSection()
+                Dim ConcreteSection As SectionModule.ConcreteSection = MC.LiningSections(st.sectionId).getconcreteSection()
                 Dim BendingCalcAtMaterial As New SectionAnalysis.SectionState
                 Dim ConcCodeIndex As Integer = MC.DesignSections(0).ConcCodeIndex
                 Dim MainReinfMatIndex As Integer = ConcreteSection.RebarMatIndex
@@ -145,7 +145,7 @@ Partial Module TunnelData
 
 
             Case 3
-                Dim SteelSection As SteelBeamXml.SteelBeamSection = MC.cc(st.sectionId).getSteelSection()
+                Dim SteelSection As SteelBeamXml.SteelBeamSection = MC.LiningSections(st.sectionId).getSteelSection()
 
                 Dim T As New SoilCodeDefaults.SoilCodeSet
                 Design.Return_TempUserCode(i, T)
@@ -207,7 +207,7 @@ Partial Module TunnelData
 
 
             Case 5
-                Dim SteelSection As SteelBeamXml.SteelBeamSection = MC.cc(st.sectionId).getSteelSection()
+                Dim SteelSection As SteelBeamXml.SteelBeamSection = MC.LiningSections(st.sectionId).getSteelSection()
 
                 Dim T As New SoilCodeDefaults.SoilCodeSet
                 Design.Return_TempUserCode(i, T)
@@ -216,7 +216,7 @@ Partial Module TunnelData
                 Design.SetBeamCheckOverstress(T.Cases(0), STRcheck)
 
 
-                Dim N As LaggedSteelRibSection = MC.cc(st.sectionId)
+                Dim N As LaggedSteelRibSection = MC.LiningSections(st.sectionId)
 
                 Dim CircArea As Double = N.Srib * MC.GeneralInfo.x
 
@@ -291,7 +291,7 @@ Partial Module TunnelData
 
 
             Case 6
-                MC.cc(st.sectionId).GetCorrugatedSheet()
+                MC.LiningSections(st.sectionId).GetCorrugatedSheet()
 
                 Dim Length As Double = 0.0
                 Dim ix As Integer = st.x.GetUpperBound(0)
@@ -363,7 +363,7 @@ Partial Module TunnelData
     End Sub
 
     Public Function ReturnFireAdjustedStiffnessMultiplier(ByRef i As Integer, ByRef Design As SummaryTableBuilder.DesignSection, ByRef st As HelixPile.TunnelSegmentResults, ByRef DesignLog As FormulaFormatting.FractionBuilder, ByRef MC As CountryLookup.ProjectModel, Optional ByVal FireDuration As Double = 0.0) As Double
-        Dim ConcreteSection As SectionModule.ConcreteSection = MC.cc(st.sectionId).getconcreteSection()
+        Dim ConcreteSection As SectionModule.ConcreteSection = MC.LiningSections(st.sectionId).getconcreteSection()
         If ConcreteSection Is Nothing Then
             Return 1.0
         End If

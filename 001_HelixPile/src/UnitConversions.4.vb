@@ -22,9 +22,9 @@ Partial Module UnitConversions
 
         'tiebacks
         Try
-            numstr = CountryLookup.Project3D.bk.GetUpperBound(0)
+            numstr = CountryLookup.Project3D.Slots.GetUpperBound(0)
             For i = 0 To numstr
-                ModifyUnits_Tieback(CountryLookup.Project3D.bk(i), MyUnit, ModifyValues)
+                ModifyUnits_Tieback(CountryLookup.Project3D.Slots(i), MyUnit, ModifyValues)
 
             Next
         Catch ex As Exception
@@ -33,9 +33,9 @@ Partial Module UnitConversions
 
         'soils
         Try
-            numstr = CountryLookup.Project3D.by.Count - 1
+            numstr = CountryLookup.Project3D.Sleeves.Count - 1
             For i = 0 To numstr
-                EarthPressure.ModifyUnits_Soil(CountryLookup.Project3D.by(i), MyUnit, ModifyValues)
+                EarthPressure.ModifyUnits_Soil(CountryLookup.Project3D.Sleeves(i), MyUnit, ModifyValues)
 
             Next
         Catch ex As Exception
@@ -98,10 +98,10 @@ Partial Module UnitConversions
 
         'load test records
         Try
-            numstr = CountryLookup.Project3D.ei.Count - 1
+            numstr = CountryLookup.Project3D.RebarUnitEntries.Count - 1
             For i = 0 To numstr
 
-                CountryLookup.Project3D.ei(i).ModifyUnits(MyUnit, ModifyValues)
+                CountryLookup.Project3D.RebarUnitEntries(i).ModifyUnits(MyUnit, ModifyValues)
             Next
         Catch ex As Exception
 
@@ -136,7 +136,7 @@ Partial Module UnitConversions
                 For Each S As CylinderDrawings.PileRenderer In foundation(n).Anchors3
 
 
-                    S.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.co)
+                    S.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
 
                     foundation(n).UpdateAllPlatePositions(True)
                 Next
@@ -272,8 +272,8 @@ Partial Module UnitConversions
         ModifyUnits_Materials(CountryLookup.Project3D.Concrete, MyUnit, ModifyValues)
         ModifyUnits_Materials(CountryLookup.Project3D.Steel, MyUnit, ModifyValues)
         ModifyUnits_Materials(CountryLookup.Project3D.RebarSteel, MyUnit, ModifyValues)
-        ModifyUnits_Materials(CountryLookup.Project3D.bv, MyUnit, ModifyValues)
-        ModifyUnits_Materials(CountryLookup.Project3D.bu, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.SupplementaryMaterials, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.StructuralMaterials, MyUnit, ModifyValues)
 
 
         CountryLookup.Project3D.GeneralInfo = foundation(0).ProjectInfo
@@ -287,10 +287,10 @@ Partial Module UnitConversions
         End Try
 
         Try
-            If CountryLookup.Project3D.ca IsNot Nothing Then
-                numstr = CountryLookup.Project3D.ca.Count - 1
+            If CountryLookup.Project3D.SptRecords IsNot Nothing Then
+                numstr = CountryLookup.Project3D.SptRecords.Count - 1
                 For i = 0 To numstr
-                    CountryLookup.Project3D.ca(i).ConvertUnits(MyUnit, ModifyValues)
+                    CountryLookup.Project3D.SptRecords(i).ConvertUnits(MyUnit, ModifyValues)
                 Next
             End If
         Catch ex As Exception

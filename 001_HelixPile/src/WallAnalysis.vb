@@ -41,7 +41,7 @@ Module WallAnalysis
         Public Function WallWidth() As Double
             Dim Result As Double
             Try
-                Result = CountryLookup.Project3D.bj(MyWallIndex).W
+                Result = CountryLookup.Project3D.Walls(MyWallIndex).W
             Catch ex As Exception
                 Result = 0.5
             End Try
@@ -51,7 +51,7 @@ Module WallAnalysis
         Public Function WallSpacing() As Double
             Dim Result As Double
             Try
-                Result = CountryLookup.Project3D.bj(MyWallIndex).S
+                Result = CountryLookup.Project3D.Walls(MyWallIndex).S
             Catch ex As Exception
                 Result = 1
             End Try
@@ -66,7 +66,7 @@ Module WallAnalysis
 
         Public Function WallType() As Integer
             If UseRT_Wall = False Then
-                Dim Result = CountryLookup.Project3D.bj(MyWallIndex).WallType
+                Dim Result = CountryLookup.Project3D.Walls(MyWallIndex).WallType
                 Return Result
             Else
                 Return 18

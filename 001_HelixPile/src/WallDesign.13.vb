@@ -132,7 +132,7 @@ Partial Module WallDesign
         End If
 
         If SUB_SOILDATA.UseRT_Wall = True Then
-            WallStressCalculator.OptimizeReinforcementBasedOnPoint(WorkingRes, name_of_SUP, name_of_SUP.Walls(Ysup).TieRods, ThisWall, Jcrit_M, Icrit_M, Jcrit_Mstar, Icrit_Mstar, SupportedWallType, ThisWall_Concrete_Reinforcement, ThisWall_Concrete_Reinforcement.cb(name_of_SUP.Walls(Ysup).MyWall.MyRT_WallIndex))
+            WallStressCalculator.OptimizeReinforcementBasedOnPoint(WorkingRes, name_of_SUP, name_of_SUP.Walls(Ysup).TieRods, ThisWall, Jcrit_M, Icrit_M, Jcrit_Mstar, Icrit_Mstar, SupportedWallType, ThisWall_Concrete_Reinforcement, ThisWall_Concrete_Reinforcement.WallDataItems(name_of_SUP.Walls(Ysup).MyWall.MyRT_WallIndex))
         Else
             Select Case ThisWall.WallType
                 Case WallTypes.Soldier_Pile

@@ -296,9 +296,9 @@ Partial Module WallDesign
         WallLaggingThick = 0
         Select Case pWall.LagType
             Case 0
-                WallLaggingThick = pProject.TimberMaterials(pWall.LagIndex_Timber).Thickness
+                WallLaggingThick = pProject.TimberLaggings(pWall.LagIndex_Timber).Thickness
             Case 1
-                WallLaggingThick = pProject.ConcreteMaterials(pWall.LagIndex_Conc).Section.H
+                WallLaggingThick = pProject.ConcreteLaggings(pWall.LagIndex_Conc).Section.H
             Case 2
                 WallLaggingThick = pWall.Lag_SteelT
 

@@ -153,7 +153,7 @@ Partial Module WallDesign
                     Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
                     If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
                         WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
-                        WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
+                        WallStressCalculator.RT_Wall_RedimREB(MomentRC.WallDataItems(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
                     End If
                     WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)
                     If Not UseWallAxial OrElse M = BinaryResources.GetDouble(9) Then GoTo L0
@@ -201,7 +201,7 @@ Partial Module WallDesign
             Dim iE As Integer = p.Walls(iRetainig).TieRods.LineSegments.GetUpperBound(BinaryResources.GetInt(1))
             If p.Walls(iRetainig).TieRods.Reinforcements.Count - BinaryResources.GetInt(0) <> iE Then
                 WallStressCalculator.RT_Wall_RedimREB(p.Walls(iRetainig).TieRods, iE)
-                WallStressCalculator.RT_Wall_RedimREB(MomentRC.cb(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
+                WallStressCalculator.RT_Wall_RedimREB(MomentRC.WallDataItems(p.Walls(iRetainig).MyWall.MyRT_WallIndex), iE)
             End If
 
             WallStressCalculator.Mcapacity_RetainingWall(TotalLoadCases, PA, j, p2.UnitSystem, p, p.Walls(iRetainig).TieRods, MyWall)

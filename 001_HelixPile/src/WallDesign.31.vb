@@ -250,11 +250,11 @@ Partial Friend Module WallDesign
             Dim t As Double
             Select Case section.LagType
                 Case 0
-                    t = project.bo(section.LagIndex_Timber).ntb * project.GeneralInfo.x
-                    Return GeneratePlateFromThicknessAndMaterial(t, project.StructuralMaterials(project.bo(section.LagIndex_Timber).b), units)
+                    t = project.TimberLaggings(section.LagIndex_Timber).ntb * project.GeneralInfo.x
+                    Return GeneratePlateFromThicknessAndMaterial(t, project.StructuralMaterials(project.TimberLaggings(section.LagIndex_Timber).b), units)
                 Case LagSectionTypeEnum.Concrete
-                    t = project.bp(section.LagIndex_Conc).a.H * project.GeneralInfo.x
-                    Return GeneratePlateFromThicknessAndMaterial(t, project.Concrete(project.bp(section.LagIndex_Conc).a.ConcMatIndex), units)
+                    t = project.ConcreteLaggings(section.LagIndex_Conc).a.H * project.GeneralInfo.x
+                    Return GeneratePlateFromThicknessAndMaterial(t, project.Concrete(project.ConcreteLaggings(section.LagIndex_Conc).a.ConcMatIndex), units)
                 Case LagSectionTypeEnum.Steel
                     t = section.Lag_SteelT * project.GeneralInfo.x
                     Return GeneratePlateFromThicknessAndMaterial(t, project.Steel(1), units)

@@ -43,14 +43,14 @@ Partial Module WallDesign
         Dim botOfWall As Double = retainingWall.Top - retainingWall.L
 
         If retainingWall.UseRT_Wall Then
-            If project.cb(retainingWall.MyRT_WallIndex).Type <> BinaryResources.GetInt(24) Then
-                botOfWall = retainingWall.Top - project.cb(retainingWall.MyRT_WallIndex).H
+            If project.WallDataItems(retainingWall.MyRT_WallIndex).Type <> BinaryResources.GetInt(24) Then
+                botOfWall = retainingWall.Top - project.WallDataItems(retainingWall.MyRT_WallIndex).H
                 ' L is overwritten on the caller's wall object, and later steps use Top - L as the
                 ' wall bottom.
-                retainingWall.L = project.cb(retainingWall.MyRT_WallIndex).H
-                If project.cb(retainingWall.MyRT_WallIndex).UseKey Then
-                    botOfWall = botOfWall - project.cb(retainingWall.MyRT_WallIndex).Yk
-                    retainingWall.L += project.cb(retainingWall.MyRT_WallIndex).Yk
+                retainingWall.L = project.WallDataItems(retainingWall.MyRT_WallIndex).H
+                If project.WallDataItems(retainingWall.MyRT_WallIndex).UseKey Then
+                    botOfWall = botOfWall - project.WallDataItems(retainingWall.MyRT_WallIndex).Yk
+                    retainingWall.L += project.WallDataItems(retainingWall.MyRT_WallIndex).Yk
                 End If
                 If retainingWall.WallIsInclined Then
                     topOfWall = GeometryHelpers.Array_FindMax(section.Walls(wallIndex).TieRods.NodeY)
@@ -58,7 +58,7 @@ Partial Module WallDesign
                 End If
             Else
                 topOfWall = GeometryHelpers.Array_FindMax(section.Walls(wallIndex).TieRods.NodeY)
-                If project.cb(retainingWall.MyRT_WallIndex).UserHasKey = False Then
+                If project.WallDataItems(retainingWall.MyRT_WallIndex).UserHasKey = False Then
                     botOfWall = GeometryHelpers.Array_FindMin(section.Walls(wallIndex).TieRods.NodeY)
                 Else
                     botOfWall = section.Walls(wallIndex).TieRods.NodeY(0)

@@ -346,10 +346,10 @@ Partial Friend Module WallModel
                     xs = X1 + SideOffset * Math.Sin(theta) + (i * prPile + pileStartOffset) * Math.Cos(theta)
                     ys = -(-Y1 - (i * prPile + pileStartOffset) * Math.Sin(theta) + SideOffset * Math.Cos(theta))
                     If WallData.LagType = 0 Then
-                        LagThick = T_secDX.bo(WallData.LagIndex_Timber).ntb * T_secDX.GeneralInfo.x
+                        LagThick = T_secDX.TimberLaggings(WallData.LagIndex_Timber).ntb * T_secDX.GeneralInfo.x
                     ElseIf WallData.LagType = 1 Then
-                        LagThick = T_secDX.bp(WallData.LagIndex_Conc).a.H * T_secDX.GeneralInfo.x
-                        LagConcN = T_secDX.bp(WallData.LagIndex_Conc).ntc
+                        LagThick = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).a.H * T_secDX.GeneralInfo.x
+                        LagConcN = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).ntc
                     End If
                     XX1 = xs + netTL * Math.Cos(AngleRad) + (WallData.Beam.D - WallData.Beam.tf) * ModelScale / PlotScale
                     Lc = WallData.S - WallData.Beam.tw * 2 * ModelScale / PlotScale

@@ -77,8 +77,8 @@ Module WallOptimizers
             Dim rRTu = rd3.RT
             Dim cc1 As SummaryTableBuilder.DesignSection = cs.Clone(rts)
             Dim rRT As New WallStressCalculator.WallData
-            Dim dRTw As WallStressCalculator.WallData = rts.cb(cc1.Walls(nux).MyWall.MyRT_WallIndex)
-            WallStressCalculator.Copy_RT_Wall(rts.cb(cc1.Walls(nux).MyWall.MyRT_WallIndex), rRT)
+            Dim dRTw As WallStressCalculator.WallData = rts.WallDataItems(cc1.Walls(nux).MyWall.MyRT_WallIndex)
+            WallStressCalculator.Copy_RT_Wall(rts.WallDataItems(cc1.Walls(nux).MyWall.MyRT_WallIndex), rRT)
             For i = 0 To rod3.Elevations.Count - 1
                 cc1.Walls(nux).TieRods.Blocks(i).Width = rod3.Elevations(i)
                 cc1.Walls(nux).TieRods.Blocks(i).Btop = rod3.Elevations(i) + rRT.Blocks(i).Btop - rRT.Blocks(i).Width
@@ -267,7 +267,7 @@ Module WallOptimizers
             Dim nu As Integer = rd3.Weights.Count - 1
             Dim lw As Double = BinaryResources.GetDouble(17)
             If cs.ProjectInfo.UnitSystem > 1 Then lw = BinaryResources.GetDouble(1)
-            Dim ocs As WallStressCalculator.WallData = rts.cb(cs.Walls(nux).MyWall.MyRT_WallIndex)
+            Dim ocs As WallStressCalculator.WallData = rts.WallDataItems(cs.Walls(nux).MyWall.MyRT_WallIndex)
             Dim fco As Boolean = ocs.HasOffsetsOrCopes()
             Dim bts As WallResult
             Dim ia As New List(Of Double)
@@ -463,13 +463,13 @@ Module WallOptimizers
                 Next
                 If MsgBox(gn, 4, UnitConversions.AppTitle + TextDecoder.Decode("", 62300)) = 6 Then
                     Dim wi As Integer = cs.Walls(nax).MyWall.MyRT_WallIndex
-                    For ib = 0 To rts.cb(wi).Blocks.Count - 1
-                        Dim rv As Double = rs1.Elevations(ib) - rts.cb(wi).Blocks(ib).Btop
-                        rts.cb(wi).Blocks(ib).Btop += rv
-                        rts.cb(wi).Blocks(ib).Width += rv
+                    For ib = 0 To rts.WallDataItems(wi).Blocks.Count - 1
+                        Dim rv As Double = rs1.Elevations(ib) - rts.WallDataItems(wi).Blocks(ib).Btop
+                        rts.WallDataItems(wi).Blocks(ib).Btop += rv
+                        rts.WallDataItems(wi).Blocks(ib).Width += rv
                     Next
-                    WallStressCalculator.Set_RT_WallPath(rts.cb(wi), rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
-                    WallStressCalculator.Copy_RT_Wall(rts.cb(wi), rts.DesignSections(nss).Walls(nax).TieRods)
+                    WallStressCalculator.Set_RT_WallPath(rts.WallDataItems(wi), rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
+                    WallStressCalculator.Copy_RT_Wall(rts.WallDataItems(wi), rts.DesignSections(nss).Walls(nax).TieRods)
                     WallStressCalculator.Set_RT_WallPath(cs.Walls(nax).TieRods, rts.DesignSections(nss).Walls(nax).MyWall, cs.ProjectInfo, rts)
                     StageArrayUtils.Recheck_Stages(rts.DesignSections(nss).ProjectInfo, rts.DesignSections(nss), rts)
                     StageArrayUtils.Recheck_StagesAndItems(rts.DesignSections(nss), nax, rts)

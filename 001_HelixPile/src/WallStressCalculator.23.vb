@@ -92,7 +92,7 @@ Partial Module WallStressCalculator
         Dim MyLinkedWalls As New List(Of PairItemModule.PairItemSelection)
         Dim RT_Index As Integer = MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex
         Dim myConccode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(MyWalls(ParentOfChildIndex).ConcCodeIndex)
-        Dim myDSG As WallData = TheProject.RetainingWalls(RT_Index)
+        Dim myDSG As WallData = TheProject.WallDataItems(RT_Index)
         Dim UseLoadFactor As Boolean
         Dim StressStrainError As Boolean
         Dim DeviationMinBar As Double, DeviationMaxBar As Double
@@ -187,8 +187,8 @@ Partial Module WallStressCalculator
                 If dsg1 IsNot Nothing Then
                     MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
                     MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
-                    TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
-                    TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
+                    TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
+                    TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
                 End If
             End If
         End If
@@ -214,22 +214,22 @@ Partial Module WallStressCalculator
                                                                              TheProject.Concrete, "Opt.  Slab", MyWalls(ParentOfChildIndex).SizeStandard, False, False, 1, -1, BinaryResources.GetDouble(3), False)
             If HeelUpdated Then
                 If dsg2 IsNot Nothing Then
-                    TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
+                    TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
                     MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
                     If ToeUpdated Then
                         If BottomToeLocation = BottomLocation Then
                             Dim AST_Toe As Double = dsg1.RSbot(0).Bar.SteelArea * dsg1.RSbot(0).Position2
                             Dim AST_heel As Double = dsg2.RSbot(0).Bar.SteelArea * dsg2.RSbot(0).Position2
                             If AST_heel > AST_Toe Then
-                                TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                                TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                                 MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                             End If
                         Else
-                            TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                            TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                             MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                         End If
                     Else
-                        TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                        TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                         MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                     End If
                 End If

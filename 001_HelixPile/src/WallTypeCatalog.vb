@@ -1820,7 +1820,7 @@ Friend Module WallTypeCatalog
             End Select
 
             If wall.ChannelOffset > wall.S * info.Scale Then
-                wall.ChannelOffset = Math.Round(CountryLookup.Project3D.bk(1).Dfix * 5 / 8, CountryLookup.Project3D.GeneralInfo.ah)
+                wall.ChannelOffset = Math.Round(CountryLookup.Project3D.Slots(1).Dfix * 5 / 8, CountryLookup.Project3D.GeneralInfo.ah)
             End If
         End Sub
 

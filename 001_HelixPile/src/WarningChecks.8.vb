@@ -84,8 +84,8 @@ Partial Module WarningChecks
                 If w.IsCalculated Then w.StageCount = 2
             Next ds
             project.AllSectionsReset = False
-            If project.ek Is Nothing = False Then
-                If project.ek.IsCalculated Is Nothing = False Then GeometryHelpers.ArraySetVal(project.ek.IsCalculated, 0.0)
+            If project.FeModel Is Nothing = False Then
+                If project.FeModel.IsCalculated Is Nothing = False Then GeometryHelpers.ArraySetVal(project.FeModel.IsCalculated, 0.0)
             End If
         End If
     End Sub
