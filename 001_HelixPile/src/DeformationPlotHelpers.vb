@@ -12,6 +12,7 @@ Partial Module DeformationPlotHelpers
         Public Groups As New List(Of PileRecord)
         Public MyXML As New List(Of FormulaFormatting.FractionBuilder)
         Public Loads As New List(Of LinearLoadModule.LinearLoad)
+        Public WaveUpliftRunTime As New List(Of LinearLoadModule.LinearLoad)
 
         ''' <summary>
         ''' Arrays and lists get stageCount + 1 entries, so indices 0 through stageCount are valid.

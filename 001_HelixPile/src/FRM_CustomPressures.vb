@@ -65,7 +65,7 @@ Public Class FRM_CustomPressures
         Me.PressureGrid.DataSource = Me.SLTable
         Try
             For cnt = 0 To Data.Points.Count - 1
-                Call AddSLtableRow(Data.GetYAt(cnt), Data.GetXAt(cnt))
+                Call AddSLtableRow(Data.Y(cnt), Data.P(cnt))
             Next cnt
         Catch ex As Exception
         End Try

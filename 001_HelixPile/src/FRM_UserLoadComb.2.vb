@@ -140,78 +140,78 @@ Partial Public Class FRM_UserLoadComb
 
     Private Sub UpdateFSrequirements(ByRef a As FsRequirements)
 
-        FsToe.Checked = a.FS_toe.IsActive
-        TextBox12.Text = a.FS_toe.MIN
+        FsToe.Checked = a.FS_toe.Enabled
+        TextBox12.Text = a.FS_toe.Value
 
-        FsToeLength.Checked = a.FS_toe_Length.IsActive
-        TextBox13.Text = a.FS_toe_Length.MIN
+        FsToeLength.Checked = a.FS_toe_Length.Enabled
+        TextBox13.Text = a.FS_toe_Length.Value
 
-        FsToeRotation.Checked = a.FS_toe_Rotation.IsActive
-        TextBox14.Text = a.FS_toe_Rotation.MIN
+        FsToeRotation.Checked = a.FS_toe_Rotation.Enabled
+        TextBox14.Text = a.FS_toe_Rotation.Value
 
-        FsToePassive.Checked = a.FS_toe_Passive.IsActive
-        TextBox15.Text = a.FS_toe_Passive.MIN
+        FsToePassive.Checked = a.FS_toe_Passive.Enabled
+        TextBox15.Text = a.FS_toe_Passive.Value
 
-        FsToeCantilever.Checked = a.FS_toe_Cantilever.IsActive
-        TextBox16.Text = a.FS_toe_Cantilever.MIN
+        FsToeCantilever.Checked = a.FS_toe_Cantilever.Enabled
+        TextBox16.Text = a.FS_toe_Cantilever.Value
 
-        FsToeCantileverL.Checked = a.FS_toe_Cantilever_Copy.IsActive
-        TextBox17.Text = a.FS_toe_Cantilever_Copy.MIN
+        FsToeCantileverL.Checked = a.FS_toe_Cantilever_Copy.Enabled
+        TextBox17.Text = a.FS_toe_Cantilever_Copy.Value
 
-        FsToeCircular.Checked = a.FS_toe_Circular.IsActive
-        TextBox18.Text = a.FS_toe_Circular.MIN
+        FsToeCircular.Checked = a.FS_toe_Circular.Enabled
+        TextBox18.Text = a.FS_toe_Circular.Value
 
-        FsBasal.Checked = a.FS_Basal.IsActive
-        BasalPrandtlValueBox.Text = a.FS_Basal.MIN
+        FsBasal.Checked = a.FS_Basal.Enabled
+        BasalPrandtlValueBox.Text = a.FS_Basal.Value
 
-        BasalPrandtlCheckBox.Checked = a.FS_Basal_Prandtl.IsActive
-        PrandtlCNValueBox.Text = a.FS_Basal_Prandtl.MIN
+        BasalPrandtlCheckBox.Checked = a.FS_Basal_Prandtl.Enabled
+        PrandtlCNValueBox.Text = a.FS_Basal_Prandtl.Value
 
-        PrandtlCNCheckBox.Checked = a.FS_Basal_PrandtlCN.IsActive
-        CircularValueBox.Text = a.FS_Basal_PrandtlCN.MIN
+        PrandtlCNCheckBox.Checked = a.FS_Basal_PrandtlCN.Enabled
+        CircularValueBox.Text = a.FS_Basal_PrandtlCN.Value
 
-        CircularCheckBox.Checked = a.FS_Basal_Circular.IsActive
-        CircularOptionValueBox.Text = a.FS_Basal_Circular.MIN
+        CircularCheckBox.Checked = a.FS_Basal_Circular.Enabled
+        CircularOptionValueBox.Text = a.FS_Basal_Circular.Value
 
-        CircularOptionsCheckBox.Checked = a.FS_HYD.IsActive
-        GravityValueBox.Text = a.FS_HYD.MIN
+        CircularOptionsCheckBox.Checked = a.FS_HYD.Enabled
+        GravityValueBox.Text = a.FS_HYD.Value
     End Sub
     Private Sub GetFSrequirements(ByRef a As FsRequirements)
-        a.FS_toe.IsActive = FsToe.Checked
-        a.FS_toe.MIN = TextBox12.Text
+        a.FS_toe.Enabled = FsToe.Checked
+        a.FS_toe.Value = TextBox12.Text
 
-        a.FS_toe_Length.IsActive = FsToeLength.Checked
-        a.FS_toe_Length.MIN = TextBox13.Text
+        a.FS_toe_Length.Enabled = FsToeLength.Checked
+        a.FS_toe_Length.Value = TextBox13.Text
 
-        a.FS_toe_Rotation.IsActive = FsToeRotation.Checked
-        a.FS_toe_Rotation.MIN = TextBox14.Text
+        a.FS_toe_Rotation.Enabled = FsToeRotation.Checked
+        a.FS_toe_Rotation.Value = TextBox14.Text
 
-        a.FS_toe_Passive.IsActive = FsToePassive.Checked
-        a.FS_toe_Passive.MIN = TextBox15.Text
+        a.FS_toe_Passive.Enabled = FsToePassive.Checked
+        a.FS_toe_Passive.Value = TextBox15.Text
 
-        a.FS_toe_Cantilever.IsActive = FsToeCantilever.Checked
-        a.FS_toe_Cantilever.MIN = TextBox16.Text
+        a.FS_toe_Cantilever.Enabled = FsToeCantilever.Checked
+        a.FS_toe_Cantilever.Value = TextBox16.Text
 
-        a.FS_toe_Cantilever_Copy.IsActive = FsToeCantileverL.Checked
-        a.FS_toe_Cantilever_Copy.MIN = TextBox17.Text
+        a.FS_toe_Cantilever_Copy.Enabled = FsToeCantileverL.Checked
+        a.FS_toe_Cantilever_Copy.Value = TextBox17.Text
 
-        a.FS_toe_Circular.IsActive = FsToeCircular.Checked
-        a.FS_toe_Circular.MIN = TextBox18.Text
+        a.FS_toe_Circular.Enabled = FsToeCircular.Checked
+        a.FS_toe_Circular.Value = TextBox18.Text
 
-        a.FS_Basal.IsActive = FsBasal.Checked
-        a.FS_Basal.MIN = BasalPrandtlValueBox.Text
+        a.FS_Basal.Enabled = FsBasal.Checked
+        a.FS_Basal.Value = BasalPrandtlValueBox.Text
 
-        a.FS_Basal_Prandtl.IsActive = BasalPrandtlCheckBox.Checked
-        a.FS_Basal_Prandtl.MIN = PrandtlCNValueBox.Text
+        a.FS_Basal_Prandtl.Enabled = BasalPrandtlCheckBox.Checked
+        a.FS_Basal_Prandtl.Value = PrandtlCNValueBox.Text
 
-        a.FS_Basal_PrandtlCN.IsActive = PrandtlCNCheckBox.Checked
-        a.FS_Basal_PrandtlCN.MIN = CircularValueBox.Text
+        a.FS_Basal_PrandtlCN.Enabled = PrandtlCNCheckBox.Checked
+        a.FS_Basal_PrandtlCN.Value = CircularValueBox.Text
 
-        a.FS_Basal_Circular.IsActive = CircularCheckBox.Checked
-        a.FS_Basal_Circular.MIN = CircularOptionValueBox.Text
+        a.FS_Basal_Circular.Enabled = CircularCheckBox.Checked
+        a.FS_Basal_Circular.Value = CircularOptionValueBox.Text
 
-        a.FS_HYD.IsActive = CircularOptionsCheckBox.Checked
-        a.FS_HYD.MIN = GravityValueBox.Text
+        a.FS_HYD.Enabled = CircularOptionsCheckBox.Checked
+        a.FS_HYD.Value = GravityValueBox.Text
     End Sub
     Private Sub GetFRM(ByRef a As SoilCodeCase)
         a.Name = TextBoxSeven.Text

@@ -428,7 +428,7 @@ Partial Friend Class FeModelImporter
         Dim fv As Double = BinaryResources.GetDouble(9)
         If b.ForceType = 0 Or b.ForceType = BinaryResources.GetInt(ArgSlotFifteen) Then fv = BinaryResources.GetDouble(3)
         For i = 0 To Me.Nstages
-            bg(i) = fv * b.Stages(i).a
+            bg(i) = fv * b.Stages(i).IsActive
         Next
         Dim Isload(Nstages) As Boolean
         For i = 0 To Nstages

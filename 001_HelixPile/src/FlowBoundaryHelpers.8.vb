@@ -124,7 +124,7 @@ Partial Module FlowBoundaryHelpers
         Dim pLower() As Double = New Double(nNodes + BinaryResources.GetInt(0) - 1) {}
         Dim msg As String
 
-        nLast = settings.UPRESSL.PT.Count - BinaryResources.GetInt(0)
+        nLast = settings.UPRESSL.Points.Count - BinaryResources.GetInt(0)
 
         If nLast > BinaryResources.GetInt(1) Then
             For iSeg = BinaryResources.GetInt(1) To nLast - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -186,7 +186,7 @@ Partial Module FlowBoundaryHelpers
             End If
         Next
 
-        nLast = settings.LowerPressure.PT.Count - BinaryResources.GetInt(0)
+        nLast = settings.LowerPressure.Points.Count - BinaryResources.GetInt(0)
 
         If nLast > BinaryResources.GetInt(1) Then
             For iSeg = BinaryResources.GetInt(1) To nLast - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -259,7 +259,7 @@ Partial Module FlowBoundaryHelpers
         Dim u As Double
 
         If x <= solver.RES.x Then
-            nLast = settings.UPRESSL.PT.Count - BinaryResources.GetInt(0)
+            nLast = settings.UPRESSL.Points.Count - BinaryResources.GetInt(0)
 
             If solver.RES.EL(node) > settings.UPRESSL.Y(BinaryResources.GetInt(1)) Then
                 u = settings.UPRESSL.P(BinaryResources.GetInt(1))
@@ -302,7 +302,7 @@ Partial Module FlowBoundaryHelpers
                 Next
             End If
         Else
-            nLast = settings.LowerPressure.PT.Count - BinaryResources.GetInt(0)
+            nLast = settings.LowerPressure.Points.Count - BinaryResources.GetInt(0)
 
             If solver.RES.EL(node) > settings.LowerPressure.Y(BinaryResources.GetInt(1)) Then
                 u = settings.LowerPressure.P(BinaryResources.GetInt(1))

@@ -379,7 +379,7 @@ Module MOD_DesignSection
                         analysisCalculator.Set3DgraphCapResults(PC)
                         analysisCalculator.SummarizeCriticalLateralPileResultsFooting(PC)
 
-                        analysisCalculator.SetCriticalSummaryResults(PC.RES.CapSummaryResults, PC.CapMeshResults)
+                        analysisCalculator.SetCriticalSummaryResults(PC.RES.Axial, PC.CapMeshResults)
 
 
                     Next

@@ -174,17 +174,17 @@ Partial Module MOD_DesignSection
                 ft.RES.CalculatePileCapSummary(ft)
                 ' Each component's maximum is taken separately, so the combined values can come
                 ' from different footings.
-                PileCapPileSummary.Dxmax = Math.Max(PileCapPileSummary.Dxmax, ft.RES.PileCapPileSummary.Dxmax)
-                PileCapPileSummary.Dymax = Math.Max(PileCapPileSummary.Dymax, ft.RES.PileCapPileSummary.Dymax)
-                PileCapPileSummary.Dmax = Math.Max(PileCapPileSummary.Dmax, ft.RES.PileCapPileSummary.Dmax)
-                PileCapPileSummary.Mxmax = Math.Max(PileCapPileSummary.Mxmax, ft.RES.PileCapPileSummary.Mxmax)
-                PileCapPileSummary.Mymax = Math.Max(PileCapPileSummary.Mymax, ft.RES.PileCapPileSummary.Mymax)
-                PileCapPileSummary.Mmax = Math.Max(PileCapPileSummary.Mmax, ft.RES.PileCapPileSummary.Mmax)
-                PileCapPileSummary.MxMaxCap = Math.Max(PileCapPileSummary.MxMaxCap, ft.RES.PileCapPileSummary.MxMaxCap)
-                PileCapPileSummary.MyMaxCap = Math.Max(PileCapPileSummary.MyMaxCap, ft.RES.PileCapPileSummary.MyMaxCap)
-                PileCapPileSummary.Vxmax = Math.Max(PileCapPileSummary.Vxmax, ft.RES.PileCapPileSummary.Vxmax)
-                PileCapPileSummary.Vymax = Math.Max(PileCapPileSummary.Vymax, ft.RES.PileCapPileSummary.Vymax)
-                PileCapPileSummary.Pmax = Math.Max(PileCapPileSummary.Pmax, ft.RES.PileCapPileSummary.Pmax)
+                PileCapPileSummary.Dxmax = Math.Max(PileCapPileSummary.Dxmax, ft.RES.Summary.Dxmax)
+                PileCapPileSummary.Dymax = Math.Max(PileCapPileSummary.Dymax, ft.RES.Summary.Dymax)
+                PileCapPileSummary.Dmax = Math.Max(PileCapPileSummary.Dmax, ft.RES.Summary.Dmax)
+                PileCapPileSummary.Mxmax = Math.Max(PileCapPileSummary.Mxmax, ft.RES.Summary.Mxmax)
+                PileCapPileSummary.Mymax = Math.Max(PileCapPileSummary.Mymax, ft.RES.Summary.Mymax)
+                PileCapPileSummary.Mmax = Math.Max(PileCapPileSummary.Mmax, ft.RES.Summary.Mmax)
+                PileCapPileSummary.MxMaxCap = Math.Max(PileCapPileSummary.MxMaxCap, ft.RES.Summary.MxMaxCap)
+                PileCapPileSummary.MyMaxCap = Math.Max(PileCapPileSummary.MyMaxCap, ft.RES.Summary.MyMaxCap)
+                PileCapPileSummary.Vxmax = Math.Max(PileCapPileSummary.Vxmax, ft.RES.Summary.Vxmax)
+                PileCapPileSummary.Vymax = Math.Max(PileCapPileSummary.Vymax, ft.RES.Summary.Vymax)
+                PileCapPileSummary.Pmax = Math.Max(PileCapPileSummary.Pmax, ft.RES.Summary.Pmax)
             Next
             ' Vmax is the larger of the directional maxima. For example, footing A with Vx 10 and
             ' Vy 3 plus footing B with Vx 4 and Vy 12 gives Vmax 12.

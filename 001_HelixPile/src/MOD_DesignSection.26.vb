@@ -483,8 +483,8 @@ Partial Module MOD_DesignSection
                     Dim DzMin, DzMax As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            DzMax = Math.Max(F.RES.CapSummaryResults.Dzmax, DzMax)
-                            DzMin = Math.Min(F.RES.CapSummaryResults.Dzmin, DzMin)
+                            DzMax = Math.Max(F.RES.Axial.Dzmax, DzMax)
+                            DzMin = Math.Min(F.RES.Axial.Dzmin, DzMin)
                         Next
                     Else
                         For Each F In Footings
@@ -507,13 +507,13 @@ Partial Module MOD_DesignSection
                     Dim q1max, q1min As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            q1max = Math.Max(F.RES.CapSummaryResults.q1max, q1max)
-                            q1min = Math.Min(F.RES.CapSummaryResults.q1min, q1min)
+                            q1max = Math.Max(F.RES.Axial.q1max, q1max)
+                            q1min = Math.Min(F.RES.Axial.q1min, q1min)
                         Next
 
                         For Each F In Footings
-                            q1max = Math.Max(F.RES.CapSummaryResults.q2max, q1max)
-                            q1min = Math.Min(F.RES.CapSummaryResults.q2min, q1min)
+                            q1max = Math.Max(F.RES.Axial.q2max, q1max)
+                            q1min = Math.Min(F.RES.Axial.q2min, q1min)
                         Next
                     Else
                         For Each F In Footings
@@ -537,12 +537,12 @@ Partial Module MOD_DesignSection
                     Dim m11max, m11min As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            m11max = Math.Max(F.RES.CapSummaryResults.m11max, m11max)
-                            m11min = Math.Min(F.RES.CapSummaryResults.m11min, m11min)
+                            m11max = Math.Max(F.RES.Axial.m11max, m11max)
+                            m11min = Math.Min(F.RES.Axial.m11min, m11min)
                         Next
                         For Each F In Footings
-                            m11max = Math.Max(F.RES.CapSummaryResults.m22max, m11max)
-                            m11min = Math.Min(F.RES.CapSummaryResults.m22min, m11min)
+                            m11max = Math.Max(F.RES.Axial.m22max, m11max)
+                            m11min = Math.Min(F.RES.Axial.m22min, m11min)
                         Next
                     Else
                         For Each F In Footings
@@ -564,8 +564,8 @@ Partial Module MOD_DesignSection
                 Case 8
                     Dim rmax, rmin As Double
                     For Each F In Footings
-                        rmax = Math.Max(F.RES.CapSummaryResults.rMax, rmax)
-                        rmin = Math.Min(F.RES.CapSummaryResults.rMin, rmin)
+                        rmax = Math.Max(F.RES.Axial.rMax, rmax)
+                        rmin = Math.Min(F.RES.Axial.rMin, rmin)
                     Next
                     ' The reaction axis is forced to start at 0. The returned scale is negated for
                     ' this result only. This case reads F.RES whatever ModelType is.

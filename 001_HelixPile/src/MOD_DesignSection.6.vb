@@ -185,10 +185,10 @@ Partial Module MOD_DesignSection
                 ' left as is.
                 If OptionPassPileCap = True And DS(i).DeepFNDanalysisMode > 0 Then
                     If (DS(i).iCritFoot >= 0 And DS(i).iCritFTpile >= 0) Then
-                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.CapSummaryResults.FreactionCompMax, 1)
-                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.CapSummaryResults.Cap_RDES_COMP, 1)
-                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.CapSummaryResults.FreactionTensMax, 1)
-                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.CapSummaryResults.Cap_RDES_TENS, 1)
+                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.FreactionCompMax, 1)
+                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.Cap_RDES_COMP, 1)
+                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.FreactionTensMax, 1)
+                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.Cap_RDES_TENS, 1)
                     End If
                 End If
                 s(8, ii) = Math.Round(MyPile.Lfix + MyPile.Lfree, 3)

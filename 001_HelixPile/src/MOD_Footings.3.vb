@@ -144,50 +144,50 @@ Partial Module MOD_Footings
 
 
                 With CapMeshResults(MyN)
-                    For i As Integer = 0 To .SlabQuads.Count - 1
+                    For i As Integer = 0 To .Quads.Count - 1
                         ' Every quad is plotted against the same global min and max, so colours
                         ' compare across the whole mesh. a and b keep the max and min for the
                         ' legend.
                         Select Case MySlabFEMResults
                             Case 1  ' DX
-                                CapMeshResults(MyN).SlabQuads(i).PlotDx(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dxmax)
+                                CapMeshResults(MyN).Quads(i).PlotDx(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dxmax)
                                 a = CapMeshResults(MyN).Dxmax
                                 b = CapMeshResults(MyN).Dxmin
                                 Ti = "Dx (" & MyI.UnitD & ")"
                             Case 2    ' DY
-                                CapMeshResults(MyN).SlabQuads(i).PlotDy(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Dymin, CapMeshResults(MyN).Dymax)
+                                CapMeshResults(MyN).Quads(i).PlotDy(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Dymin, CapMeshResults(MyN).Dymax)
                                 a = CapMeshResults(MyN).Dymax
                                 b = CapMeshResults(MyN).Dymin
                                 Ti = "Dy (" & MyI.UnitD & ")"
                             Case 3    ' DZ
-                                CapMeshResults(MyN).SlabQuads(i).PlotDz(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Dzmin, CapMeshResults(MyN).Dzmax)
-                                a = CapMeshResults(MyN).Dzmax
-                                b = CapMeshResults(MyN).Dzmin
+                                CapMeshResults(MyN).Quads(i).PlotDz(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).AgMin, CapMeshResults(MyN).AgMax)
+                                a = CapMeshResults(MyN).AgMax
+                                b = CapMeshResults(MyN).AgMin
                                 Ti = "Dz (" & MyI.UnitD & ")"
                             Case 4    ' Q1
-                                CapMeshResults(MyN).SlabQuads(i).PlotQ1(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).q1min, CapMeshResults(MyN).q1max)
-                                a = CapMeshResults(MyN).q1max
-                                b = CapMeshResults(MyN).q1min
+                                CapMeshResults(MyN).Quads(i).PlotQ1(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).ArMin, CapMeshResults(MyN).ArMax)
+                                a = CapMeshResults(MyN).ArMax
+                                b = CapMeshResults(MyN).ArMin
                                 Ti = "qx (" & MyI.UnitF & " / " & MyI.UnitL & ")"
                             Case 5    ' Q2
-                                CapMeshResults(MyN).SlabQuads(i).PlotQ2(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).q2min, CapMeshResults(MyN).q2max)
-                                a = CapMeshResults(MyN).q2max
-                                b = CapMeshResults(MyN).q2min
+                                CapMeshResults(MyN).Quads(i).PlotQ2(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).AsMin, CapMeshResults(MyN).AsMax)
+                                a = CapMeshResults(MyN).AsMax
+                                b = CapMeshResults(MyN).AsMin
                                 Ti = "qy (" & MyI.UnitF & " / " & MyI.UnitL & ")"
                             Case 6    ' M11
-                                CapMeshResults(MyN).SlabQuads(i).Plotm11(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).m11min, CapMeshResults(MyN).m11max)
-                                a = CapMeshResults(MyN).m11max
-                                b = CapMeshResults(MyN).m11min
+                                CapMeshResults(MyN).Quads(i).Plotm11(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).AoMin, CapMeshResults(MyN).AoMax)
+                                a = CapMeshResults(MyN).AoMax
+                                b = CapMeshResults(MyN).AoMin
                                 Ti = "mxx (" & MyI.UnitM & " / " & MyI.UnitL & ")"
                             Case 7    ' M22
-                                CapMeshResults(MyN).SlabQuads(i).Plotm22(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).m22min, CapMeshResults(MyN).m22max)
-                                a = CapMeshResults(MyN).m22max
-                                b = CapMeshResults(MyN).m22min
+                                CapMeshResults(MyN).Quads(i).Plotm22(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).ApMin, CapMeshResults(MyN).ApMax)
+                                a = CapMeshResults(MyN).ApMax
+                                b = CapMeshResults(MyN).ApMin
                                 Ti = "myy (" & MyI.UnitM & " / " & MyI.UnitL & ")"
                             Case 8   ' REACTIONS
-                                CapMeshResults(MyN).SlabQuads(i).PlotRec(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).Recmin, CapMeshResults(MyN).Recmax)
-                                a = CapMeshResults(MyN).Recmax
-                                b = CapMeshResults(MyN).Recmin
+                                CapMeshResults(MyN).Quads(i).PlotRec(MyXo, MyYo, MyG, SCLP, g, CapMeshResults(MyN).AkMin, CapMeshResults(MyN).AkMax)
+                                a = CapMeshResults(MyN).AkMax
+                                b = CapMeshResults(MyN).AkMin
                         End Select
                     Next
 
@@ -195,14 +195,14 @@ Partial Module MOD_Footings
                     ' Outlines are drawn after the contours so they stay on top of the fills. The
                     ' deformed mesh is drawn last of all.
                     If LateralPileDrawing.DrawingSettings.ShowOriginalMesh = True Then
-                        For i As Integer = 0 To .SlabQuads.Count - 1
+                        For i As Integer = 0 To .Quads.Count - 1
 
-                            CapMeshResults(MyN).SlabQuads(i).PlotOriginal(MyXo, MyYo, MyG, SCLP, g)
+                            CapMeshResults(MyN).Quads(i).PlotOriginal(MyXo, MyYo, MyG, SCLP, g)
                         Next
                     End If
                     If SlabDeformedMeshIsVisible = True Then
-                        For i As Integer = 0 To .SlabQuads.Count - 1
-                            CapMeshResults(MyN).SlabQuads(i).PlotDeformedMesh(MyXo, MyYo, MyG, SCLP, g, AddD)
+                        For i As Integer = 0 To .Quads.Count - 1
+                            CapMeshResults(MyN).Quads(i).PlotDeformedMesh(MyXo, MyYo, MyG, SCLP, g, AddD)
                         Next
                     End If
                 End With

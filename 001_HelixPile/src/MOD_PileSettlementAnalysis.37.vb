@@ -471,7 +471,7 @@ Partial Module MOD_PileSettlementAnalysis
             CalculatePileCapsAndChecksAllStages(F, DS, OptUsePileProfileSettings, True)
             Set3DgraphCapResults(F)
             SummarizeCriticalLateralPileResultsFooting(F)
-            SetCriticalSummaryResults(F.RES.CapSummaryResults, F.CapMeshResults)
+            SetCriticalSummaryResults(F.RES.Axial, F.CapMeshResults)
 
         End Sub
         ''' <summary>

@@ -393,22 +393,22 @@ myerror:
                 P.Dxmin = Math.Min(P.Dxmin, R.Dxmin)
                 P.Dymax = Math.Max(P.Dymax, R.Dymax)
                 P.Dymin = Math.Min(P.Dymin, R.Dymin)
-                P.Dzmax = Math.Max(P.Dzmax, R.Dzmax)
-                P.Dzmin = Math.Min(P.Dzmin, R.Dzmin)
-                P.m11max = Math.Max(P.m11max, R.m11max)
-                P.m11min = Math.Min(P.m11min, R.m11min)
-                P.m22max = Math.Max(P.m22max, R.m22max)
-                P.m22min = Math.Min(P.m22min, R.m22min)
-                P.s11max = Math.Max(P.s11max, R.s11max)
-                P.s11min = Math.Min(P.s11min, R.s11min)
-                P.s22max = Math.Max(P.s22max, R.s22max)
-                P.s22min = Math.Min(P.s22min, R.s22min)
-                P.q1max = Math.Max(P.q1max, R.q1max)
-                P.q1min = Math.Min(P.q1min, R.q1min)
-                P.q2max = Math.Max(P.q2max, R.q2max)
-                P.q2min = Math.Min(P.q2min, R.q2min)
-                P.rMax = Math.Max(P.rMax, R.Recmax)
-                P.rMin = Math.Min(P.rMin, R.Recmin)
+                P.AgMax = Math.Max(P.AgMax, R.AgMax)
+                P.AgMin = Math.Min(P.AgMin, R.AgMin)
+                P.AoMax = Math.Max(P.AoMax, R.AoMax)
+                P.AoMin = Math.Min(P.AoMin, R.AoMin)
+                P.ApMax = Math.Max(P.ApMax, R.ApMax)
+                P.ApMin = Math.Min(P.ApMin, R.ApMin)
+                P.MaxMomentX = Math.Max(P.MaxMomentX, R.MaxMomentX)
+                P.MinMomentX = Math.Min(P.MinMomentX, R.MinMomentX)
+                P.MaxMomentY = Math.Max(P.MaxMomentY, R.MaxMomentY)
+                P.MinMomentY = Math.Min(P.MinMomentY, R.MinMomentY)
+                P.ArMax = Math.Max(P.ArMax, R.ArMax)
+                P.ArMin = Math.Min(P.ArMin, R.ArMin)
+                P.AsMax = Math.Max(P.AsMax, R.AsMax)
+                P.AsMin = Math.Min(P.AsMin, R.AsMin)
+                P.rMax = Math.Max(P.rMax, R.AkMax)
+                P.rMin = Math.Min(P.rMin, R.AkMin)
             Next
 
         End Sub
@@ -416,7 +416,7 @@ myerror:
             Dim Pret As New DeformationPlotHelpers.AxialCapacityTotals
             For Each ft1 In FT
                 ' The footings' cap summaries are folded into one set of extremes in the same way.
-                Dim R As DeformationPlotHelpers.AxialCapacityTotals = ft1.RES.CapSummaryResults
+                Dim R As DeformationPlotHelpers.AxialCapacityTotals = ft1.RES.Axial
                 Pret.Dmax = Math.Max(Pret.Dmax, R.Dmax)
                 Pret.Dxmax = Math.Max(Pret.Dxmax, R.Dxmax)
                 Pret.Dxmin = Math.Min(Pret.Dxmin, R.Dxmin)

@@ -133,7 +133,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' that upper bound.
         ''' </summary>
         Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
-            RES.WaveResults.Clear()
+            RES.Groups.Clear()
             ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
 
@@ -191,7 +191,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' A result is added for every stage, including inactive ones and those with no
                 ' wave method, so that WaveResults(i) stays aligned with stage i.
-                RES.WaveResults.Add(waveResults)
+                RES.Groups.Add(waveResults)
             Next
         End Sub
 
@@ -204,28 +204,28 @@ Partial Module MOD_PileSettlementAnalysis
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
                 Dim c As New DeformationPlotHelpers.DeformationPlot
-                c.m11max = P.slab.PileCapResults.m11max
-                c.m11min = P.slab.PileCapResults.m11min
-                c.m22max = P.slab.PileCapResults.m22max
-                c.m22min = P.slab.PileCapResults.m22min
-                c.q1max = P.slab.PileCapResults.q1max
-                c.q1min = P.slab.PileCapResults.q1min
-                c.q2max = P.slab.PileCapResults.q2max
-                c.q2min = P.slab.PileCapResults.q2min
+                c.AoMax = P.slab.PileCapResults.AoMax
+                c.AoMin = P.slab.PileCapResults.AoMin
+                c.ApMax = P.slab.PileCapResults.ApMax
+                c.ApMin = P.slab.PileCapResults.ApMin
+                c.ArMax = P.slab.PileCapResults.ArMax
+                c.ArMin = P.slab.PileCapResults.ArMin
+                c.AsMax = P.slab.PileCapResults.AsMax
+                c.AsMin = P.slab.PileCapResults.AsMin
                 c.Dxmax = P.slab.PileCapResults.Dxmax
                 c.Dxmin = P.slab.PileCapResults.Dxmin
                 c.Dymax = P.slab.PileCapResults.Dymax
                 c.Dymin = P.slab.PileCapResults.Dymin
-                c.Dzmax = P.slab.PileCapResults.Dzmax
-                c.Dzmin = P.slab.PileCapResults.Dzmin
+                c.AgMax = P.slab.PileCapResults.AgMax
+                c.AgMin = P.slab.PileCapResults.AgMin
 
 
-                c.s11max = P.slab.PileCapResults.s11max
-                c.s11min = P.slab.PileCapResults.s11min
-                c.s22max = P.slab.PileCapResults.s22max
-                c.s22min = P.slab.PileCapResults.s22min
-                c.s12max = P.slab.PileCapResults.s12max
-                c.s12min = P.slab.PileCapResults.s12min
+                c.MaxMomentX = P.slab.PileCapResults.MaxMomentX
+                c.MinMomentX = P.slab.PileCapResults.MinMomentX
+                c.MaxMomentY = P.slab.PileCapResults.MaxMomentY
+                c.MinMomentY = P.slab.PileCapResults.MinMomentY
+                c.MaxStress = P.slab.PileCapResults.MaxStress
+                c.MinStress = P.slab.PileCapResults.MinStress
 
                 F.CapMeshResults.Add(c)
             Next

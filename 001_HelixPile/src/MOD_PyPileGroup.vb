@@ -363,9 +363,9 @@ Module MOD_PyPileGroup
                 meshresults.Dy.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
                 meshresults.Dz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Rx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
-                meshresults.Ry.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
-                meshresults.Rz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries6.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries7.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries8.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
                 i = i + 1
             End While
@@ -388,7 +388,7 @@ Module MOD_PyPileGroup
                     ' The raft file gives a force per node, and dividing by that node's tributary
                     ' area turns it into a contact pressure. For example, 12 kN on 0.5 m² gives 24
                     ' kPa. The file must not have more rows than calculateAreas returns.
-                    meshresults.Reaction.Add(CDbl(infoline(0)) / areas(i))
+                    meshresults.ContourSeries5.Add(CDbl(infoline(0)) / areas(i))
                     i = i + 1
                 End While
                 reader.Dispose()
@@ -400,7 +400,7 @@ Module MOD_PyPileGroup
                 For i = 0 To meshresults.Dx.Count - 1
 
 
-                    meshresults.Reaction.Add(0)
+                    meshresults.ContourSeries5.Add(0)
 
                 Next
             End If
@@ -415,39 +415,39 @@ Module MOD_PyPileGroup
                 ' values each, in the order S11, S22, S12, M11, M22, M12, Q1, Q2. The column is 8
                 ' × point + component, so M22 at point 2 is column 20. Rows must follow the order
                 ' of SlabQuads.
-                meshresults.SlabQuads(i).S11g(0) = CDbl(infoline(0))
-                meshresults.SlabQuads(i).S22g(0) = CDbl(infoline(1))
-                meshresults.SlabQuads(i).S12g(0) = CDbl(infoline(2))
-                meshresults.SlabQuads(i).M11g(0) = CDbl(infoline(3))
-                meshresults.SlabQuads(i).M22g(0) = CDbl(infoline(4))
-                meshresults.SlabQuads(i).M12g(0) = CDbl(infoline(5))
-                meshresults.SlabQuads(i).Q1g(0) = CDbl(infoline(6))
-                meshresults.SlabQuads(i).Q2g(0) = CDbl(infoline(7))
-                meshresults.SlabQuads(i).S11g(1) = CDbl(infoline(8))
-                meshresults.SlabQuads(i).S22g(1) = CDbl(infoline(9))
-                meshresults.SlabQuads(i).S12g(1) = CDbl(infoline(10))
-                meshresults.SlabQuads(i).M11g(1) = CDbl(infoline(11))
-                meshresults.SlabQuads(i).M22g(1) = CDbl(infoline(12))
-                meshresults.SlabQuads(i).M12g(1) = CDbl(infoline(13))
-                meshresults.SlabQuads(i).Q1g(1) = CDbl(infoline(14))
-                meshresults.SlabQuads(i).Q2g(1) = CDbl(infoline(15))
-                meshresults.SlabQuads(i).S11g(2) = CDbl(infoline(16))
-                meshresults.SlabQuads(i).S22g(2) = CDbl(infoline(17))
-                meshresults.SlabQuads(i).S12g(2) = CDbl(infoline(18))
-                meshresults.SlabQuads(i).M11g(2) = CDbl(infoline(19))
-                meshresults.SlabQuads(i).M22g(2) = CDbl(infoline(20))
-                meshresults.SlabQuads(i).M12g(2) = CDbl(infoline(21))
-                meshresults.SlabQuads(i).Q1g(2) = CDbl(infoline(22))
-                meshresults.SlabQuads(i).Q2g(2) = CDbl(infoline(23))
-                meshresults.SlabQuads(i).S11g(3) = CDbl(infoline(24))
-                meshresults.SlabQuads(i).S22g(3) = CDbl(infoline(25))
-                meshresults.SlabQuads(i).S12g(3) = CDbl(infoline(26))
-                meshresults.SlabQuads(i).M11g(3) = CDbl(infoline(27))
-                meshresults.SlabQuads(i).M22g(3) = CDbl(infoline(28))
-                meshresults.SlabQuads(i).M12g(3) = CDbl(infoline(29))
-                meshresults.SlabQuads(i).Q1g(3) = CDbl(infoline(30))
-                meshresults.SlabQuads(i).Q2g(3) = CDbl(infoline(31))
-                meshresults.SlabQuads(i).allocateStressesandRotate()
+                meshresults.Quads(i).S11g(0) = CDbl(infoline(0))
+                meshresults.Quads(i).S22g(0) = CDbl(infoline(1))
+                meshresults.Quads(i).S12g(0) = CDbl(infoline(2))
+                meshresults.Quads(i).M11g(0) = CDbl(infoline(3))
+                meshresults.Quads(i).M22g(0) = CDbl(infoline(4))
+                meshresults.Quads(i).M12g(0) = CDbl(infoline(5))
+                meshresults.Quads(i).Q1g(0) = CDbl(infoline(6))
+                meshresults.Quads(i).Q2g(0) = CDbl(infoline(7))
+                meshresults.Quads(i).S11g(1) = CDbl(infoline(8))
+                meshresults.Quads(i).S22g(1) = CDbl(infoline(9))
+                meshresults.Quads(i).S12g(1) = CDbl(infoline(10))
+                meshresults.Quads(i).M11g(1) = CDbl(infoline(11))
+                meshresults.Quads(i).M22g(1) = CDbl(infoline(12))
+                meshresults.Quads(i).M12g(1) = CDbl(infoline(13))
+                meshresults.Quads(i).Q1g(1) = CDbl(infoline(14))
+                meshresults.Quads(i).Q2g(1) = CDbl(infoline(15))
+                meshresults.Quads(i).S11g(2) = CDbl(infoline(16))
+                meshresults.Quads(i).S22g(2) = CDbl(infoline(17))
+                meshresults.Quads(i).S12g(2) = CDbl(infoline(18))
+                meshresults.Quads(i).M11g(2) = CDbl(infoline(19))
+                meshresults.Quads(i).M22g(2) = CDbl(infoline(20))
+                meshresults.Quads(i).M12g(2) = CDbl(infoline(21))
+                meshresults.Quads(i).Q1g(2) = CDbl(infoline(22))
+                meshresults.Quads(i).Q2g(2) = CDbl(infoline(23))
+                meshresults.Quads(i).S11g(3) = CDbl(infoline(24))
+                meshresults.Quads(i).S22g(3) = CDbl(infoline(25))
+                meshresults.Quads(i).S12g(3) = CDbl(infoline(26))
+                meshresults.Quads(i).M11g(3) = CDbl(infoline(27))
+                meshresults.Quads(i).M22g(3) = CDbl(infoline(28))
+                meshresults.Quads(i).M12g(3) = CDbl(infoline(29))
+                meshresults.Quads(i).Q1g(3) = CDbl(infoline(30))
+                meshresults.Quads(i).Q2g(3) = CDbl(infoline(31))
+                meshresults.Quads(i).allocateStressesandRotate()
                 i = i + 1
             End While
             reader.Dispose()
@@ -490,9 +490,9 @@ Module MOD_PyPileGroup
             While Not reader.EndOfStream()
                 infoline = (reader.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries))
                 ' Mode shapes are appended per node in file order for this mode.
-                meshresults.eigenDx(eigenmode - 1).Add(CDbl(infoline(0)))
-                meshresults.eigenDy(eigenmode - 1).Add(CDbl(infoline(1)))
-                meshresults.eigenDz(eigenmode - 1).Add(CDbl(infoline(2)))
+                meshresults.ModalX(eigenmode - 1).Add(CDbl(infoline(0)))
+                meshresults.ModalY(eigenmode - 1).Add(CDbl(infoline(1)))
+                meshresults.ModalZ(eigenmode - 1).Add(CDbl(infoline(2)))
                 i = i + 1
             End While
             reader.Dispose()
@@ -547,9 +547,9 @@ Module MOD_PyPileGroup
                 meshresults.Dy.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
                 meshresults.Dz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Rx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
-                meshresults.Ry.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
-                meshresults.Rz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries6.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries7.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.ContourSeries8.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
                 i = i + 1
             End While
@@ -567,7 +567,7 @@ Module MOD_PyPileGroup
                 i = 0
                 While Not reader.EndOfStream()
                     infoline = (reader.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries))
-                    meshresults.Reaction.Add(CDbl(infoline(0)) / areas(i))
+                    meshresults.ContourSeries5.Add(CDbl(infoline(0)) / areas(i))
                     i = i + 1
                 End While
                 reader.Dispose()
@@ -577,7 +577,7 @@ Module MOD_PyPileGroup
                 For i = 0 To meshresults.Dx.Count - 1
 
 
-                    meshresults.Reaction.Add(0)
+                    meshresults.ContourSeries5.Add(0)
 
                 Next
             End If
@@ -588,39 +588,39 @@ Module MOD_PyPileGroup
             i = 0
             While Not reader.EndOfStream()
                 infoline = (reader.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries))
-                meshresults.SlabQuads(i).S11g(0) = CDbl(infoline(0))
-                meshresults.SlabQuads(i).S22g(0) = CDbl(infoline(1))
-                meshresults.SlabQuads(i).S12g(0) = CDbl(infoline(2))
-                meshresults.SlabQuads(i).M11g(0) = CDbl(infoline(3))
-                meshresults.SlabQuads(i).M22g(0) = CDbl(infoline(4))
-                meshresults.SlabQuads(i).M12g(0) = CDbl(infoline(5))
-                meshresults.SlabQuads(i).Q1g(0) = CDbl(infoline(6))
-                meshresults.SlabQuads(i).Q2g(0) = CDbl(infoline(7))
-                meshresults.SlabQuads(i).S11g(1) = CDbl(infoline(8))
-                meshresults.SlabQuads(i).S22g(1) = CDbl(infoline(9))
-                meshresults.SlabQuads(i).S12g(1) = CDbl(infoline(10))
-                meshresults.SlabQuads(i).M11g(1) = CDbl(infoline(11))
-                meshresults.SlabQuads(i).M22g(1) = CDbl(infoline(12))
-                meshresults.SlabQuads(i).M12g(1) = CDbl(infoline(13))
-                meshresults.SlabQuads(i).Q1g(1) = CDbl(infoline(14))
-                meshresults.SlabQuads(i).Q2g(1) = CDbl(infoline(15))
-                meshresults.SlabQuads(i).S11g(2) = CDbl(infoline(16))
-                meshresults.SlabQuads(i).S22g(2) = CDbl(infoline(17))
-                meshresults.SlabQuads(i).S12g(2) = CDbl(infoline(18))
-                meshresults.SlabQuads(i).M11g(2) = CDbl(infoline(19))
-                meshresults.SlabQuads(i).M22g(2) = CDbl(infoline(20))
-                meshresults.SlabQuads(i).M12g(2) = CDbl(infoline(21))
-                meshresults.SlabQuads(i).Q1g(2) = CDbl(infoline(22))
-                meshresults.SlabQuads(i).Q2g(2) = CDbl(infoline(23))
-                meshresults.SlabQuads(i).S11g(3) = CDbl(infoline(24))
-                meshresults.SlabQuads(i).S22g(3) = CDbl(infoline(25))
-                meshresults.SlabQuads(i).S12g(3) = CDbl(infoline(26))
-                meshresults.SlabQuads(i).M11g(3) = CDbl(infoline(27))
-                meshresults.SlabQuads(i).M22g(3) = CDbl(infoline(28))
-                meshresults.SlabQuads(i).M12g(3) = CDbl(infoline(29))
-                meshresults.SlabQuads(i).Q1g(3) = CDbl(infoline(30))
-                meshresults.SlabQuads(i).Q2g(3) = CDbl(infoline(31))
-                meshresults.SlabQuads(i).allocateStressesandRotate()
+                meshresults.Quads(i).S11g(0) = CDbl(infoline(0))
+                meshresults.Quads(i).S22g(0) = CDbl(infoline(1))
+                meshresults.Quads(i).S12g(0) = CDbl(infoline(2))
+                meshresults.Quads(i).M11g(0) = CDbl(infoline(3))
+                meshresults.Quads(i).M22g(0) = CDbl(infoline(4))
+                meshresults.Quads(i).M12g(0) = CDbl(infoline(5))
+                meshresults.Quads(i).Q1g(0) = CDbl(infoline(6))
+                meshresults.Quads(i).Q2g(0) = CDbl(infoline(7))
+                meshresults.Quads(i).S11g(1) = CDbl(infoline(8))
+                meshresults.Quads(i).S22g(1) = CDbl(infoline(9))
+                meshresults.Quads(i).S12g(1) = CDbl(infoline(10))
+                meshresults.Quads(i).M11g(1) = CDbl(infoline(11))
+                meshresults.Quads(i).M22g(1) = CDbl(infoline(12))
+                meshresults.Quads(i).M12g(1) = CDbl(infoline(13))
+                meshresults.Quads(i).Q1g(1) = CDbl(infoline(14))
+                meshresults.Quads(i).Q2g(1) = CDbl(infoline(15))
+                meshresults.Quads(i).S11g(2) = CDbl(infoline(16))
+                meshresults.Quads(i).S22g(2) = CDbl(infoline(17))
+                meshresults.Quads(i).S12g(2) = CDbl(infoline(18))
+                meshresults.Quads(i).M11g(2) = CDbl(infoline(19))
+                meshresults.Quads(i).M22g(2) = CDbl(infoline(20))
+                meshresults.Quads(i).M12g(2) = CDbl(infoline(21))
+                meshresults.Quads(i).Q1g(2) = CDbl(infoline(22))
+                meshresults.Quads(i).Q2g(2) = CDbl(infoline(23))
+                meshresults.Quads(i).S11g(3) = CDbl(infoline(24))
+                meshresults.Quads(i).S22g(3) = CDbl(infoline(25))
+                meshresults.Quads(i).S12g(3) = CDbl(infoline(26))
+                meshresults.Quads(i).M11g(3) = CDbl(infoline(27))
+                meshresults.Quads(i).M22g(3) = CDbl(infoline(28))
+                meshresults.Quads(i).M12g(3) = CDbl(infoline(29))
+                meshresults.Quads(i).Q1g(3) = CDbl(infoline(30))
+                meshresults.Quads(i).Q2g(3) = CDbl(infoline(31))
+                meshresults.Quads(i).allocateStressesandRotate()
                 i = i + 1
             End While
             reader.Dispose()
@@ -648,35 +648,35 @@ Module MOD_PyPileGroup
         End Sub
 
         Public Sub AddSlabPostProcessing(ByVal F As MOD_Footings.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
-            F.CapMeshResults(iST).SlabNodes.Clear()
+            F.CapMeshResults(iST).Nodes.Clear()
             For i = 0 To slab.slabnodes.Count - 1
                 ' Plot node ids are 1-based and follow slabnodes order, which is why element node
                 ' numbers are reduced by 1 when indexing. All plot nodes lie at z = 0.
-                F.CapMeshResults(iST).SlabNodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                F.CapMeshResults(iST).Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
             Next
             'now we assign the perimeter
             For i = 0 To Perimeter.Count - 1
-                F.CapMeshResults(iST).perimeterNodes.Add(Perimeter(i).clone)
+                F.CapMeshResults(iST).BoundaryNodes.Add(Perimeter(i).clone)
             Next
             'now we assign the elements
-            F.CapMeshResults(iST).SlabQuads.Clear()
+            F.CapMeshResults(iST).Quads.Clear()
             ' Each quad keeps the solver's node numbers together with their plot coordinates.
             For i = 0 To slab.slabElements.Count - 1
                 Dim X1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double
                 Dim iN1 As Integer, iN2 As Integer, iN3 As Integer, iN4 As Integer
-                X1 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).Node1 - 1).x
-                y1 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).Node1 - 1).y
-                x2 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node2 - 1).x
-                y2 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node2 - 1).y
-                x3 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node3 - 1).x
-                y3 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node3 - 1).y
-                x4 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node4 - 1).x
-                y4 = F.CapMeshResults(iST).SlabNodes(slab.slabElements(i).node4 - 1).y
+                X1 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).Node1 - 1).x
+                y1 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).Node1 - 1).y
+                x2 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node2 - 1).x
+                y2 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node2 - 1).y
+                x3 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node3 - 1).x
+                y3 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node3 - 1).y
+                x4 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node4 - 1).x
+                y4 = F.CapMeshResults(iST).Nodes(slab.slabElements(i).node4 - 1).y
                 iN1 = slab.slabElements(i).Node1
                 iN2 = slab.slabElements(i).node2
                 iN3 = slab.slabElements(i).node3
                 iN4 = slab.slabElements(i).node4
-                F.CapMeshResults(iST).SlabQuads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
+                F.CapMeshResults(iST).Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
             Next
 
         End Sub
@@ -686,32 +686,32 @@ Module MOD_PyPileGroup
             ' The loop runs from 0 to N inclusive, so N + 1 result sets are created.
             For j = 0 To N
                 F.CapMeshResultsDyn(iST).Add(New DeformationPlotHelpers.DeformationPlot)
-                F.CapMeshResultsDyn(iST).Last.SlabNodes.Clear()
+                F.CapMeshResultsDyn(iST).Last.Nodes.Clear()
                 For i = 0 To slab.slabnodes.Count - 1
-                    F.CapMeshResultsDyn(iST).Last.SlabNodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+                    F.CapMeshResultsDyn(iST).Last.Nodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
                 Next
                 'now we assign the perimeter
                 For i = 0 To Perimeter.Count - 1
-                    F.CapMeshResultsDyn(iST).Last.perimeterNodes.Add(Perimeter(i).clone)
+                    F.CapMeshResultsDyn(iST).Last.BoundaryNodes.Add(Perimeter(i).clone)
                 Next
                 'now we assign the elements
-                F.CapMeshResultsDyn(iST).Last.SlabQuads.Clear()
+                F.CapMeshResultsDyn(iST).Last.Quads.Clear()
                 For i = 0 To slab.slabElements.Count - 1
                     Dim X1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double
                     Dim iN1 As Integer, iN2 As Integer, iN3 As Integer, iN4 As Integer
-                    X1 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).Node1 - 1).x
-                    y1 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).Node1 - 1).y
-                    x2 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node2 - 1).x
-                    y2 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node2 - 1).y
-                    x3 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node3 - 1).x
-                    y3 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node3 - 1).y
-                    x4 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node4 - 1).x
-                    y4 = F.CapMeshResultsDyn(iST).Last.SlabNodes(slab.slabElements(i).node4 - 1).y
+                    X1 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).x
+                    y1 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).Node1 - 1).y
+                    x2 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node2 - 1).x
+                    y2 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node2 - 1).y
+                    x3 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node3 - 1).x
+                    y3 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node3 - 1).y
+                    x4 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node4 - 1).x
+                    y4 = F.CapMeshResultsDyn(iST).Last.Nodes(slab.slabElements(i).node4 - 1).y
                     iN1 = slab.slabElements(i).Node1
                     iN2 = slab.slabElements(i).node2
                     iN3 = slab.slabElements(i).node3
                     iN4 = slab.slabElements(i).node4
-                    F.CapMeshResultsDyn(iST).Last.SlabQuads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
+                    F.CapMeshResultsDyn(iST).Last.Quads.Add(New PlotterQuad(iN1, X1, y1, iN2, x2, y2, iN3, x3, y3, iN4, x4, y4))
                 Next
             Next
         End Sub

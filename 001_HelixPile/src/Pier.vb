@@ -610,7 +610,7 @@ Friend Class Pier
                 pileanalyzer.CalculatePileCapsAndChecksAllStages(footing, DS, OptUsePileProfileSettings, True)
                 pileanalyzer.Set3DgraphCapResults(footing)
                 pileanalyzer.SummarizeCriticalLateralPileResultsFooting(footing)
-                pileanalyzer.SetCriticalSummaryResults(.RES.CapSummaryResults, .CapMeshResults)
+                pileanalyzer.SetCriticalSummaryResults(.RES.Axial, .CapMeshResults)
                 .RES.CalculatePileCapSummary(footing)
             End With
         Next
@@ -746,7 +746,7 @@ Friend Class Pier
                             If .MyRes.StressPoints Is Nothing Then Exit For
                             ' Plot scale is 0.3 of the last segment's end length: Lf 10 gives 3.
                             Dim PQRmax As Double = 0.3 * .MyPile.Li(.MyPile.Li.Count - 1).Lf
-                            renderPlotMQdx(.MyRes.StressPoints(currentstg).X3D, .MyRes.StressPoints(currentstg).Y3D, .MyRes.StressPoints(currentstg).Z3D, .MyRes.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.PileCapPileSummary)
+                            renderPlotMQdx(.MyRes.StressPoints(currentstg).X3D, .MyRes.StressPoints(currentstg).Y3D, .MyRes.StressPoints(currentstg).Z3D, .MyRes.StressPoints(currentstg), PQRmax, ModMain.DrawMyResults, Bentfoundations(index).RES.Summary)
                         End With
                     Next
                 End If

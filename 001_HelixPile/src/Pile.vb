@@ -490,7 +490,7 @@ Friend Class Pile
             a.CalculatePileCapsAndChecksAllStages(_footing, b, ForceCalibration, True, Project3D)
             a.Set3DgraphCapResults(_footing)
             a.SummarizeCriticalLateralPileResultsFooting(_footing)
-            a.SetCriticalSummaryResults(_footing.RES.c, _footing.PileSprings)
+            a.SetCriticalSummaryResults(_footing.RES.Axial, _footing.PileSprings)
             _footing.RES.CalculatePileCapSummary(_footing)
         Next
     End Sub

@@ -289,7 +289,7 @@ Partial Module PileAnalysisModule4
             Call Set3DgraphCapResults(Capi)
 
             Call SummarizeCriticalLateralPileResultsFooting(Capi)
-            Call SetCriticalSummaryResults(Capi.RES.CriticalSummary, Capi)
+            Call SetCriticalSummaryResults(Capi.RES.Axial, Capi)
         End Sub
     End Class
 End Module

@@ -301,7 +301,7 @@ Partial Friend Module PileAnalysisModule4
             CalculatePileCapsAndChecksAllStages(footingData, section, useProfiles, BinaryResources.GetInt(0) <> 0, project)
             Set3DgraphCapResults(footingData)
             SummarizeCriticalLateralPileResultsFooting(footingData)
-            SetCriticalSummaryResults(footingData.RES.c, footingData.PileSprings)
+            SetCriticalSummaryResults(footingData.RES.Axial, footingData.PileSprings)
         End Sub
 
         ''' <summary>

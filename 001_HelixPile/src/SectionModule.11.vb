@@ -48,6 +48,10 @@ Partial Module SectionModule
             Return Hret
         End Function
 
+        Public Sub SetFcFy(ByRef ConcMat() As MaterialRoutines.Material, ByRef RebarMat() As MaterialRoutines.Material)
+            ConcreteStrength = ConcMat(ConcMatIndex).CompressiveStrength
+            SteelYieldStrength = RebarMat(RebarMatIndex).Stresses(0)
+        End Sub
         'GLAVNA funkcija dimenzionirani fcd i fyd
         ''' <summary>
         ''' Function Pass_Fcd_Fyd is used to return 

@@ -184,7 +184,7 @@ Partial Module SeismicCalculations
             Dim qN() As Double = New Double(nels) {}
             Dim qM() As Double = New Double(nels) {}
 
-            iterpunti = EQ.PressureSettings.PT.Count - 1
+            iterpunti = EQ.PressureSettings.Points.Count - 1
 
             If iterpunti > 0 Then
                 For m = 0 To iterpunti - 1

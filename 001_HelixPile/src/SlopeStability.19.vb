@@ -146,7 +146,7 @@ Partial Module SlopeStability
 
         End If
 
-        For j = 1 To WVert(WCount).UPRESSL.PT.Count - 1
+        For j = 1 To WVert(WCount).UPRESSL.Points.Count - 1
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & WVert(WCount).UPRESSL.Y(j) & "^" & "," & "^" & WVert(WCount).UPRESSL.P(j) & "^" & "&" & vbNewLine
         Next
 
@@ -159,7 +159,7 @@ Partial Module SlopeStability
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & (WVert(WCount).LowerPressure.Y(j) - 600) & "^" & "," & "^" & WVert(WCount).LowerPressure.P(j) & "^" & "&" & vbNewLine
 
         End If
-        For j = 1 To WVert(WCount).LowerPressure.PT.Count - 1
+        For j = 1 To WVert(WCount).LowerPressure.Points.Count - 1
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & WVert(WCount).LowerPressure.Y(j) & "^" & "," & "^" & WVert(WCount).LowerPressure.P(j) & "^" & "&" & vbNewLine
         Next
         GoTo 201
@@ -171,7 +171,7 @@ Partial Module SlopeStability
 
         End If
 
-        For j = 1 To WVert(WCount).UPRESSL.PT.Count - 1
+        For j = 1 To WVert(WCount).UPRESSL.Points.Count - 1
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & WVert(WCount).UPRESSL.Y(j) & "^" & "," & "^" & WVert(WCount).UPRESSL.P(j) & "^" & "&" & vbNewLine
         Next
 
@@ -183,7 +183,7 @@ Partial Module SlopeStability
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & (WVert(WCount).LowerPressure.Y(j) - 600) & "^" & "," & "^" & WVert(WCount).LowerPressure.P(j) & "^" & "&" & vbNewLine
 
         End If
-        For j = 1 To WVert(WCount).LowerPressure.PT.Count - 1
+        For j = 1 To WVert(WCount).LowerPressure.Points.Count - 1
             s = s & IWLE & "^" & "UPresTable" & "^" & StructName & "^" & "," & "^" & WVert(WCount).LowerPressure.Y(j) & "^" & "," & "^" & WVert(WCount).LowerPressure.P(j) & "^" & "&" & vbNewLine
         Next
 201:    PAR_ADD_UTAB = s

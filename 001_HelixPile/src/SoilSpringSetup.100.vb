@@ -85,29 +85,29 @@ Partial Module SoilSpringSetup
                 Mden_max = Max(vStages(vCurStage).StrutArray(i).Mmax, Mden_max)
                 Mden_min = Min(vStages(vCurStage).StrutArray(i).Mmin, Mden_min)
                 u_e_max = Max(vStages(vCurStage).StrutArray(i).Dmax, u_e_max)
-                u_e = Min(vStages(vCurStage).StrutArray(i).dmin, u_e)
+                u_e = Min(vStages(vCurStage).StrutArray(i).MinDisplacement, u_e)
                 If vStages(vCurStage).Plot_u Then
                     u_nl = Max(vStages(vCurStage).StrutArray(i).dmin_nl, u_nl)
                 End If
                 V_max = Max(V_max, vStages(vCurStage).StrutArray(i).Vmax)
                 If vStages(vCurStage).Use_FS_Embed Then
-                    FSslide_embed = Min(FSslide_embed, vStages(vCurStage).StrutArray(i).FS_Embed)
+                    FSslide_embed = Min(FSslide_embed, vStages(vCurStage).StrutArray(i).EmbedFS)
                 End If
                 If vStages(vCurStage).Use_FS_PAS Then
-                    FSslide_pas = Min(FSslide_pas, vStages(vCurStage).StrutArray(i).FS_Pas)
+                    FSslide_pas = Min(FSslide_pas, vStages(vCurStage).StrutArray(i).PassiveFS)
                 End If
                 If vStages(vCurStage).Use_FS_ROT Then
-                    FSslide_rot = Min(FSslide_rot, vStages(vCurStage).StrutArray(i).FS_Rot)
+                    FSslide_rot = Min(FSslide_rot, vStages(vCurStage).StrutArray(i).RotationFS)
                 End If
                 If vStages(vCurStage).Calculate_BasalFS And vStages(vCurStage).Include_BasalFS Then
-                    FSslide_base = Min(FSslide_base, vStages(vCurStage).StrutArray(i).FS_Basal)
+                    FSslide_base = Min(FSslide_base, vStages(vCurStage).StrutArray(i).BasalFS)
                 End If
                 If vStages(vCurStage).Output_FS_SoilNail And vStages(vCurStage).Include_SoilNails Then
                     FSsoil = Min(FSsoil, vStages(vCurStage).StrutArray(i).FS_SoilNail)
                 End If
 
                 ue_max += vStages(vCurStage).StrutArray(i).Dmax
-                ue_min_avg += vStages(vCurStage).StrutArray(i).dmin
+                ue_min_avg += vStages(vCurStage).StrutArray(i).MinDisplacement
                 Mden_avg += vStages(vCurStage).StrutArray(i).Mmax
                 Mden_min_avg += vStages(vCurStage).StrutArray(i).Mmin
                 V_avg += vStages(vCurStage).StrutArray(i).Vmax
@@ -116,19 +116,19 @@ Partial Module SoilSpringSetup
                     n_nl += 1
                 End If
                 If vStages(vCurStage).Use_FS_Embed Then
-                    FSembed_avg += vStages(vCurStage).StrutArray(i).FS_Embed
+                    FSembed_avg += vStages(vCurStage).StrutArray(i).EmbedFS
                     n_embed += 1
                 End If
                 If vStages(vCurStage).Use_FS_PAS Then
-                    FSpas_avg += vStages(vCurStage).StrutArray(i).FS_Pas
+                    FSpas_avg += vStages(vCurStage).StrutArray(i).PassiveFS
                     n_pas += 1
                 End If
                 If vStages(vCurStage).Use_FS_ROT Then
-                    FSrot_avg += vStages(vCurStage).StrutArray(i).FS_Rot
+                    FSrot_avg += vStages(vCurStage).StrutArray(i).RotationFS
                     n_rot += 1
                 End If
                 If vStages(vCurStage).Calculate_BasalFS And vStages(vCurStage).Include_BasalFS Then
-                    FSbase_avg += vStages(vCurStage).StrutArray(i).FS_Basal
+                    FSbase_avg += vStages(vCurStage).StrutArray(i).BasalFS
                     n_base += 1
                 End If
                 If vStages(vCurStage).Output_FS_SoilNail And vStages(vCurStage).Include_SoilNails Then
@@ -142,7 +142,7 @@ Partial Module SoilSpringSetup
             Mdam_max = Max(vStages(vCurStage).StrutData.Mmax, Mdam_max)
             Mdam_min = Min(vStages(vCurStage).StrutData.Mmin, Mdam_min)
             d = Max(vStages(vCurStage).StrutData.Dmax, d)
-            u_e_base = Min(vStages(vCurStage).StrutData.dmin, u_e_base)
+            u_e_base = Min(vStages(vCurStage).StrutData.MinDisplacement, u_e_base)
             If vStages(vCurStage).Plot_u Then
                 ndam_nl += 1
                 u_base = Max(vStages(vCurStage).StrutData.dmin_nl, u_base)
@@ -150,18 +150,18 @@ Partial Module SoilSpringSetup
             V_dam = Max(V_dam, vStages(vCurStage).StrutData.Vmax)
             If vStages(vCurStage).Use_FS_Embed Then
                 ndam_embed += 1
-                FSembed_dam = Min(FSembed_dam, vStages(vCurStage).StrutData.FS_Embed)
+                FSembed_dam = Min(FSembed_dam, vStages(vCurStage).StrutData.EmbedFS)
             End If
             If vStages(vCurStage).Use_FS_PAS Then
                 ndam_pas += 1
-                FSpas_dam = Min(FSpas_dam, vStages(vCurStage).StrutData.FS_Pas)
+                FSpas_dam = Min(FSpas_dam, vStages(vCurStage).StrutData.PassiveFS)
             End If
             If vStages(vCurStage).Use_FS_ROT Then
                 ndam_rot += 1
-                FSrot_dam = Min(FSrot_dam, vStages(vCurStage).StrutData.FS_Rot)
+                FSrot_dam = Min(FSrot_dam, vStages(vCurStage).StrutData.RotationFS)
             End If
             If vStages(vCurStage).Calculate_BasalFS And vStages(vCurStage).Include_BasalFS Then
-                FSbase_dam = Min(FSbase_dam, vStages(vCurStage).StrutData.FS_Basal)
+                FSbase_dam = Min(FSbase_dam, vStages(vCurStage).StrutData.BasalFS)
                 ndam_base += 1
             End If
             If vStages(vCurStage).Output_FS_SoilNail And vStages(vCurStage).Include_SoilNails Then

@@ -363,12 +363,12 @@ Partial Friend Module SoilSpringSetup
             Next
 
             If bo2 Then
-                footing.RES.UpliftLoads.Clear()
+                footing.RES.Loads.Clear()
                 'Add the waves uplift on footing to the list of load
                 Dim tempLLs As List(Of LinearLoadModule.LinearLoad) = GenerateWaveUpliftWallLineLoadsFooting(footing, P1)
                 If tempLLs IsNot Nothing Then
                     GeneratePerimeterWallLineLoadsFootings.AddRange(tempLLs)
-                    footing.RES.UpliftLoads.AddRange(tempLLs)
+                    footing.RES.Loads.AddRange(tempLLs)
                 End If
 
             End If

@@ -54,7 +54,7 @@ Partial Module SoilSpringSetup
         Dim ps_left(NdCt), ps_right(NdCt) As Double
 
         'Calculate the surcharge pressure at every wall node
-        LoopLimit = _d.PressureRecord.PT.Count - 1
+        LoopLimit = _d.PressureRecord.Points.Count - 1
         ' Y and P are read up to PT.Count - 1. An empty profile leaves every pressure at zero. A
         ' single point loads everything below it uniformly.
         If LoopLimit > 0 Then

@@ -59,44 +59,44 @@ Partial Module SoilSpringSetup
         If i > BinaryResources.GetInt(1) Then
             For j = BinaryResources.GetInt(1) To i - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 '....Previous Point To The Left Of Current Node
-                If layer.UpperPressure.GetYAt(j + BinaryResources.GetInt(0)) < layer.UpperPressure.GetYAt(j) Then
+                If layer.UpperPressure.Y(j + BinaryResources.GetInt(0)) < layer.UpperPressure.Y(j) Then
                     Try
-                        m = (layer.UpperPressure.GetXAt(j + BinaryResources.GetInt(0)) - layer.UpperPressure.GetXAt(j)) / (layer.UpperPressure.GetYAt(j + BinaryResources.GetInt(0)) - layer.UpperPressure.GetYAt(j))
+                        m = (layer.UpperPressure.P(j + BinaryResources.GetInt(0)) - layer.UpperPressure.P(j)) / (layer.UpperPressure.Y(j + BinaryResources.GetInt(0)) - layer.UpperPressure.Y(j))
                     Catch ex As Exception
                     End Try
                     For k As Integer = BinaryResources.GetInt(1) To p.NodeCount() Step BinaryResources.GetInt(0)
-                        If If(p.RES.EL(k) <= layer.UpperPressure.GetYAt(j), 0, 1) = BinaryResources.GetInt(1) And
-                           If(p.RES.EL(k) >= layer.UpperPressure.GetYAt(j + BinaryResources.GetInt(0)), 0, 1) = BinaryResources.GetInt(1) Then
-                            p1 = layer.UpperPressure.GetXAt(j) + m * (p.RES.EL(k) - layer.UpperPressure.GetYAt(j))
+                        If If(p.RES.EL(k) <= layer.UpperPressure.Y(j), 0, 1) = BinaryResources.GetInt(1) And
+                           If(p.RES.EL(k) >= layer.UpperPressure.Y(j + BinaryResources.GetInt(0)), 0, 1) = BinaryResources.GetInt(1) Then
+                            p1 = layer.UpperPressure.P(j) + m * (p.RES.EL(k) - layer.UpperPressure.Y(j))
                             PRESS_Prev(k) = p1
                             PRESS_Next(k) = p1
                         End If
-                        If p.RES.EL(k) < layer.UpperPressure.GetYAt(j + BinaryResources.GetInt(0)) Then Exit For
+                        If p.RES.EL(k) < layer.UpperPressure.Y(j + BinaryResources.GetInt(0)) Then Exit For
                     Next
 
-                ElseIf layer.UpperPressure.GetYAt(j) = layer.UpperPressure.GetYAt(j + BinaryResources.GetInt(0)) Then
+                ElseIf layer.UpperPressure.Y(j) = layer.UpperPressure.Y(j + BinaryResources.GetInt(0)) Then
                     For k As Integer = BinaryResources.GetInt(1) To p.NodeCount() - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        If If(layer.UpperPressure.GetYAt(j) <= p.RES.EL(k), 0, 1) = BinaryResources.GetInt(1) And
-                               layer.UpperPressure.GetYAt(j) > p.RES.EL(k + BinaryResources.GetInt(0)) Then
-                            PRESS_Prev(k) = layer.UpperPressure.GetXAt(j)
-                            PRESS_Next(k) = layer.UpperPressure.GetXAt(j + BinaryResources.GetInt(0))
+                        If If(layer.UpperPressure.Y(j) <= p.RES.EL(k), 0, 1) = BinaryResources.GetInt(1) And
+                               layer.UpperPressure.Y(j) > p.RES.EL(k + BinaryResources.GetInt(0)) Then
+                            PRESS_Prev(k) = layer.UpperPressure.P(j)
+                            PRESS_Next(k) = layer.UpperPressure.P(j + BinaryResources.GetInt(0))
                         End If
                     Next
                 End If
             Next
 
-            Dim ig As Integer = WallDesign.Find_iAtEL(p, layer.UpperPressure.GetYAt(BinaryResources.GetInt(1)))
+            Dim ig As Integer = WallDesign.Find_iAtEL(p, layer.UpperPressure.Y(BinaryResources.GetInt(1)))
             If ig >= BinaryResources.GetInt(1) Then
                 PRESS_Prev(ig) = BinaryResources.GetDouble(8)
             End If
         ElseIf i = 0 Then
-            p1 = layer.UpperPressure.GetXAt(BinaryResources.GetInt(1))
+            p1 = layer.UpperPressure.P(BinaryResources.GetInt(1))
             For j = BinaryResources.GetInt(1) To p.NodeCount() Step BinaryResources.GetInt(0)
-                If p.RES.EL(j) < layer.UpperPressure.GetYAt(BinaryResources.GetInt(1)) Then
+                If p.RES.EL(j) < layer.UpperPressure.Y(BinaryResources.GetInt(1)) Then
                     PRESS_Prev(j) = p1
                     PRESS_Next(j) = p1
                 End If
-                If p.RES.EL(j) = layer.UpperPressure.GetYAt(BinaryResources.GetInt(1)) Then
+                If p.RES.EL(j) = layer.UpperPressure.Y(BinaryResources.GetInt(1)) Then
                     PRESS_Prev(j) = BinaryResources.GetDouble(8)
                     PRESS_Next(j) = p1
                 End If
@@ -196,7 +196,7 @@ Partial Module SoilSpringSetup
                                             TextDecoder.Decode("", 58665), TextDecoder.Decode("", 63624), "", TextDecoder.Decode("", 60552), "",
                                             TextDecoder.Decode("", 62221), TextDecoder.Decode("", 59433), "", "",
                                             TextDecoder.Decode("", 62070), TextDecoder.Decode("", 59433), "", "",
-                                            Math.Round(curve.GetXAt(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 58751))
+                                            Math.Round(curve.P(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 58751))
 
                 '....Zero Passive Force Elevation
                 Rep.Add_SimpleEqual(TextDecoder.Decode("", 58456), TextDecoder.Decode("", 60447),
@@ -216,7 +216,7 @@ Partial Module SoilSpringSetup
                                         "", TextDecoder.Decode("", 60552), "",
                                         TextDecoder.Decode("", 62221), TextDecoder.Decode("", 59573), "", "",
                                         TextDecoder.Decode("", 62070), TextDecoder.Decode("", 59573), "", "",
-                                        Math.Round(curve.GetXAt(BinaryResources.GetInt(3)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
+                                        Math.Round(curve.P(BinaryResources.GetInt(3)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
             End If
 
         ElseIf PL_elev >= Y1a Then
@@ -237,7 +237,7 @@ Partial Module SoilSpringSetup
                                             TextDecoder.Decode("", 58665), TextDecoder.Decode("", 63624), "", TextDecoder.Decode("", 60552), "",
                                             TextDecoder.Decode("", 62221), TextDecoder.Decode("", 59573), "", "",
                                             TextDecoder.Decode("", 62070), TextDecoder.Decode("", 59573), "", "",
-                                            Math.Round(curve.GetXAt(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
+                                            Math.Round(curve.P(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
             End If
         Else
             If UpDown = True Then
@@ -257,7 +257,7 @@ Partial Module SoilSpringSetup
                                             TextDecoder.Decode("", 58665), TextDecoder.Decode("", 63624), "", TextDecoder.Decode("", 60552), "",
                                             TextDecoder.Decode("", 62221), TextDecoder.Decode("", 59433), "", "",
                                             TextDecoder.Decode("", 62070), TextDecoder.Decode("", 59433), "", "",
-                                            Math.Round(curve.GetXAt(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
+                                            Math.Round(curve.P(BinaryResources.GetInt(0)), BinaryResources.GetInt(15)), Proj.ProjectInfo.Grade & TextDecoder.Decode("", 61532))
             End If
         End If
 

@@ -30,28 +30,28 @@ Partial Module SoilSpringSetup
                 ' Only descending or horizontal segments are applied; a segment whose second point
                 ' is higher than its first is skipped. A later segment overwrites the values at
                 ' any node it shares with an earlier one.
-                If wl.GetYAt(iel + 1) < wl.GetYAt(iel) Then 'project from top to bottom
+                If wl.Y(iel + 1) < wl.Y(iel) Then 'project from top to bottom
 
                     Try
-                        m = (wl.GetXAt(iel + 1) - wl.GetXAt(iel)) / (wl.GetYAt(iel + 1) - wl.GetYAt(iel))
+                        m = (wl.P(iel + 1) - wl.P(iel)) / (wl.Y(iel + 1) - wl.Y(iel))
                     Catch ex As Exception
                     End Try
 
                     For ie = 0 To wg.NodeCount '(at all nodes), find elevations within the range
-                        If wg.RES.EL(ie) <= wl.GetYAt(iel) And wg.RES.EL(ie) >= wl.GetYAt(iel + 1) Then
+                        If wg.RES.EL(ie) <= wl.Y(iel) And wg.RES.EL(ie) >= wl.Y(iel + 1) Then
                             ' Linear interpolation along the segment, where m is the change in
                             ' pressure per change in elevation. Example: a segment from (X 0, Y
                             ' 10) to (X 20, Y 6) gives m = 20 / -4 = -5, so at elevation 8 the
                             ' pressure is 0 - 5 * (8 - 10) = 10.
-                            Pc = wl.GetXAt(iel) + m * (wg.RES.EL(ie) - wl.GetYAt(iel))
+                            Pc = wl.P(iel) + m * (wg.RES.EL(ie) - wl.Y(iel))
                             Pn(ie) = Pc : Pp(ie) = Pc
                         End If
                         ' Nodes run from top down, so once a node lies below the segment no later
                         ' node can fall within it.
-                        If wg.RES.EL(ie) < wl.GetYAt(iel + 1) Then Exit For
+                        If wg.RES.EL(ie) < wl.Y(iel + 1) Then Exit For
                     Next
 
-                ElseIf wl.GetYAt(iel) = wl.GetYAt(iel + 1) Then 'step at this elevation
+                ElseIf wl.Y(iel) = wl.Y(iel + 1) Then 'step at this elevation
 
                     ' Stops one short of NodeCount because the test reads the next node's
                     ' elevation.
@@ -59,8 +59,8 @@ Partial Module SoilSpringSetup
                         ' A horizontal segment is a step at node ie. That node sits at or above
                         ' the step elevation and the next node lies below it. Pn takes the upper
                         ' value and Pp the lower, so the node carries both.
-                        If wl.GetYAt(iel) <= wg.RES.EL(ie) And wl.GetYAt(iel) > wg.RES.EL(ie + 1) Then
-                            Pn(ie) = wl.GetXAt(iel) : Pp(ie) = wl.GetXAt(iel + 1)
+                        If wl.Y(iel) <= wg.RES.EL(ie) And wl.Y(iel) > wg.RES.EL(ie + 1) Then
+                            Pn(ie) = wl.P(iel) : Pp(ie) = wl.P(iel + 1)
                         End If
                     Next
 
@@ -68,21 +68,21 @@ Partial Module SoilSpringSetup
             Next
             ' The upper-side value is cleared only when a node index is returned, so no pressure
             ' acts above the first point.
-            iel1 = WallDesign.Find_iAtEL(wg, wl.GetYAt(0))
+            iel1 = WallDesign.Find_iAtEL(wg, wl.Y(0))
             If iel1 >= 0 Then
                 Pn(iel1) = 0
             End If
 
         ElseIf i = 0 Then 'rectangle
 
-            Pc = wl.GetXAt(0)
+            Pc = wl.P(0)
 
             For ie = 0 To wg.NodeCount
-                If wg.RES.EL(ie) < wl.GetYAt(0) Then
+                If wg.RES.EL(ie) < wl.Y(0) Then
                     Pn(ie) = Pc : Pp(ie) = Pc
                 End If
                 ' A node exactly at the top elevation gets pressure only on its lower side.
-                If wg.RES.EL(ie) = wl.GetYAt(0) Then Pn(ie) = 0 : Pp(ie) = Pc
+                If wg.RES.EL(ie) = wl.Y(0) Then Pn(ie) = 0 : Pp(ie) = Pc
             Next
         End If
 
@@ -125,45 +125,45 @@ Partial Module SoilSpringSetup
         If i > 0 Then
 
             For iel = 0 To i - 1 'for all pressure load lines
-                If wl.GetYAt(iel + 1) < wl.GetYAt(iel) Then 'project from top to bottom
+                If wl.Y(iel + 1) < wl.Y(iel) Then 'project from top to bottom
 
                     Try
-                        m = (wl.GetXAt(iel + 1) - wl.GetXAt(iel)) / (wl.GetYAt(iel + 1) - wl.GetYAt(iel))
+                        m = (wl.P(iel + 1) - wl.P(iel)) / (wl.Y(iel + 1) - wl.Y(iel))
                     Catch ex As Exception
                     End Try
 
                     For ie = 0 To wg.NodeCount '(at all nodes), find elevations within the range
-                        If wg.RES.EL(ie) <= wl.GetYAt(iel) And wg.RES.EL(ie) >= wl.GetYAt(iel + 1) Then
-                            Pc = wl.GetXAt(iel) + m * (wg.RES.EL(ie) - wl.GetYAt(iel))
+                        If wg.RES.EL(ie) <= wl.Y(iel) And wg.RES.EL(ie) >= wl.Y(iel + 1) Then
+                            Pc = wl.P(iel) + m * (wg.RES.EL(ie) - wl.Y(iel))
                             Pn(ie) = Pc : Pp(ie) = Pc
                         End If
-                        If wg.RES.EL(ie) < wl.GetYAt(iel + 1) Then Exit For
+                        If wg.RES.EL(ie) < wl.Y(iel + 1) Then Exit For
                     Next
 
-                ElseIf wl.GetYAt(iel) = wl.GetYAt(iel + 1) Then 'step at this elevation
+                ElseIf wl.Y(iel) = wl.Y(iel + 1) Then 'step at this elevation
 
                     For ie = 0 To wg.NodeCount - 1
-                        If wl.GetYAt(iel) <= wg.RES.EL(ie) And wl.GetYAt(iel) > wg.RES.EL(ie + 1) Then
-                            Pn(ie) = wl.GetXAt(iel) : Pp(ie) = wl.GetXAt(iel + 1)
+                        If wl.Y(iel) <= wg.RES.EL(ie) And wl.Y(iel) > wg.RES.EL(ie + 1) Then
+                            Pn(ie) = wl.P(iel) : Pp(ie) = wl.P(iel + 1)
                         End If
                     Next
 
                 End If
             Next
-            iel1 = WallDesign.Find_iAtEL(wg, wl.GetYAt(0))
+            iel1 = WallDesign.Find_iAtEL(wg, wl.Y(0))
             If iel1 >= 0 Then
                 Pn(iel1) = 0
             End If
 
         ElseIf i = 0 Then 'rectangle
 
-            Pc = wl.GetXAt(0)
+            Pc = wl.P(0)
 
             For ie = 0 To wg.NodeCount
-                If wg.RES.EL(ie) < wl.GetYAt(0) Then
+                If wg.RES.EL(ie) < wl.Y(0) Then
                     Pn(ie) = Pc : Pp(ie) = Pc
                 End If
-                If wg.RES.EL(ie) = wl.GetYAt(0) Then Pn(ie) = 0 : Pp(ie) = Pc
+                If wg.RES.EL(ie) = wl.Y(0) Then Pn(ie) = 0 : Pp(ie) = Pc
             Next
         End If
 
@@ -209,45 +209,45 @@ Partial Module SoilSpringSetup
         If i > 0 Then
 
             For iel = 0 To i - 1 'for all pressure load lines
-                If wl.GetYAt(iel + 1) < wl.GetYAt(iel) Then 'project from top to bottom
+                If wl.Y(iel + 1) < wl.Y(iel) Then 'project from top to bottom
 
                     Try
-                        m = (wl.GetXAt(iel + 1) - wl.GetXAt(iel)) / (wl.GetYAt(iel + 1) - wl.GetYAt(iel))
+                        m = (wl.P(iel + 1) - wl.P(iel)) / (wl.Y(iel + 1) - wl.Y(iel))
                     Catch ex As Exception
                     End Try
 
                     For ie = 0 To wg.NodeCount '(at all nodes), find elevations within the range
-                        If wg.RES.EL(ie) <= wl.GetYAt(iel) And wg.RES.EL(ie) >= wl.GetYAt(iel + 1) Then
-                            Pc = wl.GetXAt(iel) + m * (wg.RES.EL(ie) - wl.GetYAt(iel))
+                        If wg.RES.EL(ie) <= wl.Y(iel) And wg.RES.EL(ie) >= wl.Y(iel + 1) Then
+                            Pc = wl.P(iel) + m * (wg.RES.EL(ie) - wl.Y(iel))
                             Pn(ie) = Pc : Pp(ie) = Pc
                         End If
-                        If wg.RES.EL(ie) < wl.GetYAt(iel + 1) Then Exit For
+                        If wg.RES.EL(ie) < wl.Y(iel + 1) Then Exit For
                     Next
 
-                ElseIf wl.GetYAt(iel) = wl.GetYAt(iel + 1) Then 'step at this elevation
+                ElseIf wl.Y(iel) = wl.Y(iel + 1) Then 'step at this elevation
 
                     For ie = 0 To wg.NodeCount - 1
-                        If wl.GetYAt(iel) <= wg.RES.EL(ie) And wl.GetYAt(iel) > wg.RES.EL(ie + 1) Then
-                            Pn(ie) = wl.GetXAt(iel) : Pp(ie) = wl.GetXAt(iel + 1)
+                        If wl.Y(iel) <= wg.RES.EL(ie) And wl.Y(iel) > wg.RES.EL(ie + 1) Then
+                            Pn(ie) = wl.P(iel) : Pp(ie) = wl.P(iel + 1)
                         End If
                     Next
 
                 End If
             Next
-            iel1 = WallDesign.Find_iAtEL(wg, wl.GetYAt(0))
+            iel1 = WallDesign.Find_iAtEL(wg, wl.Y(0))
             If iel1 >= 0 Then
                 Pn(iel1) = 0
             End If
 
         ElseIf i = 0 Then 'rectangle
 
-            Pc = wl.GetXAt(0)
+            Pc = wl.P(0)
 
             For ie = 0 To wg.NodeCount
-                If wg.RES.EL(ie) < wl.GetYAt(0) Then
+                If wg.RES.EL(ie) < wl.Y(0) Then
                     Pn(ie) = Pc : Pp(ie) = Pc
                 End If
-                If wg.RES.EL(ie) = wl.GetYAt(0) Then Pn(ie) = 0 : Pp(ie) = Pc
+                If wg.RES.EL(ie) = wl.Y(0) Then Pn(ie) = 0 : Pp(ie) = Pc
             Next
 
         End If

@@ -91,17 +91,17 @@ Partial Module SoilSpringSetup
                     MaxMmax_tb = Math.Max(Zones(j).StrutArray(k).Mmax, MaxMmax_tb)
                     MaxMmin_tb = Math.Min(Zones(j).StrutArray(k).Mmin, MaxMmin_tb)
                     MaxDis_tb = Math.Max(Zones(j).StrutArray(k).Dmax, MaxDis_tb)
-                    MinDis_tb = Math.Min(Zones(j).StrutArray(k).Dmin, MinDis_tb)
+                    MinDis_tb = Math.Min(Zones(j).StrutArray(k).MinDisplacement, MinDis_tb)
                     If Zones(j).Use_SecantForce Then MaxSec_tb = Math.Max(Zones(j).StrutArray(k).SecantForce, MaxSec_tb)
                     MaxShear_tb = Math.Max(MaxShear_tb, Zones(j).StrutArray(k).Vmax)
-                    If Zones(j).Use_FS_Embed Then FS_Embed_Tb = Math.Min(FS_Embed_Tb, Zones(j).StrutArray(k).FS_Embed)
-                    If Zones(j).Use_FS_PAS Then FS_PAS_Tb = Math.Min(FS_PAS_Tb, Zones(j).StrutArray(k).FS_PAS)
-                    If Zones(j).Use_FS_ROT Then FS_Rot_Tb = Math.Min(FS_Rot_Tb, Zones(j).StrutArray(k).FS_ROT)
+                    If Zones(j).Use_FS_Embed Then FS_Embed_Tb = Math.Min(FS_Embed_Tb, Zones(j).StrutArray(k).EmbedFS)
+                    If Zones(j).Use_FS_PAS Then FS_PAS_Tb = Math.Min(FS_PAS_Tb, Zones(j).StrutArray(k).PassiveFS)
+                    If Zones(j).Use_FS_ROT Then FS_Rot_Tb = Math.Min(FS_Rot_Tb, Zones(j).StrutArray(k).RotationFS)
                     If Zones(j).Calculate_BasalFS And Zones(j).IsDefined_Fs_PAS Then Fb_tb = Math.Min(Fb_tb, Zones(j).StrutArray(k).FBasal)
                     If Zones(j).IsDefined_Fs_ROT And Zones(j).IsDefined_FS_R Then FR_tb = Math.Min(FR_tb, Zones(j).StrutArray(k).FR)
 
                     MaxDis += Zones(j).StrutArray(k).Dmax
-                    MinDis += Zones(j).StrutArray(k).Dmin
+                    MinDis += Zones(j).StrutArray(k).MinDisplacement
                     MaxMmax += Zones(j).StrutArray(k).Mmax
                     MaxMmin += Zones(j).StrutArray(k).Mmin
                     MaxShear += Zones(j).StrutArray(k).Vmax
@@ -112,17 +112,17 @@ Partial Module SoilSpringSetup
                     End If
 
                     If Zones(j).Use_FS_Embed Then
-                        FSEmbed += Zones(j).StrutArray(k).FS_Embed
+                        FSEmbed += Zones(j).StrutArray(k).EmbedFS
                         CountDesign += 1
                     End If
 
                     If Zones(j).Use_FS_PAS Then
-                        FS += Zones(j).StrutArray(k).FS_PAS
+                        FS += Zones(j).StrutArray(k).PassiveFS
                         Count_Ff += 1
                     End If
 
                     If Zones(j).Use_FS_ROT Then
-                        Fmin += Zones(j).StrutArray(k).FS_ROT
+                        Fmin += Zones(j).StrutArray(k).RotationFS
                         Count_Fmin += 1
                     End If
 
@@ -147,7 +147,7 @@ Partial Module SoilSpringSetup
                 Mmin_tb = Math.Min(Zones(j).StrutData.Mmin, Mmin_tb)
 
                 Dis_Design = Math.Max(Zones(j).StrutData.Dmax, Dis_Design)
-                MinDis_Design = Math.Min(Zones(j).StrutData.Dmin, MinDis_Design)
+                MinDis_Design = Math.Min(Zones(j).StrutData.MinDisplacement, MinDis_Design)
 
                 If Zones(j).Use_SecantForce Then
                     Count_Sec_B += 1
@@ -158,17 +158,17 @@ Partial Module SoilSpringSetup
 
                 If Zones(j).Use_FS_Embed Then
                     CountDesign_B += 1
-                    Fs_Embed_Design = Math.Min(Fs_Embed_Design, Zones(j).StrutData.FS_Embed)
+                    Fs_Embed_Design = Math.Min(Fs_Embed_Design, Zones(j).StrutData.EmbedFS)
                 End If
 
                 If Zones(j).Use_FS_PAS Then
                     Count_Ff_B += 1
-                    FS_PAS_Design = Math.Min(FS_PAS_Design, Zones(j).StrutData.FS_PAS)
+                    FS_PAS_Design = Math.Min(FS_PAS_Design, Zones(j).StrutData.PassiveFS)
                 End If
 
                 If Zones(j).Use_FS_ROT Then
                     Count_Fmin_B += 1
-                    FS_Rot_Design = Math.Min(FS_Rot_Design, Zones(j).StrutData.FS_ROT)
+                    FS_Rot_Design = Math.Min(FS_Rot_Design, Zones(j).StrutData.RotationFS)
                 End If
 
                 If Zones(j).Calculate_BasalFS And Zones(j).IsDefined_Fs_PAS Then

@@ -299,7 +299,7 @@ Partial Module SummaryTableBuilder
 
             Dim m As Integer
             For m = BinaryResources.GetInt(1) To wpL.Points.Count - BinaryResources.GetInt(0)
-                If wpL.GetYAt(m) > y And wpL.GetXAt(m) = BinaryResources.GetDouble(8) Then
+                If wpL.Y(m) > y And wpL.P(m) = BinaryResources.GetDouble(8) Then
                     Passed = BinaryResources.GetInt(0)
                     Exit For
                 End If

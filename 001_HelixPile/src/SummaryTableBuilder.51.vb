@@ -339,13 +339,13 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.ofa, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.d, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.ofa, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.d, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.ofa, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.d, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.ofa, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.d, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -358,21 +358,21 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.q, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.r, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.q, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.r, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.s, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.t, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.s, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.t, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.q, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.r, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.q, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.r, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.s, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.t, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.s, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.t, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -385,21 +385,21 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.k, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.l, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.k, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.l, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.m, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.n, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.m, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.n, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.k, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.l, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.k, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.l, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.c.m, maxResult)
-                            minResult = Math.Min(capFooting.RES.c.n, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.m, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.n, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -411,8 +411,8 @@ Partial Module SummaryTableBuilder
                     Dim maxResult As Double
                     Dim minResult As Double
                     For Each capFooting As FootingModule.Footing In Footings
-                        maxResult = Math.Max(capFooting.RES.c.u, maxResult)
-                        minResult = Math.Min(capFooting.RES.c.v, minResult)
+                        maxResult = Math.Max(capFooting.RES.Axial.u, maxResult)
+                        minResult = Math.Min(capFooting.RES.Axial.v, minResult)
                     Next
                     minResult = BinaryResources.GetDouble(8)
                     minValue = minResult

@@ -19,6 +19,9 @@ Partial Module UnitConversions
         Dim MaxRotation As Double
         Dim MinRotation As Double
         Dim IsGoverning As Boolean
+        Dim Failed, defined, Id_Spring, HasFEResults, IsBent As Boolean
+        Dim BishopFS, JanbuFS, EmbedFS, RotationFS, PassiveFS, BasalFS, HeaveFS, FR, FBasal, FS_SoilNail As Double
+        Dim dmin_nl, SecantForce, F, Total_Qfs As Double
     End Structure
 
     ' This function checks if access to the file is available.
@@ -190,10 +193,10 @@ tstart:
         Public Points As List(Of GraphDrawing2.DataPoint) = New List(Of GraphDrawing2.DataPoint)
         Private WallIndex As Integer
 
-        Public Function GetYAt(ByVal k As Integer) As Double
+        Public Function Y(ByVal k As Integer) As Double
             Return Me.Points(k).Y
         End Function
-        Public Function GetXAt(ByVal k As Integer) As Double
+        Public Function P(ByVal k As Integer) As Double
             Return Me.Points(k).X
         End Function
         Public Function ReturnPressureAtElevation(ByRef Elevation As Double) As Double
@@ -210,7 +213,7 @@ tstart:
 
             If nPts > 0 Then
 
-                If Elevation > Me.GetYAt(0) Then
+                If Elevation > Me.Y(0) Then
                     Return 0
                 End If
                 ReDim ELValues(Me.Points.Count - 1)

@@ -39,7 +39,7 @@ Partial Module WarningChecks
                         If val1 < ValuesBaseInput(index).Min Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Rotation)
                             Warnings(Warnings.Count - 1).Recommend = 1
-                            If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Rotation.ValueIN
+                            If Contour(j).CodeSettings.FS_toe_Rotation.Enabled = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Rotation.Value
                         End If
                     End If
 
@@ -49,7 +49,7 @@ Partial Module WarningChecks
                         If val1 < ValuesBaseInput(index).Min Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Passive)
                             Warnings(Warnings.Count - 1).Recommend = 1
-                            If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Passive.ValueIN
+                            If Contour(j).CodeSettings.FS_toe_Rotation.Enabled = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Passive.Value
                         End If
                     End If
 
@@ -59,7 +59,7 @@ Partial Module WarningChecks
                         If val1 < ValuesBaseInput(index).Min Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Length)
                             Warnings(Warnings.Count - 1).Recommend = 1
-                            If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Length.ValueIN
+                            If Contour(j).CodeSettings.FS_toe_Rotation.Enabled = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Length.Value
                         End If
                     End If
                 End If

@@ -216,15 +216,15 @@ Public Class systematicFEMmodel3D
 
         For ii = 0 To F.MyLinearLoads.Count - 1
             ' The stage index is clamped to the last defined load, as for area loads.
-            Dim iload As Integer = Math.Min(iST1, F.MyLinearLoads(ii).Load.Count - 1)
-            If F.MyLinearLoads(ii).Load.Count - 1 >= iload Then
-                If F.MyLinearLoads(ii).Load(iload).IsActive Then
+            Dim iload As Integer = Math.Min(iST1, F.MyLinearLoads(ii).Stages.Count - 1)
+            If F.MyLinearLoads(ii).Stages.Count - 1 >= iload Then
+                If F.MyLinearLoads(ii).Stages(iload).IsActive Then
                     ' change the line load array from local coordinates of the footing to global
 
-                    Dim lx1 As Double = F.MyLinearLoads(ii).x1
-                    Dim lx2 As Double = F.MyLinearLoads(ii).x2
-                    Dim ly1 As Double = F.MyLinearLoads(ii).y1
-                    Dim ly2 As Double = F.MyLinearLoads(ii).y2
+                    Dim lx1 As Double = F.MyLinearLoads(ii).StartX
+                    Dim lx2 As Double = F.MyLinearLoads(ii).EndX
+                    Dim ly1 As Double = F.MyLinearLoads(ii).StartY
+                    Dim ly2 As Double = F.MyLinearLoads(ii).EndY
 
 
                     ' Copies of the end coordinates are converted to global, so the stored local
@@ -345,17 +345,17 @@ Public Class systematicFEMmodel3D
 
         If LL.Count = 0 Then Exit Sub
         For ii = 0 To LL.Count - 1
-            Dim iload As Integer = Math.Min(iST1, LL(ii).Load.Count - 1)
-            If LL(ii).Load.Count - 1 >= iload Then
-                If LL(ii).Load(iload).IsActive Then
+            Dim iload As Integer = Math.Min(iST1, LL(ii).Stages.Count - 1)
+            If LL(ii).Stages.Count - 1 >= iload Then
+                If LL(ii).Stages(iload).IsActive Then
 
 
-                    Dim lx1 As Double = LL(ii).x1
-                    Dim lx2 As Double = LL(ii).x2
-                    Dim ly1 As Double = LL(ii).y1
-                    Dim ly2 As Double = LL(ii).y2
-                    Dim S_Q1 As Double = LL(ii).Load(iload).q1
-                    Dim S_Q2 As Double = LL(ii).Load(iload).q2
+                    Dim lx1 As Double = LL(ii).StartX
+                    Dim lx2 As Double = LL(ii).EndX
+                    Dim ly1 As Double = LL(ii).StartY
+                    Dim ly2 As Double = LL(ii).EndY
+                    Dim S_Q1 As Double = LL(ii).Stages(iload).q1
+                    Dim S_Q2 As Double = LL(ii).Stages(iload).q2
                     P.slab.addSlabLoad(iload, LL(ii).ForceType, S_Q1, S_Q2, lx1, ly1, P.slab.zc, lx2, ly2, P.slab.zc, LL(ii).isDynamicExcitation, LL(ii).excitationMultiplierId)
 
                 End If

@@ -307,33 +307,33 @@ Partial Module MOD_DeepCalculator
 
                 'Y LOADS
                 Dim ll2 = New LinearLoad With {.IsSameAllStages = False}
-                ll2.x1 = p.RES(i).RES.x
-                ll2.y1 = p.RES(i).RES.y
-                ll2.x2 = p.RES(i + 1).RES.x
-                ll2.y2 = p.RES(i + 1).RES.y
+                ll2.StartX = p.RES(i).RES.x
+                ll2.StartY = p.RES(i).RES.y
+                ll2.EndX = p.RES(i + 1).RES.x
+                ll2.EndY = p.RES(i + 1).RES.y
                 ll2.ForceType = 2
-                ll2.Load.Clear()
+                ll2.Stages.Clear()
 
                 hasLoading1 = False
                 hasLoading2 = False
 
                 'X-AXIS MOMENTS
                 Dim ll3 = New LinearLoad With {.IsSameAllStages = False}
-                ll3.x1 = p.RES(i).RES.x
-                ll3.y1 = p.RES(i).RES.y
-                ll3.x2 = p.RES(i + 1).RES.x
-                ll3.y2 = p.RES(i + 1).RES.y
+                ll3.StartX = p.RES(i).RES.x
+                ll3.StartY = p.RES(i).RES.y
+                ll3.EndX = p.RES(i + 1).RES.x
+                ll3.EndY = p.RES(i + 1).RES.y
                 ll3.ForceType = 3
-                ll3.Load.Clear()
+                ll3.Stages.Clear()
 
                 'Y-AXIS MOMENTS
                 Dim ll4 = New LinearLoad With {.IsSameAllStages = False}
-                ll4.x1 = p.RES(i).RES.x
-                ll4.y1 = p.RES(i).RES.y
-                ll4.x2 = p.RES(i + 1).RES.x
-                ll4.y2 = p.RES(i + 1).RES.y
+                ll4.StartX = p.RES(i).RES.x
+                ll4.StartY = p.RES(i).RES.y
+                ll4.EndX = p.RES(i + 1).RES.x
+                ll4.EndY = p.RES(i + 1).RES.y
                 ll4.ForceType = 4
-                ll4.Load.Clear()
+                ll4.Stages.Clear()
 
                 Dim hasMoments1 As Boolean = False
                 Dim hasMoments2 As Boolean = False
@@ -366,7 +366,7 @@ Partial Module MOD_DeepCalculator
 
                         'ADDED THE LOADS IN NEW LINEAR LOAD VECTORS
                         If qSl1x <> 0 Or qSl2x <> 0 Then
-                            Dim dqwx As New StageLinearLoadParameters With {.IsActive = True, .q1 = qSl1x, .q2 = qSl2x}
+                            Dim dqwx As New StageLinearLoadParameters With {.IsActive = True, .StartValue = qSl1x, .EndValue = qSl2x}
                             ll.Load.Add(dqwx)
                             hasLoading1 = True
                         Else
@@ -374,11 +374,11 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If qSl1y <> 0 Or qSl2y <> 0 Then
-                            Dim dqwy As New StageLinearLoadParameters With {.IsActive = True, .q1 = qSl1y, .q2 = qSl2y}
-                            ll2.Load.Add(dqwy)
+                            Dim dqwy As New StageLinearLoadParameters With {.IsActive = True, .StartValue = qSl1y, .EndValue = qSl2y}
+                            ll2.Stages.Add(dqwy)
                             hasLoading2 = True
                         Else
-                            ll2.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                            ll2.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         End If
 
                         'ADD MOMENT M
@@ -393,14 +393,14 @@ Partial Module MOD_DeepCalculator
                             If w1 > F.z Or w2 > F.z Then
                                 M1 = qSl1x * (w1 - F.z)
                                 M2 = qSl2x * (w2 - F.z)
-                                Dim dqwmx As New StageLinearLoadParameters With {.IsActive = True, .q1 = M1, .q2 = M2}
-                                ll3.Load.Add(dqwmx)
+                                Dim dqwmx As New StageLinearLoadParameters With {.IsActive = True, .StartValue = M1, .EndValue = M2}
+                                ll3.Stages.Add(dqwmx)
                                 hasMoments1 = True
                             Else
-                                ll3.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                                ll3.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                             End If
                         Else
-                            ll3.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                            ll3.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         End If
 
                         'ADD MOMENT M
@@ -412,21 +412,21 @@ Partial Module MOD_DeepCalculator
                             If w1 > F.z Or w2 > F.z Then
                                 M1 = qSl1y * (w1 - F.z)
                                 M2 = qSl2y * (w2 - F.z)
-                                Dim dqwmy As New StageLinearLoadParameters With {.IsActive = True, .q1 = M1, .q2 = M2}
-                                ll4.Load.Add(dqwmy)
+                                Dim dqwmy As New StageLinearLoadParameters With {.IsActive = True, .StartValue = M1, .EndValue = M2}
+                                ll4.Stages.Add(dqwmy)
                                 hasMoments2 = True
                             Else
-                                ll4.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                                ll4.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                             End If
                         Else
-                            ll4.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                            ll4.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         End If
 
                     Else
                         ll.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
-                        ll2.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
-                        ll3.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
-                        ll4.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                        ll2.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
+                        ll3.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
+                        ll4.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                     End If
                 Next
 
@@ -596,13 +596,13 @@ Partial Module MOD_DeepCalculator
             Dim NewLL As New LinearLoad
 
             NewLL.ForceType = 0
-            NewLL.x1 = n1.X
-            NewLL.y1 = n1.Y
-            NewLL.x2 = n2.X
-            NewLL.y2 = n2.Y
+            NewLL.StartX = n1.X
+            NewLL.StartY = n1.Y
+            NewLL.EndX = n2.X
+            NewLL.EndY = n2.Y
             NewLL.Type = 28
             NewLL.IsSameAllStages = False
-            NewLL.Load.Clear()
+            NewLL.Stages.Clear()
             NewLL.Spacing = w1.S
 
             Dim hasLoad As Boolean
@@ -617,13 +617,13 @@ Partial Module MOD_DeepCalculator
                         ldPar.IsActive = IsActive(i)
                         ' Both ends are negated and scaled by w1's spacing. Example: uWaveL = 2, S
                         ' = 0.5 gives q = -1.
-                        ldPar.q1 = -w1.uWaveL(k1, i) * (w1.S)
-                        ldPar.q2 = -w2.uWaveL(k2, i) * (w1.S)
+                        ldPar.StartValue = -w1.uWaveL(k1, i) * (w1.S)
+                        ldPar.EndValue = -w2.uWaveL(k2, i) * (w1.S)
                         hasLoad = True
                     End If
 
                 End If
-                NewLL.Load.Add(ldPar)
+                NewLL.Stages.Add(ldPar)
             Next
 
             If hasLoad Then
