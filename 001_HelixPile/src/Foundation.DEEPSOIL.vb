@@ -249,11 +249,11 @@ goToExit:
             ''''
             ' define box (x dirs Left - Right)
             '''''''
-            FemModel.Project.FemStages.Clear()
+            FemModel.Project.StageProperties.Clear()
             For i = 0 To FemModel.StageProperties.Count() - 1
                 FemModel.StageProperties(i).Algorithm = FemModel.StageProperties(i).algorithm_krylov
                 FemModel.StageProperties(i).FE_SubStepRelativeTolerance = 0.0001
-                FemModel.Project.FemStages.Add(FemModel.StageProperties(i))
+                FemModel.Project.StageProperties.Add(FemModel.StageProperties(i))
             Next
 
             ReDim FemModel.Displacements(Nstages)
@@ -306,11 +306,11 @@ goToExit:
             ''''
             ' define box (x dirs Left - Right)
             '''''''
-            FemModel.Project.FemStages.Clear()
+            FemModel.Project.StageProperties.Clear()
             For i = 0 To FemModel.StageProperties.Count() - 1
                 FemModel.StageProperties(i).Algorithm = FemModel.StageProperties(i).algorithm_krylov
                 FemModel.StageProperties(i).FE_SubStepRelativeTolerance = 0.0001
-                FemModel.Project.FemStages.Add(FemModel.StageProperties(i))
+                FemModel.Project.StageProperties.Add(FemModel.StageProperties(i))
             Next
 
             ReDim FemModel.Displacements(Nstages)
@@ -394,17 +394,17 @@ goToExit:
             Me.PileCapResults.Hmax = 0
             For Each footing As FootingModule.Footing In Footings
                 footing.RES.CalculatePileCapSummary(footing)
-                Me.PileCapResults.Dxmax = Math.Max(Me.PileCapResults.Dxmax, footing.RES.Maxima.Dxmax)
-                Me.PileCapResults.Dymax = Math.Max(Me.PileCapResults.Dymax, footing.RES.Maxima.Dymax)
-                Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dmax, footing.RES.Maxima.Dmax)
-                Me.PileCapResults.MxMax = Math.Max(Me.PileCapResults.MxMax, footing.RES.Maxima.MxMax)
-                Me.PileCapResults.MyMax = Math.Max(Me.PileCapResults.MyMax, footing.RES.Maxima.MyMax)
-                Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, footing.RES.Maxima.Mmax)
-                Me.PileCapResults.CapMxMax = Math.Max(Me.PileCapResults.CapMxMax, footing.RES.Maxima.CapMxMax)
-                Me.PileCapResults.CapMyMax = Math.Max(Me.PileCapResults.CapMyMax, footing.RES.Maxima.CapMyMax)
-                Me.PileCapResults.VxMax = Math.Max(Me.PileCapResults.VxMax, footing.RES.Maxima.VxMax)
-                Me.PileCapResults.VyMax = Math.Max(Me.PileCapResults.VyMax, footing.RES.Maxima.VyMax)
-                Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, footing.RES.Maxima.Pmax)
+                Me.PileCapResults.Dxmax = Math.Max(Me.PileCapResults.Dxmax, footing.RES.Summary.Dxmax)
+                Me.PileCapResults.Dymax = Math.Max(Me.PileCapResults.Dymax, footing.RES.Summary.Dymax)
+                Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dmax, footing.RES.Summary.Dmax)
+                Me.PileCapResults.MxMax = Math.Max(Me.PileCapResults.MxMax, footing.RES.Summary.MxMax)
+                Me.PileCapResults.MyMax = Math.Max(Me.PileCapResults.MyMax, footing.RES.Summary.MyMax)
+                Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, footing.RES.Summary.Mmax)
+                Me.PileCapResults.CapMxMax = Math.Max(Me.PileCapResults.CapMxMax, footing.RES.Summary.CapMxMax)
+                Me.PileCapResults.CapMyMax = Math.Max(Me.PileCapResults.CapMyMax, footing.RES.Summary.CapMyMax)
+                Me.PileCapResults.VxMax = Math.Max(Me.PileCapResults.VxMax, footing.RES.Summary.VxMax)
+                Me.PileCapResults.VyMax = Math.Max(Me.PileCapResults.VyMax, footing.RES.Summary.VyMax)
+                Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, footing.RES.Summary.Pmax)
             Next
             Me.PileCapResults.Vmax = Math.Max(Me.PileCapResults.VxMax, Me.PileCapResults.VyMax)
             Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, Math.Max(Me.PileCapResults.MxMax, Me.PileCapResults.MyMax))
