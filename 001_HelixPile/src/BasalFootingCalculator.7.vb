@@ -78,7 +78,7 @@ Partial Friend Module BasalFootingCalculator
                     c(s) = TmpBasal_OC1.FrictionAngle
                     uw(s) = TmpBasal_OC1.UnitWeightDry
                     If (pmx <= Math.Max(mnz, mxz)) Then
-                        uw(s) = ((TmpBasal_OC1.UnitWeightTotal - basal.Walls(0).GroundWater.g) * (basal.ProjectInfo.v))
+                        uw(s) = ((TmpBasal_OC1.UnitWeightTotal - basal.Walls(0).GroundWater.Height) * (basal.ProjectInfo.v))
                     End If
                     CC(s) = b(s)
                     FI(s) = c(s)
@@ -95,7 +95,7 @@ Partial Friend Module BasalFootingCalculator
                     c(s) = 0.5 * (TmpBasal_OC1.FrictionAngle + TmpBasal_OC2.FrictionAngle)
                     uw(s) = 0.5 * (TmpBasal_OC1.UnitWeightDry + TmpBasal_OC2.UnitWeightDry)
                     If (pmx <= Math.Max(mnz, mxz)) Then
-                        uw(s) = (0.5 * (TmpBasal_OC1.UnitWeightTotal + TmpBasal_OC2.UnitWeightTotal) - basal.Walls(0).GroundWater.g) * (basal.ProjectInfo.v)
+                        uw(s) = (0.5 * (TmpBasal_OC1.UnitWeightTotal + TmpBasal_OC2.UnitWeightTotal) - basal.Walls(0).GroundWater.Height) * (basal.ProjectInfo.v)
                     End If
                     CC(s) = b(s)
                     FI(s) = c(s)

@@ -145,7 +145,7 @@ Partial Module BeamDrawing
 
                             If ReportIsSinglecount <= BinaryResources.GetInt(1) Then
 
-                                RequiredReinforcementRatioText = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).ShearRebar.D, BinaryResources.GetInt(16))) & TextDecoder.Decode("", 59606) & CStr(Math.Round(Data_Input.EndStress(i), BinaryResources.GetInt(16)))
+                                RequiredReinforcementRatioText = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).ShearRebar.Diameter, BinaryResources.GetInt(16))) & TextDecoder.Decode("", 59606) & CStr(Math.Round(Data_Input.EndStress(i), BinaryResources.GetInt(16)))
 
                             End If
 
@@ -155,7 +155,7 @@ Partial Module BeamDrawing
 
                             HorizontalIsSingleRowFound = BinaryResources.GetInt(1) <> 0
 
-                            RequiredReinforcementRatioText = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).ShearRebar.D, BinaryResources.GetInt(16))) & TextDecoder.Decode("", 59606) & CStr(Math.Round(Data_Input.EndStress(i), BinaryResources.GetInt(16)))
+                            RequiredReinforcementRatioText = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).ShearRebar.Diameter, BinaryResources.GetInt(16))) & TextDecoder.Decode("", 59606) & CStr(Math.Round(Data_Input.EndStress(i), BinaryResources.GetInt(16)))
 
                         End If
 

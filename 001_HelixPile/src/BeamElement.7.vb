@@ -130,7 +130,7 @@ Partial Friend Class BeamElement
         'add steel mass
         mass += CountryLookup.Steel(0).g * Beam.A
         ' The result is scaled by the water unit weight times ProjectInfo.v.
-        Return mass / (CountryLookup.DesignSections(0).Water().g * CountryLookup.DesignSections(0).ProjectInfo.v)
+        Return mass / (CountryLookup.DesignSections(0).Water().Height * CountryLookup.DesignSections(0).ProjectInfo.v)
     End Function
     ''' <summary>
     ''' Uses three material ids from materialId and one section id, then advances both counters so

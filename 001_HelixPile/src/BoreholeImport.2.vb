@@ -255,7 +255,7 @@ Partial Module BoreholeImport
                     d.Anchors3 = New List(Of CylinderDrawings.PileRenderer)
                     Dim nwalls As Integer = d.GetNumberOfWalls
                     For iww As Integer = 0 To nwalls
-                        d.Walls(iww).GroundWater.g = 5
+                        d.Walls(iww).GroundWater.Height = 5
                     Next
                     d.Anchors3.Add(nsec)
 

@@ -452,9 +452,9 @@ Friend Class ConcreteOctaSec
         Me.SectionConcreteSection.ClearanceType = Me.ClearanceType
 
 
-        Me.SectionConcreteSection.ShearRebar.Ast = Me.Atrans
+        Me.SectionConcreteSection.ShearRebar.SteelArea = Me.Atrans
         Me.SectionConcreteSection.ShearRebar.Name = Me.nameTrans
-        Me.SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Me.Atrans / Math.PI)
+        Me.SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Me.Atrans / Math.PI)
 
         Me.SectionConcreteSection.UseUserRebars = Me.hasUserDefinedReinforcement
         If Me.hasUserDefinedReinforcement Then
@@ -487,7 +487,7 @@ Friend Class ConcreteOctaSec
         Me.Along = concretesection.RStop(0).Bar.SteelArea
         Me.Nlong = concretesection.RStop(0).Position2
         Me.nameLong = concretesection.RStop(0).Bar.Name
-        Me.Atrans = concretesection.ShearRebar.Ast
+        Me.Atrans = concretesection.ShearRebar.SteelArea
         Me.nameTrans = concretesection.ShearRebar.Name
         Me.ConcreteId = concretesection.ConcMatIndex
         Me.SteelRebarId = concretesection.RebarMatIndex

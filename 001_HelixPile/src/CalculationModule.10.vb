@@ -102,7 +102,7 @@ Partial Module CalculationModule
             SS.Points(2).SPT = SPTvalue
             Dim WtrEl As Double = FlowBoundaryHelpers.Water_EL(0, BL.X, FDS, 0, Nothing)
 
-            Dim TempUnitSoilWeight As Double = Math.Max(WtrEl - SoilDepth, BinaryResources.GetDouble(8)) * FDS.Walls(0).GroundWater.g * FDS.ProjectInfo.Gap
+            Dim TempUnitSoilWeight As Double = Math.Max(WtrEl - SoilDepth, BinaryResources.GetDouble(8)) * FDS.Walls(0).GroundWater.Height * FDS.ProjectInfo.Gap
             Dim v_m As Double = SurfaceCalculations.SVE(NewSoilProFile, 0, BL.X, SoilDepth, WtrEl, TempUnitSoilWeight, BL, True, FDS.ProjectInfo.UnitSystem, AllWalls, FDS, False, FDS.UseCustomLineMode, CS_defl_Datum, False, BoreLogs)
 
             'Estimate Soil Friction
@@ -173,7 +173,7 @@ Partial Module CalculationModule
 
                 Dim SoilElTop As Double = FlowBoundaryHelpers.Water_EL(0, BoreLogsSowatGwt, FDS, 0, Nothing)
 
-                Dim TempUnitSoilWeight As Double = Math.Max(SoilElTop - SoilDepth, BinaryResources.GetDouble(8)) * FDS.Walls(0).GroundWater.g * FDS.ProjectInfo.Gap
+                Dim TempUnitSoilWeight As Double = Math.Max(SoilElTop - SoilDepth, BinaryResources.GetDouble(8)) * FDS.Walls(0).GroundWater.Height * FDS.ProjectInfo.Gap
                 Dim v_m As Double
                 v_m = SurfaceCalculations.SVE(NewSoilProFile, 0, BoreLogsSowatGwt, SoilDepth, SoilElTop, TempUnitSoilWeight, BL, True, FDS.ProjectInfo.UnitSystem, AllWalls, FDS, False, FDS.UseCustomLineMode, CS_defl_Datum, False, BoreLogs)
 

@@ -382,7 +382,7 @@ Partial Module CalculationModule
                 For Each CurDS In SharedMainFile.DesignSections
                     Dim NumOfWalls = CurDS.GetNumberOfWalls
                     For q1 = 0 To NumOfWalls
-                        CurDS.Walls(q1).GroundWater.g = neaDensity
+                        CurDS.Walls(q1).GroundWater.Height = neaDensity
                     Next
                 Next
             End If

@@ -106,7 +106,7 @@ Partial Module CalculationModule
             Try
                 isec = X.GetNumberOfStages()
 
-                X.Walls(1).GroundWater.g = X.Walls(0).GroundWater.g
+                X.Walls(1).GroundWater.Height = X.Walls(0).GroundWater.Height
                 For pc = 0 To isec Step 1
                     X.Walls(1).Stages(pc).WaterData.b = X.Walls(0).Stages(pc).WaterData.b
                     X.Walls(1).Stages(pc).WaterData.Type = X.Walls(0).Stages(pc).WaterData.Type
@@ -203,7 +203,7 @@ Partial Module CalculationModule
             Try
                 isec = X.GetNumberOfStages()
 
-                X.Walls(U).GroundWater.g = X.Walls(LM1).GroundWater.g
+                X.Walls(U).GroundWater.Height = X.Walls(LM1).GroundWater.Height
                 For Hm = 0 To isec Step 1
                     X.Walls(U).Stages(Hm).WaterData.b = X.Walls(LM1).Stages(Hm).WaterData.b
                     X.Walls(U).Stages(Hm).WaterData.Type = X.Walls(LM1).Stages(Hm).WaterData.Type

@@ -334,9 +334,9 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = hc
 
-        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Atrans
         SectionConcreteSection.ShearRebar.Name = nameTrans
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Atrans / Math.PI)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Atrans / Math.PI)
 
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -370,7 +370,7 @@ Friend Class ConcreteCirHoSec
         Along = concretesection.RStop(0).Bar.SteelArea
         Nlong = concretesection.RStop(0).Position2
         nameLong = concretesection.RStop(0).Bar.Name
-        Atrans = concretesection.ShearRebar.Ast
+        Atrans = concretesection.ShearRebar.SteelArea
         nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex

@@ -552,10 +552,10 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
-        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Atrans
         SectionConcreteSection.ShearRebar.Name = nameTrans
         ' Tie diameter from tie area, √(4·Atrans/π).
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt((4 * Atrans) / Math.PI)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt((4 * Atrans) / Math.PI)
         SectionConcreteSection.ShearSpacingVertical = ShearSpace
 
         SectionConcreteSection.ShearSpacingHorizontal = sh
@@ -596,7 +596,7 @@ Friend Class ConcreteCirSec
 
         nameLong = concretesection.RStop(0).Bar.Name
 
-        Atrans = concretesection.ShearRebar.Ast
+        Atrans = concretesection.ShearRebar.SteelArea
         nameTrans = concretesection.ShearRebar.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex

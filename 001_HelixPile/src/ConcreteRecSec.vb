@@ -540,10 +540,10 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.RStop(0).Cclear = Me.hcClear
         SectionConcreteSection.ClearanceType = Me.ClearanceType
 
-        SectionConcreteSection.ShearRebar.Ast = Me.Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Me.Atrans
         SectionConcreteSection.ShearRebar.Name = Me.NameTrans
         ' This is the inverse of the area formula, where Atrans = 113.1 gives D = 12.
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt(Me.Atrans * 4 / Math.PI)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(Me.Atrans * 4 / Math.PI)
         SectionConcreteSection.N_stirrup_legs = Me.Nstirrups
 
 
@@ -596,7 +596,7 @@ Friend Class ConcreteRecSec
         Me.NlongBottom = concretesection.RSbot(0).Position2
         Me.hcW = concretesection.RSbot(0).CentreCoord
 
-        Me.Atrans = concretesection.ShearRebar.Ast
+        Me.Atrans = concretesection.ShearRebar.SteelArea
         Me.NameTrans = concretesection.ShearRebar.Name
         Me.Nstirrups = concretesection.N_stirrup_legs
         Me.ConcreteId = concretesection.ConcMatIndex

@@ -153,7 +153,7 @@ Friend Class ConcreteSectionModel
                 mss += CountryLookup.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        getMass = mss / (CountryLookup.Project3D.DesignSections(0).Water.g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+        getMass = mss / (CountryLookup.Project3D.DesignSections(0).Water.Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
     End Function
 
     Public Overrides Function getAbearing(Optional ByVal a As Boolean = False, Optional ByVal b As Single = 1.0#, Optional ByVal c As Integer = 0, Optional ByVal d As Boolean = False)

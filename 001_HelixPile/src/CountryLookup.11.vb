@@ -215,7 +215,7 @@ Partial Friend Module CountryLookup
         Public Sub ImportCPTautomaticIntoProject(ByRef V_NdefSection As Integer)
 
             If CptRecords IsNot Nothing AndAlso CptRecords.Count <> 0 Then
-                Dim Water_Depth As Double = DesignSections(0).Water().g
+                Dim Water_Depth As Double = DesignSections(0).Water().Height
                 Try
                     For Each soundImport In Me.CptRecords
                         Try
@@ -272,7 +272,7 @@ Partial Friend Module CountryLookup
                 No_Depth_Limit = False
             End If
             Dim BoringIndex As Integer = DesignSections(V_NdefSection).BoringIndex
-            Dim Water_Depth = DesignSections(0).Water().g
+            Dim Water_Depth = DesignSections(0).Water().Height
             If SoilIsBinary = False Then
                 For Each sound In V_Csp_Sounds
 
@@ -312,7 +312,7 @@ Partial Friend Module CountryLookup
                 Dim AnalPars As New CptAnalysis.CptImporter
                 Dim MSG As String = "Do you want to replace all values on this soil with CPT data?"
 
-                Dim Water_Depth = DesignSections(0).Water().g
+                Dim Water_Depth = DesignSections(0).Water().Height
                 Dim AddNewBoreValues As Boolean = False
                 If ASKIM Then
                     Dim RESDB = MsgBox(MSG, CType(BinaryResources.GetInt(15), MsgBoxStyle), "IMPORT CPT DATA TO MATERIAL")

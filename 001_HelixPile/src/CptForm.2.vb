@@ -23,7 +23,7 @@ Partial Public Class CptForm
             Dim sp As New CptAnalysis.CptImporter
             Dim tSmBOut As String = "是否需要把某些土層賦予OCR? "
 
-            Dim WL As Double = CountryLookup.Project3D.DesignSections(0).Water.GWT
+            Dim WL As Double = CountryLookup.Project3D.DesignSections(0).Water.Height
             If MsgBox(tSmBOut, MsgBoxStyle.YesNo, "Soil Settings") = MsgBoxResult.Yes Then
 
                 Dim LimitValue As Double

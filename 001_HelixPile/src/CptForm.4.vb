@@ -74,7 +74,7 @@ Partial Public Class CptForm
         Dim ID_At_working As Integer = BoringList.SelectedIndex
         Try
             If ID_At_working >= 0 Then
-                Call _cptRecords(ID_At_working).ProcessProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.DesignSections(0).Water.gamma)
+                Call _cptRecords(ID_At_working).ProcessProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.DesignSections(0).Water.Height)
                 UpdateCPTform(_cptRecords(ID_At_working))
             End If
         Catch exc As Exception

@@ -299,7 +299,7 @@ Partial Module CylinderDrawings
             ' the shaft.
             If k.HasExternalPipe = True Then
                 L = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipe(k.ExternalPipe.Dp * CountryLookup.GeneralInfo().x, k.ExternalPipe.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, 0,
+                _cachedObjects.Add(FunDrawPipe(k.ExternalPipe.OuterDiameter * CountryLookup.GeneralInfo().x, k.ExternalPipe.WallThickness * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x, y, z, 0,
                                   L, angle))
             End If
             Dim sl As Double
@@ -361,7 +361,7 @@ Partial Module CylinderDrawings
             Dim L As Double
             If k.HasExternalPipe = True Then
                 L = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ExternalPipe.Dp * CountryLookup.GeneralInfo().x, k.ExternalPipe.Tp * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x,
+                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ExternalPipe.OuterDiameter * CountryLookup.GeneralInfo().x, k.ExternalPipe.WallThickness * CountryLookup.GeneralInfo().x, Drawing.Color.DarkGray, x,
                                              y, z, 0, L, jk))
             End If
             Dim sl As Double

@@ -167,7 +167,7 @@ Partial Module CylinderDrawings
                 If (anchor.HasExternalPipe = True) Or (anchor.HasExternalRC = True) Then
                     'external pile section
                     If anchor.HasExternalPipe Then
-                        fl = Math.Max(anchor.ExternalPipe.Dp * info.Span * nk, BinaryResources.GetDouble(11))
+                        fl = Math.Max(anchor.ExternalPipe.OuterDiameter * info.Span * nk, BinaryResources.GetDouble(11))
                     Else
                         fl = Math.Max(anchor.ConcreteSection.Height * info.Span * nk, BinaryResources.GetDouble(11))
                     End If
@@ -217,7 +217,7 @@ Partial Module CylinderDrawings
                             am = Pile.Lexternal
                         End If
 
-                        If (anchor.HasExternalPipe) Then bm = anchor.ExternalPipe.Dp
+                        If (anchor.HasExternalPipe) Then bm = anchor.ExternalPipe.OuterDiameter
                         If (anchor.HasExternalRC) Then bm = anchor.ConcreteSection.Height
                         cm = New SolidBrush(Color.DarkSlateGray)
                         If useAlpha Then cm.Color = Color.FromArgb(alpha, Color.DarkSlateGray)
@@ -345,7 +345,7 @@ Partial Module CylinderDrawings
             Dim c As Double = BinaryResources.GetDouble(8), Dp2 As Double = BinaryResources.GetDouble(8)
             If anchor.HasExternalPipe Then
                 c = Pile.Lexternal
-                Dp2 = anchor.ExternalPipe.Dp
+                Dp2 = anchor.ExternalPipe.OuterDiameter
             End If
             If anchor.HasExternalRC Then
                 c = Pile.Lexternal

@@ -88,7 +88,7 @@ Partial Module DebrisLoadModule
             End If
             cl = BinaryResources.GetDouble(11)
             cDCs = BinaryResources.GetDouble(11)
-            g = i_St.Water().g
+            g = i_St.Water().Height
             Select Case stage.FloodSettings.DragCoefficientMode
                 Case 1
                     cl = DragCoefficientRectlinearStructures((Vwp), dh)

@@ -63,7 +63,7 @@ Partial Friend Module DebrisLoadModule
             CDrag_Piling = BinaryResources.GetDouble(11)
             CDrag_Bearing = BinaryResources.GetDouble(11)
 
-            g = proj.Water().g
+            g = proj.Water().Height
             Select Case CurrentStage.FloodSettings.DragCoefficientMode
                 Case 1
                     CDrag_Piling = DragCoefficientRectlinearStructures(PileElement_y_F, H_ExposedTop_F)

@@ -81,7 +81,7 @@ Partial Module DebrisLoadModule
                 CedRectLinear = BinaryResources.GetDouble(11)
                 CdElCheck = BinaryResources.GetDouble(11)
 
-                FloodWaterVelocity = StageSoeRet.Water(0).g
+                FloodWaterVelocity = StageSoeRet.Water(0).Height
                 Select Case StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DragCoefficientMode
                     Case 1
                         Dim Length As Double = BinaryResources.GetDouble(86)

@@ -87,19 +87,19 @@ Partial Module ShearDesign
         End Sub
 
         Public Sub Find_maximum_minimum_Rebar_diameter(ByRef beam As SectionXmlHelper.ConcreteElement)
-            beam.CornerRebar.D = BinaryResources.GetDouble(8)
-            beam.SideRebar.D = BinaryResources.GetDouble(8)
+            beam.CornerRebar.Diameter = BinaryResources.GetDouble(8)
+            beam.SideRebar.Diameter = BinaryResources.GetDouble(8)
             Dim min_dia As Double
             Dim max_dia As Double
             For i As Integer = BinaryResources.GetInt(1) To BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
-                If beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar.D > beam.CornerRebar.D Then
+                If beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar.Diameter > beam.CornerRebar.Diameter Then
                     beam.CornerRebar = beam.ConcreteSections(i).RStop(BinaryResources.GetInt(1)).Bar
                 End If
-                If beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar.D > beam.SideRebar.D Then
+                If beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar.Diameter > beam.SideRebar.Diameter Then
                     beam.SideRebar = beam.ConcreteSections(i).RSbot(BinaryResources.GetInt(1)).Bar
                 End If
             Next
-            max_dia = Math.Max(beam.SideRebar.D, beam.CornerRebar.D)
+            max_dia = Math.Max(beam.SideRebar.Diameter, beam.CornerRebar.Diameter)
             min_dia = max_dia - BinaryResources.GetDouble(82)
             beam.Rmax = SlabDesign.RebarFromDiameter(CountryLookup.Rebars(), max_dia)
             beam.Rmin = SlabDesign.RebarFromDiameter(CountryLookup.Rebars(), min_dia)
@@ -108,12 +108,12 @@ Partial Module ShearDesign
         Public Sub Recheck_All_Sections_And_Pass_Minimum_Diameter_if_less_than_Minimum(ByRef beam As SectionXmlHelper.ConcreteElement)
             For i As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 For j As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections(i).RStop.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    If beam.ConcreteSections(i).RStop(j).Bar.D < beam.Rmin.D Then
+                    If beam.ConcreteSections(i).RStop(j).Bar.Diameter < beam.Rmin.Diameter Then
                         beam.ConcreteSections(i).RStop(j).Bar = beam.Rmin
                     End If
                 Next
                 For j As Integer = BinaryResources.GetInt(1) To beam.ConcreteSections(i).RSbot.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    If beam.ConcreteSections(i).RSbot(j).Bar.D < beam.Rmin.D Then
+                    If beam.ConcreteSections(i).RSbot(j).Bar.Diameter < beam.Rmin.Diameter Then
                         beam.ConcreteSections(i).RSbot(j).Bar = beam.Rmin
                     End If
                 Next

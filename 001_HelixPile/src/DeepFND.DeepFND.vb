@@ -124,11 +124,11 @@ Module PathDetection
 
         Try
             If Not Ku.Stages(StageNumber).WaterData.UseWaterLine Then
-                If Ku.Water.pay.IsEnabled Then
-                    Ku.Water.pay.Draw(gr, PathColor)
+                If Ku.Water.Upper.IsEnabled Then
+                    Ku.Water.Upper.Draw(gr, PathColor)
                 End If
-                If Ku.Water.b.IsEnabled Then
-                    Ku.Water.b.Draw(gr, PathColor)
+                If Ku.Water.Lower.IsEnabled Then
+                    Ku.Water.Lower.Draw(gr, PathColor)
                 End If
             ElseIf Ku.Stages(StageNumber).WaterData.CustomSurface.Boundary.IsEnabled Then
                 Ku.Stages(StageNumber).WaterData.CustomSurface.Boundary.Draw(gr, PathColor)
@@ -292,16 +292,16 @@ Module PathDetection
             If Not Ku.Stages(StageNumber).WaterData.UseWaterLine Then
 
                 Try
-                    If Ku.Water.pay Is Nothing Then
-                        Ku.Walls(BinaryResources.GetInt(1)).GroundWater.pay = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+                    If Ku.Water.Upper Is Nothing Then
+                        Ku.Walls(BinaryResources.GetInt(1)).GroundWater.Upper = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                     End If
 
-                    Ku.Water.pay.GenerateFromGroundWaterTable(gr, Ku.Stages(StageNumber).WaterData, Ku.Stages(StageNumber), StageNumber, SC, tr, CBool(BinaryResources.GetInt(1)), Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, SectionNumber, PY, Ku.Water.pay, Ku)
+                    Ku.Water.Upper.GenerateFromGroundWaterTable(gr, Ku.Stages(StageNumber).WaterData, Ku.Stages(StageNumber), StageNumber, SC, tr, CBool(BinaryResources.GetInt(1)), Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, SectionNumber, PY, Ku.Water.Upper, Ku)
 
                 Catch ex As Exception
-                    Ku.Walls(BinaryResources.GetInt(1)).GroundWater.pay = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+                    Ku.Walls(BinaryResources.GetInt(1)).GroundWater.Upper = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
 
-                    Ku.Water.pay.GenerateFromGroundWaterTable(gr, Ku.Stages(StageNumber).WaterData, Ku.Stages(StageNumber), StageNumber, SC, tr, CBool(BinaryResources.GetInt(1)), Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, SectionNumber, PY, Ku.Water.pay, Ku)
+                    Ku.Water.Upper.GenerateFromGroundWaterTable(gr, Ku.Stages(StageNumber).WaterData, Ku.Stages(StageNumber), StageNumber, SC, tr, CBool(BinaryResources.GetInt(1)), Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, Ku.Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X, SectionNumber, PY, Ku.Water.Upper, Ku)
 
                 End Try
             Else
@@ -701,21 +701,21 @@ Module PathDetection
         Dim Sgn(k + BinaryResources.GetInt(0)) As Boolean
         Try
 
-            Sgn(BinaryResources.GetInt(1)) = NewPro.Water.pay.IsEnabled
-            NewPro.Water.pay.IsEnabled = CBool(BinaryResources.GetInt(1))
-            Sgn(BinaryResources.GetInt(0)) = NewPro.Water.b.IsEnabled
-            NewPro.Water.b.IsEnabled = CBool(BinaryResources.GetInt(1))
+            Sgn(BinaryResources.GetInt(1)) = NewPro.Water.Upper.IsEnabled
+            NewPro.Water.Upper.IsEnabled = CBool(BinaryResources.GetInt(1))
+            Sgn(BinaryResources.GetInt(0)) = NewPro.Water.Lower.IsEnabled
+            NewPro.Water.Lower.IsEnabled = CBool(BinaryResources.GetInt(1))
             If Not NewPro.Stages(nS).WaterData.UseWaterLine Then
                 Try
 
-                    If NewPro.Water.pay.IsDetected(PX, PY) Then
+                    If NewPro.Water.Upper.IsDetected(PX, PY) Then
                         DetectWaterPixel = BinaryResources.GetInt(1)
-                        NewPro.Water.pay.IsEnabled = CBool(BinaryResources.GetInt(0))
+                        NewPro.Water.Upper.IsEnabled = CBool(BinaryResources.GetInt(0))
                     End If
 
-                    If NewPro.Water.b.IsDetected(PX, PY) Then
+                    If NewPro.Water.Lower.IsDetected(PX, PY) Then
                         DetectWaterPixel = BinaryResources.GetInt(1)
-                        NewPro.Water.b.IsEnabled = CBool(BinaryResources.GetInt(0))
+                        NewPro.Water.Lower.IsEnabled = CBool(BinaryResources.GetInt(0))
                     End If
                 Catch ex As Exception
 
@@ -735,13 +735,13 @@ Module PathDetection
                 End If
 
             End If
-            If Sgn(BinaryResources.GetInt(1)) <> NewPro.Water.pay.IsEnabled Then
+            If Sgn(BinaryResources.GetInt(1)) <> NewPro.Water.Upper.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
-            ElseIf Sgn(BinaryResources.GetInt(0)) <> NewPro.Water.b.IsEnabled Then
+            ElseIf Sgn(BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
             ElseIf it > BinaryResources.GetInt(1) Then
                 For i = BinaryResources.GetInt(0) To k
-                    If Sgn(i + BinaryResources.GetInt(0)) <> NewPro.Water.b.IsEnabled Then
+                    If Sgn(i + BinaryResources.GetInt(0)) <> NewPro.Water.Lower.IsEnabled Then
                         changed = CBool(BinaryResources.GetInt(0))
                         Exit For
                     End If
@@ -749,8 +749,8 @@ Module PathDetection
             End If
 
         Catch ex As Exception
-            NewPro.Walls(BinaryResources.GetInt(1)).GroundWater.pay = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
-            NewPro.Walls(BinaryResources.GetInt(1)).GroundWater.b = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+            NewPro.Walls(BinaryResources.GetInt(1)).GroundWater.Upper = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+            NewPro.Walls(BinaryResources.GetInt(1)).GroundWater.Lower = New PathShape(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
 
         End Try
     End Function
@@ -1686,7 +1686,7 @@ Module PathDetection
                     hmaxz = BinaryResources.GetFloat(20)
                     hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).PipeDiameter)
                     If Wal.ShaftIsGrouted Then hmaxz = Math.Max(hmaxz, Wal.ShaftGroutDiameter)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.Dp)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.OuterDiameter)
                     If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ConcreteSection.Height)
 
                 Case 0

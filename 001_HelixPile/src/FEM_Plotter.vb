@@ -1218,19 +1218,19 @@ Public Class FEM_Plotter
             If numbi <> 0 Then
                 '   giati einai pedio (ASH  FLOW)
                 If numbi = RES_DX Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(10).l, UnitConversions.GroundLayers(10).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.d, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(10).FillBrush, UnitConversions.GroundLayers(10).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.d, True)
                 ElseIf numbi = RES_DZ Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 2831.0R / mymax, X0, Y0, UnitConversions.GroundLayers(10).l, UnitConversions.GroundLayers(10).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.d, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 2831.0R / mymax, X0, Y0, UnitConversions.GroundLayers(10).FillBrush, UnitConversions.GroundLayers(10).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.d, True)
                 ElseIf numbi = RES_SIGMAXX Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).l, UnitConversions.GroundLayers(0).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
                 ElseIf numbi = RES_SIGMAZZ_EFF Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).l, UnitConversions.GroundLayers(0).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
                 ElseIf numbi = RES_SHEAR_T Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).l, UnitConversions.GroundLayers(0).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
                 ElseIf numbi = RES_WATER_U Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).l, UnitConversions.GroundLayers(0).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
                 ElseIf numbi = RES_SIGMAZZ_TOT Then
-                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).l, UnitConversions.GroundLayers(0).pac, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
+                    Draw_Along_PointsSingle(sx, sy, mline, g, d, 359.0R / mymax, X0, Y0, UnitConversions.GroundLayers(0).FillBrush, UnitConversions.GroundLayers(0).LinePen, 0.0R, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 2, CountryLookup.Project3D.GeneralInfo.UnitName, True)
 
 
                 End If

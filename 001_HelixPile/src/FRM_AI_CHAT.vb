@@ -282,7 +282,7 @@ Public Class FRM_AI_CHAT
         Dim bi As BoringHelpers.Boring = proj.Borings(bd.BoringIndex)
         Dim SoilProfileNAMEs As New List(Of EarthPressure.SoilLayer2)
         For i = 0 To bi.Layers.Count - 1
-            SoilProfileNAMEs.Add(proj.Sleeves(bi.Layers(i).a))
+            SoilProfileNAMEs.Add(proj.Sleeves(bi.Layers(i).SoilTypeIndex))
         Next
         Return SoilProfileNAMEs
     End Function
@@ -292,9 +292,9 @@ Public Class FRM_AI_CHAT
         Dim bd As SummaryTableBuilder.DesignSection = proj.DesignSections(SelectedLoadCase)
         Dim bi As BoringHelpers.Boring = proj.Borings(bd.BoringIndex)
         For i = 0 To bi.Layers.Count - 1
-            Dim Gridtag = proj.Sleeves(bi.Layers(i).a).TAG
-            proj.Sleeves(bi.Layers(i).a) = Soils(i)
-            proj.Sleeves(bi.Layers(i).a).TAG = Gridtag
+            Dim Gridtag = proj.Sleeves(bi.Layers(i).SoilTypeIndex).TAG
+            proj.Sleeves(bi.Layers(i).SoilTypeIndex) = Soils(i)
+            proj.Sleeves(bi.Layers(i).SoilTypeIndex).TAG = Gridtag
         Next
     End Sub
 

@@ -59,7 +59,7 @@ Partial Public Class FRM_AxialSpringResults
                 ResultsGrid(0, i).Value = 0
                 ResultsGrid(1, i).Value = Math.Round(a.ZCoord(i), 2)
                 ResultsGrid(2, i).Value = a.SoilLayers(i).Name
-                ResultsGrid(3, i).Value = Math.Round(a.SoilLayers(i).E, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                ResultsGrid(3, i).Value = Math.Round(a.SoilLayers(i).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 'qui calcolo il fattore di sicurezza come l'integrale della linea di risposta...
                 Try
@@ -474,7 +474,7 @@ Partial Public Class FRM_AxialSpringResults
         d(0, b).Value = 0
         d(1, b).Value = Math.Round(a.TopElevation, 2)
         d(2, b).Value = a.StageSoilLayers(c).Name
-        d(3, b).Value = Math.Round(a.StageSoilLayers(c).E, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+        d(3, b).Value = Math.Round(a.StageSoilLayers(c).ElasticModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
         Try
             d(4, b).Value = Math.Round(a.PyResponsesTop(c).Pressure(a.PyResponsesTop(c).Pressure.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)

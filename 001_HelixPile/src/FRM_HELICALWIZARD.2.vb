@@ -258,8 +258,8 @@ Partial Public Class FRM_HelicalWizard
             'check for external pile
             If PipeSquareGroutedRadio.Checked Then
                 _items(nSEC).HasExternalPipe = True
-                _items(nSEC).ExternalPipe.PipeDiameter = LengthTextBox.Text
-                _items(nSEC).ExternalPipe.PipeThickness = DiameterTextBox.Text
+                _items(nSEC).ExternalPipe.OuterDiameter = LengthTextBox.Text
+                _items(nSEC).ExternalPipe.WallThickness = DiameterTextBox.Text
                 _settingsSource.Pile.Lexternal = DescriptionTextBox.Text
             Else
                 _items(nSEC).HasExternalPipe = False

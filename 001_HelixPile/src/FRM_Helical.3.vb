@@ -72,12 +72,12 @@ Partial Public Class FRM_Helical
         TplasticBox.Text = anchor.Tplastic
         QtensionBox.Text = anchor.ShaftCapacity
         EndOffsetBox.Text = anchor.InitialOffset
-        HelixNameBox.Text = anchor.Helices(helixIndex).Dh
-        QshaftBox.Text = anchor.Helices(helixIndex).Th
+        HelixNameBox.Text = anchor.Helices(helixIndex).HelixDiameter
+        QshaftBox.Text = anchor.Helices(helixIndex).HelixThickness
         PitchBox.Text = anchor.Helices(helixIndex).Pitch
-        SBox.Text = anchor.Helices(helixIndex).S
+        SBox.Text = anchor.Helices(helixIndex).Spacing
         EffectiveHelixBox.Text = anchor.Helices(helixIndex).AhelixEffective
-        QsBox.Text = anchor.Helices(helixIndex).Qs
+        QsBox.Text = anchor.Helices(helixIndex).ShaftResistance
         ShaftBox.Text = anchor.TipCapacity
         NHelixBox.Text = anchor.Nhelix
 
@@ -198,25 +198,25 @@ Partial Public Class FRM_Helical
                 PlatesGrid.Rows.Add()
                 PlatesGrid.Rows(ni).HeaderCell.Value = (ni + 1).ToString
                 If c1 >= 0 Then
-                    PlatesGrid.Item(c1, ni).Value = anchor.Helices(ni).Dh
+                    PlatesGrid.Item(c1, ni).Value = anchor.Helices(ni).HelixDiameter
                 End If
                 If c2 >= 0 Then
-                    PlatesGrid.Item(c2, ni).Value = anchor.Helices(ni).B
+                    PlatesGrid.Item(c2, ni).Value = anchor.Helices(ni).Width
                 End If
                 If c3 >= 0 Then
                     PlatesGrid.Item(c3, ni).Value = anchor.Helices(ni).Bext
                 End If
                 If c4 >= 0 Then
-                    PlatesGrid.Item(c4, ni).Value = anchor.Helices(ni).S
+                    PlatesGrid.Item(c4, ni).Value = anchor.Helices(ni).Spacing
                 End If
                 If c5 >= 0 Then
-                    PlatesGrid.Item(c5, ni).Value = anchor.Helices(ni).Th
+                    PlatesGrid.Item(c5, ni).Value = anchor.Helices(ni).HelixThickness
                 End If
                 If c6 >= 0 Then
                     PlatesGrid.Item(c6, ni).Value = anchor.Helices(ni).AhelixEffective
                 End If
                 If c7 >= 0 Then
-                    PlatesGrid.Item(c7, ni).Value = anchor.Helices(ni).Qs
+                    PlatesGrid.Item(c7, ni).Value = anchor.Helices(ni).ShaftResistance
                 End If
             Next
         Catch ex As Exception

@@ -223,7 +223,7 @@ Partial Public Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
-        _sections(pix).Helices(_pointIndex).Qs = CDbl(sender.Text)
+        _sections(pix).Helices(_pointIndex).ShaftResistance = CDbl(sender.Text)
     End Sub
 
     Private Sub TXT_Qut_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftBox.Validated

@@ -6,14 +6,14 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).Helices(_pointIndex).Dh
-        _sections(id).Helices(_pointIndex).Dh = sender.Text
+        Dim oldvalue = _sections(id).Helices(_pointIndex).HelixDiameter
+        _sections(id).Helices(_pointIndex).HelixDiameter = sender.Text
 
-        If oldvalue <> _sections(id).Helices(_pointIndex).Dh Then
+        If oldvalue <> _sections(id).Helices(_pointIndex).HelixDiameter Then
             Dim response As MsgBoxResult = MsgBox("Helix Diameter (Dh) has been changed." & vbNewLine & "The area of the helix should be recalculated", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
 
             If response = MsgBoxResult.Yes Then
-                _sections(id).Helices(_pointIndex).AhelixEffective = Math.PI * ((MOD_3D_Project.GeneralInfo.Abar ^ 2) * ((_sections(id).Helices(_pointIndex).Dh ^ 2) - (_sections(id).PipeDiameter ^ 2)))
+                _sections(id).Helices(_pointIndex).AhelixEffective = Math.PI * ((MOD_3D_Project.GeneralInfo.Abar ^ 2) * ((_sections(id).Helices(_pointIndex).HelixDiameter ^ 2) - (_sections(id).PipeDiameter ^ 2)))
 
                 Dim _nd As Integer = MOD_3D_Project.GeneralInfo.ndec + 1
                 If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
@@ -59,7 +59,7 @@ Partial Public Class FRM_Helical
             'Validate the input value=============================================================
             'Set bounds
             Dim lb As Double = 0.2
-            Dim ub As Double = 2 * _sections(id).Helices(_pointIndex).Dh
+            Dim ub As Double = 2 * _sections(id).Helices(_pointIndex).HelixDiameter
 
             'Validating input value
             UnitConversions.ValidateNumber(sender, lb, ub, MOD_3D_Project.Project3D.GeneralInfo.d)
@@ -74,8 +74,8 @@ Partial Public Class FRM_Helical
 
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
-        Dim oldvalue = _sections(id).Helices(_pointIndex).S
-        _sections(id).Helices(_pointIndex).S = sender.Text
+        Dim oldvalue = _sections(id).Helices(_pointIndex).Spacing
+        _sections(id).Helices(_pointIndex).Spacing = sender.Text
     End Sub
 
     Private Sub TXT_s_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SBox.Validating

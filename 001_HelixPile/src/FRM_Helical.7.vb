@@ -241,13 +241,13 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim Dp As Double = _sections(ind).ExternalPipe.PipeDiameter
-        _sections(ind).ExternalPipe.PipeDiameter = sender.Text
-        Dim Factor As Double = _sections(ind).ExternalPipe.PipeDiameter / NumericConstants.GetDouble(11)
-        Dim tp As Double = Math.Min(Factor, _sections(ind).ExternalPipe.PipeThickness)
-        _sections(ind).ExternalPipe.PipeThickness = tp
+        Dim Dp As Double = _sections(ind).ExternalPipe.OuterDiameter
+        _sections(ind).ExternalPipe.OuterDiameter = sender.Text
+        Dim Factor As Double = _sections(ind).ExternalPipe.OuterDiameter / NumericConstants.GetDouble(11)
+        Dim tp As Double = Math.Min(Factor, _sections(ind).ExternalPipe.WallThickness)
+        _sections(ind).ExternalPipe.WallThickness = tp
 
-        If Dp <> _sections(ind).ExternalPipe.PipeDiameter Then
+        If Dp <> _sections(ind).ExternalPipe.OuterDiameter Then
             Dim message As String = "Επανυπολογισμός Χαρακτηριστικών Εξωτερικού Σωλήνα?"
             Dim answer As MsgBoxResult
             answer = MsgBox(message, vbYesNo, " : Παρατήρηση")
@@ -262,10 +262,10 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        Dim tp As Double = _sections(ind).ExternalPipe.PipeThickness
-        _sections(ind).ExternalPipe.PipeThickness = sender.Text
+        Dim tp As Double = _sections(ind).ExternalPipe.WallThickness
+        _sections(ind).ExternalPipe.WallThickness = sender.Text
 
-        If tp <> _sections(ind).ExternalPipe.PipeThickness Then
+        If tp <> _sections(ind).ExternalPipe.WallThickness Then
             Dim message As String = "Επανυπολογισμός Χαρακτηριστικών Εξωτερικού Σωλήνα?"
             Dim answer As MsgBoxResult
             answer = MsgBox(message, vbYesNo, " : Παρατήρηση")
@@ -280,7 +280,7 @@ Partial Public Class FRM_Helical
         Dim Value As Double
         Try
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.PipeDiameter, CountryLookup.Project3D.GeneralInfo.d)
+            Value = UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.OuterDiameter, CountryLookup.Project3D.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -334,7 +334,7 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        _sections(ind).ExternalPipe.SectionModulusX = sender.Text
+        _sections(ind).ExternalPipe.SectionModulusXX = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeZxxTextBox.Validated
@@ -342,7 +342,7 @@ Partial Public Class FRM_Helical
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
         Dim ind As Int32 = Me.SectionList.SelectedIndex
-        _sections(ind).ExternalPipe.PlasticModulusX = sender.Text
+        _sections(ind).ExternalPipe.PlasticModulusXX = sender.Text
 
     End Sub
     Private Sub TXT_PIPE_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles JPipeTextBox.Validated

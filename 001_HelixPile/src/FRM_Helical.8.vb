@@ -5,7 +5,7 @@ Partial Class FRM_Helical
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim text As String = CStr(CallByName(sender, StringResources.Decode("", 62763), CallType.Get))
         Dim index As Integer = SectionList.SelectedIndex
-        _sections(index).ExternalPipe.r = CDbl(CallByName(sender, StringResources.Decode("", 61764), CallType.Get))
+        _sections(index).ExternalPipe.RadiusOfGyration = CDbl(CallByName(sender, StringResources.Decode("", 61764), CallType.Get))
     End Sub
 
     Private Sub TXT_Dp_TextChanged(sender As Object, e As System.EventArgs) Handles DpBox.TextChanged

@@ -90,8 +90,8 @@ Partial Public Class FRM_HelicalWizard
         Dim h As Integer = Me.PileSectionComboBox.SelectedIndex
         If PipeSquareGroutedRadio.Checked Then
             Me._items(h).HasExternalPipe = True
-            Me._items(h).ExternalPipe.PipeDiameter = CDbl(LengthTextBox.Text)
-            Me._items(h).ExternalPipe.PipeThickness = CDbl(DiameterTextBox.Text)
+            Me._items(h).ExternalPipe.OuterDiameter = CDbl(LengthTextBox.Text)
+            Me._items(h).ExternalPipe.WallThickness = CDbl(DiameterTextBox.Text)
             Me._settingsSource.Pile.Lexternal = CDbl(DescriptionTextBox.Text)
         End If
 
@@ -152,8 +152,8 @@ Partial Public Class FRM_HelicalWizard
         If PipeSquareGroutedRadio.Checked Then
             Dim j As Integer = Me.PileSectionComboBox.SelectedIndex
             Me._items(j).HasExternalPipe = True
-            Me._items(j).ExternalPipe.PipeDiameter = CDbl(LengthTextBox.Text)
-            Me._items(j).ExternalPipe.PipeThickness = CDbl(DiameterTextBox.Text)
+            Me._items(j).ExternalPipe.OuterDiameter = CDbl(LengthTextBox.Text)
+            Me._items(j).ExternalPipe.WallThickness = CDbl(DiameterTextBox.Text)
             For h = 0 To Me._items.GetUpperBound(0)
                 Me._items(h).RecalculateExternalPipeBasicProperties()
 

@@ -126,11 +126,11 @@ Partial Public Class FRM_Main
         s = UnitConversions.SelectedLoadCase
         UnitConversions.AllowRotation = ToolBarButton46Toggle.Pressed
         If UnitConversions.AllowRotation = True Then
-            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).isTopTransparent = True
-            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).isBottomTransparent = True
+            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).ShowDataLabels = True
+            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).ShowCaption = True
         Else
-            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).isTopTransparent = False
-            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).isBottomTransparent = False
+            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).ShowDataLabels = False
+            CountryLookup.Project3D.DesignSections(s).SoilLayers(0).ShowCaption = False
         End If
         refreshViews()
     End Sub

@@ -57,9 +57,9 @@ Partial Friend Class FeModelImporter
             If ctop = cbottom Then Continue For
             If (top > cbottom AndAlso z < Math.Min(ctop, top)) Then
                 If z < cbottom Then
-                    sv += (Math.Min(ctop, top) - cbottom) * Project.Sleeves(Volumes(i).matid + 1).gt * Project.GeneralInfo.v
+                    sv += (Math.Min(ctop, top) - cbottom) * Project.Sleeves(Volumes(i).matid + 1).UnitWeightTotal * Project.GeneralInfo.v
                 Else
-                    sv += (Math.Min(ctop, top) - z) * Project.Sleeves(Volumes(i).matid + 1).gt * Project.GeneralInfo.v
+                    sv += (Math.Min(ctop, top) - z) * Project.Sleeves(Volumes(i).matid + 1).UnitWeightTotal * Project.GeneralInfo.v
                 End If
             End If
         Next

@@ -14,15 +14,15 @@ Partial Friend Class FeModelImporter
             Dim ix As Integer
             ix = getSoilId(TetraElements(i).CentroidX, TetraElements(i).CentroidY, TetraElements(i).CentroidZ)
 
-            TetraElements(i).PermeabilityX = Project.Sleeves(ix + 1).Kx * 1.0# * 1.0#
-            TetraElements(i).PermeabilityY = Project.Sleeves(ix + 1).Kx * 1.0# * 1.0#
-            TetraElements(i).PermeabilityZ = Project.Sleeves(ix + 1).Kz * 1.0# * 1.0#
-            TetraElements(i).Density = Project.Sleeves(ix + 1).rho
+            TetraElements(i).PermeabilityX = Project.Sleeves(ix + 1).ShearStiffnessX * 1.0# * 1.0#
+            TetraElements(i).PermeabilityY = Project.Sleeves(ix + 1).ShearStiffnessX * 1.0# * 1.0#
+            TetraElements(i).PermeabilityZ = Project.Sleeves(ix + 1).ShearStiffnessZ * 1.0# * 1.0#
+            TetraElements(i).Density = Project.Sleeves(ix + 1).GetDensity()
             TetraElements(i).MaterialId = ix
 
             TetraElements(i).RestEarthPressureCoefficient = getSoilKo(TetraElements(i).CentroidX, TetraElements(i).CentroidY, TetraElements(i).CentroidZ)
 
-            TetraElements(i).BodyLoadZ = -Project.Sleeves(ix + 1).gt * Project.GeneralInfo.v
+            TetraElements(i).BodyLoadZ = -Project.Sleeves(ix + 1).UnitWeightTotal * Project.GeneralInfo.v
         Next
     End Sub
 

@@ -219,7 +219,7 @@ Partial Friend Class FeModelImporter
         For i As Integer = 0 To Me.TetraElements.Count - 1
             If (Me.TetraElements(i).Active(stage) = True) Then
                 If param5(i) = True Then
-                    Me.TetraElements(i).recordBodyLoad(writer, New Double() {0.0R, 0.0R, -Me.Project.Sleeves(param7(i)).gt * Me.Project.GeneralInfo.v})
+                    Me.TetraElements(i).recordBodyLoad(writer, New Double() {0.0R, 0.0R, -Me.Project.Sleeves(param7(i)).UnitWeightTotal * Me.Project.GeneralInfo.v})
                 Else
                     Me.TetraElements(i).recordBodyLoad(writer)
                 End If

@@ -8,7 +8,7 @@ Partial Friend Class FeModelImporter
         Using writer As New System.IO.StreamWriter(filename)
             writer.WriteLine("#node X Y")
             For i = 1 To Project.Sleeves.Count - 1
-                writer.WriteLine("nDMaterial ElasticIsotropic " & i & " " & Project.Sleeves(i).E & " " & Project.Sleeves(i).v)
+                writer.WriteLine("nDMaterial ElasticIsotropic " & i & " " & Project.Sleeves(i).ElasticModulus & " " & Project.Sleeves(i).PoissonRatio)
             Next
             For i = 0 To Nodes2.Count - 1
                 writer.WriteLine("node " & Nodes2(i).id & " " & Nodes2(i).x & " " & Nodes2(i).y & " " & Nodes2(i).z)

@@ -53,16 +53,16 @@ Partial Friend Class FeModelImporter
             End If
             ' Steel weight plus the weight of the transformed grout, divided by Water().g times
             ' ProjectInfo.v.
-            GBHgeo = (helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).g + EBH * lengthPow2 * CountryLookup.Concrete(0).g) / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            GBHgeo = (helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).Height + EBH * lengthPow2 * CountryLookup.Concrete(0).Height) / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
             sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + EBH) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + IBH) * lengthPow4, (helical.MomentOfInertia + IBH) * lengthPow4, GBHgeo, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit)
         End If
         'SET EXTERNAL PIPE
 
         If helical.HasExternalPipe Then
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + helical.ExternalPipe.I) * lengthPow4, (helical.MomentOfInertia + helical.ExternalPipe.I) * lengthPow4, GBHgeo, (helical.ExternalPipe.Dp) * lengthUnit, (helical.ExternalPipe.Dp) * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.Dp * lengthUnit, 0, Drawing.Color.IndianRed))
+            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).Height / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, GBHgeo, (helical.ExternalPipe.OuterDiameter) * lengthUnit, (helical.ExternalPipe.OuterDiameter) * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.OuterDiameter * lengthUnit, 0, Drawing.Color.IndianRed))
         End If
 
         'SET EXTERNAL PIPE and GROUT 
@@ -74,10 +74,10 @@ Partial Friend Class FeModelImporter
             EBHPipe = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 2) / 4
             IBHPipe = (helical.ConcreteModulus / helical.ElasticModulus) * 1000 * ((pile.ShaftGroutDiameter) ^ 4) / 64
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g + EBHPipe * lengthPow2 * CountryLookup.Concrete(0).g
-            GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (EBHPipe + helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2, helical.ElasticModulus * eFactor, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.I) * lengthPow4, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.I) * lengthPow4, GBHgeo, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.Dp) * lengthUnit, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.Dp) * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.Dp * lengthUnit, 0, Drawing.Color.IndianRed))
+            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g + EBHPipe * lengthPow2 * CountryLookup.Concrete(0).g
+            GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            sections(sections.Count - 1).inputElastic(sections.Count, (EBHPipe + helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2, helical.ElasticModulus * eFactor, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, (IBHPipe + helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, GBHgeo, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.OuterDiameter) * lengthUnit, Math.Max(pile.ShaftGroutDiameter, helical.ExternalPipe.OuterDiameter) * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.OuterDiameter * lengthUnit, 0, Drawing.Color.IndianRed))
         End If
         'SET RC
         Dim ERC As Double
@@ -87,15 +87,15 @@ Partial Friend Class FeModelImporter
             ERC = (concreteE / helical.ElasticModulus) * 1000 * (helical.ConcreteSection.Area)
             IRC = (concreteE / helical.ElasticModulus) * 1000 * ((helical.ConcreteSection.Height) ^ 4) / 64
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g + ERC * lengthPow2 * CountryLookup.Concrete(0).g
-            GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g + ERC * lengthPow2 * CountryLookup.Concrete(0).g
+            GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
             sections(sections.Count - 1).inputElastic(sections.Count, (ERC + helical.CrossSectionArea) * lengthPow2, helical.ElasticModulus * eFactor, (IRC + helical.MomentOfInertia) * lengthPow4, (IRC + helical.MomentOfInertia) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
             beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
             'SET RC ONLY
             If pile.LrcONLY > 0 Then
                 sections.Add(New ElasticSection)
                 GBHgeo = ERC * lengthPow2 * CountryLookup.Concrete(0).g
-                GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+                GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
                 sections(sections.Count - 1).inputElastic(sections.Count, (ERC) * lengthPow2, helical.ElasticModulus * eFactor, (IRC) * lengthPow4, (IRC) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
                 beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
             End If

@@ -120,7 +120,7 @@ Partial Friend Class FeModelImporter
 
     Public Sub New(ByRef model As CountryLookup.ProjectModel, Optional firstFlag As Boolean = False, Optional secondFlag As Boolean = False)
         Me.Project = model
-        Me._pendingValue = Me.Project.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.g * Me.Project.GeneralInfo.v
+        Me._pendingValue = Me.Project.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.Height * Me.Project.GeneralInfo.v
         CorrectIllMesh()
         ImportModelinSystematicFEM(firstFlag, secondFlag)
         For stage As Integer = BinaryResources.GetInt(1) To Nstages Step BinaryResources.GetInt(0)

@@ -243,7 +243,7 @@ Partial Module FemPileAnalysis
                     Dim quickFlag As Double = BinaryResources.GetDouble(8)
                     ' INST.Ratio is computed only when a result point is given, and it indexes
                     ' MySlabs.Sleeves by the soil index of the layer at the bore.
-                    SoilResults.INST.Ratio = SummaryTableBuilder.Calculate_SZ3D_AtPointQuick(NA, X, SoilResults.Position.Y, ELbase, MySlabs.Sleeves(vER).v,
+                    SoilResults.INST.Ratio = SummaryTableBuilder.Calculate_SZ3D_AtPointQuick(NA, X, SoilResults.Position.Y, ELbase, MySlabs.Sleeves(vER).PoissonRatio,
                                                                                              geometry, MyOptionsCalc, quickFlag, BinaryResources.GetInt(1) <> 0, MySlabs)
                 End If
 
@@ -592,7 +592,7 @@ Partial Module FemPileAnalysis
                 ' active stage, and only when the second test on FIRSTK also holds. VB And
                 ' evaluates both sides.
                 If resHOLDER2.MyN = FIRSTK And If(FIRSTK < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
-                    CalculateDrillFluidPressure(resHOLDER2, MyLine, geometry.ProjectInfo, geometry.Water(BinaryResources.GetInt(1)).g * geometry.ProjectInfo.Gap)
+                    CalculateDrillFluidPressure(resHOLDER2, MyLine, geometry.ProjectInfo, geometry.Water(BinaryResources.GetInt(1)).Height * geometry.ProjectInfo.Gap)
                     CalculateMinDrillingPressures(resHOLDER2, geometry.ProjectInfo, MyLine)
                 End If
 

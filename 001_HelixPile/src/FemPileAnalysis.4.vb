@@ -18,7 +18,7 @@ Partial Module FemPileAnalysis
             ' Only the first design section and its first water entry are used.
             Dim Section As SummaryTableBuilder.DesignSection = ProjectData.DesignSections(BinaryResources.GetInt(1))
 
-            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).UnitWeight
+            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).Height
 
             Dim Ps As SteelBeamXml.SteelBeamSection
             Ps = GetSteelBeamFromSubwayAlignment(HYDrch, ProjectData)
@@ -335,7 +335,7 @@ Partial Module FemPileAnalysis
 
             ' Unlike the local gamaW in the per-stage method, this water unit weight includes the
             ' Gap factor, and the fluid pressures are built from it.
-            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).UnitWeight * ProjectData.GeneralInfo.Gap
+            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).Height * ProjectData.GeneralInfo.Gap
 
 
             For Each PT In RES.RES
@@ -401,7 +401,7 @@ Partial Module FemPileAnalysis
 
             Dim Section As SummaryTableBuilder.DesignSection = ProjectData.DesignSections(BinaryResources.GetInt(1))
 
-            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).UnitWeight
+            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).Height
             Dim DKR As Double = Prj.DiameterDX * ProjectData.GeneralInfo.Span * BinaryResources.GetDouble(17)
 
             Dim Stage As Integer = BinaryResources.GetInt(1)
@@ -969,7 +969,7 @@ Partial Module FemPileAnalysis
 
             Dim Section As SummaryTableBuilder.DesignSection = ProjectData.DesignSections(BinaryResources.GetInt(1))
 
-            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).UnitWeight * ProjectData.GeneralInfo.Gap
+            Dim gamaW As Double = Section.Water(BinaryResources.GetInt(1)).Height * ProjectData.GeneralInfo.Gap
             Dim gamaW_Eff As Double = gamaW * Me.FluidDensityFactor
 
 

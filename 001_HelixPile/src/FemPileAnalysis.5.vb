@@ -825,7 +825,7 @@ Partial Module FemPileAnalysis
             ' The unit weight comes from the first design section's first water entry, times
             ' GeneralInfo.Gap.
             Dim BPdipan As SummaryTableBuilder.DesignSection = MyM.DesignSections.Item(0)
-            Dim Weight As Double = BPdipan.Water(0).g * MyM.GeneralInfo.Gap
+            Dim Weight As Double = BPdipan.Water(0).Height * MyM.GeneralInfo.Gap
             Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(MyM.fg, MyMB.Reference)
             Dim p As MaterialData.Material = MyM.fg(index).Clone()
             For Each BPi As AlignmentPoint In MyEL.Points

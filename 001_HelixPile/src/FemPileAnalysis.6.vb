@@ -255,7 +255,7 @@ Partial Friend Module FemPileAnalysis
             For Each item In RR.Points
                 Rho = BinaryResources.GetDouble(103)
 
-                If item.SoilIndex > BinaryResources.GetInt(1) Then Rho = PR.Sleeves(item.SoilIndex).v
+                If item.SoilIndex > BinaryResources.GetInt(1) Then Rho = PR.Sleeves(item.SoilIndex).PoissonRatio
                 item.INST.Ratio = SummaryTableBuilder.Calculate_SZ3D_AtPointQuick(IntervalID, item.Position.X, z, item.Position.Z, Rho, FF, MyLiveCache, QuickFlag, CBool(BinaryResources.GetInt(0)), PR)
             Next
 

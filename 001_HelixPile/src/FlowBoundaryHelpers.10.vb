@@ -123,7 +123,7 @@ Partial Module FlowBoundaryHelpers
         Dim HeadLoss As Double
         Try
             'Define the velocity head in the pipe
-            Dim Vheadpipe As Double = DGS.Walls(BinaryResources.GetInt(1)).GroundWater.g * EI.Gap
+            Dim Vheadpipe As Double = DGS.Walls(BinaryResources.GetInt(1)).GroundWater.Height * EI.Gap
             'Get the WSE of the left and right
             Dim WelL As Double
             Dim WelR As Double

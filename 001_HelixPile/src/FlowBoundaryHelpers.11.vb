@@ -156,7 +156,7 @@ Partial Module FlowBoundaryHelpers
         Dim iZero As Integer
         ' CInt rounds the product to a whole number (ties to even) before it scales every stress
         ' below.
-        Dim ABC As Integer = CInt(myOpenPit.Walls(0).GroundWater.g * myOpenPit.ProjectInfo.v)
+        Dim ABC As Integer = CInt(myOpenPit.Walls(0).GroundWater.Height * myOpenPit.ProjectInfo.v)
 
 
         X_Slab(0) = myOpenPit.Walls(0).Stages(SlabI).LeftSurface(myOpenPit.Walls(0).Stages(SlabI).LeftSurface.GetUpperBound(0)).X

@@ -179,13 +179,13 @@ Partial Friend Module FlowBoundaryHelpers
                         Next
                     ElseIf yloc > slopeY Then
                         If yloc < ZD Then
-                            U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                            U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.Height / steep
                         End If
                     ElseIf yloc < Nodes(cc, CHA).Y Then
                         ' Below the mesh bottom, pressure is hydrostatic from the bottom-row head
                         ' H interpolated at xloc: (H - y) * unit weight / steep.
                         NodeHeadu = GeometryHelpers.Find_VALinBetweenX(xloc, Nodes(cc, CHA).X, Nodes(cc, CHA).H, Nodes(cc + 1, CHA).X, Nodes(cc + 1, CHA).H)
-                        U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                        U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.Height / steep
                         ' The first matching column settles the result, so the column scan stops
                         ' here.
                         Exit For
@@ -211,14 +211,14 @@ Partial Friend Module FlowBoundaryHelpers
                 Next rr
             ElseIf yloc > Nodes(0, 0).Y Then
                 If yloc < ZD Then
-                    U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                    U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.Height / steep
                 Else
                     U_FlowNetXYZ_2WALLS = BinaryResources.GetDouble(8)
                 End If
             ElseIf yloc < Nodes(0, CHA).Y Then
                 ' Below the mesh, the hydrostatic value uses the head H of the bottom-left node.
                 NodeHeadu = Nodes(0, CHA).H
-                U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.Height / steep
             End If
 
 
@@ -237,13 +237,13 @@ Partial Friend Module FlowBoundaryHelpers
                 Next rr
             ElseIf yloc > Nodes(CHI, 0).Y Then
                 If yloc < ZD Then
-                    U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                    U_FlowNetXYZ_2WALLS = (ZD - yloc) * Soils.Walls(0).GroundWater.Height / steep
                 Else
                     U_FlowNetXYZ_2WALLS = BinaryResources.GetDouble(8)
                 End If
             ElseIf yloc < Nodes(CHI, CHA).Y Then
                 NodeHeadu = Nodes(CHI, CHA).H
-                U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.UnitWeight / steep
+                U_FlowNetXYZ_2WALLS = (NodeHeadu - yloc) * Soils.Walls(0).GroundWater.Height / steep
             End If
 
         End If
@@ -378,7 +378,7 @@ donegwt:
                 GWRootY = NCL_U.Z
                 For cc = 0 To Soils.Walls(0).Settings.Nd()
                     If Soils.Walls(0).Settings.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(0).Settings.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)), BinaryResources.GetDouble(8))
+                    Soils.Walls(0).Settings.LeftPressure(cc, pn) = System.Math.Max(GN.Gap * Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)), BinaryResources.GetDouble(8))
                 Next
             End If
         End If
@@ -432,7 +432,7 @@ donegwt:
             GWRootY = NCL_U.AlternateLevel
             For cc = 0 To Soils.Walls(0).Settings.Nd()
                 If Soils.Walls(0).Settings.RES.EL(cc) < Wall_s2w_u.RightSurface(0).Y Then Exit For
-                Soils.Walls(0).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                Soils.Walls(0).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
             Next
         End If
         'END OF U_WALL FLOWNET
@@ -533,7 +533,7 @@ donegwt:
                 GWRootY = NCL_D.Z
                 For cc = 0 To Soils.Walls(1).Settings.Nd()
                     If Soils.Walls(1).Settings.RES.EL(cc) < MaxV Then Exit For
-                    Soils.Walls(1).Settings.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                    Soils.Walls(1).Settings.LeftPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             '************************************************************************************************************************
@@ -581,7 +581,7 @@ donegwt:
                 GWRootY = NCL_D.AlternateLevel
                 For cc = 0 To Soils.Walls(1).Settings.Nd()
                     If Soils.Walls(1).Settings.RES.EL(cc) < Wall_s2w_d.RightSurface(0).Y Then Exit For
-                    Soils.Walls(1).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.UnitWeight * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
+                    Soils.Walls(1).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
                 Next
             End If
             'END OF THE D/S WALL

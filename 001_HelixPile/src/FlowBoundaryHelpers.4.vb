@@ -20,7 +20,7 @@ Partial Module FlowBoundaryHelpers
         YTOPOFWATER = Water_EL(BelowDL, Ybelow, CurrentProjectFile, Lines)
 
         'get the water unit weight to calc the stress
-        Dim gamw As Double = CurrentProjectFile.Water.g * CurrentProjectFile.ProjectInfo.Gap
+        Dim gamw As Double = CurrentProjectFile.Water.Height * CurrentProjectFile.ProjectInfo.Gap
 
         If Y_at_BOTTOM_of_zone < Y_at_TOP_of_zone Then
             Dim swap As Double

@@ -141,13 +141,13 @@ Partial Module FlowBoundaryHelpers
                 'Water head above grid point j (Right Side)
                 ground.PassivePressureR(j, i) = Math.Max(zsury - ground.RES.EL(j), BinaryResources.GetDouble(8))
 
-                ground.WaterPressureO(j, i) = stages.Walls(BinaryResources.GetInt(1)).GroundWater.g * ground.PassivePressureQ(j, i) / WPh
+                ground.WaterPressureO(j, i) = stages.Walls(BinaryResources.GetInt(1)).GroundWater.Height * ground.PassivePressureQ(j, i) / WPh
 
                 If flg And (is_zsurface = -1) AndAlso (ground.RES.EL(j) > TP) Then
                     ground.WaterPressureO(j, i) = BinaryResources.GetDouble(8)
                 End If
 
-                ground.WaterPressureP(j, i) = stages.Walls(BinaryResources.GetInt(1)).GroundWater.g * ground.PassivePressureR(j, i) / WPh
+                ground.WaterPressureP(j, i) = stages.Walls(BinaryResources.GetInt(1)).GroundWater.Height * ground.PassivePressureR(j, i) / WPh
 
                 If flg And (is_zsurface = BinaryResources.GetInt(0)) AndAlso (ground.RES.EL(j) > TP_Up) Then
                     ground.WaterPressureP(j, i) = BinaryResources.GetDouble(8)

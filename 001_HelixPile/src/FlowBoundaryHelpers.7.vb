@@ -447,7 +447,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                             If SO.RES.EL(i) >= tpa_l_utopEL And SO.RES.EL(i) <= wAInput Then
                                 Dim L4 As Double = (wAInput - SO.RES.EL(i))
-                                SO.WaterPressureO(i, stage) = L4 * wa.Multiplier / Rho
+                                SO.WaterPressureO(i, stage) = L4 * wa.Height / Rho
                             Else
 
                                 SO.WaterPressureO(i, stage) = GetDouble(8)
@@ -470,7 +470,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                             If SO.RES.EL(i) >= tpa_l_utopEL And SO.RES.EL(i) <= wB Then
                                 Dim L4 As Double = (wB - SO.RES.EL(i))
-                                SO.WaterPressureP(i, stage) = L4 * wa.Multiplier / Rho
+                                SO.WaterPressureP(i, stage) = L4 * wa.Height / Rho
                             Else
                                 SO.WaterPressureP(i, stage) = GetDouble(8)
                             End If
@@ -566,7 +566,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                                     Dim L4 As Double = (runningsum_A - SO.RES.EL(i))
 
-                                    SO.WaterPressureO(i, stage) = L4 * wa.Multiplier / Rho
+                                    SO.WaterPressureO(i, stage) = L4 * wa.Height / Rho
 
 
                                 End If
@@ -576,7 +576,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
                                 If SO.RES.EL(i) <= wAInput Then
 
                                     Dim L4 As Double = (runningsum_A - SO.RES.EL(i))
-                                    SO.WaterPressureO(i, stage) = L4 * wa.Multiplier / Rho
+                                    SO.WaterPressureO(i, stage) = L4 * wa.Height / Rho
 
                                 End If
 
@@ -607,7 +607,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
                     i = GetInt(1)
                     If SO.RES.EL(GetInt(1)) <= wAInput Then
 
-                        SO.WaterPressureO(GetInt(1), stage) = ((wAInput - SO.RES.EL(GetInt(1))) * wa.Multiplier / Rho)
+                        SO.WaterPressureO(GetInt(1), stage) = ((wAInput - SO.RES.EL(GetInt(1))) * wa.Height / Rho)
 
 
                         If fl And Lride = -1 Then
@@ -666,7 +666,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                                     Dim L4 As Double = (runningsum_A - SO.RES.EL(i))
 
-                                    SO.WaterPressureP(i, stage) = L4 * wa.Multiplier / Rho
+                                    SO.WaterPressureP(i, stage) = L4 * wa.Height / Rho
 
 
                                 End If
@@ -676,7 +676,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
                                 If SO.RES.EL(i) <= wB Then
 
                                     Dim L4 As Double = (wB - SO.RES.EL(i))
-                                    SO.WaterPressureP(i, stage) = L4 * wa.Multiplier / Rho
+                                    SO.WaterPressureP(i, stage) = L4 * wa.Height / Rho
 
                                 End If
 
@@ -701,7 +701,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                     i = GetInt(1)
                     If SO.RES.EL(GetInt(1)) <= wB Then
-                        SO.WaterPressureP(GetInt(1), stage) = ((wB - SO.RES.EL(GetInt(1))) * wa.Multiplier / Rho)
+                        SO.WaterPressureP(GetInt(1), stage) = ((wB - SO.RES.EL(GetInt(1))) * wa.Height / Rho)
 
                         If fl And Lride = GetInt(0) Then
                             If SO.RES.EL(i) > tpa_r_utopEL Then

@@ -351,10 +351,10 @@ Partial Module FlowBoundaryHelpers
     Public Sub ModifyUnits_GroundWater(ByRef piezo As FlowSettings, units As UnitConversions.UnitConversion, roundValues As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
         Dim lastStage As Integer = section.Stages().Count - BinaryResources.GetInt(0)
 
-        piezo.Multiplier *= units.Gravity
+        piezo.Height *= units.Gravity
 
         If roundValues = True Then
-            piezo.Multiplier = System.Math.Round(piezo.Multiplier, units.k)
+            piezo.Height = System.Math.Round(piezo.Height, units.k)
         End If
     End Sub
 

@@ -2,7 +2,7 @@ Partial Module FlowBoundaryHelpers
     Public Function FSHYD_SimpleFlow(ByRef stageIndex As Integer, ByRef solver As WallAnalysis.WallSolver, ByRef stage As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                               ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef writeReport As Boolean, ByRef builder As FormulaFormatting.FractionBuilder, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings) As Double
         Dim groundLeft, groundRight, waterLeft, waterRight, upliftLeft, upliftRight As Double
-        Dim waterWeight As Double = flowSettings.Multiplier * projectInfo.Gap
+        Dim waterWeight As Double = flowSettings.Height * projectInfo.Gap
         Dim index As Integer
         Dim stabFactor As Double = BinaryResources.GetDouble(9)
         Dim dstFactor As Double = BinaryResources.GetDouble(9)

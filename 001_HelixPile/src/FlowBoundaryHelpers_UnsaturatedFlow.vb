@@ -113,7 +113,7 @@ Partial Module FlowBoundaryHelpers
         ' point exactly at zwT gets zero here.
         If pointY <= zwT And pointY >= topfreesurf Then
             'free-surface node, calculate flow
-            tempdouble = (zwT - pointY) * flow.Multiplier * projectInfo.Gap
+            tempdouble = (zwT - pointY) * flow.Height * projectInfo.Gap
         Else
             If pointY >= zwT Then
                 'node is above the free-surface

@@ -184,9 +184,9 @@ Partial Module FootingModule
                 Return BinaryResources.GetDouble(8)
             Else
                 If TreatAsPileRaft Then
-                    Return (el - BaseElevation) * Parameters.Water().g * Parameters.ProjectInfo.v
+                    Return (el - BaseElevation) * Parameters.Water().Height * Parameters.ProjectInfo.v
                 Else
-                    Return Math.Min(el - BaseElevation, Thickness) * Parameters.Water().g * Parameters.ProjectInfo.v
+                    Return Math.Min(el - BaseElevation, Thickness) * Parameters.Water().Height * Parameters.ProjectInfo.v
                 End If
             End If
         End Function

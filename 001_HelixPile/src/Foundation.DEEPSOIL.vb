@@ -243,7 +243,7 @@ goToExit:
         Sub ImportModelinSystematicFEMpilegroup(ByRef DSindex As Integer)
             Dim xo, x1, z0, y0, y1 As Double
             Dim boringHelix As BoringHelpers.Boring
-            FemModel = New FeModelImporter(CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Level * CountryLookup.Project3D.GeneralInfo.Scale, Nstages)
+            FemModel = New FeModelImporter(CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.Scale, Nstages)
             FemModel.Project = CountryLookup.Project3D
             FemModel.DSindex = CStr(DSindex)
             ''''
@@ -300,7 +300,7 @@ goToExit:
         Sub ImportModelinSystematicFEMSinglePile(ByRef DSindex As Integer)
             Dim xo, x1, z0, y0, y1 As Double
             Dim boringHelix As BoringHelpers.Boring
-            FemModel = New FeModelImporter(CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Level * CountryLookup.Project3D.GeneralInfo.Scale, Nstages)
+            FemModel = New FeModelImporter(CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.Scale, Nstages)
             FemModel.Project = CountryLookup.Project3D
             FemModel.DSindex = CStr(DSindex)
             ''''

@@ -226,7 +226,7 @@ Partial Module LateralPileDrawing
                 Else
                     fxMult = BinaryResources.GetDouble(3)
                 End If
-                Draw_Pile_LateralSoilReactions(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, yadd, rescat)
+                Draw_Pile_LateralSoilReactions(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).FillBrush, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -245,7 +245,7 @@ Partial Module LateralPileDrawing
                     fxmin = waveMin
                     AdjustXaxisLimsForGraphSetting(waveMin, waveMax, gsf, xtypef, BinaryResources.GetInt(1))
                 End If
-                Draw_Pile_LateralWaveLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                Draw_Pile_LateralWaveLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).FillBrush, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -264,7 +264,7 @@ Partial Module LateralPileDrawing
                     fxmin = flowMin
                     AdjustXaxisLimsForGraphSetting(flowMin, flowMax, gsf, xtypef, BinaryResources.GetInt(1))
                 End If
-                Draw_Pile_LateralFlowLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                Draw_Pile_LateralFlowLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).FillBrush, yadd, rescat)
                 yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -282,7 +282,7 @@ Partial Module LateralPileDrawing
                 If nodedrawingoptions(BinaryResources.GetInt(1)) Then
                     yadd += Math.Abs(momMax * momentMult / gs.XScale)
                 End If
-                Draw_Pile_Moments(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, yadd, rescat)
+                Draw_Pile_Moments(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, yadd, rescat)
                 If UnitConversions.ForceRecalc And If(UseGlobalEnvelope, 1, 0) = BinaryResources.GetInt(1) Then
                     Draw_PileCap_Moment(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, Brushes.Red, yadd, rescat)
                 End If
@@ -306,7 +306,7 @@ Partial Module LateralPileDrawing
                     shearMult = BinaryResources.GetDouble(3)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(shearMax) * shearMult / gs.XScale + fxaddl
-                Draw_Pile_Shears(g, loadcase, apileres.[as](loadcase), gs, shearMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, yadd, rescat)
+                Draw_Pile_Shears(g, loadcase, apileres.[as](loadcase), gs, shearMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, yadd, rescat)
                 yadd += shearMin * shearMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
             End If
@@ -327,7 +327,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dispMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_LateralDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, yadd, rescat)
+                Draw_Pile_LateralDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, yadd, rescat)
                 yadd += dispMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -343,7 +343,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dzMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_VerticalDisplacement(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).l, yadd, rescat)
+                Draw_Pile_VerticalDisplacement(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).FillBrush, yadd, rescat)
                 yadd += dzMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -365,7 +365,7 @@ Partial Module LateralPileDrawing
                     dispMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(rotMax) * dispMult / gs.XScale + fxaddl
-                Draw_Pile_RotationDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).l, yadd, rescat)
+                Draw_Pile_RotationDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).FillBrush, yadd, rescat)
                 yadd += rotMin * dispMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
@@ -381,7 +381,7 @@ Partial Module LateralPileDrawing
                     axialMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(axMax) * axialMult / gs.XScale + fxaddl
-                Draw_Pile_AxialLoadDistribution(g, loadcase, apileres.[as](loadcase), gs, axialMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).l, yadd, nodedrawingoptions(BinaryResources.GetInt(82)))
+                Draw_Pile_AxialLoadDistribution(g, loadcase, apileres.[as](loadcase), gs, axialMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).FillBrush, yadd, nodedrawingoptions(BinaryResources.GetInt(82)))
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
                 md_def = BinaryResources.GetInt(0)
             End If
@@ -405,8 +405,8 @@ Partial Module LateralPileDrawing
                     xMult = BinaryResources.GetDouble(9)
                 End If
                 yadd += fxaddl
-                If nodedrawingoptions(BinaryResources.GetInt(174)) Then Draw_Pile_SuOrC(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).l, yadd)
-                If nodedrawingoptions(BinaryResources.GetInt(259)) Then Draw_Pile_SideShear(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).l, yadd)
+                If nodedrawingoptions(BinaryResources.GetInt(174)) Then Draw_Pile_SuOrC(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).FillBrush, yadd)
+                If nodedrawingoptions(BinaryResources.GetInt(259)) Then Draw_Pile_SideShear(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).FillBrush, yadd)
                 yadd += Math.Abs(ssMax - ssMin) * xMult / gs.XScale
                 fxaddl = BinaryResources.GetDouble(97) / gs.XScale
             End If
@@ -439,7 +439,7 @@ Partial Module LateralPileDrawing
                     Else
                         drawingmult = BinaryResources.GetDouble(9)
                     End If
-                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, md_def, gridid)
+                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, md_def, gridid)
                 Case 1
                     Dim resMin As Double, resMax As Double
                     ReturnMaxMinMoment(rchi, resMin, resMax, apileres.[as](rchi), UnitConversions.ForceRecalc, gridid)
@@ -449,7 +449,7 @@ Partial Module LateralPileDrawing
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Moments(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, md_def, gridid)
+                    Draw_Pile_Moments(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, md_def, gridid)
                 Case 2
                     Dim resMin As Double, resMax As Double
                     ReturnMaxMinShear(rchi, resMin, resMax, apileres.[as](rchi), gridid)
@@ -459,7 +459,7 @@ Partial Module LateralPileDrawing
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Shears(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, md_def, gridid)
+                    Draw_Pile_Shears(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, md_def, gridid)
                 Case 3
                     Dim resMin As Double, resMax As Double
                     ReturnMaxMinHreact(rchi, resMin, resMax, apileres.[as](rchi), gridid)
@@ -469,7 +469,7 @@ Partial Module LateralPileDrawing
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, md_def, gridid)
+                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).FillBrush, md_def, gridid)
 
             End Select
             If UnitConversions.IsCalibrated Then 'draw dimensions

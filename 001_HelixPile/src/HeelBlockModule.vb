@@ -720,7 +720,7 @@ Partial Module HeelBlockModule
             ElseIf Hwater >= Elevation Then
                 Res = 0.5 * Height * (Bbot + Btop)
             End If
-            CalculateBottomWaterForce = Res * section.Walls(0).GroundWater.g * section.ProjectInfo.v
+            CalculateBottomWaterForce = Res * section.Walls(0).GroundWater.Height * section.ProjectInfo.v
             If IsContinuous = False Then CalculateBottomWaterForce *= Width
         End Function
         Public Sub ConnectRakerSupportToHeelBlock(ByRef support As SoilReinforcement.Support, ByRef info As ProjectInfoHelper.ProjectInfo2)

@@ -111,7 +111,7 @@ Partial Public Class LayerData
                         If DGVTEXT = CountryLookup.Project3D.Sleeves(k).Name Then
                             _boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex = k
                             If ActiveCheckBox.Checked Then
-                                DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
+                                DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNormallyConsolidated * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).NormalisedOcr, 3)
                                 _boringList(ActiveBoring).Layers(ActiveRow + 1).Ko = DGVDBL
                                 LayerGrid2(3, ActiveRow).Value = DGVDBL
                             End If
@@ -125,7 +125,7 @@ Partial Public Class LayerData
                     End If
                     _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR = CDbl(DGVTEXT)
                     If ActiveCheckBox.Checked Then
-                        DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNC * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).nOCR, 3)
+                        DGVDBL = Math.Round(CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).KoNormallyConsolidated * _boringList(ActiveBoring).Layers(ActiveRow + 1).OCR ^ CountryLookup.Project3D.Sleeves(_boringList(ActiveBoring).Layers(ActiveRow + 1).SoilTypeIndex).NormalisedOcr, 3)
                         _boringList(ActiveBoring).Layers(ActiveRow + 1).Ko = DGVDBL
                         LayerGrid2(3, ActiveRow).Value = DGVDBL
                     End If

@@ -100,7 +100,7 @@ Partial Module LoadTestHelpers
             MyProject.Anchors3.Add(Pile)
             With MyProject
                 For jj As Integer = 0 To .GetNumberOfWalls
-                    .Walls(jj).GroundWater.g = BinaryResources.GetDouble(1737)
+                    .Walls(jj).GroundWater.Height = BinaryResources.GetDouble(1737)
                 Next
             End With
             Dim orgtopZ As Double

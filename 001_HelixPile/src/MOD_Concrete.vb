@@ -1651,7 +1651,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         SL_P.RSbot(0).Bar = R(i)
                         ' Area over width Bf at spacing Smini. A bar of 0.2 at spacing 6 with Bf =
                         ' 12 gives Ast = 0.4 and N = 2.
-                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ' The result arrays grow by one per candidate. nzcviz restarts at -1 for
@@ -1667,7 +1667,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         TempRebars(nzcviz) = SL_P.RSbot(0).Bar
                         ' Spacing below 2.5 bar diameters rejects the candidate, so a bar of
                         ' diameter 1.0 needs a spacing of at least 2.5.
-                        If Smini < SL_P.RSbot(0).Bar.D * 2.5 Then
+                        If Smini < SL_P.RSbot(0).Bar.Diameter * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
@@ -1781,7 +1781,7 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RSbot(0).Bar = R(i)
-                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RSbot(0).SteelArea = SL_P.RSbot(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RSbot(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
@@ -1791,7 +1791,7 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve TempRebars(nzcviz)
                         p3cptemp(nzcviz) = SL_P.RSbot(0).Position2
                         TempRebars(nzcviz) = SL_P.RSbot(0).Bar
-                        If Smini < SL_P.RSbot(0).Bar.D * 2.5 Then
+                        If Smini < SL_P.RSbot(0).Bar.Diameter * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
@@ -1968,7 +1968,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
@@ -1979,7 +1979,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve TempXR3cp(nzcviz)
                         p3cptemp(nzcviz) = SL_P.RStop(0).Position2
                         TempRebars(nzcviz) = SL_P.RStop(0).Bar
-                        If Smini < SL_P.RStop(0).Bar.D * 2.5 Then
+                        If Smini < SL_P.RStop(0).Bar.Diameter * 2.5 Then
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
@@ -2077,7 +2077,7 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 For Smini = Smin To Smax Step DS
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.FlangeWidth / Smini
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.FlangeWidth / Smini
                         SL_P.RStop(0).Position2 = SL_P.FlangeWidth / Smini
                         nzcviz += 1
                         ReDim Preserve AsRequired(nzcviz)
@@ -2256,7 +2256,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                     For i = N1 To N2
                         SL_P.RStop(0).Bar = R(i)
                         SL_P.RStop(0).Position2 = Round(asreq / Smini, 0)
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.RStop(0).Position2
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.RStop(0).Position2
                         ' All bars are carried in RStop, and the bottom layer is cleared.
                         SL_P.RSbot(0).SteelArea = 0
                         nzcviz += 1
@@ -2268,7 +2268,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                         ReDim Preserve TempXR3cp(nzcviz)
                         p3cptemp(nzcviz) = SL_P.RStop(0).Position2
                         TempRebars(nzcviz) = SL_P.RStop(0).Bar
-                        If Smini < SL_P.RStop(0).Bar.D * 2.5 Then   'Most common aggregate
+                        If Smini < SL_P.RStop(0).Bar.Diameter * 2.5 Then   'Most common aggregate
                             isOK(nzcviz) = False
                         Else
                             AsMin = Concrete_Amin(0, SL_P)
@@ -2283,10 +2283,10 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                                     If SL_P.Type <> ConcType.CircCol Then
                                     Else
                                         If PP <> 0 Then
-                                            Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, MyI)
+                                            Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.SteelArea, Eprd, MyI)
                                             Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                         Else
-                                            Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, MyI)
+                                            Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.SteelArea, Eprd, MyI)
                                             Pu = 1.0
                                         End If
                                         If PP >= 0 Then
@@ -2374,7 +2374,7 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                         SL_P.RStop(0).Bar = R(i)
                         SL_P.RStop(0).Position2 = Round(asreq / Smini, 0)
                         'Smini is actually distance between rebars
-                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.Ast * SL_P.RStop(0).Position2
+                        SL_P.RStop(0).SteelArea = SL_P.RStop(0).Bar.SteelArea * SL_P.RStop(0).Position2
                         'Amount will be determined at the end
                         SL_P.RSbot(0).SteelArea = 0
                         nzcviz += 1
@@ -2395,10 +2395,10 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                             Else
                                 Try
                                     If PP <> 0 Then
-                                        Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, TMyI)
+                                        Mu = CIRCOL_Mult(SL_P, Mi, PP, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.SteelArea, Eprd, TMyI)
                                         Pu = Pu_RectSlab(SL_P, DividedM, PP * MyFS, Mu, 1)
                                     Else
-                                        Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.Ast, Eprd, TMyI)
+                                        Mu = CIRCOL_Mult(SL_P, Mi, P, SL_P.IsSpiral, SL_P.SteelYieldStrength, SL_P.ShearRebar.SteelArea, Eprd, TMyI)
                                         Pu = 1.0
                                     End If
                                     If PP >= 0 Then
@@ -2534,16 +2534,16 @@ EndOfFunction:
         g.DrawPath(PEN, grp)
 
         'Then reinforcement
-        If S.ShearSpacingHorizontal > 0.0# And S.ShearRebar.Ast > 0.0# Then
+        If S.ShearSpacingHorizontal > 0.0# And S.ShearRebar.SteelArea > 0.0# Then
             ' Legs are drawn only when Sh exceeds 3 leg diameters, with the pen width equal to the
             ' leg diameter in pixels.
-            If S.ShearSpacingHorizontal > 3.0# * S.ShearRebar.D Then
-                RR = S.ShearRebar.D * SCL
+            If S.ShearSpacingHorizontal > 3.0# * S.ShearRebar.Diameter Then
+                RR = S.ShearRebar.Diameter * SCL
                 If RR > 0 Then
                     PEN.Color = System.Drawing.Color.DarkGray
                     PEN.Width = RR
                     DISHR = S.ShearSpacingHorizontal
-                    nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR + S.ShearRebar.D / 2
+                    nBarH = 0.5 * S.FlangeWidth - 0.5 * DISHR + S.ShearRebar.Diameter / 2
                     X1 = Xo - SCL * (0.5 * S.Height - S.RStop(0).CentreCoord)
                     x2 = Xo + SCL * (0.5 * S.Height - S.RSbot(0).CentreCoord)
                     While nBarH > -0.5 * S.FlangeWidth
@@ -2945,7 +2945,7 @@ EndOfFunction:
         ' by the stirrup, bottom bar and own bar diameters.
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D,
+                                                                0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.Diameter - S.RSbot(0).Bar.Diameter - S.Tsection_Web2ndLayer.R.Diameter,
                                                                 S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -2960,7 +2960,7 @@ EndOfFunction:
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = 0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D
+                firstBarY = 0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.Diameter - S.RSbot(0).Bar.Diameter - S.Tsection_Web2ndLayer.R.Diameter
 
 
             End If
@@ -3165,7 +3165,7 @@ EndOfFunction:
 
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                  -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D,
+                                                                  -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.Diameter + S.RStop(0).Bar.Diameter + S.Tsection_Web2ndLayer.R.Diameter,
                                                                 S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -3180,7 +3180,7 @@ EndOfFunction:
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D
+                firstBarY = -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.Diameter + S.RStop(0).Bar.Diameter + S.Tsection_Web2ndLayer.R.Diameter
 
 
             End If
@@ -3874,7 +3874,7 @@ firstExit:
 
         SL.Copy(SL1)
         ' Two legs of the transverse bar count toward Av.
-        Av = SL.ShearRebar.Ast * 2 '9Jul14 Av for shear. RT is used for torsion.
+        Av = SL.ShearRebar.SteelArea * 2 '9Jul14 Av for shear. RT is used for torsion.
         If MyU >= 2 Then
             UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
             SL1.ModifyUnits(UC, False)
@@ -4127,7 +4127,7 @@ exhand:
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
-            Av = SL.ShearRebar.Ast * SL.FlangeWidth / SL.ShearSpacingHorizontal
+            Av = SL.ShearRebar.SteelArea * SL.FlangeWidth / SL.ShearSpacingHorizontal
         Catch ex As Exception
             Av = 0.0#
         End Try

@@ -62,41 +62,41 @@ Partial Module MOD_DeepCalculator
                             ' Dividing by ConvC multiplies by DS.ProjectInfo.ConvC, because ConvC
                             ' holds its reciprocal. With ProjectInfo.ConvC = 0.001, c = 25 becomes
                             ' 0.025.
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                             ' Code factors apply only to soils flagged UseInVariation. The stage's
                             ' single code is used when SoilCode_Use is on and UseMultipleCodes is
                             ' off. The ElseIf takes case 0 of UserSoilCode1 whenever
                             ' UseMultipleCodes is on, without looking at SoilCode_Use.
-                            If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                            If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                                 F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                                 F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                                 ' The factored friction angle is in radians, and F_Fr divides the
                                 ' tangent, not the angle. Example: 30° with F_Fr = 1.25 gives
                                 ' atan(0.5774 / 1.25) = atan(0.4619) ≈ 24.8°, or about 0.433 rad.
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                            ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                                 F_Su = UserSoilCode1.Cases(0).F_Su
                                 F_C = UserSoilCode1.Cases(0).F_C
                                 F_Fr = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
                             Else
                                 ' Without a code, FR is only converted from degrees to radians,
                                 ' for example 30° to 0.5236.
-                                Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                                c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                             End If
                             ' InitialUndrained can be true only for SoilType 1. Every other type
                             ' is marked drained, whatever its IsUndrained flag says.
-                            If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpLI(jj).InitialUndrained(MyN) = False
                                 MyW.SpLJ(jj).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
-                                MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                                MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                             End If
-                            If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                                 ' Only the value 1 is ever written to SoilType here. For other
                                 ' soils SoilType(MyN) keeps whatever it already held.
@@ -116,18 +116,18 @@ Partial Module MOD_DeepCalculator
 
                                     Case 1
                                         Fr = 0
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                     Case 2
-                                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
+                                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
 
-                                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                             Fr = 0
                                         Else
                                         End If
                                     Case 3
                                         ' The undrained angle FRu is reduced with F_Su, not F_Fr.
-                                        Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                        Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
 
                                 End Select
 
@@ -140,7 +140,7 @@ Partial Module MOD_DeepCalculator
 
                             ' SoilIndex holds the index into MySoils, not the position in
                             ' MyB.MyLayers.
-                            MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
+                            MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
                             ' Fr and c are stored at slot i, which still equals MyN here.
                             MyW.SpLI(jj).Fr(i) = Fr
                             MyW.SpLI(jj).c(i) = c
@@ -148,20 +148,20 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(jj).Fr(i) = Fr
                             MyW.SpLJ(jj).c(i) = c
 
-                            MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                            MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
+                            MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                            MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
                             ' e50 is stored divided by 100, so an input of 2 becomes 0.02.
-                            MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
+                            MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
                             ' k = kReese × ProjectInfo.ConvC × ProjectInfo.ConvLD². With 0.001 and
                             ' 12, kReese = 500 gives 500 × 0.001 × 144 = 72.
-                            MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                            MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                             ' OCR always goes to index 0, and fDM7 is a single value, so each
                             ' stage overwrites them, unlike the MyN-indexed arrays.
                             MyW.SpLI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpLI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                            MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
+                            MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
                             MyW.SpLJ(jj).gT(MyN) = MyW.SpLI(jj).gT(MyN)
                             MyW.SpLJ(jj).gD(MyN) = MyW.SpLI(jj).gD(MyN)
                             MyW.SpLJ(jj).e50(MyN) = MyW.SpLI(jj).e50(MyN)
@@ -169,14 +169,14 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpLJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
+                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
 
-                            MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
-                            MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
+                            MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                            MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
 
-                            MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
-                            MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
+                            MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                            MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
 
                         Next
                     Catch ex As Exception
@@ -202,29 +202,29 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
-                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                        ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                        ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLJ(jj).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                            MyW.SpLJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                             MyW.SpLJ(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
@@ -234,18 +234,18 @@ Partial Module MOD_DeepCalculator
 
                                 Case 1
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (F_Su * ConvC)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
 
                                 Case 2
-                                    If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
+                                    If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
 
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (F_Su * ConvC)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
                                         Fr = 0
                                     Else
                                     End If
                                 Case 3
-                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (F_Su * ConvC)
+                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
 
                             End Select
                         Else
@@ -255,20 +255,20 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLJ(jj).c(i) = c
 
 
-                        MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
-                        MyW.SpLJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                        MyW.SpLJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
-                        MyW.SpLJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
+                        MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.SpLJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                        MyW.SpLJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpLJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                        MyW.SpLJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpLJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
+                        MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
 
-                        MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
+                        MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
 
-                        MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
+                        MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
                     Next
                     LayerIndx = 1
                     For jj = 0 To MyW.Nd
@@ -286,30 +286,30 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
-                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                        ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                        ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLI(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                            MyW.SpLI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                             MyW.SpLI(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
@@ -320,17 +320,17 @@ Partial Module MOD_DeepCalculator
                                 Case 1
 
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                 Case 2
-                                    If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
-                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -340,20 +340,20 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLI(jj).Fr(i) = Fr
                         MyW.SpLI(jj).c(i) = c
 
-                        MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
-                        MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                        MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
-                        MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
+                        MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                        MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                        MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpLI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpLI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
+                        MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
 
-                        MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
-                        MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
+                        MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                        MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
 
                     Next
 
@@ -373,31 +373,31 @@ Partial Module MOD_DeepCalculator
                             F_C = 1
                             F_Su = 1
                             F_Fr = 1
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
-                            If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                                 F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                                 F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                            ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                                 F_Su = UserSoilCode1.Cases(0).F_Su
                                 F_C = UserSoilCode1.Cases(0).F_C
                                 F_Fr = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
                             Else
-                                Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                                c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                             End If
-                            If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpRI(jj).InitialUndrained(MyN) = False
                                 MyW.SpRJ(jj).InitialUndrained(MyN) = False
 
                             Else
-                                MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
-                                MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                                MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
+                                MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                             End If
-                            If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                                 MyW.SpRI(jj).SoilType(MyN) = 1
                                 MyW.SpRJ(jj).SoilType(MyN) = 1
@@ -408,16 +408,16 @@ Partial Module MOD_DeepCalculator
 
                                     Case 1
                                         Fr = 0
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                     Case 2
-                                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
-                                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
+                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                             Fr = 0
                                         Else
                                         End If
                                     Case 3
-                                        Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                        Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
 
                                 End Select
                             Else
@@ -425,7 +425,7 @@ Partial Module MOD_DeepCalculator
 
                             End If
 
-                            MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
+                            MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
                             MyW.SpRI(jj).Fr(i) = Fr
                             MyW.SpRI(jj).c(i) = c
 
@@ -434,15 +434,15 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(jj).c(i) = c
 
 
-                            MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                            MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
-                            MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
-                            MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                            MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                            MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                            MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                            MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                             MyW.SpRI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpRI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                            MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
+                            MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
                             MyW.SpRJ(jj).gT(MyN) = MyW.SpLI(jj).gT(MyN)
                             MyW.SpRJ(jj).gD(MyN) = MyW.SpLI(jj).gD(MyN)
                             MyW.SpRJ(jj).e50(MyN) = MyW.SpLI(jj).e50(MyN)
@@ -450,14 +450,14 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpRJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).LayerIndx).v
+                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
 
-                            MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
-                            MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
+                            MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                            MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
 
-                            MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
-                            MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
+                            MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                            MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
 
                         Next
                     Catch ex As Exception
@@ -487,29 +487,29 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
-                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                        ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                        ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRJ(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                            MyW.SpRJ(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                             MyW.SpRJ(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
@@ -519,17 +519,17 @@ Partial Module MOD_DeepCalculator
 
                                 Case 1
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (F_Su * ConvC)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
                                 Case 2
-                                    If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (F_Su * ConvC)
+                                    If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
-                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -538,16 +538,16 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(jj).Fr(i) = Fr
                         MyW.SpRJ(jj).c(i) = c
 
-                        MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
-                        MyW.SpRJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                        MyW.SpRJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
-                        MyW.SpRJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
-                        MyW.SpRJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                        MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.SpRJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                        MyW.SpRJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpRJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
+                        MyW.SpRJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpRJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
-                        MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
+                        MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                        MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
                     Next
                     LayerIndx = 1
                     For jj = 0 To MyW.Nd
@@ -567,30 +567,30 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
-                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
-                        ElseIf MySoils(MyB.Layers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                        ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).LayerIndx).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).LayerIndx).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRI(jj).InitialUndrained(MyN) = False
 
                         Else
-                            MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained
+                            MyW.SpRI(jj).InitialUndrained(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained
                         End If
-                        If MySoils(MyB.Layers(LayerIndx).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType = 1 Then
 
                             MyW.SpRI(jj).SoilType(MyN) = 1
                             Select Case MyST.UndrainedAnalysis
@@ -602,17 +602,17 @@ Partial Module MOD_DeepCalculator
                                 Case 1
 
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                 Case 2
-                                    If MySoils(MyB.Layers(LayerIndx).LayerIndx).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
-                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).LayerIndx).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).LayerIndx).Su / (ConvC * F_Su)
+                                    Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -621,18 +621,18 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(jj).Fr(i) = Fr
                         MyW.SpRI(jj).c(i) = c
 
-                        MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).LayerIndx
-                        MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gt / ConvC
-                        MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).gd / ConvC
-                        MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).e50 / (100)
+                        MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
+                        MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
+                        MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
-                        MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).kReese / ConvC * ConvLD
+                        MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpRI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpRI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).LayerIndx).f
-                        MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).LayerIndx).Kx
+                        MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                        MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
 
                     Next
 

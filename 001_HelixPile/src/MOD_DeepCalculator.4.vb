@@ -75,9 +75,9 @@ Partial Module MOD_DeepCalculator
                     ' Nodes at or below the right water level use the layer's gt, and nodes
                     ' above it use gd.
                     If MyW.RES.EL(i) <= WRight Then
-                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).LayerIndx).gt / ActivePush
+                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).SoilTypeIndex).gt / ActivePush
                     Else
-                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).LayerIndx).gd / ActivePush
+                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).SoilTypeIndex).gd / ActivePush
                     End If
                     ' Nodes above the right ground keep zero total stress.
                     If MyW.RES.EL(i) < YRight Then
@@ -97,9 +97,9 @@ Partial Module MOD_DeepCalculator
                     If LayerInd + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(LayerInd + 1).EL Then LayerInd = LayerInd + 1
                     LayerInd = Math.Min(LayerInd, MyB.Nlayers)
                     If MyW.RES.EL(i) <= WRight Then
-                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).LayerIndx).gt / ActivePush
+                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).SoilTypeIndex).gt / ActivePush
                     Else
-                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).LayerIndx).gd / ActivePush
+                        ActiveStiffness = MySoils(MyB.Layers(LayerInd).SoilTypeIndex).gd / ActivePush
                     End If
                     If MyW.RES.EL(i) < YRight Then
                         MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + ActiveStiffness * (Math.Min(MyW.RES.EL(i - 1), YRight) - MyW.RES.EL(i))

@@ -33,47 +33,47 @@ Partial Module MOD_DeepCalculator
                         ' Nd is the last node index, so the loop is inclusive.
                         For ii = 0 To nn
                             Dim IsUndrained As Boolean
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
-                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                             MyW.SpRI(ii).LayerIndex(MyN) = 1
                             MyW.SpRJ(ii).LayerIndex(MyN) = 1
                             ' Soils that are not type 1 always start drained for this stage.
-                            If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpRI(ii).InitialUndrained(MyN) = False
                                 MyW.SpRJ(ii).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained
-                                MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained
+                                MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                                MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                             End If
                             n1 = 1.0#
                             n2 = 1.0#
                             Fac3 = 1.0#
-                            strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
                             ' Stage codes apply only when the stage uses a code, the soil takes
                             ' part in variation, and multiple codes are off. With multiple codes
                             ' on, the user code's first case is used whether or not SoilCode_Use
                             ' is set.
-                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                                 n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                                 n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                                 Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Factored friction angle in radians, atan(tan(FR)/F_Fr). For
                                 ' example, FR = 30 and F_Fr = 1.25 give tan 30 = 0.577, then
                                 ' 0.462, then about 24.8 degrees.
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
-                            ElseIf MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                            ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                                 n2 = UserSoilCode1.Cases(0).F_Su
                                 n1 = UserSoilCode1.Cases(0).F_C
                                 Fac3 = UserSoilCode1.Cases(0).F_Fr
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
                             Else
-                                strAngle = MySoils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180
-                                strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
+                                strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
+                                strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
                             End If
                             ' Only type 1 soils get this spring type and the undrained mode
                             ' choice. Every other type has its cohesion divided by n1 and keeps
                             ' its drained friction angle.
-                            If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
                                 MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
                                 MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
                                 Select Case MyST(MyN).UndrainedAnalysis
@@ -85,14 +85,14 @@ Partial Module MOD_DeepCalculator
                                         ' factor. For example, Su = 50, ConvC = 1 and n2 = 1.4
                                         ' give 35.7. The friction angle is zeroed so only this
                                         ' strength acts.
-                                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
                                         IsUndrained = True
                                     Case Is = 2
                                         ' Mode 2 makes undrained only those type 1 soils flagged
                                         ' IsUndrained. Other type 1 soils keep the drained angle
                                         ' and cohesion computed above.
-                                        If MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained Then
-                                            strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
+                                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
                                             strAngle = 0.0#
                                             IsUndrained = True
                                         End If
@@ -100,36 +100,36 @@ Partial Module MOD_DeepCalculator
                                         ' Mode 3 keeps a friction angle, using FRu reduced by the
                                         ' Su factor n2 rather than F_Fr, alongside the factored
                                         ' Su.
-                                        strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
-                                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                        strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
                                 End Select
                             Else
                                 strLength /= n1
                             End If
                             ' Type 5 soils with a rock strength model pass their angle and
                             ' strength through the Hoek-Brown conversion before they are stored.
-                            If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 5 Then
-                                If MySoils(MyB.Layers(KayRI).LayerIndx).RockStrengthModel > 0 Then
+                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
+                                If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
                                     ' Runs after the code factors are set, so the rock conversion
                                     ' receives the factored n2, the current angle and strength,
                                     ' and this stage's vertical stress SvR(ii, MyN).
-                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
                                 End If
                             End If
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                             MyW.SpRJ(ii).Fr(MyN) = strAngle
                             MyW.SpRJ(ii).c(MyN) = strLength
                             MyW.SpRI(ii).Fr(MyN) = strAngle
                             MyW.SpRI(ii).c(MyN) = strLength
-                            MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).BondConcreteWalls
-                            MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).BondConcreteWalls
-                            MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gt / Fac2
-                            MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gd / Fac2
+                            MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                            MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                            MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
+                            MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
-                            MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).e50 / 100.00#
+                            MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
                             ' The subgrade modulus takes the strength conversion and the square of
                             ' ConvLD. For example, ConvC = 2 and ConvLD = 3 scale kReese by 18.
-                            MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                            MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                             ' OCR is written to index 0, not to stage MyN, so each stage
                             ' overwrites the same slot.
                             MyW.SpRI(ii).OCR(0) = MyB.Layers(KayRI).OCR
@@ -139,10 +139,10 @@ Partial Module MOD_DeepCalculator
                             ' strength has been written.
                             If UseSuProfile = True Then
                                 If IsUndrained = True Then
-                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).LayerIndx), MyB.Layers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                                 End If
                             End If
-                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
+                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                             ' SpRJ copies these values from SpRI, so they must stay after the SpRI
                             ' assignments above.
                             MyW.SpRJ(ii).gT(MyN) = MyW.SpRI(ii).gT(MyN)
@@ -151,13 +151,13 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(ii).k(MyN) = MyW.SpRI(ii).k(MyN)
                             MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
                             MyW.SpRJ(ii).Ko(MyN) = MyW.SpRI(ii).Ko(MyN)
-                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).Kz
-                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).Kz
-                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
-                            MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).LayerIndx).v
-                            MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).LayerIndx).v
-                            MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).LayerIndx).f
-                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).LayerIndx).f
+                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
+                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
+                            MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
+                            MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
+                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
                         Next
                     Catch ex As Exception
                         MsgBox(ex.ToString, , lstr(5281))
@@ -178,11 +178,11 @@ Partial Module MOD_DeepCalculator
                         ' Clamps the layer pointer so MyLayers is never read past the last layer
                         ' at depths below the boring.
                         KayRI = Math.Min(KayRI, nLayers)
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 1 Then
-                            MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
+                            MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                         End If
 
-                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
+                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                         MyW.SpRJ(ii).LayerIndex(MyN) = KayRI
                         n1 = 1.0#
                         n2 = 1.0#
@@ -191,67 +191,67 @@ Partial Module MOD_DeepCalculator
                         ' yet applied. It is divided out once, further down, according to soil
                         ' type. When no code applies, n1 stays 1 and that division changes
                         ' nothing.
-                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
-                        ElseIf MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
+                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
                         End If
 
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
                                     IsUndrained = True
                                 Case Is = 2
-                                    If MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                    If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
-                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
 
                             End Select
                         Else
                             strLength /= n1
                         End If
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 5 Then
-                            If MySoils(MyB.Layers(KayRI).LayerIndx).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
                         MyW.SpRJ(ii).Fr(MyN) = strAngle
                         MyW.SpRJ(ii).c(MyN) = strLength
-                        MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).BondConcreteWalls
-                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
-                        MyW.SpRJ(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gt / Fac2
-                        MyW.SpRJ(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gd / Fac2
-                        MyW.SpRJ(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).e50 / 100.00#
-                        MyW.SpRJ(ii).k(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                        MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.SpRJ(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
+                        MyW.SpRJ(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
+                        MyW.SpRJ(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                        MyW.SpRJ(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                         MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
                         MyW.SpRJ(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).LayerIndx).f
-                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).Kz
-                        MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).LayerIndx).v
+                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
+                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
+                        MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.Layers(KayRI).LayerIndx), MyB.Layers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next
@@ -264,79 +264,79 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(ii) < MyB.Layers(KayRI + 1).EL Then KayRI = 1 + KayRI
                         End If
                         KayRI = Math.Min(KayRI, nLayers)
-                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
+                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
                         MyW.SpRI(ii).LayerIndex(MyN) = KayRI
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRI(ii).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained
+                            MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
                         End If
 
                         n1 = 1.0#
                         n2 = 1.0#
                         Fac3 = 1.0#
-                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
-                        ElseIf MySoils(MyB.Layers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).LayerIndx).FR * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).LayerIndx).c / Fac2
+                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
                         End If
 
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 1 Then
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
                                     IsUndrained = True
                                 Case Is = 2
-                                    If MySoils(MyB.Layers(KayRI).LayerIndx).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                    If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
-                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
 
                             End Select
                         Else
                             strLength /= n1
                         End If
-                        If MySoils(MyB.Layers(KayRI).LayerIndx).SoilType = 5 Then
-                            If MySoils(MyB.Layers(KayRI).LayerIndx).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.SvR(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
 
                         MyW.SpRI(ii).Fr(MyN) = strAngle
                         MyW.SpRI(ii).c(MyN) = strLength
-                        MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).BondConcreteWalls
-                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).LayerIndx
-                        MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gt / Fac2
-                        MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).gd / Fac2
-                        MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).e50 / 100.00#
-                        MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                        MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
+                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                        MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
+                        MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
+                        MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                        MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                         MyW.SpRI(ii).OCR(0) = MyB.Layers(KayRI).OCR
                         MyW.SpRI(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).LayerIndx).f
-                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).LayerIndx).Kz
-                        MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).LayerIndx).v
+                        MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
+                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
+                        MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).LayerIndx), MyB.Layers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next

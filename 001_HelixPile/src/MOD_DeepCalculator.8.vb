@@ -147,35 +147,35 @@ Partial Module MOD_DeepCalculator
                         For Myi = 0 To MyW.Nd
                             'Left side begin
                             'Row I
-                            MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                            MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
                             MyW.SpLI(Myi).LayerIndex(MyN) = 1
                             MyW.SpLJ(Myi).LayerIndex(MyN) = 1
-                            MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).LayerIndx).FR)
-                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).c * ConvC
+                            MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
+                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).c * ConvC
 
                             ' Only SoilType 1 can start undrained, and it takes IsUndrained from
                             ' the soil. Every other type is always stored as drained.
-                            If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpLI(Myi).InitialUndrained(MyN) = False
                                 MyW.SpLJ(Myi).InitialUndrained(MyN) = False
 
                             Else
-                                MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
-                                MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                                MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                             End If
 
                             ' Unit weights are divided by ConvC, while cohesion and Su are
                             ' multiplied by it.
-                            MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                            MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
+                            MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                            MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
                             ' Divided by 100, so an entered e50 of 0.5 is stored as 0.005.
-                            MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
+                            MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                             ' k = kReese / ConvC * ConvKR. For example, kReese = 100 with ConvC =
                             ' 1000 and ConvKR = 144 gives 14.4.
-                            MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                            MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                             MyW.SpLI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                             MyW.SpLI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
                             MyW.SpLI(Myi).Fr(MyN) = MyW.SpLJ(Myi).Fr(MyN)
@@ -183,7 +183,7 @@ Partial Module MOD_DeepCalculator
 
 
                             'Row J
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                             MyW.SpLJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
                             MyW.SpLJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
                             MyW.SpLJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
@@ -193,21 +193,21 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(Myi).Fr(MyN) = MyW.SpLI(Myi).Fr(MyN)
 
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
+                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
 
 
-                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
-                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
 
-                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
-                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
                             ' For SoilType 1, an Undrained stage sets Fr to 0 and c to Su on every
                             ' node. Auto does this only on nodes flagged InitialUndrained. Drained
                             ' keeps the friction and cohesion values.
-                            If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
 
 
                                 Select Case DS.Stages(MyN).UndrainedAnalysis
@@ -215,19 +215,19 @@ Partial Module MOD_DeepCalculator
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
                                         MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Su * ConvC
+                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
                                         If MyW.SpLI(Myi).InitialUndrained(MyN) Then
                                             MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Su * ConvC
+                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
                                         End If
 
                                 End Select
 
                             End If
 
-                            If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType = 1 Then
+                            If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
 
 
                                 Select Case DS.Stages(MyN).UndrainedAnalysis
@@ -235,12 +235,12 @@ Partial Module MOD_DeepCalculator
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
                                         MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Su * ConvC
+                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
                                         If MyW.SpLJ(Myi).InitialUndrained(MyN) Then
                                             MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Su * ConvC
+                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
                                         End If
 
                                 End Select
@@ -283,29 +283,29 @@ Partial Module MOD_DeepCalculator
                         CLayer = Math.Min(CLayer, MyLayers)
                         ' In the multi-layer J walk, InitialUndrained is only written for SoilType
                         ' 1. For other types it keeps its previous value.
-                        If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType = 1 Then
-                            MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                        If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
+                            MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                         End If
-                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpLJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).LayerIndx).FR)
+                        MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
 
-                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                        MyW.SpLJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
-                        MyW.SpLJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
-                        MyW.SpLJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpLJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                        MyW.SpLJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.SpLJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpLJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpLJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
-                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
 
                     Next
 
@@ -326,31 +326,31 @@ Partial Module MOD_DeepCalculator
 
                         CLayer = Math.Min(CLayer, MyLayers)
 
-                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpLI(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLI(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).LayerIndx).FR)
+                        MyW.SpLI(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
 
 
-                        If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLI(Myi).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                            MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
                         End If
 
-                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                        MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
-                        MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
-                        MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                        MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpLI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpLI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
-                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
                     Next
 
@@ -383,33 +383,33 @@ Partial Module MOD_DeepCalculator
 
                         For Myi = 0 To MyW.Nd
                             'Right Side first
-                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
-                            MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                            MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
                             MyW.SpRI(Myi).LayerIndex(MyN) = 1
                             MyW.SpRJ(Myi).LayerIndex(MyN) = 1
 
 
                             'Row j
-                            If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpRI(Myi).InitialUndrained(MyN) = False
                                 MyW.SpRJ(Myi).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
-                                MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                                MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
+                                MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                             End If
 
-                            MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                            MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
-                            MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
-                            MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                            MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                            MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                            MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                            MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                             MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                             MyW.SpRI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
 
 
                             'Row J
-                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                             MyW.SpRJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
                             MyW.SpRJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
                             MyW.SpRJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
@@ -418,16 +418,16 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(Myi).Ko(MyN) = MyW.SpLI(Myi).Ko(MyN)
 
 
-                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
-                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
-                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
+                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
 
-                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
-                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
                         Next
 
@@ -456,24 +456,24 @@ Partial Module MOD_DeepCalculator
                         End If
                         CLayer = Math.Min(CLayer, MyLayers)
 
-                        If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType = 1 Then
-                            MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                        If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType = 1 Then
+                            MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
 
                         End If
-                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpRJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
-                        MyW.SpRJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                        MyW.SpRJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
-                        MyW.SpRJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
-                        MyW.SpRJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.SpRJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                        MyW.SpRJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpRJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.SpRJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpRJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpRJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
-                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
 
 
                     Next
@@ -494,32 +494,32 @@ Partial Module MOD_DeepCalculator
 
                         CLayer = Math.Min(CLayer, MyLayers)
 
-                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
+                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpRI(Myi).LayerIndex(MyN) = CLayer
 
-                        If MySoils(MyB.Layers(CLayer).LayerIndx).SoilType <> 1 Then
+                        If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRI(Myi).InitialUndrained(MyN) = False
                         Else
 
-                            MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).IsUndrained
+                            MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).IsUndrained
                         End If
 
 
-                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).LayerIndx
-                        MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gt / ConvC
-                        MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).gd / ConvC
-                        MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).e50 / 100.0
-                        MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
+                        MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
+                        MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
+                        MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpRI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).LayerIndx).f
+                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
 
-                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).LayerIndx).Kz
+                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
 
                         ' nPoissonI and nPoissonJ are shared by both sides. Whichever side runs
                         ' last for a stage sets the stored value, and the right side runs after
                         ' the left.
-                        MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).LayerIndx).v
+                        MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
 
                     Next
 

@@ -57,8 +57,8 @@ Partial Module MOD_DeepCalculator
                             Scode = 1
                             SUcode = 1
                             FRcode = 1
-                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
-                            If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                            If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                                 SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                                 ' Friction is reduced on its tangent, not on the angle itself. For
@@ -66,35 +66,35 @@ Partial Module MOD_DeepCalculator
                                 ' 1.25) = 24.8 deg, stored in radians.
                                 FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                                 'do not want to muliply undrained phi or undrained su!!
-                                Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
-                            ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                            ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                                 'a batch, soil by soil code!
                                 SUcode = UserSoilCode1.Cases(0).F_Su
                                 ' This branch takes its factors from UserSoilCode1 and does not
                                 ' require SoilCode_Use.
                                 Scode = UserSoilCode1.Cases(0).F_C
                                 FRcode = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
                             Else
                                 ' With no code applied, all factors stay 1, so the later divisions
                                 ' by Scode leave c unchanged. Fr is in radians on every branch.
-                                Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
-                                c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                                Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
+                                c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                             End If
 
-                            If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
                                 MyW.SpLI(iD).InitialUndrained(MyN) = False
                                 MyW.SpRI(iD).InitialUndrained(MyN) = False
                                 MyW.SpLJ(iD).InitialUndrained(MyN) = False
                                 MyW.SpRJ(iD).InitialUndrained(MyN) = False
                             Else
-                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
-                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
-                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
-                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                             End If
 
-                            If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
                                 MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
                                 MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
                                 MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
@@ -109,15 +109,15 @@ Partial Module MOD_DeepCalculator
                                         Fr = 0.0#
                                         ' Su is factored and converted in one step. For example,
                                         ' Su = 50000 with cF = 1000 and SUcode = 1.5 gives 33.3.
-                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
                                     Case 2 'mixed
-                                        If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
-                                            c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
+                                        If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
+                                            c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
                                             Fr = 0.0#
                                         End If
                                     Case 3 '3=undrained assuming internal phi
-                                        Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
-                                        c = MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF)
+                                        Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
+                                        c = MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF)
                                 End Select
                             Else
                                 ' Non-clay soil always keeps its factored friction angle and has c
@@ -129,7 +129,7 @@ Partial Module MOD_DeepCalculator
                             inew = 0 'inew is the index for initial conditions. There's only one set for each element
                             ' SpLI is filled from the soil. The other three springs then copy
                             ' SpLI's density, e50, k and Ko, so SpLI must be written first.
-                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                             ' Fr and c are indexed by n, which still equals MyN at this point.
                             MyW.SpLI(iD).Fr(n) = Fr
                             MyW.SpLI(iD).c(n) = c
@@ -141,20 +141,20 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).Fr(n) = Fr
                             MyW.SpRI(iD).c(n) = c
                             'densities
-                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
-                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
+                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
+                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
 
                             'other stuff
-                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
+                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
                             ' With cF = 1000 and kF = 4, a kReese of 100 becomes 100 / 1000 * 4 =
                             ' 0.4.
-                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
+                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
                             ' OCR always goes to slot 0, not to the stage slot MyN, so every stage
                             ' call overwrites the same value.
                             MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                             MyW.SpLJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpLJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpLJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
@@ -162,7 +162,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpLJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                             MyW.SpRJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpRJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpRJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
@@ -170,7 +170,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpRJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                             MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                             MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                             MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
@@ -178,16 +178,16 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpRI(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).LayerIndx).v
-                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).LayerIndx).v
+                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
+                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
 
-                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
+                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
 
-                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
-                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
                         Next iD
                     Catch ex As Exception
                         Dim mystr1 As String
@@ -218,34 +218,34 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
-                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
 
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
-                        ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
                             SUcode = UserSoilCode1.Cases(0).F_Su
                             Scode = UserSoilCode1.Cases(0).F_C
                             FRcode = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                         End If
 
-                        If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
                             MyW.SpLJ(iD).InitialUndrained(MyN) = False
                             MyW.SpRJ(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
-                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
-                        If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
                             MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
                             MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
 
@@ -254,15 +254,15 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
                                 Case 2 'mixed
-                                    If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
-                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
+                                    If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
                                         Fr = 0.0#
                                     End If
                                 Case 3 '3=undrained assuming internal phi
-                                    Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
-                                    c = MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF)
+                                    Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
+                                    c = MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF)
                             End Select
                         Else
                             c = c / Scode
@@ -275,21 +275,21 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).Fr(n) = Fr
                         MyW.SpRJ(iD).c(n) = c
 
-                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
-                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
-                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
+                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
+                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
 
                         ' e50 is stored divided by 100, so 0.7 becomes 0.007.
-                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
-                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
+                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
+                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
 
                         MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpLJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
 
-                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                         MyW.SpRJ(iD).gT(MyN) = MyW.SpLJ(iD).gT(MyN)
                         MyW.SpRJ(iD).gD(MyN) = MyW.SpLJ(iD).gD(MyN)
                         MyW.SpRJ(iD).e50(MyN) = MyW.SpLJ(iD).e50(MyN)
@@ -297,9 +297,9 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpRJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).LayerIndx).v
-                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
+                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
                     Next iD
                     '=======================
                     J = 1
@@ -320,33 +320,33 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
-                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
-                        ElseIf MySoils(MyB.Layers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
                             SUcode = UserSoilCode1.Cases(0).F_Su
                             Scode = UserSoilCode1.Cases(0).F_C
                             FRcode = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.Layers(J).LayerIndx).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).LayerIndx).c() / cF
+                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                         End If
 
-                        If MySoils(MyB.Layers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
                             MyW.SpLI(iD).InitialUndrained(MyN) = False
                             MyW.SpRI(iD).InitialUndrained(MyN) = False
                         Else
-                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
-                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).LayerIndx).IsUndrained
+                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
+                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
-                        If MySoils(MyB.Layers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
                             MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
                             MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
                             Select Case MyST.UndrainedAnalysis
@@ -354,15 +354,15 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
                                 Case 2 'mixed
-                                    If MySoils(MyB.Layers(J).LayerIndx).IsUndrained = True Then
-                                        c = (MySoils(MyB.Layers(J).LayerIndx).Su / (cF * SUcode))
+                                    If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
                                         Fr = 0.0#
                                     End If
                                 Case 3 'undrained with internal phi
-                                    c = (MySoils(MyB.Layers(J).LayerIndx).Su / (SUcode * cF))
-                                    Fr = Atan(Tan(Soils(MyB.Layers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
+                                    Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
                             End Select
                         Else
                             c = c / Scode
@@ -375,30 +375,30 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(iD).Fr(n) = Fr
                         MyW.SpRI(iD).c(n) = c
 
-                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
-                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).LayerIndx).gt() / cF
-                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).LayerIndx).gd() / cF
+                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
+                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
+                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
 
-                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).LayerIndx).e50 / 100.0#
-                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).LayerIndx).kReese / cF * kF
+                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
+                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
 
                         MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
 
-                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).LayerIndx
+                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                         MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
                         MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
                         MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
                         MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
                         MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpRI(iD).Ko(MyN) = MyB.Layers(J).Ko
-                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).LayerIndx).v
+                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
 
-                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).LayerIndx).f
-                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).LayerIndx).Kx
+                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
                     Next iD
 
             End Select

@@ -52,18 +52,18 @@ Partial Module MOD_DesignSection
         Dim npL As Integer
         ' ''''''''''' Draw Surface Curves
         If Show_XY = True Then
-            DS.SurfaceSettings(0).ShowYvalues = True
-            DS.SurfaceSettings(0).ShowXvalues = True
+            DS.SurfaceSettings(0).ShowDataLabels = True
+            DS.SurfaceSettings(0).ShowCaption = True
         Else
-            DS.SurfaceSettings(0).ShowYvalues = False
-            DS.SurfaceSettings(0).ShowXvalues = False
+            DS.SurfaceSettings(0).ShowDataLabels = False
+            DS.SurfaceSettings(0).ShowCaption = False
         End If
 
         ' This is the upper bound of SurfaceL, i.e. the last index, not the element count.
         npL = MyS.SurfaceL.GetUpperBound(0)
 
         ' Paper style sets the stored mark style to 0 and never sets it back.
-        If OptionDrawPaperStyle Then DS.SurfaceSettings(0).MarkStyle = 0
+        If OptionDrawPaperStyle Then DS.SurfaceSettings(0).LineWidth = 0
 
         DrawDataSeries(g, MyXo, MyZo, DS.SurfaceSettings(0), MyG, MyS.SurfaceL, npL, MyFont)
 

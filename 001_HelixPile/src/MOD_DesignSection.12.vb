@@ -50,7 +50,7 @@ Partial Module MOD_DesignSection
                     SCALX = 1
                 End If
 
-                MyPIL.Draw_Pile_LateralDisplacements(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALX, MyXo, MyYo, ModMain.DrawResultsSettings(10).MyFillBrush, MyXPos, OptAxisType)
+                MyPIL.Draw_Pile_LateralDisplacements(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALX, MyXo, MyYo, ModMain.DrawResultsSettings(10).FillBrush, MyXPos, OptAxisType)
 
             Case 1
 
@@ -62,7 +62,7 @@ Partial Module MOD_DesignSection
                     SCALM = -1
                 End If
 
-                MyPIL.Draw_Pile_Moments(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALM, MyXo, MyYo, ModMain.DrawResultsSettings(8).MyFillBrush, MyXPos, OptAxisType)
+                MyPIL.Draw_Pile_Moments(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALM, MyXo, MyYo, ModMain.DrawResultsSettings(8).FillBrush, MyXPos, OptAxisType)
 
             Case 2
 
@@ -74,7 +74,7 @@ Partial Module MOD_DesignSection
                     SCALV = -1
                 End If
 
-                MyPIL.Draw_Pile_Shears(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALV, MyXo, MyYo, ModMain.DrawResultsSettings(9).MyFillBrush, MyXPos, OptAxisType)
+                MyPIL.Draw_Pile_Shears(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALV, MyXo, MyYo, ModMain.DrawResultsSettings(9).FillBrush, MyXPos, OptAxisType)
 
             Case 3
 
@@ -85,7 +85,7 @@ Partial Module MOD_DesignSection
                     SCALKx = -1
                 End If
 
-                MyPIL.Draw_Pile_LateralSoilReactions(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALKx, MyXo, MyYo, ModMain.DrawResultsSettings(0).MyFillBrush, MyXPos, OptAxisType)
+                MyPIL.Draw_Pile_LateralSoilReactions(g, StageCur, MyPIL.MyRes.StressPoints(StageCur), MyG, SCALKx, MyXo, MyYo, ModMain.DrawResultsSettings(0).FillBrush, MyXPos, OptAxisType)
 
         End Select
 

@@ -157,7 +157,7 @@ Partial Module MOD_DesignSection
                 NStages = DS1.SurfaceSettings.GetUpperBound(0)
                 ReDim DS2.SurfaceSettings(NStages)
                 For i = 0 To NStages
-                    If DS2.SurfaceSettings(i).MyPen Is Nothing Then DS2.SurfaceSettings(i).MyPen = New Pen(Color.Black)
+                    If DS2.SurfaceSettings(i).LinePen Is Nothing Then DS2.SurfaceSettings(i).LinePen = New Pen(Color.Black)
                     DS2.SurfaceSettings(i) = DS1.SurfaceSettings(i)
                 Next
             Catch ex As Exception
@@ -166,7 +166,7 @@ Partial Module MOD_DesignSection
                 NStages = DS1.LayerLineSettings.GetUpperBound(0)
                 ReDim DS2.LayerLineSettings(NStages)
                 For i = 0 To NStages
-                    DS2.LayerLineSettings(i).MyPen = New Pen(Color.LightGray)
+                    DS2.LayerLineSettings(i).LinePen = New Pen(Color.LightGray)
                     DS2.LayerLineSettings(i) = DS1.LayerLineSettings(i)
                 Next
             Catch ex As Exception
@@ -175,7 +175,7 @@ Partial Module MOD_DesignSection
                 NStages = DS1.WaterSettings.GetUpperBound(0)
                 ReDim DS2.WaterSettings(NStages)
                 For i = 0 To NStages
-                    DS2.WaterSettings(i).MyPen = New Pen(Color.Blue)
+                    DS2.WaterSettings(i).LinePen = New Pen(Color.Blue)
                     DS2.WaterSettings(i) = DS1.WaterSettings(i)
                 Next
             Catch ex As Exception

@@ -77,7 +77,7 @@ Partial Module MOD_DesignSection
                 ' avoid dividing by zero. Example: Hmax 30, Hmin -10 and Width1 120 give ScaleH
                 ' -3.
                 If Hmax - Hmin <> 0 Then ScaleH = -Width1 / (Hmax - Hmin) Else ScaleH = -1
-                SP.Draw_Pile_LateralSoilReactions(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(0).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_LateralSoilReactions(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(0).FillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromHreaction(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
                 OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
@@ -97,7 +97,7 @@ Partial Module MOD_DesignSection
                     ' When reactions are drawn, Hmin still holds the reaction minimum.
                     Hmin = WaveMin
                 End If
-                SP.Draw_Pile_LateralWaveLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(51).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_LateralWaveLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(51).FillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromUwave(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
                 OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
@@ -114,7 +114,7 @@ Partial Module MOD_DesignSection
                     If FlowMax - FlowMin <> 0 Then ScaleH = Width1 / (FlowMax - FlowMin) Else ScaleH = 1
                     Hmin = FlowMin
                 End If
-                SP.Draw_Pile_LateralFlowLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(52).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_LateralFlowLoads(g, MyN, RES.StressPoints(MyN), MyG, ScaleH, MyXo, MyYo, DrawResultsSettings(52).FillBrush, OffsetX, OptShowAxisType)
                 MOD_PileResultsTracker.PileResultsTracking.SetFromUFlow(MyN, SP, MyG, ScaleH, MyXo, MyYo, OffsetX)
                 OffsetX += -Math.Abs(Hmin) * ScaleH / MyG.XScale + Gap
             End If
@@ -127,7 +127,7 @@ Partial Module MOD_DesignSection
                 ' gap, which also avoids dividing by zero.
                 If Umax > 0 Then
                     ScaleU = Width1 / Umax
-                    SP.Draw_Pile_WatePressures(g, MyN, RES.StressPoints(MyN), MyG, ScaleU, MyXo, MyYo, DrawResultsSettings(6).MyFillBrush, OffsetX, 0)
+                    SP.Draw_Pile_WatePressures(g, MyN, RES.StressPoints(MyN), MyG, ScaleU, MyXo, MyYo, DrawResultsSettings(6).FillBrush, OffsetX, 0)
                     OffsetX += -Math.Abs(Umax) * ScaleU / MyG.XScale + Gap
                 End If
             End If
@@ -142,7 +142,7 @@ Partial Module MOD_DesignSection
                 ' When soil reactions are drawn, OffsetX is shifted by the width of the moment
                 ' maximum so the moment diagram clears them.
                 If MyDrawResults(0) Then OffsetX += Math.Abs(Mmax * ScaleM / MyG.XScale)
-                SP.Draw_Pile_Moments(g, MyN, RES.StressPoints(MyN), MyG, ScaleM, MyXo, MyYo, DrawResultsSettings(8).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_Moments(g, MyN, RES.StressPoints(MyN), MyG, ScaleM, MyXo, MyYo, DrawResultsSettings(8).FillBrush, OffsetX, OptShowAxisType)
                 If Show_CapacityM Then
                     SP.Draw_PileCap_Moment(g, MyN, RES.StressPoints(MyN), MyG, ScaleM, MyXo, MyYo, CType(Brushes.Red, SolidBrush), OffsetX, OptShowAxisType)
                 End If
@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
                 SP.ReturnMaxMinShear(MyN, Vmin, Vmax, RES.StressPoints(MyN), Show_CapacityV)
                 If Vmax - Vmin <> 0 Then ScaleV = -Width1 / (Vmax - Vmin) Else ScaleV = -1
                 OffsetX += -Math.Abs(Vmax) * ScaleV / MyG.XScale + Gap
-                SP.Draw_Pile_Shears(g, MyN, RES.StressPoints(MyN), MyG, ScaleV, MyXo, MyYo, DrawResultsSettings(9).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_Shears(g, MyN, RES.StressPoints(MyN), MyG, ScaleV, MyXo, MyYo, DrawResultsSettings(9).FillBrush, OffsetX, OptShowAxisType)
                 If Show_CapacityV Then
                     SP.Draw_PileCap_Shear(g, MyN, RES.StressPoints(MyN), MyG, ScaleV, MyXo, MyYo, CType(Brushes.Brown, SolidBrush), OffsetX, OptShowAxisType)
                 End If
@@ -182,7 +182,7 @@ Partial Module MOD_DesignSection
                 ' Unlike the force diagrams, the zero-range fallback here is +1.
                 If Dmax - Dmin <> 0 Then ScaleD = -Width1 / (Dmax - Dmin) Else ScaleD = 1
                 OffsetX += -Math.Abs(Dmax) * ScaleD / MyG.XScale + Gap
-                SP.Draw_Pile_LateralDisplacements(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(10).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_LateralDisplacements(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(10).FillBrush, OffsetX, OptShowAxisType)
                 OffsetX += Dmin * ScaleD / MyG.XScale
             End If
 
@@ -192,7 +192,7 @@ Partial Module MOD_DesignSection
                 SP.ReturnMaxMinDZ(MyN, DZmin, DZmax, RES.StressPoints(MyN))
                 If DZmax - DZmin <> 0 Then ScaleD = -Width1 / (DZmax - DZmin) Else ScaleD = 1
                 OffsetX += -Math.Abs(DZmax) * ScaleD / MyG.XScale + Gap
-                SP.Draw_Pile_VerticalDisplacement(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(49).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_VerticalDisplacement(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(49).FillBrush, OffsetX, OptShowAxisType)
                 OffsetX += DZmin * ScaleD / MyG.XScale
             End If
 
@@ -211,7 +211,7 @@ Partial Module MOD_DesignSection
                 End Select
                 If RotMax - RotMin <> 0 Then ScaleD = -Width1 / (RotMax - RotMin) Else ScaleD = 1
                 OffsetX += -Math.Abs(RotMax) * ScaleD / MyG.XScale + Gap
-                SP.Draw_Pile_LateralRotations(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(50).MyFillBrush, OffsetX, OptShowAxisType)
+                SP.Draw_Pile_LateralRotations(g, MyN, RES.StressPoints(MyN), MyG, ScaleD, MyXo, MyYo, DrawResultsSettings(50).FillBrush, OffsetX, OptShowAxisType)
                 OffsetX += RotMin * ScaleD / MyG.XScale
             End If
 
@@ -221,7 +221,7 @@ Partial Module MOD_DesignSection
                 SP.ReturnMaxMinP(MyN, Pmin, Pmax, RES.StressPoints(MyN), MyDrawResults(37))
                 If Pmax - Pmin <> 0 Then ScaleP = -Width1 / (Pmax - Pmin) Else ScaleP = 1
                 OffsetX += -Math.Abs(Pmax) * ScaleP / MyG.XScale + Gap
-                SP.Draw_Pile_AxialLoadDistribution(g, MyN, RES.StressPoints(MyN), MyG, ScaleP, MyXo, MyYo, DrawResultsSettings(42).MyFillBrush, OffsetX, MyDrawResults(37))
+                SP.Draw_Pile_AxialLoadDistribution(g, MyN, RES.StressPoints(MyN), MyG, ScaleP, MyXo, MyYo, DrawResultsSettings(42).FillBrush, OffsetX, MyDrawResults(37))
             End If
 
             'side shear and Su or c
@@ -244,9 +244,9 @@ Partial Module MOD_DesignSection
                 Smax *= 1.25
                 If Smax - Smin <> 0 Then ScaleS = Width1 / (Smax - Smin) Else ScaleS = 1
                 OffsetX += Gap
-                If MyDrawResults(48) Then SP.Draw_Pile_SuOrC(g, MyN, RES.StressPoints(MyN), MyG, ScaleS, MyXo, MyYo, DrawResultsSettings(48).MyFillBrush, OffsetX)
+                If MyDrawResults(48) Then SP.Draw_Pile_SuOrC(g, MyN, RES.StressPoints(MyN), MyG, ScaleS, MyXo, MyYo, DrawResultsSettings(48).FillBrush, OffsetX)
                 If MyDrawResults(44) Then
-                    SP.Draw_Pile_SideShear(g, MyN, RES.StressPoints(MyN), MyG, ScaleS, MyXo, MyYo, DrawResultsSettings(44).MyFillBrush, OffsetX)
+                    SP.Draw_Pile_SideShear(g, MyN, RES.StressPoints(MyN), MyG, ScaleS, MyXo, MyYo, DrawResultsSettings(44).FillBrush, OffsetX)
                     MOD_PileResultsTracker.PileResultsTracking.SetFromSideShear(MyN, SP, MyG, ScaleS, MyXo, MyYo, OffsetX)
                 End If
                 OffsetX += Math.Abs(Smax - Smin) * ScaleS / MyG.XScale

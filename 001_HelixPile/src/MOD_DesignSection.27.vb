@@ -292,15 +292,15 @@ Partial Module MOD_DesignSection
                     Pt4.X = Xo + (-Xmin * SignRotX * sclX + rescX * sclX * Cos(ANGLE / 180 * PI) - rescY * sclX * Sin(ANGLE / 180 * PI))
                     Pt4.Y = Yo + (-Ymin * SignRotY * sclY + rescY * sclY * Cos(ANGLE / 180 * PI) + rescX * sclX * Sin(ANGLE / 180 * PI))
 
-                    MyDSForPile.MarkSize = 2
+                    MyDSForPile.MarkerSize = 2
                     MyPen.Width = 2
                     MyPen.Color = Color.Red
                     MyPen.DashStyle = Drawing2D.DashStyle.Solid
-                    MyDSForPile.ForeColor = Color.Red
+                    MyDSForPile.LineColor = Color.Red
                     MyDSForPile.BackColor = Color.White
                     MyDSForPile.UseBackColor = True
-                    MyDSForPile.MarkSize = 2
-                    MyDSForPile.MarkStyle = MarkerStyle.Triangles
+                    MyDSForPile.MarkerSize = 2
+                    MyDSForPile.LineWidth = MarkerStyle.Triangles
 
                     If ShowTransparentB = True Then
                         ' The pen colour is reset to red each iteration, so the alpha is applied

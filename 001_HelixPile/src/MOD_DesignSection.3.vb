@@ -299,7 +299,7 @@ Partial Module MOD_DesignSection
 
         End Try
 
-        MarkerDs.MarkSize = 3
+        MarkerDs.MarkerSize = 3
 
 
         If MyL.IsActive(MyStage) = True Then
@@ -307,21 +307,21 @@ Partial Module MOD_DesignSection
             MyP.Width = 2
             MyP.Color = Color.Red
             MyP.DashStyle = Drawing2D.DashStyle.Solid
-            MarkerDs.ForeColor = Color.Red
+            MarkerDs.LineColor = Color.Red
             MarkerDs.BackColor = Color.White
             ' Active loads get a marker filled white; inactive ones are left unfilled.
             MarkerDs.UseBackColor = True
-            MarkerDs.MarkSize = 4
-            MarkerDs.MarkStyle = 4
+            MarkerDs.MarkerSize = 4
+            MarkerDs.LineWidth = 4
         Else
             MyP.Width = 1
             MyP.Color = Color.DimGray
             MyP.DashStyle = Drawing2D.DashStyle.Dash
-            MarkerDs.ForeColor = Color.DimGray
+            MarkerDs.LineColor = Color.DimGray
             MarkerDs.BackColor = Color.White
             MarkerDs.UseBackColor = False
-            MarkerDs.MarkSize = 4
-            MarkerDs.MarkStyle = 4
+            MarkerDs.MarkerSize = 4
+            MarkerDs.LineWidth = 4
         End If
 
         If ShowTransparentB = True Then
@@ -487,7 +487,7 @@ Partial Module MOD_DesignSection
                     MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
 
-                    MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(Ltot).LayerIndx).Color
+                    MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(Ltot).SoilTypeIndex).Color
 
                     If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                     g.FillPath(MySB, MyGpath)
@@ -567,7 +567,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         ' Layers are filled in order 1 to Ltot. Without transparency, a later fill
                         ' paints over any overlap.
@@ -597,7 +597,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -620,7 +620,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb0, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -637,7 +637,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Ya1, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -681,7 +681,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         g.FillPath(MySB, MyGpath)
 
@@ -703,7 +703,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -723,7 +723,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -739,7 +739,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).LayerIndx).Color
+                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 

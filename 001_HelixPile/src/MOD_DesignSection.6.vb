@@ -608,8 +608,8 @@ ContSTEPS:
 
             Ncut = DS.LayerLines.Count - 1
 
-            DS.LayerLineSettings(0).ShowXvalues = ModMain.Show_XY
-            DS.LayerLineSettings(0).ShowYvalues = ModMain.Show_XY
+            DS.LayerLineSettings(0).ShowCaption = ModMain.Show_XY
+            DS.LayerLineSettings(0).ShowDataLabels = ModMain.Show_XY
             For i = 0 To Ncut
                 DS.LayerLines(i).Draw(g, Xo, Yo, DS.MyInfo, DS.LayerLineSettings(0), MyG, MyFont)
             Next

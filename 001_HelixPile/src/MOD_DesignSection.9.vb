@@ -15,218 +15,218 @@ Partial Module MOD_DesignSection
                     '1000 ---------------------------------
                     i = 0
                     MyDS(i).Title = "Sforzi efficaci orizzontali"
-                    MyDS(i).ShortTitle = "Terreno sh'"
+                    MyDS(i).Subtitle = "Terreno sh'"
 
                     '2 --------------------------------------
                     i = 1
                     MyDS(i).Title = "Sforzi totali verticali"
-                    MyDS(i).ShortTitle = "Terreno svt"
+                    MyDS(i).Subtitle = "Terreno svt"
 
                     '3 ---------------------------
                     i = 2
                     MyDS(i).Title = "Sforzi efficaci verticali"
-                    MyDS(i).ShortTitle = "Terreno sv'"
+                    MyDS(i).Subtitle = "Terreno sv'"
 
                     '5000 ----------------------------------------
                     i = 3
                     MyDS(i).Title = "Sforzi totali netti (fattorizzati)"
-                    MyDS(i).ShortTitle = "Netti or. WL"
+                    MyDS(i).Subtitle = "Netti or. WL"
 
                     '6000 -----------------------------------------
                     i = 4
                     MyDS(i).Title = "Pressioni dell'acqua nette fatorrizzate"
-                    MyDS(i).ShortTitle = "Acqua uNet"
+                    MyDS(i).Subtitle = "Acqua uNet"
 
                     '6.5 -----------------------------------------
                     i = 6
                     MyDS(i).Title = "Pressioni dell'acqua"
-                    MyDS(i).ShortTitle = "Acqua u"
+                    MyDS(i).Subtitle = "Acqua u"
 
 
                     '7000 -------------------------
                     i = 7
                     MyDS(i).Title = "Sovraccarico"
-                    MyDS(i).ShortTitle = "Sovr. q"
+                    MyDS(i).Subtitle = "Sovr. q"
 
 
                     '8.5-----------------------------------------------------------------
                     i = 8
                     MyDS(i).Title = "Momenti flettenti"
-                    MyDS(i).ShortTitle = "Momento"
+                    MyDS(i).Subtitle = "Momento"
 
                     '9 ----------------------------------------------
                     i = 9
                     MyDS(i).Title = "Azioni taglianti"
-                    MyDS(i).ShortTitle = "Taglio"
+                    MyDS(i).Subtitle = "Taglio"
 
                     '10--------------------------------------------
                     i = 10
                     MyDS(i).Title = "Spostamenti"
-                    MyDS(i).ShortTitle = "Paratia Dx"
+                    MyDS(i).Subtitle = "Paratia Dx"
 
                     '================================================
                     i = 23
                     MyDS(i).Title = "Pressioni sismiche"
-                    MyDS(i).ShortTitle = "Sisma"
+                    MyDS(i).Subtitle = "Sisma"
 
                     '================================================
                     i = 24
                     MyDS(i).Title = "Cedimenti"
-                    MyDS(i).ShortTitle = "Cedimento Dz"
+                    MyDS(i).Subtitle = "Cedimento Dz"
 
                     '================================================
                     i = 26
                     MyDS(i).Title = "Momento resistente"
-                    MyDS(i).ShortTitle = "Paratia Mcap"
+                    MyDS(i).Subtitle = "Paratia Mcap"
 
                     '================================================
                     i = 27
                     MyDS(i).Title = "Capacita' a taglio"
-                    MyDS(i).ShortTitle = "Paratia Vcap"
+                    MyDS(i).Subtitle = "Paratia Vcap"
                     '================================================
 
                     i = 28
                     MyDS(i).Title = "Azione assiale (+comp.)"
-                    MyDS(i).ShortTitle = "Assiale (+comp.)"
+                    MyDS(i).Subtitle = "Assiale (+comp.)"
 
                     '================================================
                     i = 29
                     MyDS(i).Title = "Gradiente idraulico"
-                    MyDS(i).ShortTitle = "iHYD"
+                    MyDS(i).Subtitle = "iHYD"
 
 
                     '================================================
                     i = 30
                     MyDS(i).Title = "Tasso di sfruttamento combinato"
-                    MyDS(i).ShortTitle = "Paratia comb."
+                    MyDS(i).Subtitle = "Paratia comb."
 
                     '================================================
                     i = 31
                     MyDS(i).Title = "Tasso di sfruttamento momento"
-                    MyDS(i).ShortTitle = "Momento RAT."
+                    MyDS(i).Subtitle = "Momento RAT."
 
                     '================================================
                     i = 32
                     MyDS(i).Title = "Tasso di sfruttamento taglio"
-                    MyDS(i).ShortTitle = "Taglio RAT."
+                    MyDS(i).Subtitle = "Taglio RAT."
 
                     i = 33
                     MyDS(i).Title = "Ultimate cumulative axial geotech capacity (comp)"
-                    MyDS(i).ShortTitle = "Cap.geo.ULT (+Comp)"
+                    MyDS(i).Subtitle = "Cap.geo.ULT (+Comp)"
 
 
                     i = 34
                     MyDS(i).Title = "Design cumulative axial geotech capacity (comp)"
-                    MyDS(i).ShortTitle = "Cap.geo.DES (+Comp)"
+                    MyDS(i).Subtitle = "Cap.geo.DES (+Comp)"
 
                 Case Else
                     '1000 ---------------------------------
                     i = 0
                     MyDS(i).Title = "Effective hor. soil pressures"
-                    MyDS(i).ShortTitle = "Soil sh'"
+                    MyDS(i).Subtitle = "Soil sh'"
 
                     '2 --------------------------------------
                     i = 1
                     MyDS(i).Title = "Total vertical soil pressures"
-                    MyDS(i).ShortTitle = "Soil svt"
+                    MyDS(i).Subtitle = "Soil svt"
 
                     '3 ---------------------------
                     i = 2
                     MyDS(i).Title = "Effective vertical soil pressures"
-                    MyDS(i).ShortTitle = "Soil sv'"
+                    MyDS(i).Subtitle = "Soil sv'"
 
                     '5000 ----------------------------------------
                     i = 3
                     MyDS(i).Title = "Net total wall pressures (factored)"
-                    MyDS(i).ShortTitle = "Net hor. WL"
+                    MyDS(i).Subtitle = "Net hor. WL"
 
                     '6000 -----------------------------------------
                     i = 4
                     MyDS(i).Title = "Net Factored Water Pressures"
-                    MyDS(i).ShortTitle = "Water uNet"
+                    MyDS(i).Subtitle = "Water uNet"
 
                     '6.5 -----------------------------------------
                     i = 6
                     MyDS(i).Title = "Water Pressures"
-                    MyDS(i).ShortTitle = "Water u"
+                    MyDS(i).Subtitle = "Water u"
 
 
                     '7000 -------------------------
                     i = 7
                     MyDS(i).Title = "Surcharge"
-                    MyDS(i).ShortTitle = "Sur. q"
+                    MyDS(i).Subtitle = "Sur. q"
 
 
                     '8.5-----------------------------------------------------------------
                     i = 8
                     MyDS(i).Title = "Wall Bending"
-                    MyDS(i).ShortTitle = "Moment"
+                    MyDS(i).Subtitle = "Moment"
 
                     '9 ----------------------------------------------
                     i = 9
                     MyDS(i).Title = "Wall Shear"
-                    MyDS(i).ShortTitle = "Shear"
+                    MyDS(i).Subtitle = "Shear"
 
                     '10--------------------------------------------
                     i = 10
                     MyDS(i).Title = "Wall Displacement"
-                    MyDS(i).ShortTitle = "Wall Dx"
+                    MyDS(i).Subtitle = "Wall Dx"
 
 
                     '================================================
                     i = 23
                     MyDS(i).Title = "Seismic pressures"
-                    MyDS(i).ShortTitle = "EQ."
+                    MyDS(i).Subtitle = "EQ."
 
                     '================================================
                     i = 24
                     MyDS(i).Title = "Pile head settlement"
-                    MyDS(i).ShortTitle = "Settlement y"
+                    MyDS(i).Subtitle = "Settlement y"
 
                     '================================================
                     i = 26
                     MyDS(i).Title = "Axial load"
-                    MyDS(i).ShortTitle = "Axial load"
+                    MyDS(i).Subtitle = "Axial load"
 
                     '================================================
                     i = 27
                     MyDS(i).Title = "Shear capacity"
-                    MyDS(i).ShortTitle = "Wall Vcap"
+                    MyDS(i).Subtitle = "Wall Vcap"
                     '================================================
 
                     i = 28
                     MyDS(i).Title = "Axial design capacity (+comp)"
-                    MyDS(i).ShortTitle = "Cap.geo.DES (+Comp)"
+                    MyDS(i).Subtitle = "Cap.geo.DES (+Comp)"
 
                     '================================================
                     i = 29
                     MyDS(i).Title = "Hydraulic Gradient"
-                    MyDS(i).ShortTitle = "iHYD"
+                    MyDS(i).Subtitle = "iHYD"
 
 
                     '================================================
                     i = 30
                     MyDS(i).Title = "Combined wall check ratio"
-                    MyDS(i).ShortTitle = "Wall comb."
+                    MyDS(i).Subtitle = "Wall comb."
 
                     '================================================
                     i = 31
                     MyDS(i).Title = "Moment wall check ratio"
-                    MyDS(i).ShortTitle = "Moment RAT."
+                    MyDS(i).Subtitle = "Moment RAT."
 
                     '================================================
                     i = 32
                     MyDS(i).Title = "Shear wall check ratio"
-                    MyDS(i).ShortTitle = "Shear RAT."
+                    MyDS(i).Subtitle = "Shear RAT."
 
                     i = 33
                     MyDS(i).Title = "Ultimate cumulative axial geotech capacity (comp)"
-                    MyDS(i).ShortTitle = "Cap.geo.ULT (+Comp)"
+                    MyDS(i).Subtitle = "Cap.geo.ULT (+Comp)"
 
 
                     i = 34
                     MyDS(i).Title = "Design cumulative axial geotech capacity (comp)"
-                    MyDS(i).ShortTitle = "Cap.geo.DES (+Comp)"
+                    MyDS(i).Subtitle = "Cap.geo.DES (+Comp)"
 
             End Select
         Catch ex As Exception

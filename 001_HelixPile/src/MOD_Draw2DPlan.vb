@@ -92,15 +92,15 @@ Module MOD_Draw2DPlan
     Public Sub Draw_CIRCOLreinf(ByRef g As Graphics, ByVal Xc As Integer, ByVal Yc As Integer, ByRef S As ConcreteSection, ByRef CONVD As Double, ByRef SCLP As Double, ByRef SCLR As Double)
         Dim X() As Double, Y() As Double, N As Integer, C As Double, I As Integer, J As Integer, CX As Integer, CY As Integer, D As Integer, myPEN As Pen
 
-        If S.ShearRebar.Ast > 0 Then
+        If S.ShearRebar.SteelArea > 0 Then
             ' Assigning to an Integer rounds the pixel width, so a bar under half a pixel becomes
             ' 0 and the ring is skipped.
-            D = S.ShearRebar.D * SCLP * CONVD
+            D = S.ShearRebar.Diameter * SCLP * CONVD
             If D > 0 Then
                 ' C is the ring radius and J its diameter. DrawArc takes the bounding box's
                 ' top-left corner at (Xc - C, Yc - C).
-                C = (S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.ShearRebar.D) / 2
-                J = S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.ShearRebar.D
+                C = (S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.ShearRebar.Diameter) / 2
+                J = S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.Diameter + S.ShearRebar.Diameter
                 myPEN = New Pen(Color.DarkGray, D)
                 CX = Xc - C * CONVD * SCLP
                 CY = Yc - C * CONVD * SCLP

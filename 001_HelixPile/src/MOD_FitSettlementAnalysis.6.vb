@@ -491,7 +491,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Dim lyr As Integer = ModMain.LayerAt_XYZ_Simple(stageNum, 0, ElevW, MyB, DS)
                 If lyr > 0 Then
                     ' Get the soil index for this specific layer
-                    Dim LayerSoilIndx As Integer = MyB.Layers(lyr).LayerIndx
+                    Dim LayerSoilIndx As Integer = MyB.Layers(lyr).SoilTypeIndex
                     ' Only add each layer index once
                     If LayerSoilIndx >= 0 AndAlso LayerSoilIndx < individual.Count AndAlso individual(LayerSoilIndx).UseInVariation Then
                         ' Keyed by soil index, so a soil shared by several layers is varied once.

@@ -368,7 +368,7 @@ Module MOD_FootingSettlements
                 Dim DL As Double = H / NN
                 For i As Integer = 1 To NN
                     Dim Col As New SimpleSoilCol
-                    Col.SoilIndx = B.Layers(iL).LayerIndx
+                    Col.SoilIndx = B.Layers(iL).SoilTypeIndex
                     Col.zTop = EL1 - (i - 1) * DL
                     Col.zBot = Col.zTop - DL
                     Col.z = 0.5 * (Col.zBot + Col.zTop)
@@ -418,7 +418,7 @@ Module MOD_FootingSettlements
                         If aP.z > z Then
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
-                                Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                 Dim nu As Double = MySoils(SolIndx).v
                                 Dim ApAtPt, SigDef As Double
                                 ' The rectangle solution takes the cell pressure, force divided by
@@ -434,7 +434,7 @@ Module MOD_FootingSettlements
                         If aP.z > z Then
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
-                                Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                 Dim nu As Double = MySoils(SolIndx).v
                                 Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sz_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
                                 ' Clipping is applied per load and only for the point-load method.
@@ -462,7 +462,7 @@ Module MOD_FootingSettlements
                         For Each aP As SimplePointLoad In PL
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
-                                Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                 Dim nu As Double = MySoils(SolIndx).v
                                 Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                 TotalSigmaDef += SigDef
@@ -476,7 +476,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.x - 0.5 * aP.DX <= x) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
@@ -489,7 +489,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.x + aP.DX * 0.5 >= x) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
@@ -503,7 +503,7 @@ Module MOD_FootingSettlements
                             If aP.z > z Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
@@ -519,7 +519,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.x <= x) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
@@ -533,7 +533,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.x >= x) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
@@ -560,7 +560,7 @@ Module MOD_FootingSettlements
                         For Each aP As SimplePointLoad In PL
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
-                                Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                 Dim nu As Double = MySoils(SolIndx).v
                                 Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                 TotalSigmaDef += SigDef
@@ -571,7 +571,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.y - 0.5 * aP.DY <= y) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
@@ -583,7 +583,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.y + aP.DY * 0.5 >= y) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
@@ -597,7 +597,7 @@ Module MOD_FootingSettlements
                             If aP.z > z Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
 
                                     ' The x solution is reused for y by swapping x with y and
@@ -613,7 +613,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.y <= y) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.y, aP.x, aP.z, y, x, z, nu, PI / 2)
@@ -627,7 +627,7 @@ Module MOD_FootingSettlements
                             If aP.z > z And (aP.y >= y) Then
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
-                                    Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                                    Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                                     Dim nu As Double = MySoils(SolIndx).v
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.y, aP.x, aP.z, y, x, z, nu, PI / 2)
                                     TotalSigmaDef += SigDef
@@ -650,7 +650,7 @@ Module MOD_FootingSettlements
                 If aP.z > z Then
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
-                        Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                        Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                         Dim nu As Double = MySoils(SolIndx).v
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Txy_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef
@@ -672,7 +672,7 @@ Module MOD_FootingSettlements
                 If aP.z > z Then
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
-                        Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                        Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                         Dim nu As Double = MySoils(SolIndx).v
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Tyz_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef
@@ -694,7 +694,7 @@ Module MOD_FootingSettlements
                 If aP.z > z Then
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
-                        Dim SolIndx As Integer = B.Layers(L).LayerIndx
+                        Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
                         Dim nu As Double = MySoils(SolIndx).v
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Tzx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef

@@ -334,7 +334,7 @@ Partial Module MOD_Footings
                     For Each SS In SlabStrips
                         For Each SlStSeg In SS.Strips
                             ' Segments with no result for stage MyN are skipped.
-                            If SlStSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsMoment(g, SlStSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(8).MyFillBrush, DrawResultsSettings(8).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False, True)
+                            If SlStSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsMoment(g, SlStSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(8).FillBrush, DrawResultsSettings(8).LinePen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False, True)
                         Next
                     Next
 
@@ -349,7 +349,7 @@ Partial Module MOD_Footings
 
                     For Each SS In SlabStrips
                         For Each ComSeg In SS.Strips
-                            If ComSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsShear(g, ComSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(9).MyFillBrush, DrawResultsSettings(9).MyPen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
+                            If ComSeg.RES.Count - 1 >= MyN Then LateralPileDrawing.DrawingSettings.Draw_SlabStripResultsShear(g, ComSeg.RES(MyN), MyG, blfIND_Others, Xo, Yo, DrawResultsSettings(9).FillBrush, DrawResultsSettings(9).LinePen, LastZ, 1, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
                         Next
                     Next
 

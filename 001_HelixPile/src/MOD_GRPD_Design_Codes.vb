@@ -307,7 +307,7 @@ Module MOD_GRPD_Design_Codes
             dmin = MinShearReinfSize(C, MyI)
             ' Passes only when the shear bar diameter does not exceed dmin. dmin is set for the
             ' caller either way.
-            If C.ShearRebar.D <= dmin Then Return True
+            If C.ShearRebar.Diameter <= dmin Then Return True
             Return False
         End Function
         Public Shared Function MinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
@@ -338,7 +338,7 @@ Module MOD_GRPD_Design_Codes
                 Min1 = Min1 * MyC.Dx
             End If
             ' For example, Db = 0.5 gives 1.5 in unit system 1.
-            Return C.ShearRebar.D + Min1
+            Return C.ShearRebar.Diameter + Min1
         End Function
         Public Shared Function MinShearReinfArea(ByRef c As ConcreteSection, ByRef M As MaterialLibrary.Laminate, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Af=max{(0.24*sqrt(f'c)*bw*s)/ffv), (0.05*bw*s)/ffv  ) 'in^2
@@ -361,7 +361,7 @@ Module MOD_GRPD_Design_Codes
             End Select
             Dim fc As Double = c.ConcreteStrength
             Dim S As Double = c.ShearSpacingVertical
-            Dim Fy As Double = M.GetFy(c.ShearRebar.D)
+            Dim Fy As Double = M.GetFy(c.ShearRebar.Diameter)
             Dim Minff1 As Double
             Dim Minff2 As Double
             Dim MaxMinff As Double

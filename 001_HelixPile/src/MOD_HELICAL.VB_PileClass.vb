@@ -232,20 +232,20 @@ Partial Module MOD_PileClass
             Dim I As Integer
             If IsNothing(MyRes.PYcriteria) = False Then
                 If IsNothing(MyRes.PYcriteria(MyN).PY) = False Then
-                    SR.MarkStyle = 0
-                    SR.UseLine = True
+                    SR.LineWidth = 0
+                    SR.ShowSymbols = True
                     For I = 0 To MyRes.PYcriteria(MyN).PY.GetUpperBound(0)
                         If PileSettlementCriteria(I).IsVisible And PileSettlementCriteria(I).IsActive Then
                             DefaultSingleDataSeriesSettings(SR, PileSettlementCriteria(I).MyColor)
-                            SR.MarkStyle = 0
-                            SR.ForeColor = PileSettlementCriteria(I).MyColor
-                            SR.MyPen.Color = PileSettlementCriteria(I).MyColor
-                            SR.FillSeries = False
-                            SR.CustomType = 0
+                            SR.LineWidth = 0
+                            SR.LineColor = PileSettlementCriteria(I).MyColor
+                            SR.LinePen.Color = PileSettlementCriteria(I).MyColor
+                            SR.FillArea = False
+                            SR.Priority = 0
                             Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
                             If MyRes.PYcriteria(MyN).HasPult(I) Then
-                                SR.MarkStyle = 3
-                                SR.MarkSize = 5
+                                SR.LineWidth = 3
+                                SR.MarkerSize = 5
                                 MyString = vbCrLf & PileSettlementCriteria(I).Name & vbCrLf
 
 
@@ -449,20 +449,20 @@ L0:
             Dim I As Integer
             If IsNothing(MyRes.PYcriteria) = False Then
                 If IsNothing(MyRes.PYcriteria(MyN).PY) = False Then
-                    SR.MarkStyle = 0
-                    SR.UseLine = True
+                    SR.LineWidth = 0
+                    SR.ShowSymbols = True
                     For I = 0 To MyRes.PYcriteria(MyN).PY.GetUpperBound(0)
                         If PileSettlementCriteria(I).IsVisible And PileSettlementCriteria(I).IsActive Then
                             DefaultSingleDataSeriesSettings(SR, PileSettlementCriteria(I).MyColor)
-                            SR.MarkStyle = 0
-                            SR.ForeColor = PileSettlementCriteria(I).MyColor
-                            SR.MyPen.Color = PileSettlementCriteria(I).MyColor
-                            SR.FillSeries = False
-                            SR.CustomType = 0
+                            SR.LineWidth = 0
+                            SR.LineColor = PileSettlementCriteria(I).MyColor
+                            SR.LinePen.Color = PileSettlementCriteria(I).MyColor
+                            SR.FillArea = False
+                            SR.Priority = 0
                             Draw_NewSingleArrayGraph(g, MyRes.PYcriteria(MyN).PY(I).P, MyRes.PYcriteria(MyN).PY(I).y, 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, "", 2, Brushes.LightBlue, False, P, 2, MyFont)
                             If MyRes.PYcriteria(MyN).HasPult(I) Then
-                                SR.MarkStyle = 3
-                                SR.MarkSize = 5
+                                SR.LineWidth = 3
+                                SR.MarkerSize = 5
                                 MyString = vbCrLf & PileSettlementCriteria(I).Name
 
                                 Draw_NewSingleMarker(g, MyRes.PYcriteria(MyN).Pult(I), MyRes.PYcriteria(MyN).yUlt(I), 1.0#, P, SR, P.XScale, MyXo, Xo, MyYo, False, MyInfo.UnitF, 0, MyInfo.UnitD, P, 2, MyFont, True, MyString)

@@ -119,7 +119,7 @@ Partial Module MOD_ImportDingo
             'iBoringName je broj
             If P3.Borings.Count = 1 Then
                 Dim dummyBor As New BoringHelpers.Boring(False)
-                dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .LayerIndx = 1, .Ko = 0.5, .OCR = 1})
+                dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .SoilTypeIndex = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string
             SimplifyLongSoilNames(P3.Soils)

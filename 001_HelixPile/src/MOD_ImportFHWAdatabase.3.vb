@@ -537,9 +537,9 @@ Partial Module MOD_ImportFHWAdatabase
             defaultLayer.Ko = 0.5       ' Default lateral earth pressure coefficient
             defaultBoring.Layers.Add(defaultLayer)
         End If
-        defaultBoring.Layers(1).LayerIndx = 1
+        defaultBoring.Layers(1).SoilTypeIndex = 1
         defaultBoring.Layers(1).EL = groundElevation
-        defaultBoring.Layers(1).LayerIndx = 1
+        defaultBoring.Layers(1).SoilTypeIndex = 1
         defaultBoring.Layers(1).OCR = 1.0
         defaultBoring.Layers(1).Ko = 0.5
 

@@ -435,13 +435,13 @@ Partial Module MOD_ImportFHWAdatabase
             If boring.Layers.Count = 0 Then
                 boring.Layers.Add(New SoilLayer)
                 boring.Layers.Add(New SoilLayer)
-                boring.Layers(1).LayerIndx = 1
+                boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
                 boring.Layers(1).Ko = P3.Soils(1).KoNC
             ElseIf boring.Layers.Count = 1 Then
                 boring.Layers.Add(New SoilLayer)
-                boring.Layers(1).LayerIndx = 1
+                boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
                 boring.Layers(1).Ko = P3.Soils(1).KoNC
@@ -450,8 +450,8 @@ Partial Module MOD_ImportFHWAdatabase
             For j = 1 To boring.Layers.Count - 1
                 ' A layer with no valid soil index is pointed at soil 1 and reset to normal
                 ' consolidation.
-                If boring.Layers(j).LayerIndx <= 0 Then
-                    boring.Layers(j).LayerIndx = 1
+                If boring.Layers(j).SoilTypeIndex <= 0 Then
+                    boring.Layers(j).SoilTypeIndex = 1
                     boring.Layers(j).OCR = 1.0
                     boring.Layers(j).Ko = P3.Soils(1).KoNC
                 End If
@@ -460,7 +460,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' above has already filled.
                 If boring.Layers(j).Ko <= 0 Then
                     boring.Layers(j).OCR = 1.0
-                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).LayerIndx).KoNC
+                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).SoilTypeIndex).KoNC
                 End If
             Next
         Next

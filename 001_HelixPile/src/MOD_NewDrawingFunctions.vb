@@ -1786,7 +1786,7 @@ Module MOD_NewDrawingFunctions
             If MyG.Xmin >= 10 Then Xlog = Math.Log(MyG.Xmin, 10)
             Dim IsText As Boolean = False
             Dim X0, Y0, jj As Integer
-            i = MyD.MarkSize + 5 : jj = i
+            i = MyD.MarkerSize + 5 : jj = i
 
             Try
                 If MyG.ReverseXAxis = False Then
@@ -1810,22 +1810,22 @@ Module MOD_NewDrawingFunctions
                 y1 = Yo + (Yval - Ymax) * yref * Ratio_Y
                 DP.ActualX = Xval
                 DP.ActualY = Yval
-                If MyD.ShowXvalues = True Or MyD.ShowYvalues = True Then
+                If MyD.ShowCaption = True Or MyD.ShowDataLabels = True Then
                     IsText = True
                 End If
-                If MyD.MarkStyle = 0 Then
+                If MyD.LineWidth = 0 Then
                     X0 = x1 + 1
                     Y0 = y1 + 1
                 End If
-                Select Case MyD.MarkStyle
+                Select Case MyD.LineWidth
                     Case Is = 0
                     Case Else
                 End Select
-                If MyD.ShowXvalues = True And MyD.ShowYvalues = True Then
+                If MyD.ShowCaption = True And MyD.ShowDataLabels = True Then
                     MyText = "(" & Math.Round(Xval, 2) & "," & Math.Round(Yval, 2) & ")"
-                ElseIf MyD.ShowXvalues = False And MyD.ShowYvalues = True Then
+                ElseIf MyD.ShowCaption = False And MyD.ShowDataLabels = True Then
                     MyText = Math.Round(Yval, 2)
-                ElseIf MyD.ShowXvalues = True And MyD.ShowYvalues = False Then
+                ElseIf MyD.ShowCaption = True And MyD.ShowDataLabels = False Then
                     MyText = Math.Round(Xval, 2).ToString
                 End If
 
@@ -1834,7 +1834,7 @@ Module MOD_NewDrawingFunctions
                 ReDim PTS(3)
                 ' Xlog is reused as the diamond half-size, max(MarkSize/2 + 1, 2), so MarkSize 6
                 ' gives 4 pixels.
-                Xlog = Math.Max(MyD.MarkSize / 2 + 1, 2)
+                Xlog = Math.Max(MyD.MarkerSize / 2 + 1, 2)
                 PTS(0).X = x1
                 PTS(1).X = x1 + Xlog
                 PTS(2).X = x1

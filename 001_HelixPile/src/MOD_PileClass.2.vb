@@ -161,22 +161,22 @@ Partial Module MOD_PileClass
             'Draw the GEO cap
             If MyRes.Fx(MyN) >= 0 Then
                 If DrawMyResults(41) Then
-                    Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).FillBrush, False, GS, 2, MyFont)
                     ' The trackers are registered after drawing so they can map cursor positions
                     ' on this graph. The last argument marks tension (True) or compression
                     ' (False).
                     Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
                 End If
-                Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).FillBrush, False, GS, 2, MyFont)
 
                 Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
             Else
                 'Tension loads
                 If DrawMyResults(41) Then
-                    Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).FillBrush, False, GS, 2, MyFont)
                     Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
                 End If
-                Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.XScale, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).FillBrush, False, GS, 2, MyFont)
 
                 Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
 

@@ -256,7 +256,7 @@ Err_:
             Next
 
             ' The count comes from tf_shaft, and every station uses one value for both arrays.
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(44).MyPen, Offset,
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(44).LinePen, Offset,
                               VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitS, False, True)
             '--------------------------------------------------------------------
 Err_:
@@ -280,7 +280,7 @@ Err_:
                 VAL2(j) = W.c(j)
             Next
 
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(48).MyPen, Offset,
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(48).LinePen, Offset,
                               VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitS, False, True)
             '--------------------------------------------------------------------
 Err_:

@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Layers are 1-based. The last layer has no lower boundary, so it is given a
                 ' bottom at -100000 to reach any pile tip.
                 If ii = B.Nlayers Then Elf = -100000 Else Elf = B.EL(ii + 1)
-                PY.addSoilLayer(P3.Soils(B.Layers(ii).LayerIndx), ELi, Elf)
+                PY.addSoilLayer(P3.Soils(B.Layers(ii).SoilTypeIndex), ELi, Elf)
             Next
 
             With HA.LateralAssume

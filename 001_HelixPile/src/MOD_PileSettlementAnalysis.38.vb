@@ -241,7 +241,7 @@ Partial Module MOD_PileSettlementAnalysis
                         E2 = Bor.EL(k + 1)
                     End If
 
-                    MyP.addSoilLayer(MySoils(Bor.Layers(k).LayerIndx), E1, E2)
+                    MyP.addSoilLayer(MySoils(Bor.Layers(k).SoilTypeIndex), E1, E2)
 
                 Next
                 If HA(i).LateralAssume.IgnoreGeorgiadisCorrect = False Then

@@ -215,7 +215,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' layers stay contiguous. MyBoring layers are indexed from 1.
                         myELb = MyBoring.EL(n + 1)
                     End If
-                    myPyPile.addSoilLayer(MySoils(MyBoring.Layers(n).LayerIndx), myELz, myELb)
+                    myPyPile.addSoilLayer(MySoils(MyBoring.Layers(n).SoilTypeIndex), myELz, myELb)
 
                 Next
                 If HA(i).LateralAssume.IgnoreGeorgiadisCorrect = False Then

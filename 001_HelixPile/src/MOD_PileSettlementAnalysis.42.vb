@@ -240,11 +240,11 @@ myerror:
                             Linlayer = ((P2.Z - ELbottom)) / Lind
                         End If
 
-                        VsAvegare = VsAvegare + Linlayer * Soils(myB.Layers(jLayer).LayerIndx).v
-                        EsAvegare = EsAvegare + Linlayer * Soils(myB.Layers(jLayer).LayerIndx).E
+                        VsAvegare = VsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).v
+                        EsAvegare = EsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).E
                         ' Esbearing takes E of the layer that holds the tip. Max(1, EsAvegare)
                         ' keeps that ratio finite when the weighted E is zero.
-                        If ELtop >= P2.Z - Lind And ELbottom < P2.Z - Lind Then Esbearing = Soils(myB.Layers(jLayer).LayerIndx).E
+                        If ELtop >= P2.Z - Lind And ELbottom < P2.Z - Lind Then Esbearing = Soils(myB.Layers(jLayer).SoilTypeIndex).E
                     Next
                     Dim ConvEPositive As Double
                     If (MOD_3D_Project.GeneralInfo.UnitSystem = Units.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SItm Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SIcm) Then

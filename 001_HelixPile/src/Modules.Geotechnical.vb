@@ -89,7 +89,7 @@ Partial Module BasalFootingCalculator
 
                     'for z above water table
                     If z_d_s <= Math.Max(d_a, d_b) Then
-                        gammaZ(i_dc) = (d_coord.UnitWeightTotal - SL.Walls(BinaryResources.GetInt(1)).GroundWater.g) * SL.ProjectInfo.v
+                        gammaZ(i_dc) = (d_coord.UnitWeightTotal - SL.Walls(BinaryResources.GetInt(1)).GroundWater.Height) * SL.ProjectInfo.v
                     End If
 
                     cMean(i_dc) = GeometryHelpers.Array_FindAverage(cZ, i_dc)
@@ -114,7 +114,7 @@ Partial Module BasalFootingCalculator
 
                     'for z above water table
                     If z_d_s <= Math.Max(d_a, d_b) Then
-                        gammaZ(i_dc) = (BinaryResources.GetDouble(17) * (d_coord.UnitWeightTotal + d_coord_1.UnitWeightTotal) - SL.Walls(BinaryResources.GetInt(1)).GroundWater.g) * SL.ProjectInfo.v
+                        gammaZ(i_dc) = (BinaryResources.GetDouble(17) * (d_coord.UnitWeightTotal + d_coord_1.UnitWeightTotal) - SL.Walls(BinaryResources.GetInt(1)).GroundWater.Height) * SL.ProjectInfo.v
                     End If
 
                     cMean(i_dc) = GeometryHelpers.Array_FindAverage(cZ, i_dc)

@@ -125,7 +125,7 @@ Module PageCache
                     If index >= 0 Then
                         density = project.fg(index).ReferenceValue
                     Else
-                        density = project.DesignSections(0).Water(0).g * project.GeneralInfo.v * BinaryResources.GetDouble(248)
+                        density = project.DesignSections(0).Water(0).Height * project.GeneralInfo.v * BinaryResources.GetDouble(248)
                     End If
             End Select
 

@@ -39,7 +39,7 @@ Partial Module PileAnalysisModule2
             End If
             If anchor.HasExternalPipe = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal : StepCount = BinaryResources.GetInt(0)
-                _sections.Add(New SteelPipe() With {.MaterialTag = BinaryResources.GetInt(2)}) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelPipe(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), BinaryResources.GetInt(1), (anchor.PipeDiameter - BinaryResources.GetDouble(11) * anchor.PipeThickness) * esf2, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections.Add(New SteelPipe() With {.MaterialTag = BinaryResources.GetInt(2)}) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelPipe(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), BinaryResources.GetInt(1), (anchor.PipeDiameter - BinaryResources.GetDouble(11) * anchor.PipeThickness) * esf2, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
             ElseIf anchor.HasExternalRC = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(16)}
@@ -56,7 +56,7 @@ Partial Module PileAnalysisModule2
             End If
             If anchor.HasExternalPipe = True And pile.ShaftIsGrouted = True Then
                 _sections.Add(New SteelPipe() With {.MaterialTag = BinaryResources.GetInt(15)})
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelPipe(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(3)).id, _materials(BinaryResources.GetInt(0)).id, (anchor.PipeDiameter - BinaryResources.GetDouble(11) * anchor.PipeThickness) * esf2, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelPipe(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(3)).id, _materials(BinaryResources.GetInt(0)).id, (anchor.PipeDiameter - BinaryResources.GetDouble(11) * anchor.PipeThickness) * esf2, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc()
@@ -90,7 +90,7 @@ Partial Module PileAnalysisModule2
             End If
             If anchor.HasExternalPipe = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal : StepCount = BinaryResources.GetInt(0)
-                _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
             ElseIf anchor.HasExternalRC = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 LrcONLY = pile.LrcONLY
@@ -105,7 +105,7 @@ Partial Module PileAnalysisModule2
                 End If
             End If
             If anchor.HasExternalPipe = True And pile.ShaftIsGrouted = True Then
-                _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(0)).id, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections.Add(New SteelSolidSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelSolidSquare(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(0)).id, anchor.PipeDiameter * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc()
@@ -147,7 +147,7 @@ Partial Module PileAnalysisModule2
             End If
             If anchor.HasExternalPipe = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal : StepCount = BinaryResources.GetInt(0)
-                _sections.Add(New SteelHollowSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelHollowSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections.Add(New SteelHollowSquare()) : _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelHollowSquare(_materials(BinaryResources.GetInt(1)).id, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1, BinaryResources.GetInt(1), BinaryResources.GetInt(1), anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
             ElseIf anchor.HasExternalRC = True Then
                 MaxMtop = BinaryResources.GetFloat(20) : _externalLength = pile.Lexternal
                 LrcONLY = pile.LrcONLY
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule2
             End If
             If anchor.HasExternalPipe = True And pile.ShaftIsGrouted = True Then
                 _sections.Add(New SteelHollowSquare() With {.MaterialTag = BinaryResources.GetInt(15)})
-                _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelHollowSquare(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(3)).id, _materials(BinaryResources.GetInt(0)).id, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.Dp * esf2, anchor.ExternalPipe.Tp * esf2)
+                _sections(_sections.Count - BinaryResources.GetInt(0)).inputSteelHollowSquare(_materials(BinaryResources.GetInt(1)).id, _materials(BinaryResources.GetInt(3)).id, _materials(BinaryResources.GetInt(0)).id, anchor.PipeDiameter * esf2, anchor.PipeThickness * esf2, anchor.ElasticModulus * esf1, pile.ShaftGroutDiameter * esf2, anchor.ConcreteModulus * esf1, anchor.ExternalPipe.OuterDiameter * esf2, anchor.ExternalPipe.WallThickness * esf2)
                 Exit Sub
             ElseIf anchor.HasExternalRC = True And pile.ShaftIsGrouted = True Then
                 Dim sect As New concreteCirc() With {.MaterialTag = BinaryResources.GetInt(0)}

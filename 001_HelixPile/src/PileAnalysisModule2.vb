@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule2
 
             _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(1)})
             Dim myUnitGbarTop2 As Double =
-                    anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                    anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).Height / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
             _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, anchor.CrossSectionArea * Len3unit, anchor.ElasticModulus * UnitE, anchor.MomentOfInertia * Len2unit, anchor.MomentOfInertia * Len2unit,
                                             myUnitGbarTop2, anchor.PipeDiameter * Lenunit, anchor.PipeDiameter * Lenunit)
             If pile.ShaftIsGrouted Then
@@ -298,7 +298,7 @@ Partial Module PileAnalysisModule2
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(3)})
                 Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
                                            groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
-                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea) * Len3unit, anchor.ElasticModulus * UnitE,
                                                      (anchor.MomentOfInertia + groutI) * Len2unit, (groutI + anchor.MomentOfInertia) * Len2unit,
                                                      myUnitGbarTop3, Math.Max(anchor.PipeDiameter, pile.ShaftGroutDiameter) * Lenunit,
@@ -313,9 +313,9 @@ Partial Module PileAnalysisModule2
                 StepCount = BinaryResources.GetInt(0)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(2)})
                 Dim myUnitGbarTop3 As Double = (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g /
-                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
-                                                    myUnitGbarTop3, anchor.ExternalPipe.PipeDiameter * Lenunit, anchor.ExternalPipe.PipeDiameter * Lenunit)
+                                                    myUnitGbarTop3, anchor.ExternalPipe.OuterDiameter * Lenunit, anchor.ExternalPipe.OuterDiameter * Lenunit)
             ElseIf anchor.HasExternalRC Then
                 MaxMtop = BinaryResources.GetFloat(20) 'NE THING NEW EYPARXH AKRIBH ME HELICAL ISWS NA RESEI ME AYTO
                 _externalLength = pile.Lexternal
@@ -324,7 +324,7 @@ Partial Module PileAnalysisModule2
                 Dim mn4 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.ElasticModulus * x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(16)})
                 Dim myUnitGbarTop3 As Double = ((anchor.CrossSectionArea + x.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
-                                                (mn3 * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).g)) / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                                (mn3 * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).Height)) / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn3 + anchor.CrossSectionArea + x.Area) * Len3unit, anchor.ElasticModulus * UnitE,
                                                     (mn4 + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, mn4 + anchor.MomentOfInertia + x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
                                                     myUnitGbarTop3, x.Height * Lenunit, x.Height * Lenunit)
@@ -332,7 +332,7 @@ Partial Module PileAnalysisModule2
                     LrcONLY = pile.LrcONLY
                     _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(17)})
                     Dim myUnitGbarTop4 As Double = (x.Area * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).g) /
-                                                   (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                                   (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                     Dim I44 As Double = x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit
                     _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, x.Area * Len3unit, CountryLookup.Concrete(x.ConcMatIndex).E * UnitE,
                                                         I44, I44,
@@ -345,11 +345,11 @@ Partial Module PileAnalysisModule2
                 Dim groutI As Double = anchor.ConcreteModulus / anchor.ElasticModulus * BinaryResources.GetDouble(10) * Math.Pow(pile.ShaftGroutDiameter, BinaryResources.GetDouble(15)) / BinaryResources.GetDouble(244)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(15)})
                 Dim myUnitGbarTop4 As Double = ((anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g + groutA * Len3unit * CountryLookup.Concrete(BinaryResources.GetInt(1)).g) /
-                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (groutA + anchor.CrossSectionArea + anchor.ExternalPipe.Area) * Len3unit, anchor.ElasticModulus * UnitE,
                                                     (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, (groutI + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit,
-                                                    myUnitGbarTop4, (Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.PipeDiameter)) * Lenunit,
-                                                    Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.PipeDiameter) * Lenunit)
+                                                    myUnitGbarTop4, (Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.OuterDiameter)) * Lenunit,
+                                                    Math.Max(pile.ShaftGroutDiameter, anchor.ExternalPipe.OuterDiameter) * Lenunit)
             ElseIf anchor.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim filed As SectionModule.ConcreteSection = anchor.ConcreteSection
                 Dim mn4 As Double = CountryLookup.Concrete(filed.ConcMatIndex).E / anchor.ElasticModulus * BinaryResources.GetDouble(10) * filed.Area
@@ -357,7 +357,7 @@ Partial Module PileAnalysisModule2
                 _sections.Add(New ElasticSection)
                 Dim myUnitGbarTop3 As Double = ((anchor.CrossSectionArea + filed.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
                                                  (mn4 * Len3unit * CountryLookup.Concrete(filed.ConcMatIndex).g)) /
-                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.g * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                               (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn4 + anchor.CrossSectionArea + filed.Area) * Len3unit, anchor.ElasticModulus * UnitE,
                                                        (mn3 + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, mn3 + anchor.MomentOfInertia + filed.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
                                                        myUnitGbarTop3, filed.Height * Lenunit, filed.Height * Lenunit)

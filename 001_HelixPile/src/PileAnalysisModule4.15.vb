@@ -124,8 +124,8 @@ Partial Module PileAnalysisModule4
             PileResults.av(index_StressPoint) = Return_ShaftGEO(CountryLookup.HelicalAnchors(PileProperties.Index), HelModule, StressPointRec, PileProperties)
 
             psp1 = PileProperties.HelixPlates.GetUpperBound(0)
-            If PileProperties.HelixPlates(psp1).a Then
-                If Math.Sqrt((PileResults.ar(psp1).X - PileResults.ar(psp1 - 1).X) ^ 2 + (PileResults.ar(psp1).Z - PileResults.ar(psp1 - 1).Z) ^ 2 + (PileResults.ar(psp1).Y - PileResults.ar(psp1 - 1).Y) ^ 2) > PileProperties.HelixPlates(psp1).D * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
+            If PileProperties.HelixPlates(psp1).IsEnabled Then
+                If Math.Sqrt((PileResults.ar(psp1).X - PileResults.ar(psp1 - 1).X) ^ 2 + (PileResults.ar(psp1).Z - PileResults.ar(psp1 - 1).Z) ^ 2 + (PileResults.ar(psp1).Y - PileResults.ar(psp1 - 1).Y) ^ 2) > PileProperties.HelixPlates(psp1).Depth * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
             End If
             Dim StressPoint_DistanceToPlate As Double = StressPointDistanceToHelicalPlate(0, PileProperties.HelixPlates(psp1), StressPointRec)
 

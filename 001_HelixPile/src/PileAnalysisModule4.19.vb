@@ -182,13 +182,13 @@ Partial Module PileAnalysisModule4
                 TanDFrTanWFr = Math.Tan(InitBoreholes.FrictionResistance(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * DFRMultiplier)
                 Select Case OE.Shaft_Friction_Method
                     Case BinaryResources.GetInt(15)
-                        If InitBoreholes.SoilLayers(i).FR > BinaryResources.GetDouble(8) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) Then
+                        If InitBoreholes.SoilLayers(i).FrictionAngle > BinaryResources.GetDouble(8) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) Then
                             TanDFr = BinaryResources.GetDouble(9)
                             TanDFrTanWFr = BinaryResources.GetDouble(9)
                         End If
                     Case BinaryResources.GetInt(18)
                         If Project.SPTindex >= 0 Then
-                            If InitBoreholes.SoilLayers(i).FR > BinaryResources.GetDouble(8) Then
+                            If InitBoreholes.SoilLayers(i).FrictionAngle > BinaryResources.GetDouble(8) Then
                                 If InitBoreholes.SoilLayers(i).SoilType = 0 Or InitBoreholes.SoilLayers(i).SoilType = 3 Or InitBoreholes.SoilLayers(i).SoilType = 2 Then
                                     TanDFr = BinaryResources.GetDouble(9)
                                     TanDFrTanWFr = BinaryResources.GetDouble(9)

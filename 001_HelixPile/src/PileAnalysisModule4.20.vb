@@ -178,7 +178,7 @@ Partial Friend Module PileAnalysisModule4
                         DistanceFromPileStart = StressPointDistanceFromPileStart(ShaftInfo, stressPoint, LayerIndex)
                         If (DistanceFromPileStart > ShaftInfo.Lexternal) = False Then
                             If DistanceFromPileStart < ShaftInfo.Lfix + ShaftInfo.Lfree - ShaftInfo.ShaftGrout_Offset Then
-                                If ShaftInfo.ShaftGroutDiameter < PLib_Pile.ExternalPipe.PipeDiameter Then
+                                If ShaftInfo.ShaftGroutDiameter < PLib_Pile.ExternalPipe.OuterDiameter Then
                                     FrictionMultiply = pileSettings.DfrPrimary / BinaryResources.GetDouble(88)
                                 Else
                                     FrictionMultiply = pileSettings.DfrCurrent / BinaryResources.GetDouble(88)
@@ -251,7 +251,7 @@ Partial Friend Module PileAnalysisModule4
                                         stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
-                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.PipeDiameter Then
+                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.OuterDiameter Then
                                             stressPoint.d(LayerIndex) = stressPoint.q(LayerIndex) * PilePerim
                                         End If
                                     End If
@@ -268,7 +268,7 @@ Partial Friend Module PileAnalysisModule4
                                         stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
                                     Else
                                         ' if grout diameter is greater than external diameter use pile diameter
-                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.PipeDiameter Then
+                                        If ShaftInfo.ShaftGroutDiameter > PLib_Pile.ExternalPipe.OuterDiameter Then
                                             stressPoint.q(LayerIndex) = pileSettings.Adhesion.Pressure
                                             stressPoint.d(LayerIndex) = pileSettings.Adhesion.Pressure * PilePerim
                                         End If

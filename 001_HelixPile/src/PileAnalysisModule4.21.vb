@@ -131,7 +131,7 @@ Partial Module PileAnalysisModule4
                 Dim lL1 As Double = pile.Lfree + pile.Lfix
                 If pile.ShaftGroutLimitLength Then
                     Dim ln As Integer = pile.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
-                    lL1 = Math.Sqrt((pile.CoordX - pile.HelixPlates(ln).X) ^ BinaryResources.GetDouble(11) + (pile.CoordZ - pile.HelixPlates(ln).Z) ^ BinaryResources.GetDouble(11) + (pile.CoordY - pile.HelixPlates(ln).Y) ^ BinaryResources.GetDouble(11)) - pile.ShaftGrout_Offset
+                    lL1 = Math.Sqrt((pile.CoordX - pile.HelixPlates(ln).PositionX) ^ BinaryResources.GetDouble(11) + (pile.CoordZ - pile.HelixPlates(ln).TopElevation) ^ BinaryResources.GetDouble(11) + (pile.CoordY - pile.HelixPlates(ln).PositionY) ^ BinaryResources.GetDouble(11)) - pile.ShaftGrout_Offset
                 End If
                 For t = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                     Dim ln1 As Double = StressPointDistanceFromPileStart(pile, points, t)

@@ -223,7 +223,7 @@ Partial Module PileAnalysisModule4
 
             If lunit.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = Math.Max(dps, lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, lunit.ExternalPipe.OuterDiameter * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 
@@ -341,8 +341,8 @@ Partial Module PileAnalysisModule4
 
             If lunit.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = lunit.ExternalPipe.Dp
-                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    dps = lunit.ExternalPipe.OuterDiameter
+                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.OuterDiameter * uPROJECT.ProjectInfo.Span)
                 End If
             End If
 

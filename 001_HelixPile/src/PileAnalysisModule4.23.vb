@@ -63,7 +63,7 @@ Partial Module PileAnalysisModule4
                 Dgrout = 0
                 DexternalPipe = 0
                 If ModelPileInfo.HasExternalPipe Then
-                    DexternalPipe = ModelPileInfo.ExternalPipe.Dp * ProjectGeneralInfo.ProjectInfo.x
+                    DexternalPipe = ModelPileInfo.ExternalPipe.OuterDiameter * ProjectGeneralInfo.ProjectInfo.x
                 End If
                 If pileModel.ShaftIsGrouted Then
                     Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * ProjectGeneralInfo.ProjectInfo.x)

@@ -280,7 +280,7 @@ Partial Module PileAnalysisModule4
                 'unit weight, buoyant below the water table
                 Dim AdjustedMass As Double = sLayerAtZbase.UnitWeightDry
                 If Point.TopElevation <= El_GWT_Construct Then
-                    AdjustedMass = sLayerAtZbase.UnitWeightTotal - iFndProperties.Water().g
+                    AdjustedMass = sLayerAtZbase.UnitWeightTotal - iFndProperties.Water().Height
                     Messages.Add_TwoParameterSubtract(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 61552), GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 62509), CStr(Math.Round(AdjustedMass, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.e)
                 Else
                     Messages.Add_SimpleEqual(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60242), CStr(Math.Round(AdjustedMass, BinaryResources.GetInt(2))), CountryLookup.Project3D.GeneralInfo.e & TextDecoder.Decode("", 63270))

@@ -163,8 +163,8 @@ Partial Module PileAnalysisModule4
             lastPlate = pile.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
             startX = point.XCoord(BinaryResources.GetInt(1))
             startZ = point.ZCoord(BinaryResources.GetInt(1))
-            lastPlateDistance = Math.Sqrt((pile.HelixPlates(lastPlate).X - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).Z - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).Y - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
-            firstPlateDistance = Math.Sqrt((pile.HelixPlates(BinaryResources.GetInt(1)).X - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).Z - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).Y - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+            lastPlateDistance = Math.Sqrt((pile.HelixPlates(lastPlate).PositionX - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).TopElevation - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(lastPlate).PositionY - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
+            firstPlateDistance = Math.Sqrt((pile.HelixPlates(BinaryResources.GetInt(1)).PositionX - startX) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).TopElevation - startZ) ^ BinaryResources.GetDouble(11) + (pile.HelixPlates(BinaryResources.GetInt(1)).PositionY - point.YCoord(BinaryResources.GetInt(1))) ^ BinaryResources.GetDouble(11))
             For pointIndex = BinaryResources.GetInt(1) To point.XCoord.GetUpperBound(BinaryResources.GetInt(1))
                 If StressPointDistanceFromStart(pointIndex, point) > lastPlateDistance Then
                     firstIndex = pointIndex - BinaryResources.GetInt(0)
@@ -203,8 +203,8 @@ Partial Module PileAnalysisModule4
                 Dim minDiameter As Double = helix.PipeDiameter * section.ProjectInfo.Span
                 For index = lastPlate To BinaryResources.GetInt(1) Step -1
                     plateIndex = lastPlate - index
-                    plateDistance(plateIndex) = Math.Sqrt((point.XCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).X) ^ BinaryResources.GetDouble(11) + (point.ZCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).Z) ^ BinaryResources.GetDouble(11) + (point.YCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).Y) ^ BinaryResources.GetDouble(11))
-                    plateDiameter(plateIndex) = (pile.HelixPlates(index).D * section.ProjectInfo.Span)
+                    plateDistance(plateIndex) = Math.Sqrt((point.XCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).PositionX) ^ BinaryResources.GetDouble(11) + (point.ZCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).TopElevation) ^ BinaryResources.GetDouble(11) + (point.YCoord(BinaryResources.GetInt(1)) - pile.HelixPlates(index).PositionY) ^ BinaryResources.GetDouble(11))
+                    plateDiameter(plateIndex) = (pile.HelixPlates(index).Depth * section.ProjectInfo.Span)
                 Next index
                 For index = BinaryResources.GetInt(1) To lastPoint Step BinaryResources.GetInt(0)
                     stationDistance(index) = StressPointDistanceFromStart(index, point)
@@ -292,7 +292,7 @@ Partial Module PileAnalysisModule4
                     frictionAngle = BinaryResources.GetDouble(231)
                 End If
                 widthIncrement = BinaryResources.GetDouble(11) * stepLength * Math.Tan(frictionAngle)
-                unitWeight = Math.Max(layer.UnitWeightTotal - section.Water().g, BinaryResources.GetDouble(8))
+                unitWeight = Math.Max(layer.UnitWeightTotal - section.Water().Height, BinaryResources.GetDouble(8))
                 coneWidth = coneWidth + widthIncrement
                 coneWidth = Math.Min(coneWidth, maxWidth)
                 waterLevel = FlowBoundaryHelpers.Y_water(stageIndex, section.Stages(stageIndex).WaterData, walkX, walkZ)

@@ -179,11 +179,11 @@ Partial Module PileAnalysisModule4
             Dim NetP As Double = bh.ar(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
             PassPtoPYresponse(PlatePY(BinaryResources.GetInt(1)), PlateLoad, NP, BinaryResources.GetDouble(478), BinaryResources.GetInt(0) <> 0, NetP, BinaryResources.GetDouble(9))
             SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), bh.ar(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
-            PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.HelixPlates(0).X - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).Y - YXt) ^ BinaryResources.GetDouble(11))
+            PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.HelixPlates(0).PositionX - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).TopElevation - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).PositionY - YXt) ^ BinaryResources.GetDouble(11))
             ' The remaining plates get a POS only. Their curves are not built here.
             If LastPlate > BinaryResources.GetInt(1) Then
                 For n = BinaryResources.GetInt(0) To LastPlate Step BinaryResources.GetInt(0)
-                    PlatePY(n).POS = Math.Sqrt((L.HelixPlates(n).X - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).Y - YXt) ^ BinaryResources.GetDouble(11))
+                    PlatePY(n).POS = Math.Sqrt((L.HelixPlates(n).PositionX - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).TopElevation - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).PositionY - YXt) ^ BinaryResources.GetDouble(11))
                 Next
             End If
             'Develve Side Shear distribution
@@ -253,14 +253,14 @@ Partial Module PileAnalysisModule4
                             ' point.
                             Dia1 = Math.Max(Dia1, bh.[as](i).j(m))
                             Dim Perimeter1 = Dia1 / AL.ProjectInfo.Span
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Perimeter1, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Perimeter1, AD, L)
                         Else
-                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Dia, AD, L)
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Dia, AD, L)
                         End If
                     Else
                         Dim myP As Double = bh.[as](i).l(LI)
                         Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * AL.ProjectInfo.Span
-                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), myP, AD, L)
+                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).Depth, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), myP, AD, L)
                     End If
                 End If
 

@@ -37,7 +37,7 @@ Partial Module PileAnalysisModule4
 
             Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.HelixStages(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
             For i = 0 To lastElementFEM
-                PileResponses(i).POS = Math.Sqrt((pile.HelixPlates(i).X - PP_Point) ^ 2 + (pile.HelixPlates(i).Z - QQ_BASE) ^ 2 + (pile.HelixPlates(i).Y - RR_BASE) ^ 2)
+                PileResponses(i).POS = Math.Sqrt((pile.HelixPlates(i).PositionX - PP_Point) ^ 2 + (pile.HelixPlates(i).TopElevation - QQ_BASE) ^ 2 + (pile.HelixPlates(i).PositionY - RR_BASE) ^ 2)
             Next i
             CalcDiameter = myProPile.PipeDiameter
             If pile.ShaftIsGrouted = True Then CalcDiameter = pile.ShaftGroutDiameter
@@ -106,17 +106,17 @@ Partial Module PileAnalysisModule4
                         If pile.ShaftIsGrouted = True And pile.ShaftGroutLimitLength = True Then
                             Dim CalculatedPER2 As Double = Return_ShaftGroutDiameterAtPoint(pyGrouting.StressPoints(UID), k, myProPile, MyProject, pile, OveralName, Nothing)
                             Dim grPerRatio As Double = CalculatedPER2 / MyProject.ProjectInfo.Span
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                              pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
                         Else
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP,
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
                              pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), CalcDiameter, Settlement, pile)
                         End If
                     Else
                         Dim L As Double = pyGrouting.StressPoints(UID).CylinderDiameters(CountNowDebugger)
                         Dim perr As Double = BinaryResources.GetDouble(10) * L * MyProject.ProjectInfo.Span
-                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP,
+                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).Depth, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
                              pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), L, Settlement, pile)
                     End If

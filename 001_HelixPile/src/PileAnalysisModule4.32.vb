@@ -101,7 +101,7 @@ Partial Friend Module PileAnalysisModule4
             SetPYresponse_Plate(i, Fed(0), R.ru(0), Tip_U_Spring, Tip_Disp, INITIAL_q_ur(0), Settings, kS, True, VoLow, Checkvalue, pier)
 
 
-            Fed(0).POS = Math.Sqrt(((pier.HelixPlates(0).X - Xpoint_Shaft) ^ 2) + ((pier.HelixPlates(0).Z - Zpoint_Shaft) ^ 2))
+            Fed(0).POS = Math.Sqrt(((pier.HelixPlates(0).PositionX - Xpoint_Shaft) ^ 2) + ((pier.HelixPlates(0).TopElevation - Zpoint_Shaft) ^ 2))
 
 
             If k > 0 Then
@@ -116,7 +116,7 @@ Partial Friend Module PileAnalysisModule4
 
                     If Tip_U_Spring <> 0 Then
                         PassPtoPYresponse(Fed(ii), Tip_U_Spring, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
-                        Fed(ii).POS = Math.Sqrt((pier.HelixPlates(ii).X - Xpoint_Shaft) ^ 2 + (pier.HelixPlates(ii).Z - Zpoint_Shaft) ^ 2)
+                        Fed(ii).POS = Math.Sqrt((pier.HelixPlates(ii).PositionX - Xpoint_Shaft) ^ 2 + (pier.HelixPlates(ii).TopElevation - Zpoint_Shaft) ^ 2)
                         SetPYresponse_Plate(i, Fed(ii), R.ru(ii), Tip_U_Spring, pier.HelixPlates(ii).peu, INITIAL_q_ur(ii), Settings, kS, True, False, 0, pier)
                     Else
                         Fed(ii).Pressure = New Double(1) {}
@@ -184,11 +184,11 @@ Partial Friend Module PileAnalysisModule4
                         Dim DIA_Factor As Double = Dia_i / project.ProjectInfo.Span
 
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, DIA_Factor, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.HelixPlates(0).D, posUP, GmaxFACTOR,
+                                                    project.ProjectInfo, pier.HelixPlates(0).Depth, posUP, GmaxFACTOR,
                                                     R.ru_f(i).SoilLayers(ii).Model, R.ru_f(i).SoilLayers(ii).UseStrainSoftening, R.ru_f(i).SoilLayers(ii), DIA_Factor, Settings, pier)
                     Else
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, Dp, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.HelixPlates(0).D, posUP, GmaxFACTOR,
+                                                    project.ProjectInfo, pier.HelixPlates(0).Depth, posUP, GmaxFACTOR,
                                                     R.ru_f(i).SoilLayers(ii).Model, R.ru_f(i).SoilLayers(ii).UseStrainSoftening, R.ru_f(i).SoilLayers(ii), Dp, Settings, pier)
                     End If
                 End If

@@ -191,7 +191,7 @@ Partial Module PileAnalysisModule4
                 ReDim shearModuli(lastLayer)
                 For idx = BinaryResources.GetInt(1) To lastLayer
                     moduli(idx) = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stageIndex).SoilLayers(idx), analysis.StressPoints(stageIndex).SVeff(idx), modelFlag)
-                    shearModuli(idx) = moduli(idx) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stageIndex).SoilLayers(idx).v))
+                    shearModuli(idx) = moduli(idx) / (BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stageIndex).SoilLayers(idx).PoissonRatio))
                     sumE += moduli(idx)
                     sumG += shearModuli(idx)
                 Next
@@ -380,7 +380,7 @@ Partial Module PileAnalysisModule4
             If Not twoWay Then
                 If ultimate <> BinaryResources.GetDouble(8) Then
                     PassPtoPYresponse(curve, ultimate, steps, BinaryResources.GetDouble(478), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
-                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(bottomNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).v)
+                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(bottomNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).PoissonRatio)
                     diameterRatio = perimeterBottom / section.ProjectInfo.Span
                     SetPYresponse_ShaftFriction(curve, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, BinaryResources.GetDouble(455), exponent, influenceRadius, analysis.StressPoints(stage).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
                 Else
@@ -392,9 +392,9 @@ Partial Module PileAnalysisModule4
             Else
                 If ultimate <> BinaryResources.GetDouble(8) Then
                     PassPtoPYresponse(mirrored, ultimate, steps, BinaryResources.GetDouble(478), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
-                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(bottomNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).v)
+                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(bottomNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).PoissonRatio)
                     diameterRatio = perimeterBottom / section.ProjectInfo.Span
-                    SetPYresponse_ShaftFriction(mirrored, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).D, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
+                    SetPYresponse_ShaftFriction(mirrored, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).Depth, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
                 Else
                     SetPYresponzeZeroSpring(mirrored, perimeter)
                 End If
@@ -441,9 +441,9 @@ Partial Module PileAnalysisModule4
             If Not twoWay Then
                 If ultimate <> BinaryResources.GetDouble(8) Then
                     PassPtoPYresponse(curve, ultimate, steps, BinaryResources.GetDouble(478), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
-                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(topNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).v)
+                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(topNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).PoissonRatio)
                     diameterRatio = perimeterBottom / section.ProjectInfo.Span
-                    SetPYresponse_ShaftFriction(curve, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).D, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
+                    SetPYresponse_ShaftFriction(curve, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).Depth, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
                 Else
                     SetPYresponzeZeroSpring(curve, perimeter)
                 End If
@@ -453,9 +453,9 @@ Partial Module PileAnalysisModule4
             Else
                 If ultimate <> BinaryResources.GetDouble(8) Then
                     PassPtoPYresponse(mirrored, ultimate, steps, BinaryResources.GetDouble(478), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
-                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(topNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).v)
+                    shearModulus = EarthPressure.SoilModel_ReturnE(analysis.StressPoints(stage).SoilLayers(bottomNode), analysis.StressPoints(stage).SVeff(topNode), BinaryResources.GetInt(0) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + analysis.StressPoints(stage).SoilLayers(bottomNode).PoissonRatio)
                     diameterRatio = perimeterBottom / section.ProjectInfo.Span
-                    SetPYresponse_ShaftFriction(mirrored, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).D, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
+                    SetPYresponse_ShaftFriction(mirrored, shearModulus, perimeter, diameterRatio, points, ultimate, segmentLength, section.ProjectInfo, pile.HelixPlates(BinaryResources.GetInt(1)).Depth, exponent, influenceRadius, analysis.StressPoints(BinaryResources.GetInt(1)).SoilLayers(bottomNode).Model, analysis.StressPoints(stage).SoilLayers(bottomNode).UseStrainSoftening, analysis.StressPoints(stage).SoilLayers(bottomNode), diameterRatio, settings, pile)
                 Else
                     SetPYresponzeZeroSpring(mirrored, perimeter)
                 End If

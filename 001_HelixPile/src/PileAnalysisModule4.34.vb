@@ -43,7 +43,7 @@ Partial Module PileAnalysisModule4
                     Dim Xi As Double = .CoordY - (.Lfree + .Lfix) * Cos(.Angle * PI / 180) * Sin(ToRadians(.AnglePlan))
                     ' Li is measured in the X–Z plane only, from that point to the last helix
                     ' plate, while Ln below also includes the Y offset.
-                    Li = Sqrt((.HelixPlates(imax).X - Yi) ^ 2 + (.HelixPlates(imax).Z - Zi) ^ 2)
+                    Li = Sqrt((.HelixPlates(imax).PositionX - Yi) ^ 2 + (.HelixPlates(imax).TopElevation - Zi) ^ 2)
                     For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
                         Dim Ln As Double = Sqrt((rebarMeshes.BarMesh(i).XCoord(j - 1) - Yi) ^ 2 + (rebarMeshes.BarMesh(i).ZCoord(j - 1) - Zi) ^ 2 + (rebarMeshes.BarMesh(i).YCoord(j - 1) - Xi) ^ 2)
 
@@ -97,7 +97,7 @@ Partial Module PileAnalysisModule4
                     ' Unlike the compression path, this one ignores the plan angle, and both Li
                     ' and Ln are X–Z distances.
                     Dim Xi As Double = .CoordX - (.Lfree + .Lfix) * Cos(.Angle * PI / 180)
-                    Li = Sqrt((.HelixPlates(imax).X - Xi) ^ 2 + (.HelixPlates(imax).Z - Zi) ^ 2)
+                    Li = Sqrt((.HelixPlates(imax).PositionX - Xi) ^ 2 + (.HelixPlates(imax).TopElevation - Zi) ^ 2)
 
 
                     For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)

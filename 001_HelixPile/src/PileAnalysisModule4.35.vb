@@ -128,8 +128,8 @@ Partial Friend Module PileAnalysisModule4
             Else
                 If SectionProp.HasExternalPipe AndAlso HelixLeadDepth <= HSGeometry.Lexternal Then
                     'Fully External Pipe
-                    Aeffect = SectionProp.ExternalPipe.A + SectionProp.CrossSectionArea
-                    Dim ARebarAdj As Double = BinaryResources.GetDouble(231) * (SectionProp.ExternalPipe.Dp - SectionProp.ExternalPipe.Tp) ^ BinaryResources.GetDouble(11) - SectionProp.CrossSectionArea
+                    Aeffect = SectionProp.ExternalPipe.Area + SectionProp.CrossSectionArea
+                    Dim ARebarAdj As Double = BinaryResources.GetDouble(231) * (SectionProp.ExternalPipe.OuterDiameter - SectionProp.ExternalPipe.WallThickness) ^ BinaryResources.GetDouble(11) - SectionProp.CrossSectionArea
                     ARebarAdj *= SectionProp.ConcreteModulus / SectionProp.ElasticModulus
                     Aeffect += ARebarAdj
                     If CheckAEffect Then

@@ -199,8 +199,8 @@ Partial Module PileAnalysisModule4
 
             If SteelPipeProperties.HasExternalPipe And CorrosionCheckResults.Lexternal > 0 Then
                 Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
+                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
+                Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
                 If AxialForces.SectionLoss(sectionIndex) > 0 Then
                     tPext -= AxialForces.SectionLoss(sectionIndex) / 2
@@ -220,7 +220,7 @@ Partial Module PileAnalysisModule4
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusX)
+                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusXX)
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)
                 Beam.rY = Beam.rX
@@ -306,8 +306,8 @@ Partial Module PileAnalysisModule4
 
             If UseExternalPipe Then
                 Dim Aext As Double = SteelPipeProperties.ExternalPipe.Area
-                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
-                Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
+                Dim DpExt As Double = SteelPipeProperties.ExternalPipe.OuterDiameter
+                Dim tPext As Double = SteelPipeProperties.ExternalPipe.WallThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
                 If AxialForces.SectionLoss(sectionIndex) > 0 Then
                     tPext -= AxialForces.SectionLoss(sectionIndex) / 2
@@ -330,7 +330,7 @@ Partial Module PileAnalysisModule4
 
                 Beam.Sxx = Beam.Ixx / (0.5 * DpExt)
                 Beam.Syy = Beam.Sxx
-                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusX)
+                Beam.Zxx = Max(Beam.Sxx, SteelPipeProperties.ExternalPipe.PlasticModulusXX)
                 Beam.Zyy = Beam.Zxx
 
                 If Beam.A > 0 Then Beam.rX = Sqrt(Beam.Iyy / Beam.A)

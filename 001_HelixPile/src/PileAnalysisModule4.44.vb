@@ -62,7 +62,7 @@ Partial Friend Module PileAnalysisModule4
             For i = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
                 If CLateralFoundation.SoilLayers(i).qC >= BinaryResources.GetDouble(8) Then
                     Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
-                    Dim su As Double = CLateralFoundation.SoilLayers(i).Su
+                    Dim su As Double = CLateralFoundation.SoilLayers(i).UndrainedShearStrength
                     Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(i), CProject) - CLateralFoundation.ZCoord(i)
                     Dim sampleIndex As Integer = CSoilModel.FindIndexAtDepth(pp)
                     Dim isCohesive As Boolean = False

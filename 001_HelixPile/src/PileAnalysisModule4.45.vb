@@ -50,7 +50,7 @@ Partial Module PileAnalysisModule4
             Dim iwat As Integer
             watelv = FlowBoundaryHelpers.Water_EL(istage, z, Sect, iwat)
             FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 58113))
-            eq.addWaterTable(watelv, Sect.Water().Surcharge, Sect.ProjectInfo)
+            eq.addWaterTable(watelv, Sect.Water().Height, Sect.ProjectInfo)
 
             FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 58582))
             With eq

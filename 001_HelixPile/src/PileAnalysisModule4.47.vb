@@ -136,7 +136,7 @@ Partial Module PileAnalysisModule4
                     pileSoilModel.inputGeneral(multipliersX, multipliersY, 0)
                 End If
                 Dim waterLevel As Double = FlowBoundaryHelpers.Water_EL(stage, pileX, section, waterIndex)
-                pileSoilModel.addWaterTable(waterLevel, section.Water.UnitWeight, section.ProjectInfo)
+                pileSoilModel.addWaterTable(waterLevel, section.Water.Height, section.ProjectInfo)
                 ' Layers are numbered from 1. Each layer ends at the next layer's top, so EL must
                 ' run from top to bottom.
                 For layerIndex As Integer = 1 To boring.Nlayers

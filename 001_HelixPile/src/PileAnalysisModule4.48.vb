@@ -161,7 +161,7 @@ Partial Module PileAnalysisModule4
                 Dim watertable_multiplier As Double
                 ' The water elevation is taken at the same X used for the boring, for stage g.
                 watertable_multiplier = FlowBoundaryHelpers.Water_EL(g, hrn, Boring, lamba_table)
-                TimorProgram.addWaterTable(watertable_multiplier, Boring.Water.g, Boring.ProjectInfo)
+                TimorProgram.addWaterTable(watertable_multiplier, Boring.Water.Height, Boring.ProjectInfo)
 
                 ' The loop includes Nlayers itself. Each layer's top is the next layer's bottom
                 ' elevation, and the last layer is capped by a fixed bound.
@@ -237,7 +237,7 @@ Partial Module PileAnalysisModule4
 
             ' mini_be is the first wall's c.g of the first design section multiplied by
             ' GeneralInfo.v.
-            Dim mini_be As Double = CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.g * CountryLookup.Project3D.GeneralInfo.v
+            Dim mini_be As Double = CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.v
             Boring.FemModel = New FeModelImporter(mini_be, h)
             Boring.FemModel.DSindex = g
             Boring.FemModel.Project = CountryLookup.Project3D

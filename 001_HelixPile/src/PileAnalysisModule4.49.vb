@@ -152,7 +152,7 @@ Partial Module PileAnalysisModule4
                     clsa.inputGeneral(elastpart, techpart, nli)
                 End If
                 Dim gz12 As Double = FlowBoundaryHelpers.Water_EL(SerialKey, X, GeotechProject, waterOption)
-                clsa.addWaterTable(gz12, GeotechProject.Water().g, GeotechProject.ProjectInfo)
+                clsa.addWaterTable(gz12, GeotechProject.Water().Height, GeotechProject.ProjectInfo)
                 ' Layer bottoms come from the next layer's top elevation. The last layer has no
                 ' next entry, so it gets a fixed bottom value.
                 For lcrow = BinaryResources.GetInt(0) To bor.Nlayers Step BinaryResources.GetInt(0)

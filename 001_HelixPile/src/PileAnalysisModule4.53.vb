@@ -303,7 +303,7 @@ Partial Module PileAnalysisModule4
                 Dim hpnx = j.Helices(ib)
 
                 'Length from Tip to Down-most Helical
-                Dim L As Double = Math.Sqrt(((p0.CoordX - p0.HelixPlates(a0).X) ^ 2) + ((p0.HelixPlates(a0).Y - p0.CoordY) ^ 2) + ((p0.HelixPlates(a0).Z - p0.CoordZ) ^ 2))
+                Dim L As Double = Math.Sqrt(((p0.CoordX - p0.HelixPlates(a0).PositionX) ^ 2) + ((p0.HelixPlates(a0).PositionY - p0.CoordY) ^ 2) + ((p0.HelixPlates(a0).TopElevation - p0.CoordZ) ^ 2))
 
                 Dim b6 As Integer = 0
 

@@ -556,11 +556,11 @@ Partial Module PileJsonExport
                 '==shaft (external pipe):
                 If anchor.HasExternalPipe Then
                     Dim externalPipe As New Dictionary(Of String, Object)
-                    externalPipe.Add("Dp", anchor.ExternalPipe.PipeDiameter)
-                    externalPipe.Add("Tp", anchor.ExternalPipe.PipeThickness)
+                    externalPipe.Add("Dp", anchor.ExternalPipe.OuterDiameter)
+                    externalPipe.Add("Tp", anchor.ExternalPipe.WallThickness)
                     externalPipe.Add("A", anchor.ExternalPipe.Area)
                     externalPipe.Add("I", anchor.ExternalPipe.MomentOfInertia)
-                    externalPipe.Add("Sxx", anchor.ExternalPipe.SectionModulusX)
+                    externalPipe.Add("Sxx", anchor.ExternalPipe.SectionModulusXX)
                     externalPipe.Add("AhelixNet=A-Ashaft", pile.Lexternal)
 
                     helicalData.Add("ExternalPipe", externalPipe)

@@ -634,7 +634,7 @@ Module PileSlabAnalysis
             Dim lengthElements As Integer = 0
             Dim translEXtensions(lengthElements) As Boolean
             translEXtensions = Enumerable.Repeat(True, lengthElements + 1).ToArray()
-            Dim depth As Double = CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.g * CountryLookup.Project3D.GeneralInfo.v
+            Dim depth As Double = CountryLookup.Project3D.DesignSections(0).Walls(0).GroundWater.Height * CountryLookup.Project3D.GeneralInfo.v
             Dim pilegroupFEM As New FeModelImporter(depth, lengthElements)
             pilegroupFEM.DSindex = "Stage_0"
             pilegroupFEM.IgnoreSoil = True

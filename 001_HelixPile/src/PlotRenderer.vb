@@ -14,11 +14,11 @@ Partial Module PlotRenderer
 
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
                 If UnitConversions.ForceRecalc Then RenderPlotMxCap(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), Color.Red)
-                RenderPlotMx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Pen.Color)
+                RenderPlotMx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
                 If UnitConversions.ForceRecalc Then RenderPlotMyCap(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), Color.Red)
-                RenderPlotMy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Pen.Color)
+                RenderPlotMy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
 
@@ -27,10 +27,10 @@ Partial Module PlotRenderer
         If Atribut(BinaryResources.GetInt(20)) Then
 
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotQx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).Pen.Color)
+                RenderPlotQx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
-                RenderPlotQy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).Pen.Color)
+                RenderPlotQy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
 
@@ -38,10 +38,10 @@ Partial Module PlotRenderer
 
         If Atribut(BinaryResources.GetInt(21)) Then
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotDx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).Pen.Color)
+                RenderPlotDx(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
-                RenderPlotDy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).Pen.Color)
+                RenderPlotDy(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
 
@@ -49,9 +49,9 @@ Partial Module PlotRenderer
 
         If Atribut(BinaryResources.GetInt(172)) Then
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).Pen.Color)
+                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).LinePen.Color)
             Else
-                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).Pen.Color)
+                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCap, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).LinePen.Color)
             End If
         End If
 
@@ -71,11 +71,11 @@ Partial Module PlotRenderer
 
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
                 If UnitConversions.ForceRecalc Then RenderPlotMxCap(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), Color.Red)
-                RenderPlotMx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Pen.Color)
+                RenderPlotMx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
                 If UnitConversions.ForceRecalc Then RenderPlotMyCap(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), Color.Red)
-                RenderPlotMy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Pen.Color)
+                RenderPlotMy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / Scalare, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(19)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
 
@@ -84,10 +84,10 @@ Partial Module PlotRenderer
         If Atribut(BinaryResources.GetInt(20)) Then
 
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotQx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).Pen.Color)
+                RenderPlotQx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
-                RenderPlotQy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).Pen.Color)
+                RenderPlotQy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.ForceScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(20)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
 
@@ -95,19 +95,19 @@ Partial Module PlotRenderer
 
         If Atribut(BinaryResources.GetInt(21)) Then
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotDx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).Pen.Color)
+                RenderPlotDx(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             Else
-                RenderPlotDy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).Pen.Color)
+                RenderPlotDy(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.DisplacementScaleFactor, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(21)).LinePen.Color)
                 contorPlot += BinaryResources.GetInt(0)
             End If
         End If
 
         If Atribut(BinaryResources.GetInt(172)) Then
             If LateralPileDrawing.DrawingSettings.BaseUnitIndex = 0 Then
-                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).Pen.Color)
+                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).LinePen.Color)
             Else
-                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).Pen.Color)
+                RenderPlotPaxialOnX(rX, rY, Pozitie, RELatii.plotCapNon, EXxentricitate / grafica.PaxialOnX, contorPlot * EXxentricitate * BinaryResources.GetInt(1), UnitConversions.GroundLayers(BinaryResources.GetInt(82)).LinePen.Color)
             End If
         End If
 

@@ -874,7 +874,7 @@ Friend Class ReinforcedConcreteSection
                 resVol = resVol + CountryLookup.Steel(0).g * Me.PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        Return resVol / (CountryLookup.Project3D.DesignSections(0).Water.g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+        Return resVol / (CountryLookup.Project3D.DesignSections(0).Water.Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
     End Function
 
     'now create the parameters for the concrete cc element with circular fibers 

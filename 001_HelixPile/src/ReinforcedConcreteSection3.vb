@@ -942,7 +942,7 @@ Class ReinforcedConcreteSection3
 
             Next i
         End If
-        Return mass / (CountryLookup.Project3D.DesignSections(0).Water.g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+        Return mass / (CountryLookup.Project3D.DesignSections(0).Water.Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
     End Function
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
 

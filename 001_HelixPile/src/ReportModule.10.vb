@@ -64,12 +64,12 @@ Partial Friend Module ReportModule
                 For row = BinaryResources.GetInt(1) To lastSoil Step BinaryResources.GetInt(0)
                     soilIndex = usedSoils(row)
                     cells(BinaryResources.GetInt(1), row + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(soilIndex).Name
-                    cells(BinaryResources.GetInt(0), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).gt, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(3), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).gd, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(2), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).FR, BinaryResources.GetInt(3)).ToString()
-                    cells(BinaryResources.GetInt(15), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).c, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(0), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).UnitWeightTotal, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(3), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).UnitWeightDry, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(2), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).FrictionAngle, BinaryResources.GetInt(3)).ToString()
+                    cells(BinaryResources.GetInt(15), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).Cohesion, BinaryResources.GetInt(3)).ToString()
                     If CountryLookup.Project3D.Sleeves(soilIndex).SoilType = BinaryResources.GetInt(0) Then
-                        cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).Su, BinaryResources.GetInt(3)).ToString()
+                        cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).UndrainedShearStrength, BinaryResources.GetInt(3)).ToString()
                     Else
                         cells(BinaryResources.GetInt(16), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58615)
                     End If
@@ -87,7 +87,7 @@ Partial Friend Module ReportModule
                         Case 3
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61750)
                     End Select
-                    cells(BinaryResources.GetInt(19), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).E, BinaryResources.GetInt(3)))
+                    cells(BinaryResources.GetInt(19), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).ElasticModulus, BinaryResources.GetInt(3)))
                 Next
                 builder.addSpace(BinaryResources.GetInt(15))
                 table = builder.addTable(BinaryResources.GetInt(1), TextDecoder.Decode("", 62580), widths, cells, CType(BinaryResources.GetInt(26), BorderSide), TableFont, BinaryResources.GetInt(3), CBool(BinaryResources.GetInt(0)))

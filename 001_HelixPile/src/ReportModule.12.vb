@@ -154,25 +154,25 @@ Partial Module ReportModule
 
                     For plateNo As Integer = BinaryResources.GetInt(1) To plateCount
                         table(BinaryResources.GetInt(1), plateNo + BinaryResources.GetInt(3)) = CStr(plateNo + BinaryResources.GetInt(0))
-                        table(BinaryResources.GetInt(3), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).S, BinaryResources.GetInt(3)).ToString
+                        table(BinaryResources.GetInt(3), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Spacing, BinaryResources.GetInt(3)).ToString
                         table(BinaryResources.GetInt(2), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).AhelixEffective, BinaryResources.GetInt(2)).ToString
-                        table(BinaryResources.GetInt(15), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Qs, BinaryResources.GetInt(0)).ToString
+                        table(BinaryResources.GetInt(15), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).ShaftResistance, BinaryResources.GetInt(0)).ToString
                         table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                         table(BinaryResources.GetInt(17), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                         Select Case CountryLookup.HelicalAnchors(usedIndices(anchorNo)).PlateShape
                             Case 0, 1
-                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Dh, BinaryResources.GetInt(3)).ToString
+                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).HelixDiameter, BinaryResources.GetInt(3)).ToString
                             Case 2
-                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Dh, BinaryResources.GetInt(3)).ToString
+                                table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).HelixDiameter, BinaryResources.GetInt(3)).ToString
                                 table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) =
-                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).B, BinaryResources.GetInt(3)).ToString
+                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
 
                             Case 3
                                 table(BinaryResources.GetInt(0), plateNo + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58695)
                                 table(BinaryResources.GetInt(16), plateNo + BinaryResources.GetInt(3)) =
-                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).B, BinaryResources.GetInt(3)).ToString
+                                Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
                                 table(BinaryResources.GetInt(17), plateNo + BinaryResources.GetInt(3)) =
-                            Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).B, BinaryResources.GetInt(3)).ToString
+                            Math.Round(CountryLookup.HelicalAnchors(usedIndices(anchorNo)).Helices(plateNo).Width, BinaryResources.GetInt(3)).ToString
                             Case Else
 
                         End Select

@@ -148,10 +148,10 @@ Partial Module ReportModule
                     cell1(4, 1) = "Qs[" & CountryLookup.GeneralInfo.Material & "]"
                     For j = 0 To hts
                         cell1(0, j + 2) = j + 1
-                        cell1(1, j + 2) = Math.Round(_fin.Helices(j).Dh, 2).ToString
-                        cell1(2, j + 2) = Math.Round(_fin.Helices(j).S, 2).ToString
+                        cell1(1, j + 2) = Math.Round(_fin.Helices(j).HelixDiameter, 2).ToString
+                        cell1(2, j + 2) = Math.Round(_fin.Helices(j).Spacing, 2).ToString
                         cell1(3, j + 2) = Math.Round(_fin.Helices(j).AhelixEffective, 3).ToString
-                        cell1(4, j + 2) = Math.Round(_fin.Helices(j).Qs, 1).ToString
+                        cell1(4, j + 2) = Math.Round(_fin.Helices(j).ShaftResistance, 1).ToString
                     Next
                     _doc.addTable(0, W1, cell1, DevExpress.XtraPrinting.BorderSide.All, TableFont, 2, True)
                     _doc.addLine(0, "자유장 설명", BodyFont)

@@ -83,26 +83,26 @@ Partial Module ReportModule
                     For i = BinaryResources.GetInt(1) To nbStrato
                         idStrato = StratoNum(i)
                         StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(idStrato).Name
-                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).gt, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).gd, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FR, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).c, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).UnitWeightTotal, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).UnitWeightDry, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FrictionAngle, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Cohesion, BinaryResources.GetInt(3)).ToString
                         If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Su, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).UndrainedShearStrength, BinaryResources.GetInt(3)).ToString
                             StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FRpeak, BinaryResources.GetInt(3)).ToString
-                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).FRcv, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).ConstantVolumeFrictionAngle, BinaryResources.GetInt(3)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                         End If
-                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).E, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).rEur, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KaP, BinaryResources.GetInt(3)).ToString
-                        StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KpP, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).ElasticModulus, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).EurRatio, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).RankineActiveCoefficient, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).RankinePassiveCoefficient, BinaryResources.GetInt(3)).ToString
                         If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
-                            StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KaCV, BinaryResources.GetInt(3)).ToString
-                            StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KpCV, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).ActiveCoefficientCv, BinaryResources.GetInt(3)).ToString
+                            StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).PassiveCoefficientCv, BinaryResources.GetInt(3)).ToString
                         Else
                             StrataHeading(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
                             StrataHeading(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 58176)
@@ -180,7 +180,7 @@ Partial Module ReportModule
                     For i = BinaryResources.GetInt(1) To nbStrato
                         idStrato = StratoNum(i)
                         StrataHeading(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = CountryLookup.Project3D.Sleeves(idStrato).Name
-                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).v, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).PoissonRatio, BinaryResources.GetInt(3)).ToString
                         If CountryLookup.Project3D.Sleeves(idStrato).SoilType = BinaryResources.GetInt(0) Then
                             StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).MinK, BinaryResources.GetInt(2)).ToString
                             StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).MinSh, BinaryResources.GetInt(2)).ToString
@@ -188,8 +188,8 @@ Partial Module ReportModule
                             StrataHeading(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                             StrataHeading(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 61205)
                         End If
-                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KoNC, BinaryResources.GetInt(2)).ToString
-                        StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).nOCR, BinaryResources.GetInt(3)).ToString
+                        StrataHeading(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).KoNormallyConsolidated, BinaryResources.GetInt(2)).ToString
+                        StrataHeading(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).NormalisedOcr, BinaryResources.GetInt(3)).ToString
                         If CountryLookup.Project3D.Sleeves(idStrato).Model = BinaryResources.GetInt(0) Then
                             StrataHeading(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Coefh, BinaryResources.GetInt(2)).ToString
                             StrataHeading(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(CountryLookup.Project3D.Sleeves(idStrato).Coefv, BinaryResources.GetInt(2)).ToString

@@ -33,11 +33,11 @@ Friend Class SectionPlotter
 
         Dim s As Single = 1
         Dim Rc As Single = 1
-        Dim epsilon1 As Double = obj.ExternalPipe.Dp
+        Dim epsilon1 As Double = obj.ExternalPipe.OuterDiameter
         Dim epsilon2 As Double = obj.PipeDiameter
         If obj.HasExternalPipe Then
             Rc = 0
-            DpInner = Math.Max(DpInner, obj.ExternalPipe.Dp)
+            DpInner = Math.Max(DpInner, obj.ExternalPipe.OuterDiameter)
             If sectionDepth < Lfree + Me.Lembed - tTemp Then
                 s = 0
             End If
@@ -62,7 +62,7 @@ Friend Class SectionPlotter
             Case 0
                 Dim pipe As New GraphicsHelicalPipe
                 pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
+                pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
                 If obj.HasExternalRC Then
                     pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
@@ -70,7 +70,7 @@ Friend Class SectionPlotter
             Case 1
                 Dim solidsquare As New GraphicsHelicalSolidSquare
                 solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
+                solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
                 If obj.HasExternalRC Then
                     solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
@@ -78,7 +78,7 @@ Friend Class SectionPlotter
             Case 2
                 Dim HollowSquare As New GraphicsHelicalHollowSquare
                 HollowSquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-                HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
+                HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.WallThickness * Du)
                 If obj.HasExternalRC Then
                     HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.Diameter * Du)
                 End If
@@ -104,7 +104,7 @@ Friend Class SectionPlotter
         If obj.HasExternalPipe = False Then
             s = 0
         Else
-            DpInner = Math.Max(DpInner, obj.ExternalPipe.Dp)
+            DpInner = Math.Max(DpInner, obj.ExternalPipe.OuterDiameter)
         End If
         If obj.HasExternalRC = False Then
             Rc = 0
@@ -126,18 +126,18 @@ Friend Class SectionPlotter
         If obj.SectionType = 2 Then
             Dim solidsquare As New GraphicsHelicalHollowSquareSide
             solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            solidsquare.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            solidsquare.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             solidsquare.rendering(g)
         ElseIf obj.SectionType = 1 Then
             Dim pipe As New GraphicsHelicalSolidSquareSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             pipe.rendering(g)
         ElseIf obj.SectionType = 0 Then
             'pipe cross section
             Dim pipe As New GraphicsHelicalPipeSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.OuterDiameter * Du, s * obj.ExternalPipe.WallThickness * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             pipe.rendering(g)
         End If
 

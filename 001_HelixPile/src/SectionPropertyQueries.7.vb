@@ -122,7 +122,7 @@ Partial Module SectionPropertyQueries
 
             ' Update the Pier Columns
             For index = BinaryResources.GetInt(1) To deepFNDFoundation.GetNumberOfWalls()
-                deepFNDFoundation.Walls(index).GroundWater.g = BinaryResources.GetDouble(85) ' Set pile cap thickness
+                deepFNDFoundation.Walls(index).GroundWater.Height = BinaryResources.GetDouble(85) ' Set pile cap thickness
             Next index
 
             ' Set the soil type plus soil length

@@ -152,7 +152,7 @@ Partial Module SeismicCalculations
                     Select Case KMethod
                         Case -1
                             If CS.RES.EL(i1) <= Y_Left_e Then
-                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).Kx
+                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).ShearStiffnessX
                                 If Kx < k_min Then
                                     TEMP_P = BinaryResources.GetDouble(8)
                                     If IsQonWall = True Then
@@ -217,7 +217,7 @@ fw:
                     Select Case KMethod
                         Case -1
                             If CS.RES.EL(i1) <= Y_Left_i Then
-                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).Kx
+                                Kx = UnitConversions.SoilAt_XYZ(StageIndex, CS.RES.x, CS.RES.EL(i1), Stage, WorkBoring, Rw_Right, Normals.Sleeves, Codes, CBool(BinaryResources.GetInt(1)), Section, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), Normals.Slabs, Normals, BinaryResources.GetDouble(8)).ShearStiffnessX
                                 If Kx < k_min Then
                                     TEMP_P = BinaryResources.GetDouble(8)
                                     If IsQonWall = True Then

@@ -152,7 +152,7 @@ Partial Module SeismicCalculations
             If side <= 0 Then
                 For iz = 0 To iBot
                     If wall.RES.EL(iz) <= EQ_ysoil Then
-                        EQ_Kx_r = UnitConversions.SoilAt_XYZ(stageIndex, wall.RES.x, wall.RES.EL(iz), stage, boring, project.Sleeves, codeSet, False, section, False, False, False, project).Kx
+                        EQ_Kx_r = UnitConversions.SoilAt_XYZ(stageIndex, wall.RES.x, wall.RES.EL(iz), stage, boring, project.Sleeves, codeSet, False, section, False, False, False, project).ShearStiffnessX
                         If EQ_Kx_r < EQ_Kx_Req Then
                             EQ_Uwat = EQ_JustK
                         Else
@@ -185,7 +185,7 @@ Partial Module SeismicCalculations
             Else
                 For iz = 0 To iBot
                     If wall.RES.EL(iz) <= EQ_ysoil Then
-                        EQ_Kx_r = UnitConversions.SoilAt_XYZ(stageIndex, wall.XCoordinate() + wall.RES.W, wall.RES.EL(iz), stage, boring, project.Sleeves, codeSet, False, section, False, False, False, project).Kx
+                        EQ_Kx_r = UnitConversions.SoilAt_XYZ(stageIndex, wall.XCoordinate() + wall.RES.W, wall.RES.EL(iz), stage, boring, project.Sleeves, codeSet, False, section, False, False, False, project).ShearStiffnessX
                         If EQ_Kx_r < EQ_Kx_Req Then
                             EQ_Uwat = EQ_JustK
                         Else

@@ -624,8 +624,8 @@ Module SettingsManager
 
         Try
             Pressure_Force_ValueNails = BinaryResources.GetInt(1)
-            layerDisplayMode = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).NumberType
-            Select Case UnitConversions.GroundLayers(BinaryResources.GetInt(19)).NumberType
+            layerDisplayMode = UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Priority
+            Select Case UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Priority
                 Case 0
                     Pressure_Force_ValueNails = BinaryResources.GetInt(1)
                 Case 2
@@ -638,13 +638,13 @@ Module SettingsManager
         End Try
 
         index = BinaryResources.GetInt(1)
-        layerShowPositive = UnitConversions.GroundLayers(index).ShowPositive
-        layerShowNegative = UnitConversions.GroundLayers(index).ShowNegative
+        layerShowPositive = UnitConversions.GroundLayers(index).FillArea
+        layerShowNegative = UnitConversions.GroundLayers(index).ShowBars
 
         Try
             index = BinaryResources.GetInt(1)
-            labelShown = UnitConversions.GroundLayers(index).ShowPositive
-            valueShown = UnitConversions.GroundLayers(index).ShowNegative
+            labelShown = UnitConversions.GroundLayers(index).FillArea
+            valueShown = UnitConversions.GroundLayers(index).ShowBars
         Catch ex As Exception
         End Try
 
@@ -744,11 +744,11 @@ Module SettingsManager
 
         Unit_system_Positieve_Pressure_Force = layerDisplayMode
 
-        UnitConversions.GroundLayers(BinaryResources.GetInt(19)).NumberType = Unit_system_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(BinaryResources.GetInt(19)).Priority = Unit_system_Positieve_Pressure_Force
 
         index = BinaryResources.GetInt(1)
-        UnitConversions.GroundLayers(index).ShowPositive = layerShowPositive
-        UnitConversions.GroundLayers(index).ShowNegative = layerShowNegative
+        UnitConversions.GroundLayers(index).FillArea = layerShowPositive
+        UnitConversions.GroundLayers(index).ShowBars = layerShowNegative
 
         Pressure_Force_ValueNails = pressureForceValue
 
@@ -767,22 +767,22 @@ Module SettingsManager
             End Select
 
             index = BinaryResources.GetInt(19)
-            UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-            UnitConversions.GroundLayers(index).ShowNegative = BinaryResources.GetInt(1) <> 0
-            UnitConversions.GroundLayers(index).IsVisible = BinaryResources.GetInt(1) <> 0
-            UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
-            UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.LightGreen)
-            UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-            UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).ShowBars = BinaryResources.GetInt(1) <> 0
+            UnitConversions.GroundLayers(index).Smooth = BinaryResources.GetInt(1) <> 0
+            UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.LightGreen)
+            UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+            UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
             index = BinaryResources.GetInt(20)
-            UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-            UnitConversions.GroundLayers(index).ShowNegative = BinaryResources.GetInt(1) <> 0
-            UnitConversions.GroundLayers(index).IsVisible = BinaryResources.GetInt(1) <> 0
-            UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
-            UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.DarkCyan)
-            UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-            UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).ShowBars = BinaryResources.GetInt(1) <> 0
+            UnitConversions.GroundLayers(index).Smooth = BinaryResources.GetInt(1) <> 0
+            UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
+            UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.DarkCyan)
+            UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+            UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         Catch ex As Exception
         End Try
@@ -807,47 +807,47 @@ Module SettingsManager
         Type_Number_Positieve_Pressure_Force = BinaryResources.GetInt(3)
 
         index = BinaryResources.GetInt(1)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.Yellow)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.Yellow)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
 
         index = BinaryResources.GetInt(0)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.Brown)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.Brown)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         index = BinaryResources.GetInt(3)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.Olive)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.Olive)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         index = BinaryResources.GetInt(17)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.LightBlue)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.LightBlue)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         index = BinaryResources.GetInt(18)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.Orange)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.Orange)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         index = BinaryResources.GetInt(69)
-        UnitConversions.GroundLayers(index).ShowPositive = Type_Capital_Positieve_Pressure_Force
-        UnitConversions.GroundLayers(index).ShowNegative = Type_Capital_Negative_Pressure_Force
-        UnitConversions.GroundLayers(index).Brush = New SolidBrush(Color.Silver)
-        UnitConversions.GroundLayers(index).Brush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).Brush.Color.R, UnitConversions.GroundLayers(index).Brush.Color.G, UnitConversions.GroundLayers(index).Brush.Color.B)
-        UnitConversions.GroundLayers(index).NumberType = Type_Number_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).FillArea = Type_Capital_Positieve_Pressure_Force
+        UnitConversions.GroundLayers(index).ShowBars = Type_Capital_Negative_Pressure_Force
+        UnitConversions.GroundLayers(index).FillBrush = New SolidBrush(Color.Silver)
+        UnitConversions.GroundLayers(index).FillBrush.Color = Color.FromArgb(CInt(UnitConversions.CutoffDepth), UnitConversions.GroundLayers(index).FillBrush.Color.R, UnitConversions.GroundLayers(index).FillBrush.Color.G, UnitConversions.GroundLayers(index).FillBrush.Color.B)
+        UnitConversions.GroundLayers(index).Priority = Type_Number_Positieve_Pressure_Force
 
         Pressure_Force_ValueNails = numberStyle
 

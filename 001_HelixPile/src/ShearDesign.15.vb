@@ -247,7 +247,7 @@ Partial Module ShearDesign
         ''' <param name="As_req">Συνολικό απαραίτητο εμβαδόν οπλισμού στην διατομή</param>
         Public Sub Calc_of_placed_bars_Columns(ByRef SeismicBeam As SectionXmlHelper.ConcreteElement, ByRef i1 As Integer, ByRef nbars As Integer, ByRef Ji As Double, ByRef lb As String, ByRef As_req As Double)
 
-            Ji = SeismicBeam.ConcreteSections(i1).RStop(BinaryResources.GetInt(1)).Bar.Ast
+            Ji = SeismicBeam.ConcreteSections(i1).RStop(BinaryResources.GetInt(1)).Bar.SteelArea
             lb = SeismicBeam.ConcreteSections(i1).RStop(BinaryResources.GetInt(1)).Bar.Name
 
             Dim temp As Double = As_req / Ji

@@ -155,14 +155,14 @@ Partial Module ShearDesign
         Public Sub Find_maximum_minimum_Rebar_diameter_Columns(ByRef element As SectionXmlHelper.ConcreteElement)
 
             ''find maximum and minimum diameter for each rebar check
-            element.CornerRebar.D = BinaryResources.GetDouble(8)
-            element.SideRebar.D = BinaryResources.GetDouble(8)
+            element.CornerRebar.Diameter = BinaryResources.GetDouble(8)
+            element.SideRebar.Diameter = BinaryResources.GetDouble(8)
             Dim dMax#
             Dim dMin#
             For i = 0 To 1
-                If element.ConcreteSections(i).RStop(0).Bar.D > element.CornerRebar.D Then element.CornerRebar = element.ConcreteSections(i).RStop(0).Bar
+                If element.ConcreteSections(i).RStop(0).Bar.Diameter > element.CornerRebar.Diameter Then element.CornerRebar = element.ConcreteSections(i).RStop(0).Bar
             Next
-            dMax = element.CornerRebar.D
+            dMax = element.CornerRebar.Diameter
             dMin = dMax - BinaryResources.GetDouble(82)
             element.Rmax = SlabDesign.RebarFromDiameter(CountryLookup.Rebars(), dMax)
             element.Rmin = SlabDesign.RebarFromDiameter(CountryLookup.Rebars(), dMin)
@@ -174,7 +174,7 @@ Partial Module ShearDesign
         Public Sub Recheck_All_Sections_And_Pass_Minimum_Diameter_if_less_than_Minimum_Columns(ByRef element As SectionXmlHelper.ConcreteElement)
             For i = 0 To element.ConcreteSections.GetUpperBound(0)
                 For j = 0 To element.ConcreteSections(i).RStop.GetUpperBound(0)
-                    If element.ConcreteSections(i).RStop(j).Bar.D < element.Rmin.D Then element.ConcreteSections(i).RStop(j).Bar = element.Rmin
+                    If element.ConcreteSections(i).RStop(j).Bar.Diameter < element.Rmin.Diameter Then element.ConcreteSections(i).RStop(j).Bar = element.Rmin
                 Next
             Next
 

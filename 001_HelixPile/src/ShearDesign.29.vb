@@ -73,20 +73,20 @@ Partial Module ShearDesign
 
         Public Sub Find_maximum_minimum_Rebar_diameter_EC8(ByRef aa_element As SectionXmlHelper.ConcreteElement, ByRef Max_Long_D As Double)
 
-            aa_element.CornerRebar.D = BinaryResources.GetDouble(8)
-            aa_element.SideRebar.D = BinaryResources.GetDouble(8)
+            aa_element.CornerRebar.Diameter = BinaryResources.GetDouble(8)
+            aa_element.SideRebar.Diameter = BinaryResources.GetDouble(8)
 
             For count = BinaryResources.GetInt(1) To BinaryResources.GetInt(3)
-                If aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).Bar.D > aa_element.CornerRebar.D Then
+                If aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).Bar.Diameter > aa_element.CornerRebar.Diameter Then
                     aa_element.CornerRebar = aa_element.ConcreteSections(count).RStop(BinaryResources.GetInt(1)).Bar
                 End If
-                If aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).Bar.D > aa_element.SideRebar.D Then
+                If aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).Bar.Diameter > aa_element.SideRebar.Diameter Then
                     aa_element.SideRebar = aa_element.ConcreteSections(count).RSbot(BinaryResources.GetInt(1)).Bar
                 End If
             Next
 
             Dim DL_D_MAX As Double
-            DL_D_MAX = Max(aa_element.SideRebar.D, aa_element.CornerRebar.D)
+            DL_D_MAX = Max(aa_element.SideRebar.Diameter, aa_element.CornerRebar.Diameter)
             DL_D_MAX = Max(DL_D_MAX, Max_Long_D)
             Dim DL_D_MIN As Double
             DL_D_MIN = DL_D_MAX - BinaryResources.GetDouble(82)

@@ -80,8 +80,8 @@ Partial Module ShearDesign
 
             d = Return_D(Rv, m) ' mm
             h = Rv.ConcreteSections(m).Height
-            db2 = Rv.ConcreteSections(m).RSbot(0).Bar.D
-            bs = Rv.ConcreteSections(m).ShearRebar.D
+            db2 = Rv.ConcreteSections(m).RSbot(0).Bar.Diameter
+            bs = Rv.ConcreteSections(m).ShearRebar.Diameter
 
             ' minimalni prurez stremena:
             Sw_max = BinaryResources.GetDouble(234) * d

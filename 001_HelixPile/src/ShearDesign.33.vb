@@ -96,8 +96,8 @@ Partial Module ShearDesign
             s_L = Return_mf_EC8(td)
             e_L = Return_vd_col_EC8(Lines(n1), tNode_start, Column_small_side, tS_fl, u)
             e_syd = Return_esyd_EC8(Fyd_steel, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ElasticModulus)
-            Lw = Return_Section_Length_in_stirrups(Lines(n1), tNode_start, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
-            sq = Return_Section_Length_in_stirrups(Lines(n1), Column_small_side, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSleft(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.D, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
+            Lw = Return_Section_Length_in_stirrups(Lines(n1), tNode_start, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Diameter, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
+            sq = Return_Section_Length_in_stirrups(Lines(n1), Column_small_side, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).RSleft(BinaryResources.GetInt(1)).CentreCoord, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).ShearRebar.Diameter, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs)
             a_w_req = Return_a_w_required_EC8(s_L, e_L, e_syd, Column_small_side, sq)
             Dim y As Double = Return_L_wd(Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs, Lines(n1).ConcreteSections(BinaryResources.GetInt(1)).N_stirrup_legs, sq, Lw)
             Atemp2 = Return_temp_A2_parameter_Shear_EC8(Lines(n1), y, d_col, Fyd_steel, sq, Lw, tS_fl)
@@ -256,7 +256,7 @@ Partial Module ShearDesign
             Dim d As Double
             Dim q As Double = Math.Min(tColumn_small_side, tNode_start)
             Dim Look_enot As Double
-            d = l.ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).Bar.D
+            d = l.ConcreteSections(BinaryResources.GetInt(1)).RSbot(BinaryResources.GetInt(1)).Bar.Diameter
             Look_enot = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).D / UnitConversions.MaterialTable(u.UnitSystem - BinaryResources.GetInt(0)).D
             Select Case BarCount
                 Case 0 To BinaryResources.GetInt(0)

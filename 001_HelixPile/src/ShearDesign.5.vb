@@ -215,10 +215,10 @@ Partial Friend Module ShearDesign
                                       ByRef code_type As ProjectInfoHelper.ProjectInfo2)
             beam_in_data.Flags(i_combo) = Get_If_Top_Reinforcement(beam_in_data.TopLoads(i_combo).Mxx)
             If beam_in_data.Flags(i_combo) = False Then
-                Ft = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar.Ast
+                Ft = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar.SteelArea
                 BarName = beam_in_data.ConcreteSections(i_combo).RSbot(BinaryResources.GetInt(1)).Bar.Name
             Else
-                Ft = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar.Ast
+                Ft = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                 BarName = beam_in_data.ConcreteSections(i_combo).RStop(BinaryResources.GetInt(1)).Bar.Name
             End If
             Dim rest As Double = calc_as / Ft

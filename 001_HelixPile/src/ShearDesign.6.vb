@@ -37,7 +37,7 @@ Partial Module ShearDesign
             If Not IsUnderWater Then
                 For iBar = BinaryResources.GetInt(1) To CountryLookup.Rebars().GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     Dim positive_M_Logic As Boolean = CBool(BinaryResources.GetInt(0))
-                    If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(iBar).a Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
+                    If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(iBar).IsTension Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
                     If positive_M_Logic AndAlso (returnedNumofDesignSections = BinaryResources.GetInt(1) Or CountryLookup.Rebars(iBar).Standard = returnedNumofDesignSections Or Math.Min(CountryLookup.Rebars(iBar).Standard, returnedNumofDesignSections) = BinaryResources.GetInt(3)) Then
                         If If(Not (CountryLookup.Rebars(iBar).Diameter >= ReturnedD_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).Diameter <= ReturnedD_max_top), 1, 0) = BinaryResources.GetInt(1) Then
                             If If(Not (CountryLookup.Rebars(iBar).Diameter >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).Diameter <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
@@ -53,7 +53,7 @@ Partial Module ShearDesign
             Else
                 For jBar = BinaryResources.GetInt(1) To CountryLookup.Rebars().GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     Dim positive_M_Logic As Boolean = CBool(BinaryResources.GetInt(0))
-                    If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(jBar).a Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
+                    If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(jBar).IsTension Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
                     If positive_M_Logic AndAlso (CountryLookup.Rebars(jBar).Standard = returnedNumofDesignSections Or returnedNumofDesignSections = BinaryResources.GetInt(1) Or Math.Min(CountryLookup.Rebars(jBar).Standard, returnedNumofDesignSections) = BinaryResources.GetInt(3)) Then
                         If If(Not (CountryLookup.Rebars(jBar).Diameter >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(jBar).Diameter <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
                             NumOfRebarsToUse_OptSect += BinaryResources.GetInt(0)

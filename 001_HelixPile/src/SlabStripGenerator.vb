@@ -1234,9 +1234,9 @@ Module MOD_SlabStripGenerator
                     ' The bar count uses the parent strip's width, so every segment of a strip
                     ' gets the same count.
                     R_Top.Position2 = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Top.Space
-                    R_Top.SteelArea = R_Top.Position2 * R_Top.Bar.Ast
+                    R_Top.SteelArea = R_Top.Position2 * R_Top.Bar.SteelArea
                     R_Bot.Position2 = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Bot.Space
-                    R_Bot.SteelArea = R_Bot.Position2 * R_Bot.Bar.Ast
+                    R_Bot.SteelArea = R_Bot.Position2 * R_Bot.Bar.SteelArea
                     x.RTOP.Add(R_Top)
                     x.RBOT.Add(R_Bot)
 
@@ -1433,7 +1433,7 @@ Module MOD_SlabStripGenerator
                 For Each R In o.RBOT
                     Dim NN As Integer
                     NN = R.Position2
-                    If R.Bar.D > 0.0 Then
+                    If R.Bar.Diameter > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             ' With UseSpacing, the count is the larger of R.N and width / spacing,
@@ -1509,7 +1509,7 @@ Module MOD_SlabStripGenerator
                 For Each R In o.RTOP
                     Dim NN As Integer
                     NN = R.Position2
-                    If R.Bar.D > 0.0 Then
+                    If R.Bar.Diameter > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)
@@ -1577,7 +1577,7 @@ Module MOD_SlabStripGenerator
                 For Each R In o.RBOT
                     Dim NN As Integer
                     NN = R.Position2
-                    If R.Bar.D > 0.0 Then
+                    If R.Bar.Diameter > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)
@@ -1633,7 +1633,7 @@ Module MOD_SlabStripGenerator
                 For Each R In o.RTOP
                     Dim NN As Integer
                     NN = R.Position2
-                    If R.Bar.D > 0.0 Then
+                    If R.Bar.Diameter > 0.0 Then
                         If R.UseSpacing And R.Space > 0.0 Then
                             Dim SPB As Double = R.Space
                             NN = CType(Math.Max(NN, o.Width * MyI.ConvLD / R.Space), Integer)

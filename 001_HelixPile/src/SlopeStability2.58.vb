@@ -209,7 +209,7 @@ Partial Module SlopeStability2
                 'Pressure is going to be applied as a horizontal line force distributed over the slice surface
 
                 Dim d_FR As Slice, WaterUnitWeight As Double
-                WaterUnitWeight = d_str.Water(0).g * d_str.ProjectInfo.v
+                WaterUnitWeight = d_str.Water(0).Height * d_str.ProjectInfo.v
 
                 'Reset all the wave pressures before attempting to recalculate them
                 For Each d_FR In Slices

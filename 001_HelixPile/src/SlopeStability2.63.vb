@@ -343,7 +343,7 @@ Partial Module SlopeStability2
 
 				' Depth below the surface is clamped at zero, so points above the surface get no
 				' overburden.
-				verticalStress = (Math.Max(BinaryResources.GetDouble(8), surface - elevations(index))) * section.Walls(BinaryResources.GetInt(1)).GroundWater.g * section.ProjectInfo.v
+				verticalStress = (Math.Max(BinaryResources.GetDouble(8), surface - elevations(index))) * section.Walls(BinaryResources.GetInt(1)).GroundWater.Height * section.ProjectInfo.v
 				' The stored stress is the SVE result, not verticalStress itself.
 				stresses(index) = SurfaceCalculations.SVE(project.Slabs, sectionIndex, x, elevations(index), surface, verticalStress, boring, BinaryResources.GetInt(1) <> 0, section.ProjectInfo.UnitSystem, soils,
 								   section, BinaryResources.GetInt(1) <> 0, section.UseCustomLineMode, codes, BinaryResources.GetInt(1) <> 0, project)

@@ -86,7 +86,7 @@ Partial Module FlowBoundaryHelpers
         stabilizingFactor = codeSet.Cases(0).F_HYDgSTAB
         destabilizingFactor = codeSet.Cases(0).F_HYDgDST
         Dim surfaceLevel As Double
-        Dim unitWeight As Double = section.Walls(0).GroundWater.g
+        Dim unitWeight As Double = section.Walls(0).GroundWater.Height
         unitWeight *= section.ProjectInfo.v
         Dim waterIndex As Integer
         Dim minFactor As Double

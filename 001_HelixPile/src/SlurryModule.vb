@@ -566,7 +566,7 @@ Friend Module SlurryModule
             Dwater -= MYSB.svW
             nslice = MYSB.DivisionCount
             Nvar = BinaryResources.GetInt(1)
-            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * Bor.ProjectInfo.v
+            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.Height * Bor.ProjectInfo.v
             Q = MYSB.Surcharge
             Qcustom = BinaryResources.GetDouble(8)
             useCustomQ = MYSB.UseCustomQ
@@ -697,7 +697,7 @@ Friend Module SlurryModule
 
                 Uslurry = BinaryResources.GetDouble(8)
                 If MYSB.EL(i) <= Dwater Then
-                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
+                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.Height * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
                 End If
 
                 SigmaVeff(i) = SigmaV(i) - Uslurry
@@ -1053,7 +1053,7 @@ Friend Module SlurryModule
             nslice = MYSB.DivisionCount
             MyStageLocal = MYSB.MyStage
             Nvar = BinaryResources.GetInt(1)
-            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * Bor.ProjectInfo.v
+            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.Height * Bor.ProjectInfo.v
             Q = MYSB.Surcharge
             Dim useCustomQ As Boolean = MYSB.UseCustomQ
 
@@ -1200,7 +1200,7 @@ Friend Module SlurryModule
 
                 Uslurry = BinaryResources.GetDouble(8)
                 If MYSB.EL(i) <= Dwater Then
-                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
+                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.Height * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
                 End If
 
                 SigmaVeff(i) = SigmaV(i) - Uslurry

@@ -458,7 +458,7 @@ Module SoilCalculations
                         Dim fr As New SeriesTools.DataPoint
                         Dim frcv1 As Double = BinaryResources.GetDouble(3)
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, SPTel, boring.Y, ofboring.ProjectInfo)
-                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
                         Dim frcv As Double = EstimateFrictionAngleFromSPT(record.Points(SPTlooop).SPT, record.nEfficiency, record.Points(SPTlooop).Z, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex), svc, Eqautionnumber, UseETCForFHWA_OCR_Ka, ofboring.ProjectInfo, fr.MyXML, n1n60, sptCorrected, frcv1)
 
                         If frcv > BinaryResources.GetDouble(8) Then
@@ -959,7 +959,7 @@ Module SoilCalculations
 
                         Dim suPoint As New SeriesTools.DataPoint
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, WZ, SPTel, ofboring.ProjectInfo)
-                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
                         Dim cuv As Double = EstimateSuFromOCR_PI(EQnum, svc, gamv, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).KnownSoilType, pinfo, BinaryResources.GetDouble(3), suPoint.MyXML)
                         If cuv > BinaryResources.GetDouble(8) Then
                             suPoint.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
@@ -1025,7 +1025,7 @@ Module SoilCalculations
                         Dim cuv As Double
 
                         Dim Uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, boring.Y, SPTel, ofboring.ProjectInfo)
-                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, Uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, Uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
 
                         cuv = EstimateSuFromOCR_PI(EQnum, svc, ocr, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).KnownSoilType, pinfo, ATerg, suPoint.MyXML)
 
@@ -1211,7 +1211,7 @@ Module SoilCalculations
 
                         Dim frcv As Double = BinaryResources.GetDouble(3)
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, Boring_ca.X, WZ, Boring_ca.Y, ofboring.ProjectInfo)
-                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, Boring_ca, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, Boring_ca, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
 
                         EU = EstimateESPT(Boring_pa.Points(SPTlooop).SPT, Boring_pa.nEfficiency, Boring_pa.Points(SPTlooop).Z, Soils(Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex), EQnum, pinfo, ePoint.MyXML, svc, frcv)
 
@@ -1914,7 +1914,7 @@ Module SoilCalculations
                             Select Case Bib
                                 Case BinaryResources.GetInt(2258)
                                     Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, WZnow, boring.Y, ofboring.ProjectInfo)
-                                    Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZnow, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                                    Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZnow, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
                                     n60 = EarthPressure.Soil_EST_N60_LiaoWhitman(record.Points(SPTlooop).SPT, svc, record.nEfficiency, pinfo.UnitSystem, effRef, dPoint.MyXML)
 
                                     gg = EST_RelativeDensity_DeepEX(pinfo.UnitSystem, n60, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter)
@@ -2067,7 +2067,7 @@ Module SoilCalculations
                         Dim frcv1 As Double = BinaryResources.GetDouble(3)
                         Dim EFF As Double = BinaryResources.GetDouble(88)
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, WZ, boring.Y, ofboring.ProjectInfo)
-                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
+                        Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.Height)
 
                         frcv1 = EarthPressure.Soil_EST_N60_LiaoWhitman(Boring_pa.Points(SPTlooop).SPT, svc, Boring_pa.nEfficiency, pinfo.UnitSystem, EFF, fr.MyXML)
                         ocrv = Estimate_OCR_FrictionalSoils(frcv1, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, svc, fr.MyXML, pinfo, EQnum, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter)

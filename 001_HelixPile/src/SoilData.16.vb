@@ -47,9 +47,9 @@ Partial Public Class SoilData
             Dim dl1 = New ESTform_EloadomDR(Dr, σv1)
             tabs = Me.LayerListBox.SelectedIndex
             If dl1.Result Then
-                Me._layers(tabs).E = dl1.Eload
+                Me._layers(tabs).ElasticModulus = dl1.Eload
                 Me._layers(tabs).DR = UnitConversions.TEXT_ReturnParameterWhenDifferent(Me._layers(tabs).DR, dl1.DR, "Dr = ", " (%) ")
-                Me.ETextBox.Text = Me._layers(tabs).E
+                Me.ETextBox.Text = Me._layers(tabs).ElasticModulus
                 Me.DrTextBox.Text = Me._layers(tabs).DR
             End If
         Catch ex As Exception
@@ -82,15 +82,15 @@ Partial Public Class SoilData
 
 
             tabs = Me.LayerListBox.SelectedIndex
-            Dim Su = Me._layers(tabs).Su * CountryLookup.GeneralInfo.w
+            Dim Su = Me._layers(tabs).UndrainedShearStrength * CountryLookup.GeneralInfo.w
             Dim Eo = Me._layers(tabs).Eu
             Dim dl2 = New ESTform_EU_OCR_PI(PI, Eo, OCR, Su)
             If dl2.Result Then
-                Me._layers(tabs).Su = Math.Max(dl2.SuValue, 8) / CountryLookup.GeneralInfo.w
+                Me._layers(tabs).UndrainedShearStrength = Math.Max(dl2.SuValue, 8) / CountryLookup.GeneralInfo.w
                 Me._layers(tabs).OCR = dl2.OCR
                 Me._layers(tabs).Eu = dl2.EulerNumber
 
-                Me.InputBox18.Text = Me._layers(tabs).Su
+                Me.InputBox18.Text = Me._layers(tabs).UndrainedShearStrength
                 Me.OcrTextBox.Text = Me._layers(tabs).OCR
                 Me.EurTextBox.Text = Me._layers(tabs).Eu
             End If
@@ -131,7 +131,7 @@ Partial Public Class SoilData
         Try
             Dim tabs = Me.LayerListBox.SelectedIndex
             Dim vs = CDbl(sender.Tag)
-            Me._layers(tabs).v = vs
+            Me._layers(tabs).PoissonRatio = vs
             Me.InputBox05.Text = vs
 
 
@@ -155,7 +155,7 @@ Partial Public Class SoilData
         Try
             Dim tabs = Me.LayerListBox.SelectedIndex
             Dim vs = CDbl(sender.Tag)
-            Me._layers(tabs).v = vs
+            Me._layers(tabs).PoissonRatio = vs
             Me.InputBox05.Text = vs
 
 
@@ -174,7 +174,7 @@ Partial Public Class SoilData
             End If
             Kz = Math.Round(Kz, 23)
             Dim tabs = Me.LayerListBox.SelectedIndex
-            Me._layers(tabs).Kz = Kz
+            Me._layers(tabs).ShearStiffnessZ = Kz
             Me.KyBox.Text = Kz
 
         Catch ex As Exception
@@ -195,7 +195,7 @@ Partial Public Class SoilData
             Dim Kx = Kza * kg
             Kx = Math.Round(Kx, 23)
             Dim tabs = Me.LayerListBox.SelectedIndex
-            Me._layers(tabs).Kx = Kx
+            Me._layers(tabs).ShearStiffnessX = Kx
             Me.KxBox.Text = Kx
         Catch ex As Exception
 

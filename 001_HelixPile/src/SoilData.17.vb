@@ -154,7 +154,7 @@ Partial Public Class SoilData
             Dim g As Double = CDbl(sender.Tag)
             'Selected Layer ***********
             Dim r As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
-            Dim Gt = CountryLookup.DesignSections(0).Water().g * g
+            Dim Gt = CountryLookup.DesignSections(0).Water().Height * g
             Gt = Math.Round(Gt, BinaryResources.GetInt(3))
             _layers(r).UnitWeightTotal = Gt
             _layers(r).UnitWeightDry = Math.Min(Gt, _layers(r).UnitWeightDry)

@@ -7,55 +7,55 @@ Partial Public Class SoilData
 
     Private Sub Recheck_SoilKlat(ByRef layerIndex As Integer, ByVal FR As Double, ByVal FRcv As Double, ByVal FRpeak As Double)
         Dim temp = FR
-        Dim tempold = _layers(layerIndex).FR
+        Dim tempold = _layers(layerIndex).FrictionAngle
         Dim AP, PP, CP As Double
         Dim KoNC As Double
 
         If Not _layers(layerIndex).SoilType = 1 Then
-            If AutoCheckBox.Checked And temp = _layers(layerIndex).FR = 0 Then
-                _layers(layerIndex).FR = temp
+            If AutoCheckBox.Checked And temp = _layers(layerIndex).FrictionAngle = 0 Then
+                _layers(layerIndex).FrictionAngle = temp
                 If Not ButteeCheckBox.Checked Then
                     AP = EarthPressure.Rankine_Ka(temp)
                     PP = EarthPressure.Rankine_Kp(temp)
-                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).FRcv)
-                    CP = EarthPressure.Rankine_Kp(_layers(layerIndex).FRcv)
+                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).ConstantVolumeFrictionAngle)
+                    CP = EarthPressure.Rankine_Kp(_layers(layerIndex).ConstantVolumeFrictionAngle)
                 Else
                     AP = EarthPressure.Rankine_Ka(temp)
                     PP = EarthPressure.Kp_ButteeTable(0, 0, temp, False, True)
-                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).FRcv)
-                    CP = EarthPressure.Kp_ButteeTable(0, 0, _layers(layerIndex).FRcv, False, True)
+                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).ConstantVolumeFrictionAngle)
+                    CP = EarthPressure.Kp_ButteeTable(0, 0, _layers(layerIndex).ConstantVolumeFrictionAngle, False, True)
                 End If
-                _layers(layerIndex).KaP = Math.Round(AP, 3)
-                _layers(layerIndex).KpP = Math.Round(PP, 3)
-                KoNC = 1 - Sin(_layers(layerIndex).FR * PI / 180)
+                _layers(layerIndex).RankineActiveCoefficient = Math.Round(AP, 3)
+                _layers(layerIndex).RankinePassiveCoefficient = Math.Round(PP, 3)
+                KoNC = 1 - Sin(_layers(layerIndex).FrictionAngle * PI / 180)
 
                 If tempold = _layers(layerIndex).FRpeak Then
-                    _layers(layerIndex).FRpeak = _layers(layerIndex).FR
+                    _layers(layerIndex).FRpeak = _layers(layerIndex).FrictionAngle
                 End If
-                If tempold = _layers(layerIndex).FRcv Then
-                    _layers(layerIndex).KaCV = Math.Round(AP, 3)
-                    _layers(layerIndex).KpCV = Math.Round(PP, 3)
-                    _layers(layerIndex).FRpeak = _layers(layerIndex).FR
+                If tempold = _layers(layerIndex).ConstantVolumeFrictionAngle Then
+                    _layers(layerIndex).ActiveCoefficientCv = Math.Round(AP, 3)
+                    _layers(layerIndex).PassiveCoefficientCv = Math.Round(PP, 3)
+                    _layers(layerIndex).FRpeak = _layers(layerIndex).FrictionAngle
                 End If
-                _layers(layerIndex).KoNC = Math.Round(KoNC, 3)
+                _layers(layerIndex).KoNormallyConsolidated = Math.Round(KoNC, 3)
             End If
-            _layers(layerIndex).FR = FR
+            _layers(layerIndex).FrictionAngle = FR
             _layers(layerIndex).FRpeak = FRpeak
-            _layers(layerIndex).FRcv = FRcv
+            _layers(layerIndex).ConstantVolumeFrictionAngle = FRcv
         ElseIf _layers(layerIndex).SoilType = 1 Then
             If AutoCheckBox.Checked Then
-                Dim oldFRcv = _layers(layerIndex).FRcv
+                Dim oldFRcv = _layers(layerIndex).ConstantVolumeFrictionAngle
                 Dim oldFRpeak = _layers(layerIndex).FRpeak
-                Dim newKoNC = _layers(layerIndex).KoNC
-                If Not temp = _layers(layerIndex).FR Then
-                    _layers(layerIndex).FR = temp
-                    If newKoNC = 1 - Sin(_layers(layerIndex).FR * PI / 180) Then
+                Dim newKoNC = _layers(layerIndex).KoNormallyConsolidated
+                If Not temp = _layers(layerIndex).FrictionAngle Then
+                    _layers(layerIndex).FrictionAngle = temp
+                    If newKoNC = 1 - Sin(_layers(layerIndex).FrictionAngle * PI / 180) Then
                         newKoNC = True
                     Else
                         newKoNC = False
                     End If
                 Else
-                    newKoNC = _layers(layerIndex).KoNC
+                    newKoNC = _layers(layerIndex).KoNormallyConsolidated
                 End If
                 If Not oldFRcv = FRcv Then
                     If Not ButteeCheckBox.Checked Then
@@ -65,8 +65,8 @@ Partial Public Class SoilData
                         CP = EarthPressure.Rankine_Ka(FRcv)
                         AP = EarthPressure.Kp_ButteeTable(0, 0, FRcv, False, True)
                     End If
-                    _layers(layerIndex).KaCV = Math.Round(CP, 3)
-                    _layers(layerIndex).KpCV = Math.Round(AP, 3)
+                    _layers(layerIndex).ActiveCoefficientCv = Math.Round(CP, 3)
+                    _layers(layerIndex).PassiveCoefficientCv = Math.Round(AP, 3)
                     _layers(layerIndex).FRpeak = FRcv
                 End If
                 If Not oldFRpeak = FRpeak Then
@@ -77,42 +77,42 @@ Partial Public Class SoilData
                         CP = EarthPressure.Rankine_Ka(FRpeak)
                         AP = EarthPressure.Kp_ButteeTable(0, 0, FRpeak, False, True)
                     End If
-                    _layers(layerIndex).KaP = Math.Round(CP, 3)
-                    _layers(layerIndex).KpP = Math.Round(AP, 3)
+                    _layers(layerIndex).RankineActiveCoefficient = Math.Round(CP, 3)
+                    _layers(layerIndex).RankinePassiveCoefficient = Math.Round(AP, 3)
                     _layers(layerIndex).FRpeak = FRpeak
                 End If
-                _layers(layerIndex).KoNC = Math.Round(newKoNC, 3)
+                _layers(layerIndex).KoNormallyConsolidated = Math.Round(newKoNC, 3)
             End If
-            _layers(layerIndex).FR = FR
+            _layers(layerIndex).FrictionAngle = FR
             _layers(layerIndex).FRpeak = FRpeak
-            If Not FRcv = _layers(layerIndex).FRcv Then
+            If Not FRcv = _layers(layerIndex).ConstantVolumeFrictionAngle Then
                 KoNC = 1 - Sin(FRcv * PI / 180)
             Else
-                KoNC = _layers(layerIndex).KoNC
+                KoNC = _layers(layerIndex).KoNormallyConsolidated
             End If
-            _layers(layerIndex).KoNC = KoNC
-            _layers(layerIndex).FRcv = FRcv
+            _layers(layerIndex).KoNormallyConsolidated = KoNC
+            _layers(layerIndex).ConstantVolumeFrictionAngle = FRcv
         End If
-        _layers(layerIndex).yAngle = _layers(layerIndex).FRpeak - _layers(layerIndex).FRcv
-        DefaultValueText.Text = _layers(layerIndex).FR
+        _layers(layerIndex).yAngle = _layers(layerIndex).FRpeak - _layers(layerIndex).ConstantVolumeFrictionAngle
+        DefaultValueText.Text = _layers(layerIndex).FrictionAngle
 
-        If Not _layers(layerIndex).FRcv = _layers(layerIndex).FR Then
-            AngleTextBox.Text = _layers(layerIndex).FRcv
+        If Not _layers(layerIndex).ConstantVolumeFrictionAngle = _layers(layerIndex).FrictionAngle Then
+            AngleTextBox.Text = _layers(layerIndex).ConstantVolumeFrictionAngle
         Else
             AngleTextBox.Text = MH20
         End If
 
-        If Not _layers(layerIndex).FRpeak = _layers(layerIndex).FR Then
+        If Not _layers(layerIndex).FRpeak = _layers(layerIndex).FrictionAngle Then
             FRpeakText.Text = _layers(layerIndex).FRpeak
         Else
             FRpeakText.Text = MH20
         End If
 
-        KaCvText.Text = _layers(layerIndex).KaCV
-        KaPText.Text = _layers(layerIndex).KaP
-        KpCvText.Text = _layers(layerIndex).KpCV
-        KpPText.Text = _layers(layerIndex).KpP
-        KoNcText.Text = _layers(layerIndex).KoNC
+        KaCvText.Text = _layers(layerIndex).ActiveCoefficientCv
+        KaPText.Text = _layers(layerIndex).RankineActiveCoefficient
+        KpCvText.Text = _layers(layerIndex).PassiveCoefficientCv
+        KpPText.Text = _layers(layerIndex).RankinePassiveCoefficient
+        KoNcText.Text = _layers(layerIndex).KoNormallyConsolidated
     End Sub
 
     Private Sub TXT_FrCV_Validated(ByVal sender As System.Object, ByVal args As System.EventArgs) Handles AngleTextBox.Validated
@@ -220,19 +220,19 @@ Partial Public Class SoilData
         Dim e = CObj(sender)
         Dim sl = e.Name
         Dim layerIndex As Integer = LayerListBox.SelectedIndex + 1
-        _layers(layerIndex).gt = e.Text
+        _layers(layerIndex).UnitWeightTotal = e.Text
         Try
-            If GdTextBox.Text > _layers(layerIndex).gt Then
-                _layers(layerIndex).gd = _layers(layerIndex).gt
-                GdTextBox.Text = _layers(layerIndex).gd
+            If GdTextBox.Text > _layers(layerIndex).UnitWeightTotal Then
+                _layers(layerIndex).UnitWeightDry = _layers(layerIndex).UnitWeightTotal
+                GdTextBox.Text = _layers(layerIndex).UnitWeightDry
             End If
         Catch
 
         End Try
-        DepthTrackBar.Text = _layers(layerIndex).gt
+        DepthTrackBar.Text = _layers(layerIndex).UnitWeightTotal
         ''Groundwater
         Try
-            WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - CountryLookup.DesignSections(SelectedLoadCase).Water().g), 3)
+            WaterDepthText.Text = Math.Round((_layers(layerIndex).UnitWeightTotal - CountryLookup.DesignSections(SelectedLoadCase).Water().Height), 3)
         Catch ex As Exception
 
         End Try
@@ -282,14 +282,14 @@ Partial Public Class SoilData
         Dim e = CObj(sender)
         Dim sl = e.Name
         Dim layerIndex As Integer = LayerListBox.SelectedIndex + 1
-        _layers(layerIndex).gd = e.Text
+        _layers(layerIndex).UnitWeightDry = e.Text
         Try
-            If GtTextBox.Text < _layers(layerIndex).gd Then
-                _layers(layerIndex).gt = _layers(layerIndex).gd
-                GtTextBox.Text = _layers(layerIndex).gd
-                DepthTrackBar.Text = _layers(layerIndex).gt
+            If GtTextBox.Text < _layers(layerIndex).UnitWeightDry Then
+                _layers(layerIndex).UnitWeightTotal = _layers(layerIndex).UnitWeightDry
+                GtTextBox.Text = _layers(layerIndex).UnitWeightDry
+                DepthTrackBar.Text = _layers(layerIndex).UnitWeightTotal
                 Try
-                    WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - CountryLookup.DesignSections(SelectedLoadCase).Water().g), 3)
+                    WaterDepthText.Text = Math.Round((_layers(layerIndex).UnitWeightTotal - CountryLookup.DesignSections(SelectedLoadCase).Water().Height), 3)
                 Catch ex As Exception
 
                 End Try

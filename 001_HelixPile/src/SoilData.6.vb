@@ -172,7 +172,7 @@ Partial Public Class SoilData
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
-		Me._layers(Me_K).f = a.Value
+		Me._layers(Me_K).InterfaceFriction = a.Value
 	End Sub
 
 	Private Sub TXT_Kur_Validated(a As Object, b As System.EventArgs) Handles KurTextBox.Validated

@@ -78,7 +78,7 @@ Partial Public Class SoilData
         End If
         OcrTextBox.Text = _layers(index).OCR
         Try
-            WaterDepthText.Text = Math.Round(_layers(index).UnitWeightTotal - CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Water.UnitWeight, 1)
+            WaterDepthText.Text = Math.Round(_layers(index).UnitWeightTotal - CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Water.Height, 1)
         Catch ex As Exception
         End Try
         UnitConversions.WriteTextBox(_layers(index).nSPT, NsptTextBox, 8, True)

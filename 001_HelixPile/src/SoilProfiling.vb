@@ -12,7 +12,7 @@ Module SoilProfiling
         Public MaximumLayerThickness As Double
         Public Sub SetSoilsAndBoringsMultCPTS(ByRef SoilLog As List(Of CptAnalysis.CptSounding), ByRef SoilParam As List(Of EarthPressure.SoilLayer2), ByRef BoringSoils As List(Of BoringHelpers.Boring), ByVal Bdiameter As Double, ByRef CptBH As Double, ByRef CPTthickness_Total_MergedLayers As Double, ByRef eq_DesignSection() As SummaryTableBuilder.DesignSection, ByRef ProjSettings As CountryLookup.ProjectModel)
             Dim CPTSts(SoilLog.Count - 1) As BoringSoilGroup
-            Dim gam_w As Double = eq_DesignSection(0).Water.g
+            Dim gam_w As Double = eq_DesignSection(0).Water.Height
 
             For k As Integer = 0 To SoilLog.Count - 1
                 Try

@@ -219,7 +219,7 @@ Partial Module SoilSpringSetup
         If Not Soils_i(PresData.SoilIndex(kai)).UseInVariation Then VCoordMAX = 1
 
         SU_ini = Soils_i(PresData.SoilIndex(kai)).SuStart / FsuFactorPlaxis_
-        SU_max = Soils_i(PresData.SoilIndex(kai)).Su / FsuFactorPlaxis_
+        SU_max = Soils_i(PresData.SoilIndex(kai)).UndrainedShearStrength / FsuFactorPlaxis_
         PresData.Cohesion(kai) = (Soils_i(PresData.SoilIndex(kai)).SuStart * K0Castings.Offset + Soils_i(PresData.SoilIndex(kai)).fClaySVEslope * VerticalCoordinate) / VCoordMAX
         PresData.Cohesion(kai) = Math.Min(PresData.Cohesion(kai), SU_max * K0Castings.Offset)
         PresData.Cohesion(kai) = Math.Max(PresData.Cohesion(kai), 0)

@@ -251,7 +251,7 @@ Search2:
                         ActiveP_Prev_Wedge(i) = ActiveP_Prev(i)
                     Next
                 Else
-                    Dim GammaW As Double = AppVariableArray.Water(BinaryResources.GetInt(1)).g * AppVariableArray.ProjectInfo.v
+                    Dim GammaW As Double = AppVariableArray.Water(BinaryResources.GetInt(1)).Height * AppVariableArray.ProjectInfo.v
                     Dim y_dist As Double
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.ActiveSpringsA(i).e(StartLayer)))
@@ -304,7 +304,7 @@ Search2:
                         ActiveP_Prev_Wedge(i) = ActiveP_Prev(i)
                     Next
                 Else
-                    Dim GammaW As Double = AppVariableArray.Water(BinaryResources.GetInt(1)).g * AppVariableArray.ProjectInfo.v
+                    Dim GammaW As Double = AppVariableArray.Water(BinaryResources.GetInt(1)).Height * AppVariableArray.ProjectInfo.v
                     Dim y_dist As Double
                     For i = BinaryResources.GetInt(1) To Solver.NodeCount()
                         ActiveT_slope_PriorArray(i) = (BinaryResources.GetDouble(9) - Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer))) / (BinaryResources.GetDouble(9) + Math.Sin(Solver.PassiveSpringsA(i).e(StartLayer)))

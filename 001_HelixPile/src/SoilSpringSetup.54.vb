@@ -363,7 +363,7 @@ Partial Module SoilSpringSetup
 
                     Next
                 Else
-                    PP_lower = ModelReverseCoordinate.Water(0).g * ModelReverseCoordinate.ProjectInfo.v
+                    PP_lower = ModelReverseCoordinate.Water(0).Height * ModelReverseCoordinate.ProjectInfo.v
                     For i = 1 To DS.NodeCount()
                         sinPhiLeft(i) = (1.0 - Math.Sin(DS.ActiveSpringsA(i).e(SDn))) / (1.0 + Math.Sin(DS.ActiveSpringsA(i).e(SDn)))
                         dPpx = Math.Max(HLW - DS.RES.EL(i), 0.0) * PP_lower
@@ -422,7 +422,7 @@ Partial Module SoilSpringSetup
                         PLPrime(i) = PpTemp(i)
                     Next
                 Else
-                    PP_lower = ModelReverseCoordinate.Water(0).g * ModelReverseCoordinate.ProjectInfo.v
+                    PP_lower = ModelReverseCoordinate.Water(0).Height * ModelReverseCoordinate.ProjectInfo.v
                     For i = 1 To DS.NodeCount()
                         sinPhiLeft(i) = (1.0 - Math.Sin(DS.PassiveSpringsA(i).e(SDn))) / (1.0 + Math.Sin(DS.PassiveSpringsA(i).e(SDn)))
                         dPpx = Math.Max(HRW - DS.RES.EL(i), 0.0) * PP_lower

@@ -446,7 +446,7 @@ Partial Module SoilSpringSetup
                         paBottomAdj(i) = paBottom(i)
                     Next
                 Else
-                    gammaW = pSection.Water(BinaryResources.GetInt(1)).UnitWeight * pSection.ProjectInfo.UnitsFactor
+                    gammaW = pSection.Water(BinaryResources.GetInt(1)).Height * pSection.ProjectInfo.UnitsFactor
                     For i = BinaryResources.GetInt(1) To pSolver.NodeCount() Step BinaryResources.GetInt(0)
                         kaTop(i) = (BinaryResources.GetDouble(9) - Math.Sin(pSolver.ActiveSpringsA(i).Phi(StageIndex))) / (BinaryResources.GetDouble(9) + Math.Sin(pSolver.ActiveSpringsA(i).Phi(StageIndex)))
                         porePressure = Math.Max(wlLeft - pSolver.RES.EL(i), BinaryResources.GetDouble(8)) * gammaW
@@ -502,7 +502,7 @@ Partial Module SoilSpringSetup
                         paBottomAdj(i) = paBottom(i)
                     Next
                 Else
-                    gammaW = pSection.Water(BinaryResources.GetInt(1)).UnitWeight * pSection.ProjectInfo.UnitsFactor
+                    gammaW = pSection.Water(BinaryResources.GetInt(1)).Height * pSection.ProjectInfo.UnitsFactor
                     For i = BinaryResources.GetInt(1) To pSolver.NodeCount() Step BinaryResources.GetInt(0)
                         kaTop(i) = (BinaryResources.GetDouble(9) - Math.Sin(pSolver.PassiveSpringsA(i).Phi(StageIndex))) / (BinaryResources.GetDouble(9) + Math.Sin(pSolver.PassiveSpringsA(i).Phi(StageIndex)))
                         porePressure = Math.Max(wlRight - pSolver.RES.EL(i), BinaryResources.GetDouble(8)) * gammaW

@@ -188,7 +188,7 @@ Partial Module SummaryTableBuilder
         End If
         scalex += sizer.Width 'distance for second table, on table of assumptions
 
-        stri = "g = " & Math.Round(mywater.Water.g, 3) & "(kN / m3)" & " || "
+        stri = "g = " & Math.Round(mywater.Water.Height, 3) & "(kN / m3)" & " || "
         stri += "Water level elev. = " & s.Coating
         stri += vbCrLf
         stri += "Wall shape around = "

@@ -125,7 +125,7 @@ Partial Module SummaryTableBuilder
         If UnitConversions.StageCount = BinaryResources.GetInt(0) Then
             Str_Normal = TextDecoder.Decode("", 61874)
         End If
-        Str_Normal = Str_Normal & TextDecoder.Decode("", 58572) & Math.Round(StageData.Water.g, BinaryResources.GetInt(2)) &
+        Str_Normal = Str_Normal & TextDecoder.Decode("", 58572) & Math.Round(StageData.Water.Height, BinaryResources.GetInt(2)) &
                    TextDecoder.Decode("", 58347) &
                    ProjData.Coating &
                    TextDecoder.Decode("", 57849)
@@ -477,7 +477,7 @@ Partial Module SummaryTableBuilder
         If UnitConversions.StageCount = BinaryResources.GetInt(0) Then
             StrNow = TextDecoder.Decode("", 61874)
         End If
-        StrNow = StrNow & TextDecoder.Decode("", 58572) & Math.Round(StageData.Water.g, BinaryResources.GetInt(2)) &
+        StrNow = StrNow & TextDecoder.Decode("", 58572) & Math.Round(StageData.Water.Height, BinaryResources.GetInt(2)) &
                    TextDecoder.Decode("", 58347) &
                    ProjData.Coating &
                    TextDecoder.Decode("", 57849)

@@ -346,8 +346,8 @@ Start:
             Dim Nlasti_SrfL As Integer = s.SurfaceLines.Count - 1
 
 
-            s.Ties(0).PenColor = UnitConversions.AllowRotation
-            s.Ties(0).PenBrush = UnitConversions.AllowRotation
+            s.Ties(0).ShowDataLabels = UnitConversions.AllowRotation
+            s.Ties(0).ShowCaption = UnitConversions.AllowRotation
 
             For i_SrfL = 0 To Nlasti_SrfL
 

@@ -300,7 +300,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).ShadeBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralDisplacements(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(21).FillBrush, pileWidth, DX_displacement)
 
             Case 1
                 Dim j As Integer
@@ -311,7 +311,7 @@ Partial Module SummaryTableBuilder
                 Else
                     myScale = 1.5
                 End If
-                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).ShadeBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Moments(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(19).FillBrush, pileWidth, DX_displacement)
 
             Case 2 ' shear soil pressure
 
@@ -325,7 +325,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).ShadeBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_Shears(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(20).FillBrush, pileWidth, DX_displacement)
 
             Case 3 ' SOIL PRESSURE - FEA
 
@@ -338,7 +338,7 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).ShadeBrush, pileWidth, DX_displacement)
+                p.Draw_Pile_LateralSoilReactions(g, LastPrintedStageNumber, p.Results.StageResults(LastPrintedStageNumber), zg, myScale, startingX, y0, UnitConversions.GroundLayers(0).FillBrush, pileWidth, DX_displacement)
 
         End Select
 

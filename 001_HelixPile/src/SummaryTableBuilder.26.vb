@@ -197,7 +197,7 @@ Partial Module SummaryTableBuilder
 
         For i As Integer = 1 To aBorings.Count - 1
             For m As Integer = 1 To aBorings(i).Layers.Count - 1
-                aBorings(i).Layers(m).TAG += tagOffset
+                aBorings(i).Layers(m).SoilTypeIndex += tagOffset
             Next
             aProject.Borings.Add(aBorings(i).Clone(True, True))
 

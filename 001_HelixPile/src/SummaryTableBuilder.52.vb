@@ -428,7 +428,7 @@ nextElement:
 
         Public Function SVE_FEM(ByRef i As Int32, ByRef y1 As Double, ByRef y2 As Double, ByRef USdsh() As SectionModule.ConcreteSection, ByRef MyResults As CountryLookup.ProjectModel) As Double
             Dim s1 As Double = FlowBoundaryHelpers.Water_EL(i, y1, Me, 0, Walls(0).Stages(i))
-            Dim s2 As Double = Max(0.0#, (s1 - y2) * Walls(0).GroundWater.g * ProjectInfo.v)
+            Dim s2 As Double = Max(0.0#, (s1 - y2) * Walls(0).GroundWater.Height * ProjectInfo.v)
             Return SurfaceCalculations.SVE(MyResults.Slabs, i, y1, y2, s1, s2, MyResults.Borings(BoringIndex), True, ProjectInfo.UnitSystem, MyResults.Sleeves, Me, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, MyResults)
         End Function
 

@@ -177,7 +177,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 If CountryLookup.HelicalAnchors(pile.Index).HasExternalPipe = True Then
-                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ExternalPipe.Dp)
+                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ExternalPipe.OuterDiameter)
                 End If
 
                 If CountryLookup.HelicalAnchors(pile.Index).HasExternalRC = True Then

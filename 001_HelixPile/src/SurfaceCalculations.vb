@@ -305,7 +305,7 @@ Partial Module SurfaceCalculations
         ' Water standing above the ground adds its pressure, but only for points at or below the
         ' surface.
         If bReturnHydrostatic AndAlso x2 > mD0z And y <= mD0z Then
-            l += (x2 - mD0z) * theProject.Water().g * Gamav_Ds
+            l += (x2 - mD0z) * theProject.Water().Height * Gamav_Ds
         End If
 
 
@@ -549,7 +549,7 @@ Partial Module SurfaceCalculations
             ' For a point at or above the surface, this negative term cancels the one added after
             ' the layered sum, leaving no water load.
             If bReturnHydrostatic AndAlso x2 > mD0z Then
-                l = -(x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
+                l = -(x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
             End If
 
         ElseIf Nlayers = 1 Then
@@ -627,7 +627,7 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
+            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
         End If
 
         If bReturnSurcharge AndAlso theProject.Surcharges.Count <> 0 Then
@@ -764,7 +764,7 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
+            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
         End If
 
         'Add the RT_Wall Effect

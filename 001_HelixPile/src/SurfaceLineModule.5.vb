@@ -219,7 +219,7 @@ Partial Module SurfaceLineModule
                 If Find_VALatX(vY, PropV, Z, Y0, 0) = True Then
                 Else
                     If Z < vY(0) Then
-                        Y0 = PropV(0) + (vY(0) - Z) * PD.Water.g * PD.ProjectInfo.v
+                        Y0 = PropV(0) + (vY(0) - Z) * PD.Water.Height * PD.ProjectInfo.v
 
                     End If
                 End If

@@ -355,7 +355,7 @@ Partial Module UnitConversions
                 For n = 0 To foundation.GetUpperBound(0)
                     For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
 
-                        foundation(n).Walls(workingWall).GroundWater.g = BinaryResources.GetDouble(1737)
+                        foundation(n).Walls(workingWall).GroundWater.Height = BinaryResources.GetDouble(1737)
 
 
                     Next
@@ -382,7 +382,7 @@ Partial Module UnitConversions
                 'loop through walls in each foundation and modify their crack width
                 For n = 0 To foundation.GetUpperBound(0)
                     For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
-                        foundation(n).Walls(workingWall).GroundWater.g = 0.3 * MaterialTable(1).Gravity / MaterialTable(iu).Gravity
+                        foundation(n).Walls(workingWall).GroundWater.Height = 0.3 * MaterialTable(1).Gravity / MaterialTable(iu).Gravity
                     Next
                 Next
 

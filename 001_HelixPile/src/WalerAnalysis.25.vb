@@ -246,32 +246,32 @@ Partial Module WalerAnalysis
                 planShift = planWidth * BinaryResources.GetDouble(11)
                 rowPosition = rowPosition - planShift
                 diagramScale = DrawScale_LineLoad(project.Walers, info, graph, diagramHeight)
-                Me.Draw_Waler_LineLoad(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(2)).l, rowPosition, project.GeneralInfo, drawLoads)
+                Me.Draw_Waler_LineLoad(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(2)).FillBrush, rowPosition, project.GeneralInfo, drawLoads)
                 Me.DrawAxisNoteVertical(canvas, originX, originY, BinaryResources.GetDouble(8), -rowPosition, graph, TextDecoder.Decode("", 63172), Brushes.Black, UnitConversions.ValueFont)
                 Me.DrawHorizontalDSloadingAssume(canvas, stageIndex, project.WallPerimeters(Me.WP_Index), originX, originY, project.DesignSections, -rowPosition, graph, project.GeneralInfo)
                 rowPosition += rowStep + planShift
             End If
             If options(BinaryResources.GetInt(19)) Then
                 diagramScale = DrawScale_Moment(project.Walers, info, graph, diagramHeight)
-                Me.Draw_Waler_Moments(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, rowPosition, project.GeneralInfo, drawLoads)
+                Me.Draw_Waler_Moments(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, rowPosition, project.GeneralInfo, drawLoads)
                 Me.DrawAxisNoteVertical(canvas, originX, originY, BinaryResources.GetDouble(8), -rowPosition, graph, TextDecoder.Decode("", 58136), Brushes.Black, UnitConversions.ValueFont)
                 rowPosition = rowPosition + rowStep
             End If
             If options(BinaryResources.GetInt(20)) Then
                 diagramScale = DrawScale_Shears(project.Walers, info, graph, diagramHeight)
-                Me.Draw_Waler_Shears(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, rowPosition, project.GeneralInfo, drawLoads)
+                Me.Draw_Waler_Shears(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, rowPosition, project.GeneralInfo, drawLoads)
                 Me.DrawAxisNoteVertical(canvas, originX, originY, BinaryResources.GetDouble(8), -rowPosition, graph, TextDecoder.Decode("", 58914), Brushes.Black, UnitConversions.ValueFont)
                 rowPosition = rowPosition + rowStep
             End If
             If options(BinaryResources.GetInt(21)) Then
                 diagramScale = DrawScale_Displacement(project.Walers, info, graph, diagramHeight)
-                Me.Draw_Waler_Displacements(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, rowPosition, project.GeneralInfo, drawLoads)
+                Me.Draw_Waler_Displacements(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, rowPosition, project.GeneralInfo, drawLoads)
                 Me.DrawAxisNoteVertical(canvas, originX, originY, BinaryResources.GetDouble(8), -rowPosition, graph, TextDecoder.Decode("", 58326), Brushes.Black, UnitConversions.ValueFont)
                 rowPosition = rowPosition + rowStep
             End If
             If options(BinaryResources.GetInt(74)) Then
                 diagramScale = DrawScale_axial(project.Walers, info, graph, diagramHeight)
-                Me.Draw_Waler_Axial(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(74)).l, rowPosition, project.GeneralInfo, drawLoads)
+                Me.Draw_Waler_Axial(canvas, BinaryResources.GetInt(1), walerResults, graph, diagramScale, originX, originY, UnitConversions.GroundLayers(BinaryResources.GetInt(74)).FillBrush, rowPosition, project.GeneralInfo, drawLoads)
                 Me.DrawAxisNoteVertical(canvas, originX, originY, BinaryResources.GetDouble(8), -rowPosition, graph, TextDecoder.Decode("", 59130), Brushes.Black, UnitConversions.ValueFont)
                 rowPosition = rowPosition + rowStep
             End If

@@ -712,7 +712,7 @@ Partial Module WallAnalysis2
             Dim gwe, weh, uw As Double
 
             Call aWall.GetLeftRightWaterElev(gwe, weh, aoStage.RES.x)
-            uw = aoln.Water(0).g * aoln.ProjectInfo.Gap
+            uw = aoln.Water(0).Height * aoln.ProjectInfo.Gap
             If iIsNode <= 0 Then
 
                 For k = iTopofInterval To iBotofInterval

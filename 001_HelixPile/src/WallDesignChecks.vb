@@ -302,7 +302,7 @@ Module WallDesignChecks
 
   Public Shared Sub ExamineWallShearSpacing(ByRef Wall As WallDesign.Wall, ByRef DDBD As ProjectInfoHelper.ProjectInfo2, ByRef IsHalf As Boolean, ByRef DeepExcode As ConcreteCodeDefaults.ConcreteCode, ByRef Results As WallAnalysis3.WallSection)
     Wall.Diaphragm(0).UseGFRP = Wall.UseGFRP
-    Dim UpperLimitShearRebarSpacing As Double = (Wall.Diaphragm(0).ShearRebar.D * BinaryResources.GetDouble(15))
+    Dim UpperLimitShearRebarSpacing As Double = (Wall.Diaphragm(0).ShearRebar.Diameter * BinaryResources.GetDouble(15))
     Dim IsWallUtilizingAwf As Boolean = 1
     If Wall.WallType = 15 Or Wall.WallType = 18 Then
       IsWallUtilizingAwf = 0
@@ -327,7 +327,7 @@ Module WallDesignChecks
     Results.UseSlabs = True
     Results.FrameLimit = DeepExcode.ExamineMinShearRsize(DeepExcode.Index, Wall.Diaphragm(0), IsHalf, DDBD)
 
-    If Wall.Diaphragm(0).ShearRebar.D >= Results.FrameLimit Then
+    If Wall.Diaphragm(0).ShearRebar.Diameter >= Results.FrameLimit Then
       Results.ConsiderTorsion = True
     Else
       Results.ConsiderTorsion = False
@@ -341,7 +341,7 @@ Module WallDesignChecks
                                             ByRef ListOfBooleanParamsSs As Boolean, ByRef ListOfBooleanParamsSv As Boolean,
                                              ByRef MinRv As Double, ByRef MaxRv As Double, ByRef DeepExCode As ConcreteCodeDefaults.ConcreteCode, ByRef Results As WallAnalysis.WallSolver)
 
-    Dim UpperLimitShearRebarSpacing As Double = (Wall.Diaphragm(0).ShearRebar.D * BinaryResources.GetDouble(15))
+    Dim UpperLimitShearRebarSpacing As Double = (Wall.Diaphragm(0).ShearRebar.Diameter * BinaryResources.GetDouble(15))
     Dim IsWallUtilizingAwf As Boolean = 1
 
     If Wall.WallType = 15 Or Wall.WallType = 18 Then
@@ -360,7 +360,7 @@ Module WallDesignChecks
 
     ListOfBooleanParamsSv = True
     MinRv = DeepExCode.ExamineMinShearRsize(DeepExCode.Index, Wall.Diaphragm(SlabIndex), IsHalf, DDBD)
-    If Wall.Diaphragm(SlabIndex).ShearRebar.D >= MinRv Then
+    If Wall.Diaphragm(SlabIndex).ShearRebar.Diameter >= MinRv Then
       MaxRv = True
     Else
       MaxRv = False
@@ -379,7 +379,7 @@ Module WallDesignChecks
       If WallElementGroup.IsActive(cl1) Then
         If Status(cl1) And BcEEBC(cl1) Then
           Index = WallElementGroup.WallProperty(cl1)
-          UpperLimitShearRebarSpacing = (Walls(Index).Diaphragm(0).ShearRebar.D * BinaryResources.GetDouble(15))
+          UpperLimitShearRebarSpacing = (Walls(Index).Diaphragm(0).ShearRebar.Diameter * BinaryResources.GetDouble(15))
           If Walls(Index).WallType = 15 Or Walls(Index).WallType = 18 Then
             IsWallUtilizingAwf = 0
           Else
@@ -401,7 +401,7 @@ Module WallDesignChecks
 
           WallElementGroup.IsFixed(cl1) = True
           WallElementGroup.EndStress(cl1) = DeepEx.ExamineMinShearRsize(DeepEx.Index, Walls(Index).Diaphragm(0), IsHalf, DDBD)
-          If Walls(Index).Diaphragm(0).ShearRebar.D >= WallElementGroup.EndStress(cl1) Then
+          If Walls(Index).Diaphragm(0).ShearRebar.Diameter >= WallElementGroup.EndStress(cl1) Then
             WallElementGroup.IsCracked(cl1) = True
           Else
             WallElementGroup.IsCracked(cl1) = False
@@ -422,7 +422,7 @@ Module WallDesignChecks
 
     For cl1 = 0 To UB
       ListOfBooleanParamsRvs(cl1) = True
-      If Wall.Diaphragm(cl1).ShearRebar.Ast <= 0 Then
+      If Wall.Diaphragm(cl1).ShearRebar.SteelArea <= 0 Then
         ListOfBooleanParamsRvs(cl1) = False
       Else
         If Wall.Diaphragm(cl1).ShearSpacingHorizontal = 0 Or Wall.Diaphragm(cl1).ShearSpacingVertical = 0 Then

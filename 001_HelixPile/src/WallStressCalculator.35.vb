@@ -147,7 +147,7 @@ fineeee:
             xuii = D.NodeX(BinaryResources.GetInt(1)) + BinaryResources.GetDouble(11) * H / BinaryResources.GetDouble(43)
         End If
 
-        CALC_RT_WALL_TidalUpliftAndMoment = (BinaryResources.GetDouble(17) * (dh1 + dh2) * H * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v)
+        CALC_RT_WALL_TidalUpliftAndMoment = (BinaryResources.GetDouble(17) * (dh1 + dh2) * H * hw.Walls(BinaryResources.GetInt(1)).GroundWater.Height * hw.ProjectInfo.v)
         momuplift = Math.Abs(ELvt - xuii) * CALC_RT_WALL_TidalUpliftAndMoment
 
     End Function
@@ -161,8 +161,8 @@ fineeee:
         If ELw = ELwBack Then Exit Sub
 
 
-        Dim h1 As Double = Math.Max(ELw - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v
-        Dim h2 As Double = Math.Max(ELwBack - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v
+        Dim h1 As Double = Math.Max(ELw - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.Height * hw.ProjectInfo.v
+        Dim h2 As Double = Math.Max(ELwBack - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.Height * hw.ProjectInfo.v
 
         If h1 = BinaryResources.GetDouble(8) And h2 = BinaryResources.GetDouble(8) Then Exit Sub
 

@@ -182,7 +182,7 @@ Public Class WaterData
 			Case 4
 				UserRadio.Checked = True
 		End Select
-		GatewayTextBox.Text = CStr(section.Water().GroundwaterLevel)
+		GatewayTextBox.Text = CStr(section.Water().Height)
 		HydrostaticTextBox.Text = CStr(section.Stages(nStage).WaterOptions.Z)
 		If section.Stages(nStage).WaterOptions.Type = 0 Then
 			SubgradeRadio.Checked = True
@@ -221,7 +221,7 @@ Public Class WaterData
 			lastStage = lastStage
 		End If
 		For iWall As Integer = 1 To section.GetNumberOfWalls()
-			section.Walls(iWall).GroundWater.GroundwaterLevel = CDbl(frm.GatewayTextBox.Text)
+			section.Walls(iWall).GroundWater.Height = CDbl(frm.GatewayTextBox.Text)
 		Next
 		For i = firstStage To lastStage
 			Dim opts As FlowBoundaryHelpers.AnalysisOptions = section.Stages(i).WaterOptions

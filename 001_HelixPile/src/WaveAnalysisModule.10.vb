@@ -11,7 +11,7 @@ Partial Friend Module WaveAnalysisModule
 
             Dim WS As Double = mwl - z2
 
-            Dim alpha As Double = BB.Water().g * BB.ProjectInfo.Gap
+            Dim alpha As Double = BB.Water().Height * BB.ProjectInfo.Gap
 
             Dim SP As Double
             SP = belta

@@ -20,7 +20,7 @@ Partial Friend Module WaveAnalysisModule
             Dim htc = BrW.WallTopActive
 
             Dim ds As Double = Y - hb
-            Dim wl As Double = BW.Walls(0).GroundWater.UnitWeight * BW.ProjectInfo.Gap
+            Dim wl As Double = BW.Walls(0).GroundWater.Height * BW.ProjectInfo.Gap
 
             Dim betaRad = GeometryHelpers.ToRadians(BETA)
             Dim L = ReturnWaveLength(WaveLengthMethod, BW.ProjectInfo, Q2)

@@ -38,7 +38,7 @@ Partial Module WaveAnalysisModule
                 SurfaceCalculations.Y_SurfaceNoWalls(Stage, pointsList(BinaryResources.GetInt(0)).X, Project.Stages(Stage))
                 SeabedLevel = surfaceLevel
                 waterDepth = SwlLevel - SeabedLevel
-                waterUnitWeight = Project.Water().g * Project.ProjectInfo.Gap
+                waterUnitWeight = Project.Water().Height * Project.ProjectInfo.Gap
                 betaRad = GeometryHelpers.ToRadians(BETA)
                 waveLen = ReturnWaveLength(WaveLengthMethod, Project.ProjectInfo, f1)
 

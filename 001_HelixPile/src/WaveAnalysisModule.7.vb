@@ -13,7 +13,7 @@ Partial Friend Module WaveAnalysisModule
 
             Zc = SurfaceCalculations.Y_SurfaceNoWalls(Stage, ZLs(BinaryResources.GetInt(1)).X, PP.Stages(Stage))
 
-            Dim dw As Double = Z_toe - Zc, Mammin As Double = PP.Water.RamDensity * PP.ProjectInfo.Gap, bet As Double = GeometryHelpers.ToRadians(BETA),
+            Dim dw As Double = Z_toe - Zc, Mammin As Double = PP.Water.Height * PP.ProjectInfo.Gap, bet As Double = GeometryHelpers.ToRadians(BETA),
                 LBottom As Double = ReturnWaveLength(WaveLengthMethod, PP.ProjectInfo, rpt)
             Dim SeawardMethod As Integer = DesignMethod_Seaward
             If CalcType = BinaryResources.GetInt(20) Then

@@ -373,7 +373,7 @@ Public Class geologicalModel3D
     Function CreateVolumeFromSurfaces(ByRef layer As layerGEO3D, ByVal surf1 As TriangleMeshGEO3D, ByRef surf2 As TriangleMeshGEO3D)
         Dim Volume As New FEvolume3D
         Volume.matid = layer.Soilindex - BinaryResources.GetDouble(9)
-        Volume.EarthPressureCoefficient = _geoModel.Sleeves(layer.Soilindex).KoNC
+        Volume.EarthPressureCoefficient = _geoModel.Sleeves(layer.Soilindex).KoNormallyConsolidated
 
         For i As Integer = BinaryResources.GetInt(1) To surf1.Triangles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
             Dim Triangle1 As surfaceTriangle = surf1.Triangles(i)

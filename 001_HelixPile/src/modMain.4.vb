@@ -290,15 +290,15 @@ Partial Module ModMain
 
         ElseIf BoringIndex = 1 Then 'there is only one layer overlying actual point Y
             ' Single layer: the thickness from the surface to Y times that layer's gt.
-            TotalWeight = (Column_B - Y) * MySoils(MyB.Layers(1).LayerIndx).gt * F
+            TotalWeight = (Column_B - Y) * MySoils(MyB.Layers(1).SoilTypeIndex).gt * F
 
             If ELW < Column_B And Y < ELW Then
-                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd) * F)
             End If
 
             If ELW < Y Then
                 ' With ELW below Y, the whole column down to Y counts at gd.
-                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd) * F)
             End If
 
             TotalWeight = TotalWeight - u
@@ -327,18 +327,18 @@ Partial Module ModMain
             'total weight for column below Column_B
             If LayerYabove > 1 Then
                 For layer2 = 1 To LayerYabove - 1
-                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).LayerIndx).gt)
+                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).gt)
                 Next
 
                 ''then layer containing Y
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).gt)
             Else
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).gt)
             End If
 
 
             If Column_B > MyB.EL(1) Then 'ground surface above the top layer
-                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.Layers(1).LayerIndx).gt)
+                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.Layers(1).SoilTypeIndex).gt)
             End If
 
             'total weight for column above Column_B
@@ -349,11 +349,11 @@ Partial Module ModMain
                 'first layer containing Column_B
                 If Layer1Above > 1 Then
                     For layer2 = 1 To Layer1Above - 1
-                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).LayerIndx).gt)
+                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).gt)
                     Next layer2
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).LayerIndx).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).gt)
                 Else
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).LayerIndx).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).gt)
                 End If
                 TotalWeight = TotalWeight - ColumnWeight
             End If
@@ -380,12 +380,12 @@ Partial Module ModMain
                     cellwidth = Math.Max(cellwidth, 0.0#)
                     ' Taking gt - gd off per unit of cell height leaves submerged soil counted at
                     ' gd instead of gt.
-                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.Layers(layer2).LayerIndx).gt - MySoils(MyB.Layers(layer2).LayerIndx).gd))
+                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.Layers(layer2).SoilTypeIndex).gt - MySoils(MyB.Layers(layer2).SoilTypeIndex).gd))
                 Next
 
                 'ground surface above the top layer
                 If Column_B > MyB.EL(1) Then
-                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.Layers(1).LayerIndx).gt - MySoils(MyB.Layers(1).LayerIndx).gd))
+                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd))
                 End If
 
             End If
@@ -488,7 +488,7 @@ Partial Module ModMain
                     ' The Su profile adjustment applies only when Z lies in a boring layer, index
                     ' above 0, and the soil is undrained for the stage's mode.
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).SoilTypeIndex, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -532,7 +532,7 @@ Partial Module ModMain
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.Layers(tempLindex).SoilTypeIndex, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -676,39 +676,39 @@ Partial Module ModMain
             If Z < MyB.EL(Layer1) Then ff = Layer1
         Next Layer1
 
-        tempSoil = MySoils(MyB.Layers(ff).LayerIndx).Clone(False)
+        tempSoil = MySoils(MyB.Layers(ff).SoilTypeIndex).Clone(False)
 
-        If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
+        If MySoils(MyB.Layers(ff).SoilTypeIndex).SoilType = 1 Then
             'means clays are present
             Select Case DS.Stages(MyN).UndrainedAnalysis
                 ' Modes: 0 keeps c and FR. 1 makes every clay φ = 0 with c = Su. 2 does that only
                 ' for clays flagged IsUndrained. 3 uses FRu with Su.
                 Case 0
-                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).c
-                    tempSoil.FR = MySoils(MyB.Layers(ff).LayerIndx).FR
+                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).c
+                    tempSoil.FR = MySoils(MyB.Layers(ff).SoilTypeIndex).FR
                 Case 1
                     tempSoil.FR = 0.0
-                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
+                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
                     UndrainedSoil = True
                 Case 2
-                    If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
+                    If MySoils(MyB.Layers(ff).SoilTypeIndex).IsUndrained Then
                         'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                         tempSoil.FR = 0.0
-                        tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
+                        tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
                         UndrainedSoil = True
                     Else
                         ' tempfr & tempc remain as they are
                     End If
                 Case 3
-                    tempSoil.FR = MySoils(MyB.Layers(ff).LayerIndx).FRu
-                    tempSoil.c = MySoils(MyB.Layers(ff).LayerIndx).Su
+                    tempSoil.FR = MySoils(MyB.Layers(ff).SoilTypeIndex).FRu
+                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
             End Select
 
             ' Su profiles adjust only soils made undrained by modes 1 or 2. Mode 3 values are left
             ' as set.
             If DS.SuProfileTags.Count > 0 Then
                 If UndrainedSoil Then
-                    AdjustForSoilSuProfiles(tempSoil, MyB.Layers(ff).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(tempSoil, MyB.Layers(ff).SoilTypeIndex, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                 End If
             End If
 
@@ -743,7 +743,7 @@ Partial Module ModMain
 
             ' The mode here is read from stage 0. tempCu stays 1, leaving c undivided, for mode 3
             ' and for drained clays in mode 2.
-            If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
+            If MySoils(MyB.Layers(ff).SoilTypeIndex).SoilType = 1 Then
                 'means clays are present
                 Select Case DS.Stages(0).UndrainedAnalysis
                     Case 0
@@ -751,7 +751,7 @@ Partial Module ModMain
                     Case 1
                         tempCu = F_Su
                     Case 2
-                        If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
+                        If MySoils(MyB.Layers(ff).SoilTypeIndex).IsUndrained Then
                             'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                             tempCu = F_Su
                         End If
@@ -795,7 +795,7 @@ Partial Module ModMain
                     F_Su = tempUserCode.Cases(0).F_SuNailM
                 End If
 
-                If MySoils(MyB.Layers(ff).LayerIndx).SoilType = 1 Then
+                If MySoils(MyB.Layers(ff).SoilTypeIndex).SoilType = 1 Then
                     'means clays are present
                     Select Case DS.Stages(0).UndrainedAnalysis
                         Case 0
@@ -803,7 +803,7 @@ Partial Module ModMain
                         Case 1
                             tempCu = F_Su
                         Case 2
-                            If MySoils(MyB.Layers(ff).LayerIndx).IsUndrained Then
+                            If MySoils(MyB.Layers(ff).SoilTypeIndex).IsUndrained Then
                                 'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
                                 tempCu = F_Su
                             End If

@@ -359,14 +359,14 @@ Public Class CriterionSettings
         Select Case Me.DplateType
             Case 0 'average
                 For i = 0 To Derived_Pile.HelixPlates.GetUpperBound(0)
-                    Dplate += Derived_Pile.HelixPlates(i).D
+                    Dplate += Derived_Pile.HelixPlates(i).Depth
                 Next i
                 Dplate /= (1 + Derived_Pile.HelixPlates.GetUpperBound(0))
             Case 1 'tip
-                Dplate = Derived_Pile.HelixPlates(0).D
+                Dplate = Derived_Pile.HelixPlates(0).Depth
             Case 2 'largest
                 For i = 0 To Derived_Pile.HelixPlates.GetUpperBound(0)
-                    Dplate = Math.Max(Dplate, Derived_Pile.HelixPlates(i).D)
+                    Dplate = Math.Max(Dplate, Derived_Pile.HelixPlates(i).Depth)
                 Next i
         End Select
 
@@ -415,7 +415,7 @@ Public Class CriterionSettings
         Next i
 
         Lfix = 1000 / Lfree
-        Call Me.SetPYgraph(PDA, PDL, per_D, GeneralInfo, Derived_Pile.Section.D, dia, Lfix)
+        Call Me.SetPYgraph(PDA, PDL, per_D, GeneralInfo, Derived_Pile.Section.Depth, dia, Lfix)
 
     End Sub
 
