@@ -157,7 +157,7 @@ Partial Module CalculationModule
 
                     myNewSurfaceLine.SetLevel(MyBwdata.SubgradeElevation)
                     myNewSurfaceLine.WaterData.Z = 0
-                    myNewSurfaceLine.WaterData.a = 0
+                    myNewSurfaceLine.WaterData.PrimaryValue = 0
                     isMissing = True
 
                 End If

@@ -108,18 +108,18 @@ Partial Module CalculationModule
 
                 X.Walls(1).GroundWater.Height = X.Walls(0).GroundWater.Height
                 For pc = 0 To isec Step 1
-                    X.Walls(1).Stages(pc).WaterData.b = X.Walls(0).Stages(pc).WaterData.b
+                    X.Walls(1).Stages(pc).WaterData.SecondaryValue = X.Walls(0).Stages(pc).WaterData.SecondaryValue
                     X.Walls(1).Stages(pc).WaterData.Type = X.Walls(0).Stages(pc).WaterData.Type
                     X.Walls(1).Stages(pc).WaterData.Mode = X.Walls(0).Stages(pc).WaterData.Mode
-                    X.Walls(1).Stages(pc).WaterData.Z = X.Walls(0).Stages(pc).WaterData.a
-                    X.Walls(1).Stages(pc).WaterData.a = X.Walls(0).Stages(pc).WaterData.Z
+                    X.Walls(1).Stages(pc).WaterData.Z = X.Walls(0).Stages(pc).WaterData.PrimaryValue
+                    X.Walls(1).Stages(pc).WaterData.PrimaryValue = X.Walls(0).Stages(pc).WaterData.Z
                     X.Walls(1).Stages(pc).WaterData.UseLining = X.Walls(0).Stages(pc).WaterData.UseLining
-                    X.Walls(1).Stages(pc).WaterData.f = X.Walls(0).Stages(pc).WaterData.f
+                    X.Walls(1).Stages(pc).WaterData.UseWaterLine = X.Walls(0).Stages(pc).WaterData.UseWaterLine
 
                     Try
 
-                        X.Walls(1).Stages(pc).WaterData.e = New SurfaceLineModule.SurfaceLine
-                        X.Walls(1).Stages(pc).WaterData.e.Copy(X.Walls(0).Stages(pc).WaterData.e, X.Walls(1).Stages(pc).WaterData.e)
+                        X.Walls(1).Stages(pc).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine
+                        X.Walls(1).Stages(pc).WaterData.CustomSurface.Copy(X.Walls(0).Stages(pc).WaterData.CustomSurface, X.Walls(1).Stages(pc).WaterData.CustomSurface)
                     Catch ex As Exception
 
                     End Try
@@ -205,17 +205,17 @@ Partial Module CalculationModule
 
                 X.Walls(U).GroundWater.Height = X.Walls(LM1).GroundWater.Height
                 For Hm = 0 To isec Step 1
-                    X.Walls(U).Stages(Hm).WaterData.b = X.Walls(LM1).Stages(Hm).WaterData.b
+                    X.Walls(U).Stages(Hm).WaterData.SecondaryValue = X.Walls(LM1).Stages(Hm).WaterData.SecondaryValue
                     X.Walls(U).Stages(Hm).WaterData.Type = X.Walls(LM1).Stages(Hm).WaterData.Type
                     X.Walls(U).Stages(Hm).WaterData.Mode = X.Walls(LM1).Stages(Hm).WaterData.Mode
-                    X.Walls(U).Stages(Hm).WaterData.Z = X.Walls(LM1).Stages(Hm).WaterData.a
-                    X.Walls(U).Stages(Hm).WaterData.a = X.Walls(LM1).Stages(Hm).WaterData.Z
+                    X.Walls(U).Stages(Hm).WaterData.Z = X.Walls(LM1).Stages(Hm).WaterData.PrimaryValue
+                    X.Walls(U).Stages(Hm).WaterData.PrimaryValue = X.Walls(LM1).Stages(Hm).WaterData.Z
                     X.Walls(U).Stages(Hm).WaterData.UseLining = X.Walls(LM1).Stages(Hm).WaterData.UseLining
-                    X.Walls(U).Stages(Hm).WaterData.f = X.Walls(LM1).Stages(Hm).WaterData.f
+                    X.Walls(U).Stages(Hm).WaterData.UseWaterLine = X.Walls(LM1).Stages(Hm).WaterData.UseWaterLine
 
                     Try
-                        X.Walls(U).Stages(Hm).WaterData.e = New SurfaceLineModule.SurfaceLine
-                        X.Walls(U).Stages(Hm).WaterData.e.Copy(X.Walls(0).Stages(Hm).WaterData.e, X.Walls(U).Stages(Hm).WaterData.e)
+                        X.Walls(U).Stages(Hm).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine
+                        X.Walls(U).Stages(Hm).WaterData.CustomSurface.Copy(X.Walls(0).Stages(Hm).WaterData.CustomSurface, X.Walls(U).Stages(Hm).WaterData.CustomSurface)
                     Catch ex As Exception
 
                     End Try
@@ -248,12 +248,12 @@ Partial Module CalculationModule
 
             isec = X.GetNumberOfStages()
             For d = 0 To isec Step 1 'go one by one from top to bottom stages
-                If X.Walls(0).Stages(d).WaterData.f = True AndAlso X.Walls(0).Stages(d).WaterData.e IsNot Nothing Then
-                    LM1 = X.Walls(0).Stages(d).WaterData.e.Points.GetUpperBound(0)
-                    If X.Walls(0).Stages(d).WaterData.e.Points(LM1).X < U Then
-                        ReDim Preserve X.Walls(0).Stages(d).WaterData.e.Points(LM1 + 1)
-                        X.Walls(0).Stages(d).WaterData.e.Points(LM1 + 1).X = U
-                        X.Walls(0).Stages(d).WaterData.e.Points(LM1 + 1).Y = X.Walls(0).Stages(d).WaterData.e.Points(LM1).Y
+                If X.Walls(0).Stages(d).WaterData.UseWaterLine = True AndAlso X.Walls(0).Stages(d).WaterData.CustomSurface IsNot Nothing Then
+                    LM1 = X.Walls(0).Stages(d).WaterData.CustomSurface.Points.GetUpperBound(0)
+                    If X.Walls(0).Stages(d).WaterData.CustomSurface.Points(LM1).X < U Then
+                        ReDim Preserve X.Walls(0).Stages(d).WaterData.CustomSurface.Points(LM1 + 1)
+                        X.Walls(0).Stages(d).WaterData.CustomSurface.Points(LM1 + 1).X = U
+                        X.Walls(0).Stages(d).WaterData.CustomSurface.Points(LM1 + 1).Y = X.Walls(0).Stages(d).WaterData.CustomSurface.Points(LM1).Y
                     End If
                 End If
             Next

@@ -57,7 +57,7 @@ Partial Module CalculationModule
                 ' Walls start at 1, so Walls(0) is not written here. Only
                 ' Apply_WallAnalysisLEMmethod addresses Walls(0).
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).Stages(k).WaterData.Tidal_BoundaryCondition = value
+                    section.Walls(r).Stages(k).WaterData.UseDrainage = value
                 Next
             Next
 
@@ -102,7 +102,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).Stages(k).WaterData.Wave_FloodingCondition = value
+                    section.Walls(r).Stages(k).WaterData.UseInitialHead = value
                 Next
             Next
 
@@ -142,7 +142,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).Stages(k).WaterData.StreamFlow_FloodingCondition = value
+                    section.Walls(r).Stages(k).WaterData.UseBoundaryCondition = value
                 Next
             Next
 

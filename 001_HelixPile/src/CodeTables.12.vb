@@ -156,9 +156,9 @@ Partial Module CodeTables
                 tl = CP + 3
                 TableStr(0, tl) = bz.Stages(CP).Name
                 NLg = 1
-                TableStr(NLg, tl) = Math.Round(Math.Max(bz.Anchors3(LC).MyLoads.a(CP), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(Math.Max(bz.Anchors3(LC).MyLoads.AxialPrimary(CP), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 2
-                TableStr(NLg, tl) = Math.Round(Math.Abs(Math.Min(bz.Anchors3(LC).MyLoads.b(CP), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                TableStr(NLg, tl) = Math.Round(Math.Abs(Math.Min(bz.Anchors3(LC).MyLoads.AxialSecondary(CP), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 3
                 TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.PallGEO(CP), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 NLg = 4

@@ -179,9 +179,9 @@ Partial Module CodeTables
 
                 'geotechnical  failure
                 j = 1
-                CompiledData(j, r) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.MaxLoads(i), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.AxialPrimary(i), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 2
-                CompiledData(j, r) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.MinLoads(i), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.AxialSecondary(i), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 3
                 CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
@@ -278,9 +278,9 @@ Partial Module CodeTables
 
             CompiledData(0, k) = ProjectID.Stages(i).Name
             j = 1
-            CompiledData(j, k) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.MaxLoads(MaxL), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.AxialPrimary(MaxL), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             j = 2
-            CompiledData(j, k) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.MinLoads(MaxLt), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.AxialSecondary(MaxLt), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             j = 3
             CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 

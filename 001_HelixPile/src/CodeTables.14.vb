@@ -89,9 +89,9 @@ Partial Module CodeTables
                 exStrings(BinaryResources.GetInt(1), i1) = Stratigraphy.Stages(i).Name
                 If (Stratigraphy.Anchors3(cStage).Pile.IsActive(i)) Then
                     r = BinaryResources.GetInt(0)
-                    exStrings(r, i1) = CStr(Math.Round(Math.Max(Stratigraphy.Anchors3(cStage).MyLoads.Pax(i), BinaryResources.GetDouble(8)), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Math.Max(Stratigraphy.Anchors3(cStage).MyLoads.AxialPrimary(i), BinaryResources.GetDouble(8)), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(3)
-                    exStrings(r, i1) = CStr(Math.Round(Math.Abs(Math.Min(Stratigraphy.Anchors3(cStage).MyLoads.Pinc(i), BinaryResources.GetDouble(8))), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Math.Abs(Math.Min(Stratigraphy.Anchors3(cStage).MyLoads.AxialSecondary(i), BinaryResources.GetDouble(8))), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(2)
                     exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).PileDesignParameters.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     If FoundPergGEO Then

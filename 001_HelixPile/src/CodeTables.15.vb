@@ -107,13 +107,13 @@ Friend Partial Module CodeTables
                     If Design.DeepFNDanalysisMode = 0 Then
                         j1 = 1
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.MyLoads.MaxAxial(n1), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.MyLoads.AxialPrimary(n1), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try
                         j1 = 2
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.MyLoads.MinAxial(n1), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.MyLoads.AxialSecondary(n1), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try

@@ -7,8 +7,8 @@ Module PathDetection
         Try
             Dim max As Integer = Ku.Stages(StageNumber).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
             For i = BinaryResources.GetInt(1) To max
-                If Ku.Stages(StageNumber).LeftSurface(i).a.IsEnabled Then
-                    gr.DrawPath(pn, Ku.Stages(StageNumber).LeftSurface(i).a.Path)
+                If Ku.Stages(StageNumber).LeftSurface(i).Anchor.IsEnabled Then
+                    gr.DrawPath(pn, Ku.Stages(StageNumber).LeftSurface(i).Anchor.Path)
                 End If
             Next
         Catch ex As Exception
@@ -149,11 +149,11 @@ Module PathDetection
                 x = Ku.Stages(StageNumber).LeftSurface(i).X
                 y = Ku.Stages(StageNumber).LeftSurface(i).Y
                 Try
-                    Ku.Stages(StageNumber).LeftSurface(i).a.GenerateFromPoint(gr, Ku.SoilLayers(BinaryResources.GetInt(1)), SC, x, y, SectionNumber, PY, Ku.Stages(StageNumber).LeftSurface(i).a)
+                    Ku.Stages(StageNumber).LeftSurface(i).Anchor.GenerateFromPoint(gr, Ku.SoilLayers(BinaryResources.GetInt(1)), SC, x, y, SectionNumber, PY, Ku.Stages(StageNumber).LeftSurface(i).Anchor)
                 Catch ex As Exception
 
-                    Ku.Stages(StageNumber).LeftSurface(i).a = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
-                    Ku.Stages(StageNumber).LeftSurface(i).a.GenerateFromPoint(gr, Ku.SoilLayers(BinaryResources.GetInt(1)), SC, x, y, SectionNumber, PY, Ku.Stages(StageNumber).LeftSurface(i).a)
+                    Ku.Stages(StageNumber).LeftSurface(i).Anchor = New PathShape(D, BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
+                    Ku.Stages(StageNumber).LeftSurface(i).Anchor.GenerateFromPoint(gr, Ku.SoilLayers(BinaryResources.GetInt(1)), SC, x, y, SectionNumber, PY, Ku.Stages(StageNumber).LeftSurface(i).Anchor)
 
                 End Try
 
@@ -364,15 +364,15 @@ Module PathDetection
         Dim Sgn(m) As Boolean
 
         For it = BinaryResources.GetInt(1) To m
-            Sgn(it) = Stage.LeftSurface(it).a.IsEnabled
-            Stage.LeftSurface(it).a.IsEnabled = CBool(BinaryResources.GetInt(1))
+            Sgn(it) = Stage.LeftSurface(it).Anchor.IsEnabled
+            Stage.LeftSurface(it).Anchor.IsEnabled = CBool(BinaryResources.GetInt(1))
         Next
         For it = BinaryResources.GetInt(1) To m
 
             Try
-                If Stage.LeftSurface(it).a.IsDetected(PX, PY) Then
+                If Stage.LeftSurface(it).Anchor.IsDetected(PX, PY) Then
                     DetectStagePointLpixel = it
-                    Stage.LeftSurface(it).a.IsEnabled = CBool(BinaryResources.GetInt(0))
+                    Stage.LeftSurface(it).Anchor.IsEnabled = CBool(BinaryResources.GetInt(0))
                     Exit For
 
                 End If
@@ -382,7 +382,7 @@ Module PathDetection
 
         Next
         For it = BinaryResources.GetInt(1) To m
-            If Sgn(it) <> Stage.LeftSurface(it).a.IsEnabled Then
+            If Sgn(it) <> Stage.LeftSurface(it).Anchor.IsEnabled Then
                 changed = CBool(BinaryResources.GetInt(0))
                 Exit For
 

@@ -190,7 +190,7 @@ Partial Public Class FRM_Main
                 googl(0).Geometry = googl(0).ProjectInfo
 
                 googl(0).Stages(0).WaterData.Z = 453
-                googl(0).Stages(0).WaterData.InitialZ = 453
+                googl(0).Stages(0).WaterData.PrimaryValue = 453
 
                 t2.Borings(1).Z = 8
                 t2.Borings(1).X = 1687

@@ -213,19 +213,19 @@ Partial Friend Class FeModelImporter
         Dim shearY As Double
         For stage As Integer = BinaryResources.GetInt(1) To Nstages Step BinaryResources.GetInt(0)
             If Not skipLoads Then
-                shearX = renderer.MyLoads.c(stage)
-                If Math.Abs(renderer.MyLoads.d(stage)) > shearX Then
-                    shearX = renderer.MyLoads.d(stage)
+                shearX = renderer.MyLoads.HorizontalXPrimary(stage)
+                If Math.Abs(renderer.MyLoads.HorizontalXSecondary(stage)) > shearX Then
+                    shearX = renderer.MyLoads.HorizontalXSecondary(stage)
                 End If
-                shearY = renderer.MyLoads.e(stage)
-                If Math.Abs(renderer.MyLoads.f(stage)) > shearY Then
-                    shearY = renderer.MyLoads.f(stage)
+                shearY = renderer.MyLoads.HorizontalYPrimary(stage)
+                If Math.Abs(renderer.MyLoads.HorizontalYSecondary(stage)) > shearY Then
+                    shearY = renderer.MyLoads.HorizontalYSecondary(stage)
                 End If
                 loadX(stage) = shearX
                 loadY(stage) = shearY
-                loadZ(stage) = -renderer.MyLoads.a(stage)
-                momentX(stage) = -renderer.MyLoads.g(stage)
-                momentY(stage) = -renderer.MyLoads.h(stage)
+                loadZ(stage) = -renderer.MyLoads.AxialPrimary(stage)
+                momentX(stage) = -renderer.MyLoads.MomentResults(stage)
+                momentY(stage) = -renderer.MyLoads.ExtraResultsH(stage)
             End If
         Next
         Dim load As FEpointload3D = New FEpointload3D(pile.pileSegments(BinaryResources.GetInt(1)).xs, pile.pileSegments(BinaryResources.GetInt(1)).ys, pile.pileSegments(BinaryResources.GetInt(1)).zs, loadX, loadY, loadZ, momentX, momentY, momentZ, pile.isActive)

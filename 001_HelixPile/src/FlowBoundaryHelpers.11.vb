@@ -180,12 +180,12 @@ Partial Module FlowBoundaryHelpers
         End If
 
 
-        If myOpenPit.Walls(0).Stages(SlabI).WaterData.f = False Then
+        If myOpenPit.Walls(0).Stages(SlabI).WaterData.UseWaterLine = False Then
             EL_Slab_Bottom(0) = myOpenPit.Walls(0).Stages(SlabI).WaterData.Z
-            EL_Slab_Bottom(1) = myOpenPit.Walls(0).Stages(SlabI).WaterData.a
+            EL_Slab_Bottom(1) = myOpenPit.Walls(0).Stages(SlabI).WaterData.PrimaryValue
             If myOpenPit.UseRightWall Then
                 EL_Slab_Bottom(2) = myOpenPit.Walls(1).Stages(SlabI).WaterData.Z
-                EL_Slab_Bottom(3) = myOpenPit.Walls(1).Stages(SlabI).WaterData.a
+                EL_Slab_Bottom(3) = myOpenPit.Walls(1).Stages(SlabI).WaterData.PrimaryValue
             End If
 
         Else
@@ -203,7 +203,7 @@ Partial Module FlowBoundaryHelpers
             ' the points on wall 1.
             For iZero = 0 To RtWlUBound
 
-                EL_Slab_Bottom(iZero) = myOpenPit.Walls(0).Stages(SlabI).WaterData.e.Y_Surface(X_Slab(iZero))
+                EL_Slab_Bottom(iZero) = myOpenPit.Walls(0).Stages(SlabI).WaterData.CustomSurface.Y_Surface(X_Slab(iZero))
 
             Next iZero
         End If

@@ -220,7 +220,7 @@ Partial Module FlowBoundaryHelpers
         InsertPointsForStageSurface(Grid, Stage.RightSurface, Project.GeneralInfo.UnitSystem, Xdiv_Nbr + BinaryResources.GetInt(0))
 
         'include the custom surface
-        If Stage.WaterData.HasSurfaceCurve Then InsertPointsForCustomWaterSurface(Grid, Stage.WaterData.SurfaceCurve, Section, iP_zone)
+        If Stage.WaterData.UseWaterLine Then InsertPointsForCustomWaterSurface(Grid, Stage.WaterData.CustomSurface, Section, iP_zone)
 
         Ydiv_Nbr = Grid.GetUpperBound(BinaryResources.GetInt(0))
 
@@ -268,15 +268,15 @@ Partial Module FlowBoundaryHelpers
         ' Adds rows at each wall's water level minus ResolutionY, plus the last wall's alternate
         ' level. This runs only when a neighbour resolution is given and no custom water surface
         ' exists.
-        If ResolutionY > BinaryResources.GetDouble(8) AndAlso Not Stage.WaterData.HasSurfaceCurve Then
+        If ResolutionY > BinaryResources.GetDouble(8) AndAlso Not Stage.WaterData.UseWaterLine Then
             Dim DLDL As New List(Of Double)
 
             'GET ALL NEIBOUR BORINGS DEPTHS AND ORDER FROM UP TO DOWN
             For In1 As Int32 = BinaryResources.GetInt(1) To Section.GetNumberOfWalls()
-                DLDL.Add(Section.Walls(In1).Stages(iP_zone).WaterData.SurfaceLevel - ResolutionY)
+                DLDL.Add(Section.Walls(In1).Stages(iP_zone).WaterData.Z - ResolutionY)
             Next
 
-            DLDL.Add(Section.Walls(Section.GetNumberOfWalls()).Stages(iP_zone).WaterData.AlternateLevel - ResolutionY)
+            DLDL.Add(Section.Walls(Section.GetNumberOfWalls()).Stages(iP_zone).WaterData.PrimaryValue - ResolutionY)
 
             'FIRST ROUND VALUES
             For In2 As Int32 = BinaryResources.GetInt(1) To DLDL.Count - BinaryResources.GetInt(0)

@@ -10,8 +10,8 @@ Partial Friend Module FlowBoundaryHelpers
         ZU = NCL_U.Z
         ' ZU, ZD and XD are the three heads applied below: ZU up to the U/S wall, ZD between the
         ' walls and XD beyond the D/S wall. ZU and ZD come from NCL_U, XD from NCL_D.
-        ZD = NCL_U.AlternateLevel
-        XD = NCL_D.AlternateLevel
+        ZD = NCL_U.PrimaryValue
+        XD = NCL_D.PrimaryValue
         '-----------------------------------------------------------------------------------------------------------------------------------------------------------------
         CHI = FSN.GetUpperBound(0)
         ' CHI and CHA are the last column and row indexes. The loops below stop at CHI - 1 and CHA
@@ -428,8 +428,8 @@ donegwt:
         Next rr
         ' When AlternateLevel is above the first right-surface point, elements down to that point
         ' are overwritten with unit weight * depth / steep, floored at the default.
-        If NCL_U.AlternateLevel > Wall_s2w_u.RightSurface(0).Y Then
-            GWRootY = NCL_U.AlternateLevel
+        If NCL_U.PrimaryValue > Wall_s2w_u.RightSurface(0).Y Then
+            GWRootY = NCL_U.PrimaryValue
             For cc = 0 To Soils.Walls(0).Settings.Nd()
                 If Soils.Walls(0).Settings.RES.EL(cc) < Wall_s2w_u.RightSurface(0).Y Then Exit For
                 Soils.Walls(0).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(0).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
@@ -577,8 +577,8 @@ donegwt:
                 'END OF THE PRESSURE HEAD SECTION
                 '---------------------------------------------------------------------------------------------------------------------------------------------
             Next rr
-            If NCL_D.AlternateLevel > Wall_s2w_d.RightSurface(0).Y Then
-                GWRootY = NCL_D.AlternateLevel
+            If NCL_D.PrimaryValue > Wall_s2w_d.RightSurface(0).Y Then
+                GWRootY = NCL_D.PrimaryValue
                 For cc = 0 To Soils.Walls(1).Settings.Nd()
                     If Soils.Walls(1).Settings.RES.EL(cc) < Wall_s2w_d.RightSurface(0).Y Then Exit For
                     Soils.Walls(1).Settings.RightPressure(cc, pn) = System.Math.Max(Soils.Walls(0).GroundWater.Height * (GWRootY - Soils.Walls(1).Settings.RES.EL(cc)) / steep, BinaryResources.GetDouble(8))
@@ -595,12 +595,12 @@ donegwt:
             TopLeft = Wall_s2w_u.LeftSurface(Wall_s2w_u.LeftSurface.GetUpperBound(0)).Y
             TopRight = Wall_s2w_u.RightSurface(0).Y
             ZU = NCL_U.Z
-            ZD = NCL_U.AlternateLevel
+            ZD = NCL_U.PrimaryValue
             XU = Soils.Walls(0).Settings.RES.x
             XD = Wall_s2w_u.RightSurface(0).X
-            If NCL_U.HasSurfaceCurve Then
-                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(0).Settings.RES.x)
-                NCL_U.SurfaceCurve.Y_Surface(XD)
+            If NCL_U.UseWaterLine Then
+                NCL_U.CustomSurface.Y_Surface(Soils.Walls(0).Settings.RES.x)
+                NCL_U.CustomSurface.Y_Surface(XD)
             End If
             If Wall_s2w_u.LeftLined Then
                 For cc = 0 To Soils.Walls(0).Settings.Nd()
@@ -617,12 +617,12 @@ donegwt:
                 Next
             End If
             ZU = NCL_D.Z
-            ZD = NCL_D.AlternateLevel
+            ZD = NCL_D.PrimaryValue
             XU = Soils.Walls(1).Settings.RES.x
             XD = Wall_s2w_d.RightSurface(0).X
-            If NCL_U.HasSurfaceCurve Then
-                NCL_U.SurfaceCurve.Y_Surface(Soils.Walls(1).Settings.RES.x)
-                NCL_U.SurfaceCurve.Y_Surface(XD)
+            If NCL_U.UseWaterLine Then
+                NCL_U.CustomSurface.Y_Surface(Soils.Walls(1).Settings.RES.x)
+                NCL_U.CustomSurface.Y_Surface(XD)
             End If
             TopLeft = Wall_s2w_d.LeftSurface(Wall_s2w_d.LeftSurface.GetUpperBound(0)).Y
             TopRight = Wall_s2w_d.RightSurface(0).Y

@@ -90,7 +90,7 @@ Partial Module FlowBoundaryHelpers
                     If pv <> BinaryResources.GetInt(18) Then
 
                         If WallIndex = 0 Then
-                            Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.AlternateLevel)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
+                            Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
                             Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data)
                         End If
 
@@ -98,7 +98,7 @@ Partial Module FlowBoundaryHelpers
 
                         If pv = BinaryResources.GetInt(18) Then
                             If WallIndex = 0 Then
-                                Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.AlternateLevel)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
+                                Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
                                 Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data)
                             End If
                         End If
@@ -110,7 +110,7 @@ Partial Module FlowBoundaryHelpers
                     End If
                     ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
                     If WallIndex = 0 Then
-                        GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWalls(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.AlternateLevel)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
+                        GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWalls(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
                         GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data, Nothing)
 
                     End If
@@ -145,7 +145,7 @@ Partial Module FlowBoundaryHelpers
                 ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
 
                 If WallIndex = 0 Then
-                    GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.AlternateLevel)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
+                    GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
                     GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data, ActiveWall)
                 End If
 

@@ -76,12 +76,12 @@ Partial Module FlowBoundaryHelpers
             TP_Up = TP
         End If
 
-        zsury = options.AlternateLevel
+        zsury = options.PrimaryValue
 
         Try
-            If options.HasSurfaceCurve Then
-                zsurfx = options.SurfaceCurve.Y_Surface(ground.RES.x)
-                zsury = options.SurfaceCurve.Y_Surface(Geometry.RightSurface(BinaryResources.GetInt(1)).X)
+            If options.UseWaterLine Then
+                zsurfx = options.CustomSurface.Y_Surface(ground.RES.x)
+                zsury = options.CustomSurface.Y_Surface(Geometry.RightSurface(BinaryResources.GetInt(1)).X)
                 If writer IsNot Nothing Then writer.WriteMSG("")
             End If
 

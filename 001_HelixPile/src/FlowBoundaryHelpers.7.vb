@@ -52,13 +52,13 @@ Partial Module FlowBoundaryHelpers 'Water Module
         tpa_l_upsl = WS.LeftSurface.GetUpperBound(GetInt(1))
         Dim tpa_l_utopEL As Double = WS.LeftSurface(tpa_l_upsl).Y
         Dim tpa_r_utopEL As Double = WS.RightSurface(GetInt(1)).Y
-        Dim wB As Double = wt.AlternateLevel
+        Dim wB As Double = wt.PrimaryValue
 
         Try
-            If wt.HasSurfaceCurve Then
+            If wt.UseWaterLine Then
 
-                wAInput = wt.SurfaceCurve.Y_Surface(SO.RES.x)
-                wB = wt.SurfaceCurve.Y_Surface(WS.RightSurface(GetInt(1)).X)
+                wAInput = wt.CustomSurface.Y_Surface(SO.RES.x)
+                wB = wt.CustomSurface.Y_Surface(WS.RightSurface(GetInt(1)).X)
 
                 If Not isy Is Nothing Then isy.WriteMSG(TextDecoder.Decode("", 59387))
 

@@ -1,7 +1,7 @@
 Partial Module FlowBoundaryHelpers
     Public Sub Water_Balanced1D(ByVal stage As Integer, ByRef solver As WallAnalysis.WallSolver, ByRef settings As StageListHelpers.StageSettings, ByRef options As AnalysisOptions, ByRef section As SummaryTableBuilder.DesignSection, ByRef log As FileUtilities.LogFile)
         Dim elevLeft As Double = options.Z
-        Dim elevRight As Double = options.AlternateLevel
+        Dim elevRight As Double = options.PrimaryValue
         Water_Hydrostatic(stage, solver, settings, options, section, log)
         If Not (If(Not elevLeft <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1) And If(Not elevRight <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1)) Then
             If elevLeft <> elevRight Then
@@ -54,7 +54,7 @@ Partial Module FlowBoundaryHelpers
         Dim thickness As Double = settings.RightSurface(BinaryResources.GetInt(1)).X - settings.LeftSurface(settings.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
 
         elevLeft = options.Z
-        elevRight = options.AlternateLevel
+        elevRight = options.PrimaryValue
         Water_Hydrostatic(stage, solver, settings, options, section, log)
 
         If Not (If(Not elevLeft <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1) And If(Not elevRight <= settings.WallBottomActive, 1, 0) = BinaryResources.GetInt(1)) Then
@@ -368,11 +368,11 @@ Partial Module FlowBoundaryHelpers
             Select Case settings.FloodSettings.WaterElevationMode - BinaryResources.GetInt(0)
                 Case 0
                     options.Z = swel
-                    options.AlternateLevel = swel
+                    options.PrimaryValue = swel
                 Case 1
                     options.Z = swel
                 Case 2
-                    options.AlternateLevel = swel
+                    options.PrimaryValue = swel
             End Select
         End If
     End Sub
@@ -383,12 +383,12 @@ Partial Module FlowBoundaryHelpers
         If x <= xWall Then
             elev = options.Z
         Else
-            elev = options.AlternateLevel
+            elev = options.PrimaryValue
         End If
 
         Try
-            If options.HasSurfaceCurve = True Then
-                elev = options.SurfaceCurve.Y_Surface(x)
+            If options.UseWaterLine = True Then
+                elev = options.CustomSurface.Y_Surface(x)
             End If
         Catch ex As Exception
         End Try
@@ -421,22 +421,22 @@ Partial Module FlowBoundaryHelpers
 
         BinaryResources.GetInt(18)
 
-        If section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.HasSurfaceCurve = False Then
+        If section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.UseWaterLine = False Then
             Dim nWalls As Integer = section.GetNumberOfWalls()
 
             For w As Integer = BinaryResources.GetInt(1) To nWalls Step BinaryResources.GetInt(0)
                 If x <= section.Walls(w).MyWall.X Then
-                    elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.SurfaceLevel
+                    elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.Z
                     iWall = w
                     Return elev
                 ElseIf w < nWalls Then
                     If x <= section.Walls(w + BinaryResources.GetInt(0)).MyWall.X Then
-                        elev = section.Walls(w).Stages(stage).WaterData.AlternateLevel
+                        elev = section.Walls(w).Stages(stage).WaterData.PrimaryValue
                         iWall = w
                         Return elev
                     End If
                 ElseIf x > section.Walls(w).MyWall.X Then
-                    elev = section.Walls(w).Stages(stage).WaterData.AlternateLevel
+                    elev = section.Walls(w).Stages(stage).WaterData.PrimaryValue
                     iWall = w
                     Return elev
                 End If
@@ -444,7 +444,7 @@ Partial Module FlowBoundaryHelpers
 
         Else
             Try
-                elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.SurfaceCurve.Y_Surface(x)
+                elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.CustomSurface.Y_Surface(x)
             Catch ex As Exception
             End Try
         End If

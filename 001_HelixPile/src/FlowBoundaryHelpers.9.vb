@@ -12,10 +12,10 @@ Partial Module FlowBoundaryHelpers
         groundLeft = stage.LeftSurface(stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         groundRight = stage.RightSurface(BinaryResources.GetInt(1)).Y
         waterLeft = options.Z
-        waterRight = options.AlternateLevel
-        If options.HasSurfaceCurve = True Then
-            waterLeft = options.SurfaceCurve.Y_Surface(solver.RES.x)
-            waterRight = options.SurfaceCurve.Y_Surface(stage.RightSurface(BinaryResources.GetInt(1)).X)
+        waterRight = options.PrimaryValue
+        If options.UseWaterLine = True Then
+            waterLeft = options.CustomSurface.Y_Surface(solver.RES.x)
+            waterRight = options.CustomSurface.Y_Surface(stage.RightSurface(BinaryResources.GetInt(1)).X)
         End If
 
         If waterLeft > groundLeft Then

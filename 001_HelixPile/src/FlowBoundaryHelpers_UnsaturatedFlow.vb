@@ -106,7 +106,7 @@ Partial Module FlowBoundaryHelpers
         If pointX <= wallX Then
             zwT = options.Z
         Else
-            zwT = options.AlternateLevel
+            zwT = options.PrimaryValue
         End If
         ' Between the free surface and the water level, pressure is depth below zwT times
         ' Multiplier times Gap. For example, zwT 10 and pointY 7 give 3 × Multiplier × Gap. A
@@ -262,7 +262,7 @@ Partial Module FlowBoundaryHelpers
                     If wall.LineSegments(i).xp(j) <= wallX Then
                         zwT = options.Z
                     Else
-                        zwT = options.AlternateLevel
+                        zwT = options.PrimaryValue
                     End If
                     ' Only points below the water level that still hold the sentinel are filled.
                     ' The fill uses the nearest point with a value on each side that is at or

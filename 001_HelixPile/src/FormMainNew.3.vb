@@ -538,12 +538,12 @@ AfterBackfill:
                                 CachedStageIndex = 0
                                 UnitConversions.IsCalculated = False
                                 MyDSSstageIsCalculated = False
-                                CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.e = New SurfaceLineModule.SurfaceLine()
-                                Dim NewLine As SurfaceLineModule.SurfaceLine = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.e
+                                CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine()
+                                Dim NewLine As SurfaceLineModule.SurfaceLine = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.CustomSurface
                                 OptionFlag = True
                                 NewLine.GenerateFromXYvalues(UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, OptionFlag, CountryLookup.Project3D.DesignSections(DS_Parent).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(DS_Parent).ProjectInfo.Right)
                                 Dim FirstStage As Integer = 0
-                                If Not CountryLookup.Project3D.DesignSections(DS_Parent).Stages(FirstStage).WaterData.f Then
+                                If Not CountryLookup.Project3D.DesignSections(DS_Parent).Stages(FirstStage).WaterData.UseWaterLine Then
                                     If UnitConversions.StageCount = 1 Then
                                         MyText = TextDecoder.Decode("", 58693)
                                         sTitle = UnitConversions.AppTitle & TextDecoder.Decode("", 57438)
@@ -552,7 +552,7 @@ AfterBackfill:
                                         sTitle = TextDecoder.Decode("", 61461)
                                     End If
                                     If MsgBox(MyText, MsgBoxStyle.YesNo, sTitle) = MsgBoxResult.Yes Then
-                                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.f = True
+                                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.UseWaterLine = True
                                     End If
                                 End If
                             End If

@@ -689,7 +689,7 @@ addStagePoint5:
                         End If
                     Catch ex As Exception
                     End Try
-                    If CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.IsEnabled Then
+                    If CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.UseWaterLine Then
                         closenessNode = PathDetection.DetectWaterPixel(CountryLookup.Project3D.DesignSections(activeSection), AnchorPoint.X, AnchorPoint.Y, diameterIsComplex, stageIndex)
                         If closenessNode >= BinaryResources.GetInt(1) AndAlso IsDeleteMode Then
                             If UnitConversions.StageCount = BinaryResources.GetInt(0) Then
@@ -700,8 +700,8 @@ addStagePoint5:
                                 messageText = TextDecoder.Decode("", 58459)
                             End If
                             If MsgBox(prompt, BinaryResources.GetInt(15), messageText) = BinaryResources.GetInt(17) Then
-                                CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.IsEnabled = BinaryResources.GetInt(1) <> 0
-                                CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.Points = Nothing
+                                CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.UseWaterLine = BinaryResources.GetInt(1) <> 0
+                                CountryLookup.Project3D.DesignSections(sectionIndex).Stages(stageIndex).WaterData.CustomSurface = Nothing
                             End If
                         End If
                     End If

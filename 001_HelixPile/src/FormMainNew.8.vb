@@ -249,15 +249,15 @@ Partial Public Class FormMainNew
                         nWater = PathDetection.DetectWaterPixel(CountryLookup.Project3D.DesignSections(DSmodel), AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged, nSection)
                         If nWater >= 0 Then
                             DragPt = -1
-                            If CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.bUse2ndWall Then
-                                DragPt = CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.WaterSurface.DetectPointPixel(AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
+                            If CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.UseWaterLine Then
+                                DragPt = CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface.DetectPointPixel(AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                                 If HelicalPending And DragPt >= 0 Then
-                                    CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.WaterSurface.EditPoint(DragPt, DSmodel, CountryLookup.Project3D.DesignSections(DSmodel))
+                                    CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface.EditPoint(DragPt, DSmodel, CountryLookup.Project3D.DesignSections(DSmodel))
                                     FlowBoundaryHelpers.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
                                     Me.ParentForm.Invalidate()
                                     GoTo UpdateStatus
                                 ElseIf HelicalPending Then
-                                    Dim PWLine As New FRM_EditSurfaceLine(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.WaterSurface, CountryLookup.Project3D.DesignSections(DSmodel), DSmodel, nSection)
+                                    Dim PWLine As New FRM_EditSurfaceLine(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.CustomSurface, CountryLookup.Project3D.DesignSections(DSmodel), DSmodel, nSection)
                                     FlowBoundaryHelpers.CopyWaterCustomSurfacesFor2ndWall(CountryLookup.Project3D.DesignSections(DSmodel))
                                     Me.ParentForm.Invalidate()
                                     GoTo UpdateStatus
@@ -272,15 +272,15 @@ Partial Public Class FormMainNew
                                 End If
 
                             Else
-                                If Not CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.bUse2ndWall Then
+                                If Not CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.UseWaterLine Then
                                     strMouseOverObject = TextDecoder.Decode("E1248", 60208) &
                                         CountryLookup.Project3D.DesignSections(DSmodel).Stages(nSection).WaterData.Z
                                 Else
                                     strMouseOverObject = TextDecoder.Decode("E1248", 60208) &
-                                        Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.WaterSurface.Y_Surface(MouseX), 3)
+                                        Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.CustomSurface.Y_Surface(MouseX), 3)
                                     If DragPt >= 0 Then
                                         strMouseOverObject = strMouseOverObject & TextDecoder.Decode("E1285", 58543) &
-                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.WaterSurface.Points(DragPt).X, 3) & TextDecoder.Decode("E1256", 58233) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.WaterSurface.Points(DragPt).Y, 3)
+                                            Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.CustomSurface.Points(DragPt).X, 3) & TextDecoder.Decode("E1256", 58233) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Stages(nWater).WaterData.CustomSurface.Points(DragPt).Y, 3)
                                     End If
                                 End If
                             End If

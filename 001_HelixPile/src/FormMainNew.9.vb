@@ -251,8 +251,8 @@ Partial Public Class FormMainNew
             If CountryLookup.Project3D.DesignSections(nSectionCur).Geometry.UnitSystem >= BinaryResources.GetInt(3) Then
                 tolerance = BinaryResources.GetDouble(286)
             End If
-            Dim scaleX As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.k
-            Dim scaleY As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.l
+            Dim scaleX As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.XScale
+            Dim scaleY As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale
 
             For i = 0 To nSupports
                 angle = CountryLookup.Project3D.DesignSections(nSectionCur).Supports(i).Angle() * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -373,7 +373,7 @@ Partial Public Class FormMainNew
         End If
         bFound = False
         Dim i As Integer
-        Dim scaleY As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.l
+        Dim scaleY As Double = CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale
         minTolerance = BinaryResources.GetDouble(101) / scaleY
         tolerance = Math.Max(tolerance, minTolerance)
         Try

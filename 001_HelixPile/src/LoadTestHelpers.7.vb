@@ -304,7 +304,7 @@ Partial Module LoadTestHelpers
                     For Each stage In UserDesignSection.Stages
                         If stage.LeftSurface(0).Y < stage.WaterData.Z AndAlso stage.LeftSurface(0).Y < BinaryResources.GetDouble(8) Then
                             stage.WaterData.Z = BinaryResources.GetDouble(8)
-                            stage.WaterData.a = BinaryResources.GetDouble(8)
+                            stage.WaterData.PrimaryValue = BinaryResources.GetDouble(8)
                         End If
                     Next
 

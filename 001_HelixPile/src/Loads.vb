@@ -259,6 +259,26 @@ Module Loads
         End Function
 
 
+        Public Sub CalculateAllLoadsAllStages(ByVal DS As Object, Optional ByVal LastStage As Integer = -1)
+            'Factored totals of the group for every stage, with each stage's user code (first case), as the trapezoidal load group does
+            On Error Resume Next
+            Dim N As Integer = If(LastStage < 0, DS.GetNumberOfStages(), LastStage)
+            Dim nCase As Integer = DS.Return_UserCodeIndex()
+            Dim TempCode As SoilCodeDefaults.SoilCodeSet = Nothing
+            ResizeResults(N)
+            For i As Integer = 0 To N
+                DS.Return_TempUserCode(i, nCase, TempCode)
+                AxialPrimary(i) = CalculateLoadVerticalCompression(i, TempCode.Cases(0))
+                AxialSecondary(i) = CalculateLoadVerticalTension(i, TempCode.Cases(0))
+                HorizontalXPrimary(i) = CalculateLoadHorizontalRight(i, TempCode.Cases(0))
+                HorizontalXSecondary(i) = CalculateLoadHorizontalLeft(i, TempCode.Cases(0))
+                HorizontalYPrimary(i) = CalculateLoadHorizontalUP(i, TempCode.Cases(0))
+                HorizontalYSecondary(i) = CalculateLoadHorizontalDown(i, TempCode.Cases(0))
+                MomentResults(i) = CalculateLoadMoment(i, TempCode.Cases(0))
+                ExtraResultsH(i) = CalculateLoadMomentYY(i, TempCode.Cases(0))
+                ExtraResultsI(i) = CalculateLoadMomentZZ(i, TempCode.Cases(0))
+            Next
+        End Sub
         Public Sub ResizeResults(ByRef BasePoint As SummaryTableBuilder.DesignSection)
             ResizeResults(BasePoint.GetNumberOfStages)
         End Sub

@@ -128,7 +128,7 @@ Partial Module MOD_DesignSection
                             ' and tension is shown as the magnitude of its negative part. A
                             ' TotalLoadZtension(0) of -12.5 shows 12.5, and a positive value shows
                             ' 0.
-                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Supports(s).MyLoads.TotalLoadZcomp(0), 0), 2)) + MOD_3D_Project.GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Supports(s).MyLoads.TotalLoadZtension(0), 0)), 2)) + MOD_3D_Project.GeneralInfo.UnitF
+                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Supports(s).MyLoads.AxialPrimary(0), 0), 2)) + MOD_3D_Project.GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Supports(s).MyLoads.AxialSecondary(0), 0)), 2)) + MOD_3D_Project.GeneralInfo.UnitF
                             DesignSectionStageBlockICO = 22
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Add(a)
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO

@@ -294,7 +294,7 @@ Module MOD_DesignSection
             If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False Then
                 For Each HP In Me.Supports
                     For i = 0 To Me.GetNumberOfStages()
-                        If HP.MyLoads.TotalLoadXmax(i) <> 0 Then
+                        If HP.MyLoads.HorizontalXPrimary(i) <> 0 Then
                             notEnabled = True
                             Exit For
                         End If

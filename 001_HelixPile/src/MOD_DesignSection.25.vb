@@ -326,11 +326,11 @@ Partial Module MOD_DesignSection
             For Each MyP As MOD_PileClass.Pile In Supports 'pile
                 ' TotalLoadXmin is indexed with the bound of TotalLoadXmax, so an index error here
                 ' ends the search through L1 and returns False.
-                For i = 0 To MyP.MyLoads.TotalLoadXmax.GetUpperBound(0)
-                    If MyP.MyLoads.TotalLoadXmin(i) <> 0 Or MyP.MyLoads.TotalLoadXmax(i) <> 0 Then Result = True : Return Result
+                For i = 0 To MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0)
+                    If MyP.MyLoads.HorizontalXSecondary(i) <> 0 Or MyP.MyLoads.HorizontalXPrimary(i) <> 0 Then Result = True : Return Result
                 Next i
-                For i = 0 To MyP.MyLoads.TotalLoadYmax.GetUpperBound(0)
-                    If MyP.MyLoads.TotalLoadYmin(i) <> 0 Or MyP.MyLoads.TotalLoadYmax(i) <> 0 Then Result = True : Return Result
+                For i = 0 To MyP.MyLoads.HorizontalYPrimary.GetUpperBound(0)
+                    If MyP.MyLoads.HorizontalYSecondary(i) <> 0 Or MyP.MyLoads.HorizontalYPrimary(i) <> 0 Then Result = True : Return Result
                 Next i
             Next MyP
 
@@ -363,9 +363,9 @@ L1:
             For Each MyP As MOD_PileClass.Pile In Supports 'pile
                 ' Stages past the end of the load arrays use the last entry. Example: an upper
                 ' bound of 2 with MyN 5 checks entry 2.
-                Dim N As Integer = Math.Min(MyP.MyLoads.TotalLoadXmax.GetUpperBound(0), MyN)
-                For i = 0 To MyP.MyLoads.TotalLoadXmax.GetUpperBound(0)
-                    If MyP.MyLoads.TotalLoadXmin(N) <> 0 Or MyP.MyLoads.TotalLoadXmax(N) <> 0 Then Result = True : Return Result
+                Dim N As Integer = Math.Min(MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0), MyN)
+                For i = 0 To MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0)
+                    If MyP.MyLoads.HorizontalXSecondary(N) <> 0 Or MyP.MyLoads.HorizontalXPrimary(N) <> 0 Then Result = True : Return Result
                 Next i
             Next MyP
 L1:

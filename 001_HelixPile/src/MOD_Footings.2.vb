@@ -395,30 +395,30 @@ Partial Module MOD_Footings
                         XX = GetLoadGroupPlanCoordianate(MyLoad)
                         xText = MyXo + (XX.X - MyG.Xmin) * SCLP
                         yText = MyYo + (MyG.Ymax - XX.Y) * SCLP
-                        If MyLoad.TotalLoadXmax IsNot Nothing Then
+                        If MyLoad.HorizontalXPrimary IsNot Nothing Then
                             ' Whichever of max and min has the larger magnitude sets the arrow.
                             ' For example, max = 3 and min = -5 gives a leader of 5 at angle π. On
                             ' a tie the sign of min picks the direction.
-                            If Math.Abs(MyLoad.TotalLoadXmax(MyN)) > Math.Abs(MyLoad.TotalLoadXmin(MyN)) Then
-                                dist = Math.Abs(MyLoad.TotalLoadXmax(MyN)) : angle = 0
-                            ElseIf Math.Abs(MyLoad.TotalLoadXmax(MyN)) < Math.Abs(MyLoad.TotalLoadXmin(MyN)) Then
-                                dist = Math.Abs(MyLoad.TotalLoadXmin(MyN)) : angle = Math.PI
+                            If Math.Abs(MyLoad.HorizontalXPrimary(MyN)) > Math.Abs(MyLoad.HorizontalXSecondary(MyN)) Then
+                                dist = Math.Abs(MyLoad.HorizontalXPrimary(MyN)) : angle = 0
+                            ElseIf Math.Abs(MyLoad.HorizontalXPrimary(MyN)) < Math.Abs(MyLoad.HorizontalXSecondary(MyN)) Then
+                                dist = Math.Abs(MyLoad.HorizontalXSecondary(MyN)) : angle = Math.PI
                             Else
-                                dist = Math.Abs(MyLoad.TotalLoadXmax(MyN))
-                                If MyLoad.TotalLoadXmin(MyN) < 0 Then angle = Math.PI Else angle = 0
+                                dist = Math.Abs(MyLoad.HorizontalXPrimary(MyN))
+                                If MyLoad.HorizontalXSecondary(MyN) < 0 Then angle = Math.PI Else angle = 0
                             End If
                             ' A Double in an If is converted to Boolean, so a zero total draws no
                             ' leader.
                             If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
                         End If
-                        If MyLoad.TotalLoadYmax IsNot Nothing Then
-                            If Math.Abs(MyLoad.TotalLoadYmax(MyN)) > Math.Abs(MyLoad.TotalLoadYmin(MyN)) Then
-                                dist = Math.Abs(MyLoad.TotalLoadYmax(MyN)) : angle = Math.PI / 2
-                            ElseIf Math.Abs(MyLoad.TotalLoadYmax(MyN)) < Math.Abs(MyLoad.TotalLoadYmin(MyN)) Then
-                                dist = Math.Abs(MyLoad.TotalLoadYmin(MyN)) : angle = Math.PI + Math.PI / 2
+                        If MyLoad.HorizontalYPrimary IsNot Nothing Then
+                            If Math.Abs(MyLoad.HorizontalYPrimary(MyN)) > Math.Abs(MyLoad.HorizontalYSecondary(MyN)) Then
+                                dist = Math.Abs(MyLoad.HorizontalYPrimary(MyN)) : angle = Math.PI / 2
+                            ElseIf Math.Abs(MyLoad.HorizontalYPrimary(MyN)) < Math.Abs(MyLoad.HorizontalYSecondary(MyN)) Then
+                                dist = Math.Abs(MyLoad.HorizontalYSecondary(MyN)) : angle = Math.PI + Math.PI / 2
                             Else
-                                dist = Math.Abs(MyLoad.TotalLoadYmax(MyN))
-                                If MyLoad.TotalLoadYmin(MyN) < 0 Then angle = Math.PI + Math.PI / 2 Else angle = Math.PI / 2
+                                dist = Math.Abs(MyLoad.HorizontalYPrimary(MyN))
+                                If MyLoad.HorizontalYSecondary(MyN) < 0 Then angle = Math.PI + Math.PI / 2 Else angle = Math.PI / 2
                             End If
                             If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
                         End If

@@ -486,8 +486,8 @@ Partial Module MOD_Helical
                 S(0, II) = DS.Stages(I).Name
                 ' Compression is shown only when positive. Tension is shown as the size of the
                 ' negative part: for example, -25 shows as 25 and +5 shows as 0.
-                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(I), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(I), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(I), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(I), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 J = 3 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEO(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 J = 4 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 J = 5 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallSTR(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)

@@ -304,10 +304,10 @@ Partial Module MOD_Helical
                 iR = 1
                 ' Compression is clipped at zero. Tension is shown as a positive magnitude: a
                 ' total of -25 shows as 25, and +10 shows as 0.
-                S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(i), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(i), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(i), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
                 ' Assigning the rounded Double to a String cell is an implicit conversion under
@@ -410,10 +410,10 @@ Partial Module MOD_Helical
             S(0, iC) = DS.Stages(i).Name
 
             iR = 1
-            S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i_C), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(i_C), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 2
-            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(it), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(it), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 3
             S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i_C), MOD_3D_Project.Project3D.GeneralInfo.RoundF)

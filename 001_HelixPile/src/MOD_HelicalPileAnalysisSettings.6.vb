@@ -203,7 +203,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 UseLateral = True
                 KUP += 4
                 If DS.Stages(MyN).HelicalSettings.LateralAssume.UsePYmultipliers = True Then KUP += 1
-                If MyPil.MyLoads.TotalLoadXmax(MyN) <> 0 Or MyPil.MyLoads.TotalLoadXmin(MyN) <> 0 Then KUP += 1
+                If MyPil.MyLoads.HorizontalXPrimary(MyN) <> 0 Or MyPil.MyLoads.HorizontalXSecondary(MyN) <> 0 Then KUP += 1
 
             End If
 
@@ -1080,13 +1080,13 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If DS.Stages(MyN).HelicalSettings.LateralAssume.NonLinearPile = True Then MyS = "Nonlinear"
                 S(1, L) = MyS
 
-                If MyPil.MyLoads.TotalLoadXmax(MyN) <> 0.0# Or MyPil.MyLoads.TotalLoadXmin(MyN) <> 0.0# Then
+                If MyPil.MyLoads.HorizontalXPrimary(MyN) <> 0.0# Or MyPil.MyLoads.HorizontalXSecondary(MyN) <> 0.0# Then
                     L += 1
-                    MyS = Math.Round(MyPil.MyLoads.TotalLoadXmax(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    MyS = Math.Round(MyPil.MyLoads.HorizontalXPrimary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     ' The load with the larger magnitude is shown, keeping its sign. For example,
                     ' max 12 and min -20 show -20.
-                    If MyPil.MyLoads.TotalLoadXmax(MyN) < Math.Abs(MyPil.MyLoads.TotalLoadXmin(MyN)) Then
-                        MyS = Math.Round(MyPil.MyLoads.TotalLoadXmin(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    If MyPil.MyLoads.HorizontalXPrimary(MyN) < Math.Abs(MyPil.MyLoads.HorizontalXSecondary(MyN)) Then
+                        MyS = Math.Round(MyPil.MyLoads.HorizontalXSecondary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     End If
                     S(0, L) = "Lateral load"
                     S(1, L) = MyS & " " & MOD_3D_Project.GeneralInfo.UnitF

@@ -1621,13 +1621,13 @@ Module MOD_NewDrawingFunctions
             myP.Color = Color.Red
             Dim angle_force As Double
             Try
-                angle_force = FindAnglefromX(MyL.TotalLoadXmax(MyStage), MyL.TotalLoadZcomp(MyStage), 0, 0)
+                angle_force = FindAnglefromX(MyL.HorizontalXPrimary(MyStage), MyL.AxialPrimary(MyStage), 0, 0)
                 ' Adds the pile's tilt to the load angle, corrected for unequal axis scales as
                 ' atan(tan(90° - Angle)*ScaleX/ScaleY). A vertical pile adds 0.
                 angle_force = angle_force + Math.Atan(Math.Tan(Math.PI / 2 - (MySP.Angle * Math.PI / 180)) * MyG.XScale / MyG.YScale)
             Catch ex As Exception
             End Try
-            RSLT = Math.Round((MyL.TotalLoadXmax(MyStage) ^ 2 + MyL.TotalLoadZcomp(MyStage) ^ 2) ^ 0.5, 3)
+            RSLT = Math.Round((MyL.HorizontalXPrimary(MyStage) ^ 2 + MyL.AxialPrimary(MyStage) ^ 2) ^ 0.5, 3)
             DP.ActualX = MyL.X
             DP.ActualY = MyL.Z
             DP.Handle.X = x1

@@ -188,7 +188,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim DirectionAxial As Integer = 1
 
-            If MyLD.TotalLoadZtension(iST) < 0 Then
+            If MyLD.AxialSecondary(iST) < 0 Then
                 DirectionAxial = -1
                 DirectionLateral = -1
             End If
@@ -198,7 +198,7 @@ Partial Module MOD_PileSettlementAnalysis
             Call PassSectionTypeToStressPoints(HRES.StressPoints(iST), iST, ModMain.HelicalAnchors(HP.Index), HP)
 
             Dim isMaxNegative As Boolean = False
-            If MyLD.TotalLoadXmax(iST) < 0 Then isMaxNegative = True
+            If MyLD.HorizontalXPrimary(iST) < 0 Then isMaxNegative = True
             Call SetStressPointSurfaceAngles(HRES.StressPoints(iST), iST, DS1, isMaxNegative, HP)
 
 

@@ -530,7 +530,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If (HRES.PYcriteria(i).PallGEO > 0) Then
                     ' Tensile loads give a ratio of 0; 80 against a PallGEO of 100 gives 0.8. Max
                     ' means ratios only rise, so repeated calls never lower a check.
-                    ptest = Math.Max(MyAxLoads.TotalLoadZcomp(i), 0) / HRES.PYcriteria(i).PallGEO
+                    ptest = Math.Max(MyAxLoads.AxialPrimary(i), 0) / HRES.PYcriteria(i).PallGEO
                     HRES.StressCheckGEOcomp(i) = Math.Max(HRES.StressCheckGEOcomp(i), ptest)
                     HRES.StressCheckGEO(i) = Math.Max(HRES.StressCheckGEO(i), ptest)
                     HRES.StressCheck(i) = Math.Max(HRES.StressCheck(i), ptest)
@@ -550,7 +550,7 @@ Partial Module MOD_PileSettlementAnalysis
             VAL_PallGEO = 10000000000.0
             For i = 0 To HRES.PYcriteria.GetUpperBound(0)
                 If (HRES.PYcriteria(i).PallGEO > 0) Then
-                    ptest = Math.Max(MyAxLoads.TotalLoadZcomp(i), 0) / HRES.PYcriteria(i).PallGEO
+                    ptest = Math.Max(MyAxLoads.AxialPrimary(i), 0) / HRES.PYcriteria(i).PallGEO
                     ' With pLimit at zero, any section carrying a compressive load qualifies.
                     If (ptest > pLimit) Then
                         VAL_PallGEO = Math.Min(VAL_PallGEO, HRES.PYcriteria(i).PallGEO)

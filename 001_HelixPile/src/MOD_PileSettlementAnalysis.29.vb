@@ -81,13 +81,13 @@ Partial Module MOD_PileSettlementAnalysis
             PassToSteelBeam(STIF, H(SP.Index), MyN, RES, SP)
 
             ' A total of exactly zero is handled as tension.
-            If MyAxlLoads.TotalLoadZcomp(MyN) > 0 Then 'in compression
+            If MyAxlLoads.AxialPrimary(MyN) > 0 Then 'in compression
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "comp", Math.Round(MyAxlLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "comp", Math.Round(MyAxlLoads.AxialPrimary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxlLoads, MyBeamLoad, MyN, False)
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-MyAxlLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-MyAxlLoads.AxialPrimary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxlLoads, MyBeamLoad, MyN, True)
             End If
 
@@ -125,7 +125,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'If service resistance is greater than factored ultimate then we should try the higher load case
             'the idea is that this stage may control resistance.
-            If MyAxlLoads.TotalLoadZcomp(MyN) > 0 Then
+            If MyAxlLoads.AxialPrimary(MyN) > 0 Then
                 If RES.StressCheckSTRcomp(MyN) < beamCheck.StressCheck Then
                     If RES.PallSTR(MyN) > 0 Then
                         ' When buckling governs, scale the allowable down so that |P|/Pall equals

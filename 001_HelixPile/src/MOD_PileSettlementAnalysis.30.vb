@@ -38,11 +38,11 @@ Partial Module MOD_PileSettlementAnalysis
             If STRP.Z(iSTRP) < -25 Then iSTRP = iSTRP
 
 
-            Dim AxialLoad = MyAxLoads.TotalLoadZcomp(MyN)
+            Dim AxialLoad = MyAxLoads.AxialPrimary(MyN)
 
             ' Zero axial load counts as compression, and tension is reported as a positive
             ' magnitude.
-            If MyAxLoads.TotalLoadZcomp(MyN) >= 0 Then
+            If MyAxLoads.AxialPrimary(MyN) >= 0 Then
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
                 MyXL.Add_SimpleEqual("F", "comp", Math.Round(AxialLoad, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, BeamLoad, MyN, False)

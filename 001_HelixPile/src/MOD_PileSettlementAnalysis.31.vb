@@ -438,12 +438,12 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub PassLoadToBeamLoad(ByRef L1 As Loads.LoadGroup, ByRef L2 As BeamLoadFunctions.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
             ' Only P and Mx are written; every other field of L2 keeps whatever it held.
             If OptTension = False Then
-                L2.P = L1.TotalLoadZcomp(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
+                L2.P = L1.AxialPrimary(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
             Else
-                L2.P = L1.TotalLoadZtension(MyN)
+                L2.P = L1.AxialSecondary(MyN)
             End If
 
-            L2.Mx = L1.TotalLoadMx(MyN)
+            L2.Mx = L1.MomentResults(MyN)
         End Sub
 
         ''' <summary>

@@ -40,10 +40,10 @@ Partial Module MOD_PileSettlementAnalysis
                 End With
 
                 'Keep forces and moments as before trapezoidal loading
-                RES.Fx(IP) = Math.Max(MyL.TotalLoadZcomp(IP), 0) 'Keep forces and moments as before trapezoidal loading
+                RES.Fx(IP) = Math.Max(MyL.AxialPrimary(IP), 0) 'Keep forces and moments as before trapezoidal loading
                 ' Compression is kept at zero or above and tension at zero or below. A tension
                 ' total of +5 becomes 0, so it cannot reduce the tension ratio.
-                RES.FxTension(IP) = Math.Min(MyL.TotalLoadZtension(IP), 0) 'Keep forces and moments as before trapezoidal loading
+                RES.FxTension(IP) = Math.Min(MyL.AxialSecondary(IP), 0) 'Keep forces and moments as before trapezoidal loading
 
                 With MyXL(IP)
                     .Add_SimpleEqual("F", "comp", Math.Round(RES.Fx(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied comp. force")

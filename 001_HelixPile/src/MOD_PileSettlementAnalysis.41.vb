@@ -106,8 +106,8 @@ Partial Module MOD_PileSettlementAnalysis
                         axialLoad = -F.MyLoads(i).ReturnCriticalLoadAxial(iST)
                         FyyLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalyy(iST)
                         FxxLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalxx(iST)
-                        MxxLoad = F.MyLoads(i).TotalLoadMx(iST)
-                        MyyLoad = F.MyLoads(i).TotalLoadMy(iST)
+                        MxxLoad = F.MyLoads(i).MomentResults(iST)
+                        MyyLoad = F.MyLoads(i).ExtraResultsH(iST)
                         P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MyyLoad, MxxLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y)
 
 
@@ -166,8 +166,8 @@ Partial Module MOD_PileSettlementAnalysis
                         axialLoad = -F.MyLoads(i).ReturnCriticalLoadAxial(iST)
                         FyyLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalyy(iST)
                         FxxLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalxx(iST)
-                        MxxLoad = F.MyLoads(i).TotalLoadMx(iST)
-                        MyyLoad = F.MyLoads(i).TotalLoadMy(iST)
+                        MxxLoad = F.MyLoads(i).MomentResults(iST)
+                        MyyLoad = F.MyLoads(i).ExtraResultsH(iST)
                         P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MyyLoad, MxxLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y)
 
 
@@ -376,11 +376,11 @@ Partial Module MOD_PileSettlementAnalysis
                     MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(0).Paxial
                     If MyLoads.MyLoads(0).FZ(ist) >= 0 Then
                         F.Piles(i).MyPile.MyRes.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
-                        MyLoads.TotalLoadZcomp(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        MyLoads.AxialPrimary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     Else
                         F.Piles(i).MyPile.MyRes.Fx(ist) = 0
                         F.Piles(i).MyPile.MyRes.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
-                        MyLoads.TotalLoadZtension(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        MyLoads.AxialSecondary(ist) = MyLoads.MyLoads(0).FZ(ist)
                     End If
                 Next
                 ' Loads are recombined only when the soil code is off.

@@ -12,8 +12,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Any error jumps to the label and the function returns False. It also returns False
             ' when every stage has zero load in both directions.
             On Error GoTo myerror
-            For s As Integer = 0 To MyAxLoads.TotalLoadXmax.GetUpperBound(0)
-                If (MyAxLoads.TotalLoadXmin(s) <> 0) Or (MyAxLoads.TotalLoadXmax(s) <> 0) Then Return True
+            For s As Integer = 0 To MyAxLoads.HorizontalXPrimary.GetUpperBound(0)
+                If (MyAxLoads.HorizontalXSecondary(s) <> 0) Or (MyAxLoads.HorizontalXPrimary(s) <> 0) Then Return True
             Next
 myerror:
 
@@ -21,9 +21,9 @@ myerror:
         Public Function LateralAnalysisToBePerformed(ByRef MyN As Integer, ByRef MyAxLoads As LoadGroup) As Boolean
             On Error GoTo myerror
             ' The stage number is clamped to the last load entry.
-            Dim i As Integer = Math.Min(MyAxLoads.TotalLoadXmax.GetUpperBound(0), MyN)
-            For s As Integer = 0 To MyAxLoads.TotalLoadXmax.GetUpperBound(0)
-                If (MyAxLoads.TotalLoadXmin(i) <> 0) Or (MyAxLoads.TotalLoadXmax(i) <> 0) Then Return True
+            Dim i As Integer = Math.Min(MyAxLoads.HorizontalXPrimary.GetUpperBound(0), MyN)
+            For s As Integer = 0 To MyAxLoads.HorizontalXPrimary.GetUpperBound(0)
+                If (MyAxLoads.HorizontalXSecondary(i) <> 0) Or (MyAxLoads.HorizontalXPrimary(i) <> 0) Then Return True
             Next
 myerror:
         End Function

@@ -182,8 +182,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' This takes the largest compression and the most negative tension over the load
             ' cases; the trapezoidal loads may then raise both.
-            t_MAX = Array_FindMax(MyAxLoads.TotalLoadZcomp)
-            t_MIN = Array_FindMin(MyAxLoads.TotalLoadZtension)
+            t_MAX = Array_FindMax(MyAxLoads.AxialPrimary)
+            t_MIN = Array_FindMin(MyAxLoads.AxialSecondary)
             iBoring = -1
             AddTrapezoidalAxialLoadsToRequiredAxial(iBoring, DS1, MyTrapLoads, t_MAX, t_MIN)
             ' Compression demand cannot go below 0.

@@ -201,8 +201,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Compression loads are positive and tension loads negative, so the largest
             ' compression and the most negative tension govern. Trapezoidal loads from all stages
             ' are added with the same signs.
-            maxCOMP = Array_FindMax(MyAxLoads.TotalLoadZcomp)
-            maxTEN = Array_FindMin(MyAxLoads.TotalLoadZtension)
+            maxCOMP = Array_FindMax(MyAxLoads.AxialPrimary)
+            maxTEN = Array_FindMin(MyAxLoads.AxialSecondary)
             AddTrapezoidalAxialLoadsToRequiredAxial(-1, DS1, MyTrapLoads, maxCOMP, maxTEN)
 
 

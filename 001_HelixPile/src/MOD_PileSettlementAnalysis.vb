@@ -185,7 +185,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' keeps its setting for the next run even if those runs change it.
                         HA(MyN).LateralAssume.AnalysisType = AnalysisType
                     Else
-                        Dim fy_assumed As Double = MyAxLoads.TotalLoadXmax(MyN)
+                        Dim fy_assumed As Double = MyAxLoads.HorizontalXPrimary(MyN)
                     End If
                 End If
             Next

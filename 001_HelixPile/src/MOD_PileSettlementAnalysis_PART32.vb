@@ -45,9 +45,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' A zero axial load is treated as tension. The tension value is negated for output so
             ' it prints as a positive number.
-            If MyAxLoads.TotalLoadZcomp(MyN) > 0 Then
+            If MyAxLoads.AxialPrimary(MyN) > 0 Then
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "comp", Round(MyAxLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "comp", Round(MyAxLoads.AxialPrimary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, MYL, MyN, False)
 
                 ' Signs are dropped, and the larger magnitude at either end of the element is
@@ -58,7 +58,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MYL.Vy = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "tension", Round(-MyAxLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "tension", Round(-MyAxLoads.AxialPrimary(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, MYL, MyN, True)
 
                 MYL.Mx = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))

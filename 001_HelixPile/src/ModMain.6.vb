@@ -27,10 +27,10 @@ Partial Module ModMain
         If IncludeLineLoadsB Then
             Try
                 For k = 0 To DS.Supports.Count - 1
-                    MaxPx = Max(MaxPx, DS.Supports(k).MyLoads.TotalLoadXmax(MyN))
-                    MaxPz = Max(MaxPz, DS.Supports(k).MyLoads.TotalLoadZcomp(MyN))
-                    MinPx = Min(MinPx, DS.Supports(k).MyLoads.TotalLoadXmin(MyN))
-                    MinPz = Min(MinPz, DS.Supports(k).MyLoads.TotalLoadZtension(MyN))
+                    MaxPx = Max(MaxPx, DS.Supports(k).MyLoads.HorizontalXPrimary(MyN))
+                    MaxPz = Max(MaxPz, DS.Supports(k).MyLoads.AxialPrimary(MyN))
+                    MinPx = Min(MinPx, DS.Supports(k).MyLoads.HorizontalXSecondary(MyN))
+                    MinPz = Min(MinPz, DS.Supports(k).MyLoads.AxialSecondary(MyN))
                 Next
             Catch ex As Exception
             End Try

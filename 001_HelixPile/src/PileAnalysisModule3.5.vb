@@ -225,7 +225,7 @@ Partial Module PileAnalysisModule3
                 If Sect.Stages(Stage).d.Multipliers.UsePYmultipliers Then
                     Rows = Rows + BinaryResources.GetInt(0)
                 End If
-                If If(ShaftDraw.MyLoads.EV_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.V_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
+                If If(ShaftDraw.MyLoads.HorizontalXPrimary(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.HorizontalXSecondary(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
                     Rows = Rows + BinaryResources.GetInt(0)
                 End If
             End If
@@ -1038,11 +1038,11 @@ Partial Module PileAnalysisModule3
                 If Sect.Stages(Stage).d.Multipliers.NonLinearPile Then Table_Strix = "Yes, Considers Variation in EI bending stiffness"
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix
 
-                If If(ShaftDraw.MyLoads.EV_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.V_Lateral(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
+                If If(ShaftDraw.MyLoads.HorizontalXPrimary(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or If(ShaftDraw.MyLoads.HorizontalXSecondary(Stage) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
                     Row = Row + BinaryResources.GetInt(0)
-                    Table_Strix = CStr(Math.Round(ShaftDraw.MyLoads.EV_Lateral(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
-                    If ShaftDraw.MyLoads.EV_Lateral(Stage) < Math.Abs(ShaftDraw.MyLoads.V_Lateral(Stage)) Then
-                        Table_Strix = CStr(Math.Round(ShaftDraw.MyLoads.V_Lateral(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    Table_Strix = CStr(Math.Round(ShaftDraw.MyLoads.HorizontalXPrimary(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    If ShaftDraw.MyLoads.HorizontalXPrimary(Stage) < Math.Abs(ShaftDraw.MyLoads.HorizontalXSecondary(Stage)) Then
+                        Table_Strix = CStr(Math.Round(ShaftDraw.MyLoads.HorizontalXSecondary(Stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     End If
                     Table_AsData(BinaryResources.GetInt(1), Row) = "Maximum Lateral Load on Single Pile"
                     Table_AsData(BinaryResources.GetInt(0), Row) = Table_Strix & ": " & CountryLookup.GeneralInfo().b

@@ -20,23 +20,23 @@ Partial Module MOD_PyPile
 
         Public Sub addPointLoads(ByRef loads As LoadGroup, ByVal stage As Integer)
             PointLoads.Add(New NodeLoad)
-            Dim PointLoad As Double = loads.TotalLoadXmax(stage)
+            Dim PointLoad As Double = loads.HorizontalXPrimary(stage)
             ' Keeps whichever extreme has the larger magnitude, with its sign. For example, max 10
             ' and min -15 give -15. Y uses the same rule.
-            If Math.Abs(loads.TotalLoadXmin(stage)) > PointLoad Then
-                PointLoad = loads.TotalLoadXmin(stage)
+            If Math.Abs(loads.HorizontalXSecondary(stage)) > PointLoad Then
+                PointLoad = loads.HorizontalXSecondary(stage)
             End If
-            Dim momentY As Double = loads.TotalLoadYmax(stage)
-            If Math.Abs(loads.TotalLoadYmin(stage)) > momentY Then
-                momentY = loads.TotalLoadYmin(stage)
+            Dim momentY As Double = loads.HorizontalYPrimary(stage)
+            If Math.Abs(loads.HorizontalYSecondary(stage)) > momentY Then
+                momentY = loads.HorizontalYSecondary(stage)
             End If
             PointLoads(PointLoads.Count - 1).Px = PointLoad
             PointLoads(PointLoads.Count - 1).Py = momentY
             ' Compression is stored as negative Pz. Mx goes to Myy and My goes to Mxx, both with
             ' their signs flipped.
-            PointLoads(PointLoads.Count - 1).Pz = -loads.TotalLoadZcomp(stage)
-            PointLoads(PointLoads.Count - 1).Myy = -loads.TotalLoadMx(stage)
-            PointLoads(PointLoads.Count - 1).Mxx = -loads.TotalLoadMy(stage)
+            PointLoads(PointLoads.Count - 1).Pz = -loads.AxialPrimary(stage)
+            PointLoads(PointLoads.Count - 1).Myy = -loads.MomentResults(stage)
+            PointLoads(PointLoads.Count - 1).Mxx = -loads.ExtraResultsH(stage)
             PointLoads(PointLoads.Count - 1).x = loads.X
             PointLoads(PointLoads.Count - 1).z = loads.Z
             PointLoads(PointLoads.Count - 1).y = loads.Y

@@ -461,7 +461,7 @@ Partial Module Reports
                             ' maximum or minimum y load for this stage. In shallow mode thisPile
                             ' is always this same support, because the critical-pile swap happens
                             ' only when the mode is above 0.
-                            If thisDs.Supports(iH).MyLoads.TotalLoadYmax(i) <> 0 Or thisDs.Supports(iH).MyLoads.TotalLoadYmin(i) <> 0 Then
+                            If thisDs.Supports(iH).MyLoads.HorizontalYPrimary(i) <> 0 Or thisDs.Supports(iH).MyLoads.HorizontalYSecondary(i) <> 0 Then
                                 MyMomX = 300
                                 ' The last argument is fixed to 1 (y-y), whatever ShowAxisType is.
                                 MOD_DesignSection.UpdateExcavationStagesOnlyPileLateral(thisDs, drawArea3, MyMomX, H, thisDs.Stages(i), DsProjectInfo, MyXY, i, ModMain.XoGen, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, thisPile, True, 0, MyPileFoundationTopBelowPileYregularResults, "Displacement y-y: ", 1)

@@ -102,7 +102,7 @@ Partial Module Reports
                 If DS.DeepFNDanalysisMode = 0 Then
 
                     For i = 0 To DS.GetNumberOfStages()
-                        If (DS.Supports(0).MyLoads.TotalLoadYmax(i) <> 0 Or DS.Supports(0).MyLoads.TotalLoadYmin(i) <> 0) Then
+                        If (DS.Supports(0).MyLoads.HorizontalYPrimary(i) <> 0 Or DS.Supports(0).MyLoads.HorizontalYSecondary(i) <> 0) Then
                             Lx = True
                             Exit For
                         End If

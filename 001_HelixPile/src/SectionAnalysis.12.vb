@@ -317,8 +317,8 @@ Partial Module SectionAnalysis
 
         Public Function ReturnDistanceTopToPL() As Double
             Dim MyDist As Double = 0
-            For i As Integer = 1 To Me.Slice.Contours(1).a.Count - 1
-                If Me.Slice.Contours(1).a(i).y > PlasticPoint.y Then MyDist = Math.Max(MyDist, Me.Slice.Contours(1).a(i).y - PlasticPoint.y)
+            For i As Integer = 1 To Me.Slice.Contours(1).Nodes.Count - 1
+                If Me.Slice.Contours(1).Nodes(i).y > PlasticPoint.y Then MyDist = Math.Max(MyDist, Me.Slice.Contours(1).Nodes(i).y - PlasticPoint.y)
             Next
             Return MyDist
         End Function

@@ -358,16 +358,16 @@ Partial Module SectionAnalysis
             Dim GHI3 As Double 'EAYcount
             Dim GHI4 As Double 'EAYcount
             For l = 1 To Me.Slice.SlicedContours.Count - 1
-                Dim ji = Return_MomentArmFromLine(Me.Slice.SlicedContours(l).b, dtnc, Y)
+                Dim ji = Return_MomentArmFromLine(Me.Slice.SlicedContours(l).Centroid, dtnc, Y)
 
                 If Me.Slice.SlicedContours(l).area > BinaryResources.GetDouble(8) Then
                     Dim ghix = Me.Slice.SlicedContours(l).area * ConcProps.ElasticModulus * (BinaryResources.GetDouble(9) - ji / SectionDepth)
-                    Dim ghiY = ghix * Me.Slice.SlicedContours(l).b.Magnitude
+                    Dim ghiY = ghix * Me.Slice.SlicedContours(l).Centroid.Magnitude
                     GHI1 += ghix
                     GHI3 += ghiY
 
                     Dim GHI1a = Me.Slice.SlicedContours(l).area * ConcProps.ElasticModulus * (ji / SectionDepth)
-                    Dim GHI2a = GHI1a * Me.Slice.SlicedContours(l).b.Magnitude
+                    Dim GHI2a = GHI1a * Me.Slice.SlicedContours(l).Centroid.Magnitude
                     GHI2 += GHI1a
                     GHI4 += GHI2a
                 End If

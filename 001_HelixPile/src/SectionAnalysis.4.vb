@@ -408,8 +408,8 @@ Partial Module SectionAnalysis
             Dim MaxP As HelixPile.sNodeCl
             Dim MinP As HelixPile.sNodeCl
 
-            MaxP = Me.Slice.armax(Me.Slice.Contours(1).a)
-            MinP = Me.Slice.armin(Me.Slice.Contours(1).a)
+            MaxP = Me.Slice.armax(Me.Slice.Contours(1).Nodes)
+            MinP = Me.Slice.armin(Me.Slice.Contours(1).Nodes)
 
             Dim H As Double = 1 * (MaxP.X - MinP.X)
             Dim W As Double = 1 * (MaxP.Y - MinP.Y)
@@ -435,15 +435,15 @@ Partial Module SectionAnalysis
 
             If Type = 20 Then
                 'Get the maximum limits of all sections
-                MaxP.X = Math.Max(MaxP.X, Me.Slice.armax(Me.Slices(0).Contours(1).a).X)
-                MaxP.Y = Math.Max(MaxP.Y, Me.Slice.armax(Me.Slices(0).Contours(1).a).Y)
-                MinP.X = Math.Min(MinP.X, Me.Slice.armin(Me.Slices(0).Contours(1).a).X)
-                MinP.Y = Math.Min(MinP.Y, Me.Slice.armin(Me.Slices(0).Contours(1).a).Y)
+                MaxP.X = Math.Max(MaxP.X, Me.Slice.armax(Me.Slices(0).Contours(1).Nodes).X)
+                MaxP.Y = Math.Max(MaxP.Y, Me.Slice.armax(Me.Slices(0).Contours(1).Nodes).Y)
+                MinP.X = Math.Min(MinP.X, Me.Slice.armin(Me.Slices(0).Contours(1).Nodes).X)
+                MinP.Y = Math.Min(MinP.Y, Me.Slice.armin(Me.Slices(0).Contours(1).Nodes).Y)
                 Dim MinPX As HelixPile.sNodeCl = New HelixPile.sNodeCl
                 Dim MinPN As HelixPile.sNodeCl = New HelixPile.sNodeCl
                 Try
-                    MinPX = Me.Slice.armax(Me.Slice.Contours(1).a)
-                    MinPN = Me.Slice.armin(Me.Slice.Contours(1).a)
+                    MinPX = Me.Slice.armax(Me.Slice.Contours(1).Nodes)
+                    MinPN = Me.Slice.armin(Me.Slice.Contours(1).Nodes)
                 Catch ex As Exception
 
                 End Try
@@ -455,8 +455,8 @@ Partial Module SectionAnalysis
 
             Else
                 Try
-                    MaxP = Me.Slice.armax(Me.Slice.Contours(1).a)
-                    MinP = Me.Slice.armin(Me.Slice.Contours(1).a)
+                    MaxP = Me.Slice.armax(Me.Slice.Contours(1).Nodes)
+                    MinP = Me.Slice.armin(Me.Slice.Contours(1).Nodes)
                 Catch ex As Exception
 
                 End Try
@@ -485,8 +485,8 @@ Partial Module SectionAnalysis
             Dim MaxP As HelixPile.sNodeCl
             Dim MinP As HelixPile.sNodeCl
 
-            MaxP = Me.Slice.armax(Me.Slice.Contours(1).a)
-            MinP = Me.Slice.armin(Me.Slice.Contours(1).a)
+            MaxP = Me.Slice.armax(Me.Slice.Contours(1).Nodes)
+            MinP = Me.Slice.armin(Me.Slice.Contours(1).Nodes)
             Dim H As Double = MaxP.X - MinP.X
             Dim W As Double = MaxP.Y - MinP.Y
 

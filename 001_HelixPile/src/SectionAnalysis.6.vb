@@ -18,15 +18,15 @@ Partial Friend Module SectionAnalysis
             Dim nd2 As New sNodeCl
             Select Case Type
                 Case 0
-                    ls = TextDecoder.Decode("", 58526) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 58526) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
                 Case 4, 7, 8
-                    nd1 = Slice.armax(Slice.Contours(BinaryResources.GetInt(0)).Pnts)
-                    nd2 = Slice.armin(Slice.Contours(BinaryResources.GetInt(0)).Pnts)
+                    nd1 = Slice.armax(Slice.Contours(BinaryResources.GetInt(0)).Nodes)
+                    nd2 = Slice.armin(Slice.Contours(BinaryResources.GetInt(0)).Nodes)
 
                     Dim dx As Double = nd1.X - nd2.X
                     ls = TextDecoder.Decode("", 57788) & CStr(Math.Round(Abs(dx * l), BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
@@ -35,48 +35,48 @@ Partial Friend Module SectionAnalysis
                     Call GraphDrawing2.DrawDimension(g, nd2, nd1, R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
                 Case 1
-                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)), R, BinaryResources.GetInt(175) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), R, BinaryResources.GetInt(175) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X
-                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
+                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
                 Case 2
-                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(3) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(3) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X
-                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), nd2, R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
+                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), nd2, R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
                 Case 3
 
-                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 58074) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), R, BinaryResources.GetInt(176) * R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 63513) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(3)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(2)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
-                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(16)), R, R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    ls = TextDecoder.Decode("", 61473) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)).X - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).X) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)), Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(16)), R, R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
 
-                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).X
-                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
-                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Pnts(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
+                    nd2.Y = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y : nd2.X = Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).X
+                    ls = TextDecoder.Decode("", 63204) & CStr(Math.Round(Abs(Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)).Y - Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(17)).Y) * l, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 63437) & u
+                    Call GraphDrawing2.DrawDimension(g, nd2, Slice.Contours(BinaryResources.GetInt(0)).Nodes(BinaryResources.GetInt(0)), R, BinaryResources.GetInt(1) - R, ls, Color.Black, fnt, backgroundImageLeft, backgroundImageTop, backgroundImageCutFactor, BackImageBox)
 
                 Case 5
 
@@ -94,7 +94,7 @@ Partial Friend Module SectionAnalysis
 
             Dim MaxBending As Double
             For i = BinaryResources.GetInt(0) To Slice.SlicedContours.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                MaxBending = Math.Max(Math.Abs(Slice.SlicedContours(i).Resultant.Stress), MaxBending)
+                MaxBending = Math.Max(Math.Abs(Slice.SlicedContours(i).Style.Stress), MaxBending)
             Next
             If MaxBending = BinaryResources.GetDouble(8) Then Exit Sub
 
@@ -106,11 +106,11 @@ Partial Friend Module SectionAnalysis
 
             Dim dt As Double
             For i = BinaryResources.GetInt(0) To Slice.SlicedContours.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                dt = Math.Abs(Slice.SlicedContours(i).Resultant.Stress / MaxBending)
-                Slice.SlicedContours(i).Color = UnitConversions.interpolatedColor(dt, cls)
+                dt = Math.Abs(Slice.SlicedContours(i).Style.Stress / MaxBending)
+                Slice.SlicedContours(i).FillColor = UnitConversions.interpolatedColor(dt, cls)
 
-                If Slice.SlicedContours(i).Resultant.Stress >= BinaryResources.GetDouble(8) Then
-                    Slice.SlicedContours(i).Color = cls(BinaryResources.GetInt(1))
+                If Slice.SlicedContours(i).Style.Stress >= BinaryResources.GetDouble(8) Then
+                    Slice.SlicedContours(i).FillColor = cls(BinaryResources.GetInt(1))
                 End If
 
             Next i
@@ -243,8 +243,8 @@ Partial Friend Module SectionAnalysis
 
             Dim nx As Double = Me.Area
 
-            Dim pox As Single = CSng(backgroundImageLeft + (Me.Slice.Contours(BinaryResources.GetInt(0)).Pos.X - BackImageBox.Left) * backgroundImageCutFactor)
-            Dim poy As Single = CSng(backgroundImageTop + (BackImageBox.Top - Me.Slice.Contours(BinaryResources.GetInt(0)).Pos.Y) * backgroundImageCutFactor)
+            Dim pox As Single = CSng(backgroundImageLeft + (Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.X - BackImageBox.Left) * backgroundImageCutFactor)
+            Dim poy As Single = CSng(backgroundImageTop + (BackImageBox.Top - Me.Slice.Contours(BinaryResources.GetInt(0)).Centroid.Y) * backgroundImageCutFactor)
 
             Dim pst As New Pen(Color.Red, BinaryResources.GetFloat(2))
             pst.DashStyle = CType(BinaryResources.GetInt(0), Drawing2D.DashStyle)
@@ -356,8 +356,8 @@ Partial Friend Module SectionAnalysis
             Dim sAc As Double = Slice.Contours(BinaryResources.GetInt(0)).area
             Dim Cmx As Double
             Dim Cmy As Double
-            Cmx = Slice.Contours(BinaryResources.GetInt(0)).Pos.X * sAc * Fcd
-            Cmy = Slice.Contours(BinaryResources.GetInt(0)).Pos.Y * sAc * Fcd
+            Cmx = Slice.Contours(BinaryResources.GetInt(0)).Centroid.X * sAc * Fcd
+            Cmy = Slice.Contours(BinaryResources.GetInt(0)).Centroid.Y * sAc * Fcd
 
             Dim FC As Double = BinaryResources.GetDouble(8)
             Dim Fx As Double = BinaryResources.GetDouble(8)

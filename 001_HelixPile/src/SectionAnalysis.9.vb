@@ -379,14 +379,14 @@ Partial Friend Module SectionAnalysis
         Public Sub ResetAllSliceResults()
             ' Contour 0 is skipped here and in every slice loop in this class.
             For i = 1 To Me.Slice.SlicedContours.Count - 1
-                ResetSliceResults(Me.Slice.SlicedContours(i).e)
+                ResetSliceResults(Me.Slice.SlicedContours(i).Style)
             Next
 
             ' Slices must not be Nothing; only an empty list is caught here.
             If Me.Slices.Count <= 0 Then Exit Sub
             For i = 0 To Me.Slices.Count - 1
                 For j = 1 To Me.Slices(i).SlicedContours.Count - 1
-                    ResetSliceResults(Me.Slices(i).SlicedContours(j).e)
+                    ResetSliceResults(Me.Slices(i).SlicedContours(j).Style)
                 Next
             Next
         End Sub
@@ -403,7 +403,7 @@ Partial Friend Module SectionAnalysis
             For i = 1 To Me.Slice.SlicedContours.Count - 1
                 Me.Slice.SlicedContours(i).area = Me.Slice.SlicedContours(i).calcArea()
                 If Me.Slice.SlicedContours(i).area > 0 Then
-                    Me.Slice.SlicedContours(i).b = Me.Slice.SlicedContours(i).b
+                    Me.Slice.SlicedContours(i).Centroid = Me.Slice.SlicedContours(i).Centroid
                 End If
             Next
 
@@ -412,7 +412,7 @@ Partial Friend Module SectionAnalysis
                 For j = 1 To Me.Slices(i).SlicedContours.Count - 1
                     Me.Slices(i).SlicedContours(j).area = Me.Slices(i).SlicedContours(j).calcArea()
                     If Me.Slices(i).SlicedContours(j).area > 0 Then
-                        Me.Slices(i).SlicedContours(j).b = Me.Slices(i).SlicedContours(j).b
+                        Me.Slices(i).SlicedContours(j).Centroid = Me.Slices(i).SlicedContours(j).Centroid
                     End If
                 Next
             Next

@@ -260,7 +260,7 @@ Partial Module SectionPropertyQueries
                             If iStage.LeftSurface(0).Y < iStage.WaterData.Z AndAlso iStage.LeftSurface(0).Y < 0 Then
 
                                 iStage.WaterData.Z = 0
-                                iStage.WaterData.a = 0
+                                iStage.WaterData.PrimaryValue = 0
 
                             End If
                         Next

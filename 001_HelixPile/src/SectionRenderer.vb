@@ -711,7 +711,7 @@ Partial Class SectionRenderer
     Friend Function renderWaterLevels(groupEntities As HelixPile.ObbeNia.classEntitiesCollection, theSurface As List(Of HelixPile.ObbeNia.sPolylineType), theStage As Integer, scaleFactor As Double) As List(Of HelixPile.ObbeNia.sPolylineType)
         Dim offsetElev As Double = scaleFactor * BinaryResources.GetDouble(111)
         Dim stage0Left As Double = thisSection.Water(BinaryResources.GetInt(1), theStage).Z
-        Dim stage1Left As Double = thisSection.Water(BinaryResources.GetInt(1), theStage).a
+        Dim stage1Left As Double = thisSection.Water(BinaryResources.GetInt(1), theStage).PrimaryValue
         Dim stage0Right As Double
         Dim hasNonNullRightwaterDepth As Boolean = BinaryResources.GetInt(1)
         If thisSection.GetNumberOfWalls > BinaryResources.GetInt(1) Then

@@ -149,7 +149,7 @@ Partial Module SeismicCalculations
             Else
                 MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, sgv)
                 ES = Uw.Find_iAtEL(MaxElS)
-                Elev = sgv.WaterData.a
+                Elev = sgv.WaterData.PrimaryValue
                 ActualRight = MaxElS
 
             End If

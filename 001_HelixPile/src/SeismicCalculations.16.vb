@@ -78,18 +78,18 @@ Partial Module SeismicCalculations
             'Find the lowest depth to examine
             If Side <= BinaryResources.GetInt(1) Then 'Excavation side
                 Y_Left_i = Stage.RightSurface(BinaryResources.GetInt(1)).Y
-                Y_Water = Stage.WaterData.Yw
+                Y_Water = Stage.WaterData.PrimaryValue
                 MaxIMin_Left = WallDesign.Find_iAtEL(CS, Stage.RightSurface(BinaryResources.GetInt(1)).Y)
-                If Stage.WaterData.IsDefinedByPoints Then
-                    Stage.WaterData.DefinedByPoints.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
+                If Stage.WaterData.UseWaterLine Then
+                    Stage.WaterData.CustomSurface.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
                 End If
             Else 'Retained Side (right)
                 i2 = Stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
                 MaxIMin_Left = WallDesign.Find_iAtEL(CS, Stage.LeftSurface(i2).Y)
                 Y_Left_e = Stage.LeftSurface(i2).Y
                 Y_Water = Stage.WaterData.Z
-                If Stage.WaterData.IsDefinedByPoints Then
-                    Y_Water = Stage.WaterData.DefinedByPoints.Y_Surface(CS.RES.x)
+                If Stage.WaterData.UseWaterLine Then
+                    Y_Water = Stage.WaterData.CustomSurface.Y_Surface(CS.RES.x)
                 End If
             End If
 
@@ -99,26 +99,26 @@ Partial Module SeismicCalculations
                 MaxIMin_Right = WallDesign.Find_iAtEL(CS, Stage.LeftSurface(i2).Y)
                 Y_Water = Stage.WaterData.Z
                 Y_Left_e = Y_Base
-                If Stage.WaterData.IsDefinedByPoints Then
-                    Y_Water = Stage.WaterData.DefinedByPoints.Y_Surface(CS.RES.x)
+                If Stage.WaterData.UseWaterLine Then
+                    Y_Water = Stage.WaterData.CustomSurface.Y_Surface(CS.RES.x)
                 End If
             Else 'Retained Side (right)
                 i2 = BinaryResources.GetInt(1)
                 MaxIMin_Right = WallDesign.Find_iAtEL(CS, Stage.RightSurface(i2).Y)
                 Y_Base = Stage.RightSurface(i2).Y
-                Y_Water = Stage.WaterData.Yw
+                Y_Water = Stage.WaterData.PrimaryValue
                 Y_Left_i = Y_Base
-                If Stage.WaterData.IsDefinedByPoints Then
-                    Y_Water = Stage.WaterData.DefinedByPoints.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
+                If Stage.WaterData.UseWaterLine Then
+                    Y_Water = Stage.WaterData.CustomSurface.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
                 End If
             End If
 
             MaxIMin_Right = Math.Max(MaxIMin_Right, BinaryResources.GetInt(1))
             Y_Left = Stage.WaterData.Z
-            Y_Right = Stage.WaterData.Yw
-            If Stage.WaterData.IsDefinedByPoints Then
-                Y_Left = Stage.WaterData.DefinedByPoints.Y_Surface(CS.RES.x)
-                Y_Right = Stage.WaterData.DefinedByPoints.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
+            Y_Right = Stage.WaterData.PrimaryValue
+            If Stage.WaterData.UseWaterLine Then
+                Y_Left = Stage.WaterData.CustomSurface.Y_Surface(CS.RES.x)
+                Y_Right = Stage.WaterData.CustomSurface.Y_Surface(Stage.RightSurface(BinaryResources.GetInt(1)).X)
             End If
 
             ElMin_Left = Math.Max(Y_Left - CS.RES.EL(MinimumIndex), BinaryResources.GetDouble(8))

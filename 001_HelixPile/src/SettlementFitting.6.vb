@@ -308,12 +308,12 @@ Partial Module SettlementFitting
 
                 FF.Redim_ResultsNstages(nStages, True, ZSecond)
 
-                If Math.Abs(Project.Anchors3(0).MyLoads.a(PileIndex)) >= Math.Abs(Project.Anchors3(0).MyLoads.b(PileIndex)) Then
-                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.a(PileIndex)
-                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.b(PileIndex)
+                If Math.Abs(Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)) >= Math.Abs(Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)) Then
+                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
+                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 Else
-                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.b(PileIndex)
-                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.b(PileIndex)
+                    FF.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    FF.Deflection(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 End If
 
                 tYY.CalculateSupportCapacities(Project, MyLoadCase, TestSoil1,

@@ -357,14 +357,14 @@ Partial Module SlopeStability
                 zz2 = r2(i).RightSurface(0).Y
 
                 If zz = zz2 And i < iordinate Then
-                    If Y.Water(InputNumberNegExc, i).Z > Y.Water(InputNumberNegExc, i).a Then
+                    If Y.Water(InputNumberNegExc, i).Z > Y.Water(InputNumberNegExc, i).PrimaryValue Then
                         If Y.Water(InputNumberNegExc, i).Z <= r2(i).WallBottomActive Then Continue For
                         IsNegativeExc = True
                         SideIsSet = True
                         Exit For
                     End If
-                    If Y.Water(InputNumberNegExc, i).Z < Y.Water(InputNumberNegExc, i).a Then
-                        If Y.Water(InputNumberNegExc, i).a <= r2(i).WallBottomActive Then Continue For
+                    If Y.Water(InputNumberNegExc, i).Z < Y.Water(InputNumberNegExc, i).PrimaryValue Then
+                        If Y.Water(InputNumberNegExc, i).PrimaryValue <= r2(i).WallBottomActive Then Continue For
                         IsNegativeExc = False
                         SideIsSet = True
                         Exit For
@@ -470,12 +470,12 @@ Partial Module SlopeStability
                 zz2 = r2(i).RightSurface(0).Y
 
                 If zz = zz2 And i < iordinate Then
-                    If r2(i).WaterData.Z > r2(i).WaterData.a Then
+                    If r2(i).WaterData.Z > r2(i).WaterData.PrimaryValue Then
                         IsNegativeExc = True
                         SideIsSet = True
                         Exit For
                     End If
-                    If r2(i).WaterData.Z < r2(i).WaterData.a Then
+                    If r2(i).WaterData.Z < r2(i).WaterData.PrimaryValue Then
                         IsNegativeExc = False
                         SideIsSet = True
                         Exit For

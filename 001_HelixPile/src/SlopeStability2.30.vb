@@ -55,7 +55,7 @@ Partial Module SlopeStability2
             If section.SoilZones.Count > 0 Then
                 allowVertical = True
             End If
-            If section.Walls(0).Stages(stageIndex).WaterData.f = True Then
+            If section.Walls(0).Stages(stageIndex).WaterData.UseWaterLine = True Then
                 allowVertical = True
             End If
             ' Modes -1 and 1 fix the side. Mode 2 compares the end elevations, but only when there

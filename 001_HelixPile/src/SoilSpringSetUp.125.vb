@@ -396,11 +396,11 @@ Partial Module SoilSpringSetup
                 Dim vt_Aut As Integer = stages(iii).LeftSurface.GetUpperBound(1)
                 Dim vt_Avt As Integer = 1
                 Dim vt_YRt As Double = stages(iii).WaterData.Z
-                Dim vt_Yt As Double = stages(iii).WaterData.a
+                Dim vt_Yt As Double = stages(iii).WaterData.PrimaryValue
 
-                If stages(iii).WaterData.f Then
-                    vt_YRt = stages(iii).WaterData.e.Y_Surface(solver.RES.x)
-                    vt_Yt = stages(iii).WaterData.e.Y_Surface(stages(iii).RightSurface(1).X)
+                If stages(iii).WaterData.UseWaterLine Then
+                    vt_YRt = stages(iii).WaterData.CustomSurface.Y_Surface(solver.RES.x)
+                    vt_Yt = stages(iii).WaterData.CustomSurface.Y_Surface(stages(iii).RightSurface(1).X)
                 End If
 
                 For z = 1 To solver.NodeCount

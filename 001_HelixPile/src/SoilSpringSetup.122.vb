@@ -83,10 +83,10 @@ Partial Module SoilSpringSetup
 
             For step_ As Integer = 1 To Nstrata
                 Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
-                Dim Ylr_0 As Double = stages.Item(step_).WaterData.a
-                If stages.Item(step_).WaterData.f = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
-                    Ylr_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
+                Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
+                If stages.Item(step_).WaterData.UseWaterLine = True Then
+                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, CountryLookup.Project3D)
 
@@ -159,9 +159,9 @@ Partial Module SoilSpringSetup
             For step_ As Integer = iBC1 To Nstrata
                 y5 = stages.Item(step_).LeftSurface.GetUpperBound(iBC1)
                 Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
-                Dim Ylr_0 As Double = stages.Item(step_).WaterData.a
-                If stages.Item(step_).WaterData.f = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
+                Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
+                If stages.Item(step_).WaterData.UseWaterLine = True Then
+                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
 
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, project)
@@ -231,10 +231,10 @@ Partial Module SoilSpringSetup
 
             For step_ As Integer = 1 To Nstrata
                 Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
-                Dim Ylr_0 As Double = stages.Item(step_).WaterData.a
-                If stages.Item(step_).WaterData.f = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
-                    Ylr_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
+                Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
+                If stages.Item(step_).WaterData.UseWaterLine = True Then
+                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, CountryLookup.Project3D)
 
@@ -308,10 +308,10 @@ Partial Module SoilSpringSetup
             For step_ As Integer = iBC1 To Nstrata
                 Dim y5 As Integer = stages.Item(step_).LeftSurface.GetUpperBound(iBC1)
                 Dim Ylqu_0 As Double = stages.Item(step_).WaterData.Z
-                Dim Ylr_0 As Double = stages.Item(step_).WaterData.a
-                If stages.Item(step_).WaterData.f = True Then
-                    Ylqu_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
-                    Ylr_0 = stages.Item(step_).WaterData.e.Y_Surface(nodes.RES.x)
+                Dim Ylr_0 As Double = stages.Item(step_).WaterData.PrimaryValue
+                If stages.Item(step_).WaterData.UseWaterLine = True Then
+                    Ylqu_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
+                    Ylr_0 = stages.Item(step_).WaterData.CustomSurface.Y_Surface(nodes.RES.x)
                 End If
 
                 Dim YsurfaceGround As Double = SurfaceCalculations.Y_SurfaceGeneral(step_, nodes.RES.x, section, project)

@@ -33,12 +33,12 @@ Partial Module SoilSpringSetup
             For j = 0 To TotBoring_Up
                 Dim m1 As Integer = stages(j).LeftSurface.GetUpperBound(0)
                 LeftLevel = stages(j).WaterData.Z
-                RightLevel = stages(j).WaterData.a
+                RightLevel = stages(j).WaterData.PrimaryValue
                 ' When f is True both sides take one water level from the surface e at the wall x.
                 ' Otherwise Z is the left level and a is the right.
-                If stages(j).WaterData.f = True Then
-                    LeftLevel = stages(j).WaterData.e.Y_Surface(solver.RES.x)
-                    RightLevel = stages(j).WaterData.e.Y_Surface(solver.RES.x)
+                If stages(j).WaterData.UseWaterLine = True Then
+                    LeftLevel = stages(j).WaterData.CustomSurface.Y_Surface(solver.RES.x)
+                    RightLevel = stages(j).WaterData.CustomSurface.Y_Surface(solver.RES.x)
                 End If
 
                 ' Yb is the ground surface at the wall x for stage j, and it drives the activation
@@ -157,10 +157,10 @@ Partial Module SoilSpringSetup
             For BoringIdx = 0 To TotBoring_Up
                 LastPoint = stages(BoringIdx).LeftSurface.GetUpperBound(0)
                 LeftLevel = stages(BoringIdx).WaterData.Z
-                RightLevel = stages(BoringIdx).WaterData.a
-                If stages(BoringIdx).WaterData.f = True Then
-                    LeftLevel = stages(BoringIdx).WaterData.e.Y_Surface(solver.RES.x)
-                    RightLevel = stages(BoringIdx).WaterData.e.Y_Surface(solver.RES.x)
+                RightLevel = stages(BoringIdx).WaterData.PrimaryValue
+                If stages(BoringIdx).WaterData.UseWaterLine = True Then
+                    LeftLevel = stages(BoringIdx).WaterData.CustomSurface.Y_Surface(solver.RES.x)
+                    RightLevel = stages(BoringIdx).WaterData.CustomSurface.Y_Surface(solver.RES.x)
                 End If
 
                 Dim Yb = SurfaceCalculations.Y_SurfaceGeneral(BoringIdx, solver.RES.x, section, project)
@@ -281,10 +281,10 @@ Partial Module SoilSpringSetup
 
                 Dim m1 As Integer = stages(BoringIdx).LeftSurface.GetUpperBound(0)
                 LeftLevel = stages(BoringIdx).WaterData.Z
-                RightLevel = stages(BoringIdx).WaterData.a
-                If stages(BoringIdx).WaterData.f = True Then
-                    LeftLevel = stages(BoringIdx).WaterData.e.Y_Surface(solver.RES.x)
-                    RightLevel = stages(BoringIdx).WaterData.e.Y_Surface(solver.RES.x)
+                RightLevel = stages(BoringIdx).WaterData.PrimaryValue
+                If stages(BoringIdx).WaterData.UseWaterLine = True Then
+                    LeftLevel = stages(BoringIdx).WaterData.CustomSurface.Y_Surface(solver.RES.x)
+                    RightLevel = stages(BoringIdx).WaterData.CustomSurface.Y_Surface(solver.RES.x)
                 End If
 
                 Dim Yb = SurfaceCalculations.Y_SurfaceGeneral(BoringIdx, solver.RES.x, section, project)

@@ -479,12 +479,12 @@ Partial Module SoilSpringSetup
 
             Dim ns As Integer = DOMAIN_Spring.LeftSurface.GetUpperBound(0)
             Dim Yw_Up As Double = DOMAIN_Spring.WaterData.Z
-            Dim Yw_Dw As Double = DOMAIN_Spring.WaterData.a
-            If DOMAIN_Spring.WaterData.f Then
+            Dim Yw_Dw As Double = DOMAIN_Spring.WaterData.PrimaryValue
+            If DOMAIN_Spring.WaterData.UseWaterLine Then
                 ' When WaterData.f is set, both levels come from WaterData.e at the wall x, so
                 ' Yw_Up equals Yw_Dw.
-                Yw_Up = DOMAIN_Spring.WaterData.e.Y_Surface(ss.RES.x)
-                Yw_Dw = DOMAIN_Spring.WaterData.e.Y_Surface(ss.RES.x)
+                Yw_Up = DOMAIN_Spring.WaterData.CustomSurface.Y_Surface(ss.RES.x)
+                Yw_Dw = DOMAIN_Spring.WaterData.CustomSurface.Y_Surface(ss.RES.x)
             End If
             ' Nodes below this surface are switched off and nodes above it switched on, for both
             ' active and passive springs.

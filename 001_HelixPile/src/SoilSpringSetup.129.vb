@@ -65,10 +65,10 @@ Partial Friend Module SoilSpringSetup
                 Dim rn As Integer = allBoringsX(nv).LeftSurface.GetUpperBound(0)
                 Dim left As Integer = 1 'deepex purposes only on left side
                 Dim YT As Double = allBoringsX(nv).WaterData.Z
-                Dim YD As Double = allBoringsX(nv).WaterData.a
-                If allBoringsX(nv).WaterData.f = True Then
-                    YT = allBoringsX(nv).WaterData.e.Y_Surface(RES.RES.x)
-                    YD = allBoringsX(nv).WaterData.e.Y_Surface(allBoringsX(nv).RightSurface(1).X)
+                Dim YD As Double = allBoringsX(nv).WaterData.PrimaryValue
+                If allBoringsX(nv).WaterData.UseWaterLine = True Then
+                    YT = allBoringsX(nv).WaterData.CustomSurface.Y_Surface(RES.RES.x)
+                    YD = allBoringsX(nv).WaterData.CustomSurface.Y_Surface(allBoringsX(nv).RightSurface(1).X)
                 End If
 
                 For i = 1 To RES.NodeCount
@@ -164,10 +164,10 @@ Partial Friend Module SoilSpringSetup
                 Dim rn As Integer = allBoringsX(nv).LeftSurface.GetUpperBound(0)
                 Dim left As Integer = 1 'deepex purposes only on left side
                 Dim YT As Double = allBoringsX(nv).WaterData.Z
-                Dim YD As Double = allBoringsX(nv).WaterData.a
-                If allBoringsX(nv).WaterData.f = True Then
-                    YT = allBoringsX(nv).WaterData.e.Y_Surface(RES.RES.x)
-                    YD = allBoringsX(nv).WaterData.e.Y_Surface(allBoringsX(nv).RightSurface(1).X)
+                Dim YD As Double = allBoringsX(nv).WaterData.PrimaryValue
+                If allBoringsX(nv).WaterData.UseWaterLine = True Then
+                    YT = allBoringsX(nv).WaterData.CustomSurface.Y_Surface(RES.RES.x)
+                    YD = allBoringsX(nv).WaterData.CustomSurface.Y_Surface(allBoringsX(nv).RightSurface(1).X)
                 End If
 
                 For i = 1 To RES.NodeCount

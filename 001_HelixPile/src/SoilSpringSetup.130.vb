@@ -439,10 +439,10 @@ Partial Module SoilSpringSetup
                 lastLeftPoint = boundaries(layerIndex).LeftSurface.GetUpperBound(0)
                 rightPoint = 0
                 leftGround = boundaries(layerIndex).WaterData.Z
-                rightGround = boundaries(layerIndex).WaterData.a
-                If boundaries(layerIndex).WaterData.f Then
-                    leftGround = boundaries(layerIndex).WaterData.e.Y_Surface(results.RES.x)
-                    rightGround = boundaries(layerIndex).WaterData.e.Y_Surface(boundaries(layerIndex).RightSurface(0).X)
+                rightGround = boundaries(layerIndex).WaterData.PrimaryValue
+                If boundaries(layerIndex).WaterData.UseWaterLine Then
+                    leftGround = boundaries(layerIndex).WaterData.CustomSurface.Y_Surface(results.RES.x)
+                    rightGround = boundaries(layerIndex).WaterData.CustomSurface.Y_Surface(boundaries(layerIndex).RightSurface(0).X)
                 End If
 
                 For nodeIndex = 0 To results.NodeCount
@@ -581,11 +581,11 @@ Partial Module SoilSpringSetup
                 BoundaryIndex = 0
 
                 ApparentCohesion = Boundaries(CenterIndex).WaterData.Z
-                ApparentInternalFriction = Boundaries(CenterIndex).WaterData.a
-                If Boundaries(CenterIndex).WaterData.f Then
+                ApparentInternalFriction = Boundaries(CenterIndex).WaterData.PrimaryValue
+                If Boundaries(CenterIndex).WaterData.UseWaterLine Then
 
-                    ApparentCohesion = Boundaries(CenterIndex).WaterData.e.Y_Surface(InterpolatedResults.RES.x)
-                    ApparentInternalFriction = Boundaries(CenterIndex).WaterData.e.Y_Surface(Boundaries(CenterIndex).RightSurface(0).X)
+                    ApparentCohesion = Boundaries(CenterIndex).WaterData.CustomSurface.Y_Surface(InterpolatedResults.RES.x)
+                    ApparentInternalFriction = Boundaries(CenterIndex).WaterData.CustomSurface.Y_Surface(Boundaries(CenterIndex).RightSurface(0).X)
                 End If
                 'now if necessary we will deactivate the springs on the left or right side for UU analysis or for any other reason
 

@@ -53,10 +53,10 @@ Partial Friend Module SoilSpringSetup
                 Dim j = LISTX(i).LeftSurface.GetUpperBound(0)
                 Dim k As Integer = 0
                 Dim LEVW As Double = LISTX(i).WaterData.Z 'surf level left side
-                Dim LEVW2 As Double = LISTX(i).WaterData.RightLevel 'surf level right side
-                If LISTX(i).WaterData.UseSurfaceLine Then
-                    LEVW = LISTX(i).WaterData.SurfaceLine.Y_Surface(RES.RES.x)
-                    LEVW2 = LISTX(i).WaterData.SurfaceLine.Y_Surface(LISTX(i).RightSurface(0).X)
+                Dim LEVW2 As Double = LISTX(i).WaterData.PrimaryValue 'surf level right side
+                If LISTX(i).WaterData.UseWaterLine Then
+                    LEVW = LISTX(i).WaterData.CustomSurface.Y_Surface(RES.RES.x)
+                    LEVW2 = LISTX(i).WaterData.CustomSurface.Y_Surface(LISTX(i).RightSurface(0).X)
                 End If
 
                 For step_v = 0 To RES.NodeCount()

@@ -150,10 +150,10 @@ Partial Module SoilSpringSetup
             n = boring(i).LeftSurface.GetUpperBound(1)
             r = 1
             current_Test = boring(i).WaterData.Z
-            PreviousStage_Y_top = boring(i).WaterData.a
-            If boring(i).WaterData.Straight Then
-                current_Test = boring(i).WaterData.Elev_Surface.Y_Surface(Res.RES.x)
-                PreviousStage_Y_top = boring(i).WaterData.Elev_Surface.Y_Surface(boring(i).RightSurface(1).X)
+            PreviousStage_Y_top = boring(i).WaterData.PrimaryValue
+            If boring(i).WaterData.UseWaterLine Then
+                current_Test = boring(i).WaterData.CustomSurface.Y_Surface(Res.RES.x)
+                PreviousStage_Y_top = boring(i).WaterData.CustomSurface.Y_Surface(boring(i).RightSurface(1).X)
             End If
             For j As Integer = 1 To Res.NodeCount()
                 If DifferentModels_Dw_Dq_Posted Then '(using another software models)
@@ -246,10 +246,10 @@ Partial Module SoilSpringSetup
             n = boring(i).LeftSurface.GetUpperBound(1)
             r = 1
             current_Test = boring(i).WaterData.Z
-            PreviousStage_Y_top = boring(i).WaterData.a
-            If boring(i).WaterData.Straight Then
-                current_Test = boring(i).WaterData.Elev_Surface.Y_Surface(Res.RES.x)
-                PreviousStage_Y_top = boring(i).WaterData.Elev_Surface.Y_Surface(boring(i).RightSurface(1).X)
+            PreviousStage_Y_top = boring(i).WaterData.PrimaryValue
+            If boring(i).WaterData.UseWaterLine Then
+                current_Test = boring(i).WaterData.CustomSurface.Y_Surface(Res.RES.x)
+                PreviousStage_Y_top = boring(i).WaterData.CustomSurface.Y_Surface(boring(i).RightSurface(1).X)
             End If
             For j As Integer = 1 To Res.NodeCount()
                 If DifferentModels_Dw_Dq_Posted Then '(using another software models)

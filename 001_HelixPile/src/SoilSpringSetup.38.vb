@@ -396,12 +396,12 @@ Partial Friend Module SoilSpringSetup
             LeftLast = StageSets(N).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
             RightFirst = BinaryResources.GetInt(1)
             YS = StageSets(N).WaterData.Z
-            ZS = StageSets(N).WaterData.PassiveZ
-            If StageSets(N).WaterData.UseSurfaceLine Then
+            ZS = StageSets(N).WaterData.PrimaryValue
+            If StageSets(N).WaterData.UseWaterLine Then
                 ' With a water surface line, YS is read at the solver x and ZS at the first point
                 ' of the right surface.
-                YS = StageSets(N).WaterData.SurfaceLine.Y_Surface(Solver.RES.x)
-                ZS = StageSets(N).WaterData.SurfaceLine.Y_Surface(StageSets(N).RightSurface(BinaryResources.GetInt(1)).X)
+                YS = StageSets(N).WaterData.CustomSurface.Y_Surface(Solver.RES.x)
+                ZS = StageSets(N).WaterData.CustomSurface.Y_Surface(StageSets(N).RightSurface(BinaryResources.GetInt(1)).X)
             End If
             For JL = BinaryResources.GetInt(1) To Solver.NodeCount() Step BinaryResources.GetInt(0)
                 ' When UseTwoSides is False the IsActive flags are not touched and keep whatever
@@ -510,10 +510,10 @@ Partial Friend Module SoilSpringSetup
             LeftLast = StageSets(N).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
             RightFirst = BinaryResources.GetInt(1)
             YS = StageSets(N).WaterData.Z
-            ZS = StageSets(N).WaterData.PassiveZ
-            If StageSets(N).WaterData.UseSurfaceLine Then
-                YS = StageSets(N).WaterData.SurfaceLine.Y_Surface(Solver.RES.x)
-                ZS = StageSets(N).WaterData.SurfaceLine.Y_Surface(StageSets(N).RightSurface(BinaryResources.GetInt(1)).X)
+            ZS = StageSets(N).WaterData.PrimaryValue
+            If StageSets(N).WaterData.UseWaterLine Then
+                YS = StageSets(N).WaterData.CustomSurface.Y_Surface(Solver.RES.x)
+                ZS = StageSets(N).WaterData.CustomSurface.Y_Surface(StageSets(N).RightSurface(BinaryResources.GetInt(1)).X)
             End If
             For JL = BinaryResources.GetInt(1) To Solver.NodeCount() Step BinaryResources.GetInt(0)
                 If UseTwoSides Then

@@ -82,13 +82,13 @@ Partial Module SoilSpringSetup
             Dim NNq As Integer = ActiveBorings(wall_i).LeftSurface.GetUpperBound(0)
             Dim NNL As Integer = 0
             Dim U As Double = ActiveBorings(wall_i).WaterData.Z
-            Dim U2 As Double = ActiveBorings(wall_i).WaterData.ZRight
+            Dim U2 As Double = ActiveBorings(wall_i).WaterData.PrimaryValue
 
             ' With a water surface, the levels come from the surface at the wall and at the right
             ' surface's first point. These replace Z and ZRight.
-            If ActiveBorings(wall_i).WaterData.UseSurface Then
-                U = ActiveBorings(wall_i).WaterData.Surface.Y_Surface(SupportSystem.RES.x)
-                U2 = ActiveBorings(wall_i).WaterData.Surface.Y_Surface(ActiveBorings(wall_i).RightSurface(0).X)
+            If ActiveBorings(wall_i).WaterData.UseWaterLine Then
+                U = ActiveBorings(wall_i).WaterData.CustomSurface.Y_Surface(SupportSystem.RES.x)
+                U2 = ActiveBorings(wall_i).WaterData.CustomSurface.Y_Surface(ActiveBorings(wall_i).RightSurface(0).X)
             End If
 
             ' NodeCount is inclusive, so nodes 0 through NodeCount are visited.

@@ -480,10 +480,10 @@ Partial Module SoilSpringSetup
             Ndepths = BUILDING_i(ZZZ).LeftSurface.GetUpperBound(0)
             KKK = 0
             SpringLat_i = BUILDING_i(ZZZ).WaterData.Z
-            SpringLatX_i = BUILDING_i(ZZZ).WaterData.a
-            If BUILDING_i(ZZZ).WaterData.f = True Then
-                SpringLat_i = BUILDING_i(ZZZ).WaterData.e.Y_Surface(RES.RES.x)
-                SpringLatX_i = BUILDING_i(ZZZ).WaterData.e.Y_Surface(BUILDING_i(ZZZ).RightSurface(0).X)
+            SpringLatX_i = BUILDING_i(ZZZ).WaterData.PrimaryValue
+            If BUILDING_i(ZZZ).WaterData.UseWaterLine = True Then
+                SpringLat_i = BUILDING_i(ZZZ).WaterData.CustomSurface.Y_Surface(RES.RES.x)
+                SpringLatX_i = BUILDING_i(ZZZ).WaterData.CustomSurface.Y_Surface(BUILDING_i(ZZZ).RightSurface(0).X)
             End If
 
             For DEPTHCOUNTER = 0 To RES.NodeCount()

@@ -65,10 +65,10 @@ Partial Module SoilSpringSetup
             ' surface defined, both are read off it: zTop at the spring x and zBottom at this
             ' stage's first right-surface x.
             zTop = PL(j).WaterData.Z
-            zBottom = PL(j).WaterData.ZBase
-            If (PL(j).WaterData.Has_Surface = True) Then
-                zTop = PL(j).WaterData.SpringSurface.Y_Surface(theSoilSprings.RES.x)
-                zBottom = PL(j).WaterData.SpringSurface.Y_Surface(PL(j).RightSurface(0).X)
+            zBottom = PL(j).WaterData.PrimaryValue
+            If (PL(j).WaterData.UseWaterLine = True) Then
+                zTop = PL(j).WaterData.CustomSurface.Y_Surface(theSoilSprings.RES.x)
+                zBottom = PL(j).WaterData.CustomSurface.Y_Surface(PL(j).RightSurface(0).X)
             End If
 
             ' NodeCount is an inclusive upper bound, so every spring and node array must hold
@@ -215,10 +215,10 @@ Partial Module SoilSpringSetup
             Dim nlayersLBOR5 As Integer = 0
 
             zTop = PL(j).WaterData.Z
-            zBottom = PL(j).WaterData.ZBase
-            If (PL(j).WaterData.Has_Surface = True) Then
-                zTop = PL(j).WaterData.SpringSurface.Y_Surface(theSoilSprings.RES.x)
-                zBottom = PL(j).WaterData.SpringSurface.Y_Surface(PL(j).RightSurface(0).X)
+            zBottom = PL(j).WaterData.PrimaryValue
+            If (PL(j).WaterData.UseWaterLine = True) Then
+                zTop = PL(j).WaterData.CustomSurface.Y_Surface(theSoilSprings.RES.x)
+                zBottom = PL(j).WaterData.CustomSurface.Y_Surface(PL(j).RightSurface(0).X)
             End If
 
             For i = 0 To theSoilSprings.NodeCount
@@ -378,10 +378,10 @@ Partial Module SoilSpringSetup
             Dim nlayersLBOR7 As Integer = 0
 
             zTop = PL(j).WaterData.Z
-            zBottom = PL(j).WaterData.ZBase
-            If (PL(j).WaterData.Has_Surface = True) Then
-                zTop = PL(j).WaterData.SpringSurface.Y_Surface(theSoilSprings.RES.x)
-                zBottom = PL(j).WaterData.SpringSurface.Y_Surface(PL(j).RightSurface(0).X)
+            zBottom = PL(j).WaterData.PrimaryValue
+            If (PL(j).WaterData.UseWaterLine = True) Then
+                zTop = PL(j).WaterData.CustomSurface.Y_Surface(theSoilSprings.RES.x)
+                zBottom = PL(j).WaterData.CustomSurface.Y_Surface(PL(j).RightSurface(0).X)
             End If
 
             For i = 0 To theSoilSprings.NodeCount

@@ -46,12 +46,12 @@ Partial Module SoilSpringSetup
         Dim cnt_wall As Integer = 0
 
         Ystr = LoadsApplied.WaterData.Z
-        Ywater = LoadsApplied.WaterData.ZRight
-        If LoadsApplied.WaterData.UseWall3D Then
-            Ystr = LoadsApplied.WaterData.WallLocalLine3D.Y_Surface(BlockM.RES.x)
+        Ywater = LoadsApplied.WaterData.PrimaryValue
+        If LoadsApplied.WaterData.UseWaterLine Then
+            Ystr = LoadsApplied.WaterData.CustomSurface.Y_Surface(BlockM.RES.x)
             Ywater = Ystr
             If LoadsApplied.RightSurface IsNot Nothing Then
-                Ywater = LoadsApplied.WaterData.WallLocalLine3D.Y_Surface(LoadsApplied.RightSurface(0).X)
+                Ywater = LoadsApplied.WaterData.CustomSurface.Y_Surface(LoadsApplied.RightSurface(0).X)
             End If
         End If
 

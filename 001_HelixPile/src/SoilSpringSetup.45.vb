@@ -27,7 +27,7 @@ Partial Module SoilSpringSetup
         LoadFactor = BinaryResources.GetDouble(9) / MAN.Gap
         nL = EX.LeftSurface.GetUpperBound(0)
         GroundSurfaceLevel = EX.WaterData.Z
-        If EX.WaterData.f = True Then GroundSurfaceLevel = EX.WaterData.e.Y_Surface(BC.RES.x)
+        If EX.WaterData.UseWaterLine = True Then GroundSurfaceLevel = EX.WaterData.CustomSurface.Y_Surface(BC.RES.x)
         BC.AtRestT(0, StageIndex) = 0.0#
         BC.AtRestT(0, StageIndex) = 0.0#
         If ExcavationTopEL < EX.LeftSurface(EX.LeftSurface.GetUpperBound(0)).Y Then
@@ -151,8 +151,8 @@ Partial Module SoilSpringSetup
         Next i
         LoadFactor = BinaryResources.GetDouble(9) / MAN.Gap
         nR = 0
-        GroundSurfaceLevel = EX.WaterData.a
-        If EX.WaterData.f = True Then GroundSurfaceLevel = EX.WaterData.e.Y_Surface(EX.RightSurface(0).X)
+        GroundSurfaceLevel = EX.WaterData.PrimaryValue
+        If EX.WaterData.UseWaterLine = True Then GroundSurfaceLevel = EX.WaterData.CustomSurface.Y_Surface(EX.RightSurface(0).X)
         BC.AtRestU(0, StageIndex) = 0.0#
         If ExcavationTopEL < EX.RightSurface(0).Y Then
             LayerStress = SurfaceCalculations.SVE(Project.Slabs, StageIndex, EX.RightSurface(0).X, ExcavationTopEL, GroundSurfaceLevel, 0.0#, EX, Cs, DX, True, gwCounter, cG, MF, False, MSFflag, SoilCodeDefaults.Columns(0), False, Project)

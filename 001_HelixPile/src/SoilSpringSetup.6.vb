@@ -191,7 +191,7 @@ Partial Module SoilSpringSetup
                 Dim i, StartFromStage, endStage As Integer
                 ' The water levels are compared after rounding, so small differences between them
                 ' count as equal.
-                If SoilModel.UseRightWall AndAlso Round(CurrentStage.WaterData.StartLevel, BinaryResources.GetInt(0)) = Round(CurrentStage.WaterData.EndLevel, BinaryResources.GetInt(0)) Then
+                If SoilModel.UseRightWall AndAlso Round(CurrentStage.WaterData.Z, BinaryResources.GetInt(0)) = Round(CurrentStage.WaterData.PrimaryValue, BinaryResources.GetInt(0)) Then
                     'if the end side is same elevation
                     ' RIGHT WALL EXIST
                     Select Case iSoilPW
@@ -217,13 +217,13 @@ Partial Module SoilSpringSetup
                         ' When water is enabled and the two sides differ, the higher water side
                         ' decides the result at once. It does not decide when that level is at or
                         ' below WallBottomActive; in that case the stage checks below still run.
-                        If CurrentStage.WaterData.StartLevel > CurrentStage.WaterData.EndLevel Then
-                            If Not CurrentStage.WaterData.StartLevel <= CurrentStage.WallBottomActive Then
+                        If CurrentStage.WaterData.Z > CurrentStage.WaterData.PrimaryValue Then
+                            If Not CurrentStage.WaterData.Z <= CurrentStage.WallBottomActive Then
                                 DrivingSide = -1
                                 Exit Function
                             End If
-                        ElseIf CurrentStage.WaterData.StartLevel < CurrentStage.WaterData.EndLevel Then
-                            If Not CurrentStage.WaterData.EndLevel <= CurrentStage.WallBottomActive Then
+                        ElseIf CurrentStage.WaterData.Z < CurrentStage.WaterData.PrimaryValue Then
+                            If Not CurrentStage.WaterData.PrimaryValue <= CurrentStage.WallBottomActive Then
                                 DrivingSide = BinaryResources.GetInt(0)
                                 Exit Function
                             End If

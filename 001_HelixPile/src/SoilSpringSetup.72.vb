@@ -48,11 +48,11 @@ Partial Module SoilSpringSetup
         End If
         Dim useNetWater As Boolean = StageArrayUtils.UseNetWaterMethod(stage, codeSet.Cases(0))
         Dim waveLimit As Double = BinaryResources.GetDouble(9)
-        Dim waveFactor As Double = codeSet.Cases(caseIndex).ReturnWaveFactorUnfavorable(stage.WaterData.h, stage.FloodSettings.IsCoastal())
+        Dim waveFactor As Double = codeSet.Cases(caseIndex).ReturnWaveFactorUnfavorable(stage.WaterData.UseInitialHead, stage.FloodSettings.IsCoastal())
         Dim floodFactorResisting As Double = BinaryResources.GetDouble(9)
-        Dim floodFactor As Double = codeSet.Cases(caseIndex).ReturnFloodWallFactor(stage.FloodSettings.IsCoastal(), stage.WaterData.i)
+        Dim floodFactor As Double = codeSet.Cases(caseIndex).ReturnFloodWallFactor(stage.FloodSettings.IsCoastal(), stage.WaterData.UseBoundaryCondition)
 
-        floodFactorResisting = codeSet.Cases(caseIndex).ReturnFloodWallFactorResisting(stage.FloodSettings.IsCoastal(), stage.WaterData.i)
+        floodFactorResisting = codeSet.Cases(caseIndex).ReturnFloodWallFactorResisting(stage.FloodSettings.IsCoastal(), stage.WaterData.UseBoundaryCondition)
         waveLimit = Math.Min(waveFactor, waveLimit)
 
         Place_TotalPres(wallIndex, solver, pressureI, pressureJ, groundLevel, side, codeSet.Cases(caseIndex).F_WaterDR, codeSet.Cases(caseIndex).F_WaterRES, useNetWater, undrainedPressure, waveFactor, waveLimit, floodFactor, floodFactorResisting, -1)

@@ -271,15 +271,15 @@ EXIT1:
 
             Dim SoilBearingFactor As Double = BinaryResources.GetDouble(9), LongTerm_ResistingFactor As Double = BinaryResources.GetDouble(9)
 
-            DrivingUnfavWaveFactor = l.Cases(n).ReturnWaveFactorUnfavorable(c.WaterData.h, c.FloodSettings.IsCoastal())
-            ResistingWallFactor = l.Cases(n).ReturnFloodWallFactor(c.FloodSettings.IsCoastal(), c.WaterData.i)
+            DrivingUnfavWaveFactor = l.Cases(n).ReturnWaveFactorUnfavorable(c.WaterData.UseInitialHead, c.FloodSettings.IsCoastal())
+            ResistingWallFactor = l.Cases(n).ReturnFloodWallFactor(c.FloodSettings.IsCoastal(), c.WaterData.UseBoundaryCondition)
 
 
             ' SoilBearingFactor is capped by the unfavourable wave factor.
             SoilBearingFactor = Math.Min(DrivingUnfavWaveFactor, SoilBearingFactor)
 
             'environmental related to walls
-            LongTerm_ResistingFactor = l.Cases(n).ReturnFloodWallFactorResisting(c.FloodSettings.IsCoastal(), c.WaterData.i)
+            LongTerm_ResistingFactor = l.Cases(n).ReturnFloodWallFactorResisting(c.FloodSettings.IsCoastal(), c.WaterData.UseBoundaryCondition)
             ' Pressures are rebuilt after the spring changes above, so shear and moment below use
             ' the final springs.
             Call Place_TotalPres(a, b, PresTotI, PresTotD, ELPass, g, l.Cases(n).F_WaterDR, l.Cases(n).F_WaterRES, UseGWL2, UndrainedStrengthIncrease, DrivingUnfavWaveFactor, SoilBearingFactor, ResistingWallFactor, LongTerm_ResistingFactor)

@@ -198,9 +198,9 @@ Partial Module SoilSpringSetup
             Dim TOP_WL_New() As Double
             Dim DN_Wl_New() As Double
             Dim Ylago As Double = 1
-            Dim F_Water_De As Double = Temp_Dist_Case.Cases(GeoCase).ReturnWaveFactorUnfavorable(stage.WaterData.h, stage.FloodSettings.IsCoastal())
-            Dim F_Water_RE As Double = Temp_Dist_Case.Cases(GeoCase).ReturnFloodWallFactor(stage.FloodSettings.IsCoastal(), stage.WaterData.i)
-            Dim F_Water_Re_Re As Double = Temp_Dist_Case.Cases(GeoCase).ReturnFloodWallFactorResisting(stage.FloodSettings.IsCoastal(), stage.WaterData.i)
+            Dim F_Water_De As Double = Temp_Dist_Case.Cases(GeoCase).ReturnWaveFactorUnfavorable(stage.WaterData.UseInitialHead, stage.FloodSettings.IsCoastal())
+            Dim F_Water_RE As Double = Temp_Dist_Case.Cases(GeoCase).ReturnFloodWallFactor(stage.FloodSettings.IsCoastal(), stage.WaterData.UseBoundaryCondition)
+            Dim F_Water_Re_Re As Double = Temp_Dist_Case.Cases(GeoCase).ReturnFloodWallFactorResisting(stage.FloodSettings.IsCoastal(), stage.WaterData.UseBoundaryCondition)
             Ylago = Min(F_Water_De, Ylago)
             ReDim TOP_WL_New(b.RES.EL.GetUpperBound(0))
 

@@ -54,11 +54,11 @@ Partial Module SoilSpringSetup
         Dim F_WaterDR As Double = 1
 
         'Eurocodes
-        EuroCodesLoadFactorUngFavorable = SelSoilCodes.Cases(iCase).ReturnWaveFactorUnfavorable(Wall.WaterData.h, Wall.FloodSettings.IsCoastal())
-        EuroCodesWaterFactorUngFavorable = SelSoilCodes.Cases(iCase).ReturnFloodWallFactor(Wall.FloodSettings.IsCoastal(), Wall.WaterData.i)
+        EuroCodesLoadFactorUngFavorable = SelSoilCodes.Cases(iCase).ReturnWaveFactorUnfavorable(Wall.WaterData.UseInitialHead, Wall.FloodSettings.IsCoastal())
+        EuroCodesWaterFactorUngFavorable = SelSoilCodes.Cases(iCase).ReturnFloodWallFactor(Wall.FloodSettings.IsCoastal(), Wall.WaterData.UseBoundaryCondition)
         F_WaterDR = Math.Min(EuroCodesLoadFactorUngFavorable, F_WaterDR)
 
-        EuroCodesKpLoadFactor = SelSoilCodes.Cases(iCase).ReturnFloodWallFactorResisting(Wall.FloodSettings.IsCoastal(), Wall.WaterData.i)
+        EuroCodesKpLoadFactor = SelSoilCodes.Cases(iCase).ReturnFloodWallFactorResisting(Wall.FloodSettings.IsCoastal(), Wall.WaterData.UseBoundaryCondition)
 
         Resisting_IgnorePointForFHWAwater = ReturnIgnorePointForFHWAwater(Wall, Model, iStage)
 

@@ -178,10 +178,10 @@ Label1:
         End If
         WaveFactor_R_unfavorable = 1
         WaveFactorResisting = 1
-        WaveFactorUnfavorable = soilCodes.Cases(ix).ReturnWaveFactorUnfavorable(DS.WaterData.h, DS.FloodSettings.IsCoastal())
-        FloodWallFactor = soilCodes.Cases(ix).ReturnFloodWallFactor(DS.FloodSettings.IsCoastal(), DS.WaterData.i)
+        WaveFactorUnfavorable = soilCodes.Cases(ix).ReturnWaveFactorUnfavorable(DS.WaterData.UseInitialHead, DS.FloodSettings.IsCoastal())
+        FloodWallFactor = soilCodes.Cases(ix).ReturnFloodWallFactor(DS.FloodSettings.IsCoastal(), DS.WaterData.UseBoundaryCondition)
         WaveFactor_R_unfavorable = Math.Min(WaveFactorUnfavorable, WaveFactor_R_unfavorable)
-        WaveFactorResisting = soilCodes.Cases(ix).ReturnFloodWallFactorResisting(DS.FloodSettings.IsCoastal(), DS.WaterData.i)
+        WaveFactorResisting = soilCodes.Cases(ix).ReturnFloodWallFactorResisting(DS.FloodSettings.IsCoastal(), DS.WaterData.UseBoundaryCondition)
         IgnoreolationPoint_FHWAwater = ReturnIgnorePointForFHWAwater(DS, FEMM, pt)
         Place_TotalPres(pt, FEMM, q_forces, qp, dredgeLevel, Location, soilCodes.Cases(ix).F_WaterDR, soilCodes.Cases(ix).F_WaterRES, use_water_subroutine_top, use_waterELT, WaveFactorUnfavorable, WaveFactor_R_unfavorable, FloodWallFactor, WaveFactorResisting, IgnoreolationPoint_FHWAwater)
         Pass_WL_ToWall(FEMM, pt, q_forces, qp)

@@ -127,7 +127,7 @@ FindElevationLable0:
 
         Dim ELh As Double
         j = StageData.LeftSurface.GetUpperBound(0)
-        ELh = Math.Min(StageData.LeftSurface(j).Elevation, StageData.RightSurface(0).Elevation)
+        ELh = Math.Min(StageData.LeftSurface(j).Y, StageData.RightSurface(0).Y)
 
         If WallData.UseElPass = True Then
             ELh = Math.Min(ELh, WallData.ELpass)
@@ -159,12 +159,12 @@ FindElevationLable0:
         Dim WaveFactor_Water As Double = BinaryResources.GetDouble(9)
         Dim FloodWall_HydroRes_Rat As Double = BinaryResources.GetDouble(9)
 
-        Dim WaveFactor As Double = LoadCaseCodes.Cases(SurchargeCase).ReturnWaveFactorUnfavorable(StageData.WaterData.WaveHeight, StageData.FloodSettings.IsCoastal())
-        Dim FloodWall_HydroRat As Double = LoadCaseCodes.Cases(SurchargeCase).ReturnFloodWallFactor(StageData.FloodSettings.IsCoastal(), StageData.WaterData.FloodLevel)
+        Dim WaveFactor As Double = LoadCaseCodes.Cases(SurchargeCase).ReturnWaveFactorUnfavorable(StageData.WaterData.UseInitialHead, StageData.FloodSettings.IsCoastal())
+        Dim FloodWall_HydroRat As Double = LoadCaseCodes.Cases(SurchargeCase).ReturnFloodWallFactor(StageData.FloodSettings.IsCoastal(), StageData.WaterData.UseBoundaryCondition)
 
         WaveFactor_Water = Math.Min(WaveFactor, WaveFactor_Water)
 
-        FloodWall_HydroRes_Rat = LoadCaseCodes.Cases(SurchargeCase).ReturnFloodWallFactorResisting(StageData.FloodSettings.IsCoastal(), StageData.WaterData.FloodLevel)
+        FloodWall_HydroRes_Rat = LoadCaseCodes.Cases(SurchargeCase).ReturnFloodWallFactorResisting(StageData.FloodSettings.IsCoastal(), StageData.WaterData.UseBoundaryCondition)
         Dim IgnorePoint As Integer = ReturnIgnorePointForFHWAwater(StageData, Solver, Stage)
 
         Place_TotalPres(Stage, Solver, QL_TotPres, QR_TotPres, ELh, CurrentLoadCase, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, U_Analysis, WaveFactor, WaveFactor_Water, FloodWall_HydroRat, FloodWall_HydroRes_Rat, IgnorePoint)

@@ -147,10 +147,10 @@ Partial Module SoilSpringSetup
 
         WaveFMin = BinaryResources.GetDouble(9)
         FloodFRes = BinaryResources.GetDouble(9)
-        WaveF = _SoilDataCollection.Cases(_SC_Index).ReturnWaveFactorUnfavorable(wp_i.WaterData.WaveHeight, wp_i.FloodSettings.IsCoastal())
-        FloodF = _SoilDataCollection.Cases(_SC_Index).ReturnFloodWallFactor(wp_i.FloodSettings.IsCoastal(), wp_i.WaterData.FloodHeight)
+        WaveF = _SoilDataCollection.Cases(_SC_Index).ReturnWaveFactorUnfavorable(wp_i.WaterData.UseInitialHead, wp_i.FloodSettings.IsCoastal())
+        FloodF = _SoilDataCollection.Cases(_SC_Index).ReturnFloodWallFactor(wp_i.FloodSettings.IsCoastal(), wp_i.WaterData.UseBoundaryCondition)
         WaveFMin = Math.Min(WaveF, WaveFMin)
-        FloodFRes = _SoilDataCollection.Cases(_SC_Index).ReturnFloodWallFactorResisting(wp_i.FloodSettings.IsCoastal(), wp_i.WaterData.FloodHeight)
+        FloodFRes = _SoilDataCollection.Cases(_SC_Index).ReturnFloodWallFactorResisting(wp_i.FloodSettings.IsCoastal(), wp_i.WaterData.UseBoundaryCondition)
 
         iIgnore = ReturnIgnorePointForFHWAwater(wp_i, _DB_Model, j)
         Place_TotalPres(j, _DB_Model, PresL, PresR, ElTop, k, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, UseUndrained, WaveF, WaveFMin, FloodF, FloodFRes, iIgnore)

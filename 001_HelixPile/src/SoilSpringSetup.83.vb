@@ -153,11 +153,11 @@ Partial Module SoilSpringSetup
             Dim WAX As Double = BinaryResources.GetDouble(9)
             Dim FloodLoadWallFactorResisting As Double = BinaryResources.GetDouble(9)
 
-            Dim FloodLoadFactorResisting As Double = SoilCodes.Cases(CaseIndex).ReturnWaveFactorUnfavorable(SelectedConstructionStage.WaterData.WaveHeight, SelectedConstructionStage.FloodSettings.IsCoastal())
-            Dim FloodLoadWallFactor As Double = SoilCodes.Cases(CaseIndex).ReturnFloodWallFactor(SelectedConstructionStage.FloodSettings.IsCoastal(), SelectedConstructionStage.WaterData.WaterElev)
+            Dim FloodLoadFactorResisting As Double = SoilCodes.Cases(CaseIndex).ReturnWaveFactorUnfavorable(SelectedConstructionStage.WaterData.UseInitialHead, SelectedConstructionStage.FloodSettings.IsCoastal())
+            Dim FloodLoadWallFactor As Double = SoilCodes.Cases(CaseIndex).ReturnFloodWallFactor(SelectedConstructionStage.FloodSettings.IsCoastal(), SelectedConstructionStage.WaterData.UseBoundaryCondition)
 
             WAX = Math.Min(FloodLoadFactorResisting, WAX)
-            FloodLoadWallFactorResisting = SoilCodes.Cases(CaseIndex).ReturnFloodWallFactorResisting(SelectedConstructionStage.FloodSettings.IsCoastal(), SelectedConstructionStage.WaterData.WaterElev)
+            FloodLoadWallFactorResisting = SoilCodes.Cases(CaseIndex).ReturnFloodWallFactorResisting(SelectedConstructionStage.FloodSettings.IsCoastal(), SelectedConstructionStage.WaterData.UseBoundaryCondition)
 
             Dim ReturnIgnorePointFromBottom As Integer = ReturnIgnorePointForFHWAwater(SelectedConstructionStage, BC, StageIndex)
             Place_TotalPres(StageIndex, BC, PressureLeft, PressureRight, e_point_L, Iteration, SoilCodes.Cases(CaseIndex).F_WaterDR, SoilCodes.Cases(CaseIndex).F_WaterRES, Wateruse, UndrainedAnalysis, FloodLoadFactorResisting, WAX, FloodLoadWallFactor, FloodLoadWallFactorResisting, ReturnIgnorePointFromBottom)

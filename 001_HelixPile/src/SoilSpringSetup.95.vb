@@ -101,12 +101,12 @@ Partial Module SoilSpringSetup
         Dim WallFloodFactor As Double
         Dim WallFloodFactorPass As Double = 1
 
-        waveFactorForce = Codes.Cases(CaseIndex).ReturnWaveFactorUnfavorable(Stage.WaterData.h, Stage.FloodSettings.IsCoastal)
-        WallFloodFactor = Codes.Cases(CaseIndex).ReturnFloodWallFactor(Stage.FloodSettings.IsCoastal, Stage.WaterData.i)
+        waveFactorForce = Codes.Cases(CaseIndex).ReturnWaveFactorUnfavorable(Stage.WaterData.UseInitialHead, Stage.FloodSettings.IsCoastal)
+        WallFloodFactor = Codes.Cases(CaseIndex).ReturnFloodWallFactor(Stage.FloodSettings.IsCoastal, Stage.WaterData.UseBoundaryCondition)
 
         ' Caps the passive-side flood factor at 1.
         WallFloodFactorPass = Math.Min(waveFactorForce, WallFloodFactorPass)
-        WallRES = Codes.Cases(CaseIndex).ReturnFloodWallFactorResisting(Stage.FloodSettings.IsCoastal, Stage.WaterData.i)
+        WallRES = Codes.Cases(CaseIndex).ReturnFloodWallFactorResisting(Stage.FloodSettings.IsCoastal, Stage.WaterData.UseBoundaryCondition)
 
         Dim IgnorePointForFHWAwater As Integer
         IgnorePointForFHWAwater = ReturnIgnorePointForFHWAwater(Stage, Solver, Wn)

@@ -369,7 +369,7 @@ CheckCoordinates:
     Public Sub PassLeftZSideWaterToRightZexc(ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef StagesLeftSide As List(Of StageListHelpers.StageSettings))
 
         For StageCounter As Integer = 0 To Stages.Count - 1
-            StagesLeftSide.Item(StageCounter).WaterData.Zexc = Stages.Item(StageCounter).WaterData.Z
+            StagesLeftSide.Item(StageCounter).WaterData.PrimaryValue = Stages.Item(StageCounter).WaterData.Z
             StagesLeftSide.Item(StageCounter).UseDifferentCenterWaterEL = False
         Next
 

@@ -38,8 +38,8 @@ Partial Friend Module StageArrayUtils
             stages(i).bl = stages(i).bl * rtran.L
             stages(i).Zcut = stages(i).Zcut * rtran.L
             stages(i).WaterData.Z = stages(i).WaterData.Z * rtran.L
-            stages(i).WaterData.a = stages(i).WaterData.a * rtran.L
-            If stages(i).WaterData.e IsNot Nothing Then stages(i).WaterData.e.ModifyUnits(rtran, round)
+            stages(i).WaterData.PrimaryValue = stages(i).WaterData.PrimaryValue * rtran.L
+            If stages(i).WaterData.CustomSurface IsNot Nothing Then stages(i).WaterData.CustomSurface.ModifyUnits(rtran, round)
 
             If round Then stages(i).bl = Math.Round(stages(i).bl, 2)
             If round Then stages(i).Zcut = Math.Round(stages(i).Zcut, 2)
@@ -155,14 +155,14 @@ Partial Friend Module StageArrayUtils
                 End If
             Next
             stages(i).WaterData.Z = stages(i).WaterData.Z * rtran.L
-            stages(i).WaterData.a = stages(i).WaterData.a * rtran.L
+            stages(i).WaterData.PrimaryValue = stages(i).WaterData.PrimaryValue * rtran.L
             stages(i).bl = stages(i).bl * rtran.L
             stages(i).Zcut = stages(i).Zcut * rtran.L
 
             If round Then stages(i).bl = Math.Round(stages(i).bl, 2)
             If round Then stages(i).Zcut = Math.Round(stages(i).Zcut, 2)
             If round Then stages(i).WaterData.Z = Math.Round(stages(i).WaterData.Z, 2)
-            If round Then stages(i).WaterData.a = Math.Round(stages(i).WaterData.a, 2)
+            If round Then stages(i).WaterData.PrimaryValue = Math.Round(stages(i).WaterData.PrimaryValue, 2)
         Next
 
         For i = 0 To N

@@ -382,8 +382,8 @@ Partial Module SummaryTableBuilder
             Try
                 For i = BinaryResources.GetInt(1) To MySection.GetNumberOfStages Step BinaryResources.GetInt(0)
                     MySection.Stages(i).WaterData.Z += dy
-                    MySection.Stages(i).WaterData.WaterLevel += dy
-                    If MySection.Stages(i).WaterData.WaterLevels IsNot Nothing Then MySection.Stages(i).WaterData.WaterLevels.Move(dx, dy)
+                    MySection.Stages(i).WaterData.PrimaryValue += dy
+                    If MySection.Stages(i).WaterData.CustomSurface IsNot Nothing Then MySection.Stages(i).WaterData.CustomSurface.Move(dx, dy)
                 Next
             Catch ex As Exception
 

@@ -172,7 +172,7 @@ Partial Module SummaryTableBuilder
                             For j = 0 To Subach
                                 Dim SType As String
 
-                                SType = j & ") Sur Load = " & Math.Round(Math.Max(BMs(i).Anchors3(j).MyLoads.Weights(0), 0), 2) & CountryLookup.GeneralInfo.stress & ", " & Math.Round(Math.Abs(Math.Min(BMs(i).Anchors3(j).MyLoads.Uplifts(0), 0)), 2) & CountryLookup.GeneralInfo.stress
+                                SType = j & ") Sur Load = " & Math.Round(Math.Max(BMs(i).Anchors3(j).MyLoads.AxialPrimary(0), 0), 2) & CountryLookup.GeneralInfo.stress & ", " & Math.Round(Math.Abs(Math.Min(BMs(i).Anchors3(j).MyLoads.AxialSecondary(0), 0)), 2) & CountryLookup.GeneralInfo.stress
 
                                 im = 68
                                 .Nodes(0).Nodes(i).Nodes(2).Nodes.Add(SType)

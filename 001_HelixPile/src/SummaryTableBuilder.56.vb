@@ -171,7 +171,7 @@ Partial Module SummaryTableBuilder
                         .WaterData.Mode = modEnum.enum_cSoil.[Custom]
                         .WaterData.Type = modEnum.enum_STRUCT.other
                         .WaterData.Z = tpel
-                        .WaterData.a = tpel
+                        .WaterData.PrimaryValue = tpel
                     End With
                 Next
             Next
@@ -344,16 +344,16 @@ Partial Module SummaryTableBuilder
 
                                 If InsertDitch Then
 
-                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.f = False
+                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.UseWaterLine = False
                                     OUT_BreakWater.Walls(0).Stages(t).WaterData.Z = OUT_DitchLeftX
-                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.a = OUT_DitchRightX
+                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.PrimaryValue = OUT_DitchRightX
 
                                     If BWproperties.UseWall Then
                                         OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
                                         OUT_BreakWater.Walls(0).Stages(t).WaterData.Mode = modEnum.enum_cSoil.Square
 
                                         If OUT_DitchLeftX > OUT_DitchRightX Then
-                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.a = Math.Max(OUT_BreakWater.Walls(0).Stages(t).WaterData.a, breakwaterBasePts(2).Y)
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.PrimaryValue = Math.Max(OUT_BreakWater.Walls(0).Stages(t).WaterData.PrimaryValue, breakwaterBasePts(2).Y)
                                         Else
                                             OUT_BreakWater.Walls(0).Stages(t).WaterData.Z = Math.Max(OUT_BreakWater.Walls(0).Stages(t).WaterData.Z, breakwaterBasePts(1).Y)
                                         End If
@@ -379,8 +379,8 @@ Partial Module SummaryTableBuilder
                                                 myCutBnk.Points(2).Y = System.Math.Max(OUT_DitchRightX, breakwaterBasePts(2).Y)
                                             End If
                                             myCutBnk.MyName = "WATER"
-                                            myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.e)
-                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.f = True
+                                            myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.CustomSurface)
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.UseWaterLine = True
                                             OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
 
                                         End If
@@ -405,8 +405,8 @@ Partial Module SummaryTableBuilder
                                         myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).Stages(t).GetRightXLimit
                                         myCutBnk.Points(2).Y = OUT_DitchRightX
                                         myCutBnk.MyName = "WATER"
-                                        myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.e)
-                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.f = True
+                                        myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.CustomSurface)
+                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.UseWaterLine = True
                                         OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
 
                                     End If

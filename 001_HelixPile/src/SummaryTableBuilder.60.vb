@@ -495,7 +495,7 @@ Partial Module SummaryTableBuilder
                             If .RightSurface(i6).X < sp.Points(iiEnd).X And .RightSurface(i6).X > sp.Points(0).X Then
                                 'Add point between
                                 If GeometryHelpers.PointsMatch(.RightSurface(i6), sp.Points(iiEnd), g) = False Then
-                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = .RightSurface(i6).X, .Y = .RightSurface(i6).Y})
+                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = Me.Walls(i5q).Stages(ip).RightSurface(i6).X, .Y = Me.Walls(i5q).Stages(ip).RightSurface(i6).Y})
                                     iiEnd = sp.Points.Count - 1
                                 End If
                             End If
@@ -508,7 +508,7 @@ Partial Module SummaryTableBuilder
                             If .LeftSurface(i6).X < sp.Points(iiEnd).X And .LeftSurface(i6).X > sp.Points(0).X Then
                                 'Add point between
                                 If GeometryHelpers.PointsMatch(.LeftSurface(i6), sp.Points(iiEnd), g) = False Then
-                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = .LeftSurface(i6).X, .Y = .LeftSurface(i6).Y})
+                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = Me.Walls(i5q).Stages(ip).LeftSurface(i6).X, .Y = Me.Walls(i5q).Stages(ip).LeftSurface(i6).Y})
                                     iiEnd = sp.Points.Count - 1
                                 End If
 
@@ -532,7 +532,7 @@ Partial Module SummaryTableBuilder
                             If .RightSurface(i6).X < sp.Points(0).X And .RightSurface(i6).X > sp.Points(iiEnd).X Then
                                 'Add point between
                                 If GeometryHelpers.PointsMatch(.RightSurface(i6), sp.Points(iiEnd), g) = False Then
-                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = .RightSurface(i6).X, .Y = .RightSurface(i6).Y})
+                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = Me.Walls(i5q).Stages(ip).RightSurface(i6).X, .Y = Me.Walls(i5q).Stages(ip).RightSurface(i6).Y})
                                     iiEnd = sp.Points.Count - 1
                                 End If
                             End If
@@ -545,7 +545,7 @@ Partial Module SummaryTableBuilder
                             If .LeftSurface(i6).X < sp.Points(0).X And .LeftSurface(i6).X > sp.Points(iiEnd).X Then
                                 'Add point between
                                 If GeometryHelpers.PointsMatch(.LeftSurface(i6), sp.Points(iiEnd), g) = False Then
-                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = .LeftSurface(i6).X, .Y = .LeftSurface(i6).Y})
+                                    sp.Points.Add(New GraphDrawing2.DataPoint With {.X = Me.Walls(i5q).Stages(ip).LeftSurface(i6).X, .Y = Me.Walls(i5q).Stages(ip).LeftSurface(i6).Y})
                                     iiEnd = sp.Points.Count - 1
                                 End If
 

@@ -16,11 +16,11 @@ Partial Module SummaryTableBuilder
             Dim horPos, horNeg As Single
             Dim verPos, verNeg As Single
 
-            horPos = section.Anchors3(anchorIndex).MyLoads.HorizontalPositive(stage)
-            horNeg = section.Anchors3(anchorIndex).MyLoads.HorizontalNegative(stage)
+            horPos = section.Anchors3(anchorIndex).MyLoads.HorizontalXPrimary(stage)
+            horNeg = section.Anchors3(anchorIndex).MyLoads.HorizontalXSecondary(stage)
 
-            verPos = section.Anchors3(anchorIndex).MyLoads.VerticalPositive(stage)
-            verNeg = section.Anchors3(anchorIndex).MyLoads.VerticalNegative(stage)
+            verPos = section.Anchors3(anchorIndex).MyLoads.AxialPrimary(stage)
+            verNeg = section.Anchors3(anchorIndex).MyLoads.AxialSecondary(stage)
 
             For i = 0 To Me.Segments.Count - 1
 

@@ -162,7 +162,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.HasEmbankment = False Then Exit Sub
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Exit Sub
-            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Exit Sub
+            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Exit Sub
 
             'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
             '   and back up to the nsx profile defined by the end of the Train tracks
@@ -174,23 +174,23 @@ Module TrainTrackLoadModule
 
             Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
 
-            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
                 Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                 Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                 dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                 dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
-                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                 Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                 Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2
@@ -410,7 +410,7 @@ Module TrainTrackLoadModule
 
                 Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
 
-                For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(j).PT.Count - 2
+                For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(j).Points.Count - 2
 
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 0
@@ -430,16 +430,16 @@ Module TrainTrackLoadModule
 
                     Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                    Line.X1 = aaa_TrainTrack.EmbankmentProfiles(j).PT(i).X
-                    Line.X2 = aaa_TrainTrack.EmbankmentProfiles(j).PT(i + 1).X
+                    Line.X1 = aaa_TrainTrack.EmbankmentProfiles(j).Points(i).X
+                    Line.X2 = aaa_TrainTrack.EmbankmentProfiles(j).Points(i + 1).X
 
                     Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                     dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), j)
                     dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), j)
 
-                    dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(j).PT(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
-                    dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(j).PT(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                    dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(j).Points(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                    dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(j).Points(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                     Line.Stages(j).qZ1 = dbl_Z1
                     Line.Stages(j).qZ2 = dbl_Z2
@@ -985,7 +985,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.HasEmbankment = False Then Return BinaryResources.GetDouble(8)
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Return BinaryResources.GetDouble(8)
-            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Return BinaryResources.GetDouble(8)
+            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Return BinaryResources.GetDouble(8)
 
             'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
             '   and back up to the nsx profile defined by the end of the Train tracks
@@ -999,23 +999,23 @@ Module TrainTrackLoadModule
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
-            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
                 Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                 Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                 dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                 dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
-                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                 Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                 Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2
@@ -1064,7 +1064,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.HasEmbankment = False Then Exit Sub
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Exit Sub
-            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Exit Sub
+            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Exit Sub
 
             'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
             '   and back up to the nsx profile defined by the end of the Train tracks
@@ -1078,23 +1078,23 @@ Module TrainTrackLoadModule
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
-            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
                 Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                 Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                 dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                 dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
-                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                 Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                 Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2
@@ -1315,7 +1315,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.HasEmbankment = False Then Exit Sub
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Exit Sub
-            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Exit Sub
+            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Exit Sub
 
             'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
             '   and back up to the nsx profile defined by the end of the Train tracks
@@ -1329,23 +1329,23 @@ Module TrainTrackLoadModule
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
-            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
                 Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                 Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                 dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                 dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
-                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * bbb_dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                 Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                 Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2
@@ -1556,7 +1556,7 @@ Module TrainTrackLoadModule
 
                 If aaa_TrainTrack.HasEmbankment = False Then Continue For
                 If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Continue For
-                If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Continue For
+                If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Continue For
 
                 'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
                 '   and back up to the nsx profile defined by the end of the Train tracks
@@ -1568,23 +1568,23 @@ Module TrainTrackLoadModule
 
                 Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
 
-                For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+                For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 0
                     Line.IsSurface = True
                     Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                    Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                    Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                    Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                    Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                     Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                     dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                     dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                    dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
-                    dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                    dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                    dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                     Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                     Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2
@@ -2163,7 +2163,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.HasEmbankment = False Then Return BinaryResources.GetDouble(8)
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Return BinaryResources.GetDouble(8)
-            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count = 0 Then Return BinaryResources.GetDouble(8)
+            If aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count = 0 Then Return BinaryResources.GetDouble(8)
 
             'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
             '   and back up to the nsx profile defined by the end of the Train tracks
@@ -2177,23 +2177,23 @@ Module TrainTrackLoadModule
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
-            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT.Count - 2
+            For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
                 Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
 
-                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).X
-                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).X
+                Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
+                Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
 
                 Line.Name = "Embankment Load Strip from x1=" & Math.Round(Line.GetX(0), 3) & " to x2=" & Math.Round(Line.GetX(1), 3)
 
                 dbl_Y1 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(0), int_ColumnIndex)
                 dbl_Y2 = aaa_TrainTrack.TopEmbankmentElevAtX(Line.GetX(1), int_ColumnIndex)
 
-                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
-                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).PT(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z1 = Math.Max(dbl_gammabal * (dbl_Y1 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
+                dbl_Z2 = Math.Max(dbl_gammabal * (dbl_Y2 - aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).Y) * dbl_LoadFactor, BinaryResources.GetDouble(8))
 
                 Line.Stages(int_ColumnIndex).qZ1 = dbl_Z1
                 Line.Stages(int_ColumnIndex).qZ2 = dbl_Z2

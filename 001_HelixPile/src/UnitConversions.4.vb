@@ -243,8 +243,8 @@ Partial Module UnitConversions
             foundation(n).GroundProfile.Ymax = foundation(n).ProjectInfo.Top
             foundation(n).GroundProfile.Ymin = foundation(n).ProjectInfo.Bottom
 
-            foundation(n).GroundProfile.aj = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
-            foundation(n).GroundProfile.ak = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+            foundation(n).GroundProfile.XLabel = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+            foundation(n).GroundProfile.YLabel = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
 
             stages = foundation(n).Stages()
             Recheck_StagesDeepFND(stages, foundation(n).ProjectInfo, foundation(n), CountryLookup.Project3D)

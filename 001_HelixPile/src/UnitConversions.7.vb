@@ -504,10 +504,10 @@ Partial Friend Module UnitConversions
             If DeterminePrimaryLoadsScale = True Then
                 Try
                     For i = 0 To Stage.Anchors3.Count - 1
-                        MaxX = Math.Max(MaxX, Stage.Anchors3(i).MyLoads.c(Stg_i))
-                        MaxZ = Math.Max(MaxZ, Stage.Anchors3(i).MyLoads.a(Stg_i))
-                        MinX = Math.Min(MinX, Stage.Anchors3(i).MyLoads.d(Stg_i))
-                        MinZ = Math.Min(MinZ, Stage.Anchors3(i).MyLoads.b(Stg_i))
+                        MaxX = Math.Max(MaxX, Stage.Anchors3(i).MyLoads.HorizontalXPrimary(Stg_i))
+                        MaxZ = Math.Max(MaxZ, Stage.Anchors3(i).MyLoads.AxialPrimary(Stg_i))
+                        MinX = Math.Min(MinX, Stage.Anchors3(i).MyLoads.HorizontalXSecondary(Stg_i))
+                        MinZ = Math.Min(MinZ, Stage.Anchors3(i).MyLoads.AxialSecondary(Stg_i))
                     Next i
                 Catch ex As Exception
 

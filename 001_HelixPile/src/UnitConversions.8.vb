@@ -28,10 +28,10 @@ Partial Module UnitConversions
             If x5 = True Then
                 Try
                     For i = 0 To Deep.Anchors3.Count - 1
-                        u = System.Math.Max(u, Deep.Anchors3(i).MyLoads.c(Stage))
-                        v = System.Math.Max(v, Deep.Anchors3(i).MyLoads.a(Stage))
-                        minDimx = System.Math.Min(minDimx, Deep.Anchors3(i).MyLoads.d(Stage))
-                        minDimz = System.Math.Min(minDimz, Deep.Anchors3(i).MyLoads.b(Stage))
+                        u = System.Math.Max(u, Deep.Anchors3(i).MyLoads.HorizontalXPrimary(Stage))
+                        v = System.Math.Max(v, Deep.Anchors3(i).MyLoads.AxialPrimary(Stage))
+                        minDimx = System.Math.Min(minDimx, Deep.Anchors3(i).MyLoads.HorizontalXSecondary(Stage))
+                        minDimz = System.Math.Min(minDimz, Deep.Anchors3(i).MyLoads.AxialSecondary(Stage))
                     Next i
                 Catch ex As Exception
                 End Try

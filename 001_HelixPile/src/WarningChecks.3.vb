@@ -274,7 +274,7 @@ Partial Friend Module WarningChecks
                 wallText = TextDecoder.Decode("", 59390)
             End If
 
-            Dim waterDifference As Double = Math.Abs(stages(stage).WaterData.Z - stages(stage).WaterData.a)
+            Dim waterDifference As Double = Math.Abs(stages(stage).WaterData.Z - stages(stage).WaterData.PrimaryValue)
             checkIndex = BinaryResources.GetInt(334)
             checkValue = waterDifference
             If standardWarnings(checkIndex).CompareToValue(standardWarnings(checkIndex), checkValue) Then

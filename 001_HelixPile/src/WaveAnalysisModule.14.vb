@@ -70,7 +70,7 @@ Partial Module WaveAnalysisModule
                 End If
             Else
                 Dim leftLevel As Double = stage.WaterData.Z
-                Dim rightLevel As Double = stage.WaterData.a
+                Dim rightLevel As Double = stage.WaterData.PrimaryValue
                 stage.GetLeftRightWaterElev(leftLevel, rightLevel, stage.GetSurfaceELleftX)
                 result = WaveAnalysisSettings.ComputeBermInputs(stage.LeftSurface, stage.RightSurface, leftLevel, rightLevel, waveHeight, wavePeriod, side, stage.WallBottomActive, gravity, builder, project)
                 result.IsBreaking = True

@@ -94,8 +94,8 @@ Partial Public Class DesignSection
                         PassPointListToRightSurface(Walls(IntNew).Stages(i), PL2)
                         PassPointListToRightSurface(Walls(Wall1).Stages(i), PL1)
 
-                        Walls(IntNew).Stages(i).WaterData.H1 = Walls(Wall1).Stages(i).WaterData.H2
-                        Walls(IntNew).Stages(i).WaterData.H2 = Walls(Wall1).Stages(i).WaterData.H2
+                        Walls(IntNew).Stages(i).WaterData.Z = Walls(Wall1).Stages(i).WaterData.PrimaryValue
+                        Walls(IntNew).Stages(i).WaterData.PrimaryValue = Walls(Wall1).Stages(i).WaterData.PrimaryValue
                     Next
 
                 Else
@@ -122,8 +122,8 @@ Partial Public Class DesignSection
                         PassPointListToLeftSurface(Walls(IntNew).Stages(i), PL1)
                         PassPointListToRightSurface(Walls(IntNew).Stages(i), PL2)
                         PassPointListToLeftSurface(Walls(Wall1).Stages(i), PL2)
-                        Walls(IntNew).Stages(i).WaterData.H1 = Walls(Wall1).Stages(i).WaterData.H1
-                        Walls(IntNew).Stages(i).WaterData.H2 = Walls(Wall1).Stages(i).WaterData.H1
+                        Walls(IntNew).Stages(i).WaterData.Z = Walls(Wall1).Stages(i).WaterData.Z
+                        Walls(IntNew).Stages(i).WaterData.PrimaryValue = Walls(Wall1).Stages(i).WaterData.Z
                     Next
                 End If
             Case 2
@@ -146,8 +146,8 @@ Partial Public Class DesignSection
                     PassPointListToRightSurface(NewWall.Stages(i), PL2)
                     PassPointListToRightSurface(Walls(Wall2).Stages(i), PL1)
                     PassPointListToLeftSurface(Walls(wall1).Stages(i), PL2)
-                    NewWall.Stages(i).WaterData.H1 = Walls(Wall2).Stages(i).WaterData.H2
-                    NewWall.Stages(i).WaterData.H2 = Walls(Wall2).Stages(i).WaterData.H2
+                    NewWall.Stages(i).WaterData.Z = Walls(Wall2).Stages(i).WaterData.PrimaryValue
+                    NewWall.Stages(i).WaterData.PrimaryValue = Walls(Wall2).Stages(i).WaterData.PrimaryValue
                 Next
                 Walls.Insert(wall1, NewWall)
 
@@ -217,7 +217,7 @@ Partial Public Class DesignSection
             If GetNumberOfWalls() > 0 Then
                 For iWall As Integer = 1 To GetNumberOfWalls()
                     For iStage As Integer = 0 To GetNumberOfStages()
-                        Walls(iWall).Stages(iStage).WaterData.UseCustomConsistencyChecks = Walls(0).Stages(iStage).WaterData.UseCustomConsistencyChecks
+                        Walls(iWall).Stages(iStage).WaterData.UseWaterLine = Walls(0).Stages(iStage).WaterData.UseWaterLine
                     Next
                 Next
             End If

@@ -292,8 +292,8 @@ Public Class systematicFEMmodel3D
                     slabaxial = -F.MyLoads(iLd).ReturnCriticalLoadAxial(ist)
                     slabyy = F.MyLoads(iLd).ReturnCriticalLoadHorizontalyy(ist)
                     slabxx = F.MyLoads(iLd).ReturnCriticalLoadHorizontalxx(ist)
-                    slabmx = F.MyLoads(iLd).TotalLoadMx(ist)
-                    slabmy = F.MyLoads(iLd).TotalLoadMy(ist)
+                    slabmx = F.MyLoads(iLd).MomentResults(ist)
+                    slabmy = F.MyLoads(iLd).ExtraResultsH(ist)
                     Dim gslabx As Double = F.MyLoads(iLd).X
                     Dim gslaby As Double = F.MyLoads(iLd).Y
                     F.SetCoordinatesX1Y1toGlobal(gslabx, gslaby)
