@@ -231,7 +231,7 @@ Partial Module BoreholeImport
                                     layer.EL = groundlevel - oLayer.Stress.GetValueOrDefault(BinaryResources.GetDouble(8))
                                     layer.SoilTypeIndex = iSoil
                                     layer.OCR = Math.Max(BinaryResources.GetDouble(9), PileDesign.Sleeves(iSoil).OCR)
-                                    layer.Ko = EarthPressure.ComputeKoFromOcr(PileDesign.Sleeves(iSoil), layer.OCR)
+                                    layer.Ko = EarthPressure.Ko_nOCR(PileDesign.Sleeves(iSoil), layer.OCR)
                                     soilBoring.Layers.Add(layer)
                                 End If
                             Next

@@ -28,9 +28,9 @@ Public Class FRM_ExternalLoadImporter
             Me.Data.TYPE = TypeComboBox.SelectedIndex
 
             For Each ITm In Me.Data.Items
-                ITm.Load.x = ITm.Point.X
-                ITm.Load.y = ITm.Point.Y
-                ITm.Load.z = ITm.Point.Z
+                ITm.Load.OffsetX = ITm.Point.X
+                ITm.Load.OffsetY = ITm.Point.Y
+                ITm.Load.OffsetZ = ITm.Point.Z
             Next
             Me.Data.FilePath = PathTextBox.Text
             Me.Data.UseBoundingBox = PassAllCheckBox.Checked

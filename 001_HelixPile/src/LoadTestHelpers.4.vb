@@ -342,7 +342,7 @@ Partial Module LoadTestHelpers
                 End If
                 ' Calculate Ko from OCR and friction angle using standard formula
                 s.KoNormallyConsolidated = 1.0# - Math.Sin(GeometryHelpers.ToRadians(s.FrictionAngle))
-                l2.Ko = EarthPressure.ComputeKoFromOcr(s, l2.OCR)
+                l2.Ko = EarthPressure.Ko_nOCR(s, l2.OCR)
 
                 b.Layers.Add(l2)
 

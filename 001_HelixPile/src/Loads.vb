@@ -642,6 +642,32 @@ Module Loads
             Next
 
         End Sub
+        Sub AddStage()
+            For Each L In MyLoads : L.AddStage() : Next
+        End Sub
+        Sub InsertStage(ByRef ID As Integer)
+            For Each L In MyLoads : L.InsertStage(ID) : Next
+        End Sub
+        Sub DeleteStage(ByRef ID As Integer)
+            For Each L In MyLoads : L.VAL.RemoveAt(ID) : Next
+        End Sub
+        Sub CopyStage(ByVal FromID As Integer, ByVal ToID As Integer)
+            For Each L In MyLoads : L.VAL(ToID) = L.VAL(FromID).Clone() : Next
+        End Sub
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
+            X *= U.L : Y *= U.L : Z *= U.L
+            For Each L In MyLoads
+                L.OffsetX *= U.L : L.OffsetY *= U.L : L.OffsetZ *= U.L
+                For Each S In L.VAL
+                    S.FX *= U.PoissonRatio : S.FY *= U.PoissonRatio : S.FZ *= U.PoissonRatio
+                    S.Mxx *= U.Moment : S.Myy *= U.Moment : S.Mzz *= U.Moment
+                    If DoRound Then
+                        S.FX = Math.Round(S.FX, U.rF) : S.FY = Math.Round(S.FY, U.rF) : S.FZ = Math.Round(S.FZ, U.rF)
+                        S.Mxx = Math.Round(S.Mxx, U.rF) : S.Myy = Math.Round(S.Myy, U.rF) : S.Mzz = Math.Round(S.Mzz, U.rF)
+                    End If
+                Next
+            Next
+        End Sub
     End Class
 
 
@@ -824,6 +850,24 @@ Module Loads
             Dim stg0 As New StagePointLoad
             stg0 = VAL.Item(ID).Clone
             VAL.Insert(ID, stg0)
+        End Sub
+        Function Clone() As BasicLoad
+            Dim B2 As BasicLoad = DirectCast(MemberwiseClone(), BasicLoad)
+            B2.VAL = New List(Of StagePointLoad)
+            For Each S In VAL : B2.VAL.Add(S.Clone()) : Next
+            Return B2
+        End Function
+        Sub SetActiveState(ByVal A As Boolean, Optional ByVal StartID As Integer = 0, Optional ByVal StopID As Integer = -1)
+            If StopID < 0 Then StopID = VAL.Count - 1
+            For i = StartID To Math.Min(StopID, VAL.Count - 1)
+                VAL(i).IsActive = A
+            Next
+        End Sub
+        Sub SetLoadsStages(ByRef NVL As Double, ByRef NLL As Double, ByVal StartID As Integer, ByVal StopID As Integer)
+            'vertical (FZ) and lateral (FX) load of the stages StartID to StopID
+            For i = StartID To Math.Min(StopID, VAL.Count - 1)
+                VAL(i).FZ = NVL : VAL(i).FX = NLL
+            Next
         End Sub
         Sub PassSameLoadToAllStages(ByRef FX As Double, ByRef FZ As Double, ByRef Mx As Double, ByRef FY As Double, ByRef [My] As Double, ByRef Mz As Double)
 
@@ -1941,6 +1985,31 @@ HereFS:
                 CopyStage(j - 1, j, True)
             Next
 
+        End Sub
+        Sub CopyStage(ByVal FromID As Integer, ByVal ToID As Integer, ByVal CopyActive As Boolean)
+            Qxs(ToID) = Qxs(FromID) : Qxf(ToID) = Qxf(FromID)
+            Qys(ToID) = Qys(FromID) : Qyf(ToID) = Qyf(FromID)
+            Qzs(ToID) = Qzs(FromID) : Qzf(ToID) = Qzf(FromID)
+            Li(ToID) = Li(FromID) : Lf(ToID) = Lf(FromID)
+            If CopyActive Then IsActive(ToID) = IsActive(FromID)
+        End Sub
+        Sub DeleteStage(ByRef StageID As Integer)
+            Dim n As Integer = IsActive.GetUpperBound(0)
+            For j = StageID To n - 1
+                CopyStage(j + 1, j, True)
+            Next
+            ResetStages(n - 1)
+        End Sub
+        Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+            'Q are pressures (kPa), Li and Lf the lengths they act on
+            For i = 0 To IsActive.GetUpperBound(0)
+                Qxs(i) *= U.S : Qxf(i) *= U.S : Qys(i) *= U.S
+                Qyf(i) *= U.S : Qzs(i) *= U.S : Qzf(i) *= U.S
+                Li(i) *= U.L : Lf(i) *= U.L
+                If DoRound Then
+                    Li(i) = Math.Round(Li(i), U.rL) : Lf(i) = Math.Round(Lf(i), U.rL)
+                End If
+            Next
         End Sub
 
         Sub GenerateTable(ByRef MyTable(,) As String)

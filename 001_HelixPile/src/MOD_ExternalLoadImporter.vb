@@ -700,8 +700,8 @@ Module MOD_ExternalLoadImporter
                         FLcase.MyLoads.Add(o.MyLoad.Clone)
                         'Shift all loads by DX and DY values
                         For Each ml In FLcase.MyLoads
-                            FLcase.X = ml.x + o.DX
-                            FLcase.Y = ml.y + o.DY
+                            FLcase.X = ml.OffsetX + o.DX
+                            FLcase.Y = ml.OffsetY + o.DY
                         Next
                         ft.MyLoads.Add(FLcase)
                     End If

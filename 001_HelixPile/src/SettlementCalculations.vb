@@ -156,7 +156,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim ColSoil = lSoils(Col.Zone.GetSoilIndexAtStage(ik, BinaryResources.GetDouble(9)))
 
             Dim Ka As Double = EarthPressure.Rankine_Ka(ColSoil.FrictionAngle, CBool(BinaryResources.GetInt(1)))
-            Dim KoColumnLoc As Double = EarthPressure.ComputeKoFromOcr(Cloutm, BinaryResources.GetDouble(9))
+            Dim KoColumnLoc As Double = EarthPressure.Ko_nOCR(Cloutm, BinaryResources.GetDouble(9))
 
             ' Ko starts equal to KoColumnLoc, and the two are passed separately into ReturnShDIFF
             ' and Delta_shs.
@@ -462,7 +462,7 @@ ByRef r2 As Double, ByRef eStar As Double, ByRef qs As Double, ByRef sigmaVC As 
             Dim ColSoil = lSoils(Col.Zone.GetSoilIndexAtStage(ik, BinaryResources.GetDouble(9)))
 
             Dim Ka As Double = EarthPressure.Rankine_Ka(ColSoil.FrictionAngle, CBool(BinaryResources.GetInt(1)))
-            Dim K0 As Double = EarthPressure.ComputeKoFromOcr(Cloutm, BinaryResources.GetDouble(9))
+            Dim K0 As Double = EarthPressure.Ko_nOCR(Cloutm, BinaryResources.GetDouble(9))
             Dim OCR As Double = BinaryResources.GetDouble(8)
 
             Dim lasted As Integer = cl.ZCoord.GetUpperBound(BinaryResources.GetInt(1))

@@ -319,7 +319,7 @@ Module SoilDescriptionModule
             SOIL.ConstantVolumeFrictionAngle = SOIL.FrictionAngle
             SOIL.FRpeak = SOIL.FrictionAngle
 
-            SOIL.KoNormallyConsolidated = EarthPressure.ComputeKoFromOcr(SOIL, SOIL.OCR)
+            SOIL.KoNormallyConsolidated = EarthPressure.Ko_nOCR(SOIL, SOIL.OCR)
         End Sub
 
         ''' <summary>

@@ -158,7 +158,7 @@ Partial Module SoilReinforcement
                         Dim useFemResults As Boolean = False
                         If section.UseFE() = True Then
                             If supports.Item(iSup).FemResults IsNot Nothing Then
-                                If supports.Item(iSup).FemResults(stage).Positions.GetUpperBound(0) > 0 Then useFemResults = True
+                                If supports.Item(iSup).FemResults(stage).ArcLength.GetUpperBound(0) > 0 Then useFemResults = True
                             End If
                         End If
                         If useFemResults = True Then

@@ -239,12 +239,12 @@ Partial Module SoilReinforcement
         End Try
         fott = System.Math.Max(fott, DSE)
         Dim EndIndex As Integer = Strut.FemResults(i).x.GetUpperBound(0)
-        Strut.LeftMoments(i) = Strut.FemResults(i).Mt(0)
-        Strut.RightMoments(i) = Strut.FemResults(i).Mb(EndIndex)
+        Strut.LeftMoments(i) = Strut.FemResults(i).TopMoment(0)
+        Strut.RightMoments(i) = Strut.FemResults(i).BottomMoment(EndIndex)
         Dim Mll As Double = Strut.LeftMoments(i) * fott
         Dim Mrr As Double = Strut.RightMoments(i) * fott
         If Strut.WallIndexEnd < 0 Or Strut.WallIndex < 0 Then
-            Strut.AdhesionFactors(i) = Strut.FemResults(i).Qt(0)
+            Strut.AdhesionFactors(i) = Strut.FemResults(i).TopShear(0)
             Strut.AuxValue6(i) = Strut.AdhesionFactors(i)
         End If
         Dim Vll As Double = Strut.AdhesionFactors(i) * fott
@@ -253,7 +253,7 @@ Partial Module SoilReinforcement
         'bending
         Dim Mu As Double
         For j As Integer = 1 To EndIndex - 1
-            Mu = System.Math.Max(Mu, Strut.FemResults(i).Mb(j))
+            Mu = System.Math.Max(Mu, Strut.FemResults(i).BottomMoment(j))
         Next
 
         'factoring up

@@ -172,13 +172,13 @@ Partial Public Class DesignSection
 
                     For s = 0 To Me.GetNumberOfStages()
                         If sup.IsActive(s) Then
-                            sup.LeftMoments(s) = sup.FemResults(s).Mt(0)
-                            sup.AdhesionFactors(s) = sup.FemResults(s).Qt(0)
+                            sup.LeftMoments(s) = sup.FemResults(s).TopMoment(0)
+                            sup.AdhesionFactors(s) = sup.FemResults(s).TopShear(0)
                             ' The last index of x is used as the bottom element for Mb and Qb, so
                             ' those arrays must be at least as long as x.
                             Dim el_bottomnode = sup.FemResults(s).x.GetUpperBound(0)
-                            sup.RightMoments(s) = sup.FemResults(s).Mb(el_bottomnode)
-                            sup.AuxValue6(s) = sup.FemResults(s).Qb(el_bottomnode)
+                            sup.RightMoments(s) = sup.FemResults(s).BottomMoment(el_bottomnode)
+                            sup.AuxValue6(s) = sup.FemResults(s).BottomShear(el_bottomnode)
 
                             ' The primary moment is taken only with at least three elements.
                             ' Otherwise MomentsPrimary keeps its previous value for this stage.
@@ -191,8 +191,8 @@ Partial Public Class DesignSection
                                 ' example, interior Mb {12, -30, 5} gives -30. On a tie the
                                 ' positive value wins.
                                 For e = 1 To sup.FemResults(s).x.GetUpperBound(0) - 1
-                                    maxm = Math.Max(sup.FemResults(s).Mb(e), maxm)
-                                    minm = Math.Min(sup.FemResults(s).Mb(e), minm)
+                                    maxm = Math.Max(sup.FemResults(s).BottomMoment(e), maxm)
+                                    minm = Math.Min(sup.FemResults(s).BottomMoment(e), minm)
                                 Next
                                 sup.MomentsPrimary(s) = maxm
                                 If Math.Abs(minm) > maxm Then sup.MomentsPrimary(s) = minm
@@ -218,7 +218,7 @@ Partial Public Class DesignSection
                                 suppel.MySupport.AxialForces(s) = suppel.MySupport.AxialForces(s)
                             Case St.GeoGrid
                                 ' GeoGrid takes the last Nb entry as its axial force.
-                                suppel.MySupport.AxialForces(s) = suppel.FemResults(s).Nb(suppel.FemResults(s).Nb.GetUpperBound(0))
+                                suppel.MySupport.AxialForces(s) = suppel.FemResults(s).BottomNormal(suppel.FemResults(s).BottomNormal.GetUpperBound(0))
                             Case St.GeoNailGrid
 
                         End Select
@@ -238,7 +238,7 @@ Partial Public Class DesignSection
                             Case St.GeoPile
                                 ' The pile axial force is the last entry of Nb. An exception skips
                                 ' the remaining stages of this support only.
-                                sup.AxialForces(s) = sup.FemResults(s).Nb(sup.FemResults(s).Nb.GetUpperBound(0))
+                                sup.AxialForces(s) = sup.FemResults(s).BottomNormal(sup.FemResults(s).BottomNormal.GetUpperBound(0))
                         End Select
                     End If
                 Next

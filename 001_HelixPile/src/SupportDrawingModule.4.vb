@@ -7,22 +7,22 @@ Partial Module SupportDrawingModule
             Dim tr1 As Integer, tr2 As Integer, tr4 As Integer, tr6 As Integer
             Dim ss As Integer = Usys.UnitSystem
             Dim i As Integer
-            Dim nLi As Integer = AnalysisSA2D.FemResults(y).Li.GetUpperBound(0)
+            Dim nLi As Integer = AnalysisSA2D.FemResults(y).ArcLength.GetUpperBound(0)
             Dim Xbegin As Double = AnalysisSA2D.BaseOffset, Ybegin As Double = AnalysisSA2D.Elevation
             Dim coorXNotRotate(nLi) As Double, coorYNotRotate(nLi) As Double, N1(nLi) As Double, VF(nLi) As Double, M1(nLi) As Double, M2(nLi) As Double, Temp(nLi) As Double, VC(nLi) As Double
             Dim PrestressW As Double = -AnalysisSA2D.Lfree * Math.Cos(AnalysisSA2D.Angle * Math.PI / 180) / nLi
             Dim MinM1 As Double, MaxM2 As Double, IndexminM1 As Integer = -1, IndexmaxM2 As Integer = -1
             For i = 0 To nLi
-                coorXNotRotate(i) = AnalysisSA2D.BaseOffset - AnalysisSA2D.FemResults(y).Li(i) * Math.Cos(GeometryHelpers.ToRadians(AnalysisSA2D.Angle))
-                coorYNotRotate(i) = AnalysisSA2D.Elevation - AnalysisSA2D.FemResults(y).Li(i) * Math.Sin(GeometryHelpers.ToRadians(AnalysisSA2D.Angle))
+                coorXNotRotate(i) = AnalysisSA2D.BaseOffset - AnalysisSA2D.FemResults(y).ArcLength(i) * Math.Cos(GeometryHelpers.ToRadians(AnalysisSA2D.Angle))
+                coorYNotRotate(i) = AnalysisSA2D.Elevation - AnalysisSA2D.FemResults(y).ArcLength(i) * Math.Sin(GeometryHelpers.ToRadians(AnalysisSA2D.Angle))
                 AnalysisSA2D.FemResults(y).getQ(M1(i), M2(i), coorXNotRotate(i), coorYNotRotate(i))
                 AnalysisSA2D.FemResults(y).getReactionY(Temp(i), VC(i), coorXNotRotate(i), coorYNotRotate(i))
                 M1(i) = M1(i) / AnalysisSA2D.Spacing
                 M2(i) = M2(i) / AnalysisSA2D.Spacing
             Next
-            For i = 0 To AnalysisSA2D.FemResults(y).Li.GetUpperBound(0)
-                N1(i) = AnalysisSA2D.FemResults(y).Mt(i) / AnalysisSA2D.Spacing
-                VF(i) = AnalysisSA2D.FemResults(y).Mt(i) / AnalysisSA2D.Spacing
+            For i = 0 To AnalysisSA2D.FemResults(y).ArcLength.GetUpperBound(0)
+                N1(i) = AnalysisSA2D.FemResults(y).TopMoment(i) / AnalysisSA2D.Spacing
+                VF(i) = AnalysisSA2D.FemResults(y).TopMoment(i) / AnalysisSA2D.Spacing
                 M1(i) = M1(i) / AnalysisSA2D.Spacing
                 If N1(i) < MinM1 Then
                     IndexminM1 = i

@@ -530,7 +530,7 @@ Partial Friend Module SurfaceLineModule
                 MySPTBoring.Layers(i).OCR = OCRm(aa)
                 ' The normally consolidated Ko is overwritten here by the value derived from the
                 ' layer's OCR.
-                MySPTBoring.Layers(i).Ko = EarthPressure.ComputeKoFromOcr(MySoils(PositionInLayer(aa)), MySPTBoring.Layers(i).OCR)
+                MySPTBoring.Layers(i).Ko = EarthPressure.Ko_nOCR(MySoils(PositionInLayer(aa)), MySPTBoring.Layers(i).OCR)
             Next i
         End Sub
         ''' <summary>

@@ -417,10 +417,10 @@ Module WallOptimizers
             For Each bll In rt3.Blocks
                 nd3.Weights.Add(bll.Height)
                 Dim bm2 As Double = 0
-                If bll.CopeBottomL.a Then bm2 = Math.Max(bm2, bll.CopeBottomL.c * cs.ProjectInfo.x)
-                If bll.CopeBottomR.a Then bm2 = Math.Max(bm2, bll.CopeBottomR.c * cs.ProjectInfo.x)
-                If bll.CopeTopL.a Then bm2 = Math.Max(bm2, bll.CopeTopL.c * cs.ProjectInfo.x)
-                If bll.CopeTopR.a Then bm2 = Math.Max(bm2, bll.CopeTopR.c * cs.ProjectInfo.x)
+                If bll.CopeBottomL.Active Then bm2 = Math.Max(bm2, bll.CopeBottomL.HorizontalCut * cs.ProjectInfo.x)
+                If bll.CopeBottomR.Active Then bm2 = Math.Max(bm2, bll.CopeBottomR.HorizontalCut * cs.ProjectInfo.x)
+                If bll.CopeTopL.Active Then bm2 = Math.Max(bm2, bll.CopeTopL.HorizontalCut * cs.ProjectInfo.x)
+                If bll.CopeTopR.Active Then bm2 = Math.Max(bm2, bll.CopeTopR.HorizontalCut * cs.ProjectInfo.x)
                 nd3.LowerBounds.Add(df + bm2) : nd3.UpperBounds.Add(ht + bm2)
             Next
             If rt3.Blocks.Count > 2 Then

@@ -111,26 +111,26 @@ Partial Module WallStressCalculator
             If Not oblock Is Nothing Then
                 'add top elment
                 Dim otopblock As SegmentGeometry.SegmentBlock = oblock.Clone()
-                otopblock.CopeTopR.A = True
-                otopblock.CopeTopR.nvf = Math.Round(otopblock.Height * (1 / 6) * osettings.Scale, osettings.Alignment)
-                otopblock.CopeTopR.c = otopblock.CopeTopR.nvf * (10 / 12)
+                otopblock.CopeTopR.Active = True
+                otopblock.CopeTopR.VerticalCut = Math.Round(otopblock.Height * (1 / 6) * osettings.Scale, osettings.Alignment)
+                otopblock.CopeTopR.HorizontalCut = otopblock.CopeTopR.VerticalCut * (10 / 12)
                 Blocks.Add(otopblock.Clone())
                 Dim obl As SegmentGeometry.SegmentBlock = New SegmentGeometry.SegmentBlock()
                 obl = otopblock.Clone()
 
-                obl.CopeTopR.A = False
-                obl.CopeBottomL.A = True
-                obl.CopeBottomL.c = otopblock.CopeTopR.c
-                obl.CopeBottomL.nvf = otopblock.CopeTopR.nvf
+                obl.CopeTopR.Active = False
+                obl.CopeBottomL.Active = True
+                obl.CopeBottomL.HorizontalCut = otopblock.CopeTopR.HorizontalCut
+                obl.CopeBottomL.VerticalCut = otopblock.CopeTopR.VerticalCut
 
-                obl.Offset = otopblock.CopeTopR.c
+                obl.Offset = otopblock.CopeTopR.HorizontalCut
                 Blocks.Add(obl.Clone())
 
                 Dim htop As Double = otopblock.Height * 2
-                obl.CopeBottomR.A = False
+                obl.CopeBottomR.Active = False
                 Dim hmaxtyp As Double = otopblock.Height * (10 / 12)
                 Dim hdecrerement As Double = (1 / 1.2)
-                obl.Width = otopblock.Width + (-obl.Offset * (1 / 6) - obl.CopeBottomL.c) * osettings.Span
+                obl.Width = otopblock.Width + (-obl.Offset * (1 / 6) - obl.CopeBottomL.HorizontalCut) * osettings.Span
                 obl.Btop = obl.Width
                 obl.Offset = Math.Round((obl.Width - otopblock.Width) * osettings.Scale, osettings.Alignment + 1)
 
@@ -142,8 +142,8 @@ Partial Module WallStressCalculator
                     LeftBottomRatiox = (LeftBottomRatio - mainblockB) / Hreast2
                 End If
 
-                obl.CopeBottomR.A = False
-                obl.CopeBottomL.A = False
+                obl.CopeBottomR.Active = False
+                obl.CopeBottomL.Active = False
                 Do While htop < Me.WallHeight
                     obl.Height *= hdecrerement
                     obl.Height = Math.Round(Math.Min(obl.Height, hmaxtyp), 4)
@@ -172,7 +172,7 @@ Partial Module WallStressCalculator
                 End If
                 mainblockB = Blocks(i).Width
                 For j = i To Math.Max(2, i - 1) Step -1
-                    If Blocks(j).Width = mainblockB Then Blocks(j).Width += Math.Round(otopblock.CopeTopR.c / 2 * osettings.Span, 2) : Blocks(j).Btop = Blocks(j).Width
+                    If Blocks(j).Width = mainblockB Then Blocks(j).Width += Math.Round(otopblock.CopeTopR.HorizontalCut / 2 * osettings.Span, 2) : Blocks(j).Btop = Blocks(j).Width
                 Next
             End If
 

@@ -361,10 +361,10 @@ Partial Module WallStressCalculator
 
             For Each Block In Blocks
                 If (If(Block.Offset = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Or (If(Block.OffsetTop = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Then Return BinaryResources.GetInt(0) <> 0
-                If Block.CopeBottomL.a Then Return BinaryResources.GetInt(0) <> 0
-                If Block.CopeBottomR.a Then Return BinaryResources.GetInt(0) <> 0
-                If Block.CopeTopL.a Then Return BinaryResources.GetInt(0) <> 0
-                If Block.CopeTopR.a Then Return BinaryResources.GetInt(0) <> 0
+                If Block.CopeBottomL.Active Then Return BinaryResources.GetInt(0) <> 0
+                If Block.CopeBottomR.Active Then Return BinaryResources.GetInt(0) <> 0
+                If Block.CopeTopL.Active Then Return BinaryResources.GetInt(0) <> 0
+                If Block.CopeTopR.Active Then Return BinaryResources.GetInt(0) <> 0
             Next
             Return BinaryResources.GetInt(1) <> 0
         End Function

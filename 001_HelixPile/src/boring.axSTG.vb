@@ -810,7 +810,7 @@ Line1:
                         l1.EL = ySects(i)
                         l1.OCR = Math.Max(ocr, BinaryResources.GetDouble(9))
                         l1.SoilTypeIndex = SoilIndex
-                        l1.Ko = EarthPressure.ComputeKoFromOcr(ocrs(SoilIndex), ocr)
+                        l1.Ko = EarthPressure.Ko_nOCR(ocrs(SoilIndex), ocr)
 
                         Call B.Layers.Insert(BinaryResources.GetInt(0), l1)
 
@@ -842,7 +842,7 @@ Line1:
                             l1.EL = ySects(i)
                             l1.OCR = Math.Max(ocr, BinaryResources.GetDouble(9))
                             l1.SoilTypeIndex = SoilIndex
-                            l1.Ko = EarthPressure.ComputeKoFromOcr(ocrs(SoilIndex), ocr)
+                            l1.Ko = EarthPressure.Ko_nOCR(ocrs(SoilIndex), ocr)
 
                             Dim l1b As New BoringHelpers.SoilLayer
                             B.Layers(i1).Copy(l1b)
@@ -867,7 +867,7 @@ Line1:
                             l1.EL = ySects(i)
                             l1.OCR = Math.Max(ocr, BinaryResources.GetDouble(9))
                             l1.SoilTypeIndex = SoilIndex
-                            l1.Ko = EarthPressure.ComputeKoFromOcr(ocrs(SoilIndex), ocr)
+                            l1.Ko = EarthPressure.Ko_nOCR(ocrs(SoilIndex), ocr)
 
 
                             B.Layers(i2).Copy(l1b)
