@@ -2,7 +2,7 @@ Partial Module FlowBoundaryHelpers
     Public Function FSHYD_SimpleFlow(ByRef stageIndex As Integer, ByRef solver As WallAnalysis.WallSolver, ByRef stage As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2,
                                               ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef writeReport As Boolean, ByRef builder As FormulaFormatting.FractionBuilder, ByRef flowSettings As FlowBoundaryHelpers.FlowSettings) As Double
         Dim groundLeft, groundRight, waterLeft, waterRight, upliftLeft, upliftRight As Double
-        Dim waterWeight As Double = flowSettings.Multiplier * projectInfo.Gap
+        Dim waterWeight As Double = flowSettings.Height * projectInfo.Gap
         Dim index As Integer
         Dim stabFactor As Double = BinaryResources.GetDouble(9)
         Dim dstFactor As Double = BinaryResources.GetDouble(9)
@@ -12,10 +12,10 @@ Partial Module FlowBoundaryHelpers
         groundLeft = stage.LeftSurface(stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         groundRight = stage.RightSurface(BinaryResources.GetInt(1)).Y
         waterLeft = options.Z
-        waterRight = options.AlternateLevel
-        If options.HasSurfaceCurve = True Then
-            waterLeft = options.SurfaceCurve.Y_Surface(solver.RES.x)
-            waterRight = options.SurfaceCurve.Y_Surface(stage.RightSurface(BinaryResources.GetInt(1)).X)
+        waterRight = options.PrimaryValue
+        If options.UseWaterLine = True Then
+            waterLeft = options.CustomSurface.Y_Surface(solver.RES.x)
+            waterRight = options.CustomSurface.Y_Surface(stage.RightSurface(BinaryResources.GetInt(1)).X)
         End If
 
         If waterLeft > groundLeft Then

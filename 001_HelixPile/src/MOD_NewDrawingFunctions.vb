@@ -1621,13 +1621,13 @@ Module MOD_NewDrawingFunctions
             myP.Color = Color.Red
             Dim angle_force As Double
             Try
-                angle_force = FindAnglefromX(MyL.TotalLoadXmax(MyStage), MyL.TotalLoadZcomp(MyStage), 0, 0)
+                angle_force = FindAnglefromX(MyL.HorizontalXPrimary(MyStage), MyL.AxialPrimary(MyStage), 0, 0)
                 ' Adds the pile's tilt to the load angle, corrected for unequal axis scales as
                 ' atan(tan(90° - Angle)*ScaleX/ScaleY). A vertical pile adds 0.
                 angle_force = angle_force + Math.Atan(Math.Tan(Math.PI / 2 - (MySP.Angle * Math.PI / 180)) * MyG.XScale / MyG.YScale)
             Catch ex As Exception
             End Try
-            RSLT = Math.Round((MyL.TotalLoadXmax(MyStage) ^ 2 + MyL.TotalLoadZcomp(MyStage) ^ 2) ^ 0.5, 3)
+            RSLT = Math.Round((MyL.HorizontalXPrimary(MyStage) ^ 2 + MyL.AxialPrimary(MyStage) ^ 2) ^ 0.5, 3)
             DP.ActualX = MyL.X
             DP.ActualY = MyL.Z
             DP.Handle.X = x1
@@ -1786,7 +1786,7 @@ Module MOD_NewDrawingFunctions
             If MyG.Xmin >= 10 Then Xlog = Math.Log(MyG.Xmin, 10)
             Dim IsText As Boolean = False
             Dim X0, Y0, jj As Integer
-            i = MyD.MarkSize + 5 : jj = i
+            i = MyD.MarkerSize + 5 : jj = i
 
             Try
                 If MyG.ReverseXAxis = False Then
@@ -1810,22 +1810,22 @@ Module MOD_NewDrawingFunctions
                 y1 = Yo + (Yval - Ymax) * yref * Ratio_Y
                 DP.ActualX = Xval
                 DP.ActualY = Yval
-                If MyD.ShowXvalues = True Or MyD.ShowYvalues = True Then
+                If MyD.ShowCaption = True Or MyD.ShowDataLabels = True Then
                     IsText = True
                 End If
-                If MyD.MarkStyle = 0 Then
+                If MyD.LineWidth = 0 Then
                     X0 = x1 + 1
                     Y0 = y1 + 1
                 End If
-                Select Case MyD.MarkStyle
+                Select Case MyD.LineWidth
                     Case Is = 0
                     Case Else
                 End Select
-                If MyD.ShowXvalues = True And MyD.ShowYvalues = True Then
+                If MyD.ShowCaption = True And MyD.ShowDataLabels = True Then
                     MyText = "(" & Math.Round(Xval, 2) & "," & Math.Round(Yval, 2) & ")"
-                ElseIf MyD.ShowXvalues = False And MyD.ShowYvalues = True Then
+                ElseIf MyD.ShowCaption = False And MyD.ShowDataLabels = True Then
                     MyText = Math.Round(Yval, 2)
-                ElseIf MyD.ShowXvalues = True And MyD.ShowYvalues = False Then
+                ElseIf MyD.ShowCaption = True And MyD.ShowDataLabels = False Then
                     MyText = Math.Round(Xval, 2).ToString
                 End If
 
@@ -1834,7 +1834,7 @@ Module MOD_NewDrawingFunctions
                 ReDim PTS(3)
                 ' Xlog is reused as the diamond half-size, max(MarkSize/2 + 1, 2), so MarkSize 6
                 ' gives 4 pixels.
-                Xlog = Math.Max(MyD.MarkSize / 2 + 1, 2)
+                Xlog = Math.Max(MyD.MarkerSize / 2 + 1, 2)
                 PTS(0).X = x1
                 PTS(1).X = x1 + Xlog
                 PTS(2).X = x1

@@ -219,7 +219,7 @@ Partial Module SoilSpringSetup
         If Not Soils_i(PresData.SoilIndex(kai)).UseInVariation Then VCoordMAX = 1
 
         SU_ini = Soils_i(PresData.SoilIndex(kai)).SuStart / FsuFactorPlaxis_
-        SU_max = Soils_i(PresData.SoilIndex(kai)).Su / FsuFactorPlaxis_
+        SU_max = Soils_i(PresData.SoilIndex(kai)).UndrainedShearStrength / FsuFactorPlaxis_
         PresData.Cohesion(kai) = (Soils_i(PresData.SoilIndex(kai)).SuStart * K0Castings.Offset + Soils_i(PresData.SoilIndex(kai)).fClaySVEslope * VerticalCoordinate) / VCoordMAX
         PresData.Cohesion(kai) = Math.Min(PresData.Cohesion(kai), SU_max * K0Castings.Offset)
         PresData.Cohesion(kai) = Math.Max(PresData.Cohesion(kai), 0)
@@ -480,10 +480,10 @@ Partial Module SoilSpringSetup
             Ndepths = BUILDING_i(ZZZ).LeftSurface.GetUpperBound(0)
             KKK = 0
             SpringLat_i = BUILDING_i(ZZZ).WaterData.Z
-            SpringLatX_i = BUILDING_i(ZZZ).WaterData.a
-            If BUILDING_i(ZZZ).WaterData.f = True Then
-                SpringLat_i = BUILDING_i(ZZZ).WaterData.e.Y_Surface(RES.RES.x)
-                SpringLatX_i = BUILDING_i(ZZZ).WaterData.e.Y_Surface(BUILDING_i(ZZZ).RightSurface(0).X)
+            SpringLatX_i = BUILDING_i(ZZZ).WaterData.PrimaryValue
+            If BUILDING_i(ZZZ).WaterData.UseWaterLine = True Then
+                SpringLat_i = BUILDING_i(ZZZ).WaterData.CustomSurface.Y_Surface(RES.RES.x)
+                SpringLatX_i = BUILDING_i(ZZZ).WaterData.CustomSurface.Y_Surface(BUILDING_i(ZZZ).RightSurface(0).X)
             End If
 
             For DEPTHCOUNTER = 0 To RES.NodeCount()

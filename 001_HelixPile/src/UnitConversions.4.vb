@@ -243,8 +243,8 @@ Partial Module UnitConversions
             foundation(n).GroundProfile.Ymax = foundation(n).ProjectInfo.Top
             foundation(n).GroundProfile.Ymin = foundation(n).ProjectInfo.Bottom
 
-            foundation(n).GroundProfile.aj = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
-            foundation(n).GroundProfile.ak = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+            foundation(n).GroundProfile.XLabel = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+            foundation(n).GroundProfile.YLabel = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
 
             stages = foundation(n).Stages()
             Recheck_StagesDeepFND(stages, foundation(n).ProjectInfo, foundation(n), CountryLookup.Project3D)
@@ -355,7 +355,7 @@ Partial Module UnitConversions
                 For n = 0 To foundation.GetUpperBound(0)
                     For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
 
-                        foundation(n).Walls(workingWall).GroundWater.g = BinaryResources.GetDouble(1737)
+                        foundation(n).Walls(workingWall).GroundWater.Height = BinaryResources.GetDouble(1737)
 
 
                     Next
@@ -382,7 +382,7 @@ Partial Module UnitConversions
                 'loop through walls in each foundation and modify their crack width
                 For n = 0 To foundation.GetUpperBound(0)
                     For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
-                        foundation(n).Walls(workingWall).GroundWater.g = 0.3 * MaterialTable(1).Gravity / MaterialTable(iu).Gravity
+                        foundation(n).Walls(workingWall).GroundWater.Height = 0.3 * MaterialTable(1).Gravity / MaterialTable(iu).Gravity
                     Next
                 Next
 
