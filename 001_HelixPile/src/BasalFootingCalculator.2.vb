@@ -59,8 +59,8 @@ Partial Friend Module BasalFootingCalculator
 				SumContr.Add_SimpleText(TextDecoder.Decode("", 59121))
 			End If
 			If SFP.SoilZones.Count = 0 Then
-				For cntr = bVerSect.RES.BaseSoils(Vertic_i) To bVerSect.NodeCount()
-					zwmax = bVerSect.RES.EL(bVerSect.RES.BaseSoils(Vertic_i)) - bVerSect.RES.EL(cntr)
+				For cntr = bVerSect.RES.bb(Vertic_i) To bVerSect.NodeCount()
+					zwmax = bVerSect.RES.EL(bVerSect.RES.bb(Vertic_i)) - bVerSect.RES.EL(cntr)
 					MySoil = UnitConversions.SoilAt_XYZ(Vertic_i, bVerSect.RES.x, bVerSect.RES.EL(cntr), MyStratB, GridSize, CurrentSlice, Hyd, SRF, False, SFP, False, False, False, SlopeCoord.Slabs, SlopeCoord, BinaryResources.GetDouble(8))
 					If MySoil.SoilType <> 5 Then
 						cont_index = cont_index + 1
@@ -105,8 +105,8 @@ Partial Friend Module BasalFootingCalculator
 				Next cntr
 			Else
 				'average
-				For cntr = bVerSect.RES.BaseSoils(Vertic_i) To bVerSect.NodeCount()
-					zwmax = bVerSect.RES.EL(bVerSect.RES.BaseSoils(Vertic_i)) - bVerSect.RES.EL(cntr)
+				For cntr = bVerSect.RES.bb(Vertic_i) To bVerSect.NodeCount()
+					zwmax = bVerSect.RES.EL(bVerSect.RES.bb(Vertic_i)) - bVerSect.RES.EL(cntr)
 					If Side_that_is_out_of_Plane <= 0 Then
 						MySoil = UnitConversions.SoilAt_XYZ(Vertic_i, bVerSect.RES.x, bVerSect.RES.EL(cntr), MyStratB, GridSize, CurrentSlice, Hyd, SRF, False, SFP, False, False, False, SlopeCoord.Slabs, SlopeCoord, BinaryResources.GetDouble(8))
 					Else
@@ -257,8 +257,8 @@ columnEnd:
 					FsUltimate = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, bVerSect.RES.x, ELcmed(0), zw_lx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
 					LiningFs = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, bVerSect.RES.x - BinaryResources.GetDouble(17) * Math.Abs(lwz), ELcmed(0), zw_lx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
 					SVEfinal = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, bVerSect.RES.x - Math.Abs(lwz), ELcmed(0), zw_lx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
-					cb = bVerSect.WaterPressureP(bVerSect.RES.BaseSoils(Vertic_i), Vertic_i)
-					cw = bVerSect.ResultsRa(bVerSect.RES.BaseSoils(Vertic_i), Vertic_i)
+					cb = bVerSect.WaterPressureP(bVerSect.RES.bb(Vertic_i), Vertic_i)
+					cw = bVerSect.ResultsRa(bVerSect.RES.bb(Vertic_i), Vertic_i)
 				ElseIf Side_that_is_out_of_Plane = 1 Then
 					MyMacro.Slices = New SlopeStability2.Slice(0) {}
 					MyMacro.Slices(0) = New SlopeStability2.Slice(0)
@@ -276,8 +276,8 @@ columnEnd:
 					FsUltimate = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, CurrentSlice.X + CurrentSlice.WallWidth(), ELcmed(0), zw_rx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
 					LiningFs = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, CurrentSlice.X + CurrentSlice.WallWidth() + BinaryResources.GetDouble(17) * Math.Abs(lwz), ELcmed(0), zw_rx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
 					SVEfinal = SurfaceCalculations.SVE(SlopeCoord.Slabs, Vertic_i, CurrentSlice.X + CurrentSlice.WallWidth() + Math.Abs(lwz), ELcmed(0), zw_rx, BinaryResources.GetDouble(8), MyStratB, GridSize, CurrentSlice, True, PS.UnitSystem, Hyd, SFP, False, False, SRF, True, SlopeCoord)
-					cb = bVerSect.WaterPressureO(bVerSect.RES.BaseSoils(Vertic_i), Vertic_i)
-					cw = bVerSect.AtRestV(bVerSect.RES.BaseSoils(Vertic_i), Vertic_i)
+					cb = bVerSect.WaterPressureO(bVerSect.RES.bb(Vertic_i), Vertic_i)
+					cw = bVerSect.AtRestV(bVerSect.RES.bb(Vertic_i), Vertic_i)
 				End If
 
 				Pore_V = (FsUltimate + LiningFs + SVEfinal) / BinaryResources.GetDouble(43)

@@ -366,7 +366,7 @@ Partial Module BeamDrawing
 
             For jEL As Integer = 0 To BaseWall.RES.EL.GetUpperBound(0)
                 If BaseWall.RES.EL(jEL) > InsertionPointTop Then
-                    BaseWall.RES.c(jEL, StgNum) = True
+                    BaseWall.RES.Excluded(jEL, StgNum) = True
 
 
                 End If
@@ -379,7 +379,7 @@ Partial Module BeamDrawing
                 If BaseWall.RES.EL(jEL) >= InsertionPointBot Then
                     Exit For
                 Else
-                    BaseWall.RES.c(jEL, StgNum) = True
+                    BaseWall.RES.Excluded(jEL, StgNum) = True
 
 
                 End If

@@ -319,7 +319,7 @@ Partial Module BeamDrawing
                                 WallCapacityFS = ResultsStage.Cases(0).F_Wall
                             End If
 
-                            W1Condition.RES.PositiveIndex(k) = Find_iExc(W1Condition, MyExcavation.Walls(WallIndex).Stages(k))
+                            W1Condition.RES.bb(k) = Find_iExc(W1Condition, MyExcavation.Walls(WallIndex).Stages(k))
 
                             For j = 0 To Elmax
                                 Mcode(j) = AxialForce(j, k)
@@ -358,8 +358,8 @@ Partial Module BeamDrawing
             kWallLast = IsActive.GetUpperBound(0)
             ElemLast = Elevations.GetUpperBound(0)
 
-            ReDim C.RES.NegativeIndex(kWallLast)
-            ReDim C.RES.PositiveIndex(kWallLast)
+            ReDim C.RES.bc(kWallLast)
+            ReDim C.RES.bb(kWallLast)
             ReDim C.RES.Pressure(ElemLast, kWallLast)
 
             ReDim C.StressBb(ElemLast, kWallLast)

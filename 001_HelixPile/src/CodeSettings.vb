@@ -295,10 +295,10 @@ Module CodeSettings
 
             For t As Integer = 1 To Bm.GetNd
 
-                If Bm.RES.c(t, ComboIndex) = True Then Continue For
+                If Bm.RES.Excluded(t, ComboIndex) = True Then Continue For
 
-                If Math.Abs(Bm.RES.d(t, ComboIndex)) < PHIMn Then Return True
-                If Math.Abs(Bm.RES.e(t, ComboIndex)) < PHIMn Then Return True
+                If Math.Abs(Bm.RES.CapacityPositive(t, ComboIndex)) < PHIMn Then Return True
+                If Math.Abs(Bm.RES.CapacityNegative(t, ComboIndex)) < PHIMn Then Return True
 
             Next
 

@@ -972,8 +972,8 @@ Module RedesignHelpers
                         End If
                     End If
 
-                    If PARAM_R.RES.d(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.d(u, w)
+                    If PARAM_R.RES.CapacityPositive(u, w) <> 0 Then
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.CapacityPositive(u, w)
                         If ret0 > ret(v) Then
                             ret(v) = ret0
                             rBLt(v) = u
@@ -982,8 +982,8 @@ Module RedesignHelpers
                             rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
-                    If PARAM_R.RES.e(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.e(u, w)
+                    If PARAM_R.RES.CapacityNegative(u, w) <> 0 Then
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.CapacityNegative(u, w)
                         If ret0 < rt(v) Then
                             rt(v) = ret0
                             reBLt(v) = u
@@ -992,7 +992,7 @@ Module RedesignHelpers
                             rMet(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
-                    If PARAM_R.RES.d(u, w) = 0 Then
+                    If PARAM_R.RES.CapacityPositive(u, w) = 0 Then
                         If PARAM_R.RES.Moment(u, w) > rMt(v) Then
                             rBLt(v) = u
                             rSTt(v) = w
@@ -1000,7 +1000,7 @@ Module RedesignHelpers
                             rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
-                    If PARAM_R.RES.e(u, w) = 0 Then
+                    If PARAM_R.RES.CapacityNegative(u, w) = 0 Then
                         If PARAM_R.RES.Moment(u, w) < rMet(v) Then
                             reBLt(v) = u
                             reSTt(v) = w

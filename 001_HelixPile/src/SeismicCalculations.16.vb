@@ -41,7 +41,7 @@ Partial Module SeismicCalculations
 
             MinimumIndex = WallDesign.Find_iAtEL(CS, Stage.WallBottomActive)
             If Stage.EQ_Hexc = True Then
-                MinimumIndex = CS.RES.ExcavationIndex(StageIndex)
+                MinimumIndex = CS.RES.bb(StageIndex)
             End If
 
 

@@ -324,9 +324,9 @@ Partial Public Class SlopeAnalysis
                 If iB >= BinaryResources.GetInt(1) Then
                     ' IsCentral chooses which result array, f or g, gives the wall shear.
                     If IsCentral = BinaryResources.GetInt(0) Then
-                        FXill = F.RES.f(iB, i)
+                        FXill = F.RES.ReserveRatioPositive(iB, i)
                     Else
-                        FXill = F.RES.g(iB, i)
+                        FXill = F.RES.ReserveRatioNegative(iB, i)
                     End If
                     If ReinfTypeC.UseWallShear Then
                         varWall = BinaryResources.GetDouble(9)

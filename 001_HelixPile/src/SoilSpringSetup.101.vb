@@ -41,7 +41,7 @@ Partial Module SoilSpringSetup
                     For j = 0 To s.GetNumberOfStages()
 
                         Try
-                            s.Walls(i).Settings.RES.PositiveIndex(j) = WallDesign.Find_iExc(s.Walls(i).Settings, s.Walls(i).Stages(j))
+                            s.Walls(i).Settings.RES.bb(j) = WallDesign.Find_iExc(s.Walls(i).Settings, s.Walls(i).Stages(j))
                         Catch ex As Exception
 
                         End Try

@@ -541,7 +541,7 @@ FEM_GroundFLow:
                                 stageMode = GetInt(1)
 
                                 For idx = GetInt(1) To section.GetNumberOfStages()
-                                    section.Walls(GetInt(1)).Settings.RES.WallX = section.MyWall(GetInt(1)).X
+                                    section.Walls(GetInt(1)).Settings.RES.X = section.MyWall(GetInt(1)).X
 
                                     'RUN STAGES
                                     If section.UseConventional Then
@@ -571,7 +571,7 @@ FEM_GroundFLow:
                                 wallOrder = section.WallListFromTopToLowEL()
 
                                 For wallNo As Integer = GetInt(0) To section.GetNumberOfWalls()
-                                    section.Walls(wallNo).Settings.RES.WallX = section.MyWall(wallNo).X
+                                    section.Walls(wallNo).Settings.RES.X = section.MyWall(wallNo).X
 
                                     AnalyzeLEMspecificWall(section, wallNo, soilLayers, soilCode, codeIndex, sectionIndex,
                                         sectionInfo,
@@ -694,13 +694,13 @@ FEM_GroundFLow:
 
                                                     If section.BaseWallIsActive(wallNo, idx) Then
 
-                                                        section.Walls(wallNo).Settings.RES.ExcavationIndices(idx) = Find_iExc(section.Walls(GetInt(1)).Settings, section.Walls(wallNo).Stages(idx))
+                                                        section.Walls(wallNo).Settings.RES.bb(idx) = Find_iExc(section.Walls(GetInt(1)).Settings, section.Walls(wallNo).Stages(idx))
 
-                                                        If CheckIsLevel(section.Walls(wallNo).Stages(idx), section.Walls(wallNo).Settings, -1, GetDouble(11), section.Walls(wallNo).Settings.RES.ExcavationIndices(idx)) Then
+                                                        If CheckIsLevel(section.Walls(wallNo).Stages(idx), section.Walls(wallNo).Settings, -1, GetDouble(11), section.Walls(wallNo).Settings.RES.bb(idx)) Then
                                                             counter += GetInt(0)
                                                         End If
 
-                                                        If CheckIsLevel(section.Walls(wallNo).Stages(idx), section.Walls(wallNo).Settings, GetInt(0), GetDouble(11), section.Walls(wallNo).Settings.RES.ExcavationIndices(idx)) Then
+                                                        If CheckIsLevel(section.Walls(wallNo).Stages(idx), section.Walls(wallNo).Settings, GetInt(0), GetDouble(11), section.Walls(wallNo).Settings.RES.bb(idx)) Then
                                                             counter += GetInt(0)
                                                         End If
 

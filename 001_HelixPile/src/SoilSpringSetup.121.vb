@@ -45,88 +45,88 @@ Partial Module SoilSpringSetup
 
             Dim Last_Stage As Integer = myResults.GetNumberOfStages()
 
-            MyStageAnalysis.RES.DPAIMPlus = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.dpj1 = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MaxMomentRow = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MinMomentRow = BinaryResources.GetInt(1)
 
-            MyStageAnalysis.RES.ail1 = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.aifc = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MaxNegativeMoment = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MaxPositiveMoment = BinaryResources.GetDouble(8)
 
-            MyStageAnalysis.RES.lns = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.lns1 = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MaxMomentColumn = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MinMomentColumn = BinaryResources.GetInt(1)
 
-            MyStageAnalysis.RES.MAXM1 = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.MAXM2 = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.MAXV1 = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.MAXV2 = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakCapacityPositive = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakCapacityNegative = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakReserveRatioPositive = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakReserveRatioNegative = BinaryResources.GetDouble(8)
 
-            MyStageAnalysis.RES.ajf = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.aif = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MinShearEnvelope = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MaxShearEnvelope = BinaryResources.GetDouble(8)
 
-            MyStageAnalysis.RES.TOTALMAXRATIO = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.UtRatio_Min_M = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakStressCheck = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakShearAll = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakReserveAll = BinaryResources.GetDouble(8)
 
-            MyStageAnalysis.RES.STAGEWALLRATIO = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.STAGEWALLJ = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.STAGEWALLI = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.StressPeakLevel = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MaxShearColumn = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.MaxReserveColumn = BinaryResources.GetInt(1)
             MyStageAnalysis.RES.STAGECRITICAL = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.MAXMOMENT = BinaryResources.GetInt(1)
-            MyStageAnalysis.RES.MAXSHEAR = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.ShearPeakRow = BinaryResources.GetInt(1)
+            MyStageAnalysis.RES.ReservePeakRow = BinaryResources.GetInt(1)
 
             MyStageAnalysis.ForceAg = BinaryResources.GetDouble(8)
             MyStageAnalysis.ForceAh = BinaryResources.GetDouble(8)
             MyStageAnalysis.StageAi = BinaryResources.GetInt(1)
             MyStageAnalysis.StageAj = BinaryResources.GetInt(1)
 
-            MyStageAnalysis.RES.rmax = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.PeakMoment = BinaryResources.GetDouble(8)
             MyStageAnalysis.RES.Pmax = BinaryResources.GetDouble(8)
 
-            MyStageAnalysis.RES.Rowe = BinaryResources.GetDouble(8)
-            MyStageAnalysis.RES.Rowa = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MaxSecondaryMomentAll = BinaryResources.GetDouble(8)
+            MyStageAnalysis.RES.MaxSecondaryShearAll = BinaryResources.GetDouble(8)
 
             Dim ms As Integer = MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
-            MyStageAnalysis.RES.ail = New Double(ms) {}
-            MyStageAnalysis.RES.ajl = New Double(ms) {}
+            MyStageAnalysis.RES.PositiveEnvelope = New Double(ms) {}
+            MyStageAnalysis.RES.NegativeEnvelope = New Double(ms) {}
 
-            MyStageAnalysis.RES.aivm = New Double(ms) {}
-            MyStageAnalysis.RES.ajvm = New Double(ms) {}
+            MyStageAnalysis.RES.MaxShearI = New Double(ms) {}
+            MyStageAnalysis.RES.MaxShearJ = New Double(ms) {}
 
-            MyStageAnalysis.RES.aivl = New Double(ms) {}
-            MyStageAnalysis.RES.ajvl = New Double(ms) {}
+            MyStageAnalysis.RES.MinShearI = New Double(ms) {}
+            MyStageAnalysis.RES.MinShearJ = New Double(ms) {}
 
             MyStageAnalysis.SurchargeTerms = New Double(ms) {}
             MyStageAnalysis.AtRestTerms = New Double(ms) {}
 
-            MyStageAnalysis.RES.AIMLPLUS = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.AIML11 = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxNegativeMomentPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxPositiveMomentPerLevel = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.Aiml = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.Ajml = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxShearPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MinShearPerLevel = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.PAKFAIMAX = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.PAKFSLIPMAX = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxPressure = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxMoment = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.STAGEKMIN = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGEKPAL = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.LowerShear = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.UpperShear = New Double(Last_Stage) {}
 
             MyStageAnalysis.RES.BMS = New Double(Last_Stage) {}
             MyStageAnalysis.RES.BVS = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.ROLLBACKJ = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.ROLLBACKI = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxSecondaryMoment = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxSecondaryShear = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.STAGEMAXQRATIO = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGE_WALL_MRATIO = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGE_WALL_VRATIO = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxStressCheckPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxStressMPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxReservePerLevel = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.STAGEKPAL = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGEKMIN = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.UpperShear = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.LowerShear = New Double(Last_Stage) {}
 
-            MyStageAnalysis.RES.STAGEMAXMLRATIO = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGEKMINMSPART3D = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGEWALLMRATIO3D = New Double(Last_Stage) {}
-            MyStageAnalysis.RES.STAGEWALLJ3D = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxDisplacementPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MinDisplacementPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MaxShearDisplayPerLevel = New Double(Last_Stage) {}
+            MyStageAnalysis.RES.MinShearDisplayPerLevel = New Double(Last_Stage) {}
 
             For i = BinaryResources.GetInt(1) To Last_Stage
 
@@ -142,24 +142,24 @@ Partial Module SoilSpringSetup
                 End If
 
                 If Not SkipNodes Then
-                    For k = BinaryResources.GetInt(1) To Math.Min(MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1)), MyStageAnalysis.RES.ail.GetUpperBound(BinaryResources.GetInt(1)))
+                    For k = BinaryResources.GetInt(1) To Math.Min(MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1)), MyStageAnalysis.RES.PositiveEnvelope.GetUpperBound(BinaryResources.GetInt(1)))
 
                         'M and V are not defined for the current phase if M=EMPTY and V=EMPTY...
-                        If MyStageAnalysis.RES.NotDefined(k, i) = False Then
+                        If MyStageAnalysis.RES.Excluded(k, i) = False Then
 
                             Try
-                                MyStageAnalysis.RES.ail(k) = Math.Max(MyStageAnalysis.RES.ail(k), MyStageAnalysis.RES.Moment(k, i))
-                                If MyStageAnalysis.RES.ail(k) > Math.Abs(MyStageAnalysis.RES.aifc) Then
-                                    MyStageAnalysis.RES.DPAIMPlus = k
-                                    MyStageAnalysis.RES.aifc = -MyStageAnalysis.RES.ail(k)
-                                    MyStageAnalysis.RES.lns = i
+                                MyStageAnalysis.RES.PositiveEnvelope(k) = Math.Max(MyStageAnalysis.RES.PositiveEnvelope(k), MyStageAnalysis.RES.Moment(k, i))
+                                If MyStageAnalysis.RES.PositiveEnvelope(k) > Math.Abs(MyStageAnalysis.RES.MaxPositiveMoment) Then
+                                    MyStageAnalysis.RES.MaxMomentRow = k
+                                    MyStageAnalysis.RES.MaxPositiveMoment = -MyStageAnalysis.RES.PositiveEnvelope(k)
+                                    MyStageAnalysis.RES.MaxMomentColumn = i
                                 End If
 
-                                MyStageAnalysis.RES.ajl(k) = Math.Min(MyStageAnalysis.RES.ajl(k), MyStageAnalysis.RES.Moment(k, i))
-                                If MyStageAnalysis.RES.ajl(k) < -MyStageAnalysis.RES.ail1 Then
-                                    MyStageAnalysis.RES.ail1 = -MyStageAnalysis.RES.ajl(k)
-                                    MyStageAnalysis.RES.dpj1 = k
-                                    MyStageAnalysis.RES.lns1 = i
+                                MyStageAnalysis.RES.NegativeEnvelope(k) = Math.Min(MyStageAnalysis.RES.NegativeEnvelope(k), MyStageAnalysis.RES.Moment(k, i))
+                                If MyStageAnalysis.RES.NegativeEnvelope(k) < -MyStageAnalysis.RES.MaxNegativeMoment Then
+                                    MyStageAnalysis.RES.MaxNegativeMoment = -MyStageAnalysis.RES.NegativeEnvelope(k)
+                                    MyStageAnalysis.RES.MinMomentRow = k
+                                    MyStageAnalysis.RES.MinMomentColumn = i
                                 End If
 
 
@@ -167,35 +167,35 @@ Partial Module SoilSpringSetup
                                 MyStageAnalysis.AtRestTerms(k) = Math.Min(MyStageAnalysis.AtRestTerms(k), MyStageAnalysis.DisplacementDx(k, i))
 
                                 'RESULTS NEW CODE
-                                If MyStageAnalysis.RES.AIMLPLUS(i) < -MyStageAnalysis.RES.Moment(k, i) Then
-                                    MyStageAnalysis.RES.AIMLPLUS(i) = -MyStageAnalysis.RES.Moment(k, i)
+                                If MyStageAnalysis.RES.MaxNegativeMomentPerLevel(i) < -MyStageAnalysis.RES.Moment(k, i) Then
+                                    MyStageAnalysis.RES.MaxNegativeMomentPerLevel(i) = -MyStageAnalysis.RES.Moment(k, i)
                                 End If
 
-                                If MyStageAnalysis.RES.AIML11(i) > -MyStageAnalysis.RES.Moment(k, i) Then
-                                    MyStageAnalysis.RES.AIML11(i) = -MyStageAnalysis.RES.Moment(k, i)
+                                If MyStageAnalysis.RES.MaxPositiveMomentPerLevel(i) > -MyStageAnalysis.RES.Moment(k, i) Then
+                                    MyStageAnalysis.RES.MaxPositiveMomentPerLevel(i) = -MyStageAnalysis.RES.Moment(k, i)
                                 End If
 
 
-                                MyStageAnalysis.RES.aivm(k) = Math.Max(MyStageAnalysis.RES.aivm(k), MyStageAnalysis.RES.ShearI(k, i))
-                                MyStageAnalysis.RES.ajvm(k) = Math.Max(MyStageAnalysis.RES.ajvm(k), MyStageAnalysis.RES.ShearJ(k, i))
+                                MyStageAnalysis.RES.MaxShearI(k) = Math.Max(MyStageAnalysis.RES.MaxShearI(k), MyStageAnalysis.RES.ShearI(k, i))
+                                MyStageAnalysis.RES.MaxShearJ(k) = Math.Max(MyStageAnalysis.RES.MaxShearJ(k), MyStageAnalysis.RES.ShearJ(k, i))
 
-                                If MyStageAnalysis.RES.aif < MyStageAnalysis.RES.aivm(k) Or MyStageAnalysis.RES.aif < MyStageAnalysis.RES.ajvm(k) Then
-                                    MyStageAnalysis.RES.aif = Math.Max(MyStageAnalysis.RES.aif, MyStageAnalysis.RES.ajvm(k))
-                                    MyStageAnalysis.RES.aif = Math.Max(MyStageAnalysis.RES.aif, MyStageAnalysis.RES.aivm(k))
+                                If MyStageAnalysis.RES.MaxShearEnvelope < MyStageAnalysis.RES.MaxShearI(k) Or MyStageAnalysis.RES.MaxShearEnvelope < MyStageAnalysis.RES.MaxShearJ(k) Then
+                                    MyStageAnalysis.RES.MaxShearEnvelope = Math.Max(MyStageAnalysis.RES.MaxShearEnvelope, MyStageAnalysis.RES.MaxShearJ(k))
+                                    MyStageAnalysis.RES.MaxShearEnvelope = Math.Max(MyStageAnalysis.RES.MaxShearEnvelope, MyStageAnalysis.RES.MaxShearI(k))
                                 End If
-                                MyStageAnalysis.RES.aivl(k) = Math.Min(MyStageAnalysis.RES.aivl(k), MyStageAnalysis.RES.ShearI(k, i))
-                                MyStageAnalysis.RES.ajvl(k) = Math.Min(MyStageAnalysis.RES.ajvl(k), MyStageAnalysis.RES.ShearJ(k, i))
+                                MyStageAnalysis.RES.MinShearI(k) = Math.Min(MyStageAnalysis.RES.MinShearI(k), MyStageAnalysis.RES.ShearI(k, i))
+                                MyStageAnalysis.RES.MinShearJ(k) = Math.Min(MyStageAnalysis.RES.MinShearJ(k), MyStageAnalysis.RES.ShearJ(k, i))
 
-                                If MyStageAnalysis.RES.ajf > MyStageAnalysis.RES.aivl(k) Or MyStageAnalysis.RES.ajf > MyStageAnalysis.RES.ajvl(k) Then
-                                    MyStageAnalysis.RES.ajf = Math.Min(MyStageAnalysis.RES.ajf, MyStageAnalysis.RES.ajvl(k))
-                                    MyStageAnalysis.RES.ajf = Math.Min(MyStageAnalysis.RES.ajf, MyStageAnalysis.RES.aivl(k))
+                                If MyStageAnalysis.RES.MinShearEnvelope > MyStageAnalysis.RES.MinShearI(k) Or MyStageAnalysis.RES.MinShearEnvelope > MyStageAnalysis.RES.MinShearJ(k) Then
+                                    MyStageAnalysis.RES.MinShearEnvelope = Math.Min(MyStageAnalysis.RES.MinShearEnvelope, MyStageAnalysis.RES.MinShearJ(k))
+                                    MyStageAnalysis.RES.MinShearEnvelope = Math.Min(MyStageAnalysis.RES.MinShearEnvelope, MyStageAnalysis.RES.MinShearI(k))
                                 End If
 
-                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.Aiml(i))
-                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.Aiml(i))
+                                MyStageAnalysis.RES.MaxShearPerLevel(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.MaxShearPerLevel(i))
+                                MyStageAnalysis.RES.MaxShearPerLevel(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.MaxShearPerLevel(i))
 
-                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.Ajml(i))
-                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.Ajml(i))
+                                MyStageAnalysis.RES.MinShearPerLevel(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.MinShearPerLevel(i))
+                                MyStageAnalysis.RES.MinShearPerLevel(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.MinShearPerLevel(i))
                             Catch ex As Exception
                                 If Not MseCalculator.IsEnabled Then
                                     If ThereIsMoment Then
@@ -215,19 +215,19 @@ Partial Module SoilSpringSetup
                                 MyStageAnalysis.StageAj = i
                             End If
                             'ΤΑΣΕΙΣ ΘΛΙΨΗΣ
-                            MyStageAnalysis.RES.PAKFAIMAX(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.PAKFAIMAX(i))
-                            MyStageAnalysis.RES.PAKFSLIPMAX(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.PAKFSLIPMAX(i))
-                            MyStageAnalysis.RES.STAGEKPAL(i) = Math.Max(MyStageAnalysis.RES.T1(k, i), MyStageAnalysis.RES.STAGEKPAL(i))
-                            MyStageAnalysis.RES.STAGEKMIN(i) = Math.Min(MyStageAnalysis.RES.T1(k, i), MyStageAnalysis.RES.STAGEKMIN(i))
-                            MyStageAnalysis.RES.STAGEKPAL(i) = Math.Max(MyStageAnalysis.RES.T2(k, i), MyStageAnalysis.RES.STAGEKPAL(i))
-                            MyStageAnalysis.RES.STAGEKMIN(i) = Math.Min(MyStageAnalysis.RES.T2(k, i), MyStageAnalysis.RES.STAGEKMIN(i))
+                            MyStageAnalysis.RES.MaxPressure(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.MaxPressure(i))
+                            MyStageAnalysis.RES.MaxMoment(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.MaxMoment(i))
+                            MyStageAnalysis.RES.UpperShear(i) = Math.Max(MyStageAnalysis.RES.UpperShearI(k, i), MyStageAnalysis.RES.UpperShear(i))
+                            MyStageAnalysis.RES.LowerShear(i) = Math.Min(MyStageAnalysis.RES.UpperShearI(k, i), MyStageAnalysis.RES.LowerShear(i))
+                            MyStageAnalysis.RES.UpperShear(i) = Math.Max(MyStageAnalysis.RES.UpperShearJ(k, i), MyStageAnalysis.RES.UpperShear(i))
+                            MyStageAnalysis.RES.LowerShear(i) = Math.Min(MyStageAnalysis.RES.UpperShearJ(k, i), MyStageAnalysis.RES.LowerShear(i))
 
                             ' ROLL-BACK
-                            If MyStageAnalysis.RES.UseRollback And MyListDisplacements(i).IsWaterAffected Then
+                            If MyStageAnalysis.RES.IncludeSecondary And MyListDisplacements(i).IsWaterAffected Then
 
 
-                                MyStageAnalysis.RES.ROLLBACKJ(i) = Math.Max(MyStageAnalysis.RES.ROLLBACKJ(i), MyStageAnalysis.RES.ROLLBACK1(k, i))
-                                MyStageAnalysis.RES.ROLLBACKI(i) = Math.Max(MyStageAnalysis.RES.ROLLBACKI(i), MyStageAnalysis.RES.ROLLBACK2(k, i))
+                                MyStageAnalysis.RES.MaxSecondaryMoment(i) = Math.Max(MyStageAnalysis.RES.MaxSecondaryMoment(i), MyStageAnalysis.RES.SecondaryMoment(k, i))
+                                MyStageAnalysis.RES.MaxSecondaryShear(i) = Math.Max(MyStageAnalysis.RES.MaxSecondaryShear(i), MyStageAnalysis.RES.SecondaryShear(k, i))
 
                             End If
                             '===================END OF SECTION========================
@@ -243,25 +243,25 @@ Partial Module SoilSpringSetup
                 End If
                 '===================END OF SECTION========================
 
-                MyStageAnalysis.RES.Pmax = Math.Max(MyStageAnalysis.RES.Pmax, MyStageAnalysis.RES.PAKFAIMAX(i))
-                MyStageAnalysis.RES.rmax = Math.Max(MyStageAnalysis.RES.rmax, MyStageAnalysis.RES.PAKFSLIPMAX(i))
+                MyStageAnalysis.RES.Pmax = Math.Max(MyStageAnalysis.RES.Pmax, MyStageAnalysis.RES.MaxPressure(i))
+                MyStageAnalysis.RES.PeakMoment = Math.Max(MyStageAnalysis.RES.PeakMoment, MyStageAnalysis.RES.MaxMoment(i))
 
                 MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX EFFORT ACCEPTABLE AT WALL= " & MyStageAnalysis.RES.Pmax)
-                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX EFFORT ACCEPTABLE AT BED= " & MyStageAnalysis.RES.rmax)
+                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX EFFORT ACCEPTABLE AT BED= " & MyStageAnalysis.RES.PeakMoment)
 
-                If MyStageAnalysis.RES.UseRollback And MyListDisplacements(i).IsWaterAffected Then
+                If MyStageAnalysis.RES.IncludeSecondary And MyListDisplacements(i).IsWaterAffected Then
 
 
-                    MyStageAnalysis.RES.Rowe = Math.Max(MyStageAnalysis.RES.ROLLBACKJ(i), MyStageAnalysis.RES.Rowe)
-                    MyStageAnalysis.RES.Rowa = Math.Max(MyStageAnalysis.RES.ROLLBACKI(i), MyStageAnalysis.RES.Rowa)
+                    MyStageAnalysis.RES.MaxSecondaryMomentAll = Math.Max(MyStageAnalysis.RES.MaxSecondaryMoment(i), MyStageAnalysis.RES.MaxSecondaryMomentAll)
+                    MyStageAnalysis.RES.MaxSecondaryShearAll = Math.Max(MyStageAnalysis.RES.MaxSecondaryShear(i), MyStageAnalysis.RES.MaxSecondaryShearAll)
 
                 End If
 
-                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT= " & MyStageAnalysis.RES.AIMLPLUS(i))
-                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL RIGHT= " & MyStageAnalysis.RES.AIML11(i))
+                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT= " & MyStageAnalysis.RES.MaxNegativeMomentPerLevel(i))
+                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL RIGHT= " & MyStageAnalysis.RES.MaxPositiveMomentPerLevel(i))
 
-                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT BENDING MOMENT= " & MyStageAnalysis.RES.Aiml(i))
-                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT SHEAR FORCE= " & MyStageAnalysis.RES.Ajml(i) & TextDecoder.Decode("", 61655))
+                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT BENDING MOMENT= " & MyStageAnalysis.RES.MaxShearPerLevel(i))
+                MSGUpdate?.WriteMSG("Stage No. " & i & ": MAX INSIDE WALL LEFT SHEAR FORCE= " & MyStageAnalysis.RES.MinShearPerLevel(i) & TextDecoder.Decode("", 61655))
 
             Next
 
@@ -271,13 +271,13 @@ Partial Module SoilSpringSetup
                     If MyListDisplacements(i).IsWaterAffected Then
                         For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
-                            If Not MyStageAnalysis.RES.NotDefined(k, i) Then
+                            If Not MyStageAnalysis.RES.Excluded(k, i) Then
                                 Dim WALLMpl As Double = Math.Max(MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
                                 Dim WALLMjn As Double = Math.Max(-MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
-                                WALLMd = MyStageAnalysis.RES.MDReinf(k, i)
-                                WALLMc = MyStageAnalysis.RES.Mubil(k, i)
+                                WALLMd = MyStageAnalysis.RES.CapacityPositive(k, i)
+                                WALLMc = MyStageAnalysis.RES.CapacityNegative(k, i)
 
                                 Dim RtioM1 As Double = BinaryResources.GetDouble(8)
                                 If WALLMpl <> BinaryResources.GetDouble(8) Then
@@ -341,22 +341,22 @@ Partial Module SoilSpringSetup
                                 End Try
 
                                 Try
-                                    MyStageAnalysis.RES.STAGE_WALL_MRATIO(i) = Math.Max(MyStageAnalysis.RES.STAGE_WALL_MRATIO(i), MyStageAnalysis.RES.StressCheckM(k, i))
+                                    MyStageAnalysis.RES.MaxStressMPerLevel(i) = Math.Max(MyStageAnalysis.RES.MaxStressMPerLevel(i), MyStageAnalysis.RES.StressCheckM(k, i))
                                 Catch ex As Exception
 
                                 End Try
 
 
                                 Try
-                                    MyStageAnalysis.RES.STAGEMAXQRATIO(i) = Math.Max(MyStageAnalysis.RES.STAGEMAXQRATIO(i), MyStageAnalysis.RES.StressCheck(k, i))
+                                    MyStageAnalysis.RES.MaxStressCheckPerLevel(i) = Math.Max(MyStageAnalysis.RES.MaxStressCheckPerLevel(i), MyStageAnalysis.RES.StressCheck(k, i))
                                 Catch ex As Exception
 
                                 End Try
 
                                 Try
-                                    If MyStageAnalysis.RES.StressCheck(k, i) > MyStageAnalysis.RES.TOTALMAXRATIO Then
-                                        MyStageAnalysis.RES.TOTALMAXRATIO = Math.Max(MyStageAnalysis.RES.StressCheck(k, i), MyStageAnalysis.RES.TOTALMAXRATIO)
-                                        MyStageAnalysis.RES.STAGEWALLRATIO = i
+                                    If MyStageAnalysis.RES.StressCheck(k, i) > MyStageAnalysis.RES.PeakStressCheck Then
+                                        MyStageAnalysis.RES.PeakStressCheck = Math.Max(MyStageAnalysis.RES.StressCheck(k, i), MyStageAnalysis.RES.PeakStressCheck)
+                                        MyStageAnalysis.RES.StressPeakLevel = i
                                     End If
                                 Catch ex As Exception
 
@@ -371,15 +371,15 @@ Partial Module SoilSpringSetup
             End If
 
 
-            MyStageAnalysis.RES.UtRatio_Min_M = Math.Max(Math.Abs(MinRatio), Math.Abs(MaxRatio))
+            MyStageAnalysis.RES.PeakShearAll = Math.Max(Math.Abs(MinRatio), Math.Abs(MaxRatio))
 
 
             If Math.Abs(MinRatio) < Math.Abs(MaxRatio) Then
-                MyStageAnalysis.RES.STAGEWALLJ = DV
-                MyStageAnalysis.RES.MAXMOMENT = DW
+                MyStageAnalysis.RES.MaxShearColumn = DV
+                MyStageAnalysis.RES.ShearPeakRow = DW
             Else
-                MyStageAnalysis.RES.STAGEWALLJ = DU
-                MyStageAnalysis.RES.MAXMOMENT = DP
+                MyStageAnalysis.RES.MaxShearColumn = DU
+                MyStageAnalysis.RES.ShearPeakRow = DP
             End If
 
 
@@ -391,11 +391,11 @@ Partial Module SoilSpringSetup
             If MaxRatio = BinaryResources.GetDouble(8) Then
                 MaxM_At_MaxRatio = WALLMd
             End If
-            MyStageAnalysis.RES.MAXM1 = MaxM_At_MaxRatio
-            MyStageAnalysis.RES.MAXM2 = MinM_At_MinRatio
+            MyStageAnalysis.RES.PeakCapacityPositive = MaxM_At_MaxRatio
+            MyStageAnalysis.RES.PeakCapacityNegative = MinM_At_MinRatio
 
-            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 62830) & MyStageAnalysis.RES.MAXM1)
-            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 57620) & MyStageAnalysis.RES.MAXM2)
+            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 62830) & MyStageAnalysis.RES.PeakCapacityPositive)
+            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 57620) & MyStageAnalysis.RES.PeakCapacityNegative)
             '========================END OF SECTION ================================
             'ΕΛΕΓΧΟΣ ΤΟΥ ΤΟΙΧΟΥ ΓΙΑ ΤΗΝ ΔΙΑΤΜΗΤΙΚΗ ΤΟΥ ΑΝΤΟΧΗ ΚΑΙ ΤΗΝ ΔΙΑΤΜΗΤΙΚΗ ΤΟΥ ΚΑΘΙΕΡΩΣΗ
             If Not myResults.MyWall(WallNo).UseRT_Wall OrElse myResults.Walls(WallNo).RTWall.Type <> BinaryResources.GetInt(25) Then
@@ -405,7 +405,7 @@ Partial Module SoilSpringSetup
                     If MyListDisplacements(i).IsWaterAffected Then
                         For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
-                            If Not MyStageAnalysis.RES.NotDefined(k, i) Then
+                            If Not MyStageAnalysis.RES.Excluded(k, i) Then
 
                                 Dim WALLVImin As Double = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.ShearJ(k, i))
                                 Dim WALLVJmax As Double = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.ShearJ(k, i))
@@ -421,8 +421,8 @@ Partial Module SoilSpringSetup
                                     MyStageAnalysis.RES.ShearI(k, i) = BinaryResources.GetDouble(8)
                                 End If
 
-                                WALLVId = MyStageAnalysis.RES.Vid(k, i)
-                                WALLVJd = MyStageAnalysis.RES.Vjd(k, i)
+                                WALLVId = MyStageAnalysis.RES.ReserveRatioPositive(k, i)
+                                WALLVJd = MyStageAnalysis.RES.ReserveRatioNegative(k, i)
 
                                 If WALLVImin <> BinaryResources.GetDouble(8) Then
                                     If WALLVId = BinaryResources.GetDouble(8) Then
@@ -464,7 +464,7 @@ Partial Module SoilSpringSetup
 
                                 'Report for each coupled analysis the max shear ratio
                                 Try
-                                    MyStageAnalysis.RES.STAGE_WALL_VRATIO(i) = Math.Max(MyStageAnalysis.RES.STAGE_WALL_VRATIO(i), MyStageAnalysis.RES.StressCheckV(k, i))
+                                    MyStageAnalysis.RES.MaxReservePerLevel(i) = Math.Max(MyStageAnalysis.RES.MaxReservePerLevel(i), MyStageAnalysis.RES.StressCheckV(k, i))
 
                                 Catch ex As Exception
 
@@ -487,16 +487,16 @@ Partial Module SoilSpringSetup
                             MyStageAnalysis.RES.StressCheckM(k, i) = BinaryResources.GetDouble(8)
                             MyStageAnalysis.RES.StressCheckV(k, i) = BinaryResources.GetDouble(8)
                         Next
-                        MyStageAnalysis.RES.STAGE_WALL_VRATIO(i) = BinaryResources.GetDouble(8)
+                        MyStageAnalysis.RES.MaxReservePerLevel(i) = BinaryResources.GetDouble(8)
 
-                        MyStageAnalysis.RES.STAGE_WALL_MRATIO(i) = BinaryResources.GetDouble(8)
-                        MyStageAnalysis.RES.STAGEMAXQRATIO(i) = BinaryResources.GetDouble(8)
+                        MyStageAnalysis.RES.MaxStressMPerLevel(i) = BinaryResources.GetDouble(8)
+                        MyStageAnalysis.RES.MaxStressCheckPerLevel(i) = BinaryResources.GetDouble(8)
 
 
                     Next i
-                    MyStageAnalysis.RES.TOTALMAXRATIO = BinaryResources.GetDouble(8)
-                    MyStageAnalysis.RES.UtRatio_Min_M = BinaryResources.GetDouble(8)
-                    MyStageAnalysis.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
+                    MyStageAnalysis.RES.PeakStressCheck = BinaryResources.GetDouble(8)
+                    MyStageAnalysis.RES.PeakShearAll = BinaryResources.GetDouble(8)
+                    MyStageAnalysis.RES.PeakReserveAll = BinaryResources.GetDouble(8)
 
                     myResults.Walls(WallNo).Analysis.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
                 End If
@@ -520,32 +520,32 @@ Partial Module SoilSpringSetup
                 For i = BinaryResources.GetInt(1) To Last_Stage
                     For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.Nd()
 
-                        If MyStageAnalysis.RES.STAGEMAXMLRATIO(i) < MyStageAnalysis.RES.M3D(k, i) Then MyStageAnalysis.RES.STAGEMAXMLRATIO(i) = MyStageAnalysis.RES.M3D(k, i)
+                        If MyStageAnalysis.RES.MaxDisplacementPerLevel(i) < MyStageAnalysis.RES.Displacement(k, i) Then MyStageAnalysis.RES.MaxDisplacementPerLevel(i) = MyStageAnalysis.RES.Displacement(k, i)
 
-                        If MyStageAnalysis.RES.STAGEKMINMSPART3D(i) > MyStageAnalysis.RES.M3D(k, i) Then MyStageAnalysis.RES.STAGEKMINMSPART3D(i) = MyStageAnalysis.RES.M3D(k, i)
+                        If MyStageAnalysis.RES.MinDisplacementPerLevel(i) > MyStageAnalysis.RES.Displacement(k, i) Then MyStageAnalysis.RES.MinDisplacementPerLevel(i) = MyStageAnalysis.RES.Displacement(k, i)
 
-                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
-
-
-                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
+                        MyStageAnalysis.RES.MaxShearDisplayPerLevel(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.MaxShearDisplayPerLevel(i))
 
 
-                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
+                        MyStageAnalysis.RES.MaxShearDisplayPerLevel(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.MaxShearDisplayPerLevel(i))
 
-                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
+
+                        MyStageAnalysis.RES.MinShearDisplayPerLevel(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.MinShearDisplayPerLevel(i))
+
+                        MyStageAnalysis.RES.MinShearDisplayPerLevel(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.MinShearDisplayPerLevel(i))
                     Next
                 Next
             End If
 
 
-            MyStageAnalysis.RES.UtRatio_Min_V = Math.Max(Math.Abs(MaxRatioV), Math.Abs(MinRatioV))
+            MyStageAnalysis.RES.PeakReserveAll = Math.Max(Math.Abs(MaxRatioV), Math.Abs(MinRatioV))
 
             If Math.Abs(MinRatioV) < Math.Abs(MaxRatioV) Then
-                MyStageAnalysis.RES.STAGEWALLI = StageMaxV
-                MyStageAnalysis.RES.MAXSHEAR = NodeMaxV
+                MyStageAnalysis.RES.MaxReserveColumn = StageMaxV
+                MyStageAnalysis.RES.ReservePeakRow = NodeMaxV
             Else
-                MyStageAnalysis.RES.STAGEWALLI = StageMinV
-                MyStageAnalysis.RES.MAXSHEAR = NodeMinV
+                MyStageAnalysis.RES.MaxReserveColumn = StageMinV
+                MyStageAnalysis.RES.ReservePeakRow = NodeMinV
             End If
 
             If RtioVj = BinaryResources.GetDouble(8) Then
@@ -556,13 +556,13 @@ Partial Module SoilSpringSetup
                 MaxV_At_MaxRatioV = WALLVId
 
             End If
-            MyStageAnalysis.RES.MAXV1 = MaxV_At_MaxRatioV
-            MyStageAnalysis.RES.MAXV2 = MinV_At_MinRatioV
+            MyStageAnalysis.RES.PeakReserveRatioPositive = MaxV_At_MaxRatioV
+            MyStageAnalysis.RES.PeakReserveRatioNegative = MinV_At_MinRatioV
 
-            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 58646) & MyStageAnalysis.RES.MAXV1)
-            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 59500) & MyStageAnalysis.RES.MAXV2)
+            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 58646) & MyStageAnalysis.RES.PeakReserveRatioPositive)
+            MSGUpdate?.WriteMSG(TextDecoder.Decode("", 59500) & MyStageAnalysis.RES.PeakReserveRatioNegative)
             '=================================================
-            myResults.MaxDemand = Math.Max(myResults.MaxDemand, MyStageAnalysis.RES.UtRatio_Min_M)
+            myResults.MaxDemand = Math.Max(myResults.MaxDemand, MyStageAnalysis.RES.PeakShearAll)
             MSGUpdate?.WriteMSG(TextDecoder.Decode("", 60974) & myResults.MaxDemand & TextDecoder.Decode("", 61655))
             '=================================================
 

@@ -62,7 +62,7 @@ Partial Module SoilSpringSetup
         Dim tmp_EL_level As Double
         Dim tmp_EL_levelj As Double
         Dim tmp_EL_levelk As Double
-        p_Section.GetLeftRightWaterElev(tmp_EL_levelj, tmp_EL_levelk, p_RWmember.RES.Wall)
+        p_Section.GetLeftRightWaterElev(tmp_EL_levelj, tmp_EL_levelk, p_RWmember)
 
         If p_d = -1 Then
             tmp_EL_level = tmp_EL_levelj

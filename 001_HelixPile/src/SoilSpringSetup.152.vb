@@ -312,9 +312,9 @@ Partial Module SoilSpringSetup
                                 UseCustomLineMode, Stages(Stage).MyXML, MainForm, WA.Walls(WallCode).MyWall,
                                 WA.GetWallSection(WallCode, XmlDeepEX), Logger, XmlDeepEX)
             If Stages(Stage).FS_Cantilever >= 1.0 Then
-                ToeElevation = Solver.RES.EL(Solver.RES.ExcavationIndex(Stage)) - Stages(Stage).EmbedmentDepth
+                ToeElevation = Solver.RES.EL(Solver.RES.bb(Stage)) - Stages(Stage).EmbedmentDepth
             Else
-                ToeElevation = Solver.RES.EL(Solver.RES.ExcavationIndex(Stage))
+                ToeElevation = Solver.RES.EL(Solver.RES.bb(Stage))
             End If
             LengthIncrement = BinaryResources.GetDouble(17)
             MinStabilityFS = BinaryResources.GetDouble(83)

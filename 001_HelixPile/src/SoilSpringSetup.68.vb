@@ -145,8 +145,8 @@ Partial Module SoilSpringSetup
             slopeFlag = False
         End If
 
-        solver.RES.ExcavationNode(stage) = WallDesign.Find_iExc(solver, stg)
-        solver.RES.SurchargeNode(stage) = WallDesign.Find_iSur(solver, stg)
+        solver.RES.bb(stage) = WallDesign.Find_iExc(solver, stg)
+        solver.RES.bc(stage) = WallDesign.Find_iSur(solver, stg)
 
         driveSide = DrivingSide(stage, solver, stg, section.Walls(0).Stages(stage), options, boring, info.UnitSystem, soilLayers, codeSet, section, wallIndex, errorFlag, retWall, project)
         If driveSide = 0 Then
@@ -326,7 +326,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, stg, driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
+                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, stg, driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
             ElseIf (wallIndex < 1) = False And section.UseRightWall Then
                 UnitConversions.ProjectName = TextDecoder.Decode("", 58192) & stage & TextDecoder.Decode("", 60476)
                 Try
@@ -336,7 +336,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
+                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
             End If
         End If
 
@@ -353,7 +353,7 @@ Partial Module SoilSpringSetup
 
         Select Case section.FootingCount
             Case BinaryResources.GetInt(20) To BinaryResources.GetInt(20) + 2
-                CalculateSurchargesFromWedgeSolution(activeSolved, stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex, True)
+                CalculateSurchargesFromWedgeSolution(activeSolved, stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex, True)
         End Select
 
         If stg.DriveMethod = 0 Or stg.DriveMethod = BinaryResources.GetInt(20) And activeSet = False Then
@@ -438,7 +438,7 @@ Partial Module SoilSpringSetup
                         pressuresSet = True
 
                     Case 5, 12
-                        Dim surchargeHeight As Double = solver.RES.EL(solver.RES.SurchargeNode(stage)) - solver.RES.EL(solver.RES.ExcavationNode(stage))
+                        Dim surchargeHeight As Double = solver.RES.EL(solver.RES.bc(stage)) - solver.RES.EL(solver.RES.bb(stage))
                         message = ""
                         Select Case stg.DriveMethod
                             Case 5
@@ -748,7 +748,7 @@ Partial Module SoilSpringSetup
                 UnitConversions.ProjectName = TextDecoder.Decode("", 58381) & stage & TextDecoder.Decode("", 60476)
                 UnitConversions.Update_TXTbox(txtStatus, UnitConversions.ProjectName)
                 report.Add_SimpleText(TextDecoder.Decode("", 61760))
-                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, stg, resistSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
+                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, stg, resistSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
             ElseIf (wallIndex < 1) = False And section.UseRightWall Then
                 UnitConversions.ProjectName = TextDecoder.Decode("", 59464) & stage & TextDecoder.Decode("", 60476)
                 report.Add_SimpleText(TextDecoder.Decode("", 63045))
@@ -759,7 +759,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, section.Walls(0).Stages(stage), resistSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
+                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, section.Walls(0).Stages(stage), resistSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
             End If
         End If
 
@@ -939,7 +939,7 @@ Partial Module SoilSpringSetup
 
         Conventional_ApplyActionToEarthPressures(solver, stage, driveSide, fsDrive, fsResist, actionFactorA, actionFactorB, True, stg.MyXML, section.ProjectInfo)
         If fsBelow <> BinaryResources.GetDouble(9) Then
-            excNode = solver.RES.ExcavationNode(stage)
+            excNode = solver.RES.bb(stage)
             excNode = Math.Max(excNode, 0)
             Conventional_MultiplDrivingPressuresBelowNode(solver, stage, driveSide, fsBelow, excNode, True, stg.MyXML, section.ProjectInfo)
         End If
@@ -1148,7 +1148,7 @@ Partial Module SoilSpringSetup
             If stg.Use_FS_Embed Then
                 If (Not (stg.EmbedmentFS >= BinaryResources.GetDouble(9))) = True And stg.RequiredEmbedment > BinaryResources.GetDouble(8) Then
                     Try
-                        embedDepth = solver.RES.EL(solver.RES.ExcavationNode(stage)) - stg.WallBottomActive
+                        embedDepth = solver.RES.EL(solver.RES.bb(stage)) - stg.WallBottomActive
                         stg.EmbedmentRatio = embedDepth / stg.RequiredEmbedment
                         stg.EmbedmentFS = Math.Min(stg.EmbedmentRatio, stg.EmbedmentFS)
                         report.Add_SimpleText(TextDecoder.Decode("", 58493))

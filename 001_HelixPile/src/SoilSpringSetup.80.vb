@@ -174,7 +174,7 @@ FindElevationLable0:
             QR_TotPres(i) = Math.Round(QR_TotPres(i), 4)
         Next
 
-        LinkAboveWaterTable = Solver.RES.BaseNode(Stage)
+        LinkAboveWaterTable = Solver.RES.bb(Stage)
 
         FX_Mob = Solver.RES.EL(LinkAboveWaterTable)
 
@@ -554,15 +554,15 @@ FindElevationLable0:
 
             Try
 
-                If StageData.Use_FS_ROT = True Then StageData.FS_Rotation = FS_Toe_MULTI(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.BaseNode(Stage)), FX_Mob, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.RotationOutput1, StageData.RotationOutput2, BinaryResources.GetDouble(8), OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, WallData, DirectStiffnessMethodModel.ProjectInfo, BinaryResources.GetDouble(8))
+                If StageData.Use_FS_ROT = True Then StageData.FS_Rotation = FS_Toe_MULTI(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.bb(Stage)), FX_Mob, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.RotationOutput1, StageData.RotationOutput2, BinaryResources.GetDouble(8), OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, WallData, DirectStiffnessMethodModel.ProjectInfo, BinaryResources.GetDouble(8))
 
                 If PointsEl_Turned_off = False Then
                     If StageData.Use_FS_PAS And (FZ_2(Index_Nod_top) = BinaryResources.GetDouble(8)) = False Then
-                        StageData.FS_Passive = FS_Toe_MULTI_PAS(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.BaseNode(Stage)), FZ_2(Index_Nod_top), PointsEl(Index_Nod_top), TotMom, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.PassiveOutput1, StageData.PassiveOutput2, OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, RFM, WallData, DirectStiffnessMethodModel.ProjectInfo, BinaryResources.GetDouble(8))
+                        StageData.FS_Passive = FS_Toe_MULTI_PAS(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.bb(Stage)), FZ_2(Index_Nod_top), PointsEl(Index_Nod_top), TotMom, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.PassiveOutput1, StageData.PassiveOutput2, OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, RFM, WallData, DirectStiffnessMethodModel.ProjectInfo, BinaryResources.GetDouble(8))
                     End If
                 ElseIf StageData.Use_FS_PAS = True Then
-                    i = CInt(Int(PointsEl(POINT) + Solver.RES.BaseNode(Stage)) / BinaryResources.GetDouble(11))
-                    StageData.FS_Passive = FS_Toe_MULTI_PAS_TOTAL(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.BaseNode(Stage)), i, TotMom, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.PassiveOutput1, StageData.PassiveOutput2, OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, RFM, WallData, DirectStiffnessMethodModel.ProjectInfo)
+                    i = CInt(Int(PointsEl(POINT) + Solver.RES.bb(Stage)) / BinaryResources.GetDouble(11))
+                    StageData.FS_Passive = FS_Toe_MULTI_PAS_TOTAL(Stage, Solver, StageData, CurrentLoadCase, PointsEl(POINT), QR_NEW, Solver.RES.EL(Solver.RES.bb(Stage)), i, TotMom, LoadCaseCodes.Cases(SurchargeCase).F_WaterDR, LoadCaseCodes.Cases(SurchargeCase).F_WaterRES, IsWater, StageData.PassiveOutput1, StageData.PassiveOutput2, OperationIndex, PileName, UseCantSlope, FractionData, U_Analysis, RFM, WallData, DirectStiffnessMethodModel.ProjectInfo)
                 End If
 
                 If StageData.Use_FS_PAS = True And StageData.Use_FS_ROT = True Then

@@ -493,15 +493,15 @@ Partial Module SoilSpringSetup
 
             Try
                 If wp_i.Use_FS_ROT Then
-                    wp_i.FS_Rotation = FS_Toe_MULTI(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.ExcavationNode(j)), F_Sum, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.RotationFactorA, wp_i.RotationFactorB, BinaryResources.GetDouble(8), SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, _Wall_DB, GlobalOptions.ProjectInfo, BinaryResources.GetDouble(8))
+                    wp_i.FS_Rotation = FS_Toe_MULTI(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.bb(j)), F_Sum, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.RotationFactorA, wp_i.RotationFactorB, BinaryResources.GetDouble(8), SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, _Wall_DB, GlobalOptions.ProjectInfo, BinaryResources.GetDouble(8))
                 End If
                 If Not FixedBase Then
                     If wp_i.Use_FS_PAS And (Reac(iEnd) = BinaryResources.GetDouble(8)) = False Then
-                        wp_i.FS_Passive = FS_Toe_MULTI_PAS(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.ExcavationNode(j)), Reac(iEnd), iNodes(iEnd), tmp, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.PassiveFactorA, wp_i.PassiveFactorB, SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, BaseResist, _Wall_DB, GlobalOptions.ProjectInfo, BinaryResources.GetDouble(8))
+                        wp_i.FS_Passive = FS_Toe_MULTI_PAS(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.bb(j)), Reac(iEnd), iNodes(iEnd), tmp, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.PassiveFactorA, wp_i.PassiveFactorB, SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, BaseResist, _Wall_DB, GlobalOptions.ProjectInfo, BinaryResources.GetDouble(8))
                     End If
                 ElseIf wp_i.Use_FS_PAS Then
-                    i = CInt(Int(iNodes(nSup) + _DB_Model.RES.ExcavationNode(j)) / BinaryResources.GetDouble(11))
-                    wp_i.FS_Passive = FS_Toe_MULTI_PAS_TOTAL(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.ExcavationNode(j)), i, tmp, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.PassiveFactorA, wp_i.PassiveFactorB, SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, BaseResist, _Wall_DB, GlobalOptions.ProjectInfo)
+                    i = CInt(Int(iNodes(nSup) + _DB_Model.RES.bb(j)) / BinaryResources.GetDouble(11))
+                    wp_i.FS_Passive = FS_Toe_MULTI_PAS_TOTAL(j, _DB_Model, wp_i, k, iNodes(nSup), QLoad, _DB_Model.RES.EL(_DB_Model.RES.bb(j)), i, tmp, _SoilDataCollection.Cases(_SC_Index).F_WaterDR, _SoilDataCollection.Cases(_SC_Index).F_WaterRES, UseNetWater, wp_i.PassiveFactorA, wp_i.PassiveFactorB, SoilFormulaWater, SoilFormulaMatrix, UseVibroPoints, an, UseUndrained, BaseResist, _Wall_DB, GlobalOptions.ProjectInfo)
                 End If
 
                 If wp_i.Use_FS_PAS And wp_i.Use_FS_ROT Then

@@ -119,8 +119,8 @@ Partial Module SoilSpringSetup
         End Try
 
         If FSTOE > 0 Then
-            BOR.RES.NodeForceBf(iEL) = si
-            For n = BOR.RES.StressBb(iEL) To si
+            BOR.NodeForceBf(iEL) = si
+            For n = BOR.RES.bb(iEL) To si
                 If grav = -1 Then
                     MactualOT_NonExtreme = Mbot_about_iTOE(seis, n, BOR, WsR, WS_activ, PWA, 0, -1, bgresult)
                     MactualOT_NonExtreme = Abs(MactualOT_NonExtreme)
@@ -149,12 +149,12 @@ Partial Module SoilSpringSetup
 
                 End Try
 
-                BOR.RES.StressBd(n, iEL) = MactualOT_Extreme
-                BOR.RES.StressBe(n, iEL) = MactualOT_NonExtreme
+                BOR.StressBd(n, iEL) = MactualOT_Extreme
+                BOR.StressBe(n, iEL) = MactualOT_NonExtreme
                 If KAE >= BinaryResources.GetDouble(9) Then
-                    HSW_1 = BOR.RES.EL(BOR.RES.StressBb(iEL)) - BOR.RES.EL(n)
+                    HSW_1 = BOR.RES.EL(BOR.RES.bb(iEL)) - BOR.RES.EL(n)
                     If psid_sl <> 0 And n > 0 Then
-                        psid_po = BOR.RES.EL(BOR.RES.StressBb(iEL)) - BOR.RES.EL(n - 1)
+                        psid_po = BOR.RES.EL(BOR.RES.bb(iEL)) - BOR.RES.EL(n - 1)
                         SlS = PAE / psid_sl
 
                         EL_TOE = GeometryHelpers.Find_VALinBetweenX(BinaryResources.GetDouble(9), SlS, psid_po, KAE, HSW_1)

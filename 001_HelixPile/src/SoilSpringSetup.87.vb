@@ -126,7 +126,7 @@ Partial Module SoilSpringSetup
         End Try
 
         If FS > BinaryResources.GetDouble(8) Then
-            PROJE.RES.bf(pbrn) = dbnkyu
+            PROJE.NodeForceBf(pbrn) = dbnkyu
             For i = PROJE.RES.bb(pbrn) To dbnkyu
 
                 If search = -1 Then
@@ -157,9 +157,9 @@ Partial Module SoilSpringSetup
 
                 End Try
 
-                PROJE.RES.bd(i, pbrn) = max_y
+                PROJE.StressBd(i, pbrn) = max_y
 
-                PROJE.RES.be(i, pbrn) = max_x
+                PROJE.StressBe(i, pbrn) = max_x
 
 
                 If res >= BinaryResources.GetDouble(9) Then

@@ -46,7 +46,7 @@ Partial Module SoilSpringSetup
         For jL = 0 To Watercontours.Count - 1
             If Watercontours(jL).IsActive(i) = True Then
                 If Watercontours(jL).WallIndex = w Or Watercontours(jL).WallIndexEnd = w Then
-                    If Watercontours(jL).Elevation > R.RES.EL(R.RES.ExcavationLevelIndex(i)) Then
+                    If Watercontours(jL).Elevation > R.RES.EL(R.RES.bb(i)) Then
                         NumberOfLoadIndexes = NumberOfLoadIndexes + 1
                         ReDim Preserve Layer_iAtEL_Tow(NumberOfLoadIndexes)
                         ReDim Preserve ConcernedLoadIndexes(NumberOfLoadIndexes)
@@ -134,7 +134,7 @@ CheckSimilarDoubleIndexes:
                 FW.Add_SimpleText("Layers " & jL & " between elevations " & Math.Round(R.RES.EL(ConcernedLayer(jL)), 3) & " and " & Math.Round(R.RES.EL(ConcernedLayer(jL + 1)), 3))
             End If
         Next jL
-        ConcernedLayer(NumberOfLoadIndexes + 1) = (Layer_iAtEL_Tow(NumberOfLoadIndexes) + R.RES.ExcavationLevelIndex(i)) / 2
+        ConcernedLayer(NumberOfLoadIndexes + 1) = (Layer_iAtEL_Tow(NumberOfLoadIndexes) + R.RES.bb(i)) / 2
         If NumberOfLoadIndexes > 0 Then
             jL = NumberOfLoadIndexes
             LogErrors = LogErrors & pan & "Consecutive_Identical_Layers " & jL & " R.FR.ELw " & Math.Round(R.RES.EL(ConcernedLayer(jL)), 3) & "to " & Math.Round(R.RES.EL(ConcernedLayer(jL + 1)), 3) & vbCrLf
@@ -142,9 +142,9 @@ CheckSimilarDoubleIndexes:
                 FW.Add_SimpleText("Layers " & jL & " between elevations " & Math.Round(R.RES.EL(ConcernedLayer(jL)), 3) & " and " & Math.Round(R.RES.EL(ConcernedLayer(jL + 1)), 3))
             End If
         End If
-        LogErrors = LogErrors & pan & "J(" & Math.Round(R.RES.EL(ConcernedLayer(NumberOfLoadIndexes + 1)), 3) & ") to El. fitted around Wall " & Math.Round(R.RES.EL(R.RES.ExcavationLevelIndex(i)), 3) & vbCrLf
+        LogErrors = LogErrors & pan & "J(" & Math.Round(R.RES.EL(ConcernedLayer(NumberOfLoadIndexes + 1)), 3) & ") to El. fitted around Wall " & Math.Round(R.RES.EL(R.RES.bb(i)), 3) & vbCrLf
         If ValidateData Then
-            FW.Add_SimpleText(" + J(" & Math.Round(R.RES.EL(ConcernedLayer(NumberOfLoadIndexes + 1)), 3) & ") to El. fitted around Wall " & Math.Round(R.RES.EL(R.RES.ExcavationLevelIndex(i)), 3))
+            FW.Add_SimpleText(" + J(" & Math.Round(R.RES.EL(ConcernedLayer(NumberOfLoadIndexes + 1)), 3) & ") to El. fitted around Wall " & Math.Round(R.RES.EL(R.RES.bb(i)), 3))
         End If
         For jL = 0 To NumberOfLoadIndexes + 1
             RES = R.RES.EL(ConcernedLayer(jL))

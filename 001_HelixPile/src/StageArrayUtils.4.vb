@@ -58,10 +58,10 @@ Partial Module StageArrayUtils
                             .AtRestU(j, i) = .AtRestU(j, k)
                             .PassivePressureQ(j, i) = .PassivePressureQ(j, k)
                             .PassivePressureR(j, i) = .PassivePressureR(j, k)
-                            .RES.d(j, i) = .RES.d(j, k)
-                            .RES.e(j, i) = .RES.e(j, k)
-                            .RES.f(j, i) = .RES.f(j, k)
-                            .RES.g(j, i) = .RES.g(j, k)
+                            .RES.CapacityPositive(j, i) = .RES.CapacityPositive(j, k)
+                            .RES.CapacityNegative(j, i) = .RES.CapacityNegative(j, k)
+                            .RES.ReserveRatioPositive(j, i) = .RES.ReserveRatioPositive(j, k)
+                            .RES.ReserveRatioNegative(j, i) = .RES.ReserveRatioNegative(j, k)
                         Catch ex As Exception
                         End Try
                         ' Member forces, displacement and soil stress are in a separate Try, so
@@ -186,8 +186,8 @@ Partial Module StageArrayUtils
                 ReDim Preserve .AtRestU(n, k)
                 ReDim Preserve .PassivePressureQ(n, k)
                 ReDim Preserve .PassivePressureR(n, k)
-                ReDim Preserve .RES.d(n, k)
-                ReDim Preserve .RES.e(n, k)
+                ReDim Preserve .RES.CapacityPositive(n, k)
+                ReDim Preserve .RES.CapacityNegative(n, k)
                 ' The spring arrays hold one entry per member, so their upper bound becomes n.
                 ' Loops below touch slots 1 to n only.
                 ReDim Preserve .ActiveSpringsA(n)
@@ -307,10 +307,10 @@ Partial Module StageArrayUtils
                 ReDim Preserve .NodeForceBg(k)
                 ReDim Preserve .RES.ShearI(n, k)
                 ReDim Preserve .RES.ShearJ(n, k)
-                ReDim Preserve .RES.j(n, k)
-                ReDim Preserve .RES.k(n, k)
+                ReDim Preserve .RES.StressCheckM(n, k)
+                ReDim Preserve .RES.StressCheckV(n, k)
                 ReDim Preserve .RES.Moment(n, k)
-                ReDim Preserve .RES.i(n, k)
+                ReDim Preserve .RES.StressCheck(n, k)
                 ReDim Preserve .DisplacementDx(n, k)
                 ReDim Preserve .SoilStressAq(n, k)
                 ReDim Preserve .SoilStressAn(n, k)

@@ -99,13 +99,13 @@ Partial Module SummaryTableBuilder
                         nDS += 1
                         MomentMax = 0.0F
                         Dim LevelH As Double = (MySoil.Walls(CurrentWallIndex).MyWall.Top - MySoil.Walls(CurrentWallIndex).MyWall.L)
-                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.RES.M.GetUpperBound(0)
+                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.RES.Moment.GetUpperBound(0)
                             If (MySoil.Walls(CurrentWallIndex).Settings.RES.EL(Jsa) <= MySoil.Walls(0).MyWall.Top) And (MySoil.Walls(CurrentWallIndex).Settings.RES.EL(Jsa) > LevelH) Then
                                 Try
-                                    If MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) <= 0.0F Then
-                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.e(Jsa, i))
+                                    If MySoil.Walls(CurrentWallIndex).Settings.RES.Moment(Jsa, i) <= 0.0F Then
+                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.Moment(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.CapacityNegative(Jsa, i))
                                     Else
-                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.d(Jsa, i))
+                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.Moment(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.CapacityPositive(Jsa, i))
                                     End If
                                 Catch ex As Exception
                                     ForceMax = Double.MaxValue

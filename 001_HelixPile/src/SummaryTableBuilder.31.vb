@@ -228,7 +228,7 @@ Partial Module SummaryTableBuilder
                     Call vI(DetCriticalIP).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                 End If
-                WForce.MomentX = DetCriticalMp(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPp(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VI(DetCriticaljjV(0), DetCriticalSV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VJ(DetCriticaljjV(0), DetCriticalSV(0))))
+                WForce.MomentX = DetCriticalMp(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPp(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.ShearI(DetCriticaljjV(0), DetCriticalSV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.ShearJ(DetCriticaljjV(0), DetCriticalSV(0))))
                 If UnbracedLengthP = 0 Then UnbracedLengthP = 1
                 Lbidge.Lb = UnbracedLengthP : Lbidge.Lx = UnbracedLengthP : Lbidge.Ly = UnbracedLengthP : Lbidge.Ltotal = UnbracedLengthP
             Else
@@ -239,7 +239,7 @@ Partial Module SummaryTableBuilder
                     Call vI(DetCriticalIP).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                 End If
-                WForce.MomentX = DetCriticalMn(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPn(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VI(DetCriticalIV(0), DetCriticalIIV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VJ(DetCriticalIV(0), DetCriticalIIV(0))))
+                WForce.MomentX = DetCriticalMn(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPn(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.ShearI(DetCriticalIV(0), DetCriticalIIV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.ShearJ(DetCriticalIV(0), DetCriticalIIV(0))))
                 If UnbracedLengthN = 0 Then UnbracedLengthN = 1
                 Lbidge.Lb = UnbracedLengthN : Lbidge.Lx = UnbracedLengthN : Lbidge.Ly = UnbracedLengthN : Lbidge.Ltotal = UnbracedLengthN
             End If

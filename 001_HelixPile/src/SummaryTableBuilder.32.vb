@@ -232,8 +232,8 @@ Partial Module SummaryTableBuilder
                 TypicalMember.MomentX = MuMinus(BinaryResources.GetInt(1)) * FS_STR_Wall
                 TypicalMember.MomentY = BinaryResources.GetDouble(8)
                 TypicalMember.AxialForce = PuMinus(BinaryResources.GetInt(1))
-                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.VI(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))),
-                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.VJ(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))))
+                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.ShearI(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))),
+                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.ShearJ(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))))
                 '
                 If Lplus = BinaryResources.GetDouble(8) Then Lplus = BinaryResources.GetDouble(9)
                 SynchronizedLoadData.Lb = Lplus
@@ -255,8 +255,8 @@ Partial Module SummaryTableBuilder
                 TypicalMember.MomentX = MuPlus(BinaryResources.GetInt(1)) * FS_STR_Wall
                 TypicalMember.MomentY = BinaryResources.GetDouble(8)
                 TypicalMember.AxialForce = PuPlus(BinaryResources.GetInt(1))
-                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.VI(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))),
-                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.VJ(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))))
+                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.ShearI(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))),
+                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.ShearJ(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))))
                 If Lminus = BinaryResources.GetDouble(8) Then Lminus = BinaryResources.GetDouble(9)
                 SynchronizedLoadData.Lb = Lminus
                 SynchronizedLoadData.Lx = Lminus

@@ -202,7 +202,7 @@ Partial Module SummaryTableBuilder
         Dim i As Integer, mm As Integer
         For i = 0 To DS.GetNumberOfWalls
             Try
-                mm = Min(DS.Walls(i).MyWall.Nd, DS.Walls(i).Settings.RES.M.GetUpperBound(0))
+                mm = Min(DS.Walls(i).MyWall.Nd, DS.Walls(i).Settings.RES.Moment.GetUpperBound(0))
                 DS.Walls(i).Settings.RedimPreserveEnvelopeResults(mm)
                 DS.Walls(i).MyWall.Nd = mm
                 If Not ss Is Nothing Then ss.WriteMSG(MSG188 & i)

@@ -791,7 +791,7 @@ Module WallAnalysis
             If DoCopyResults = True Then
                 Try
                     Dim ni = NodeCount()
-                    Dim nh = RES.PositiveIndex.GetUpperBound(0)
+                    Dim nh = RES.bb.GetUpperBound(0)
                     W2.Swater = Swater
                     W2.RedimWallResults(nh, ni)
 
@@ -799,8 +799,8 @@ Module WallAnalysis
                         W2.RES.ElementLengths(j) = RES.ElementLengths(j)
                     Next
                     For i = 0 To nh
-                        W2.RES.PositiveIndex(i) = RES.PositiveIndex(i)
-                        W2.RES.NegativeIndex(i) = RES.NegativeIndex(i)
+                        W2.RES.bb(i) = RES.bb(i)
+                        W2.RES.bc(i) = RES.bc(i)
                     Next
                     For j = 0 To ni
                         W2.RES.PositiveEnvelope(j) = RES.PositiveEnvelope(j)
@@ -840,7 +840,7 @@ Module WallAnalysis
             End If
 
             If DoCopyPressures = True Then
-                Dim nh = RES.PositiveIndex.GetUpperBound(0)
+                Dim nh = RES.bb.GetUpperBound(0)
                 Try
                     Dim ni = NodeCount()
                     For j = 0 To ni
@@ -882,7 +882,7 @@ Module WallAnalysis
                 ReDim Preserve W2.PassiveSpringsA(NodeCount() + 0)
                 ReDim Preserve W2.PassiveSpringsB(NodeCount() + 0)
 
-                Dim nh = RES.PositiveIndex.GetUpperBound(0)
+                Dim nh = RES.bb.GetUpperBound(0)
                 For j = 0 To NodeCount()
 
                     SoilSpringSetup.Redim_SoilSpringStages(W2.ActiveSpringsA(j), nh)
@@ -921,7 +921,7 @@ Module WallAnalysis
             Try
                 If WaterLoadAw Is Nothing Then Exit Sub
                 Dim ni = WaterLoadAw.GetUpperBound(0)
-                Dim nh = RES.PositiveIndex.GetUpperBound(0)
+                Dim nh = RES.bb.GetUpperBound(0)
                 ReDim W2.WaterLoadAw(ni)
                 For j = 0 To ni
                     W2.WaterLoadAw(j) = WaterLoadAw(j)

@@ -70,8 +70,8 @@ Module WallAnalysis3
         Public MaxShearEnvelope As Double
         Public PeakReserveRatioPositive As Double
         Public PeakReserveRatioNegative As Double
-        Public PositiveIndex() As Integer
-        Public NegativeIndex() As Integer
+        Public bb() As Integer
+        Public bc() As Integer
         Public WorkingMomentA(,) As Double
         Public WorkingMomentB(,) As Double
         Public LevelSlabCount() As Integer
@@ -136,6 +136,18 @@ Module WallAnalysis3
         Public ReportMode As Integer = 0
         Public ElementStiffness(,) As Double
         Public ElementStiffnessAlt(,) As Double
+        Public ntf, cv, aa, ab, ac, ad, ae, an, ao, ar, [as], ax, ay, bk, bl, bm, bn, bp, bv, bw, bx, p, r, NormalAngle, Left, ClearDistance As Double
+        Public cf, STAGECRITICAL, at, au As Integer
+        Public bi, bj, bo, bq As Boolean
+        Public cn(), co(), cp(), cq(), cr(), cs(), ct(), cu(), u(), v(), z(), o(), q(), s(), t(), br(), bs(), bt(), bu(), cw(), cx(), cy(), cz() As Double
+        Public pw4(), pw4d(), pw4Eff(), VConcrete(), VConcreteLim(), VConcreteComp(), UR(), UR_Arch(), VDirector(), FSb(), FSt(), BMS(), BVS() As Double
+        Public h(), af(), ag(), DepthValues(), ElevationValues() As Double
+        Public WaterIndexO(), WaterIndexP(), DivisionCount(), high_RES_idx(), low_RES_idx() As Integer
+        Public SoilStressAp(,), SoilStressAq(,), disp_RES(,), del_RES(,), aq(,), ap(,) As Double
+
+        Public Function Nd() As Integer
+            Return Me.EL.GetUpperBound(0)
+        End Function
 
         Public Function GetElementUpperBound() As Integer
             Return Me.ElementLengths.GetUpperBound(0)
@@ -143,8 +155,8 @@ Module WallAnalysis3
 
         Public Sub RedimResults(ByRef C As Integer, ByRef W As Integer)
 
-            ReDim Preserve Me.PositiveIndex(0 To C)
-            ReDim Preserve Me.NegativeIndex(0 To C)
+            ReDim Preserve Me.bb(0 To C)
+            ReDim Preserve Me.bc(0 To C)
             ReDim Preserve Me.ElementLengths(0 To W)
             ReDim Preserve Me.EL(0 To W)
             ReDim Me.CapacityPositive(0 To W, 0 To C)
@@ -214,8 +226,8 @@ Module WallAnalysis3
             ReDim Me.LevelShearDemand(0 To C)
             ReDim Me.LevelPressure(0 To C)
             ReDim Me.LevelMoment(0 To C)
-            ReDim Preserve Me.PositiveIndex(0 To C)
-            ReDim Preserve Me.NegativeIndex(0 To C)
+            ReDim Preserve Me.bb(0 To C)
+            ReDim Preserve Me.bc(0 To C)
             ReDim Preserve Me.ElementLengths(0 To W)
             ReDim Me.CapacityPositive(0 To W, 0 To C)
             ReDim Me.CapacityNegative(0 To W, 0 To C)
@@ -278,6 +290,11 @@ Module WallAnalysis3
             ReDim Me.WorkingMomentA(0 To W, 0 To C)
             ReDim Me.WorkingMomentB(0 To W, 0 To C)
             ReDim Me.LevelSlabCount(0 To C)
+            ReDim Me.cn(0 To C), Me.co(0 To C), Me.cp(0 To C), Me.cq(0 To C), Me.cr(0 To C), Me.cs(0 To C), Me.ct(0 To C), Me.cu(0 To C), Me.u(0 To C), Me.v(0 To C), Me.z(0 To C), Me.o(0 To C), Me.q(0 To C), Me.s(0 To C), Me.t(0 To C)
+            ReDim Me.br(0 To C), Me.bs(0 To C), Me.bt(0 To C), Me.bu(0 To C), Me.cw(0 To C), Me.cx(0 To C), Me.cy(0 To C), Me.cz(0 To C), Me.WaterIndexO(0 To C), Me.WaterIndexP(0 To C), Me.DivisionCount(0 To C), Me.high_RES_idx(0 To C), Me.low_RES_idx(0 To C)
+            ReDim Me.pw4(0 To C), Me.pw4d(0 To C), Me.pw4Eff(0 To C), Me.VConcrete(0 To C), Me.VConcreteLim(0 To C), Me.VConcreteComp(0 To C), Me.UR(0 To C), Me.UR_Arch(0 To C), Me.VDirector(0 To C), Me.FSb(0 To C), Me.FSt(0 To C)
+            ReDim Me.h(0 To W), Me.af(0 To W), Me.ag(0 To W)
+            ReDim Me.SoilStressAp(0 To W, 0 To C), Me.SoilStressAq(0 To W, 0 To C), Me.disp_RES(0 To W, 0 To C), Me.del_RES(0 To W, 0 To C), Me.aq(0 To W, 0 To C), Me.ap(0 To W, 0 To C)
         End Sub
 
         Public Sub RedimXMLresults(ByRef C As Integer, ByRef W As Integer)
@@ -316,7 +333,7 @@ Module WallAnalysis3
             If DoCopyResults Then
                 Try
                     ' Redimension with the current dimensions.
-                    C = Me.PositiveIndex.GetUpperBound(0)
+                    C = Me.bb.GetUpperBound(0)
                     W = Me.ElementLengths.GetUpperBound(0)
                     W2.RedimResults(C, W)
 
@@ -325,8 +342,8 @@ Module WallAnalysis3
                     Next
 
                     For LC = 0 To C
-                        W2.PositiveIndex(LC) = Me.PositiveIndex(LC)
-                        W2.NegativeIndex(LC) = Me.NegativeIndex(LC)
+                        W2.bb(LC) = Me.bb(LC)
+                        W2.bc(LC) = Me.bc(LC)
                     Next
 
                     For Load = 0 To W
@@ -353,7 +370,7 @@ Module WallAnalysis3
                     W2.MinMomentRow = Me.MinMomentRow
                     W2.MaxMomentRow = Me.MaxMomentRow
                 Catch exc As Exception
-                    MsgBox(exc.ToString, MsgBoxStyle.OkOnly, gcMsgCommClPr)
+                    MsgBox(exc.ToString, MsgBoxStyle.OkOnly, ReportModule.SelectConfigTextByIndex(921))
                 End Try
             End If
         End Sub
@@ -575,7 +592,7 @@ Module WallAnalysis3
                                     End With
                                 End If
                             Else
-                                DSlmt = CalcNull
+                                DSlmt = BinaryResources.GetDouble(88)
                             End If
                         End If
 
@@ -590,7 +607,7 @@ Module WallAnalysis3
                                     End With
                                 End If
                             Else
-                                DSrmt = CalcNull
+                                DSrmt = BinaryResources.GetDouble(88)
                             End If
                         End If
 
@@ -712,7 +729,7 @@ Module WallAnalysis3
                             If DFl <> InitializeO Then
                                 DFlmt = System.Math.Abs((minV / (DFl)))
                             Else
-                                DFlmt = CalcNull
+                                DFlmt = BinaryResources.GetDouble(88)
                             End If
                         End If
 
@@ -730,7 +747,7 @@ Module WallAnalysis3
                             If DFr <> InitializeO Then
                                 DFrmt = System.Math.Abs((maxV / (DFr)))
                             Else
-                                DFrmt = CalcNull
+                                DFrmt = BinaryResources.GetDouble(88)
                             End If
                         End If
 
@@ -745,7 +762,7 @@ Module WallAnalysis3
                         Try
                             Me.StressCheckV(C, LC) = Math.Max(DFlmt, DFrmt)
                         Catch exc As Exception
-                            Me.StressCheckV(C, LC) = CalcNull
+                            Me.StressCheckV(C, LC) = BinaryResources.GetDouble(88)
 
                         End Try
 

@@ -334,7 +334,7 @@ Partial Module WallDesign
                                                 ByRef Ko_Wall As Integer, ByRef Konditional As Boolean
                                                 ) As Object
 
-        Dim WallAt_I_At_BOTTOM As Double = WorkingRes.RES.ElementLengths(WorkingRes.RES.PositiveIndex(I)), LuatI As Double
+        Dim WallAt_I_At_BOTTOM As Double = WorkingRes.RES.ElementLengths(WorkingRes.RES.bb(I)), LuatI As Double
         If CurrentYWall < WallAt_I_At_BOTTOM Then
 
             LuatI = wS_Theory_Base_Exc
@@ -399,7 +399,7 @@ Partial Module WallDesign
     End Function
     Public Function Lu_Wall_At_I_noSupports(ByRef I As Integer, ByRef WorkingRes As WallAnalysis.WallSolver,
                                                 ByRef SUB_bh As List(Of StageListHelpers.StageSettings), ByRef CurrentYWall As Double, ByRef wS_Theory_Base_Exc As Double, ByRef InclWallFs As Boolean) As Double
-        Dim WallAt_I_At_BOTTOM As Double = WorkingRes.RES.ElementLengths(WorkingRes.RES.PositiveIndex(I)), LuatI As Double
+        Dim WallAt_I_At_BOTTOM As Double = WorkingRes.RES.ElementLengths(WorkingRes.RES.bb(I)), LuatI As Double
 
         If CurrentYWall >= WallAt_I_At_BOTTOM Then
 

@@ -716,7 +716,7 @@ Partial Module WallDesign
         Else
             ' Without axial loading, this stage's P column is zeroed over nodes 0..Nd.
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).Settings.RES.P(i, wpb) = 0.0#
+                NA.Walls(Iwall).Settings.RES.Pressure(i, wpb) = 0.0#
             Next i
         End If
     End Sub
@@ -727,7 +727,7 @@ Partial Module WallDesign
             ' A new array is created only when none was passed. Calc_AxialWallLoad always passes
             ' one sized Nd+1.
             If AxialLoads Is Nothing Then
-                ReDim AxialLoads(NA.Walls(Iwall).Settings.RES.P.GetUpperBound(0))
+                ReDim AxialLoads(NA.Walls(Iwall).Settings.RES.Pressure.GetUpperBound(0))
             End If
             ' Support forces go in before self weight, and both are accumulated in AxialLoads
             ' before P for this stage is written.
@@ -736,7 +736,7 @@ Partial Module WallDesign
                 Calc_DeadWeightWallToAxial(wpb, NA, MyWalls, Iwall, AxialLoads, Steel, Concrete, Timber, ts)
             End If
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).Settings.RES.P(i, wpb) = AxialLoads(i)
+                NA.Walls(Iwall).Settings.RES.Pressure(i, wpb) = AxialLoads(i)
             Next i
         Catch ex As Exception
         End Try

@@ -160,8 +160,8 @@ Partial Module WallDesign
                 RES.PassivePressureQ(Jp, i) *= UnitsOld.L
                 RES.PassivePressureR(Jp, i) *= UnitsOld.L
                 RES.RES.Moment(Jp, i) *= UnitsOld.Moment
-                RES.RES.d(Jp, i) *= UnitsOld.Moment
-                RES.RES.e(Jp, i) *= UnitsOld.Moment
+                RES.RES.CapacityPositive(Jp, i) *= UnitsOld.Moment
+                RES.RES.CapacityNegative(Jp, i) *= UnitsOld.Moment
                 RES.SurchargeK(Jp, i) *= UnitsOld.SectionModulus
                 RES.SurchargeL(Jp, i) *= UnitsOld.SectionModulus
                 RES.ActiveSpringsA(Jp).n(i) *= UnitsOld.SectionModulus
@@ -194,8 +194,8 @@ Partial Module WallDesign
                 RES.EarthquakeAd(Jp, i) *= UnitsOld.SectionModulus
                 RES.RES.ShearI(Jp, i) *= UnitsOld.PoissonRatio
                 RES.RES.ShearJ(Jp, i) *= UnitsOld.PoissonRatio
-                RES.RES.f(Jp, i) *= UnitsOld.PoissonRatio
-                RES.RES.g(Jp, i) *= UnitsOld.PoissonRatio
+                RES.RES.ReserveRatioPositive(Jp, i) *= UnitsOld.PoissonRatio
+                RES.RES.ReserveRatioNegative(Jp, i) *= UnitsOld.PoissonRatio
                 RES.WaterPressureO(Jp, i) *= UnitsOld.SectionModulus
                 RES.WaterPressureP(Jp, i) *= UnitsOld.SectionModulus
             Next
@@ -341,7 +341,7 @@ Partial Module WallDesign
             Dim FoS2 As Double = maxFoSHoopSymmetry
             FoS = maxFoSHoopSymmetry
             For ip = 0 To RES.NodeCount()
-                If RES.RES.c(ip, Stage_Number) Then Exit For
+                If RES.RES.Excluded(ip, Stage_Number) Then Exit For
                 PcCorrugated = Hoop_BucklingLoadAASHTO(MyWall.CorrugatedSheet.E, MyWall.CorrugatedSheet.rx, Lo, GeneralInfo.GeneralInfo, GeometryHelpers.DEG(RES.ActiveSpringsB(ip).e(Stage_Number)), MyWall.CorrugatedSheet.FySkin, MyWall.CorrugatedSheet.A * MyWall.CorrugatedSheet.PercentEffective / 100.0, MyWall.CorrugatedSheet.Fu)
                 If Math.Abs(System.Math.Min(RES.RES.aq(ip, Stage_Number), zero)) <> zero Then
                     FoS2 = PcCorrugated / Math.Abs(System.Math.Min(RES.RES.aq(ip, Stage_Number), zero))

@@ -63,7 +63,7 @@ Partial Module WallDesign
                             DC.RES.MyXML(Count, Count1).Add_SimpleText("(Design Check Failed When C.R. > 1)")
                         End If
                         DC.RES.StressCheck(Count, Count1) = Math.Max(DC.RES.StressCheck(Count, Count1), CurrentRatio)
-                        DC.RES.ResultsBx = Math.Max(DC.RES.ResultsBx, DC.RES.StressCheck(Count, Count1))
+                        DC.RES.bx = Math.Max(DC.RES.bx, DC.RES.StressCheck(Count, Count1))
 
 
                     Next
@@ -108,7 +108,7 @@ Partial Module WallDesign
                             DC.RES.MyXML(Count, Count1).Add_SimpleText("(Design Check Failed When C.R. > 1)")
                         End If
                         DC.RES.StressCheck(Count, Count1) = Math.Max(DC.RES.StressCheck(Count, Count1), CurrentRatio)
-                        DC.RES.ResultsBx = Math.Max(DC.RES.ResultsBx, DC.RES.StressCheck(Count, Count1))
+                        DC.RES.bx = Math.Max(DC.RES.bx, DC.RES.StressCheck(Count, Count1))
 
 
                     Next

@@ -37,7 +37,7 @@ Partial Module WallDesign
                     target.RES.ag(node) = source.RES.ag(node)
                     target.RES.h(node) = source.RES.h(node)
                     For stage = 0 To NumberOfStages
-                        target.RES.c(node, stage) = source.RES.c(node, stage)
+                        target.RES.Excluded(node, stage) = source.RES.Excluded(node, stage)
                         target.RES.Pressure(node, stage) = source.RES.Pressure(node, stage)
                         target.RES.Moment(node, stage) = source.RES.Moment(node, stage)
                         target.RES.ShearI(node, stage) = source.RES.ShearI(node, stage)
@@ -50,10 +50,10 @@ Partial Module WallDesign
                         target.NodalStressH(node, stage) = source.NodalStressH(node, stage)
                         target.NodalStressE(node, stage) = source.NodalStressE(node, stage)
                         target.NodalStressF(node, stage) = source.NodalStressF(node, stage)
-                        target.RES.d(node, stage) = source.RES.d(node, stage)
-                        target.RES.e(node, stage) = source.RES.e(node, stage)
-                        target.RES.f(node, stage) = source.RES.f(node, stage)
-                        target.RES.g(node, stage) = source.RES.g(node, stage)
+                        target.RES.CapacityPositive(node, stage) = source.RES.CapacityPositive(node, stage)
+                        target.RES.CapacityNegative(node, stage) = source.RES.CapacityNegative(node, stage)
+                        target.RES.ReserveRatioPositive(node, stage) = source.RES.ReserveRatioPositive(node, stage)
+                        target.RES.ReserveRatioNegative(node, stage) = source.RES.ReserveRatioNegative(node, stage)
                         target.SoilStressAp(node, stage) = source.SoilStressAp(node, stage)
                     Next
                 Next
@@ -299,10 +299,10 @@ Partial Module WallDesign
                 wall.AtRestU(i, TargetStage) = wall.AtRestU(i, SourceStage)
                 wall.PassivePressureQ(i, TargetStage) = wall.PassivePressureQ(i, SourceStage)
                 wall.PassivePressureR(i, TargetStage) = wall.PassivePressureR(i, SourceStage)
-                wall.RES.d(i, TargetStage) = wall.RES.d(i, SourceStage)
-                wall.RES.e(i, TargetStage) = wall.RES.e(i, SourceStage)
-                wall.RES.f(i, TargetStage) = wall.RES.f(i, SourceStage)
-                wall.RES.g(i, TargetStage) = wall.RES.g(i, SourceStage)
+                wall.RES.CapacityPositive(i, TargetStage) = wall.RES.CapacityPositive(i, SourceStage)
+                wall.RES.CapacityNegative(i, TargetStage) = wall.RES.CapacityNegative(i, SourceStage)
+                wall.RES.ReserveRatioPositive(i, TargetStage) = wall.RES.ReserveRatioPositive(i, SourceStage)
+                wall.RES.ReserveRatioNegative(i, TargetStage) = wall.RES.ReserveRatioNegative(i, SourceStage)
             Catch ex As Exception
             End Try
             Try

@@ -233,7 +233,7 @@ Partial Module WallDesign
         Dim StrMax As Double
         For iGSt = 0 To tmpAna.RES.EL.GetUpperBound(0) Step 1
             'both isActive at the start of the Stage and at Initial condition
-            If tmpAna.RES.c(iGSt, iGroup) = True Then
+            If tmpAna.RES.Excluded(iGSt, iGroup) = True Then
                 Continue For
             End If
             If tmpAna.RES.StressCheck(iGSt, iGroup) > StrMax Then

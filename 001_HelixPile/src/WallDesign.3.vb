@@ -218,22 +218,22 @@ L0:
         If Not bIsStatic Then
             Nd = TotalLoadCases.NodeCount()
             For k = BinaryResources.GetInt(1) To Nd
-                TotalLoadCases.RES.d(k, j) = TotalLoadCases.RES.d(k, j) / WallAxial
-                TotalLoadCases.RES.e(k, j) = TotalLoadCases.RES.e(k, j) / WallAxial
+                TotalLoadCases.RES.CapacityPositive(k, j) = TotalLoadCases.RES.CapacityPositive(k, j) / WallAxial
+                TotalLoadCases.RES.CapacityNegative(k, j) = TotalLoadCases.RES.CapacityNegative(k, j) / WallAxial
             Next k
         Else
             Dim Mom As Double, Axial As Double
             Nd = TotalLoadCases.NodeCount()
             For k = BinaryResources.GetInt(1) To Nd
-                Mom = TotalLoadCases.RES.d(k, j)
-                Axial = TotalLoadCases.RES.e(k, j)
-                TotalLoadCases.RES.d(k, j) = TotalLoadCases.RES.d(k, j) / WallAxial
-                TotalLoadCases.RES.e(k, j) = TotalLoadCases.RES.e(k, j) / WallAxial
+                Mom = TotalLoadCases.RES.CapacityPositive(k, j)
+                Axial = TotalLoadCases.RES.CapacityNegative(k, j)
+                TotalLoadCases.RES.CapacityPositive(k, j) = TotalLoadCases.RES.CapacityPositive(k, j) / WallAxial
+                TotalLoadCases.RES.CapacityNegative(k, j) = TotalLoadCases.RES.CapacityNegative(k, j) / WallAxial
                 With TotalLoadCases.RES.MyXML(k, j)
-                    .Add_TwoParameterFractionExtended(TextDecoder.Decode("", 62519), TextDecoder.Decode("", 60898), TextDecoder.Decode("", 62178), TextDecoder.Decode("", 59209), "", TextDecoder.Decode("", 59890), "", "", CStr(Math.Round(TotalLoadCases.RES.d(k, j), p2.Style)), p2.Material, Math.Round(Mom, p2.Style), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(WallAxial, BinaryResources.GetInt(2)))
+                    .Add_TwoParameterFractionExtended(TextDecoder.Decode("", 62519), TextDecoder.Decode("", 60898), TextDecoder.Decode("", 62178), TextDecoder.Decode("", 59209), "", TextDecoder.Decode("", 59890), "", "", CStr(Math.Round(TotalLoadCases.RES.CapacityPositive(k, j), p2.Style)), p2.Material, Math.Round(Mom, p2.Style), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(WallAxial, BinaryResources.GetInt(2)))
                 End With
                 With TotalLoadCases.RES.MyXML(k, j)
-                    .Add_TwoParameterFractionExtended(TextDecoder.Decode("", 60175), TextDecoder.Decode("", 61624), TextDecoder.Decode("", 62178), TextDecoder.Decode("", 63484), "", TextDecoder.Decode("", 59890), "", "", CStr(Math.Round(TotalLoadCases.RES.e(k, j), p2.Style)), p2.Material, Math.Round(Axial, p2.Style), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(WallAxial, BinaryResources.GetInt(2)))
+                    .Add_TwoParameterFractionExtended(TextDecoder.Decode("", 60175), TextDecoder.Decode("", 61624), TextDecoder.Decode("", 62178), TextDecoder.Decode("", 63484), "", TextDecoder.Decode("", 59890), "", "", CStr(Math.Round(TotalLoadCases.RES.CapacityNegative(k, j), p2.Style)), p2.Material, Math.Round(Axial, p2.Style), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(WallAxial, BinaryResources.GetInt(2)))
                 End With
             Next k
         End If

@@ -148,7 +148,7 @@ Partial Module WallDesign
                 Next
             Next
 
-            Me.LastIndex = A_Section.PositiveIndex(A_Step)
+            Me.LastIndex = A_Section.bb(A_Step)
 
             For i As Integer = 0 To Me.ActiveCount
                 ' Because the list is sorted, the first support past LastIndex cuts off that
@@ -165,7 +165,7 @@ Partial Module WallDesign
             Me.ActiveCount += 1
             ReDim Preserve Me.ElevationIndices(Me.ActiveCount)
 
-            Me.ElevationIndices(Me.ActiveCount) = A_Section.PositiveIndex(A_Step)
+            Me.ElevationIndices(Me.ActiveCount) = A_Section.bb(A_Step)
 
             Me.MinElevation = Math.Min(StageStart.LeftSurface(StageStart.LeftSurface.GetUpperBound(0)).Y, StageStart.RightSurface(0).Y)
 
@@ -176,7 +176,7 @@ Partial Module WallDesign
                 m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(Me.ElevationIndices(0))
                 Dim k As Integer = 0
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = Absr
 
@@ -200,9 +200,9 @@ Partial Module WallDesign
             Catch ex As Exception
                 ' On failure, one span from the top to PositiveIndex covers every element down to
                 ' it.
-                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.PositiveIndex(A_Step))
+                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.bb(A_Step))
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = Absr
                     Else
@@ -279,7 +279,7 @@ Partial Module WallDesign
                 Next
             Next
 
-            Dim lastStepIndex As Integer = A_Section.PositiveIndex(A_Step)
+            Dim lastStepIndex As Integer = A_Section.bb(A_Step)
 
             ' Supports below the stage's PositiveIndex are dropped; the sorted order lets the
             ' first one found end the list.
@@ -296,7 +296,7 @@ Partial Module WallDesign
 
             ReDim Preserve Me.ElevationIndices(Me.ActiveCount)
 
-            Me.ElevationIndices(Me.ActiveCount) = A_Section.PositiveIndex(A_Step)
+            Me.ElevationIndices(Me.ActiveCount) = A_Section.bb(A_Step)
 
             Me.MinElevation = Math.Min(StageStart.LeftSurface(StageStart.LeftSurface.GetUpperBound(0)).Y, StageStart.RightSurface(0).Y)
 
@@ -305,7 +305,7 @@ Partial Module WallDesign
                 Dim k As Integer = 0
 
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = Absr
 
@@ -323,9 +323,9 @@ Partial Module WallDesign
             Catch ex As Exception
                 ' On failure, a single span from the top to PositiveIndex is used, with Absr2
                 ' below it.
-                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.PositiveIndex(A_Step))
+                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.bb(A_Step))
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = Absr
                     Else
@@ -395,7 +395,7 @@ Partial Module WallDesign
                 Next
             Next
 
-            Me.LastIndex = A_Section.PositiveIndex(A_Step)
+            Me.LastIndex = A_Section.bb(A_Step)
 
             For i As Integer = 0 To Me.ActiveCount
                 If Me.ElevationIndices(i) > Me.LastIndex Then
@@ -409,7 +409,7 @@ Partial Module WallDesign
             Me.ActiveCount += 1
             ReDim Preserve Me.ElevationIndices(Me.ActiveCount)
 
-            Me.ElevationIndices(Me.ActiveCount) = A_Section.PositiveIndex(A_Step)
+            Me.ElevationIndices(Me.ActiveCount) = A_Section.bb(A_Step)
 
             Me.MinElevation = Math.Min(A_StageSettings.LeftSurface(A_StageSettings.LeftSurface.GetUpperBound(0)).Y, A_StageSettings.RightSurface(0).Y)
 
@@ -418,7 +418,7 @@ Partial Module WallDesign
                 Dim k As Integer = 0
 
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         ' A negative difference is clamped to zero here; the exception path does
                         ' not clamp.
                         Me.Lux(i) = Math.Max(m_Dy, 0.0)
@@ -433,9 +433,9 @@ Partial Module WallDesign
                     End If
                 Next
             Catch ex As Exception
-                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.PositiveIndex(A_Step))
+                m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.bb(A_Step))
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
-                    If i <= A_Section.PositiveIndex(A_Step) Then
+                    If i <= A_Section.bb(A_Step) Then
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = BinaryResources.GetDouble(241)
                     Else

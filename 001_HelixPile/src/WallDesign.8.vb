@@ -170,14 +170,14 @@ CalcCapacity:
         ELPoint.ShearCapacity = BinaryResources.GetDouble(9)
         ELPoint.Eccentricity = BinaryResources.GetDouble(9)
         For i = BinaryResources.GetInt(1) To Board.NodeCount()
-            If Board.RES.c(i, LoadCaseIndex) = False Then
+            If Board.RES.Excluded(i, LoadCaseIndex) = False Then
                 ELPoint.Lb = Lb(i)
                 ELPoint.Lx = LEquivalent(i)
                 ELPoint.Ly = Lb(i)
                 ' The result is written to both RES.d and RES.e for this load case.
                 Law = SlabDesign.CIRCOL_MultCONV(TargetWall.Diaphragm(Board.RES.SlabIndex(i)), BinaryResources.GetDouble(8), LidIndex_, BinaryResources.GetInt(1) <> 0, SteelRebarArray(TargetWall.ConcSteelIndex).Stresses(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), ConcRebarArray, SteelRebarArray, ConcreteSteelArray)
-                Board.RES.d(i, LoadCaseIndex) = Law
-                Board.RES.e(i, LoadCaseIndex) = Law
+                Board.RES.CapacityPositive(i, LoadCaseIndex) = Law
+                Board.RES.CapacityNegative(i, LoadCaseIndex) = Law
             End If
         Next
     End Sub

@@ -268,14 +268,14 @@ Partial Module WallStressCalculator
                                 C(CST).AutoScale = True
 
                                 For Y = 0 To K.Walls(t).Settings.Nd()
-                                    zm1 = -((K.Walls(t).Settings.RES.M(Y, B) / K.Walls(t).Settings.S))
+                                    zm1 = -((K.Walls(t).Settings.RES.Moment(Y, B) / K.Walls(t).Settings.S))
                                     _Max = Math.Min(zm1, _Max)
 
                                     If UnitConversions.ForceRecalc = True Then
                                         If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
-                                            _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.d(Y, B) / K.Walls(t).Settings.S)))
+                                            _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.CapacityPositive(Y, B) / K.Walls(t).Settings.S)))
                                             _Min = Math.Max(zm1, _Min)
-                                            _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.e(Y, B) / K.Walls(t).Settings.S)))
+                                            _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.CapacityNegative(Y, B) / K.Walls(t).Settings.S)))
                                         End If
                                     End If
                                 Next
@@ -332,11 +332,11 @@ Partial Module WallStressCalculator
 
                                 If UnitConversions.UseLiveUpdate = True Then
                                     If K.Walls(t).TieRods.Type <> WallNVLType._mesh_based Then
-                                        For Y = 0 To K.Walls(t).Settings.RES.f.GetUpperBound(0)
-                                            If Not Double.IsNaN(K.Walls(t).Settings.RES.f(Y, B)) Then
-                                                _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.f(Y, B) / K.Walls(t).Settings.S)))
+                                        For Y = 0 To K.Walls(t).Settings.RES.ReserveRatioPositive.GetUpperBound(0)
+                                            If Not Double.IsNaN(K.Walls(t).Settings.RES.ReserveRatioPositive(Y, B)) Then
+                                                _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.ReserveRatioPositive(Y, B) / K.Walls(t).Settings.S)))
                                                 _Min = Math.Max(zm1, _Min)
-                                                _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.g(Y, B) / K.Walls(t).Settings.S)))
+                                                _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.ReserveRatioNegative(Y, B) / K.Walls(t).Settings.S)))
                                             End If
                                         Next
                                     End If

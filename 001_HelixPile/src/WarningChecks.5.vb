@@ -311,8 +311,8 @@ Partial Module WarningChecks
                             Try
                                 If BasicData.RES.Moment(i, j) < 0.0000000001 Then
 
-                                    If BasicData.RES.AxialGrid(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.AxialGrid(i, j))
+                                    If BasicData.RES.CapacityNegative(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.CapacityNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -321,8 +321,8 @@ Partial Module WarningChecks
                                         AllowTc = Math.Abs(BasicData.RES.Moment(i, j))
                                     End If
                                 ElseIf BasicData.RES.Moment(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Compliance(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.Compliance(i, j))
+                                    If BasicData.RES.CapacityPositive(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.CapacityPositive(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -338,9 +338,9 @@ Partial Module WarningChecks
 
                             Try
                                 If BasicData.RES.ShearI(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Areas(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioNegative(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -349,8 +349,8 @@ Partial Module WarningChecks
                                         AllowVc = Math.Abs(BasicData.RES.ShearI(i, j))
                                     End If
                                 ElseIf BasicData.RES.ShearI(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.AxialLoadJ(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.Areas(i, j))
+                                    If BasicData.RES.ReserveRatioPositive(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
 
@@ -370,9 +370,9 @@ Partial Module WarningChecks
                             Res1 = 0.0000000001
                             Try
                                 If BasicData.RES.ShearJ(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Areas(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioNegative(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -383,9 +383,9 @@ Partial Module WarningChecks
                                     End If
 
                                 ElseIf BasicData.RES.ShearJ(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.AxialLoadJ(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioPositive(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
 

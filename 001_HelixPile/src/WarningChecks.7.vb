@@ -113,28 +113,28 @@ Partial Module WarningChecks
     Public Sub Warnings_WallReinforcement(ByRef b As WallAnalysis.WallSolver, ByRef j As List(Of WarningItem), ByRef k As List(Of WarningItem), ByRef RwSHR As Integer, ByRef RwSHS As Integer, ByRef a2 As WallDesign.Wall)
         Dim cgt As Integer
         Dim delminf2 As Double
-        If b.RES.StressBi Then
+        If b.RES.bi Then
             'CHECK FOR MINIMUM COLUMN DIMENSION
             cgt = BinaryResources.GetInt(350)
-            If (If(b.RES.FlagsBj, 1, 0) = BinaryResources.GetInt(1)) And (If(Not (b.RES.ValuesBk >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Then
+            If (If(b.RES.bj, 1, 0) = BinaryResources.GetInt(1)) And (If(Not (b.RES.bk >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Then
                 k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Column & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionsIsSmallerThanMinimum, delminf2, TextOf.Column & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionsIsSmallerThanMinimum)
-                j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ValuesBk, BinaryResources.GetInt(16))
+                j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bk, BinaryResources.GetInt(16))
             End If
             'CHECK FOR MINIMUM BEAM DIMENSION
-            If b.RES.ScalarBo = False Then
+            If b.RES.bo = False Then
                 cgt = BinaryResources.GetInt(389)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > b.RES.ScalarBm And b.RES.ScalarBm > BinaryResources.GetDouble(8) Then
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > b.RES.bm And b.RES.bm > BinaryResources.GetDouble(8) Then
                     delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension)
-                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBm, BinaryResources.GetInt(16))
+                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bm, BinaryResources.GetInt(16))
 
                 End If
 
                 cgt = BinaryResources.GetInt(359)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < b.RES.ScalarBn And b.RES.ScalarBn > BinaryResources.GetDouble(8) Then
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < b.RES.bn And b.RES.bn > BinaryResources.GetDouble(8) Then
                     delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum)
-                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBn, BinaryResources.GetInt(16))
+                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bn, BinaryResources.GetInt(16))
 
                 End If
             End If
