@@ -47,12 +47,12 @@ Partial Module AnchorModule
 
             Dim OrderedListOfActiveReinforcement As New List(Of Integer)
             Dim OrderedListOfZ As New List(Of Double)
-            For j = 0 To pf.ds.Count - 1
-                If pf.ds(j).IsActive(IndexOfSoilReinforcement) Then
-                    If pf.ds(j).HeadZ > HeadZ Then
-                        If ReinforcementR2Overlaps(pf.ds(j)) Then
+            For j = 0 To pf.ControlPoints.Count - 1
+                If pf.ControlPoints(j).IsActive(IndexOfSoilReinforcement) Then
+                    If pf.ControlPoints(j).HeadZ > HeadZ Then
+                        If ReinforcementR2Overlaps(pf.ControlPoints(j)) Then
                             OrderedListOfActiveReinforcement.Add(j)
-                            OrderedListOfZ.Add(pf.ds(j).HeadZ)
+                            OrderedListOfZ.Add(pf.ControlPoints(j).HeadZ)
                         End If
                     End If
                 End If
@@ -103,8 +103,8 @@ Partial Module AnchorModule
                 SkinSupportValues(j, IndexOfSoilReinforcement) = SurfaceCalculations.SVE(project.Slabs, IndexOfSoilReinforcement, Forces(j), NodeZ(j), WStres_SR, 0.0, boring, False, pf.ProjectInfo.UnitSystem, soilLayers, pf, False, generateBoring, soilCodes, True, project)
                 If IsTaulimitedduetoUcap Then
                     For Each ii As Integer In OrderedListOfActiveReinforcement
-                        If pf.ds(ii).PointXisWithinLimits(Forces(j)) Then
-                            Dim joint As Double = GeometryHelpers.Find_VALinBetweenX(Forces(j), pf.ds(ii).EndPointX, pf.ds(ii).EndPointZ, pf.ds(ii).FirstPointX, pf.ds(ii).FirstPointZ)
+                        If pf.ControlPoints(ii).PointXisWithinLimits(Forces(j)) Then
+                            Dim joint As Double = GeometryHelpers.Find_VALinBetweenX(Forces(j), pf.ControlPoints(ii).EndPointX, pf.ControlPoints(ii).EndPointZ, pf.ControlPoints(ii).FirstPointX, pf.ControlPoints(ii).FirstPointZ)
                             If joint > NodeZ(j) Then
                                 WStres_SR = FlowBoundaryHelpers.Water_UatXYZ(IndexOfSoilReinforcement, pf, Forces(j), joint, 0, pf.ProjectInfo)
                                 qminus = SurfaceCalculations.SVE(project.Slabs, IndexOfSoilReinforcement, Forces(j), joint, WStres_SR, 0.0, boring, False, pf.ProjectInfo.UnitSystem, soilLayers, pf, False, generateBoring, soilCodes, True, project)
@@ -137,35 +137,35 @@ Partial Module AnchorModule
             Dim PallGeo, PultGeo, CrossX, CrossY As Double
             Dim FoundCrossingpcw As Integer
             Dim IsCrossingPM As Integer
-            If Not pf.ds Is Nothing Then
+            If Not pf.ControlPoints Is Nothing Then
                 If settings.SUP_Type <> 2 Then
                     Try
                         Dim NodeIndex As Integer
                         Dim q As Double
-                        For i = 0 To pf.ds.Count - 1
-                            If pf.ds(i).DisplacedXs Is Nothing Then
-                                ReDim pf.ds(i).DisplacedXs(pf.GetNumberOfStages())
-                                ReDim pf.ds(i).DisplacedZs(pf.GetNumberOfStages())
-                                ReDim pf.ds(i).Deflections(pf.GetNumberOfStages())
+                        For i = 0 To pf.ControlPoints.Count - 1
+                            If pf.ControlPoints(i).DisplacedXs Is Nothing Then
+                                ReDim pf.ControlPoints(i).DisplacedXs(pf.GetNumberOfStages())
+                                ReDim pf.ControlPoints(i).DisplacedZs(pf.GetNumberOfStages())
+                                ReDim pf.ControlPoints(i).Deflections(pf.GetNumberOfStages())
                             End If
-                            If pf.ds(i).IsActive(IndexOfSoilReinforcement) Then
+                            If pf.ControlPoints(i).IsActive(IndexOfSoilReinforcement) Then
                                 NodeIndex = -1
-                                With pf.ds(i)
-                                    q = .CAP_SoilReinf_Tension(IndexOfSoilReinforcement, pf.ds(i), analysis, boring, PallGeo, PultGeo, MaxStage, pf.Geometry.UnitSystem, soilLayers, SoilCodes, pf, CrossX, CrossY, FoundCrossingpcw, IsCrossingPM, NodeIndex, project, isStage0, settings.SOILREINF_TYPE)
+                                With pf.ControlPoints(i)
+                                    q = .CAP_SoilReinf_Tension(IndexOfSoilReinforcement, pf.ControlPoints(i), analysis, boring, PallGeo, PultGeo, MaxStage, pf.Geometry.UnitSystem, soilLayers, SoilCodes, pf, CrossX, CrossY, FoundCrossingpcw, IsCrossingPM, NodeIndex, project, isStage0, settings.SOILREINF_TYPE)
                                 End With
                                 analysis.ExtraXs(i) = q
                                 analysis.ExtraYs(i) = CrossX
                                 analysis.EarthquakeHorizontalForces(i) = CrossY
                                 analysis.EarthquakeVerticalForces(i) = NodeIndex
-                                pf.ds(i).HorizontalForces(IndexOfSoilReinforcement) = Math.Max(q, pf.ds(i).HorizontalForces(IndexOfSoilReinforcement))
+                                pf.ControlPoints(i).HorizontalForces(IndexOfSoilReinforcement) = Math.Max(q, pf.ControlPoints(i).HorizontalForces(IndexOfSoilReinforcement))
                                 If q > 0 Then
-                                    If pf.ds(i).HorizontalForces(IndexOfSoilReinforcement) = q Then
-                                        pf.ds(i).DisplacedXs(IndexOfSoilReinforcement) = CrossX
-                                        pf.ds(i).DisplacedZs(IndexOfSoilReinforcement) = CrossY
-                                        pf.ds(i).Deflections(IndexOfSoilReinforcement) = NodeIndex
+                                    If pf.ControlPoints(i).HorizontalForces(IndexOfSoilReinforcement) = q Then
+                                        pf.ControlPoints(i).DisplacedXs(IndexOfSoilReinforcement) = CrossX
+                                        pf.ControlPoints(i).DisplacedZs(IndexOfSoilReinforcement) = CrossY
+                                        pf.ControlPoints(i).Deflections(IndexOfSoilReinforcement) = NodeIndex
                                     End If
-                                    q = q / pf.ds(i).Spacing
-                                    Dim teta As Double = pf.ds(i).Angle * Math.PI / 180
+                                    q = q / pf.ControlPoints(i).Spacing
+                                    Dim teta As Double = pf.ControlPoints(i).Angle * Math.PI / 180
                                     Dim lxfy As Double = q * Math.Cos(teta) * (slipPoint.Y - CrossY)
                                     qTotal = qTotal + Math.Abs(lxfy)
                                 End If

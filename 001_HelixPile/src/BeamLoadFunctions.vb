@@ -71,7 +71,7 @@ Module BeamLoadFunctions
 
         content(BinaryResources.GetInt(15), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 57620)
         content(BinaryResources.GetInt(16), BinaryResources.GetInt(1)) = TextDecoder.Decode("", 59855)
-        Select Case CountryLookup.DesignSections(BinaryResources.GetInt(1)).d.UnitSystem
+        Select Case CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.UnitSystem
             Case BinaryResources.GetInt(0)
                 content(BinaryResources.GetInt(0), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 62215)
                 content(BinaryResources.GetInt(3), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63606)

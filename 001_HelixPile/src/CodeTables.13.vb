@@ -116,7 +116,7 @@ Partial Module CodeTables
 
             cl = IsActive.GetUpperBound(0)
             If Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing Then
-                For i = 0 To ProjectID.Anchors3(LoadingStage).PileData.IsActive.GetUpperBound(0)
+                For i = 0 To ProjectID.Anchors3(LoadingStage).Pile.IsActive.GetUpperBound(0)
                     If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO > 0 Then
                         MaxCap = True
                         MaxDimArray = 4

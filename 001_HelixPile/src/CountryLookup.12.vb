@@ -175,17 +175,17 @@ Partial Module CountryLookup
                 DesignSections(i).Geometry.UnitSystem = newUnit + BinaryResources.GetInt(0)
                 DesignSections(i).ProjectInfo.UnitSystem = newUnit + BinaryResources.GetInt(0)
                 If DesignSections(i).Geometry.UnitSystem >= BinaryResources.GetInt(3) Then
-                    DesignSections(i).e.ab = BinaryResources.GetDouble(11)
-                    DesignSections(i).e.ac = BinaryResources.GetDouble(9)
+                    DesignSections(i).GroundProfile.ab = BinaryResources.GetDouble(11)
+                    DesignSections(i).GroundProfile.ac = BinaryResources.GetDouble(9)
 
-                    DesignSections(i).e.w = BinaryResources.GetDouble(11)
-                    DesignSections(i).e.x = BinaryResources.GetDouble(9)
+                    DesignSections(i).GroundProfile.w = BinaryResources.GetDouble(11)
+                    DesignSections(i).GroundProfile.x = BinaryResources.GetDouble(9)
                 Else
-                    DesignSections(i).e.ab = BinaryResources.GetDouble(UnitScaleMetric)
-                    DesignSections(i).e.ac = BinaryResources.GetDouble(DtmPadding)
+                    DesignSections(i).GroundProfile.ab = BinaryResources.GetDouble(UnitScaleMetric)
+                    DesignSections(i).GroundProfile.ac = BinaryResources.GetDouble(DtmPadding)
 
-                    DesignSections(i).e.w = BinaryResources.GetDouble(UnitScaleMetric)
-                    DesignSections(i).e.x = BinaryResources.GetDouble(DtmPadding)
+                    DesignSections(i).GroundProfile.w = BinaryResources.GetDouble(UnitScaleMetric)
+                    DesignSections(i).GroundProfile.x = BinaryResources.GetDouble(DtmPadding)
 
                 End If
                 DesignSections(i).Geometry.UnitSystem = newUnit + BinaryResources.GetInt(0)
@@ -197,18 +197,18 @@ Partial Module CountryLookup
                 ProjectInfoHelper.ResetProjectInfo(DesignSections(i).ProjectInfo, DesignSections(i).Geometry.UnitSystem)
                 DesignSections(i).Geometry = DesignSections(i).ProjectInfo
 
-                DesignSections(i).e.Xmin = DesignSections(i).ProjectInfo.Left
-                DesignSections(i).e.Xmax = DesignSections(i).ProjectInfo.Right
+                DesignSections(i).GroundProfile.Xmin = DesignSections(i).ProjectInfo.Left
+                DesignSections(i).GroundProfile.Xmax = DesignSections(i).ProjectInfo.Right
 
-                DesignSections(i).e.Ymax = DesignSections(i).ProjectInfo.Top
-                DesignSections(i).e.Ymin = DesignSections(i).ProjectInfo.Bottom
+                DesignSections(i).GroundProfile.Ymax = DesignSections(i).ProjectInfo.Top
+                DesignSections(i).GroundProfile.Ymin = DesignSections(i).ProjectInfo.Bottom
 
-                DesignSections(i).e.aj = TextDecoder.Decode("", 59965) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
-                DesignSections(i).e.ak = TextDecoder.Decode("", 61782) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
+                DesignSections(i).GroundProfile.aj = TextDecoder.Decode("", 59965) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
+                DesignSections(i).GroundProfile.ak = TextDecoder.Decode("", 61782) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
 
                 pn = DesignSections(i).Stages()
                 UnitConversions.Recheck_StagesDeepFND(pn, DesignSections(i).ProjectInfo, DesignSections(i), Me)
-                UnitConversions.SetDefaultGlobal(DesignSections(i).e, DesignSections(BinaryResources.GetInt(1)).Geometry)
+                UnitConversions.SetDefaultGlobal(DesignSections(i).GroundProfile, DesignSections(BinaryResources.GetInt(1)).Geometry)
 
                 Try
                     If DesignSections(i).SurfaceLines IsNot Nothing Then

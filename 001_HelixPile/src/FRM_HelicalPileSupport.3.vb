@@ -114,14 +114,14 @@ Partial Public Class FRM_HelicalPileSupport
             If CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).IsHelical Then CountryLookup.DesignSections(RowCount).UpdateAllPlatePositions(True)
 
 
-            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).X
-            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).XCoordinate
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate
             Dim minLground As Double = NumericConstants.GetDouble(85)
             If MOD_3D_Project.GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
             If CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom >
-                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate - CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
                  CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground Then
-                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z -
+                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).ZCoordinate -
                     CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
                     CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground
 
@@ -148,13 +148,13 @@ Partial Public Class FRM_HelicalPileSupport
                     Call GetSupport(CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Pile, MyF)
 
                     MOD_3D_Project.DesignSections(i).UpdateAllPlatePositions(True)
-                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).X
-                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).XCoordinate
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate
 
                     If CountryLookup.DesignSections(i).ProjectInfo.Bottom >
-                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate - CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground Then
-                        CountryLookup.DesignSections(i).ProjectInfo.Bottom = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z -
+                        CountryLookup.DesignSections(i).ProjectInfo.Bottom = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).ZCoordinate -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
                          CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground
 

@@ -129,7 +129,7 @@ Partial Public Class FRM_HelicalPileSupport
 
 			'' Take Value of TextBox into account
 			Dim value As Double = sender.Text
-			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).ProjectInfo.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then
@@ -172,7 +172,7 @@ Partial Public Class FRM_HelicalPileSupport
 				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(45)
 			End If
 			''MKS
-			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).ProjectInfo.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then
@@ -233,7 +233,7 @@ Partial Public Class FRM_HelicalPileSupport
 			End If
 
 			''MKS
-			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).ProjectInfo.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then

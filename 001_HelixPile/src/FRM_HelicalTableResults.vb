@@ -102,7 +102,7 @@ Public Class FRM_HelicalTableResults
                 If pileCap < 0 OrElse pile < 0 Then Exit Sub
 
 
-                section.Footings(pileCap).Piles(pile).Element.Analysis.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
+                section.Footings(pileCap).Piles(pile).Element.Results.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Results.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
 
                 SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
@@ -144,7 +144,7 @@ Public Class FRM_HelicalTableResults
 
         For Each item In CountryLookup.DesignSections(iDES).Footings(iFC).Piles
             iPILE += 1
-            Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.PileModel.Name)
+            Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.Pile.Name)
         Next
 
         If iPILE > 0 Then Me.PileCapComboBox.SelectedIndex = 0

@@ -40,7 +40,7 @@ Partial Public Class FRM_HelicalWizard
             End If
             ds.Section = secName
             ds.DES = secName
-            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem = 1 Then
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem = 1 Then
                 r1 = r1 / 25.4
                 r2 = r2 / 25.4
             Else
@@ -68,7 +68,7 @@ Partial Public Class FRM_HelicalWizard
             End If
             ds.Section = secName
             ds.DES = secName
-            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem > 1 Then
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem > 1 Then
                 r1 = r1 * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
                 r2 = r2 * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
             End If
@@ -93,12 +93,12 @@ Partial Public Class FRM_HelicalWizard
         ds.J = StrutFunctions.PipeJ(r1, r2, CountryLookup.Project3D.GeneralInfo.NDCI)
         ds.Cw = 9
         ds.W = ds.A / 305 * 321
-        If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem >= 3 Then
+        If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem >= 3 Then
             ds.W *= UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea
-            ds.W *= UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1).Weight
+            ds.W *= UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem - 1).Weight
         End If
         Dim cfc As UnitConversions.UnitConversion
-        cfc = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1), UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1))
+        cfc = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem - 1), UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem - 1))
         If CountryLookup.GeneralInfo.UnitSystem <> 15 OrElse Math.Round(ds.W, cfc.t) <> 8 Then
             SteelBeamXml.ModifyUnits_SteelBeam(ds, cfc, True)
         End If

@@ -17,7 +17,7 @@ Partial Public Class FRM_ModSupport
 
         _sectionIndex = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, _sectionIndex)
         UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).MyUnits)
-        _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP)
+        _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP)
         _criticalIndex = MyCurrentSP
         If AppState.LanguageIndex = 1 Then
             DepthNumericUpDown.LabelText = GR(57961)
@@ -38,7 +38,7 @@ Partial Public Class FRM_ModSupport
         'Shared walls 
 
         ElementPanel.Visible = True : AdjustStiffnessCheck.Visible = True
-        UpdateSharedSupList(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports, ExtraComboBox)
+        UpdateSharedSupList(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2, ExtraComboBox)
 
         IndexLabel.Text = IndexLabel.Text & GR(57836) & _currentSettings.WallIndex & GR(60331) & _currentSettings.WallIndexEnd
         If _currentSettings.WallIndex > CountryLookup.Project3D.DesignSections(_sectionIndex).GetNumberOfWalls() Then
@@ -46,19 +46,19 @@ Partial Public Class FRM_ModSupport
         End If
         If _currentSettings.WallIndex < 0 Then
             _currentSettings.WallIndex = 0
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X) = True And (_currentSettings.BaseOffset <= CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.W) = True Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X) = True And (_currentSettings.BaseOffset <= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.W) = True Then
                 _currentSettings.WallIndex = 1
             End If
         End If
         _matIndex = _currentSettings.MatIndex
         _columnIndex = _currentSettings.MatType
-        _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.Top
-        _bottomLimit = _stepValue - CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.L
+        _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.Top
+        _bottomLimit = _stepValue - CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.L
         Try
             If CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs.Count = 0 Then
             Else
-                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
-                _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
             End If
 
 
@@ -72,12 +72,12 @@ Partial Public Class FRM_ModSupport
             CorrelationPicker.showPanel(False)
 
             ModGrid.Enabled = False
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Type = 3 And CountryLookup.Project3D.DesignSections(_sectionIndex).Stages(MyStage).IsCalculated And CountryLookup.Project3D.DesignSections(_sectionIndex).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).Type = 3 And CountryLookup.Project3D.DesignSections(_sectionIndex).Stages(MyStage).IsCalculated And CountryLookup.Project3D.DesignSections(_sectionIndex).IsCalculated Then
                 CorrelationPicker.Visible = True
                 CorrelationPicker.Enabled = True
                 DetailLabel07.Visible = False
-                UpdateMomentEnv(CountryLookup.Project3D.Slabs(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index), CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index,
-                                CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).AxialForces, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentsPrimary, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Spacing, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).FS_ULT(MyStage))
+                UpdateMomentEnv(CountryLookup.Project3D.Slabs(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).Index), CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).Index,
+                                CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).AxialForces, CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).MomentsPrimary, CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).Spacing, CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).FS_ULT(MyStage))
             Else
                 DetailLabel07.Visible = True
                 CorrelationPicker.Enabled = False
@@ -90,7 +90,7 @@ Partial Public Class FRM_ModSupport
 
 
         UpdateSupportForm(_currentSettings, MyStage)
-        UpdateResults(CountryLookup.Project3D.DesignSections(nSectionCur1).MySupports(MyCurrentSP), MyStage)
+        UpdateResults(CountryLookup.Project3D.DesignSections(nSectionCur1).Supports2(MyCurrentSP), MyStage)
 
         _modeIndex = _currentSettings.Index
         DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
@@ -103,7 +103,7 @@ Partial Public Class FRM_ModSupport
             Right0DegAltMenuItem.Text = GR(60027)
         End If
 
-        If CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
+        If CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
             RtWallBox.Enabled = True
         End If
         If _currentSettings.Type = 3 AndAlso CountryLookup.Project3D.DesignSections(_sectionIndex).ConcCodeIndex > 1 Then ConcreteCodeLabel.Visible = True
@@ -117,10 +117,10 @@ Partial Public Class FRM_ModSupport
 
         If GetValues = True Then
             ValuesAreChangedB = True
-            GetSupport(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP), MyStage)
+            GetSupport(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP), MyStage)
 
-            Recheck_SupportLengths(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(0).Stages, CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo, CountryLookup.Project3D.DesignSections(_sectionIndex), CountryLookup.Project3D)
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex < 0 Then CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex = _currentSettings.WallIndex
+            Recheck_SupportLengths(CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(0).Stages, CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo, CountryLookup.Project3D.DesignSections(_sectionIndex), CountryLookup.Project3D)
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).WallIndex < 0 Then CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).WallIndex = _currentSettings.WallIndex
 
             Try
                 If CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count = 0 Then
@@ -136,13 +136,13 @@ Partial Public Class FRM_ModSupport
             End Try
             Try
                 Dim tempDbl As Double = DepthNumericUpDown.Value
-                CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentEffective = tempDbl
+                CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).MomentEffective = tempDbl
             Catch ex As Exception
 
             End Try
 
 
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).SupportIsSteep Then CountryLookup.Project3D.DesignSections(_sectionIndex).AdjustForSteepSupportWithAsk()
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).SupportIsSteep Then CountryLookup.Project3D.DesignSections(_sectionIndex).AdjustForSteepSupportWithAsk()
             SummaryTableBuilder.ExamineAllLinks(_sectionIndex, CountryLookup.Project3D.DesignSections)
         End If
 

@@ -11,7 +11,7 @@ Partial Public Class FRM_ModSupport
             ValidatePositiveNumber(sender)
             Dim S = CDbl(sender.Text)
 
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 0 Then
                 If S < 60 And ModeSelector.SelectedIndex = 1 Then
                     If MsgBox("S=60" & " Not recomend", 4 + 16) = 7 Then
                         sender.Text = 16
@@ -54,7 +54,7 @@ Partial Public Class FRM_ModSupport
                 tName = UnitConversions.AppTitle & " FRM_BoreholeLenghtUp help"
             End If
             Dim Message As String
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 0 Then
                 If Lfree < 96 And ModeSelector.SelectedIndex = 1 Then
                     Message = "Lfree=3"
                     Message = Message & " Not recomend R033-05 <Использование стальных элементов конструкции для крепления концентраторов-протекторов к стволу забоя из стержневой арматуры и круглой ее в качестве поперечных элементов>"
@@ -98,7 +98,7 @@ Partial Public Class FRM_ModSupport
                 tNamefix = UnitConversions.AppTitle & " FRM_BoreholeLenghtDown help"
             End If
             Dim Message As String
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 0 Then
                 If Lfix < 96 And ModeSelector.SelectedIndex = 1 Then
                     Message = "Lfix=3"
                     Message = Message & " Not recomend R033-05 <Использование стальных элементов конструкции для крепления концентраторов-протекторов к стволу забоя из стержневой арматуры и круглой ее в качестве поперечных элементов>"

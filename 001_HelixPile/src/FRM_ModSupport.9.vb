@@ -77,7 +77,7 @@ Partial Public Class FRM_ModSupport
                 If FixedCheckBox.Checked = True And LeftOffsetTextBox.Enabled = True Then
                     If _sectionIndex >= 0 Then
 
-                        lFree = BinaryResources.GetDouble(11) * (CountryLookup.Project3D.DesignSections(_sectionIndex).Bounds.Xmax - (CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.W))
+                        lFree = BinaryResources.GetDouble(11) * (CountryLookup.Project3D.DesignSections(_sectionIndex).GroundProfile.Xmax - (CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.W))
 
                     End If
                 End If
@@ -130,7 +130,7 @@ Partial Public Class FRM_ModSupport
                 If FixedCheckBox.Checked = True And LeftOffsetTextBox.Enabled = True Then
                     If _sectionIndex >= 0 Then
 
-                        lFree = BinaryResources.GetDouble(11) * (CountryLookup.Project3D.DesignSections(_sectionIndex).Bounds.Xmax - (CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.W))
+                        lFree = BinaryResources.GetDouble(11) * (CountryLookup.Project3D.DesignSections(_sectionIndex).GroundProfile.Xmax - (CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.W))
 
                     End If
                 End If

@@ -12,7 +12,7 @@ Partial Public Class FRM_SteelBeam
         AddHandler LoadTemplateButton.Click, AddressOf tplLoad_Click
 
         StrutProperties = S
-        UpdateMyUnits(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d)
+        UpdateMyUnits(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo)
 
         'read steel beam sections
         SteelBeamXml.UpdateBeamListFromDataBase(BeamSectionComboBox, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard, UnitConversions.IsDesignMode, False, True, UnitConversions.ReadCanadianSteelMemberDatabase)
@@ -656,7 +656,7 @@ Partial Public Class FRM_SteelBeam
         StrutProperties.Cw = 0
         StrutProperties.W = StrutProperties.A / cm2 * cm3
         Dim Unittype As Int32
-        Unittype = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
+        Unittype = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem
         If Unittype >= 2 Then
             StrutProperties.W *= (0 / UnitConversions.MaterialTable(Unittype - 1).Weight)
             StrutProperties.W = Math.Round(StrutProperties.W, UnitConversions.MaterialTable(Unittype - 1).t)
@@ -955,7 +955,7 @@ Partial Public Class FRM_SteelBeam
             StrutProperties.Section = DescriptionText
             StrutProperties.DES = DescriptionText
 
-            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem = 0 Then
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem = 0 Then
                 Width /= (inch)
                 Slash /= (inch)
             Else
@@ -990,7 +990,7 @@ Partial Public Class FRM_SteelBeam
             StrutProperties.Section = DescriptionText
             StrutProperties.DES = DescriptionText
 
-            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem > 0 Then
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem > 0 Then
                 Width = Width * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
                 Slash = Slash * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
             End If
@@ -1018,13 +1018,13 @@ Partial Public Class FRM_SteelBeam
         StrutProperties.J = StrutFunctions.PipeJ(Width, Slash, CountryLookup.Project3D.GeneralInfo.af)
         StrutProperties.Cw = 0
         StrutProperties.W = StrutProperties.A / cm2 * cm3
-        Dim Unittype As Int32 = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
+        Dim Unittype As Int32 = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem
         Dim U As UnitConversions.UnitConversion
         If Unittype >= 2 Then
 
             StrutProperties.W *= (UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea)
 
-            StrutProperties.W *= (UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1).Weight)
+            StrutProperties.W *= (UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.UnitSystem - 1).Weight)
 
         End If
         U = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(Unittype - 1), UnitConversions.MaterialTable(Unittype - 1))

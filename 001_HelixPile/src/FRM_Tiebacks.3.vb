@@ -204,11 +204,11 @@ Partial Public Class FRM_Tiebacks
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
         _tiebacks(index).ConcreteStrength = sender.Text
-        If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 0 Then
+        If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 0 Then
             _tiebacks(index).ConcreteStrength = sender.Text
             _tiebacks(index).Efix = Round(MaterialRoutines.ConcreteE(_tiebacks(index).ConcreteStrength), 0)
         End If
-        If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = BinaryResources.GetInt(3) Then
+        If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = BinaryResources.GetInt(3) Then
             _tiebacks(index).ConcreteStrength = sender.Text
             _tiebacks(index).Efix = Round(MaterialRoutines.ConcreteE(_tiebacks(index).ConcreteStrength * BinaryResources.GetDouble(3395)) / BinaryResources.GetDouble(3395), 0)
         End If

@@ -373,14 +373,14 @@ Partial Public Class FRM_Tiebacks
             Dim CL1, cl2 As Double
             Dim unit As String
 
-            If CountryLookup.DesignSections(_sectionIndex).Settings.UnitSystem = 1 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 1 Then
 
                 CL1 = NumericConstants.GetDouble(87)
                 cl2 = NumericConstants.GetDouble(93)
                 unit = "m"
 
             End If
-            If CountryLookup.DesignSections(_sectionIndex).Settings.UnitSystem = 2 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 2 Then
 
                 CL1 = NumericConstants.GetDouble(377)
                 cl2 = NumericConstants.GetDouble(101)

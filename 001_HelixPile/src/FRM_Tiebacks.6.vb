@@ -22,12 +22,12 @@ Partial Public Class FRM_Tiebacks
             Dim DFmax As Double
             Dim DFmin As Double
             Dim unites As String
-            If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 1 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 1 Then
                 DFmax = 50
                 DFmin = 40
                 unites = "in."
             End If
-            If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 2 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 2 Then
                 DFmax = 1270
                 DFmin = 1016
                 unites = "mm"
@@ -79,12 +79,12 @@ Partial Public Class FRM_Tiebacks
             Dim DFmax As Double
             Dim DFmin As Double
             Dim unites As String
-            If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 1 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 1 Then
                 DFmax = 250
                 DFmin = 5
                 unites = "in."
             End If
-            If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 2 Then
+            If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = 2 Then
                 DFmax = 2540
                 DFmin = 0.6
                 unites = "mm"

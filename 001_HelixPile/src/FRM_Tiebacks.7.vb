@@ -192,13 +192,13 @@ Partial Public Class FRM_Tiebacks
                 Dim TiebackRebar As SlabDesign.Rebar = SlabDesign.RebarFrom(CountryLookup.Rebars, BarTxt)
                 _tiebacks(GroupIndex).Dinternal = 0
                 DinternalTextBox.Text = 0
-                If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = eUnitSystem.US Then
+                If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem = eUnitSystem.US Then
                     _tiebacks(GroupIndex).Astrand = TiebackRebar.SteelArea
                     _tiebacks(GroupIndex).Dstrand = Math.Round(Math.Sqrt(144 * TiebackRebar.SteelArea / (Math.PI / 4)), 6)
                     _tiebacks(GroupIndex).Afree = TiebackRebar.SteelArea * _tiebacks(GroupIndex).Nstrands
                 End If
-                If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem >= eUnitSystem.SI Then
-                    Dim Units = CountryLookup.DesignSections(_sectionIndex).d
+                If CountryLookup.DesignSections(_sectionIndex).ProjectInfo.UnitSystem >= eUnitSystem.SI Then
+                    Dim Units = CountryLookup.DesignSections(_sectionIndex).ProjectInfo
                     _tiebacks(GroupIndex).Astrand = TiebackRebar.SteelArea
                     _tiebacks(GroupIndex).Dstrand = Math.Round(Math.Sqrt(144 * TiebackRebar.SteelArea / (Math.PI / 4)), 6)
                     _tiebacks(GroupIndex).Afree = TiebackRebar.SteelArea * _tiebacks(GroupIndex).Nstrands

@@ -134,7 +134,7 @@ Partial Friend Class FootingDesignForm
             Case 5
                 Try
                     With Me._footing.Piles(r)
-                        Dim fh As New HelixPile.FRM_HelicalPileSupport(.Element.Model, 0, optimize_for, UnitConversions.SelectedLoadCase, .Element.Analysis)
+                        Dim fh As New HelixPile.FRM_HelicalPileSupport(.Element.Pile, 0, optimize_for, UnitConversions.SelectedLoadCase, .Element.Results)
                         If fh.GetValues Then
                             UpdatePileGridRow(Me._footing.Piles(r), Me.PilesGrid, r)
                         End If
@@ -162,7 +162,7 @@ Partial Friend Class FootingDesignForm
 
         Select Case c
             Case 0 'name
-                _footing.Piles(r).Element.Model.Name = PilesGrid.Item(0, r).Value
+                _footing.Piles(r).Element.Pile.Name = PilesGrid.Item(0, r).Value
             Case 1 ' x
                 _footing.Piles(r).localX = PilesGrid.Item(1, r).Value
             Case 2 'y
@@ -201,14 +201,14 @@ Partial Friend Class FootingDesignForm
         Dim lold As Double
 
         lold = pile.Element.Lfix
-        pile.Element.Model.Lfix = length - pile.Element.Model.Lfree
-        If pile.Element.Model.Sections.Count = 1 Then
-            pile.Element.Model.Sections(0).Lf = length
-            pile.Element.Model.Sections(0).dL = pile.Element.Model.Sections(0).Lf - pile.Element.Model.Sections(0).Li
+        pile.Element.Pile.Lfix = length - pile.Element.Pile.Lfree
+        If pile.Element.Pile.Sections.Count = 1 Then
+            pile.Element.Pile.Sections(0).Lf = length
+            pile.Element.Pile.Sections(0).dL = pile.Element.Pile.Sections(0).Lf - pile.Element.Pile.Sections(0).Li
         Else
-            Dim i As Integer = pile.Element.Model.Sections.Count - 1
-            pile.Element.Model.Sections(i).Lf += (pile.Element.Model.Lfix - lold)
-            pile.Element.Model.Sections(i).dL = pile.Element.Model.Sections(i).Lf - pile.Element.Model.Sections(i).Li
+            Dim i As Integer = pile.Element.Pile.Sections.Count - 1
+            pile.Element.Pile.Sections(i).Lf += (pile.Element.Pile.Lfix - lold)
+            pile.Element.Pile.Sections(i).dL = pile.Element.Pile.Sections(i).Lf - pile.Element.Pile.Sections(i).Li
         End If
     End Sub
 
@@ -285,10 +285,10 @@ Partial Friend Class FootingDesignForm
 
     End Sub
     Private Sub UpdatePileGridRow(ByRef pile As FootingModule.FootingPile, ByRef grid As DataGridView, ByRef row As Integer)
-        grid(0, row).Value = pile.Element.Model.Name
+        grid(0, row).Value = pile.Element.Pile.Name
         grid(1, row).Value = pile.localX
         grid(2, row).Value = pile.localY
-        grid(3, row).Value = pile.Element.Model.GetLength
+        grid(3, row).Value = pile.Element.Pile.GetLength
         grid(15, row).Value = pile.localROT
         grid(16, row).Value = ""
         grid(17, row).Value = pile.PyGroup.MomentX

@@ -270,11 +270,11 @@ Partial Module FootingModule
             For i1 = 0 To Piles.Count - 1
                 If deformed = False Then
                     ' Z minus itself passes zero as the z argument for undeformed piles.
-                    Piles(i1).Element.updateGraphics3D(Piles(i1).Element.X, Piles(i1).Element.Y, Piles(i1).Element.Z - Piles(i1).Element.Z, 0)
+                    Piles(i1).Element.updateGraphics3D(Piles(i1).Element.XCoordinate, Piles(i1).Element.YCoordinate, Piles(i1).Element.ZCoordinate - Piles(i1).Element.ZCoordinate, 0)
                 Else
                     ' The deformed pile shape takes the pile's own Z, the scale and the section
                     ' index.
-                    Piles(i1).Element.updateGraphics3Ddeformed(Piles(i1).Element.X, Piles(i1).Element.Y, Piles(i1).Element.Z, scale, sectionIndex)
+                    Piles(i1).Element.updateGraphics3Ddeformed(Piles(i1).Element.XCoordinate, Piles(i1).Element.YCoordinate, Piles(i1).Element.ZCoordinate, scale, sectionIndex)
                 End If
             Next
         End Sub

@@ -495,20 +495,20 @@ Public Class Graphics2D
 
                 drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2,
                                          maxh / 2 + hmarjin * NumericConstants.GetDouble(234), maxh / 2 + hmarjin * NumericConstants.GetDouble(234),
-                                         Math.Round(beam.SteelSection.bf, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                         Math.Round(beam.SteelSection.bf, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
 
                 If maxWidth > 0 Then
                     drawHorizontalDimensions(pen, -maxWidth / 2, maxWidth / 2,
                                                    maxh / 2 + hmarjin * NumericConstants.GetDouble(17), maxh / 2 + hmarjin * NumericConstants.GetDouble(17),
-                                            Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                            Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 End If
 
                 drawHorizontalDimensions(pen, beam.SteelSection.bf / 2, MinHPlate / 2,
                                              maxh / 2 + hmarjin * NumericConstants.GetDouble(1), maxh / 2 + hmarjin * NumericConstants.GetDouble(1),
-                                                                 Math.Round(((beam.SteelSection.bf - MinHPlate) / 2), 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                                                 Math.Round(((beam.SteelSection.bf - MinHPlate) / 2), 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 drawHorizontalDimensions(pen, 0 - beam.SteelSection.bf / 2, 0 - MinHPlate / 2,
                                                       maxh / 2 + hmarjin * NumericConstants.GetDouble(1), maxh / 2 + hmarjin * NumericConstants.GetDouble(1),
-                                                                          Math.Round(((beam.SteelSection.bf - MinHPlate) / 2), 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                                                          Math.Round(((beam.SteelSection.bf - MinHPlate) / 2), 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
 
 
                 Dim WVPlate As Double = Me.width / 2 / scaleX - Math.Max(maxWidth, beam.SteelSection.bf) / 2
@@ -516,7 +516,7 @@ Public Class Graphics2D
                                           Math.Max(maxWidth, beam.SteelSection.bf) / 2 + WVPlate * NumericConstants.GetDouble(17),
                                                    0 - beam.SteelSection.D / 2,
                                           beam.SteelSection.D / 2,
-                                          Math.Round(beam.SteelSection.D, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                          Math.Round(beam.SteelSection.D, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 Return
             End If
         ElseIf beam.SteelSection.Type = eSteelBeamSectionType.Pipe Then
@@ -527,24 +527,24 @@ Public Class Graphics2D
             drawHorizontalDimensions(pen, 0 - d1 / 2,
                                         d1 / 2,
                                         y0 / 2 + vmarjin * NumericConstants.GetDouble(234), y0 / 2 + vmarjin * NumericConstants.GetDouble(234),
-                                        Math.Round(d1, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                        Math.Round(d1, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
             If maxWidth > 0 Then
                 drawHorizontalDimensions(pen, 0 - maxWidth / 2,
                              maxWidth / 2,
                              y0 / 2 + vmarjin * NumericConstants.GetDouble(17), y0 / 2 + vmarjin * NumericConstants.GetDouble(17),
-                             Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                             Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
             End If
 
             drawHorizontalDimensions(pen, d1 / 2 - t2,
                                          d1 / 2,
                                          y0 / 2 + vmarjin * NumericConstants.GetDouble(1), y0 / 2 + vmarjin * NumericConstants.GetDouble(1),
-                                         Math.Round(t2, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                         Math.Round(t2, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
             drawHorizontalDimensions(pen, 0 - d1 / 2 + t2, 0 - d1 / 2,
                                                y0 / 2 + vmarjin * NumericConstants.GetDouble(1), y0 / 2 + vmarjin * NumericConstants.GetDouble(1),
-                                               Math.Round(t2, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                               Math.Round(t2, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
             drawHorizontalDimensions(pen, 0 - d1 / 2 + t2, d1 / 2 - t2,
                                      y0 / 2 + vmarjin * NumericConstants.GetDouble(1), y0 / 2 + vmarjin * NumericConstants.GetDouble(1),
-                                     Math.Round(d1 - 2 * t2, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                     Math.Round(d1 - 2 * t2, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
             Return
 
         ElseIf beam.SteelSection.Type = eSteelBeamSectionType.steelBox Then
@@ -555,31 +555,31 @@ Public Class Graphics2D
                 Dim hmarjin As Double = Me.height / 2 / scaleX - maxh / 2
                 drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2,
                                          maxh / 2 + hmarjin * NumericConstants.GetDouble(234), maxh / 2 + hmarjin * NumericConstants.GetDouble(234),
-                                         Math.Round(beam.SteelSection.bf, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                         Math.Round(beam.SteelSection.bf, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
 
                 If maxWidth > 0 Then
                     drawHorizontalDimensions(pen, -maxWidth / 2, maxWidth / 2,
                                    maxh / 2 + hmarjin * NumericConstants.GetDouble(17), maxh / 2 + hmarjin * NumericConstants.GetDouble(17),
-                            Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                            Math.Round(maxWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 End If
                 drawHorizontalDimensions(pen, beam.SteelSection.bf / 2 - MinHPlate,
                                              beam.SteelSection.bf / 2,
                                              maxh / 2 + hmarjin * NumericConstants.GetDouble(1), maxh / 2 + hmarjin * NumericConstants.GetDouble(1),
-                                             Math.Round(MinHPlate, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                             Math.Round(MinHPlate, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + MinHPlate, -beam.SteelSection.bf / 2,
                                                         maxh / 2 + hmarjin * NumericConstants.GetDouble(1), maxh / 2 + hmarjin * NumericConstants.GetDouble(1),
-                                                        Math.Round(MinHPlate, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                                        Math.Round(MinHPlate, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
                 drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + MinHPlate,
                                                     beam.SteelSection.bf / 2 - MinHPlate,
                                                     maxh / 2 + hmarjin * NumericConstants.GetDouble(1), maxh / 2 + hmarjin * NumericConstants.GetDouble(1),
-                                                    Math.Round(beam.SteelSection.bf - 2 * MinHPlate, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                                    Math.Round(beam.SteelSection.bf - 2 * MinHPlate, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
 
                 Dim WVPlate As Double = Me.width / 2 / scaleX - Math.Max(maxWidth, beam.SteelSection.bf) / 2
                 drawVerticalDimensions(pen, Math.Max(maxWidth, beam.SteelSection.bf) / 2 + WVPlate * NumericConstants.GetDouble(17),
                                           Math.Max(maxWidth, beam.SteelSection.bf) / 2 + WVPlate * NumericConstants.GetDouble(17),
                                                    0 - beam.SteelSection.D / 2,
                                           beam.SteelSection.D / 2,
-                                          Math.Round(beam.SteelSection.D, 2) & CountryLookup.DesignSections(0).d.d, scaleX, scaleY)
+                                          Math.Round(beam.SteelSection.D, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scaleX, scaleY)
 
             End If
         End If

@@ -161,13 +161,13 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
         Dim DD As Single
         DD = height / 2 / scf - D / 2
 
-        drawHorizontalDimensions(penconcrete, -D / 2, D / 2, D / 2 + DD * (85 / 75), D / 2 + DD * (85 / 75), Math.Round(D, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2, D / 2, D / 2 + DD * (85 / 75), D / 2 + DD * (85 / 75), Math.Round(D, 3) & CountryLookup.DesignSections(1).ProjectInfo.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, D / 2 - hc, D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, D / 2 - hc, D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).ProjectInfo.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, -D / 2 + hc, -D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2 + hc, -D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).ProjectInfo.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, -D / 2 + hc, D / 2 - hc, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(D - 2 * hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2 + hc, D / 2 - hc, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(D - 2 * hc, 3) & CountryLookup.DesignSections(1).ProjectInfo.d, scf, scf)
 
         If hasuserreinforcement = False Then
             drawCg(1, 1)

@@ -193,10 +193,10 @@ Public Class GraphicsConcreteCircularHollow
         End If
 
         k1 = (height / 2) / u - (D / CSng(2))
-        drawHorizontalDimensions(Pen, CSng(-D / 2), CSng(D / 2), D / 2 + k1 * 0.7, D / 2 + k1 * 0.7, CStr(Math.Round(D, 2)) & CountryLookup.DesignSections(0).D.D, u, u)
-        drawHorizontalDimensions(Pen, CSng(D / 2 - hc), CSng(D / 2), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(hc, 2)) & CountryLookup.DesignSections(0).D.D, u, u)
-        drawHorizontalDimensions(Pen, CSng(-D / 2 + hc), CSng(-D / 2), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(hc, 2)) & CountryLookup.DesignSections(0).D.D, u, u)
-        drawHorizontalDimensions(Pen, CSng(-D / 2 + hc), CSng(D / 2 - hc), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(D - 2 * hc, 2)) & CountryLookup.DesignSections(0).D.D, u, u)
+        drawHorizontalDimensions(Pen, CSng(-D / 2), CSng(D / 2), D / 2 + k1 * 0.7, D / 2 + k1 * 0.7, CStr(Math.Round(D, 2)) & CountryLookup.DesignSections(0).ProjectInfo.D, u, u)
+        drawHorizontalDimensions(Pen, CSng(D / 2 - hc), CSng(D / 2), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(hc, 2)) & CountryLookup.DesignSections(0).ProjectInfo.D, u, u)
+        drawHorizontalDimensions(Pen, CSng(-D / 2 + hc), CSng(-D / 2), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(hc, 2)) & CountryLookup.DesignSections(0).ProjectInfo.D, u, u)
+        drawHorizontalDimensions(Pen, CSng(-D / 2 + hc), CSng(D / 2 - hc), D / 2 + k1 * 0.3, D / 2 + k1 * 0.3, CStr(Math.Round(D - 2 * hc, 2)) & CountryLookup.DesignSections(0).ProjectInfo.D, u, u)
         If hasrebars = False Then
             drawCg(0, 0)
         End If

@@ -83,12 +83,12 @@ Public Class GraphicsConcreteCircularHollowSide
             drawline(Pen, -(D / CSng(2) + CSng(2) * v / CSng(3)), -(D / CSng(2) + CSng(2) * v / CSng(3)), (L / CSng(2) - (1 - r) * L), (L / CSng(2) - (1 - r) * L / CSng(2) - 5 / ScaleY), ScaleFactorX, ScaleY)
             drawline(Pen, -(D / CSng(2) + CSng(2) * v / CSng(3)) - 4 / ScaleFactorX, -(D / CSng(2) + CSng(2) * v / CSng(3)) + 4 / ScaleFactorX, L / CSng(2), L / CSng(2), ScaleFactorX, ScaleY)
             drawline(Pen, -(D / CSng(2) + CSng(2) * v / CSng(3)) - 4 / ScaleFactorX, -(D / CSng(2) + CSng(2) * v / CSng(3)) + 4 / ScaleFactorX, (L / CSng(2) - (1 - r) * L), (L / CSng(2) - (1 - r) * L), ScaleFactorX, ScaleY)
-            drawtext(Math.Round((1 - r) * L, 2) & CountryLookup.DesignSections(0).D.PAN, -(D / CSng(2) + CSng(2) * v / CSng(3)) - 4 / ScaleFactorX, (L / CSng(2) - (1 - r) * L / CSng(2) + 4 / ScaleY), ScaleFactorX, ScaleY)
+            drawtext(Math.Round((1 - r) * L, 2) & CountryLookup.DesignSections(0).ProjectInfo.PAN, -(D / CSng(2) + CSng(2) * v / CSng(3)) - 4 / ScaleFactorX, (L / CSng(2) - (1 - r) * L / CSng(2) + 4 / ScaleY), ScaleFactorX, ScaleY)
             drawline(Pen, (D / CSng(2) + CSng(2) * v / CSng(3)), (D / CSng(2) + CSng(2) * v / CSng(3)), -L / CSng(2), -0.1 * L / 2, ScaleFactorX, ScaleY)
             drawline(Pen, (D / CSng(2) + CSng(2) * v / CSng(3)), (D / CSng(2) + CSng(2) * v / CSng(3)), L / CSng(2), 0.1 * L / 2, ScaleFactorX, ScaleY)
             drawline(Pen, (D / CSng(2) + CSng(2) * v / CSng(3) - 4 / ScaleFactorX), (D / CSng(2) + CSng(2) * v / CSng(3) + 4 / ScaleFactorX), -L / CSng(2), -L / CSng(2), ScaleFactorX, ScaleY)
             drawline(Pen, (D / CSng(2) + CSng(2) * v / CSng(3) - 4 / ScaleFactorX), (D / CSng(2) + CSng(2) * v / CSng(3) + 4 / ScaleFactorX), L / CSng(2), L / CSng(2), ScaleFactorX, ScaleY)
-            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).D.PAN, (D / CSng(2) + CSng(2) * v / CSng(3) - 4 / ScaleFactorX), 8 / ScaleY, ScaleFactorX, ScaleY)
+            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).ProjectInfo.PAN, (D / CSng(2) + CSng(2) * v / CSng(3) - 4 / ScaleFactorX), 8 / ScaleY, ScaleFactorX, ScaleY)
         End If
     End Sub
 End Class

@@ -38,14 +38,14 @@ Public Class GraphicsConcreteCircularSide : Inherits Graphics2D
             drawline(penconcrete, -(D / 2 + 2 * Ds / 1), -(D / 2 + 2 * Ds / 1), L / 2 - (1 - r) * L, L / 2 - (1 - r) * L / 2 - 5 / ScaleY, ScaleX, ScaleY)
             drawline(penconcrete, -(D / 2 + 2 * Ds / 1) - 4 / ScaleX, -(D / 2 + 2 * Ds / 1) + 4 / ScaleX, L / 2, L / 2, ScaleX, ScaleY)
             drawline(penconcrete, -(D / 2 + 2 * Ds / 1) - 4 / ScaleX, -(D / 2 + 2 * Ds / 1) + 4 / ScaleX, L / 2 - (1 - r) * L, L / 2 - (1 - r) * L, ScaleX, ScaleY)
-            drawtext(Math.Round((1 - r) * L, 3) & CountryLookup.DesignSections(1).d.pan, -(D / 2 + 2 * Ds / 1) - 4 / ScaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, ScaleX, ScaleY)
+            drawtext(Math.Round((1 - r) * L, 3) & CountryLookup.DesignSections(1).ProjectInfo.pan, -(D / 2 + 2 * Ds / 1) - 4 / ScaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, ScaleX, ScaleY)
 
             'Vertical dimension line for "L" length
             drawline(penconcrete, D / 2 + 2 * Ds / 1, D / 2 + 2 * Ds / 1, -L / 2, 733 * L / 11, ScaleX, ScaleY)
             drawline(penconcrete, D / 2 + 2 * Ds / 1, D / 2 + 2 * Ds / 1, L / 2, 73.2 * L / 11, ScaleX, ScaleY)
             drawline(penconcrete, D / 2 + 2 * Ds / 1 - 4 / ScaleX, D / 2 + 2 * Ds / 1 + 4 / ScaleX, -L / 2, -L / 2, ScaleX, ScaleY)
             drawline(penconcrete, D / 2 + 2 * Ds / 1 - 4 / ScaleX, D / 2 + 2 * Ds / 1 + 4 / ScaleX, L / 2, L / 2, ScaleX, ScaleY)
-            drawtext(Math.Round(L, 3) & CountryLookup.DesignSections(1).d.pan, D / 2 + 2 * Ds / 1 - 4 / ScaleX, 8 / ScaleY, ScaleX, ScaleY)
+            drawtext(Math.Round(L, 3) & CountryLookup.DesignSections(1).ProjectInfo.pan, D / 2 + 2 * Ds / 1 - 4 / ScaleX, 8 / ScaleY, ScaleX, ScaleY)
         End If
     End Sub
 

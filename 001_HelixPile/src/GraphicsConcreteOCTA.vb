@@ -140,11 +140,11 @@ Public Class GraphicsConcreteOCta
 
         Dim offset As Single = Me.height / 2 / scale - D / 2
 
-        drawHorizontalDimensions(PbrFloor, -D / 2, D / 2, D / 2 + offset * 0.5, D / 2 + offset * 0.5, Math.Round(D, 2) & CountryLookup.DesignSections(1).d.d, scale, scale)
+        drawHorizontalDimensions(PbrFloor, -D / 2, D / 2, D / 2 + offset * 0.5, D / 2 + offset * 0.5, Math.Round(D, 2) & CountryLookup.DesignSections(1).ProjectInfo.d, scale, scale)
         Dim û As Single = D
-        drawHorizontalDimensions(PbrFloor, û / 2 - hc, û / 2, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(hc, 2) & CountryLookup.DesignSections(1).d.d, scale, scale)
-        drawHorizontalDimensions(PbrFloor, -û / 2 + hc, -û / 2, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(hc, 2) & CountryLookup.DesignSections(1).d.d, scale, scale)
-        drawHorizontalDimensions(PbrFloor, -û / 2 + hc, û / 2 - hc, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(û - 2 * hc, 2) & CountryLookup.DesignSections(1).d.d, scale, scale)
+        drawHorizontalDimensions(PbrFloor, û / 2 - hc, û / 2, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(hc, 2) & CountryLookup.DesignSections(1).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(PbrFloor, -û / 2 + hc, -û / 2, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(hc, 2) & CountryLookup.DesignSections(1).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(PbrFloor, -û / 2 + hc, û / 2 - hc, û / 2 + offset * 1, û / 2 + offset * 1, Math.Round(û - 2 * hc, 2) & CountryLookup.DesignSections(1).ProjectInfo.d, scale, scale)
 
         If hasUserReinforcement = False Then drawCg(0, 0)
     End Sub

@@ -50,12 +50,12 @@ Public Class GraphicsConcreteOctaSide
             drawline(PbrFloor, -D / 2 - 2 * dxF / 1, -D / 2 - 2 * dxF / 1, L / 2 - (1 - pointofaxis) * L, L / 2 - (1 - pointofaxis) * L / 2 - 5 / scaley, scalex, scaley)
             drawline(PbrFloor, -D / 2 - 2 * dxF / 1 - 4 / scalex, -D / 2 - 2 * dxF / 1 + 4 / scalex, L / 2, L / 2, scalex, scaley)
             drawline(PbrFloor, -D / 2 - 2 * dxF / 1 - 4 / scalex, -D / 2 - 2 * dxF / 1 + 4 / scalex, L / 2 - (1 - pointofaxis) * L, L / 2 - (1 - pointofaxis) * L, scalex, scaley)
-            drawtext(Math.Round((1 - pointofaxis) * L, 2) & CountryLookup.DesignSections(1).d.pan, -D / 2 - 2 * dxF / 1 - 4 / scalex, L / 2 - (1 - pointofaxis) * L / 2 + 4 / scaley, scalex, scaley)
+            drawtext(Math.Round((1 - pointofaxis) * L, 2) & CountryLookup.DesignSections(1).ProjectInfo.pan, -D / 2 - 2 * dxF / 1 - 4 / scalex, L / 2 - (1 - pointofaxis) * L / 2 + 4 / scaley, scalex, scaley)
             drawline(PbrFloor, +D / 2 + 2 * dxF / 1, +D / 2 + 2 * dxF / 1, -L / 2, 311 * L / 705, scalex, scaley)
             drawline(PbrFloor, +D / 2 + 2 * dxF / 1, +D / 2 + 2 * dxF / 1, L / 2, 37 * L / 450, scalex, scaley)
             drawline(PbrFloor, +D / 2 + 2 * dxF / 1 - 4 / scalex, D / 2 + 2 * dxF / 1 + 4 / scalex, -L / 2, -L / 2, scalex, scaley)
             drawline(PbrFloor, +D / 2 + 2 * dxF / 1 - 4 / scalex, D / 2 + 2 * dxF / 1 + 4 / scalex, L / 2, L / 2, scalex, scaley)
-            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(1).d.pan, D / 2 + 2 * dxF / 1 - 4 / scalex, 8 / scaley, scalex, scaley)
+            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(1).ProjectInfo.pan, D / 2 + 2 * dxF / 1 - 4 / scalex, 8 / scaley, scalex, scaley)
 
         End If
         If bf > 20 And externalcasing = True Then

@@ -187,13 +187,13 @@ Public Class GraphicsConcreteRec
         End If '/prestr
         Dim D As Single = Math.Max(SectionWidth, SectionHeight)
         Dim ny As Single = height / 2 / scale - SectionHeight / 2
-        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, SectionWidth / 2 - CoverWidth, SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, -SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, SectionWidth / 2 - CoverWidth, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(SectionWidth - 2 * CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(lpen, SectionWidth / 2 - CoverWidth, SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, -SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, SectionWidth / 2 - CoverWidth, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(SectionWidth - 2 * CoverWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
         Dim nx As Single = width / 2 / scale - SectionWidth / 2
-        drawVerticalDimensions(lpen, SectionWidth / 2 + nx * 1.618, SectionWidth / 2 + nx * 1.618, -SectionHeight / 2, SectionHeight / 2, Math.Round(SectionHeight, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawVerticalDimensions(lpen, SectionWidth / 2 + nx * 1.618, SectionWidth / 2 + nx * 1.618, -SectionHeight / 2, SectionHeight / 2, Math.Round(SectionHeight, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, scale, scale)
         If hasUserReinforcement = False Then
             drawCg(0, 0)
         End If

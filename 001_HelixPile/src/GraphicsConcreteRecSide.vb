@@ -42,13 +42,13 @@ Public Class GraphicsConcreteRecSide
             drawline(lpen, -wid / 2 - 2 * extScaleI / 1, -wid / 2 - 2 * extScaleI / 1, L / 2 - (1 - r) * L, L / 2 - (1 - r) * L / 2 - 5 / ScaleY, scaleX, ScaleY)
             drawline(lpen, -wid / 2 - 2 * extScaleI / 1 - 4 / scaleX, -wid / 2 - 2 * extScaleI / 1 + 4 / scaleX, L / 2, L / 2, scaleX, ScaleY)
             drawline(lpen, -wid / 2 - 2 * extScaleI / 1 - 4 / scaleX, -wid / 2 - 2 * extScaleI / 1 + 4 / scaleX, L / 2 - (1 - r) * L, L / 2 - (1 - r) * L, scaleX, ScaleY)
-            drawtext(Math.Round((1 - r) * L, 2) & CountryLookup.DesignSections(0).d.pan, -wid / 2 - 2 * extScaleI / 1 - 4 / scaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, scaleX, ScaleY)
+            drawtext(Math.Round((1 - r) * L, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, -wid / 2 - 2 * extScaleI / 1 - 4 / scaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, scaleX, ScaleY)
 
             drawline(lpen, wid / 2 + 2 * extScaleI / 1, wid / 2 + 2 * extScaleI / 1, -L / 2, -21 * L / 2, scaleX, ScaleY)
             drawline(lpen, wid / 2 + 2 * extScaleI / 1, wid / 2 + 2 * extScaleI / 1, L / 2, 11 * L / 2, scaleX, ScaleY)
             drawline(lpen, wid / 2 + 2 * extScaleI / 1 - 4 / scaleX, wid / 2 + 2 * extScaleI / 1 + 4 / scaleX, -L / 2, -L / 2, scaleX, ScaleY)
             drawline(lpen, wid / 2 + 2 * extScaleI / 1 - 4 / scaleX, wid / 2 + 2 * extScaleI / 1 + 4 / scaleX, L / 2, L / 2, scaleX, ScaleY)
-            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).d.pan, wid / 2 + 2 * extScaleI / 1 - 4 / scaleX, 8 / ScaleY, scaleX, ScaleY)
+            drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, wid / 2 + 2 * extScaleI / 1 - 4 / scaleX, 8 / ScaleY, scaleX, ScaleY)
         End If
     End Sub
 End Class

@@ -39,12 +39,12 @@ Public Class GraphicsHelicalHollowSquare
 
         If DGroutSize > 0 Then
             Me.drawFillCircle(pen, Brushes.LightGray, DGroutSize, scale, 0, 0)
-            Me.drawHorizontalDimensions(pen, -DGroutSize / 2, DGroutSize / 2, DScale / 2 + startY * BinaryResources.GetDouble(234), DScale / 2 + startY * BinaryResources.GetDouble(234), Math.Round(DGroutSize, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+            Me.drawHorizontalDimensions(pen, -DGroutSize / 2, DGroutSize / 2, DScale / 2 + startY * BinaryResources.GetDouble(234), DScale / 2 + startY * BinaryResources.GetDouble(234), Math.Round(DGroutSize, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
         End If
 
         If DRc > 0 Then
             Me.drawFillCircle(pen, Brushes.LightGray, DRc, scale, 0, 0)
-            Me.drawHorizontalDimensions(pen, -DRc / 2, DRc / 2, DScale / 2 + startY * BinaryResources.GetDouble(234), DScale / 2 + startY * BinaryResources.GetDouble(234), Math.Round(DRc, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+            Me.drawHorizontalDimensions(pen, -DRc / 2, DRc / 2, DScale / 2 + startY * BinaryResources.GetDouble(234), DScale / 2 + startY * BinaryResources.GetDouble(234), Math.Round(DRc, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
 
             For R_i = 0 To (N_RC_bar - 1)
                 Dim Y1 = (DRc / 2 - hc_rc) * Math.Sin(R_i * 2 * BinaryResources.GetDouble(10) / N_RC_bar)
@@ -63,12 +63,12 @@ Public Class GraphicsHelicalHollowSquare
         Me.drawline(pen, Dh / 2, Dh / 2, -(Dh / 2 - th), (Dh / 2 - th), scale, scale)
         Me.drawline(pen, (Dh / 2 - th), (Dh / 2 - th), -(Dh / 2 - th), (Dh / 2 - th), scale, scale)
 
-        Me.drawHorizontalDimensions(pen, -Dh / 2, Dh / 2, DScale / 2 + startY * BinaryResources.GetDouble(1), DScale / 2 + startY * BinaryResources.GetDouble(1), Math.Round(Dh, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+        Me.drawHorizontalDimensions(pen, -Dh / 2, Dh / 2, DScale / 2 + startY * BinaryResources.GetDouble(1), DScale / 2 + startY * BinaryResources.GetDouble(1), Math.Round(Dh, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
 
 
         If Dex > 0 Then
             Me.drawfillPipe(pen, Brushes.Gray, Dex, thExt, scale, 0, 0)
-            Me.drawHorizontalDimensions(pen, -Dex / 2, Dex / 2, DScale / 2 + startY * BinaryResources.GetDouble(177), DScale / 2 + startY * BinaryResources.GetDouble(177), Math.Round(Dex, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+            Me.drawHorizontalDimensions(pen, -Dex / 2, Dex / 2, DScale / 2 + startY * BinaryResources.GetDouble(177), DScale / 2 + startY * BinaryResources.GetDouble(177), Math.Round(Dex, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
         End If
         Me.drawCg(0, 0)
 

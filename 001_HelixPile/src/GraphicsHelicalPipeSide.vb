@@ -109,7 +109,7 @@ Public Class GraphicsHelicalPipeSide
                  L / NumericConstants.GetFloat(2), L / NumericConstants.GetFloat(2), ScaleX, ScaleY)
         drawline(thinPen, -(diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX, -(diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) + NumericConstants.GetFloat(4) / ScaleX,
                  L / NumericConstants.GetFloat(2) - (NumericConstants.GetFloat(0) - pointofaxis) * L, L / NumericConstants.GetFloat(2) - (NumericConstants.GetFloat(0) - pointofaxis) * L, ScaleX, ScaleY)
-        drawtext(Math.Round((NumericConstants.GetFloat(0) - pointofaxis) * L, 2) & CountryLookup.DesignSections(0).d.pan, -(diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX,
+        drawtext(Math.Round((NumericConstants.GetFloat(0) - pointofaxis) * L, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, -(diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX,
                  L / NumericConstants.GetFloat(2) - (NumericConstants.GetFloat(0) - pointofaxis) * L / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(4) / ScaleY, ScaleX, ScaleY)
         drawline(thinPen, (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)), (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)),
                  -L / NumericConstants.GetFloat(2), NumericConstants.GetDouble(731) * L / NumericConstants.GetDouble(11), ScaleX, ScaleY)
@@ -119,7 +119,7 @@ Public Class GraphicsHelicalPipeSide
                  -L / NumericConstants.GetFloat(2), -L / NumericConstants.GetFloat(2), ScaleX, ScaleY)
         drawline(thinPen, (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX, (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) + NumericConstants.GetFloat(4) / ScaleX,
                  L / NumericConstants.GetFloat(2), L / NumericConstants.GetFloat(2), ScaleX, ScaleY)
-        drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).d.pan, (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX,
+        drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, (diameter / NumericConstants.GetFloat(2) + NumericConstants.GetFloat(2) * dh / NumericConstants.GetFloat(1)) - NumericConstants.GetFloat(4) / ScaleX,
                  NumericConstants.GetFloat(8) / ScaleY, ScaleX, ScaleY)
     End Sub
 End Class
@@ -164,12 +164,12 @@ Public Class GraphicsHelicalPipe
         If Dgrout > NumericConstants.GetFloat(20) Then
             drawFillCircle(thinPen, Brushes.LightGray, Dgrout, scale, 0, 0)
             drawHorizontalDimensions(thinPen, -Dgrout / NumericConstants.GetFloat(2), Dgrout / NumericConstants.GetFloat(2), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(234), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(234),
-                                 Math.Round(Dgrout, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+                                 Math.Round(Dgrout, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
         End If
         If Me.D_Rc > NumericConstants.GetFloat(20) Then
             drawFillCircle(thinPen, Brushes.LightGray, Me.D_Rc, scale, 0, 0)
             drawHorizontalDimensions(thinPen, -Me.D_Rc / NumericConstants.GetFloat(2), Me.D_Rc / NumericConstants.GetFloat(2), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(234), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(234),
-                                 Math.Round(Me.D_Rc, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+                                 Math.Round(Me.D_Rc, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
             'Zeichne die Stäbe 
             Dim calcx As Double
             Dim calcy As Double
@@ -183,12 +183,12 @@ Public Class GraphicsHelicalPipe
         If diameter > NumericConstants.GetFloat(20) Then
             drawfillPipe(thinPen, Brushes.Gray, diameter, hc, scale, 0, 0)
             drawHorizontalDimensions(thinPen, -diameter / NumericConstants.GetFloat(2), diameter / NumericConstants.GetFloat(2), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(1), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(1),
-                                 Math.Round(diameter, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+                                 Math.Round(diameter, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
         End If
         If Dex > NumericConstants.GetFloat(20) Then
             drawfillPipe(thinPen, Brushes.Gray, Dex, ThEx, scale, 0, 0)
             drawHorizontalDimensions(thinPen, -Dex / NumericConstants.GetFloat(2), Dex / NumericConstants.GetFloat(2), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(177), DforScale / NumericConstants.GetFloat(2) + heightPicBoxtoPHYS * NumericConstants.GetDouble(177),
-                                 Math.Round(Dex, 2) & CountryLookup.DesignSections(0).d.pan, scale, scale)
+                                 Math.Round(Dex, 2) & CountryLookup.DesignSections(0).ProjectInfo.pan, scale, scale)
         End If
 
         drawCg(0, 0)

@@ -99,14 +99,14 @@ Public Class GraphicsHelicalSolidSquareSide
         drawline(pThin, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) + 4 / xScale, L / 2, L / 2, xScale, yScale)
         drawline(pThin, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) + 4 / xScale, L / 2 - (1 - axisRatio) * L, L / 2 - (1 - axisRatio) * L, xScale, yScale)
 
-        drawtext(Math.Round((1 - axisRatio) * L, 2) & CountryLookup.DesignSections(1).d.pan, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, L / 2 - (1 - axisRatio) * L / 2 + 4 / yScale, xScale, yScale)
+        drawtext(Math.Round((1 - axisRatio) * L, 2) & CountryLookup.DesignSections(1).ProjectInfo.pan, -SSWidth / 2 - 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, L / 2 - (1 - axisRatio) * L / 2 + 4 / yScale, xScale, yScale)
 
         drawline(pThin, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1), SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1), -L / 2, BinaryResources.GetDouble2(731) * L / 11, xScale, yScale)
         drawline(pThin, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1), SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1), L / 2, BinaryResources.GetDouble2(82) * L / 11, xScale, yScale)
         drawline(pThin, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) + 4 / xScale, -L / 2, -L / 2, xScale, yScale)
         drawline(pThin, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) + 4 / xScale, L / 2, L / 2, xScale, yScale)
 
-        drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(1).d.pan, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, 8 / yScale, xScale, yScale)
+        drawtext(Math.Round(L, 2) & CountryLookup.DesignSections(1).ProjectInfo.pan, SSWidth / 2 + 2 * myOffset / BinaryResources.GetSingle(1) - 4 / xScale, 8 / yScale, xScale, yScale)
 
     End Sub
 

@@ -517,7 +517,7 @@ Partial Module LateralPileDrawing
             fxaddl = Math.Max(fxLUA, fxWaveA)
         End Sub
         Public Shared Sub SetGraphPositionsFromRight(ByRef PS As SummaryTableBuilder.DesignSection, ByRef gs As GraphDrawing2.GraphSettings, ByRef myLeft As Integer, ByRef myleft2 As Integer, ByRef nodedrawingoptions() As Boolean, ByRef fpile As CodeTables.PileModel, ByRef APileresdraw As PileResultCopier.PileAnalysis)
-            Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).X()) * gs.XScale
+            Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).XCoordinate()) * gs.XScale
             rightLeft -= BinaryResources.GetInt(38)
             myLeft = rightLeft - BinaryResources.GetInt(37)
             myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))

@@ -46,7 +46,7 @@ Partial Public Class LayerData
             End Try
 
 
-            UpdateMyUnits(CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).d)
+            UpdateMyUnits(CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
             UpdateSPTrecs(CountryLookup.Project3D.ca, SptCombo)
             UpdateCPTrecs(CountryLookup.Project3D.bz, CptCombo)
             Try

@@ -185,7 +185,7 @@ Partial Module PileAnalysisModule4
             Dim sp = New List(Of CodeTables.PileModel)
             Dim stResults As PileProfileModule.AnalysisProfile
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Capi.Piles(i).Element.Analysis.FEMresults.RedimStages(current_stage)
+                Capi.Piles(i).Element.Results.FEMresults.RedimStages(current_stage)
                 If Optimize Then
                     stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
                 End If
@@ -221,27 +221,27 @@ Partial Module PileAnalysisModule4
             End If
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 Dim Length1 = Capi.Piles(i).Element.nPlates()
-                Capi.Piles(i).Element.Analysis.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
+                Capi.Piles(i).Element.Results.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Capi.Piles(i).Element.Analysis.IsActive(j) = Capi.IsActive(j)
+                    Capi.Piles(i).Element.Results.IsActive(j) = Capi.IsActive(j)
                 Next
 
-                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.X(), BinaryResources.GetInt(1), Soils)
+                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.XCoordinate(), BinaryResources.GetInt(1), Soils)
 
                 Dim st = SetPileGroupHelicalAssumptionsListForFTpile(Capi.Piles(i), Capi, P, Optimize)
 
-                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Analysis, BH, Piloadlist(i), BeamElementloadlist(i),
+                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Results, BH, Piloadlist(i), BeamElementloadlist(i),
                                  BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
 
-                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.Displacement = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.MomentValue = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.ForceValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalLateralPoint.Displacement = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalLateralPoint.MomentValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalLateralPoint.ForceValue = BinaryResources.GetDouble(8)
 
 
-                ReDim Preserve Capi.Piles(i).Element.Analysis.LateralResults(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Preserve Capi.Piles(i).Element.Results.LateralResults(nstages + BinaryResources.GetInt(0) - 1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Call Capi.Piles(i).Element.Analysis.Redim_LateralStageResults(Capi.Piles(i).Element.Analysis.LateralResults(j), st(j))
-                    Call Capi.Piles(i).Element.Analysis.Redim_LateralStageResults(Capi.Piles(i).Element.Analysis.LateralResults2(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResults(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResults2(j), st(j))
 
                 Next
 

@@ -128,7 +128,7 @@ Partial Friend Module PileAnalysisModule4
                     Next
                     ' The boring is picked at the pile's own X, so piles at different X positions
                     ' can see different soil profiles.
-                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
+                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
                     ' Holds one settings entry per stage, in stage order. It is indexed by
                     ' stageIndex below with the same bounds.
                     Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
@@ -251,7 +251,7 @@ Partial Friend Module PileAnalysisModule4
                     For stageIndex As Integer = BinaryResources.GetInt(1) To nStages Step BinaryResources.GetInt(0)
                         footingData.Piles(pileIndex).Element.Results.IsActive(stageIndex) = footingData.IsActive(stageIndex)
                     Next
-                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
+                    Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.XCoordinate(), BinaryResources.GetInt(1), soilLayers)
                     Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
                     footingData.Piles(pileIndex).Element.Results.cb.DX = BinaryResources.GetDouble(8)

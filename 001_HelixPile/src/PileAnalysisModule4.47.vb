@@ -44,47 +44,47 @@ Partial Module PileAnalysisModule4
                 Call SetFreeLengthForInternalPilesAuto(stage, footing, section, soilLayers, axialFactors, project)
             End If
             For pileIndex As Integer = 0 To footing.Piles.Count - 1
-                Call AdjustPYfactorsForLatAnalysis(lateralFactors(pileIndex).Values, pySettings(pileIndex), stage, piles(pileIndex).Element.PileData.GetLength())
-                pileX = piles(pileIndex).Element.PileData.CoordX
+                Call AdjustPYfactorsForLatAnalysis(lateralFactors(pileIndex).Values, pySettings(pileIndex), stage, piles(pileIndex).Element.Pile.GetLength())
+                pileX = piles(pileIndex).Element.Pile.CoordX
                 ' The boring is chosen at the X where the pile meets the surface in this stage,
                 ' not at the pile's plan X.
-                Dim surfacePoint As System.Drawing.Point = piles(pileIndex).Element.PileData.PileSurfaceIntersect(stage, section)
+                Dim surfacePoint As System.Drawing.Point = piles(pileIndex).Element.Pile.PileSurfaceIntersect(stage, section)
                 pileX = CDbl(surfacePoint.X)
                 Dim boring As BoringHelpers.Boring = section.BoringAtX(pileX, stage, soilLayers)
-                Dim anchorIndex As Integer = piles(pileIndex).Element.PileData.Index
+                Dim anchorIndex As Integer = piles(pileIndex).Element.Pile.Index
                 ' Piles that are not helical use entry 0 of the helical anchor table at the
                 ' addPileProperties call.
-                If piles(pileIndex).Element.PileData.IsHelical = False Then
+                If piles(pileIndex).Element.Pile.IsHelical = False Then
                     anchorIndex = 0
                 End If
                 'Add springs
-                Call SetPileAxialPYspringsForOpenSees(stage, loadGroups(pileIndex), section, piles(pileIndex).Element.PileData, pySettings(pileIndex), piles(pileIndex).Element.Response, True)
+                Call SetPileAxialPYspringsForOpenSees(stage, loadGroups(pileIndex), section, piles(pileIndex).Element.Pile, pySettings(pileIndex), piles(pileIndex).Element.Results, True)
                 'Adjust pile resonse for lateral group analysis
                 If axialFactors(pileIndex).IsValid = True Then
                     ' The two branches mirror each other: a valid series passes its factor as a
                     ' divisor of the constant, otherwise the factor is passed directly. With
                     ' Double division, a zero factor gives an infinite value rather than an error.
-                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Response.StressPoints(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / axialFactors(pileIndex).Values(stage), 0)
+                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Results.StressPoints(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / axialFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Response.StressPoints(stage), axialFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustStressPointAxialPY(piles(pileIndex).Element.Results.StressPoints(stage), axialFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 ' Helix responses are optional. Forward and reverse curves of each helix get the
                 ' same factor.
-                If piles(pileIndex).Element.Response.HelixResponses IsNot Nothing Then
-                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Response.HelixResponses.GetUpperBound(0)
+                If piles(pileIndex).Element.Results.HelixResponses IsNot Nothing Then
+                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.HelixResponses.GetUpperBound(0)
                         If pyFactors(pileIndex).IsValid = True Then
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.HelixResponses(helixIndex).PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.HelixResponses(helixIndex).ReversePYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).ReversePYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                         Else
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.HelixResponses(helixIndex).PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.HelixResponses(helixIndex).ReversePYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).ReversePYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                         End If
                     Next
                 End If
                 If pyFactors(pileIndex).IsValid = True Then
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.TipResponse.PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.TipResponse.PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Response.TipResponse.PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.TipResponse.PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 Dim pileSoilModel As New PileAnalysisModule2.PileModel
                 Dim multipliersX As New PileAnalysisModule3.DepthMultiplierTable
@@ -127,12 +127,12 @@ Partial Module PileAnalysisModule4
                             factorsAlongY.Add(factorsX(pileIndex).Values(valueIndex) + ratio * (factorsY(pileIndex).Values(valueIndex) - factorsX(pileIndex).Values(valueIndex)))
                         Next
                     End If
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongX, multipliersX, stage, piles(pileIndex).Element.PileData.GetLength())
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongY, multipliersY, stage, piles(pileIndex).Element.PileData.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongX, multipliersX, stage, piles(pileIndex).Element.Pile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsAlongY, multipliersY, stage, piles(pileIndex).Element.Pile.GetLength())
                     pileSoilModel.inputGeneral(multipliersX, multipliersY, 0)
                 Else
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsX(pileIndex).Values, multipliersX, stage, piles(pileIndex).Element.PileData.GetLength())
-                    Call AdjustPYfactorsForLatAnalysisXY(factorsY(pileIndex).Values, multipliersY, stage, piles(pileIndex).Element.PileData.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsX(pileIndex).Values, multipliersX, stage, piles(pileIndex).Element.Pile.GetLength())
+                    Call AdjustPYfactorsForLatAnalysisXY(factorsY(pileIndex).Values, multipliersY, stage, piles(pileIndex).Element.Pile.GetLength())
                     pileSoilModel.inputGeneral(multipliersX, multipliersY, 0)
                 End If
                 Dim waterLevel As Double = FlowBoundaryHelpers.Water_EL(stage, pileX, section, waterIndex)
@@ -153,9 +153,9 @@ Partial Module PileAnalysisModule4
                 Next
                 ' The correction is referenced to the top of the first layer of the boring.
                 If pySettings(pileIndex).Multipliers.IgnoreGeorgiadisCorrect = False Then Call pileSoilModel.ImplementGeorgiadisCorrection(boring.EL(1))
-                Call pileSoilModel.addPileProperties(CountryLookup.HelicalAnchors(anchorIndex), piles(pileIndex).Element.PileData, piles(pileIndex).Element.Response)
+                Call pileSoilModel.addPileProperties(CountryLookup.HelicalAnchors(anchorIndex), piles(pileIndex).Element.Pile, piles(pileIndex).Element.Results)
                 Call pileSoilModel.addPointDynamicLoads(loadGroups(pileIndex), stage)
-                Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.PileData.IsPrestressed(stage), footing.Piles(pileIndex).Element.PileData.Prestress(stage), footing.Piles(pileIndex).Element.PileData.Lfree)
+                Call pileSoilModel.addPrestress(footing.Piles(pileIndex).Element.Pile.IsPrestressed(stage), footing.Piles(pileIndex).Element.Pile.Prestress(stage), footing.Piles(pileIndex).Element.Pile.Lfree)
                 ' Trapezoid loads are optional: the list may be Nothing or hold Nothing entries.
                 If trapezoidLoads Is Nothing = False AndAlso trapezoidLoads.Count - 1 > pileIndex AndAlso trapezoidLoads(pileIndex) Is Nothing = False Then
                     Call pileSoilModel.addTrapezoidLoads(trapezoidLoads(pileIndex), stage)
@@ -167,18 +167,18 @@ Partial Module PileAnalysisModule4
                 Dim footingPile As FootingModule.FootingPile = footing.Piles(pileIndex)
                 ' Each call appends one entry per pile and nothing is cleared here, so running the
                 ' same stage again adds another entry.
-                footingPile.Element.Response.FactorsXHistory.Values.Add(factorsX(pileIndex).Values(stage))
-                footingPile.Element.Response.FactorsYHistory.Values.Add(factorsY(pileIndex).Values(stage))
-                footingPile.Element.Response.AxialFactorsHistory.Values.Add(axialFactors(pileIndex).Values(stage))
-                footingPile.Element.Response.PYFactorsHistory.Values.Add(pyFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.FactorsXHistory.Values.Add(factorsX(pileIndex).Values(stage))
+                footingPile.Element.Results.FactorsYHistory.Values.Add(factorsY(pileIndex).Values(stage))
+                footingPile.Element.Results.AxialFactorsHistory.Values.Add(axialFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.PYFactorsHistory.Values.Add(pyFactors(pileIndex).Values(stage))
             Next
             slabModel = New PileSlabAnalysis.SlabPileModel
             pileXs = New List(Of Single)
             pileYs = New List(Of Single)
             For pileIndex As Integer = 0 To footing.Piles.Count - 1
                 ' Pile positions are passed in single precision.
-                pileXs.Add(CSng(footing.Piles(pileIndex).Element.X))
-                pileYs.Add(CSng(footing.Piles(pileIndex).Element.Y))
+                pileXs.Add(CSng(footing.Piles(pileIndex).Element.XCoordinate))
+                pileYs.Add(CSng(footing.Piles(pileIndex).Element.YCoordinate))
             Next
             ' For these three unit systems the modulus factor comes from the length unit factor.
             ' Otherwise the stress unit factor is used. Only the elastic modulus is scaled by it.

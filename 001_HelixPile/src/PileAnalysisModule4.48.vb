@@ -216,8 +216,8 @@ Partial Module PileAnalysisModule4
             Dim yHelixJoint As New List(Of Single)
 
             For q As Integer = BinaryResources.GetInt(1) To Struc.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                xHelixJoint.Add(Struc.Piles(q).Element.X)
-                yHelixJoint.Add(Struc.Piles(q).Element.Y)
+                xHelixJoint.Add(Struc.Piles(q).Element.XCoordinate)
+                yHelixJoint.Add(Struc.Piles(q).Element.YCoordinate)
             Next
 
             If Struc.LoadType = BinaryResources.GetInt(0) Then

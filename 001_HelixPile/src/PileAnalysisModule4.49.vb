@@ -59,7 +59,7 @@ Partial Module PileAnalysisModule4
                 If Piles(lc1).Element.Pile.IsHelical = False Then casenum = BinaryResources.GetInt(1)
                 ' Builds the axial and tip springs for this stage. The factor adjustments below
                 ' scale these curves, so this call must come first.
-                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), GeotechProject, Piles(lc1).Element.Pile, xlsSoils(lc1), Piles(lc1).Element.PYData, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), GeotechProject, Piles(lc1).Element.Pile, xlsSoils(lc1), Piles(lc1).Element.Results, BinaryResources.GetInt(0) <> 0)
 
                 If UserCodePY(lc1).IsValid Then
                     ' The group factor enters in one of two ways. When IsValid is set, it is
@@ -67,29 +67,29 @@ Partial Module PileAnalysisModule4
                     ' directly as the first argument. VerticalGroupMode in
                     ' CalculatePZaxialInteractiorFactors clears IsValid and so switches the form
                     ' for PZ.
-                    AdjustStressPointAxialPY(Piles(lc1).Element.PYData.StressPoints(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePY(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(Piles(lc1).Element.Results.StressPoints(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePY(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustStressPointAxialPY(Piles(lc1).Element.PYData.StressPoints(SerialKey), UserCodePY(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustStressPointAxialPY(Piles(lc1).Element.Results.StressPoints(SerialKey), UserCodePY(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 ' Helix up and down curves get the same PZ scaling as the tip, so a helical pile's
                 ' shaft, helices and tip stay consistent.
-                If Piles(lc1).Element.PYData.HelixResponses IsNot Nothing Then
-                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.PYData.HelixResponses.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If Piles(lc1).Element.Results.HelixResponses IsNot Nothing Then
+                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.HelixResponses.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If UserCodePZ(lc1).IsValid Then
-                            AdjustPYresponseByFactors(Piles(lc1).Element.PYData.HelixResponses(lc2).UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.PYData.HelixResponses(lc2).DownCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).DownCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(Piles(lc1).Element.PYData.HelixResponses(lc2).UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.PYData.HelixResponses(lc2).DownCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).DownCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 If UserCodePZ(lc1).IsValid Then
-                    AdjustPYresponseByFactors(Piles(lc1).Element.PYData.TipResponse.UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.TipResponse.UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(Piles(lc1).Element.PYData.TipResponse.UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.TipResponse.UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim clsa As New PileAnalysisModule2.PileModel
@@ -168,7 +168,7 @@ Partial Module PileAnalysisModule4
 
                 ' The correction is referenced to the top elevation of the boring.
                 If xlsSoils(lc1).Multipliers.IgnoreGeorgiadisCorrect = False Then clsa.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
-                clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.Pile, Piles(lc1).Element.PYData)
+                clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.Pile, Piles(lc1).Element.Results)
 
                 clsa.addPointLoads(LoadingGroups(lc1), SerialKey)
                 clsa.addPointDynamicLoads(LoadingGroups(lc1), SerialKey)
@@ -182,11 +182,11 @@ Partial Module PileAnalysisModule4
             ' These lists are appended on every call, not replaced. Each run adds one entry per
             ' pile, holding the factor for stage SerialKey.
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                theFooting.Piles(lc1).Element.PYData.MXPlanFactors.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.PYData.MYPlanFactors.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.MXPlanFactors.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.MYPlanFactors.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
 
-                theFooting.Piles(lc1).Element.PYData.PYFactors.Values.Add(UserCodePY(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.PYData.PZFactors.Values.Add(UserCodePZ(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.PYFactors.Values.Add(UserCodePY(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.PZFactors.Values.Add(UserCodePZ(lc1).Values(SerialKey))
             Next
 
             ' A fresh slab model replaces the previous stage's model. It must exist before the

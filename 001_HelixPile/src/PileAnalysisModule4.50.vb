@@ -78,8 +78,8 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub Set3DgraphCapResults(ByRef myFooting As FootingModule.Footing)
             For Each pile As FootingModule.FootingPile In myFooting.Piles
-                For i As Integer = 0 To pile.Element.Shaft.StressPoints.GetUpperBound(0)
-                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(70, pile.Element.Shaft.StressPoints(i))
+                For i As Integer = 0 To pile.Element.Results.StressPoints.GetUpperBound(0)
+                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(70, pile.Element.Results.StressPoints(i))
                 Next
             Next
         End Sub
@@ -112,7 +112,7 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myFooting As FootingModule.Footing)
             For Each pile As FootingModule.FootingPile In myFooting.Piles
-                PlaceAxialLoadFromMobilizedAxial(pile.Element.Shaft)
+                PlaceAxialLoadFromMobilizedAxial(pile.Element.Results)
             Next
         End Sub
 
@@ -164,7 +164,7 @@ Partial Friend Module PileAnalysisModule4
             Else
                 Dim myInteraction As New FootingPileAnalysis.PileGroupLoadCalculator
 
-                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.PileData, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
+                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.Pile, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
             End If
 
             Return pinteractionfactor
@@ -232,34 +232,34 @@ Partial Friend Module PileAnalysisModule4
                 MemberNodeLoads.AddLoad(iNumberOfStages)
                 MemberNodeLoads.ResizeResults(modelMessaging)
                 For jstage As Integer = 0 To iNumberOfStages
-                    MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.Shaft.StressPoints(jstage).PYpileRES(0).Paxial
+                    MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.Results.StressPoints(jstage).PYpileRES(0).Paxial
                     If MemberNodeLoads.MyLoads(0).FZ(jstage) >= 0 Then
-                        myFooting.Piles(i).Element.Shaft.Fx(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        myFooting.Piles(i).Element.Results.Fx(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                         MemberNodeLoads.AxialPrimary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     Else
-                        myFooting.Piles(i).Element.Shaft.Fx(jstage) = 0.0
-                        myFooting.Piles(i).Element.Shaft.Deflection(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        myFooting.Piles(i).Element.Results.Fx(jstage) = 0.0
+                        myFooting.Piles(i).Element.Results.Deflection(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                         MemberNodeLoads.AxialSecondary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
                     End If
                 Next
                 If Not modelMessaging.Stages(0).SoilCode_Use Then MemberNodeLoads.CalculateAllLoadsAllStages(modelMessaging, -1)
 
                 For jstage As Integer = 0 To iNumberOfStages
-                    myFooting.Piles(i).Element.Shaft.Beta(jstage) = 0
+                    myFooting.Piles(i).Element.Results.Beta(jstage) = 0
 
-                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.PileData, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Shaft.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.Shaft, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
+                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.Pile, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Results.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.Results, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
 
-                    If myFooting.Piles(i).Element.Shaft.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
+                    If myFooting.Piles(i).Element.Results.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
 
-                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.PileData, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Shaft.MyXML(jstage), myFooting.Piles(i).Element.Shaft, smemberResultsLists)
+                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.Pile, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Results.MyXML(jstage), myFooting.Piles(i).Element.Results, smemberResultsLists)
                     End If
 
-                    myFooting.Piles(i).Element.Shaft.DetermineCriticalStructuralCheck(jstage)
+                    myFooting.Piles(i).Element.Results.DetermineCriticalStructuralCheck(jstage)
                 Next
 
-                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Shaft.MyXML, modelMessaging, True, myFooting.Piles(i).Element.PileData, myFooting.Piles(i).Element.Shaft, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.ShaftResults)
-                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.Shaft, MemberNodeLoads)
-                myFooting.Piles(i).Element.Shaft.DetermineCriticalLoadsAndStages()
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Results.MyXML, modelMessaging, True, myFooting.Piles(i).Element.Pile, myFooting.Piles(i).Element.Results, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.Results)
+                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.Results, MemberNodeLoads)
+                myFooting.Piles(i).Element.Results.DetermineCriticalLoadsAndStages()
             Next
         End Sub
 
@@ -323,7 +323,7 @@ Partial Friend Module PileAnalysisModule4
 
         Public Sub SetPileCombinedDXallStages(ByRef pileList As List(Of FootingModule.FootingPile))
             For Each pile As FootingModule.FootingPile In pileList
-                SetPileCombinedDXallStages(pile.Element.Shaft)
+                SetPileCombinedDXallStages(pile.Element.Results)
             Next
         End Sub
         Public Sub SetPileCombinedDXallStages(ByRef myPile As PileResultCopier.PileAnalysis)
@@ -342,7 +342,7 @@ Partial Friend Module PileAnalysisModule4
         End Sub
         Public Sub SetCombinedMomentsAllStages(ByRef pileList As List(Of FootingModule.FootingPile))
             For Each pile As FootingModule.FootingPile In pileList
-                pile.Element.Shaft.SetCombinedStressPointResults()
+                pile.Element.Results.SetCombinedStressPointResults()
             Next
 
         End Sub

@@ -447,7 +447,7 @@ Partial Module PileAnalysisModule4
             For Each Pile In Footing.Piles
                 Try
 
-                    Pile.Element.Analysis.UpdateAlllateralReported(Nothing, False) 'This additionally works with pullout condition but actually the values are not the same....
+                    Pile.Element.Results.UpdateAlllateralReported(Nothing, False) 'This additionally works with pullout condition but actually the values are not the same....
                 Catch ex As Exception
                 End Try
 
@@ -464,7 +464,7 @@ Partial Module PileAnalysisModule4
             Dim il As Integer = -1
             For Each Pile In ActiveFooting.Piles
                 d1 = Pile.Element.Pile.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
-                boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
+                boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.XCoordinate, Pile.Element.YCoordinate, d1))
                 il += 1
                 arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))
             Next
@@ -473,7 +473,7 @@ Partial Module PileAnalysisModule4
                     Dim SoilAtTip As New EarthPressure.SoilLayer2(False)
                     With ActiveFooting.Piles(il)
                         Dim TipElevation = .GetPileTipElevation()
-                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
+                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.XCoordinate, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
                         ilo = arr(il) * 1.02 / Math.Tan(Math.PI / 4 - SoilAtTip.FrictionAngle / 2.0)
                         If .Element.Pile.IsHelical() Then
                             ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.Pile.Index).Return_MinFixedLength())

@@ -29,7 +29,7 @@ Module ProfileHitDetector
         For i = 0 To n
             ang = ds.Anchors3(i).Angle * Math.PI / 180
             lt = ds.Anchors3(i).Lfix + ds.Anchors3(i).Lfree
-            ppx = ds.Anchors3(i).X() : ppz = ds.Anchors3(i).Z()
+            ppx = ds.Anchors3(i).XCoordinate() : ppz = ds.Anchors3(i).ZCoordinate()
             xx = ppx - lt * Math.Cos(ang)
             zz = ppz - lt * Math.Sin(ang)
             tol = 17.5
@@ -37,12 +37,12 @@ Module ProfileHitDetector
                 Case 2
                     tol = 15 / fy
                 Case 3
-                    xx = ds.Anchors3(i).X() - 245 / fx
-                    ppx = ds.Anchors3(i).X() + 245 / fx
+                    xx = ds.Anchors3(i).XCoordinate() - 245 / fx
+                    ppx = ds.Anchors3(i).XCoordinate() + 245 / fx
                     tol = 245 / fy
                 Case 4
-                    xx = ds.Anchors3(i).X() - 15 / fx
-                    ppx = ds.Anchors3(i).X() + 245 / fx
+                    xx = ds.Anchors3(i).XCoordinate() - 15 / fx
+                    ppx = ds.Anchors3(i).XCoordinate() + 245 / fx
                     tol = 245 / fy
             End Select
             If ppx < xx Then

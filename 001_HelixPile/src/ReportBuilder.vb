@@ -324,7 +324,7 @@ Partial Module ReportModule
 
                         Dim preInf = excavation_stages.GroundProfile
                         Dim pro = excavation_stages.Geometry
-                        excavation_stages.Anchors3(pile_num).PileModel.SetProjectInfoForPile(pro, k, excavation_stages)
+                        excavation_stages.Anchors3(pile_num).Pile.SetProjectInfoForPile(pro, k, excavation_stages)
 
                         Dim yPos As Integer = BinaryResources.GetDouble(288) * defMultXSizeWinForm
                         Dim xPos As Integer = UnitConversions.ActiveZoneCount * defMultXSizeWinForm
@@ -352,7 +352,7 @@ Partial Module ReportModule
 
                             pro = excavation_stages.Geometry
                             preInf = excavation_stages.GroundProfile
-                            excavation_stages.Anchors3(pile_num).PileModel.SetProjectInfoForPile(pro, k, excavation_stages)
+                            excavation_stages.Anchors3(pile_num).Pile.SetProjectInfoForPile(pro, k, excavation_stages)
 
                             SummaryTableBuilder.UpdateExcavationStagesOnlyPile(excavation_stages, gr1, offY, restY, excavation_stages.Stages(k), pro, preInf,
                                                               k, xPos, yPos, UnitConversions.ShowBoltMarks, BinaryResources.GetInt(1), BinaryResources.GetInt(0) <> 0, UnitConversions.MemberFlags, cur_sect, BinaryResources.GetInt(1) <> 0, pile_num, BinaryResources.GetInt(0) <> 0, "", BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0) <> 0)

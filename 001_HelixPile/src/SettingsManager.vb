@@ -714,13 +714,13 @@ Module SettingsManager
         For index = BinaryResources.GetInt(1) To CountryLookup.Project3D.DesignSections.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
             CountryLookup.Project3D.DesignSections(index).ProjectInfo.Company = UnitConversions.CompanyName
             CountryLookup.Project3D.DesignSections(index).ProjectInfo.Engineer = UnitConversions.AuthorName
-            CountryLookup.Project3D.DesignSections(index).d.Company = UnitConversions.CompanyName
-            CountryLookup.Project3D.DesignSections(index).d.Engineer = UnitConversions.AuthorName
+            CountryLookup.Project3D.DesignSections(index).ProjectInfo.Company = UnitConversions.CompanyName
+            CountryLookup.Project3D.DesignSections(index).ProjectInfo.Engineer = UnitConversions.AuthorName
             If ReadPreviousUserSettings Then
                 CountryLookup.Project3D.DesignSections(index).ProjectInfo.UnitSystem = unitSystem
-                CountryLookup.Project3D.DesignSections(index).d.UnitSystem = unitSystem
+                CountryLookup.Project3D.DesignSections(index).ProjectInfo.UnitSystem = unitSystem
                 ProjectInfoHelper.ResetProjectInfo(CountryLookup.Project3D.DesignSections(index).ProjectInfo, unitSystem)
-                ProjectInfoHelper.ResetProjectInfo(CountryLookup.Project3D.DesignSections(index).d, unitSystem)
+                ProjectInfoHelper.ResetProjectInfo(CountryLookup.Project3D.DesignSections(index).ProjectInfo, unitSystem)
             End If
             CountryLookup.Project3D.DesignSections(index).Auto_SoikKo_Paratie = allTheSame
             CountryLookup.Project3D.DesignSections(index).StackDiagramsTypeL = stackDiagramsTypeL

@@ -44,7 +44,7 @@ Partial Friend Module SettlementFitting
 
             Console.WriteLine(TextDecoder.Decode("f_3", 62743) & pPile.SPTindex)
 
-            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).Z - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
+            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
             Dim sptSPTMM As PileResultCopier.PYCurve = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex
@@ -95,7 +95,7 @@ Partial Friend Module SettlementFitting
             ElseIf pPile.Stages(iStage).LoadTestIndex > CountryLookup.LoadTestRecords.GetUpperBound(BinaryResources.GetInt(1)) Then
                 Return Nothing
             End If
-            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).Z - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
+            Dim AverageWellResistance As Double = pPile.Anchors3(BinaryResources.GetInt(1)).ZCoordinate - pPile.Anchors3(BinaryResources.GetInt(1)).Lfree - pPile.Anchors3(BinaryResources.GetInt(1)).Lfix
 
             Dim sptSPTMM As PileResultCopier.PYCurve = Nothing
             Dim pLoadIndex = pPile.Stages(iStage).LoadTestIndex

@@ -328,7 +328,7 @@ Friend Class SupportDrawer
 
                 If Me.Support.WaleBeamIndex >= 0 Then
 
-                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.w(Me.Support.WaleBeamIndex)
+                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.Beams(Me.Support.WaleBeamIndex)
 
                     Dim waleralignToStrut As New sVertexType(thisWaler.PositionX, thisWaler.PositionZ)
                     Dim waleralignToStrutPOLAR As sPolar = NewInsertion.Origin.ThemB(waleralignToStrut)
@@ -356,7 +356,7 @@ Friend Class SupportDrawer
 
                 If Me.Support.WaleBeamIndexEnd >= 0 Then
 
-                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.w(Me.Support.WaleBeamIndexEnd)
+                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.Beams(Me.Support.WaleBeamIndexEnd)
 
                     Dim waleralignToStrut As New sVertexType(thisWaler.PositionX, thisWaler.PositionZ)
                     Dim waleralignToStrutPOLAR As sPolar = NewInsertion.Origin.ThemB(waleralignToStrut)
@@ -576,7 +576,7 @@ Friend Class SupportDrawer
 
                 If Me.Support.WaleBeamIndex >= 0 Then
 
-                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.w(Me.Support.WaleBeamIndex)
+                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.Beams(Me.Support.WaleBeamIndex)
 
 
                     Dim rW As Double = thisWaler.PositionX - Me.Support.BaseOffset
@@ -600,7 +600,7 @@ Friend Class SupportDrawer
 
                 If Me.Support.WaleBeamIndexEnd >= 0 Then
 
-                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.w(Me.Support.WaleBeamIndexEnd)
+                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.Beams(Me.Support.WaleBeamIndexEnd)
 
                     Dim rW As Double = thisWaler.PositionX - Me.Support.BaseOffset
                     Dim rh As Double = thisWaler.PositionZ - Me.Support.Elevation
@@ -650,7 +650,7 @@ Friend Class SupportDrawer
 
                 If Me.Support.WaleBeamIndex >= 0 Then
 
-                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.w(Me.Support.WaleBeamIndex)
+                    Dim thisWaler As BeamDesignHelpers.LoadRecord = renderer.thisSection.Beams(Me.Support.WaleBeamIndex)
                     Dim thisWalerSupport As BeamDesignHelpers.WalerSupport = BeamDesignHelpers.Entries(thisWaler.Index)
 
                     Dim thisWalerSection As WaleSectionModule.WaleSection = CountryLookup.Project3D.DesignLoads(thisWalerSupport.SectionIndex)

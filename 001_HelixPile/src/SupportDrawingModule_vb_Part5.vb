@@ -24,8 +24,8 @@ Partial Friend Module SupportDrawingModule
 			If CORE.WaveSettings.DesignMethod > 0 Then
 
 				Dim x1 As Double = expar.Xmin
-				Dim x2 As Double = core_.Anchors3(0).X
-				Dim x2right As Double = core_.Anchors3(0).X
+				Dim x2 As Double = core_.Anchors3(0).XCoordinate
+				Dim x2right As Double = core_.Anchors3(0).XCoordinate
 				Dim x_right As Double = expar.Xmax
 
 				' The printing range replaces only the outer left edge and the right train's

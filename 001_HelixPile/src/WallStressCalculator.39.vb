@@ -161,7 +161,7 @@ Partial Module WallStressCalculator
 
 
             For i = 1 To Me.FootingPiles.Count - 1
-                If Me.FootingPiles(i).Element.Y >= min And Me.FootingPiles(i).Element.Y <= max Then
+                If Me.FootingPiles(i).Element.YCoordinate >= min And Me.FootingPiles(i).Element.YCoordinate <= max Then
                     Call Me.FootingPiles(i).DrawSide(g, MyView, FirstIndex, XO, YO, MyScale, MyStoreys, MyNodes, DisplayMid, JS, MyFont, Dimmension, 1, False)
                 End If
             Next

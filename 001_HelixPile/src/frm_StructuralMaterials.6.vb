@@ -30,10 +30,10 @@ Partial Public Class FRM_StructuralMaterials
         _concreteMaterials(indsD).CompressiveStrength = inp_FC
         If Me.ConcreteStandardBox.SelectedIndex = 3 And Pre_FC <> inp_FC Then
             If MsgBox("If you want to change the Modulus of Elasticity to the recommended one acording to ACI318, " & Me.ConcreteStandardBox.SelectedItem.ToString & ", click Yes", MsgBoxStyle.YesNo, TextDecoder.Decode("", 62953)) = vbYes Then
-                If CountryLookup.DesignSections(0).d.UnitSystem = eUnitSystem.Kg_cm Then
+                If CountryLookup.DesignSections(0).ProjectInfo.UnitSystem = eUnitSystem.Kg_cm Then
                     _concreteMaterials(indsD).ElasticModulus = Math.Round(MaterialRoutines.ConcreteE(_concreteMaterials(indsD).CompressiveStrength), 0)
                 End If
-                If CountryLookup.DesignSections(0).d.UnitSystem >= eUnitSystem.Ton_m Then
+                If CountryLookup.DesignSections(0).ProjectInfo.UnitSystem >= eUnitSystem.Ton_m Then
                     _concreteMaterials(indsD).ElasticModulus = Math.Round(MaterialRoutines.ConcreteE(_concreteMaterials(indsD).CompressiveStrength * BinaryResources.GetDouble(3395)) / BinaryResources.GetDouble(3395), 0)
                 End If
             End If

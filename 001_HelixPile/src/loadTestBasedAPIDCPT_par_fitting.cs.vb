@@ -119,7 +119,7 @@ Partial Module SettlementFitting
                 Return Nothing
             End If
 
-            Dim tipElevation As Double = section.Anchors3(0).Z() - section.Anchors3(0).Lfree() - section.Anchors3(0).Lfix()
+            Dim tipElevation As Double = section.Anchors3(0).ZCoordinate() - section.Anchors3(0).Lfree() - section.Anchors3(0).Lfix()
             Dim curve As PileResultCopier.PYCurve = Nothing
             Dim loadTestIndex As Integer = section.Stages(stageIndex).LoadTestIndex
             Select Case options.Mode
