@@ -139,8 +139,8 @@ Partial Module CalculationModule
             If isMissing Then
                 Dim myNewSurfaceLine As New StageListHelpers.StageSettings
                 Dim SurfaceLineSectionIndex = MOD_DesignSection.GetMyDSparent(MyProjectInfo.DesignSections, UnitConversions.SelectedLoadCase)
-                If MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).S IsNot Nothing AndAlso MyProjectInfo.DesignSections(SurfaceLineSectionIndex).GetNumberOfStages >= 0 Then
-                    MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).S(0).Copy(myNewSurfaceLine, True, True, True, True)
+                If MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).Stages IsNot Nothing AndAlso MyProjectInfo.DesignSections(SurfaceLineSectionIndex).GetNumberOfStages >= 0 Then
+                    MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).Stages(0).Copy(myNewSurfaceLine, True, True, True, True)
                 Else
                     myNewSurfaceLine.SetDefaultStageMethods(MyProject, 0, 0)
                     myNewSurfaceLine.Name = "Initial Ground Level" & 0

@@ -148,8 +148,8 @@ Partial Module CalculationModule
             aDS.Walls(0).MyWall.UseRT_Wall = True
             aDS.Walls(0).MyWall.MyRT_WallIndex = nT
             aDS.Walls(0).MyWall.Top = dSurface + dH
-            WallStressCalculator.Copy_RT_Wall(aWall, aDS.Walls(0).RT_WallData)
-            WallStressCalculator.Set_RT_WallPath(aDS.Walls(0).RT_WallData, aDS.Walls(0).MyWall, aDS.ProjectInfo, aDC)
+            WallStressCalculator.Copy_RT_Wall(aWall, aDS.Walls(0).TieRods)
+            WallStressCalculator.Set_RT_WallPath(aDS.Walls(0).TieRods, aDS.Walls(0).MyWall, aDS.ProjectInfo, aDC)
             aDS.AddStage(aDC, "")
             iSt = aDS.GetNumberOfStages()
             dSurface = Math.Round(dSurface + dH - dD, BinaryResources.GetInt(2))

@@ -52,7 +52,7 @@ Partial Friend Module Calculations
                     points_X(BinaryResources.GetInt(1)) = Supp.BaseOffset - Supp.Lfree * Cos(AngleRad)
                     points_Z(BinaryResources.GetInt(1)) = Supp.Elevation - Supp.Lfree * Sin(AngleRad)
 
-                    WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(BinaryResources.GetInt(1)), Wall.X, Section.Walls(BinaryResources.GetInt(1)).WallSpacing(ID_PH))
+                    WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(BinaryResources.GetInt(1)), Wall.X, Section.Walls(BinaryResources.GetInt(1)).Stages(ID_PH))
                     Uw = FlowBoundaryHelpers.Water_UatXYZ(ID_PH, Wpress, Wall, StageData, StageData, points_X(BinaryResources.GetInt(1)), points_Z(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), LoadMode, Section.ProjectInfo, Section, Solver, PG_model)
 
                     If FS_equivalent_boring Then
@@ -99,7 +99,7 @@ Partial Friend Module Calculations
 
                     IDX = BinaryResources.GetInt(1)
 
-                    WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(IDX), Wall.X, Section.Walls(BinaryResources.GetInt(1)).WallSpacing(ID_PH))
+                    WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(IDX), Wall.X, Section.Walls(BinaryResources.GetInt(1)).Stages(ID_PH))
                     Uw = FlowBoundaryHelpers.Water_UatXYZ(ID_PH, Wpress, Wall, StageData, StageData, points_X(IDX), points_Z(IDX), BinaryResources.GetDouble(8), LoadMode, Section.ProjectInfo, Section, Solver, PG_model)
 
                     If FS_equivalent_boring Then
@@ -132,7 +132,7 @@ Partial Friend Module Calculations
                         points_X(IDX) = points_X(BinaryResources.GetInt(1)) - dz * Cos(AngleRad) * IDX
                         points_Z(IDX) = points_Z(BinaryResources.GetInt(1)) - dz * Sin(AngleRad) * IDX
 
-                        WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(IDX), Wall.X, Section.Walls(BinaryResources.GetInt(1)).WallSpacing(ID_PH))
+                        WaterEL = FlowBoundaryHelpers.Water_EL(ID_PH, Wpress, points_X(IDX), Wall.X, Section.Walls(BinaryResources.GetInt(1)).Stages(ID_PH))
                         Uw = FlowBoundaryHelpers.Water_UatXYZ(ID_PH, Wpress, Wall, StageData, StageData, points_X(IDX), points_Z(IDX), BinaryResources.GetDouble(8), LoadMode, Section.ProjectInfo, Section, Solver, PG_model)
 
                         If FS_equivalent_boring Then

@@ -353,7 +353,7 @@ Partial Friend Module CostReports
             ' A VB For evaluates its end bound once, so stages added during the loop are not
             ' visited.
             For stageIndex As Integer = BinaryResources.GetInt(1) To Section.GetNumberOfStages() Step BinaryResources.GetInt(0)
-                Calculate_StageCost(stageIndex, Section.Walls(BinaryResources.GetInt(1)).Stages, Section.Supports2, Section.Walls(BinaryResources.GetInt(1)).Flow, Project.Borings(Section.BoringIndex), Project.CostData(BinaryResources.GetInt(1)), Section.ProjectInfo, Section, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), Project, Struts, Tiebacks, Wall)
+                Calculate_StageCost(stageIndex, Section.Walls(BinaryResources.GetInt(1)).Stages, Section.Supports2, Section.Walls(BinaryResources.GetInt(1)).GroundWater, Project.Borings(Section.BoringIndex), Project.CostData(BinaryResources.GetInt(1)), Section.ProjectInfo, Section, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), Project, Struts, Tiebacks, Wall)
                 ' CostFlag is set only after Calculate_StageCost returns normally for that stage.
                 Section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).CostFlag = BinaryResources.GetInt(0) <> 0
             Next

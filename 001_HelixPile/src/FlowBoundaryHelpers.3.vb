@@ -404,7 +404,7 @@ Partial Module FlowBoundaryHelpers
 
         Return Water_LineF(StageIndex, mType.Walls(WallIndex).Stages(StageIndex).WaterData, mType.Walls(WallIndex).MyWall, mType.Walls(WallIndex).Stages(StageIndex),
                            XStation, YStart, XStation, YEnd, Nsubdiv,
-                           mType.ProjectInfo.UnitSystem, mType.ProjectInfo, mType, mType.Walls(WallIndex).Solver, Chk,
+                           mType.ProjectInfo.UnitSystem, mType.ProjectInfo, mType, mType.Walls(WallIndex).Settings, Chk,
                            mType.Walls(BinaryResources.GetInt(1)).Stages(StageIndex))
 
     End Function
@@ -570,16 +570,16 @@ Partial Module FlowBoundaryHelpers
             Case 0
 
                 If P_Start >= Water_Offset Then
-                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 Else
-                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 End If
 
                 Try
 
                     If Stage.WaterData.UseWaterLine = True Then
                         Water_UatXYZ = Stage.WaterData.CustomSurface.Y_Surface(P_Start)
-                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                     End If
 
                 Catch ex As Exception
@@ -590,16 +590,16 @@ Partial Module FlowBoundaryHelpers
             Case 1
 
                 If P_Start >= Water_Offset Then
-                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 Else
-                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 End If
 
                 Try
 
                     If Stage.WaterData.UseWaterLine = True Then
                         Water_UatXYZ = Stage.WaterData.CustomSurface.Y_Surface(P_Start)
-                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                     End If
 
                 Catch ex As Exception
@@ -613,7 +613,7 @@ Partial Module FlowBoundaryHelpers
 
                     Try
 
-                        Water_UatXYZ = U_FlowNetXYZ(StageIndex, RefStage.ReferenceFactors, Wall, Lining, P_Start, YStart, iParam, var, mType.Walls(BinaryResources.GetInt(1)).WaterSettings)
+                        Water_UatXYZ = U_FlowNetXYZ(StageIndex, RefStage.ReferenceFactors, Wall, Lining, P_Start, YStart, iParam, var, mType.Walls(BinaryResources.GetInt(1)).GroundWater)
 
                     Catch ex As Exception
                         Water_UatXYZ = BinaryResources.GetDouble(8)
@@ -709,16 +709,16 @@ line10:
 
 
                 If P_Start >= Water_Offset Then
-                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 Else
-                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 End If
 
                 Try
 
                     If Stage.WaterData.UseWaterLine = True Then
                         Water_UatXYZ = Stage.WaterData.CustomSurface.Y_Surface(P_Start)
-                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                     End If
 
                 Catch ex As Exception
@@ -736,16 +736,16 @@ line10:
 
 
                 If P_Start >= Water_Offset Then
-                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.PrimaryValue - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 Else
-                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                    Water_UatXYZ = Math.Max(Stage.WaterData.Z - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                 End If
 
                 Try
 
                     If Stage.WaterData.UseWaterLine = True Then
                         Water_UatXYZ = Stage.WaterData.CustomSurface.Y_Surface(P_Start)
-                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).WaterSettings.Height / gw
+                        Water_UatXYZ = Math.Max(Water_UatXYZ - YStart, BinaryResources.GetDouble(8)) * mType.Walls(BinaryResources.GetInt(1)).GroundWater.Height / gw
                     End If
 
                 Catch ex As Exception
@@ -758,7 +758,7 @@ line10:
 
                     Try
 
-                        Water_UatXYZ = U_FlowNetXYZ(StageIndex, RefStage.ReferenceFactors, Wall, Lining, P_Start, YStart, iParam, var, mType.Walls(BinaryResources.GetInt(1)).WaterSettings)
+                        Water_UatXYZ = U_FlowNetXYZ(StageIndex, RefStage.ReferenceFactors, Wall, Lining, P_Start, YStart, iParam, var, mType.Walls(BinaryResources.GetInt(1)).GroundWater)
 
                     Catch ex As Exception
                         Water_UatXYZ = BinaryResources.GetDouble(8)

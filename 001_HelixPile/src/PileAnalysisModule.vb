@@ -305,7 +305,7 @@ Module PileAnalysisModule
                 If section.IsActive(i) Then
                     Try
 
-                        Dim bhindex As Integer = wall.Walls(piinde).Spacing(i).DR_Side
+                        Dim bhindex As Integer = wall.Walls(piinde).Stages(i).DR_Side
                         NHbar.AnalyzeOneStageDeepEX(pr, i, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bhh, LoadGroup, wbh, True, False, Nothing, bhindex)
                     Catch ex As Exception
 
@@ -356,8 +356,8 @@ Module PileAnalysisModule
                 Dim ds As Double = pr.GetSurfaceElevation(lc.StartNode.X, lc.StartNode.Y, st)
                 Dim Ds1 As Double = pr.GetWaterElevation(lc.StartNode.X, lc.StartNode.Y, st, wall)
                 wall.SetLevelSurface(ds, 0, 0, st, st, pr)
-                wall.Walls(0).Spacing(st).c.Z = Ds1
-                wall.Walls(0).Spacing(st).c.a = Ds1
+                wall.Walls(0).Stages(st).c.Z = Ds1
+                wall.Walls(0).Stages(st).c.a = Ds1
 
             Next
 

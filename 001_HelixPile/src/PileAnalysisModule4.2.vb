@@ -36,8 +36,8 @@ Partial Friend Module PileAnalysisModule4
 
             'ESTABLISH WATER STRESS CASE
             For i As Integer = 0 To soilParams.Walls.Count - 1
-                If soilParams.Walls(i).Flow.Height = BinaryResources.GetDouble(8) Then
-                    soilParams.Walls(i).Flow.Height = FlowBoundaryHelpers.WaterSetDensity(0, soilParams.ProjectInfo)
+                If soilParams.Walls(i).GroundWater.Height = BinaryResources.GetDouble(8) Then
+                    soilParams.Walls(i).GroundWater.Height = FlowBoundaryHelpers.WaterSetDensity(0, soilParams.ProjectInfo)
                 End If
             Next
             'CALCULATE LOADS ON EACH PILE

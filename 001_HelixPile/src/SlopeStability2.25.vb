@@ -8,7 +8,7 @@ Partial Friend Module SlopeStability2
                 Dim i As Integer
                 Dim bCalcNails As Boolean = True
                 If SOA.SoilNails_CalculateMobilizationFromIteration = True Then bCalcNails = False
-                If SDM.UseFE AndAlso SDM.Walls(1).Sect(SectionNum).UseBeamMethod Then bCalcNails = False
+                If SDM.UseFE AndAlso SDM.Walls(1).Stages(SectionNum).UseBeamMethod Then bCalcNails = False
                 Dim msg As String
                 If bCalcNails = True Then
                     msg = TextDecoder.Decode("Generating", 61120)
@@ -35,7 +35,7 @@ Partial Friend Module SlopeStability2
             SLTC = ReturnSlopeCodeCase(SectNum, Sett, Stage, Stat, SOA, bCalcNails)
             Dim ChkMsg As String
             If bCalcNails = True AndAlso SLTC.HasFSslopeRequirements = True Then
-                Dim SLct As Integer = Stat.Walls(1).Sect(SectNum).SlopeCharacterize
+                Dim SLct As Integer = Stat.Walls(1).Stages(SectNum).SlopeCharacterize
                 Select Case SLct
                     Case dp.SlopeCharacterization.Soil_00 : Retrn = SLTC.FS_SlopeMinRequired_0General : ChkMsg = RsltMSG & "Category: General" & ", Min FS Required = " & Math.Round(Retrn, 2) & ")"
                     Case dp.SlopeCharacterization.Soil_01 : Retrn = SLTC.FS_SlopeMinRequired_1Excavate : ChkMsg = RsltMSG & "Category: Excavation" & ", Min FS Required = " & Math.Round(Retrn, 2) & ")"
@@ -44,7 +44,7 @@ Partial Friend Module SlopeStability2
                     Case dp.SlopeCharacterization.Soil_04 : Retrn = SLTC.FS_SlopeMinRequired_4ExtremeEQK : ChkMsg = RsltMSG & "Category: WithEarthquake" & ", Min FS Required = " & Math.Round(Retrn, 2) & ")"
                     Case dp.SlopeCharacterization.Soil_05 : Retrn = SLTC.FS_SlopeMinRequired_5ExtremeWater : ChkMsg = RsltMSG & "Category: Extreme" & ", Min FS Required = " & Math.Round(Retrn, 2) & ")"
                 End Select
-                Select Case Stat.Walls(1).Sect(SectNum).SlopeCharacterize
+                Select Case Stat.Walls(1).Stages(SectNum).SlopeCharacterize
                     Case dp.SlopeCharacterization.Soil_00, dp.SlopeCharacterization.Soil_01, dp.SlopeCharacterization.Soil_02
                         If Stat.Walls(1).Sect(SectNum).EQ_ax <> 0 And Stat.Walls(1).Sect(SectNum).EQ_Use = True Then
                             If SLTC.F_EQ > 0 AndAlso SLTC.FS_SlopeMinRequired_4ExtremeEQK > 0 Then

@@ -100,7 +100,7 @@ RecheckWall:
         For i = 0 To xsect.GetNumberOfWalls
             If xsect.Walls(i).Stages(PhaseNo).IsActive Then
                 If xsect.Walls(i).MyWall.UseRT_Wall Then
-                    If InsertPointForRTwal(XUniverse, YUniverse, xsect.Walls(i).RTWall, ZUniverse) Then ReturnValue = True
+                    If InsertPointForRTwal(XUniverse, YUniverse, xsect.Walls(i).TieRods, ZUniverse) Then ReturnValue = True
                 End If
             End If
         Next i

@@ -44,7 +44,7 @@ Partial Module SlopeStability2
 
                 Dim indent As String = vbTab
 
-                FoS_STR_Wall = wpi.Walls(0).Cases(excitationIndex).FS_STR_Wall
+                FoS_STR_Wall = wpi.Walls(0).Stages(excitationIndex).FS_STR_Wall
 
                 If UseSlopeStability = True Then
 

@@ -16,8 +16,8 @@ Partial Module SoilReinforcement
             Dim Index As Integer = TieRod.Index
 
 
-            If PassProjectData.Walls(BinaryResources.GetInt(1)).Pieces(WallPieceNumber).UseWallFS Then
-                SafetyFactor = PassProjectData.Walls(BinaryResources.GetInt(1)).Pieces(WallPieceNumber).FS_STR_Wall
+            If PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseWallFS Then
+                SafetyFactor = PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).FS_STR_Wall
             End If
             If PassDesignParameters Then
                 SafetyFactor = PassMinDesignParameter
@@ -40,8 +40,8 @@ Partial Module SoilReinforcement
                 BeamGeo.IsLocalBuckling = PassProjectData.IsSeismic(WallPieceNumber)
 
                 Dim MydP As Double = BinaryResources.GetDouble(9)
-                If PassProjectData.Walls(BinaryResources.GetInt(1)).Pieces(WallPieceNumber).SoilCode_Use _
-                    Or PassProjectData.Walls(BinaryResources.GetInt(1)).Pieces(WallPieceNumber).UseMultipleCodes Then
+                If PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).SoilCode_Use _
+                    Or PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseMultipleCodes Then
                     Dim SingleCodetempDat As New SoilCodeDefaults.SoilCodeSet
                     Dim tCode As Integer = PassProjectData.Return_CurrentUserSoilCode
                     SoilCodeDefaults.Reset_SoilCode(SingleCodetempDat)

@@ -177,7 +177,7 @@ Partial Module SoilSpringSetup
                 MSE_SetBaseRTline.gd(pointIndex) = soil.UnitWeightDry
                 MSE_SetBaseRTline.gt(pointIndex) = soil.UnitWeightTotal
 
-                FlowBoundaryHelpers.Water_EL(stage, options, MSE_SetBaseRTline.xp(pointIndex), section.MyWall(wallIndex).X, section.Walls(BinaryResources.GetInt(1)).WallSpacing(stage))
+                FlowBoundaryHelpers.Water_EL(stage, options, MSE_SetBaseRTline.xp(pointIndex), section.MyWall(wallIndex).X, section.Walls(BinaryResources.GetInt(1)).Stages(stage))
                 MSE_SetBaseRTline.up(pointIndex, stage) = FlowBoundaryHelpers.Water_UatXYZ(stage, options, section.MyWall(wallIndex), stageSettings, stageSettings, MSE_SetBaseRTline.xp(pointIndex), MSE_SetBaseRTline.yp(pointIndex), BinaryResources.GetDouble(8), section.ProjectInfo.UnitSystem, section.ProjectInfo, section, solver, project)
                 MSE_SetBaseRTline.sve(pointIndex, stage) = SurfaceCalculations.SVE_QUICK(stage, xClamped, MSE_SetBaseRTline.yp(pointIndex), localBoring, soils, section, CBool(BinaryResources.GetInt(0)), codeSet, project)
             Next pointIndex
@@ -236,7 +236,7 @@ Partial Module SoilSpringSetup
                     Dim nextIndex As Integer
                     Dim horizontalStress As Double
 
-                    spreadAngle = BinaryResources.GetDouble(198) - section.Walls(BinaryResources.GetInt(1)).WallSpacing(BinaryResources.GetInt(1)).STRIP_BETA
+                    spreadAngle = BinaryResources.GetDouble(198) - section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).STRIP_BETA
                     Select Case pressureMethod - BinaryResources.GetInt(0)
                         Case 2
                             spreadAngle = (BinaryResources.GetDouble(309) + GeometryHelpers.DEG(rtLine.frj(pointIndex)) / BinaryResources.GetDouble(11))
@@ -285,7 +285,7 @@ Partial Module SoilSpringSetup
 
             For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages Step BinaryResources.GetInt(0)
 
-                If section.Walls(wallIndex).WallSpacing(stageIndex).fb = True Then
+                If section.Walls(wallIndex).Stages(stageIndex).fb = True Then
 
                     Dim flags As New List(Of Integer)
                     flags.Add(BinaryResources.GetInt(19))
@@ -293,12 +293,12 @@ Partial Module SoilSpringSetup
                     flags.Add(BinaryResources.GetInt(21))
                     Dim supportIndices As New List(Of Integer)
 
-                    supportIndices = section.ReturnSupportList(wallIndex, flags, stageIndex, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), section.Walls(wallIndex).WallSpacing(stageIndex).DR_Side)
+                    supportIndices = section.ReturnSupportList(wallIndex, flags, stageIndex, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), section.Walls(wallIndex).Stages(stageIndex).DR_Side)
 
                     If supportIndices.Count > BinaryResources.GetInt(1) Then
-                        If section.Walls(wallIndex).WallSpacing(stageIndex).hf > BinaryResources.GetInt(1) Then
-                            If section.Walls(wallIndex).WallSpacing(stageIndex).MaxIterationFactor < lowestLevel Then
-                                lowestLevel = section.Walls(wallIndex).WallSpacing(stageIndex).MaxIterationFactor
+                        If section.Walls(wallIndex).Stages(stageIndex).hf > BinaryResources.GetInt(1) Then
+                            If section.Walls(wallIndex).Stages(stageIndex).MaxIterationFactor < lowestLevel Then
+                                lowestLevel = section.Walls(wallIndex).Stages(stageIndex).MaxIterationFactor
                                 criticalStage = stageIndex
                             End If
                         End If
@@ -320,7 +320,7 @@ Partial Module SoilSpringSetup
             tuningValue1 = BinaryResources.GetDouble(83)
             tuningValue2 = BinaryResources.GetDouble(11)
 
-            converged = MSE_OptimizeReinfLength(criticalStage, section, section.ProjectInfo, section.Walls(wallIndex).WallSpacing(criticalStage), wallIndex, section.Walls(wallIndex).WallSpacing(criticalStage).DR_Side, project, project.Sleeves, tempCode, section.Walls(wallIndex).WallSpacing(criticalStage).WaterData, section.Walls(wallIndex).ForcePoints, codeIndex, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), tuningValue1, tuningValue2)
+            converged = MSE_OptimizeReinfLength(criticalStage, section, section.ProjectInfo, section.Walls(wallIndex).Stages(criticalStage), wallIndex, section.Walls(wallIndex).Stages(criticalStage).DR_Side, project, project.Sleeves, tempCode, section.Walls(wallIndex).Stages(criticalStage).WaterData, section.Walls(wallIndex).ForcePoints, codeIndex, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), tuningValue1, tuningValue2)
 
             If converged = True Then
                 Dim supportFlags As New List(Of Integer)
@@ -328,7 +328,7 @@ Partial Module SoilSpringSetup
                 supportFlags.Add(BinaryResources.GetInt(20))
                 supportFlags.Add(BinaryResources.GetInt(21))
                 Dim supports As New List(Of Integer)
-                supports = section.ReturnSupportList(wallIndex, supportFlags, criticalStage, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), section.Walls(wallIndex).WallSpacing(criticalStage).DR_Side)
+                supports = section.ReturnSupportList(wallIndex, supportFlags, criticalStage, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), section.Walls(wallIndex).Stages(criticalStage).DR_Side)
 
                 If supports.Count = 0 Then
                     MSE_OptimizeReinfLength = BinaryResources.GetDouble(8)
@@ -358,7 +358,7 @@ Partial Module SoilSpringSetup
                     Dim lengthIncrement As Double
                     Dim startLength As Double
                     Dim maxLength As Double
-                    wallHeight = section.Walls(wallIndex).WallSpacing(criticalStage).WallTopActive - section.Walls(wallIndex).WallSpacing(criticalStage).WallBottomActive
+                    wallHeight = section.Walls(wallIndex).Stages(criticalStage).WallTopActive - section.Walls(wallIndex).Stages(criticalStage).WallBottomActive
                     If wallHeight = BinaryResources.GetDouble(8) Then
                         MSE_OptimizeReinfLength = BinaryResources.GetDouble(8)
                         Exit Function

@@ -158,7 +158,7 @@ Partial Module SoilSpringSetup
 
             'Calculate water pressures and vertical stress adjustments
             If NoGUI = True Then
-                CalculateLEM_WaterPressuresAndVerticalStresses(s, Pile, B, wall, B.Walls(H).FlowOptions, d, Anchor, ActiveSoilCodeCase_Temp, waveapp, H, P, RetWall, xmlSpecial, Wall_XML)
+                CalculateLEM_WaterPressuresAndVerticalStresses(s, Pile, B, wall, B.Walls(H).GroundWater, d, Anchor, ActiveSoilCodeCase_Temp, waveapp, H, P, RetWall, xmlSpecial, Wall_XML)
             End If
 
             'Reset the surcharge on top of the wall so the calculations can start from zero
@@ -374,7 +374,7 @@ Partial Module SoilSpringSetup
             End If
 
             'Calculate Seepage Parameters
-            FlowBoundaryHelpers.Calculate_FShyd_SimpleFlow(s, wall, Pile, W, ActiveSoilCodeCase_Temp.Cases(0), P, True, wall.MyXML, B.Walls(H).FlowOptions)
+            FlowBoundaryHelpers.Calculate_FShyd_SimpleFlow(s, wall, Pile, W, ActiveSoilCodeCase_Temp.Cases(0), P, True, wall.MyXML, B.Walls(H).GroundWater)
 
             d2 = B.DesignOptions.UseWallFriction
             If wall.WallType = 0 Or wall.WallType = 19 Or wall.WallType = 20 Or wall.WallType = 6 Then
@@ -389,14 +389,14 @@ Partial Module SoilSpringSetup
 
                 Try
                     If B.Anchors.Count > 0 Then
-                        B.Anchors.Item(0).DistributeBaseWallMomentsToElements(B.Walls(H).Solver, H, B.Anchors, Wall_XML.Walls, s, B.ProjectInfo, False, False, B, Wall_XML)
+                        B.Anchors.Item(0).DistributeBaseWallMomentsToElements(B.Walls(H).Settings, H, B.Anchors, Wall_XML.Walls, s, B.ProjectInfo, False, False, B, Wall_XML)
                     End If
                 Catch ex As Exception
                 End Try
             End If
 
             'Calculation of pressures
-            Place_TotalSoilHorPress(B.Walls(H).Solver, wall, s)
+            Place_TotalSoilHorPress(B.Walls(H).Settings, wall, s)
 
             'Basal Stability Condition
             Try

@@ -49,11 +49,11 @@ Partial Module SoilSpringSetup
 
                     ' Both walls' cases for this stage are filled in one call, driven by the
                     ' InputMotion of wall CHECKER.
-                    FlowBoundaryHelpers.Calculate_WaterPressures_2WALLS(Stage, DS.Walls(CHECKER).InputMotion, DS.Walls(BinaryResources.GetInt(1)).CasesTable(Stage), DS.Walls(BinaryResources.GetInt(0)).CasesTable(Stage), DS.Water(BinaryResources.GetInt(1), Stage), DS.Water(BinaryResources.GetInt(0), Stage), SoilData, CHECKER, DS.ProjectInfo, LEM_Controls, SoilStrengths, DS, RunLEM, CBool(BinaryResources.GetInt(0)), XMLPROPERTIES, Project)
+                    FlowBoundaryHelpers.Calculate_WaterPressures_2WALLS(Stage, DS.Walls(CHECKER).InputMotion, DS.Walls(BinaryResources.GetInt(1)).Stages(Stage), DS.Walls(BinaryResources.GetInt(0)).Stages(Stage), DS.Water(BinaryResources.GetInt(1), Stage), DS.Water(BinaryResources.GetInt(0), Stage), SoilData, CHECKER, DS.ProjectInfo, LEM_Controls, SoilStrengths, DS, RunLEM, CBool(BinaryResources.GetInt(0)), XMLPROPERTIES, Project)
 
                     ' The current wall takes its partial earth-pressure coefficient from the other
                     ' wall's case, so both stay in step.
-                    DS.Walls(CHECKER).CasesTable(Stage).ConstantPatialCoefficientEarthPressures = DS.Walls(BinaryResources.GetInt(1)).CasesTable(Stage).ConstantPatialCoefficientEarthPressures
+                    DS.Walls(CHECKER).Stages(Stage).ConstantPatialCoefficientEarthPressures = DS.Walls(BinaryResources.GetInt(1)).Stages(Stage).ConstantPatialCoefficientEarthPressures
 
                 ElseIf If(TheCase.WaterData.Mode = BinaryResources.GetInt(2), 1, 0) = BinaryResources.GetInt(1) And If(TheCase.WaterData.Mode = BinaryResources.GetInt(19), 1, 0) = BinaryResources.GetInt(1) Then
 

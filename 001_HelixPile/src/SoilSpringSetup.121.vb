@@ -265,7 +265,7 @@ Partial Module SoilSpringSetup
 
             Next
 
-            If Not myResults.MyWall(WallNo).UseRT_Wall OrElse myResults.Walls(WallNo).RTWall.Type <> BinaryResources.GetInt(25) OrElse myResults.Walls(WallNo).RTWall.LinkedWall IsNot Nothing Then
+            If Not myResults.MyWall(WallNo).UseRT_Wall OrElse myResults.Walls(WallNo).TieRods.Type <> BinaryResources.GetInt(25) OrElse myResults.Walls(WallNo).TieRods.LinkedWall IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To Last_Stage
                     'REPORT VALUES FOR EVERY STAGE THAT THE WATER HAS RAISED.
                     If MyListDisplacements(i).IsWaterAffected Then
@@ -398,7 +398,7 @@ Partial Module SoilSpringSetup
             MSGUpdate?.WriteMSG(TextDecoder.Decode("", 57620) & MyStageAnalysis.RES.PeakCapacityNegative)
             '========================END OF SECTION ================================
             'ΕΛΕΓΧΟΣ ΤΟΥ ΤΟΙΧΟΥ ΓΙΑ ΤΗΝ ΔΙΑΤΜΗΤΙΚΗ ΤΟΥ ΑΝΤΟΧΗ ΚΑΙ ΤΗΝ ΔΙΑΤΜΗΤΙΚΗ ΤΟΥ ΚΑΘΙΕΡΩΣΗ
-            If Not myResults.MyWall(WallNo).UseRT_Wall OrElse myResults.Walls(WallNo).RTWall.Type <> BinaryResources.GetInt(25) Then
+            If Not myResults.MyWall(WallNo).UseRT_Wall OrElse myResults.Walls(WallNo).TieRods.Type <> BinaryResources.GetInt(25) Then
                 For i = BinaryResources.GetInt(1) To Last_Stage
 
                     'REPORT VALUES FOR EVERY STAGE THAT THE WATER HAS RAISED.
@@ -478,7 +478,7 @@ Partial Module SoilSpringSetup
 
             If myResults.Walls(WallNo).MyWall.UseRT_Wall Then
 
-                If myResults.Walls(WallNo).RTWall.Type = BinaryResources.GetInt(25) Then
+                If myResults.Walls(WallNo).TieRods.Type = BinaryResources.GetInt(25) Then
                     For i = BinaryResources.GetInt(1) To Last_Stage
 
 
@@ -498,7 +498,7 @@ Partial Module SoilSpringSetup
                     MyStageAnalysis.RES.PeakShearAll = BinaryResources.GetDouble(8)
                     MyStageAnalysis.RES.PeakReserveAll = BinaryResources.GetDouble(8)
 
-                    myResults.Walls(WallNo).Analysis.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
+                    myResults.Walls(WallNo).Settings.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
                 End If
             Else
 

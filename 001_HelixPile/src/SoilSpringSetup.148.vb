@@ -254,7 +254,7 @@ Partial Friend Module SoilSpringSetup
                 If ProfileData IsNot Nothing Then
                     footX = FOOTING.GetProjectedXCoordinateToDSlocalXaxis(ProfileData)
                 Else
-                    footX = FOOTING.GetProjectedXCoordinateToDSlocalXaxis(WALL.Walls(BinaryResources.GetInt(1)).Solver)
+                    footX = FOOTING.GetProjectedXCoordinateToDSlocalXaxis(WALL.Walls(BinaryResources.GetInt(1)).Settings)
                 End If
 
                 If FOOTING.TreatAsPointLoad(LoadIndex) = True Then

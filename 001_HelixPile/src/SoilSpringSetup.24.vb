@@ -144,7 +144,7 @@ Partial Module SoilSpringSetup
         '....Original Groundwater Elevation (Free Surface High Side)
         Dim PL_elev As Double
         Dim n As Integer
-        PL_elev = FlowBoundaryHelpers.Water_EL(ires, Yw1, Proj, iw, Proj.Walls(BinaryResources.GetInt(1)).WallSpacing(ires))
+        PL_elev = FlowBoundaryHelpers.Water_EL(ires, Yw1, Proj, iw, Proj.Walls(BinaryResources.GetInt(1)).Stages(ires))
         n = p.RES.EL.GetUpperBound(BinaryResources.GetInt(1))
 
         '...Output Data Sheet

@@ -162,7 +162,7 @@ Partial Friend Module SoilSpringSetup
         Dim wl1 As Integer
 
         'Set Water Tables
-        With pGlobal.Walls(0).WaterSettings
+        With pGlobal.Walls(0).GroundWater
 
             Dim cProj = pGlobal.ProjectInfo
 
@@ -213,7 +213,7 @@ Partial Friend Module SoilSpringSetup
         Dim SoilBottom As Integer = pProj.RES.EL.GetUpperBound(0)
         Dim pWater As Double
 
-        Dim CSLAR As Double = pGlobal.Walls(0).WaterSettings.PRES * pGlobal.ProjectInfo.GroundwaterLevel
+        Dim CSLAR As Double = pGlobal.Walls(0).GroundWater.PRES * pGlobal.ProjectInfo.GroundwaterLevel
 
         ' Both arrays are reallocated for every node, so entries outside StartIndex..EndPoint stay
         ' 0.
@@ -486,18 +486,18 @@ Partial Friend Module SoilSpringSetup
                 If UnitConversions.DesignCodeNode.X <> BinaryResources.GetDouble(449) Then
                     ' The upper bound is inclusive of GetNumberOfWalls().
                     For w As Integer = 0 To pGlobal.GetNumberOfWalls()
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.M, BinaryResources.GetDouble(86))
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.VI, BinaryResources.GetDouble(86))
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.VJ, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.M, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VI, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VJ, BinaryResources.GetDouble(86))
                     Next w
                 End If
 
             Else
 
                 For w As Integer = 0 To pGlobal.GetNumberOfWalls()
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.M, BinaryResources.GetDouble(86))
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.VI, BinaryResources.GetDouble(86))
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Solver.RES.VJ, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.M, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VI, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VJ, BinaryResources.GetDouble(86))
                 Next w
 
             End If

@@ -202,7 +202,7 @@ Partial Module SoilSpringSetup
 
         netWater = StageArrayUtils.UseNetWaterMethod(stg, codeSet.Cases(0))
         Try
-            FlowBoundaryHelpers.Place_NetWaterPressuresToWall(stage, section.Walls(wallIndex).Solver, driveSide, codeSet.Cases(0).F_WaterDR, codeSet.Cases(0).F_WaterRES, netWater)
+            FlowBoundaryHelpers.Place_NetWaterPressuresToWall(stage, section.Walls(wallIndex).Settings, driveSide, codeSet.Cases(0).F_WaterDR, codeSet.Cases(0).F_WaterRES, netWater)
         Catch ex As Exception
         End Try
 
@@ -228,7 +228,7 @@ Partial Module SoilSpringSetup
                 End Select
             End If
             If Not skipSeismic Then
-                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(stage, driveSide, solver, stg, section.Walls(wallIndex).Flow, section.Geometry, boring, codeSet, False, message, True, False, section, wallIndex, errorFlag, soilLayers, indent & TextDecoder.Decode("", 61980), True, report, logFile, project)
+                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(stage, driveSide, solver, stg, section.Walls(wallIndex).GroundWater, section.Geometry, boring, codeSet, False, message, True, False, section, wallIndex, errorFlag, soilLayers, indent & TextDecoder.Decode("", 61980), True, report, logFile, project)
                 If logFile IsNot Nothing Then
                     logFile.WriteMSG(message)
                 End If
@@ -292,7 +292,7 @@ Partial Module SoilSpringSetup
                 End Try
                 activeSet = True
                 If retWall.UseRT_Wall And otherWall < 0 Then
-                    WallStressCalculator.Set_RT_Wall_Angles(section.Walls(wallIndex).RtWallData, solver, retWall)
+                    WallStressCalculator.Set_RT_Wall_Angles(section.Walls(wallIndex).TieRods, solver, retWall)
                 End If
                 message = ""
                 Dim isMseMethod As Boolean = False
@@ -584,16 +584,16 @@ Partial Module SoilSpringSetup
                 logFile.WriteMSG(message)
             End If
             message = ""
-            MseCalculator.SetImpactStresses_MyWToW2(stage, section.Walls(otherWall).Solver, section.Walls(wallIndex).Solver, section.Walls(otherWall).Stages(stage), stg, driveSide, impactFactor, message, indent, True, report, section.ProjectInfo)
+            MseCalculator.SetImpactStresses_MyWToW2(stage, section.Walls(otherWall).Settings, section.Walls(wallIndex).Settings, section.Walls(otherWall).Stages(stage), stg, driveSide, impactFactor, message, indent, True, report, section.ProjectInfo)
             If message <> "" AndAlso logFile IsNot Nothing Then
                 logFile.WriteMSG(message)
             End If
             message = ""
 
             If section.MyWall(otherWall).UseRT_Wall Then
-                WallStressCalculator.CALC_RT_Wall_ImpactSurchargeBearing(stage, section.Walls(otherWall).RtWallData, section.Walls(wallIndex).Solver, stg, wallIndex, section, section.Walls(wallIndex).MyWall, project)
+                WallStressCalculator.CALC_RT_Wall_ImpactSurchargeBearing(stage, section.Walls(otherWall).TieRods, section.Walls(wallIndex).Settings, stg, wallIndex, section, section.Walls(wallIndex).MyWall, project)
                 If section.WallIsActive(stage, otherWall) Then
-                    FootingPileAnalysis.PileGroupLoadCalculator.CalculateAbutmentPileEffectsOnWall(section.Walls(otherWall).RtWallData, stg, stage, section, codeSet, codeCase, message, driveSide, False, BinaryResources.GetDouble(9), otherWall, wallIndex, soilLayers, section.Walls(wallIndex).Solver, section.Walls(wallIndex).MyWall, logFile, project)
+                    FootingPileAnalysis.PileGroupLoadCalculator.CalculateAbutmentPileEffectsOnWall(section.Walls(otherWall).TieRods, stg, stage, section, codeSet, codeCase, message, driveSide, False, BinaryResources.GetDouble(9), otherWall, wallIndex, soilLayers, section.Walls(wallIndex).Settings, section.Walls(wallIndex).MyWall, logFile, project)
                 End If
             End If
         End If
@@ -994,11 +994,11 @@ Partial Module SoilSpringSetup
                         solveSupported = True
                         Exit For
                     End If
-                    If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                    If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                         supports(idx).IsPile = True
                     Else
                         supports(idx).IsPile = False
-                        If Not WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                        If Not WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                             solveSupported = True
                             Exit For
                         End If
@@ -1021,10 +1021,10 @@ Partial Module SoilSpringSetup
                 For idx = 0 To supports.Count - 1
                     If supports(idx).IsActive(stage) AndAlso (supports(idx).WallIndex = wallIndex Or supports(idx).WallIndexEnd = wallIndex) Then
                         If retWall.UseRT_Wall Then
-                            If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                            If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                                 Continue For
                             End If
-                            If WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                            If WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                                 Continue For
                             End If
                         End If
@@ -1200,7 +1200,7 @@ Partial Module SoilSpringSetup
         End Try
 
         If retWall.UseRT_Wall Then
-            WallStressCalculator.Calculate_RT_WallStress(section.Walls(wallIndex).RtWallData, retWall, stage, stg, driveSide, boring, options, info.UnitSystem, soilLayers, section, wallIndex, codeSet, codeCase, False, BinaryResources.GetDouble(9), SlabDesign.MaterialCodes(section.ConcCodeIndex), errorFlag, loadCase, otherWall, solver, logFile, project)
+            WallStressCalculator.Calculate_RT_WallStress(section.Walls(wallIndex).TieRods, retWall, stage, stg, driveSide, boring, options, info.UnitSystem, soilLayers, section, wallIndex, codeSet, codeCase, False, BinaryResources.GetDouble(9), SlabDesign.MaterialCodes(section.ConcCodeIndex), errorFlag, loadCase, otherWall, solver, logFile, project)
         End If
 
     End Sub

@@ -6,8 +6,8 @@ Partial Module SoilSpringSetup
         DesignSectionUsesWallCapacityForFSrotLEM = False
         For Ns = 1 To myWall.GetNumberOfStages
             For Nw = 1 To myWall.GetNumberOfWalls
-                If myWall.Walls(Nw).WallSpacing(Ns).UsesWallCapacity Then
-                    If myWall.Walls(Nw).WallSpacing(Ns).WallCapacityMode > 1 Then Return True
+                If myWall.Walls(Nw).Stages(Ns).UsesWallCapacity Then
+                    If myWall.Walls(Nw).Stages(Ns).WallCapacityMode > 1 Then Return True
                 End If
             Next
         Next
@@ -17,8 +17,8 @@ Partial Module SoilSpringSetup
     Public Sub Recalculate_ToeFS_Rotation_LEM(ByRef myWall As SummaryTableBuilder.DesignSection)
         For Ns = 1 To myWall.GetNumberOfStages
             For Nw = 1 To myWall.GetNumberOfWalls
-                If myWall.Walls(Nw).WallSpacing(Ns).IsCalculated Then
-                    myWall.Walls(Nw).WallSpacing(Ns).ToeRotationFS = FS_Toe_Adjust_ForWallCapacityMode(Ns, myWall.Walls(Nw).ForcePoints, myWall.Walls(Nw).WallSpacing(Ns), myWall.Walls(Nw).WallSpacing(Ns).MyXML, myWall, Nw)
+                If myWall.Walls(Nw).Stages(Ns).IsCalculated Then
+                    myWall.Walls(Nw).Stages(Ns).ToeRotationFS = FS_Toe_Adjust_ForWallCapacityMode(Ns, myWall.Walls(Nw).ForcePoints, myWall.Walls(Nw).Stages(Ns), myWall.Walls(Nw).Stages(Ns).MyXML, myWall, Nw)
                 End If
             Next
         Next

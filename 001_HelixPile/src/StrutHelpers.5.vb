@@ -445,7 +445,7 @@ Partial Module StrutHelpers
                         IncludeSoilDamageinRESULTS = True
 
                         stage_index = Math.Min(i, RES.GetNumberOfStages)
-                        If RES.Walls(0).Cases(0).UseMultipleCodes = True Or RES.Walls(0).Cases(stage_index).SoilCode_Use = True Then
+                        If RES.Walls(0).Stages(0).UseMultipleCodes = True Or RES.Walls(0).Stages(stage_index).SoilCode_Use = True Then
                             usercode = RES.Return_CurrentUserSoilCode
                             RES.Return_TempUserCode(stage_index, usercode, temp_SoilCode) 'pass complete code of current stage
                             IncludeSoilDamageinRESULTS = temp_SoilCode.Cases(0).UseWallFS
@@ -468,7 +468,7 @@ Partial Module StrutHelpers
                         IncludeSoilDamageinRESULTS = True
 
                         stage_index = Math.Min(i, RES.GetNumberOfStages)
-                        If RES.Walls(0).Cases(0).UseMultipleCodes = True Or RES.Walls(0).Cases(stage_index).SoilCode_Use = True Then
+                        If RES.Walls(0).Stages(0).UseMultipleCodes = True Or RES.Walls(0).Stages(stage_index).SoilCode_Use = True Then
                             usercode = RES.Return_CurrentUserSoilCode
                             RES.Return_TempUserCode(stage_index, usercode, temp_SoilCode) 'pass complete code of current stage
                             IncludeSoilDamageinRESULTS = temp_SoilCode.Cases(0).UseWallFS

@@ -147,11 +147,11 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    tmpValue = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Beam.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Beam.SD_z_MinBot))
+                    tmpValue = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.SD_z_MinBot))
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.SD_z_MinBot))
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.SD_z_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.SD_z_MinBot))
                             tmpValue = Math.Max(tmpValue, ResultsTemp)
                         Next
                     End If
@@ -204,7 +204,7 @@ Partial Module SummaryTableBuilder
 
                     End If
 
-                    tmpResultsMax = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_m_MinBot)) / SectionModulus 'bending moment divided by section modulus
+                    tmpResultsMax = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_m_MinBot)) / SectionModulus 'bending moment divided by section modulus
                     ResultsTemp = 0
 
                     If UserWantsTables Then
@@ -216,7 +216,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_m_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
 
                             tmpResultsMax = Math.Max(tmpResultsMax, ResultsTemp)
 
@@ -237,7 +237,7 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    tmpResultsMax = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_m_MinBot))
+                    tmpResultsMax = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_m_MinBot))
 
                     If UserWantsTables Then
 
@@ -251,7 +251,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_m_MinBot))
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_m_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_m_MinBot))
 
 
                             tmpResultsMax = Math.Max(tmpResultsMax, ResultsTemp)
@@ -269,7 +269,7 @@ Partial Module SummaryTableBuilder
                     tmpMyReportLine = tmpMyReportLine + 1
                     ResultsTemp = 0
 
-                    tmpResults2 = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_N_MinBot)) / SectionModulus
+                    tmpResults2 = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_N_MinBot)) / SectionModulus
 
                     If UserWantsTables Then
                         Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, tmpResults2, 3, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, False, myproject)
@@ -278,7 +278,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_N_MinBot)) / MyWallsArray(jjj).Walls(jjjj).MyWall.S()
 
                             tmpResults2 = Math.Max(tmpResults2, ResultsTemp)
 
@@ -292,7 +292,7 @@ Partial Module SummaryTableBuilder
                     tmpResults2 = Math.Round(tmpResults2, 3)
                     oSummaryArray(tmpMyReportLine, jjj) = tmpResults2
                     tmpMyReportLine = tmpMyReportLine + 1
-                    tmpResults2 = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.SD_N_MinBot))
+                    tmpResults2 = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.SD_N_MinBot))
                     If UserWantsTables Then
                         ResultsTemp = 0
                         Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, tmpResults2, 3, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
@@ -304,7 +304,7 @@ Partial Module SummaryTableBuilder
 
                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                         For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Beam.RES.SD_N_MinBot))
+                            ResultsTemp = Math.Max(Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_N_MaxTop), Math.Abs(MyWallsArray(jjj).Walls(jjjj).Settings.RES.SD_N_MinBot))
                             tmpResults2 = Math.Max(tmpResults2, ResultsTemp)
 
                             If UserWantsTables Then
@@ -319,7 +319,7 @@ Partial Module SummaryTableBuilder
                     tmpMyReportLine = tmpMyReportLine + 1
 
                     ResultsTemp = 0
-                    ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Beam.RES.MaxBendingUtilization
+                    ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Settings.RES.MaxBendingUtilization
 
                     If Not MyWallsArray(jjj).DoNotPerformStructuralDesign Then
 
@@ -330,7 +330,7 @@ Partial Module SummaryTableBuilder
 
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                             For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Beam.RES.MaxBendingUtilization)
+                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Settings.RES.MaxBendingUtilization)
 
                                 If UserWantsTables Then
                                     Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, ResultsTemp2_Variable, 76, 0, MyWallsArray(jjj).Anchors, jjjj, True, True, False, False, True, myproject)
@@ -348,7 +348,7 @@ Partial Module SummaryTableBuilder
                     tmpMyReportLine = tmpMyReportLine + 1
 
                     ResultsTemp = 0
-                    ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Beam.RES.MaxShearUtilization
+                    ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Settings.RES.MaxShearUtilization
 
                     If Not MyWallsArray(jjj).DoNotPerformStructuralDesign Then
 
@@ -358,7 +358,7 @@ Partial Module SummaryTableBuilder
 
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                             For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Beam.RES.MaxShearUtilization)
+                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Settings.RES.MaxShearUtilization)
 
                                 If UserWantsTables Then
                                     Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, ResultsTemp2_Variable, 43, 0, MyWallsArray(jjj).Anchors, jjjj, True, True, False, False, True, myproject)
@@ -380,7 +380,7 @@ Partial Module SummaryTableBuilder
                     ResultsTemp = 0
 
                     If Not MyWallsArray(jjj).DoNotPerformStructuralDesign Then
-                        ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Beam.RES.MaxCombinedUtilization
+                        ResultsTemp2_Variable = MyWallsArray(jjj).Walls(0).Settings.RES.MaxCombinedUtilization
 
                         If UserWantsTables Then
                             Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, ResultsTemp2_Variable, 77, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
@@ -388,7 +388,7 @@ Partial Module SummaryTableBuilder
 
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                             For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
-                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Beam.RES.MaxCombinedUtilization)
+                                ResultsTemp2_Variable = Math.Max(ResultsTemp2_Variable, MyWallsArray(jjj).Walls(jjjj).Settings.RES.MaxCombinedUtilization)
 
                                 If UserWantsTables Then
                                     Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, ResultsTemp2_Variable, 77, 0, MyWallsArray(jjj).Anchors, jjjj, True, True, False, False, True, myproject)
@@ -407,8 +407,8 @@ Partial Module SummaryTableBuilder
                     ResultsTemp = 0
                     tmpResults20 = -1
                     If Not MyWallsArray(jjj).DoNotPerformStructuralDesign Then
-                        If MyWallsArray(jjj).Walls(0).Beam.RES.HasPlateDesign Then
-                            tmpResults20 = MyWallsArray(jjj).Walls(0).Beam.RES.RequiredPlateDepth
+                        If MyWallsArray(jjj).Walls(0).Settings.RES.HasPlateDesign Then
+                            tmpResults20 = MyWallsArray(jjj).Walls(0).Settings.RES.RequiredPlateDepth
                         End If
 
                         If UserWantsTables Then
@@ -418,8 +418,8 @@ Partial Module SummaryTableBuilder
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                             For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
 
-                                If MyWallsArray(jjj).Walls(jjjj).Beam.RES.HasPlateDesign Then
-                                    tmpResults20 = Math.Max(tmpResults20, MyWallsArray(jjj).Walls(jjjj).Beam.RES.RequiredPlateDepth)
+                                If MyWallsArray(jjj).Walls(jjjj).Settings.RES.HasPlateDesign Then
+                                    tmpResults20 = Math.Max(tmpResults20, MyWallsArray(jjj).Walls(jjjj).Settings.RES.RequiredPlateDepth)
                                 End If
 
                                 If UserWantsTables Then
@@ -445,8 +445,8 @@ Partial Module SummaryTableBuilder
 
 
                     If Not MyWallsArray(jjj).DoNotPerformStructuralDesign Then
-                        If MyWallsArray(jjj).Walls(0).Beam.RES.HasPlateDesign Then
-                            tmpResults20AfterPlates = MyWallsArray(jjj).Walls(0).Beam.RES.RequiredDepthAfterPlates
+                        If MyWallsArray(jjj).Walls(0).Settings.RES.HasPlateDesign Then
+                            tmpResults20AfterPlates = MyWallsArray(jjj).Walls(0).Settings.RES.RequiredDepthAfterPlates
                         End If
 
                         If UserWantsTables Then
@@ -456,8 +456,8 @@ Partial Module SummaryTableBuilder
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                             For jjjj = 1 To MyWallsArray(jjj).GetNumberOfWalls()
 
-                                If MyWallsArray(jjj).Walls(jjjj).Beam.RES.HasPlateDesign Then
-                                    tmpResults20AfterPlates = Math.Max(tmpResults20AfterPlates, MyWallsArray(jjj).Walls(jjjj).Beam.RES.RequiredDepthAfterPlates)
+                                If MyWallsArray(jjj).Walls(jjjj).Settings.RES.HasPlateDesign Then
+                                    tmpResults20AfterPlates = Math.Max(tmpResults20AfterPlates, MyWallsArray(jjj).Walls(jjjj).Settings.RES.RequiredDepthAfterPlates)
                                 End If
 
                                 If UserWantsTables Then
@@ -1024,9 +1024,9 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    If Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.RingForceMax) > Math.Abs(MyWallsArray(jjj).Walls(0).Beam.RES.RingForceMin) Then
+                    If Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMax) > Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin) Then
 
-                        RingForce = MyWallsArray(jjj).Walls(0).Beam.RES.RingForceMax
+                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMax
 
                         If UserWantsTables Then
                             Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, RingForce, 288, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
@@ -1034,19 +1034,19 @@ Partial Module SummaryTableBuilder
 
                         oSummaryArray(tmpMyReportLine, jjj) = Math.Round(RingForce, myproject.GeneralInfo.DecimalPlaces)
                         tmpMyReportLine = tmpMyReportLine + 1
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Beam.RES.RingStressMax, myproject.GeneralInfo.DecimalPlaces + 3)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingStressMax, myproject.GeneralInfo.DecimalPlaces + 3)
 
                     Else
 
-                        RingForce = MyWallsArray(jjj).Walls(0).Beam.RES.RingForceMin
+                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin
 
                         If UserWantsTables Then
                             Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, RingForce, 288, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
                         End If
 
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Beam.RES.RingForceMin, myproject.GeneralInfo.DecimalPlaces)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin, myproject.GeneralInfo.DecimalPlaces)
                         tmpMyReportLine = tmpMyReportLine + 1
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Beam.RES.RingStressMin, myproject.GeneralInfo.DecimalPlaces + 3)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingStressMin, myproject.GeneralInfo.DecimalPlaces + 3)
 
                     End If
 

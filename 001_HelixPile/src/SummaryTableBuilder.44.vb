@@ -22,7 +22,7 @@ Partial Module SummaryTableBuilder
                         UnitConversions.SetDefaultGlobal(GroundProfile, Geometry)
                         If ProjectInfo.UnitSystem = 1 Then ViewWidth = 30
                     Case "WideWalls" : Me.UseRightWall = RDXML.InnerText
-                    Case "SoilProfileData" : ReadAllWaterDataFromXML(RDXML, Walls(0).WaterData, Me, SoilPropertyAppliesAfterArray)
+                    Case "SoilProfileData" : ReadAllWaterDataFromXML(RDXML, Walls(0).GroundWater, Me, SoilPropertyAppliesAfterArray)
                     Case "HelicalPiles" : ReadAllHelicalPilesFromXML(RDXML)
                     Case "LoadGroups" : ReadAllLoadGroupsFromXML(RDXML)
                     Case "LoadTrapGroups" : readAllLoadGroupsTrapFromXML(RDXML)
@@ -108,8 +108,8 @@ Partial Module SummaryTableBuilder
                 Next
             Next
             For q = 0 To Walls.Count - 1
-                If Walls(0).WaterData.Height = NULL_VALUE Then
-                    Walls(0).WaterData.Height = FlowBoundaryHelpers.WaterSetDensity(0, ProjectInfo)
+                If Walls(0).GroundWater.Height = NULL_VALUE Then
+                    Walls(0).GroundWater.Height = FlowBoundaryHelpers.WaterSetDensity(0, ProjectInfo)
                 End If
             Next
             CalculateFootingLoads()

@@ -248,8 +248,8 @@ Partial Module SummaryTableBuilder
 
                     For i = 0 To n
                         Dim newWall As New WallStressCalculator.WallData
-                        WallStressCalculator.Copy_RT_Wall(Me.Walls(i).RtWall, target.Walls(i).RtWall)
-                        WallStressCalculator.Set_RT_WallPath(target.Walls(i).RtWall, target.Walls(i).MyWall, target.ProjectInfo, project)
+                        WallStressCalculator.Copy_RT_Wall(Me.Walls(i).TieRods, target.Walls(i).TieRods)
+                        WallStressCalculator.Set_RT_WallPath(target.Walls(i).TieRods, target.Walls(i).MyWall, target.ProjectInfo, project)
                     Next
 
                 Catch ex As Exception

@@ -478,4 +478,44 @@ NextSection:
         End Try
     End Sub
 
+    ''' <summary>
+    ''' With ResetAll True every stage is cleared and MyN is ignored, otherwise only stage MyN.
+    ''' </summary>
+    Sub ResetCalculated(ByRef MyST As List(Of StageListHelpers.StageSettings), MyN As Integer, ResetAll As Boolean)
+        If ResetAll Then
+            For Each st As StageListHelpers.StageSettings In MyST
+                st.IsCalculated = False
+                st.SpringIsCalculated = False
+            Next
+        Else
+            MyST(MyN).IsCalculated = False
+            MyST(MyN).SpringIsCalculated = False
+        End If
+    End Sub
+
+    Sub ResetCalculatedDesignSection(ByRef DS As DesignSection, ByRef ResetOnlySlopeB As Boolean)
+        Dim nst As Integer = DS.GetNumberOfStages()
+        DS.Nstages = nst
+        Try
+            DS.IsCalculated = False
+            ResetCalculated(DS.Stages(), 0, True)
+        Catch ex As Exception
+        End Try
+        Try
+            For Each sup As SoilReinforcement.Support In DS.Supports2
+                ReDim sup.ResultsExist(nst)
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Sub ResetCalculatedDesignSection(ByVal DS As DesignSection())
+        Try
+            For ii As Integer = 0 To DS.GetUpperBound(0)
+                ResetCalculatedDesignSection(DS(ii), False)
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
 End Module

@@ -13,7 +13,7 @@ Partial Friend Module WallStressCalculator
             EL_junction(islayer) = LEM.Layers(islayer).EL
         Next
         Dim backFillHeight As Double = SurfaceCalculations.Y_SurfaceGeneral(islice, YYC, project, Fcr)
-        Dim PHEL_water As Double = FlowBoundaryHelpers.Water_EL(islice, YYC, project, iwater, project.Walls(0).WallSpacing(islice))
+        Dim PHEL_water As Double = FlowBoundaryHelpers.Water_EL(islice, YYC, project, iwater, project.Walls(0).Stages(islice))
 
         If nlayers = 1 Then
             If PHEL_water < EL_junction(1) Then

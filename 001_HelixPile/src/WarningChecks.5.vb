@@ -45,7 +45,7 @@ Partial Module WarningChecks
 
             If DeepExCase.GetWallSection(1, Project) <= 0 Then
 
-                Resultv = DeepExCase.Walls(1).Solver.RES.Top
+                Resultv = DeepExCase.Walls(1).Settings.RES.Top
 
                 If Resultv < 0.005 Then
 
@@ -60,7 +60,7 @@ Partial Module WarningChecks
 
             Else
 
-                Resultv = DeepExCase.Walls(1).Solver.RES.Bot
+                Resultv = DeepExCase.Walls(1).Settings.RES.Bot
                 Dim ContextIndex = 843
 
                 If Resultv > 0.005 Then
@@ -154,7 +154,7 @@ Partial Module WarningChecks
 
         For i = 1 To DeepExCase.GetNumberOfWalls
             Try
-                Warnings_WallCapacity(DeepExCase.Walls(i).Solver, WarningsCounter, i, WarningsList, WarningsContext, DeepExCase.Walls(i).Stages)
+                Warnings_WallCapacity(DeepExCase.Walls(i).Settings, WarningsCounter, i, WarningsList, WarningsContext, DeepExCase.Walls(i).Stages)
 
 
             Catch ex As Exception
@@ -232,7 +232,7 @@ Partial Module WarningChecks
 
 
             For i = 1 To DeepExCase.GetNumberOfWalls
-                Warnings_WallDisplacement(DeepExCase.Walls(i).Solver, WarningsList, WarningsContext, WarningsCounter, i, Geotechesitve)
+                Warnings_WallDisplacement(DeepExCase.Walls(i).Settings, WarningsList, WarningsContext, WarningsCounter, i, Geotechesitve)
             Next
 
         Catch ex As Exception
@@ -250,7 +250,7 @@ Partial Module WarningChecks
 
         Try
             For i = 1 To DeepExCase.GetNumberOfWalls
-                Warnings_WallReinforcement(DeepExCase.Walls(i).Solver, WarningsList, WarningsContext, WarningsCounter, i, DeepExCase.GetWallSection(i, Project))
+                Warnings_WallReinforcement(DeepExCase.Walls(i).Settings, WarningsList, WarningsContext, WarningsCounter, i, DeepExCase.GetWallSection(i, Project))
             Next
         Catch ex As Exception
 

@@ -9,11 +9,11 @@ Partial Module WarningChecks
             Dim Maxstage As Integer = a.GetNumberOfStages
             For h = BinaryResources.GetInt(1) To Maxstage Step BinaryResources.GetInt(0)
                 i = CBool(BinaryResources.GetInt(1))
-                If a.Walls(BinaryResources.GetInt(1)).Spacing(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Spacing(h).IsStageActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Spacing(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
+                If a.Walls(BinaryResources.GetInt(1)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Stages(h).IsStageActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Stages(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
 
                 k = BinaryResources.GetDouble(192)
                 If a.UseRightWall = True Then
-                    If a.Walls(BinaryResources.GetInt(0)).Spacing(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Spacing(h).IsStageActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Spacing(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
+                    If a.Walls(BinaryResources.GetInt(0)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Stages(h).IsStageActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Stages(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
                 End If
                 If i = True Then
 
@@ -31,25 +31,25 @@ Partial Module WarningChecks
                     If i = True Then
                         g = BinaryResources.GetInt(42)
                         d(g).Comparison = -1
-                        If d(g).CompareToValue(d(g), l, a.Walls(BinaryResources.GetInt(1)).Spacing(h).CodeSettings.FS_Basal) Then
+                        If d(g).CompareToValue(d(g), l, a.Walls(BinaryResources.GetInt(1)).Stages(h).CodeSettings.FS_Basal) Then
                             Sec_Err = TextOf.MinimumFoSForBasalStabilityIsNotSatisfied & " " & TextOf.At & "-  "
                             If m = BinaryResources.GetInt(0) Then Sec_Err = TextOf.MinimumFoSForBasalStabilityIsNotSatisfied & " " & TextOf.At & "+  "
-                            d(g).AddFromStandardWarning(c, d(g), b, m, h, h, "", l, Sec_Err, a.Walls(BinaryResources.GetInt(1)).Spacing(h).CodeSettings.FS_Basal)
+                            d(g).AddFromStandardWarning(c, d(g), b, m, h, h, "", l, Sec_Err, a.Walls(BinaryResources.GetInt(1)).Stages(h).CodeSettings.FS_Basal)
                         End If
                     End If
 
                     Dim wbn As Integer, wbs As Integer
-                    If a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
-                        wbs = a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList.Count - BinaryResources.GetInt(0)
+                    If a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
+                        wbs = a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList.Count - BinaryResources.GetInt(0)
                         For wbn = BinaryResources.GetInt(1) To wbs Step BinaryResources.GetInt(0)
-                            AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(1)).Spacing(h), a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList(wbn), BinaryResources.GetInt(1), h, b)
+                            AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(1)).Stages(h), a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList(wbn), BinaryResources.GetInt(1), h, b)
                         Next
                     End If
                     If a.UseRightWall = True Then
-                        If a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
-                            wbs = a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList.Count - BinaryResources.GetInt(0)
+                        If a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
+                            wbs = a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList.Count - BinaryResources.GetInt(0)
                             For wbn = BinaryResources.GetInt(1) To wbs Step BinaryResources.GetInt(0)
-                                AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(0)).Spacing(h), a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList(wbn), BinaryResources.GetInt(0), h, b)
+                                AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(0)).Stages(h), a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList(wbn), BinaryResources.GetInt(0), h, b)
                             Next
                         End If
                     End If
