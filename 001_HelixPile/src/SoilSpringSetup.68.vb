@@ -145,8 +145,8 @@ Partial Module SoilSpringSetup
             slopeFlag = False
         End If
 
-        solver.RES.ExcavationNode(stage) = WallDesign.Find_iExc(solver, stg)
-        solver.RES.SurchargeNode(stage) = WallDesign.Find_iSur(solver, stg)
+        solver.RES.bb(stage) = WallDesign.Find_iExc(solver, stg)
+        solver.RES.bc(stage) = WallDesign.Find_iSur(solver, stg)
 
         driveSide = DrivingSide(stage, solver, stg, section.Walls(0).Stages(stage), options, boring, info.UnitSystem, soilLayers, codeSet, section, wallIndex, errorFlag, retWall, project)
         If driveSide = 0 Then
@@ -202,7 +202,7 @@ Partial Module SoilSpringSetup
 
         netWater = StageArrayUtils.UseNetWaterMethod(stg, codeSet.Cases(0))
         Try
-            FlowBoundaryHelpers.Place_NetWaterPressuresToWall(stage, section.Walls(wallIndex).Solver, driveSide, codeSet.Cases(0).F_WaterDR, codeSet.Cases(0).F_WaterRES, netWater)
+            FlowBoundaryHelpers.Place_NetWaterPressuresToWall(stage, section.Walls(wallIndex).Settings, driveSide, codeSet.Cases(0).F_WaterDR, codeSet.Cases(0).F_WaterRES, netWater)
         Catch ex As Exception
         End Try
 
@@ -228,7 +228,7 @@ Partial Module SoilSpringSetup
                 End Select
             End If
             If Not skipSeismic Then
-                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(stage, driveSide, solver, stg, section.Walls(wallIndex).Flow, section.Geometry, boring, codeSet, False, message, True, False, section, wallIndex, errorFlag, soilLayers, indent & TextDecoder.Decode("", 61980), True, report, logFile, project)
+                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(stage, driveSide, solver, stg, section.Walls(wallIndex).GroundWater, section.Geometry, boring, codeSet, False, message, True, False, section, wallIndex, errorFlag, soilLayers, indent & TextDecoder.Decode("", 61980), True, report, logFile, project)
                 If logFile IsNot Nothing Then
                     logFile.WriteMSG(message)
                 End If
@@ -292,7 +292,7 @@ Partial Module SoilSpringSetup
                 End Try
                 activeSet = True
                 If retWall.UseRT_Wall And otherWall < 0 Then
-                    WallStressCalculator.Set_RT_Wall_Angles(section.Walls(wallIndex).RtWallData, solver, retWall)
+                    WallStressCalculator.Set_RT_Wall_Angles(section.Walls(wallIndex).TieRods, solver, retWall)
                 End If
                 message = ""
                 Dim isMseMethod As Boolean = False
@@ -326,7 +326,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, stg, driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
+                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, stg, driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
             ElseIf (wallIndex < 1) = False And section.UseRightWall Then
                 UnitConversions.ProjectName = TextDecoder.Decode("", 58192) & stage & TextDecoder.Decode("", 60476)
                 Try
@@ -336,7 +336,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
+                activeSolved = CBool(Check_Slope_Active_Solution(stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex))
             End If
         End If
 
@@ -353,7 +353,7 @@ Partial Module SoilSpringSetup
 
         Select Case section.FootingCount
             Case BinaryResources.GetInt(20) To BinaryResources.GetInt(20) + 2
-                CalculateSurchargesFromWedgeSolution(activeSolved, stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex, True)
+                CalculateSurchargesFromWedgeSolution(activeSolved, stage, solver, options, BinaryResources.GetDouble(9), stg, section.Walls(0).Stages(stage), driveSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, txtStatus, errorFlag, mainForm, isSelectedCase, slopeFlag, retWall, logFile, project, wallIndex, True)
         End Select
 
         If stg.DriveMethod = 0 Or stg.DriveMethod = BinaryResources.GetInt(20) And activeSet = False Then
@@ -438,7 +438,7 @@ Partial Module SoilSpringSetup
                         pressuresSet = True
 
                     Case 5, 12
-                        Dim surchargeHeight As Double = solver.RES.EL(solver.RES.SurchargeNode(stage)) - solver.RES.EL(solver.RES.ExcavationNode(stage))
+                        Dim surchargeHeight As Double = solver.RES.EL(solver.RES.bc(stage)) - solver.RES.EL(solver.RES.bb(stage))
                         message = ""
                         Select Case stg.DriveMethod
                             Case 5
@@ -584,16 +584,16 @@ Partial Module SoilSpringSetup
                 logFile.WriteMSG(message)
             End If
             message = ""
-            MseCalculator.SetImpactStresses_MyWToW2(stage, section.Walls(otherWall).Solver, section.Walls(wallIndex).Solver, section.Walls(otherWall).Stages(stage), stg, driveSide, impactFactor, message, indent, True, report, section.ProjectInfo)
+            MseCalculator.SetImpactStresses_MyWToW2(stage, section.Walls(otherWall).Settings, section.Walls(wallIndex).Settings, section.Walls(otherWall).Stages(stage), stg, driveSide, impactFactor, message, indent, True, report, section.ProjectInfo)
             If message <> "" AndAlso logFile IsNot Nothing Then
                 logFile.WriteMSG(message)
             End If
             message = ""
 
             If section.MyWall(otherWall).UseRT_Wall Then
-                WallStressCalculator.CALC_RT_Wall_ImpactSurchargeBearing(stage, section.Walls(otherWall).RtWallData, section.Walls(wallIndex).Solver, stg, wallIndex, section, section.Walls(wallIndex).MyWall, project)
+                WallStressCalculator.CALC_RT_Wall_ImpactSurchargeBearing(stage, section.Walls(otherWall).TieRods, section.Walls(wallIndex).Settings, stg, wallIndex, section, section.Walls(wallIndex).MyWall, project)
                 If section.WallIsActive(stage, otherWall) Then
-                    FootingPileAnalysis.PileGroupLoadCalculator.CalculateAbutmentPileEffectsOnWall(section.Walls(otherWall).RtWallData, stg, stage, section, codeSet, codeCase, message, driveSide, False, BinaryResources.GetDouble(9), otherWall, wallIndex, soilLayers, section.Walls(wallIndex).Solver, section.Walls(wallIndex).MyWall, logFile, project)
+                    FootingPileAnalysis.PileGroupLoadCalculator.CalculateAbutmentPileEffectsOnWall(section.Walls(otherWall).TieRods, stg, stage, section, codeSet, codeCase, message, driveSide, False, BinaryResources.GetDouble(9), otherWall, wallIndex, soilLayers, section.Walls(wallIndex).Settings, section.Walls(wallIndex).MyWall, logFile, project)
                 End If
             End If
         End If
@@ -748,7 +748,7 @@ Partial Module SoilSpringSetup
                 UnitConversions.ProjectName = TextDecoder.Decode("", 58381) & stage & TextDecoder.Decode("", 60476)
                 UnitConversions.Update_TXTbox(txtStatus, UnitConversions.ProjectName)
                 report.Add_SimpleText(TextDecoder.Decode("", 61760))
-                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, stg, resistSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
+                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, stg, resistSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
             ElseIf (wallIndex < 1) = False And section.UseRightWall Then
                 UnitConversions.ProjectName = TextDecoder.Decode("", 59464) & stage & TextDecoder.Decode("", 60476)
                 report.Add_SimpleText(TextDecoder.Decode("", 63045))
@@ -759,7 +759,7 @@ Partial Module SoilSpringSetup
                     End If
                 Catch ex As Exception
                 End Try
-                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, section.Walls(0).Stages(stage), resistSide, solver.RES.ExcavationNode(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
+                Check_Slope_Passive_Solution(stage, solver, options, BinaryResources.GetDouble(60), stg, section.Walls(0).Stages(stage), resistSide, solver.RES.bb(stage), info.UnitSystem, soilLayers, codeSet, section, errorFlag, txtStatus, mainForm, isSelectedCase, retWall, project, wallIndex, hasPassiveAlpha)
             End If
         End If
 
@@ -939,7 +939,7 @@ Partial Module SoilSpringSetup
 
         Conventional_ApplyActionToEarthPressures(solver, stage, driveSide, fsDrive, fsResist, actionFactorA, actionFactorB, True, stg.MyXML, section.ProjectInfo)
         If fsBelow <> BinaryResources.GetDouble(9) Then
-            excNode = solver.RES.ExcavationNode(stage)
+            excNode = solver.RES.bb(stage)
             excNode = Math.Max(excNode, 0)
             Conventional_MultiplDrivingPressuresBelowNode(solver, stage, driveSide, fsBelow, excNode, True, stg.MyXML, section.ProjectInfo)
         End If
@@ -994,11 +994,11 @@ Partial Module SoilSpringSetup
                         solveSupported = True
                         Exit For
                     End If
-                    If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                    If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                         supports(idx).IsPile = True
                     Else
                         supports(idx).IsPile = False
-                        If Not WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                        If Not WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                             solveSupported = True
                             Exit For
                         End If
@@ -1021,10 +1021,10 @@ Partial Module SoilSpringSetup
                 For idx = 0 To supports.Count - 1
                     If supports(idx).IsActive(stage) AndAlso (supports(idx).WallIndex = wallIndex Or supports(idx).WallIndexEnd = wallIndex) Then
                         If retWall.UseRT_Wall Then
-                            If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                            If WallStressCalculator.SupportIsPile(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                                 Continue For
                             End If
-                            If WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).RtWallData, wallIndex, supports(idx), False) Then
+                            If WallStressCalculator.SupportIsTiedown(stage, section.Walls(wallIndex).TieRods, wallIndex, supports(idx), False) Then
                                 Continue For
                             End If
                         End If
@@ -1148,7 +1148,7 @@ Partial Module SoilSpringSetup
             If stg.Use_FS_Embed Then
                 If (Not (stg.EmbedmentFS >= BinaryResources.GetDouble(9))) = True And stg.RequiredEmbedment > BinaryResources.GetDouble(8) Then
                     Try
-                        embedDepth = solver.RES.EL(solver.RES.ExcavationNode(stage)) - stg.WallBottomActive
+                        embedDepth = solver.RES.EL(solver.RES.bb(stage)) - stg.WallBottomActive
                         stg.EmbedmentRatio = embedDepth / stg.RequiredEmbedment
                         stg.EmbedmentFS = Math.Min(stg.EmbedmentRatio, stg.EmbedmentFS)
                         report.Add_SimpleText(TextDecoder.Decode("", 58493))
@@ -1200,7 +1200,7 @@ Partial Module SoilSpringSetup
         End Try
 
         If retWall.UseRT_Wall Then
-            WallStressCalculator.Calculate_RT_WallStress(section.Walls(wallIndex).RtWallData, retWall, stage, stg, driveSide, boring, options, info.UnitSystem, soilLayers, section, wallIndex, codeSet, codeCase, False, BinaryResources.GetDouble(9), SlabDesign.MaterialCodes(section.ConcCodeIndex), errorFlag, loadCase, otherWall, solver, logFile, project)
+            WallStressCalculator.Calculate_RT_WallStress(section.Walls(wallIndex).TieRods, retWall, stage, stg, driveSide, boring, options, info.UnitSystem, soilLayers, section, wallIndex, codeSet, codeCase, False, BinaryResources.GetDouble(9), SlabDesign.MaterialCodes(section.ConcCodeIndex), errorFlag, loadCase, otherWall, solver, logFile, project)
         End If
 
     End Sub

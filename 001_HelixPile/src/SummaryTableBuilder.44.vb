@@ -22,7 +22,7 @@ Partial Module SummaryTableBuilder
                         UnitConversions.SetDefaultGlobal(GroundProfile, Geometry)
                         If ProjectInfo.UnitSystem = 1 Then ViewWidth = 30
                     Case "WideWalls" : Me.UseRightWall = RDXML.InnerText
-                    Case "SoilProfileData" : ReadAllWaterDataFromXML(RDXML, Walls(0).WaterData, Me, SoilPropertyAppliesAfterArray)
+                    Case "SoilProfileData" : ReadAllWaterDataFromXML(RDXML, Walls(0).GroundWater, Me, SoilPropertyAppliesAfterArray)
                     Case "HelicalPiles" : ReadAllHelicalPilesFromXML(RDXML)
                     Case "LoadGroups" : ReadAllLoadGroupsFromXML(RDXML)
                     Case "LoadTrapGroups" : readAllLoadGroupsTrapFromXML(RDXML)
@@ -104,12 +104,12 @@ Partial Module SummaryTableBuilder
             For Each F As FootingModule.Footing In Footings
                 F.ResetPileXYZ(CountryLookup.Project3D)
                 For Each P As FootingModule.FootingPile In F.Piles
-                    If P.Element.IsHelical Then P.Element.Helix.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
+                    If P.Element.IsHelical Then P.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                 Next
             Next
             For q = 0 To Walls.Count - 1
-                If Walls(0).WaterData.Height = NULL_VALUE Then
-                    Walls(0).WaterData.Height = FlowBoundaryHelpers.WaterSetDensity(0, ProjectInfo)
+                If Walls(0).GroundWater.Height = NULL_VALUE Then
+                    Walls(0).GroundWater.Height = FlowBoundaryHelpers.WaterSetDensity(0, ProjectInfo)
                 End If
             Next
             CalculateFootingLoads()

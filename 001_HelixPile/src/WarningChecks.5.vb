@@ -45,7 +45,7 @@ Partial Module WarningChecks
 
             If DeepExCase.GetWallSection(1, Project) <= 0 Then
 
-                Resultv = DeepExCase.Walls(1).Solver.RES.Top
+                Resultv = DeepExCase.Walls(1).Settings.RES.Top
 
                 If Resultv < 0.005 Then
 
@@ -60,7 +60,7 @@ Partial Module WarningChecks
 
             Else
 
-                Resultv = DeepExCase.Walls(1).Solver.RES.Bot
+                Resultv = DeepExCase.Walls(1).Settings.RES.Bot
                 Dim ContextIndex = 843
 
                 If Resultv > 0.005 Then
@@ -154,7 +154,7 @@ Partial Module WarningChecks
 
         For i = 1 To DeepExCase.GetNumberOfWalls
             Try
-                Warnings_WallCapacity(DeepExCase.Walls(i).Solver, WarningsCounter, i, WarningsList, WarningsContext, DeepExCase.Walls(i).Stages)
+                Warnings_WallCapacity(DeepExCase.Walls(i).Settings, WarningsCounter, i, WarningsList, WarningsContext, DeepExCase.Walls(i).Stages)
 
 
             Catch ex As Exception
@@ -232,7 +232,7 @@ Partial Module WarningChecks
 
 
             For i = 1 To DeepExCase.GetNumberOfWalls
-                Warnings_WallDisplacement(DeepExCase.Walls(i).Solver, WarningsList, WarningsContext, WarningsCounter, i, Geotechesitve)
+                Warnings_WallDisplacement(DeepExCase.Walls(i).Settings, WarningsList, WarningsContext, WarningsCounter, i, Geotechesitve)
             Next
 
         Catch ex As Exception
@@ -250,7 +250,7 @@ Partial Module WarningChecks
 
         Try
             For i = 1 To DeepExCase.GetNumberOfWalls
-                Warnings_WallReinforcement(DeepExCase.Walls(i).Solver, WarningsList, WarningsContext, WarningsCounter, i, DeepExCase.GetWallSection(i, Project))
+                Warnings_WallReinforcement(DeepExCase.Walls(i).Settings, WarningsList, WarningsContext, WarningsCounter, i, DeepExCase.GetWallSection(i, Project))
             Next
         Catch ex As Exception
 
@@ -311,8 +311,8 @@ Partial Module WarningChecks
                             Try
                                 If BasicData.RES.Moment(i, j) < 0.0000000001 Then
 
-                                    If BasicData.RES.AxialGrid(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.AxialGrid(i, j))
+                                    If BasicData.RES.CapacityNegative(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.CapacityNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -321,8 +321,8 @@ Partial Module WarningChecks
                                         AllowTc = Math.Abs(BasicData.RES.Moment(i, j))
                                     End If
                                 ElseIf BasicData.RES.Moment(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Compliance(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.Compliance(i, j))
+                                    If BasicData.RES.CapacityPositive(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.CapacityPositive(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -338,9 +338,9 @@ Partial Module WarningChecks
 
                             Try
                                 If BasicData.RES.ShearI(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Areas(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioNegative(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -349,8 +349,8 @@ Partial Module WarningChecks
                                         AllowVc = Math.Abs(BasicData.RES.ShearI(i, j))
                                     End If
                                 ElseIf BasicData.RES.ShearI(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.AxialLoadJ(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.Areas(i, j))
+                                    If BasicData.RES.ReserveRatioPositive(i, j) > 0.0000000001 Then
+                                        Res1 = Math.Abs(BasicData.RES.ShearI(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
 
@@ -370,9 +370,9 @@ Partial Module WarningChecks
                             Res1 = 0.0000000001
                             Try
                                 If BasicData.RES.ShearJ(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.Areas(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioNegative(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
@@ -383,9 +383,9 @@ Partial Module WarningChecks
                                     End If
 
                                 ElseIf BasicData.RES.ShearJ(i, j) > 0.0000000001 Then
-                                    If BasicData.RES.AxialLoadJ(i, j) > 0.0000000001 Then
+                                    If BasicData.RES.ReserveRatioPositive(i, j) > 0.0000000001 Then
 
-                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.Areas(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.ShearJ(i, j) / BasicData.RES.ReserveRatioNegative(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
 

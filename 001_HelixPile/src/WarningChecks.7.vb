@@ -9,11 +9,11 @@ Partial Module WarningChecks
             Dim Maxstage As Integer = a.GetNumberOfStages
             For h = BinaryResources.GetInt(1) To Maxstage Step BinaryResources.GetInt(0)
                 i = CBool(BinaryResources.GetInt(1))
-                If a.Walls(BinaryResources.GetInt(1)).Spacing(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Spacing(h).IsStageActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Spacing(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
+                If a.Walls(BinaryResources.GetInt(1)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Stages(h).IsStageActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Stages(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
 
                 k = BinaryResources.GetDouble(192)
                 If a.UseRightWall = True Then
-                    If a.Walls(BinaryResources.GetInt(0)).Spacing(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Spacing(h).IsStageActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Spacing(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
+                    If a.Walls(BinaryResources.GetInt(0)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Stages(h).IsStageActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Stages(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
                 End If
                 If i = True Then
 
@@ -31,25 +31,25 @@ Partial Module WarningChecks
                     If i = True Then
                         g = BinaryResources.GetInt(42)
                         d(g).Comparison = -1
-                        If d(g).CompareToValue(d(g), l, a.Walls(BinaryResources.GetInt(1)).Spacing(h).CodeSettings.FS_Basal) Then
+                        If d(g).CompareToValue(d(g), l, a.Walls(BinaryResources.GetInt(1)).Stages(h).CodeSettings.FS_Basal) Then
                             Sec_Err = TextOf.MinimumFoSForBasalStabilityIsNotSatisfied & " " & TextOf.At & "-  "
                             If m = BinaryResources.GetInt(0) Then Sec_Err = TextOf.MinimumFoSForBasalStabilityIsNotSatisfied & " " & TextOf.At & "+  "
-                            d(g).AddFromStandardWarning(c, d(g), b, m, h, h, "", l, Sec_Err, a.Walls(BinaryResources.GetInt(1)).Spacing(h).CodeSettings.FS_Basal)
+                            d(g).AddFromStandardWarning(c, d(g), b, m, h, h, "", l, Sec_Err, a.Walls(BinaryResources.GetInt(1)).Stages(h).CodeSettings.FS_Basal)
                         End If
                     End If
 
                     Dim wbn As Integer, wbs As Integer
-                    If a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
-                        wbs = a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList.Count - BinaryResources.GetInt(0)
+                    If a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
+                        wbs = a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList.Count - BinaryResources.GetInt(0)
                         For wbn = BinaryResources.GetInt(1) To wbs Step BinaryResources.GetInt(0)
-                            AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(1)).Spacing(h), a.Walls(BinaryResources.GetInt(1)).Spacing(h).SoilLayerList(wbn), BinaryResources.GetInt(1), h, b)
+                            AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(1)).Stages(h), a.Walls(BinaryResources.GetInt(1)).Stages(h).SoilLayerList(wbn), BinaryResources.GetInt(1), h, b)
                         Next
                     End If
                     If a.UseRightWall = True Then
-                        If a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
-                            wbs = a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList.Count - BinaryResources.GetInt(0)
+                        If a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList.Count >= BinaryResources.GetInt(0) Then
+                            wbs = a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList.Count - BinaryResources.GetInt(0)
                             For wbn = BinaryResources.GetInt(1) To wbs Step BinaryResources.GetInt(0)
-                                AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(0)).Spacing(h), a.Walls(BinaryResources.GetInt(0)).Spacing(h).SoilLayerList(wbn), BinaryResources.GetInt(0), h, b)
+                                AddBasalFSWarningFromRequirements(c, d, a.Walls(BinaryResources.GetInt(0)).Stages(h), a.Walls(BinaryResources.GetInt(0)).Stages(h).SoilLayerList(wbn), BinaryResources.GetInt(0), h, b)
                             Next
                         End If
                     End If
@@ -113,28 +113,28 @@ Partial Module WarningChecks
     Public Sub Warnings_WallReinforcement(ByRef b As WallAnalysis.WallSolver, ByRef j As List(Of WarningItem), ByRef k As List(Of WarningItem), ByRef RwSHR As Integer, ByRef RwSHS As Integer, ByRef a2 As WallDesign.Wall)
         Dim cgt As Integer
         Dim delminf2 As Double
-        If b.RES.StressBi Then
+        If b.RES.bi Then
             'CHECK FOR MINIMUM COLUMN DIMENSION
             cgt = BinaryResources.GetInt(350)
-            If (If(b.RES.FlagsBj, 1, 0) = BinaryResources.GetInt(1)) And (If(Not (b.RES.ValuesBk >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Then
+            If (If(b.RES.bj, 1, 0) = BinaryResources.GetInt(1)) And (If(Not (b.RES.bk >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) Then
                 k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Column & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionsIsSmallerThanMinimum, delminf2, TextOf.Column & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionsIsSmallerThanMinimum)
-                j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ValuesBk, BinaryResources.GetInt(16))
+                j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bk, BinaryResources.GetInt(16))
             End If
             'CHECK FOR MINIMUM BEAM DIMENSION
-            If b.RES.ScalarBo = False Then
+            If b.RES.bo = False Then
                 cgt = BinaryResources.GetInt(389)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > b.RES.ScalarBm And b.RES.ScalarBm > BinaryResources.GetDouble(8) Then
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > b.RES.bm And b.RES.bm > BinaryResources.GetDouble(8) Then
                     delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension)
-                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBm, BinaryResources.GetInt(16))
+                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bm, BinaryResources.GetInt(16))
 
                 End If
 
                 cgt = BinaryResources.GetInt(359)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < b.RES.ScalarBn And b.RES.ScalarBn > BinaryResources.GetDouble(8) Then
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < b.RES.bn And b.RES.bn > BinaryResources.GetDouble(8) Then
                     delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum)
-                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBn, BinaryResources.GetInt(16))
+                    j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.bn, BinaryResources.GetInt(16))
 
                 End If
             End If
