@@ -83,7 +83,7 @@ Public Class frm_MainPilePy
 End Class
 
 ' Named string tables of some files, read like the look-ups above and just as absent: each name
-' reads as itself (gr.gr_txt222 reads "gr_txt222", ResStrings.strAll reads "strAll").
+' reads as itself (gr.gr_txt222 reads "gr_txt222", SteelReportText.B reads "B").
 Public Class GrStringTable
     Inherits HiddenStringTable
 
@@ -160,26 +160,6 @@ Public Class GrStringTable
     Public ReadOnly Property gru_LF_24 As String = "gru_LF_24"
 End Class
 
-Public Class ResStrings
-    Public Shared ReadOnly Property phl_Unit_rate As String = "phl_Unit_rate"
-    Public Shared ReadOnly Property phl_title_Dugca_Bullet As String = "phl_title_Dugca_Bullet"
-    Public Shared ReadOnly Property strAll As String = "strAll"
-    Public Shared ReadOnly Property strAxialPull As String = "strAxialPull"
-    Public Shared ReadOnly Property strIsActive As String = "strIsActive"
-    Public Shared ReadOnly Property strNone As String = "strNone"
-    Public Shared ReadOnly Property strParameter As String = "strParameter"
-    Public Shared ReadOnly Property strS As String = "strS"
-    Public Shared ReadOnly Property strSymbol As String = "strSymbol"
-    Public Shared ReadOnly Property strT0 As String = "strT0"
-    Public Shared ReadOnly Property strType As String = "strType"
-    Public Shared ReadOnly Property strUcorroded As String = "strUcorroded"
-    Public Shared ReadOnly Property strUnit As String = "strUnit"
-    Public Shared ReadOnly Property strUnitDistance As String = "strUnitDistance"
-    Public Shared ReadOnly Property strX1 As String = "strX1"
-    Public Shared ReadOnly Property strX2 As String = "strX2"
-    Public Shared ReadOnly Property strZ1 As String = "strZ1"
-    Public Shared ReadOnly Property strZ2 As String = "strZ2"
-End Class
 
 Public Class SteelReportText
     Public Shared ReadOnly Property B As String = "B"
