@@ -416,14 +416,14 @@ Module AnalysisFileIO
                 If angle = 0 Then
                     result.PYpileRES(display).DX = CDbl(parts(0))
                     result.PYpileRES(display).DZ = CDbl(parts(1))
-                    result.PYpileRES(display).x = CDbl(parts(2))
+                    result.PYpileRES(display).DeflectionY = CDbl(parts(2))
                     result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
                     result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
                 Else
                     result.PYpileRES(display).DX = CDbl(parts(0)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(1)) * Math.Sin(angle * (-2) * Math.PI / 180)
                     result.PYpileRES(display).DZ = CDbl(parts(1)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(0)) * Math.Sin(angle * (-2) * Math.PI / 180)
-                    result.PYpileRES(display).x = CDbl(parts(2))
+                    result.PYpileRES(display).DeflectionY = CDbl(parts(2))
                     result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
                     result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
@@ -447,8 +447,8 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).z = CDbl(parts(0)) / nodes(display).ProjectionLength
-                result.PYpileRES(display).ae = CDbl(parts(0))
+                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).SoilForce = CDbl(parts(0))
                 display += 1
             End While
             reader.Dispose()
@@ -471,12 +471,12 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).ag = -CDbl(parts(3))
-                result.PYpileRES(display).a = CDbl(parts(2))
+                result.PYpileRES(display).AxialLoad = -CDbl(parts(3))
+                result.PYpileRES(display).MomentBottom = CDbl(parts(2))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(5))
 
-                result.PYpileRES(display).b = CDbl(parts(1))
-                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(4))
+                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
+                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(4))
                 display += 1
             End While
             reader.Dispose()
@@ -568,9 +568,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = CDbl(parts(0))
                 result.PYpileRES(display).DY = CDbl(parts(1))
                 result.PYpileRES(display).DZ = CDbl(parts(2))
-                result.PYpileRES(display).w = CDbl(parts(4))
-                result.PYpileRES(display).x = CDbl(parts(3))
-                result.PYpileRES(display).y = CDbl(parts(5))
+                result.PYpileRES(display).Deflection = CDbl(parts(4))
+                result.PYpileRES(display).DeflectionY = CDbl(parts(3))
+                result.PYpileRES(display).Result9 = CDbl(parts(5))
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
@@ -594,12 +594,12 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"        ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).t(modeNumber - 1) = CDbl(parts(0))
-                result.PYpileRES(display).u(modeNumber - 1) = CDbl(parts(1))
-                result.PYpileRES(display).v(modeNumber - 1) = CDbl(parts(2))
-                result.PYpileRES(display).t(modeNumber - 1) = Math.Round(result.PYpileRES(display).t(modeNumber - 1), 12)
-                result.PYpileRES(display).u(modeNumber - 1) = Math.Round(result.PYpileRES(display).u(modeNumber - 1), 12)
-                result.PYpileRES(display).v(modeNumber - 1) = Math.Round(result.PYpileRES(display).v(modeNumber - 1), 12)
+                result.PYpileRES(display).ProfileT(modeNumber - 1) = CDbl(parts(0))
+                result.PYpileRES(display).ProfileU(modeNumber - 1) = CDbl(parts(1))
+                result.PYpileRES(display).ProfileV(modeNumber - 1) = CDbl(parts(2))
+                result.PYpileRES(display).ProfileT(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileT(modeNumber - 1), 12)
+                result.PYpileRES(display).ProfileU(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileU(modeNumber - 1), 12)
+                result.PYpileRES(display).ProfileV(modeNumber - 1) = Math.Round(result.PYpileRES(display).ProfileV(modeNumber - 1), 12)
                 display += 1
             End While
             reader.Dispose()
@@ -620,9 +620,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = CDbl(parts(0))
                 result.PYpileRES(display).DY = CDbl(parts(1))
                 result.PYpileRES(display).DZ = CDbl(parts(2))
-                result.PYpileRES(display).w = CDbl(parts(4))
-                result.PYpileRES(display).x = CDbl(parts(3))
-                result.PYpileRES(display).y = CDbl(parts(5))
+                result.PYpileRES(display).Deflection = CDbl(parts(4))
+                result.PYpileRES(display).DeflectionY = CDbl(parts(3))
+                result.PYpileRES(display).Result9 = CDbl(parts(5))
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
@@ -649,9 +649,9 @@ Module AnalysisFileIO
                 result.PYpileResultLists(stepIndex)(display).DX = CDbl(parts(0))
                 result.PYpileResultLists(stepIndex)(display).DY = CDbl(parts(1))
                 result.PYpileResultLists(stepIndex)(display).DZ = CDbl(parts(2))
-                result.PYpileResultLists(stepIndex)(display).w = CDbl(parts(4))
-                result.PYpileResultLists(stepIndex)(display).x = CDbl(parts(3))
-                result.PYpileResultLists(stepIndex)(display).y = CDbl(parts(5))
+                result.PYpileResultLists(stepIndex)(display).Deflection = CDbl(parts(4))
+                result.PYpileResultLists(stepIndex)(display).DeflectionY = CDbl(parts(3))
+                result.PYpileResultLists(stepIndex)(display).Result9 = CDbl(parts(5))
                 result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
                 result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
                 result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
@@ -678,9 +678,9 @@ Module AnalysisFileIO
                 result.PYpileResultLists(stepIndex)(display).DX = CDbl(parts(0))
                 result.PYpileResultLists(stepIndex)(display).DY = CDbl(parts(1))
                 result.PYpileResultLists(stepIndex)(display).DZ = CDbl(parts(2))
-                result.PYpileResultLists(stepIndex)(display).w = CDbl(parts(4))
-                result.PYpileResultLists(stepIndex)(display).x = CDbl(parts(3))
-                result.PYpileResultLists(stepIndex)(display).y = CDbl(parts(5))
+                result.PYpileResultLists(stepIndex)(display).Deflection = CDbl(parts(4))
+                result.PYpileResultLists(stepIndex)(display).DeflectionY = CDbl(parts(3))
+                result.PYpileResultLists(stepIndex)(display).Result9 = CDbl(parts(5))
                 result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
                 result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
                 result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
@@ -707,16 +707,16 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"        ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).z = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileRES(display).aa = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileRES(display).ae = CDbl(parts(0))
+                result.PYpileRES(display).SoilForce = CDbl(parts(0))
                 result.PYpileRES(display).af = CDbl(parts(1))
-                result.PYpileRES(display).z = Math.Round(result.PYpileRES(display).z, 8)
-                result.PYpileRES(display).aa = Math.Round(result.PYpileRES(display).aa, 8)
-                result.PYpileRES(display).ae = Math.Round(result.PYpileRES(display).ae, 8)
+                result.PYpileRES(display).SoilReactionX = Math.Round(result.PYpileRES(display).SoilReactionX, 8)
+                result.PYpileRES(display).SoilReactionY = Math.Round(result.PYpileRES(display).SoilReactionY, 8)
+                result.PYpileRES(display).SoilForce = Math.Round(result.PYpileRES(display).SoilForce, 8)
                 result.PYpileRES(display).af = Math.Round(result.PYpileRES(display).af, 8)
                 display += 1
             End While
@@ -739,16 +739,16 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"             ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileRES(display).z = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileRES(display).aa = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileRES(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileRES(display).ae = CDbl(parts(0))
+                result.PYpileRES(display).SoilForce = CDbl(parts(0))
                 result.PYpileRES(display).af = CDbl(parts(1))
-                result.PYpileRES(display).z = Math.Round(result.PYpileRES(display).z, 8)
-                result.PYpileRES(display).aa = Math.Round(result.PYpileRES(display).aa, 8)
-                result.PYpileRES(display).ae = Math.Round(result.PYpileRES(display).ae, 8)
+                result.PYpileRES(display).SoilReactionX = Math.Round(result.PYpileRES(display).SoilReactionX, 8)
+                result.PYpileRES(display).SoilReactionY = Math.Round(result.PYpileRES(display).SoilReactionY, 8)
+                result.PYpileRES(display).SoilForce = Math.Round(result.PYpileRES(display).SoilForce, 8)
                 result.PYpileRES(display).af = Math.Round(result.PYpileRES(display).af, 8)
                 display += 1
             End While
@@ -771,16 +771,16 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).z = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileResultLists(stepIndex)(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).aa = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileResultLists(stepIndex)(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
 
-                result.PYpileResultLists(stepIndex)(display).ae = CDbl(parts(0))
+                result.PYpileResultLists(stepIndex)(display).SoilForce = CDbl(parts(0))
                 result.PYpileResultLists(stepIndex)(display).af = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).z = Math.Round(result.PYpileResultLists(stepIndex)(display).z, 8)
-                result.PYpileResultLists(stepIndex)(display).aa = Math.Round(result.PYpileResultLists(stepIndex)(display).aa, 8)
-                result.PYpileResultLists(stepIndex)(display).ae = Math.Round(result.PYpileResultLists(stepIndex)(display).ae, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilReactionX = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionX, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilReactionY = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionY, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilForce = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilForce, 8)
                 result.PYpileResultLists(stepIndex)(display).af = Math.Round(result.PYpileResultLists(stepIndex)(display).af, 8)
 
                 display += 1
@@ -805,15 +805,15 @@ Module AnalysisFileIO
             While Not reader.EndOfStream
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"      ", " "}, StringSplitOptions.RemoveEmptyEntries)
-                result.PYpileResultLists(stepIndex)(display).z = CDbl(parts(0)) / nodes(display).ProjectionLength
+                result.PYpileResultLists(stepIndex)(display).SoilReactionX = CDbl(parts(0)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).aa = CDbl(parts(1)) / nodes(display).ProjectionLength
+                result.PYpileResultLists(stepIndex)(display).SoilReactionY = CDbl(parts(1)) / nodes(display).ProjectionLength
 
-                result.PYpileResultLists(stepIndex)(display).ae = CDbl(parts(0))
+                result.PYpileResultLists(stepIndex)(display).SoilForce = CDbl(parts(0))
                 result.PYpileResultLists(stepIndex)(display).af = CDbl(parts(1))
-                result.PYpileResultLists(stepIndex)(display).z = Math.Round(result.PYpileResultLists(stepIndex)(display).z, 8)
-                result.PYpileResultLists(stepIndex)(display).aa = Math.Round(result.PYpileResultLists(stepIndex)(display).aa, 8)
-                result.PYpileResultLists(stepIndex)(display).ae = Math.Round(result.PYpileResultLists(stepIndex)(display).ae, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilReactionX = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionX, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilReactionY = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilReactionY, 8)
+                result.PYpileResultLists(stepIndex)(display).SoilForce = Math.Round(result.PYpileResultLists(stepIndex)(display).SoilForce, 8)
                 result.PYpileResultLists(stepIndex)(display).af = Math.Round(result.PYpileResultLists(stepIndex)(display).af, 8)
 
 
@@ -839,23 +839,23 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).ag = -CDbl(parts(6))
-                result.PYpileRES(display).a = CDbl(parts(5))
+                result.PYpileRES(display).AxialLoad = -CDbl(parts(6))
+                result.PYpileRES(display).MomentBottom = CDbl(parts(5))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(11))
-                result.PYpileRES(display).oek = CDbl(parts(4))
-                result.PYpileRES(display + 1).c = -CDbl(parts(10))
-                result.PYpileRES(display).b = CDbl(parts(1))
-                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(7))
-                result.PYpileRES(display).f = CDbl(parts(2))
-                result.PYpileRES(display + 1).e = -CDbl(parts(8))
-                result.PYpileRES(display).a = Math.Round(result.PYpileRES(display).a, 8)
+                result.PYpileRES(display).MomentYYBottom = CDbl(parts(4))
+                result.PYpileRES(display + 1).MomentYYTop = -CDbl(parts(10))
+                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
+                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(7))
+                result.PYpileRES(display).ShearYYBottom = CDbl(parts(2))
+                result.PYpileRES(display + 1).ShearYYTop = -CDbl(parts(8))
+                result.PYpileRES(display).MomentBottom = Math.Round(result.PYpileRES(display).MomentBottom, 8)
                 result.PYpileRES(display + 1).MTOP_XX = Math.Round(result.PYpileRES(display + 1).MTOP_XX, 8)
-                result.PYpileRES(display).oek = Math.Round(result.PYpileRES(display).oek, 8)
-                result.PYpileRES(display + 1).c = Math.Round(result.PYpileRES(display + 1).c, 8)
-                result.PYpileRES(display).b = Math.Round(result.PYpileRES(display).b, 8)
-                result.PYpileRES(display + 1).VTOP_XX = Math.Round(result.PYpileRES(display + 1).VTOP_XX, 8)
-                result.PYpileRES(display).f = Math.Round(result.PYpileRES(display).f, 8)
-                result.PYpileRES(display + 1).e = Math.Round(result.PYpileRES(display + 1).e, 8)
+                result.PYpileRES(display).MomentYYBottom = Math.Round(result.PYpileRES(display).MomentYYBottom, 8)
+                result.PYpileRES(display + 1).MomentYYTop = Math.Round(result.PYpileRES(display + 1).MomentYYTop, 8)
+                result.PYpileRES(display).ShearBottom = Math.Round(result.PYpileRES(display).ShearBottom, 8)
+                result.PYpileRES(display + 1).ShearTop = Math.Round(result.PYpileRES(display + 1).ShearTop, 8)
+                result.PYpileRES(display).ShearYYBottom = Math.Round(result.PYpileRES(display).ShearYYBottom, 8)
+                result.PYpileRES(display + 1).ShearYYTop = Math.Round(result.PYpileRES(display + 1).ShearYYTop, 8)
                 display += 1
             End While
             reader.Dispose()
@@ -878,23 +878,23 @@ Module AnalysisFileIO
                 Dim line As String = reader.ReadLine()
                 parts = line.Split(New String() {"              ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 result.PYpileRES(display).Paxial = CDbl(parts(0))
-                result.PYpileRES(display).ag = -CDbl(parts(6))
-                result.PYpileRES(display).a = CDbl(parts(5))
+                result.PYpileRES(display).AxialLoad = -CDbl(parts(6))
+                result.PYpileRES(display).MomentBottom = CDbl(parts(5))
                 result.PYpileRES(display + 1).MTOP_XX = -CDbl(parts(11))
-                result.PYpileRES(display).oek = CDbl(parts(4))
-                result.PYpileRES(display + 1).c = -CDbl(parts(10))
-                result.PYpileRES(display).b = CDbl(parts(1))
-                result.PYpileRES(display + 1).VTOP_XX = -CDbl(parts(7))
-                result.PYpileRES(display).f = CDbl(parts(2))
-                result.PYpileRES(display + 1).e = -CDbl(parts(8))
-                result.PYpileRES(display).a = Math.Round(result.PYpileRES(display).a, 8)
+                result.PYpileRES(display).MomentYYBottom = CDbl(parts(4))
+                result.PYpileRES(display + 1).MomentYYTop = -CDbl(parts(10))
+                result.PYpileRES(display).ShearBottom = CDbl(parts(1))
+                result.PYpileRES(display + 1).ShearTop = -CDbl(parts(7))
+                result.PYpileRES(display).ShearYYBottom = CDbl(parts(2))
+                result.PYpileRES(display + 1).ShearYYTop = -CDbl(parts(8))
+                result.PYpileRES(display).MomentBottom = Math.Round(result.PYpileRES(display).MomentBottom, 8)
                 result.PYpileRES(display + 1).MTOP_XX = Math.Round(result.PYpileRES(display + 1).MTOP_XX, 8)
-                result.PYpileRES(display).oek = Math.Round(result.PYpileRES(display).oek, 8)
-                result.PYpileRES(display + 1).c = Math.Round(result.PYpileRES(display + 1).c, 8)
-                result.PYpileRES(display).b = Math.Round(result.PYpileRES(display).b, 8)
-                result.PYpileRES(display + 1).VTOP_XX = Math.Round(result.PYpileRES(display + 1).VTOP_XX, 8)
-                result.PYpileRES(display).f = Math.Round(result.PYpileRES(display).f, 8)
-                result.PYpileRES(display + 1).e = Math.Round(result.PYpileRES(display + 1).e, 8)
+                result.PYpileRES(display).MomentYYBottom = Math.Round(result.PYpileRES(display).MomentYYBottom, 8)
+                result.PYpileRES(display + 1).MomentYYTop = Math.Round(result.PYpileRES(display + 1).MomentYYTop, 8)
+                result.PYpileRES(display).ShearBottom = Math.Round(result.PYpileRES(display).ShearBottom, 8)
+                result.PYpileRES(display + 1).ShearTop = Math.Round(result.PYpileRES(display + 1).ShearTop, 8)
+                result.PYpileRES(display).ShearYYBottom = Math.Round(result.PYpileRES(display).ShearYYBottom, 8)
+                result.PYpileRES(display + 1).ShearYYTop = Math.Round(result.PYpileRES(display + 1).ShearYYTop, 8)
 
                 display += 1
             End While

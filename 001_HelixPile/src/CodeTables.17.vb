@@ -61,14 +61,14 @@ Partial Module CodeTables
                     aa(0, uc) = Math.Round(sp.ZCoord(i), 3)
                     aa(1, uc) = Math.Round(sp.XCoord(i), 3)
                     aa(2, uc) = Math.Round(sp.PYpileRES(i).DX, FORMATING.Flags)
-                    aa(3, uc) = Math.Round(sp.PYpileRES(i).a, FORMATING.Flags)
-                    aa(4, uc) = Math.Round(sp.PYpileRES(i).b, FORMATING.Style)
+                    aa(3, uc) = Math.Round(sp.PYpileRES(i).MomentBottom, FORMATING.Flags)
+                    aa(4, uc) = Math.Round(sp.PYpileRES(i).ShearBottom, FORMATING.Style)
                     aa(5, uc) = Math.Round(sp.PYpileRES(i).THETA, 7)
                     aa(6, uc) = Math.Round(sp.SVtot(i), FORMATING.Style)
-                    aa(7, uc) = Math.Round(sp.PYpileRES(i).EI * Math.Pow(FORMATING.Scale, 2), FORMATING.Alignment)
-                    aa(8, uc) = Math.Round(sp.PYpileRES(i).z, FORMATING.Style)
-                    aa(9, uc) = Math.Round(sp.PYpileRES(i).ae / sp.i(i), FORMATING.Style + 1)
-                    aa(10, uc) = Math.Round(sp.PYpileRES(i).ae, FORMATING.Style + 1)
+                    aa(7, uc) = Math.Round(sp.PYpileRES(i).Stiffness * Math.Pow(FORMATING.Scale, 2), FORMATING.Alignment)
+                    aa(8, uc) = Math.Round(sp.PYpileRES(i).SoilReactionX, FORMATING.Style)
+                    aa(9, uc) = Math.Round(sp.PYpileRES(i).SoilForce / sp.i(i), FORMATING.Style + 1)
+                    aa(10, uc) = Math.Round(sp.PYpileRES(i).SoilForce, FORMATING.Style + 1)
                 Next
 
             End If
@@ -204,7 +204,7 @@ Partial Module CodeTables
                 For i As Integer = 0 To .PYpileRES.GetUpperBound(0)
                     If .PYpileRES(i).Pcap > Zero Then
                         Dim axialRatio As Double = Math.Abs(.PYpileRES(i).Paxial / .PYpileRES(i).Pcap)
-                        Dim loadRatio As Double = Math.Abs(.PYpileRES(i).ag / .PYpileRES(i).Pcap)
+                        Dim loadRatio As Double = Math.Abs(.PYpileRES(i).AxialLoad / .PYpileRES(i).Pcap)
                         .PYpileRES(i).StressCheckP = Math.Max(axialRatio, loadRatio)
                     Else
                         .PYpileRES(i).StressCheckP = NEGATIVE_TWELVE_PERCENT_DFRC

@@ -93,8 +93,8 @@ Partial Module CylinderDrawings
             MinRY = 0
             MaxRY = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                MaxRY = Math.Max(MaxRY, RES.PYpileRES(i).x)
-                MinRY = Math.Min(MinRY, RES.PYpileRES(i).x)
+                MaxRY = Math.Max(MaxRY, RES.PYpileRES(i).DeflectionY)
+                MinRY = Math.Min(MinRY, RES.PYpileRES(i).DeflectionY)
             Next
         End Sub
         Public Function ReturnMaxDispRY() As Double
@@ -126,8 +126,8 @@ Partial Module CylinderDrawings
             MinRX = 0
             MaxRX = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                MaxRX = Math.Max(MaxRX, RES.PYpileRES(i).w)
-                MinRX = Math.Min(MinRX, RES.PYpileRES(i).w)
+                MaxRX = Math.Max(MaxRX, RES.PYpileRES(i).Deflection)
+                MinRX = Math.Min(MinRX, RES.PYpileRES(i).Deflection)
             Next
         End Sub
         Public Function ReturnMaxDispRX() As Double
@@ -158,13 +158,13 @@ Partial Module CylinderDrawings
         Public Sub ReturnMaxDxMax(ByRef at As Integer, ByRef DxMax As Double, ByRef RES As PileResultCopier.StressPoint)
             DxMax = 0
             For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
-                DxMax = Math.Max(DxMax, RES.PYpileRES(i).s)
+                DxMax = Math.Max(DxMax, RES.PYpileRES(i).ResultantS)
             Next
         End Sub
         Public Sub ReturnMaxRotMax(ByRef at As Integer, ByRef RotMax As Double, ByRef resInp As PileResultCopier.StressPoint)
             RotMax = 0
             For i As Integer = 0 To resInp.PYpileRES.GetUpperBound(0)
-                RotMax = Math.Max(RotMax, Math.Sqrt(resInp.PYpileRES(i).w ^ 2 + resInp.PYpileRES(i).x ^ 2))
+                RotMax = Math.Max(RotMax, Math.Sqrt(resInp.PYpileRES(i).Deflection ^ 2 + resInp.PYpileRES(i).DeflectionY ^ 2))
             Next
         End Sub
 
@@ -200,14 +200,14 @@ Partial Module CylinderDrawings
             If [Case] = True Then
                 For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
                     MaxP = Math.Max(MaxP, RES.PYpileRES(i).Paxial)
-                    MinP = Math.Min(MinP, RES.PYpileRES(i).ag)
+                    MinP = Math.Min(MinP, RES.PYpileRES(i).AxialLoad)
                     If RES.PYpileRES(i).Paxial >= 0 Then MaxP = Math.Max(MaxP, RES.PYpileRES(i).Pcap) Else MinP = Math.Min(MinP, -RES.PYpileRES(i).Pcap)
 
                 Next
             ElseIf [Case] = False Then
                 For i As Integer = 0 To RES.PYpileRES.GetUpperBound(0)
                     MaxP = Math.Max(MaxP, RES.PYpileRES(i).Paxial)
-                    MinP = Math.Min(MinP, RES.PYpileRES(i).ag)
+                    MinP = Math.Min(MinP, RES.PYpileRES(i).AxialLoad)
                 Next
             End If
 

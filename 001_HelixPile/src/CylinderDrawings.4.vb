@@ -176,9 +176,9 @@ Partial Module CylinderDrawings
                 stressPoint.PYpileRES(idx).MTOP_XX = BinaryResources.GetDouble(359) * Math.Sin(idx / lastIndex * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
                 ' a and b mirror MTOP_XX and VTOP_XX, so readers of either field see the same
                 ' sample values.
-                stressPoint.PYpileRES(idx).a = stressPoint.PYpileRES(idx).MTOP_XX
-                stressPoint.PYpileRES(idx).VTOP_XX = lastIndex / BinaryResources.GetDouble(11) - idx
-                stressPoint.PYpileRES(idx).b = stressPoint.PYpileRES(idx).VTOP_XX
+                stressPoint.PYpileRES(idx).MomentBottom = stressPoint.PYpileRES(idx).MTOP_XX
+                stressPoint.PYpileRES(idx).ShearTop = lastIndex / BinaryResources.GetDouble(11) - idx
+                stressPoint.PYpileRES(idx).ShearBottom = stressPoint.PYpileRES(idx).ShearTop
                 stressPoint.PYpileRES(idx).DX = BinaryResources.GetDouble(11) - BinaryResources.GetInt(3) * idx / lastIndex
             Next idx
         End Sub

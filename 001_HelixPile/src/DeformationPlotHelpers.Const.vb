@@ -74,10 +74,10 @@ Partial Module DeformationPlotHelpers
                 row += 1
                 table(0, row) = i
                 table(1, row) = Math.Round(Me.Stages(i).Mmax, info.Flags)
-                table(2, row) = Math.Round(Me.Stages(i).oej, info.Flags)
-                table(3, row) = Math.Round(Me.Stages(i).d, info.Flags)
-                table(4, row) = Math.Round(Me.Stages(i).a, info.Style)
-                table(5, row) = Math.Round(Me.Stages(i).b, info.Style)
+                table(2, row) = Math.Round(Me.Stages(i).MaxValue3, info.Flags)
+                table(3, row) = Math.Round(Me.Stages(i).MaxValue4, info.Flags)
+                table(4, row) = Math.Round(Me.Stages(i).MaxValue1, info.Style)
+                table(5, row) = Math.Round(Me.Stages(i).MaxValue2, info.Style)
                 table(6, row) = Math.Round(Me.Stages(i).Pmax, info.Style)
                 table(7, row) = Math.Round(Me.Stages(i).i, info.Style)
                 table(8, row) = Math.Round(Me.Stages(i).Dxmax, info.Alignment)

@@ -30,10 +30,10 @@ Partial Module DeformationPlotHelpers
 
         Sub CalculatePileCapSummary(ByRef footing As FootingModule.Footing)
 
-            Summary.a = 0.0#
-            Summary.b = 0.0#
-            Summary.oej = 0.0#
-            Summary.d = 0.0#
+            Summary.MaxValue1 = 0.0#
+            Summary.MaxValue2 = 0.0#
+            Summary.MaxValue3 = 0.0#
+            Summary.MaxValue4 = 0.0#
 
             Summary.Mmax = 0.0#
             Summary.Dxmax = 0.0#
@@ -74,39 +74,39 @@ Partial Module DeformationPlotHelpers
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val1))
                     Me.Stages(i).Dymax = Math.Max(Me.Stages(i).Dymax, Math.Abs(Val2))
                     H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.StressPoints(i), False)
-                    Summary.oej = Math.Max(Summary.oej, Math.Abs(Mom1))
-                    Summary.oej = Math.Max(Summary.oej, Math.Abs(Mom2))
-                    Me.Stages(i).oej = Math.Max(Me.Stages(i).oej, Math.Abs(Mom1))
-                    Me.Stages(i).oej = Math.Max(Me.Stages(i).oej, Math.Abs(Mom2))
+                    Summary.MaxValue3 = Math.Max(Summary.MaxValue3, Math.Abs(Mom1))
+                    Summary.MaxValue3 = Math.Max(Summary.MaxValue3, Math.Abs(Mom2))
+                    Me.Stages(i).MaxValue3 = Math.Max(Me.Stages(i).MaxValue3, Math.Abs(Mom1))
+                    Me.Stages(i).MaxValue3 = Math.Max(Me.Stages(i).MaxValue3, Math.Abs(Mom2))
                     H.Element.ReturnMaxMomentXXComb(i, MomComb, H.Element.Results.StressPoints(i))
                     Summary.Mmax = Math.Max(Summary.Mmax, MomComb)
                     Me.Stages(i).Mmax = Math.Max(Me.Stages(i).Mmax, MomComb)
                     H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.StressPoints(i), False)
-                    Summary.d = Math.Max(Summary.d, Math.Abs(Mom1))
-                    Summary.d = Math.Max(Summary.d, Math.Abs(Mom2))
-                    Me.Stages(i).d = Math.Max(Me.Stages(i).d, Math.Abs(Mom1))
-                    Me.Stages(i).d = Math.Max(Me.Stages(i).d, Math.Abs(Mom2))
+                    Summary.MaxValue4 = Math.Max(Summary.MaxValue4, Math.Abs(Mom1))
+                    Summary.MaxValue4 = Math.Max(Summary.MaxValue4, Math.Abs(Mom2))
+                    Me.Stages(i).MaxValue4 = Math.Max(Me.Stages(i).MaxValue4, Math.Abs(Mom1))
+                    Me.Stages(i).MaxValue4 = Math.Max(Me.Stages(i).MaxValue4, Math.Abs(Mom2))
                     H.Element.ReturnMaxMinMomentXXbase(i, Mom1, Mom2, H.Element.Results.StressPoints(i), True)
-                    Summary.e = Math.Max(Summary.e, Math.Abs(Mom1))
-                    Summary.e = Math.Max(Summary.e, Math.Abs(Mom2))
-                    Me.Stages(i).e = Math.Max(Me.Stages(i).e, Math.Abs(Mom1))
-                    Me.Stages(i).e = Math.Max(Me.Stages(i).e, Math.Abs(Mom2))
+                    Summary.MaxValue5 = Math.Max(Summary.MaxValue5, Math.Abs(Mom1))
+                    Summary.MaxValue5 = Math.Max(Summary.MaxValue5, Math.Abs(Mom2))
+                    Me.Stages(i).MaxValue5 = Math.Max(Me.Stages(i).MaxValue5, Math.Abs(Mom1))
+                    Me.Stages(i).MaxValue5 = Math.Max(Me.Stages(i).MaxValue5, Math.Abs(Mom2))
                     H.Element.ReturnMaxMinMomentYY(i, Mom1, Mom2, H.Element.Results.StressPoints(i), True)
-                    Summary.f = Math.Max(Summary.f, Math.Abs(Mom1))
-                    Summary.f = Math.Max(Summary.f, Math.Abs(Mom2))
-                    Me.Stages(i).f = Math.Max(Me.Stages(i).f, Math.Abs(Mom1))
-                    Me.Stages(i).f = Math.Max(Me.Stages(i).f, Math.Abs(Mom2))
+                    Summary.MaxValue6 = Math.Max(Summary.MaxValue6, Math.Abs(Mom1))
+                    Summary.MaxValue6 = Math.Max(Summary.MaxValue6, Math.Abs(Mom2))
+                    Me.Stages(i).MaxValue6 = Math.Max(Me.Stages(i).MaxValue6, Math.Abs(Mom1))
+                    Me.Stages(i).MaxValue6 = Math.Max(Me.Stages(i).MaxValue6, Math.Abs(Mom2))
 
                     H.Element.ReturnMaxMinShear(i, Shear1, Shear2, H.Element.Results.StressPoints(i), False)
-                    Summary.a = Math.Max(Summary.a, Math.Abs(Shear1))
-                    Summary.a = Math.Max(Summary.a, Math.Abs(Shear2))
-                    Me.Stages(i).a = Math.Max(Me.Stages(i).a, Math.Abs(Shear1))
-                    Me.Stages(i).a = Math.Max(Me.Stages(i).a, Math.Abs(Shear2))
+                    Summary.MaxValue1 = Math.Max(Summary.MaxValue1, Math.Abs(Shear1))
+                    Summary.MaxValue1 = Math.Max(Summary.MaxValue1, Math.Abs(Shear2))
+                    Me.Stages(i).MaxValue1 = Math.Max(Me.Stages(i).MaxValue1, Math.Abs(Shear1))
+                    Me.Stages(i).MaxValue1 = Math.Max(Me.Stages(i).MaxValue1, Math.Abs(Shear2))
                     H.Element.ReturnMaxMinShearYY(i, Shear1, Shear2, H.Element.Results.StressPoints(i))
-                    Summary.b = Math.Max(Summary.b, Math.Abs(Shear1))
-                    Summary.b = Math.Max(Summary.b, Math.Abs(Shear2))
-                    Me.Stages(i).b = Math.Max(Me.Stages(i).b, Math.Abs(Shear1))
-                    Me.Stages(i).b = Math.Max(Me.Stages(i).b, Math.Abs(Shear2))
+                    Summary.MaxValue2 = Math.Max(Summary.MaxValue2, Math.Abs(Shear1))
+                    Summary.MaxValue2 = Math.Max(Summary.MaxValue2, Math.Abs(Shear2))
+                    Me.Stages(i).MaxValue2 = Math.Max(Me.Stages(i).MaxValue2, Math.Abs(Shear1))
+                    Me.Stages(i).MaxValue2 = Math.Max(Me.Stages(i).MaxValue2, Math.Abs(Shear2))
 
                     H.Element.ReturnMaxMinP(i, P1, P2, H.Element.Results.StressPoints(i), False)
                     Summary.Pmax = Math.Max(Summary.Pmax, Math.Abs(P1))
@@ -133,26 +133,26 @@ Partial Module DeformationPlotHelpers
                 Me.Stages(i).k = footing.PileSprings(i).u
                 Me.Stages(i).m = footing.PileSprings(i).v
                 Me.Stages(i).p = footing.PileSprings(i).y
-                Me.Stages(i).n = footing.PileSprings(i).z
+                Me.Stages(i).MaxValue14 = footing.PileSprings(i).z
                 Me.Stages(i).q = footing.PileSprings(i).aa
-                Me.Stages(i).o = footing.PileSprings(i).ab
+                Me.Stages(i).MaxValue15 = footing.PileSprings(i).ab
 
-                Me.Stages(i).x = footing.PileSprings(i).Dmax
-                Me.Stages(i).r = footing.PileSprings(i).Dxmax
-                Me.Stages(i).s = footing.PileSprings(i).a
-                Me.Stages(i).t = footing.PileSprings(i).Dymax
-                Me.Stages(i).u = footing.PileSprings(i).b
+                Me.Stages(i).MaxValue24 = footing.PileSprings(i).Dmax
+                Me.Stages(i).MaxValue18 = footing.PileSprings(i).Dxmax
+                Me.Stages(i).MaxValue19 = footing.PileSprings(i).a
+                Me.Stages(i).MaxValue20 = footing.PileSprings(i).Dymax
+                Me.Stages(i).MaxValue21 = footing.PileSprings(i).b
 
                 Summary.Dmax = Math.Max(Summary.Dmax, Me.Stages(i).Dmax)
 
             Next
 
             ' The governing shear is the larger of the two shear directions.
-            Summary.Vmax = Math.Max(Summary.a, Summary.b)
+            Summary.Vmax = Math.Max(Summary.MaxValue1, Summary.MaxValue2)
             ' The governing moment covers the combined moment and both single-axis moments at the
             ' pile base.
-            Summary.Mmax = Math.Max(Summary.Mmax, Math.Max(Summary.oej, Summary.d))
-            Summary.MmaxCAP = Math.Max(Summary.e, Summary.f)
+            Summary.Mmax = Math.Max(Summary.Mmax, Math.Max(Summary.MaxValue3, Summary.MaxValue4))
+            Summary.MmaxCAP = Math.Max(Summary.MaxValue5, Summary.MaxValue6)
             Summary.Dmax = Math.Max(Summary.Dxmax, Summary.Dymax)
             Summary.Pmax = Math.Max(Summary.Pmax, 0.0#)
 

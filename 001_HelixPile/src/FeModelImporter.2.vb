@@ -151,7 +151,7 @@ Partial Friend Class FeModelImporter
                 Dim vpc As Double = Math.Sqrt((PYmodel.XCoord(i) - segm.xs) ^ BinaryResources.GetDouble(11) + (PYmodel.YCoord(i) - segm.ys) ^ BinaryResources.GetDouble(11) + (PYmodel.ZCoord(i) - segm.zs) ^ BinaryResources.GetDouble(11))
                 If segm.Line.isInLineSegment(xpc, ypc, zpc) = True Then
                     PYmodel.PYpileRES(i).Paxial = -segm.GetN(vpc)
-                    PYmodel.PYpileRES(i).AxialForce = -segm.GetN(vpc)
+                    PYmodel.PYpileRES(i).AxialLoad = -segm.GetN(vpc)
                     PYmodel.PYpileRES(i).MomentBottom = segm.GetM1(vpc + distance_to_section_z)
                     PYmodel.PYpileRES(i).MTOP_XX = segm.GetM1(vpc - distance_to_section_z)
                     PYmodel.PYpileRES(i).ShearBottom = segm.GetQ2(vpc + distance_to_section_z)
@@ -164,8 +164,8 @@ Partial Friend Class FeModelImporter
                     PYmodel.PYpileRES(i).DY = segm.GetDY(vpc)
                     PYmodel.PYpileRES(i).DZ = segm.GetDZ(vpc)
                     PYmodel.PYpileRES(i).Deflection = segm.GetRX(vpc)
-                    PYmodel.PYpileRES(i).RotationY = segm.GetRY(vpc)
-                    PYmodel.PYpileRES(i).RotationZ = segm.GetRZ(vpc)
+                    PYmodel.PYpileRES(i).DeflectionY = segm.GetRY(vpc)
+                    PYmodel.PYpileRES(i).Result9 = segm.GetRZ(vpc)
                     Exit For
                 End If
             Next

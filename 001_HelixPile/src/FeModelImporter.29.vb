@@ -185,7 +185,7 @@ Partial Friend Class FeModelImporter
                 L = Math.Sqrt((Pile3D.pileSegments(0).beamNodes(0).x - Pile3D.pileSegments(0).beamNodes(i).x) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).y - Pile3D.pileSegments(0).beamNodes(i).y) ^ 2 + (Pile3D.pileSegments(0).beamNodes(0).z - Pile3D.pileSegments(0).beamNodes(i).z) ^ 2)
 
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).Paxial = -Pile3D.pileSegments(0).GetN(L - MeshTolerance)
-                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ag = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
+                DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).AxialLoad = -Pile3D.pileSegments(0).GetN(L + MeshTolerance)
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MTOP_XX = Pile3D.pileSegments(0).GetM1(L - MeshTolerance)
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentBottom = Pile3D.pileSegments(0).GetM1(L + MeshTolerance)
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).MomentYYTop = Pile3D.pileSegments(0).GetM2(L - MeshTolerance)
@@ -200,7 +200,7 @@ Partial Friend Class FeModelImporter
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYTop = Pile3D.pileSegments(0).GetQ2(L - MeshTolerance)
                 DeepWaSoilMesh.StressPoints(nfi).PYpileRES(indice).ShearYYBottom = Pile3D.pileSegments(0).GetQ2(L + MeshTolerance)
             Next
-            DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).ag
+            DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial = DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).AxialLoad
             DeepWaSoilMesh.Fx(nfi) = Math.Max(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
             DeepWaSoilMesh.Deflection(nfi) = Math.Min(DeepWaSoilMesh.StressPoints(nfi).PYpileRES(0).Paxial, BinaryResources.GetDouble(8))
 

@@ -577,7 +577,7 @@ Friend Module FootingPileAnalysis
             Else
                 Ysurf = SurfaceCalculations.Y_SurfaceGeneral(d, s.CoordX, e, t)
             End If
-            Dim ac As Double = q.StressPoints(r).PYpileRES(BinaryResources.GetInt(1)).b
+            Dim ac As Double = q.StressPoints(r).PYpileRES(BinaryResources.GetInt(1)).ShearBottom
             Dim v, aa, ab, af, ad, ae As Double
             Dim ZZ As Double = BinaryResources.GetDouble(8)
             Dim yy As Double = BinaryResources.GetDouble(8)
@@ -590,7 +590,7 @@ Friend Module FootingPileAnalysis
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
                 If q.StressPoints(d).SVeff(z) > BinaryResources.GetDouble(8) Then
-                    v = q.StressPoints(r).PYpileRES(z).b
+                    v = q.StressPoints(r).PYpileRES(z).ShearBottom
                     aa = ac - v
 
                     If aa <> BinaryResources.GetDouble(8) Then
@@ -813,7 +813,7 @@ Friend Module FootingPileAnalysis
                 z = SurfaceCalculations.Y_SurfaceGeneral(c, ad.CoordX, d, ft)
             End If
 
-            Dim aa As Double = w.StressPoints(x).PYpileRES(BinaryResources.GetInt(1)).b
+            Dim aa As Double = w.StressPoints(x).PYpileRES(BinaryResources.GetInt(1)).ShearBottom
             Dim ab, ag, ah As Double
             Dim ai As Double = BinaryResources.GetDouble(8)
             Dim am As Double = BinaryResources.GetDouble(9)
@@ -821,7 +821,7 @@ Friend Module FootingPileAnalysis
                 'CALCULATELOADFACTOR
                 ' GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 LOAD
                 If w.StressPoints(c).SVeff(j) > BinaryResources.GetDouble(8) Then
-                    ab = w.StressPoints(x).PYpileRES(j).b
+                    ab = w.StressPoints(x).PYpileRES(j).ShearBottom
                     ag = -(aa - ab)
                     If ag <> BinaryResources.GetDouble(8) Then
                         Dim aj As Double = w.StressPoints(x).XCoord(j) + w.StressPoints(x).i(j) * d.ProjectInfo.x / BinaryResources.GetDouble(11)

@@ -380,10 +380,10 @@ goToExit:
         End Sub
 
         Sub CalculatePileCapSummary()
-            Me.PileCapResults.VxMax = 0
-            Me.PileCapResults.VyMax = 0
-            Me.PileCapResults.MxMax = 0
-            Me.PileCapResults.MyMax = 0
+            Me.PileCapResults.MaxValue1 = 0
+            Me.PileCapResults.MaxValue2 = 0
+            Me.PileCapResults.MaxValue3 = 0
+            Me.PileCapResults.MaxValue4 = 0
             Me.PileCapResults.Dxmax = 0
             Me.PileCapResults.Dymax = 0
             Me.PileCapResults.Dmax = 0
@@ -397,18 +397,18 @@ goToExit:
                 Me.PileCapResults.Dxmax = Math.Max(Me.PileCapResults.Dxmax, footing.RES.Maxima.Dxmax)
                 Me.PileCapResults.Dymax = Math.Max(Me.PileCapResults.Dymax, footing.RES.Maxima.Dymax)
                 Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dmax, footing.RES.Maxima.Dmax)
-                Me.PileCapResults.MxMax = Math.Max(Me.PileCapResults.MxMax, footing.RES.Maxima.MxMax)
-                Me.PileCapResults.MyMax = Math.Max(Me.PileCapResults.MyMax, footing.RES.Maxima.MyMax)
+                Me.PileCapResults.MaxValue3 = Math.Max(Me.PileCapResults.MaxValue3, footing.RES.Maxima.MxMax)
+                Me.PileCapResults.MaxValue4 = Math.Max(Me.PileCapResults.MaxValue4, footing.RES.Maxima.MyMax)
                 Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, footing.RES.Maxima.Mmax)
-                Me.PileCapResults.CapMxMax = Math.Max(Me.PileCapResults.CapMxMax, footing.RES.Maxima.CapMxMax)
-                Me.PileCapResults.CapMyMax = Math.Max(Me.PileCapResults.CapMyMax, footing.RES.Maxima.CapMyMax)
-                Me.PileCapResults.VxMax = Math.Max(Me.PileCapResults.VxMax, footing.RES.Maxima.VxMax)
-                Me.PileCapResults.VyMax = Math.Max(Me.PileCapResults.VyMax, footing.RES.Maxima.VyMax)
+                Me.PileCapResults.MaxValue5 = Math.Max(Me.PileCapResults.MaxValue5, footing.RES.Maxima.CapMxMax)
+                Me.PileCapResults.MaxValue6 = Math.Max(Me.PileCapResults.MaxValue6, footing.RES.Maxima.CapMyMax)
+                Me.PileCapResults.MaxValue1 = Math.Max(Me.PileCapResults.MaxValue1, footing.RES.Maxima.VxMax)
+                Me.PileCapResults.MaxValue2 = Math.Max(Me.PileCapResults.MaxValue2, footing.RES.Maxima.VyMax)
                 Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, footing.RES.Maxima.Pmax)
             Next
-            Me.PileCapResults.Vmax = Math.Max(Me.PileCapResults.VxMax, Me.PileCapResults.VyMax)
-            Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, Math.Max(Me.PileCapResults.MxMax, Me.PileCapResults.MyMax))
-            Me.PileCapResults.MmaxCAP = Math.Max(Me.PileCapResults.CapMxMax, Me.PileCapResults.CapMyMax)
+            Me.PileCapResults.Vmax = Math.Max(Me.PileCapResults.MaxValue1, Me.PileCapResults.MaxValue2)
+            Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, Math.Max(Me.PileCapResults.MaxValue3, Me.PileCapResults.MaxValue4))
+            Me.PileCapResults.MmaxCAP = Math.Max(Me.PileCapResults.MaxValue5, Me.PileCapResults.MaxValue6)
             Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dxmax, Me.PileCapResults.Dymax)
             Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, 1)
         End Sub

@@ -614,8 +614,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).z)
-                xmin = Math.Min(xmin, a.PYpileRES(i).z)
+                xmax = Math.Max(xmax, a.PYpileRES(i).SoilReactionX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).SoilReactionX)
             Next
 
         End Sub
@@ -624,8 +624,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).aa)
-                xmin = Math.Min(xmin, a.PYpileRES(i).aa)
+                xmax = Math.Max(xmax, a.PYpileRES(i).SoilReactionY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).SoilReactionY)
             Next
 
         End Sub
@@ -634,7 +634,7 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).z, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).aa, BinaryResources.GetDouble(11))))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).SoilReactionX, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).SoilReactionY, BinaryResources.GetDouble(11))))
             Next
 
         End Sub
@@ -661,10 +661,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, item.PYpileRES(i).h)
-                xmax = Math.Max(xmax, item.PYpileRES(i).g)
-                xmin = Math.Min(xmin, item.PYpileRES(i).h)
-                xmin = Math.Min(xmin, item.PYpileRES(i).g)
+                xmax = Math.Max(xmax, item.PYpileRES(i).Result2)
+                xmax = Math.Max(xmax, item.PYpileRES(i).Result1)
+                xmin = Math.Min(xmin, item.PYpileRES(i).Result2)
+                xmin = Math.Min(xmin, item.PYpileRES(i).Result1)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -678,9 +678,9 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, item.PYpileRES(i).a)
+                xmax = Math.Max(xmax, item.PYpileRES(i).MomentBottom)
                 xmax = Math.Max(xmax, item.PYpileRES(i).MTOP_XX)
-                xmin = Math.Min(xmin, item.PYpileRES(i).a)
+                xmin = Math.Min(xmin, item.PYpileRES(i).MomentBottom)
                 xmin = Math.Min(xmin, item.PYpileRES(i).MTOP_XX)
             Next
             If ipile Then
@@ -695,10 +695,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).oek)
-                xmax = Math.Max(xmax, a.PYpileRES(i).c)
-                xmin = Math.Min(xmin, a.PYpileRES(i).oek)
-                xmin = Math.Min(xmin, a.PYpileRES(i).c)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MomentYYBottom)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MomentYYTop)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MomentYYBottom)
+                xmin = Math.Min(xmin, a.PYpileRES(i).MomentYYTop)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -713,10 +713,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).l)
-                xmax = Math.Max(xmax, a.PYpileRES(i).k)
-                xmin = Math.Min(xmin, a.PYpileRES(i).l)
-                xmin = Math.Min(xmin, a.PYpileRES(i).k)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result6)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result5)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result6)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result5)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -730,8 +730,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).p)
-                xmax = Math.Max(xmax, a.PYpileRES(i).o)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MomentCombBottom)
+                xmax = Math.Max(xmax, a.PYpileRES(i).MomentCombTop)
             Next
             If ipile Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
@@ -764,8 +764,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).r)
-                xmax = Math.Max(xmax, a.PYpileRES(i).q)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearCombBottom)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearCombTop)
             Next
         End Sub
 
@@ -775,10 +775,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).b)
-                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_XX)
-                xmin = Math.Min(xmin, a.PYpileRES(i).b)
-                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_XX)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearBottom)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearTop)
+                xmin = Math.Min(xmin, a.PYpileRES(i).ShearBottom)
+                xmin = Math.Min(xmin, a.PYpileRES(i).ShearTop)
             Next
         End Sub
         'Shear Y (max and min)
@@ -786,10 +786,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).f)
-                xmax = Math.Max(xmax, a.PYpileRES(i).e)
-                xmin = Math.Min(xmin, a.PYpileRES(i).f)
-                xmin = Math.Min(xmin, a.PYpileRES(i).e)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearYYBottom)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ShearYYTop)
+                xmin = Math.Min(xmin, a.PYpileRES(i).ShearYYBottom)
+                xmin = Math.Min(xmin, a.PYpileRES(i).ShearYYTop)
             Next
         End Sub
         'Shear X (max and min) global
@@ -797,10 +797,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).j)
-                xmax = Math.Max(xmax, a.PYpileRES(i).i)
-                xmin = Math.Min(xmin, a.PYpileRES(i).j)
-                xmin = Math.Min(xmin, a.PYpileRES(i).i)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result4)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result3)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result4)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result3)
             Next
         End Sub
         'Shear Y (max and min) global
@@ -808,10 +808,10 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).n)
-                xmax = Math.Max(xmax, a.PYpileRES(i).m)
-                xmin = Math.Min(xmin, a.PYpileRES(i).n)
-                xmin = Math.Min(xmin, a.PYpileRES(i).m)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result8)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Result7)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result8)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Result7)
             Next
         End Sub
         Public Shared Sub ReturnMaxMinDX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
@@ -834,24 +834,24 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).w)
-                xmin = Math.Min(xmin, a.PYpileRES(i).w)
+                xmax = Math.Max(xmax, a.PYpileRES(i).Deflection)
+                xmin = Math.Min(xmin, a.PYpileRES(i).Deflection)
             Next
         End Sub
         Public Shared Sub ReturnMaxMinRY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).x)
-                xmin = Math.Min(xmin, a.PYpileRES(i).x)
+                xmax = Math.Max(xmax, a.PYpileRES(i).DeflectionY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).DeflectionY)
             Next
         End Sub
         Public Shared Sub ReturnMaxMinCombR(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).w, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).x, BinaryResources.GetDouble(11))))
-                xmin = Math.Min(xmin, Math.Sqrt(Math.Pow(a.PYpileRES(i).w, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).x, BinaryResources.GetDouble(11))))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).Deflection, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).DeflectionY, BinaryResources.GetDouble(11))))
+                xmin = Math.Min(xmin, Math.Sqrt(Math.Pow(a.PYpileRES(i).Deflection, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).DeflectionY, BinaryResources.GetDouble(11))))
             Next
         End Sub
         Public Shared Sub ReturnMaxMinDY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
@@ -866,8 +866,8 @@ Partial Module LateralPileDrawing
             xmin = BinaryResources.GetDouble(8)
             xmax = BinaryResources.GetDouble(8)
             For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
-                xmax = Math.Max(xmax, a.PYpileRES(i).s)
-                xmin = Math.Min(xmin, a.PYpileRES(i).s)
+                xmax = Math.Max(xmax, a.PYpileRES(i).ResultantS)
+                xmin = Math.Min(xmin, a.PYpileRES(i).ResultantS)
             Next
         End Sub
 
@@ -876,7 +876,7 @@ Partial Module LateralPileDrawing
             If pTtypebool Then
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
                     xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
-                    xmin = Math.Min(xmin, a.PYpileRES(i).ag)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).AxialLoad)
 
                     If a.PYpileRES(i).Paxial >= BinaryResources.GetDouble(8) Then
                         xmax = Math.Max(xmax, a.PYpileRES(i).Pcap)
@@ -887,7 +887,7 @@ Partial Module LateralPileDrawing
             Else
                 For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
                     xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
-                    xmin = Math.Min(xmin, a.PYpileRES(i).ag)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).AxialLoad)
 
                 Next
 
@@ -1262,9 +1262,9 @@ Partial Module LateralPileDrawing
             Dim i As Integer, step1 As Integer = ap.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
             For i = BinaryResources.GetInt(1) To step1
                 ap.PYpileRES(i).MTOP_XX = BinaryResources.GetDouble(359) * Math.Sin(CDbl(i) / CDbl(step1) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
-                ap.PYpileRES(i).a = ap.PYpileRES(i).MTOP_XX
-                ap.PYpileRES(i).VTOP_XX = step1 / BinaryResources.GetDouble(11) - i
-                ap.PYpileRES(i).b = ap.PYpileRES(i).VTOP_XX
+                ap.PYpileRES(i).MomentBottom = ap.PYpileRES(i).MTOP_XX
+                ap.PYpileRES(i).ShearTop = step1 / BinaryResources.GetDouble(11) - i
+                ap.PYpileRES(i).ShearBottom = ap.PYpileRES(i).ShearTop
                 ap.PYpileRES(i).DX = BinaryResources.GetDouble(11) - (BinaryResources.GetInt(3) * i) / step1
             Next
         End Sub
@@ -1445,8 +1445,8 @@ Partial Module LateralPileDrawing
             Dim Lx As Double, Ly As Double, LCAP As Double 'LCAP = is axial
             Dim Langle As Double = GeometryHelpers.ToRadians(fpile.Element.Pile.AnglePlan)
             Dim pAngle As Double = Langle - BinaryResources.GetDouble(12)
-            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).b + a.PYpileRES(BinaryResources.GetInt(1)).ae) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).f - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
-            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).f - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).b + a.PYpileRES(BinaryResources.GetInt(1)).ae) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
+            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom + a.PYpileRES(BinaryResources.GetInt(1)).SoilForce) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
+            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom + a.PYpileRES(BinaryResources.GetInt(1)).SoilForce) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
 
             If AxialLoadOff = False Then
                 LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
@@ -1500,8 +1500,8 @@ Partial Module LateralPileDrawing
                     End If
                 Case 5 'Cap
                     'Use side values and not discretized values
-                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).b * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
-                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).f * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).ShearBottom * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
                     drawloadmult = Langle
                     If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
                     paddloadmult = Math.Abs(Lx) * Lload

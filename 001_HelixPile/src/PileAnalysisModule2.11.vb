@@ -14,8 +14,8 @@ Partial Module PileAnalysisModule2
                         If Me.Nodes(i - 1).z <= Me.GroundLevel Then
                             If Me.PrimaryResults.UsePYmultipliers Then
                                 dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
                             Else
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -27,8 +27,8 @@ Partial Module PileAnalysisModule2
                         For j = 1 To Me._layers.Count
                             If Me._layers(j - 1).StartDepth >= Me.Nodes(i - 1).z And Me.Nodes(i - 1).z > Me._layers(j - 1).EndDepth Then
                                 dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
                                 Exit For
                             End If
                         Next
@@ -51,8 +51,8 @@ Partial Module PileAnalysisModule2
                         If Me.Nodes(i - 1).z <= Me.GroundLevel Then
                             If Me.PrimaryResults.UsePYmultipliers Then
                                 dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
-                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
                             Else
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 Me.NodeLayers(i - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -64,8 +64,8 @@ Partial Module PileAnalysisModule2
                         For j = 1 To Me._layers.Count
                             If Me._layers(j - 1).StartDepth >= Me.Nodes(i - 1).z And Me.Nodes(i - 1).z > Me._layers(j - 1).EndDepth Then
                                 dist = Math.Sqrt((-Me.Nodes(i - 1).z + p.CoordZ) ^ 2 + (-Me.Nodes(i - 1).x + p.CoordX) ^ 2)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).P, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).y)
-                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).P, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).y)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 1, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionX, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.PrimaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
+                                Me._layers(j - 1).MaterialRecorder(lastmatID + 2 * (i - 1) + 2, Me.Nodes(i - 1).z, Me.Nodes(i - 1).DeflectionY, Me.Nodes(i - 1).ProjectionLength, Me.AuxiliaryLength * theta, slopeFactor * Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushForce, Me.SecondaryResults.ReturnPYmultsAtDepth(dist).PushDisplacement)
                                 Exit For
                             End If
                         Next

@@ -171,8 +171,8 @@ Partial Module PileAnalysisModule2
                         point.PYpileRES(targetIndex).DY = (femPoint.PYpileRES(sourceIndex).DY + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DY - femPoint.PYpileRES(sourceIndex).DY))
                         point.PYpileRES(targetIndex).DZ = (femPoint.PYpileRES(sourceIndex).DZ + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DZ - femPoint.PYpileRES(sourceIndex).DZ))
                         point.PYpileRES(targetIndex).Deflection = (femPoint.PYpileRES(sourceIndex).Deflection + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).Deflection - femPoint.PYpileRES(sourceIndex).Deflection))
-                        point.PYpileRES(targetIndex).SlopeX = (femPoint.PYpileRES(sourceIndex).SlopeX + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).SlopeX - femPoint.PYpileRES(sourceIndex).SlopeX))
-                        point.PYpileRES(targetIndex).SlopeY = (femPoint.PYpileRES(sourceIndex).SlopeY + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).SlopeY - femPoint.PYpileRES(sourceIndex).SlopeY))
+                        point.PYpileRES(targetIndex).Deflection = (femPoint.PYpileRES(sourceIndex).Deflection + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).Deflection - femPoint.PYpileRES(sourceIndex).Deflection))
+                        point.PYpileRES(targetIndex).DeflectionY = (femPoint.PYpileRES(sourceIndex).DeflectionY + ((point.ZCoord(targetIndex) - femPoint.ZCoord(sourceIndex)) / (femPoint.ZCoord(sourceIndex + 1) - femPoint.ZCoord(sourceIndex))) * (femPoint.PYpileRES(sourceIndex + 1).DeflectionY - femPoint.PYpileRES(sourceIndex).DeflectionY))
                     End If
 
                 Next
@@ -222,23 +222,23 @@ Partial Module PileAnalysisModule2
             For idx = 0 To point.PYpileRES.GetUpperBound(0)
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).MomentGlobalXBottom = point.PYpileRES(idx).MomentBottom * cosA - sinA * point.PYpileRES(idx).MomentYYBottom
-                point.PYpileRES(idx).MomentGlobalXTop = point.PYpileRES(idx).MTOP_XX * cosA - sinA * point.PYpileRES(idx).MomentYYTop
-                point.PYpileRES(idx).MomentGlobalYBottom = point.PYpileRES(idx).MomentBottom * sinA + cosA * point.PYpileRES(idx).MomentYYBottom
-                point.PYpileRES(idx).MomentGlobalYTop = point.PYpileRES(idx).MTOP_XX * sinA + cosA * point.PYpileRES(idx).MomentYYTop
+                point.PYpileRES(idx).Result2 = point.PYpileRES(idx).MomentBottom * cosA - sinA * point.PYpileRES(idx).MomentYYBottom
+                point.PYpileRES(idx).Result1 = point.PYpileRES(idx).MTOP_XX * cosA - sinA * point.PYpileRES(idx).MomentYYTop
+                point.PYpileRES(idx).Result6 = point.PYpileRES(idx).MomentBottom * sinA + cosA * point.PYpileRES(idx).MomentYYBottom
+                point.PYpileRES(idx).Result5 = point.PYpileRES(idx).MTOP_XX * sinA + cosA * point.PYpileRES(idx).MomentYYTop
 
                 cosA = Math.Cos(-_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).ShearGlobalXBottom = point.PYpileRES(idx).ShearBottom * cosA - sinA * point.PYpileRES(idx).ShearYYBottom
-                point.PYpileRES(idx).ShearGlobalXTop = point.PYpileRES(idx).ShearTop * cosA - sinA * point.PYpileRES(idx).ShearYYTop
+                point.PYpileRES(idx).Result4 = point.PYpileRES(idx).ShearBottom * cosA - sinA * point.PYpileRES(idx).ShearYYBottom
+                point.PYpileRES(idx).Result3 = point.PYpileRES(idx).ShearTop * cosA - sinA * point.PYpileRES(idx).ShearYYTop
 
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileRES(idx).ShearGlobalYBottom = point.PYpileRES(idx).ShearBottom * sinA + cosA * point.PYpileRES(idx).ShearYYBottom
-                point.PYpileRES(idx).ShearGlobalYTop = point.PYpileRES(idx).ShearTop * sinA + cosA * point.PYpileRES(idx).ShearYYTop
+                point.PYpileRES(idx).Result8 = point.PYpileRES(idx).ShearBottom * sinA + cosA * point.PYpileRES(idx).ShearYYBottom
+                point.PYpileRES(idx).Result7 = point.PYpileRES(idx).ShearTop * sinA + cosA * point.PYpileRES(idx).ShearYYTop
 
-                point.PYpileRES(idx).ReactionGlobalTop = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
-                point.PYpileRES(idx).ReactionGlobalBottom = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
+                point.PYpileRES(idx).Result10 = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
+                point.PYpileRES(idx).Result11 = point.PYpileRES(idx).SoilReactionX * sinA + cosA * (-point.PYpileRES(idx).SoilReactionY)
 
             Next idx
         End Sub
@@ -250,23 +250,23 @@ Partial Module PileAnalysisModule2
             For idx = 0 To point.PYpileResultLists(stepIndex).GetUpperBound(0)
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).MomentGlobalXBottom = point.PYpileResultLists(stepIndex)(idx).MomentBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
-                point.PYpileResultLists(stepIndex)(idx).MomentGlobalXTop = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
-                point.PYpileResultLists(stepIndex)(idx).MomentGlobalYBottom = point.PYpileResultLists(stepIndex)(idx).MomentBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
-                point.PYpileResultLists(stepIndex)(idx).MomentGlobalYTop = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
+                point.PYpileResultLists(stepIndex)(idx).Result2 = point.PYpileResultLists(stepIndex)(idx).MomentBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
+                point.PYpileResultLists(stepIndex)(idx).Result1 = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
+                point.PYpileResultLists(stepIndex)(idx).Result6 = point.PYpileResultLists(stepIndex)(idx).MomentBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYBottom
+                point.PYpileResultLists(stepIndex)(idx).Result5 = point.PYpileResultLists(stepIndex)(idx).MTOP_XX * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).MomentYYTop
 
                 cosA = Math.Cos(-_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).ShearGlobalXBottom = point.PYpileResultLists(stepIndex)(idx).ShearBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
-                point.PYpileResultLists(stepIndex)(idx).ShearGlobalXTop = point.PYpileResultLists(stepIndex)(idx).ShearTop * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
+                point.PYpileResultLists(stepIndex)(idx).Result4 = point.PYpileResultLists(stepIndex)(idx).ShearBottom * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
+                point.PYpileResultLists(stepIndex)(idx).Result3 = point.PYpileResultLists(stepIndex)(idx).ShearTop * cosA - sinA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
 
                 cosA = Math.Cos(_rotationAngle / 360 * 2 * Math.PI)
                 sinA = Math.Sin(-_rotationAngle / 360 * 2 * Math.PI)
-                point.PYpileResultLists(stepIndex)(idx).ShearGlobalYBottom = point.PYpileResultLists(stepIndex)(idx).ShearBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
-                point.PYpileResultLists(stepIndex)(idx).ShearGlobalYTop = point.PYpileResultLists(stepIndex)(idx).ShearTop * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
+                point.PYpileResultLists(stepIndex)(idx).Result8 = point.PYpileResultLists(stepIndex)(idx).ShearBottom * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYBottom
+                point.PYpileResultLists(stepIndex)(idx).Result7 = point.PYpileResultLists(stepIndex)(idx).ShearTop * sinA + cosA * point.PYpileResultLists(stepIndex)(idx).ShearYYTop
 
-                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalTop = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
-                point.PYpileResultLists(stepIndex)(idx).ReactionGlobalBottom = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
+                point.PYpileResultLists(stepIndex)(idx).Result10 = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
+                point.PYpileResultLists(stepIndex)(idx).Result11 = point.PYpileResultLists(stepIndex)(idx).SoilReactionX * sinA + cosA * (-point.PYpileResultLists(stepIndex)(idx).SoilReactionY)
             Next idx
         End Sub
 

@@ -29,8 +29,8 @@ Partial Module PileAnalysisModule2
                         If PrimaryResults.UsePYmultipliers = True Then
 
                             Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.CoordZ) ^ 2 + (-Nodes(i - 1).x + Pj.CoordX) ^ 2))
-                            NodeLayers(i - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).P,
-                                                           PrimaryResults.ReturnPYmultsAtDepth(pypids).y)
+                            NodeLayers(i - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).PushForce,
+                                                           PrimaryResults.ReturnPYmultsAtDepth(pypids).PushDisplacement)
 
                         Else
                             If DambisToFoosInverse = 9.5 Then
@@ -51,8 +51,8 @@ Partial Module PileAnalysisModule2
                         For j As Integer = 1 To _layers.Count
                             If ((_layers(j - 1).StartDepth >= Nodes(i - 1).z) = True) And (Nodes(i - 1).z > _layers(j - 1).EndDepth) Then
                                 Dim pypids As Double = CDbl(System.Math.Sqrt((-Nodes(i - 1).z + Pj.CoordZ) ^ 2 + (-Nodes(i - 1).x + Pj.CoordX) ^ 2))
-                                _layers(j - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).P,
-                                                               PrimaryResults.ReturnPYmultsAtDepth(pypids).y)
+                                _layers(j - 1).MaterialRecorder(i, Nodes(i - 1).z, Nodes(i - 1).Deflection, Nodes(i - 1).ProjectionLength, AuxiliaryLength * theta, DambisToFoosInverse * PrimaryResults.ReturnPYmultsAtDepth(pypids).PushForce,
+                                                               PrimaryResults.ReturnPYmultsAtDepth(pypids).PushDisplacement)
                                 Exit For
 
                             End If

@@ -22,8 +22,8 @@ Partial Module PileAnalysisModule2
                                 '-means at the right side of the pile and +means at the left side of the pile
                                 Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
 
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
                             Else
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -37,8 +37,8 @@ Partial Module PileAnalysisModule2
                                 If (Not (_layers(iter - 1).StartDepth >= Nodes(pbi - 1).z)) = False And Nodes(pbi - 1).z > _layers(iter - 1).EndDepth Then
                                     Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
 
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
                                     Exit For
                                 End If
                             Next
@@ -63,8 +63,8 @@ Partial Module PileAnalysisModule2
                             If PrimaryResults.UsePYmultipliers Then
                                 Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
 
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
-                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
                             Else
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
                                 NodeLayers(pbi - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, 1, 1)
@@ -78,8 +78,8 @@ Partial Module PileAnalysisModule2
                                 If (Not (_layers(iter - 1).StartDepth >= Nodes(pbi - 1).z)) = False And Nodes(pbi - 1).z > _layers(iter - 1).EndDepth Then
                                     Dim PileposY = Math.Sqrt((-Nodes(pbi - 1).z + c.CoordZ) ^ 2 + (-Nodes(pbi - 1).x + c.CoordX) ^ 2)
 
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).P, PrimaryResults.ReturnPYmultsAtDepth(PileposY).y)
-                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).P, SecondaryResults.ReturnPYmultsAtDepth(PileposY).y)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 1, Nodes(pbi - 1).z, Nodes(pbi - 1).Dx, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, PrimaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
+                                    _layers(iter - 1).MaterialRecorder(ebi + 2 * (pbi - 1) + 2, Nodes(pbi - 1).z, Nodes(pbi - 1).Dy, Nodes(pbi - 1).ProjectionLength, Me.AuxiliaryLength * theta, puftou * SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushForce, SecondaryResults.ReturnPYmultsAtDepth(PileposY).PushDisplacement)
                                     Exit For
                                 End If
                             Next

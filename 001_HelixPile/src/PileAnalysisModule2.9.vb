@@ -26,7 +26,7 @@ Partial Module PileAnalysisModule2
                                 ' Combines the node's z and x offsets from the pile's coordinates
                                 ' into one value, which is the key for the multiplier lookup.
                                 Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
+                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
                             Else
                                 NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, BinaryResources.GetInt(0), BinaryResources.GetInt(0))
                             End If
@@ -43,7 +43,7 @@ Partial Module PileAnalysisModule2
                                 ' the one used for the node.
                                 If _layers(p2 - BinaryResources.GetInt(0)).StartDepth < Nodes(p1 - BinaryResources.GetInt(0)).z = BinaryResources.GetInt(1) And Nodes(p1 - BinaryResources.GetInt(0)).z > _layers(p2 - BinaryResources.GetInt(0)).EndDepth Then
                                     Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
+                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
                                     Exit For
                                 End If
                             Next
@@ -78,7 +78,7 @@ Partial Module PileAnalysisModule2
                                 Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
                                 ' The scale applies to the P multiplier only; the y multiplier
                                 ' passes unchanged.
-                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
+                                NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
                             Else
                                 NodeLayers(p1 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, BinaryResources.GetInt(0), BinaryResources.GetInt(0))
                             End If
@@ -93,7 +93,7 @@ Partial Module PileAnalysisModule2
                             For p2 As Integer = BinaryResources.GetInt(0) To _layers.Count
                                 If _layers(p2 - BinaryResources.GetInt(0)).StartDepth < Nodes(p1 - BinaryResources.GetInt(0)).z = BinaryResources.GetInt(1) And Nodes(p1 - BinaryResources.GetInt(0)).z > _layers(p2 - BinaryResources.GetInt(0)).EndDepth Then
                                     Dim dummy2 As Double = Math.Sqrt((-(Nodes(p1 - BinaryResources.GetInt(0)).z) + pile.CoordZ) ^ BinaryResources.GetDouble(11) + (-(Nodes(p1 - BinaryResources.GetInt(0)).x) + pile.CoordX) ^ BinaryResources.GetDouble(11))
-                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).P, SecondaryResults.ReturnPYmultsAtDepth(dummy2).y)
+                                    _layers(p2 - BinaryResources.GetInt(0)).MaterialRecorderDeepFEM(dummy1, dummy3, BinaryResources.GetInt(1), Nodes(p1 - BinaryResources.GetInt(0)).z, Nodes(p1 - BinaryResources.GetInt(0)).DeflectionX, Nodes(p1 - BinaryResources.GetInt(0)).ProjectionLength, AuxiliaryLength * theta, scale * SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushForce, SecondaryResults.ReturnPYmultsAtDepth(dummy2).PushDisplacement)
                                     Exit For
                                 End If
                             Next

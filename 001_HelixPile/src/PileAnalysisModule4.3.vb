@@ -18,11 +18,11 @@ Partial Module PileAnalysisModule4
             EachLoad.Type = 1
             For q = 0 To Nstages
                 EachLoad.VAL(q).IsActive = Results.IsActive(q)
-                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).Shear
-                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearY
-                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialForce
-                EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).Moment
-                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentY
+                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).ShearTop
+                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearYYTop
+                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialLoad
+                EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).MTOP_XX
+                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentYYTop
             Next
             Dim Ls As New List(Of PileAnalysisModule3.PileAnalysisSettings)
             Ls.Add(UserInput)
@@ -341,23 +341,23 @@ Partial Module PileAnalysisModule4
         Public Sub FemtoPileresults(ByVal IDstage As Integer, ByRef Resul As PileResultCopier.StressPoint)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
 
                 Me.SupportElements(IDstage).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
             Next
         End Sub
 
         Public Shared Sub FemResultsToPileResults(ByRef DimI As Integer, ByRef Resul As PileResultCopier.StressPoint, ByRef MultiANsupportElements() As HelixPile.supportElement_FEMresults)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
                 MultiANsupportElements(DimI).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
 
             Next
         End Sub

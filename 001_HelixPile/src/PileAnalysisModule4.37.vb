@@ -208,8 +208,8 @@ Partial Module PileAnalysisModule4
                 pileResults.PYpileRES(pointIndex).Pcap = checkData.Pa
                 pileResults.PYpileRES(pointIndex).VcapBOT = checkData.Utilization
                 pileResults.PYpileRES(pointIndex).VcapTOP = checkData.Utilization
-                pileResults.PYpileRES(pointIndex).ai = checkData.Deflection
-                pileResults.PYpileRES(pointIndex).ah = checkData.Deflection
+                pileResults.PYpileRES(pointIndex).Result14 = checkData.Deflection
+                pileResults.PYpileRES(pointIndex).Result13 = checkData.Deflection
 
                 If safetyFactor <> BinaryResources.GetDouble(9) Then
                     pileResults.PYpileRES(pointIndex).McapXX *= (BinaryResources.GetDouble(9) / safetyFactor)
@@ -217,8 +217,8 @@ Partial Module PileAnalysisModule4
                     pileResults.PYpileRES(pointIndex).Pcap *= (BinaryResources.GetDouble(9) / safetyFactor)
                     pileResults.PYpileRES(pointIndex).VcapBOT *= (BinaryResources.GetDouble(9) / safetyFactor)
                     pileResults.PYpileRES(pointIndex).VcapTOP = pileResults.PYpileRES(pointIndex).VcapBOT
-                    pileResults.PYpileRES(pointIndex).ai *= (BinaryResources.GetDouble(9) / safetyFactor)
-                    pileResults.PYpileRES(pointIndex).ah = pileResults.PYpileRES(pointIndex).ai
+                    pileResults.PYpileRES(pointIndex).Result14 *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).Result13 = pileResults.PYpileRES(pointIndex).Result14
                 End If
 
 

@@ -82,21 +82,21 @@ Partial Module PileAnalysisModule4
                 calc.Analyze_SteelBeamComb(BeamSection, BeamLoadComb, Param, UnitText, SteelCodes.CodeRecords(Design.SteelCodeIndex), Design.ProjectInfo.UnitSystem, 0, False, myXML, Design.ProjectInfo)
                 PointResults.PYpileRES(StressPointIndex).McapXX = calc.Mall_SteelBeam(BeamSection, SteelCodes.CodeRecords(Design.SteelCodeIndex), Param, BeamLoadComb.AxialForce, Design.ProjectInfo.UnitSystem, BeamLoadComb.MomentX, BeamLoadComb.MomentY, False, 0, myXML, BeamLoadComb.ShearX, Design.ProjectInfo, BeamLoadComb.ShearY)
                 PointResults.PYpileRES(StressPointIndex).McapYY = Param.TorsionalDemand
-                PointResults.PYpileRES(StressPointIndex).MAxisShearCap = Param.Utilization
+                PointResults.PYpileRES(StressPointIndex).Vcap = Param.Utilization
                 PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap = Param.Deflection
 
                 PointResults.PYpileRES(StressPointIndex).VcapTOP = Param.Utilization
                 PointResults.PYpileRES(StressPointIndex).VcapBOT = Param.Utilization
-                PointResults.PYpileRES(StressPointIndex).VcapYY_TOP = Param.Deflection
-                PointResults.PYpileRES(StressPointIndex).VcapYY_BOT = Param.Deflection
+                PointResults.PYpileRES(StressPointIndex).Result13 = Param.Deflection
+                PointResults.PYpileRES(StressPointIndex).Result14 = Param.Deflection
 
                 If Not BeamSection.Rotation = 0 Then
                     PointResults.PYpileRES(StressPointIndex).McapXX = Abs(Abs(Param.SlendernessRatio * Cos(BeamSection.Rotation * PI / 180)) + Abs(Param.TorsionalDemand * Sin(BeamSection.Rotation * PI / 180)))
                     PointResults.PYpileRES(StressPointIndex).VcapBOT = Abs(Abs(Param.Utilization * Cos(BeamSection.Rotation * PI / 180)) + Abs(Param.Deflection * Sin(BeamSection.Rotation * PI / 180)))
                     PointResults.PYpileRES(StressPointIndex).VcapTOP = PointResults.PYpileRES(StressPointIndex).VcapBOT
                     PointResults.PYpileRES(StressPointIndex).McapYY = Abs(Abs(Param.SlendernessRatio * Sin(BeamSection.Rotation * PI / 180)) + Abs(Param.TorsionalDemand * Cos(BeamSection.Rotation * PI / 180)))
-                    PointResults.PYpileRES(StressPointIndex).VcapYY_BOT = Abs(Abs(Param.Utilization * Sin(BeamSection.Rotation * PI / 180)) + Abs(Param.Deflection * Cos(BeamSection.Rotation * PI / 180)))
-                    PointResults.PYpileRES(StressPointIndex).VcapYY_TOP = PointResults.PYpileRES(StressPointIndex).VcapYY_BOT
+                    PointResults.PYpileRES(StressPointIndex).Result14 = Abs(Abs(Param.Utilization * Sin(BeamSection.Rotation * PI / 180)) + Abs(Param.Deflection * Cos(BeamSection.Rotation * PI / 180)))
+                    PointResults.PYpileRES(StressPointIndex).Result13 = PointResults.PYpileRES(StressPointIndex).Result14
                 End If
 
                 PointResults.PYpileRES(StressPointIndex).Pcap = Param.Pa
@@ -104,16 +104,16 @@ Partial Module PileAnalysisModule4
                     PointResults.PYpileRES(StressPointIndex).McapXX *= 1 / FOS_STR_FoundationWall
                     PointResults.PYpileRES(StressPointIndex).McapYY *= 1 / FOS_STR_FoundationWall
                     PointResults.PYpileRES(StressPointIndex).Pcap *= 1 / FOS_STR_FoundationWall
-                    PointResults.PYpileRES(StressPointIndex).MAxisShearCap *= 1 / FOS_STR_FoundationWall
+                    PointResults.PYpileRES(StressPointIndex).Vcap *= 1 / FOS_STR_FoundationWall
                     PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap *= 1 / FOS_STR_FoundationWall
                     PointResults.PYpileRES(StressPointIndex).VcapBOT *= 1 / FOS_STR_FoundationWall
                     PointResults.PYpileRES(StressPointIndex).VcapTOP *= 1 / FOS_STR_FoundationWall
-                    PointResults.PYpileRES(StressPointIndex).VcapYY_BOT *= 1 / FOS_STR_FoundationWall
-                    PointResults.PYpileRES(StressPointIndex).VcapYY_TOP *= 1 / FOS_STR_FoundationWall
+                    PointResults.PYpileRES(StressPointIndex).Result14 *= 1 / FOS_STR_FoundationWall
+                    PointResults.PYpileRES(StressPointIndex).Result13 *= 1 / FOS_STR_FoundationWall
                 End If
 
-                If PointResults.PYpileRES(StressPointIndex).MAxisShearCap <> 0 Then
-                    PointResults.PYpileRES(StressPointIndex).StressCheckV = Abs(BeamLoadComb.ShearX) / PointResults.PYpileRES(StressPointIndex).MAxisShearCap
+                If PointResults.PYpileRES(StressPointIndex).Vcap <> 0 Then
+                    PointResults.PYpileRES(StressPointIndex).StressCheckV = Abs(BeamLoadComb.ShearX) / PointResults.PYpileRES(StressPointIndex).Vcap
                 Else
                     PointResults.PYpileRES(StressPointIndex).StressCheckV = 99888
                 End If
@@ -161,7 +161,7 @@ Partial Module PileAnalysisModule4
                 PointResults.PYpileRES(StressPointIndex).McapXX = Abs(Param.SlendernessRatio)
                 PointResults.PYpileRES(StressPointIndex).McapYY = Abs(Param.TorsionalDemand)
                 PointResults.PYpileRES(StressPointIndex).Pcap = Param.Pa
-                PointResults.PYpileRES(StressPointIndex).MAxisShearCap = Param.Utilization
+                PointResults.PYpileRES(StressPointIndex).Vcap = Param.Utilization
                 PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap = Param.Utilization
                 PointResults.PYpileRES(StressPointIndex).VcapTOP = Param.Utilization
                 PointResults.PYpileRES(StressPointIndex).VcapBOT = Param.Utilization
@@ -169,7 +169,7 @@ Partial Module PileAnalysisModule4
                     PointResults.PYpileRES(StressPointIndex).McapXX *= 1 / FOS_STR_Timber
                     PointResults.PYpileRES(StressPointIndex).McapYY *= 1 / FOS_STR_Timber
                     PointResults.PYpileRES(StressPointIndex).Pcap *= 1 / FOS_STR_Timber
-                    PointResults.PYpileRES(StressPointIndex).MAxisShearCap *= 1 / FOS_STR_Timber
+                    PointResults.PYpileRES(StressPointIndex).Vcap *= 1 / FOS_STR_Timber
                     PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap *= 1 / FOS_STR_Timber
                     PointResults.PYpileRES(StressPointIndex).VcapBOT *= 1 / FOS_STR_Timber
                     PointResults.PYpileRES(StressPointIndex).VcapTOP *= 1 / FOS_STR_Timber
@@ -231,16 +231,16 @@ Partial Module PileAnalysisModule4
 
             Dim ShearXML As New FormulaFormatting.FractionBuilder
             Dim ShearFlag As Boolean
-            PointResults.PYpileRES(StressPointIndex).MAxisShearCap = CalcShearCap(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), SlabDesign.MaterialCodes(Design.ConcCodeIndex), LoadsX(0), ShearXML, True, Design.ProjectInfo, GetCapOnly, MomentResult(SectionIndexWithinPile), AXresult(SectionIndexWithinPile), False, ShearFlag)
-            PointResults.PYpileRES(StressPointIndex).MAxisShearCap *= 1 / FOS_STR_Concrete
-            PointResults.PYpileRES(StressPointIndex).VcapBOT = PointResults.PYpileRES(StressPointIndex).MAxisShearCap
-            PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap = PointResults.PYpileRES(StressPointIndex).MAxisShearCap
-            PointResults.PYpileRES(StressPointIndex).VcapYY_BOT = PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap
+            PointResults.PYpileRES(StressPointIndex).Vcap = CalcShearCap(CountryLookup.NonHelicalSections(Pile.Sections(SectionIndex).NonHelicalIndex), SlabDesign.MaterialCodes(Design.ConcCodeIndex), LoadsX(0), ShearXML, True, Design.ProjectInfo, GetCapOnly, MomentResult(SectionIndexWithinPile), AXresult(SectionIndexWithinPile), False, ShearFlag)
+            PointResults.PYpileRES(StressPointIndex).Vcap *= 1 / FOS_STR_Concrete
+            PointResults.PYpileRES(StressPointIndex).VcapBOT = PointResults.PYpileRES(StressPointIndex).Vcap
+            PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap = PointResults.PYpileRES(StressPointIndex).Vcap
+            PointResults.PYpileRES(StressPointIndex).Result14 = PointResults.PYpileRES(StressPointIndex).MinorAxisShearCap
             PointResults.PYpileRES(StressPointIndex).VcapTOP = PointResults.PYpileRES(StressPointIndex).VcapBOT
-            PointResults.PYpileRES(StressPointIndex).VcapYY_TOP = PointResults.PYpileRES(StressPointIndex).VcapYY_BOT
+            PointResults.PYpileRES(StressPointIndex).Result13 = PointResults.PYpileRES(StressPointIndex).Result14
 
-            If PointResults.PYpileRES(StressPointIndex).MAxisShearCap <> 0 Then
-                PointResults.PYpileRES(StressPointIndex).StressCheckV = Abs(LoadsX(0).ShearX) / PointResults.PYpileRES(StressPointIndex).MAxisShearCap
+            If PointResults.PYpileRES(StressPointIndex).Vcap <> 0 Then
+                PointResults.PYpileRES(StressPointIndex).StressCheckV = Abs(LoadsX(0).ShearX) / PointResults.PYpileRES(StressPointIndex).Vcap
             Else
                 PointResults.PYpileRES(StressPointIndex).StressCheckV = 99888
             End If

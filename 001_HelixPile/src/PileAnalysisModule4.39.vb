@@ -87,23 +87,23 @@ Partial Module PileAnalysisModule4
             'the procedure below can be normally used in concrete sections
             Dim TestSigma As New FormulaFormatting.FractionBuilder
             Dim ShearFlag As Boolean
-            cpts.PYpileRES(cp).Taumax = CalcShearCapConcreteSection(StagingLoads, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), Points(0), TestSigma, True, ConcreteCapacity.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
+            cpts.PYpileRES(cp).Vcap = CalcShearCapConcreteSection(StagingLoads, SlabDesign.MaterialCodes(ConcreteCapacity.ConcCodeIndex), Points(0), TestSigma, True, ConcreteCapacity.ProjectInfo, False, Localv, LocalMz, False, ShearFlag)
 
-            cpts.PYpileRES(cp).Taumax *= 1 / PileFSstr
-            cpts.PYpileRES(cp).VcapBOT = cpts.PYpileRES(cp).Taumax
-            cpts.PYpileRES(cp).VcapBOT_YY = cpts.PYpileRES(cp).Taumax
-            cpts.PYpileRES(cp).VcapTOP_YY = cpts.PYpileRES(cp).VcapBOT_YY
+            cpts.PYpileRES(cp).Vcap *= 1 / PileFSstr
+            cpts.PYpileRES(cp).VcapBOT = cpts.PYpileRES(cp).Vcap
+            cpts.PYpileRES(cp).Result14 = cpts.PYpileRES(cp).Vcap
+            cpts.PYpileRES(cp).Result13 = cpts.PYpileRES(cp).Result14
 
             cpts.PYpileRES(cp).VcapTOP = cpts.PYpileRES(cp).VcapBOT
-            cpts.PYpileRES(cp).VcapTOP_XX = cpts.PYpileRES(cp).VcapTOP_YY
-            If cpts.PYpileRES(cp).Taumax <> 0 Then
-                cpts.PYpileRES(cp).StressCheckV = Abs(Points(0).ShearX) / cpts.PYpileRES(cp).Taumax
+            cpts.PYpileRES(cp).VcapTOP_XX = cpts.PYpileRES(cp).Result13
+            If cpts.PYpileRES(cp).Vcap <> 0 Then
+                cpts.PYpileRES(cp).StressCheckV = Abs(Points(0).ShearX) / cpts.PYpileRES(cp).Vcap
             Else
                 cpts.PYpileRES(cp).StressCheckV = 0.01
             End If
 
-            If cpts.PYpileRES(cp).VcapBOT_YY <> 0 Then
-                cpts.PYpileRES(cp).StressCheckV = Max(cpts.PYpileRES(cp).StressCheckV, Abs(Points(0).ShearY) / cpts.PYpileRES(cp).VcapBOT_YY)
+            If cpts.PYpileRES(cp).Result14 <> 0 Then
+                cpts.PYpileRES(cp).StressCheckV = Max(cpts.PYpileRES(cp).StressCheckV, Abs(Points(0).ShearY) / cpts.PYpileRES(cp).Result14)
             Else
                 cpts.PYpileRES(cp).StressCheckV = 0.01
             End If

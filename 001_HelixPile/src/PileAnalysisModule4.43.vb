@@ -67,7 +67,7 @@ Partial Module PileAnalysisModule4
             For i = 0 To Pile.PYpileRES.GetUpperBound(0)
                 If Pile.PYpileRES(i).Pcap > 0 Then
                     Dim as1 = Math.Abs(Pile.PYpileRES(i).Paxial / Pile.PYpileRES(i).Pcap)
-                    Dim as2 = Math.Abs(Pile.PYpileRES(i).ag / Pile.PYpileRES(i).Pcap)
+                    Dim as2 = Math.Abs(Pile.PYpileRES(i).AxialLoad / Pile.PYpileRES(i).Pcap)
                     Pile.PYpileRES(i).StressCheckP = Math.Max(as1, as2)
                 Else
                     Pile.PYpileRES(i).StressCheckP = BinaryResources.GetDouble(88)

@@ -135,9 +135,9 @@ Partial Friend Module PileAnalysisModule4
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
                     ' Overwritten after Analyze, so whatever Analyze left in cb for DX, M and Fx
                     ' is not kept.
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Fx = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
                     ' Preserve keeps existing per-stage entries of bx. by is not resized here, so
                     ' it must already hold an entry for every stageIndex used below.
                     ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
@@ -254,9 +254,9 @@ Partial Friend Module PileAnalysisModule4
                     Dim pileBoring As BoringHelpers.Boring = section.BoringAtX(footingData.Piles(pileIndex).Element.X(), BinaryResources.GetInt(1), soilLayers)
                     Dim stageAssumptions As List(Of PileAnalysisModule3.PileAnalysisSettings) = SetPileGroupHelicalAssumptionsListForFTpile(footingData.Piles(pileIndex), footingData, section, useProfiles)
                     analyzer.Analyze(project, soilLayers, section, analysisMode, footingData.Piles(pileIndex).Element.Pile, stageAssumptions, footingData.Piles(pileIndex).Element.Results, pileBoring, loadGroups(pileIndex), loadCombinations(pileIndex), BinaryResources.GetInt(0) <> 0, lateralSeriesA(pileIndex).Values, lateralSeriesB(pileIndex).Values, lateralSeriesC(pileIndex).Values, axialSeriesB(pileIndex).Values, axialSeriesA(pileIndex).Values)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.DX = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.M = BinaryResources.GetDouble(8)
-                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Fx = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
+                    footingData.Piles(pileIndex).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
                     If stage = 0 Then
                         ReDim Preserve footingData.Piles(pileIndex).Element.Results.LateralResultsX(nStages + BinaryResources.GetInt(0) - 1)
                     End If

@@ -336,7 +336,7 @@ Partial Friend Module PileAnalysisModule4
         Public Sub SetCombinedDX(ByRef mystageResults As PileResultCopier.StressPoint)
             If Not mystageResults.PYpileRES Is Nothing Then
                 For iSoilResistanceNode As Integer = 0 To mystageResults.PYpileRES.GetUpperBound(0)
-                    mystageResults.PYpileRES(iSoilResistanceNode).CombinedDisplacement = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
+                    mystageResults.PYpileRES(iSoilResistanceNode).ResultantS = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
                 Next
             End If
         End Sub

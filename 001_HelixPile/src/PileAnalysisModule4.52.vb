@@ -120,7 +120,7 @@ Partial Module PileAnalysisModule4
             'calculate pcap and compare with max simulation external force
             For kk As Integer = 0 To LeadPile.ZCoord.GetUpperBound(0)
                 'check axial
-                If LeadPile.PYResponsesAt(kk).P Is Nothing = False Then
+                If LeadPile.PYResponsesAt(kk).Pressure Is Nothing = False Then
                     LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.PYResponsesAt(kk), LeadPile.PYpileRES(kk).Paxial)
 
                     Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.SectionIndex(kk))

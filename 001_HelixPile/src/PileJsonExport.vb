@@ -169,9 +169,9 @@ Partial Module PileJsonExport
 
                     For i As Integer = 0 To lateralResult.LateralPoints.GetUpperBound(0)
                         Dim point As New Dictionary(Of String, Double)
-                        point.Add("P", lateralResult.LateralPoints(i).Fx) 'yes the interchanged n-p axis
-                        point.Add("Y", lateralResult.LateralPoints(i).DX)
-                        point.Add("Y-displacement (m)", lateralResult.LateralPoints(i).DX)
+                        point.Add("P", lateralResult.LateralPoints(i).ForceValue) 'yes the interchanged n-p axis
+                        point.Add("Y", lateralResult.LateralPoints(i).Displacement)
+                        point.Add("Y-displacement (m)", lateralResult.LateralPoints(i).Displacement)
 
                         points.Add(point)
                     Next

@@ -222,8 +222,8 @@ Partial Friend Module CylinderDrawings
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
 
-                MinH = Math.Max(MinH, s.PYpileRES(i).Hreact)
-                MaxH = Math.Min(MaxH, s.PYpileRES(i).Hreact)
+                MinH = Math.Max(MinH, s.PYpileRES(i).SoilReactionX)
+                MaxH = Math.Min(MaxH, s.PYpileRES(i).SoilReactionX)
 
             Next
         End Sub
@@ -255,9 +255,9 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentXX)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentBottom)
                 MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MTOP_XX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentXX)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentBottom)
                 MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MTOP_XX)
             Next
             If Cap Then
@@ -272,8 +272,8 @@ Partial Friend Module CylinderDrawings
             Maxmoment = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombXX)
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombTopXX)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombBottom)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombTop)
             Next
 
         End Sub
@@ -304,10 +304,10 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYY)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentTopYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentTopYY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYTop)
             Next
 
             If Cap Then
@@ -346,19 +346,19 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearXX)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VTOP_XX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearXX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VTOP_XX)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearTop)
             Next
 
 
             If Cap Then
                 For i = 0 To s.PYpileRES.GetUpperBound(0)
                     MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VcapBOT)
-                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).CapShearBottom)
+                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).Result14)
                     MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VcapTOP)
-                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).CapShearTop)
+                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).Result13)
                 Next
                 MaxcomboMin = Math.Min(MaxcomboMax, -Math.Abs(MaxcomboMin))
             End If
@@ -392,10 +392,10 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYY)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearTopYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearTopYY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYTop)
             Next
         End Sub
 

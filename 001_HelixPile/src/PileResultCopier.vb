@@ -147,7 +147,7 @@ Module PileResultCopier
         result.Result11 = source.Result11
         result.SoilReactionComb = source.SoilReactionComb
         result.SoilForce = source.SoilForce
-        result.Result12 = source.Result12
+        result.af = source.af
         result.SECTION_TYPE = source.SECTION_TYPE
         result.Paxial = source.Paxial
         result.AxialLoad = source.AxialLoad
@@ -158,7 +158,7 @@ Module PileResultCopier
         result.Result13 = source.Result13
         result.Result14 = source.Result14
         result.Vcap = source.Vcap
-        result.Result15 = source.Result15
+        result.MinorAxisShearCap = source.MinorAxisShearCap
         result.Pcap = source.Pcap
         result.StressCheck = source.StressCheck
         result.StressCheckP = source.StressCheckP
@@ -2386,22 +2386,22 @@ Module PileResultCopier
         Public MaxValue6 As Double
         Public Dxmax As Double
         Public Dymax As Double
-        Public MaxValue7 As Double
-        Public MaxValue8 As Double
-        Public MaxValue9 As Double
+        Public g As Double
+        Public h As Double
+        Public i As Double
         Public Pmax As Double
         Public Mmax As Double
         Public Vmax As Double
         Public Dmax As Double
         Public MmaxCAP As Double
-        Public MaxValue10 As Double
-        Public MaxValue11 As Double
-        Public MaxValue12 As Double
-        Public MaxValue13 As Double
+        Public j As Double
+        Public k As Double
+        Public l As Double
+        Public m As Double
         Public MaxValue14 As Double
         Public MaxValue15 As Double
-        Public MaxValue16 As Double
-        Public MaxValue17 As Double
+        Public p As Double
+        Public q As Double
         Public MaxValue18 As Double
         Public MaxValue19 As Double
         Public MaxValue20 As Double
@@ -2409,15 +2409,15 @@ Module PileResultCopier
         Public MaxValue22 As Double
         Public MaxValue23 As Double
         Public MaxValue24 As Double
-        Public MaxValue25 As Double
-        Public MaxValue26 As Double
-        Public MaxValue27 As Double
-        Public MaxValue28 As Double
-        Public MaxValue29 As Double
-        Public MaxValue30 As Double
-        Public MaxValue31 As Double
-        Public MaxValue32 As Double
-        Public MaxValue33 As Double
+        Public y As Double
+        Public z As Double
+        Public aa As Double
+        Public ab As Double
+        Public ac As Double
+        Public ad As Double
+        Public ae As Double
+        Public af As Double
+        Public ag As Double
     End Structure
 
     Public Structure PileResult
@@ -2457,7 +2457,7 @@ Module PileResultCopier
         Dim Result11 As Double
         Dim SoilReactionComb As Double
         Dim SoilForce As Double
-        Dim Result12 As Double
+        Dim af As Double
         Dim SECTION_TYPE As Integer
         Dim Paxial As Double
         Dim AxialLoad As Double
@@ -2468,7 +2468,7 @@ Module PileResultCopier
         Dim Result13 As Double
         Dim Result14 As Double
         Dim Vcap As Double
-        Dim Result15 As Double
+        Dim MinorAxisShearCap As Double
         Dim Pcap As Double
         Dim StressCheck As Double
         Dim StressCheckP As Double

@@ -300,7 +300,7 @@ Module SupportGroupUtils
                                 If element.Results.StressPoints IsNot Nothing Then
                                     Dim myCheckStage As Integer = Math.Min(Stage, element.Results.StressPoints.GetUpperBound(0))
                                     If myCheckStage >= 0 Then
-                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.StressPoints(myCheckStage).PYpileRES(0).b ^ 2 + element.Results.StressPoints(myCheckStage).PYpileRES(0).f ^ 2))
+                                        Dim myV As Double = Math.Max(myMax, Math.Sqrt(element.Results.StressPoints(myCheckStage).PYpileRES(0).ShearBottom ^ 2 + element.Results.StressPoints(myCheckStage).PYpileRES(0).ShearYYBottom ^ 2))
                                         Dim Tmax As Double = BinaryResources.GetDouble(1)
                                         Dim myAngle As Double = element.Footing.Element.Angle()
                                         myMax = myV + Tmax * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(myAngle)) * element.Results.StressPoints(myCheckStage).PYpileRES(0).Paxial)

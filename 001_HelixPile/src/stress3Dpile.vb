@@ -39,8 +39,8 @@ Partial Public Class PileModel
                         If Math.Sqrt((Math.Round(STRESS.XCoord(ii), 2) - Confina.xc) ^ 2.0# + (Math.Round(STRESS.YCoord(ii), 2) - Confina.yc) ^ 2.0# + (Math.Round(STRESS.ZCoord(ii), 2) - Confina.zc) ^ 2.0#) <= tolerance Then
                             ' A zero ProjectionLength yields an infinite or NaN Q_Y, not an
                             ' exception.
-                            STRESS.PYpileRES(ii).Q_Y = -Confina.spring.Fres(0) / Me.Nodes(ii).ProjectionLength
-                            STRESS.PYpileRES(ii).AXIAL = -Confina.spring.Fres(0)
+                            STRESS.PYpileRES(ii).SoilReactionX = -Confina.spring.Fres(0) / Me.Nodes(ii).ProjectionLength
+                            STRESS.PYpileRES(ii).SoilForce = -Confina.spring.Fres(0)
 
                             Exit For
                         End If
@@ -105,7 +105,7 @@ Partial Public Class PileModel
 
                     ' Axial force is stored with the opposite sign of the segment's N.
                     STRESS.PYpileRES(ii).Paxial = -segment.GetN(rr)
-                    STRESS.PYpileRES(ii).PALL = -segment.GetN(rr)
+                    STRESS.PYpileRES(ii).AxialLoad = -segment.GetN(rr)
                     STRESS.PYpileRES(ii).MomentBottom = segment.GetM1(rr + correctionLength - correctionOnLs)
                     STRESS.PYpileRES(ii).MTOP_XX = segment.GetM1(rr - correctionLength + correctionOf)
 
@@ -123,33 +123,33 @@ Partial Public Class PileModel
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).MYYCMPR = STRESS.PYpileRES(ii).MomentBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYBottom
-                    STRESS.PYpileRES(ii).MXXCMPR = STRESS.PYpileRES(ii).MTOP_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYTop
+                    STRESS.PYpileRES(ii).Result2 = STRESS.PYpileRES(ii).MomentBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYBottom
+                    STRESS.PYpileRES(ii).Result1 = STRESS.PYpileRES(ii).MTOP_XX * cosTheta - sinTheta * STRESS.PYpileRES(ii).MomentYYTop
 
-                    STRESS.PYpileRES(ii).MYYTMPR = STRESS.PYpileRES(ii).MomentBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYBottom
-                    STRESS.PYpileRES(ii).MXXTMPR = STRESS.PYpileRES(ii).MTOP_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYTop
+                    STRESS.PYpileRES(ii).Result6 = STRESS.PYpileRES(ii).MomentBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYBottom
+                    STRESS.PYpileRES(ii).Result5 = STRESS.PYpileRES(ii).MTOP_XX * sinTheta + cosTheta * STRESS.PYpileRES(ii).MomentYYTop
 
                     ' Shears rotate by the negative angle, the opposite sense to the moments.
                     cosTheta = Math.Cos(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).VXXCMPR = STRESS.PYpileRES(ii).ShearBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYBottom
-                    STRESS.PYpileRES(ii).VZZCMPR = STRESS.PYpileRES(ii).ShearTop * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYTop
+                    STRESS.PYpileRES(ii).Result4 = STRESS.PYpileRES(ii).ShearBottom * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYBottom
+                    STRESS.PYpileRES(ii).Result3 = STRESS.PYpileRES(ii).ShearTop * cosTheta - sinTheta * STRESS.PYpileRES(ii).ShearYYTop
 
                     ' Cosine is even, so this pair has the same values as the pair above, and the
                     ' T shears also rotate by the negative angle.
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    STRESS.PYpileRES(ii).VXXTMPR = STRESS.PYpileRES(ii).ShearBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYBottom
-                    STRESS.PYpileRES(ii).VZZTMPR = STRESS.PYpileRES(ii).ShearTop * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYTop
+                    STRESS.PYpileRES(ii).Result8 = STRESS.PYpileRES(ii).ShearBottom * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYBottom
+                    STRESS.PYpileRES(ii).Result7 = STRESS.PYpileRES(ii).ShearTop * sinTheta + cosTheta * STRESS.PYpileRES(ii).ShearYYTop
                     STRESS.PYpileRES(ii).DX = segment.GetDX(rr)
                     STRESS.PYpileRES(ii).DY = segment.GetDY(rr)
                     STRESS.PYpileRES(ii).DZ = segment.GetDZ(rr)
 
                     STRESS.PYpileRES(ii).Deflection = segment.GetRX(rr)
-                    STRESS.PYpileRES(ii).RY = segment.GetRY(rr)
-                    STRESS.PYpileRES(ii).RZ = segment.GetRZ(rr)
+                    STRESS.PYpileRES(ii).DeflectionY = segment.GetRY(rr)
+                    STRESS.PYpileRES(ii).Result9 = segment.GetRZ(rr)
 
                     Exit For
                 End If
@@ -197,7 +197,7 @@ Partial Public Class PileModel
                     stressRESpy(ii).Paxial = -segment.GetN(rr)
 
 
-                    stressRESpy(ii).PALL = -segment.GetN(rr)
+                    stressRESpy(ii).AxialLoad = -segment.GetN(rr)
                     ' Unlike the non-Dyna method, the 0.24 offset is applied on every segment.
                     stressRESpy(ii).MomentBottom = segment.GetM1(rr + correctionOnLs)
                     stressRESpy(ii).MTOP_XX = segment.GetM1(rr - correctionOnLs)
@@ -214,30 +214,30 @@ Partial Public Class PileModel
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).MYYCMPR = stressRESpy(ii).MomentBottom * cosTheta - sinTheta * stressRESpy(ii).MomentYYBottom
-                    stressRESpy(ii).MXXCMPR = stressRESpy(ii).MTOP_XX * cosTheta - sinTheta * stressRESpy(ii).MomentYYTop
+                    stressRESpy(ii).Result2 = stressRESpy(ii).MomentBottom * cosTheta - sinTheta * stressRESpy(ii).MomentYYBottom
+                    stressRESpy(ii).Result1 = stressRESpy(ii).MTOP_XX * cosTheta - sinTheta * stressRESpy(ii).MomentYYTop
 
-                    stressRESpy(ii).MYYTMPR = stressRESpy(ii).MomentBottom * sinTheta + cosTheta * stressRESpy(ii).MomentYYBottom
-                    stressRESpy(ii).MXXTMPR = stressRESpy(ii).MTOP_XX * sinTheta + cosTheta * stressRESpy(ii).MomentYYTop
+                    stressRESpy(ii).Result6 = stressRESpy(ii).MomentBottom * sinTheta + cosTheta * stressRESpy(ii).MomentYYBottom
+                    stressRESpy(ii).Result5 = stressRESpy(ii).MTOP_XX * sinTheta + cosTheta * stressRESpy(ii).MomentYYTop
 
                     cosTheta = Math.Cos(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).VXXCMPR = stressRESpy(ii).ShearBottom * cosTheta - sinTheta * stressRESpy(ii).ShearYYBottom
-                    stressRESpy(ii).VZZCMPR = stressRESpy(ii).ShearTop * cosTheta - sinTheta * stressRESpy(ii).ShearYYTop
+                    stressRESpy(ii).Result4 = stressRESpy(ii).ShearBottom * cosTheta - sinTheta * stressRESpy(ii).ShearYYBottom
+                    stressRESpy(ii).Result3 = stressRESpy(ii).ShearTop * cosTheta - sinTheta * stressRESpy(ii).ShearYYTop
 
                     cosTheta = Math.Cos(Me._rotationAngle / 360.0F * 2.0F * Math.PI)
                     sinTheta = Math.Sin(-Me._rotationAngle / 360.0F * 2.0F * Math.PI)
 
-                    stressRESpy(ii).VXXTMPR = stressRESpy(ii).ShearBottom * sinTheta + cosTheta * stressRESpy(ii).ShearYYBottom
-                    stressRESpy(ii).VZZTMPR = stressRESpy(ii).ShearTop * sinTheta + cosTheta * stressRESpy(ii).ShearYYTop
+                    stressRESpy(ii).Result8 = stressRESpy(ii).ShearBottom * sinTheta + cosTheta * stressRESpy(ii).ShearYYBottom
+                    stressRESpy(ii).Result7 = stressRESpy(ii).ShearTop * sinTheta + cosTheta * stressRESpy(ii).ShearYYTop
                     stressRESpy(ii).DX = segment.GetDX(rr)
                     stressRESpy(ii).DY = segment.GetDY(rr)
                     stressRESpy(ii).DZ = segment.GetDZ(rr)
 
                     stressRESpy(ii).Deflection = segment.GetRX(rr)
-                    stressRESpy(ii).RY = segment.GetRY(rr)
-                    stressRESpy(ii).RZ = segment.GetRZ(rr)
+                    stressRESpy(ii).DeflectionY = segment.GetRY(rr)
+                    stressRESpy(ii).Result9 = segment.GetRZ(rr)
 
                     Exit For
 
