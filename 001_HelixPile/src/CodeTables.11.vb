@@ -140,16 +140,16 @@ Partial Module CodeTables
             If IsActive(prova) = True Then
                 Dim pppath As New System.Drawing.Drawing2D.GraphicsPath
 
-                Dim JJ = obj.Piles(prova).Z.GetUpperBound(BinaryResources.GetInt(1))
+                Dim JJ = obj.StressPoints(prova).Z.GetUpperBound(BinaryResources.GetInt(1))
                 Dim idxMaxStressCheck As Integer = -1
                 Dim maxSC As Double = BinaryResources.GetDouble(8)
                 For r1 = BinaryResources.GetInt(0) To JJ Step BinaryResources.GetInt(0)
-                    Dim dUP As Single = obj.Piles(prova).Diameters(CInt(r1 - BinaryResources.GetInt(0))) * AM
-                    Dim dDOWN As Single = obj.Piles(prova).Diameters(r1) * AM
-                    s1 = CInt(offsetX + (obj.Piles(prova).X(CInt(r1 - BinaryResources.GetInt(0))) - D2x) * AM)
-                    t1 = CInt(offsetY + (obj.Piles(prova).Z(CInt(r1 - BinaryResources.GetInt(0))) - D2y) * BE * AN)
-                    t2 = CInt(offsetX + (obj.Piles(prova).X(r1) - D2x) * AM)
-                    a3 = CInt(offsetY + (obj.Piles(prova).Z(r1) - D2y) * BE * AN)
+                    Dim dUP As Single = obj.StressPoints(prova).Diameters(CInt(r1 - BinaryResources.GetInt(0))) * AM
+                    Dim dDOWN As Single = obj.StressPoints(prova).Diameters(r1) * AM
+                    s1 = CInt(offsetX + (obj.StressPoints(prova).X(CInt(r1 - BinaryResources.GetInt(0))) - D2x) * AM)
+                    t1 = CInt(offsetY + (obj.StressPoints(prova).Z(CInt(r1 - BinaryResources.GetInt(0))) - D2y) * BE * AN)
+                    t2 = CInt(offsetX + (obj.StressPoints(prova).X(r1) - D2x) * AM)
+                    a3 = CInt(offsetY + (obj.StressPoints(prova).Z(r1) - D2y) * BE * AN)
 
 
                     Upper_Left_Corner.X = CSng(s1 - dUP * Math.Sin(Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(11))
@@ -168,10 +168,10 @@ Partial Module CodeTables
                     pppath.AddLine(Lower_Right_Corner, Lower_Left_Corner)
                     pppath.CloseFigure()
 
-                    Dim cStress As Color = UnitConversions.interpolatedColor(obj.Piles(prova).PYpileRES(r1).StressCheckP)
+                    Dim cStress As Color = UnitConversions.interpolatedColor(obj.StressPoints(prova).PYpileRES(r1).StressCheckP)
 
-                    If obj.Piles(prova).PYpileRES(r1).StressCheckP > maxSC Then
-                        maxSC = obj.Piles(prova).PYpileRES(r1).StressCheckP
+                    If obj.StressPoints(prova).PYpileRES(r1).StressCheckP > maxSC Then
+                        maxSC = obj.StressPoints(prova).PYpileRES(r1).StressCheckP
                         idxMaxStressCheck = r1
                     End If
 
@@ -182,8 +182,8 @@ Partial Module CodeTables
                 If idxMaxStressCheck >= BinaryResources.GetInt(1) Then
                     If UnitConversions.ShowMeshLines Then
                         r1 = idxMaxStressCheck
-                        t2 = CInt(offsetX + (obj.Piles(prova).X(r1) - D2x + obj.Piles(prova).Diameters(r1)) * AM)
-                        a3 = CInt(offsetY + (obj.Piles(prova).Z(r1) - D2y) * BE * AN)
+                        t2 = CInt(offsetX + (obj.StressPoints(prova).X(r1) - D2x + obj.StressPoints(prova).Diameters(r1)) * AM)
+                        a3 = CInt(offsetY + (obj.StressPoints(prova).Z(r1) - D2y) * BE * AN)
 
                         Dim str = TextDecoder.Decode("", 60929) & Math.Round(maxSC, BinaryResources.GetInt(2))
                         g.DrawString(str, myfont9, Brushes.Black, t2, a3)

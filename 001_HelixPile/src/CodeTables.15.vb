@@ -10,9 +10,9 @@ Friend Partial Module CodeTables
             Dim MaxNumberOfStages As Integer = Me.IsActive.GetUpperBound(0)
             Dim ExtraRows As Integer, ContainsGEO As Boolean
 
-            If Renderer.Results.GeoResults IsNot Nothing Then
+            If Renderer.Results.StageResults IsNot Nothing Then
                 For i = 0 To Renderer.Results.IsActive.GetUpperBound(0)
-                    If Renderer.Results.GeoResults(i).PallGEO > 0 Then
+                    If Renderer.Results.StageResults(i).PallGEO > 0 Then
                         ContainsGEO = True
                         ExtraRows = 4
                         Exit For
@@ -136,13 +136,13 @@ Friend Partial Module CodeTables
                     Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.PallGEO(n1), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                     If ContainsGEO Then
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.GeoResults(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.GeoResults(n1).UltimateDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).UltimateDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.GeoResults(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.GeoResults(n1).AllowableDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).AllowableDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows
@@ -262,17 +262,17 @@ Friend Partial Module CodeTables
                 Table(1, n1) = System.Math.Round(HelixPlates(i).Allowance, 3)
                 Table(2, n1) = System.Math.Round(HelixPlates(i).PositionX, 3)
                 Table(3, n1) = System.Math.Round(HelixPlates(i).TopElevation, 3)
-                If Analysis.PlateResults(i).SafetyFactor(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.PlateResults(i).SafetyFactor(StageIndex), 2)
+                If Analysis.ar(i).SafetyFactor(StageIndex) >= 0 Then
+                    Table(4, n1) = System.Math.Round(Analysis.ar(i).SafetyFactor(StageIndex), 2)
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.PlateResults(i).Soil(StageIndex).FR, 2)
-                Table(6, n1) = System.Math.Round(Analysis.PlateResults(i).Soil(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.PlateResults(i).BearingFactor(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.PlateResults(i).Overburden(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.PlateResults(i).Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.PlateResults(i).AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(5, n1) = System.Math.Round(Analysis.ar(i).Soil(StageIndex).FR, 2)
+                Table(6, n1) = System.Math.Round(Analysis.ar(i).Soil(StageIndex).Cohesion, 3)
+                Table(7, n1) = System.Math.Round(Analysis.ar(i).BearingFactor(StageIndex), 3)
+                Table(8, n1) = System.Math.Round(Analysis.ar(i).Overburden(StageIndex), 3)
+                Table(9, n1) = System.Math.Round(Analysis.ar(i).Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(10, n1) = System.Math.Round(Analysis.ar(i).AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             Next
 
             If Design.Stages(StageIndex).Settings.IncludeTipResistance Then
@@ -281,17 +281,17 @@ Friend Partial Module CodeTables
                 Table(1, n1) = System.Math.Round(Me.Section.Allowance, 3)
                 Table(2, n1) = System.Math.Round(Me.Section.PositionX, 3)
                 Table(3, n1) = System.Math.Round(Me.Section.TopElevation, 3)
-                If Analysis.TipResult.SafetyFactor(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.TipResult.SafetyFactor(StageIndex), 2)
+                If Analysis.bh.SafetyFactor(StageIndex) >= 0 Then
+                    Table(4, n1) = System.Math.Round(Analysis.bh.SafetyFactor(StageIndex), 2)
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.TipResult.Soil(StageIndex).FR, 2)
-                Table(6, n1) = System.Math.Round(Analysis.TipResult.Soil(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.TipResult.BearingFactor(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.TipResult.Overburden(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.TipResult.Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.TipResult.AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(5, n1) = System.Math.Round(Analysis.bh.Soil(StageIndex).FR, 2)
+                Table(6, n1) = System.Math.Round(Analysis.bh.Soil(StageIndex).Cohesion, 3)
+                Table(7, n1) = System.Math.Round(Analysis.bh.BearingFactor(StageIndex), 3)
+                Table(8, n1) = System.Math.Round(Analysis.bh.Overburden(StageIndex), 3)
+                Table(9, n1) = System.Math.Round(Analysis.bh.Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(10, n1) = System.Math.Round(Analysis.bh.AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             End If
         End Sub
     End Class

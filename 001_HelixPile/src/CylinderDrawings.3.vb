@@ -32,7 +32,7 @@ Partial Module CylinderDrawings
             Next
         End Sub
         Public Function ReturnMaxDispDX() As Double
-            Return ReturnMaxDispDX(Results.DzVectors)
+            Return ReturnMaxDispDX(Results.StressPoints)
         End Function
         Public Function ReturnMaxDispDX(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
             'Returns the absolute maximum displacement
@@ -56,7 +56,7 @@ Partial Module CylinderDrawings
             End If
         End Sub
         Public Function ReturnMaxDispDY() As Double
-            Return ReturnMaxDispDY(Results.DzVectors)
+            Return ReturnMaxDispDY(Results.StressPoints)
         End Function
         Public Function ReturnMaxDispDY(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
             'Returns the absolute maximum displacement
@@ -98,7 +98,7 @@ Partial Module CylinderDrawings
             Next
         End Sub
         Public Function ReturnMaxDispRY() As Double
-            Return ReturnMaxDispRY(Results.DzVectors)
+            Return ReturnMaxDispRY(Results.StressPoints)
         End Function
         Public Function ReturnMaxDispRY(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
             'Returns the absolute maximum displacement
@@ -131,7 +131,7 @@ Partial Module CylinderDrawings
             Next
         End Sub
         Public Function ReturnMaxDispRX() As Double
-            Return ReturnMaxDispRX(Results.DzVectors)
+            Return ReturnMaxDispRX(Results.StressPoints)
         End Function
         Public Function ReturnMaxDispRX(ByRef DzVectors() As PileResultCopier.StressPoint) As Double
             'Returns the absolute maximum displacement
@@ -172,12 +172,12 @@ Partial Module CylinderDrawings
         Public Function ReturnMaxMinAxialCritical() As Double
             'Returns the maximum critical load from the max compressive and max tensile load
             Dim min As Double, max As Double
-            ReturnMaxMinAxial(min, max, Results.DzVectors)
+            ReturnMaxMinAxial(min, max, Results.StressPoints)
 
             If max >= Math.Abs(min) Then Return max Else Return min
         End Function
         Public Sub ReturnMaxMinAxial(ByRef MinPY As Double, ByRef MaxPY As Double)
-            ReturnMaxMinAxial(MinPY, MaxPY, Results.DzVectors)
+            ReturnMaxMinAxial(MinPY, MaxPY, Results.StressPoints)
         End Sub
         Public Sub ReturnMaxMinAxial(ByRef MinPY As Double, ByRef MaxPY As Double, ByRef INP() As PileResultCopier.StressPoint)
             Dim max As Double

@@ -6,9 +6,9 @@ Partial Module CylinderDrawings
 
             Dim l As New List(Of Integer)
 
-            For bj = 0 To Results.Piles(CInt(pileIndex)).NodeX.Count - 1
+            For bj = 0 To Results.StressPoints(CInt(pileIndex)).NodeX.Count - 1
                 Dim qs As Double
-                qs = Math.Sqrt((Results.Piles(CInt(pileIndex)).NodeX(bj) - centerX) ^ 2 + (Results.Piles(CInt(pileIndex)).NodeY(bj) - centerY) ^ 2 + (Results.Piles(CInt(pileIndex)).NodeZ(bj) - centerZ) ^ 2)
+                qs = Math.Sqrt((Results.StressPoints(CInt(pileIndex)).NodeX(bj) - centerX) ^ 2 + (Results.StressPoints(CInt(pileIndex)).NodeY(bj) - centerY) ^ 2 + (Results.StressPoints(CInt(pileIndex)).NodeZ(bj) - centerZ) ^ 2)
                 If Math.Round(qs, BinaryResources.GetInt(18)) >= Math.Round(minDistance, BinaryResources.GetInt(18)) And Math.Round(qs, BinaryResources.GetInt(18)) <= Math.Round(maxDistance, BinaryResources.GetInt(18)) Then
                     l.Add(bj)
 
@@ -42,18 +42,18 @@ Partial Module CylinderDrawings
 
             Dim bn, bm, bl As Double
 
-            bn = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).DX
-            bm = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).DY
-            bl = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).DZ
+            bn = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).DX
+            bm = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).DY
+            bl = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).DZ
             If Angle() <> BinaryResources.GetDouble(198) Then rotatePoint(bn, bm, bl, 0, 0, 0, 0, (Pile.Angle - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
             Dim d1, d2, d3, d4, d5, d6 As Double
 
-            d1 = Results.Piles(CInt(pileIndex)).NodeX(l(0)) + scale * bn
-            d2 = Results.Piles(CInt(pileIndex)).NodeY(l(0)) + scale * bm
-            d3 = Results.Piles(CInt(pileIndex)).NodeZ(l(0)) + scale * bl
-            d4 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).w
-            d5 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).x
-            d6 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(0)).y
+            d1 = Results.StressPoints(CInt(pileIndex)).NodeX(l(0)) + scale * bn
+            d2 = Results.StressPoints(CInt(pileIndex)).NodeY(l(0)) + scale * bm
+            d3 = Results.StressPoints(CInt(pileIndex)).NodeZ(l(0)) + scale * bl
+            d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).w
+            d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).x
+            d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).y
             Dim ls As SectionGraphicsStorage = DrawSection3DPipe(diameter, diameter - 2 * thickness, segmentLength, d1, d2, d3, 0, False, d4, d5, d6, sectionColor, no)
 
 
@@ -79,16 +79,16 @@ Partial Module CylinderDrawings
 
 
             For bj1 = 1 To np - 1
-                bn = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
-                bm = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
-                bl = Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
+                bn = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
+                bm = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
+                bl = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
                 If Angle() <> BinaryResources.GetDouble(198) Then rotatePoint(bn, bm, bl, 0, 0, 0, 0, (Pile.Angle - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
-                d1 = Results.Piles(CInt(pileIndex)).NodeX(l(bj1)) + scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
-                d2 = Results.Piles(CInt(pileIndex)).NodeY(l(bj1)) + scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
-                d3 = Results.Piles(CInt(pileIndex)).NodeZ(l(bj1)) + scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
-                d4 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).w
-                d5 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).x
-                d6 = scale * Results.Piles(CInt(pileIndex)).PYpileRES3D(l(bj1)).y
+                d1 = Results.StressPoints(CInt(pileIndex)).NodeX(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
+                d2 = Results.StressPoints(CInt(pileIndex)).NodeY(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
+                d3 = Results.StressPoints(CInt(pileIndex)).NodeZ(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
+                d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).w
+                d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).x
+                d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).y
                 ls = DrawSection3DPipe(diameter, diameter - 2 * thickness, segmentLength, d1, d2, d3, vertexcount / BinaryResources.GetDouble(43) + vertexcount / BinaryResources.GetDouble(43) * (bj1 - 1), True, d4, d5, d6, sectionColor, no)
 
 

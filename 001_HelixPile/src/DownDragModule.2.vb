@@ -142,20 +142,20 @@ Partial Module DownDragModule
         Public Shared Function UnifiedMethod(ByRef uliti As PileResultCopier.PileAnalysis, ByRef Node_ As Integer, ByRef NdragDepth As Double, ByRef PY_ As PileAnalysisModule4.PileAnalyzer, ByRef NPseries_ As SummaryTableBuilder.DesignSection, ByRef GWT As CodeTables.PileModel, ByRef HS_ As PileAnalysisModule3.PileAnalysisSettings, ByRef LoadGroupLoadCase As Loads.LoadGroup, ByRef AllLoadGroups As SummaryTableBuilder.LoadCalculator, ByRef Den As SoilCodeDefaults.SoilCodeSet, ByRef AllLoadCases As CountryLookup.ProjectModel) As Integer
             Dim IAT As Integer, DownDrag As Double = NdragDepth
             DownDrag = Math.Max(DownDrag, GWT.Lfree + kINCREMENT_Depth_Imperial) 'not less than Lfree
-            IAT = FindIatDepth(uliti.ths(Node_), DownDrag)
-            Dim uppbnd As Integer = uliti.ths(Node_).ZCoord.GetUpperBound(0), ShaftDisps(uppbnd) As Double, TipDisp(uppbnd) As Double
+            IAT = FindIatDepth(uliti.StressPoints(Node_), DownDrag)
+            Dim uppbnd As Integer = uliti.StressPoints(Node_).ZCoord.GetUpperBound(0), ShaftDisps(uppbnd) As Double, TipDisp(uppbnd) As Double
             Dim p1(uppbnd) As PileResultCopier.PYCurve, r1(uppbnd) As PileResultCopier.PYCurve
             Dim I As Integer, WORK1 As Double, WORK2 As Double, T_C_O_N(uppbnd) As Double, DIFFAT2 As Double, S1 As Double
             For I = 0 To uppbnd
-                ShaftDisps(I) = uliti.ths(Node_).SoilSettlement(I) - uliti.ths(Node_).SoilSettlement(uppbnd)
-                TipDisp(I) = uliti.ths(Node_).PYpileRES(I).DZ - uliti.ths(Node_).PYpileRES(uppbnd).DZ
+                ShaftDisps(I) = uliti.StressPoints(Node_).SoilSettlement(I) - uliti.StressPoints(Node_).SoilSettlement(uppbnd)
+                TipDisp(I) = uliti.StressPoints(Node_).PYpileRES(I).DZ - uliti.StressPoints(Node_).PYpileRES(uppbnd).DZ
 
-                PileResultCopier.CopyPYresponse(uliti.ths(Node_).PYResponsesP(I), p1(I))
-                PileResultCopier.CopyPYresponse(uliti.ths(Node_).PYResponsesR(I), r1(I))
+                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).PYResponsesP(I), p1(I))
+                PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).PYResponsesR(I), r1(I))
 
                 'distance to first node
 
-                T_C_O_N(I) = Math.Sqrt((uliti.ths(Node_).XCoord(I) - uliti.ths(Node_).XCoord(0)) ^ 2 + (uliti.ths(Node_).YCoord(I) - uliti.ths(Node_).YCoord(0)) ^ 2 + (uliti.ths(Node_).ZCoord(I) - uliti.ths(Node_).ZCoord(0)) ^ 2)
+                T_C_O_N(I) = Math.Sqrt((uliti.StressPoints(Node_).XCoord(I) - uliti.StressPoints(Node_).XCoord(0)) ^ 2 + (uliti.StressPoints(Node_).YCoord(I) - uliti.StressPoints(Node_).YCoord(0)) ^ 2 + (uliti.StressPoints(Node_).ZCoord(I) - uliti.StressPoints(Node_).ZCoord(0)) ^ 2)
             Next
 
             Dim K As Integer = 45
@@ -173,9 +173,9 @@ Partial Module DownDragModule
             For I = 1 To K
                 Dim LoadGPsingleload As New SummaryTableBuilder.LoadCalculator
 
-                PassDownDragFromShaftResistance(uliti.ths(Node_)) 'put first
+                PassDownDragFromShaftResistance(uliti.StressPoints(Node_)) 'put first
 
-                LoadGPsingleload = GenerateTrapezoidalLoadGroupForDownDrag(uliti.ths(Node_), DownDrag)
+                LoadGPsingleload = GenerateTrapezoidalLoadGroupForDownDrag(uliti.StressPoints(Node_), DownDrag)
 
                 If LoadGPsingleload Is Nothing Then
                     DownDrag += INC
@@ -185,20 +185,20 @@ Partial Module DownDragModule
 
                     Call PY_.PerformLateralAnalysisOneStage(Node_, 0, True, NPseries_, GWT, HS_, uliti, LoadGroupLoadCase, AllLoadGroups, Den.Cases(0).F_RES, LoadGPsingleload, IAT, False, Nothing, AllLoadCases, True, 0)
 
-                    WORK1 = uliti.ths(Node_).PYpileRES(IAT).DZ - uliti.ths(Node_).PYpileRES(uppbnd).DZ
+                    WORK1 = uliti.StressPoints(Node_).PYpileRES(IAT).DZ - uliti.StressPoints(Node_).PYpileRES(uppbnd).DZ
                     WORK2 = ShaftDisps(IAT) + WORK1
-                    S1 = uliti.ths(Node_).PYpileRES(uppbnd - 1).Settlement
+                    S1 = uliti.StressPoints(Node_).PYpileRES(uppbnd - 1).Settlement
                     If Find_VALatX(uliti.SS.Curves(Node_).Displacement, uliti.SS.Curves(Node_).Pressure, WORK2, DIFFAT2, 0) Then
                         If VAL_IsWithinTolerance(DIFFAT2, S1, S1 * RATIO) = True Then
                             For J = 0 To uppbnd
-                                PileResultCopier.CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
-                                PileResultCopier.CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).PYResponsesP(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).PYResponsesR(J))
                             Next
                             Return IAT
                         Else
                             For J = 0 To uppbnd
-                                PileResultCopier.CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
-                                PileResultCopier.CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.StressPoints(Node_).PYResponsesP(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.StressPoints(Node_).PYResponsesR(J))
                             Next
                             If DIFFAT2 > S1 Then
                                 DownDrag += INC
@@ -206,7 +206,7 @@ Partial Module DownDragModule
                                 INC *= 2
                                 DownDrag += -INC
                             End If
-                            IAT = FindIatDepth(uliti.ths(Node_), DownDrag)
+                            IAT = FindIatDepth(uliti.StressPoints(Node_), DownDrag)
                         End If
                     Else
                         Return -1

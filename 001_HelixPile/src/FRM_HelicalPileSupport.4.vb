@@ -223,15 +223,15 @@ Partial Public Class FRM_HelicalPileSupport
                 If HelX.ResultsExist(anIndex) = True Then
 
                     Try
-                        If HelX.LateralLOAD_TOP(anIndex).y IsNot Nothing Then
+                        If HelX.br(anIndex).y IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.LateralLOAD_TOP(anIndex).y.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.br(anIndex).y.GetUpperBound(0)
                                 Me.CorrelationGrid2.Rows.Add()
-                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.LateralLOAD_TOP(anIndex).P(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.LateralLOAD_TOP(anIndex).y(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.br(anIndex).P(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.br(anIndex).y(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                             Next
 
-                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.LateralLOAD_TOP(anIndex).P, HelX.LateralLOAD_TOP(anIndex).y)
+                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.br(anIndex).P, HelX.br(anIndex).y)
                             Me.CorrelationPicker2.addCurve(gcurve000, True)
                             Me.CorrelationPicker2.showPanel(False)
                             Me.CorrelationPicker2.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
@@ -244,20 +244,20 @@ Partial Public Class FRM_HelicalPileSupport
                     'LOAD_3 Data
 
                     Try
-                        If HelX.frcTen(anIndex).LateralPoints IsNot Nothing Then
+                        If HelX.LateralResultsX(anIndex).LateralPoints IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.frcTen(anIndex).LateralPoints.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.LateralResultsX(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.SecondCorrelationGrid.Rows.Add()
-                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.frcTen(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.frcTen(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.frcTen(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
                             Me.SecondCorrelationGrid.Columns.Item(0).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Finish + TextDecoder.Decode("", 59694)
                             Me.SecondCorrelationGrid.Columns.Item(1).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Material + TextDecoder.Decode("", 59694)
                             Me.SecondCorrelationGrid.Columns.Item(3).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Packaging + TextDecoder.Decode("", 59694)
 
-                            HelX.UpdateCorrelationControlPYlateral(HelX.frcTen(anIndex),
+                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralResultsX(anIndex),
                                                                    Me.SecondCorrelationPicker,
                                                                    anIndex)
                             If CountryLookup.LoadTestRecordsLat IsNot Nothing Then
@@ -276,13 +276,13 @@ Partial Public Class FRM_HelicalPileSupport
                     End Try
 
                     Try
-                        If HelX.frcTrans(anIndex).LateralPoints IsNot Nothing Then
+                        If HelX.LateralResultsY(anIndex).LateralPoints IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.frcTrans(anIndex).LateralPoints.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.LateralResultsY(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.ValueGrid.Rows.Add()
-                                Me.ValueGrid.Item(0, i).Value = Round(HelX.frcTrans(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.ValueGrid.Item(1, i).Value = Round(HelX.frcTrans(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.ValueGrid.Item(3, i).Value = Round(HelX.frcTrans(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
 
@@ -290,7 +290,7 @@ Partial Public Class FRM_HelicalPileSupport
                             Me.ValueGrid.Columns.Item(1).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Material + TextDecoder.Decode("", 59694)
                             Me.ValueGrid.Columns.Item(3).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Packaging + TextDecoder.Decode("", 59694)
 
-                            HelX.UpdateCorrelationControlPYlateral(HelX.frcTrans(anIndex),
+                            HelX.UpdateCorrelationControlPYlateral(HelX.LateralResultsY(anIndex),
                                                                    Me.CorrelationPicker3,
                                                                    anIndex)
 

@@ -132,11 +132,11 @@ Partial Friend Class FeModelImporter
     End Function
     Friend Sub ImportPilegroupProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pilegroup As FootingModule.Footing)
         For kp As Integer = BinaryResources.GetInt(1) To pilegroup.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.PYmodels(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
+            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.StressPoints(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
         Next
     End Sub
     Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As CylinderDrawings.PileRenderer)
-        ParsePilePropertiesToStressPoint(pile.Results.PYmodels(nStep), Piles(BinaryResources.GetInt(1)))
+        ParsePilePropertiesToStressPoint(pile.Results.StressPoints(nStep), Piles(BinaryResources.GetInt(1)))
     End Sub
     Sub ParsePilePropertiesToStressPoint(ByRef PYmodel As PileResultCopier.StressPoint, ByRef Pile As FEpile3D)
         Dim distance_to_section_z As Double = BinaryResources.GetDouble(241)

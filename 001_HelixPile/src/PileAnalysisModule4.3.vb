@@ -59,7 +59,7 @@ Partial Module PileAnalysisModule4
             Me.IsCalculated = True
             Results.IsFreeHeadAnalysis = False
             For ia = 0 To Results.IsActive.GetUpperBound(0)
-                Results.Redim_LateralStageResults(Results.LateralResults(ia), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), UserInput)
                 If Results.IsActive(ia) Then
                     CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
                 End If
@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
 
             Dim i4 As Integer = IDstage
             If Me.IsGrouted Then
-                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
                 If Results.IsActive(i4) Then
                     FemtoPileresults(i4, Results.StressPoints(i4))
 
@@ -135,7 +135,7 @@ Partial Module PileAnalysisModule4
                     CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
                 End If
             Else
-                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
                 If Results.IsActive(i4) Then
                     Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(SoilC1)
@@ -269,8 +269,8 @@ Partial Module PileAnalysisModule4
                 Dim FaultCheck As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(FaultCheck)
                 MyStages.Return_TempUserCode(ia, MyStages.Return_UserCodeIndex(), FaultCheck)
-                Results.Redim_LateralStageResults(Results.LateralResults(ia), StageDividers(ia))
-                Results.Redim_LateralStageResults(Results.LateralResults2(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralResultsY(ia), StageDividers(ia))
                 If Results.IsActive(ia) Then
                     If StageDividers(ia).Multipliers.MultipliersLoaded Then Continue For
                     Dim DWN As Integer = -1

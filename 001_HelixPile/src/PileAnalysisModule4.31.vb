@@ -9,7 +9,7 @@ Partial Module PileAnalysisModule4
             Dim POS() As PileResultCopier.PYCurve
             Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
             Dim lastElementFEM As Integer = pile.HelixPlates.GetUpperBound(0)
-            Dim oUnitResponse As Double = pyGrouting.HelixStages(lastElementFEM).StageLengths(UID)
+            Dim oUnitResponse As Double = pyGrouting.ar(lastElementFEM).StageLengths(UID)
             Dim pEy As Double = pile.HelixPlates(lastElementFEM).peu
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
@@ -35,7 +35,7 @@ Partial Module PileAnalysisModule4
                 TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL_Tension(lastElementFEM)
             End If
 
-            Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.HelixStages(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
+            Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.ar(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
             For i = 0 To lastElementFEM
                 PileResponses(i).POS = Math.Sqrt((pile.HelixPlates(i).X - PP_Point) ^ 2 + (pile.HelixPlates(i).Z - QQ_BASE) ^ 2 + (pile.HelixPlates(i).Y - RR_BASE) ^ 2)
             Next i
@@ -143,20 +143,20 @@ Partial Module PileAnalysisModule4
             Call SetYinputForPYresponse(PileResponses, POS, mode, Hs)
 
 
-            Call IterateSettlementsDetailedMethod_TENSION(pyGrouting.SettlementCurves(UID), PileResponses, POS, InelasticFFs, tExtractFriction, Hs)
+            Call IterateSettlementsDetailedMethod_TENSION(pyGrouting.br(UID), PileResponses, POS, InelasticFFs, tExtractFriction, Hs)
 
             'GET THE SETTLEMENT RESPONSE AS IT HAS BEEN CALCMULATED
             Dim maxsettlement As Double = Settlement.Settlement_Ymax
-            For i = 0 To pyGrouting.SettlementCurves(UID).Displacement.GetUpperBound(0)
-                If pyGrouting.SettlementCurves(UID).Displacement(i) > maxsettlement Then
-                    ReDim Preserve pyGrouting.SettlementCurves(UID).Displacement(i)
-                    ReDim Preserve pyGrouting.SettlementCurves(UID).Pressure(i)
+            For i = 0 To pyGrouting.br(UID).Displacement.GetUpperBound(0)
+                If pyGrouting.br(UID).Displacement(i) > maxsettlement Then
+                    ReDim Preserve pyGrouting.br(UID).Displacement(i)
+                    ReDim Preserve pyGrouting.br(UID).Pressure(i)
                     Exit For
                 End If
             Next i
 
             'CONVERT TO MM
-            GeometryHelpers.Array_Multiply(pyGrouting.SettlementCurves(UID).Displacement, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Multiply(pyGrouting.br(UID).Displacement, BinaryResources.GetDouble(3))
         End Sub
 
         Public Sub IterateSettlements_SimpleCylinderMode(ByRef pResult As PileResultCopier.PYCurve, ByRef OckelWholeResponse_P_y As PileResultCopier.PYCurve, ByRef OckelAlteredResponse As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement As Double, ByRef Depth_FullPileDisplacement_FORWALL As Double, ByRef RogerLinearEq As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement_FORWALLBack As Double)
@@ -213,12 +213,12 @@ Partial Module PileAnalysisModule4
             Dim PER As Double
             Dim POS() As PileResultCopier.PYCurve
             Dim InelasticPys() As Double
-            Dim oUnitResponse As Double = pyGrouting.TipStage.StageCapacities(UID)
-            Dim uPEy As Double = pyGrouting.TipStage.CorrectionFactor
+            Dim oUnitResponse As Double = pyGrouting.bh.StageCapacities(UID)
+            Dim uPEy As Double = pyGrouting.bh.CorrectionFactor
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
             Dim NumBEctorDiameters As Integer = 3
-            Dim pEy As Double = pyGrouting.TipStage.Depth
+            Dim pEy As Double = pyGrouting.bh.Depth
             Dim NonHelicalFlag As Integer = 1
             Dim PBeDisp As Double = 0.0#
             Dim TipBearing As Boolean = False
@@ -229,12 +229,12 @@ Partial Module PileAnalysisModule4
             Dim Hs() As Double
 
             If IsTension = True Then
-                oUnitResponse = pyGrouting.TipStage.StageLengths(UID)
-                uPEy = pyGrouting.TipStage.CorrectionFactor
+                oUnitResponse = pyGrouting.bh.StageLengths(UID)
+                uPEy = pyGrouting.bh.CorrectionFactor
                 NonHelicalFlag = -1
             Else
                 TipBearing = True
-                PBeDisp = pyGrouting.TipStage.ReturnNetPastPressure(UID)
+                PBeDisp = pyGrouting.bh.ReturnNetPastPressure(UID)
                 If Settlement.ConsiderDisturbanceEffects = True Then
                     If CodeTables.PileHandler IsNot Nothing Then
                         TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
@@ -247,8 +247,8 @@ Partial Module PileAnalysisModule4
 
             STT2 = 1.0#
             If IsTension = True Then
-                If pyGrouting.TipStage.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then STT2 = BinaryResources.GetDouble(320)
-            ElseIf pyGrouting.TipStage.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then
+                If pyGrouting.bh.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then STT2 = BinaryResources.GetDouble(320)
+            ElseIf pyGrouting.bh.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then
                 STT2 = BinaryResources.GetDouble(308)
             Else
                 If pyGrouting.PultGEO(UID) > BinaryResources.GetDouble(2742) * UnitConversions.DetermineUnitConvertorForce(2, MyProject.ProjectInfo.UnitSystem) Then
@@ -259,9 +259,9 @@ Partial Module PileAnalysisModule4
             ReDim P(0)
 
             Call PassPtoPYresponse(P(0), oUnitResponse, FirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, STT2)
-            Call SetPYresponse_Plate(UID, P(0), pyGrouting.TipStage, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
-            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.TipStage.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
-            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.TipStage.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.bh, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.bh.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.bh.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
 
 
             'SET ALSO THE SHAFT FRICTION MOBILIZATION
@@ -308,16 +308,16 @@ Partial Module PileAnalysisModule4
             'GET X-Y INPUT STRESS-STRAIN
             SetYinputForPYresponse(P, POS, Math.Max(FirstMObilizationFlag, BinaryResources.GetInt(21)), Hs)
 
-            IterateSettlementsDetailedMethod(pyGrouting.SettlementCurves(UID), P, POS, InelasticPys, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(pyGrouting.br(UID), P, POS, InelasticPys, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
 
             If IsTension = True Then
                 'CONVERT TO MM
-                GeometryHelpers.Array_Multiply(pyGrouting.SettlementCurves(UID).Displacement, BinaryResources.GetDouble(3))
+                GeometryHelpers.Array_Multiply(pyGrouting.br(UID).Displacement, BinaryResources.GetDouble(3))
 
-                Dim res As Integer = pyGrouting.SettlementCurves(UID).Displacement.GetUpperBound(0)
-                If pyGrouting.SettlementCurves(UID).Displacement(res) = 0.0# Then
-                    ReDim Preserve pyGrouting.SettlementCurves(UID).Displacement(res - 1)
-                    ReDim Preserve pyGrouting.SettlementCurves(UID).Pressure(res - 1)
+                Dim res As Integer = pyGrouting.br(UID).Displacement.GetUpperBound(0)
+                If pyGrouting.br(UID).Displacement(res) = 0.0# Then
+                    ReDim Preserve pyGrouting.br(UID).Displacement(res - 1)
+                    ReDim Preserve pyGrouting.br(UID).Pressure(res - 1)
                 End If
             End If
 
@@ -339,9 +339,9 @@ Partial Module PileAnalysisModule4
             Dim PER As Double
             Dim POS() As PileResultCopier.PYCurve
             Dim lastElementFEM As Integer = 0
-            Dim oUnitResponse As Double = pyGrouting.TipStage.StageCapacities(UID)
-            Dim uPEy As Double = pyGrouting.TipStage.CorrectionFactor
-            Dim pEy As Double = pyGrouting.TipStage.Depth
+            Dim oUnitResponse As Double = pyGrouting.bh.StageCapacities(UID)
+            Dim uPEy As Double = pyGrouting.bh.CorrectionFactor
+            Dim pEy As Double = pyGrouting.bh.Depth
             Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
             Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
             Dim NumBEctorDiameters As Integer = 3
@@ -353,11 +353,11 @@ Partial Module PileAnalysisModule4
             Dim pExiounFunction As Double
             Dim Hs() As Double
             If IsTension = True Then
-                oUnitResponse = pyGrouting.HelixStages(0).StageLengths(UID)
+                oUnitResponse = pyGrouting.ar(0).StageLengths(UID)
                 uPEy = pile.HelixPlates(0).peu
             Else
                 TipBearing = True
-                PBeDisp = pyGrouting.TipStage.ReturnNetPastPressure(UID)
+                PBeDisp = pyGrouting.bh.ReturnNetPastPressure(UID)
                 If Settlement.ConsiderDisturbanceEffects = True Then
                     If CodeTables.PileHandler IsNot Nothing Then
                         TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
@@ -372,9 +372,9 @@ Partial Module PileAnalysisModule4
 
 
             Call PassPtoPYresponse(P(0), oUnitResponse, punchFirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, 1.0#)
-            Call SetPYresponse_Plate(UID, P(0), pyGrouting.TipStage, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
-            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.TipStage.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
-            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.TipStage.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.bh, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.bh.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.bh.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
 
             'SET ALSO THE SHAFT FRICTION MOBILIZATION
             TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
@@ -409,9 +409,9 @@ Partial Module PileAnalysisModule4
 
             SetYinputForPYresponse(P, POS, punchFirstMObilizationFlag, Hs)
             If Not pile.GeneralType = 2 Then
-                IterateSettlementsDetailedMethod_NLstrSECTION(tofRef, pyGrouting.SettlementCurves(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+                IterateSettlementsDetailedMethod_NLstrSECTION(tofRef, pyGrouting.br(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
             Else
-                IterateSettlementsPlateBaseNoShaft_NLstrSECTION(pyGrouting.SettlementCurves(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+                IterateSettlementsPlateBaseNoShaft_NLstrSECTION(pyGrouting.br(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
             End If
         End Sub
 

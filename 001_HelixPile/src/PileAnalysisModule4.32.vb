@@ -58,9 +58,9 @@ Partial Friend Module PileAnalysisModule4
 
             Dim nStep As Integer = BinaryResources.GetInt(21)
 
-            Dim k = R.ru.GetUpperBound(0)
+            Dim k = R.ar.GetUpperBound(0)
 
-            Dim Tip_U_Spring As Double = R.ru(0).StageCapacities(i) + R.BHRel.u0(i)
+            Dim Tip_U_Spring As Double = R.ar(0).StageCapacities(i) + R.BHRel.u0(i)
             Dim Tip_Disp As Double = R.BHRel.InitialDisplacement + pier.HelixPlates(0).peu
             Dim posUP As Double = Settings.Settlement_Shaft_EXP
             Dim GmaxFACTOR As Double = Settings.Settlement_Shaft_RM
@@ -88,7 +88,7 @@ Partial Friend Module PileAnalysisModule4
             Dim Checkvalue As Double
             Dim VoLow As Boolean
             If PassLoad_Vs_Disp_Vs_Length Then
-                Tip_U_Spring = R.ru(0).StageLengths(i)
+                Tip_U_Spring = R.ar(0).StageLengths(i)
                 Tip_Disp = pier.HelixPlates(0).peu
             Else
                 VoLow = True
@@ -98,7 +98,7 @@ Partial Friend Module PileAnalysisModule4
 
 
             'Set tip parameters and limit kl value  of springs, etc:
-            SetPYresponse_Plate(i, Fed(0), R.ru(0), Tip_U_Spring, Tip_Disp, INITIAL_q_ur(0), Settings, kS, True, VoLow, Checkvalue, pier)
+            SetPYresponse_Plate(i, Fed(0), R.ar(0), Tip_U_Spring, Tip_Disp, INITIAL_q_ur(0), Settings, kS, True, VoLow, Checkvalue, pier)
 
 
             Fed(0).POS = Math.Sqrt(((pier.HelixPlates(0).X - Xpoint_Shaft) ^ 2) + ((pier.HelixPlates(0).Z - Zpoint_Shaft) ^ 2))
@@ -109,15 +109,15 @@ Partial Friend Module PileAnalysisModule4
 
 
                     If PassLoad_Vs_Disp_Vs_Length Then
-                        Tip_U_Spring = R.ru(ii).StageLengths(i)
+                        Tip_U_Spring = R.ar(ii).StageLengths(i)
                     Else
-                        Tip_U_Spring = R.ru(ii).StageCapacities(i)
+                        Tip_U_Spring = R.ar(ii).StageCapacities(i)
                     End If
 
                     If Tip_U_Spring <> 0 Then
                         PassPtoPYresponse(Fed(ii), Tip_U_Spring, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
                         Fed(ii).POS = Math.Sqrt((pier.HelixPlates(ii).X - Xpoint_Shaft) ^ 2 + (pier.HelixPlates(ii).Z - Zpoint_Shaft) ^ 2)
-                        SetPYresponse_Plate(i, Fed(ii), R.ru(ii), Tip_U_Spring, pier.HelixPlates(ii).peu, INITIAL_q_ur(ii), Settings, kS, True, False, 0, pier)
+                        SetPYresponse_Plate(i, Fed(ii), R.ar(ii), Tip_U_Spring, pier.HelixPlates(ii).peu, INITIAL_q_ur(ii), Settings, kS, True, False, 0, pier)
                     Else
                         Fed(ii).Pressure = New Double(1) {}
                         Fed(ii).Displacement = New Double(1) {}
@@ -137,7 +137,7 @@ Partial Friend Module PileAnalysisModule4
 
 
             'Loop through shaft friction graps , assign Y values
-            Dim kk = R.ru_f(i).ZCoord.GetUpperBound(0)
+            Dim kk = R.StressPoints(i).ZCoord.GetUpperBound(0)
             Dim FricD(kk - 1) As PileResultCopier.PYCurve
             Dim STR_Dens(kk - 1) As Double
             Dim AXIAL_Strain As Double = 0
@@ -165,38 +165,38 @@ Partial Friend Module PileAnalysisModule4
                 Dim IntegratedStress_i As Double = 0
 
                 If GroutL Then
-                    CircumferenceAppliedToShaft_iMINUS1 = Return_ShaftGroutPerimeterAtPoint(R.ru_f(i), ii - 1, pile, project, pier, Nothing)
-                    CircumferenceAppliedToShaft_i = Return_ShaftGroutPerimeterAtPoint(R.ru_f(i), ii, pile, project, pier, Nothing)
+                    CircumferenceAppliedToShaft_iMINUS1 = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii - 1, pile, project, pier, Nothing)
+                    CircumferenceAppliedToShaft_i = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii, pile, project, pier, Nothing)
                     CircumferenceAppliedToShaftFriction = BinaryResources.GetDouble(17) * (CircumferenceAppliedToShaft_iMINUS1 + CircumferenceAppliedToShaft_i)
                 End If
 
-                IntegratedStress_i = IntegrateStressPointsShaftFriction(R.ru_f(i), ii - 1, ii, CircumferenceAppliedToShaftFriction, IntegratedStress_iMINUS1)
+                IntegratedStress_i = IntegrateStressPointsShaftFriction(R.StressPoints(i), ii - 1, ii, CircumferenceAppliedToShaftFriction, IntegratedStress_iMINUS1)
                 AXIAL_Strain += IntegratedStress_i
                 PassPtoPYresponse(FricD(cnt), IntegratedStress_i, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
-                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.ru_f(i).SoilLayers(ii), R.ru_f(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.ru_f(i).SoilLayers(ii).v)
+                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.StressPoints(i).SoilLayers(ii), R.StressPoints(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.StressPoints(i).SoilLayers(ii).v)
 
                 If IntegratedStress_i > 0 Then
 
                     If GroutL Then
-                        Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.ru_f(i), ii, pile, project, pier, UseFriction, Nothing)
-                        Dia_i = Math.Max(Dia_i, R.ru_f(i).Diameters(ii))
+                        Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.StressPoints(i), ii, pile, project, pier, UseFriction, Nothing)
+                        Dia_i = Math.Max(Dia_i, R.StressPoints(i).Diameters(ii))
 
                         Dim DIA_Factor As Double = Dia_i / project.ProjectInfo.Span
 
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, DIA_Factor, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
                                                     project.ProjectInfo, pier.HelixPlates(0).D, posUP, GmaxFACTOR,
-                                                    R.ru_f(i).SoilLayers(ii).Model, R.ru_f(i).SoilLayers(ii).UseStrainSoftening, R.ru_f(i).SoilLayers(ii), DIA_Factor, Settings, pier)
+                                                    R.StressPoints(i).SoilLayers(ii).Model, R.StressPoints(i).SoilLayers(ii).UseStrainSoftening, R.StressPoints(i).SoilLayers(ii), DIA_Factor, Settings, pier)
                     Else
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, Dp, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
                                                     project.ProjectInfo, pier.HelixPlates(0).D, posUP, GmaxFACTOR,
-                                                    R.ru_f(i).SoilLayers(ii).Model, R.ru_f(i).SoilLayers(ii).UseStrainSoftening, R.ru_f(i).SoilLayers(ii), Dp, Settings, pier)
+                                                    R.StressPoints(i).SoilLayers(ii).Model, R.StressPoints(i).SoilLayers(ii).UseStrainSoftening, R.StressPoints(i).SoilLayers(ii), Dp, Settings, pier)
                     End If
                 End If
-                FricD(cnt).POS = Math.Sqrt(((R.ru_f(i).XCoord(ii - 1) - Xpoint_Shaft) ^ 2) + ((R.ru_f(i).ZCoord(ii - 1) - Zpoint_Shaft) ^ 2))
+                FricD(cnt).POS = Math.Sqrt(((R.StressPoints(i).XCoord(ii - 1) - Xpoint_Shaft) ^ 2) + ((R.StressPoints(i).ZCoord(ii - 1) - Zpoint_Shaft) ^ 2))
 
                 If IntegratedStress_iMINUS1 > 0 Then
                     'axial shaft end bearing load (Tension + Compression)
-                    Dim DistPile2RuF = Math.Sqrt(((pier.CoordX - R.ru_f(i).XCoord(ii - 1)) ^ 2) + ((pier.CoordZ - R.ru_f(i).ZCoord(ii - 1)) ^ 2))   'Settlement in plate mode is computed based on this
+                    Dim DistPile2RuF = Math.Sqrt(((pier.CoordX - R.StressPoints(i).XCoord(ii - 1)) ^ 2) + ((pier.CoordZ - R.StressPoints(i).ZCoord(ii - 1)) ^ 2))   'Settlement in plate mode is computed based on this
 
                     STR_Dens(cnt) = Kaxial_Shaft(i, pile, IntegratedStress_iMINUS1, Settings, project.ProjectInfo,
                                                   Settings.Settlement_IncludeCorrosion, True,
@@ -212,18 +212,18 @@ Partial Friend Module PileAnalysisModule4
             Dim arr_Y() As Double
             SetYinputForPYresponse(Fed, FricD, BinaryResources.GetInt(21), arr_Y)
 
-            IterateSettlementsDetailedMethod(R.SettlementCurves(i), Fed, FricD, STR_Dens, S_Cap, arr_Y, False, BinaryResources.GetInt(71))
+            IterateSettlementsDetailedMethod(R.br(i), Fed, FricD, STR_Dens, S_Cap, arr_Y, False, BinaryResources.GetInt(71))
 
 
             If PassLoad_Vs_Disp_Vs_Length Then
                 Dim MaxTipAllowableDisp = Settings.Settlement_Ymax 'Meter
-                For tIndex = 1 To R.SettlementCurves(i).Displacement.GetUpperBound(0) ' find allowable Load step and apply Load step
-                    If R.SettlementCurves(i).Displacement(tIndex) > MaxTipAllowableDisp Then
-                        ReDim Preserve R.SettlementCurves(i).Displacement(tIndex), R.SettlementCurves(i).Pressure(tIndex)
+                For tIndex = 1 To R.br(i).Displacement.GetUpperBound(0) ' find allowable Load step and apply Load step
+                    If R.br(i).Displacement(tIndex) > MaxTipAllowableDisp Then
+                        ReDim Preserve R.br(i).Displacement(tIndex), R.br(i).Pressure(tIndex)
                         Exit For
                     End If
                 Next
-                GeometryHelpers.Array_Multiply(R.SettlementCurves(i).Displacement, BinaryResources.GetDouble(3))
+                GeometryHelpers.Array_Multiply(R.br(i).Displacement, BinaryResources.GetDouble(3))
             End If
         End Sub
 

@@ -6,12 +6,12 @@ Partial Module PileAnalysisModule4
         Public Sub SetPYshaftSpringsNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
             ' Spring j spans nodes j - 1 and j, so entry 0 is not filled here. The scaling loop
             ' below still runs from 0 and skips a curve with no Displacement array.
-            For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.BarMesh(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
@@ -44,8 +44,8 @@ Partial Module PileAnalysisModule4
                     ' Li is measured in the X–Z plane only, from that point to the last helix
                     ' plate, while Ln below also includes the Y offset.
                     Li = Sqrt((.HelixPlates(imax).X - Yi) ^ 2 + (.HelixPlates(imax).Z - Zi) ^ 2)
-                    For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.BarMesh(i).XCoord(j - 1) - Yi) ^ 2 + (rebarMeshes.BarMesh(i).ZCoord(j - 1) - Zi) ^ 2 + (rebarMeshes.BarMesh(i).YCoord(j - 1) - Xi) ^ 2)
+                    For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).XCoord(j - 1) - Yi) ^ 2 + (rebarMeshes.StressPoints(i).ZCoord(j - 1) - Zi) ^ 2 + (rebarMeshes.StressPoints(i).YCoord(j - 1) - Xi) ^ 2)
 
                         Dim igbetweenA1 As Boolean = True
                         ' A node at exactly Li still counts as inside.
@@ -54,18 +54,18 @@ Partial Module PileAnalysisModule4
                         End If
 
 
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesP(j), isAutomate, igbetweenA1, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, igbetweenA1, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesP(j), isAutomate, False, countSection, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.BarMesh(i).PYResponsesP.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.BarMesh(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesP.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesP(j), supportFemInfo.ProjectInfo)
                 Next
             End If
 
@@ -100,36 +100,36 @@ Partial Module PileAnalysisModule4
                     Li = Sqrt((.HelixPlates(imax).X - Xi) ^ 2 + (.HelixPlates(imax).Z - Zi) ^ 2)
 
 
-                    For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)
-                        Dim Ln As Double = Sqrt((rebarMeshes.BarMesh(i).XCoord(j - 1) - Xi) ^ 2 + (rebarMeshes.BarMesh(i).ZCoord(j - 1) - Zi) ^ 2)
+                    For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
+                        Dim Ln As Double = Sqrt((rebarMeshes.StressPoints(i).XCoord(j - 1) - Xi) ^ 2 + (rebarMeshes.StressPoints(i).ZCoord(j - 1) - Zi) ^ 2)
 
                         Dim IsLastPoint As Boolean = True
                         If Ln > Li Then
                             IsLastPoint = False
                         End If
-                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesR(j), False, IsLastPoint, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                        SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, IsLastPoint, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                     Next
                 End With
             Else
-                For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)
-                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
+                For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
+                    SetPYshaftSpring(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes, FinSeti)
                 Next
             End If
 
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.BarMesh(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
         Public Sub SetPYshaftSpringsTensionNH(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
             Dim Tshaft As Double = -1
-            For j As Integer = 1 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)
-                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.BarMesh(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)
+            For j As Integer = 1 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
+                SetPYshaftSpringNH(i, j - 1, j, structureID, supportFemInfo, iW, rebarMeshes.StressPoints(i).PYResponsesR(j), False, False, Tshaft, ActivePile, rebarSpringSets, rebarMeshes)
             Next
             If islastZone Then
-                For j As Integer = 0 To rebarMeshes.BarMesh(i).PYResponsesR.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.BarMesh(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
+                For j As Integer = 0 To rebarMeshes.StressPoints(i).PYResponsesR.GetUpperBound(0)
+                    PYresponseModifyYunit(rebarMeshes.StressPoints(i).PYResponsesR(j), supportFemInfo.ProjectInfo)
                 Next
             End If
         End Sub
@@ -214,12 +214,12 @@ Partial Module PileAnalysisModule4
             ' negative primary horizontal value.
             Dim isCompressionZone As Boolean = 1
 
-            PassSectionTypeToStressPoints(rebarMeshes.BarMesh(i), i, CountryLookup.HelicalAnchors(ActivePile.Index), ActivePile)
+            PassSectionTypeToStressPoints(rebarMeshes.StressPoints(i), i, CountryLookup.HelicalAnchors(ActivePile.Index), ActivePile)
             Dim isTension As Boolean = 0
             If LG.HorizontalXPrimary(i) < 0 Then
                 isTension = 1
             End If
-            SetStressPointSurfaceAngles(rebarMeshes.BarMesh(i), i, supportFemInfo, isTension, ActivePile)
+            SetStressPointSurfaceAngles(rebarMeshes.StressPoints(i), i, supportFemInfo, isTension, ActivePile)
 
             Dim CountSectionAxial As Integer = 21
             ' Stays False through every call below, since none of them assigns it. The Span
@@ -244,15 +244,15 @@ Partial Module PileAnalysisModule4
 
         End Sub
         Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByRef ActivePile As CodeTables.PileModel)
-            SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesTop(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesTop(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
             ' The tip passes 0 as its tension factor, so any tension branch built for the tip has
             ' zero pressure. Its compression branch keeps factor 1.
-            SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesTop(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
+            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesTop(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
@@ -277,27 +277,27 @@ Partial Module PileAnalysisModule4
                 Else
                     Iuplift2 = True
                 End If
-                SetPlatePYresponse(i, rebarMeshes.HelixStages(j).PyResponsesTop(i), rebarMeshes.HelixStages(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
+                SetPlatePYresponse(i, rebarMeshes.ar(j).PyResponsesTop(i), rebarMeshes.ar(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                    PYresponseModifyYunit(rebarMeshes.ar(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
         Public Sub SetPlatePYresponsesTensionNH(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByRef ActivePile As CodeTables.PileModel)
             Dim ColumnIndex As Integer = -1
-            SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesBottom(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesBottom(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
             Dim ColumnIndex As Integer = -1
             ' Called with ColumnIndex -1, so the tip builds only a tension curve, and the factor 0
             ' leaves every pressure in it at zero.
-            SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesBottom(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+            SetPlatePYresponse(i, rebarMeshes.bh.PyResponsesBottom(i), rebarMeshes.bh, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
                 Dim TensileFactor As Double = 1
                 Dim PlasticFactor As Double = 1
@@ -308,12 +308,12 @@ Partial Module PileAnalysisModule4
                     PlasticFactor = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(j)
                 End If
                 SetActiveFactorsForPYplateResponse(i, j, Dempfactor, Temp2factor, ActivePile, rebarMeshes)
-                SetPlatePYresponse(i, rebarMeshes.HelixStages(j).PyResponsesBottom(i), rebarMeshes.HelixStages(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
+                SetPlatePYresponse(i, rebarMeshes.ar(j).PyResponsesBottom(i), rebarMeshes.ar(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.bh.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
+                    PYresponseModifyYunit(rebarMeshes.ar(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub

@@ -241,32 +241,32 @@ Partial Friend Module PileAnalysisModule4
 
         Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As CodeTables.HelicalAnchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef HelixGeo As CodeTables.PileModel, ByVal MultiplePYmethods As Boolean)
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.PYcapacityInfo(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.StageResults(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
             Dim FSj As Double
             If Not MultiplePYmethods Then
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.PYcapacityInfo(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.Bearing(StagesIndex), Criteria(j), LoadResults.PYcapacityInfo(StagesIndex).PYs(j), LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_d(j), LoadResults.PYcapacityInfo(StagesIndex).Pult(j))
-                        If LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) Then
+                        LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                        If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
-                            LoadResults.PYcapacityInfo(StagesIndex).Pall(j) = LoadResults.PYcapacityInfo(StagesIndex).Pult(j) / FSj
-                            LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.Bearing(StagesIndex), LoadResults.PYcapacityInfo(StagesIndex).Pall(j))
+                            LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
+                            LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
             Else
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.PYcapacityInfo(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
-                    GeometryHelpers.Array_Multiply(LoadResults.PYcapacityInfo(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.Bearing(StagesIndex), Criteria(j), LoadResults.PYcapacityInfo(StagesIndex).PYs(j), LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_d(j), LoadResults.PYcapacityInfo(StagesIndex).Pult(j))
-                        If LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) Then
+                        LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                        If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
-                            LoadResults.PYcapacityInfo(StagesIndex).Pall(j) = LoadResults.PYcapacityInfo(StagesIndex).Pult(j) / FSj
-                            LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.Bearing(StagesIndex), LoadResults.PYcapacityInfo(StagesIndex).Pall(j))
+                            LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
+                            LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
@@ -276,7 +276,7 @@ Partial Friend Module PileAnalysisModule4
         Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef HelixGeo As CodeTables.PileModel, ByRef LoadResults As PileResultCopier.PileAnalysis, Optional ByVal MultiplePYmethods As Boolean = False)
             If Criteria Is Nothing Then Return
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.PYcapacityInfo(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.StageResults(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
             Dim FSj As Double
             For j As Integer = 0 To CriteriaCount
                 Dim Reverse As Integer = 1
@@ -285,13 +285,13 @@ Partial Friend Module PileAnalysisModule4
                 '           Must have: Ymax_Helical as y_totalCorroded  (y_original' - y TotalAxialWear)
                 '           I.e. this input NEEDS to be the corroded ymax!!!
                 '------------------------------------------------------------------------------------
-                Criteria(j).SetPYgraphPYresponseNH(LoadResults.PYcapacityInfo(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
+                Criteria(j).SetPYgraphPYresponseNH(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
                 If MultiplePYmethods Then
-                    GeometryHelpers.Array_Multiply(LoadResults.PYcapacityInfo(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
                 End If
                 If Criteria(j).IsUltimateCriterion Then
-                    LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.Bearing(StagesIndex), Criteria(j), LoadResults.PYcapacityInfo(StagesIndex).PYs(j), LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_d(j), LoadResults.PYcapacityInfo(StagesIndex).Pult(j))
-                    If LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) Then
+                    LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                    If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
                         fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                         FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
                         If fsData.Stages(StagesIndex).SoilCode_Use Or fsData.Stages(StagesIndex).UseMultipleCodes Then
@@ -306,8 +306,8 @@ Partial Friend Module PileAnalysisModule4
                                 End If
                             End If
                         End If
-                        LoadResults.PYcapacityInfo(StagesIndex).Pall(j) = LoadResults.PYcapacityInfo(StagesIndex).Pult(j) / FSj
-                        LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.Bearing(StagesIndex), LoadResults.PYcapacityInfo(StagesIndex).Pall(j))
+                        LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
+                        LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                     End If
                 End If
             Next
@@ -372,26 +372,26 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
         Private Sub SetDesignLoads_PYresponseList(ByRef StagesIndex As Integer, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef LoadResults As PileResultCopier.PileAnalysis)
-            LoadResults.PYcapacityInfo(StagesIndex).PallGEO = BinaryResources.GetDouble(3)
-            LoadResults.PYcapacityInfo(StagesIndex).PultGEO = BinaryResources.GetDouble(3)
-            LoadResults.PYcapacityInfo(StagesIndex).yGEO = BinaryResources.GetDouble(8)
-            LoadResults.PYcapacityInfo(StagesIndex).dGEO = BinaryResources.GetDouble(8)
+            LoadResults.StageResults(StagesIndex).PallGEO = BinaryResources.GetDouble(3)
+            LoadResults.StageResults(StagesIndex).PultGEO = BinaryResources.GetDouble(3)
+            LoadResults.StageResults(StagesIndex).yGEO = BinaryResources.GetDouble(8)
+            LoadResults.StageResults(StagesIndex).dGEO = BinaryResources.GetDouble(8)
             Dim FoundCriterion As Boolean
             For j As Integer = 0 To Criteria.GetUpperBound(0)
                 If Criteria(j).IsUltimateCriterion Then
-                    If LoadResults.PYcapacityInfo(StagesIndex).UltimateReached(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
+                    If LoadResults.StageResults(StagesIndex).UltimateReached(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
                         If Not FoundCriterion Then
-                            LoadResults.PYcapacityInfo(StagesIndex).PallGEO = LoadResults.PYcapacityInfo(StagesIndex).Pall(j)
-                            LoadResults.PYcapacityInfo(StagesIndex).PultGEO = LoadResults.PYcapacityInfo(StagesIndex).Pult(j)
-                            LoadResults.PYcapacityInfo(StagesIndex).yGEO = LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_y(j)
-                            LoadResults.PYcapacityInfo(StagesIndex).dGEO = LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_d(j)
+                            LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
+                            LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
+                            LoadResults.StageResults(StagesIndex).yGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_y(j)
+                            LoadResults.StageResults(StagesIndex).dGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_d(j)
                             FoundCriterion = True
                         Else
-                            If LoadResults.PYcapacityInfo(StagesIndex).Pall(j) < LoadResults.PYcapacityInfo(StagesIndex).PallGEO Then
-                                LoadResults.PYcapacityInfo(StagesIndex).PallGEO = LoadResults.PYcapacityInfo(StagesIndex).Pall(j)
-                                LoadResults.PYcapacityInfo(StagesIndex).PultGEO = LoadResults.PYcapacityInfo(StagesIndex).Pult(j)
-                                LoadResults.PYcapacityInfo(StagesIndex).yGEO = LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_y(j)
-                                LoadResults.PYcapacityInfo(StagesIndex).dGEO = LoadResults.PYcapacityInfo(StagesIndex).UltimateLoad_d(j)
+                            If LoadResults.StageResults(StagesIndex).Pall(j) < LoadResults.StageResults(StagesIndex).PallGEO Then
+                                LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
+                                LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
+                                LoadResults.StageResults(StagesIndex).yGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_y(j)
+                                LoadResults.StageResults(StagesIndex).dGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_d(j)
                             End If
                         End If
                     End If
@@ -400,12 +400,12 @@ Partial Friend Module PileAnalysisModule4
         End Sub
 
         Public Sub SetStressRatios_PYresponseList(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef LoadCase As Loads.LoadGroup)
-            If LoadResults.PYcapacityInfo IsNot Nothing Then
+            If LoadResults.StageResults IsNot Nothing Then
                 Dim StressRatio As Double
-                Dim StagesCount As Integer = LoadResults.PYcapacityInfo.GetUpperBound(0)
+                Dim StagesCount As Integer = LoadResults.StageResults.GetUpperBound(0)
                 For k As Integer = 0 To StagesCount
-                    If LoadResults.PYcapacityInfo(k).PallGEO > BinaryResources.GetDouble(8) Then
-                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.PYcapacityInfo(k).PallGEO
+                    If LoadResults.StageResults(k).PallGEO > BinaryResources.GetDouble(8) Then
+                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.StageResults(k).PallGEO
                         LoadResults.SettlementRatio(k) = Math.Max(LoadResults.SettlementRatio(k), StressRatio)
                         LoadResults.CompressionRatio(k) = Math.Max(LoadResults.CompressionRatio(k), StressRatio)
                         LoadResults.StressCheck(k) = Math.Max(LoadResults.StressCheck(k), StressRatio)
@@ -416,15 +416,15 @@ Partial Friend Module PileAnalysisModule4
 
         Public Function PYresponseList_CriticalPallGEO(ByRef ProjectFile As SummaryTableBuilder.DesignSection, ByRef MinPultGEO As Double, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef LoadCase As Loads.LoadGroup) As Boolean
             Dim SettlementRatioCritical As Double
-            If LoadResults.PYcapacityInfo IsNot Nothing Then
+            If LoadResults.StageResults IsNot Nothing Then
                 Dim StressRatio As Double
                 MinPultGEO = BinaryResources.GetDouble(252)
-                Dim StagesCount As Integer = LoadResults.PYcapacityInfo.GetUpperBound(0)
+                Dim StagesCount As Integer = LoadResults.StageResults.GetUpperBound(0)
                 For k As Integer = 0 To StagesCount
-                    If LoadResults.PYcapacityInfo(k).PallGEO > BinaryResources.GetDouble(8) Then
-                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.PYcapacityInfo(k).PallGEO
+                    If LoadResults.StageResults(k).PallGEO > BinaryResources.GetDouble(8) Then
+                        StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.StageResults(k).PallGEO
                         If StressRatio > SettlementRatioCritical Then
-                            MinPultGEO = Math.Min(MinPultGEO, LoadResults.PYcapacityInfo(k).PallGEO)
+                            MinPultGEO = Math.Min(MinPultGEO, LoadResults.StageResults(k).PallGEO)
                             PYresponseList_CriticalPallGEO = True
                         End If
                     End If
@@ -442,8 +442,8 @@ Partial Friend Module PileAnalysisModule4
                 Fy_Used = LoadResults.Fy(StagesIndex)
             End If
             PerformSettlementAnalysis_NonLinearPileSection(StagesIndex, ProjectFile, cCase, BoringData, UseFilSoil, ShaftIsGrouted, HelixGeo, ProjectDesignCases, LoadResults)
-            SettlementPYtrim(LoadResults.Bearing(StagesIndex), ProjectFile.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
-            Fy_Used = Math.Min(Fy_Used, BinaryResources.GetDouble(50) * LoadResults.Bearing(StagesIndex).Pressure(LoadResults.Bearing(StagesIndex).Pressure.GetUpperBound(0)))
+            SettlementPYtrim(LoadResults.br(StagesIndex), ProjectFile.ProjectInfo, ProjectDesignCases.Settlement_Ymax)
+            Fy_Used = Math.Min(Fy_Used, BinaryResources.GetDouble(50) * LoadResults.br(StagesIndex).Pressure(LoadResults.br(StagesIndex).Pressure.GetUpperBound(0)))
             PerformAcceptanceTestsNH(StagesIndex, PileProject, Fy_Used, ProjectFile.ProjectInfo, CodeTables.PileSettlementCriteria, ProjectDesignCases, ProjectFile, HelixGeo, LoadResults)
             If ProjectDesignCases.DefineCapFromSettlement Then SetDesignLoads_PYresponseList(StagesIndex, CodeTables.PileSettlementCriteria, LoadResults)
         End Sub

@@ -64,7 +64,7 @@ Partial Module PileAnalysisModule4
                         If analysis.Fx(loadIndex) >= BinaryResources.GetDouble(8) Then
                             analysis.o(loadIndex) = PASS
                         Else
-                            analysis.StageValue7(loadIndex) = PASS
+                            analysis.StrUpliftRatio(loadIndex) = PASS
                         End If
 
                     End If

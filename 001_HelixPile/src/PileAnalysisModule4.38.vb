@@ -127,9 +127,9 @@ Partial Module PileAnalysisModule4
                 If Param.StressCheck > 1 Then
                     Param.StressCheck = Param.StressCheck
                 End If
-                Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), Param.StressCheck)
-                Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), Param.StressCheckV)
-                Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheckV)
+                Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), Param.StressCheck)
+                Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), Param.StressCheckV)
+                Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheckV)
                 Exit Sub
             End If
 
@@ -176,7 +176,7 @@ Partial Module PileAnalysisModule4
                 End If
 
                 PointResults.PYpileRES(StressPointIndex).StressCheck = Param.StressCheck
-                Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), Param.StressCheck)
+                Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), Param.StressCheck)
                 Exit Sub
             End If
 
@@ -267,16 +267,16 @@ Partial Module PileAnalysisModule4
             If Double.IsNaN(ChecksX(0).StressCheck) Then
                 StressPointIndex = StressPointIndex
             End If
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), ChecksX(0).StressCheck)
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), ChecksX(0).StressCheckV)
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), ChecksY(0).StressCheck)
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), ChecksY(0).StressCheckV)
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheck)
-            Analysis.DesignStressPointIndex(StageIndex) = Max(Analysis.DesignStressPointIndex(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheckV)
-            If Double.IsNaN(Analysis.DesignStressPointIndex(StageIndex)) Then
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), ChecksX(0).StressCheck)
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), ChecksX(0).StressCheckV)
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), ChecksY(0).StressCheck)
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), ChecksY(0).StressCheckV)
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheck)
+            Analysis.n(StageIndex) = Max(Analysis.n(StageIndex), PointResults.PYpileRES(StressPointIndex).StressCheckV)
+            If Double.IsNaN(Analysis.n(StageIndex)) Then
                 StressPointIndex = StressPointIndex
             End If
-            If Analysis.DesignStressPointIndex(StageIndex) > 1 Then
+            If Analysis.n(StageIndex) > 1 Then
                 StressPointIndex = StressPointIndex
             End If
 

@@ -118,13 +118,13 @@ Partial Module PileAnalysisModule4
 
             End If
 
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), Checks(0).StressCheck)
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), Checks(0).StressCheckV)
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), ChecksInverse(0).StressCheck)
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), ChecksInverse(0).StressCheckV)
+            Fint.n(gwp) = Max(Fint.n(gwp), Checks(0).StressCheck)
+            Fint.n(gwp) = Max(Fint.n(gwp), Checks(0).StressCheckV)
+            Fint.n(gwp) = Max(Fint.n(gwp), ChecksInverse(0).StressCheck)
+            Fint.n(gwp) = Max(Fint.n(gwp), ChecksInverse(0).StressCheckV)
 
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), cpts.PYpileRES(cp).StressCheck)
-            Fint.StressPoint(gwp) = Max(Fint.StressPoint(gwp), cpts.PYpileRES(cp).StressCheckV)
+            Fint.n(gwp) = Max(Fint.n(gwp), cpts.PYpileRES(cp).StressCheck)
+            Fint.n(gwp) = Max(Fint.n(gwp), cpts.PYpileRES(cp).StressCheckV)
 
         End Sub
 

@@ -107,12 +107,12 @@ Partial Module PileAnalysisModule4
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
-                existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResults(istage).LateralPoints, BinaryResources.GetInt(1))
+                existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResultsX(istage).LateralPoints, BinaryResources.GetInt(1))
                 If eq.PrimaryResults.AnalysisType = BinaryResources.GetInt(0) Then
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
-                    existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResults2(istage).LateralPoints, BinaryResources.GetInt(0))
+                    existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResultsY(istage).LateralPoints, BinaryResources.GetInt(0))
                 End If
                 Pres.LateralPYsprings = eq.getLateralPYsprings(Pile, SurcargeLoadOnWaterTable)
             End If

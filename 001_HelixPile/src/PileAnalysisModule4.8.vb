@@ -47,24 +47,24 @@ Partial Module PileAnalysisModule4
 				End If
 				'Geotechnical Check
 				If MarginOfSafetyResults.PallGEO(i) > 0 Then
-					MarginOfSafetyResults.GeoRatio(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallGEO(i)
-					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>GC</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.GeoRatio(i), 2), "", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEO(i), PassedProject.ProjectInfo.DecimalNumbers))
+					MarginOfSafetyResults.l(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallGEO(i)
+					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>GC</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.l(i), 2), "", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEO(i), PassedProject.ProjectInfo.DecimalNumbers))
 				Else
 					GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>GC</sub>", "N/A", "Positive")
-					MarginOfSafetyResults.GeoRatio(i) = 99.9999
+					MarginOfSafetyResults.l(i) = 99.9999
 				End If
 
-				If MarginOfSafetyResults.PallGEOUplift(i) > 0 Then
-					MarginOfSafetyResults.GeoUpliftRatio(i) = System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)) / MarginOfSafetyResults.PallGEOUplift(i)
-					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minGC</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.GeoUpliftRatio(i), 2), "", Math.Round(System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEOUplift(i), PassedProject.ProjectInfo.DecimalNumbers))
+				If MarginOfSafetyResults.u(i) > 0 Then
+					MarginOfSafetyResults.m(i) = System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)) / MarginOfSafetyResults.u(i)
+					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minGC</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.m(i), 2), "", Math.Round(System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.u(i), PassedProject.ProjectInfo.DecimalNumbers))
 				ElseIf PassedFoundation.GeneralType = 3 Then
 					'do nothing no reduction in uplift from weight
 				Else
 					GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>minGC</sub>", "N/A", "Negative")
-					MarginOfSafetyResults.GeoUpliftRatio(i) = 99.9999
+					MarginOfSafetyResults.m(i) = 99.9999
 				End If
 
-				MarginOfSafetyResults.GeoMaxRatio(i) = System.Math.Max(MarginOfSafetyResults.GeoRatio(i), MarginOfSafetyResults.GeoUpliftRatio(i))
+				MarginOfSafetyResults.CompressionCheck(i) = System.Math.Max(MarginOfSafetyResults.l(i), MarginOfSafetyResults.m(i))
 				If UseMobAxialForSTRcheckAxial = False Then
 					'Structural Check
 					'Compression Structrual Check
@@ -79,81 +79,81 @@ Partial Module PileAnalysisModule4
 							End If
 						End If
 						If IncludeExternalRCforCompression = True Then
-							MarginOfSafetyResults.StrRatio(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallSTR(i)
-							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StrRatio(i), 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers))
+							MarginOfSafetyResults.o(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallSTR(i)
+							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.o(i), 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers))
 						Else
 							GCRatioReports(i).Add_SimpleText("F<sub>x</sub> less than compresisve capacity above the bottom of soil. Check axial capacities in detail report.")
 							Dim MaxCompressiveStrength = Math.Max(MarginOfSafetyResults.Fx(i), 0)
-							Dim BottomOfSoilPcap As Double = MarginOfSafetyResults.AnchorLoadsandResistance(i).PYpileRES(0).Pcap
-							GCRatioReports(i).Add_SimpleEqual("", "P<sub>cap</sub>", Math.Round(MarginOfSafetyResults.AnchorLoadsandResistance(i).PYpileRES(0).Pcap, PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+							Dim BottomOfSoilPcap As Double = MarginOfSafetyResults.StressPoints(i).PYpileRES(0).Pcap
+							GCRatioReports(i).Add_SimpleEqual("", "P<sub>cap</sub>", Math.Round(MarginOfSafetyResults.StressPoints(i).PYpileRES(0).Pcap, PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
 							If BottomOfSoilPcap = 0 Then BottomOfSoilPcap = MarginOfSafetyResults.PallSTR(i)
 							Dim MaxComp1 As Double = MaxCompressiveStrength / BottomOfSoilPcap
 							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp1, 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(BottomOfSoilPcap, PassedProject.ProjectInfo.DecimalNumbers))
 
-							Dim PaxialTopSoil As Double = MarginOfSafetyResults.AnchorLoadsandResistance(i).PYpileRES(IndexOfPointInRC).Paxial
+							Dim PaxialTopSoil As Double = MarginOfSafetyResults.StressPoints(i).PYpileRES(IndexOfPointInRC).Paxial
 							If IndexOfPointInRC > 0 Then
-								PaxialTopSoil = Max(PaxialTopSoil, MarginOfSafetyResults.AnchorLoadsandResistance(i).PYpileRES(IndexOfPointInRC - 1).Paxial)
+								PaxialTopSoil = Max(PaxialTopSoil, MarginOfSafetyResults.StressPoints(i).PYpileRES(IndexOfPointInRC - 1).Paxial)
 							End If
 							GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "P<sub>top-of-ground</sub>", Math.Round(PaxialTopSoil, PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
 							GCRatioReports(i).Add_SimpleEqual("", "P<sub>a</sub>", Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
 							Dim MaxComp2 As Double = PaxialTopSoil / MarginOfSafetyResults.PallSTR(i)
 							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp2, 2), "", Math.Round(System.Math.Max(PaxialTopSoil, 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers))
 
-							MarginOfSafetyResults.StrRatio(i) = System.Math.Max(MaxComp1, MaxComp2)
-							GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>STR</sub>", "max", "(", "max", "", Math.Round(MarginOfSafetyResults.StrRatio(i), 2), ", 0)")
+							MarginOfSafetyResults.o(i) = System.Math.Max(MaxComp1, MaxComp2)
+							GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>STR</sub>", "max", "(", "max", "", Math.Round(MarginOfSafetyResults.o(i), 2), ", 0)")
 						End If
 					Else
-						MarginOfSafetyResults.StrRatio(i) = 99.9999
+						MarginOfSafetyResults.o(i) = 99.9999
 						GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>STR</sub>", "N/A", "Positive")
 					End If
 					If MarginOfSafetyResults.PallSTR(i) > 0 Then
-						MarginOfSafetyResults.StrUpliftRatio(i) = System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)) / MarginOfSafetyResults.PallSTRUplift(i)
-						GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minSTR</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StrUpliftRatio(i), 2), "", Math.Round(System.Math.Max(System.Math.Abs(MarginOfSafetyResults.Deflection(i)), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTRUplift(i), PassedProject.ProjectInfo.DecimalNumbers))
+						MarginOfSafetyResults.StrUpliftRatio(i) = System.Math.Abs(Min(MarginOfSafetyResults.Deflection(i), 0)) / MarginOfSafetyResults.w(i)
+						GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minSTR</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StrUpliftRatio(i), 2), "", Math.Round(System.Math.Max(System.Math.Abs(MarginOfSafetyResults.Deflection(i)), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.w(i), PassedProject.ProjectInfo.DecimalNumbers))
 					Else
 						MarginOfSafetyResults.StrUpliftRatio(i) = 99.9999
 						GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>minSTR</sub>", "N/A", "Positive")
 					End If
 
 					If IsEarthQuakeGroup = True Then
-						Dim MaxSeismicuplift As Double = System.Math.Max(MarginOfSafetyResults.StrRatio(i), MarginOfSafetyResults.StrUpliftRatio(i))
+						Dim MaxSeismicuplift As Double = System.Math.Max(MarginOfSafetyResults.o(i), MarginOfSafetyResults.StrUpliftRatio(i))
 						GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>minSTRseismic</sub>", "max", "β<sub>minSTR</sub>", "max", "β<sub>STR</sub>", Math.Round(MaxSeismicuplift, 2), ", 0)")
-						Dim FinalSeismicRatio As Double = System.Math.Max(MarginOfSafetyResults.StrMaxRatio(i), MaxSeismicuplift)
+						Dim FinalSeismicRatio As Double = System.Math.Max(MarginOfSafetyResults.n(i), MaxSeismicuplift)
 						GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>u,combined</sub>", "max", "(", "max", "", Math.Round(FinalSeismicRatio, 2), ", 0)")
-						MarginOfSafetyResults.StrMaxRatio(i) = FinalSeismicRatio
+						MarginOfSafetyResults.n(i) = FinalSeismicRatio
 					Else
-						MarginOfSafetyResults.StrMaxRatio(i) = System.Math.Max(MarginOfSafetyResults.StrRatio(i), MarginOfSafetyResults.StrUpliftRatio(i))
-						GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>u,combined</sub>", "max", "β<sub>minSTR</sub>", "max", "β<sub>STR</sub>", Math.Round(MarginOfSafetyResults.StrMaxRatio(i), 2), ", 0)")
+						MarginOfSafetyResults.n(i) = System.Math.Max(MarginOfSafetyResults.o(i), MarginOfSafetyResults.StrUpliftRatio(i))
+						GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>u,combined</sub>", "max", "β<sub>minSTR</sub>", "max", "β<sub>STR</sub>", Math.Round(MarginOfSafetyResults.n(i), 2), ", 0)")
 					End If
-					If MarginOfSafetyResults.StrMaxRatio(i) >= MarginOfSafetyResults.CriticalStructural Then
+					If MarginOfSafetyResults.n(i) >= MarginOfSafetyResults.CriticalStructural Then
 						MarginOfSafetyResults.CriticalStructuralIndex = i
-						MarginOfSafetyResults.CriticalStructural = System.Math.Max(MarginOfSafetyResults.CriticalStructural, MarginOfSafetyResults.StrMaxRatio(i))
+						MarginOfSafetyResults.CriticalStructural = System.Math.Max(MarginOfSafetyResults.CriticalStructural, MarginOfSafetyResults.n(i))
 					End If
 
-					MarginOfSafetyResults.StressCheck(i) = System.Math.Max(MarginOfSafetyResults.StressCheck(i), MarginOfSafetyResults.StrMaxRatio(i))
+					MarginOfSafetyResults.StressCheck(i) = System.Math.Max(MarginOfSafetyResults.StressCheck(i), MarginOfSafetyResults.n(i))
 				End If
 				'NO MOB Structural
-				MarginOfSafetyResults.GeoMaxRatio(i) = System.Math.Max(MarginOfSafetyResults.GeoRatio(i), MarginOfSafetyResults.GeoUpliftRatio(i))
-				GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>NOMOB</sub>", "max", "β<sub>minGC</sub>", "max", "β<sub>GC</sub>", Math.Round(MarginOfSafetyResults.GeoMaxRatio(i), 2), ", 0)")
+				MarginOfSafetyResults.CompressionCheck(i) = System.Math.Max(MarginOfSafetyResults.l(i), MarginOfSafetyResults.m(i))
+				GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>NOMOB</sub>", "max", "β<sub>minGC</sub>", "max", "β<sub>GC</sub>", Math.Round(MarginOfSafetyResults.CompressionCheck(i), 2), ", 0)")
 
-				If MarginOfSafetyResults.GeoMaxRatio(i) >= MarginOfSafetyResults.CriticalCompression Then
+				If MarginOfSafetyResults.CompressionCheck(i) >= MarginOfSafetyResults.CriticalCompression Then
 					MarginOfSafetyResults.CriticalCompressionIndex = i
-					MarginOfSafetyResults.CriticalCompression = System.Math.Max(MarginOfSafetyResults.CriticalCompression, MarginOfSafetyResults.GeoMaxRatio(i))
+					MarginOfSafetyResults.CriticalCompression = System.Math.Max(MarginOfSafetyResults.CriticalCompression, MarginOfSafetyResults.CompressionCheck(i))
 				End If
 
-				If MarginOfSafetyResults.GeoRatio(i) >= MarginOfSafetyResults.CriticalTension Then
+				If MarginOfSafetyResults.l(i) >= MarginOfSafetyResults.CriticalTension Then
 					MarginOfSafetyResults.CriticalTensionIndex = i
-					MarginOfSafetyResults.CriticalTension = System.Math.Max(MarginOfSafetyResults.GeoRatio(i), MarginOfSafetyResults.CriticalTension)
+					MarginOfSafetyResults.CriticalTension = System.Math.Max(MarginOfSafetyResults.l(i), MarginOfSafetyResults.CriticalTension)
 				End If
-				If MarginOfSafetyResults.GeoUpliftRatio(i) > MarginOfSafetyResults.CriticalTotal Then
+				If MarginOfSafetyResults.m(i) > MarginOfSafetyResults.CriticalTotal Then
 					MarginOfSafetyResults.CriticalTotalIndex = i
-					MarginOfSafetyResults.CriticalTotal = MarginOfSafetyResults.GeoUpliftRatio(i)
+					MarginOfSafetyResults.CriticalTotal = MarginOfSafetyResults.m(i)
 				End If
 				If UseMobAxialForSTRcheckAxial = False Then
-					MarginOfSafetyResults.StressCheck(i) = System.Math.Max(MarginOfSafetyResults.GeoMaxRatio(i), MarginOfSafetyResults.StrMaxRatio(i))
+					MarginOfSafetyResults.StressCheck(i) = System.Math.Max(MarginOfSafetyResults.CompressionCheck(i), MarginOfSafetyResults.n(i))
 
 					GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>Max</sub>", "max", "β<sub>NOMOB</sub>", "max", "β<sub>u,combined</sub>", Math.Round(MarginOfSafetyResults.StressCheck(i), 2), ", 0)")
 				Else
-					MarginOfSafetyResults.StressCheck(i) = MarginOfSafetyResults.GeoMaxRatio(i)
+					MarginOfSafetyResults.StressCheck(i) = MarginOfSafetyResults.CompressionCheck(i)
 					GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>Max</sub>", Math.Round(MarginOfSafetyResults.StressCheck(i), 2), "Positive")
 				End If
 

@@ -16,7 +16,7 @@ Partial Module PileAnalysisModule4
                 direction = -1
             End If
             results.PultSTR(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, direction, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
-            results.PultSTR_Tension(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
+            results.x(stage) = AxialCapacityWithPileSTRcode_NH_ULT(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.MySupportSteelCodeULT), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(BinaryResources.GetInt(0)), project)
 
             If settings.UseMobAxialForSTRcheckAxial Then
                 report.Add_SimpleText(TextDecoder.Decode("", 62833))
@@ -27,7 +27,7 @@ Partial Module PileAnalysisModule4
                 report.Add_SimpleText(TextDecoder.Decode("", 62957) & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
                 results.PallSTR(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, direction, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
                 report.Add_SimpleEqual(TextDecoder.Decode("", 62633), TextDecoder.Decode("", 60333), CStr(Math.Round(results.PallSTR(stage), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), section.ProjectInfo.Material)
-                results.PallSTR_Tension(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, -1, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
+                results.w(stage) = AxialCapacityWithPileSTRcode_NH(pile, stage, -1, BuildingCodeTables.Standards(settings.PileSTRcode), section.ProjectInfo, report, BinaryResources.GetInt(1) <> 0, results, settings, project)
                 Return
             End If
 
@@ -44,7 +44,7 @@ Partial Module PileAnalysisModule4
             Dim allowable As Double = settings.Adhesion.AllSTR
             results.PallSTR(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, direction, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
             report.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59981), CStr(Math.Round(allowable, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58557))
-            results.PallSTR_Tension(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
+            results.w(stage) = AxialCapacityWithPileSTRcode_NH_DES(pile, -1, SlabDesign.MaterialCodes(section.ConcCodeIndex), SteelCodes.CodeRecords(section.SteelCodeIndex), section.ProjectInfo, TimberDesignModule.TimberDesignCodes(section.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, factor, project)
         End Sub
 
         Public Sub SetAxialStructuralCapacity_Helical(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef stage As Integer, ByRef anchors As CodeTables.HelicalAnchor(), ByRef report As FormulaFormatting.FractionBuilder, ByRef results As PileResultCopier.PileAnalysis)
@@ -75,8 +75,8 @@ Partial Module PileAnalysisModule4
                 CalculateCapacityDueToCorrosion(stage, anchors(pile.Index), report, results)
             End If
 
-            results.PultSTR_Tension(stage) = results.PultSTR(stage)
-            results.PallSTR_Tension(stage) = results.PallSTR(stage)
+            results.x(stage) = results.PultSTR(stage)
+            results.w(stage) = results.PallSTR(stage)
         End Sub
 
         Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef section As SummaryTableBuilder.DesignSection, ByRef pile As CodeTables.PileModel, ByRef results As PileResultCopier.PileAnalysis)
@@ -174,16 +174,16 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Sub PassWaveResultsToHelicalPileResults(ByRef stage As Integer, ByRef results As PileResultCopier.PileAnalysis, ByRef wave As DeformationPlotHelpers.PileRecord, ByRef angle As Double)
-            For i As Integer = BinaryResources.GetInt(1) To results.NodeResults(stage).WaveLoadX.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If If(Not (results.NodeResults(stage).Z(i) <= wave.Depth), 1, 0) = BinaryResources.GetInt(1) And If(Not (results.NodeResults(stage).Z(i) >= wave.Spacing), 1, 0) = BinaryResources.GetInt(1) Then
+            For i As Integer = BinaryResources.GetInt(1) To results.StressPoints(stage).WaveLoadX.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If If(Not (results.StressPoints(stage).Z(i) <= wave.Depth), 1, 0) = BinaryResources.GetInt(1) And If(Not (results.StressPoints(stage).Z(i) >= wave.Spacing), 1, 0) = BinaryResources.GetInt(1) Then
                     Dim pressure As Double
-                    pressure = GeometryHelpers.Find_VALinBetweenX(results.NodeResults(stage).Z(i), wave.Spacing, wave.Radius, wave.Depth, BinaryResources.GetDouble(8))
-                    results.NodeResults(stage).WaveLoadX(i) += results.NodeResults(stage).TribWidthX(i) * pressure * Math.Cos(angle)
-                    results.NodeResults(stage).WaveLoadY(i) += results.NodeResults(stage).TribWidthY(i) * pressure * Math.Sin(angle)
-                ElseIf results.NodeResults(stage).Z(i) < wave.Spacing And If(Not (results.NodeResults(stage).Z(i) >= wave.Height), 1, 0) = BinaryResources.GetInt(1) Then
-                    Dim lowerPressure As Double = GeometryHelpers.Find_VALinBetweenX(results.NodeResults(stage).Z(i), wave.Height, wave.Thickness, wave.Spacing, wave.Radius)
-                    results.NodeResults(stage).WaveLoadX(i) += results.NodeResults(stage).TribWidthX(i) * lowerPressure * Math.Cos(angle)
-                    results.NodeResults(stage).WaveLoadY(i) += results.NodeResults(stage).TribWidthY(i) * lowerPressure * Math.Sin(angle)
+                    pressure = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Spacing, wave.Radius, wave.Depth, BinaryResources.GetDouble(8))
+                    results.StressPoints(stage).WaveLoadX(i) += results.StressPoints(stage).TribWidthX(i) * pressure * Math.Cos(angle)
+                    results.StressPoints(stage).WaveLoadY(i) += results.StressPoints(stage).TribWidthY(i) * pressure * Math.Sin(angle)
+                ElseIf results.StressPoints(stage).Z(i) < wave.Spacing And If(Not (results.StressPoints(stage).Z(i) >= wave.Height), 1, 0) = BinaryResources.GetInt(1) Then
+                    Dim lowerPressure As Double = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Height, wave.Thickness, wave.Spacing, wave.Radius)
+                    results.StressPoints(stage).WaveLoadX(i) += results.StressPoints(stage).TribWidthX(i) * lowerPressure * Math.Cos(angle)
+                    results.StressPoints(stage).WaveLoadY(i) += results.StressPoints(stage).TribWidthY(i) * lowerPressure * Math.Sin(angle)
                 End If
             Next
         End Sub

@@ -230,7 +230,7 @@ Partial Friend Module CylinderDrawings
 
 
         Function ReturnMaxMomentXX() As Double
-            Return ReturnMaxMomentXX(Results.CombinationResults)
+            Return ReturnMaxMomentXX(Results.StressPoints)
         End Function
         Function ReturnMaxMomentXX(ByRef cds() As PileResultCopier.StressPoint) As Double
             Dim MaximcomboMin As Double
@@ -279,7 +279,7 @@ Partial Friend Module CylinderDrawings
         End Sub
 
         Function ReturnMaxMomentYY() As Double
-            Return ReturnMaxMomentYY(Results.CombinationResults)
+            Return ReturnMaxMomentYY(Results.StressPoints)
         End Function
         Function ReturnMaxMomentYY(ByRef cds() As PileResultCopier.StressPoint) As Double
             Dim MaximcomboMin As Double
@@ -322,7 +322,7 @@ Partial Friend Module CylinderDrawings
 
 
         Function ReturnMaxShearXX(ByVal Cap As Boolean) As Double
-            Return ReturnMaxShearXX(Results.CombinationResults, Cap)
+            Return ReturnMaxShearXX(Results.StressPoints, Cap)
         End Function
         Function ReturnMaxShearXX(ByRef cds() As PileResultCopier.StressPoint, ByVal Cap As Boolean) As Double
             Dim MaximcomboMin As Double
@@ -366,7 +366,7 @@ Partial Friend Module CylinderDrawings
 
 
         Function ReturnMaxShearYY() As Double
-            Return ReturnMaxShearYY(Results.CombinationResults)
+            Return ReturnMaxShearYY(Results.StressPoints)
 
         End Function
         Function ReturnMaxShearYY(ByRef cds() As PileResultCopier.StressPoint) As Double
@@ -401,7 +401,7 @@ Partial Friend Module CylinderDrawings
 
 
         Sub ReturnMaxMinDZ(ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double)
-            ReturnMaxMinDZ(MaxcomboMin, MaxcomboMax, Results.CombinationResults)
+            ReturnMaxMinDZ(MaxcomboMin, MaxcomboMax, Results.StressPoints)
         End Sub
 
 

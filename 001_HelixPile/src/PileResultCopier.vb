@@ -259,7 +259,7 @@ Module PileResultCopier
         Public m() As Double
         Public n() As Double
         Public o() As Double
-        Public StageValue7() As Double
+        Public StrUpliftRatio() As Double
         Public StressCheckMax As Double
         Public CriticalStructural As Double
         Public CriticalCompression As Double
@@ -285,11 +285,11 @@ Module PileResultCopier
         Public StressCheckAll As Double
         Public StructuralCheckAll As Double
         Public CompressionCheckAll As Double
-        Public ExtraIndex1 As Integer
-        Public ExtraIndex2 As Integer
-        Public ExtraIndex3 As Integer
-        Public ExtraIndex4 As Integer
-        Public ExtraIndex5 As Integer
+        Public StressCheckMaxIndex As Integer
+        Public CriticalStructuralIndex As Integer
+        Public CriticalCompressionIndex As Integer
+        Public CriticalTotalIndex As Integer
+        Public CriticalTensionIndex As Integer
         Public FS_ULT() As Double
         Public FS_GEO() As Double
         Public StageLabels1() As String
@@ -613,7 +613,7 @@ Module PileResultCopier
             ReDim m(lastStage)
             ReDim n(lastStage)
             ReDim o(lastStage)
-            ReDim StageValue7(lastStage)
+            ReDim StrUpliftRatio(lastStage)
             ReDim StressCheck(lastStage)
             ReDim CompressionCheck(lastStage)
             ReDim StageLabels2(lastStage)

@@ -125,7 +125,7 @@ Module PileResultDrawing
             If Me.Geo Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.Geo.Geometry Is Nothing Then Me.Geo.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.CapacityDepths.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.Depths.GetUpperBound(0)
             Dim GEOALL(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
@@ -133,14 +133,14 @@ Module PileResultDrawing
                 For i = 0 To nLayers
 
                     GEOALL(i) = PileResult.Results.GeoAllPlus(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.CapacityDepths(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
                     GEOALL(i) = PileResult.Results.GeoAllMinus(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.CapacityDepths(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             End If
@@ -153,7 +153,7 @@ Module PileResultDrawing
             If Me.GeoUlt Is Nothing Then Me.Geo = New GraphSeries("Moment")
             If Me.GeoUlt.Geometry Is Nothing Then Me.GeoUlt.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.CapacityDepths.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.Depths.GetUpperBound(0)
             Dim GEOULT(nLayers) As Double
             Dim Z(nLayers) As Double
             If Plus Then
@@ -161,14 +161,14 @@ Module PileResultDrawing
                 For i = 0 To nLayers
 
                     GEOULT(i) = PileResult.Results.GeoUltPlus(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.CapacityDepths(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
                     GEOULT(i) = PileResult.Results.GeoUltMinus(i)
-                    Z(i) = PileResult.ZCoordinate - PileResult.Results.CapacityDepths(i)
+                    Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             End If
@@ -203,13 +203,13 @@ Module PileResultDrawing
             If Me.DeflectionY.Geometry Is Nothing Then Me.DeflectionY.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.LoadDisplacement(stage_i).P.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.br(stage_i).P.GetUpperBound(0)
 
             Dim P(nLayers), y(nLayers) As Double
             For i = 0 To nLayers
 
-                P(i) = PileResult.Results.LoadDisplacement(stage_i).P(i)
-                y(i) = -PileResult.Results.LoadDisplacement(stage_i).y(i)
+                P(i) = PileResult.Results.br(stage_i).P(i)
+                y(i) = -PileResult.Results.br(stage_i).y(i)
 
 
             Next

@@ -10,7 +10,7 @@ Partial Module ReportModule
                 Dim R As New Reports.XtraReportBuilder
                 If Not pileresults.IsActive(LoadingNum) Then Throw New Exception
                 Dim Tbl(,) As String
-                pileresults.Results.GenerateLateralAnalysisPointResultsTable(pileresults.Results.Pilesections(LoadingNum), Tbl, True, CountryLookup.Project3D.GeneralInfo, LoadingNum)
+                pileresults.Results.GenerateLateralAnalysisPointResultsTable(pileresults.Results.StressPoints(LoadingNum), Tbl, True, CountryLookup.Project3D.GeneralInfo, LoadingNum)
                 Dim LengthforCellCount As Integer = Tbl.GetUpperBound(0)
                 Dim ColWidthsData(LengthforCellCount) As Integer
                 For k = 0 To LengthforCellCount

@@ -214,15 +214,15 @@ Partial Module SoilReinforcement
                             supports.Item(iSup).PallGEO(stage) = pileResult.PallGEO(stage)
                             supports.Item(iSup).PultGEO(stage) = pileResult.PultGEO(stage)
                         Else
-                            supports.Item(iSup).PallGEO(stage) = pileResult.PallGEOTension(stage)
-                            supports.Item(iSup).PultGEO(stage) = pileResult.PultGEOTension(stage)
+                            supports.Item(iSup).PallGEO(stage) = pileResult.u(stage)
+                            supports.Item(iSup).PultGEO(stage) = pileResult.v(stage)
                         End If
 
                         supports.Item(iSup).PultSTR(stage) = pileResult.PultSTR(stage)
                         supports.Item(iSup).PallSTR(stage) = pileResult.PallSTR(stage)
                         supports.Item(iSup).StressCheck(stage) = pileResult.StressCheck(stage)
-                        supports.Item(iSup).SubgradeReactions(stage) = pileResult.SubgradeReactions(stage)
-                        supports.Item(iSup).UtilizationStr(stage) = pileResult.UtilizationStr(stage)
+                        supports.Item(iSup).SubgradeReactions(stage) = pileResult.CompressionCheck(stage)
+                        supports.Item(iSup).UtilizationStr(stage) = pileResult.n(stage)
                         supports.Item(iSup).ResultsExist(stage) = pileResult.ResultsExist(stage)
                         supports.Item(iSup).LayerForces(stage) = pileResult.StageResults(stage).PYpileRES(0).McapXX
                         supports.Item(iSup).OverloadValues(stage) = pileResult.OverloadValues(stage)

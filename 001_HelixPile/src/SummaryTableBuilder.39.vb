@@ -291,7 +291,7 @@ Partial Module SummaryTableBuilder
                         Me.CriticalMomentIndex = i
                         Me.CriticalMoment = renderer.Results.m(i)
                         Me.CriticalUplift = renderer.Results.u(i)
-                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.oeh(i), BinaryResources.GetDouble(8)))
+                        Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.Deflection(i), BinaryResources.GetDouble(8)))
                     End If
                     If renderer.Results.l(i) >= Me.BendingStress Then
                         Me.CriticalShearIndex = i
@@ -344,7 +344,7 @@ Partial Module SummaryTableBuilder
                             Me.CriticalMomentIndex = i
                             Me.CriticalMoment = renderer.Results.m(i)
                             Me.CriticalUplift = renderer.Results.u(i)
-                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.oeh(i), BinaryResources.GetDouble(8)))
+                            Me.CriticalOverhang = Math.Abs(Math.Min(renderer.Results.Deflection(i), BinaryResources.GetDouble(8)))
                         End If
                         If renderer.Results.l(i) >= Me.BendingStress Then
                             Me.CriticalShearIndex = i

@@ -458,7 +458,7 @@ Module SupportGroupUtils
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
                     myMax = Math.Max(SE.Results.Fx(iStage), myMax)
-                    myMax = Math.Max(Math.Abs(SE.Results.oeh(iStage)), myMax)
+                    myMax = Math.Max(Math.Abs(SE.Results.Deflection(iStage)), myMax)
                 End If
             Next
             Return myMax
@@ -494,7 +494,7 @@ Module SupportGroupUtils
             Dim myMax As Double = 0.0#
             For Each SE As SupportElement In Items
                 If SE.Type = 4 Then
-                    myMax = Math.Min(SE.Results.oeh(iStage), myMax)
+                    myMax = Math.Min(SE.Results.Deflection(iStage), myMax)
                 End If
             Next
             Return myMax

@@ -46,11 +46,11 @@ Partial Module WallStressCalculator
                 M(5, yk) = Math.Round(FootingPiles(i).Element.Pile.GetLength, 3)
                 M(6, yk) = FootingPiles(i).GetPileName
                 M(8, yk) = Math.Round(Analysis.Junctions(i).PallSTR(ikh), PR.Style)
-                If Math.Abs(Analysis.Junctions(i).Fx(ikh)) > Math.Abs(Analysis.Junctions(i).oeh(ikh)) Then
+                If Math.Abs(Analysis.Junctions(i).Fx(ikh)) > Math.Abs(Analysis.Junctions(i).Deflection(ikh)) Then
                     M(7, yk) = Math.Round(Analysis.Junctions(i).Fx(ikh), PR.Style)
                     M(9, yk) = Math.Round(Analysis.Junctions(i).PallGEO(ikh), PR.Style)
                 Else
-                    M(7, yk) = Math.Round(Analysis.Junctions(i).oeh(ikh), PR.Style)
+                    M(7, yk) = Math.Round(Analysis.Junctions(i).Deflection(ikh), PR.Style)
                     M(9, yk) = Math.Round(Analysis.Junctions(i).u(ikh), PR.Style)
 
                 End If
