@@ -45,7 +45,7 @@ Module MOD_CPTprofiler
                     ' up holding the last log's values. A log that yields no layers returns
                     ' Nothing. ResetMatched then throws on c.Count, and the catch leaves the whole
                     ' sub before anything is added.
-                    C1(i).c = SetCPSoilProfiles(c(i).z, c(i), MyWgamma, P3.GeneralInfo)
+                    C1(i).c = SetCPSoilProfiles(c(i).CoordinateZ, c(i), MyWgamma, P3.GeneralInfo)
                     C1(i).ResetMatched()
 
                 Catch ex As Exception
@@ -61,9 +61,9 @@ Module MOD_CPTprofiler
                 B1(i).Layers.Clear()
                 B1(i).Name = c(i).Name
                 ' Placeholder top layer at the ground elevation, ahead of the CPT layers.
-                B1(i).Layers.Add(New SoilLayer With {.EL = c(i).z})
-                B1(i).Z = c(i).z
-                B1(i).TotalDepth = c(i).Samples(c(i).Samples.GetUpperBound(0)).EndDepth
+                B1(i).Layers.Add(New SoilLayer With {.EL = c(i).CoordinateZ})
+                B1(i).Z = c(i).CoordinateZ
+                B1(i).TotalDepth = c(i).LogPoints(c(i).LogPoints.GetUpperBound(0)).EndDepth
             Next
             Dim Gtol As Double = 0.025
             Dim FRtol As Double = 1.25
@@ -218,7 +218,7 @@ Module MOD_CPTprofiler
                         DS(j3).CPTindex = i2 ' cpt index
                         ' Water elevation is the CPT top minus the water depth. For z = 10 and a
                         ' depth of 3 it is 7.
-                        DS(j3).Stages(0).Water.Z = c(i2).z - c(i2).WaterDepth
+                        DS(j3).Stages(0).Water.Z = c(i2).CoordinateZ - c(i2).WaterDepth
                         DS(j3).Stages(0).Water.Zexc = DS(j3).Stages(0).Water.Z
                         '
                         IsFound = True
@@ -233,10 +233,10 @@ Module MOD_CPTprofiler
                     ds1 = DS(DS.GetUpperBound(0))
                     ds1.BoringIndex = oldC + 1 + i2 ' boring index
                     ds1.CPTindex = i2 ' cpt index
-                    ds1.Stages(0).Water.Z = c(i2).z - c(i2).WaterDepth
+                    ds1.Stages(0).Water.Z = c(i2).CoordinateZ - c(i2).WaterDepth
                     ds1.Stages(0).Water.Zexc = ds1.Stages(0).Water.Z
                     '
-                    ds1.SetLevelSurface(c(i2).z, -1, 0, ds1.GetNumberOfStages())
+                    ds1.SetLevelSurface(c(i2).CoordinateZ, -1, 0, ds1.GetNumberOfStages())
                     ds1.Name = c(i2).Name
                 End If
             Next
@@ -467,13 +467,13 @@ Module MOD_CPTprofiler
             CP.Clear()
             ' Samples with SBTn of 0 or below, and samples that throw, are dropped without notice.
             ' If none remain, StartDepth and EndDepth keep their previous values.
-            For i As Integer = 0 To C.Samples.GetUpperBound(0)
+            For i As Integer = 0 To C.LogPoints.GetUpperBound(0)
                 ' 0 or below wic is sand as default??
                 '
-                If C.Samples(i).SBTn > 0 Then
+                If C.LogPoints(i).SBTn > 0 Then
                     Try
                         Dim CPt1 As New CPTsoilProf
-                        C.Samples(i).AdjustSoilProp(CPt1.SL, MyI, IsRad, OptAdjustE, AdjustKoOCR)
+                        C.LogPoints(i).AdjustSoilProp(CPt1.SL, MyI, IsRad, OptAdjustE, AdjustKoOCR)
 
                         ' For clay the strength is carried by Su, so c is zeroed.
                         If CPt1.SL.SoilType = Soil_Type.Clay Then
@@ -518,12 +518,12 @@ Module MOD_CPTprofiler
                             BondEstimate = 0.7 ' senso factor
                         End If
 
-                        Dim mySPT As Double = C.Samples(i).MeanN60
+                        Dim mySPT As Double = C.LogPoints(i).MeanN60
                         ' Applying equations
                         Dim PL As Double = MODsoils.EstimatePLfromSPT(mySPT, MyI.UnitSystem, nType)
                         CPt1.SL.Bond = BondEstimate * MODsoils.Soil_EST_BondPL_Bustamante(PL, MyI.UnitSystem, R)
-                        CPt1.StartDepth = C.Samples(i).StartDepth
-                        CPt1.EndDepth = C.Samples(i).EndDepth
+                        CPt1.StartDepth = C.LogPoints(i).StartDepth
+                        CPt1.EndDepth = C.LogPoints(i).EndDepth
                         '     
                         CP.Add(CPt1)
                     Catch ex As Exception

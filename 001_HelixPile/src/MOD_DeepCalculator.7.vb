@@ -119,7 +119,7 @@ Partial Module MOD_DeepCalculator
             ' A negative index means the CPT has no sample at this depth. That case, and samples
             ' with SBTn below 1, leave the spring unchanged.
             If Index >= 0 Then
-                If MyCPT.Samples(Index).SBTn >= 1 Then
+                If MyCPT.LogPoints(Index).SBTn >= 1 Then
                     Dim S As New Soil
                     ' This works on a copy of the soil assigned to this spring for this stage.
                     ' Only friction and c are written back to the spring.

@@ -662,14 +662,14 @@ hell:
         ''' unless it is listed here.
         ''' </summary>
         Public Sub MultiplyBeamLoadsByFactor(ByRef L1 As BeamLoad, ByRef F As Double)
-            L1.Mx *= F
-            L1.MxDL *= F
-            L1.Myy *= F
-            L1.MyDL *= F
-            L1.P *= F
-            L1.T *= F
-            L1.Vx *= F
-            L1.Vy *= F
+            L1.MomentX *= F
+            L1.Offset *= F
+            L1.MomentY *= F
+            L1.Spacing *= F
+            L1.AxialForce *= F
+            L1.Torsion *= F
+            L1.ShearX *= F
+            L1.ShearY *= F
         End Sub
 
         Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)

@@ -201,10 +201,10 @@ Partial Module MOD_ImportDingo
                 ElseIf d.ProjectInfo IsNot Nothing AndAlso d.ProjectInfo.Reference IsNot Nothing Then
                     Double.TryParse(d.ProjectInfo.Reference, EL)
                 End If
-                myCPT.z = EL
+                myCPT.CoordinateZ = EL
 
                 ' Create samples for CPT log
-                ReDim myCPT.Samples(sortedPoints.Count - 1)
+                ReDim myCPT.LogPoints(sortedPoints.Count - 1)
 
                 For i As Integer = 0 To sortedPoints.Count - 1
                     Dim point = sortedPoints(i)
@@ -216,61 +216,61 @@ Partial Module MOD_ImportDingo
                         End If
                     End If
 
-                    myCPT.Samples(i) = New CptAnalysis.SoilLayer2()
-                    myCPT.Samples(i).MyData = New CptAnalysis.CptSample
+                    myCPT.LogPoints(i) = New CptAnalysis.SoilLayer2()
+                    myCPT.LogPoints(i).MyData = New CptAnalysis.CptSample
 
                     ' Map  CPT values
-                    If point.QcValue.HasValue Then myCPT.Samples(i).MyData.qc = point.QcValue.Value
-                    myCPT.Samples(i).MyData.fs = If(point.FsValue.HasValue, point.FsValue.Value, 0)
-                    myCPT.Samples(i).MyData.qt = If(point.QtValue.HasValue, point.QtValue.Value, 0)
-                    myCPT.Samples(i).MyData.u2 = If(point.U2Value.HasValue, point.U2Value.Value, 0)
+                    If point.QcValue.HasValue Then myCPT.LogPoints(i).MyData.qc = point.QcValue.Value
+                    myCPT.LogPoints(i).MyData.fs = If(point.FsValue.HasValue, point.FsValue.Value, 0)
+                    myCPT.LogPoints(i).MyData.qt = If(point.QtValue.HasValue, point.QtValue.Value, 0)
+                    myCPT.LogPoints(i).MyData.u2 = If(point.U2Value.HasValue, point.U2Value.Value, 0)
                     ' Pore pressure falls back from u2 to u0, then u1, else zero.
                     If Not point.U2Value.HasValue Then
                         If point.U0Value.HasValue Then
-                            myCPT.Samples(i).MyData.u2 = point.U0Value.Value
+                            myCPT.LogPoints(i).MyData.u2 = point.U0Value.Value
                         ElseIf point.U1Value.HasValue Then
-                            myCPT.Samples(i).MyData.u2 = point.U1Value.Value
+                            myCPT.LogPoints(i).MyData.u2 = point.U1Value.Value
                         End If
                     End If
 
 
                     ' Handle qc calculation
                     If point.QcValue.HasValue Then
-                        myCPT.Samples(i).MyData.qc = point.QcValue.Value
+                        myCPT.LogPoints(i).MyData.qc = point.QcValue.Value
                     Else
                         ' Reached only for points that passed the filter with qt from the file, so
                         ' qc is derived from the file qt and the u2 chosen above.
-                        myCPT.Samples(i).MyData.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.Samples(i).MyData.qt, myCPT.Samples(i).MyData.u2, 0.775)
+                        myCPT.LogPoints(i).MyData.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.LogPoints(i).MyData.qt, myCPT.LogPoints(i).MyData.u2, 0.775)
                     End If
 
                     ' Set depth
-                    myCPT.Samples(i).StartDepth = point.Depth.Value
-                    myCPT.Samples(i).EndDepth = point.Depth.Value ' Will be updated when we sort the next point
+                    myCPT.LogPoints(i).StartDepth = point.Depth.Value
+                    myCPT.LogPoints(i).EndDepth = point.Depth.Value ' Will be updated when we sort the next point
 
                     ' Runs before Rf, qt and the previous sample's end depth are worked out, so
                     ' those use the converted values.
-                    myCPT.Samples(i).ConvertUnitsFromImportToLocal(0, 4, 0, 4, P3.GeneralInfo)
+                    myCPT.LogPoints(i).ConvertUnitsFromImportToLocal(0, 4, 0, 4, P3.GeneralInfo)
                     ' Calculate end depth based on next point or interval
                     If i > 0 Then
                         ' Each sample ends where the next begins; the last one keeps EndDepth
                         ' equal to StartDepth unless the block after the loop extends it.
-                        myCPT.Samples(i - 1).EndDepth = myCPT.Samples(i).StartDepth
+                        myCPT.LogPoints(i - 1).EndDepth = myCPT.LogPoints(i).StartDepth
                     End If
 
                     ' Handle friction ratio (Rf)
                     If point.RfValue.HasValue Then
-                        myCPT.Samples(i).MyData.Rf = point.RfValue.Value
-                    ElseIf myCPT.Samples(i).MyData.qc > 0 Then
+                        myCPT.LogPoints(i).MyData.Rf = point.RfValue.Value
+                    ElseIf myCPT.LogPoints(i).MyData.qc > 0 Then
                         ' Friction ratio in percent; example fs 0.05 and qc 5 give 1. With qc of
                         ' zero or less Rf is not set here.
-                        myCPT.Samples(i).MyData.Rf = (myCPT.Samples(i).MyData.fs / myCPT.Samples(i).MyData.qc) * 100
+                        myCPT.LogPoints(i).MyData.Rf = (myCPT.LogPoints(i).MyData.fs / myCPT.LogPoints(i).MyData.qc) * 100
                     End If
 
                     ' Handle qt calculation if needed
                     If Not point.QtValue.HasValue Then
                         ' Reached only when qc came from the file, so qt is derived from the
                         ' converted qc and u2.
-                        myCPT.Samples(i).MyData.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.Samples(i).MyData.qc, myCPT.Samples(i).MyData.u2, 0.775)
+                        myCPT.LogPoints(i).MyData.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.LogPoints(i).MyData.qc, myCPT.LogPoints(i).MyData.u2, 0.775)
                     End If
 
                     ' Process the data point to calculate soil properties
@@ -285,15 +285,15 @@ Partial Module MOD_ImportDingo
                     ' Default estimates for total and effective vertical stress
                     Dim TotalStresses As Double = 19 * ActualDepth
                     Dim EffectiveStresses As Double = TotalStresses - 10 * Math.Max(0, ActualDepth - GW)
-                    myCPT.Samples(i).SVt = TotalStresses
-                    myCPT.Samples(i).SVeffect = EffectiveStresses
-                    myCPT.Samples(i).Ustatic = 10 * Math.Max(0, ActualDepth - GW)
+                    myCPT.LogPoints(i).SVt = TotalStresses
+                    myCPT.LogPoints(i).SVeffect = EffectiveStresses
+                    myCPT.LogPoints(i).Ustatic = 10 * Math.Max(0, ActualDepth - GW)
                     ' A failure here is only logged; the sample keeps its raw data and the
                     ' stresses set above.
                     Try
                         Dim NetArea As Double = 10 'does not really matter in this case
                         Dim Igw As Double = 15
-                        myCPT.Samples(i).ProcessDataPoint(myCPT.Samples(i).MyData,
+                        myCPT.LogPoints(i).ProcessDataPoint(myCPT.LogPoints(i).MyData,
                                                           EffectiveStresses, TotalStresses,
                                                           P3.GeneralInfo,
                                                           NetArea, Igw)
@@ -304,19 +304,19 @@ Partial Module MOD_ImportDingo
                 Next
 
                 ' Set the test depth based on the last sample
-                If myCPT.Samples.Count > 2 Then
-                    Dim lastIndex As Integer = myCPT.Samples.Count - 1
+                If myCPT.LogPoints.Count > 2 Then
+                    Dim lastIndex As Integer = myCPT.LogPoints.Count - 1
                     ' Calculate a reasonable end depth for the last sample
-                    Dim deltaZ As Double = myCPT.Samples(lastIndex).StartDepth - myCPT.Samples(lastIndex - 1).StartDepth
-                    myCPT.Samples(lastIndex).EndDepth = myCPT.Samples(lastIndex).StartDepth + deltaZ
+                    Dim deltaZ As Double = myCPT.LogPoints(lastIndex).StartDepth - myCPT.LogPoints(lastIndex - 1).StartDepth
+                    myCPT.LogPoints(lastIndex).EndDepth = myCPT.LogPoints(lastIndex).StartDepth + deltaZ
 
                     ' Set the test depth to the end of the last interval
-                    myCPT.Test_Depth = myCPT.Samples(lastIndex).EndDepth
+                    myCPT.Test_Depth = myCPT.LogPoints(lastIndex).EndDepth
                 End If
 
 
                 ' Add to project if we have samples
-                If myCPT.Samples.Length > 0 Then
+                If myCPT.LogPoints.Length > 0 Then
                     P3.CPTlogs.Add(myCPT)
                 End If
             Next
@@ -382,7 +382,7 @@ Partial Module MOD_ImportDingo
                         Dim CPT = P3.CPTlogs(section.CPTindex)
                         ' GetUpperBound(0) >= 0 only means the array has an element; its entries
                         ' may still be Nothing.
-                        If CPT.Samples IsNot Nothing AndAlso CPT.Samples.GetUpperBound(0) >= 0 Then
+                        If CPT.LogPoints IsNot Nothing AndAlso CPT.LogPoints.GetUpperBound(0) >= 0 Then
                             Dim currentStageCount = section.GetNumberOfStages
                             ' The stage is read back at the position passed to AddStage, and the
                             ' method prefix goes in front of whatever name AddStage gave it.

@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
             If StopIndex >= 0 And StartIndex >= 0 Then
                 ' The CPT average is used only when both end samples carry a soil behaviour
                 ' type (SBTn > 0). Otherwise compression falls back to QcompInitial.
-                If CPTrec.Samples(StartIndex).SBTn > 0 And CPTrec.Samples(StopIndex).SBTn > 0 Then ImpingedBelow = True
+                If CPTrec.LogPoints(StartIndex).SBTn > 0 And CPTrec.LogPoints(StopIndex).SBTn > 0 Then ImpingedBelow = True
             End If
 
             If ImpingedBelow = True Then
@@ -140,13 +140,13 @@ Partial Module MOD_PileSettlementAnalysis
                             CurrentIndex = CurrentIndex + 1
                             ' The LCPC bearing factor depends on the general soil type derived
                             ' from each sample's SBTn.
-                            GeneralSoilTypeAt = CPTrec.Samples(SelectedIndex).ReturnGeneralSoilType(CPTrec.Samples(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = lpc.Return_qUlt(CPTrec.Samples(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
+                            tipqc(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
-                                EsArray(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
                             If HA.Soil_EstimateOCR_FromSPT = True Then
-                                OCR_Array(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanOCR
+                                OCR_Array(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanOCR
                             End If
                         Next
                         ' The minimum and maximum bound the blend below. The value used sits
@@ -165,13 +165,13 @@ Partial Module MOD_PileSettlementAnalysis
                         CurrentIndex = -1
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
-                            CPTrec.Samples(SelectedIndex).ReturnGeneralSoilType(CPTrec.Samples(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.Samples(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
+                            CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
+                            tipqc(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
                             If HA.Soil_EstimateE_FromSPT = True Then
-                                EsArray(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
                             If HA.Soil_EstimateOCR_FromSPT = True Then
-                                OCR_Array(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanOCR
+                                OCR_Array(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanOCR
                             End If
                         Next
                         Dim qmin As Double = Array_FindMin(tipqc)
@@ -246,7 +246,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 ' arrays declared above.
                                 For y2 = StartIndex To StopIndex
                                     Q1LowandAverage = Q1LowandAverage + 1
-                                    EsArray(Q1LowandAverage) = CPTrec.Samples(y2).MeanEs
+                                    EsArray(Q1LowandAverage) = CPTrec.LogPoints(y2).MeanEs
                                 Next
                                 EsoilNewC1 = Array_FindAverage(EsArray)
                             End If
@@ -254,7 +254,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Q1LowandAverage = -1
                                 For y2 = StartIndex To StopIndex
                                     Q1LowandAverage = Q1LowandAverage + 1
-                                    OCR_Array(Q1LowandAverage) = CPTrec.Samples(y2).MeanOCR
+                                    OCR_Array(Q1LowandAverage) = CPTrec.LogPoints(y2).MeanOCR
                                 Next
                             End If
                             ' The lowest candidate across all trial depths governs, unlike the
@@ -268,13 +268,13 @@ Partial Module MOD_PileSettlementAnalysis
                         CurrentIndex = -1
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
-                            GeneralSoilTypeAt = CPTrec.Samples(SelectedIndex).ReturnGeneralSoilType(CPTrec.Samples(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = temp.Return_Qult(HP.PileInstallMethod, CPTrec.Samples(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
+                            tipqc(CurrentIndex) = temp.Return_Qult(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
-                                EsArray(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
                             If HA.Soil_EstimateOCR_FromSPT = True Then
-                                OCR_Array(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanOCR
+                                OCR_Array(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanOCR
                             End If
                         Next
                         'find avg value here unless low minus whatever the user wants.
@@ -308,13 +308,13 @@ Partial Module MOD_PileSettlementAnalysis
                             CurrentIndex = -1
                             For SelectedIndex As Integer = TopEsamiFelliniusQsIndex To BottomEsamiFelliniusQsIndex
                                 CurrentIndex = CurrentIndex + 1
-                                qc(CurrentIndex) = CPTrec.Samples(SelectedIndex).MyData.qt
-                                fsSide(CurrentIndex) = CPTrec.Samples(SelectedIndex).MyData.fs
+                                qc(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MyData.qt
+                                fsSide(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MyData.fs
                                 If HA.Soil_EstimateE_FromSPT = True Then
-                                    EsArray(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                    EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                                 End If
                                 If HA.Soil_EstimateOCR_FromSPT = True Then
-                                    OCR_Array(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanOCR
+                                    OCR_Array(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanOCR
                                 End If
                             Next
                             ' The geometric average of qt over the window is the tip input for
@@ -375,7 +375,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                                 For y2 = StartIndex To StopIndex
                                     Q1LowandAverage = Q1LowandAverage + 1
-                                    EsArray(Q1LowandAverage) = CPTrec.Samples(y2).MeanEs
+                                    EsArray(Q1LowandAverage) = CPTrec.LogPoints(y2).MeanEs
                                 Next
                                 EsoilNewC1 = Array_FindAverage(EsArray)
                             End If
@@ -383,7 +383,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Q1LowandAverage = -1
                                 For y2 = StartIndex To StopIndex
                                     Q1LowandAverage = Q1LowandAverage + 1
-                                    OCR_Array(Q1LowandAverage) = CPTrec.Samples(y2).MeanOCR
+                                    OCR_Array(Q1LowandAverage) = CPTrec.LogPoints(y2).MeanOCR
                                 Next
                             End If
                             ' The lowest candidate governs.
@@ -421,13 +421,13 @@ Partial Module MOD_PileSettlementAnalysis
                             CPTrec.Findaverage_qt(AboveDepth, CPT_Tip_Elevation, QaboveAverage)
                             ' Sleeve friction is read at the single sample at the tip, not
                             ' averaged.
-                            Dim fsSelect As Double = CPTrec.Samples(Tip_CPT_Index).MyData.fs
+                            Dim fsSelect As Double = CPTrec.LogPoints(Tip_CPT_Index).MyData.fs
                             Dim UndrainedSoil As Boolean = False
                             Dim qos_su As Double = 0
                             ' A positive mean undrained strength at the tip sample switches
                             ' the calculation to undrained behaviour.
                             If Tip_CPT_Index >= 0 Then
-                                qos_su = CPTrec.Samples(Tip_CPT_Index).MeanSu
+                                qos_su = CPTrec.LogPoints(Tip_CPT_Index).MeanSu
                                 If qos_su > 0 Then UndrainedSoil = True
                             ElseIf P.MySL(MyN).SoilType = 1 Then    'is undrained
                                 qos_su = P.MySL(MyN).Su
@@ -452,7 +452,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 QcIndex = -1
                                 For y2 = StartIndex To StopIndex
                                     QcIndex = QcIndex + 1
-                                    EsArray(QcIndex) = CPTrec.Samples(y2).MeanEs
+                                    EsArray(QcIndex) = CPTrec.LogPoints(y2).MeanEs
                                 Next
                                 EsoilNewC1 = Array_FindAverage(EsArray)
                             End If
@@ -460,7 +460,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 QcIndex = -1
                                 For y2 = StartIndex To StopIndex
                                     QcIndex = QcIndex + 1
-                                    OCR_Array(QcIndex) = CPTrec.Samples(y2).MeanOCR
+                                    OCR_Array(QcIndex) = CPTrec.LogPoints(y2).MeanOCR
                                 Next
                             End If
                             ' The lowest candidate governs.
@@ -496,7 +496,7 @@ Partial Module MOD_PileSettlementAnalysis
             If StopIndex >= 0 And StartIndex >= 0 Then
                 ' Same rule as for compression: both end samples need SBTn > 0, otherwise
                 ' QtensInitial is kept.
-                If CPTrec.Samples(StartIndex).SBTn > 0 And CPTrec.Samples(StopIndex).SBTn > 0 Then ImpingedAbove = True
+                If CPTrec.LogPoints(StartIndex).SBTn > 0 And CPTrec.LogPoints(StopIndex).SBTn > 0 Then ImpingedAbove = True
             End If
 
             Dim TipSearchTenmethod As Integer
@@ -513,10 +513,10 @@ Partial Module MOD_PileSettlementAnalysis
                         CurrentIndex = -1
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
-                            GeneralSoilTypeAt = CPTrec.Samples(SelectedIndex).ReturnGeneralSoilType(CPTrec.Samples(SelectedIndex).SBTn)
-                            tQa(CurrentIndex) = lpc.Return_qUlt(CPTrec.Samples(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
+                            tQa(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
-                                Es_values(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                Es_values(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
                         Next
 
@@ -528,10 +528,10 @@ Partial Module MOD_PileSettlementAnalysis
                         CurrentIndex = -1
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
-                            CPTrec.Samples(SelectedIndex).ReturnGeneralSoilType(CPTrec.Samples(SelectedIndex).SBTn)
-                            tQa(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.Samples(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
+                            CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
+                            tQa(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
                             If HA.Soil_EstimateE_FromSPT = True Then
-                                Es_values(CurrentIndex) = CPTrec.Samples(SelectedIndex).MeanEs
+                                Es_values(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
                         Next
                         Q1T = Array_FindAverage(tQa) * P.Ah

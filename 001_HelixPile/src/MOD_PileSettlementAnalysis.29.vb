@@ -95,8 +95,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' This ratio uses the load before any LRFD factor is applied, because
                 ' MultiplyBeamLoadsByFactor only runs further down. For example, |P| 150 over Pall
                 ' 200 gives 0.75.
-                RES.StressCheckSTRcomp(MyN) = Math.Abs(MyBeamLoad.P) / RES.PallSTR(MyN) 'stress check only in compression
-                MyXL.Add_TwoParameterFractionExtended("Stress check STR", "basic", "F", "Design", "", "P", "Design.STR", "", System.Math.Round(RES.StressCheckSTRcomp(MyN), 3), " (structural check)", System.Math.Round(Math.Abs(MyBeamLoad.P), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, System.Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                RES.StressCheckSTRcomp(MyN) = Math.Abs(MyBeamLoad.AxialForce) / RES.PallSTR(MyN) 'stress check only in compression
+                MyXL.Add_TwoParameterFractionExtended("Stress check STR", "basic", "F", "Design", "", "P", "Design.STR", "", System.Math.Round(RES.StressCheckSTRcomp(MyN), 3), " (structural check)", System.Math.Round(Math.Abs(MyBeamLoad.AxialForce), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, System.Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                 If RES.StressCheckSTRcomp(MyN) > 1 Then
                     MyXL.Add_SimpleText("Warning: Design load exceeds design structural capacity (Stress check is greater than 1.0)")
                 End If

@@ -48,22 +48,22 @@ Partial Module MOD_PileSettlementAnalysis
                 PassLoadToBeamLoad(MyAxLoads, BeamLoad, MyN, False)
                 ' In both branches the moments come from the P-y results at this point, not from
                 ' the load group.
-                BeamLoad.Mx = STRP.PYpileRES(iSTRP).MBOT_XX
+                BeamLoad.MomentX = STRP.PYpileRES(iSTRP).MBOT_XX
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
                 MyXL.Add_SimpleEqual("F", "tension", Math.Round(-AxialLoad, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, BeamLoad, MyN, True)
-                BeamLoad.Mx = STRP.PYpileRES(iSTRP).MBOT_XX
+                BeamLoad.MomentX = STRP.PYpileRES(iSTRP).MBOT_XX
             End If
-            BeamLoad.Myy = STRP.PYpileRES(iSTRP).MBOT_YY
-            BeamLoad.Vx = STRP.PYpileRES(iSTRP).VBOT_XX
-            BeamLoad.Vy = STRP.PYpileRES(iSTRP).VBOT_YY
+            BeamLoad.MomentY = STRP.PYpileRES(iSTRP).MBOT_YY
+            BeamLoad.ShearX = STRP.PYpileRES(iSTRP).VBOT_XX
+            BeamLoad.ShearY = STRP.PYpileRES(iSTRP).VBOT_YY
             ' This replaces the axial load after the compression/tension branch. The reported
             ' stage force and the tension flag still come from the load group, while the checks
             ' use the mobilized force.
             If UseMobilizedAxialB Then
                 AxialLoad = STRP.PYpileRES(iSTRP).Paxial
-                BeamLoad.P = AxialLoad
+                BeamLoad.AxialForce = AxialLoad
             End If
 
             Dim BeamSteel As SteelBeamXml.SteelBeamSection
@@ -96,15 +96,15 @@ Partial Module MOD_PileSettlementAnalysis
                 ' The factored Mx is resolved onto the rotated section axes and replaces the Myy
                 ' set above. Example: 30 degrees and Mx 100 give Mx 86.6 and Myy 50.
                 If BeamSteel.Rotation <> 0 Then
-                    Dim tempmx As Double = BeamLoad.Mx
-                    BeamLoad.Mx = tempmx * Math.Cos(BeamSteel.Rotation * Math.PI / 180)
-                    BeamLoad.Myy = tempmx * Math.Sin(BeamSteel.Rotation * Math.PI / 180)
+                    Dim tempmx As Double = BeamLoad.MomentX
+                    BeamLoad.MomentX = tempmx * Math.Cos(BeamSteel.Rotation * Math.PI / 180)
+                    BeamLoad.MomentY = tempmx * Math.Sin(BeamSteel.Rotation * Math.PI / 180)
                 End If
                 Dim SteelBeamCalculator As SteelDesignChecks.BeamChecker = New SteelDesignChecks.BeamChecker
                 ' Analyze_SteelBeamComb fills BeamCheck, which the capacity lines below read, so
                 ' it has to run first.
                 SteelBeamCalculator.Analyze_SteelBeamComb(BeamSteel, BeamLoad, BeamCheck, CommentR, SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
-                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes.CodeRecords(DS.SteelCodeIndex), BeamCheck, BeamLoad.P, DS.ProjectInfo.UnitSystem, BeamLoad.Mx, BeamLoad.Myy, False, 0, MyXL, BeamLoad.Vx, DS.ProjectInfo)
+                STRP.PYpileRES(iSTRP).McapXX = SteelBeamCalculator.Mall_SteelBeam(BeamSteel, SteelCodes.CodeRecords(DS.SteelCodeIndex), BeamCheck, BeamLoad.AxialForce, DS.ProjectInfo.UnitSystem, BeamLoad.MomentX, BeamLoad.MomentY, False, 0, MyXL, BeamLoad.ShearX, DS.ProjectInfo)
                 STRP.PYpileRES(iSTRP).McapYY = BeamCheck.MaY
                 STRP.PYpileRES(iSTRP).VcapXX = BeamCheck.VcapXX
                 STRP.PYpileRES(iSTRP).VcapYY = BeamCheck.VcapYY
@@ -146,12 +146,12 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A zero shear capacity sets the utilization to 100, so the point fails instead of
                 ' dividing by zero. A zero YY capacity also discards the XX ratio.
                 If STRP.PYpileRES(iSTRP).VcapXX <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BeamLoad.Vx) / STRP.PYpileRES(iSTRP).VcapXX
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BeamLoad.ShearX) / STRP.PYpileRES(iSTRP).VcapXX
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
                 If STRP.PYpileRES(iSTRP).VcapYY <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BeamLoad.Vy) / STRP.PYpileRES(iSTRP).VcapYY)
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BeamLoad.ShearY) / STRP.PYpileRES(iSTRP).VcapYY)
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
@@ -230,18 +230,18 @@ Partial Module MOD_PileSettlementAnalysis
                 BeamLoadX(0) = BeamLoad
                 ' Shear is the larger magnitude of the top and bottom values at this point for
                 ' each axis, so its sign is dropped.
-                BeamLoadX(0).Vx = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
-                BeamLoadX(0).Vy = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
-                BeamLoadX(0).Mx = Math.Round(BeamLoadX(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                BeamLoadX(0).ShearX = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
+                BeamLoadX(0).ShearY = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
+                BeamLoadX(0).MomentX = Math.Round(BeamLoadX(0).MomentX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
 
                 CO = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecks(BeamLoadX, FS2)
                 BeamLoadYY(0) = BeamLoadX(0)
-                SwapValues(BeamLoadYY(0).Mx, BeamLoadYY(0).Myy)
-                SwapValues(BeamLoadYY(0).Vx, BeamLoadYY(0).Vy)
-                BeamLoadYY(0).Mx = Math.Round(BeamLoadYY(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
-                BeamLoadYY(0).Myy = Math.Round(BeamLoadYY(0).Myy, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                SwapValues(BeamLoadYY(0).MomentX, BeamLoadYY(0).MomentY)
+                SwapValues(BeamLoadYY(0).ShearX, BeamLoadYY(0).ShearY)
+                BeamLoadYY(0).MomentX = Math.Round(BeamLoadYY(0).MomentX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                BeamLoadYY(0).MomentY = Math.Round(BeamLoadYY(0).MomentY, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 ' For a Double, comparing with Nothing tests for 0.
-                If BeamLoadYY(0).Vx = Nothing Then BeamLoadYY(0).Vx = 0.001
+                If BeamLoadYY(0).ShearX = Nothing Then BeamLoadYY(0).ShearX = 0.001
                 Dim rebarIsSymmetric As Boolean = False
                 Dim DetailedRebar As SectionAnalysis.SectionState
                 ' Rebar counts as symmetric when there are no polygon beams and at most one rebar
@@ -299,12 +299,12 @@ Partial Module MOD_PileSettlementAnalysis
                 STRP.PYpileRES(iSTRP).VcapTOP = STRP.PYpileRES(iSTRP).VcapBOT
                 STRP.PYpileRES(iSTRP).VcapTOPYY = STRP.PYpileRES(iSTRP).VcapBOTYY
                 If STRP.PYpileRES(iSTRP).VcapXX <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BeamLoadX(0).Vx) / STRP.PYpileRES(iSTRP).VcapXX
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BeamLoadX(0).ShearX) / STRP.PYpileRES(iSTRP).VcapXX
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
                 If STRP.PYpileRES(iSTRP).VcapYY <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BeamLoadX(0).Vy) / STRP.PYpileRES(iSTRP).VcapYY)
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BeamLoadX(0).ShearY) / STRP.PYpileRES(iSTRP).VcapYY)
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
@@ -313,15 +313,15 @@ Partial Module MOD_PileSettlementAnalysis
                 ' only the XX check counts. Otherwise the checks combine as a square root of
                 ' squares and never fall below the YY check. Example: XX 0.6 and YY 0.8 give
                 ' Sqrt(0.36 + 0.64) = 1.0.
-                If Math.Round(BeamLoadX(0).Mx, 1) = 0 And Math.Round(BeamLoadYY(0).Mx, 0) = 0 Then
+                If Math.Round(BeamLoadX(0).MomentX, 1) = 0 And Math.Round(BeamLoadYY(0).MomentX, 0) = 0 Then
                     STRP.PYpileRES(iSTRP).StressCheck = Math.Max(CO(0).StressCheck, CO_YY(0).StressCheck)
 
-                ElseIf Math.Round(BeamLoadYY(0).Mx, 1) = 0 Then 'M is 0 in the YY direction
+                ElseIf Math.Round(BeamLoadYY(0).MomentX, 1) = 0 Then 'M is 0 in the YY direction
 
                     STRP.PYpileRES(iSTRP).StressCheck = CO(0).StressCheck 'only axial and Mxx
 
                 Else
-                    If BeamLoadX(0).Myy <> 0 Then
+                    If BeamLoadX(0).MomentY <> 0 Then
                         STRP.PYpileRES(iSTRP).StressCheck = Math.Sqrt(Math.Pow(CO(0).StressCheck, 2) + Math.Pow(CO_YY(0).StressCheck, 2))
                     End If
                     STRP.PYpileRES(iSTRP).StressCheck = Math.Max(STRP.PYpileRES(iSTRP).StressCheck, CO_YY(0).StressCheck)

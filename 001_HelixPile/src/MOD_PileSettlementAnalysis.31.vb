@@ -25,20 +25,20 @@ Partial Module MOD_PileSettlementAnalysis
             BML2(0) = BML
             ' Shear is the larger absolute value of top and bottom shear at this point, so sign
             ' does not matter.
-            BML2(0).Vx = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
-            BML2(0).Vy = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
-            BML2(0).Mx = Math.Round(BML2(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+            BML2(0).ShearX = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
+            BML2(0).ShearY = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
+            BML2(0).MomentX = Math.Round(BML2(0).MomentX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             CC = DSEC.GetChecks(BML2, LF)
 
             BMLYY(0) = BML2(0)
             ' The Y-axis check reuses the X-axis routine: moments and shears are swapped so the
             ' original Myy and Vy are checked as if they were Mx and Vx. This is why McapYY below
             ' reads the McapX fields of CCYY.
-            GeometryHelpers.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
-            GeometryHelpers.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
-            BMLYY(0).Mx = Math.Round(BMLYY(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
-            BMLYY(0).Myy = Math.Round(BMLYY(0).Myy, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
-            If BMLYY(0).Vx = 0 Then BMLYY(0).Vx = 0.001
+            GeometryHelpers.SwapValues(BMLYY(0).MomentX, BMLYY(0).MomentY)
+            GeometryHelpers.SwapValues(BMLYY(0).ShearX, BMLYY(0).ShearY)
+            BMLYY(0).MomentX = Math.Round(BMLYY(0).MomentX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+            BMLYY(0).MomentY = Math.Round(BMLYY(0).MomentY, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+            If BMLYY(0).ShearX = 0 Then BMLYY(0).ShearX = 0.001
             If csec.Type = 4 Then
                 ' For section type 4 with no PolyBeams and at most one MyRB entry, the swapped Y
                 ' check runs on DSEC itself. Every other case uses DSECYY.
@@ -79,12 +79,12 @@ Partial Module MOD_PileSettlementAnalysis
             ' A zero capacity gives a ratio of 100, far above 1, so the point reads as failing. A
             ' zero VcapYY also overwrites the X ratio with 100.
             If STRP.PYpileRES(iSTRP).VcapXX <> 0 Then
-                STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BML2(0).Vx) / STRP.PYpileRES(iSTRP).VcapXX
+                STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(BML2(0).ShearX) / STRP.PYpileRES(iSTRP).VcapXX
             Else
                 STRP.PYpileRES(iSTRP).StressCheckV = 100
             End If
             If STRP.PYpileRES(iSTRP).VcapYY <> 0 Then
-                STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BML2(0).Vy) / STRP.PYpileRES(iSTRP).VcapYY)
+                STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(BML2(0).ShearY) / STRP.PYpileRES(iSTRP).VcapYY)
             Else
                 STRP.PYpileRES(iSTRP).StressCheckV = 100
             End If
@@ -93,9 +93,9 @@ Partial Module MOD_PileSettlementAnalysis
             ' larger of the two ratios. A Y moment of zero at one decimal uses the X check alone.
             ' Otherwise the two ratios are combined by square root of sum of squares, never less
             ' than the Y ratio; for example, 0.6 and 0.8 give 1.0.
-            If Math.Round(BML2(0).Mx, 1) = 0 And Math.Round(BMLYY(0).Mx, 0) = 0 Then
+            If Math.Round(BML2(0).MomentX, 1) = 0 And Math.Round(BMLYY(0).MomentX, 0) = 0 Then
                 STRP.PYpileRES(iSTRP).StressCheck = Math.Max(CC(0).StressCheck, CCYY(0).StressCheck)
-            ElseIf Math.Round(BMLYY(0).Mx, 1) = 0 Then
+            ElseIf Math.Round(BMLYY(0).MomentX, 1) = 0 Then
                 STRP.PYpileRES(iSTRP).StressCheck = CC(0).StressCheck
             Else
                 STRP.PYpileRES(iSTRP).StressCheck = Math.Sqrt(CC(0).StressCheck ^ 2 + CCYY(0).StressCheck ^ 2)
@@ -438,26 +438,26 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub PassLoadToBeamLoad(ByRef L1 As Loads.LoadGroup, ByRef L2 As BeamLoadFunctions.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
             ' Only P and Mx are written; every other field of L2 keeps whatever it held.
             If OptTension = False Then
-                L2.P = L1.TotalLoadZcomp(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
+                L2.AxialForce = L1.TotalLoadZcomp(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
             Else
-                L2.P = L1.TotalLoadZtension(MyN)
+                L2.AxialForce = L1.TotalLoadZtension(MyN)
             End If
 
-            L2.Mx = L1.TotalLoadMx(MyN)
+            L2.MomentX = L1.TotalLoadMx(MyN)
         End Sub
 
         ''' <summary>
         ''' Dead-load parts, shear and torsion are scaled along with the totals.
         ''' </summary>
         Public Sub MultiplyBeamLoadsByFactor(ByRef L1 As BeamLoadFunctions.BeamLoad, ByRef F As Double)
-            L1.Mx *= F
-            L1.MxDL *= F
-            L1.Myy *= F
-            L1.MyDL *= F
-            L1.P *= F
-            L1.T *= F
-            L1.Vx *= F
-            L1.Vy *= F
+            L1.MomentX *= F
+            L1.Offset *= F
+            L1.MomentY *= F
+            L1.Spacing *= F
+            L1.AxialForce *= F
+            L1.Torsion *= F
+            L1.ShearX *= F
+            L1.ShearY *= F
         End Sub
 
         Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)

@@ -60,7 +60,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If j >= 0 Then
 
                     ' Only samples with a soil behaviour type of at least 1 adjust the soil.
-                    If MyCPT.Samples(j).SBTn >= 1 Then
+                    If MyCPT.LogPoints(j).SBTn >= 1 Then
                         STRP.SL(i).c = 0.0#
                         ' The existing cohesion seeds both c and Su before the CPT adjustment.
                         STRP.SL(i).c = STRP.c(i)  'save this for later if we have
@@ -260,7 +260,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' When a CPT sample exists, its mean Su decides clay (Su > 0) and replaces the
                     ' layer Su. Otherwise the layer soil type decides.
                     If indxI >= 0 Then
-                        MySu = MyCPT.Samples(indxI).MeanSu
+                        MySu = MyCPT.LogPoints(indxI).MeanSu
                         If MySu > 0 Then IsClay = True
                     Else
                         If STRP.SL(i).SoilType = MyLayer.enumSoilLayerType.ClaySoil Then IsClay = True

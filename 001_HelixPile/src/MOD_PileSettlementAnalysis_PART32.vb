@@ -52,19 +52,19 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Signs are dropped, and the larger magnitude at either end of the element is
                 ' taken as the design moment or shear.
-                MYL.Mx = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))
-                MYL.Myy = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_YY), Abs(STRP.PYpileRES(iSTRP).MBOT_YY))
-                MYL.Vx = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
-                MYL.Vy = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
+                MYL.MomentX = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))
+                MYL.MomentY = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_YY), Abs(STRP.PYpileRES(iSTRP).MBOT_YY))
+                MYL.ShearX = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
+                MYL.ShearY = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
                 MyXL.Add_SimpleEqual("F", "tension", Round(-MyAxLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, MYL, MyN, True)
 
-                MYL.Mx = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))
-                MYL.Myy = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_YY), Abs(STRP.PYpileRES(iSTRP).MBOT_YY))
-                MYL.Vx = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
-                MYL.Vy = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
+                MYL.MomentX = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))
+                MYL.MomentY = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_YY), Abs(STRP.PYpileRES(iSTRP).MBOT_YY))
+                MYL.ShearX = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
+                MYL.ShearY = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
             End If
 
             LFactor = 1.0
@@ -120,8 +120,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' on the same MYBC, so the larger of the two passes is kept.
                 Dim oldstrc As Double = MYBC.StressCheck
 
-                STRP.PYpileRES(iSTRP).McapXX = MsCalc.Mall_SteelBeam(MySteelSECT, SteelCodes.CodeRecords(DS.SteelCodeIndex), MYBC, MYL.P, DS.ProjectInfo.UnitSystem, MYL.Mx, MYL.Myy, False, 0,
-                                                      MyXL, MYL.Vx, DS.ProjectInfo)
+                STRP.PYpileRES(iSTRP).McapXX = MsCalc.Mall_SteelBeam(MySteelSECT, SteelCodes.CodeRecords(DS.SteelCodeIndex), MYBC, MYL.AxialForce, DS.ProjectInfo.UnitSystem, MYL.MomentX, MYL.MomentY, False, 0,
+                                                      MyXL, MYL.ShearX, DS.ProjectInfo)
 
                 If SP.IsHelical() Then MYBC.MaY = MYBC.MaX 'If screw pile then Y axis is same with x for buckling reasons
                 STRP.PYpileRES(iSTRP).McapYY = MYBC.MaY

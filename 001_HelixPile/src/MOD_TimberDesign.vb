@@ -352,7 +352,7 @@ Module MOD_TimberDesign
             Cc = ReturnC(SectionType)
             ' Zero axial load goes down the compression path; only a negative P is tension, and
             ' Pcapx then holds the tension capacity.
-            If MyL.P >= 0 Then
+            If MyL.AxialForce >= 0 Then
                 If SectionType = SectionType_RoundPile Then
                     ' A pile has one diameter, so the longer of the two effective lengths governs
                     ' its buckling.
@@ -384,17 +384,17 @@ Module MOD_TimberDesign
                 ' A round section has the same capacity in every direction. Dead and live
                 ' magnitudes are therefore added per axis and then combined as a vector, so 3 and
                 ' 4 give 5.
-                MuRxy = Math.Sqrt((Math.Abs(MyL.MxDL) + Math.Abs(MyL.Mx)) ^ 2 + (Math.Abs(MyL.Myy) + Math.Abs(MyL.MyDL)) ^ 2)
-                If MyL.P < 0 Then
-                    sTRESSchECK = AASHTO_STR_CHECK_TENSION(d, MyL.P, MuRxy, Pcapx, Mux, Muur, MyI, Mcap)
+                MuRxy = Math.Sqrt((Math.Abs(MyL.Offset) + Math.Abs(MyL.MomentX)) ^ 2 + (Math.Abs(MyL.MomentY) + Math.Abs(MyL.Spacing)) ^ 2)
+                If MyL.AxialForce < 0 Then
+                    sTRESSchECK = AASHTO_STR_CHECK_TENSION(d, MyL.AxialForce, MuRxy, Pcapx, Mux, Muur, MyI, Mcap)
                 Else
                     ' The 0.1 floor keeps the buckling stress finite when no length is given.
                     Fce = AASHTO_FcE(Kce, E, d, Math.Max(LeX, 0.1), MyI)
-                    sTRESSchECK = AASHTO_STR_CHECK_COMP(MyL.P, MuRxy, Pcapx, Mux, Fce, Asection, MyI, Mcap)
+                    sTRESSchECK = AASHTO_STR_CHECK_COMP(MyL.AxialForce, MuRxy, Pcapx, Mux, Fce, Asection, MyI, Mcap)
                 End If
                 ' Shear is combined the same way, and VcapXX and VcapYY both get the single
                 ' capacity.
-                ShearForce = Math.Sqrt(MyL.Vx ^ 2 + MyL.Vy ^ 2)
+                ShearForce = Math.Sqrt(MyL.ShearX ^ 2 + MyL.ShearY ^ 2)
                 Vnx = Vn(Asection, Fvx, MyI)
                 BC.StressCheckV = ShearForce / Vnx
                 BC.VcapXX = Vnx
@@ -413,8 +413,8 @@ Module MOD_TimberDesign
                 Muy = Muury
                 Fce = AASHTO_FcE(Kce, E, d, Math.Max(LeX, 0.1), MyI)
                 Fcey = AASHTO_FcE(Kce, E, b, Math.Max(LeY, 0.1), MyI)
-                If MyL.P < 0 Then
-                    sTRESSchECK = AASHTO_STR_CHECK_TENSION_RECT(d, b, MyL.P, Math.Abs(MyL.MxDL) + Math.Abs(MyL.Mx), Math.Abs(MyL.MyDL) + Math.Abs(MyL.Myy), Pcapx, Muur, Mux, Muury, Muy, MyI, Mcap, Mcapy)
+                If MyL.AxialForce < 0 Then
+                    sTRESSchECK = AASHTO_STR_CHECK_TENSION_RECT(d, b, MyL.AxialForce, Math.Abs(MyL.Offset) + Math.Abs(MyL.MomentX), Math.Abs(MyL.Spacing) + Math.Abs(MyL.MomentY), Pcapx, Muur, Mux, Muury, Muy, MyI, Mcap, Mcapy)
                 Else
                     Dim KbeP As Double = ReturnKbe(SectionType)
                     ' Lateral stability is checked about both axes with d and b swapped. The
@@ -422,13 +422,13 @@ Module MOD_TimberDesign
                     Dim MrxB As Double = AASHTO_MnB_Rect(S_Section_XX, FBx, d, b, Math.Max(LeX, 0.1), E, MyI, KbeP)
                     Dim MryB As Double = AASHTO_MnB_Rect(S_Section_YY, FBx, b, d, Math.Max(LeY, 0.1), E, MyI, KbeP)
                     Dim MrxBE As Double = Math.Min(MrxB, MryB)
-                    sTRESSchECK = AASHTO_STR_CHECK_COMP_RECT(MyL.P, Math.Abs(MyL.MxDL) + Math.Abs(MyL.Mx), Math.Abs(MyL.MyDL) + Math.Abs(MyL.Myy), Pcapx, Muur, Muury, Fce, Asection, Fcey, MyI, Mcap, Mcapy, MrxBE)
+                    sTRESSchECK = AASHTO_STR_CHECK_COMP_RECT(MyL.AxialForce, Math.Abs(MyL.Offset) + Math.Abs(MyL.MomentX), Math.Abs(MyL.Spacing) + Math.Abs(MyL.MomentY), Pcapx, Muur, Muury, Fce, Asection, Fcey, MyI, Mcap, Mcapy, MrxBE)
                 End If
                 If sTRESSchECK > 1 Then
                     BC.MaX = Muur
                     BC.MaY = Muury
                 End If
-                ShearForce = Math.Sqrt(MyL.Vx ^ 2 + MyL.Vy ^ 2)
+                ShearForce = Math.Sqrt(MyL.ShearX ^ 2 + MyL.ShearY ^ 2)
                 Vnx = Vn(Asection, Fvx, MyI)
                 BC.StressCheckV = ShearForce / Vnx
                 BC.VcapXX = Vnx
@@ -721,8 +721,8 @@ Module MOD_TimberDesign
                 ' section's weight. A candidate weighing 30 against a current 20 carries 1.5 times
                 ' the dead-load moment. The current section's weight is the divisor and must be
                 ' nonzero.
-                MyL1.MxDL *= T1(I).GetWeight(Timber, MyI) / WeightFirst
-                MyL1.MyDL *= T1(I).GetWeight(Timber, MyI) / WeightFirst
+                MyL1.Offset *= T1(I).GetWeight(Timber, MyI) / WeightFirst
+                MyL1.Spacing *= T1(I).GetWeight(Timber, MyI) / WeightFirst
                 AnalyzePost(T1(I), MyL1, BCC(I), MyI, Timber(T1(I).TimbMatIndex), TC, IsCompMember, IsTempMember)
             Next I
             ' Only load-factor codes multiply the ratio by FS_LL. For service codes the ratio is

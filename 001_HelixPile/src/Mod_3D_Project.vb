@@ -1566,7 +1566,7 @@ Module MOD_3D_Project
 
                     ' Each log's own z is passed as the elevation reference. ResetSoils is False,
                     ' so the soil list is not reset between logs.
-                    newProfiler.SetSoilTypesAndBoring(CPT.z, Soils, CPT, newB, _
+                    newProfiler.SetSoilTypesAndBoring(CPT.CoordinateZ, Soils, CPT, newB, _
                                                    myWater, Me.GeneralInfo, False, UseSoilsMinusStandardDev)
 
                     Borings.Add(newB)

@@ -1365,11 +1365,11 @@ Module MOD_SlabStripGenerator
             Dim BB As New FormulaFormatting.FractionBuilder
 
             Dim BE As New BeamLoad
-            BE.Mx = 1.0
+            BE.MomentX = 1.0
             ' The two calls differ only in the sign of BE.Mx: +1 fills vCAPbot and -1 fills
             ' vCAPtop.
             vCAPbot = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
-            BE.Mx = -1.0
+            BE.MomentX = -1.0
             vCAPtop = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
 
         End Sub
@@ -2008,12 +2008,12 @@ Module MOD_SlabStripGenerator
                 ' Every design case gets a weight of 1.0.
                 For i = 0 To Pu.GetUpperBound(0)
                     Wf(i) = 1.0
-                    vP_u(i).P = Pu(i)
-                    vP_u(i).Mx = Mu_Xpos(i)
-                    vP_u(i).Myy = Mu_Ypos(i)
-                    vP_u(i).T = Tu(i)
-                    vP_u(i).Vx = vu(i)
-                    vP_u(i).Vy = uu(i)
+                    vP_u(i).AxialForce = Pu(i)
+                    vP_u(i).MomentX = Mu_Xpos(i)
+                    vP_u(i).MomentY = Mu_Ypos(i)
+                    vP_u(i).Torsion = Tu(i)
+                    vP_u(i).ShearX = vu(i)
+                    vP_u(i).ShearY = uu(i)
                 Next
 
 
