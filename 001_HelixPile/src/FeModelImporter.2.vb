@@ -132,11 +132,11 @@ Partial Friend Class FeModelImporter
     End Function
     Friend Sub ImportPilegroupProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pilegroup As FootingModule.Footing)
         For kp As Integer = BinaryResources.GetInt(1) To pilegroup.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.PYmodels(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
+            ParsePilePropertiesToStressPoint(pilegroup.Piles(kp).Element.Results.StressPoints(nStep), Foundations(BinaryResources.GetInt(1)).piles(kp))
         Next
     End Sub
     Friend Sub ImportPileProperties(ByRef grdmodel As SummaryTableBuilder.DesignSection, ByRef nStep As Integer, ByRef pile As CylinderDrawings.PileRenderer)
-        ParsePilePropertiesToStressPoint(pile.Results.PYmodels(nStep), Piles(BinaryResources.GetInt(1)))
+        ParsePilePropertiesToStressPoint(pile.Results.StressPoints(nStep), Piles(BinaryResources.GetInt(1)))
     End Sub
     Sub ParsePilePropertiesToStressPoint(ByRef PYmodel As PileResultCopier.StressPoint, ByRef Pile As FEpile3D)
         Dim distance_to_section_z As Double = BinaryResources.GetDouble(241)
@@ -151,7 +151,7 @@ Partial Friend Class FeModelImporter
                 Dim vpc As Double = Math.Sqrt((PYmodel.XCoord(i) - segm.xs) ^ BinaryResources.GetDouble(11) + (PYmodel.YCoord(i) - segm.ys) ^ BinaryResources.GetDouble(11) + (PYmodel.ZCoord(i) - segm.zs) ^ BinaryResources.GetDouble(11))
                 If segm.Line.isInLineSegment(xpc, ypc, zpc) = True Then
                     PYmodel.PYpileRES(i).Paxial = -segm.GetN(vpc)
-                    PYmodel.PYpileRES(i).AxialForce = -segm.GetN(vpc)
+                    PYmodel.PYpileRES(i).AxialLoad = -segm.GetN(vpc)
                     PYmodel.PYpileRES(i).MomentBottom = segm.GetM1(vpc + distance_to_section_z)
                     PYmodel.PYpileRES(i).MTOP_XX = segm.GetM1(vpc - distance_to_section_z)
                     PYmodel.PYpileRES(i).ShearBottom = segm.GetQ2(vpc + distance_to_section_z)
@@ -164,8 +164,8 @@ Partial Friend Class FeModelImporter
                     PYmodel.PYpileRES(i).DY = segm.GetDY(vpc)
                     PYmodel.PYpileRES(i).DZ = segm.GetDZ(vpc)
                     PYmodel.PYpileRES(i).Deflection = segm.GetRX(vpc)
-                    PYmodel.PYpileRES(i).RotationY = segm.GetRY(vpc)
-                    PYmodel.PYpileRES(i).RotationZ = segm.GetRZ(vpc)
+                    PYmodel.PYpileRES(i).DeflectionY = segm.GetRY(vpc)
+                    PYmodel.PYpileRES(i).Result9 = segm.GetRZ(vpc)
                     Exit For
                 End If
             Next

@@ -18,11 +18,11 @@ Partial Module PileAnalysisModule4
             EachLoad.Type = 1
             For q = 0 To Nstages
                 EachLoad.VAL(q).IsActive = Results.IsActive(q)
-                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).Shear
-                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearY
-                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialForce
-                EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).Moment
-                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentY
+                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).ShearTop
+                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearYYTop
+                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialLoad
+                EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).MTOP_XX
+                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentYYTop
             Next
             Dim Ls As New List(Of PileAnalysisModule3.PileAnalysisSettings)
             Ls.Add(UserInput)
@@ -59,7 +59,7 @@ Partial Module PileAnalysisModule4
             Me.IsCalculated = True
             Results.IsFreeHeadAnalysis = False
             For ia = 0 To Results.IsActive.GetUpperBound(0)
-                Results.Redim_LateralStageResults(Results.LateralResults(ia), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), UserInput)
                 If Results.IsActive(ia) Then
                     CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
                 End If
@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
 
             Dim i4 As Integer = IDstage
             If Me.IsGrouted Then
-                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
                 If Results.IsActive(i4) Then
                     FemtoPileresults(i4, Results.StressPoints(i4))
 
@@ -135,7 +135,7 @@ Partial Module PileAnalysisModule4
                     CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
                 End If
             Else
-                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                Results.Redim_LateralStageResults(Results.LateralResultsX(i4), UserInput)
                 If Results.IsActive(i4) Then
                     Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(SoilC1)
@@ -269,8 +269,8 @@ Partial Module PileAnalysisModule4
                 Dim FaultCheck As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(FaultCheck)
                 MyStages.Return_TempUserCode(ia, MyStages.Return_UserCodeIndex(), FaultCheck)
-                Results.Redim_LateralStageResults(Results.LateralResults(ia), StageDividers(ia))
-                Results.Redim_LateralStageResults(Results.LateralResults2(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralResultsX(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralResultsY(ia), StageDividers(ia))
                 If Results.IsActive(ia) Then
                     If StageDividers(ia).Multipliers.MultipliersLoaded Then Continue For
                     Dim DWN As Integer = -1
@@ -341,23 +341,23 @@ Partial Module PileAnalysisModule4
         Public Sub FemtoPileresults(ByVal IDstage As Integer, ByRef Resul As PileResultCopier.StressPoint)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
 
                 Me.SupportElements(IDstage).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
             Next
         End Sub
 
         Public Shared Sub FemResultsToPileResults(ByRef DimI As Integer, ByRef Resul As PileResultCopier.StressPoint, ByRef MultiANsupportElements() As HelixPile.supportElement_FEMresults)
             Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
             For d = 0 To HG
-                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialLoad, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).MTOP_XX, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).ShearTop, Resul.PYpileRES(d).ShearTop, Resul.XCoord(d), Resul.ZCoord(d))
                 MultiANsupportElements(DimI).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
-                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReactionX, Resul.XCoord(d), Resul.ZCoord(d))
 
             Next
         End Sub

@@ -222,15 +222,15 @@ Partial Friend Module CylinderDrawings
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
 
-                MinH = Math.Max(MinH, s.PYpileRES(i).Hreact)
-                MaxH = Math.Min(MaxH, s.PYpileRES(i).Hreact)
+                MinH = Math.Max(MinH, s.PYpileRES(i).SoilReactionX)
+                MaxH = Math.Min(MaxH, s.PYpileRES(i).SoilReactionX)
 
             Next
         End Sub
 
 
         Function ReturnMaxMomentXX() As Double
-            Return ReturnMaxMomentXX(Results.CombinationResults)
+            Return ReturnMaxMomentXX(Results.StressPoints)
         End Function
         Function ReturnMaxMomentXX(ByRef cds() As PileResultCopier.StressPoint) As Double
             Dim MaximcomboMin As Double
@@ -255,9 +255,9 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentXX)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentBottom)
                 MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MTOP_XX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentXX)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentBottom)
                 MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MTOP_XX)
             Next
             If Cap Then
@@ -272,14 +272,14 @@ Partial Friend Module CylinderDrawings
             Maxmoment = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
 
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombXX)
-                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombTopXX)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombBottom)
+                Maxmoment = Math.Max(Maxmoment, s.PYpileRES(i).MomentCombTop)
             Next
 
         End Sub
 
         Function ReturnMaxMomentYY() As Double
-            Return ReturnMaxMomentYY(Results.CombinationResults)
+            Return ReturnMaxMomentYY(Results.StressPoints)
         End Function
         Function ReturnMaxMomentYY(ByRef cds() As PileResultCopier.StressPoint) As Double
             Dim MaximcomboMin As Double
@@ -304,10 +304,10 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYY)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentTopYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentTopYY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).MomentYYTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).MomentYYTop)
             Next
 
             If Cap Then
@@ -322,7 +322,7 @@ Partial Friend Module CylinderDrawings
 
 
         Function ReturnMaxShearXX(ByVal Cap As Boolean) As Double
-            Return ReturnMaxShearXX(Results.CombinationResults, Cap)
+            Return ReturnMaxShearXX(Results.StressPoints, Cap)
         End Function
         Function ReturnMaxShearXX(ByRef cds() As PileResultCopier.StressPoint, ByVal Cap As Boolean) As Double
             Dim MaximcomboMin As Double
@@ -346,19 +346,19 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearXX)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VTOP_XX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearXX)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VTOP_XX)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearTop)
             Next
 
 
             If Cap Then
                 For i = 0 To s.PYpileRES.GetUpperBound(0)
                     MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).VcapBOT)
-                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).CapShearBottom)
+                    MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).Result14)
                     MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).VcapTOP)
-                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).CapShearTop)
+                    MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).Result13)
                 Next
                 MaxcomboMin = Math.Min(MaxcomboMax, -Math.Abs(MaxcomboMin))
             End If
@@ -366,7 +366,7 @@ Partial Friend Module CylinderDrawings
 
 
         Function ReturnMaxShearYY() As Double
-            Return ReturnMaxShearYY(Results.CombinationResults)
+            Return ReturnMaxShearYY(Results.StressPoints)
 
         End Function
         Function ReturnMaxShearYY(ByRef cds() As PileResultCopier.StressPoint) As Double
@@ -392,16 +392,16 @@ Partial Friend Module CylinderDrawings
             MaxcomboMin = BinaryResources.GetDouble(8)
             MaxcomboMax = BinaryResources.GetDouble(8)
             For i = 0 To s.PYpileRES.GetUpperBound(0)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYY)
-                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearTopYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYY)
-                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearTopYY)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYBottom)
+                MaxcomboMax = Math.Max(MaxcomboMax, s.PYpileRES(i).ShearYYTop)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYBottom)
+                MaxcomboMin = Math.Min(MaxcomboMin, s.PYpileRES(i).ShearYYTop)
             Next
         End Sub
 
 
         Sub ReturnMaxMinDZ(ByRef MaxcomboMin As Double, ByRef MaxcomboMax As Double)
-            ReturnMaxMinDZ(MaxcomboMin, MaxcomboMax, Results.CombinationResults)
+            ReturnMaxMinDZ(MaxcomboMin, MaxcomboMax, Results.StressPoints)
         End Sub
 
 
