@@ -36,7 +36,7 @@ Partial Module StiffenerDesignModule
                     ka = BinaryResources.GetInt(28)
                 Next
                 Dim Wweld As Double
-                Wweld = PuStiff / (Strut.WeldStrengthStrut.a * BinaryResources.GetDouble(743) * Db * BinaryResources.GetDouble(15))
+                Wweld = PuStiff / (Strut.WeldStrengthStrut.Fnw * BinaryResources.GetDouble(743) * Db * BinaryResources.GetDouble(15))
                 For ka = BinaryResources.GetInt(2) To BinaryResources.GetInt(23)
                     RminFactor = ka / BinaryResources.GetDouble(487)
                     If RminFactor < Wweld Then Continue For

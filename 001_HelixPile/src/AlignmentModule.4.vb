@@ -70,9 +70,9 @@ Partial Module AlignmentModule
                 Dim VDEF As New VerticalAlignments.VerticalAlignmentLine
                 VDEF.TYPE_Z = 0
                 VDEF.END_PT_DEFINITION = 1
-                VDEF.StartPoint.a = Xpos1
+                VDEF.StartPoint.Station = Xpos1
                 VDEF.StartPoint.POS.Z = ElevStarttPos
-                VDEF.EndPoint.a = XPos2
+                VDEF.EndPoint.Station = XPos2
                 VDEF.EndPoint.POS.Z = ElevStarttPos + (XPos2 - Xpos1) * SlopeF
                 VDEF.SLOPE_PERCENT = SlopeF * 100
                 vp.Lines.Add(VDEF)
@@ -89,9 +89,9 @@ Partial Module AlignmentModule
 
                     VDEF.TYPE_Z = 0
                     VDEF.END_PT_DEFINITION = 1
-                    VDEF.StartPoint.a = Xpos1
+                    VDEF.StartPoint.Station = Xpos1
                     VDEF.StartPoint.POS.Z = ElevStarttPos
-                    VDEF.EndPoint.a = XPos2
+                    VDEF.EndPoint.Station = XPos2
                     VDEF.EndPoint.POS.Z = ElevStarttPos + (XPos2 - Xpos1) * SlopeF
                     VDEF.SLOPE_PERCENT = SlopeF * 100
 
@@ -101,9 +101,9 @@ Partial Module AlignmentModule
                     Dim VDEF As New VerticalAlignments.VerticalAlignmentLine
                     VDEF.TYPE_Z = 0
                     VDEF.END_PT_DEFINITION = 1
-                    VDEF.StartPoint.a = Xpos1
+                    VDEF.StartPoint.Station = Xpos1
                     VDEF.StartPoint.POS.Z = ElevStarttPos
-                    VDEF.EndPoint.a = XPos2
+                    VDEF.EndPoint.Station = XPos2
                     VDEF.EndPoint.POS.Z = ElevStarttPos + (XPos2 - Xpos1) * SlopeF
                     VDEF.SLOPE_PERCENT = SlopeF * 100
                     vp.Lines.Add(VDEF)
@@ -134,9 +134,9 @@ Partial Module AlignmentModule
                     Dim VDEF As New VerticalAlignments.VerticalAlignmentLine
                     VDEF.TYPE_Z = 0
                     VDEF.END_PT_DEFINITION = 0
-                    VDEF.StartPoint.a = StationPoints1(I)
+                    VDEF.StartPoint.Station = StationPoints1(I)
                     VDEF.StartPoint.POS = NodeList(I).Clone
-                    VDEF.EndPoint.a = StationPoints1(I + 1)
+                    VDEF.EndPoint.Station = StationPoints1(I + 1)
                     VDEF.EndPoint.POS = NodeList(I + 1).Clone
                     vp.Lines.Add(VDEF)
                 Next
@@ -157,9 +157,9 @@ Partial Module AlignmentModule
                         Dim VDEF As New VerticalAlignments.VerticalAlignmentLine
                         VDEF.TYPE_Z = 0
                         VDEF.END_PT_DEFINITION = 0
-                        VDEF.StartPoint.a = StationPoints1(I)
+                        VDEF.StartPoint.Station = StationPoints1(I)
                         VDEF.StartPoint.POS = NodeList(I).Clone
-                        VDEF.EndPoint.a = StationPoints1(I + 1)
+                        VDEF.EndPoint.Station = StationPoints1(I + 1)
                         VDEF.EndPoint.POS = NodeList(I + 1).Clone
                         vp.Lines.Add(VDEF)
                     Next
@@ -174,9 +174,9 @@ Partial Module AlignmentModule
                         Dim VDEF As New VerticalAlignments.VerticalAlignmentLine
                         VDEF.TYPE_Z = 0
                         VDEF.END_PT_DEFINITION = 0
-                        VDEF.StartPoint.a = StationPoints1(I)
+                        VDEF.StartPoint.Station = StationPoints1(I)
                         VDEF.StartPoint.POS = NodeList(I).Clone
-                        VDEF.EndPoint.a = StationPoints1(I + 1)
+                        VDEF.EndPoint.Station = StationPoints1(I + 1)
                         VDEF.EndPoint.POS = NodeList(I + 1).Clone
                         vp.Lines.Add(VDEF)
                     Next
@@ -197,7 +197,7 @@ Partial Module AlignmentModule
                 For Each vd As VerticalAlignments.VerticalAlignmentLine In vp.Lines
                     J += 1
 
-                    If Xpos1 >= vd.StartPoint.a = True And Xpos1 <= vd.EndPoint.a = True Then
+                    If Xpos1 >= vd.StartPoint.Station = True And Xpos1 <= vd.EndPoint.Station = True Then
                         OUT.Add(New PairItemModule.PairItemSelection With {.ItemId = I, .StartValue = J})
                     End If
                 Next
@@ -367,42 +367,42 @@ Partial Module AlignmentModule
 
             Dim PX2a As Double = Points(I2).StationX
 
-            IPbuilding.StartPoint.a = 0
+            IPbuilding.StartPoint.Station = 0
             IPbuilding.StartPoint.POS.Z = Points(0).Point.Z
             IPbuilding.SLOPE_PERCENT = -Math.Tan(GeometryHelpers.ToRadians(BuildingAngle)) * 100  '%
-            IPbuilding.EndPoint.a = LengthClear * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(BuildingAngle)))
+            IPbuilding.EndPoint.Station = LengthClear * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(BuildingAngle)))
             IPbuilding.EndPoint.POS.Z = IPbuilding.StartPoint.POS.Z - LengthClear * Math.Abs(Math.Sin(GeometryHelpers.ToRadians(BuildingAngle)))
 
-            Tang2.StartPoint.a = IPbuilding.EndPoint.a
+            Tang2.StartPoint.Station = IPbuilding.EndPoint.Station
             Tang2.StartPoint.POS.Z = IPbuilding.EndPoint.POS.Z
             Tang2.SLOPE_PERCENT = IPbuilding.SLOPE_PERCENT
             Tang2.StartPoint.SLOPE_PERCENT = Tang2.SLOPE_PERCENT
             Tang2.EndPoint.POS.Z = FloorLevelTransition
-            Tang2.EndPoint.a = Tang2.StartPoint.a + Math.Abs(CurveCircleR * Math.Cos(GeometryHelpers.ToRadians(BuildingAngle)))
+            Tang2.EndPoint.Station = Tang2.StartPoint.Station + Math.Abs(CurveCircleR * Math.Cos(GeometryHelpers.ToRadians(BuildingAngle)))
             Tang2.EndPoint.SLOPE_PERCENT = 0
             Tang2.Radius = CurveCircleR
 
 
-            Curve2.EndPoint.a = PX2a
+            Curve2.EndPoint.Station = PX2a
             Curve2.EndPoint.POS.Z = Points(I2).Point.Z
             Curve2.SLOPE_PERCENT = Math.Tan(GeometryHelpers.ToRadians(TargetElev)) * 100 '%
-            Curve2.StartPoint.a = PX2a - WallToCareDistance * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
+            Curve2.StartPoint.Station = PX2a - WallToCareDistance * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
             Curve2.StartPoint.POS.Z = Curve2.EndPoint.POS.Z - WallToCareDistance * Math.Abs(Math.Sin(GeometryHelpers.ToRadians(TargetElev)))
 
-            Tang3.EndPoint.a = Curve2.StartPoint.a
+            Tang3.EndPoint.Station = Curve2.StartPoint.Station
             Tang3.EndPoint.POS.Z = Curve2.StartPoint.POS.Z
             Tang3.SLOPE_PERCENT = 0
-            Tang3.StartPoint.a = Tang3.EndPoint.a - Math.Abs(CurveSagR * Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
+            Tang3.StartPoint.Station = Tang3.EndPoint.Station - Math.Abs(CurveSagR * Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
             Tang3.StartPoint.POS.Z = FloorLevelTransition
             Tang3.Radius = CurveSagR
 
-            IPZone2.StartPoint.a = Tang2.EndPoint.a
+            IPZone2.StartPoint.Station = Tang2.EndPoint.Station
             IPZone2.StartPoint.POS.Z = FloorLevelTransition
-            IPZone2.EndPoint.a = Tang3.StartPoint.a
+            IPZone2.EndPoint.Station = Tang3.StartPoint.Station
             IPZone2.EndPoint.POS.Z = FloorLevelTransition
 
             'FIND CURVE 1
-            Dim Px21 As Double = IPbuilding.StartPoint.a + (IPbuilding.StartPoint.POS.Z - FloorLevelTransition) / Math.Tan(GeometryHelpers.ToRadians(BuildingAngle))
+            Dim Px21 As Double = IPbuilding.StartPoint.Station + (IPbuilding.StartPoint.POS.Z - FloorLevelTransition) / Math.Tan(GeometryHelpers.ToRadians(BuildingAngle))
             Dim Px1 As System.Drawing.PointF
             Dim Px11 As New System.Drawing.PointF With {.X = 0, .Y = IPbuilding.StartPoint.POS.Z}
             Dim Px12 As New System.Drawing.PointF With {.X = Px21, .Y = FloorLevelTransition}
@@ -411,18 +411,18 @@ Partial Module AlignmentModule
             Dim Xf1 As Double = Px1.X
 
 
-            IPbuilding.StartPoint.a = 0
+            IPbuilding.StartPoint.Station = 0
             IPbuilding.EndPoint.POS.Z = IPbuilding.StartPoint.POS.Z - Xa1 * Math.Abs(Math.Tan(GeometryHelpers.ToRadians(BuildingAngle)))
-            IPbuilding.EndPoint.a = Xa1
+            IPbuilding.EndPoint.Station = Xa1
             IPbuilding.StartPoint.SLOPE_PERCENT = IPbuilding.SLOPE_PERCENT
             IPbuilding.EndPoint.SLOPE_PERCENT = IPbuilding.SLOPE_PERCENT
 
             Tang2.SLOPE_PERCENT = IPbuilding.SLOPE_PERCENT
-            Tang2.StartPoint.a = Xa1
+            Tang2.StartPoint.Station = Xa1
             Tang2.StartPoint.SLOPE_PERCENT = IPbuilding.SLOPE_PERCENT
             Tang2.StartPoint.POS.Z = IPbuilding.EndPoint.POS.Z
             Tang2.EndPoint.POS.Z = FloorLevelTransition
-            Tang2.EndPoint.a = Px1.X
+            Tang2.EndPoint.Station = Px1.X
             Tang2.Radius = CurveCircleR
 
 
@@ -433,15 +433,15 @@ Partial Module AlignmentModule
             Dim Px22c1 As New System.Drawing.PointF With {.X = Px23, .Y = FloorLevelTransition}
             GeometryHelpers.FindCircleCenterWithRadiusDK(Px21c1, Px22c1, New System.Drawing.PointF With {.X = PX2a, .Y = Points(I2).Point.Z}, CurveSagR, Px2)
 
-            If Px2.X < Tang2.StartPoint.a Then
+            If Px2.X < Tang2.StartPoint.Station Then
 
                 Dim Px23n As Double = Px2.X
 
                 Tang3.SLOPE_PERCENT = 0
-                Tang3.StartPoint.a = Tang2.StartPoint.a
+                Tang3.StartPoint.Station = Tang2.StartPoint.Station
                 Tang3.StartPoint.POS.Z = FloorLevelTransition
                 Tang3.Radius = CurveSagR
-                Tang3.EndPoint.a = Px23n + CurveSagR * Math.Sin(GeometryHelpers.ToRadians(TargetElev))
+                Tang3.EndPoint.Station = Px23n + CurveSagR * Math.Sin(GeometryHelpers.ToRadians(TargetElev))
                 Tang3.EndPoint.POS.Z = Px2.Y - CurveSagR * (Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
                 Tang3.StartPoint.SLOPE_PERCENT = 0
                 Tang3.EndPoint.SLOPE_PERCENT = Curve2.SLOPE_PERCENT
@@ -451,30 +451,30 @@ Partial Module AlignmentModule
 
 
                 Tang3.SLOPE_PERCENT = 0
-                Tang3.StartPoint.a = Px2.X
+                Tang3.StartPoint.Station = Px2.X
                 Tang3.StartPoint.POS.Z = FloorLevelTransition
                 Tang3.Radius = CurveSagR
-                Tang3.EndPoint.a = Px23n + CurveSagR * Math.Sin(GeometryHelpers.ToRadians(TargetElev))
+                Tang3.EndPoint.Station = Px23n + CurveSagR * Math.Sin(GeometryHelpers.ToRadians(TargetElev))
                 Tang3.EndPoint.POS.Z = Px2.Y - CurveSagR * (Math.Cos(GeometryHelpers.ToRadians(TargetElev)))
                 Tang3.StartPoint.SLOPE_PERCENT = 0
                 Tang3.EndPoint.SLOPE_PERCENT = Curve2.SLOPE_PERCENT
             End If
 
-            Curve2.StartPoint.a = Tang3.EndPoint.a
+            Curve2.StartPoint.Station = Tang3.EndPoint.Station
 
             Curve2.StartPoint.POS.Z = Tang3.EndPoint.POS.Z
 
 
             'insert pt in between
-            IPZone2.StartPoint.a = Tang2.EndPoint.a
+            IPZone2.StartPoint.Station = Tang2.EndPoint.Station
             IPZone2.StartPoint.POS.Z = FloorLevelTransition
-            IPZone2.EndPoint.a = Tang3.StartPoint.a
+            IPZone2.EndPoint.Station = Tang3.StartPoint.Station
             IPZone2.EndPoint.POS.Z = FloorLevelTransition
 
             Dim Output As New List(Of VerticalAlignments.VerticalAlignmentLine)
             Output.Add(IPbuilding)
             Output.Add(Tang2)
-            If IPZone2.EndPoint.a > IPZone2.StartPoint.a Then Output.Add(IPZone2)
+            If IPZone2.EndPoint.Station > IPZone2.StartPoint.Station Then Output.Add(IPZone2)
             Output.Add(Tang3)
             Output.Add(Curve2)
             Return Output

@@ -146,7 +146,7 @@ Friend Class ConcreteOctaSec
         If Me.hasSteelBeams Then
             Dim Es As Single = ModMain.Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False Then
+                If Me.PositionedBeams(i - 1).IsInterior = False Then
                     Dim En As Single = Me.PositionedBeams(i - 1).SteelSection.E
                     Me.Aeq = Me.Aeq + En / Es * Me.PositionedBeams(i - 1).SteelSection.A
                 End If
@@ -161,7 +161,7 @@ Friend Class ConcreteOctaSec
         If Me.hasSteelBeams Then
             Dim Es As Single = ModMain.Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False Then
+                If Me.PositionedBeams(i - 1).IsInterior = False Then
                     ' The actual steel area of each external beam is added here, unscaled, unlike
                     ' in getA.
                     Me.Aeq = Me.Aeq + Me.PositionedBeams(i - 1).SteelSection.A
@@ -192,7 +192,7 @@ Friend Class ConcreteOctaSec
         ' Returns 0 as soon as any external beam exists, and 1 otherwise.
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False Then
+                If Me.PositionedBeams(i - 1).IsInterior = False Then
                     Return 0
                 End If
             Next
@@ -209,7 +209,7 @@ Friend Class ConcreteOctaSec
             For i = 1 To Me.PositionedBeams.Count
                 ' Only external beams with a nonzero Type can widen the section; the result is the
                 ' larger of D and the beam depth.
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                If Me.PositionedBeams(i - 1).IsInterior = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                     d2 = Math.Max(d2, Me.PositionedBeams(i - 1).SteelSection.D)
                 End If
 
@@ -223,7 +223,7 @@ Friend Class ConcreteOctaSec
         Dim dside As Single = D
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                If Me.PositionedBeams(i - 1).IsInterior = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                     dside = Math.Max(dside, Me.PositionedBeams(i - 1).SteelSection.D)
                 End If
 
@@ -238,7 +238,7 @@ Friend Class ConcreteOctaSec
         Dim p As Single = D / (Sqrt(2) + 1) * 8
         If Me.hasSteelBeams Then
             For i = 1 To Me.PositionedBeams.Count
-                If Me.PositionedBeams(i - 1).IsInternal = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
+                If Me.PositionedBeams(i - 1).IsInterior = False AndAlso Me.PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                     p = Max(p, steelBeamPerimeter(Me.PositionedBeams(i - 1).SteelSection))
 
                 End If

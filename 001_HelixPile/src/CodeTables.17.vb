@@ -235,7 +235,7 @@ Partial Module CodeTables
                 Case DefaultIndex
                     Return NonHelicalSections(Sections(sn).NonHelicalIndex).Dp * GeneralInfo.Span
                 Case GeneralTypeBelled
-                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
+                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).Diameter
             End Select
         End Function
 
@@ -262,7 +262,7 @@ Partial Module CodeTables
                     If UseBelledCaisson Then ddf = Math.Max(ddf, BelledDiam)
                     Return ddf
                 Case GeneralTypeBelled
-                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
+                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).Diameter
             End Select
         End Function
 

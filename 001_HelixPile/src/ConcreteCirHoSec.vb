@@ -85,7 +85,7 @@ Friend Class ConcreteCirHoSec
             Ec = ModMain.Concrete(ConcreteId).E
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
-                If PositionedBeams(ibeam - 1).IsInternal = False Then
+                If PositionedBeams(ibeam - 1).IsInterior = False Then
                     Ebeam = PositionedBeams(ibeam - 1).SteelSection.E
                     Aeq = Aeq + (Ebeam / Ec * PositionedBeams(ibeam - 1).SteelSection.A)
                 End If
@@ -122,7 +122,7 @@ Friend Class ConcreteCirHoSec
             For ibeam = 1 To nBeams
                 ' Returns 0 as soon as any beam sits outside the concrete. Returns 1 when all
                 ' beams are internal, when the list is empty, or when there are no beams.
-                If PositionedBeams(ibeam - 1).IsInternal = False Then
+                If PositionedBeams(ibeam - 1).IsInterior = False Then
                     Return 0
                 End If
             Next
@@ -138,7 +138,7 @@ Friend Class ConcreteCirHoSec
             For ibeam = 1 To nBeams
                 ' Only external non-I-beam members can widen the section; I-beams and internal
                 ' members never change the width.
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
+                If PositionedBeams(ibeam - 1).IsInterior = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
                     Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).SteelSection.D)
                 End If
             Next
@@ -156,7 +156,7 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
+                If PositionedBeams(ibeam - 1).IsInterior = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
                     Answer = Math.Max(Answer, PositionedBeams(ibeam - 1).SteelSection.D)
                 End If
             Next
@@ -168,7 +168,7 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
-                If PositionedBeams(ibeam - 1).IsInternal = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
+                If PositionedBeams(ibeam - 1).IsInterior = False AndAlso PositionedBeams(ibeam - 1).SteelSection.Type <> SteelBeamType.IBeam Then
                     ' Takes the larger of the concrete circle and the beam's own perimeter;
                     ' perimeters are not summed.
                     Answer = Math.Max(Answer, steelBeamPerimeter(PositionedBeams(ibeam - 1).SteelSection))

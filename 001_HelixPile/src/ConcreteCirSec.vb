@@ -137,7 +137,7 @@ Friend Class ConcreteCirSec
             Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
-                If (Not PositionedBeams(i - 1).IsInternal) Then
+                If (Not PositionedBeams(i - 1).IsInterior) Then
                     t = PositionedBeams(i - 1).SteelSection.E
                     Aeq = Aeq + t / Ec * PositionedBeams(i - 1).SteelSection.A
                 End If
@@ -181,7 +181,7 @@ Friend Class ConcreteCirSec
             Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
-                If (Not PositionedBeams(i - 1).IsInternal) Then
+                If (Not PositionedBeams(i - 1).IsInterior) Then
                     Aeq = Aeq + PositionedBeams(i - 1).SteelSection.A
                 End If
             Next
@@ -215,7 +215,7 @@ Friend Class ConcreteCirSec
             Dim n As Integer = PositionedBeams.Count
 
             For i As Integer = 1 To n
-                If Not PositionedBeams(i - 1).IsInternal Then
+                If Not PositionedBeams(i - 1).IsInterior Then
                     Return 0
                 End If
             Next
@@ -234,7 +234,7 @@ Friend Class ConcreteCirSec
 
             For i As Integer = 1 To n
 
-                If (Not (PositionedBeams(i - 1).IsInternal)) Then
+                If (Not (PositionedBeams(i - 1).IsInterior)) Then
 
                     ' Type 0 beams are skipped; GenerateSection builds type 0 as an I-beam. Only
                     ' external beams can raise the reported diameter above D.
@@ -258,7 +258,7 @@ Friend Class ConcreteCirSec
 
             For i As Integer = 1 To n
 
-                If (Not (PositionedBeams(i - 1).IsInternal)) Then
+                If (Not (PositionedBeams(i - 1).IsInterior)) Then
 
                     If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                         previous = Math.Max(previous, PositionedBeams(i - 1).SteelSection.D)
@@ -278,7 +278,7 @@ Friend Class ConcreteCirSec
 
             For i As Integer = 1 To n
 
-                If (Not (PositionedBeams(i - 1).IsInternal)) Then
+                If (Not (PositionedBeams(i - 1).IsInterior)) Then
                     If PositionedBeams(i - 1).SteelSection.Type <> 0 Then
                         ' The result is the larger of πD and each external, non-type-0 beam
                         ' perimeter, not their sum. D=50 alone gives ≈157.1.
@@ -790,7 +790,7 @@ Friend Class ConcreteCirSec
         Dim bb As New PositionedSteelBeam
 
         bb.SteelSection = beam 'locazione della trave di acciaio
-        bb.IsInternal = internal
+        bb.IsInterior = internal
         PositionedBeams.Add(bb)
 
     End Sub

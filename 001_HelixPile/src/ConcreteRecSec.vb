@@ -174,7 +174,7 @@ Friend Class ConcreteRecSec
             For i = 1 To PositionedBeams.Count
                 ' Internal beams are left out of the equivalent area. Outer beams add their area
                 ' times Em/Ec.
-                If PositionedBeams(i - 1).IsInternal = True Then
+                If PositionedBeams(i - 1).IsInterior = True Then
                     Continue For
                 End If
                 Em = PositionedBeams(i - 1).SteelSection.E
@@ -190,7 +190,7 @@ Friend Class ConcreteRecSec
             Dim Em, Ec As Single
             Ec = ModMain.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
-                If PositionedBeams(i - 1).IsInternal = True Then
+                If PositionedBeams(i - 1).IsInterior = True Then
                     Continue For
                 End If
                 ' The bearing area adds raw steel area with no modular ratio, again skipping
@@ -224,7 +224,7 @@ Friend Class ConcreteRecSec
         D_ = W
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                If PositionedBeams(i - 1).IsInternal = True Then
+                If PositionedBeams(i - 1).IsInterior = True Then
                     Continue For
                 End If
                 ' Beams of null_Section type do not widen the outline.
@@ -242,7 +242,7 @@ Friend Class ConcreteRecSec
         D_ = H
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                If PositionedBeams(i - 1).IsInternal = True Then
+                If PositionedBeams(i - 1).IsInterior = True Then
                     Continue For
                 End If
                 If PositionedBeams(i - 1).SteelSection.Type = Section_Type.null_Section Then
@@ -258,7 +258,7 @@ Friend Class ConcreteRecSec
         Dim P As Single = 2 * W + 2 * H
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                If PositionedBeams(i - 1).IsInternal = True Then
+                If PositionedBeams(i - 1).IsInterior = True Then
                     Continue For
                 End If
                 If PositionedBeams(i - 1).SteelSection.Type = Section_Type.null_Section Then
@@ -277,7 +277,7 @@ Friend Class ConcreteRecSec
 
                 ' This returns 0 as soon as one beam is not internal. It returns 1 with no beams,
                 ' or when every beam is internal.
-                If PositionedBeams(i - 1).IsInternal = False Then
+                If PositionedBeams(i - 1).IsInterior = False Then
                     Return 0
                 End If
             Next

@@ -1154,10 +1154,10 @@ Module PathDetection
 
             For i = BinaryResources.GetInt(0) To Support.Sections.Count
 
-                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetDouble(11)
+                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
 
                 If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetDouble(11)
+                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
                 Else
                     Tfix = Cfix
                 End If
@@ -1181,10 +1181,10 @@ Module PathDetection
 
             For i = BinaryResources.GetInt(0) To Support.Sections.Count
 
-                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D / BinaryResources.GetDouble(11)
+                Cfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
 
                 If Support.Sections(i - BinaryResources.GetInt(0)).IsTampered Then
-                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).D / BinaryResources.GetDouble(11)
+                    Tfix = CountryLookup.Project3D.StoneColumnSections(Support.Sections(i - BinaryResources.GetInt(3)).NonHelicalIndex).Diameter / BinaryResources.GetDouble(11)
                 Else
                     Tfix = Cfix
                 End If
@@ -1698,7 +1698,7 @@ Module PathDetection
                     hmaxz = BinaryResources.GetFloat(20)
 
                     For i = BinaryResources.GetInt(0) To Wal.Sections.Count
-                        If CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D > hmaxz Then hmaxz = CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).D
+                        If CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter > hmaxz Then hmaxz = CountryLookup.Project3D.StoneColumnSections(Wal.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
                     Next
                     hmaxz *= tr.Scale
 

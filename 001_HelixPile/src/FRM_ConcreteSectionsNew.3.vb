@@ -591,11 +591,11 @@ Partial Public Class FRM_ConcreteSectionsNew
         Me.PrestressDxTextBox.Text = section.Prestress.e
         Me.PrestressNxTextBox.Text = section.Prestress.PrestressSet_NbarsX
         Me.PrestressNbarsYBox.Text = section.Prestress.PrestressSet_NbarsY
-        Me.TendonTiTextBox.Text = section.Prestress.ti
-        Me.TendonTfTextBox.Text = section.Prestress.tf
-        Me.TdBox.Text = section.Prestress.td
-        Me.HBox.Text = section.Prestress.H
-        Me.CeBox.Text = section.Prestress.CE
+        Me.TendonTiTextBox.Text = section.Prestress.InitialStress
+        Me.TendonTfTextBox.Text = section.Prestress.FinalStress
+        Me.TdBox.Text = section.Prestress.DesignStress
+        Me.HBox.Text = section.Prestress.Height
+        Me.CeBox.Text = section.Prestress.ConcreteEfficiency
         Me.JackAtStressLimitCheck.Checked = section.Prestress.jackAtStressLimit
         Me.JackMaxPTextBox.Text = section.Prestress.jackPercentage
 

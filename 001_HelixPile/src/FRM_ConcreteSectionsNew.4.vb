@@ -272,19 +272,19 @@ Partial Public Class FRM_ConcreteSectionsNew
         a.Prestress.e = PrestressDxTextBox.Text
 #Enable Warning BC42016
 #Disable Warning BC42016
-        a.Prestress.ti = TendonTiTextBox.Text
+        a.Prestress.InitialStress = TendonTiTextBox.Text
 #Enable Warning BC42016
 #Disable Warning BC42016
-        a.Prestress.tf = TendonTfTextBox.Text
+        a.Prestress.FinalStress = TendonTfTextBox.Text
 #Enable Warning BC42016
 #Disable Warning BC42016
-        a.Prestress.td = TdBox.Text
+        a.Prestress.DesignStress = TdBox.Text
 #Enable Warning BC42016
 #Disable Warning BC42016
-        a.Prestress.H = HBox.Text
+        a.Prestress.Height = HBox.Text
 #Enable Warning BC42016
 #Disable Warning BC42016
-        a.Prestress.CE = CeBox.Text
+        a.Prestress.ConcreteEfficiency = CeBox.Text
 #Enable Warning BC42016
 
         a.Prestress.jackAtStressLimit = JackAtStressLimitCheck.Checked

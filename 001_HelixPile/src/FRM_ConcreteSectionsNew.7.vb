@@ -21,7 +21,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             Dim ce As Double = CeBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.CE = ce
+            _sections(SectionList.SelectedIndex).Prestress.ConcreteEfficiency = ce
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)
@@ -32,7 +32,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             Dim ti As Double = TendonTiTextBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.ti = ti
+            _sections(SectionList.SelectedIndex).Prestress.InitialStress = ti
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)
@@ -43,7 +43,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             Dim tf As Double = TendonTfTextBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.tf = tf
+            _sections(SectionList.SelectedIndex).Prestress.FinalStress = tf
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)
@@ -54,7 +54,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             ValidatePositiveNumber(sender)
             Dim m1 As Double = sender.Text
             Dim td As Double = TdBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.td = td
+            _sections(SectionList.SelectedIndex).Prestress.DesignStress = td
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)
@@ -67,7 +67,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             Dim m1 As Double = sender.Text
             If m1 > BinaryResources.GetDouble(88) Then HBox.Text = "0"
             Dim hdeg As Double = HBox.Text
-            _sections(SectionList.SelectedIndex).Prestress.H = hdeg
+            _sections(SectionList.SelectedIndex).Prestress.Height = hdeg
         Catch ex As Exception
             e.Cancel = True
             InputErrorProvider.SetError(sender, ex.Message)

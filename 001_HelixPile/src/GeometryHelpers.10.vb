@@ -215,7 +215,7 @@ Partial Module GeometryHelpers
         Public TAG As String  'Tag
         Public X As Double    'X 
         Public Y As Double    'Y
-        Public Samples() As Double  'Z
+        Public Z() As Double
 
         Public Sub New(ByVal bCreateTag As Boolean)
             If bCreateTag Then TAG = SetNextTag()
@@ -227,7 +227,7 @@ Partial Module GeometryHelpers
             ret.Name = Name
             ret.X = X
             ret.Y = Y
-            GeometryHelpers.Array_Copy(Samples, ret.Samples)
+            GeometryHelpers.Array_Copy(Z, ret.Z)
 
             If bClonetag Then ret.TAG = TAG
 
@@ -277,8 +277,8 @@ Partial Module GeometryHelpers
                 miny = n(0).Y
                 maxy = miny
 
-                If Not (n(0).Samples Is Nothing) Then
-                    minz = GeometryHelpers.Array_FindMin(n(0).Samples)
+                If Not (n(0).Z Is Nothing) Then
+                    minz = GeometryHelpers.Array_FindMin(n(0).Z)
                     maxz = minz
                 End If
 
@@ -291,9 +291,9 @@ Partial Module GeometryHelpers
                 miny = Math.Min(n(i).Y, miny)
                 maxy = Math.Max(n(i).Y, maxy)
 
-                If Not (n(0).Samples Is Nothing) Then
-                    minz = Math.Min(GeometryHelpers.Array_FindMin(n(i).Samples), minz)
-                    maxz = Math.Max(GeometryHelpers.Array_FindMax(n(i).Samples), maxz)
+                If Not (n(0).Z Is Nothing) Then
+                    minz = Math.Min(GeometryHelpers.Array_FindMin(n(i).Z), minz)
+                    maxz = Math.Max(GeometryHelpers.Array_FindMax(n(i).Z), maxz)
                 End If
             Next
 
@@ -326,7 +326,7 @@ Partial Module GeometryHelpers
         End Sub
 
         Public Sub DeleteStage(ByRef stageIndex As Integer)
-            GeometryHelpers.Array_RemoveItem(Samples, stageIndex)
+            GeometryHelpers.Array_RemoveItem(Z, stageIndex)
         End Sub
 
     End Class

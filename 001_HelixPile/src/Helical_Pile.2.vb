@@ -560,7 +560,7 @@ Whoa:
                     D = ModMain.NonHelicalSections(Me.Li(iSec).NonHelicalIndex).getDside * MyI.ConvDX
 
                 Case Is = 2
-                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
+                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).Diameter
 
             End Select
             Return D
@@ -594,7 +594,7 @@ Whoa:
                     D = Db
 
                 Case Is = 2
-                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
+                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).Diameter
 
             End Select
             Return D

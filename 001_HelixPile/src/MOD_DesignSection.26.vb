@@ -111,7 +111,7 @@ Partial Module MOD_DesignSection
                 Case Is = GeneralPileType.StoneColumn
                     ' The stone column diameter is used as stored, without ConvDX. If GeneralType
                     ' matches no case, myDside stays 0.
-                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             '  Cheking the maximum ith of additional plates 
@@ -196,7 +196,7 @@ Partial Module MOD_DesignSection
                 Case GeneralPileType.Helical
                     myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
                 Case GeneralPileType.StoneColumn
-                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
             End Select
             'Checking for additional plates
             Dim x_MyPile As Double
@@ -269,7 +269,7 @@ Partial Module MOD_DesignSection
                 Case GeneralPileType.Helical
                     myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
                 Case GeneralPileType.StoneColumn
-                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
             End Select
 
             'Checking for additional plates

@@ -376,18 +376,18 @@ Partial Module MOD_Footings
             Next
         End Sub
         Public Sub DrawRebar3D(ByRef R3 As StripModel.PlacedRebar, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
-            If R3.N.Count < 1 Then Exit Sub
+            If R3.Points.Count < 1 Then Exit Sub
 
             ' The bar diameter is converted to pixels and rounded to a whole width, at least 1 px,
             ' so thin bars still show.
-            Dim PenWidth As Integer = R3.R.D * MOD_3D_Project.GeneralInfo().ConvDX * MyG.XScale
+            Dim PenWidth As Integer = R3.Rebar.D * MOD_3D_Project.GeneralInfo().ConvDX * MyG.XScale
             PenWidth = Max(PenWidth, 1)
             Dim MyPEN As Pen = New Pen(MyColor, PenWidth)
 
-            Dim PNT(R3.N.Count - 1) As PointF
-            For i = 0 To R3.N.Count - 1
-                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.XScale
-                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.YScale
+            Dim PNT(R3.Points.Count - 1) As PointF
+            For i = 0 To R3.Points.Count - 1
+                PNT(i).X = Xo + (R3.Points(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.Points(i).Y) * MyG.YScale
             Next
 
             Dim MyPATH As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
@@ -400,17 +400,17 @@ Partial Module MOD_Footings
         ''' one-node bar passes the check above and then fails on index 1.
         ''' </summary>
         Public Sub DrawRebar3Dname(ByRef R3 As StripModel.PlacedRebar, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
-            If R3.N.Count < 1 Then Exit Sub
+            If R3.Points.Count < 1 Then Exit Sub
 
-            Dim PNT(R3.N.Count - 1) As PointF
-            For i = 0 To R3.N.Count - 1
-                PNT(i).X = Xo + (R3.N(i).X - MyG.Xmin) * MyG.XScale
-                PNT(i).Y = Yo + (MyG.Ymax - R3.N(i).Y) * MyG.YScale
+            Dim PNT(R3.Points.Count - 1) As PointF
+            For i = 0 To R3.Points.Count - 1
+                PNT(i).X = Xo + (R3.Points(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.Points(i).Y) * MyG.YScale
             Next
 
             Dim Angle1, Angle2, Angle3 As Double
             Dim Xpix, Ypix As Single
-            Angle1 = GeometryHelpers.FindAnglefromX(R3.N(0), R3.N(1))
+            Angle1 = GeometryHelpers.FindAnglefromX(R3.Points(0), R3.Points(1))
             Angle2 = Angle1
             Angle3 = Angle1 * 180 / PI
             Angle1 += PI / 2
@@ -419,7 +419,7 @@ Partial Module MOD_Footings
             ' RotateStringCentered.
             Xpix = 0.5 * (PNT(0).X + PNT(1).X) + offset * Cos(Angle1) - 20 * Cos(Angle2)
             Ypix = 0.5 * (PNT(0).Y + PNT(1).Y) + offset * Sin(Angle1) - 20 * Sin(Angle2)
-            RotateStringCentered(g, R3.R.Name, Angle3, Xpix, Ypix, MyFontMedium)
+            RotateStringCentered(g, R3.Rebar.Name, Angle3, Xpix, Ypix, MyFontMedium)
         End Sub
 
         Public Sub DrawBotRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)

@@ -86,10 +86,10 @@ Partial Module MOD_Footings
         Public Sub updateRebarSet3D(ByRef L As List(Of StripModel.PlacedRebar))
             Dim r As Double
             For Each R0 In L
-                r = R0.R.D * MOD_3D_Project.GeneralInfo.ConvDX
+                r = R0.Rebar.D * MOD_3D_Project.GeneralInfo.ConvDX
                 Dim ccx As New List(Of Double), cxy As New List(Of Double), cxZ As New List(Of Double)
                 Dim ND As SlabReinforcement.SlabPoint
-                For Each ND In R0.N
+                For Each ND In R0.Points
                     ccx.Add(ND.X) : cxy.Add(ND.Y) : cxZ.Add(ND.Z)
                 Next
                 Dim C3D As New GraphicsObjectInt

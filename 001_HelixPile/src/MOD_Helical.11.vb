@@ -107,7 +107,7 @@ Partial Module MOD_Helical
                     Else
                         ' Untampered sections use one width at both ends, giving a parallel-sided
                         ' outline.
-                        Dim CDiam As Double = Math.Max(NonHelicalSections(Li(myIndex).NonHelicalIndex).D * MyScaleX, 2)
+                        Dim CDiam As Double = Math.Max(NonHelicalSections(Li(myIndex).NonHelicalIndex).Diameter * MyScaleX, 2)
                         D5 = CDiam
                         D6 = CDiam
                     End If
@@ -163,7 +163,7 @@ Partial Module MOD_Helical
                     ' NonHelicalIndex as the NonHelicalSections argument, so both lists must share
                     ' indexing.
                     Dim myNonHelical1 As StoneColumnCalculator.StoneColumn = MOD_3D_Project.Project3D.StoneColumnSections(Li(myIndex).NonHelicalIndex)
-                    Dim MySoil1 As MODsoils.Soil = MOD_3D_Project.Project3D.Soils(myNonHelical1.MyZone.GetSoilIndexAtStage(0, 1))
+                    Dim MySoil1 As MODsoils.Soil = MOD_3D_Project.Project3D.Soils(myNonHelical1.Zone.GetSoilIndexAtStage(0, 1))
                     MY_HATCH = New HatchBrush(HatchStyle.DottedDiamond, MySoil1.Color)
                     g.FillPath(MY_HATCH, MyPath)
                     g.DrawPath(Pens.DarkGray, MyPath)

@@ -75,7 +75,7 @@ Partial Module MOD_ImportFHWAdatabase
                         cmpSection.SteelSecHasConc = True
                         ' The fill width is the inner diameter. Example: D 12 and tP 0.25 give
                         ' 11.5.
-                        cmpSection.Height = cmpSection.SteelBeams(0).BM.D - 2 * cmpSection.SteelBeams(0).BM.tP
+                        cmpSection.Height = cmpSection.SteelBeams(0).SteelSection.D - 2 * cmpSection.SteelBeams(0).SteelSection.tP
                         sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(cmpSection))
                     End If
                 Case "M"

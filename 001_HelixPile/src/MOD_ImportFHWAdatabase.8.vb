@@ -429,7 +429,7 @@ Partial Module MOD_ImportFHWAdatabase
                 myConc.Height = sectionDiameter - 2 * sectionThickness ' Inner diameter for concrete infill
                 ' Create steel beam position (simplified for FHWA section)
                 Dim mySTZxy As SectionModule.PositionedSteelBeam = Nothing
-                mySTZxy.BM = mySteel
+                mySTZxy.SteelSection = mySteel
                 myConc.SteelBeams = New Generic.List(Of PositionedSteelBeam)
                 myConc.SteelBeams.Add(mySTZxy)
                 ' Set concrete material if filled

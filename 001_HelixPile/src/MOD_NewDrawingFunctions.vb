@@ -1124,10 +1124,10 @@ Module MOD_NewDrawingFunctions
             For i = 1 To MySP.Li.Count
                 ' This uses the same point layout as the non-helical outline, with the half-width
                 ' taken from the stone column section D.
-                Dim dside As Single = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).D / 2
+                Dim dside As Single = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).Diameter / 2
                 Dim DsidePrime As Single
                 If MySP.Li(i - 1).IsTampered Then
-                    DsidePrime = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 2).NonHelicalIndex).D / 2
+                    DsidePrime = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 2).NonHelicalIndex).Diameter / 2
                 Else
                     DsidePrime = dside
                 End If
@@ -1149,10 +1149,10 @@ Module MOD_NewDrawingFunctions
             Next i
             'load west boundary groundpoints
             For i = 1 To MySP.Li.Count
-                Dim dside As Single = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).D / 2
+                Dim dside As Single = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).Diameter / 2
                 Dim DsidePrime As Single
                 If MySP.Li(i - 1).IsTampered Then
-                    DsidePrime = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 2).NonHelicalIndex).D / 2
+                    DsidePrime = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 2).NonHelicalIndex).Diameter / 2
                 Else
                     DsidePrime = dside
                 End If
@@ -1702,8 +1702,8 @@ Module MOD_NewDrawingFunctions
                 Case 2
                     Qlength = 0
                     For i = 1 To MySP.Li.Count
-                        If MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).D > Qlength Then
-                            Qlength = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).D
+                        If MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).Diameter > Qlength Then
+                            Qlength = MOD_3D_Project.Project3D.StoneColumnSections(MySP.Li(i - 1).NonHelicalIndex).Diameter
                         End If
                     Next i
                     Qlength = Qlength * MyI.ConvLD

@@ -269,7 +269,7 @@ Partial Module MOD_PileSettlementAnalysis
                             Bs.Add(CS.Height * MyI.ConvDX)
                         Case CONCRETESECTIONTYPE.BMS
                             'BMS
-                            Select Case CS.SteelBeams(0).BM.Type
+                            Select Case CS.SteelBeams(0).SteelSection.Type
                                 ' These two types are taken as D by D in plan.
                                 Case pilebmSTANDARD.HEA2D, pilebmSTANDARD.HEB2D
                                     Hs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
@@ -446,7 +446,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 Next
 
-                SP.D_Shaft(i) = MOD_3D_Project.Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).D
+                SP.D_Shaft(i) = MOD_3D_Project.Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).Diameter
 
                 Dim r As Single = (L - HP.Li(iSection).Li) / HP.Li(iSection).dL
 
@@ -466,8 +466,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Stone columns are round, so both plan widths are D. Every column adds one entry,
             ' which keeps the lists aligned with NonHelicalIndex.
             For Each SC As StoneColumn In MOD_3D_Project.Project3D.StoneColumnSections
-                Hs.Add(SC.D)
-                Bs.Add(SC.D)
+                Hs.Add(SC.Diameter)
+                Bs.Add(SC.Diameter)
             Next
 
             Dim ns As Integer = SP.X.GetUpperBound(0)

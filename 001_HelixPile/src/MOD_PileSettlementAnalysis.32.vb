@@ -35,13 +35,13 @@ Partial Module MOD_PileSettlementAnalysis
                 For i As Integer = 0 To CSEC.SteelBeams.Count - 1 '<---- i is the index of the SteelBeam
                     ' Both branches add BM.Fy * S.Ra * BM.A, so internal and external sections
                     ' contribute alike.
-                    If CSEC.SteelBeams(i).IsInternal = False Then 'EXTERNAL Steel beam
-                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
+                    If CSEC.SteelBeams(i).IsInterior = False Then 'EXTERNAL Steel beam
+                        Dim fgSteelHE As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).SteelSection.A
                         Vt = Vt + (fgSteelHE * AgrossSt) * MyI.ConvFY
                     Else 'INTERNAL Steel beam
-                        Dim fySteelbars As Double = CSEC.SteelBeams(i).BM.Fy * S.Ra
-                        Dim AgrossSt As Double = CSEC.SteelBeams(i).BM.A
+                        Dim fySteelbars As Double = CSEC.SteelBeams(i).SteelSection.Fy * S.Ra
+                        Dim AgrossSt As Double = CSEC.SteelBeams(i).SteelSection.A
                         Vt = Vt + (fySteelbars * AgrossSt) * MyI.ConvFY
                     End If
                 Next

@@ -132,12 +132,12 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Internal sections add capacity to TotalIntOnly, which goes into that alternative
                 ' total.
                 For i = 0 To CSEC.SteelBeams.Count - 1
-                    If CSEC.SteelBeams(i).IsInternal = False Then
-                        MyXML.Add_SimpleText("Structural strength for external steel section: " & CSEC.SteelBeams(i).BM.DES)
+                    If CSEC.SteelBeams(i).IsInterior = False Then
+                        MyXML.Add_SimpleText("Structural strength for external steel section: " & CSEC.SteelBeams(i).SteelSection.DES)
 
-                        Fy2 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).BM.Fy, SP, CSEC.SteelBeams(i).BM.D, 2, False, "f", "y.ext", MyXML)
+                        Fy2 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).SteelSection.Fy, SP, CSEC.SteelBeams(i).SteelSection.D, 2, False, "f", "y.ext", MyXML)
 
-                        A2 = CSEC.SteelBeams(i).BM.A
+                        A2 = CSEC.SteelBeams(i).SteelSection.A
 
                         'allow strecc
                         TotAc += A2
@@ -152,12 +152,12 @@ Partial Module MOD_PileSettlementAnalysis
 
                     Else
 
-                        MyXML.Add_SimpleText("Structural strength for internal steel section: " & CSEC.SteelBeams(i).BM.DES)
+                        MyXML.Add_SimpleText("Structural strength for internal steel section: " & CSEC.SteelBeams(i).SteelSection.DES)
                         ' Internal sections pass whether an external casing exists, which may
                         ' change their design stress.
-                        Fy3 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).BM.Fy, SP, CSEC.SteelBeams(i).BM.D, 1, OptBeamIsExt, "f", "y.int", MyXML)
+                        Fy3 = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelBeams(i).SteelSection.Fy, SP, CSEC.SteelBeams(i).SteelSection.D, 1, OptBeamIsExt, "f", "y.int", MyXML)
 
-                        A2 = CSEC.SteelBeams(i).BM.A
+                        A2 = CSEC.SteelBeams(i).SteelSection.A
 
                         'allow strecc
 

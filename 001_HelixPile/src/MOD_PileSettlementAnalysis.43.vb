@@ -510,7 +510,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If MyCS.Type = 9 Then
                     ' A type 9 section with no steel members returns False.
                     If MyCS.SteelBeams.Count = 0 Then Return False
-                    Select Case MyCS.SteelBeams(0).BM.Type
+                    Select Case MyCS.SteelBeams(0).SteelSection.Type
                         Case 1 : Return True
                         Case 2 : Return True
                         Case 9 : Return True

@@ -319,7 +319,7 @@ Partial Module MOD_PyPile
                 Dim Z As New GeotextileStoneCol(ii & "gc")
                 Z.SectionId = Li(ii - 1).NonHelicalIndex
                 ' Stone column diameter is scaled by ConvLD, not by ConvDX.
-                Z.D = MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).D * MOD_3D_Project.Project3D.GeneralInfo.ConvLD
+                Z.Diameter = MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.ConvLD
 
                 PileSections.Add(Z.getElasticSection(ii - 1, Igeo, Bgeo, atemp, A, False))
             Next
@@ -332,14 +332,14 @@ Partial Module MOD_PyPile
             For ii = 1 To Li.Count
                 Dim Z As New GeotextileStoneCol(ii & "gc")
                 Z.SectionId = Li(ii - 1).NonHelicalIndex
-                Z.D = MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).D * MOD_3D_Project.Project3D.GeneralInfo.ConvLD
+                Z.Diameter = MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.ConvLD
                 'The code below is modified to take into account the downdrag
                 'IF downdrag The Caller of :StoneColPyPile  shuold supply a zero force
                 Dim ASAP As MOD_HelicalPileResults.PYresponse = RES.StressPoints(0).PYpileSTR(ii)
                 Dim TEMPFORCE As New MOD_HelicalPileResults.PYresponse
                 TEMPFORCE.P = {10.0, 11.0}
                 TEMPFORCE.y = {1, 100}
-                StoneCirSectionNH(pile, pile.Li(ii - 1).NonHelicalIndex, MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).D * MOD_3D_Project.Project3D.GeneralInfo.ConvLD, TEMPFORCE, ASAP)
+                StoneCirSectionNH(pile, pile.Li(ii - 1).NonHelicalIndex, MOD_3D_Project.Project3D.StoneColumnSections(Z.SectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.ConvLD, TEMPFORCE, ASAP)
             Next
         End Sub
         Public Sub clearPileProperties()

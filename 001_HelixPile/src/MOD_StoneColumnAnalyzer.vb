@@ -3,7 +3,7 @@ Module MOD_StoneColumnAnalyzer
         Function ColumnSegmentElasticCurve(ByRef so As MODsoils.Soil, ByRef sc As MODsoils.Soil, ByRef SigmaInit As Double, ByRef LoadInc As Double, ByRef MyC As StoneColumnCalculator.StoneColumn, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef dyMAX As Double) As Double
             Dim deltaY As Double
             Dim myRF As Double = 2.0
-            Dim Dc As Double = MyC.D / 2
+            Dim Dc As Double = MyC.Diameter / 2
             Return deltaY
         End Function
         'Step 03 StoneColumnElasticityShCol
@@ -94,7 +94,7 @@ Module MOD_StoneColumnAnalyzer
             For iP = 1 To STRP.Z.GetUpperBound(0)
                 Dim ccS As New StoneColumnCalculator.StoneColumn
                 ccS = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
-                ccS.D = STRP.D_Shaft(iP)
+                ccS.Diameter = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPoint(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
             Next iP
 
@@ -110,7 +110,7 @@ Module MOD_StoneColumnAnalyzer
             For iP = 1 To STRP.Z.GetUpperBound(0)
                 Dim ccS As New StoneColumnCalculator.StoneColumn
                 ccS = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
-                ccS.D = STRP.D_Shaft(iP)
+                ccS.Diameter = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
             Next iP
 
@@ -123,10 +123,10 @@ Module MOD_StoneColumnAnalyzer
             Dim MySL As MODsoils.Soil = STRP.SL(iP)
             ' The encasement radius is 0.1 % of D larger than the column radius, so J·(rGEO −
             ' rC)/rGEO² starts positive. For example D = 0.8 gives rC = 0.4 and rGEO = 0.4008.
-            Dim rGEO As Double = c.D / 2 + 0.001 * c.D
-            Dim DrC As Double = c.D / 2
+            Dim rGEO As Double = c.Diameter / 2 + 0.001 * c.Diameter
+            Dim DrC As Double = c.Diameter / 2
             Dim MySoil As Double = 1
-            Dim MySand As MODsoils.Soil = MySoils(c.MyZone.GetSoilIndexAtStage(MyN, MySoil))
+            Dim MySand As MODsoils.Soil = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
             Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
             Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
             Dim KoSTAR As Double = Ko
@@ -312,10 +312,10 @@ Module MOD_StoneColumnAnalyzer
             Dim py As New MOD_HelicalPileResults.PYresponse
             Dim ColumnSegmentNumberOfIncrements As Double = 20
             Dim MySL As MODsoils.Soil = STRP.SL(iP)
-            Dim rGEO As Double = c.D / 2 + 0.001 * c.D
-            Dim DrC As Double = c.D / 2
+            Dim rGEO As Double = c.Diameter / 2 + 0.001 * c.Diameter
+            Dim DrC As Double = c.Diameter / 2
             Dim MySoil As Double = 1
-            Dim MySand As MODsoils.Soil = MySoils(c.MyZone.GetSoilIndexAtStage(MyN, MySoil))
+            Dim MySand As MODsoils.Soil = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
             Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
             Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
 

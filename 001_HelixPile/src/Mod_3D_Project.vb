@@ -186,7 +186,7 @@ Module MOD_3D_Project
                 NewStoneCol.Name = "Encased stone column"
 
                 ' These defaults apply for UnitSystem 0 and 1.
-                NewStoneCol.D = 2
+                NewStoneCol.Diameter = 2
                 NewStoneCol.J = 200
 
 
@@ -194,7 +194,7 @@ Module MOD_3D_Project
                 ' The two values must change together.
                 If (GeneralInfo.UnitSystem > 1) Then
 
-                    NewStoneCol.D = 0.6
+                    NewStoneCol.Diameter = 0.6
                     NewStoneCol.J = 1600
 
 
@@ -209,7 +209,7 @@ Module MOD_3D_Project
                 BlankStage.OCR = 1
                 BlankStage.SoilIndex = 1
 
-                NewStoneCol.MyZone.StageProperties.Add(BlankStage)
+                NewStoneCol.Zone.StageProperties.Add(BlankStage)
 
 
                 StoneColumnSections.Add(NewStoneCol)

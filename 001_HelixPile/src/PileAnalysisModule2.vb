@@ -234,7 +234,7 @@ Partial Module PileAnalysisModule2
                 Dim a1 As New GeotextileStoneCol(i & TextDecoder.Decode("", 58805))
                 'stone column section
                 a1.SectionId = _layerSections(i - BinaryResources.GetInt(0)).NonHelicalIndex
-                a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).D * CountryLookup.Project3D.GeneralInfo.z
+                a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).Diameter * CountryLookup.Project3D.GeneralInfo.z
                 _sections.Add(a1.getElasticSection(i - BinaryResources.GetInt(0), Len3unit, Lenunit, Eunit, Len2unit, BinaryResources.GetInt(1) <> Nothing, BinaryResources.GetInt(1), BinaryResources.GetInt(0)))
 
             Next
@@ -249,7 +249,7 @@ Partial Module PileAnalysisModule2
             For i = BinaryResources.GetInt(0) To _layerSections.Count Step BinaryResources.GetInt(0)
                 Dim a1 As New GeotextileStoneCol(i & TextDecoder.Decode("", 60238))
                 a1.SectionId = _layerSections(i - BinaryResources.GetInt(0)).NonHelicalIndex
-                a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).D * CountryLookup.Project3D.GeneralInfo.z
+                a1.Diameter = CountryLookup.Project3D.StoneColumnSections(a1.SectionId).Diameter * CountryLookup.Project3D.GeneralInfo.z
                 Dim X As PileResultCopier.PYCurve = analysis.[as](BinaryResources.GetInt(1)).s(i)
                 Dim myAddition As New PileResultCopier.PYCurve
                 With myAddition
@@ -257,7 +257,7 @@ Partial Module PileAnalysisModule2
                     .Displacement = {BinaryResources.GetDouble(9), BinaryResources.GetDouble(88)}
                 End With
                 StoneCirSectionNH(pileGeoPar, pileGeoPar.Sections(i - BinaryResources.GetInt(0)).NonHelicalIndex,
-                                  CountryLookup.Project3D.StoneColumnSections(a1.SectionId).D * CountryLookup.Project3D.GeneralInfo.z,
+                                  CountryLookup.Project3D.StoneColumnSections(a1.SectionId).Diameter * CountryLookup.Project3D.GeneralInfo.z,
                                   myAddition, X)
 
             Next

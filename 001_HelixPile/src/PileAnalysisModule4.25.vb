@@ -34,7 +34,7 @@ Partial Module PileAnalysisModule4
             cc.bh.TopElevation = z
             cc.bh.PositionY = y
 
-            cc.bh.Depth = CountryLookup.Project3D.StoneColumnSections(HELcriticalPile.Sections(HELcriticalPile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).D
+            cc.bh.Depth = CountryLookup.Project3D.StoneColumnSections(HELcriticalPile.Sections(HELcriticalPile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
             cc.bh.CorrectionFactor = BinaryResources.GetDouble(10) * Math.Pow(cc.bh.Depth, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
             cc.bh.Depth *= _ProjectInfo.ProjectInfo.z
 

@@ -72,7 +72,7 @@ Partial Friend Module PileAnalysisModule4
             If soilData.HasSteelBeams Then
                 If soilData.SteelBeams.Count > 0 Then
                     For k = 0 To soilData.SteelBeams.Count - 1
-                        If (Not soilData.SteelBeams(k).IsEncased) Then
+                        If (Not soilData.SteelBeams(k).IsInterior) Then
                             Dim FyDesign As Double = (soilData.SteelBeams(k).SteelSection.Fy * geotechparam.Thickness)
                             Dim AreaSteel As Double = soilData.SteelBeams(k).SteelSection.A
                             Qtot += FyDesign * AreaSteel * ConstCode.Ratio

@@ -88,7 +88,7 @@ Partial Module PileAnalysisModule4
                     Dim Designed_Ref2 As Boolean = Pile_Pipifint.HasExternalCasing
                     Dim ForI As Integer
                     For ForI = BinaryResources.GetInt(1) To Pile_Pipifint.SteelBeams.Count - BinaryResources.GetInt(0)
-                        If Pile_Pipifint.SteelBeams.Item(ForI).IsEncased = False Then
+                        If Pile_Pipifint.SteelBeams.Item(ForI).IsInterior = False Then
                             AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 58128) & Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.DES)
                             Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.Fy, localB, Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.D, BinaryResources.GetInt(3), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 60397), AddToHistory_Init)
                             Area = Pile_Pipifint.SteelBeams.Item(ForI).SteelSection.A

@@ -114,7 +114,7 @@ Partial Module ReportModule
                             For i As Integer = BinaryResources.GetInt(1) To inputSection.SteelBeams.Count - BinaryResources.GetInt(0)
 
                                 steelList.Add(inputSection.SteelBeams(i).SteelSection)
-                                If inputSection.SteelBeams(i).a Then
+                                If inputSection.SteelBeams(i).IsInterior Then
                                     desList.Add("Internal")
                                 Else
                                     desList.Add("External")

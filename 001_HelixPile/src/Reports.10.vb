@@ -330,8 +330,8 @@ Partial Module Reports
                             ' same beam.
                             If (C.SteelBeams.Count > 0) Then
                                 For ii As Integer = 0 To (C.SteelBeams.Count - 1)
-                                    MyBM.Add(C.SteelBeams(ii).BM)
-                                    If (C.SteelBeams(ii).IsInternal = True) Then
+                                    MyBM.Add(C.SteelBeams(ii).SteelSection)
+                                    If (C.SteelBeams(ii).IsInterior = True) Then
                                         MyInt.Add("Internal")
                                     Else
                                         MyInt.Add("External")

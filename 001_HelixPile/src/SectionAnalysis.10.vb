@@ -603,9 +603,9 @@ TaggingDone:
                         ' held.
                         If section.Prestress.PrestressMatType = 0 Then
                             Me.SecondaryRebars(index).Tension = BinaryResources.GetDouble(234) * Me.SecondaryRebars(index).Weight
-                        ElseIf section.Prestress.a = BinaryResources.GetInt(0) Then
+                        ElseIf section.Prestress.PrestressType = BinaryResources.GetInt(0) Then
                             Me.SecondaryRebars(index).Tension = BinaryResources.GetDouble(58) * Me.SecondaryRebars(index).Weight
-                        ElseIf section.Prestress.a = BinaryResources.GetInt(3) Then
+                        ElseIf section.Prestress.PrestressType = BinaryResources.GetInt(3) Then
                             Me.SecondaryRebars(index).Tension = BinaryResources.GetDouble(2) * Me.SecondaryRebars(index).Weight
                         End If
                     Next

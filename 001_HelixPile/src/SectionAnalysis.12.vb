@@ -397,7 +397,7 @@ Partial Module SectionAnalysis
 
             If Slices.Count > 0 Then
                 For j As Integer = 0 To Slices.Count - 1
-                    If Section.SteelBeams(j).a = False Then
+                    If Section.SteelBeams(j).IsInterior = False Then
                         fy2 += Section.SteelBeams(j).SteelSection.Fy * Section.SteelBeams(j).SteelSection.A
                     Else
                         fy2 += (Section.SteelBeams(j).SteelSection.Fy - Fc) * Section.SteelBeams(j).SteelSection.A

@@ -30,7 +30,7 @@ Partial Module SectionAnalysis
             Dim TDF As Double
             If Me.Slices.Count > 0 Then
                 For l = 0 To Me.Slices.Count - 1
-                    If Section.SteelBeams(l).a = False Then
+                    If Section.SteelBeams(l).IsInterior = False Then
                         TDF += Section.SteelBeams(l).SteelSection.Fy * Section.SteelBeams(l).SteelSection.A
                     Else
                         TDF += (Section.SteelBeams(l).SteelSection.Fy - fpc) * Section.SteelBeams(l).SteelSection.A
@@ -113,10 +113,10 @@ Partial Module SectionAnalysis
             For n = 0 To Me.SecondaryRebars.GetUpperBound(0)
                 Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.SteelArea
                 Dim PressLoss As Double = CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
-                                                             Section.Prestress.ti,
-                                                             Section.Prestress.td,
-                                                             Section.Prestress.tf,
-                                                             Section.Prestress.CE,
+                                                             Section.Prestress.InitialStress,
+                                                             Section.Prestress.DesignStress,
+                                                             Section.Prestress.FinalStress,
+                                                             Section.Prestress.ConcreteEfficiency,
                                                              Ast,
                                                              Ac,
                                                              PrestressingChainCLibIndex.ElasticModulus,
@@ -126,7 +126,7 @@ Partial Module SectionAnalysis
                                                              p,
                                                              SteelProps.CompressiveStrength,
                                                              Abs(Icug),
-                                                             Section.Prestress.H,
+                                                             Section.Prestress.Height,
                                                              BinaryResources.GetDouble(15) * Sqrt(Ac),
                                                              DistanceBetweenNodes(n1, nE),
                                                              DistanceBetweenNodes(n1, PlasticPoint),
@@ -168,10 +168,10 @@ Partial Module SectionAnalysis
                 Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.SteelArea
                 If CountryLookup.GeneralInfo.UnitSystem = 1 Then
                     Dim PL As Double = CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
-                                                             Section.Prestress.ti,
-                                                             Section.Prestress.td,
-                                                             Section.Prestress.tf,
-                                                             Section.Prestress.CE,
+                                                             Section.Prestress.InitialStress,
+                                                             Section.Prestress.DesignStress,
+                                                             Section.Prestress.FinalStress,
+                                                             Section.Prestress.ConcreteEfficiency,
                                                              Ast,
                                                              Ac,
                                                              PrestressingChainCLibIndex.ElasticModulus,
@@ -181,7 +181,7 @@ Partial Module SectionAnalysis
                                                              p,
                                                              SteelProps.CompressiveStrength,
                                                              Abs(Icug),
-                                                             Section.Prestress.H,
+                                                             Section.Prestress.Height,
                                                              BinaryResources.GetDouble(15) * Sqrt(Ac),
                                                              DistanceBetweenNodes(n1, nE),
                                                              DistanceBetweenNodes(n1, PlasticPoint),
@@ -191,10 +191,10 @@ Partial Module SectionAnalysis
                     Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / Me.SecondaryRebars(n).NodeMaterial.SteelArea / SteelProps.ElasticModulus
                 Else
                     Dim PL As Double = (UnitsConvert1.CrossSectionArea / UnitsConvert1.PoissonRatio) * (CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
-                                                             Section.Prestress.ti,
-                                                             Section.Prestress.td,
-                                                             Section.Prestress.tf,
-                                                             Section.Prestress.CE,
+                                                             Section.Prestress.InitialStress,
+                                                             Section.Prestress.DesignStress,
+                                                             Section.Prestress.FinalStress,
+                                                             Section.Prestress.ConcreteEfficiency,
                                                              Ast * UnitsConvert1.CrossSectionArea,
                                                              Ac * UnitsConvert1.CrossSectionArea,
                                                              PrestressingChainCLibIndex.ElasticModulus * UnitsConvert1.E,
@@ -204,7 +204,7 @@ Partial Module SectionAnalysis
                                                              p * UnitsConvert1.PoissonRatio / UnitsConvert1.CrossSectionArea,
                                                              SteelProps.CompressiveStrength * UnitsConvert1.PoissonRatio / UnitsConvert1.CrossSectionArea,
                                                              Abs(Icug) * UnitsConvert1.SecondMoment,
-                                                             Section.Prestress.H,
+                                                             Section.Prestress.Height,
                                                              BinaryResources.GetDouble(15) * Sqrt(Ac * UnitsConvert1.CrossSectionArea),
                                                              DistanceBetweenNodes(n1, nE) * UnitsConvert1.D,
                                                              DistanceBetweenNodes(n1, PlasticPoint) * UnitsConvert1.D,

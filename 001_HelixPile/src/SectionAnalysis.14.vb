@@ -284,7 +284,7 @@ Partial Module SectionAnalysis
             If Me.Slices.Count > BinaryResources.GetInt(1) Then
                 For c0 = BinaryResources.GetInt(1) To Me.Slices.Count - BinaryResources.GetInt(0)
                     ' Where .a is set, the beam is credited at Fy-Fc instead of Fy.
-                    If Not section.SteelBeams(c0).a Then
+                    If Not section.SteelBeams(c0).IsInterior Then
                         A0 = A0 + section.SteelBeams(c0).SteelSection.Fy * section.SteelBeams(c0).SteelSection.A
                     Else
                         A0 = A0 + (section.SteelBeams(c0).SteelSection.Fy - Fc) * section.SteelBeams(c0).SteelSection.A

@@ -242,7 +242,7 @@ CONT01:
             If (Me.Slices.Count > 0) Then
                 For i = 0 To Me.Slices.Count - 1
                     ' When the flag is set, the shape's area is charged at Fy - fc rather than Fy.
-                    If (Not ps.SteelBeams(i).a) Then
+                    If (Not ps.SteelBeams(i).IsInterior) Then
                         fps += ps.SteelBeams(i).SteelSection.Fy * ps.SteelBeams(i).SteelSection.A
                     Else
                         fps += (ps.SteelBeams(i).SteelSection.Fy - fc) * ps.SteelBeams(i).SteelSection.A

@@ -84,9 +84,9 @@ Partial Friend Module SectionAnalysis
                         Else
                             ' If a matches neither case, Tension keeps whatever value the bar
                             ' already had.
-                            If section.Prestress.a = 1 Then
+                            If section.Prestress.PrestressType = 1 Then
                                 Me.SecondaryRebars(IX1).Tension = BinaryResources.GetDouble(58) * Me.SecondaryRebars(IX1).Weight
-                            ElseIf section.Prestress.a = BinaryResources.GetInt(3) Then
+                            ElseIf section.Prestress.PrestressType = BinaryResources.GetInt(3) Then
                                 Me.SecondaryRebars(IX1).Tension = BinaryResources.GetDouble(2) * Me.SecondaryRebars(IX1).Weight
                             End If
                         End If

@@ -56,9 +56,9 @@ Partial Friend Module SectionAnalysis
                     For i = 0 To SecondaryRebars.GetUpperBound(0)
                         If v.Prestress.PrestressMatType = 0 Then
                             SecondaryRebars(i).Tension = BinaryResources.GetDouble(234) * SecondaryRebars(i).Weight
-                        ElseIf v.Prestress.a = 1 Then
+                        ElseIf v.Prestress.PrestressType = 1 Then
                             SecondaryRebars(i).Tension = BinaryResources.GetDouble(58) * SecondaryRebars(i).Weight
-                        ElseIf v.Prestress.a = BinaryResources.GetInt(3) Then
+                        ElseIf v.Prestress.PrestressType = BinaryResources.GetInt(3) Then
                             SecondaryRebars(i).Tension = BinaryResources.GetDouble(2) * SecondaryRebars(i).Weight
                         End If
                     Next

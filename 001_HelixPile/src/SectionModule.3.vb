@@ -159,6 +159,7 @@ Partial Module SectionModule
         Public BarDiameter As Double
         Public BarSpacing As Double
         Public PrestressBar_cToOuter As Double
+        Public e, f As Double 'set Dx and B
         Public PrestressSet_NbarsX As Integer = 4
         Public PrestressSet_NbarsY As Integer = 2
         Public Layers As New List(Of ReinforcementLayer)

@@ -105,14 +105,14 @@ Partial Class SectionRenderer
             For Each aMirrorSupport As SupportDrawer In Supports
                 If aMirrorSupport.isActive(theStage) AndAlso (aMirrorSupport.Support.Type = BinaryResources.GetInt(0) Or aMirrorSupport.Support.Type = BinaryResources.GetInt(2)) Then
                     Dim alignment As Integer
-                    If theEntityCollection.Settings.b = True And theEntityCollection.Settings.a = True Then
+                    If theEntityCollection.Settings.ProfileRenderLeftWall = True And theEntityCollection.Settings.ProfileRenderRightWall = True Then
                         offsetLen = aMirrorSupport.Support.Lfree / BinaryResources.GetDouble(11)
                         If aMirrorSupport.Support.Type = BinaryResources.GetInt(2) Then
                             alignment = BinaryResources.GetInt(3)
                         Else
                             alignment = BinaryResources.GetInt(15)
                         End If
-                    ElseIf theEntityCollection.Settings.b Then
+                    ElseIf theEntityCollection.Settings.ProfileRenderLeftWall Then
                         If Math.Abs(aMirrorSupport.Support.Angle) = BinaryResources.GetDouble(90) Then
                             offsetLen = theCutoffDimension + txtHt * BinaryResources.GetDouble(15)
                             alignment = BinaryResources.GetInt(3)
@@ -127,7 +127,7 @@ Partial Class SectionRenderer
                     End If
                     Dim tempSupportInsertPoint As New HelixPile.ObbeNia.sVertexType(aMirrorSupport.Support.BaseOffset, aMirrorSupport.Support.Elevation, BinaryResources.GetDouble(8))
 
-                    If theEntityCollection.Settings.b = False Then
+                    If theEntityCollection.Settings.ProfileRenderLeftWall = False Then
                         tempSupportInsertPoint.X += aMirrorSupport.Support.Lfree - theCutoffDimension
                     End If
                     Dim offsetHeight As Double = aMirrorSupport.getSupportHeight(Me) / BinaryResources.GetDouble(11)
@@ -159,7 +159,7 @@ Partial Class SectionRenderer
         Dim stageRightHasElev As Boolean = BinaryResources.GetInt(0)
 
         If stage0rightSurfaceLast.Y = stage1rightSurface.Y Then
-            If theEntityCollection.Settings.b Then
+            If theEntityCollection.Settings.ProfileRenderLeftWall Then
                 stageRightHasElev = BinaryResources.GetInt(1)
             Else
                 StageLeftHasElev = BinaryResources.GetInt(1)
@@ -185,7 +185,7 @@ Partial Class SectionRenderer
         End If
 
         If theEntityCollection.Settings.settingDimsShowWallElevations Then
-            If theEntityCollection.Settings.b Then
+            If theEntityCollection.Settings.ProfileRenderLeftWall Then
                 Dim WallStruct As WallAnalysis.RetainingWall = thisSection.Walls(BinaryResources.GetInt(1)).MyWall
                 Dim offset As Double = txtHt * BinaryResources.GetDouble(15)
                 Dim maxExtreme As New HelixPile.ObbeNia.sVertexType(WallStruct.X + WallStruct.WallWidth() + offset, WallStruct.Top, BinaryResources.GetDouble(8))
@@ -194,7 +194,7 @@ Partial Class SectionRenderer
                 renderElevationMarker(theEntitiesCollection, minExtreme, offsetElev, BinaryResources.GetInt(3), Me._dimensionLayer)
             End If
 
-            If thisSection.UseRightWall And theEntityCollection.Settings.a Then
+            If thisSection.UseRightWall And theEntityCollection.Settings.ProfileRenderRightWall Then
                 Dim WallStruct As WallAnalysis.RetainingWall = thisSection.Walls(BinaryResources.GetInt(0)).MyWall
                 Dim offset As Double = -txtHt * BinaryResources.GetDouble(315)
                 Dim maxExtreme As New HelixPile.ObbeNia.sVertexType(WallStruct.X + offset, WallStruct.Top, BinaryResources.GetDouble(8))
@@ -209,13 +209,13 @@ Partial Class SectionRenderer
                 If wallElem.IsActive(theStage) Then
                     Dim maxExtreme As HelixPile.ObbeNia.sVertexType, minExtreme As HelixPile.ObbeNia.sVertexType, alignment As Integer
 
-                    If wallElem.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.b = True Then
+                    If wallElem.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.ProfileRenderLeftWall = True Then
                         Dim offset As Double = txtHt * BinaryResources.GetDouble(11)
                         maxExtreme = New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X + theMirrorElement.WallData.Width + offset, theMirrorElement.AlternateProfile.Top, BinaryResources.GetDouble(8))
                         minExtreme = New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X + theMirrorElement.WallData.Width + offset, theMirrorElement.AlternateProfile.Top - theMirrorElement.AlternateProfile.L, BinaryResources.GetDouble(8))
                         alignment = BinaryResources.GetInt(3)
 
-                    ElseIf wallElem.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.a Then
+                    ElseIf wallElem.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.ProfileRenderRightWall Then
                         Dim offset As Double = -txtHt * BinaryResources.GetDouble(15)
                         maxExtreme = New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X + theMirrorElement.WallData.Width + offset, theMirrorElement.AlternateProfile.Top, BinaryResources.GetDouble(8))
                         minExtreme = New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X + theMirrorElement.WallData.Width + offset, theMirrorElement.AlternateProfile.Top - theMirrorElement.AlternateProfile.L, BinaryResources.GetDouble(8))
@@ -251,7 +251,7 @@ Partial Class SectionRenderer
         Dim visualOffsetElev As Double = BinaryResources.GetDouble(9)
         Dim wallTopPt As HelixPile.ObbeNia.sVertexType, wallBottomPt As HelixPile.ObbeNia.sVertexType
         Dim xBase As Double
-        If theEntityCollection.Settings.b = True Then
+        If theEntityCollection.Settings.ProfileRenderLeftWall = True Then
             xBase = Math.Max(BinaryResources.GetDouble(8), theCutoffDimension) + convDXtoBig(theSectionWallProperties1.WallData.Width)
             wallTopPt = New HelixPile.ObbeNia.sVertexType(theSectionWallProperties1.ExcavationSection.X + theSectionWallProperties1.WallData.Width, theSectionWallProperties1.ExcavationSection.Top, BinaryResources.GetDouble(8))
             wallBottomPt = New HelixPile.ObbeNia.sVertexType(theSectionWallProperties1.ExcavationSection.X + theSectionWallProperties1.WallData.Width, theSectionWallProperties1.ExcavationSection.Top - theSectionWallProperties1.ExcavationSection.L, BinaryResources.GetDouble(8))
@@ -268,7 +268,7 @@ Partial Class SectionRenderer
         Dim farOffset As Double = xBase + xArrowDimension * BinaryResources.GetDouble(60)
         Dim text As HelixPile.ObbeNia.sVertexType, otherWallPt As HelixPile.ObbeNia.sVertexType
         If theEntityCollection.Settings.settingDimsShowDistanceBetweenWalls Then
-            If thisSection.UseRightWall And theEntityCollection.Settings.b = True And theEntityCollection.Settings.a = True Then
+            If thisSection.UseRightWall And theEntityCollection.Settings.ProfileRenderLeftWall = True And theEntityCollection.Settings.ProfileRenderRightWall = True Then
                 text = New HelixPile.ObbeNia.sVertexType(theSectionWallProperties1.ExcavationSection.X + theSectionWallProperties1.WallData.Width, theSectionWallProperties1.ExcavationSection.Top, BinaryResources.GetDouble(8))
                 otherWallPt = New HelixPile.ObbeNia.sVertexType(theSectionWallProperties2.ExcavationSection.X, theSectionWallProperties2.ExcavationSection.Top, BinaryResources.GetDouble(8))
                 theEntitiesCollection.addLinearDimension(New HelixPile.ObbeNia.sLinearDimension(otherWallPt, text, BinaryResources.GetInt(3), -innerOffset, txtHt, _dimensionLayer, TextDecoder.Decode("", 58160)))
@@ -282,9 +282,9 @@ Partial Class SectionRenderer
                 If wallElem.IsActive(theStage) Then
                     Dim minExtreme As New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X, theMirrorElement.AlternateProfile.Top, BinaryResources.GetDouble(8))
                     Dim maxExtreme As New HelixPile.ObbeNia.sVertexType(theMirrorElement.AlternateProfile.X, theMirrorElement.AlternateProfile.Top - theMirrorElement.AlternateProfile.L, BinaryResources.GetDouble(8))
-                    If wallElem.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.b = True Then
+                    If wallElem.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.ProfileRenderLeftWall = True Then
                         theEntitiesCollection.addLinearDimension(New HelixPile.ObbeNia.sLinearDimension(minExtreme, maxExtreme, BinaryResources.GetInt(0), innerOffset, txtHt, _dimensionLayer, TextDecoder.Decode("", 58160)))
-                    ElseIf wallElem.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.a = True Then
+                    ElseIf wallElem.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.ProfileRenderRightWall = True Then
 
                         theEntitiesCollection.addLinearDimension(New HelixPile.ObbeNia.sLinearDimension(minExtreme, maxExtreme, BinaryResources.GetInt(0), -innerOffset + theMirrorElement.WallData.Width, txtHt, _dimensionLayer, TextDecoder.Decode("", 58160)))
 
@@ -312,7 +312,7 @@ Partial Class SectionRenderer
                     rightVerticalAligner.Add(theRow.getPosition.Y)
                 End If
 
-                If (theRow.Support.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.b = True) Or (theRow.Support.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.a = True) Then
+                If (theRow.Support.WallIndex = BinaryResources.GetInt(1) And theEntityCollection.Settings.ProfileRenderLeftWall = True) Or (theRow.Support.WallIndex = BinaryResources.GetInt(0) And theEntityCollection.Settings.ProfileRenderRightWall = True) Then
                     Dim dimdist = BinaryResources.GetDouble(92) * txtHt
                     Dim calcAngle As Double = theRow.getAngle
                     If calcAngle > BinaryResources.GetDouble(8) And If(Not calcAngle <= BinaryResources.GetDouble(198), 1, 0) = BinaryResources.GetInt(1) Then
@@ -411,7 +411,7 @@ Partial Class SectionRenderer
         rightVerticalAligner.Sort()
         rightVerticalAligner.Reverse()
         Dim symmetricSupports As Boolean = BinaryResources.GetInt(1)
-        If leftVerticalAligner.Count = rightVerticalAligner.Count And theEntityCollection.Settings.b = True Then
+        If leftVerticalAligner.Count = rightVerticalAligner.Count And theEntityCollection.Settings.ProfileRenderLeftWall = True Then
             symmetricSupports = BinaryResources.GetInt(0)
             For j As Integer = BinaryResources.GetInt(1) To leftVerticalAligner.Count - BinaryResources.GetInt(0)
                 If leftVerticalAligner(j) <> rightVerticalAligner(j) Then symmetricSupports = BinaryResources.GetInt(1)
@@ -420,7 +420,7 @@ Partial Class SectionRenderer
 
         If theEntityCollection.Settings.settingDimsShowVerticalSupportSpacing Then
             Dim leftDimCoord As Double = wallTopPt.X + convDXtoBig(theSectionWallProperties1.WallData.Width)
-            If theEntityCollection.Settings.b = True Then
+            If theEntityCollection.Settings.ProfileRenderLeftWall = True Then
                 For idx As Integer = BinaryResources.GetInt(0) To leftVerticalAligner.Count - BinaryResources.GetInt(0)
                     Dim leftPoint1 As New HelixPile.ObbeNia.sVertexType(leftDimCoord, leftVerticalAligner(idx - BinaryResources.GetInt(0)), BinaryResources.GetDouble(8))
                     Dim leftPoint2 As New HelixPile.ObbeNia.sVertexType(leftDimCoord, leftVerticalAligner(idx), BinaryResources.GetDouble(8))
@@ -430,7 +430,7 @@ Partial Class SectionRenderer
                 Next
             End If
 
-            If thisSection.UseRightWall And theEntityCollection.Settings.a = True And If(symmetricSupports, 1, 0) = BinaryResources.GetInt(1) Then
+            If thisSection.UseRightWall And theEntityCollection.Settings.ProfileRenderRightWall = True And If(symmetricSupports, 1, 0) = BinaryResources.GetInt(1) Then
 
                 Dim rightDimCoord As Double = (New HelixPile.ObbeNia.sVertexType(theSectionWallProperties2.ExcavationSection.X + convDXtoBig(theSectionWallProperties2.WallData.Width), theSectionWallProperties2.ExcavationSection.Top, BinaryResources.GetDouble(8))).X
 
@@ -500,7 +500,7 @@ Partial Class SectionRenderer
         Dim tempEndSurface1Vertex As HelixPile.ObbeNia.sVertexType = surfaces(surfaces.Count - BinaryResources.GetInt(0)).vertex(BinaryResources.GetInt(1))
         Dim maxRight As Double, maxLeft As Double
         If theEntityCollection.Settings.settingsShowElevationAxes Then
-            If theEntityCollection.Settings.b Then
+            If theEntityCollection.Settings.ProfileRenderLeftWall Then
                 renderElevationAxis(theEntityCollection.Entities, New HelixPile.ObbeNia.sVertexType(tempStartSurfaceVertex.X - BinaryResources.GetDouble(85) * txtHt - theEntityCollection.Settings.settingCutOffDistance, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8)), txtHt, _dimensionLayer, BinaryResources.GetInt(1))
             Else
                 renderElevationAxis(theEntityCollection.Entities, New HelixPile.ObbeNia.sVertexType(tempEndSurface1Vertex.X + BinaryResources.GetDouble(85) * txtHt + theEntityCollection.Settings.settingCutOffDistance, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8)), txtHt, _dimensionLayer, BinaryResources.GetInt(0))
@@ -531,7 +531,7 @@ Partial Class SectionRenderer
         'render diagrams, this begins with the left side
         Dim maxRight As Double, maxLeft As Double
 
-        If theEntityCollection.Settings.b = True Then
+        If theEntityCollection.Settings.ProfileRenderLeftWall = True Then
             Dim theWallStruct As WallDesign.Wall = thisSection.GetWallSection(BinaryResources.GetInt(1), theProvider)
             Dim nuOrigini As Double = New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).Settings).ExcavationSection.X - unWraperLLTOP
             Dim diagramPositionX = Math.Min(tempStartSurfaceVertex.X - BinaryResources.GetDouble(85) * txtHt - theEntityCollection.Settings.settingCutOffDistance, nuOrigini)
@@ -659,10 +659,10 @@ Partial Class SectionRenderer
         For Each element As GraphDrawing2.DataPoint In thisSection.Stages(theStage).RightSurface
             leftSurface.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
         Next
-        If theCollection.Settings.b Then tempReturn.Add(rightSurface)
+        If theCollection.Settings.ProfileRenderLeftWall Then tempReturn.Add(rightSurface)
         tempReturn.Add(leftSurface)
 
-        If thisSection.UseRightWall And theCollection.Settings.a Then
+        If thisSection.UseRightWall And theCollection.Settings.ProfileRenderRightWall Then
             Dim leftSurfaceImbedded As New HelixPile.ObbeNia.sPolylineType(Me._surfaceLayer, TextDecoder.Decode("", 63015))
             For Each element As GraphDrawing2.DataPoint In thisSection.StagesR(theStage).RightSurface
                 leftSurfaceImbedded.addVertex(New HelixPile.ObbeNia.sVertexType(element.X, element.Y, BinaryResources.GetDouble(8)))
@@ -913,7 +913,7 @@ Partial Class SectionRenderer
     Friend Function renderWallElements(theCollection As DrawingProject, theStage As Integer)
         If thisSection.Anchors IsNot Nothing Then
             For Each wallElem In thisSection.Anchors
-                If (wallElem.WallIndex = BinaryResources.GetInt(1) And theCollection.Settings.b = True Or wallElem.WallIndex = BinaryResources.GetInt(0) And theCollection.Settings.a = True) AndAlso (wallElem.IsActive(theStage) Or theCollection.Settings.flagRenderInactiveSupports) Then
+                If (wallElem.WallIndex = BinaryResources.GetInt(1) And theCollection.Settings.ProfileRenderLeftWall = True Or wallElem.WallIndex = BinaryResources.GetInt(0) And theCollection.Settings.ProfileRenderRightWall = True) AndAlso (wallElem.IsActive(theStage) Or theCollection.Settings.flagRenderInactiveSupports) Then
                     Dim dontRenderHatch As Boolean = BinaryResources.GetInt(1)
                     If theStage > BinaryResources.GetInt(1) Then
                         If If(wallElem.IsActive(theStage - BinaryResources.GetInt(0)), 1, 0) = BinaryResources.GetInt(1) And theCollection.Settings.flagRenderJustActivated Then dontRenderHatch = BinaryResources.GetInt(0)
@@ -941,17 +941,17 @@ Partial Class SectionRenderer
                     If If(supportElement.isActive(theStage - BinaryResources.GetInt(0)), 1, 0) = BinaryResources.GetInt(1) And theCollection.Settings.flagRenderJustActivated Then flagInactive = BinaryResources.GetInt(0)
                 End If
 
-                If supportElement.Support.WallIndex = BinaryResources.GetInt(1) And theCollection.Settings.b Or supportElement.Support.WallIndex = BinaryResources.GetInt(0) And theCollection.Settings.a Or supportElement.Support.WallIndex + supportElement.Support.WallIndexEnd = BinaryResources.GetInt(0) Then
+                If supportElement.Support.WallIndex = BinaryResources.GetInt(1) And theCollection.Settings.ProfileRenderLeftWall Or supportElement.Support.WallIndex = BinaryResources.GetInt(0) And theCollection.Settings.ProfileRenderRightWall Or supportElement.Support.WallIndex + supportElement.Support.WallIndexEnd = BinaryResources.GetInt(0) Then
                     Dim offsetDim As Double = BinaryResources.GetDouble(8)
                     Dim renderAsBlock As Boolean = BinaryResources.GetInt(1)
                     If supportElement.Support.Type = BinaryResources.GetInt(0) Or supportElement.Support.Type = BinaryResources.GetInt(2) Then
 
-                        If theCollection.Settings.b And theCollection.Settings.a Then
+                        If theCollection.Settings.ProfileRenderLeftWall And theCollection.Settings.ProfileRenderRightWall Then
                             renderOnWallIndex = BinaryResources.GetInt(3)
-                        ElseIf theCollection.Settings.b Then
+                        ElseIf theCollection.Settings.ProfileRenderLeftWall Then
                             renderOnWallIndex = BinaryResources.GetInt(1)
                             offsetDim = supportElement.Support.BaseOffset - maxRightX
-                        ElseIf theCollection.Settings.a Then
+                        ElseIf theCollection.Settings.ProfileRenderRightWall Then
                             renderOnWallIndex = BinaryResources.GetInt(0)
                             offsetDim = maxLeftX - supportElement.Support.Lfree - supportElement.Support.BaseOffset
                         End If

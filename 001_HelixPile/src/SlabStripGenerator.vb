@@ -928,10 +928,10 @@ Module MOD_SlabStripGenerator
             '( Add also contributions of shear in both directions normal and parallel to the strip          *
             '(  The results are the section total moments at the centerline of the strip including shear    *
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
 
             Dim Ang As Double
-            Ang = FindAnglefromX(o.x(iMax), o.y(iMax), o.x(0), o.y(0))
+            Ang = FindAnglefromX(o.XCoordinates(iMax), o.YCoordinates(iMax), o.XCoordinates(0), o.YCoordinates(0))
             '** Compute used width
             If Math.Round(Ang, 0) = 0.0 Then Ang = Ang
             Dim AngDirN As Double
@@ -996,19 +996,19 @@ Module MOD_SlabStripGenerator
                     Dim DmyMxx As Double
                     Dim DmyVxx As Double
                     DmyMxx = yy * 0.5 * (NL(j).Mxx(i) + NL(j + 1).Mxx(i))
-                    DmyVxx = yy * 0.5 * (NL(j).Vxx(i) + NL(j + 1).Vxx(i))
+                    DmyVxx = yy * 0.5 * (NL(j).Shears(i) + NL(j + 1).Shears(i))
                     ' This accumulates with +=, so o.Mxx and o.Vxx must hold their reset values
                     ' before the call.
                     o.Mxx(i) += DmyMxx
-                    o.Vxx(i) += DmyVxx
+                    o.Shears(i) += DmyVxx
 
                 Next
             Next
             ' Mmax and Mmin are the extremes along the strip length, taken over the points i.
             o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
             o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
-            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
-            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Shears)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Shears)
         End Sub
         Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As StripModel.StripResults,
                                         ByRef Width As Double, ByRef DX As Double, ByRef R As FEpilegroup3D,
@@ -1021,12 +1021,12 @@ Module MOD_SlabStripGenerator
             '( Add also contributions of shear in both directions normal and parallel to the strip          *
             '(  The results are the section total moments at the centerline of the strip including shear    *
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
 
             Dim Ang As Double
             ' Same integration as the mesh version, but the results are read from the FE slab for
             ' load case MyN.
-            Ang = FindAnglefromX(o.x(iMax), o.y(iMax), o.x(0), o.y(0))
+            Ang = FindAnglefromX(o.XCoordinates(iMax), o.YCoordinates(iMax), o.XCoordinates(0), o.YCoordinates(0))
             '** Compute used width
             If Math.Round(Ang, 0) = 0.0 Then Ang = Ang
             Dim AngDirN As Double
@@ -1082,41 +1082,41 @@ Module MOD_SlabStripGenerator
                     Dim DmyMxx As Double
                     Dim DmyVxx As Double
                     DmyMxx = yy * 0.5 * (NL(j).Mxx(i) + NL(j + 1).Mxx(i))
-                    DmyVxx = yy * 0.5 * (NL(j).Vxx(i) + NL(j + 1).Vxx(i))
+                    DmyVxx = yy * 0.5 * (NL(j).Shears(i) + NL(j + 1).Shears(i))
                     o.Mxx(i) += DmyMxx
-                    o.Vxx(i) += DmyVxx
+                    o.Shears(i) += DmyVxx
 
                 Next
 
             Next
             o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
             o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
-            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
-            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Shears)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Shears)
         End Sub
         Public Shared Sub GetSlabStripSegmentMoment(ByRef o As StripModel.StripResults,
                                         ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
             Dim Ang As Double
             ' Ang runs from the first point to the last, so swapping N1 and N2 flips the sign of
             ' the Myy and qy terms.
-            Ang = FindAnglefromX(o.x(0), o.y(0), o.x(iMax), o.y(iMax))
+            Ang = FindAnglefromX(o.XCoordinates(0), o.YCoordinates(0), o.XCoordinates(iMax), o.YCoordinates(iMax))
             '** Compute used width
             Dim bf As Double
             Dim qn As Double
             For i = 0 To iMax
-                bf = CDbl(R.getMxxslabValue(o.x(i), o.y(i)))
-                qn = CDbl(R.getMyyslabValue(o.x(i), o.y(i)))
+                bf = CDbl(R.getMxxslabValue(o.XCoordinates(i), o.YCoordinates(i)))
+                qn = CDbl(R.getMyyslabValue(o.XCoordinates(i), o.YCoordinates(i)))
                 Dim q1 As Double
                 Dim q2 As Double
-                q1 = CDbl(R.getqxslabValue(o.x(i), o.y(i)))
-                q2 = CDbl(R.getqyslabValue(o.x(i), o.y(i)))
+                q1 = CDbl(R.getqxslabValue(o.XCoordinates(i), o.YCoordinates(i)))
+                q2 = CDbl(R.getqyslabValue(o.XCoordinates(i), o.YCoordinates(i)))
                 ' Rotate the slab results into the strip direction. Example: at Ang = 0, Mxx = -Mx
                 ' and Vxx = qx; at Ang = π/2, Mxx = My and Vxx = qy.
                 o.Mxx(i) = -bf * Math.Cos(Ang) + qn * Math.Sin(Ang)
-                o.Vxx(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
+                o.Shears(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
             Next
 
         End Sub
@@ -1124,21 +1124,21 @@ Module MOD_SlabStripGenerator
                                         ByRef R As FEpilegroup3D, ByRef MyN As Integer)
 
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
             Dim Ang As Double
-            Ang = FindAnglefromX(o.x(0), o.y(0), o.x(iMax), o.y(iMax))
+            Ang = FindAnglefromX(o.XCoordinates(0), o.YCoordinates(0), o.XCoordinates(iMax), o.YCoordinates(iMax))
             '** Compute used width
             Dim bf As Double
             Dim qn As Double
             For i = 0 To iMax
-                bf = CDbl(R.slab.getMxslabValue(MyN, o.x(i), o.y(i)))
-                qn = CDbl(R.slab.getMyslabValue(MyN, o.x(i), o.y(i)))
+                bf = CDbl(R.slab.getMxslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
+                qn = CDbl(R.slab.getMyslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
                 Dim q1 As Double
                 Dim q2 As Double
-                q1 = CDbl(R.slab.getQxslabValue(MyN, o.x(i), o.y(i)))
-                q2 = CDbl(R.slab.getQyslabValue(MyN, o.x(i), o.y(i)))
+                q1 = CDbl(R.slab.getQxslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
+                q2 = CDbl(R.slab.getQyslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
                 o.Mxx(i) = -bf * Math.Cos(Ang) + qn * Math.Sin(Ang)
-                o.Vxx(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
+                o.Shears(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
             Next
 
         End Sub
@@ -1490,14 +1490,14 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
                             ' The offset and cover are stored on the bar so it can be placed again
                             ' from the strip nodes.
                             myrebar.offset = YT
-                            myrebar.c = YB   'do not change the ref
+                            myrebar.Gap = YB   'do not change the ref
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedBottom.Add(myrebar)
 
                         Next
@@ -1558,12 +1558,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
 
-                            myrebar.c = YB
+                            myrebar.Gap = YB
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             myrebar.offset = YT
                             o.PlacedTop.Add(myrebar)
 
@@ -1615,12 +1615,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
-                            myrebar.c = YB
+                            myrebar.Rebar = R.Bar
+                            myrebar.Gap = YB
                             myrebar.offset = YT
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedBottom.Add(myrebar)
 
                         Next
@@ -1663,12 +1663,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
                             myrebar.offset = YT
-                            myrebar.c = YB
+                            myrebar.Gap = YB
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedTop.Add(myrebar)
 
                         Next
@@ -1697,12 +1697,12 @@ Module MOD_SlabStripGenerator
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint
                 Dim N2 As New SlabReinforcement.SlabPoint
-                N1.Z = ELref + rb.c
-                N2.Z = ELref + rb.c
+                N1.Z = ELref + rb.Gap
+                N2.Z = ELref + rb.Gap
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
                 N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
                 Dim YB As Double
-                YB = rb.c
+                YB = rb.Gap
                 N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
                 N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
 
@@ -1714,12 +1714,12 @@ Module MOD_SlabStripGenerator
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint
                 Dim N2 As New SlabReinforcement.SlabPoint
-                N1.Z = ELref + T - rb.c
-                N2.Z = ELref + T - rb.c
+                N1.Z = ELref + T - rb.Gap
+                N2.Z = ELref + T - rb.Gap
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
                 N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
                 Dim YB As Double
-                YB = rb.c
+                YB = rb.Gap
                 N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
                 N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
 
@@ -1729,21 +1729,21 @@ Module MOD_SlabStripGenerator
             Dim xt() As Double
             Dim yt() As Double
             ' Only the first two nodes are trimmed, and the bar needs at least two.
-            If R3.N.Count > 1 Then
-                If Path_Segment_Intersect_List(xp, yp, R3.N(0).X, R3.N(0).Y, R3.N(1).X, R3.N(1).Y, xt, yt) Then
-                    Dim depth As Double = R3.c
+            If R3.Points.Count > 1 Then
+                If Path_Segment_Intersect_List(xp, yp, R3.Points(0).X, R3.Points(0).Y, R3.Points(1).X, R3.Points(1).Y, xt, yt) Then
+                    Dim depth As Double = R3.Gap
                     Dim G = MOD_3D_Project.GeneralInfo()
 
 
                     ' An end outside the path is moved to the nearest intersection with it. Ends
                     ' inside are left as they are.
-                    If PointInPolygon(xp, yp, R3.N(0).X, R3.N(0).Y) = False Then
+                    If PointInPolygon(xp, yp, R3.Points(0).X, R3.Points(0).Y) = False Then
                         Dim Dmin As Double
-                        Dmin = Math.Sqrt((R3.N(0).X - xt(0)) ^ 2 + (R3.N(0).Y - yt(0)) ^ 2)
+                        Dmin = Math.Sqrt((R3.Points(0).X - xt(0)) ^ 2 + (R3.Points(0).Y - yt(0)) ^ 2)
                         Dim imin As Integer = 0
                         Dim D As Double
                         For i = 1 To xt.GetUpperBound(0)
-                            D = Math.Sqrt((R3.N(0).X - xt(i)) ^ 2 + (R3.N(0).Y - yt(i)) ^ 2)
+                            D = Math.Sqrt((R3.Points(0).X - xt(i)) ^ 2 + (R3.Points(0).Y - yt(i)) ^ 2)
 
                             If D < Dmin Then
                                 imin = i
@@ -1753,19 +1753,19 @@ Module MOD_SlabStripGenerator
 
 
                         Next
-                        R3.N(0).X = xt(imin)
-                        R3.N(0).Y = yt(imin)
+                        R3.Points(0).X = xt(imin)
+                        R3.Points(0).Y = yt(imin)
 
 
 
                     End If
-                    If PointInPolygon(xp, yp, R3.N(1).X, R3.N(1).Y) = False Then
+                    If PointInPolygon(xp, yp, R3.Points(1).X, R3.Points(1).Y) = False Then
                         Dim Dmin As Double
-                        Dmin = Math.Sqrt((R3.N(1).X - xt(0)) ^ 2 + (R3.N(1).Y - yt(0)) ^ 2)
+                        Dmin = Math.Sqrt((R3.Points(1).X - xt(0)) ^ 2 + (R3.Points(1).Y - yt(0)) ^ 2)
                         Dim imin As Integer = 0
                         Dim D As Double
                         For i = 1 To xt.GetUpperBound(0)
-                            D = Math.Sqrt((R3.N(1).X - xt(i)) ^ 2 + (R3.N(1).Y - yt(i)) ^ 2)
+                            D = Math.Sqrt((R3.Points(1).X - xt(i)) ^ 2 + (R3.Points(1).Y - yt(i)) ^ 2)
 
                             If D < Dmin Then
                                 imin = i
@@ -1775,8 +1775,8 @@ Module MOD_SlabStripGenerator
 
 
                         Next
-                        R3.N(1).X = xt(imin)
-                        R3.N(1).Y = yt(imin)
+                        R3.Points(1).X = xt(imin)
+                        R3.Points(1).Y = yt(imin)
 
                     End If
                 End If
@@ -2257,7 +2257,7 @@ Module MOD_SlabStripGenerator
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
-                        Select Case CSB.SteelBeams(0).BM.Type
+                        Select Case CSB.SteelBeams(0).SteelSection.Type
                             Case eSteelShape.CircularBar, eSteelShape.Pipe
                                 Dim D As Double
                                 ' D here is a radius, half of the steel section D, converted by

@@ -392,6 +392,7 @@ Partial Module SteelConnection
         Public CapacityRatio As Double
         Public TransverseCapacity As Double
         Public LongitudinalCapacity As Double
+        Public Fexx, Fnw, Ftnw, StrutStress, DesignStress As Double
 
         Sub New()
 

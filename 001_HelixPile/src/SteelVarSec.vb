@@ -440,7 +440,7 @@ Class SteelVarSec
         SectionConcreteSection.SteelSecHasConc = HasConcrete
         SectionConcreteSection.SteelBMS.Clear()
 		Dim pos As New SectionModule.PositionedSteelBeam()
-            pos.BM = steelbeam
+            pos.SteelSection = steelbeam
             SectionConcreteSection.SteelBMS.Add(pos)
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As SectionModule.ConcreteSection)

@@ -43,7 +43,7 @@ Partial Module StiffenerDesignModule
                     End If
                 Next
 
-                weldreq = (VU3 / (input.WeldStrength.c * webWidth * BinaryResources.GetDouble(15)))
+                weldreq = (VU3 / (input.WeldStrength.Fexx * webWidth * BinaryResources.GetDouble(15)))
 
                 For i = BinaryResources.GetInt(2) To BinaryResources.GetInt(23) Step 1
                     Dim Tempweld As Double = (i / BinaryResources.GetDouble(487))

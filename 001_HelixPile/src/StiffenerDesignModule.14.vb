@@ -23,7 +23,7 @@ Partial Module StiffenerDesignModule
                 Case Else
                     Fnw = 490 * phi
             End Select
-            Fnw = Min(Fnw, phi * 0.6 * Res.WeldStrength.c)
+            Fnw = Min(Fnw, phi * 0.6 * Res.WeldStrength.Fexx)
             Fnw = Min(Fnw, phi * 0.6 * CON.Beam.Fy)
             Dim Sx As Double = SxxWeldsEndPlate(tw, hc, bfc, j)
             Dim Sy As Double = SyyWeldsEndPlate(tw, h, bfc, j)
@@ -199,7 +199,7 @@ Partial Module StiffenerDesignModule
             'Calculate the pl.min values
             'The dimensions of footing were entered by the user so they are fixed
             Dim plmintb As Double 'in
-            plmintb = 0.75 * CON.SecondaryBeam.Fy * phiW / (2 * Res.WeldStrength.c)
+            plmintb = 0.75 * CON.SecondaryBeam.Fy * phiW / (2 * Res.WeldStrength.Fexx)
             plmintb = plmintb / 0.1424
             If CON.ThroatThickness < plmintb Then
                 CON.ThroatThickness = Round(plmintb * 0.1424 + 0.5, 0) / 0.1424

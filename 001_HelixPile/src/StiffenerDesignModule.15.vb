@@ -101,7 +101,7 @@ Partial Module StiffenerDesignModule
                 results.TextWarnings.Add(String.Concat(parts))
             End If
             results.BasePlateRes.Trequired = tRequired
-            Dim weldMin As Double = BinaryResources.GetDouble(111) * connection.SecondaryBeam.Fy * webThickness / (BinaryResources.GetDouble(11) * results.WeldStrength.c)
+            Dim weldMin As Double = BinaryResources.GetDouble(111) * connection.SecondaryBeam.Fy * webThickness / (BinaryResources.GetDouble(11) * results.WeldStrength.Fexx)
             weldMin /= BinaryResources.GetDouble(487)
             If connection.ThroatThickness < weldMin Then
                 Dim parts As String() = New String(BinaryResources.GetInt(16) - 1) {}

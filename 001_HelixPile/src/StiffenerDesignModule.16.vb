@@ -79,7 +79,7 @@ Partial Module StiffenerDesignModule
 
             Next GaugeD_k
 
-            Tweld = BinaryResources.GetDouble(111) * Brace.SecondaryBeam.Fy * Axial_FactoredLoad_tension_Nt / (BinaryResources.GetDouble(11) * Result.WeldStrength.Value)
+            Tweld = BinaryResources.GetDouble(111) * Brace.SecondaryBeam.Fy * Axial_FactoredLoad_tension_Nt / (BinaryResources.GetDouble(11) * Result.WeldStrength.Fexx)
 
             Tweld = Tweld / BinaryResources.GetDouble(487)
 

@@ -48,7 +48,7 @@ Partial Module StiffenerDesignModule
                 End If
             Next
 
-            TweldsMin = BinaryResources.GetDouble(247) * sflags.SecondaryBeam.Fy * ds / (BinaryResources.GetDouble(11) * ByRefcd2.WeldStrengthStrut.d)
+            TweldsMin = BinaryResources.GetDouble(247) * sflags.SecondaryBeam.Fy * ds / (BinaryResources.GetDouble(11) * ByRefcd2.WeldStrengthStrut.Fexx)
             TweldsMin /= BinaryResources.GetDouble(487)
             If sflags.ThroatThickness < TweldsMin Then
                 sflags.ThroatThickness = Math.Round(TweldsMin * BinaryResources.GetDouble(487) + BinaryResources.GetDouble(17), 0) / BinaryResources.GetDouble(487)

@@ -89,7 +89,7 @@ Partial Friend Module StiffenerDesignModule
             End If
             results.BasePlateRes.Trequired = deltaa
 
-            Dim bls# = BinaryResources.GetDouble(247) * input.SecondaryBeam.Fy * webThickness / (BinaryResources.GetDouble(11) * results.WeldStrengthStrut.okm)
+            Dim bls# = BinaryResources.GetDouble(247) * input.SecondaryBeam.Fy * webThickness / (BinaryResources.GetDouble(11) * results.WeldStrengthStrut.Fexx)
             bls /= BinaryResources.GetDouble(487)
 
             If input.ThroatThickness < bls Then

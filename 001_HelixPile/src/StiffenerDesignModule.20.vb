@@ -199,7 +199,7 @@ Partial Friend Module StiffenerDesignModule
                 End If
             Next i
 
-            weldMin = BinaryResources.GetDouble(247) * con.SecondaryBeam.Fy * wc / (BinaryResources.GetDouble(11) * Chk.WeldStrengthStrut.d)
+            weldMin = BinaryResources.GetDouble(247) * con.SecondaryBeam.Fy * wc / (BinaryResources.GetDouble(11) * Chk.WeldStrengthStrut.Fexx)
             weldMin /= BinaryResources.GetDouble(487)
             If con.ThroatThickness < weldMin Then
                 con.ThroatThickness = M.Round(weldMin * BinaryResources.GetDouble(487) + BinaryResources.GetDouble(17), BinaryResources.GetInt(1)) / BinaryResources.GetDouble(487)

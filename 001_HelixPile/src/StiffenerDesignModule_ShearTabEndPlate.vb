@@ -81,7 +81,7 @@ Partial Module StiffenerDesignModule
             Res.BasePlateRes.Trequired = tc
             'calculate minimum size of the welds
             '**************************************
-            Dim wmin As Double = (BinaryResources.GetDouble(247) * W1.SecondaryBeam.Fy * tw / (BinaryResources.GetDouble(11) * Res.WeldStrengthStrut.okm))
+            Dim wmin As Double = (BinaryResources.GetDouble(247) * W1.SecondaryBeam.Fy * tw / (BinaryResources.GetDouble(11) * Res.WeldStrengthStrut.Fexx))
             wmin = wmin / BinaryResources.GetDouble(487)
             If W1.ThroatThickness < wmin Then Res.TextWarnings.Add("The provided size of the transition weld (" & Math.Round(W1.ThroatThickness, 4) & ") is less than the required size of the transition weld (" & wmin & ")")
             Res.TweldsMin = wmin

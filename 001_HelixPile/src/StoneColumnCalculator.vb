@@ -16,6 +16,8 @@ Module StoneColumnCalculator
         Public Area As Double = BinaryResources.GetDouble(8)
         Public J_MODE As Integer = BinaryResources.GetInt(1)
         Public GeosyntheticTag As String
+        Public J As Double
+        Public TopElevation As Double
         Public ZoneMode As Integer = BinaryResources.GetInt(1)
         Public Const GeosyntheticDefaultMode As Integer = 1
         Public GeosyntheticStrengthMode As Integer = BinaryResources.GetInt(1)

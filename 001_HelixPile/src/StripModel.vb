@@ -628,6 +628,7 @@ ModifyCoordinates:
         Public Shears() As Double
         Public Torsions() As Double
         Public Forces() As Double
+        Public Vcap(), McapTop(), McapBot() As Double
 
         Public Mmax As Double = 0
 

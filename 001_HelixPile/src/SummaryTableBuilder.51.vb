@@ -34,7 +34,7 @@ Partial Module SummaryTableBuilder
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).D
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter
@@ -113,7 +113,7 @@ Partial Module SummaryTableBuilder
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).D
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
             End Select
 
             pileLength = pile.GetLength()
@@ -174,7 +174,7 @@ Partial Module SummaryTableBuilder
                 Case 1
                     diameter = CountryLookup.HelicalAnchors(pile.Index).Dp * ProjectInfo.Span
                 Case 2
-                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).D
+                    diameter = CountryLookup.Project3D.StoneColumnSections(pile.Sections(0).NonHelicalIndex).Diameter
             End Select
 
             maxDiameter = diameter

@@ -416,8 +416,8 @@ Partial Module SummaryTableBuilder
 
                                                     Dim tempx As Double = saveasu.MyWall(0).X + (saveasu.Walls(0).Stages(0).RightSurface(0).X - saveasu.MyWall(0).X) / 2
 
-                                                    CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.L, k, False, sl.STONEC_SPACING, LA(0).X, sl.StoneColumnData)
-                                                    CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx + sl.STONEC_SPACING, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.L, k, False, sl.STONEC_SPACING, LA(LA.Count - 1).X, sl.StoneColumnData)
+                                                    CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.Length, k, False, sl.STONEC_SPACING, LA(0).X, sl.StoneColumnData)
+                                                    CalculationModule.DefaultHandler.AddNewStoneColumnGroup(saveasu, tempx + sl.STONEC_SPACING, sl.StoneColumnData.TopElevation, sl.StoneColumnData.TopElevation - sl.StoneColumnData.Length, k, False, sl.STONEC_SPACING, LA(LA.Count - 1).X, sl.StoneColumnData)
 
                                                 End If
                                             End If

@@ -4,13 +4,13 @@ Public Class TriangleMeshGEO3D
     Public Function singleElevationCopy(ByRef zel As Double) As TriangleMeshGEO3D
         Dim newTMGEO As New TriangleMeshGEO3D
         For Each ll In Triangles
-            newTMGEO.Triangles.Add(New surfaceTriangle(0, New surfacePoint(0, ll.p1.x, ll.p1.y, zel), New surfacePoint(0, ll.p2.x, ll.p2.y, zel), New surfacePoint(0, ll.p3.x, ll.p3.y, zel)))
+            newTMGEO.Triangles.Add(New surfaceTriangle(0, New surfacePoint(0, ll.Point1.x, ll.Point1.y, zel), New surfacePoint(0, ll.Point2.x, ll.Point2.y, zel), New surfacePoint(0, ll.Point3.x, ll.Point3.y, zel)))
         Next
         Return newTMGEO
     End Function
     Sub ResetPlaneCoordinates()
         For ll As Integer = 0 To Triangles.Count - 1
-            Triangles(ll) = New surfaceTriangle(0, Triangles(ll).p1, Triangles(ll).p2, Triangles(ll).p3)
+            Triangles(ll) = New surfaceTriangle(0, Triangles(ll).Point1, Triangles(ll).Point2, Triangles(ll).Point3)
         Next
     End Sub
     Friend Sub TriangleMeshCreation(ByRef lsoil As Double, ByRef x As List(Of Double), ByRef y As List(Of Double), ByRef Xmin As Double, ByRef Xmax As Double, ByRef Ymin As Double, ByRef Ymax As Double)
@@ -41,31 +41,31 @@ Public Class TriangleMeshGEO3D
     Friend Sub ImposeKnownPoints(ByRef x As List(Of Double), ByRef y As List(Of Double), ByRef ztop As List(Of Double))
         For mm As Integer = 0 To Triangles.Count - 1
             For nn As Integer = 0 To x.Count - 1
-                If x(nn) = Triangles(mm).p1.x And y(nn) = Triangles(mm).p1.y And Triangles(mm).p1.z = ElevationBase Then
-                    Triangles(mm).p1.z = ztop(nn)
+                If x(nn) = Triangles(mm).Point1.x And y(nn) = Triangles(mm).Point1.y And Triangles(mm).Point1.z = ElevationBase Then
+                    Triangles(mm).Point1.z = ztop(nn)
                 End If
-                If x(nn) = Triangles(mm).p2.x And y(nn) = Triangles(mm).p2.y And Triangles(mm).p2.z = ElevationBase Then
-                    Triangles(mm).p2.z = ztop(nn)
+                If x(nn) = Triangles(mm).Point2.x And y(nn) = Triangles(mm).Point2.y And Triangles(mm).Point2.z = ElevationBase Then
+                    Triangles(mm).Point2.z = ztop(nn)
                 End If
-                If x(nn) = Triangles(mm).p3.x And y(nn) = Triangles(mm).p3.y And Triangles(mm).p3.z = ElevationBase Then
-                    Triangles(mm).p3.z = ztop(nn)
+                If x(nn) = Triangles(mm).Point3.x And y(nn) = Triangles(mm).Point3.y And Triangles(mm).Point3.z = ElevationBase Then
+                    Triangles(mm).Point3.z = ztop(nn)
                 End If
             Next
         Next
     End Sub
     Friend Sub NearestNeighborExtrapolation(ByRef x As List(Of Double), ByRef y As List(Of Double), ByRef ztop As List(Of Double))
         For mm As Integer = 0 To Triangles.Count - 1
-            If Triangles(mm).p1.z = ElevationBase Then
-                Dim val1() As Integer = GetClosestVals(Triangles(mm).p1, x, y, ztop)
-                Triangles(mm).p1.z = ztop(val1(0))
+            If Triangles(mm).Point1.z = ElevationBase Then
+                Dim val1() As Integer = GetClosestVals(Triangles(mm).Point1, x, y, ztop)
+                Triangles(mm).Point1.z = ztop(val1(0))
             End If
-            If Triangles(mm).p2.z = ElevationBase Then
-                Dim val2() As Integer = GetClosestVals(Triangles(mm).p2, x, y, ztop)
-                Triangles(mm).p2.z = ztop(val2(0))
+            If Triangles(mm).Point2.z = ElevationBase Then
+                Dim val2() As Integer = GetClosestVals(Triangles(mm).Point2, x, y, ztop)
+                Triangles(mm).Point2.z = ztop(val2(0))
             End If
-            If Triangles(mm).p3.z = ElevationBase Then
-                Dim val3() As Integer = GetClosestVals(Triangles(mm).p3, x, y, ztop)
-                Triangles(mm).p3.z = ztop(val3(0))
+            If Triangles(mm).Point3.z = ElevationBase Then
+                Dim val3() As Integer = GetClosestVals(Triangles(mm).Point3, x, y, ztop)
+                Triangles(mm).Point3.z = ztop(val3(0))
             End If
 
         Next
@@ -92,30 +92,30 @@ Public Class TriangleMeshGEO3D
     Friend Sub LinearExtrapolation(ByRef x As List(Of Double), ByRef y As List(Of Double), ByRef ztop As List(Of Double))
         Dim areinconvex(Triangles.Count - 1) As Boolean
         For mm As Integer = 0 To Triangles.Count - 1
-            If CInt(Triangles(mm).p1.z = ElevationBase) = 0 And CInt(Triangles(mm).p2.z = ElevationBase) = 0 And CInt(Triangles(mm).p3.z = ElevationBase) = 0 Then
+            If CInt(Triangles(mm).Point1.z = ElevationBase) = 0 And CInt(Triangles(mm).Point2.z = ElevationBase) = 0 And CInt(Triangles(mm).Point3.z = ElevationBase) = 0 Then
                 areinconvex(mm) = True
             Else
                 areinconvex(mm) = False
             End If
         Next
         For mm As Integer = 0 To Triangles.Count - 1
-            If Triangles(mm).p1.z = ElevationBase Then
-                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).p1)
+            If Triangles(mm).Point1.z = ElevationBase Then
+                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).Point1)
                 If indclo > -1 Then
-                    Triangles(mm).p1.z = Triangles(indclo).plane.getZ(Triangles(mm).p1.x, Triangles(mm).p1.y)
+                    Triangles(mm).Point1.z = Triangles(indclo).plane.getZ(Triangles(mm).Point1.x, Triangles(mm).Point1.y)
                 End If
             End If
-            If Triangles(mm).p2.z = ElevationBase Then
-                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).p2)
+            If Triangles(mm).Point2.z = ElevationBase Then
+                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).Point2)
                 If indclo > -1 Then
-                    Triangles(mm).p2.z = Triangles(indclo).plane.getZ(Triangles(mm).p2.x, Triangles(mm).p2.y)
+                    Triangles(mm).Point2.z = Triangles(indclo).plane.getZ(Triangles(mm).Point2.x, Triangles(mm).Point2.y)
                 End If
 
             End If
-            If Triangles(mm).p3.z = ElevationBase Then
-                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).p3)
+            If Triangles(mm).Point3.z = ElevationBase Then
+                Dim indclo As Integer = GetClosestTriangle(areinconvex, Triangles(mm).Point3)
                 If indclo > -1 Then
-                    Triangles(mm).p3.z = Triangles(indclo).plane.getZ(Triangles(mm).p3.x, Triangles(mm).p3.y)
+                    Triangles(mm).Point3.z = Triangles(indclo).plane.getZ(Triangles(mm).Point3.x, Triangles(mm).Point3.y)
                 End If
 
             End If
@@ -127,7 +127,7 @@ Public Class TriangleMeshGEO3D
         Dim returnedIndex As Integer = -1
         For mm As Integer = 0 To Triangles.Count - 1
             If AreInConvex(mm) Then
-                Dim dist As Double = Math.Sqrt((Point.x - Triangles(mm).xc) ^ 2 + (Point.y - Triangles(mm).yc) ^ 2)
+                Dim dist As Double = Math.Sqrt((Point.x - Triangles(mm).CentroidX) ^ 2 + (Point.y - Triangles(mm).CentroidY) ^ 2)
                 If dist < mind Then
                     mind = dist
                     returnedIndex = mm
@@ -200,15 +200,15 @@ Public Class layerGEO3D
         Dim counter As Integer = 0
         For iii As Integer = 0 To triangles.Count - 1
             ' Multiply by 9 to get the base memory address for the vertex.
-            newGraphics.vertices(9*counter) = CSng(triangles(iii).p1.x)
-            newGraphics.vertices(9*counter + 1) = CSng(triangles(iii).p1.y)
-            newGraphics.vertices(9*counter + 2) = CSng(triangles(iii).p1.z)
-            newGraphics.vertices(9*counter + 3) = CSng(triangles(iii).p2.x)
-            newGraphics.vertices(9*counter + 4) = CSng(triangles(iii).p2.y)
-            newGraphics.vertices(9*counter + 5) = CSng(triangles(iii).p2.z)
-            newGraphics.vertices(9*counter + 6) = CSng(triangles(iii).p3.x)
-            newGraphics.vertices(9*counter + 7) = CSng(triangles(iii).p3.y)
-            newGraphics.vertices(9*counter + 8) = CSng(triangles(iii).p3.z)
+            newGraphics.vertices(9*counter) = CSng(triangles(iii).Point1.x)
+            newGraphics.vertices(9*counter + 1) = CSng(triangles(iii).Point1.y)
+            newGraphics.vertices(9*counter + 2) = CSng(triangles(iii).Point1.z)
+            newGraphics.vertices(9*counter + 3) = CSng(triangles(iii).Point2.x)
+            newGraphics.vertices(9*counter + 4) = CSng(triangles(iii).Point2.y)
+            newGraphics.vertices(9*counter + 5) = CSng(triangles(iii).Point2.z)
+            newGraphics.vertices(9*counter + 6) = CSng(triangles(iii).Point3.x)
+            newGraphics.vertices(9*counter + 7) = CSng(triangles(iii).Point3.y)
+            newGraphics.vertices(9*counter + 8) = CSng(triangles(iii).Point3.z)
             Dim tmpx As Single,tmpy As Single,tmpz As Single
             triangles(iii).normal(tmpx, tmpy, tmpz)
             newGraphics.normals(9*counter) = tmpx
