@@ -19,7 +19,7 @@ Partial Class AbutmentListForm
 
 
         F1.StartAbutment.modifyStartingPosition(F1.Deck.getxyFromLi(0))
-        F1.EndAbutment.modifyStartingPosition(F1.Deck.getxyFromLi(F1.Deck.spans(F1.Deck.spans.Count - 1).Lf))
+        F1.EndAbutment.modifyStartingPosition(F1.Deck.getxyFromLi(F1.Deck.spans(F1.Deck.spans.Count - 1).EndPosition))
 
         Me.IsStepMode = CheckModel
         If IsStepMode = True Then

@@ -26,7 +26,7 @@ Module BridgeViewBinder
         For location = 0 To Deck.Deck.spans.Count - 2
             FRM_5.PierGrid.Rows.Add()
             FRM_5.PierGrid.Rows(location).Cells(0).Value = "Pier " & location + 1
-            FRM_5.PierGrid.Rows(location).Cells(1).Value = Deck.Deck.spans(location).Lf
+            FRM_5.PierGrid.Rows(location).Cells(1).Value = Deck.Deck.spans(location).EndPosition
         Next
 
 
@@ -40,7 +40,7 @@ Module BridgeViewBinder
         FRM_5.SpanGrid.Rows.Clear()
         For location = 0 To Deck.Deck.spans.Count - 1
             FRM_5.SpanGrid.Rows.Add()
-            FRM_5.SpanGrid.Rows(location).Cells(0).Value = "Span Number " & location + 1 & "" & Deck.Deck.spans(location).Li & "" & Deck.Deck.spans(location).Lf & ""
+            FRM_5.SpanGrid.Rows(location).Cells(0).Value = "Span Number " & location + 1 & "" & Deck.Deck.spans(location).StartPosition & "" & Deck.Deck.spans(location).EndPosition & ""
             FRM_5.SpanGrid.Rows(location).Cells(1).Value = "0"
         Next
 

@@ -670,9 +670,9 @@ Friend Class ConcreteCirSec
             layer.X1 = 0
             layer.Y1 = 0
             layer.nBars = 1
-            layer.R.D = Math.Sqrt((4 * Along) / Math.PI)
-            layer.R.Name = barName
-            layer.R.Ast = Along
+            layer.Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+            layer.Bar.Name = barName
+            layer.Bar.Ast = Along
             UserRebars.Add(layer)
         Else
             hasUserDefinedReinforcement = False

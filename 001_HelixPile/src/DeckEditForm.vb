@@ -16,7 +16,7 @@ Friend Class DeckEditForm
         For i As Integer = 0 To hw.Deck.spans.Count - 2
             PierGrid.Rows.Add()
             PierGrid.Rows(i).Cells(0).Value = "P" & (i + 1)
-            PierGrid.Rows(i).Cells(1).Value = hw.Deck.spans(i).Lf
+            PierGrid.Rows(i).Cells(1).Value = hw.Deck.spans(i).EndPosition
         Next
         _isViewOnly = LastForm
         If LastForm = True Then

@@ -64,7 +64,7 @@ Public Class FRM_ReinforcementLayerEdit
         Y2Box.Text = layer.Y2
         Ang1Box.Text = layer.ang1
         Ang2Box.Text = layer.ang2
-        BParamBox.Text = layer.b
+        BParamBox.Text = layer.Radius
 
         Select Case layer.Placement
             Case 0
@@ -100,7 +100,7 @@ Public Class FRM_ReinforcementLayerEdit
         layer.Y2 = Y2Box.Text
         layer.ang1 = Ang1Box.Text
         layer.ang2 = Ang2Box.Text
-        layer.b = BParamBox.Text
+        layer.Radius = BParamBox.Text
         layer.Placement = Me.editLayer.Placement
     End Sub
 
@@ -113,7 +113,7 @@ Public Class FRM_ReinforcementLayerEdit
         layer.Y2 = Y2Box.Text
         layer.ang1 = Ang1Box.Text
         layer.ang2 = Ang2Box.Text
-        layer.b = BParamBox.Text
+        layer.Radius = BParamBox.Text
         layer.Placement = Me.editLayer.Placement
     End Sub
 

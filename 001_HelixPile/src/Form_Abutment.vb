@@ -23,7 +23,7 @@ Friend Class Form_Abutment
         ' here.
         model.StartAbutment.modifyStartingPosition(model.Deck.getxyFromLi(0))
 
-        model.EndAbutment.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).Lf))
+        model.EndAbutment.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).EndPosition))
 
         Me.wizard = wizard
         If Me.wizard Then

@@ -10,7 +10,7 @@ Friend Class Form_Span
         For i = 0 To model.Deck.spans.Count - 1
             DataGridView2.Rows.Add()
             ' Row i mirrors spans(i); a first span with Li 0 and Lf 12 reads "span 1, 0m to 12m ".
-            DataGridView2.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).Li & "m to " & model.Deck.spans(i).Lf & "m "
+            DataGridView2.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).StartPosition & "m to " & model.Deck.spans(i).EndPosition & "m "
             DataGridView2.Rows(i).Cells(1).Value = "edit"
         Next
 

@@ -2945,7 +2945,7 @@ EndOfFunction:
         ' by the stirrup, bottom bar and own bar diameters.
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D,
+                                                                0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.Bar.D,
                                                                 S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -2960,7 +2960,7 @@ EndOfFunction:
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = 0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.R.D
+                firstBarY = 0.5 * S.Height - S.RSbot(0).CentreCoord - S.ShearRebar.D - S.RSbot(0).Bar.D - S.Tsection_Web2ndLayer.Bar.D
 
 
             End If
@@ -3010,9 +3010,9 @@ EndOfFunction:
                                    ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                        ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                        ByRef Yinit As Double, ByRef nBar As Integer)
-        If nBar > 0 And Twidth - 2 * RS.c > 0 And nBar < 200 Then
-            Dim HBARSPACE As Double = (Twidth - 2 * RS.c) / (nBar - 1)
-            Dim nBarH As Double = -(0.5 * Twidth - RS.c) + Yinit
+        If nBar > 0 And Twidth - 2 * RS.Cover > 0 And nBar < 200 Then
+            Dim HBARSPACE As Double = (Twidth - 2 * RS.Cover) / (nBar - 1)
+            Dim nBarH As Double = -(0.5 * Twidth - RS.Cover) + Yinit
             Dim barX As Double
             Dim x2 As Integer
             Dim barY As Double
@@ -3021,14 +3021,14 @@ EndOfFunction:
             x2 = Xo + xDraw * SCL
             For i% = 1 To nBar
                 y2 = Yo + nBarH * SCL + (i - 1) * HBARSPACE * SCL
-                barX = 0.5 * Twidth - RS.c
+                barX = 0.5 * Twidth - RS.Cover
                 barY = nBarH
                 If THETA <> 0 Then
                     Rotate_Coordinates(barX, barY, 0, 0, THETArad)
                     x2 = Xo + barX * SCL
                     y2 = Yo + barY * SCL
                 End If
-                Draw_Rebar(g, RS.R, x2, y2, SCL, System.Drawing.Color.Black)
+                Draw_Rebar(g, RS.Bar, x2, y2, SCL, System.Drawing.Color.Black)
             Next
         End If
     End Sub
@@ -3165,7 +3165,7 @@ EndOfFunction:
 
         If S.RSbot.GetUpperBound(0) = 0 AndAlso S.Tsection_UseWeb2ndLayer Then
             DrawHorizontalReinforcementLayer(g, S.Tsection_Web2ndLayer,
-                                                                  -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D,
+                                                                  -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.Bar.D,
                                                                 S.WebThickness,
                                                                    Xo, Yo, THETA, THETAR, SCL, 0, S.Tsection_Web2ndLayer.nBars)
 
@@ -3180,7 +3180,7 @@ EndOfFunction:
 
                 'Tsection_Web2ndLayer , which can be on 1 layer only
 
-                firstBarY = -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.R.D
+                firstBarY = -0.5 * S.Height + S.RStop(0).CentreCoord + S.ShearRebar.D + S.RStop(0).Bar.D + S.Tsection_Web2ndLayer.Bar.D
 
 
             End If

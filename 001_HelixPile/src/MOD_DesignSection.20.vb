@@ -411,8 +411,8 @@ Module MOD_DesignSection
                         Me.SetFootingStripGlobal(DSindex, P3)
                         For Each PC In Me.Footings
                             ' These are cleared so repeated runs do not append stage results.
-                            PC.PunchingResults.StageRes.Clear()
-                            PC.PunchingResults.StageResTension.Clear()
+                            PC.PunchingResults.TopResults.Clear()
+                            PC.PunchingResults.BottomResults.Clear()
                             MOD_SlabStripGenerator.SlabStripGenerator.CalculatePunchingZones(PC, Me)
                         Next
                         ' Punching zones are computed for all footings before any capacities are

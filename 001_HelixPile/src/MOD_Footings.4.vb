@@ -456,11 +456,11 @@ Partial Module MOD_Footings
                 ' Any failure, such as no results for stage MyN, is caught and leaves the plot
                 ' without perimeters.
                 Try
-                    Res = PunchingResults.StageRes(MyN)
+                    Res = PunchingResults.TopResults(MyN)
                     For Each RC In Res.Cases
-                        If RC.PERS Is Nothing = False Then
-                            If RC.PERS.Count > 0 Then
-                                For Each LP In RC.PERS
+                        If RC.PathSegments Is Nothing = False Then
+                            If RC.PathSegments.Count > 0 Then
+                                For Each LP In RC.PathSegments
                                     DrawLinePath(LP, g, MyG, Xo, Yo, MyPen)
                                 Next
                             End If
@@ -474,11 +474,11 @@ Partial Module MOD_Footings
 
                 Dim Res As StripModel.ResultGroup
                 Try
-                    Res = PunchingResults.StageResTension(MyN)
+                    Res = PunchingResults.BottomResults(MyN)
                     For Each RC In Res.Cases
-                        If RC.PERS Is Nothing = False Then
-                            If RC.PERS.Count > 0 Then
-                                For Each LP In RC.PERS
+                        If RC.PathSegments Is Nothing = False Then
+                            If RC.PathSegments.Count > 0 Then
+                                For Each LP In RC.PathSegments
                                     DrawLinePath(LP, g, MyG, Xo, Yo, MyPen)
                                 Next
                             End If

@@ -23,14 +23,14 @@ Module MOD_bridgeStructure
         For i = 0 To model.Deck.spans.Count - 2
             form.DGV_pierlocations.Rows.Add()
             form.DGV_pierlocations.Rows(i).Cells(0).Value = "Pier " & i + 1
-            form.DGV_pierlocations.Rows(i).Cells(1).Value = model.Deck.spans(i).Lf
+            form.DGV_pierlocations.Rows(i).Cells(1).Value = model.Deck.spans(i).EndPosition
         Next
     End Sub
     Sub loadBridgeSpansOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         form.DGV_spans.Rows.Clear()
         For i = 0 To model.Deck.spans.Count - 1
             form.DGV_spans.Rows.Add()
-            form.DGV_spans.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).Li & "m to " & model.Deck.spans(i).Lf & "m "
+            form.DGV_spans.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).StartPosition & "m to " & model.Deck.spans(i).EndPosition & "m "
             form.DGV_spans.Rows(i).Cells(1).Value = "edit"
         Next
     End Sub

@@ -569,7 +569,7 @@ Module SlabReportHelpers
             d.Tsection_RBside = CountryLookup.Rebars(0)
             d.Tsection_RBspace = Math.Round(CountryLookup.Rebars(0).Diameter * 12, project.Alignment)
             d.Tsection_Web2ndLayer.nBars = 2
-            d.Tsection_Web2ndLayer.R = d.RStop(0).Bar
+            d.Tsection_Web2ndLayer.Bar = d.RStop(0).Bar
 
         End If
         ' stirrup legs

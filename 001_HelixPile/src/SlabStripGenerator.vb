@@ -2148,8 +2148,8 @@ Module MOD_SlabStripGenerator
             Return myi
         End Function
         Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
-            F.PunchingResults.StageRes.Clear()
-            F.PunchingResults.StageResTension.Clear()
+            F.PunchingResults.TopResults.Clear()
+            F.PunchingResults.BottomResults.Clear()
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
 
             'generate a stage at a time
@@ -2193,10 +2193,10 @@ Module MOD_SlabStripGenerator
                     End If
 
                 Next
-                F.PunchingResults.StageRes.Add(stageres)
+                F.PunchingResults.TopResults.Add(stageres)
                 ' StageResTension gets an entry for every load case, even an empty one, so it
                 ' stays aligned with StageRes by case.
-                F.PunchingResults.StageResTension.Add(stageResT)
+                F.PunchingResults.BottomResults.Add(stageResT)
             Next
 
         End Sub
@@ -2343,7 +2343,7 @@ Module MOD_SlabStripGenerator
                     Next
                     Dim myR As New StripModel.PointPath
                     myR.PTS.AddRange(NN)
-                    GenerateInitialPunchingZone.PERS.Add(myR)
+                    GenerateInitialPunchingZone.PathSegments.Add(myR)
 
                 Next
                 ' An empty result means nothing was trimmed, so the whole offset path is used as a
@@ -2356,7 +2356,7 @@ Module MOD_SlabStripGenerator
                         ' already match it in plan.
                         If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then Nn.PTS.Add(Innerpoly(0).Clone)
                     End If
-                    GenerateInitialPunchingZone.PERS.Add(Nn)
+                    GenerateInitialPunchingZone.PathSegments.Add(Nn)
                 End If
 
 
@@ -2367,12 +2367,12 @@ Module MOD_SlabStripGenerator
                 If Innerpoly.Count > 0 Then
                     If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.PTS.Add(Innerpoly(0).Clone)
                 End If
-                GenerateInitialPunchingZone.PERS.Add(myR)
+                GenerateInitialPunchingZone.PathSegments.Add(myR)
             End If
 
 
-            GenerateInitialPunchingZone.iPILE = iPILE
-            GenerateInitialPunchingZone.PileName = p.MyPile.MyPile.Name
+            GenerateInitialPunchingZone.Index = iPILE
+            GenerateInitialPunchingZone.Note = p.MyPile.MyPile.Name
         End Function
         Public Shared Function CalculateShortestPath(polyOuter As ObbeNia.sPolylineType, polyInnerOriginal As ObbeNia.sPolylineType) As List(Of ObbeNia.sPolylineType)
             ' isOuterOuside(i) is True when inner vertex i is not contained in the outer polygon.
@@ -2926,7 +2926,7 @@ Module MOD_SlabStripGenerator
             'Punching Is calculated
             'the capacities are calculated
             'the capacities are compared
-            F.PunchingResults.RAT_MAX = 0.0
+            F.PunchingResults.TotalValue = 0.0
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
             Dim a As New ShearDesign.ShearCalculator
@@ -2944,7 +2944,7 @@ Module MOD_SlabStripGenerator
             'The punching check is done for simplicity of a square or circular RC hole in the center, every load case                             .
             Dim htot As Double
             htot = F.T * DS.ProjectInfo.ConvDX
-            For Each o In F.PunchingResults.StageRes
+            For Each o In F.PunchingResults.TopResults
                 o.RAT_MAX = 0.0
                 'per load case check this 
                 For Each d In o.Cases
@@ -2986,10 +2986,10 @@ Module MOD_SlabStripGenerator
                         o.RAT_MAX = Math.Max(o.RAT_MAX, d.RAT_STR)
                     End If
                 Next
-                F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.TotalValue)
             Next
             ' Tension perimeters are checked the same way and feed the same footing maximum.
-            For Each o In F.PunchingResults.StageResTension
+            For Each o In F.PunchingResults.BottomResults
                 o.RAT_MAX = 0.0
                 'per load case check this 
                 For Each d In o.Cases
@@ -3018,19 +3018,19 @@ Module MOD_SlabStripGenerator
 
                     End If
                 Next
-                F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.TotalValue)
             Next
         End Sub
         Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
-            For Each p In o.PERS
+            For Each p In o.PathSegments
                 Lt += p.GetLength
             Next
             Dim ecap As Double
-            ecap = FT.Piles(o.iPILE).EmbedmentIntoCap
+            ecap = FT.Piles(o.Index).EmbedmentIntoCap
             ecap = Math.Max(ecap, 0.0)
-            If FT.Piles(o.iPILE).UseHeaderPlate Then ecap += FT.Piles(o.iPILE).PlateT
+            If FT.Piles(o.Index).UseHeaderPlate Then ecap += FT.Piles(o.Index).PlateT
 
             Dim Dism As Double
             Select Case MyI.UnitSystem
@@ -3041,27 +3041,27 @@ Module MOD_SlabStripGenerator
             ' Dism is the cap depth above the pile head. Example: T = 1.0 and ecap·ConvDX = 0.2
             ' gives 0.8.
             Dism = FT.T - ecap * (MyI.ConvDX)
-            If OptTensionOnly Then Dism = FT.Piles(o.iPILE).EmbedmentIntoCap
+            If OptTensionOnly Then Dism = FT.Piles(o.Index).EmbedmentIntoCap
             ' Capacity = perimeter length × stress × depth. Example: Lt = 2.0 and Dism = 0.8 gives
             ' 1.6·fvc.
-            o.VCAP = Lt * fvc * Math.Abs(Dism)
+            o.Threshold = Lt * fvc * Math.Abs(Dism)
             If Not OptTensionOnly Then
                 ' Only positive pile Fx enters the compression check; negative values are clamped
                 ' to 0.
-                o.FxU = Math.Max(FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                o.Shear = Math.Max(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
             Else
                 ' Only negative pile Fx enters the tension check; otherwise FxU is 0.
-                If FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) < 0.0 Then
-                    o.FxU = Math.Min(FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                If FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) < 0.0 Then
+                    o.Shear = Math.Min(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
 
                 Else
-                    o.FxU = 0.0
+                    o.Shear = 0.0
                 End If
             End If
 
             'lookup that results are stores with structural load casses
             'these are non sorted (arent)
-            o.RAT_STR = Math.Abs(o.FxU) / o.VCAP
+            o.Ratio = Math.Abs(o.Shear) / o.Threshold
 
         End Sub
     End Class

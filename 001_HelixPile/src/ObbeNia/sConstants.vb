@@ -24,6 +24,13 @@ Friend Class sColor
     Friend Const ByLayerColorString As String = "ByLayer"
 End Class
 
+''' <summary>The colours the DXF entities are given, as their AutoCAD colour index in text (the form
+''' an entity's color holds).</summary>
+Friend Class sColors
+    Friend Const Red As String = "1", Yellow As String = "2", Green As String = "3", Cyan As String = "4"
+    Friend Const Magenta As String = "6", White As String = "7", LightGray As String = "9", DarkRed As String = "16"
+End Class
+
 ''' <summary>The names the block reference and viewport entities give their base entity.</summary>
 Friend Module SGCmain
     Friend Const lng_block As String = "Block"
