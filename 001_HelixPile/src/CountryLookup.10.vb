@@ -469,8 +469,8 @@ Partial Module CountryLookup
                 nodeIdx = GeometryHelpers.NodeWithLayers.ReturnNodeIndexFromTag(Me.Connectors, point.NodeTag)
                 If nodeIdx < 0 Then Return Nothing
                 Dim nc As New SlabReinforcement.SlabPoint With {.X = Me.Connectors(nodeIdx).X, .Y = Me.Connectors(nodeIdx).Y}
-                Dim sampleIndex As Integer = Math.Max(0, Math.Min(Me.Connectors(nodeIdx).Samples.GetUpperBound(0), layerIndex))
-                nc.Z = Me.Connectors(nodeIdx).Samples(sampleIndex)
+                Dim sampleIndex As Integer = Math.Max(0, Math.Min(Me.Connectors(nodeIdx).Z.GetUpperBound(0), layerIndex))
+                nc.Z = Me.Connectors(nodeIdx).Z(sampleIndex)
                 nc.Name = nodeIdx
                 Return nc
             Else

@@ -639,9 +639,9 @@ Partial Module GeometryHelpers
         ' return the default of 0.
         Try
 
-            zLastIndex = Min(a.Samples.GetUpperBound(0), zIndex)
+            zLastIndex = Min(a.Z.GetUpperBound(0), zIndex)
             zLastIndex = Max(zLastIndex, 0)
-            Return Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Z - a.Samples(zLastIndex), 2))
+            Return Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Z - a.Z(zLastIndex), 2))
 
         Catch ex As Exception
 
@@ -653,12 +653,12 @@ Partial Module GeometryHelpers
         Try
             ' zLastIndex_A indexes b.Samples and zLastIndex_B indexes a.Samples. Each is clamped
             ' against its own array, so the two nodes may have different layer counts.
-            zLastIndex_A = Min(b.Samples.GetUpperBound(0), zIndex)
+            zLastIndex_A = Min(b.Z.GetUpperBound(0), zIndex)
             zLastIndex_A = Max(zLastIndex_A, 0)
 
-            zLastIndex_B = Min(a.Samples.GetUpperBound(0), zIndex)
+            zLastIndex_B = Min(a.Z.GetUpperBound(0), zIndex)
             zLastIndex_B = Max(zLastIndex_B, 0)
-            Node_Distance = Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Samples(zLastIndex_A) - a.Samples(zLastIndex_B), 2))
+            Node_Distance = Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Z(zLastIndex_A) - a.Z(zLastIndex_B), 2))
 
         Catch ex As Exception
 
@@ -668,9 +668,9 @@ Partial Module GeometryHelpers
     Public Function Node_Distance(ByRef a As NodeTools.Node, ByRef b As NodeWithLayers, ByRef zIndex As Integer) As Double
         Dim zLastIndex As Integer
         Try
-            zLastIndex = Min(b.Samples.GetUpperBound(0), zIndex)
+            zLastIndex = Min(b.Z.GetUpperBound(0), zIndex)
             zLastIndex = Max(zLastIndex, 0)
-            Return Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Samples(zLastIndex) - a.Z, 2))
+            Return Math.Sqrt(Math.Pow(b.X - a.X, 2) + Math.Pow(b.Y - a.Y, 2) + Math.Pow(b.Z(zLastIndex) - a.Z, 2))
 
         Catch ex As Exception
 

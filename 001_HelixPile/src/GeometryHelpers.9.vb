@@ -243,7 +243,7 @@ Partial Friend Module GeometryHelpers
 
     Public Function tanh(ByRef z As Object) As Double
 
-        Return (E ^ (z) - E ^ (-z)) / (E ^ (z) + E ^ (-z))
+        Return (Math.E ^ (z) - Math.E ^ (-z)) / (Math.E ^ (z) + Math.E ^ (-z))
 
     End Function
 
@@ -254,12 +254,12 @@ Partial Friend Module GeometryHelpers
     End Function
 
     Public Function coth(ByRef x As Double) As Double
-        coth = (Math.Pow(E, x) + Math.Pow(E, -x)) / (Math.Pow(E, x) - Math.Pow(E, -x))
+        coth = (Math.Pow(Math.E, x) + Math.Pow(Math.E, -x)) / (Math.Pow(Math.E, x) - Math.Pow(Math.E, -x))
         If Double.IsNaN(coth) Then coth = 1.0#
     End Function
 
     Public Function sinh(ByRef x As Double) As Double
-        sinh = (Math.Pow(E, x) - Math.Pow(E, -x)) / 2.0#
+        sinh = (Math.Pow(Math.E, x) - Math.Pow(Math.E, -x)) / 2.0#
     End Function
 
     Public Function ThinPipeSectorIxx(ByRef halfangle1 As Double, halfangle2 As Double, ByRef t As Double, ByRef mpipe_D As Double) As Double

@@ -272,11 +272,11 @@ Partial Module MOD_PileSettlementAnalysis
                             Select Case CS.SteelBeams(0).SteelSection.Type
                                 ' These two types are taken as D by D in plan.
                                 Case pilebmSTANDARD.HEA2D, pilebmSTANDARD.HEB2D
-                                    Hs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
-                                    Bs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
+                                    Hs.Add(CS.SteelBeams(0).SteelSection.D * MyI.ConvDX)
+                                    Bs.Add(CS.SteelBeams(0).SteelSection.D * MyI.ConvDX)
                                 Case Else
-                                    Hs.Add(CS.SteelBeams(0).BM.bf * MyI.ConvDX)
-                                    Bs.Add(CS.SteelBeams(0).BM.D * MyI.ConvDX)
+                                    Hs.Add(CS.SteelBeams(0).SteelSection.bf * MyI.ConvDX)
+                                    Bs.Add(CS.SteelBeams(0).SteelSection.D * MyI.ConvDX)
                             End Select
                         Case Else
                             Hs.Add(CS.Height * MyI.ConvDX)

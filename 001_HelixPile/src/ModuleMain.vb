@@ -118,7 +118,7 @@ Partial Public Class ProjectModel
             ReturnProjectBottom = Math.Min(ReturnProjectBottom, h.Z)
         Next
         For Each MyStrut In Connectors
-            ReturnProjectBottom = Math.Min(ReturnProjectBottom, GeometryHelpers.Array_FindMin(MyStrut.Samples))
+            ReturnProjectBottom = Math.Min(ReturnProjectBottom, GeometryHelpers.Array_FindMin(MyStrut.Z))
         Next
 
         For Each MyWP In WallPerimeters

@@ -79,7 +79,7 @@ Module ProjectExportHelpers
                     Dim node As New DeepExLink.NodeDx() With {.Name = ndVAR.Name, .Tag = LegacyProjectImporter.ProjectHelpers.GetNodeTag(ni, True)}
                     node.x = ndVAR.X
                     node.y = ndVAR.Y
-                    node.z = ndVAR.Samples(0)
+                    node.z = ndVAR.Z(0)
                     dxPro.GlobalProjectDB.AddNode(node)
                 Next
             End If
@@ -2198,7 +2198,7 @@ Module ProjectExportHelpers
         End Function
 
         Private Shared Function NodeVarToVertexDX(ByRef Node As GeometryHelpers.NodeWithLayers) As DeepExLink.Vertex
-            Return New DeepExLink.Vertex With {.x = Node.X, .y = Node.Y, .z = Node.Samples(0)}
+            Return New DeepExLink.Vertex With {.x = Node.X, .y = Node.Y, .z = Node.Z(0)}
         End Function
 
         Private Shared Function Node3DToVertexDX(ByRef Node As SlabReinforcement.SlabPoint) As DeepExLink.Vertex

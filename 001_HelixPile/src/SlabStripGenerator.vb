@@ -2262,13 +2262,13 @@ Module MOD_SlabStripGenerator
                                 Dim D As Double
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
-                                D = CSB.SteelBeams(0).BM.D * 0.5 * MyI.ConvDX
+                                D = CSB.SteelBeams(0).SteelSection.D * 0.5 * MyI.ConvDX
                                 Outerpoly = SetCircularNodePath(D, p.MyPile.X, p.MyPile.Y, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
-                                W = CSB.SteelBeams(0).BM.bf * MyI.ConvDX
-                                H = CSB.SteelBeams(0).BM.D * MyI.ConvDX
+                                W = CSB.SteelBeams(0).SteelSection.bf * MyI.ConvDX
+                                H = CSB.SteelBeams(0).SteelSection.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
                                 Outerpoly = SetPathRect(H, W, p.MyPile.X, p.MyPile.Y, Ang, True)
@@ -2945,13 +2945,13 @@ Module MOD_SlabStripGenerator
             Dim htot As Double
             htot = F.T * DS.ProjectInfo.ConvDX
             For Each o In F.PunchingResults.TopResults
-                o.RAT_MAX = 0.0
+                o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
                     'get the factors from the DS
-                    If d.REFpt Is Nothing Then
+                    If d.Origin Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.REFpt = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
+                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).MyPile.X, .Y = F.Piles(d.Index).MyPile.Y, .Z = F.Piles(d.Index).MyPile.MyPile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
@@ -2973,7 +2973,7 @@ Module MOD_SlabStripGenerator
                         ' For non-ACI codes the strength depends on reinforcement ratios read from
                         ' the slab strips at the reference point. Strips and their reinforcement
                         ' must therefore be set before this check.
-                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.REFpt.X, d.REFpt.Y, v_rdx, v_rdy, htot)
+                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.Origin.X, d.Origin.Y, v_rdx, v_rdy, htot)
                         varstress = a.PunchingShearStressStrength(fc, res, DS.ProjectInfo, fy, v_rd0, v_rdx, v_rdy, True, MyCode, 0.0, C_E)
                         varstress *= DS.ProjectInfo.ConvEA * DS.ProjectInfo.ConvLD ^ 2
 
@@ -2981,16 +2981,16 @@ Module MOD_SlabStripGenerator
                     PunchingShearPerimeterCalcCapEtc(d, F, varstress, DS.ProjectInfo, F_WALL, o.MyN, False)
                     ' iCRIT changes only on a strictly larger ratio, so on a tie the first pile is
                     ' kept.
-                    If d.RAT_STR > o.RAT_MAX Then
-                        o.iCRIT = d.iPILE
-                        o.RAT_MAX = Math.Max(o.RAT_MAX, d.RAT_STR)
+                    If d.Ratio > o.Demand Then
+                        o.ActiveCase = d.Index
+                        o.Demand = Math.Max(o.Demand, d.Ratio)
                     End If
                 Next
-                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.TotalValue)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
             Next
             ' Tension perimeters are checked the same way and feed the same footing maximum.
             For Each o In F.PunchingResults.BottomResults
-                o.RAT_MAX = 0.0
+                o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
                     Dim MyN As Integer = o.MyN
@@ -3007,18 +3007,18 @@ Module MOD_SlabStripGenerator
                         Dim v_rdx As Double
                         Dim v_rdy As Double
                         Dim v_rd0 As Double
-                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.REFpt.X, d.REFpt.Y, v_rdx, v_rdy, htot)
+                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.Origin.X, d.Origin.Y, v_rdx, v_rdy, htot)
                         varstress = a.PunchingShearStressStrength(fc, res, DS.ProjectInfo, fy, v_rd0, v_rdx, v_rdy, True, MyCode, 0.0, C_E)
 
                     End If
                     PunchingShearPerimeterCalcCapEtc(d, F, varstress, DS.ProjectInfo, F_WALL, o.MyN, True)
-                    If d.RAT_STR > o.RAT_MAX Then
-                        o.iCRIT = d.iPILE
-                        o.RAT_MAX = Math.Max(o.RAT_MAX, d.RAT_STR)
+                    If d.Ratio > o.Demand Then
+                        o.ActiveCase = d.Index
+                        o.Demand = Math.Max(o.Demand, d.Ratio)
 
                     End If
                 Next
-                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.TotalValue)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
             Next
         End Sub
         Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
