@@ -268,7 +268,7 @@ Partial Module Calculations
                     If ALLDS(CheckDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
                         For TUC = 0 To ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Count - 1
                             If ALLDS(MaxDsIndex).Walls(0).Stages(0).Mult_Codes(TUC) Then
-                                TempUserCode = ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).nqv
+                                TempUserCode = ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).CodeIndex
                                 Exit For
                             End If
                         Next
@@ -282,7 +282,7 @@ Partial Module Calculations
                     If ALLDS(CheckDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
                         For TUC = 0 To ALLDS(CheckDsIndex).Walls(0).Stages(0).MultCode.Count - 1
                             If ALLDS(CheckDsIndex).Walls(0).Stages(0).Mult_Codes(TUC) Then
-                                TempUserCode = ALLDS(CheckDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).nqv
+                                TempUserCode = ALLDS(CheckDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).CodeIndex
                                 Exit For
                             End If
                         Next
@@ -413,7 +413,7 @@ Partial Module Calculations
                     If DS.Walls(0).Stages(0).UseMultipleCodes Then
                         For TUC = 0 To DS.Walls(0).Stages(0).MultCode.Count - 1
                             If DS.Walls(0).Stages(0).Mult_Codes(TUC) Then
-                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).nqv
+                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).CodeIndex
                                 Exit For
                             End If
                         Next
@@ -427,7 +427,7 @@ Partial Module Calculations
                     If DS.Walls(0).Stages(0).UseMultipleCodes Then
                         For TUC = 0 To DS.Walls(0).Stages(0).MultCode.Count - 1
                             If DS.Walls(0).Stages(0).Mult_Codes(TUC) Then
-                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).nqv
+                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).CodeIndex
                                 Exit For
                             End If
                         Next

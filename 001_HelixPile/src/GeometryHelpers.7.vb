@@ -931,4 +931,57 @@ Partial Module GeometryHelpers
     End Sub
 #End Region
 
+    Public Sub SwapDpoints(ByRef a As GraphDrawing2.DataPoint, ByRef b As GraphDrawing2.DataPoint)
+        Dim t As GraphDrawing2.DataPoint = a
+        a = b
+        b = t
+    End Sub
+
+    ''' <summary>
+    ''' Drops each point that has the same X and Y as the one before it.
+    ''' </summary>
+    Public Sub RemoveDuplicateConsecutiveDPoints(ByRef points As List(Of GraphDrawing2.DataPoint))
+        For i As Integer = points.Count - 1 To 1 Step -1
+            If points(i).X = points(i - 1).X AndAlso points(i).Y = points(i - 1).Y Then points.RemoveAt(i)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Point at the plan distance dist from n1 towards n2, Z taken along the line. With limited,
+    ''' a distance beyond the two nodes gives False and leaves the point unchanged.
+    ''' </summary>
+    Public Function Find_NodeBetweenNodes(ByRef n1 As NodeTools.Node, ByRef n2 As NodeTools.Node, ByVal dist As Double,
+                                          ByRef result As NodeTools.Node, ByVal limited As Boolean) As Boolean
+        Dim L As Double = Math.Sqrt((n2.X - n1.X) ^ 2 + (n2.Y - n1.Y) ^ 2)
+        If L = 0 Then Return False
+        If limited AndAlso (dist < 0 OrElse dist > L) Then Return False
+        Dim t As Double = dist / L
+        result.X = n1.X + t * (n2.X - n1.X)
+        result.Y = n1.Y + t * (n2.Y - n1.Y)
+        result.Z = n1.Z + t * (n2.Z - n1.Z)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Point at the 3D distance dist from p1 towards p2. With limited, a distance beyond the two
+    ''' points gives False. A result that is Nothing is created.
+    ''' </summary>
+    Public Function Find_NodeBetweenNodes3D(ByRef p1 As SlabReinforcement.SlabPoint, ByRef p2 As SlabReinforcement.SlabPoint, ByVal dist As Double,
+                                            ByRef result As SlabReinforcement.SlabPoint, ByVal limited As Boolean) As Boolean
+        Dim L As Double = Math.Sqrt((p2.X - p1.X) ^ 2 + (p2.Y - p1.Y) ^ 2 + (p2.Z - p1.Z) ^ 2)
+        If L = 0 Then Return False
+        If limited AndAlso (dist < 0 OrElse dist > L) Then Return False
+        Dim t As Double = dist / L
+        If result Is Nothing Then result = New SlabReinforcement.SlabPoint
+        result.X = p1.X + t * (p2.X - p1.X)
+        result.Y = p1.Y + t * (p2.Y - p1.Y)
+        result.Z = p1.Z + t * (p2.Z - p1.Z)
+        Return True
+    End Function
+
+    Public Function Find_NodeBetweenNodes3DFull(ByRef p1 As SlabReinforcement.SlabPoint, ByRef p2 As SlabReinforcement.SlabPoint, ByVal dist As Double,
+                                                ByRef result As SlabReinforcement.SlabPoint, ByVal limited As Boolean) As Boolean
+        Return Find_NodeBetweenNodes3D(p1, p2, dist, result, limited)
+    End Function
+
 End Module

@@ -93,21 +93,6 @@ Partial Module GeometryHelpers
         Return False
     End Function
 
-    Public Sub SwapDpoints(ByRef a As GraphDrawing2.DataPoint, ByRef b As GraphDrawing2.DataPoint)
-        Dim t As GraphDrawing2.DataPoint = a
-        a = b
-        b = t
-    End Sub
-
-    ''' <summary>
-    ''' Drops each point that has the same X and Y as the one before it.
-    ''' </summary>
-    Public Sub RemoveDuplicateConsecutiveDPoints(ByRef points As List(Of GraphDrawing2.DataPoint))
-        For i As Integer = points.Count - 1 To 1 Step -1
-            If points(i).X = points(i - 1).X AndAlso points(i).Y = points(i - 1).Y Then points.RemoveAt(i)
-        Next
-    End Sub
-
     ''' <summary>
     ''' Integral of the piecewise linear y(x) from xFrom to xTo (trapezoid rule, the end segments
     ''' cut at the limits). The points run in either direction of x.
@@ -119,8 +104,9 @@ Partial Module GeometryHelpers
             Dim a As Double = Math.Max(Math.Min(x(i), x(i + 1)), lo)
             Dim b As Double = Math.Min(Math.Max(x(i), x(i + 1)), hi)
             If b <= a Then Continue For
-            Dim ya As Double = Find_VALinBetweenX(a, x(i), y(i), x(i + 1), y(i + 1))
-            Dim yb As Double = Find_VALinBetweenX(b, x(i), y(i), x(i + 1), y(i + 1))
+            Dim slope As Double = (y(i + 1) - y(i)) / (x(i + 1) - x(i))
+            Dim ya As Double = y(i) + (a - x(i)) * slope
+            Dim yb As Double = y(i) + (b - x(i)) * slope
             sum += (ya + yb) / 2 * (b - a)
         Next
         Return If(xTo < xFrom, -sum, sum)
@@ -136,42 +122,40 @@ Partial Module GeometryHelpers
                f3 * (x2 - x1) / ((x3 - x1) * (x3 - x2))
     End Function
 
-    ''' <summary>
-    ''' Point at the plan distance dist from n1 towards n2, Z taken along the line. With limited,
-    ''' a distance beyond the two nodes gives False and leaves the point unchanged.
-    ''' </summary>
-    Public Function Find_NodeBetweenNodes(ByRef n1 As NodeTools.Node, ByRef n2 As NodeTools.Node, ByVal dist As Double,
-                                          ByRef result As NodeTools.Node, ByVal limited As Boolean) As Boolean
-        Dim L As Double = Math.Sqrt((n2.X - n1.X) ^ 2 + (n2.Y - n1.Y) ^ 2)
-        If L = 0 Then Return False
-        If limited AndAlso (dist < 0 OrElse dist > L) Then Return False
-        Dim t As Double = dist / L
-        result.X = n1.X + t * (n2.X - n1.X)
-        result.Y = n1.Y + t * (n2.Y - n1.Y)
-        result.Z = n1.Z + t * (n2.Z - n1.Z)
-        Return True
-    End Function
 
     ''' <summary>
-    ''' Point at the 3D distance dist from p1 towards p2. With limited, a distance beyond the two
-    ''' points gives False. A result that is Nothing is created.
+    ''' Points along the path px/py, the first at the distance offset from its start (from its end
+    ''' when fromEnd) and then one every interval, to the far end. zs holds the direction of the
+    ''' segment under each point (radians from the X axis, in the walking direction). False when no
+    ''' point falls on the path.
     ''' </summary>
-    Public Function Find_NodeBetweenNodes3D(ByRef p1 As SlabReinforcement.SlabPoint, ByRef p2 As SlabReinforcement.SlabPoint, ByVal dist As Double,
-                                            ByRef result As SlabReinforcement.SlabPoint, ByVal limited As Boolean) As Boolean
-        Dim L As Double = Math.Sqrt((p2.X - p1.X) ^ 2 + (p2.Y - p1.Y) ^ 2 + (p2.Z - p1.Z) ^ 2)
-        If L = 0 Then Return False
-        If limited AndAlso (dist < 0 OrElse dist > L) Then Return False
-        Dim t As Double = dist / L
-        If result Is Nothing Then result = New SlabReinforcement.SlabPoint
-        result.X = p1.X + t * (p2.X - p1.X)
-        result.Y = p1.Y + t * (p2.Y - p1.Y)
-        result.Z = p1.Z + t * (p2.Z - p1.Z)
-        Return True
-    End Function
-
-    Public Function Find_NodeBetweenNodes3DFull(ByRef p1 As SlabReinforcement.SlabPoint, ByRef p2 As SlabReinforcement.SlabPoint, ByVal dist As Double,
-                                                ByRef result As SlabReinforcement.SlabPoint, ByVal limited As Boolean) As Boolean
-        Return Find_NodeBetweenNodes3D(p1, p2, dist, result, limited)
+    Public Function Find_PathIntervalPoints(ByRef px() As Double, ByRef py() As Double, ByVal offset As Double, ByVal interval As Double,
+                                            ByRef xs() As Double, ByRef ys() As Double, ByRef zs() As Double, ByVal fromEnd As Boolean) As Boolean
+        Dim n As Integer = px.GetUpperBound(0)
+        Dim x(n), y(n) As Double
+        For i As Integer = 0 To n
+            x(i) = If(fromEnd, px(n - i), px(i))
+            y(i) = If(fromEnd, py(n - i), py(i))
+        Next
+        Dim lx As New List(Of Double), ly As New List(Of Double), lz As New List(Of Double)
+        Dim target As Double = offset, walked As Double = 0
+        For i As Integer = 0 To n - 1
+            Dim segL As Double = Math.Sqrt((x(i + 1) - x(i)) ^ 2 + (y(i + 1) - y(i)) ^ 2)
+            If segL = 0 Then Continue For
+            Dim ang As Double = Math.Atan2(y(i + 1) - y(i), x(i + 1) - x(i))
+            If ang < 0 Then ang += 2 * Math.PI
+            While target >= walked AndAlso target <= walked + segL
+                Dim t As Double = (target - walked) / segL
+                lx.Add(x(i) + t * (x(i + 1) - x(i)))
+                ly.Add(y(i) + t * (y(i + 1) - y(i)))
+                lz.Add(ang)
+                If interval <= 0 Then Exit For
+                target += interval
+            End While
+            walked += segL
+        Next
+        xs = lx.ToArray : ys = ly.ToArray : zs = lz.ToArray
+        Return lx.Count > 0
     End Function
 
 End Module

@@ -489,12 +489,12 @@ Partial Module MOD_Footings
             End If
         End Sub
         Public Sub DrawLinePath(ByRef R3 As StripModel.PointPath, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen)
-            If R3.PTS.Count < 1 Then Exit Sub
+            If R3.Points.Count < 1 Then Exit Sub
 
-            Dim PNT(R3.PTS.Count - 1) As PointF
-            For i = 0 To R3.PTS.Count - 1
-                PNT(i).X = Xo + (R3.PTS(i).X - MyG.Xmin) * MyG.XScale
-                PNT(i).Y = Yo + (MyG.Ymax - R3.PTS(i).Y) * MyG.YScale
+            Dim PNT(R3.Points.Count - 1) As PointF
+            For i = 0 To R3.Points.Count - 1
+                PNT(i).X = Xo + (R3.Points(i).X - MyG.Xmin) * MyG.XScale
+                PNT(i).Y = Yo + (MyG.Ymax - R3.Points(i).Y) * MyG.YScale
             Next
 
             Dim MyPATH As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath

@@ -2342,7 +2342,7 @@ Module MOD_SlabStripGenerator
 
                     Next
                     Dim myR As New StripModel.PointPath
-                    myR.PTS.AddRange(NN)
+                    myR.Points.AddRange(NN)
                     GenerateInitialPunchingZone.PathSegments.Add(myR)
 
                 Next
@@ -2350,11 +2350,11 @@ Module MOD_SlabStripGenerator
                 ' closed loop.
                 If shortestPath.Count = 0 Then
                     Dim Nn As New StripModel.PointPath
-                    Nn.PTS.AddRange(Innerpoly)
+                    Nn.Points.AddRange(Innerpoly)
                     If Innerpoly.Count > 0 Then
                         ' Close the loop by repeating the first node when the last node does not
                         ' already match it in plan.
-                        If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then Nn.PTS.Add(Innerpoly(0).Clone)
+                        If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then Nn.Points.Add(Innerpoly(0).Clone)
                     End If
                     GenerateInitialPunchingZone.PathSegments.Add(Nn)
                 End If
@@ -2363,9 +2363,9 @@ Module MOD_SlabStripGenerator
             Else
                 'just add the path
                 Dim myR As New StripModel.PointPath
-                myR.PTS.AddRange(Innerpoly)
+                myR.Points.AddRange(Innerpoly)
                 If Innerpoly.Count > 0 Then
-                    If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.PTS.Add(Innerpoly(0).Clone)
+                    If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.Points.Add(Innerpoly(0).Clone)
                 End If
                 GenerateInitialPunchingZone.PathSegments.Add(myR)
             End If

@@ -343,7 +343,7 @@ Partial Friend Module SlopeStability2
             If section.HasSoilReinforcementSupports() AndAlso UnitConversions.ShowPressures Then
                 ' Cleared once before the loop, so the list holds only the results of this run
                 ' across all stages.
-                section.FootingResults.b.Clear()
+                section.FootingResults.Stages.Clear()
                 For stage As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
                     ' Stages with hx off are skipped.
                     If section.Walls(BinaryResources.GetInt(1)).Stages(stage).hx Then

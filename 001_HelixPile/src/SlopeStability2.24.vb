@@ -213,7 +213,7 @@ Partial Module SlopeStability2
                 Next
 
                 If section.ShowResults Then
-                    section.FootingResults.b.Add(stagePlan)
+                    section.FootingResults.Stages.Add(stagePlan)
                 End If
             End If
         End Sub

@@ -41,7 +41,7 @@ Partial Module SlopeStability2
                                     j = BinaryResources.GetInt(1)
                                     For ih = BinaryResources.GetInt(1) To CInt(objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0))
                                         If objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).Mult_Codes(ih) = True Then
-                                            j = objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(ih).nqv
+                                            j = objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(ih).CodeIndex
                                             objA.Return_TempUserCode(i, j, C)
                                             Exit For
                                         End If

@@ -256,7 +256,7 @@ Partial Friend Module SoilReinforcement
                                 If WallsColl(i_LoadList).Walls(0).Stages(0).UseMultipleCodes = True Then
                                     For iCode = 0 To WallsColl(i_LoadList).Walls(0).Stages(0).MultCode.Count - 1
                                         If WallsColl(i_LoadList).Walls(0).Stages(0).Mult_Codes(iCode) = True Then
-                                            MatInfo = WallsColl(i_LoadList).Walls(0).Stages(0).MultCode(iCode).nqv
+                                            MatInfo = WallsColl(i_LoadList).Walls(0).Stages(0).MultCode(iCode).CodeIndex
                                             Exit For
                                         End If
                                     Next

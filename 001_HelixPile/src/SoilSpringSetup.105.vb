@@ -292,7 +292,7 @@ Partial Friend Module SoilSpringSetup
                         If section.Walls(GetInt(1)).Stages(GetInt(1)).UseMultipleCodes Then
 
                             For idx = GetInt(1) To section.Walls(GetInt(1)).Stages(GetInt(1)).MultCode.Count - GetInt(0)
-                                If section.Walls(GetInt(1)).Stages(GetInt(1)).MultCode(idx).IsSelected Then
+                                If section.Walls(GetInt(1)).Stages(GetInt(1)).MultCode(idx).Enabled Then
                                     codeCount += GetInt(0)
                                     activeCodes.Add(section.Walls(GetInt(1)).Stages(GetInt(1)).MultCode(idx).CodeIndex)
                                 End If

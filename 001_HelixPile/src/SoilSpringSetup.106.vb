@@ -230,7 +230,7 @@ CodesChecked:
                 MyProject.FootingResults.AddFooting(foot_index, index)
 
 
-                Dim result_index As Integer = MyProject.FootingResults.nnz.Count - 1
+                Dim result_index As Integer = MyProject.FootingResults.Footings.Count - 1
             End If
 
         End Sub
@@ -265,7 +265,7 @@ CodesChecked:
 
 
                 Dim result_index As Integer
-                If MyProject.FootingResults.nnz.Count <> 0 Then
+                If MyProject.FootingResults.Footings.Count <> 0 Then
                     result_index = MyProject.FootingResults.GetFootingResultIndex(index)
 
                 End If

@@ -65,7 +65,7 @@ Partial Module SummaryTableBuilder
         If vI(DetCriticalI2).Walls(0).Stages(0).UseMultipleCodes = True Then
             For k As Integer = 0 To vI(DetCriticalI2).Walls(0).Stages(0).MultCode.Count - 1
                 If vI(DetCriticalI2).Walls(0).Stages(0).Mult_CodesIsIncluded(k) = True Then
-                    MultCodeIndex = vI(DetCriticalI2).Walls(0).Stages(0).MultCode(k).nqv
+                    MultCodeIndex = vI(DetCriticalI2).Walls(0).Stages(0).MultCode(k).CodeIndex
                     Exit For
                 End If
             Next

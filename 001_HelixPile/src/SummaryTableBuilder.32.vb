@@ -55,7 +55,7 @@ Partial Module SummaryTableBuilder
         If Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
             For I = BinaryResources.GetInt(1) To Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 If Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).Mult_CodesIsIncluded(I) Then
-                    j = Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(I).nqv
+                    j = Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(I).CodeIndex
                     Exit For
                 End If
             Next

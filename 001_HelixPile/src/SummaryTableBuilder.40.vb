@@ -217,7 +217,7 @@ Partial Module SummaryTableBuilder
                 If Stages(sIndex).UseMultipleCodes Then
                     Dim m As Integer
                     For m = BinaryResources.GetInt(1) To Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0)
-                        If Stages(BinaryResources.GetInt(1)).MultCode(m).IsSelected Then
+                        If Stages(BinaryResources.GetInt(1)).MultCode(m).Enabled Then
 
                             codeIndex = Stages(BinaryResources.GetInt(1)).MultCode(m).CodeIndex
                             Exit Try

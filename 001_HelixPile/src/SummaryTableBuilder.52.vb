@@ -379,7 +379,7 @@ nextElement:
             If NuofFooting = 0 Then Return TagId
             If WallInd < 0 Then Return TagId
             For FootingInd As Integer = 0 To FootingResults.Footings.Count - 1
-                If FootingResults.Footings(FootingInd).a = WallInd Then Return FootingInd
+                If FootingResults.Footings(FootingInd).StageNumber = WallInd Then Return FootingInd
             Next
             Return TagId
         End Function
