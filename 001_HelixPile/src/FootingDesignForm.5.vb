@@ -175,11 +175,11 @@ Partial Friend Class FootingDesignForm
             Case 16
                 'intensity dont change
             Case 17 'MX
-                _footing.Piles(r).PyGroup.MomentX = PilesGrid.Item(17, r).Value
+                _footing.Piles(r).PyGroup.FourthFactor = PilesGrid.Item(17, r).Value
             Case 18 'My
-                _footing.Piles(r).PyGroup.MomentY = PilesGrid.Item(18, r).Value
+                _footing.Piles(r).PyGroup.FifthFactor = PilesGrid.Item(18, r).Value
             Case 19 'Mz
-                _footing.Piles(r).PyGroup.MomentZ = PilesGrid.Item(19, r).Value
+                _footing.Piles(r).PyGroup.SixthFactor = PilesGrid.Item(19, r).Value
             Case Index_EmbedmentIntoCap
                 Try
                     _footing.Piles(r).EmbedmentIntoCap = PilesGrid.Item(Index_EmbedmentIntoCap, r).Value
@@ -291,9 +291,9 @@ Partial Friend Class FootingDesignForm
         grid(3, row).Value = pile.Element.Model.GetLength
         grid(15, row).Value = pile.localROT
         grid(16, row).Value = ""
-        grid(17, row).Value = pile.PyGroup.MomentX
-        grid(18, row).Value = pile.PyGroup.MomentY
-        grid(19, row).Value = pile.PyGroup.MomentZ
+        grid(17, row).Value = pile.PyGroup.FourthFactor
+        grid(18, row).Value = pile.PyGroup.FifthFactor
+        grid(19, row).Value = pile.PyGroup.SixthFactor
 
         If pile.EmbedmentIntoCap < toolerance Then
             grid(20, row).Value = "0"

@@ -474,24 +474,24 @@ Friend Module FootingPileAnalysis
 
         Public Shared Sub ConsiderFootingWithPilesOnWall(ByRef a As FootingModule.Footing, ByRef b As WallAnalysis.WallSolver, ByRef c As StageListHelpers.StageSettings, ByRef d As Integer, ByRef e As SummaryTableBuilder.DesignSection, ByRef f As SoilCodeDefaults.SoilCodeSet, ByRef g As Integer, ByRef h As String, ByRef i As Integer, ByRef j As Boolean, ByRef k As Double, ByRef l As Integer, ByRef m As Integer, ByRef n As List(Of EarthPressure.SoilLayer2), ByRef o As WallAnalysis.RetainingWall, ByRef p As Boolean, ByRef q As FileUtilities.LogFile, ByRef r As CountryLookup.ProjectModel)
             Dim s As Integer = e.GetResultIndexForMatchingFooting(l)
-            Dim t As Integer = Math.Min(d, e.FootingResults.Footings(s).noa(BinaryResources.GetInt(1)).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
+            Dim t As Integer = Math.Min(d, e.FootingResults.Footings(s).Results(BinaryResources.GetInt(1)).IsActive.GetUpperBound(BinaryResources.GetInt(1)))
             Dim u As Integer = a.IsActive.GetUpperBound(BinaryResources.GetInt(1))
             u = Math.Min(t, u)
             If a.IsActive(u) Then
 
                 Dim v As Double = a.GetProjectedXCoordinateToDSlocalXaxis(b) '*** This point should be compared in 3D with the planes of walls
                 If e.ListOfWallsAtX(v, d).Contains(m) Then
-                    For Z = BinaryResources.GetInt(1) To e.FootingResults.Footings(s).noa.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    For Z = BinaryResources.GetInt(1) To e.FootingResults.Footings(s).Results.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         'CALCULATELOADFACTOR
                         'GIVE THE LOADCALCULATED TO THIS TAKEN AS 1 MATRIX LOAD
-                        CalculatePileEffectOnWall(a, b, c, d, e, f, g, h, i, j, k, l, m, n, b, o, e.FootingResults.Footings(s).noa(Z), t, a.Piles(Z).Element.Pile, p, q, r)
+                        CalculatePileEffectOnWall(a, b, c, d, e, f, g, h, i, j, k, l, m, n, b, o, e.FootingResults.Footings(s).Results(Z), t, a.Piles(Z).Element.Pile, p, q, r)
 
                     Next
                     Dim Vload As Double = Math.Sqrt(a.ShearX(u) ^ BinaryResources.GetDouble(11) + a.ShearY(u) ^ BinaryResources.GetDouble(11))
                     If Vload <> BinaryResources.GetDouble(8) Then
                         Dim h5 As Double
-                        For Z = BinaryResources.GetInt(1) To e.FootingResults.Footings(s).noa.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                            CalculateLateralPileEffectOnWall(a, b, c, d, e, f, g, h, i, j, k, l, m, n, b, o, e.FootingResults.Footings(s).noa(Z), u, a.Piles(Z).Element.Pile, r)
+                        For Z = BinaryResources.GetInt(1) To e.FootingResults.Footings(s).Results.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                            CalculateLateralPileEffectOnWall(a, b, c, d, e, f, g, h, i, j, k, l, m, n, b, o, e.FootingResults.Footings(s).Results(Z), u, a.Piles(Z).Element.Pile, r)
 
                         Next
 

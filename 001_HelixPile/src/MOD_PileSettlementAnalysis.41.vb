@@ -50,8 +50,8 @@ Partial Module MOD_PileSettlementAnalysis
                     For i = 0 To F.Piles.Count - 1
                         PRED_XX(i) = New LoadAnalysis.LoadSeries
                         PRED_YY(i) = New LoadAnalysis.LoadSeries
-                        PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PX)
-                        PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PY)
+                        PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.FirstFactor)
+                        PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.SecondFactor)
                     Next
                 Case Else
             End Select

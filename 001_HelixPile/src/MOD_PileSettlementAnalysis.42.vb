@@ -134,7 +134,7 @@ myerror:
                     Case FootingGroupMode.Group_using_Z
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStage(F, jStages, iPile, MyI)
                     Case FootingGroupMode.User_defined_py_pz
-                        myInteraction = F.Piles(jStages).UserPY.PZ
+                        myInteraction = F.Piles(jStages).UserPY.ThirdFactor
                     Case FootingGroupMode.Poulos_elastic_theory
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, jStages, iPile, MyI, DS, Soils)
                 End Select
@@ -346,7 +346,7 @@ myerror:
                         ' of the heads used by the axial list.
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(F, jStages, iPile, MyI)
                     Case FootingGroupMode.User_defined_py_pz
-                        myInteraction = F.Piles(jStages).UserPY.PZ
+                        myInteraction = F.Piles(jStages).UserPY.ThirdFactor
                     Case FootingGroupMode.Poulos_elastic_theory
                         myInteraction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, jStages, iPile, MyI, DS, Soils)
                 End Select

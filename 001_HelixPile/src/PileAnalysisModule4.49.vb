@@ -419,8 +419,8 @@ Partial Module PileAnalysisModule4
                     For lc2 = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         UserCodePX(lc2) = New LoadAnalysis.LoadSeries
                         UserCodePY(lc2) = New LoadAnalysis.LoadSeries
-                        UserCodePX(lc2).Values = ReturnListOfValues(numstages, theFooting.Piles(lc2).PyGroup.Px)
-                        UserCodePY(lc2).Values = ReturnListOfValues(numstages, theFooting.Piles(lc2).PyGroup.Py)
+                        UserCodePX(lc2).Values = ReturnListOfValues(numstages, theFooting.Piles(lc2).PyGroup.FirstFactor)
+                        UserCodePY(lc2).Values = ReturnListOfValues(numstages, theFooting.Piles(lc2).PyGroup.SecondFactor)
                     Next
 
 

@@ -357,7 +357,7 @@ Partial Friend Module PileAnalysisModule4
                     Case FootingVerticalGroupMode.LinearTransfer
                         pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStage(myFooting, iStage, iPileId, SoilAnalysis, helicalSectionsType)
                     Case FootingVerticalGroupMode.SimpleNumerical
-                        pinteractionfactor = myFooting.Piles(iPileId).PyGroup.AxialPileCapInteraction
+                        pinteractionfactor = myFooting.Piles(iPileId).PyGroup.ThirdFactor
                     Case FootingVerticalGroupMode.PoulosApproximate
                         pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(myFooting, iStage, iPileId, SoilAnalysis, Model, listOfSoilsprings, helicalSectionsType)
                 End Select

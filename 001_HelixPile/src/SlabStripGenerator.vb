@@ -224,7 +224,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GetPileStripWidth(ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
             GetPileStripWidth = MyBaseWidth
             ' Modes other than the four below return MyBaseWidth unchanged.
-            Select Case F.PreferredReinforcements.PileCapStripMode
+            Select Case F.PreferredReinforcements.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
                     pD = F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, Project3D.GeneralInfo)
@@ -1223,12 +1223,12 @@ Module MOD_SlabStripGenerator
                     ' |cos| rounds to 0.0 below 0.05, that is within about 2.9° of ±90°. Such
                     ' segments get the xx sets and all others the yy sets.
                     If Math.Round(Math.Abs(Math.Cos(myAngle)), 1) = 0.0 Then
-                        R_Top = F.PreferredReinforcements.RTOPxx.clone
-                        R_Bot = F.PreferredReinforcements.RBOTxx.clone
+                        R_Top = F.PreferredReinforcements.TopPrimary.clone
+                        R_Bot = F.PreferredReinforcements.BottomPrimary.clone
 
                     Else
-                        R_Top = F.PreferredReinforcements.RTOPyy.clone
-                        R_Bot = F.PreferredReinforcements.RBOTyy.clone
+                        R_Top = F.PreferredReinforcements.TopSecondary.clone
+                        R_Bot = F.PreferredReinforcements.BottomSecondary.clone
 
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
@@ -1394,7 +1394,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * MOD_3D_Project.GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.PreferredReinforcements.BottomPrimary.C * MOD_3D_Project.GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)
