@@ -377,10 +377,10 @@ Partial Module SummaryTableBuilder
             'settings
             If Not My.Computer.FileSystem.DirectoryExists(SettingsFileDirectory) Then
                 My.Computer.FileSystem.CreateDirectory(SettingsFileDirectory)
-                FileUtilities.DefaultLog.SetDefaultFileDirectory = SettingsFileDirectory
+                FileUtilities.DefaultLog.BasePath = SettingsFileDirectory
                 MainDirectory = MainDirectory
             Else
-                FileUtilities.DefaultLog.SetDefaultFileDirectory = SettingsFileDirectory
+                FileUtilities.DefaultLog.BasePath = SettingsFileDirectory
             End If
             '' do not delete settings file directory
 
