@@ -224,7 +224,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GetPileStripWidth(ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
             GetPileStripWidth = MyBaseWidth
             ' Modes other than the four below return MyBaseWidth unchanged.
-            Select Case F.PreferredReinforcements.PileCapStripMode
+            Select Case F.PreferredReinforcements.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
                     pD = F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, Project3D.GeneralInfo)
@@ -928,10 +928,10 @@ Module MOD_SlabStripGenerator
             '( Add also contributions of shear in both directions normal and parallel to the strip          *
             '(  The results are the section total moments at the centerline of the strip including shear    *
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
 
             Dim Ang As Double
-            Ang = FindAnglefromX(o.x(iMax), o.y(iMax), o.x(0), o.y(0))
+            Ang = FindAnglefromX(o.XCoordinates(iMax), o.YCoordinates(iMax), o.XCoordinates(0), o.YCoordinates(0))
             '** Compute used width
             If Math.Round(Ang, 0) = 0.0 Then Ang = Ang
             Dim AngDirN As Double
@@ -996,19 +996,19 @@ Module MOD_SlabStripGenerator
                     Dim DmyMxx As Double
                     Dim DmyVxx As Double
                     DmyMxx = yy * 0.5 * (NL(j).Mxx(i) + NL(j + 1).Mxx(i))
-                    DmyVxx = yy * 0.5 * (NL(j).Vxx(i) + NL(j + 1).Vxx(i))
+                    DmyVxx = yy * 0.5 * (NL(j).Shears(i) + NL(j + 1).Shears(i))
                     ' This accumulates with +=, so o.Mxx and o.Vxx must hold their reset values
                     ' before the call.
                     o.Mxx(i) += DmyMxx
-                    o.Vxx(i) += DmyVxx
+                    o.Shears(i) += DmyVxx
 
                 Next
             Next
             ' Mmax and Mmin are the extremes along the strip length, taken over the points i.
             o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
             o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
-            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
-            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Shears)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Shears)
         End Sub
         Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As StripModel.StripResults,
                                         ByRef Width As Double, ByRef DX As Double, ByRef R As FEpilegroup3D,
@@ -1021,12 +1021,12 @@ Module MOD_SlabStripGenerator
             '( Add also contributions of shear in both directions normal and parallel to the strip          *
             '(  The results are the section total moments at the centerline of the strip including shear    *
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
 
             Dim Ang As Double
             ' Same integration as the mesh version, but the results are read from the FE slab for
             ' load case MyN.
-            Ang = FindAnglefromX(o.x(iMax), o.y(iMax), o.x(0), o.y(0))
+            Ang = FindAnglefromX(o.XCoordinates(iMax), o.YCoordinates(iMax), o.XCoordinates(0), o.YCoordinates(0))
             '** Compute used width
             If Math.Round(Ang, 0) = 0.0 Then Ang = Ang
             Dim AngDirN As Double
@@ -1082,41 +1082,41 @@ Module MOD_SlabStripGenerator
                     Dim DmyMxx As Double
                     Dim DmyVxx As Double
                     DmyMxx = yy * 0.5 * (NL(j).Mxx(i) + NL(j + 1).Mxx(i))
-                    DmyVxx = yy * 0.5 * (NL(j).Vxx(i) + NL(j + 1).Vxx(i))
+                    DmyVxx = yy * 0.5 * (NL(j).Shears(i) + NL(j + 1).Shears(i))
                     o.Mxx(i) += DmyMxx
-                    o.Vxx(i) += DmyVxx
+                    o.Shears(i) += DmyVxx
 
                 Next
 
             Next
             o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
             o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
-            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
-            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Shears)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Shears)
         End Sub
         Public Shared Sub GetSlabStripSegmentMoment(ByRef o As StripModel.StripResults,
                                         ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
             Dim Ang As Double
             ' Ang runs from the first point to the last, so swapping N1 and N2 flips the sign of
             ' the Myy and qy terms.
-            Ang = FindAnglefromX(o.x(0), o.y(0), o.x(iMax), o.y(iMax))
+            Ang = FindAnglefromX(o.XCoordinates(0), o.YCoordinates(0), o.XCoordinates(iMax), o.YCoordinates(iMax))
             '** Compute used width
             Dim bf As Double
             Dim qn As Double
             For i = 0 To iMax
-                bf = CDbl(R.getMxxslabValue(o.x(i), o.y(i)))
-                qn = CDbl(R.getMyyslabValue(o.x(i), o.y(i)))
+                bf = CDbl(R.getMxxslabValue(o.XCoordinates(i), o.YCoordinates(i)))
+                qn = CDbl(R.getMyyslabValue(o.XCoordinates(i), o.YCoordinates(i)))
                 Dim q1 As Double
                 Dim q2 As Double
-                q1 = CDbl(R.getqxslabValue(o.x(i), o.y(i)))
-                q2 = CDbl(R.getqyslabValue(o.x(i), o.y(i)))
+                q1 = CDbl(R.getqxslabValue(o.XCoordinates(i), o.YCoordinates(i)))
+                q2 = CDbl(R.getqyslabValue(o.XCoordinates(i), o.YCoordinates(i)))
                 ' Rotate the slab results into the strip direction. Example: at Ang = 0, Mxx = -Mx
                 ' and Vxx = qx; at Ang = π/2, Mxx = My and Vxx = qy.
                 o.Mxx(i) = -bf * Math.Cos(Ang) + qn * Math.Sin(Ang)
-                o.Vxx(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
+                o.Shears(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
             Next
 
         End Sub
@@ -1124,21 +1124,21 @@ Module MOD_SlabStripGenerator
                                         ByRef R As FEpilegroup3D, ByRef MyN As Integer)
 
             Dim iMax As Integer
-            iMax = o.x.GetUpperBound(0)
+            iMax = o.XCoordinates.GetUpperBound(0)
             Dim Ang As Double
-            Ang = FindAnglefromX(o.x(0), o.y(0), o.x(iMax), o.y(iMax))
+            Ang = FindAnglefromX(o.XCoordinates(0), o.YCoordinates(0), o.XCoordinates(iMax), o.YCoordinates(iMax))
             '** Compute used width
             Dim bf As Double
             Dim qn As Double
             For i = 0 To iMax
-                bf = CDbl(R.slab.getMxslabValue(MyN, o.x(i), o.y(i)))
-                qn = CDbl(R.slab.getMyslabValue(MyN, o.x(i), o.y(i)))
+                bf = CDbl(R.slab.getMxslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
+                qn = CDbl(R.slab.getMyslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
                 Dim q1 As Double
                 Dim q2 As Double
-                q1 = CDbl(R.slab.getQxslabValue(MyN, o.x(i), o.y(i)))
-                q2 = CDbl(R.slab.getQyslabValue(MyN, o.x(i), o.y(i)))
+                q1 = CDbl(R.slab.getQxslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
+                q2 = CDbl(R.slab.getQyslabValue(MyN, o.XCoordinates(i), o.YCoordinates(i)))
                 o.Mxx(i) = -bf * Math.Cos(Ang) + qn * Math.Sin(Ang)
-                o.Vxx(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
+                o.Shears(i) = q1 * Math.Cos(Ang) + q2 * Math.Sin(Ang)
             Next
 
         End Sub
@@ -1223,12 +1223,12 @@ Module MOD_SlabStripGenerator
                     ' |cos| rounds to 0.0 below 0.05, that is within about 2.9° of ±90°. Such
                     ' segments get the xx sets and all others the yy sets.
                     If Math.Round(Math.Abs(Math.Cos(myAngle)), 1) = 0.0 Then
-                        R_Top = F.PreferredReinforcements.RTOPxx.clone
-                        R_Bot = F.PreferredReinforcements.RBOTxx.clone
+                        R_Top = F.PreferredReinforcements.TopPrimary.clone
+                        R_Bot = F.PreferredReinforcements.BottomPrimary.clone
 
                     Else
-                        R_Top = F.PreferredReinforcements.RTOPyy.clone
-                        R_Bot = F.PreferredReinforcements.RBOTyy.clone
+                        R_Top = F.PreferredReinforcements.TopSecondary.clone
+                        R_Bot = F.PreferredReinforcements.BottomSecondary.clone
 
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
@@ -1394,7 +1394,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * MOD_3D_Project.GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.PreferredReinforcements.BottomPrimary.C * MOD_3D_Project.GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)
@@ -1490,14 +1490,14 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
                             ' The offset and cover are stored on the bar so it can be placed again
                             ' from the strip nodes.
                             myrebar.offset = YT
-                            myrebar.c = YB   'do not change the ref
+                            myrebar.Gap = YB   'do not change the ref
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedBottom.Add(myrebar)
 
                         Next
@@ -1558,12 +1558,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
 
-                            myrebar.c = YB
+                            myrebar.Gap = YB
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             myrebar.offset = YT
                             o.PlacedTop.Add(myrebar)
 
@@ -1615,12 +1615,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
-                            myrebar.c = YB
+                            myrebar.Rebar = R.Bar
+                            myrebar.Gap = YB
                             myrebar.offset = YT
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedBottom.Add(myrebar)
 
                         Next
@@ -1663,12 +1663,12 @@ Module MOD_SlabStripGenerator
                             N1.Z = ELref + t - R.CentreCoord * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
                             Dim myrebar As New StripModel.PlacedRebar
-                            myrebar.R = R.Bar
+                            myrebar.Rebar = R.Bar
                             myrebar.offset = YT
-                            myrebar.c = YB
+                            myrebar.Gap = YB
                             'ok assign to the bar the nodes at two extremes 
-                            myrebar.N.Add(N1.Clone)
-                            myrebar.N.Add(N2.Clone)
+                            myrebar.Points.Add(N1.Clone)
+                            myrebar.Points.Add(N2.Clone)
                             o.PlacedTop.Add(myrebar)
 
                         Next
@@ -1697,12 +1697,12 @@ Module MOD_SlabStripGenerator
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint
                 Dim N2 As New SlabReinforcement.SlabPoint
-                N1.Z = ELref + rb.c
-                N2.Z = ELref + rb.c
+                N1.Z = ELref + rb.Gap
+                N2.Z = ELref + rb.Gap
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
                 N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
                 Dim YB As Double
-                YB = rb.c
+                YB = rb.Gap
                 N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
                 N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
 
@@ -1714,12 +1714,12 @@ Module MOD_SlabStripGenerator
                 YT = rb.offset
                 Dim N1 As New SlabReinforcement.SlabPoint
                 Dim N2 As New SlabReinforcement.SlabPoint
-                N1.Z = ELref + T - rb.c
-                N2.Z = ELref + T - rb.c
+                N1.Z = ELref + T - rb.Gap
+                N2.Z = ELref + T - rb.Gap
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
                 N2 = OffSetNode3DRad(o.N2global, YT, ANgB, 0.0)
                 Dim YB As Double
-                YB = rb.c
+                YB = rb.Gap
                 N1 = OffSetNode3DRad(N1, YB, AngT, 0.0)
                 N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
 
@@ -1729,21 +1729,21 @@ Module MOD_SlabStripGenerator
             Dim xt() As Double
             Dim yt() As Double
             ' Only the first two nodes are trimmed, and the bar needs at least two.
-            If R3.N.Count > 1 Then
-                If Path_Segment_Intersect_List(xp, yp, R3.N(0).X, R3.N(0).Y, R3.N(1).X, R3.N(1).Y, xt, yt) Then
-                    Dim depth As Double = R3.c
+            If R3.Points.Count > 1 Then
+                If Path_Segment_Intersect_List(xp, yp, R3.Points(0).X, R3.Points(0).Y, R3.Points(1).X, R3.Points(1).Y, xt, yt) Then
+                    Dim depth As Double = R3.Gap
                     Dim G = MOD_3D_Project.GeneralInfo()
 
 
                     ' An end outside the path is moved to the nearest intersection with it. Ends
                     ' inside are left as they are.
-                    If PointInPolygon(xp, yp, R3.N(0).X, R3.N(0).Y) = False Then
+                    If PointInPolygon(xp, yp, R3.Points(0).X, R3.Points(0).Y) = False Then
                         Dim Dmin As Double
-                        Dmin = Math.Sqrt((R3.N(0).X - xt(0)) ^ 2 + (R3.N(0).Y - yt(0)) ^ 2)
+                        Dmin = Math.Sqrt((R3.Points(0).X - xt(0)) ^ 2 + (R3.Points(0).Y - yt(0)) ^ 2)
                         Dim imin As Integer = 0
                         Dim D As Double
                         For i = 1 To xt.GetUpperBound(0)
-                            D = Math.Sqrt((R3.N(0).X - xt(i)) ^ 2 + (R3.N(0).Y - yt(i)) ^ 2)
+                            D = Math.Sqrt((R3.Points(0).X - xt(i)) ^ 2 + (R3.Points(0).Y - yt(i)) ^ 2)
 
                             If D < Dmin Then
                                 imin = i
@@ -1753,19 +1753,19 @@ Module MOD_SlabStripGenerator
 
 
                         Next
-                        R3.N(0).X = xt(imin)
-                        R3.N(0).Y = yt(imin)
+                        R3.Points(0).X = xt(imin)
+                        R3.Points(0).Y = yt(imin)
 
 
 
                     End If
-                    If PointInPolygon(xp, yp, R3.N(1).X, R3.N(1).Y) = False Then
+                    If PointInPolygon(xp, yp, R3.Points(1).X, R3.Points(1).Y) = False Then
                         Dim Dmin As Double
-                        Dmin = Math.Sqrt((R3.N(1).X - xt(0)) ^ 2 + (R3.N(1).Y - yt(0)) ^ 2)
+                        Dmin = Math.Sqrt((R3.Points(1).X - xt(0)) ^ 2 + (R3.Points(1).Y - yt(0)) ^ 2)
                         Dim imin As Integer = 0
                         Dim D As Double
                         For i = 1 To xt.GetUpperBound(0)
-                            D = Math.Sqrt((R3.N(1).X - xt(i)) ^ 2 + (R3.N(1).Y - yt(i)) ^ 2)
+                            D = Math.Sqrt((R3.Points(1).X - xt(i)) ^ 2 + (R3.Points(1).Y - yt(i)) ^ 2)
 
                             If D < Dmin Then
                                 imin = i
@@ -1775,8 +1775,8 @@ Module MOD_SlabStripGenerator
 
 
                         Next
-                        R3.N(1).X = xt(imin)
-                        R3.N(1).Y = yt(imin)
+                        R3.Points(1).X = xt(imin)
+                        R3.Points(1).Y = yt(imin)
 
                     End If
                 End If
@@ -2148,8 +2148,8 @@ Module MOD_SlabStripGenerator
             Return myi
         End Function
         Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
-            F.PunchingResults.StageRes.Clear()
-            F.PunchingResults.StageResTension.Clear()
+            F.PunchingResults.TopResults.Clear()
+            F.PunchingResults.BottomResults.Clear()
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
 
             'generate a stage at a time
@@ -2193,10 +2193,10 @@ Module MOD_SlabStripGenerator
                     End If
 
                 Next
-                F.PunchingResults.StageRes.Add(stageres)
+                F.PunchingResults.TopResults.Add(stageres)
                 ' StageResTension gets an entry for every load case, even an empty one, so it
                 ' stays aligned with StageRes by case.
-                F.PunchingResults.StageResTension.Add(stageResT)
+                F.PunchingResults.BottomResults.Add(stageResT)
             Next
 
         End Sub
@@ -2257,18 +2257,18 @@ Module MOD_SlabStripGenerator
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
-                        Select Case CSB.SteelBeams(0).BM.Type
+                        Select Case CSB.SteelBeams(0).SteelSection.Type
                             Case eSteelShape.CircularBar, eSteelShape.Pipe
                                 Dim D As Double
                                 ' D here is a radius, half of the steel section D, converted by
                                 ' ConvDX.
-                                D = CSB.SteelBeams(0).BM.D * 0.5 * MyI.ConvDX
+                                D = CSB.SteelBeams(0).SteelSection.D * 0.5 * MyI.ConvDX
                                 Outerpoly = SetCircularNodePath(D, p.MyPile.X, p.MyPile.Y, True)
                             Case Else                                 'Square RC  Composite
                                 Dim W As Double
                                 Dim H As Double
-                                W = CSB.SteelBeams(0).BM.bf * MyI.ConvDX
-                                H = CSB.SteelBeams(0).BM.D * MyI.ConvDX
+                                W = CSB.SteelBeams(0).SteelSection.bf * MyI.ConvDX
+                                H = CSB.SteelBeams(0).SteelSection.D * MyI.ConvDX
                                 ' Non-circular steel in a composite pile gives a bf by D rectangle
                                 ' turned by Ang.
                                 Outerpoly = SetPathRect(H, W, p.MyPile.X, p.MyPile.Y, Ang, True)
@@ -2342,37 +2342,37 @@ Module MOD_SlabStripGenerator
 
                     Next
                     Dim myR As New StripModel.PointPath
-                    myR.PTS.AddRange(NN)
-                    GenerateInitialPunchingZone.PERS.Add(myR)
+                    myR.Points.AddRange(NN)
+                    GenerateInitialPunchingZone.PathSegments.Add(myR)
 
                 Next
                 ' An empty result means nothing was trimmed, so the whole offset path is used as a
                 ' closed loop.
                 If shortestPath.Count = 0 Then
                     Dim Nn As New StripModel.PointPath
-                    Nn.PTS.AddRange(Innerpoly)
+                    Nn.Points.AddRange(Innerpoly)
                     If Innerpoly.Count > 0 Then
                         ' Close the loop by repeating the first node when the last node does not
                         ' already match it in plan.
-                        If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then Nn.PTS.Add(Innerpoly(0).Clone)
+                        If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then Nn.Points.Add(Innerpoly(0).Clone)
                     End If
-                    GenerateInitialPunchingZone.PERS.Add(Nn)
+                    GenerateInitialPunchingZone.PathSegments.Add(Nn)
                 End If
 
 
             Else
                 'just add the path
                 Dim myR As New StripModel.PointPath
-                myR.PTS.AddRange(Innerpoly)
+                myR.Points.AddRange(Innerpoly)
                 If Innerpoly.Count > 0 Then
-                    If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.PTS.Add(Innerpoly(0).Clone)
+                    If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.Points.Add(Innerpoly(0).Clone)
                 End If
-                GenerateInitialPunchingZone.PERS.Add(myR)
+                GenerateInitialPunchingZone.PathSegments.Add(myR)
             End If
 
 
-            GenerateInitialPunchingZone.iPILE = iPILE
-            GenerateInitialPunchingZone.PileName = p.MyPile.MyPile.Name
+            GenerateInitialPunchingZone.Index = iPILE
+            GenerateInitialPunchingZone.Note = p.MyPile.MyPile.Name
         End Function
         Public Shared Function CalculateShortestPath(polyOuter As ObbeNia.sPolylineType, polyInnerOriginal As ObbeNia.sPolylineType) As List(Of ObbeNia.sPolylineType)
             ' isOuterOuside(i) is True when inner vertex i is not contained in the outer polygon.
@@ -2926,7 +2926,7 @@ Module MOD_SlabStripGenerator
             'Punching Is calculated
             'the capacities are calculated
             'the capacities are compared
-            F.PunchingResults.RAT_MAX = 0.0
+            F.PunchingResults.TotalValue = 0.0
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
             Dim a As New ShearDesign.ShearCalculator
@@ -2944,14 +2944,14 @@ Module MOD_SlabStripGenerator
             'The punching check is done for simplicity of a square or circular RC hole in the center, every load case                             .
             Dim htot As Double
             htot = F.T * DS.ProjectInfo.ConvDX
-            For Each o In F.PunchingResults.StageRes
-                o.RAT_MAX = 0.0
+            For Each o In F.PunchingResults.TopResults
+                o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
                     'get the factors from the DS
-                    If d.REFpt Is Nothing Then
+                    If d.Origin Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.REFpt = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
+                        d.Origin = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.Index).MyPile.X, .Y = F.Piles(d.Index).MyPile.Y, .Z = F.Piles(d.Index).MyPile.MyPile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
@@ -2973,7 +2973,7 @@ Module MOD_SlabStripGenerator
                         ' For non-ACI codes the strength depends on reinforcement ratios read from
                         ' the slab strips at the reference point. Strips and their reinforcement
                         ' must therefore be set before this check.
-                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.REFpt.X, d.REFpt.Y, v_rdx, v_rdy, htot)
+                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.Origin.X, d.Origin.Y, v_rdx, v_rdy, htot)
                         varstress = a.PunchingShearStressStrength(fc, res, DS.ProjectInfo, fy, v_rd0, v_rdx, v_rdy, True, MyCode, 0.0, C_E)
                         varstress *= DS.ProjectInfo.ConvEA * DS.ProjectInfo.ConvLD ^ 2
 
@@ -2981,16 +2981,16 @@ Module MOD_SlabStripGenerator
                     PunchingShearPerimeterCalcCapEtc(d, F, varstress, DS.ProjectInfo, F_WALL, o.MyN, False)
                     ' iCRIT changes only on a strictly larger ratio, so on a tie the first pile is
                     ' kept.
-                    If d.RAT_STR > o.RAT_MAX Then
-                        o.iCRIT = d.iPILE
-                        o.RAT_MAX = Math.Max(o.RAT_MAX, d.RAT_STR)
+                    If d.Ratio > o.Demand Then
+                        o.ActiveCase = d.Index
+                        o.Demand = Math.Max(o.Demand, d.Ratio)
                     End If
                 Next
-                F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
             Next
             ' Tension perimeters are checked the same way and feed the same footing maximum.
-            For Each o In F.PunchingResults.StageResTension
-                o.RAT_MAX = 0.0
+            For Each o In F.PunchingResults.BottomResults
+                o.Demand = 0.0
                 'per load case check this 
                 For Each d In o.Cases
                     Dim MyN As Integer = o.MyN
@@ -3007,30 +3007,30 @@ Module MOD_SlabStripGenerator
                         Dim v_rdx As Double
                         Dim v_rdy As Double
                         Dim v_rd0 As Double
-                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.REFpt.X, d.REFpt.Y, v_rdx, v_rdy, htot)
+                        SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, d.Origin.X, d.Origin.Y, v_rdx, v_rdy, htot)
                         varstress = a.PunchingShearStressStrength(fc, res, DS.ProjectInfo, fy, v_rd0, v_rdx, v_rdy, True, MyCode, 0.0, C_E)
 
                     End If
                     PunchingShearPerimeterCalcCapEtc(d, F, varstress, DS.ProjectInfo, F_WALL, o.MyN, True)
-                    If d.RAT_STR > o.RAT_MAX Then
-                        o.iCRIT = d.iPILE
-                        o.RAT_MAX = Math.Max(o.RAT_MAX, d.RAT_STR)
+                    If d.Ratio > o.Demand Then
+                        o.ActiveCase = d.Index
+                        o.Demand = Math.Max(o.Demand, d.Ratio)
 
                     End If
                 Next
-                F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
+                F.PunchingResults.TotalValue = Math.Max(F.PunchingResults.TotalValue, o.Demand)
             Next
         End Sub
         Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
-            For Each p In o.PERS
+            For Each p In o.PathSegments
                 Lt += p.GetLength
             Next
             Dim ecap As Double
-            ecap = FT.Piles(o.iPILE).EmbedmentIntoCap
+            ecap = FT.Piles(o.Index).EmbedmentIntoCap
             ecap = Math.Max(ecap, 0.0)
-            If FT.Piles(o.iPILE).UseHeaderPlate Then ecap += FT.Piles(o.iPILE).PlateT
+            If FT.Piles(o.Index).UseHeaderPlate Then ecap += FT.Piles(o.Index).PlateT
 
             Dim Dism As Double
             Select Case MyI.UnitSystem
@@ -3041,27 +3041,27 @@ Module MOD_SlabStripGenerator
             ' Dism is the cap depth above the pile head. Example: T = 1.0 and ecap·ConvDX = 0.2
             ' gives 0.8.
             Dism = FT.T - ecap * (MyI.ConvDX)
-            If OptTensionOnly Then Dism = FT.Piles(o.iPILE).EmbedmentIntoCap
+            If OptTensionOnly Then Dism = FT.Piles(o.Index).EmbedmentIntoCap
             ' Capacity = perimeter length × stress × depth. Example: Lt = 2.0 and Dism = 0.8 gives
             ' 1.6·fvc.
-            o.VCAP = Lt * fvc * Math.Abs(Dism)
+            o.Threshold = Lt * fvc * Math.Abs(Dism)
             If Not OptTensionOnly Then
                 ' Only positive pile Fx enters the compression check; negative values are clamped
                 ' to 0.
-                o.FxU = Math.Max(FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                o.Shear = Math.Max(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
             Else
                 ' Only negative pile Fx enters the tension check; otherwise FxU is 0.
-                If FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) < 0.0 Then
-                    o.FxU = Math.Min(FT.Piles(o.iPILE).MyPile.MyRes.Fx(MyN) * FS, 0.0)
+                If FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) < 0.0 Then
+                    o.Shear = Math.Min(FT.Piles(o.Index).MyPile.MyRes.Fx(MyN) * FS, 0.0)
 
                 Else
-                    o.FxU = 0.0
+                    o.Shear = 0.0
                 End If
             End If
 
             'lookup that results are stores with structural load casses
             'these are non sorted (arent)
-            o.RAT_STR = Math.Abs(o.FxU) / o.VCAP
+            o.Ratio = Math.Abs(o.Shear) / o.Threshold
 
         End Sub
     End Class
