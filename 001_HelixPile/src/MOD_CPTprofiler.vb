@@ -3,6 +3,15 @@ Module MOD_CPTprofiler
     ' This module analyze CPT data, and finds the the profiles of similar soil type
     '
     Public Class CPTprofiler
+        ' the soil type codes of a soil layer (1 is clay, as ReturnOCR reads it)
+        Public Enum Soil_Type
+            Sand = 0
+            Clay = 1
+            Silt = 2
+            Gravel = 3
+            IGM = 4
+            Rock = 5
+        End Enum
         ' To be used, first give the SOIL PROFILE list 
         ' then, Set RANGE
         '

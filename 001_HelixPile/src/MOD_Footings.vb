@@ -243,7 +243,7 @@ Partial Module MOD_Footings
     Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
         If F1.Count = 0 Then Exit Sub
         Dim i, J As Integer
-        Dim UB As Integer = S.xs.GetUpperBound(0)
+        Dim UB As Integer = S.Abscissas.GetUpperBound(0)
         Dim I2 As Integer = F1.Count - 1
         ' UB + 1 slice boundaries give UB slices, one entry each.
         Dim FX((UB - 1)) As Double
@@ -253,7 +253,7 @@ Partial Module MOD_Footings
                 Try
                     ' The load factor applies to every footing. A throw in one slice leaves that
                     ' slice's total as it was, and the loop goes on.
-                    FX(i) = FX(i) + LFP * P_FootingWithinSlice(F1(J), MyN, y1, y2, S.xs(i), S.xs(i + 1), DS, S.ys(i), S.ys(i + 1), P3)
+                    FX(i) = FX(i) + LFP * P_FootingWithinSlice(F1(J), MyN, y1, y2, S.Abscissas(i), S.Abscissas(i + 1), DS, S.Ordinates(i), S.Ordinates(i + 1), P3)
                 Catch ex As Exception
                 End Try
             Next
@@ -269,7 +269,7 @@ Partial Module MOD_Footings
         For i = 0 To UB - 1
             ' This adds to the existing Qy, so calling it twice on the same surface counts the
             ' footings twice.
-            S.Qy(i) += FX(i)
+            S.GravityLoads(i) += FX(i)
         Next
     End Sub
 

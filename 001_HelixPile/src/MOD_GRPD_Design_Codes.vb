@@ -75,7 +75,7 @@ Module MOD_GRPD_Design_Codes
             EmbedLengthFail = Math.Min(EmbedLengthFail, ffv)
             Call myxml.Add_TwoParameterMinComma("f", "fb", "f", "fb", "f", "fd", Math.Round(EmbedLengthFail, MyI.RoundF + 1), MyI.UnitFy)
 
-            Dim ffv2 As Double = 0.004 * M.E
+            Dim ffv2 As Double = 0.004 * M.ElasticModulus
             Call myxml.Add_SimpleEqual("f", "fv", "0.004 E = " & Math.Round(ffv2, MyI.RoundF + 1), MyI.UnitFy & ", Eq. 2.7.3.5-2")
             ' From here ffv is the governing shear stress: the lesser of the 0.004 E strain limit
             ' and the bend-capped stress. Before this line it held only the design strength.
@@ -126,7 +126,7 @@ Module MOD_GRPD_Design_Codes
 
             ffv = Math.Min(ffv, f)
 
-            Return_ffv = 0.004 * M.E
+            Return_ffv = 0.004 * M.ElasticModulus
             Return_ffv = Math.Min(Return_ffv, ffv)
 
         End Function
@@ -289,7 +289,7 @@ Module MOD_GRPD_Design_Codes
             Dim E As Double
             ' Always uses the service factor, so Fy is scaled by 0.21 in ground or 0.24 above it.
             Fy = Return_PHI_MAT(True, IsInGround) * Fy       '  adds phi
-            E = M.E
+            E = M.ElasticModulus
             ' The 3132 constant is applied to unit system 1 values, so Fy and E are converted
             ' first.
             If MyI.UnitSystem <> 1 Then

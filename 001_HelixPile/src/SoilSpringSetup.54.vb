@@ -67,8 +67,8 @@ Partial Module SoilSpringSetup
 
             Dim OutOfPlane As New WallAnalysis2.ActiveSurfaceAnalyzer
             Call OutOfPlane.SetOutOfPlane3Dlimits(SDn, ModelReverseCoordinate.Walls(0).MyWall, ModelReverseCoordinate, AUTO_T, LoadingState)
-            Dim OutOfPlaneMin As Double = OutOfPlane.aj
-            Dim OutOfPlaneMax As Double = OutOfPlane.ak
+            Dim OutOfPlaneMin As Double = OutOfPlane.BottomElevation
+            Dim OutOfPlaneMax As Double = OutOfPlane.CenterY
 
 
             AUTO_T.AUTO_Use = True

@@ -119,8 +119,8 @@ Partial Module SoilSpringSetup
             SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(StageIndex, pSection, groundX, groundY, BinaryResources.GetInt(0) <> 0)
             analyzer = New WallAnalysis2.ActiveSurfaceAnalyzer()
             analyzer.SetOutOfPlane3Dlimits(StageIndex, pSection.Walls(BinaryResources.GetInt(1)).MyWall, pSection, searchSettings, pProject)
-            limitMin = analyzer.OutOfPlaneMin
-            limitMax = analyzer.OutOfPlaneMax
+            limitMin = analyzer.BottomElevation
+            limitMax = analyzer.CenterY
             searchSettings.AUTO_Use = BinaryResources.GetInt(0) <> 0
             searchSettings.Type = BinaryResources.GetInt(0)
 

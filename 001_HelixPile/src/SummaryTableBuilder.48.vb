@@ -26,9 +26,9 @@ Partial Friend Module SummaryTableBuilder
             FS = 9999
 
             For i = 0 To MyStages.Count - 1
-                If MyStages(i).CheckTipWedge = True And MyStages(i).IsCalculated = True AndAlso MyStages(i).SoilSettings.FS >= 0.01 Then
+                If MyStages(i).CheckTipWedge = True And MyStages(i).IsCalculated = True AndAlso MyStages(i).SoilSettings.FactorOfSafety >= 0.01 Then
                     DoubleAssigned = True
-                    TempDouble = MyStages(i).SoilSettings.FS
+                    TempDouble = MyStages(i).SoilSettings.FactorOfSafety
                     FS = Math.Min(FS, TempDouble)
                 End If
 
@@ -47,9 +47,9 @@ Partial Friend Module SummaryTableBuilder
             FS = 9999
 
 
-            If MyStage.CheckTipWedge = True And MyStage.IsCalculated = True AndAlso MyStage.SoilSettings.FS >= 0.01 Then
+            If MyStage.CheckTipWedge = True And MyStage.IsCalculated = True AndAlso MyStage.SoilSettings.FactorOfSafety >= 0.01 Then
                 DoubleAssigned = True
-                TempDouble = MyStage.SoilSettings.FS
+                TempDouble = MyStage.SoilSettings.FactorOfSafety
                 FS = Math.Min(FS, TempDouble)
 
             End If

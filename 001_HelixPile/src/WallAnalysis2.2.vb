@@ -139,7 +139,7 @@ Partial Module WallAnalysis2
 
             If PassiveFailure Then
                 If SearchLimits.SliceWidth = 0 Then
-                    SearchLimits.SliceWidth = WL.Supports(0).DX
+                    SearchLimits.SliceWidth = WL.Supports(0).DeltaX
                 End If
 
                 FX_Final = CustomSurface_HorizontalForce(IsPassiveSide, True, DeltaLat, Jx, WL, US, BLi, GeoL, SearchLimits, SlipPt, SlipValue, EQ_Ax, FV, AH, dAW, SkipAnalysis, Sa, D_Lim, FELi_X, FELi_DX, SkipFPLim, globalFSLowerThanTargetFS, globals_Bearing_Mode, 0, 0, 0, CheckFlag, True, Is3D, Width3D, ApplyCorrection, CenterRadius, SideOffset, IncludeNailsInRes, FS)

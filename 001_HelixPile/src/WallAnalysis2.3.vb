@@ -110,7 +110,7 @@ Partial Module WallAnalysis2
             SearchLimits.AUTO_nP = IterationCount
 
             ' DX can only be lowered here, never raised, because of Math.Min.
-            If CognitiveWeight > BinaryResources.GetDouble(8) Then SearchLimits.DX = Math.Min(SearchLimits.DX, CognitiveWeight)
+            If CognitiveWeight > BinaryResources.GetDouble(8) Then SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, CognitiveWeight)
 
             SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
 

@@ -66,7 +66,7 @@ Partial Module WallAnalysis2
             SearchLimits.AUTO_nP = IterationCount
 
             If CognitiveWeight > 0 Then
-                SearchLimits.DX = Math.Min(SearchLimits.DX, CognitiveWeight)
+                SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, CognitiveWeight)
             End If
 
             SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
@@ -128,7 +128,7 @@ Partial Module WallAnalysis2
             SearchLimits.AUTO_nP = IterationCount
 
             If CognitiveWeight > 0 Then
-                SearchLimits.DX = Math.Min(SearchLimits.DX, CognitiveWeight)
+                SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, CognitiveWeight)
             End If
 
             SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
@@ -273,7 +273,7 @@ Partial Module WallAnalysis2
             SearchLimits.AUTO_nP = IterationCount
 
             If CognitiveWeight > 0 Then
-                SearchLimits.DX = Math.Min(SearchLimits.DX, CognitiveWeight)
+                SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, CognitiveWeight)
             End If
 
             SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
@@ -334,7 +334,7 @@ Partial Module WallAnalysis2
             SearchLimits.AUTO_nP = IterationCount
 
             If CognitiveWeight > 0 Then
-                SearchLimits.DX = Math.Min(SearchLimits.DX, CognitiveWeight)
+                SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, CognitiveWeight)
             End If
 
             SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)

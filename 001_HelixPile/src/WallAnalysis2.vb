@@ -267,7 +267,7 @@ Partial Module WallAnalysis2
 			SearchLimits.AUTO_DYi = Me.AutoIncrement
 			SearchLimits.AUTO_nP = Me.IterationCount
 			If Me.CognitiveWeight > BinaryResources.GetDouble(8) Then
-				SearchLimits.DX = Math.Min(SearchLimits.DX, Me.CognitiveWeight)
+				SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, Me.CognitiveWeight)
 			End If
 			SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
 			SetOutOfPlane3Dlimits(stageIndex, project.Walls(0).MyWall, project, SearchLimits, BoringData)

@@ -36,7 +36,7 @@ Partial Module WarningChecks
                     If Contour(j).Use_FS_ROT = True Then
                         val1 = Contour(j).FS_ROT_EC
                         index = 23
-                        If val1 < ValuesBaseInput(index).Min Then
+                        If val1 < ValuesBaseInput(index).ValueRec Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Rotation)
                             Warnings(Warnings.Count - 1).Recommend = 1
                             If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Rotation.ValueIN
@@ -46,7 +46,7 @@ Partial Module WarningChecks
                     If Contour(j).Use_FS_PAS = True Then
                         val1 = Contour(j).FS_PAS_EC
                         index = 24
-                        If val1 < ValuesBaseInput(index).Min Then
+                        If val1 < ValuesBaseInput(index).ValueRec Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Passive)
                             Warnings(Warnings.Count - 1).Recommend = 1
                             If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Passive.ValueIN
@@ -56,7 +56,7 @@ Partial Module WarningChecks
                     If Contour(j).Use_FS_Embed = True Then
                         val1 = Contour(j).FS_Embed_EC
                         index = 25
-                        If val1 < ValuesBaseInput(index).Min Then
+                        If val1 < ValuesBaseInput(index).ValueRec Then
                             Warnings(index).AddFromStandardWarning(ValuesBaseInput, Warnings(index), StageCounter, i, j, j, "", val1, Rec, Contour(j).CodeSettings.FS_toe_Length)
                             Warnings(Warnings.Count - 1).Recommend = 1
                             If Contour(j).CodeSettings.FS_toe_Rotation.Use = True Then Warnings(Warnings.Count - 1).Recommend = Contour(j).CodeSettings.FS_toe_Length.ValueIN
