@@ -134,11 +134,11 @@ Partial Module BuildingDamageAnalysis
         Public Shared Sub SetBuildingsForTopoAtGround(ByRef BuildingsList As List(Of Building), ByRef Project As CountryLookup.ProjectModel)
             Dim Proceed_To_Default As Boolean
             If Not Project.TopoSurfaces Is Nothing Then
-                If Not Project.TopoSurfaces(0).TopoImportList Is Nothing Then
-                    If Not Project.TopoSurfaces(0).TopoImportList.Points Is Nothing Then
+                If Not Project.TopoSurfaces(0).TopoPoints Is Nothing Then
+                    If Not Project.TopoSurfaces(0).TopoPoints.Points Is Nothing Then
                         Dim Dtm As New ObbeNiaMark2.Dtm.sDtm
                         Dtm.Initialize()
-                        Dtm.importFromTopoPoints(Project.TopoSurfaces(0).TopoImportList.Points)
+                        Dtm.importFromTopoPoints(Project.TopoSurfaces(0).TopoPoints.Points)
                         Dtm.Triangulate()
                         For Each Building In BuildingsList
                             Building.MoveBuildingForTopoAtGround(Dtm)

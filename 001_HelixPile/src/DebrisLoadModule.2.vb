@@ -94,7 +94,7 @@ Partial Module DebrisLoadModule
                     cl = DragCoefficientRectlinearStructures((Vwp), dh)
                     rep.Add_SimpleEqual("Cd", "", Math.Round(cl, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62284))
                 Case 0
-                    cl = stage.FloodSettings.Cd
+                    cl = stage.FloodSettings.DragCoefficient
                     rep.Add_SimpleEqual("Cd", "", Math.Round(cl, BinaryResources.GetInt(2)), "is User")
                 Case 2
             End Select

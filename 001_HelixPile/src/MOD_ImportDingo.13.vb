@@ -176,6 +176,7 @@ Partial Module MOD_ImportDingo
                 If row.ContainsKey("PARA_LL") Then parameter.LiquidLimit = row("PARA_LL")
                 If row.ContainsKey("PARA_PI") Then parameter.PlasticityIndex = row("PARA_PI")
                 If row.ContainsKey("PARA_UNC") Then parameter.UnconfinedCompression = row("PARA_UNC")
+                If row.ContainsKey("LOCA_ID") Then parameter.Location = row("LOCA_ID")
                 If row.ContainsKey("PARA_REM") Then parameter.Remarks = row("PARA_REM")
                 If parameter.GeologyCode IsNot Nothing AndAlso parameter.GeologyCode <> "" Then
                     parameterList.Add(parameter)

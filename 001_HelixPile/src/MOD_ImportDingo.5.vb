@@ -1475,7 +1475,7 @@ Partial Module MOD_ImportDingo
                 If String.IsNullOrEmpty(nm) = False Then
                     ' This matches on the full code nm, suffix included, not on the trimmed
                     ' nmSoil.
-                    formationParam = d.Parameters.Where(Function(p) p.Geoname = nm).FirstOrDefault()
+                    formationParam = d.Parameters.Where(Function(p) p.GeologyCode = nm).FirstOrDefault()
                     If formationParam IsNot Nothing Then
                         ApplyParametersToSoil(newSoil, formationParam, d.GeologyLayers, d)
                     End If

@@ -191,7 +191,7 @@ Partial Module MOD_ImportDingo
                 Dim EL As Double = 0 ' default ground level
 
                 ' Find location data for elevation
-                Dim location As DingoLocation = d.Locations.Find(Function(L) L.LocationId = locationName)
+                Dim location As DingoLocation = d.Locations.Find(Function(L) L.Id = locationName)
 
                 ' Double.TryParse sets EL to zero on failure, so a non-numeric ground level gives
                 ' zero and does not fall back to the project reference.

@@ -142,6 +142,7 @@ Partial Module MOD_ImportDingo
         Public Property LiquidLimit As String
         Public Property PlasticityIndex As String
         Public Property UnconfinedCompression As String
+        Public Property Location As String
         Public Property Remarks As String
         ''' <summary>
         ''' Returns Nothing for empty input, or when the part before the hyphen does not parse.

@@ -129,6 +129,11 @@ Module MaterialRoutines
         Public MatIndex As Integer
         Public MatType As Integer
         Public ChangeAmount As Double
+
+        ' when a stage is deleted, a change at a later stage moves up with its stage
+        Public Sub DeleteStage(ByVal DeletedStage As Integer)
+            If Stage > DeletedStage Then Stage -= 1
+        End Sub
     End Class
 
 

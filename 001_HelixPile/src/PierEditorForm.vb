@@ -7,8 +7,8 @@ Class PierEditorForm
 
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
         'copy of the piers.
-        For i = 0 To UnitConversions.ResultsStore.a.Count - 1
-            piers.Add(UnitConversions.ResultsStore.a(i).copyMe)
+        For i = 0 To UnitConversions.ResultsStore.Entries.Count - 1
+            piers.Add(UnitConversions.ResultsStore.Entries(i).copyMe)
         Next
         'update the Listbox.
         For i = 0 To piers.Count - 1
@@ -21,9 +21,9 @@ Class PierEditorForm
 
 
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
-        UnitConversions.ResultsStore.a.Clear()
+        UnitConversions.ResultsStore.Entries.Clear()
         For i = 0 To piers.Count - 1
-            UnitConversions.ResultsStore.a.Add(piers(i).copyMe)
+            UnitConversions.ResultsStore.Entries.Add(piers(i).copyMe)
         Next
         Me.Close()
     End Sub

@@ -9,9 +9,9 @@ Partial Module ShearDesign
 
             Dim dbBotLayer As Double
             If RectReinf = False Then
-                dbBotLayer = r.Height - r.RStop.Item(BinaryResources.GetInt(1)).C
+                dbBotLayer = r.Height - r.RStop(BinaryResources.GetInt(1)).C
             Else
-                dbBotLayer = r.Height - r.RSbot.Item(BinaryResources.GetInt(1)).C
+                dbBotLayer = r.Height - r.RSbot(BinaryResources.GetInt(1)).C
             End If
 
 

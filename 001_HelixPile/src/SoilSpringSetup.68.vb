@@ -553,7 +553,7 @@ Partial Module SoilSpringSetup
             End If
         End If
 
-        If (pressuresSet And stg.Use3DRatios) AndAlso (stg.WaterCalculation.EL IsNot Nothing And stg.WaterCalculation.IsCalculated) Then
+        If (pressuresSet And stg.Use3DRatios) AndAlso (stg.WaterCalculation.Elevations IsNot Nothing And stg.WaterCalculation.IsCalculated) Then
             ratios3D.AdjustSoilSpringsFor3DpressRat(solver, stage, stg.WaterCalculation, driveSide)
         End If
 

@@ -260,7 +260,7 @@ Partial Module TunnelData
 
                             Dim ABC As CompositeLiningSection = CType(ss.LiningSections(segr.sectionId).copyme, CompositeLiningSection)
 
-                            concSection.RStop.Item(0).UseSpacing = True
+                            concSection.RStop(0).UseSpacing = True
                             concSection.RStop(0).Space = Math.Round(concSection.FlangeWidth / concSection.RStop(0).Position2, ds.ProjectInfo.Alignment + 1)
                             If ABC.ReinforcementSets.Count > 0 Then
                                 ABC.ReinforcementSets(0) = concSection.RStop(0)
@@ -268,7 +268,7 @@ Partial Module TunnelData
 
                             If ABC.ReinforcementSets.Count = BinaryResources.GetInt(3) Then
 
-                                concSection.RSbot.Item(0).UseSpacing = True
+                                concSection.RSbot(0).UseSpacing = True
                                 concSection.RSbot(0).Space = Math.Round(concSection.FlangeWidth / concSection.RSbot(0).Position2, ds.ProjectInfo.Alignment + 1)
                                 ABC.ReinforcementSets(1) = concSection.RSbot(0)
                             End If

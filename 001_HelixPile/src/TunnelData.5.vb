@@ -495,7 +495,7 @@ Partial Module TunnelData
                 End If
             Next
             For i = BinaryResources.GetInt(1) To genericsec.ExternalSections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                For j = BinaryResources.GetInt(1) To genericsec.ExternalSections(i).b.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                For j = BinaryResources.GetInt(1) To genericsec.ExternalSections(i).Items.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim TunnelSegment As New TunnelModelRegion
                     TunnelSegment.Description = "TunnelExSegment" & i + BinaryResources.GetInt(0) & "" & j + BinaryResources.GetInt(0)
                     TunnelSegment.Type = BinaryResources.GetInt(1)
@@ -506,13 +506,13 @@ Partial Module TunnelData
 
                     TunnelSegment.CenterLine = New Path2
                     TunnelSegment.CenterLine = genericsec.GetCenterlineExternal(i, Me.CenterX, Me.BaseElevation)
-                    TunnelSegment.LiningSectionIndex = genericsec.ExternalSections(i).b(j).a
+                    TunnelSegment.LiningSectionIndex = genericsec.ExternalSections(i).Items(j).a
 
                     Regions.Add(TunnelSegment)
                 Next
             Next
             For i = BinaryResources.GetInt(1) To genericsec.InternalSections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                For j = BinaryResources.GetInt(1) To genericsec.InternalSections(i).b.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                For j = BinaryResources.GetInt(1) To genericsec.InternalSections(i).Items.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     Dim TunnelSegment As New TunnelModelRegion
                     TunnelSegment.Description = "TunnelInSegment" & i + BinaryResources.GetInt(0) & "" & j + BinaryResources.GetInt(0)
                     TunnelSegment.Type = BinaryResources.GetInt(1)
@@ -523,7 +523,7 @@ Partial Module TunnelData
 
                     TunnelSegment.CenterLine = New Path2
                     TunnelSegment.CenterLine = genericsec.GetCenterlineInternal(i, Me.CenterX, Me.BaseElevation)
-                    TunnelSegment.LiningSectionIndex = genericsec.InternalSections(i).b(j).a
+                    TunnelSegment.LiningSectionIndex = genericsec.InternalSections(i).Items(j).a
                     Regions.Add(TunnelSegment)
                 Next
             Next

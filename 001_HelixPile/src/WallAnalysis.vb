@@ -1,4 +1,10 @@
 Module WallAnalysis
+    ' how the wall friction angle is taken (RetainingWall.DFrictionType): none, DFRP percent of phi, or DFR degrees
+    Public Enum DFrictionTypes
+        None = 0
+        PercentOfPhi = 1
+        UserDefined = 2
+    End Enum
     Public Class RetainingWall
         Public Name As String
         Public MyWallIndex As Integer

@@ -156,11 +156,11 @@ Partial Friend Module WallModel
                     If p.TopoSurfaces.Count > 0 Then
                         If p.TopoSurfaces(0).UsePerimeter Then
 
-                            If p.TopoSurfaces(0).iPER = 0 Then
+                            If p.TopoSurfaces(0).PerimeterIndex = 0 Then
                                 If p.TopoSurfaces.Count > 1 Then
                                     If p.TopoSurfaces(1).UsePerimeter Then
-                                        If p.TopoSurfaces(1).iPER > 0 Then
-                                            Me.PER_Index = p.TopoSurfaces(1).iPER
+                                        If p.TopoSurfaces(1).PerimeterIndex > 0 Then
+                                            Me.PER_Index = p.TopoSurfaces(1).PerimeterIndex
                                         End If
                                     End If
                                 End If
