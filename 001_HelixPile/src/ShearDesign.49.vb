@@ -101,6 +101,48 @@ Partial Friend Module ShearDesign
             Return Tc_MinFck20AndUP
         End Function
 
+        ' IS 456:2000 Table 19: design shear strength of concrete tc (MPa) for pt percent of tension
+        ' steel (0.15 to 3) and grade fck, tc = 0.85 sqrt(0.8 fck) (sqrt(1 + 5 beta) - 1) / (6 beta),
+        ' beta = 0.8 fck / (6.89 pt) but not less than 1
+        Private Function IS456_TcGrade(ByVal pt As Double, ByVal fck As Double) As Double
+            pt = Math.Min(Math.Max(pt, 0.15), 3)
+            Dim beta As Double = Math.Max(0.8 * fck / (6.89 * pt), 1)
+            Return 0.85 * Math.Sqrt(0.8 * fck) * (Math.Sqrt(1 + 5 * beta) - 1) / (6 * beta)
+        End Function
+        Public Function IS456_TcM15(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 15)
+        End Function
+        Public Function IS456_TcM20(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 20)
+        End Function
+        Public Function IS456_TcM25(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 25)
+        End Function
+        Public Function IS456_TcM30(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 30)
+        End Function
+        Public Function IS456_TcM35(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 35)
+        End Function
+        Public Function IS456_TcM40(ByVal pt As Double, ByVal fck As Double) As Double
+            Return IS456_TcGrade(pt, 40)
+        End Function
+
+        ' IS 456:2000 Table 20: maximum shear stress tc,max (MPa) of the grade at or below fck
+        Public Function IS456_TcMaxMPa(ByVal fck As Double) As Double
+            If fck >= 40 Then Return 4.0
+            If fck >= 35 Then Return 3.7
+            If fck >= 30 Then Return 3.5
+            If fck >= 25 Then Return 3.1
+            If fck >= 20 Then Return 2.8
+            Return 2.5
+        End Function
+
+        ' IS 456:2000 cl. 40.2.1.1: factor k on tc for solid slabs of overall depth D (mm), 1.30 at
+        ' 150 mm or less down to 1.00 at 300 mm or more
+        Public Function IS456_SlabShearKc(ByVal D As Double) As Double
+            Return Math.Min(Math.Max(1.6 - 0.002 * D, 1.0), 1.3)
+        End Function
         Public Function IS456_TcTwoWay(ByRef Fck As Double, ByRef U As ProjectInfoHelper.ProjectInfo2, ByRef SepDist As Double)
             Dim Vu As Double = Math.Min(BinaryResources.GetDouble(IndexSeventeen) + SepDist, BinaryResources.GetDouble(9))
             Dim fcMpa As Double = Return_FcMPA(Fck, U)
