@@ -34,7 +34,7 @@ Partial Public Class CptForm
                     LimitValue = 130.0
                 End If
 
-                Dim I As Integer = CountryLookup.Project3D.DesignSections(AppState.tmSectionIndex).BoringIndex
+                Dim I As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex
                 Dim MWA As New SoilProfiling.SoilProfile
 
                 MWA.SplitFactorA = Me.FirstTextBox.Text

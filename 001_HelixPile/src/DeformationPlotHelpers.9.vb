@@ -418,11 +418,11 @@ Partial Module DeformationPlotHelpers
 
 
     Public Class PileRecord
-        Public ELTOP, ELMAX, ELBOT, P1max, P2base, q_OverTop As Double
-        Public overTopEQ As Integer
+        Public Depth, Height, Spacing, Radius, Thickness, OffsetD As Double
+        Public Count As Integer
         Public MyXML As New FormulaFormatting.FractionBuilder
-        Public PTFT As New List(Of SlabReinforcement.SlabPoint)
-        Public pu_wave_baseL, pu_wave_baseR As Double
+        Public Layers As New List(Of SlabReinforcement.SlabPoint)
+        Public Bias, Scale As Double
     End Class
 
     Public Structure NodePoint

@@ -85,12 +85,12 @@ Public Class font3D
 
 
     Public Sub load14Font()
-        Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & AppState.fz
+        Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ
         Dim path As String = ""
         If (AppState.IsPadEnabled) Then
             path = AppState.at & "\14.pfnt"
         Else
-            path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & AppState.fz & "\14.pfnt"
+            path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ & "\14.pfnt"
         End If
         cheightMax = 0
         Dim file As String = path & "\14.txt"
@@ -112,12 +112,12 @@ Public Class font3D
     End Sub
 
     Public Sub load20Font()
-        Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & AppState.fz
+        Dim dir As String = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ
         Dim path As String = ""
         If (AppState.IsPadEnabled) Then
             path = AppState.at & "\20.pfnt"
         Else
-            path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & AppState.fz & "\20.pfnt"
+            path = FileUtilities.GetDeepEXDocumentsFolder() & "\" & UnitConversions.FileNameZ & "\20.pfnt"
         End If
         cheightMax = 0
         Dim file As String = path & "\20.txt"

@@ -70,10 +70,10 @@ Partial Public Class FEgenericExtrudedVolume3D
     Public Sub CreatelocTriangles()
         Dim mesh3d As New Gmsh3D
         mesh3d.addExtrudedPolygonArb(Xi, Yi, Zi, Xf, Yf, Zf)
-        mesh3d.outMesh2Dsurfaces(AppState.OutputPath + "3DExtrusionSurfaceMesh.txt")
+        mesh3d.outMesh2Dsurfaces(UnitConversions.ErrorMessage + "3DExtrusionSurfaceMesh.txt")
         mesh3d.meshorder = 1
-        mesh3d.rungmsh3D(AppState.OutputPath)
-        mesh3d.ReadMesh(AppState.OutputPath)
+        mesh3d.rungmsh3D(UnitConversions.ErrorMessage)
+        mesh3d.ReadMesh(UnitConversions.ErrorMessage)
 
         'create triangles onsurface
         For i = 0 To mesh3d.TriangleLinearElements.Count - 1
@@ -273,7 +273,7 @@ Partial Public Class FEgenericExtrudedVolume3D
         End If
         Dim tab() As String
         Dim newposintab As Integer
-        Dim path As String = AppState.gm + "tmp_psqStress\3DFEM_Stress_" & stg + 1 & ".txt"
+        Dim path As String = UnitConversions.ColumnHeaderText + "tmp_psqStress\3DFEM_Stress_" & stg + 1 & ".txt"
         Dim myreader As New System.IO.StreamReader(path)
         For i = 1 To volumeElements(0).ElementId - 1
             myreader.ReadLine()

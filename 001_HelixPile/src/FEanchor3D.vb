@@ -109,7 +109,7 @@ Public Class FEanchor3D
     ''' <summary>Reads the cable's axial force of the stage from the beam results file.</summary>
     Public Sub Import(ByRef stg As Integer)
         If cable Is Nothing Then Exit Sub
-        Dim filename As String = AppState.gm & "Stress beams3D Element " & stg + 1 & ".txt"
+        Dim filename As String = UnitConversions.ColumnHeaderText & "Stress beams3D Element " & stg + 1 & ".txt"
         If Not IO.File.Exists(filename) Then Exit Sub
         Using sr As New IO.StreamReader(filename)
             For lineNo As Integer = 1 To cable.eleid

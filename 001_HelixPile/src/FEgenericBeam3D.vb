@@ -611,7 +611,7 @@ Public Class FEgenericBeam3D
     End Sub
     Public Sub ImportStress(ByRef stg As Integer)
         If beamElements.Count = 0 Then Exit Sub
-        Dim filename As String = AppState.gm & "Stress beams3D Element " & stg + 1 & ".txt"
+        Dim filename As String = UnitConversions.ColumnHeaderText & "Stress beams3D Element " & stg + 1 & ".txt"
         Dim sr As New System.IO.StreamReader(filename)
         Dim strArray() As String
         'skip lines

@@ -182,10 +182,10 @@ Public Class FEslab3D
             Dim gmesh3D As New Gmsh3D
             '
             gmesh3D.addplanarSurfaceMultiPoints(PerimeterX, PerimeterY, PerimeterZ)
-            gmesh3D.outMesh2Dsurfaces(AppState.WorkingPath + "planarSurfaceMesh3D.txt")
+            gmesh3D.outMesh2Dsurfaces(UnitConversions.ErrorMessage + "planarSurfaceMesh3D.txt")
             gmesh3D.meshorder = 1
-            gmesh3D.rungmsh3D(AppState.WorkingPath)
-            gmesh3D.ReadMesh(AppState.WorkingPath)
+            gmesh3D.rungmsh3D(UnitConversions.ErrorMessage)
+            gmesh3D.ReadMesh(UnitConversions.ErrorMessage)
             For i As Integer = 0 To gmesh3D.TriangleLinearElements.Count - 1
                 meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node1.x, gmesh3D.TriangleLinearElements(i).Node1.y, gmesh3D.TriangleLinearElements(i).Node1.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node2.x, gmesh3D.TriangleLinearElements(i).Node2.y, gmesh3D.TriangleLinearElements(i).Node2.z), New surfacePoint(0, gmesh3D.TriangleLinearElements(i).Node3.x, gmesh3D.TriangleLinearElements(i).Node3.y, gmesh3D.TriangleLinearElements(i).Node3.z)))
             Next
@@ -608,7 +608,7 @@ Public Class FEslab3D
     End Sub
     Public Sub ImportStress(ByRef stg As Integer)
         If slabElements.Count = 0 Then Exit Sub
-        Dim filebin As String = AppState.ResultsPath + "Shell_results_Stg" + CStr(stg + 1) + ".txt"
+        Dim filebin As String = UnitConversions.ColumnHeaderText + "Shell_results_Stg" + CStr(stg + 1) + ".txt"
         Dim inputfile As New StreamReader(filebin)
         Dim i, n As Integer
         For n = 1 To slabElements(0).ElementId - 1
@@ -709,7 +709,7 @@ Public Class FEslab3D
         Next
     End Sub
     Friend Sub ImportPointResults(ByRef stg As Integer, ByRef ndis() As NodeTools.Node, ByRef duxp() As Double, ByRef duyp() As Double, ByRef duzp() As Double)
-        Dim filebin As String = AppState.ResultsPath + "Struct_node_displacements_Stg" + CStr((stg + 1)) + ".txt"
+        Dim filebin As String = UnitConversions.ColumnHeaderText + "Struct_node_displacements_Stg" + CStr((stg + 1)) + ".txt"
         Dim inputfile As New StreamReader(filebin)
         Dim i, n As Integer
         For n = 1 To slabNodes(0).id - 1

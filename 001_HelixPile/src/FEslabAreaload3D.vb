@@ -74,11 +74,11 @@ Public Class FEslabAreaload3D
         Else
             Dim pgmsh As New Gmsh3D
             pgmsh.addplanarSurfaceMultiPoints(PerimeterX, PerimeterY, PerimeterZ)
-            pgmsh.outMesh2Dsurfaces(AppState.OutputPath + "\")
+            pgmsh.outMesh2Dsurfaces(UnitConversions.ErrorMessage + "\")
             pgmsh.meshorder = 1
-            pgmsh.rungmsh3D(AppState.OutputPath)
+            pgmsh.rungmsh3D(UnitConversions.ErrorMessage)
 
-            pgmsh.ReadMesh(AppState.OutputPath)
+            pgmsh.ReadMesh(UnitConversions.ErrorMessage)
 
             For j = 0 To pgmsh.TriangleLinearElements.Count - 1
                 meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, pgmsh.TriangleLinearElements(j).Node1.x, pgmsh.TriangleLinearElements(j).Node1.y, pgmsh.TriangleLinearElements(j).Node1.z), New surfacePoint(0, pgmsh.TriangleLinearElements(j).Node2.x, pgmsh.TriangleLinearElements(j).Node2.y, pgmsh.TriangleLinearElements(j).Node2.z), New surfacePoint(0, pgmsh.TriangleLinearElements(j).Node3.x, pgmsh.TriangleLinearElements(j).Node3.y, pgmsh.TriangleLinearElements(j).Node3.z)))

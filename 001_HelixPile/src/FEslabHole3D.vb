@@ -23,10 +23,10 @@ Public Class FEslabHole3D
 
         'Generate triangle mesh in plane 
         mesh2D.addplanarSurfaceMultiPoints(xp, yp, zp)
-        mesh2D.outMesh2Dsurfaces(AppState.OutputPath & "\gmsh3D.msh")
+        mesh2D.outMesh2Dsurfaces(UnitConversions.ErrorMessage & "\gmsh3D.msh")
         mesh2D.meshorder = 1
-        mesh2D.rungmsh3D(AppState.OutputPath)
-        mesh2D.ReadMesh(AppState.OutputPath)
+        mesh2D.rungmsh3D(UnitConversions.ErrorMessage)
+        mesh2D.ReadMesh(UnitConversions.ErrorMessage)
 
         'create triangles
         For i = 0 To mesh2D.TriangleLinearElements.Count - 1

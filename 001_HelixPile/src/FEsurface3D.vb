@@ -109,9 +109,9 @@ Public Class FEsurface3D
             Me.ExcavationsBackfills(i).addMesh(Mesh3d)
         Next
         Mesh3d.LimitToSurfaceOnVolumes = True
-        Mesh3d.outMesh(AppState.go & "meshIN.msh")
-        Mesh3d.rungmsh2D(AppState.go)
-        Mesh3d.ReadMesh(AppState.go)
+        Mesh3d.outMesh(UnitConversions.ErrorMessage & "meshIN.msh")
+        Mesh3d.rungmsh2D(UnitConversions.ErrorMessage)
+        Mesh3d.ReadMesh(UnitConversions.ErrorMessage)
         AdjustGeneratedMesh(Mesh3d)
         Me.CalcNonBoundaries()
     End Sub

@@ -102,7 +102,7 @@ Public Class FRM_AreaLoad
     End Sub
     Private Sub UpdateGrid(ByRef Lh As AreaLoads.AreaLoad, ByRef a As DataGridView)
         a.Rows.Clear()
-        Dim noOfStages As Integer = CountryLookup.Project3D.DesignSections(AppState.ActiveDesignIndex).GetNumberOfStages()
+        Dim noOfStages As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages()
         If Lh.Stages.Count > 0 Then
             Try
                 Lh.AdjustForNumberOfStages(noOfStages)
@@ -119,7 +119,7 @@ Public Class FRM_AreaLoad
 
                 a.Item(1, i).Value = Lh.Stages(i).Pressure
                 If i <= noOfStages Then
-                    a.Rows.Item(i).HeaderCell.Value = CountryLookup.Project3D.DesignSections(AppState.ActiveDesignIndex).Stages(i).Name
+                    a.Rows.Item(i).HeaderCell.Value = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).Name
                 End If
 
             Next

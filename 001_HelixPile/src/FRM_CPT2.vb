@@ -22,7 +22,7 @@ Public Class FRM_CPT2
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
         InitFormLocale()
-        Dim myds As Integer = AppState.ActiveDesignKey
+        Dim myds As Integer = UnitConversions.SelectedLoadCase
         myds = GetMyDSparent(MOD_3D_Project.DesignSections, myds)
 
         Dim tx As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo()

@@ -31,7 +31,7 @@ Public Class FRM_CustomPressures
         Try
             Call InitializeSLDATA(Data)
         Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle2 & ". InitializeSLDATA")
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & ". InitializeSLDATA")
         End Try
         If m_sngResult = 0 Then
             Me.Text = iPan
@@ -43,7 +43,7 @@ Public Class FRM_CustomPressures
             Try
                 Call GetCalcData(Data, Me.PressureGrid)
             Catch ex As Exception
-                MsgBox(ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle2 & ". InitializeSLDATA")
+                MsgBox(ex.ToString, MsgBoxStyle.OkOnly, UnitConversions.AppTitle & ". InitializeSLDATA")
             End Try
             Call SummaryTableBuilder.ExamineAllLinks(LastLinkNum, CountryLookup.Project3D.DesignSections)
         End If

@@ -86,7 +86,7 @@ Partial Public Class FRM_DCP
 
         nB = Layers.Count - 1
         DCPindex_To_DSindex(nB) = -1
-        Layers(nB).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
+        Layers(nB).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex).Z
         If nB > 0 Then
             Call Layers(nB - 1).CopyTo(Layers(nB))
             Layers(nB).Points.Clear()

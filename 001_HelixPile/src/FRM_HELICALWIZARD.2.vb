@@ -11,14 +11,14 @@ Partial Public Class FRM_HelicalWizard
         Dim unitsInfo As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo()
         UpdateMyUnits(unitsInfo)
         UpdateInitialParametersWiz()
-        iBoringIndex = CountryLookup.DesignSections(AppState.ActiveDesignKey).BoringIndex
+        iBoringIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex
         SetInitialHelicals(_items)
         Update_BoringListElegant(CorrosionTypeCombo, CountryLookup.Project3D.Borings)
         Update_TorqueProfileListElegant(FactorCombo, CodeTables.TorqueFactorProfiles)
         FactorCombo.SelectedIndex = Math.Min(Math.Max(CodeTables.TorqueFactorProfiles.GetUpperBound(0) + 1, 0), 1)
         CorrosionTypeCombo.SelectedIndex = 0
         UpdateHelicalList(PileSectionComboBox, _items)
-        SteelBeamXml.UpdatePipeListFromDB(StringResources.Decode2("", 61675), CmbPipeSections, CountryLookup.DesignSections(AppState.ActiveDesignKey).SizeStandard)
+        SteelBeamXml.UpdatePipeListFromDB(StringResources.Decode2("", 61675), CmbPipeSections, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard)
         Update_CPTListElegant(CmbCptList, CountryLookup.Project3D.CptRecords)
         CmbCptList.SelectedIndex = 0
         If UnitConversions.ShowWarnings Then
@@ -47,11 +47,11 @@ Partial Public Class FRM_HelicalWizard
                 PipeMaterialCombo.Items.Add(BuildingCodeTables.Standards(i).Title)
             Next
         End If
-        PipeMaterialCombo.SelectedIndex = CountryLookup.DesignSections(AppState.ActiveDesignKey).Stages(0).Design.PileSTRcode + 1
+        PipeMaterialCombo.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.PileSTRcode + 1
         groutDiameter = NumericConstants.GetDouble2(92)
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then
             groutDiameter = NumericConstants.GetDouble2(96)
-            groutDiameter *= AppState.Sections2(1).Dx / AppState.Sections2(CountryLookup.GeneralInfo().UnitSystem - 1).Dx
+            groutDiameter *= UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Dx
         End If
         SecondaryTextBox.Text = groutDiameter
         CmbSpts.SelectedIndex = 0
@@ -107,7 +107,7 @@ Partial Public Class FRM_HelicalWizard
             Else
                 HelicalPileRadio2.Checked = True
             End If
-        ElseIf CountryLookup.DesignSections(AppState.ActiveDesignKey).Anchors3(0).IsHelical() Then
+        ElseIf CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).IsHelical() Then
             HelicalPileRadio2.Checked = True
         Else
             HelicalPileRadio1.Checked = True
@@ -123,9 +123,9 @@ Partial Public Class FRM_HelicalWizard
         CmbTxCone.SelectedIndex = 0
         ShowDialog()
         If GetVals Then
-            SetWizardDesignSection(CountryLookup.DesignSections(AppState.ActiveDesignKey))
-            If CmbRiskBased.SelectedIndex > 0 AndAlso MsgBox(StringResources.Decode2("", 61740), NumericConstants.GetInt2(15), AppState.AppTitle2 & StringResources.Decode2("", 61673)) Then
-                Dim riskForm As New FRM_RiskSettings(CountryLookup.DesignSections(AppState.ActiveDesignKey), 0)
+            SetWizardDesignSection(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase))
+            If CmbRiskBased.SelectedIndex > 0 AndAlso MsgBox(StringResources.Decode2("", 61740), NumericConstants.GetInt2(15), UnitConversions.AppTitle & StringResources.Decode2("", 61673)) Then
+                Dim riskForm As New FRM_RiskSettings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase), 0)
             End If
             If LatLongValuesPassed Then
                 Dim chatForm As New FRM_AI_CHAT()
@@ -215,11 +215,11 @@ Partial Public Class FRM_HelicalWizard
         End If
         CmbTimberGrade.SelectedIndex = 2
         'update CPTi method
-        CmbBm.SelectedIndex = CountryLookup.DesignSections(AppState.ActiveDesignKey).Stages(0).Design.CPT_fsSideMethod
-        CmbSecond.SelectedIndex = CountryLookup.DesignSections(AppState.ActiveDesignKey).Stages(0).Design.CPT_TipMethod
-        MainTextBox.Text = CountryLookup.DesignSections(AppState.ActiveDesignKey).Stages(0).Design.CPT_fs_PercentToUpper
+        CmbBm.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_fsSideMethod
+        CmbSecond.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_TipMethod
+        MainTextBox.Text = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_fs_PercentToUpper
         '3) update risk settings
-        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(AppState.ActiveDesignKey).Stages(0).Design.Risk.RiskMethod
+        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.Risk.RiskMethod
 
         'gray out location tab 
         If AppState.UseSecondaryMethod Then
@@ -247,7 +247,7 @@ Partial Public Class FRM_HelicalWizard
 
         _settingsSource.Pile.Index = nSEC      'sel
         If HelicalPileRadio1.Checked Then
-            WizardpileNH(_settingsSource.Pile, _pendingItems, CountryLookup.DesignSections(AppState.ActiveDesignKey))
+            WizardpileNH(_settingsSource.Pile, _pendingItems, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase))
         Else
             _settingsSource.Pile.GeneralType = 0
             _settingsSource.Pile.ShaftIsGrouted = SquareGroutedRadio.Checked
@@ -294,14 +294,14 @@ Partial Public Class FRM_HelicalWizard
                 Dim dUplift As Double = CDbl(ExaminationValueTextBox.Text)
                 If dComp = 0 And dUplift = 0 Then
                     Dim sMSG = DeepEx.HCCatalog.txt.TXT267
-                    MsgBox(sMSG, vbExclamation, AppState.AppTitle2 & DeepEx.HCCatalog.txt.TXT89)
+                    MsgBox(sMSG, vbExclamation, UnitConversions.AppTitle & DeepEx.HCCatalog.txt.TXT89)
                     ExaminationTextBox.Focus()
                     Exit Sub
                 End If
             End If
             Dim sPrompt = DeepEx.HCCatalog.txt.TXT180
             If HelicalPileRadio2.Checked Then
-                Dim iRes = MsgBox(sPrompt, MsgBoxStyle.OkCancel, AppState.AppTitle2 & DeepEx.HCCatalog.txt.TXT89)
+                Dim iRes = MsgBox(sPrompt, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & DeepEx.HCCatalog.txt.TXT89)
                 If iRes = MsgBoxResult.Ok Then
                     LaunchHelicalEdit()
                     Exit Sub
@@ -333,12 +333,12 @@ Partial Public Class FRM_HelicalWizard
     End Sub
 
     Private Sub BTN_EDIT_SOIL_TYPES_Click(sender As Object, e As EventArgs) Handles EditSoilTypesButton.Click
-        Dim myFRM As New SoilData(AppState.ActiveDesignKey, 0, False)
+        Dim myFRM As New SoilData(UnitConversions.SelectedLoadCase, 0, False)
         myFRM.ShowDialog()
     End Sub
 
     Private Sub BTN_BORINGS_Click(sender As Object, e As EventArgs) Handles BoringsButton.Click
-        Dim myFRM As New LayerData(1, AppState.ActiveDesignKey, True, True)
+        Dim myFRM As New LayerData(1, UnitConversions.SelectedLoadCase, True, True)
         If myFRM.GetVals Then
             Update_BoringListElegant(CorrosionTypeCombo, CountryLookup.Project3D.Borings)
             CorrosionTypeCombo.SelectedIndex = 0

@@ -12,14 +12,14 @@ Partial Public Class FRM_HelicalPileSupport
             ValidatePositiveNumber(sender)
             Dim xxh As Double = sender.Text()
             Dim str_bbb As String = UnitConversions.AppTitle & ""
-            If AppState.AILanguage = 0 Then
+            If ModMain.LangNumber = 0 Then
                 str_bbb = UnitConversions.AppTitle & "D"
             End If
             Dim msg780 As String
             Dim rr = Math.Round(CDbl(FixedLengthTextBox.Text) + CDbl(FreeLengthTextBox2.Text), 3)
             If xxh > rr Then
                 msg780 = "The dregout shaft grout offset cannot be grater than the outer diameter of the shaft grout = " & rr & ", " & CountryLookup.GeneralInfo.UnitFL
-                If AppState.AILanguage = 0 Then
+                If ModMain.LangNumber = 0 Then
                     msg780 = "The dregout shaft grout offset cannot be grater than the outer diameter of the shaft grout = " & rr & ", " & CountryLookup.GeneralInfo.UnitFL
                 End If
                 MsgBox(msg780, vbExclamation)

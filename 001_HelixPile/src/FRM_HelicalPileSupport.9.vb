@@ -103,7 +103,7 @@ Partial Public Class FRM_HelicalPileSupport
             PropertyValue = CDbl(A.Text)
 
             caption = UnitConversions.AppTitle & " - Warning"
-            If AppState.LanguageIndex = 1 Then
+            If ModMain.LangNumber = 1 Then
                 caption = UnitConversions.AppTitle & " - Waarschuwing"
             End If
 
@@ -112,7 +112,7 @@ Partial Public Class FRM_HelicalPileSupport
 
                     message = "The value entered is relatively small" & vbCrLf
                     message = message & "Please check whether you entered the value in the correct units" & vbCrLf
-                    If AppState.LanguageIndex = 1 Then
+                    If ModMain.LangNumber = 1 Then
                         message = "De waarde is betrekkelijk klein ingevuld." & vbCrLf
                         message = message & "Controleer a.u.b. of u de waarde in de juiste eenheden hebt ingevoerd." & vbCrLf
 
@@ -128,7 +128,7 @@ Partial Public Class FRM_HelicalPileSupport
                 If PropertyValue < 60 Then
                     message = "The value entered is relatively small" & vbCrLf
                     message = message & "Please check whether you entered the value in the correct units" & vbCrLf
-                    If AppState.LanguageIndex = 1 Then
+                    If ModMain.LangNumber = 1 Then
                         message = "De waarde is betrekkelijk klein ingevuld." & vbCrLf
                         message = message & "Controleer a.u.b. of u de waarde in de juiste eenheden hebt ingevoerd." & vbCrLf
                     End If
@@ -164,7 +164,7 @@ Partial Public Class FRM_HelicalPileSupport
             PropertyValue = CDbl(A.Text)
 
             caption = UnitConversions.AppTitle & " - Warning"
-            If AppState.LanguageIndex = 1 Then
+            If ModMain.LangNumber = 1 Then
                 caption = UnitConversions.AppTitle & " - Waarschuwing"
             End If
 
@@ -174,7 +174,7 @@ Partial Public Class FRM_HelicalPileSupport
 
             If PropertyValue < MinLfix Then
                 message = "Minimum Lfix = " & MinLfix & " " & CountryLookup.GeneralInfo.pan & " (changed)"
-                If AppState.LanguageIndex = 1 Then
+                If ModMain.LangNumber = 1 Then
                     message = "Minimum Lfix = " & MinLfix & " " & CountryLookup.GeneralInfo.pan & " (changed)"
                 End If
                 MsgBox(message, vbYesNo, Nothing)

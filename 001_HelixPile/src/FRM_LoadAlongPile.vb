@@ -30,11 +30,11 @@ Partial Public Class FRM_LoadAlongPile
         Me.ShowDialog()
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
-            For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
-                CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+            For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
+                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
-            CountryLookup.DesignSections(AppState.Pnum).CalculateAllLoads()
-            SummaryTableBuilder.ExamineAllLinks(AppState.Pnum, CountryLookup.DesignSections)
+            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CalculateAllLoads()
+            SummaryTableBuilder.ExamineAllLinks(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections)
             If Me.ChkCopyToAllSections.Checked Then
                 For j As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                     If CountryLookup.DesignSections(j).U(0).MyLoads Is Nothing Then CountryLookup.DesignSections(j).U(0).MyLoads = New LoadGroup
@@ -68,11 +68,11 @@ Partial Public Class FRM_LoadAlongPile
         Me.ShowDialog()
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
-            For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
-                CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+            For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
+                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
-            CountryLookup.DesignSections(AppState.Pnum).CalculateAllLoads()
-            SummaryTableBuilder.ExamineAllLinks(AppState.Pnum, CountryLookup.DesignSections)
+            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CalculateAllLoads()
+            SummaryTableBuilder.ExamineAllLinks(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections)
         End If
     End Sub
     Private Sub SetupBasicFrm(ByRef a As Object, ByRef b As Integer)
@@ -98,7 +98,7 @@ Partial Public Class FRM_LoadAlongPile
         Me.ColMx.HeaderText = Me.ColMx.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
         Me.ColMy.HeaderText = Me.ColMy.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
 
-        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(AppState.Pnum).Stages(CountryLookup.DesignSections(AppState.Pnum).b).d.IncludePileWeight
+        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).b).d.IncludePileWeight
     End Sub
     Private Sub GetBasicFRM(ByRef a As Object, ByRef b As Integer)
         If L_edit.MyLoads Is Nothing = False Then
@@ -113,8 +113,8 @@ Partial Public Class FRM_LoadAlongPile
             Next
         End If
         Me.L_edit.CopyTo(a)
-        For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
-            CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+        For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
+            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
         Next
     End Sub
 
@@ -155,7 +155,7 @@ Partial Public Class FRM_LoadAlongPile
                 b.Item(3, counter).Value = A.FY(counter)
                 b.Item(4, counter).Value = A.Mx(counter)
                 b.Item(5, counter).Value = A.My(counter)
-                b.Rows(counter).HeaderCell.Value = CountryLookup.DesignSections(AppState.Pnum).Stages(counter).Name
+                b.Rows(counter).HeaderCell.Value = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(counter).Name
             Next
         End If
     End Sub

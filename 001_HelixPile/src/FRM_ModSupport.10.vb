@@ -218,7 +218,7 @@ Partial Public Class FRM_ModSupport
 
                     CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.GeoTextiles.Count - NumericConstants.GetInt(0))
 
-                    Dim l As New FRM_Geotextiles(NumericConstants.GetInt(1), AppState.ActiveWallIndex, CurrentIndex)
+                    Dim l As New FRM_Geotextiles(NumericConstants.GetInt(1), UnitConversions.SelectedLoadCase, CurrentIndex)
                     If l.GetValues Then
                         IndexComboBox.Items.Clear()
                         For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.GeoTextiles.Count - NumericConstants.GetInt(0)
@@ -383,7 +383,7 @@ Partial Public Class FRM_ModSupport
 
 
                 SummaryTableBuilder.DetermineSlabSupportCombinations(Me._currentSettings, Me._pageCount, SupportLeft, SupportRight, SupportCentre, SupportLeftSpan, SupportRightSpan, SupportCentreSpan, Loading,
-                                                    VerticalSpacing, CountryLookup.Project3D.DesignSections(AppState.ActiveWallIndex).UseFE())
+                                                    VerticalSpacing, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).UseFE())
 
                 ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Force & " ]"
                 ModGrid.Columns(NumericConstants.GetInt(0)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Length & " ]"

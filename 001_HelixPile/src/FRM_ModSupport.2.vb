@@ -19,7 +19,7 @@ Partial Public Class FRM_ModSupport
         UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).MyUnits)
         _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP)
         _criticalIndex = MyCurrentSP
-        If AppState.LanguageIndex = 1 Then
+        If ModMain.LangNumber = 1 Then
             DepthNumericUpDown.LabelText = GR(57961)
             ChangeTypeComboBox.Items(0) = GR(57955)
             ChangeTypeComboBox.Items(1) = GR(57956)
@@ -96,7 +96,7 @@ Partial Public Class FRM_ModSupport
         DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
         _matIndex = _currentSettings.MatIndex : _columnIndex = _currentSettings.MatType
 
-        If AppState.LanguageIndex = 1 Then
+        If ModMain.LangNumber = 1 Then
             ConfirmButton.Text = GR(59999)
             CloseButton.Text = GR(60940)
             PrimaryMenuItem.Text = GR(63407)
@@ -109,7 +109,7 @@ Partial Public Class FRM_ModSupport
         If _currentSettings.Type = 3 AndAlso CountryLookup.Project3D.DesignSections(_sectionIndex).ConcCodeIndex > 1 Then ConcreteCodeLabel.Visible = True
         ChangeTypeCheckBox.Checked = True
         ChangeTypeCheckBox.Checked = False
-        If AppState.LanguageIndex = 1 Then
+        If ModMain.LangNumber = 1 Then
             ChangeTypeCheckBox.Text = GR(60210)
         End If
         ShowDialog()

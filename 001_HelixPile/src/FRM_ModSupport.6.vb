@@ -17,7 +17,7 @@ Partial Public Class FRM_ModSupport
 
             If myInput < MinPermissibleAngle Or myInput > MaxPermissibleAngle Then
                 Dim mymessage As String = "The angle must be in the range " & MinPermissibleAngle & " and " & MaxPermissibleAngle & " degree"
-                MsgBox(mymessage, 0 + 0, AppState.AppTitle2 & " Information")
+                MsgBox(mymessage, 0 + 0, UnitConversions.AppTitle & " Information")
                 Throw New System.Exception(mymessage)
             End If
 
@@ -25,28 +25,28 @@ Partial Public Class FRM_ModSupport
                 If CountryLookup.Project3D.DesignSections(Me._sectionIndex).MyWall(CountryLookup.Project3D.DesignSections(Me._sectionIndex).Supports(Me._criticalIndex).WallIndex).UseRT_Wall = False Then
                     If (myInput = NumericConstants.GetDouble2(198) Or myInput = NumericConstants.GetDouble2(721) Or myInput = NumericConstants.GetDouble2(197)) Then
                         Dim mymessage As String = "The wall type at the current support row requires a strut angle in the range plus/minus 0°-10° for plaxis (therefore the strut is more or less horizontal). The angle range for sofistik models at this row is -50°-50°."
-                        MsgBox(mymessage, 0 + 0, AppState.AppTitle2 & " Information")
+                        MsgBox(mymessage, 0 + 0, UnitConversions.AppTitle & " Information")
                         Throw New System.Exception(mymessage)
                     End If
                 End If
 
                 If myInput < NumericConstants.GetDouble2(88) And myInput > NumericConstants.GetDouble2(324) Then
                     Dim mymessage As String = "Attention: Are you sure about this angle?"
-                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, AppState.AppTitle2 & " Warning") <> MsgBoxResult.Ok Then
+                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & " Warning") <> MsgBoxResult.Ok Then
                         Throw New System.Exception("you pressed no")
                     End If
                 End If
 
                 If myInput < NumericConstants.GetDouble2(479) And myInput > NumericConstants.GetDouble2(722) Then
                     Dim mymessage As String = "Attention: Are you sure about this angle?"
-                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, AppState.AppTitle2 & " Warning") <> MsgBoxResult.Ok Then
+                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & " Warning") <> MsgBoxResult.Ok Then
                         Throw New System.Exception("you pressed no")
                     End If
                 End If
 
                 If myInput < NumericConstants.GetDouble2(723) And myInput > NumericConstants.GetDouble2(724) Then
                     Dim mymessage As String = "Attention: Are you sure about this angle?"
-                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, AppState.AppTitle2 & " Warning") <> MsgBoxResult.Ok Then
+                    If MsgBox(mymessage, MsgBoxStyle.OkCancel, UnitConversions.AppTitle & " Warning") <> MsgBoxResult.Ok Then
                         Throw New System.Exception("you pressed no")
                     End If
                 End If
@@ -256,7 +256,7 @@ Partial Public Class FRM_ModSupport
             FixedCheckBox.Enabled = False
             ModGroup.Enabled = False
 
-            If (CountryLookup.Project3D.DesignSections(MySectionIndex).UseSprings Or CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).UseFE()) AndAlso CountryLookup.Project3D.DesignSections(MySectionIndex).UseRightWall Then
+            If (CountryLookup.Project3D.DesignSections(MySectionIndex).UseSprings Or CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).UseFE()) AndAlso CountryLookup.Project3D.DesignSections(MySectionIndex).UseRightWall Then
                 If (Me._currentSettings.WallIndexEnd < 0) = False And (Me._currentSettings.WallIndex < 0) = False And (Me._currentSettings.WallIndex = Me._currentSettings.WallIndexEnd) = False Then
                     SpringPanel.Visible = False
                 Else
@@ -268,7 +268,7 @@ Partial Public Class FRM_ModSupport
             ModeDropDown.Enabled = DepthNumericUpDown.Enabled
             DisableNotApplicableItemsForTwoWalls(0, Me._currentSettings)
             ElementPanel.Visible = CountryLookup.Project3D.DesignSections(MySectionIndex).UseSprings
-            If CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).UseFE() Then
+            If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).UseFE() Then
                 ElementPanel.Visible = False
             End If
         Else

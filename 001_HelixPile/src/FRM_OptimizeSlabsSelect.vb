@@ -19,7 +19,7 @@ Public Class FRM_OptimizeSlabsSelect
 
         ' This call is required by the designer.
         InitializeComponent()
-        Dim ID As Integer = AppState.ActiveDesignSectionId
+        Dim ID As Integer = UnitConversions.SelectedLoadCase
         Dim ds() As MOD_DesignSection.DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
@@ -39,7 +39,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
-        Dim ID As Integer = AppState.ActiveDesignSectionId
+        Dim ID As Integer = UnitConversions.SelectedLoadCase
         Dim ds() As MOD_DesignSection.DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)

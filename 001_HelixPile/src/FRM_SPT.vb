@@ -107,7 +107,7 @@ Public Class FRM_SPT
       ReDim Preserve origIndex(grapa)
       spt_db(grapa) = New SptAnalysis.BoringRecord
       origIndex(grapa) = -1
-      spt_db(grapa).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
+      spt_db(grapa).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex).Z
       If grapa > 0 Then
          spt_db(grapa - 1).CopyTo(spt_db(grapa))
          ReDim Preserve spt_db(grapa).Points(0)

@@ -59,7 +59,7 @@ Partial Public Class FRM_SeismicNew
         End If
 
         'disegna la sezione di calcolo
-        Update_CalcForm(MOD_3D_Project.Project3D.DesignSections(AppState.ActiveDesignKey).Stages(MyN), MOD_3D_Project.Project3D.DesignSections(myparent))
+        Update_CalcForm(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(MyN), MOD_3D_Project.Project3D.DesignSections(myparent))
 
         _counter4 = NumericConstants.GetInt2(1)
 

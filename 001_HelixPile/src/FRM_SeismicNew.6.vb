@@ -93,7 +93,7 @@ Partial Public Class FRM_SeismicNew
                 s = SoilClassCombo.SelectedIndex
                 If CDbl(s) > 0 Then
 
-                    If AppState.Language = 1 Then
+                    If ModMain.LangNumber = 1 Then
                         caption = "Ερώτηση"
                         SoilModel = "Επιλέξατε νέα τάξη εδάφους. Επιθυμείτε την αυτόματη επιλογή του κατάλληλου μοντέλου της επιβάρυνσης λόγω σεισμού? "
                         SoilModel += "Βεβαιωθείτε πως η επιλογή σας είναι σύμφωνη με τις προβλέψεις του κανονισμού σας."
@@ -129,7 +129,7 @@ Partial Public Class FRM_SeismicNew
                             S_CatOtherOptions_Click(Me.CatOtherMenuItem, Nothing)
                         End If
 
-                        If AppState.Language = 1 Then
+                        If ModMain.LangNumber = 1 Then
                             caption = "Πληροφορία"
                             SoilModel = "Επεξεργαστείτε τις παραμέτρους μετακίνησης εδάφους όπως και την αντοχή καθώς είναι υποχρεωτικό τόσο για τον υπολογισμό του συντελεστή ενίσχυσης του μοντέλου ST όσο και την ανάλυση της οικοδομικής άδειας. "
                         Else
@@ -180,7 +180,7 @@ Partial Public Class FRM_SeismicNew
 
                     LBL_R_Other = True
                     lbl_MSF_Parameters = "Liquefaction Parameters EC"
-                    If AppState.Language = 1 Then 'Greek
+                    If ModMain.LangNumber = 1 Then 'Greek
                         BTN_CatOtherOptionsName = "Παράμετροι σύμφωνα με τον Εθνικό Προσαρμογέα"
                         lbl_MSF_Parameters = "Παράμετροι"
                     End If
@@ -194,7 +194,7 @@ Partial Public Class FRM_SeismicNew
                     If CDbl(CodeValueTextBox.Text) <> 1 And UseCodeCheck.Checked AndAlso (UseCodeCheck.Checked And CodeSelectionCombo.SelectedIndex = 1) Then
                         Dim MessageTemp As String = "Error Message EC8 Ag"
 
-                        If AppState.Language = 1 Then
+                        If ModMain.LangNumber = 1 Then
                             MessageTemp = "If used Eurocode, either set Ag or use model A and input values" & vbCrLf & "for α1 α2 α3 α4 α5 α6 α7 α8"
                         End If
 

@@ -277,7 +277,7 @@ Public Class FRM_Select_SoilCode
                     SoilCodeDefaults.ColumnList(j) = Codes(j)
                     SoilCodeDefaults.ColumnList(j).Cases(0) = Codes(j).Cases(0)
                 Next
-                n = AppState.ActiveDesignKey
+                n = UnitConversions.SelectedLoadCase
                 For i = 0 To CountryLookup.DesignSections(n).Stages.Count - 1
                     For j = 0 To Codes_Active.GetUpperBound(0)
                         CountryLookup.DesignSections(n).Stages(i).Mult_CodesIsIncludedSet(j, CInt(Codes_Active(j)))

@@ -25,19 +25,19 @@ Public Class FRM_Settings
 		' Add any initialization after the InitializeComponent() call.
 		IsFirstTime = IsFirstTimeB
 
-		SizeStandard = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).SizeStandard
+		SizeStandard = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard
 
-		Nomen = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).SteelCodeIndex
+		Nomen = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).SteelCodeIndex
 
-		Frame = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ConcCodeIndex
+		Frame = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ConcCodeIndex
 
-		Frm1 = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeALL
+		Frm1 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).MySupportConcCodeALL
 
-		Frm1Stat = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeULT
+		Frm1Stat = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).MySupportConcCodeULT
 
-		Frm2 = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeALL
+		Frm2 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeALL
 
-		Frm2Stat = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeULT
+		Frm2Stat = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT
 
 		If AppState.OptionIndex = NumericConstants.GetInt(0) Then
 			FontFamilyTextBox.LabelText = StringResources.Decode("", 58816)
@@ -77,7 +77,7 @@ Public Class FRM_Settings
 
 		Try
 			Dim sPath As String = Environment.GetFolderPath(CType(NumericConstants.GetInt(16), Environment.SpecialFolder)).ToString & StringResources.Decode("", 58127)
-			sPath = sPath & AppState.AppFolderName & StringResources.Decode("", 63595)
+			sPath = sPath & UnitConversions.FileNameZ & StringResources.Decode("", 63595)
 			If My.Computer.FileSystem.FileExists(sPath) Then
 				ReportModule.LogoImage = CType(Drawing.Image.FromFile(sPath), Drawing.Bitmap)
 
@@ -96,7 +96,7 @@ Public Class FRM_Settings
 
 	Private Sub UpdateMyForm(ByRef form As FRM_Settings, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef unitIndex As Integer)
 		CompanyTextBox.Text = UnitConversions.CompanyName
-		EngineerTextBox.Text = AppState.EngineerName
+		EngineerTextBox.Text = UnitConversions.AuthorName
 		If info.UnitSystem = NumericConstants.GetInt(0) Then
 			form.UnitRadioZero.Checked = NumericConstants.GetInt(0) <> 0
 		End If
@@ -162,8 +162,8 @@ Public Class FRM_Settings
 		ConcreteTypeCombo.SelectedIndex = index
 		index = NumericConstants.GetInt(1)
 		Try
-			leftType = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeL
-			rightType = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeR
+			leftType = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).StackDiagramsTypeL
+			rightType = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).StackDiagramsTypeR
 		Catch ex As Exception
 		End Try
 		If leftType = -1 And rightType = NumericConstants.GetInt(0) Then
@@ -185,10 +185,10 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 59179)
 		End If
-		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
-		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ProjectInfo.Company = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
-		CountryLookup.Project3D.GeneralInfo.Company = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
-		AppState.EngineerName = EngineerTextBox.Text
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company = CompanyTextBox.Text
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
+		CountryLookup.Project3D.GeneralInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
+		UnitConversions.AuthorName = EngineerTextBox.Text
 		AppState.UseAsDefault = NumericConstants.GetInt(0) <> 0
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
 		ResetDefaultB = NumericConstants.GetInt(0) <> 0
@@ -203,9 +203,9 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 62032)
 		End If
-		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
-		UnitConversions.CompanyName = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
-		AppState.EngineerName = EngineerTextBox.Text
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company = CompanyTextBox.Text
+		UnitConversions.CompanyName = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
+		UnitConversions.AuthorName = EngineerTextBox.Text
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
 		If UnitRadioZero.Checked Then
 			unitIndex = NumericConstants.GetInt(0)
@@ -225,8 +225,8 @@ Public Class FRM_Settings
 		If UnitRadioSeventeen.Checked Then
 			unitIndex = NumericConstants.GetInt(17)
 		End If
-		content = content & CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company & StringResources.Decode("", 59496)
-		content = content & AppState.EngineerName & StringResources.Decode("", 59496)
+		content = content & CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company & StringResources.Decode("", 59496)
+		content = content & UnitConversions.AuthorName & StringResources.Decode("", 59496)
 		content = content & CStr(AppState.OptionIndex) & StringResources.Decode("", 59496)
 		content = content & CStr(unitIndex) & StringResources.Decode("", 59496)
 		AppState.OpenWelcomeOnStartup = SaveOnExitCheck.Checked
@@ -237,7 +237,7 @@ Public Class FRM_Settings
 		Catch ex As Exception
 		End Try
 		folder = Environment.GetFolderPath(CType(NumericConstants.GetInt(16), Environment.SpecialFolder)).ToString & StringResources.Decode("", 57368)
-		folder = folder & AppState.AppFolderName & StringResources.Decode("", 57402)
+		folder = folder & UnitConversions.FileNameZ & StringResources.Decode("", 57402)
 		If My.Computer.FileSystem.DirectoryExists(folder) Then
 			Try
 				fileName = folder & StringResources.Decode("", 60832)
@@ -258,7 +258,7 @@ Public Class FRM_Settings
 		Dim lastIndex As Integer
 		Dim unitValue As Integer
 		Dim userPath As String = Environment.GetFolderPath(CType(NumericConstants.GetInt(16), Environment.SpecialFolder)).ToString & StringResources.Decode("", 61742)
-		userPath = userPath & AppState.AppFolderName & StringResources.Decode("", 61397)
+		userPath = userPath & UnitConversions.FileNameZ & StringResources.Decode("", 61397)
 		If My.Computer.FileSystem.FileExists(userPath) Then
 			value = userPath
 		End If
@@ -290,7 +290,7 @@ Public Class FRM_Settings
 		Catch ex As Exception
 			MessageBox.Show(ex.ToString)
 			CompanyTextBox.Text = UnitConversions.CompanyName
-			EngineerTextBox.Text = AppState.EngineerName
+			EngineerTextBox.Text = UnitConversions.AuthorName
 			OptionsListBox.SelectedIndex = CInt(value)
 			UpdateMyForm(Me, CountryLookup.Project3D.GeneralInfo, SizeStandard)
 		End Try

@@ -31,9 +31,9 @@ Partial Public Class FRM_Tiebacks
         DstrandCombo.BeginUpdate()
         Try
             If CountryLookup.GeneralInfo().UnitSystem >= NumericConstants.GetInt(3) Then
-                DstrandCombo.Items(NumericConstants.GetInt(1)) = Math.Round(NumericConstants.GetDouble(3394) * (AppState.UnitSystems(NumericConstants.GetInt(1)).Dx / AppState.UnitSystems(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
+                DstrandCombo.Items(NumericConstants.GetInt(1)) = Math.Round(NumericConstants.GetDouble(3394) * (UnitConversions.MaterialTable(NumericConstants.GetInt(1)).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
                 For i = NumericConstants.GetInt(0) To DstrandCombo.Items.Count - NumericConstants.GetInt(0) Step NumericConstants.GetInt(0)
-                    DstrandCombo.Items(i) = Math.Round(NumericConstants.GetDouble(1) * i * (AppState.UnitSystems(NumericConstants.GetInt(0)).Dx / AppState.UnitSystems(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
+                    DstrandCombo.Items(i) = Math.Round(NumericConstants.GetDouble(1) * i * (UnitConversions.MaterialTable(NumericConstants.GetInt(0)).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
                 Next
             End If
         Catch ex As Exception

@@ -89,7 +89,7 @@ Public Class FRM_femOn3D
 
     Sub render3Dgraphics()
 
-        Dim designKey = AppState.ActiveDesignKey
+        Dim designKey = UnitConversions.SelectedLoadCase
 
         GraphicsCanvas.MakeCurrent()
         GL.ClearColor(Color.White)

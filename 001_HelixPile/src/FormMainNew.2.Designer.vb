@@ -66,9 +66,9 @@ Partial Class FormMainNew
         GenAllDeactMenuItem.Text = GenDeactMenuItem.Text
         PassLanguageToMenus()
         Try
-            Dim lastStage As Integer = CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).Stages().Count - NumericConstants.GetInt(0)
+            Dim lastStage As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages().Count - NumericConstants.GetInt(0)
             For stageIndex = NumericConstants.GetInt(1) To lastStage Step NumericConstants.GetInt(0)
-                SectionTabs.TabPages(stageIndex).Text = CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).Stages(stageIndex).Name
+                SectionTabs.TabPages(stageIndex).Text = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(stageIndex).Name
             Next
         Catch ex As Exception
         End Try
@@ -80,8 +80,8 @@ Partial Class FormMainNew
         SetMissingNamesToToolstrip()
         InitFormLocale()
         HintToolTip.Active = NumericConstants.GetInt(0) <> 0
-        GraphDrawing2.DefaultDataSeriesSettings(CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).SoilLayers, Color.Black)
-        GraphDrawing2.DefaultDataSeriesSettings(CountryLookup.Project3D.DesignSections(AppState.ActiveDesignKey).BearingLayers, Color.Blue)
+        GraphDrawing2.DefaultDataSeriesSettings(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).SoilLayers, Color.Black)
+        GraphDrawing2.DefaultDataSeriesSettings(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).BearingLayers, Color.Blue)
         _clickXs = New Double(NumericConstants.GetInt(15) - 1) {}
         _clickYs = New Double(NumericConstants.GetInt(15) - 1) {}
         _stageChanged = NumericConstants.GetInt(0) <> 0

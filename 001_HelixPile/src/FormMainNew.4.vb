@@ -192,10 +192,10 @@ Partial Public Class FormMainNew
             If Me.MouseY > CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymax Then Me.MouseY = CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymax
             If Me.MouseY < CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymin Then Me.MouseY = CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymin
 
-            If AppState.SnapToGrid Then
+            If UnitConversions.IsSnapEnabled Then
 
-                Me.MouseX = Math.Round(Me.MouseX / AppState.GridSpacing, 0) * AppState.GridSpacing
-                Me.MouseY = Math.Round(Me.MouseY / AppState.GridSpacing, 0) * AppState.GridSpacing
+                Me.MouseX = Math.Round(Me.MouseX / UnitConversions.DefaultSpacing, 0) * UnitConversions.DefaultSpacing
+                Me.MouseY = Math.Round(Me.MouseY / UnitConversions.DefaultSpacing, 0) * UnitConversions.DefaultSpacing
 
             End If
 

@@ -483,8 +483,8 @@ Partial Module MOD_DesignSection
                     Dim DzMin, DzMax As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            DzMax = Math.Max(F.RES.Axial.Dzmax, DzMax)
-                            DzMin = Math.Min(F.RES.Axial.Dzmin, DzMin)
+                            DzMax = Math.Max(F.RES.Axial.MaxDz, DzMax)
+                            DzMin = Math.Min(F.RES.Axial.MinDz, DzMin)
                         Next
                     Else
                         For Each F In Footings
@@ -507,13 +507,13 @@ Partial Module MOD_DesignSection
                     Dim q1max, q1min As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            q1max = Math.Max(F.RES.Axial.q1max, q1max)
-                            q1min = Math.Min(F.RES.Axial.q1min, q1min)
+                            q1max = Math.Max(F.RES.Axial.MaxSlabLoad, q1max)
+                            q1min = Math.Min(F.RES.Axial.MinSlabLoad, q1min)
                         Next
 
                         For Each F In Footings
-                            q1max = Math.Max(F.RES.Axial.q2max, q1max)
-                            q1min = Math.Min(F.RES.Axial.q2min, q1min)
+                            q1max = Math.Max(F.RES.Axial.MaxSlabStress, q1max)
+                            q1min = Math.Min(F.RES.Axial.MinSlabStress, q1min)
                         Next
                     Else
                         For Each F In Footings
@@ -537,12 +537,12 @@ Partial Module MOD_DesignSection
                     Dim m11max, m11min As Double
                     If ModelType = 0 Then
                         For Each F In Footings
-                            m11max = Math.Max(F.RES.Axial.m11max, m11max)
-                            m11min = Math.Min(F.RES.Axial.m11min, m11min)
+                            m11max = Math.Max(F.RES.Axial.MaxStrain, m11max)
+                            m11min = Math.Min(F.RES.Axial.MinStrain, m11min)
                         Next
                         For Each F In Footings
-                            m11max = Math.Max(F.RES.Axial.m22max, m11max)
-                            m11min = Math.Min(F.RES.Axial.m22min, m11min)
+                            m11max = Math.Max(F.RES.Axial.MaxPressure, m11max)
+                            m11min = Math.Min(F.RES.Axial.MinPressure, m11min)
                         Next
                     Else
                         For Each F In Footings
@@ -564,8 +564,8 @@ Partial Module MOD_DesignSection
                 Case 8
                     Dim rmax, rmin As Double
                     For Each F In Footings
-                        rmax = Math.Max(F.RES.Axial.rMax, rmax)
-                        rmin = Math.Min(F.RES.Axial.rMin, rmin)
+                        rmax = Math.Max(F.RES.Axial.MaxReaction, rmax)
+                        rmin = Math.Min(F.RES.Axial.MinReaction, rmin)
                     Next
                     ' The reaction axis is forced to start at 0. The returned scale is negated for
                     ' this result only. This case reads F.RES whatever ModelType is.

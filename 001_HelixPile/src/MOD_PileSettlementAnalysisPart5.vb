@@ -138,7 +138,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 FlowActive, MyCloadQ)
                             ' A zero peak pressure means there is no wave profile to apply, so the
                             ' stress points keep their current values.
-                            If myWres.P1max <> 0 Then
+                            If myWres.Radius <> 0 Then
                                 ' myFlowANG is always 0 here, so the wave load is applied along X
                                 ' only.
                                 Call PassWaveResultsToHelicalPileResults(MyN, RES, myWres, myFlowANG)
@@ -280,14 +280,14 @@ Partial Module MOD_PileSettlementAnalysis
                 ' (ELMAX, P1max) to (ELTOP, 0). Between ELBOT and ELMAX it comes from the segment
                 ' that runs from (ELBOT, P2base) to (ELMAX, P1max). Points outside ELBOT..ELTOP
                 ' are left unchanged.
-                If WRES.StressPoints(MyN).Z(ii) <= WAVERES.ELTOP And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELMAX Then
-                    Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELMAX, WAVERES.P1max, WAVERES.ELTOP, 0)
+                If WRES.StressPoints(MyN).Z(ii) <= WAVERES.Depth And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Spacing Then
+                    Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Spacing, WAVERES.Radius, WAVERES.Depth, 0)
                     ' Each direction uses the width facing it. At an angle of 0, cos=1 and sin=0,
                     ' so the whole load goes to X and Y gets nothing.
                     WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                     WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
-                ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.ELMAX And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELBOT Then
-                    Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELBOT, WAVERES.P2base, WAVERES.ELMAX, WAVERES.P1max)
+                ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.Spacing And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Height Then
+                    Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Height, WAVERES.Thickness, WAVERES.Spacing, WAVERES.Radius)
                     WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                     WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
                 End If
@@ -322,12 +322,12 @@ Partial Module MOD_PileSettlementAnalysis
                         Exit Sub
                     End If
 
-                    If WRES.StressPoints(MyN).Z(ii) <= WAVERES.ELTOP And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELMAX Then
-                        Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELMAX, WAVERES.P1max, WAVERES.ELTOP, 0)
+                    If WRES.StressPoints(MyN).Z(ii) <= WAVERES.Depth And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Spacing Then
+                        Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Spacing, WAVERES.Radius, WAVERES.Depth, 0)
                         WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                         WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
-                    ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.ELMAX And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELBOT Then
-                        Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELBOT, WAVERES.P2base, WAVERES.ELMAX, WAVERES.P1max)
+                    ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.Spacing And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Height Then
+                        Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Height, WAVERES.Thickness, WAVERES.Spacing, WAVERES.Radius)
                         WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                         WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
                     End If
@@ -348,12 +348,12 @@ Partial Module MOD_PileSettlementAnalysis
                     ' elevation band.
                     If WRES.StressPoints(MyN).Z(ii) <= MaxEL Then
                         'Pass!
-                        If WRES.StressPoints(MyN).Z(ii) <= WAVERES.ELTOP And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELMAX Then
-                            Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELMAX, WAVERES.P1max, WAVERES.ELTOP, 0)
+                        If WRES.StressPoints(MyN).Z(ii) <= WAVERES.Depth And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Spacing Then
+                            Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Spacing, WAVERES.Radius, WAVERES.Depth, 0)
                             WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                             WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
-                        ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.ELMAX And WRES.StressPoints(MyN).Z(ii) >= WAVERES.ELBOT Then
-                            Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.ELBOT, WAVERES.P2base, WAVERES.ELMAX, WAVERES.P1max)
+                        ElseIf WRES.StressPoints(MyN).Z(ii) < WAVERES.Spacing And WRES.StressPoints(MyN).Z(ii) >= WAVERES.Height Then
+                            Dim myP As Double = Find_VALinBetweenX(WRES.StressPoints(MyN).Z(ii), WAVERES.Height, WAVERES.Thickness, WAVERES.Spacing, WAVERES.Radius)
                             WRES.StressPoints(MyN).uWaveX(ii) += WRES.StressPoints(MyN).xWidth(ii) * myP * Math.Cos(LoadDirectionRadX)
                             WRES.StressPoints(MyN).uWaveY(ii) += WRES.StressPoints(MyN).yWidth(ii) * myP * Math.Sin(LoadDirectionRadX)
                         End If

@@ -379,7 +379,7 @@ Partial Module MOD_WavePressures
             ' neither points nor an overtopping rate.
             If FT.z + FT.T <= Math.Min(rsl, lsl) Then Exit Sub  ' skip when the lowest point is above the surface levels
 
-            Wres.PTFT.AddRange(PT_wall)
+            Wres.Layers.AddRange(PT_wall)
             Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.x)  ' water level
             Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.x)  ' water level
 
@@ -437,11 +437,11 @@ Partial Module MOD_WavePressures
                     End If
                 End If
 
-                Wres.q_OverTop = OvertopFlowRate(MyN, DS, FT, YWstrike, minbottom, MyXML, ClockDir, Wres.overTopEQ, PT_wall)
+                Wres.OffsetD = OvertopFlowRate(MyN, DS, FT, YWstrike, minbottom, MyXML, ClockDir, Wres.Count, PT_wall)
             Catch ex As Exception
                 ' A q_OverTop of -1 marks a failed overtopping calculation. Any exception in the
                 ' block lands here, and the pressure steps below still run.
-                Wres.q_OverTop = -1
+                Wres.OffsetD = -1
             End Try
             ' Part II
             ' distinguish left and right
@@ -470,12 +470,12 @@ Partial Module MOD_WavePressures
                             If MyXML IsNot Nothing Then
                                 MyXML.Add_SimpleText("Apply high wave pressures on left side")
                             End If
-                            Wres.ELMAX = ELmax
-                            Wres.ELBOT = ELbot
-                            Wres.ELTOP = ELtop
-                            Wres.P1max = P1max
-                            Wres.P2base = P2base
-                            Wres.pu_wave_baseL = Mymin1
+                            Wres.Spacing = ELmax
+                            Wres.Height = ELbot
+                            Wres.Depth = ELtop
+                            Wres.Radius = P1max
+                            Wres.Thickness = P2base
+                            Wres.Scale = Mymin1
                         Case -1  ' wave opposite direction, water runs out
                             'low wave
                             'low wave bottom
@@ -484,16 +484,16 @@ Partial Module MOD_WavePressures
                             End If
                             ' A retreating wave keeps the still water level as top and negates
                             ' P3min and P2min, so these pressures act away from the wall.
-                            Wres.ELMAX = ELmaxLow
-                            Wres.ELBOT = ELbot
-                            Wres.ELTOP = YWl
-                            Wres.P1max = -P3min
-                            Wres.P2base = -P2min
+                            Wres.Spacing = ELmaxLow
+                            Wres.Height = ELbot
+                            Wres.Depth = YWl
+                            Wres.Radius = -P3min
+                            Wres.Thickness = -P2min
 
                             ' Without the uplift assumption, the base pressure from the low wave
                             ' changes sign.
                             If LowWaveBaseAssumeUplift = False Then Mymin2 *= -1 'only valid for retaining wall
-                            Wres.pu_wave_baseL = Mymin2
+                            Wres.Scale = Mymin2
                     End Select
                 End If
             End If
@@ -519,12 +519,12 @@ Partial Module MOD_WavePressures
                             End If
                             ' The right side writes the same result fields as the left side; only
                             ' the base pressure goes to pu_wave_baseR instead of pu_wave_baseL.
-                            Wres.ELMAX = ELmax
-                            Wres.ELBOT = ELbot
-                            Wres.ELTOP = ELtop
-                            Wres.P1max = P1max
-                            Wres.P2base = P2base
-                            Wres.pu_wave_baseR = Mymin1
+                            Wres.Spacing = ELmax
+                            Wres.Height = ELbot
+                            Wres.Depth = ELtop
+                            Wres.Radius = P1max
+                            Wres.Thickness = P2base
+                            Wres.Bias = Mymin1
                         Case -1  ' right side counterclockwise, so water runs away from the wall
                             'find wave at low water level resulting in high uplifts.
                             'low wave
@@ -532,13 +532,13 @@ Partial Module MOD_WavePressures
                             If MyXML IsNot Nothing Then
                                 MyXML.Add_SimpleText("Apply retreating wave pressures on right side")
                             End If
-                            Wres.ELMAX = ELmaxLow
-                            Wres.ELBOT = ELbot
-                            Wres.ELTOP = YWr
-                            Wres.P1max = -P3min
-                            Wres.P2base = -P2min
+                            Wres.Spacing = ELmaxLow
+                            Wres.Height = ELbot
+                            Wres.Depth = YWr
+                            Wres.Radius = -P3min
+                            Wres.Thickness = -P2min
                             If LowWaveBaseAssumeUplift = False Then Mymin2 *= -1 'only valid for retaining wall
-                            Wres.pu_wave_baseR = Mymin2
+                            Wres.Bias = Mymin2
                     End Select
                 End If
             End If

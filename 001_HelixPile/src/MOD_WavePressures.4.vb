@@ -91,21 +91,21 @@ Partial Module MOD_WavePressures
                                 If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Apply retreating wave pressures on left side")
 
                                 'Set data
-                                Wres.ELMAX = wpELMAXLow
-                                Wres.ELBOT = wpELBOT
+                                Wres.Spacing = wpELMAXLow
+                                Wres.Height = wpELBOT
                                 ' A retreating wave starts at the still water level rather than at
                                 ' the computed wave top.
-                                Wres.ELTOP = ELwL
+                                Wres.Depth = ELwL
 
                                 ' Retreating values are stored with their sign flipped so they act
                                 ' against the high-wave direction.
-                                Wres.P1max = -wpP1MAXLow
-                                Wres.P2base = -wpP2BASELow
+                                Wres.Radius = -wpP1MAXLow
+                                Wres.Thickness = -wpP2BASELow
                                 ' Without assumed uplift the base pressure is negated; with it,
                                 ' the value from GenerateWavePressureBaseValues is kept as
                                 ' returned.
                                 If LowWaveBaseAssumeUplift = False Then pressure_leftBaseIfUplift *= -1
-                                Wres.pu_wave_baseL = pressure_leftBaseIfUplift
+                                Wres.Scale = pressure_leftBaseIfUplift
 
                             Case 0 'No influence
                             Case 1 'High wave pressures
@@ -113,14 +113,14 @@ Partial Module MOD_WavePressures
                                 If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Apply high wave pressures on left side")
 
                                 'Set data
-                                Wres.ELMAX = wpELMAX
-                                Wres.ELBOT = wpELBOT
-                                Wres.ELTOP = wpELTOP
+                                Wres.Spacing = wpELMAX
+                                Wres.Height = wpELBOT
+                                Wres.Depth = wpELTOP
 
-                                Wres.P1max = wpP1MAX
-                                Wres.P2base = wpP2BASE
+                                Wres.Radius = wpP1MAX
+                                Wres.Thickness = wpP2BASE
 
-                                Wres.pu_wave_baseL = pressure_left
+                                Wres.Scale = pressure_left
                         End Select
                     End If
                 End If
@@ -153,30 +153,30 @@ Partial Module MOD_WavePressures
                                 If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Apply retreating wave pressures on right side")
 
                                 'Set data
-                                Wres.ELMAX = wpELMAXLow
-                                Wres.ELBOT = wpELBOT
+                                Wres.Spacing = wpELMAXLow
+                                Wres.Height = wpELBOT
                                 ' ELwR equals ELwL in this sub, so the left level gives the same
                                 ' top on this side.
-                                Wres.ELTOP = ELwL
+                                Wres.Depth = ELwL
 
-                                Wres.P1max = -wpP1MAXLow
-                                Wres.P2base = -wpP2BASELow
+                                Wres.Radius = -wpP1MAXLow
+                                Wres.Thickness = -wpP2BASELow
 
                                 If LowWaveBaseAssumeUplift = False Then pressure_rightBaseIfUplift *= -1
-                                Wres.pu_wave_baseR = pressure_rightBaseIfUplift
+                                Wres.Bias = pressure_rightBaseIfUplift
                             Case 0 'No influence
                             Case 1 'High wave pressures
                                 If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Apply high wave pressures on right side")
 
                                 'Set data
-                                Wres.ELMAX = wpELMAX
-                                Wres.ELBOT = wpELBOT
-                                Wres.ELTOP = wpELTOP
+                                Wres.Spacing = wpELMAX
+                                Wres.Height = wpELBOT
+                                Wres.Depth = wpELTOP
 
-                                Wres.P1max = wpP1MAX
-                                Wres.P2base = wpP2BASE
+                                Wres.Radius = wpP1MAX
+                                Wres.Thickness = wpP2BASE
 
-                                Wres.pu_wave_baseR = pressure_right
+                                Wres.Bias = pressure_right
                         End Select
                     End If
                 End If

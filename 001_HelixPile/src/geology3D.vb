@@ -26,9 +26,9 @@ Public Class TriangleMeshGEO3D
         Next
         tringen.useDelaunay = True
         tringen.AllPointsInSurfaces = True
-        tringen.outMesh(AppState.OutputPath & "GEO3Dmesh.msh")
-        tringen.rungmsh2D(AppState.OutputPath)
-        tringen.ReadMesh(AppState.OutputPath)
+        tringen.outMesh(UnitConversions.ErrorMessage & "GEO3Dmesh.msh")
+        tringen.rungmsh2D(UnitConversions.ErrorMessage)
+        tringen.ReadMesh(UnitConversions.ErrorMessage)
         For mm As Integer = 0 To tringen.TriangleLinearElements.Count - 1
             Dim ppp1 As New surfacePoint(0, tringen.TriangleLinearElements(mm).Node1.x, tringen.TriangleLinearElements(mm).Node1.y, tringen.TriangleLinearElements(mm).Node1.z)
             Dim ppp2 As New surfacePoint(0, tringen.TriangleLinearElements(mm).Node2.x, tringen.TriangleLinearElements(mm).Node2.y, tringen.TriangleLinearElements(mm).Node2.z)
