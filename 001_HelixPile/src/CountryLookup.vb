@@ -8,6 +8,16 @@ Partial Module CountryLookup
     Public SelectedIndex As Integer = -1
     Public IsDirty As Boolean
 
+    Public Function ft2m(ByVal ft As Double) As Double
+        Return ft * 0.3048
+    End Function
+    Public Function in2m(ByVal inch As Double) As Double
+        Return inch * 0.0254
+    End Function
+    Public Function psf2ksf(ByVal psf As Double) As Double
+        Return psf / 1000
+    End Function
+
     Public Function GeneralInfo() As ProjectInfoHelper.ProjectInfo2
         Return Project3D.GeneralInfo
     End Function

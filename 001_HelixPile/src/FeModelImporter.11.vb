@@ -64,7 +64,7 @@ Partial Friend Class FeModelImporter
                     Dim ring As New RingItemSet()
                     Dim stepSize As Integer = BinaryResources.GetInt(2)
                     Dim lastIndex As Integer = BinaryResources.GetInt(1)
-                    Dim upper As Integer = segStart.Outline.Plan.PT.Count - BinaryResources.GetInt(0) - stepSize
+                    Dim upper As Integer = segStart.Outline.Plan.Points.Count - BinaryResources.GetInt(0) - stepSize
                     Dim nextIndex As Integer
                     Dim slabName As String
                     For k As Integer = BinaryResources.GetInt(1) To upper Step stepSize
@@ -80,7 +80,7 @@ Partial Friend Class FeModelImporter
                         lastIndex = k + stepSize
                     Next
                     nextIndex = BinaryResources.GetInt(1)
-                    slabName = ptStart.TAG & TextDecoder.Decode("", 57822) & CStr(segStart.Outline.Plan.PT.Count)
+                    slabName = ptStart.TAG & TextDecoder.Decode("", 57822) & CStr(segStart.Outline.Plan.Points.Count)
                     Dim closingSlab As FEslab3D = GetFEslabFromTunnelSectionPoints(segStart, segEnd, lastIndex, nextIndex, slabName, numNodes, isActive, plate, stiffness)
                     closingSlab.EnableModifiedGeometry(cylinder)
                     ring.Items.Add(closingSlab)
@@ -290,7 +290,7 @@ Partial Friend Class FeModelImporter
         cylinder = New postConGeom_Cylinder(axis, section.Radius)
         lastIndex = BinaryResources.GetInt(1)
         stiffness = BinaryResources.GetDouble(43) * Project.ModelProperties.cref_Slab
-        Dim upper As Integer = startSegment.Outline.Plan.PT.Count - BinaryResources.GetInt(0) - stepSize
+        Dim upper As Integer = startSegment.Outline.Plan.Points.Count - BinaryResources.GetInt(0) - stepSize
         Dim nextIndex As Integer
         Dim slabName As String
         For k As Integer = BinaryResources.GetInt(1) To upper Step stepSize
@@ -302,7 +302,7 @@ Partial Friend Class FeModelImporter
             lastIndex = k + stepSize
         Next
         nextIndex = BinaryResources.GetInt(1)
-        slabName = startPoint.TAG & TextDecoder.Decode("", 58996) & CStr(startSegment.Outline.Plan.PT.Count)
+        slabName = startPoint.TAG & TextDecoder.Decode("", 58996) & CStr(startSegment.Outline.Plan.Points.Count)
         closingSlab = GetFEslabFromTunnelSectionPoints(startSegment, endSegment, lastIndex, nextIndex, slabName, nodeCounter, activeStages, plate, stiffness)
         closingSlab.EnableModifiedGeometry(cylinder)
         ring.Items.Add(closingSlab)
@@ -365,10 +365,10 @@ Partial Friend Class FeModelImporter
                 Dim nodes As New List(Of FEnode3D)
                 Dim surchargeFactor As Double
                 Dim direction As SlabReinforcement.SlabPoint
-                Dim upper As Integer = perimeter.Plan.PT.Count - BinaryResources.GetInt(0)
+                Dim upper As Integer = perimeter.Plan.Points.Count - BinaryResources.GetInt(0)
                 For k As Integer = BinaryResources.GetInt(1) To upper Step stepSize
                     nodeCounter = nodeCounter + BinaryResources.GetInt(0)
-                    nodes.Add(New FEnode3D(nodeCounter, perimeter.Plan.PT(k).X, perimeter.Plan.PT(k).Y, perimeter.Plan.PT(k).Z, BinaryResources.GetInt(1)))
+                    nodes.Add(New FEnode3D(nodeCounter, perimeter.Plan.Points(k).X, perimeter.Plan.Points(k).Y, perimeter.Plan.Points(k).Z, BinaryResources.GetInt(1)))
                 Next
                 surchargeFactor = BinaryResources.GetDouble(85)
                 direction = New SlabReinforcement.SlabPoint() With {.X = point.DIR.x, .Y = point.DIR.y, .Z = point.DIR.z}

@@ -81,8 +81,8 @@ Partial Friend Class FeModelImporter
                     Dim enodelist3333 As New List(Of FEnode3D)
                     Dim dkstep As Integer = st_rangeii
                     Dim dkstart As Integer = 0
-                    For dk = dkstart To Fc.Plan.PT.Count - 1 Step dkstep
-                        enodelist3333.Add(New FEnode3D(0, Fc.Plan.PT(dk).X, Fc.Plan.PT(dk).Y, Fc.Plan.PT(dk).Z, 0))
+                    For dk = dkstart To Fc.Plan.Points.Count - 1 Step dkstep
+                        enodelist3333.Add(New FEnode3D(0, Fc.Plan.Points(dk).X, Fc.Plan.Points(dk).Y, Fc.Plan.Points(dk).Z, 0))
 
                     Next
 
@@ -177,28 +177,28 @@ Partial Friend Class FeModelImporter
                         Dim sc5 = ring.Items.Count
 
                         If PX1.LiningCenterLine Is Nothing Then
-                            For kP = 0 To PX1.Outline.Plan.PT.Count - 2
+                            For kP = 0 To PX1.Outline.Plan.Points.Count - 2
                                 ring.Items.Add(GetFEslabFromTunnelSectionPoints(PX1, PX2, kP, kP + 1, LC1.TAG & "_id_" & kP, current_excavation_type, CUT1, VL1, VL2))
 
                             Next
                             Dim DOlast05000 = False
                             If DOlast05000 = True Then
 
-                                ring.Items.Add(GetFEslabFromTunnelSectionPoints(PX1, PX2, PX1.Outline.Plan.PT.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.PT.Count, current_excavation_type, CUT1, VL1, VL2))
+                                ring.Items.Add(GetFEslabFromTunnelSectionPoints(PX1, PX2, PX1.Outline.Plan.Points.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.Points.Count, current_excavation_type, CUT1, VL1, VL2))
                             End If
 
                             ring.AddConnectionsFromStartToClose(DOlast05000, sc5, True)
 
                         Else
 
-                            For kP = 0 To PX1.LiningCenterLine.PT.Count - 2
+                            For kP = 0 To PX1.LiningCenterLine.Points.Count - 2
                                 ring.Items.Add(GetFEslabFromTunnelSectionCenterLinePoints(PX1, PX2, kP, kP + 1, LC1.TAG & "_id_" & kP, current_excavation_type, CUT1, VL1, VL2))
 
                             Next
                             Dim DOlast05000 = False
                             If DOlast05000 = True Then
 
-                                ring.Items.Add(GetFEslabFromTunnelSectionCenterLinePoints(PX1, PX2, PX1.Outline.Plan.PT.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.PT.Count, current_excavation_type, CUT1, VL1, VL2))
+                                ring.Items.Add(GetFEslabFromTunnelSectionCenterLinePoints(PX1, PX2, PX1.Outline.Plan.Points.Count - 1, 0, LC1.TAG & "_id_" & PX1.Outline.Plan.Points.Count, current_excavation_type, CUT1, VL1, VL2))
                             End If
 
                             ring.AddConnectionsFromStartToClose(DOlast05000, sc5, True)
@@ -282,27 +282,27 @@ Partial Friend Class FeModelImporter
 
         Dim cosi01 As New List(Of FEnode3D)
 
-        AddNodeToPerimeterFE(cosi01, pxA.Outline.Plan.PT(kp1), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxB.Outline.Plan.PT(kp1), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxB.Outline.Plan.PT(kp2), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxA.Outline.Plan.PT(kp2), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxA.Outline.Plan.Points(kp1), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxB.Outline.Plan.Points(kp1), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxB.Outline.Plan.Points(kp2), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxA.Outline.Plan.Points(kp2), current_excavation_type, 0)
 
-        Dim L3 As Double = GeometryHelpers.Node_Distance(pxA.Outline.Plan.PT(kp1), pxA.Outline.Plan.PT(kp2))
+        Dim L3 As Double = GeometryHelpers.Node_Distance(pxA.Outline.Plan.Points(kp1), pxA.Outline.Plan.Points(kp2))
 
         Dim L1, L2 As Double
         Dim prev1, next1, prev2, next2 As New SlabReinforcement.SlabPoint
 
-        next1 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.PT(kp1), pxA.Outline.Plan.PT(kp2))
+        next1 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.Points(kp1), pxA.Outline.Plan.Points(kp2))
 
-        next2 = GeometryHelpers.FindMidPoint(pxB.Outline.Plan.PT(kp1), pxB.Outline.Plan.PT(kp2))
+        next2 = GeometryHelpers.FindMidPoint(pxB.Outline.Plan.Points(kp1), pxB.Outline.Plan.Points(kp2))
 
         Dim kat_nor, kat_breadth As SlabReinforcement.SlabPoint
 
         kat_nor = GeometryHelpers.FindUnitVector(next1, next2)
 
-        prev1 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.PT(kp1), pxB.Outline.Plan.PT(kp1))
+        prev1 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.Points(kp1), pxB.Outline.Plan.Points(kp1))
 
-        prev2 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.PT(kp2), pxB.Outline.Plan.PT(kp2))
+        prev2 = GeometryHelpers.FindMidPoint(pxA.Outline.Plan.Points(kp2), pxB.Outline.Plan.Points(kp2))
 
         kat_breadth = GeometryHelpers.FindUnitVector(prev1, prev2)
 
@@ -320,27 +320,27 @@ Partial Friend Class FeModelImporter
     End Function
     Public Function GetFEslabFromTunnelSectionCenterLinePoints(ByRef pxA As TunnelData.LiningSegment, ByRef pxB As TunnelData.LiningSegment, ByRef kp1 As Integer, ByRef kp2 As Integer, ByRef linkID As String, ByRef current_excavation_type As Integer, ByRef cutsA() As Boolean, ByRef VL1 As WallDesign.UserPlate, ByRef VL2 As Double) As FEslab3D
         Dim cosi01 As New List(Of FEnode3D)
-        AddNodeToPerimeterFE(cosi01, pxA.LiningCenterLine.PT(kp1), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxB.LiningCenterLine.PT(kp1), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxB.LiningCenterLine.PT(kp2), current_excavation_type, 0)
-        AddNodeToPerimeterFE(cosi01, pxA.LiningCenterLine.PT(kp2), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxA.LiningCenterLine.Points(kp1), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxB.LiningCenterLine.Points(kp1), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxB.LiningCenterLine.Points(kp2), current_excavation_type, 0)
+        AddNodeToPerimeterFE(cosi01, pxA.LiningCenterLine.Points(kp2), current_excavation_type, 0)
 
 
-        Dim L3 As Double = GeometryHelpers.Node_Distance(pxA.LiningCenterLine.PT(kp1), pxA.LiningCenterLine.PT(kp2))
+        Dim L3 As Double = GeometryHelpers.Node_Distance(pxA.LiningCenterLine.Points(kp1), pxA.LiningCenterLine.Points(kp2))
         Dim L1, L2 As Double
         Dim prev1, next1, prev2, next2 As New SlabReinforcement.SlabPoint
 
-        next1 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.PT(kp1), pxA.LiningCenterLine.PT(kp2))
+        next1 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.Points(kp1), pxA.LiningCenterLine.Points(kp2))
 
-        next2 = GeometryHelpers.FindMidPoint(pxB.LiningCenterLine.PT(kp1), pxB.LiningCenterLine.PT(kp2))
+        next2 = GeometryHelpers.FindMidPoint(pxB.LiningCenterLine.Points(kp1), pxB.LiningCenterLine.Points(kp2))
 
         Dim kat_nor, kat_breadth As SlabReinforcement.SlabPoint
 
         kat_nor = GeometryHelpers.FindUnitVector(next1, next2)
 
-        prev1 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.PT(kp1), pxB.LiningCenterLine.PT(kp1))
+        prev1 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.Points(kp1), pxB.LiningCenterLine.Points(kp1))
 
-        prev2 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.PT(kp2), pxB.LiningCenterLine.PT(kp2))
+        prev2 = GeometryHelpers.FindMidPoint(pxA.LiningCenterLine.Points(kp2), pxB.LiningCenterLine.Points(kp2))
 
         kat_breadth = GeometryHelpers.FindUnitVector(prev1, prev2)
 

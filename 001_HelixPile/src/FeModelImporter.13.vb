@@ -6,10 +6,10 @@ Partial Friend Class FeModelImporter
                                             ByVal CrownTiebacks As Boolean) As List(Of FEtieback3D)
         Dim ring_nodes As New List(Of SlabReinforcement.SlabPoint)
 
-        ring_nodes.Add(DX_RING_START.Plan.PT(DX_RING_START.Plan.a).Clone)
-        ring_nodes.Add(DX_RING_END.Plan.PT(DX_RING_END.Plan.a).Clone)
-        ring_nodes.Add(DX_RING_END.Plan.PT(DX_RING_END.Plan.b).Clone)
-        ring_nodes.Add(DX_RING_START.Plan.PT(DX_RING_START.Plan.b).Clone)
+        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.a).Clone)
+        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.a).Clone)
+        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.b).Clone)
+        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.b).Clone)
 
         Dim mylist As New List(Of FEtieback3D)
 
@@ -25,7 +25,7 @@ Partial Friend Class FeModelImporter
                 If tieback_tags.Contains(ring_item.Tag) = False Then
 
                     Dim ring_start_x_new As SlabReinforcement.SlabPoint = ring_item.X_START.ToNode3D
-                    Dim max_index As Integer = DX_RING_START.Plan.PT.Count - 1
+                    Dim max_index As Integer = DX_RING_START.Plan.Points.Count - 1
                     'Find closest jack point to slab new node
                     Dim index_jack As Integer = DX_RING_START.Plan.FindClosestPointIndex(ring_start_x_new)
                     Dim index_jack_minus As Integer = index_jack - 1
@@ -36,8 +36,8 @@ Partial Friend Class FeModelImporter
                     If index_jack_plus > max_index Then
                         index_jack_plus = 0
                     End If
-                    Dim dx_jack_point_1 As Double = GeometryHelpers.Node_Distance(DX_RING_START.Plan.PT(index_jack_minus), ring_start_x_new)
-                    Dim dx_jack_point_2 As Double = GeometryHelpers.Node_Distance(DX_RING_START.Plan.PT(index_jack_plus), ring_start_x_new)
+                    Dim dx_jack_point_1 As Double = GeometryHelpers.Node_Distance(DX_RING_START.Plan.Points(index_jack_minus), ring_start_x_new)
+                    Dim dx_jack_point_2 As Double = GeometryHelpers.Node_Distance(DX_RING_START.Plan.Points(index_jack_plus), ring_start_x_new)
 
                     Dim b_min As Double = dx_jack_point_2
                     Dim center_node As New SlabReinforcement.SlabPoint

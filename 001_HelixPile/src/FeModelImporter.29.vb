@@ -34,29 +34,29 @@ Partial Friend Class FeModelImporter
             Dim beam3D = DirectCast(getComponent(Project.Walers(i).Tag), FEgenericBeam3D)
 
             Dim Psi = Project.Walers(i).GetHorizontalAngleRAD(Project.Nodes, Project.Connectors, Project.WallPerimeters, False) + BinaryResources.GetDouble(12) ' rad
-            For j = 0 To Project.Walers(i).d.l.Count - 1 Step +1
-                Project.Walers(i).d.RES(nfi).PI(j) = -beam3D.GetN(Project.Walers(i).d.l(j) - MeshTolerance)
-                Project.Walers(i).d.RES(nfi).PJ(j) = -beam3D.GetN(Project.Walers(i).d.l(j) + MeshTolerance)
+            For j = 0 To Project.Walers(i).Results.l.Count - 1 Step +1
+                Project.Walers(i).Results.RES(nfi).PI(j) = -beam3D.GetN(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).PJ(j) = -beam3D.GetN(Project.Walers(i).Results.l(j) + MeshTolerance)
 
-                Project.Walers(i).d.RES(nfi).VI(j) = beam3D.GetQ2(Project.Walers(i).d.l(j) - MeshTolerance)
-                Project.Walers(i).d.RES(nfi).VJ(j) = beam3D.GetQ2(Project.Walers(i).d.l(j) + MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).VI(j) = beam3D.GetQ2(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).VJ(j) = beam3D.GetQ2(Project.Walers(i).Results.l(j) + MeshTolerance)
 
-                Project.Walers(i).d.RES(nfi).MI(j) = -beam3D.GetM1(Project.Walers(i).d.l(j) - MeshTolerance)
-                Project.Walers(i).d.RES(nfi).MJ(j) = -beam3D.GetM1(Project.Walers(i).d.l(j) + MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).MI(j) = -beam3D.GetM1(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).MJ(j) = -beam3D.GetM1(Project.Walers(i).Results.l(j) + MeshTolerance)
 
-                Dim dx = beam3D.GetDX(Project.Walers(i).d.l(j) - MeshTolerance)
-                Dim dy = beam3D.GetDY(Project.Walers(i).d.l(j) - MeshTolerance)
-                Project.Walers(i).d.RES(nfi).DYI(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
-                dx = beam3D.GetDX(Project.Walers(i).d.l(j) + MeshTolerance)
-                dy = beam3D.GetDY(Project.Walers(i).d.l(j) + MeshTolerance)
-                Project.Walers(i).d.RES(nfi).DYJ(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
+                Dim dx = beam3D.GetDX(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Dim dy = beam3D.GetDY(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).DYI(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
+                dx = beam3D.GetDX(Project.Walers(i).Results.l(j) + MeshTolerance)
+                dy = beam3D.GetDY(Project.Walers(i).Results.l(j) + MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).DYJ(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
             Next j
-            Project.Walers(i).SetMaxMomentShearStage(Project.Walers(i).d.RES(nfi))
-            Project.Walers(i).d.MMax = Math.Max(Project.Walers(i).d.MMax, Project.Walers(i).d.RES(nfi).Mmax)
-            Project.Walers(i).d.Vmax = Math.Max(Project.Walers(i).d.Vmax, Project.Walers(i).d.RES(nfi).Vmax)
-            Project.Walers(i).d.Wmax = Math.Max(Project.Walers(i).d.Wmax, Project.Walers(i).d.RES(nfi).Wmax)
-            Project.Walers(i).d.QLmax = Math.Max(Project.Walers(i).d.QLmax, Project.Walers(i).d.RES(nfi).QLmax)
-            Project.Walers(i).d.Pmax = Math.Max(Project.Walers(i).d.Pmax, Project.Walers(i).d.RES(nfi).Pmax)
+            Project.Walers(i).SetMaxMomentShearStage(Project.Walers(i).Results.RES(nfi))
+            Project.Walers(i).Results.MMax = Math.Max(Project.Walers(i).Results.MMax, Project.Walers(i).Results.RES(nfi).Mmax)
+            Project.Walers(i).Results.Vmax = Math.Max(Project.Walers(i).Results.Vmax, Project.Walers(i).Results.RES(nfi).Vmax)
+            Project.Walers(i).Results.Wmax = Math.Max(Project.Walers(i).Results.Wmax, Project.Walers(i).Results.RES(nfi).Wmax)
+            Project.Walers(i).Results.QLmax = Math.Max(Project.Walers(i).Results.QLmax, Project.Walers(i).Results.RES(nfi).QLmax)
+            Project.Walers(i).Results.Pmax = Math.Max(Project.Walers(i).Results.Pmax, Project.Walers(i).Results.RES(nfi).Pmax)
         Next i
     End Sub
     Public Sub ParseToStruts_DKclasses(ByRef nfi As Integer) ' Strutsare Actuators and Struts

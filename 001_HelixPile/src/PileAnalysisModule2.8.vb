@@ -259,8 +259,8 @@ Partial Module PileAnalysisModule2
                 For pbi = 0 To ImposedLoads.Count - 1
 
                     'write to tcl file
-                    PrintLine(1, "" + CStr(seriesTag) + "" + CStr(ImposedLoads(pbi).b + 1) + "")
-                    PrintLine(1, "foreach node " + CStr(Nodes(0).id) + "" + CStr(ImposedLoads(pbi).Px) + "" + CStr(ImposedLoads(pbi).a) + "" + CStr(ImposedLoads(pbi).Pz) + "" + CStr(ImposedLoads(pbi).Mxx) + "" + CStr(ImposedLoads(pbi).Myy) + "" + CStr(0))
+                    PrintLine(1, "" + CStr(seriesTag) + "" + CStr(ImposedLoads(pbi).NodeId + 1) + "")
+                    PrintLine(1, "foreach node " + CStr(Nodes(0).id) + "" + CStr(ImposedLoads(pbi).ForceX) + "" + CStr(ImposedLoads(pbi).ForceY) + "" + CStr(ImposedLoads(pbi).ForceZ) + "" + CStr(ImposedLoads(pbi).MomentXX) + "" + CStr(ImposedLoads(pbi).MomentYY) + "" + CStr(0))
                     PrintLine(1, "# OutputCommands ")
                     seriesTag = seriesTag + 1
                 Next

@@ -1075,7 +1075,7 @@ Module ProjectExportHelpers
 
                 For Each holocut As TunnelData.ExtractionPerimeter In sectionHolo.Cuts
                     Dim chole As New DeepExLink.Polyline3D
-                    For Each nHolo As SlabReinforcement.SlabPoint In holocut.Plan.PT
+                    For Each nHolo As SlabReinforcement.SlabPoint In holocut.Plan.Points
                         chole.AddVertex(Node3DToVertexDX(nHolo))
                     Next
                     extractedSec.InnerPerimeters.Add(chole)

@@ -338,10 +338,10 @@ Partial Module MOD_PyPile
                 Next
                 'Record lateral dynamic patterns
                 For i = 0 To PointDynamicLoads.Count - 1
-                    Print(1, "pattern Plain " & patternCount & " " & PointDynamicLoads(i).excitationid + 1 & " {" & vbNewLine)
+                    Print(1, "pattern Plain " & patternCount & " " & PointDynamicLoads(i).NodeId + 1 & " {" & vbNewLine)
                     ' Dynamic loads always act on the pile head node, and the sixth component
                     ' (torsion) is written as 0.
-                    Print(1, "load " & PileNodes(0).id & " " & PointDynamicLoads(i).Px & " " & PointDynamicLoads(i).Py & " " & PointDynamicLoads(i).Pz & " " & PointDynamicLoads(i).Mxx & " " & PointDynamicLoads(i).Myy & " " & 0 & vbNewLine)
+                    Print(1, "load " & PileNodes(0).id & " " & PointDynamicLoads(i).ForceX & " " & PointDynamicLoads(i).ForceY & " " & PointDynamicLoads(i).ForceZ & " " & PointDynamicLoads(i).MomentXX & " " & PointDynamicLoads(i).MomentYY & " " & 0 & vbNewLine)
                     Print(1, "}" & vbNewLine)
                     patternCount = patternCount + 1
                 Next

@@ -30,16 +30,16 @@ Partial Module MOD_PyPile
             If Math.Abs(loads.TotalLoadYmin(stage)) > momentY Then
                 momentY = loads.TotalLoadYmin(stage)
             End If
-            PointLoads(PointLoads.Count - 1).Px = PointLoad
-            PointLoads(PointLoads.Count - 1).Py = momentY
+            PointLoads(PointLoads.Count - 1).ForceX = PointLoad
+            PointLoads(PointLoads.Count - 1).ForceY = momentY
             ' Compression is stored as negative Pz. Mx goes to Myy and My goes to Mxx, both with
             ' their signs flipped.
-            PointLoads(PointLoads.Count - 1).Pz = -loads.TotalLoadZcomp(stage)
-            PointLoads(PointLoads.Count - 1).Myy = -loads.TotalLoadMx(stage)
-            PointLoads(PointLoads.Count - 1).Mxx = -loads.TotalLoadMy(stage)
-            PointLoads(PointLoads.Count - 1).x = loads.X
-            PointLoads(PointLoads.Count - 1).z = loads.Z
-            PointLoads(PointLoads.Count - 1).y = loads.Y
+            PointLoads(PointLoads.Count - 1).ForceZ = -loads.TotalLoadZcomp(stage)
+            PointLoads(PointLoads.Count - 1).MomentYY = -loads.TotalLoadMx(stage)
+            PointLoads(PointLoads.Count - 1).MomentXX = -loads.TotalLoadMy(stage)
+            PointLoads(PointLoads.Count - 1).CoordX = loads.X
+            PointLoads(PointLoads.Count - 1).CoordZ = loads.Z
+            PointLoads(PointLoads.Count - 1).CoordY = loads.Y
         End Sub
         Public Sub addPrestress(ByRef isprestressed As Boolean, ByRef prestressForce As Double, ByRef LPrestress As Double)
             Me.isprestressed = isprestressed
@@ -53,12 +53,12 @@ Partial Module MOD_PyPile
                 For i = 0 To loads.MyLoads.Count - 1
                     If (loads.MyLoads(i).isDynamicExcitation = True) Then
                         PointDynamicLoads.Add(New NodeLoad)
-                        PointDynamicLoads.Last.excitationid = loads.MyLoads(i).excitationMultiplierId
-                        PointDynamicLoads.Last.Px = loads.MyLoads(i).FX(stage)
-                        PointDynamicLoads.Last.Py = loads.MyLoads(i).FY(stage)
-                        PointDynamicLoads.Last.Pz = -loads.MyLoads(i).FZ(stage)
-                        PointDynamicLoads.Last.Myy = -loads.MyLoads(i).Mx(stage)
-                        PointDynamicLoads.Last.Mxx = -loads.MyLoads(i).My(stage)
+                        PointDynamicLoads.Last.NodeId = loads.MyLoads(i).excitationMultiplierId
+                        PointDynamicLoads.Last.ForceX = loads.MyLoads(i).FX(stage)
+                        PointDynamicLoads.Last.ForceY = loads.MyLoads(i).FY(stage)
+                        PointDynamicLoads.Last.ForceZ = -loads.MyLoads(i).FZ(stage)
+                        PointDynamicLoads.Last.MomentYY = -loads.MyLoads(i).Mx(stage)
+                        PointDynamicLoads.Last.MomentXX = -loads.MyLoads(i).My(stage)
 
                     End If
                 Next

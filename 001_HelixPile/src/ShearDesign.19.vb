@@ -219,11 +219,11 @@ Partial Module ShearDesign
         End Function
         Public Function Return_Fcm_Slab(ByRef gSlab As SlabReinforcement.RcSlab, ByRef design As ProjectInfoHelper.ProjectInfo2) As Double
             '11.3.1 Mean compressive strength 
-            Return (gSlab.Sections(BinaryResources.GetInt(1)).Fc * UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d + BinaryResources.GetDouble(93)) * (UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d)
+            Return (gSlab.Sections(BinaryResources.GetInt(1)).ConcreteStrength * UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d + BinaryResources.GetDouble(93)) * (UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d)
         End Function
         Public Function Return_Fctm(ByRef gSlab As SlabReinforcement.RcSlab, ByRef design As ProjectInfoHelper.ProjectInfo2) As Double
             'Mean axial tensile strength
-            Dim temp As Double = gSlab.Sections(BinaryResources.GetInt(1)).Fc * UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d
+            Dim temp As Double = gSlab.Sections(BinaryResources.GetInt(1)).ConcreteStrength * UnitConversions.MaterialTable(design.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d
             Dim Fcm As Double
             Dim rtn As Double
             Fcm = Return_Fcm_Slab(gSlab, design)
@@ -241,10 +241,10 @@ Partial Module ShearDesign
             Return rtn
         End Function
         Public Function Return_Fcd_Slab(ByRef gSlab As SlabReinforcement.RcSlab, ByRef s As Integer, ByRef gammaC As Double, ByRef gACC As Double, ByRef alpha_t As Double) As Double
-            Return Math.Round(alpha_t * gSlab.Sections(s).Fc / gammaC, BinaryResources.GetInt(2))
+            Return Math.Round(alpha_t * gSlab.Sections(s).ConcreteStrength / gammaC, BinaryResources.GetInt(2))
         End Function
         Public Function Return_Fcd_Slab_with_string(ByRef gSlab As SlabReinforcement.RcSlab, ByRef s As Integer, ByRef gammaC As Double, ByRef gACC As Double, ByRef alpha_t As Double, ByRef gReport As FormulaFormatting.FractionBuilder) As Double
-            Dim rtn As Double = gACC * alpha_t * gSlab.Sections(s).Fc / gammaC
+            Dim rtn As Double = gACC * alpha_t * gSlab.Sections(s).ConcreteStrength / gammaC
             rtn = Math.Round(rtn, BinaryResources.GetInt(2))
             If IsActive Then
                 Dim tmp As String
@@ -255,7 +255,7 @@ Partial Module ShearDesign
 
         End Function
         Public Function Return_Fyd_slab(ByRef gSlab As SlabReinforcement.RcSlab, ByRef s As Integer, ByRef gammaFsteel As Double, ByRef gReport As FormulaFormatting.FractionBuilder) As Double
-            Return Math.Round(gSlab.Sections(s).Fy / gammaFsteel, BinaryResources.GetInt(2))
+            Return Math.Round(gSlab.Sections(s).SteelYield / gammaFsteel, BinaryResources.GetInt(2))
 
 
         End Function

@@ -14,7 +14,7 @@ Partial Module ShearDesign
                 As_min_calc = Return_As_min_calc(b, php, pd_Req, txt, db, dr)
                 Return_As_min = Math.Max(As_min_calc, As_min_Nom)
             ElseIf dv.IsACI() Then
-                Return_As_min = ACI_Slab_ShrinkageReinforcement(b.Sections(php).Fy, db.Scale, b.Sections(php).h, dr, db)
+                Return_As_min = ACI_Slab_ShrinkageReinforcement(b.Sections(php).SteelYield, db.Scale, b.Sections(php).Height, dr, db)
             End If
 
             Return_As_min = Math.Round(Return_As_min, db.Precision + 1)
@@ -74,7 +74,7 @@ Partial Module ShearDesign
         End Function
 
         Public Function EC2_Return_Smax_slab(ByRef b As SlabReinforcement.RcSlab, ByRef php As Integer, ByRef sel As SlabDesign.Rebar, ByRef Vz As Double, ByRef Ast_max As Double, ByRef txt As String, ByRef db As ProjectInfoHelper.ProjectInfo2, ByRef dv As ConcreteCodeDefaults.ConcreteCode, ByRef dr As FormulaFormatting.FractionBuilder) As Double
-            Dim Section_Thickness = b.Sections(php).h
+            Dim Section_Thickness = b.Sections(php).Height
 
             Dim Smax_calc_slab As Double = Return_Smax_calc_slab(sel, Ast_max, txt, db, dr)
             Dim Smax_nom_slab As Double = EC2_Slab_MaxReinforcementSpacing(b, php, db)
@@ -96,7 +96,7 @@ Partial Module ShearDesign
         ''' <param name="b">Slab section data</param>
         Public Function EC2_Slab_MaxReinforcementSpacing(ByRef b As SlabReinforcement.RcSlab, ByRef php As Integer, ByRef db As ProjectInfoHelper.ProjectInfo2) As Double
             EC2_Slab_MaxReinforcementSpacing = BinaryResources.GetDouble(288)
-            Dim hhh As Double = b.Sections(php).h
+            Dim hhh As Double = b.Sections(php).Height
             If db.UnitSystem <> 2 Then
                 Dim rfd As Double = UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(db.UnitSystem - 1).Dx
                 EC2_Slab_MaxReinforcementSpacing *= rfd

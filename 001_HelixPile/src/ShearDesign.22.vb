@@ -64,15 +64,15 @@ Partial Module ShearDesign
                     Dim Smax1 As Double
 
 
-                    Smax = Return_Smax_slab_Place(Slab, SlabIndex, Slab.Sections(SlabIndex).BarsX(0), Slab.MomentY(1), As_min, Smax1, Calc_Report, DesignCode, _DesignCodeCalculationCoefficient, Output, Maxspacing2, nVer)
+                    Smax = Return_Smax_slab_Place(Slab, SlabIndex, Slab.Sections(SlabIndex).BottomRebars(0), Slab.MomentY(1), As_min, Smax1, Calc_Report, DesignCode, _DesignCodeCalculationCoefficient, Output, Maxspacing2, nVer)
                     Slab.Sections(SlabIndex).SpacingY(0) = Int(Smax / Spacing_Accuracy) * Spacing_Accuracy
                     Dim Spacing As Double = Slab.Sections(SlabIndex).SpacingY(0) * Spacing_Accuracy
 
-                    Calc_Report &= "Spacing = " & Slab.Sections(SlabIndex).BarsY(0).Name & " @" & Spacing
+                    Calc_Report &= "Spacing = " & Slab.Sections(SlabIndex).BottomRebars2(0).Name & " @" & Spacing
 
 
                     Dim Line As String = TextDecoder.Decode("", 59292) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2905)) & TextDecoder.Decode("", 61139)
-                    Line &= " R" & Slab.Sections(SlabIndex).BarsY(0).Name & " @" & Spacing & " cm"
+                    Line &= " R" & Slab.Sections(SlabIndex).BottomRebars2(0).Name & " @" & Spacing & " cm"
                     Output.Formulas.Add(Line)
 
                     Calc_Report &= vbCrLf
@@ -105,7 +105,7 @@ Partial Module ShearDesign
                     Output.Formulas.Add(TextDecoder.Decode("", 58107))
 
                     Line = "Based on moment in local y we will provide"
-                    Line &= " R" & Slab.Sections(SlabIndex).BarsX(0).Name & " @" & Spacing2 & " cm"
+                    Line &= " R" & Slab.Sections(SlabIndex).BottomRebars(0).Name & " @" & Spacing2 & " cm"
                     Output.Formulas.Add(Line)
 
 
@@ -134,17 +134,17 @@ Partial Module ShearDesign
                     Dim Smax1 As Double
 
 
-                    Smax = Return_Smax_slab_Place(Slab, SlabIndex, Slab.Sections(SlabIndex).BarsX(0), Slab.MomentX(1), As_min, Smax1, Calc_Report, DesignCode, _DesignCodeCalculationCoefficient, Output, Maxspacing2, nVer)
+                    Smax = Return_Smax_slab_Place(Slab, SlabIndex, Slab.Sections(SlabIndex).BottomRebars(0), Slab.MomentX(1), As_min, Smax1, Calc_Report, DesignCode, _DesignCodeCalculationCoefficient, Output, Maxspacing2, nVer)
 
                     Slab.Sections(SlabIndex).SpacingX(0) = Int(Smax / Spacing_Accuracy) * Spacing_Accuracy
 
 
                     Dim Spacing As Double = Slab.Sections(SlabIndex).SpacingX(0) * Spacing_Accuracy
 
-                    Calc_Report &= "Spacing = " & Slab.Sections(SlabIndex).BarsX(0).Name & " @" & Spacing & vbCrLf
+                    Calc_Report &= "Spacing = " & Slab.Sections(SlabIndex).BottomRebars(0).Name & " @" & Spacing & vbCrLf
 
                     Dim Line As String = TextDecoder.Decode("", 59292) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2905)) & TextDecoder.Decode("", 61139)
-                    Line &= " R" & Slab.Sections(SlabIndex).BarsX(0).Name & " @" & Spacing & " cm"
+                    Line &= " R" & Slab.Sections(SlabIndex).BottomRebars(0).Name & " @" & Spacing & " cm"
                     Output.Formulas.Add(Line)
 
                     Calc_Report &= vbCrLf
@@ -175,7 +175,7 @@ Partial Module ShearDesign
                     Output.Formulas.Add(TextDecoder.Decode("", 58107))
 
                     Line = TextDecoder.Decode("", 59292) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2905)) & TextDecoder.Decode("", 61139)
-                    Line &= " R" & Slab.Sections(SlabIndex).BarsY(0).Name & " @" & Spacing2 & " cm"
+                    Line &= " R" & Slab.Sections(SlabIndex).BottomRebars2(0).Name & " @" & Spacing2 & " cm"
                     Output.Formulas.Add(Line)
 
             End Select

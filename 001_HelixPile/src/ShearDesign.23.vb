@@ -37,9 +37,9 @@ Partial Module ShearDesign
             Frm_Print_Rpt.Formulas.Add(TextDecoder.Decode("", 63592) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2908)) & TextDecoder.Decode("", 62516))
             Frm_Print_Rpt.Formulas.Add(TextDecoder.Decode("", 60782))
             Slabtmn_X_t = Slab_Return_As_min(VSlab, iSlab, Slabtmn_X, Slabtmn_mn_X, WX, VTxt, Units, Frm_Print_Rpt, DCd, VCrack)
-            MyUstdxs = Return_Smax_slab_Place(VSlab, iSlab, VSlab.Sections(iSlab).b(BinaryResources.GetInt(1)), VSlab.MomentY(BinaryResources.GetInt(0)), Slabtmn_X_t, MyXth, VTxt _
+            MyUstdxs = Return_Smax_slab_Place(VSlab, iSlab, VSlab.Sections(iSlab).BottomRebars(BinaryResources.GetInt(1)), VSlab.MomentY(BinaryResources.GetInt(0)), Slabtmn_X_t, MyXth, VTxt _
                         , Units, DCd, Frm_Print_Rpt, Z, ChSecReinf)
-            VSlab.Sections(iSlab).f(BinaryResources.GetInt(1)) = Int(MyUstdxs / SqBar1) * SqBar1
+            VSlab.Sections(iSlab).SpacingX(BinaryResources.GetInt(1)) = Int(MyUstdxs / SqBar1) * SqBar1
 
             If Z > BinaryResources.GetDouble(8) Then
                 Frm_Print_Rpt.Add_SimpleText(TextDecoder.Decode("", 61306))
@@ -48,10 +48,10 @@ Partial Module ShearDesign
                 Frm_Print_Rpt.Add_SimpleText(TextDecoder.Decode("", 57495))
             End If
 
-            MyX1 = VSlab.Sections(iSlab).f(BinaryResources.GetInt(1))
-            VTxt = VTxt & TextDecoder.Decode("", 59842) & VSlab.Sections(iSlab).b(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 57878) & CStr(MyX1) & TextDecoder.Decode("", 63632)
+            MyX1 = VSlab.Sections(iSlab).SpacingX(BinaryResources.GetInt(1))
+            VTxt = VTxt & TextDecoder.Decode("", 59842) & VSlab.Sections(iSlab).BottomRebars(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 57878) & CStr(MyX1) & TextDecoder.Decode("", 63632)
             sDx = TextDecoder.Decode("", 63592) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2905)) & TextDecoder.Decode("", 62427)
-            sDx = sDx & TextDecoder.Decode("", 59301) & VSlab.Sections(iSlab).b(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 62742) & CStr(MyX1) & TextDecoder.Decode("", 58198)
+            sDx = sDx & TextDecoder.Decode("", 59301) & VSlab.Sections(iSlab).BottomRebars(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 62742) & CStr(MyX1) & TextDecoder.Decode("", 58198)
             Frm_Print_Rpt.Formulas.Add(sDx)
             VTxt &= TextDecoder.Decode("", 63632)
             Frm_Print_Rpt.Formulas.Add(TextDecoder.Decode("", 59495))
@@ -68,9 +68,9 @@ Partial Module ShearDesign
             Frm_Print_Rpt.Formulas.Add(TextDecoder.Decode("", 57655))
             VSlab.Sections(iSlab).Direction = BinaryResources.GetInt(1)
             Slabtmn_Y_t = Slab_Return_As_min(VSlab, iSlab, Slabtmn_Y, Slabtmn_mn_Y, WY, VTxt, Units, Frm_Print_Rpt, DCd, VCrack)
-            MyUstdys = Return_Smax_slab_Place(VSlab, iSlab, VSlab.Sections(iSlab).b(BinaryResources.GetInt(1)), VSlab.MomentX(BinaryResources.GetInt(0)), _
+            MyUstdys = Return_Smax_slab_Place(VSlab, iSlab, VSlab.Sections(iSlab).BottomRebars(BinaryResources.GetInt(1)), VSlab.MomentX(BinaryResources.GetInt(0)), _
                                         Slabtmn_Y_t, MyYth, VTxt, Units, DCd, Frm_Print_Rpt, Z2, ChSecReinf)
-            VSlab.Sections(iSlab).g(BinaryResources.GetInt(1)) = Int(MyUstdys / SqBar1) * SqBar1
+            VSlab.Sections(iSlab).SpacingY(BinaryResources.GetInt(1)) = Int(MyUstdys / SqBar1) * SqBar1
             If Z2 > BinaryResources.GetDouble(8) Then
                 Frm_Print_Rpt.Add_SimpleText(TextDecoder.Decode("", 61306))
                 Frm_Print_Rpt.Add_SimpleText(TextDecoder.Decode("", 61439))
@@ -78,10 +78,10 @@ Partial Module ShearDesign
                 Frm_Print_Rpt.Add_SimpleText(TextDecoder.Decode("", 57495))
             End If
 
-            MyY1 = VSlab.Sections(iSlab).g(BinaryResources.GetInt(1))
-            VTxt = VTxt & TextDecoder.Decode("", 60186) & VSlab.Sections(iSlab).c(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 57878) & CStr(MyY1)
+            MyY1 = VSlab.Sections(iSlab).SpacingY(BinaryResources.GetInt(1))
+            VTxt = VTxt & TextDecoder.Decode("", 60186) & VSlab.Sections(iSlab).BottomRebars2(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 57878) & CStr(MyY1)
             sDy = TextDecoder.Decode("", 63592) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2905)) & TextDecoder.Decode("", 62427)
-            sDy = sDy & TextDecoder.Decode("", 59301) & VSlab.Sections(iSlab).c(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 62742) & CStr(MyY1) & TextDecoder.Decode("", 58198)
+            sDy = sDy & TextDecoder.Decode("", 59301) & VSlab.Sections(iSlab).BottomRebars2(BinaryResources.GetInt(1)).Name & TextDecoder.Decode("", 62742) & CStr(MyY1) & TextDecoder.Decode("", 58198)
 
             Frm_Print_Rpt.Formulas.Add(sDy)
             VTxt &= TextDecoder.Decode("", 63632)

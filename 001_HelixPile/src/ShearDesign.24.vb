@@ -57,7 +57,7 @@ Partial Friend Module ShearDesign
             _Value.Formulas.Add(TextDecoder.Decode("", 60428))
             _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2830)) & TextDecoder.Decode("", 58795))
             _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2911)) & TextDecoder.Decode("", 57508) & Rebar.LengthX & TextDecoder.Decode("", 57923) & txtf.Panel & TextDecoder.Decode("", 57377) & Rebar.LengthY & TextDecoder.Decode("", 57923) & txtf.Panel & TextDecoder.Decode("", 58795))
-            _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2912)) & TextDecoder.Decode("", 62387) & Rebar.Sections(0).h & TextDecoder.Decode("", 57923) & txtf.Finish & TextDecoder.Decode("", 58795))
+            _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2912)) & TextDecoder.Decode("", 62387) & Rebar.Sections(0).Height & TextDecoder.Decode("", 57923) & txtf.Finish & TextDecoder.Decode("", 58795))
 
             _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2913)) & TextDecoder.Decode("", 58795))
             _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2914)) & TextDecoder.Decode("", 57872) & Rebar.MomentY(0) & TextDecoder.Decode("", 57923) & txtf.Packaging & TextDecoder.Decode("", 63713) & Rebar.ShearY(0) & TextDecoder.Decode("", 57923) & txtf.Material & TextDecoder.Decode("", 58795))
@@ -69,14 +69,14 @@ Partial Friend Module ShearDesign
             _Value.Formulas.Add(TextDecoder.Decode("", 60201) & SelectConfigTextByIndex(BinaryResources.GetInt(2918)) & TextDecoder.Decode("", 57872) & Rebar.MomentY(1) & TextDecoder.Decode("", 57923) & txtf.Packaging & TextDecoder.Decode("", 62370) & Rebar.MomentX(1) & TextDecoder.Decode("", 57923) & txtf.Packaging & TextDecoder.Decode("", 58795))
 
             If Code.IsEC2 Then
-                _Value.Formulas.Add(TextDecoder.Decode("", 57629) & Rebar.Sections(0).Fc & TextDecoder.Decode("", 57923) & txtf.Hardener & TextDecoder.Decode("", 58795))
+                _Value.Formulas.Add(TextDecoder.Decode("", 57629) & Rebar.Sections(0).ConcreteStrength & TextDecoder.Decode("", 57923) & txtf.Hardener & TextDecoder.Decode("", 58795))
                 Return_Fcd_Slab_with_string(Rebar, 0, Code.gConc, Code.TensionStrength, CoverGlobal, _Value)
-                _Value.Formulas.Add(TextDecoder.Decode("", 61789) & Rebar.Sections(0).Fy & TextDecoder.Decode("", 57923) & txtf.Hardener & TextDecoder.Decode("", 58795))
+                _Value.Formulas.Add(TextDecoder.Decode("", 61789) & Rebar.Sections(0).SteelYield & TextDecoder.Decode("", 57923) & txtf.Hardener & TextDecoder.Decode("", 58795))
                 Return_Fyd_slab_with_string(Rebar, 0, Code.gSteel, _Value)
             End If
             If Code.IsACI Then
-                _Value.Add_SimpleEqual(TextDecoder.Decode("", 63722), "νs", CStr(Math.Round(Rebar.Sections(0).Fc, txtf.Style)), txtf.Hardener)
-                _Value.Add_SimpleEqual(TextDecoder.Decode("", 63722), TextDecoder.Decode("", 62715), CStr(Math.Round(Rebar.Sections(0).Fy, txtf.Style)), txtf.Hardener)
+                _Value.Add_SimpleEqual(TextDecoder.Decode("", 63722), "νs", CStr(Math.Round(Rebar.Sections(0).ConcreteStrength, txtf.Style)), txtf.Hardener)
+                _Value.Add_SimpleEqual(TextDecoder.Decode("", 63722), TextDecoder.Decode("", 62715), CStr(Math.Round(Rebar.Sections(0).SteelYield, txtf.Style)), txtf.Hardener)
             End If
 
             _Value.Formulas.Add(TextDecoder.Decode("", 60428))

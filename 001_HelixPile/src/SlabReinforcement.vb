@@ -371,6 +371,10 @@ Partial Friend Module SlabReinforcement
         Public Diameters() As Double
         Public Areas() As Double
         Public Ratio As Double
+        Public Dx, Dy, Spacing As Double
+        Public SpacingX(0), SpacingY(0) As Double
+        Public As_UL_slab(1), As_DL_slab(1), Extra_reinf_area(1) As Double
+        Public spacing_UL_slab(1), spacing_DL_slab(1) As SlabDesign.Rebar
 
         Public Const Option01 As Integer = 0
         Public Const Option02 As Integer = 1

@@ -33,7 +33,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).TieRods.bg.Count > 0 Then
+                    If MyProject.Walls(i).TieRods.FootingPiles.Count > 0 Then
                         UseAnchors = True
                         Exit For
                     End If
@@ -54,7 +54,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).TieRods.bg.Count = 0 Then
+                    If MyProject.Walls(i).TieRods.FootingPiles.Count = 0 Then
                         UseAnchors = True
                         Exit For
                     End If

@@ -554,7 +554,7 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.FootingPiles.Count > 0) Then
                                 MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheck())
                             End If
                         Next
@@ -601,7 +601,7 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.FootingPiles.Count > 0) Then
                                 MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheckSTR())
                             End If
                         Next
@@ -652,7 +652,7 @@ Partial Module SummaryTableBuilder
                     Try
                         MaxPileCheck = -1
                         For ii = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.Piles.Count > 0) Then
+                            If MyWallsArray(jjj).UseRT_Wall(ii) AndAlso (MyWallsArray(jjj).Walls(ii).TieRods.GeneralType = 3 And MyWallsArray(jjj).Walls(ii).TieRods.FootingPiles.Count > 0) Then
                                 MaxPileCheck = Math.Max(MaxPileCheck, MyWallsArray(jjj).Walls(ii).TieRods.ReturnMaxPileCheckGEO())
                             End If
                         Next

@@ -215,7 +215,7 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.FootingPiles.Count > 0 Then
                                 pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheck)
                             End If
                         End If
@@ -250,7 +250,7 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.FootingPiles.Count > 0 Then
                                 pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheckSTR)
                             End If
                         End If
@@ -285,7 +285,7 @@ Partial Module SummaryTableBuilder
                         Dim pil As Double = 0.0F
                         Jsa = CurrentWallIndex
                         If MySoil.UseRT_Wall(Jsa) = True Then
-                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.bg.Count > 0 Then
+                            If MySoil.Walls(Jsa).TieRods.GeneralType = 3 And MySoil.Walls(Jsa).TieRods.FootingPiles.Count > 0 Then
                                 pil = Math.Max(pil, MySoil.Walls(Jsa).TieRods.ReturnMaxPileCheckGEO)
                             End If
                         End If

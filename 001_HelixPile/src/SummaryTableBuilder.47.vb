@@ -334,7 +334,7 @@ Partial Module SummaryTableBuilder
             Try
                 If Me.Walls(wallIndex).Stages(stage).WallInstalled = True Then
                     If Not (Me.Walls(wallIndex).MyWall.WallIsInclined) Then
-                        If wall.UseRT_Wall Then wall.L = Me.Walls(wallIndex).TieRods.H
+                        If wall.UseRT_Wall Then wall.L = Me.Walls(wallIndex).TieRods.WallHeight
                         ReturnActiveWallBottom = wall.Top - wall.L
                     Else
                         angle = GeometryHelpers.ToRadians(wall.BetaWall)

@@ -328,7 +328,7 @@ Partial Friend Module SummaryTableBuilder
                 Dim SoilIndexCore As Integer = BreakwaterGenerateArmorTypeIndex(sm, bw.SOIL_TAG_CORE, BinaryResources.GetInt(16))
                 Dim crestwidth As Double = Me.Walls(0).MyWall.Top - Me.Walls(0).MyWall.L
                 If Me.Walls(0).MyWall.UseRT_Wall = True Then
-                    crestwidth = Me.Walls(0).MyWall.Top - sm.WallDataItems(Me.Walls(0).MyWall.MyRT_WallIndex).H
+                    crestwidth = Me.Walls(0).MyWall.Top - sm.WallDataItems(Me.Walls(0).MyWall.MyRT_WallIndex).WallHeight
                 End If
 
                 If Me.Walls(0).Stages(0).LeftSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then

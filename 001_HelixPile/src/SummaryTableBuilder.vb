@@ -190,7 +190,7 @@ smr1:
                     For y = 1 To _SD.GetNumberOfWalls()
                         If _SD.UseRT_Wall(y) Then
                             If _SD.Walls(y).TieRods.GeneralType = enmWallTypeNVL.Pile Then
-                                If _SD.Walls(y).TieRods.bg.Count > 1 Then
+                                If _SD.Walls(y).TieRods.FootingPiles.Count > 1 Then
                                     If _SD.Walls(y).TieRods.ReturnMaxPileCheck() >= Epsilon Then
                                         counter = 3
                                         GoTo smrfin

@@ -44,10 +44,10 @@ Partial Module WallDesign
 
         If retainingWall.UseRT_Wall Then
             If project.WallDataItems(retainingWall.MyRT_WallIndex).Type <> BinaryResources.GetInt(24) Then
-                botOfWall = retainingWall.Top - project.WallDataItems(retainingWall.MyRT_WallIndex).H
+                botOfWall = retainingWall.Top - project.WallDataItems(retainingWall.MyRT_WallIndex).WallHeight
                 ' L is overwritten on the caller's wall object, and later steps use Top - L as the
                 ' wall bottom.
-                retainingWall.L = project.WallDataItems(retainingWall.MyRT_WallIndex).H
+                retainingWall.L = project.WallDataItems(retainingWall.MyRT_WallIndex).WallHeight
                 If project.WallDataItems(retainingWall.MyRT_WallIndex).UseKey Then
                     botOfWall = botOfWall - project.WallDataItems(retainingWall.MyRT_WallIndex).Yk
                     retainingWall.L += project.WallDataItems(retainingWall.MyRT_WallIndex).Yk
