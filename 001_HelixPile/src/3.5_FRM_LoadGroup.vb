@@ -3,6 +3,7 @@ Partial Public Class FRM_LoadGroup
     Private MyLOADGROUP As Loads.LoadGroup
     Private MyN As Integer
     Private IsUpdating As Boolean
+    Private MyGeneralFemModel As Integer = UnitConversions.SelectedLoadCase 'the design section being edited
 
     Friend Sub New(ByRef MainLoadGroup As Loads.LoadGroup, ByRef PID As Integer)
         ' This call is required by the designer.
@@ -398,5 +399,67 @@ Partial Public Class FRM_LoadGroup
 
             End Try
         End If
+    End Sub
+    Private Sub UdpateForm(ByRef A As Loads.BasicLoad, ByVal N As Integer)
+        TXT_name.Text = A.Name
+        CBX_Type.SelectedIndex = A.Type
+        CHK_IsActive.Checked = A.IsActive(N)
+        CHK_ApplySameAllStages.Checked = A.IsSameAllStages
+        TXT_Fx.Text = A.FX(N) : TXT_Fyy.Text = A.FY(N) : TXT_FZ.Text = A.FZ(N)
+        TXT_Mx.Text = A.Mx(N) : TXT_My.Text = A.My(N)
+        TXT_X.Text = A.OffsetX : TXT_Y.Text = A.OffsetY
+        CHBX_isdynamic.Checked = A.isDynamicExcitation
+        If A.isDynamicExcitation AndAlso A.excitationMultiplierId < CBX_dynamicMultipliers.Items.Count Then CBX_dynamicMultipliers.SelectedIndex = A.excitationMultiplierId
+        UpdateGrid(A, DGR)
+    End Sub
+    Private Sub getForm(ByRef A As Loads.BasicLoad)
+        A.Name = TXT_name.Text
+        If CBX_Type.SelectedIndex >= 0 Then A.Type = CBX_Type.SelectedIndex
+        A.SetIsPermanent()
+        A.IsSameAllStages = CHK_ApplySameAllStages.Checked
+        PassSameLoadAllstages1(A)
+    End Sub
+    Private Sub RBTN_New1_Click(sender As Object, e As EventArgs)
+        MyLOADGROUP.AddLoad(CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1)
+        UpdateLoadList(MyLOADGROUP, LST)
+        LST.SelectedIndex = LST.Items.Count - 1
+    End Sub
+    Private Sub RBTN_Delete1_Click(sender As Object, e As EventArgs)
+        Dim SelIndex As Integer = LST.SelectedIndex
+        If SelIndex < 0 Then Exit Sub
+        MyLOADGROUP.MyLoads.RemoveAt(SelIndex)
+        UpdateLoadList(MyLOADGROUP, LST)
+        LST.SelectedIndex = Math.Min(SelIndex, LST.Items.Count - 1)
+    End Sub
+    Private Sub CBX_Type_SelectedItemCommitted(sender As Object, e As EventArgs)
+        If IsUpdating OrElse LST.SelectedIndex < 0 OrElse CBX_Type.SelectedIndex < 0 Then Exit Sub
+        Dim SelIndex As Integer = LST.SelectedIndex
+        MyLOADGROUP.MyLoads(SelIndex).Type = CBX_Type.SelectedIndex
+        MyLOADGROUP.MyLoads(SelIndex).SetIsPermanent()
+        LST.Items(SelIndex) = Lname1(MyLOADGROUP.MyLoads(SelIndex))
+    End Sub
+    Private Sub CHK_ApplySameAllStages_Click(sender As Object, e As EventArgs)
+        If LST.SelectedIndex < 0 Then Exit Sub
+        MyLOADGROUP.MyLoads(LST.SelectedIndex).IsSameAllStages = CHK_ApplySameAllStages.Checked
+        PassSameLoadAllstages1(MyLOADGROUP.MyLoads(LST.SelectedIndex))
+        UpdateGrid(MyLOADGROUP.MyLoads(LST.SelectedIndex), DGR)
+    End Sub
+    Private Sub CHK_IsActive_Click(sender As Object, e As EventArgs)
+        If LST.SelectedIndex < 0 Then Exit Sub
+        MyLOADGROUP.MyLoads(LST.SelectedIndex).VAL(MyN).IsActive = CHK_IsActive.Checked
+        UpdateGrid(MyLOADGROUP.MyLoads(LST.SelectedIndex), DGR)
+    End Sub
+    Private Sub DGR_CellValidated(sender As Object, e As DataGridViewCellEventArgs)
+        If IsUpdating OrElse LST.SelectedIndex < 0 OrElse e.RowIndex < 0 Then Exit Sub
+        Dim S As Loads.StagePointLoad = MyLOADGROUP.MyLoads(LST.SelectedIndex).VAL(e.RowIndex)
+        Dim V As Object = DGR.Item(e.ColumnIndex, e.RowIndex).Value
+        Select Case e.ColumnIndex
+            Case 0 : S.IsActive = CBool(V)
+            Case 1 : S.FZ = CDbl(V)
+            Case 2 : S.FX = CDbl(V)
+            Case 3 : S.FY = CDbl(V)
+            Case 4 : S.Mxx = CDbl(V)
+            Case 5 : S.Myy = CDbl(V)
+        End Select
     End Sub
 End Class

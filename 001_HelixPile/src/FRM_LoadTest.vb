@@ -548,4 +548,13 @@ Public Class FRM_LoadTest
         End With
     End Sub
 
+    Private Sub UpdateSPT(ByRef a As LoadTestModule.LoadTestData)
+        TextName.Text = a.Name
+        TextOperator.Text = a.MyOperator
+        TextCompany.Text = a.MyCompany
+        PickerDate.Value = a.MyDate
+        CheckTension.Checked = a.IsTensionTest
+        If a.LoadTestType < ComboTestType.Items.Count Then ComboTestType.SelectedIndex = a.LoadTestType
+        UpdateSPTgrid(a)
+    End Sub
 End Class

@@ -133,4 +133,14 @@ Public Class FRM_ReinforcementLayerEdit
         Me.Hide()
     End Sub
 
+    Private Sub TOG_R_Always_Click(sender As Object, e As EventArgs)
+        If sender Is PlacementTopToggle Then
+            editLayer.Placement = 0
+        ElseIf sender Is PlacementMiddleToggle Then
+            editLayer.Placement = 1
+        Else
+            editLayer.Placement = 2
+        End If
+        PlacementButton.Text = "Вид: " & sender.Text
+    End Sub
 End Class

@@ -440,4 +440,23 @@ Public Class FRM_SPT
       Dim sp As Integer = BoringList.SelectedIndex
       spt_db(sp).IsTexasCone = IsTexasConeCheck.Checked
    End Sub
+   Private Sub UpdateSPT(ByRef but As SptAnalysis.BoringRecord)
+      NameBox.Text = but.Name
+      OperatorBox.Text = but.MyOperator
+      CompanyBox.Text = but.MyCompany
+      DatePicker.Value = but.MyDate
+      TopElevationBox.Text = but.TopEL
+      EfficiencyBox.Text = but.nEfficiency
+      IsTexasConeCheck.Checked = but.IsTexasCone
+      UpdateSPTgrid(but)
+   End Sub
+   Private Sub BTNinsert_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+      'a point half way between the current row and the one above it
+      Dim sp As Integer = BoringList.SelectedIndex
+      If sp < 0 OrElse SptGrid.CurrentRow Is Nothing Then Exit Sub
+      Dim i As Integer = Math.Min(SptGrid.CurrentRow.Index, spt_db(sp).Points.GetUpperBound(0))
+      If i < 1 Then Exit Sub
+      spt_db(sp).InsertPoint(i, 0.5 * (spt_db(sp).Points(i - 1).Z + spt_db(sp).Points(i).Z))
+      UpdateSPTgrid(spt_db(sp))
+   End Sub
 End Class

@@ -22,6 +22,14 @@ Module LoadTestModule
             Curve.Pressure = Nothing
             Curve.Displacement = Nothing
         End Sub
+        Public Sub CopyTo(ByRef T As LoadTestData)
+            If T Is Nothing Then T = New LoadTestData
+            T.Name = Name : T.MyDate = MyDate : T.MyOperator = MyOperator : T.MyCompany = MyCompany
+            T.IsTensionTest = IsTensionTest : T.IsCompressionTest = IsCompressionTest
+            T.LoadTestType = LoadTestType : T.SortOrder = SortOrder : T.PileID = PileID
+            T.Curve = New PileResultCopier.PYCurve
+            PileResultCopier.CopyPYresponse(Curve, T.Curve)
+        End Sub
 
         Public Const LoadTypeStatic As Integer = 0
         Public Const LoadTypeOsterberg As Integer = 1

@@ -173,6 +173,13 @@ Friend Module SptAnalysis
         Public IsTexasCone As Boolean
 
         Public SequenceNumber As Integer = BinaryResources.GetInt(1)
+        Public Sub CopyTo(ByRef S2 As BoringRecord)
+            If S2 Is Nothing Then S2 = New BoringRecord
+            S2.Name = Name : S2.MyDate = MyDate : S2.MyOperator = MyOperator : S2.MyCompany = MyCompany
+            S2.WaterEL = WaterEL : S2.nEfficiency = nEfficiency : S2.TopEL = TopEL
+            S2.IsTexasCone = IsTexasCone : S2.SequenceNumber = SequenceNumber
+            S2.Points = If(Points Is Nothing, Nothing, DirectCast(Points.Clone(), SPT_Point()))
+        End Sub
 
         Public Sub WriteToXML(ByRef w As Xml.XmlWriter, ByRef ID As String)
             w.WriteStartElement(TextDecoder.Decode("", 63576))
