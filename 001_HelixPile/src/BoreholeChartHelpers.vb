@@ -375,7 +375,7 @@ Partial Friend Module BoreholeChartHelpers
                     NewCol.HeaderHeight = 321
                     NewCol.MyFont = New Font("Arial Narrow", 10)
                     NewCol.ShowWaterTable = 0
-                    NewCol.VerticalAlignment = HeaderBox.TextCentered
+                    NewCol.VerticalAlignment = HeaderBox.KindOne
                     Columns.Add(NewCol)
                 Case 1
                     'Sampler type(s)
@@ -386,7 +386,7 @@ Partial Friend Module BoreholeChartHelpers
                     NewCol.HeaderIsVertical = 0
                     NewCol.Width = 74
                     NewCol.HeaderHeight = 321
-                    NewCol.VerticalAlignment = HeaderBox.TextCentered
+                    NewCol.VerticalAlignment = HeaderBox.KindOne
                     Columns.Add(NewCol)
                 Case 2
                     'Sample type(s)
@@ -399,7 +399,7 @@ Partial Friend Module BoreholeChartHelpers
                     NewCol.HeaderHeight = 321
                     NewCol.HeaderHeight2ndPage = 1521
                     NewCol.MyFont = New Font("Arial Narrow", 10)
-                    NewCol.VerticalAlignment = HeaderBox.TextCentered
+                    NewCol.VerticalAlignment = HeaderBox.KindOne
                     Columns.Add(NewCol)
                 Case 3
                     'Describe
@@ -412,7 +412,7 @@ Partial Friend Module BoreholeChartHelpers
                     NewCol.HeaderHeight2ndPage = 1521
                     NewCol.MyFont = New Font("Arial Narrow", 10, FontStyle.Italic)
                     NewCol.HeaderFont = New Font("Arial Narrow", 14, FontStyle.Regular)
-                    NewCol.VerticalAlignment = HeaderBox.TextCentered
+                    NewCol.VerticalAlignment = HeaderBox.KindOne
                     If Graph = True Then
                         AddSPTgraphToColumn(NewCol)
                     End If
@@ -510,7 +510,7 @@ Partial Friend Module BoreholeChartHelpers
             NewCol.SubItemType.Add(BoreholeColumn.ItemType.MaterialGraphic)
             NewCol.HeaderDescription = "Material Graphic"
             NewCol.HeaderIsVertical = 0
-            NewCol.VerticalAlignment = HeaderBox.TextTop
+            NewCol.VerticalAlignment = HeaderBox.PlacementAbove
             NewCol.Width = 76
             Columns.Add(NewCol)
         End Sub
@@ -522,7 +522,7 @@ Partial Friend Module BoreholeChartHelpers
             NewCol.SubItemType.Add(BoreholeColumn.ItemType.MaterialIdentification)
             NewCol.HeaderDescription = "Material Identification"
             NewCol.HeaderIsVertical = 1
-            NewCol.VerticalAlignment = HeaderBox.TextTop
+            NewCol.VerticalAlignment = HeaderBox.PlacementAbove
             NewCol.Width = 326
             Columns.Add(NewCol)
         End Sub

@@ -470,7 +470,7 @@ l0:
             newTrain.ActivateFrom(myStage)
             newTrain.CenterX = X1
             For k = BinaryResources.GetInt(1) To newTrain.Trains.Count - BinaryResources.GetInt(0)
-                newTrain.Trains(k)._Load = doc.TrainSections(BinaryResources.GetInt(1)).TAG
+                newTrain.Trains(k).TagName = doc.TrainSections(BinaryResources.GetInt(1)).TAG
             Next
             it.Trains.Add(newTrain)
 
@@ -498,7 +498,7 @@ l0:
             newTrain.ActivateFrom(myStage)
             newTrain.CenterX = X1
             For k = BinaryResources.GetInt(1) To newTrain.Trains.Count - BinaryResources.GetInt(0)
-                newTrain.Trains(k)._Load = doc.TrainSections(BinaryResources.GetInt(1)).TAG
+                newTrain.Trains(k).TagName = doc.TrainSections(BinaryResources.GetInt(1)).TAG
             Next
             it.Trains.Add(newTrain)
 

@@ -201,7 +201,7 @@ Partial Module CylinderDrawings
                 'fins
                 If anchor.HasFins Then
                     'get again the fins
-                    finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.FinTag)
+                    finIndex = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.ConfigTag)
                     If finIndex >= BinaryResources.GetInt(1) Then
                         wl = CountryLookup.Project3D.PileFinConfigs(finIndex)
                         xl = New Pen(kk.Color)

@@ -138,9 +138,9 @@ Public Class FRM_CustomPressures
         FormLocalizer.InitFormLocale(Me)
     End Sub
     Public Sub Form_loading(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        VoiceCommands.SuppressPrompts = True
+        VoiceCommands.EnableTracing = True
     End Sub
     Public Sub Form_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
-        If Not Me.Visible Then VoiceCommands.SuppressPrompts = False
+        If Not Me.Visible Then VoiceCommands.EnableTracing = False
     End Sub
 End Class

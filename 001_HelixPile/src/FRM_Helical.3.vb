@@ -106,10 +106,10 @@ Partial Public Class FRM_Helical
         UseRcCheckBox.Checked = anchor.HasExternalRC
         UseFinsCheckBox.Checked = anchor.HasFins
 
-        FinStartTextBox.Text = anchor.CoatingModel.a
+        FinStartTextBox.Text = anchor.CoatingModel.Offset
         FinThetaTextBox.Text = anchor.CoatingModel.THETA_DEG
 
-        Dim J As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.oan)
+        Dim J As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, anchor.CoatingModel.ConfigTag)
         J += 1
         PileFinComboBox.SelectedIndex = J
 

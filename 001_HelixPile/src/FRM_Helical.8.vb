@@ -148,7 +148,7 @@ Partial Class FRM_Helical
     Private Sub TXT_FIN_START_Validated(sender As Object, e As System.EventArgs) Handles FinStartTextBox.Validated
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
-            _sections(index).CoatingModel.START = CDbl(FinStartTextBox.Text)
+            _sections(index).CoatingModel.Offset = CDbl(FinStartTextBox.Text)
         End If
     End Sub
 

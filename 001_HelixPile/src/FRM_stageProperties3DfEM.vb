@@ -118,12 +118,12 @@ Public Class FRM_stageProperties3DfEM
     End Sub
 
     Public Sub Form_loading(sender As Object, e As EventArgs) Handles Me.Load
-        VoiceCommands.SuppressPrompts = True
+        VoiceCommands.EnableTracing = True
     End Sub
 
     Public Sub Form_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible = False Then
-            VoiceCommands.SuppressPrompts = False
+            VoiceCommands.EnableTracing = False
         End If
     End Sub
 

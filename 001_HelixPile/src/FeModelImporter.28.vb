@@ -302,11 +302,11 @@ Partial Friend Class FeModelImporter
             Next
         Next
         For i = 0 To Project.Struts.Count - 1
-            Project.Struts(i).MySupport.au = New HelixPile.supportElement_FEMresults(Nstages) {}
+            Project.Struts(i).MySupport.FemResults = New HelixPile.supportElement_FEMresults(Nstages) {}
             Dim beamm As HelixPile.FEgenericBeam3D = getComponent(Project.Struts(i).Tag)
             For n = 0 To Nstages
-                Project.Struts(i).MySupport.au(n) = New HelixPile.supportElement_FEMresults(Project.GeneralInfo)
-                Project.Struts(i).MySupport.au(n).redimResults(beamm.beamElements.Count * BinaryResources.GetDouble(127))
+                Project.Struts(i).MySupport.FemResults(n) = New HelixPile.supportElement_FEMresults(Project.GeneralInfo)
+                Project.Struts(i).MySupport.FemResults(n).redimResults(beamm.beamElements.Count * BinaryResources.GetDouble(127))
             Next
         Next
         stages = Nstages

@@ -77,26 +77,26 @@ Partial Friend Class FeModelImporter
             If CountryLookup.Project3D.Struts(i).IsActive(TagInd) = True Then
                 For j = 0 To beam3D.beamElements.Count - 1 Step +1
                     For k = 0 To BinaryResources.GetInt(21) Step +1
-                        Project.Struts(i).MySupport.au(nfi).x(point) = beam3D.beamElements(j).nodei.x + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.x - beam3D.beamElements(j).nodei.x) 'x
-                        Project.Struts(i).MySupport.au(nfi).y(point) = beam3D.beamElements(j).nodei.y + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.y - beam3D.beamElements(j).nodei.y)
-                        Project.Struts(i).MySupport.au(nfi).z(point) = beam3D.beamElements(j).nodei.z + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.z - beam3D.beamElements(j).nodei.z)
-                        Dim L = Math.Sqrt((Project.Struts(i).MySupport.au(nfi).x(point) - beam3D.beamNodes(0).x) ^ 2 +
-                                          (Project.Struts(i).MySupport.au(nfi).y(point) - beam3D.beamNodes(0).y) ^ 2 +
-                                          (Project.Struts(i).MySupport.au(nfi).z(point) - beam3D.beamNodes(0).z) ^ 2)
-                        Project.Struts(i).MySupport.au(nfi).Nt(point) = -beam3D.GetN(L - MeshTolerance)
-                        Project.Struts(i).MySupport.au(nfi).Nb(point) = -beam3D.GetN(L + MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).x(point) = beam3D.beamElements(j).nodei.x + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.x - beam3D.beamElements(j).nodei.x) 'x
+                        Project.Struts(i).MySupport.FemResults(nfi).y(point) = beam3D.beamElements(j).nodei.y + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.y - beam3D.beamElements(j).nodei.y)
+                        Project.Struts(i).MySupport.FemResults(nfi).z(point) = beam3D.beamElements(j).nodei.z + k / BinaryResources.GetDouble(85) * (beam3D.beamElements(j).nodej.z - beam3D.beamElements(j).nodei.z)
+                        Dim L = Math.Sqrt((Project.Struts(i).MySupport.FemResults(nfi).x(point) - beam3D.beamNodes(0).x) ^ 2 +
+                                          (Project.Struts(i).MySupport.FemResults(nfi).y(point) - beam3D.beamNodes(0).y) ^ 2 +
+                                          (Project.Struts(i).MySupport.FemResults(nfi).z(point) - beam3D.beamNodes(0).z) ^ 2)
+                        Project.Struts(i).MySupport.FemResults(nfi).TopNormal(point) = -beam3D.GetN(L - MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).BottomNormal(point) = -beam3D.GetN(L + MeshTolerance)
 
-                        Project.Struts(i).MySupport.au(nfi).Mt(point) = beam3D.GetM1(L - MeshTolerance)
-                        Project.Struts(i).MySupport.au(nfi).Mb(point) = beam3D.GetM1(L + MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).TopMoment(point) = beam3D.GetM1(L - MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).BottomMoment(point) = beam3D.GetM1(L + MeshTolerance)
 
-                        Project.Struts(i).MySupport.au(nfi).Qt(point) = beam3D.GetQ2(L - MeshTolerance)
-                        Project.Struts(i).MySupport.au(nfi).Qb(point) = beam3D.GetQ2(L + MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).TopShear(point) = beam3D.GetQ2(L - MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).BottomShear(point) = beam3D.GetQ2(L + MeshTolerance)
 
-                        Project.Struts(i).MySupport.au(nfi).QtY(point) = beam3D.GetQ1(L - MeshTolerance)
-                        Project.Struts(i).MySupport.au(nfi).QbY(point) = beam3D.GetQ1(L + MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).TopShearY(point) = beam3D.GetQ1(L - MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).BottomShearY(point) = beam3D.GetQ1(L + MeshTolerance)
 
-                        Project.Struts(i).MySupport.au(nfi).MtY(point) = beam3D.GetM2(L - MeshTolerance)
-                        Project.Struts(i).MySupport.au(nfi).MbY(point) = beam3D.GetM2(L + MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).TopMomentY(point) = beam3D.GetM2(L - MeshTolerance)
+                        Project.Struts(i).MySupport.FemResults(nfi).BottomMomentY(point) = beam3D.GetM2(L + MeshTolerance)
                         point = point + 1
                     Next k
                 Next j
@@ -109,15 +109,15 @@ Partial Friend Class FeModelImporter
             Dim beam3D = getComponent(Project.Anchors(i).Tag)
             If beam3D.GetType() Is GetType(FEtieback3D) Then
                 Dim NLD As Double = beam3D.GetAnchorResult.N
-                Project.Anchors(i).MySupport.Fx(nfi) = Math.Abs(NLD)
-                Project.Anchors(i).MySupport.FxST(nfi) = Project.Anchors(i).MySupport.Fx(nfi)
-                Project.Anchors(i).MySupport.FxBasic(nfi) = Project.Anchors(i).MySupport.Fx(nfi)
+                Project.Anchors(i).MySupport.AxialForces(nfi) = Math.Abs(NLD)
+                Project.Anchors(i).MySupport.FxST(nfi) = Project.Anchors(i).MySupport.AxialForces(nfi)
+                Project.Anchors(i).MySupport.FxBasic(nfi) = Project.Anchors(i).MySupport.AxialForces(nfi)
 
             ElseIf beam3D.GetType() Is GetType(FEanchor3D) Then
                 Dim NLD As Double = beam3D.N
-                Project.Anchors(i).MySupport.Fx(nfi) = Math.Abs(NLD)
-                Project.Anchors(i).MySupport.FxST(nfi) = Project.Anchors(i).MySupport.Fx(nfi)
-                Project.Anchors(i).MySupport.FxBasic(nfi) = Project.Anchors(i).MySupport.Fx(nfi)
+                Project.Anchors(i).MySupport.AxialForces(nfi) = Math.Abs(NLD)
+                Project.Anchors(i).MySupport.FxST(nfi) = Project.Anchors(i).MySupport.AxialForces(nfi)
+                Project.Anchors(i).MySupport.FxBasic(nfi) = Project.Anchors(i).MySupport.AxialForces(nfi)
 
             End If
 

@@ -77,7 +77,7 @@ Public Class Form_AbutmentDeckConnection
                 Convert.ToInt32(NxTextBox.Text),
                 Convert.ToInt32(NyTextBox.Text),
                 Convert.ToInt32(BearingComboBox.SelectedIndex),
-                -abut.position.rz, check2, gapx, check1, gapy)
+                -abut.position.RotationZ, check2, gapx, check1, gapy)
             abut.AbutmentToDeckConnection.predefined = True
             Me.Close()
             Exit Sub

@@ -76,7 +76,7 @@ Partial Module MOD_DeepCalculator
                     End If
                     ' MyIndex selects this surcharge's entry in the combination's
                     ' SurchargeFactors.
-                    KeusSurchargex = FootingLoadFactors.LoadCombinations(LoadComb).SurchargeFactors(MyIndex).Behave
+                    KeusSurchargex = FootingLoadFactors.LoadCombinations(LoadComb).SurchargeFactors(MyIndex).Factor
                     Select Case KeusSurchargex
                         Case LoadFactorEnum.Favorable
                             LoadFactor = TempFavourLoadFactor 'overrule automatic selection

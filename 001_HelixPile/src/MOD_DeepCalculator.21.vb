@@ -60,7 +60,7 @@ Partial Module MOD_DeepCalculator
                     ' automatic, direction-based choice, and so does any exception raised below,
                     ' such as MyIndex having no entry in SurchargeFactors.
                     If LoadCombinationDeterminationI <= MyNloadcombinations Then
-                        tempLoadFactor1 = LoadCombinations(LoadCombinationDeterminationI).SurchargeFactors(MyIndex).Behave
+                        tempLoadFactor1 = LoadCombinations(LoadCombinationDeterminationI).SurchargeFactors(MyIndex).Factor
 
                         ' tempLoadFactor1 holds the BehaveType value as a Double, so the cases
                         ' match on its number. Ignore, Unfavorable and Favorable return at once,

@@ -200,9 +200,9 @@ Friend Class Pier
         startpoint.x = startingposition.x
         startpoint.y = startingposition.y
         startpoint.z = startingposition.z
-        startpoint.rx = startingposition.rx
-        startpoint.ry = startingposition.ry
-        startpoint.rz = startingposition.rz
+        startpoint.RotationX = startingposition.RotationX
+        startpoint.RotationY = startingposition.RotationY
+        startpoint.RotationZ = startingposition.RotationZ
         generateDrawPoints()
     End Sub
 
@@ -256,9 +256,9 @@ Friend Class Pier
         startpoint.x = pier.startpoint.x
         startpoint.y = pier.startpoint.y
         startpoint.z = pier.startpoint.z
-        startpoint.rx = pier.startpoint.rx
-        startpoint.ry = pier.startpoint.ry
-        startpoint.rz = pier.startpoint.rz
+        startpoint.RotationX = pier.startpoint.RotationX
+        startpoint.RotationY = pier.startpoint.RotationY
+        startpoint.RotationZ = pier.startpoint.RotationZ
         hasCommonFoundation = pier.hasCommonFoundation
         hascapbeam = pier.hascapbeam
         deckIscontineous = pier.deckIscontineous

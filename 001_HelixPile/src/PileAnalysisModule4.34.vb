@@ -23,7 +23,7 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
@@ -82,7 +82,7 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.ConfigTag)
                     If findex >= 0 Then
                         FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If

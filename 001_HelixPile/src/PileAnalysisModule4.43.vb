@@ -185,7 +185,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
             Dim DeepestProb_mAH As Double = SurfaceCalculations.Y_SurfaceGeneral(FirstActiveHelix, myHP.CoordX, BH)
-            DeepestProb_mAH = PileSTR.Borings(BH.BoringIndex).ntv(0).EL
+            DeepestProb_mAH = PileSTR.Borings(BH.BoringIndex).Layers(0).EL
             For i = 0 To Pile.FrictionResistance.GetUpperBound(0)
                 Dim pDepth As Double = DeepestProb_mAH - Pile.ZCoord(i)
                 Dim r As Integer = BHcpt.FindIndexAtDepth(pDepth)

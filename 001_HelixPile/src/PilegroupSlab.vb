@@ -639,8 +639,8 @@ Friend Class PilegroupSlab
         For ii = 0 To Perimeter.Count - 2
             For kk = 0 To mesh.segments.Count - 1
                 If mesh.segments(kk).Active AndAlso
-                    mesh.NodeInSegment(mesh.segments(kk).n1.x, mesh.segments(kk).n1.y, Perimeter(ii).x, Perimeter(ii).y, Perimeter(ii + 1).x, Perimeter(ii + 1).y) AndAlso
-                    mesh.NodeInSegment(mesh.segments(kk).n2.x, mesh.segments(kk).n2.y, Perimeter(ii).x, Perimeter(ii).y, Perimeter(ii + 1).x, Perimeter(ii + 1).y) Then
+                    mesh.NodeInSegment(mesh.segments(kk).StartNode.x, mesh.segments(kk).StartNode.y, Perimeter(ii).x, Perimeter(ii).y, Perimeter(ii + 1).x, Perimeter(ii + 1).y) AndAlso
+                    mesh.NodeInSegment(mesh.segments(kk).EndNode.x, mesh.segments(kk).EndNode.y, Perimeter(ii).x, Perimeter(ii).y, Perimeter(ii + 1).x, Perimeter(ii + 1).y) Then
                     edgesThatFormPerimeter.Add(mesh.segments(kk).id)
 
                 End If
@@ -649,8 +649,8 @@ Friend Class PilegroupSlab
         Next
         For kk = 0 To mesh.segments.Count - 1
             If mesh.segments(kk).Active AndAlso
-                    mesh.NodeInSegment(mesh.segments(kk).n1.x, mesh.segments(kk).n1.y, Perimeter.Last.x, Perimeter.Last.y, Perimeter(0).x, Perimeter(0).y) AndAlso
-                    mesh.NodeInSegment(mesh.segments(kk).n2.x, mesh.segments(kk).n2.y, Perimeter.Last.x, Perimeter.Last.y, Perimeter(0).x, Perimeter(0).y) Then
+                    mesh.NodeInSegment(mesh.segments(kk).StartNode.x, mesh.segments(kk).StartNode.y, Perimeter.Last.x, Perimeter.Last.y, Perimeter(0).x, Perimeter(0).y) AndAlso
+                    mesh.NodeInSegment(mesh.segments(kk).EndNode.x, mesh.segments(kk).EndNode.y, Perimeter.Last.x, Perimeter.Last.y, Perimeter(0).x, Perimeter(0).y) Then
                 edgesThatFormPerimeter.Add(mesh.segments(kk).id)
 
             End If

@@ -86,11 +86,11 @@ Partial Friend Module PlanDrawing
                 Dim B11 As New SolidBrush(Pn12.Color)
                 g.FillPath(B11, PN45)
                 g.DrawPath(Pens.Black, PN45)
-                If sp.MySupport.ao Is Nothing Then
-                    sp.MySupport.ao = New PathDetection.PathShape(0, 0, 0, 0)
+                If sp.MySupport.PileModel Is Nothing Then
+                    sp.MySupport.PileModel = New PathDetection.PathShape(0, 0, 0, 0)
                 End If
-                sp.MySupport.ao.Path = New Drawing2D.GraphicsPath
-                sp.MySupport.ao.Path.AddPath(PN45, True)
+                sp.MySupport.PileModel.Path = New Drawing2D.GraphicsPath
+                sp.MySupport.PileModel.Path.AddPath(PN45, True)
             Else
                 Dim x12 As Integer = X0 + (v(0).X - Xstartpoint) * Xdir * VX12
                 Dim y12 As Integer = Y0 + (v(0).Y - Ystartpoint) * Ydir * VY12

@@ -173,11 +173,11 @@ Partial Module ShearDesign
             j = -1
             l = -1
             i = Rv.GetUpperBound(0)
-            If SectionModule.ConcreteGrades(Rc.Node_index2).odo IsNot Nothing Then j = SectionModule.ConcreteGrades(Rc.Node_index2).odo.GetUpperBound(0)
+            If SectionModule.ConcreteGrades(Rc.Node_index2).PrimaryBars IsNot Nothing Then j = SectionModule.ConcreteGrades(Rc.Node_index2).PrimaryBars.GetUpperBound(0)
             If j > -1 Then
                 For k As Integer = 0 To i ' radka o Q
                     For z As Integer = 0 To j ' sloupce o Q
-                        If SectionModule.ConcreteGrades(Rc.Node_index2).odo(z).a = Rv(k).Grade Then
+                        If SectionModule.ConcreteGrades(Rc.Node_index2).PrimaryBars(z).a = Rv(k).Grade Then
                             l = l + 1
                             ReDim Preserve Hy(l)
                             Hy(l) = Rv(k).ConcreteSections(0).Height

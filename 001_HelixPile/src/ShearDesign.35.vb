@@ -14,26 +14,26 @@ Partial Module ShearDesign
                 report.Formulas.Add(TextDecoder.Decode("", 59002))
             End If
             lastBeam = SectionModule.BarSizes.GetUpperBound(BinaryResources.GetInt(1))
-            If SectionModule.ConcreteGrades(jointIndex).odo Is Nothing Then
+            If SectionModule.ConcreteGrades(jointIndex).PrimaryBars Is Nothing Then
                 If ShearDesign.IsActive Then
                     report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2951)) & TextDecoder.Decode("", 58488))
                 End If
                 beamsFound = BinaryResources.GetInt(0)
             Else
-                lastNodeBeam = SectionModule.ConcreteGrades(jointIndex).odo.GetUpperBound(BinaryResources.GetInt(1))
+                lastNodeBeam = SectionModule.ConcreteGrades(jointIndex).PrimaryBars.GetUpperBound(BinaryResources.GetInt(1))
                 lastFrame = SectionModule.BarSizesMetric.GetUpperBound(BinaryResources.GetInt(1))
-                If SectionModule.ConcreteGrades(jointIndex).b Is Nothing Then
+                If SectionModule.ConcreteGrades(jointIndex).SecondaryBars Is Nothing Then
                     If ShearDesign.IsActive Then
                         report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2886)) & TextDecoder.Decode("", 58488))
                     End If
                     framesFound = BinaryResources.GetInt(0)
                     Exit Sub
                 Else
-                    lastNodeFrame = SectionModule.ConcreteGrades(jointIndex).b.GetUpperBound(BinaryResources.GetInt(1))
+                    lastNodeFrame = SectionModule.ConcreteGrades(jointIndex).SecondaryBars.GetUpperBound(BinaryResources.GetInt(1))
                 End If
                 For beamIdx = BinaryResources.GetInt(1) To lastBeam
                     For nodeBeamIdx = BinaryResources.GetInt(1) To lastNodeBeam
-                        If SectionModule.ConcreteGrades(jointIndex).odo(nodeBeamIdx).a = SectionModule.BarSizes(beamIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).PrimaryBars(nodeBeamIdx).a = SectionModule.BarSizes(beamIdx).Grade Then
                             lastStored += BinaryResources.GetInt(0)
                             'store the angles of each top or bot beam
                             ReDim Preserve mrdBot(lastStored + BinaryResources.GetInt(0) - 1)
@@ -57,7 +57,7 @@ Partial Module ShearDesign
                 ReDim myyEnd(BinaryResources.GetInt(IndexSixteen) - 1)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
                                 nStart = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(1)).N
                                 'find action for each combination on top joint and store it in the proper order
@@ -93,7 +93,7 @@ Partial Module ShearDesign
                 maxTopMoment = BinaryResources.GetDouble(3) : maxBottomMoment = BinaryResources.GetDouble(3)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
                                 Dim lastTopCombo As Integer = omegaTop.GetUpperBound(BinaryResources.GetInt(1))
                                 If ShearDesign.IsActive Then

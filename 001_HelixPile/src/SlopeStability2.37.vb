@@ -42,7 +42,7 @@ Partial Module SlopeStability2
                     FactorIndex = lCase.LoadCombinationIndex
                     If FactorIndex <= MaxSLF Then
 
-                        Select Case FootingLoadFactors.LoadCombinations(FactorIndex).LineLoadFactors(iP).Mode
+                        Select Case FootingLoadFactors.LoadCombinations(FactorIndex).LineLoadFactors(iP).Factor
                             Case -1
                                 SLF = 0
                                 LOG &= "Line Load is Excluded by Load Combination #" & FactorIndex & vbCrLf

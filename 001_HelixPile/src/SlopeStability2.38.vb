@@ -49,7 +49,7 @@ Partial Module SlopeStability2
                         End If
                         GoTo 100
                     End If
-                    Select Case FootingLoadFactors.LoadCombinations(LoadFactorIndex_Dummy_Int_1).SurchargeFactors(LoadCase).LoadFactor
+                    Select Case FootingLoadFactors.LoadCombinations(LoadFactorIndex_Dummy_Int_1).SurchargeFactors(LoadCase).Factor
                         Case -1
                             LoadFactor_C_0 = 0
                             If Not FootingLoadFactors.IsEnabled Then PrintString &= vbNewLine & "Surcharge is excluded according to loadcombination " & LoadFactorIndex_Dummy_Int_1 & "."

@@ -39,7 +39,7 @@ Partial Module SlopeStability2
                         sMsg = sMsg & TextDecoder.Decode("", 62235) & FL.LoadCombinationIndex & TextDecoder.Decode("", 60430) & UBomx & TextDecoder.Decode("", 63621)
                         sMsg &= TextDecoder.Decode("", 60879)
                     Else
-                        Select Case FootingLoadFactors.LoadCombinations(kIndex).FootingFactors(FIndex).FactorActive
+                        Select Case FootingLoadFactors.LoadCombinations(kIndex).FootingFactors(FIndex).Factor
                             Case stdYNDefault.uNotDefined
                                 LoadFactorMin = BinaryResources.GetDouble(8)
                                 sMsg = sMsg & TextDecoder.Decode("", 61359) & kIndex & TextDecoder.Decode("", 61568)

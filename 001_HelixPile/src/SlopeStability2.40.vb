@@ -65,7 +65,7 @@ Partial Module SlopeStability2
                         GoTo Load_Combination_Not_Available
                     End If
 
-                    Select Case FootingLoadFactors.LoadCombinations(loadComboIdx).BuildingFactors(BuildingIndex).a
+                    Select Case FootingLoadFactors.LoadCombinations(loadComboIdx).BuildingFactors(BuildingIndex).Factor
 
                         Case -1
                             SF_factor_Slope = BinaryResources.GetDouble(8)

@@ -52,7 +52,7 @@ Partial Module SlopeStability2
                         SolText += "<br>"
                         GoTo LoadSettingComplete
                     Else
-                        Select Case FootingLoadFactors.LoadCombinations(k).AreaLoads(LoadParameterIndex).Options
+                        Select Case FootingLoadFactors.LoadCombinations(k).AreaLoads(LoadParameterIndex).Factor
                             Case -1
                                 Zp = BinaryResources.GetDouble(8)
                                 SolText += "" & "Load Combination set to " & k & " : automatic exclusion from design for this load!<br>"

@@ -61,7 +61,7 @@ Partial Module SlopeStability2
                         LoadLegend = LoadLegend + ChrW(61524) + ChrW(61504) + ChrW(61473) + ChrW(61475) + ChrW(61524) + ChrW(61492) + ChrW(61468) + ChrW(61508) + ChrW(61497) + ChrW(61470) + ChrW(61515) + ChrW(61479) + ChrW(61456) + CStr(Case_i.LoadCombinationIndex) + ChrW(61501) + ChrW(61456) + ChrW(61467) + ChrW(61508) + ChrW(61479) + ChrW(61472) + ChrW(61500) + ChrW(61456) + CStr(LCcombCount) + vbCrLf
                         LoadLegend = LoadLegend + ChrW(61508) + ChrW(61504) + ChrW(61496) + ChrW(61472) + vbCrLf
                     Else
-                        Select Case LoadCombinations(LCountermemberIndex).PointLoads(pointLoad_i).FactorMode
+                        Select Case LoadCombinations(LCountermemberIndex).PointLoads(pointLoad_i).Factor
 
                             Case -1
                                 PointLoad_final = BinaryResources.GetDouble(8)

@@ -45,7 +45,7 @@ Partial Module SlopeStability2
                         GoTo Label1
                     End If
 
-                    Select Case FootingLoadFactors.LoadCombinations(iloadcombo).VehicleFactors(iVehicle).a
+                    Select Case FootingLoadFactors.LoadCombinations(iloadcombo).VehicleFactors(iVehicle).Factor
                         Case (-1)
                             k = BinaryResources.GetDouble(8)
                             message = message & TextDecoder.Decode("", 57364) & iloadcombo & TextDecoder.Decode("", 59567)

@@ -35,7 +35,7 @@ Partial Module SoilSpringSetup
                         End If
                         GoTo continueFor
                     End If
-                    Select Case FootingLoadFactors.LoadCombinations(LoadCombinationIndex).SurchargeFactors(PositionNumber).Type
+                    Select Case FootingLoadFactors.LoadCombinations(LoadCombinationIndex).SurchargeFactors(PositionNumber).Factor
                         Case -1
                             LoadFactor = 0.0#
                             If Not IsDefaultMode Then Comment = Comment & QultAreaName & CStr(LoadCombinationIndex) & " - Impossible to get the Earth Pressure* Load Factor. JUMP to next Case." & vbNewLine

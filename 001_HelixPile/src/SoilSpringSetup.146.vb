@@ -54,7 +54,7 @@ Partial Module SoilSpringSetup
                         GoTo SkipLoadFactorRetrieval
                     Else
                         'Bắt đầu lấy hệ số tải trọng ngoài
-                        Select Case FootingLoadFactors.LoadCombinations(LoadCombinationEnumeration).SurchargeFactors(SurchargeFactorIndex).FactorMode
+                        Select Case FootingLoadFactors.LoadCombinations(LoadCombinationEnumeration).SurchargeFactors(SurchargeFactorIndex).Factor
                             Case -1 '-1. Dừng phép tính.
                                 LoadFactor_Surcharge = BinaryResources.GetDouble(8)
                                 If Not IsDefaultMode Then ReportString = ReportString & NewLineString & TextDecoder.Decode("", 59963) & LoadCombinationEnumeration & TextDecoder.Decode("", 61925)

@@ -320,10 +320,10 @@ Partial Module TunnelData
             Dim R As TunnelSection = TunnelSection.ReturnBasedOnTag(SectionTag, PROJ.Stages2)
             Dim actz As Double = BaseElevation
             Dim actX As Double = Me.CenterX
-            If TR.Train.IsAbsoluteX Then
-                actX = TR.Train.PositionX
+            If TR.Train.IsAbsolutePosition Then
+                actX = TR.Train.Offset
             Else
-                actX += TR.Train.PositionX
+                actX += TR.Train.Offset
             End If
             TR.CenterX = actX
             ' caclulate y position

@@ -36,8 +36,8 @@ Public Class VerticalGeometry
             PrintLine(1, vbTab & "inclination =" & inclination)
         Else
             Dim stringaX = ""
-            For i = 0 To ZSpline.XValues.Count - 1
-                stringaX += vbTab & ZSpline.XValues(i) & vbTab & ZSpline.YValues(i)
+            For i = 0 To ZSpline.x.Count - 1
+                stringaX += vbTab & ZSpline.x(i) & vbTab & ZSpline.y(i)
             Next
             PrintLine(1, vbTab & "inclination =" & stringaX)
         End If

@@ -270,7 +270,7 @@ Partial Module WalerAnalysis
                                     AxialAtNode(ii) = Anchors(SupportIndex(ii)).MyAngle(Jobject.Nodes, Jobject.Walers, False)
                             End Select
                             Dim startrange As Integer = Math.Min(load_case, Anchors(SupportIndex(ii)).IsActive.GetUpperBound(0))
-                            FxComponent = Anchors(SupportIndex(ii)).MySupport.Fx(startrange)
+                            FxComponent = Anchors(SupportIndex(ii)).MySupport.AxialForces(startrange)
                             FxComponent *= Math.Abs(Math.Cos(WalerAngleZ - GeometryHelpers.ToRadians(Anchors(SupportIndex(ii)).angleZ)))
                             If Me.FrictionReductionMode = 1 Then FxComponent *= Math.Tan(Me.deltaInterface * Math.PI / 180)
                         Case 2 ' pedio twn loadcases POU DEN EXOUN support

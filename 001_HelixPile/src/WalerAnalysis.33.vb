@@ -28,7 +28,7 @@ Partial Friend Module WalerAnalysis
                     End If
                     Return reaction
                 Case 1
-                    reaction = model.Anchors(Me.MemberIndex).MySupport.Fx(stage)
+                    reaction = model.Anchors(Me.MemberIndex).MySupport.AxialForces(stage)
                     If horizontalOnly Then
                         reaction *= Math.Abs(Math.Cos(GeometryHelpers.ToRadians(model.Anchors(Me.MemberIndex).angleZ)))
                     End If

@@ -86,9 +86,9 @@ Public Class surfaceFoundation
         PrintLine(1, Zmax)
 
         For i = 0 To SoilBoring.Layers.Count - 1
-            PrintLine(1, SoilBoring.Layers(i).E)
-            PrintLine(1, SoilBoring.Layers(i).v)
-            PrintLine(1, SoilBoring.Layers(i).rho)
+            PrintLine(1, SoilBoring.Layers(i).ElasticModulus)
+            PrintLine(1, SoilBoring.Layers(i).PoissonRatio)
+            PrintLine(1, SoilBoring.Layers(i).Density)
             PrintLine(1, SoilBoring.Layers(i).Zf)
         Next
         FileClose(1)
