@@ -53,14 +53,14 @@ Partial Friend Class FeModelImporter
             End If
             ' Steel weight plus the weight of the transformed grout, divided by Water().g times
             ' ProjectInfo.v.
-            GBHgeo = (helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).Height + EBH * lengthPow2 * CountryLookup.Concrete(0).Height) / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            GBHgeo = (helical.CrossSectionArea * lengthPow2 * CountryLookup.Steel(0).g + EBH * lengthPow2 * CountryLookup.Concrete(0).g) / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
             sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + EBH) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + IBH) * lengthPow4, (helical.MomentOfInertia + IBH) * lengthPow4, GBHgeo, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit, Math.Max(helical.PipeDiameter, pile.ShaftGroutDiameter) * lengthUnit)
         End If
         'SET EXTERNAL PIPE
 
         If helical.HasExternalPipe Then
             sections.Add(New ElasticSection)
-            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).Height / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
+            GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2 * CountryLookup.Steel(0).g / (CountryLookup.Project3D.DesignSections(0).Water().Height * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
             sections(sections.Count - 1).inputElastic(sections.Count, (helical.CrossSectionArea + helical.ExternalPipe.Area) * lengthPow2, helical.ElasticModulus * eFactor, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, (helical.MomentOfInertia + helical.ExternalPipe.MomentOfInertia) * lengthPow4, GBHgeo, (helical.ExternalPipe.OuterDiameter) * lengthUnit, (helical.ExternalPipe.OuterDiameter) * lengthUnit)
             beamGraphics.Add(New Gr3D_Circle(helical.ExternalPipe.OuterDiameter * lengthUnit, 0, Drawing.Color.IndianRed))
         End If

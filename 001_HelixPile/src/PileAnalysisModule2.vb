@@ -286,7 +286,7 @@ Partial Module PileAnalysisModule2
 
             _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(1)})
             Dim myUnitGbarTop2 As Double =
-                    anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).Height / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                    anchor.CrossSectionArea * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
             _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, anchor.CrossSectionArea * Len3unit, anchor.ElasticModulus * UnitE, anchor.MomentOfInertia * Len2unit, anchor.MomentOfInertia * Len2unit,
                                             myUnitGbarTop2, anchor.PipeDiameter * Lenunit, anchor.PipeDiameter * Lenunit)
             If pile.ShaftIsGrouted Then
@@ -324,7 +324,7 @@ Partial Module PileAnalysisModule2
                 Dim mn4 As Double = CountryLookup.Concrete(x.ConcMatIndex).E / anchor.ElasticModulus * x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo)
                 _sections.Add(New ElasticSection With {.MaterialTag = BinaryResources.GetInt(16)})
                 Dim myUnitGbarTop3 As Double = ((anchor.CrossSectionArea + x.Area) * Len3unit * CountryLookup.Steel(BinaryResources.GetInt(1)).g +
-                                                (mn3 * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).Height)) / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
+                                                (mn3 * Len3unit * CountryLookup.Concrete(x.ConcMatIndex).g)) / (CountryLookup.DesignSections(BinaryResources.GetInt(1)).Water.Height * CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.Gap)
                 _sections(_sections.Count - BinaryResources.GetInt(0)).inputElastic(_sections.Count, (mn3 + anchor.CrossSectionArea + x.Area) * Len3unit, anchor.ElasticModulus * UnitE,
                                                     (mn4 + anchor.MomentOfInertia + anchor.ExternalPipe.MomentOfInertia) * Len2unit, mn4 + anchor.MomentOfInertia + x.Return_Ixx(BinaryResources.GetInt(1) <> Nothing, CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo) * Len2unit,
                                                     myUnitGbarTop3, x.Height * Lenunit, x.Height * Lenunit)

@@ -378,10 +378,10 @@ Module ProjectExportHelpers
                 outerDX.Tag = "BeamOuter" : transDX.Tag = "BeamTransition"
                 hydraulicDX.BeamMain = mainDX : hydraulicDX.BeamInner = innerDX
                 hydraulicDX.BeamOuter = outerDX : hydraulicDX.BeamTransition = transDX
-                Dim ConStart As New StrutConnector With {.Width = kickHolo.StartConnector.Width * MyI().Span, .Depth = kickHolo.StartConnector.Depth * MyI().Span, .Id = kickHolo.StartConnector.ID, .PlateThickness = kickHolo.StartConnector.PlateThickness * MyI().Span, .Type = kickHolo.StartConnector.Type, .PlateCountStrut = kickHolo.StartConnector.Npl_Strut, .PlateCountWall = kickHolo.StartConnector.Npl_Start}
+                Dim ConStart As New StrutConnector With {.B = kickHolo.StartConnector.Width * MyI().Span, .D = kickHolo.StartConnector.Depth * MyI().Span, .Id = kickHolo.StartConnector.ID, .tP = kickHolo.StartConnector.PlateThickness * MyI().Span, .Type = kickHolo.StartConnector.Type, .PlateCountStrut = kickHolo.StartConnector.Npl_Strut, .PlateCountWall = kickHolo.StartConnector.Npl_Start}
 
                 ConStart.D = innerDX.H * BinaryResources.GetDouble(17) : ConStart.B = ConStart.D
-                Dim constop As New StrutConnector With {.Width = kickHolo.EndConnector.Width * MyI().Span, .Depth = kickHolo.EndConnector.Depth * MyI().Span, .Id = kickHolo.EndConnector.ID, .PlateThickness = kickHolo.EndConnector.PlateThickness * MyI().Span, .Type = kickHolo.EndConnector.Type, .PlateCountStrut = kickHolo.EndConnector.Npl_Strut, .PlateCountWall = kickHolo.EndConnector.Npl_Start}
+                Dim constop As New StrutConnector With {.B = kickHolo.EndConnector.Width * MyI().Span, .D = kickHolo.EndConnector.Depth * MyI().Span, .Id = kickHolo.EndConnector.ID, .tP = kickHolo.EndConnector.PlateThickness * MyI().Span, .Type = kickHolo.EndConnector.Type, .PlateCountStrut = kickHolo.EndConnector.Npl_Strut, .PlateCountWall = kickHolo.EndConnector.Npl_Start}
                 constop.D = innerDX.H * BinaryResources.GetDouble(17) : constop.B = constop.D
                 hydraulicDX.ConnectorStart = ConStart
                 hydraulicDX.ConnectorEnd = constop

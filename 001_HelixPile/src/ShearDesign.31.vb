@@ -107,7 +107,7 @@ Partial Module ShearDesign
 
                 For i = BinaryResources.GetInt(1) To Npe
                     For k1 = BinaryResources.GetInt(1) To max1
-                        If SectionModule.ConcreteGrades(this_beam.Node_index1).SecondaryBars(k1).ElementId = SectionModule.BarSizesMetric(i).Grade Then
+                        If SectionModule.ConcreteGrades(this_beam.Node_index1).SecondaryBars(k1).Number = SectionModule.BarSizesMetric(i).Grade Then
                             If SectionModule.BarSizesMetric(i).Node_index1 = this_beam.Node_index1 Then
                                 SectionModule.BarSizesMetric(i).ReturnBendingCapacity_XX_YY(SectionModule.BarSizesMetric(i).ConcreteSections(BinaryResources.GetInt(1)), SectionModule.BarSizesMetric(i).TopLoads(BinaryResources.GetInt(1)).N, BinaryResources.GetInt(1) <> 0, my_bot, MRD_start_Bot, my_top, MRD_End_bot, Me.BarCountBottom, Me.BarCount3, Stirrups, Ties, base_quantities, LEC8)
                             End If
@@ -126,7 +126,7 @@ Partial Module ShearDesign
                     Next
 
                     For k2 = BinaryResources.GetInt(1) To max2
-                        If SectionModule.ConcreteGrades(this_beam.Node_index2).SecondaryBars(k2).ElementId = SectionModule.BarSizesMetric(i).Grade Then
+                        If SectionModule.ConcreteGrades(this_beam.Node_index2).SecondaryBars(k2).Number = SectionModule.BarSizesMetric(i).Grade Then
                             If SectionModule.BarSizesMetric(i).Node_index1 = this_beam.Node_index2 Then
                                 SectionModule.BarSizesMetric(i).ReturnBendingCapacity_XX_YY(SectionModule.BarSizesMetric(i).ConcreteSections(BinaryResources.GetInt(1)), SectionModule.BarSizesMetric(i).TopLoads(BinaryResources.GetInt(1)).N, BinaryResources.GetInt(1) <> 0, my_bot, MRD2_start_Bot, my_top, MRD2_End_bot, Me.BarCountBottom, Me.BarCount3, Stirrups, Ties, base_quantities, LEC8)
                             End If

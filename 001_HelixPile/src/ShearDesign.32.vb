@@ -177,7 +177,7 @@ Partial Module ShearDesign
             If j > -1 Then
                 For k As Integer = 0 To i ' radka o Q
                     For z As Integer = 0 To j ' sloupce o Q
-                        If SectionModule.ConcreteGrades(Rc.Node_index2).PrimaryBars(z).a = Rv(k).Grade Then
+                        If SectionModule.ConcreteGrades(Rc.Node_index2).PrimaryBars(z).Number = Rv(k).Grade Then
                             l = l + 1
                             ReDim Preserve Hy(l)
                             Hy(l) = Rv(k).ConcreteSections(0).Height

@@ -33,7 +33,7 @@ Partial Module ShearDesign
                 End If
                 For beamIdx = BinaryResources.GetInt(1) To lastBeam
                     For nodeBeamIdx = BinaryResources.GetInt(1) To lastNodeBeam
-                        If SectionModule.ConcreteGrades(jointIndex).PrimaryBars(nodeBeamIdx).a = SectionModule.BarSizes(beamIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).PrimaryBars(nodeBeamIdx).Number = SectionModule.BarSizes(beamIdx).Grade Then
                             lastStored += BinaryResources.GetInt(0)
                             'store the angles of each top or bot beam
                             ReDim Preserve mrdBot(lastStored + BinaryResources.GetInt(0) - 1)
@@ -57,7 +57,7 @@ Partial Module ShearDesign
                 ReDim myyEnd(BinaryResources.GetInt(IndexSixteen) - 1)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).Number = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
                                 nStart = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(1)).N
                                 'find action for each combination on top joint and store it in the proper order
@@ -93,7 +93,7 @@ Partial Module ShearDesign
                 maxTopMoment = BinaryResources.GetDouble(3) : maxBottomMoment = BinaryResources.GetDouble(3)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
+                        If SectionModule.ConcreteGrades(jointIndex).SecondaryBars(nodeFrameIdx).Number = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
                                 Dim lastTopCombo As Integer = omegaTop.GetUpperBound(BinaryResources.GetInt(1))
                                 If ShearDesign.IsActive Then

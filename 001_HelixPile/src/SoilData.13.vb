@@ -52,7 +52,7 @@ Partial Public Class SoilData
             Dim X As New ESTform_Su_PI_OCR(PagT, xSVmin, Su, sigmaNEff)
             If X.Result = True Then
 
-                Me._layers(n).UndrainedShearStrength = Math.Max(X.UndrainedShearStrength, BinaryResources.GetDouble(8)) / CountryLookup.GeneralInfo().w
+                Me._layers(n).UndrainedShearStrength = Math.Max(X.Su, BinaryResources.GetDouble(8)) / CountryLookup.GeneralInfo().w
                 Me._layers(n).OCR = UnitConversions.TEXT_ReturnParameterWhenDifferent(Me._layers(n).OCR, X.OCR, TextDecoder.Decode("OCR", 58258), "")
                 Me._layers(n).PIindex = UnitConversions.TEXT_ReturnParameterWhenDifferent(Me._layers(n).PIindex, X.PIindex, TextDecoder.Decode("PI (%)", 60526), "")
                 Me._layers(n).SVeff = UnitConversions.TEXT_ReturnParameterWhenDifferent(Me._layers(n).SVeff, X.SVE, TextDecoder.Decode("axial (kPa)", 59095), CountryLookup.Project3D.GeneralInfo.UnitName)
