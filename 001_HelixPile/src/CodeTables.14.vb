@@ -11,9 +11,9 @@ Partial Module CodeTables
             Dim NumberOfStages As Integer = IsActive.GetUpperBound(BinaryResources.GetInt(1))
             Dim PergGEOcolumn As Integer
             Dim FoundPergGEO As Boolean
-            If Stratigraphy.Anchors3(cStage).Pile.PermanentGEO IsNot Nothing Then
-                For i = BinaryResources.GetInt(1) To Stratigraphy.Anchors3(cStage).Pile.IsActive.GetUpperBound(BinaryResources.GetInt(1))
-                    If (Stratigraphy.Anchors3(cStage).Pile.PermanentGEO(i).PallGEO > BinaryResources.GetDouble(8)) Then
+            If Stratigraphy.Anchors3(cStage).Results.PermanentGEO IsNot Nothing Then
+                For i = BinaryResources.GetInt(1) To Stratigraphy.Anchors3(cStage).Results.IsActive.GetUpperBound(BinaryResources.GetInt(1))
+                    If (Stratigraphy.Anchors3(cStage).Results.PermanentGEO(i).PallGEO > BinaryResources.GetDouble(8)) Then
                         FoundPergGEO = True
                         PergGEOcolumn = BinaryResources.GetInt(15)
                         Exit For
@@ -93,48 +93,48 @@ Partial Module CodeTables
                     r = BinaryResources.GetInt(3)
                     exStrings(r, i1) = CStr(Math.Round(Math.Abs(Math.Min(Stratigraphy.Anchors3(cStage).MyLoads.Pinc(i), BinaryResources.GetDouble(8))), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(2)
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     If FoundPergGEO Then
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PermanentGEO(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PermanentGEO(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PermanentGEO(i).PermanentAngle, CountryLookup.Project3D.GeneralInfo.AngleDecim))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PermanentGEO(i).PermanentAngle, CountryLookup.Project3D.GeneralInfo.AngleDecim))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PermanentGEO(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PermanentGEO(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PermanentGEO(i).EfficiencyFactor, CountryLookup.Project3D.GeneralInfo.AngleDecim))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PermanentGEO(i).EfficiencyFactor, CountryLookup.Project3D.GeneralInfo.AngleDecim))
                     End If
                     r = BinaryResources.GetInt(15) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PallAPI(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PallAPI(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(16) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(17) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.Pld(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.Pld(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(18) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PAxu(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PAxu(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(19) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.PAxk(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.PAxk(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(20) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.Ke0(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.Ke0(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                     r = BinaryResources.GetInt(21) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.StressCheck(i), BinaryResources.GetInt(2)))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.StressCheck(i), BinaryResources.GetInt(2)))
                     r = BinaryResources.GetInt(22) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.Eta(i), BinaryResources.GetInt(2)))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.Eta(i), BinaryResources.GetInt(2)))
                     r = BinaryResources.GetInt(PileModel.ColumnTwentyThree) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.KFactor(i), BinaryResources.GetInt(2)))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.KFactor(i), BinaryResources.GetInt(2)))
                     r = BinaryResources.GetInt(24) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.Bpan(i), BinaryResources.GetInt(2)))
-                    If Stratigraphy.Stages(i).LSettings.ExamineDesignLife And Stratigraphy.Anchors3(cStage).Pile.IsActive(i) Then
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.Bpan(i), BinaryResources.GetInt(2)))
+                    If Stratigraphy.Stages(i).LSettings.ExamineDesignLife And Stratigraphy.Anchors3(cStage).Results.IsActive(i) Then
                         r = BinaryResources.GetInt(25) + PergGEOcolumn
                         exStrings(r, i1) = CStr(Stratigraphy.Stages(i).LSettings.TimeDesign)
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.yi(i), BinaryResources.GetInt(3)))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.yi(i), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.a50(i), BinaryResources.GetInt(3)))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.a50(i), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Math.Min(BinaryResources.GetDouble(88) * Stratigraphy.Anchors3(cStage).Pile.a50(i) / CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), BinaryResources.GetInt(3)))
+                        exStrings(r, i1) = CStr(Math.Round(Math.Min(BinaryResources.GetDouble(88) * Stratigraphy.Anchors3(cStage).Results.a50(i) / CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        If Stratigraphy.Anchors3(cStage).Pile.a50(i) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).Helices(BinaryResources.GetInt(1)).HelixThickness Then
+                        If Stratigraphy.Anchors3(cStage).Results.a50(i) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).Helices(BinaryResources.GetInt(1)).HelixThickness Then
                             exStrings(r, i1) = ""
                         Else
                             exStrings(r, i1) = "n.a."
@@ -149,9 +149,9 @@ Partial Module CodeTables
                     End If
 
                     r = BinaryResources.GetInt(66) + PergGEOcolumn
-                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.USEDdz(i).DXreport, CountryLookup.Project3D.GeneralInfo.AngleDecim))
-                    exStrings(r + BinaryResources.GetInt(0), i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.USEDdz(i).Displacement, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
-                    exStrings(r + BinaryResources.GetInt(3), i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Pile.USEDdz(i).Deformation, CountryLookup.Project3D.GeneralInfo.MaterialDeformationUnitDecim))
+                    exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.USEDdz(i).DXreport, CountryLookup.Project3D.GeneralInfo.AngleDecim))
+                    exStrings(r + BinaryResources.GetInt(0), i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.USEDdz(i).Displacement, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
+                    exStrings(r + BinaryResources.GetInt(3), i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.USEDdz(i).Deformation, CountryLookup.Project3D.GeneralInfo.MaterialDeformationUnitDecim))
                 Else 'not active
                     For j As Integer = BinaryResources.GetInt(0) To exStrings.GetUpperBound(BinaryResources.GetInt(1))
                         exStrings(j, i1) = "n.a."

@@ -313,7 +313,7 @@ Public Class FEtrack3D
 
         Dim i0lastreset As Integer = 0
         For i = 0 To CInt(b)
-            If a.DesignSections(0).Walls(0).S(i).FE_resetdisps Then i0lastreset = i + 1
+            If a.DesignSections(0).Walls(0).Stages(i).FE_resetdisps Then i0lastreset = i + 1
         Next
 
         For i = i0lastreset To CInt(b)

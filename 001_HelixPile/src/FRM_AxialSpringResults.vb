@@ -104,9 +104,9 @@ Partial Public Class FRM_AxialSpringResults
 
         ResultsGrid.Rows.Clear()
         If (a.Stages(b).IsCalculated = True) Then
-            UpdateDGV_PY(a.u(0).b.[As](b), ResultsGrid)
-            UpdateDGV_PY_LAT(a.u(0).b.cu)
-            UpdateDGV_PLATES(a.u(0).b, PlatesGrid, b)
+            UpdateDGV_PY(a.Anchors3(0).Results.[As](b), ResultsGrid)
+            UpdateDGV_PY_LAT(a.Anchors3(0).Results.cu)
+            UpdateDGV_PLATES(a.Anchors3(0).Results, PlatesGrid, b)
         End If
 
     End Sub
@@ -194,10 +194,10 @@ Partial Public Class FRM_AxialSpringResults
             If AxialOnXCheck.Checked = True Then
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).u(0).b.[As](MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).u(0).b.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).u(0).b.[As](MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsPY(a(MyDesign).u(0).b.[As](MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord(k), 2)
+                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.[As](MyStage).PYResponsesP(k), c)
                     End If
                 Next
 
@@ -209,10 +209,10 @@ Partial Public Class FRM_AxialSpringResults
             Else
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).u(0).b.[As](MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).u(0).b.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).u(0).b.[As](MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsYP(a(MyDesign).u(0).b.[As](MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord(k), 2)
+                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.[As](MyStage).PYResponsesP(k), c)
                     End If
                 Next
 
@@ -244,10 +244,10 @@ Partial Public Class FRM_AxialSpringResults
         If a(MyDesign).IsCalculated = True Then
 
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).u(0).b.cu.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).Results.cu.Count - 1
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim c As String = a(MyDesign).u(0).b.[As](MyStage).SoilLayers(k).Name & " - Y=" & Math.Round(a(MyDesign).u(0).b.cu(k).POS, 2)
-                    UpdateMyGraphsPY_lat(a(MyDesign).u(0).b.cu(k), c)
+                    Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.cu(k).POS, 2)
+                    UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).Results.cu(k), c)
                 End If
             Next
 
@@ -528,23 +528,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'plotto la linea dei p vs y
                 Dim z As Integer = -1
-                If a(MyDesign).u(0).b.bh Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).Results.bh Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).u(0).b.bh.PyResponsesTop(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.bh.PyResponsesTop(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).u(0).b.ar Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).u(0).b.ar.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).Results.ar Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.ar.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsPY_PLATE(a(MyDesign).u(0).b.ar(k).PyResponsesTop(MyStage), c1)
+                                UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.ar(k).PyResponsesTop(MyStage), c1)
 
                             End If
                         Next
@@ -561,23 +561,23 @@ Partial Public Class FRM_AxialSpringResults
 
                 'PECK - plotto la linea dei P/y vc Z
                 Dim z As Integer = -1
-                If a(MyDesign).u(0).b.bh Is Nothing = False Then
+                If a(MyDesign).Anchors3(0).Results.bh Is Nothing = False Then
                     z += 1
                     If PlatesGrid(0, z).Value = "True" Then
                         c1 = "F.n."
-                        UpdateMyGraphsPY_PLATE(a(MyDesign).u(0).b.bh.PyResponsesTop(MyStage), c1)
+                        UpdateMyGraphsPY_PLATE(a(MyDesign).Anchors3(0).Results.bh.PyResponsesTop(MyStage), c1)
                     End If
                 End If
 
 
-                If a(MyDesign).u(0).b.ar Is Nothing = False Then
-                    Dim zz As Integer = a(MyDesign).u(0).b.ar.GetUpperBound(0)
+                If a(MyDesign).Anchors3(0).Results.ar Is Nothing = False Then
+                    Dim zz As Integer = a(MyDesign).Anchors3(0).Results.ar.GetUpperBound(0)
                     If zz >= 0 Then
                         For k = 0 To zz
                             z += 1
                             If PlatesGrid(0, z).Value = "True" Then
                                 c1 = "dx #" & k + 1
-                                UpdateMyGraphsYP_PLATES(a(MyDesign).u(0).b.ar(k).PyResponsesTop(MyStage), c1)
+                                UpdateMyGraphsYP_PLATES(a(MyDesign).Anchors3(0).Results.ar(k).PyResponsesTop(MyStage), c1)
 
                             End If
                         Next
@@ -627,19 +627,19 @@ Partial Public Class FRM_AxialSpringResults
 
         If a(MyDesign).IsCalculated = True Then
 
-            Dim b(a(MyDesign).u(0).b.cu.Count - 1) As List(Of String)
+            Dim b(a(MyDesign).Anchors3(0).Results.cu.Count - 1) As List(Of String)
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).u(0).b.cu.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).Results.cu.Count - 1
                 b(k) = New List(Of String)
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).u(0).b.cu(k).POS, 2)
+                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.cu(k).POS, 2)
 
                     b(k).Add("P" & pos & vbTab & "y" & pos & vbTab)
 
-                    maxNr = Math.Max(maxNr, a(MyDesign).u(0).b.cu(k).Pressure.Count)
+                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.cu(k).Pressure.Count)
 
-                    For i = 0 To a(MyDesign).u(0).b.cu(k).Pressure.GetUpperBound(0)
-                        b(k).Add(a(MyDesign).u(0).b.cu(k).Displacement(i) & vbTab & a(MyDesign).u(0).b.cu(k).Pressure(i) & vbTab)
+                    For i = 0 To a(MyDesign).Anchors3(0).Results.cu(k).Pressure.GetUpperBound(0)
+                        b(k).Add(a(MyDesign).Anchors3(0).Results.cu(k).Displacement(i) & vbTab & a(MyDesign).Anchors3(0).Results.cu(k).Pressure(i) & vbTab)
                     Next
 
                 End If

@@ -213,16 +213,16 @@ Partial Public Class FRM_HelicalPileSupport
             FhwaTipTreatmentBox.Items.Add(CodeTables.PileModel.GetPileTipTreatmentCode(I) & " - " & CodeTables.PileModel.GetPileTipTreatmentDescription(I))
         Next
         For I = 0 To 19
-            DriveSequenceBox.Items.Add(CodeTables.PileModel.DriveSequenceDescription(I))
+            DriveSequenceBox.Items.Add(CodeTables.WorkHandler.DriveSequenceDescription(I))
         Next
         For I = 0 To 24
-            DriveSequence2Box.Items.Add(CodeTables.PileModel.DriveSequence2Description(I))
+            DriveSequence2Box.Items.Add(CodeTables.WorkHandler.DriveSequence2Description(I))
         Next
         For I = 0 To 3
-            ConcretePlacementBox.Items.Add(CodeTables.PileModel.ConcretePlacementDescription(I))
+            ConcretePlacementBox.Items.Add(CodeTables.WorkHandler.ConcretePlacementDescription(I))
         Next
         For I = 0 To 17
-            BottomCleanOutBox.Items.Add(CodeTables.PileModel.BottomCleanOutDescription(I))
+            BottomCleanOutBox.Items.Add(CodeTables.WorkHandler.BottomCleanOutDescription(I))
         Next
     End Sub
     Private Sub CBX_DriveSequence_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DriveSequenceBox.SelectionChangeCommitted

@@ -37,8 +37,8 @@ Partial Public Class FRM_LoadAlongPile
             SummaryTableBuilder.ExamineAllLinks(AppState.Pnum, CountryLookup.DesignSections)
             If Me.ChkCopyToAllSections.Checked Then
                 For j As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
-                    If CountryLookup.DesignSections(j).U(0).MyLoads Is Nothing Then CountryLookup.DesignSections(j).U(0).MyLoads = New LoadGroup
-                    Me.L_edit.CopyTo(CountryLookup.DesignSections(j).U(0).MyLoads)
+                    If CountryLookup.DesignSections(j).Anchors3(0).MyLoads Is Nothing Then CountryLookup.DesignSections(j).Anchors3(0).MyLoads = New LoadGroup
+                    Me.L_edit.CopyTo(CountryLookup.DesignSections(j).Anchors3(0).MyLoads)
                     For StageCounter As Integer = 0 To CountryLookup.DesignSections(j).Stages.Count - 1
                         CountryLookup.DesignSections(j).Stages(StageCounter).d.IncludePileWeight = CmbPileWeight.SelectedIndex
                     Next

@@ -8,8 +8,8 @@ Public Class FRM_TorqueTable
 
         Dim strTable(,) As String
         If CountryLookup.DesignSections(nDES).IsCalculated Then
-            If CountryLookup.DesignSections(nDES).u(1).b.bt Then
-                Call CountryLookup.DesignSections(nDES).u(1).b.GenerateTorqueInstallationTable(strTable)
+            If CountryLookup.DesignSections(nDES).Anchors3(1).Results.bt Then
+                Call CountryLookup.DesignSections(nDES).Anchors3(1).Results.GenerateTorqueInstallationTable(strTable)
                 SummaryTableBuilder.GenerateGridFromString(TorqueGrid, strTable, False, False)
             End If
         End If

@@ -340,7 +340,7 @@ Partial Module LoadTestHelpers
 
             Try
                 If Not String.IsNullOrEmpty(pileRecord.PileType) Then
-                    newPile.Pile.DeepFoundationTypeCode = CodeTables.PileModel.GetDeepFoundationTypeConstant(pileRecord.PileType)
+                    newPile.Pile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(pileRecord.PileType)
                 End If
             Catch ex As Exception
 

@@ -362,9 +362,9 @@ Partial Module SectionPropertyQueries
 
             'Pile type configuration with error handling
             Try
-                final_pile.Pile.DeepFoundationTypeCode = CodeTables.PileModel.GetDeepFoundationTypeConstant(sourcePile.PileType)
+                final_pile.Pile.DeepFoundationTypeCode = CodeTables.WorkHandler.GetDeepFoundationTypeConstant(sourcePile.PileType)
                 final_pile.Pile.PileTipTreatment = CodeTables.PileModel.GetPileTipTreatmentFromCode(sourcePile.Tip)
-                final_pile.Pile.BottomCleanOutMethod = CodeTables.PileModel.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
+                final_pile.Pile.BottomCleanOutMethod = CodeTables.WorkHandler.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
                 final_pile.Pile.ConcretePlacementMethod = CodeTables.PileModel.GetConstructionMethodConstant(sourcePile.Hammer)
 
             Catch propEx As Exception

@@ -46,7 +46,7 @@ Partial Friend Module SlopeStability2
                 End Select
                 Select Case Stat.Walls(1).Stages(SectNum).SlopeCharacterize
                     Case dp.SlopeCharacterization.Soil_00, dp.SlopeCharacterization.Soil_01, dp.SlopeCharacterization.Soil_02
-                        If Stat.Walls(1).Sect(SectNum).EQ_ax <> 0 And Stat.Walls(1).Sect(SectNum).EQ_Use = True Then
+                        If Stat.Walls(1).Stages(SectNum).EQ_ax <> 0 And Stat.Walls(1).Stages(SectNum).EQ_Use = True Then
                             If SLTC.F_EQ > 0 AndAlso SLTC.FS_SlopeMinRequired_4ExtremeEQK > 0 Then
                                 Retrn = SLTC.FS_SlopeMinRequired_4ExtremeEQK
                                 ChkMsg = ChkMsg & RsltMSG & "Category: WithEarthquake" & ", Min FS Required = " & Math.Round(Retrn, 2) & ")"

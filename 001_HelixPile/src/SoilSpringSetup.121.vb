@@ -498,7 +498,7 @@ Partial Module SoilSpringSetup
                     MyStageAnalysis.RES.PeakShearAll = BinaryResources.GetDouble(8)
                     MyStageAnalysis.RES.PeakReserveAll = BinaryResources.GetDouble(8)
 
-                    myResults.Walls(WallNo).Settings.RES.UtRatio_Min_V = BinaryResources.GetDouble(8)
+                    myResults.Walls(WallNo).Settings.RES.PeakReserveAll = BinaryResources.GetDouble(8)
                 End If
             Else
 

@@ -486,18 +486,18 @@ Partial Friend Module SoilSpringSetup
                 If UnitConversions.DesignCodeNode.X <> BinaryResources.GetDouble(449) Then
                     ' The upper bound is inclusive of GetNumberOfWalls().
                     For w As Integer = 0 To pGlobal.GetNumberOfWalls()
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.M, BinaryResources.GetDouble(86))
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VI, BinaryResources.GetDouble(86))
-                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VJ, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.Moment, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.ShearI, BinaryResources.GetDouble(86))
+                        GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.ShearJ, BinaryResources.GetDouble(86))
                     Next w
                 End If
 
             Else
 
                 For w As Integer = 0 To pGlobal.GetNumberOfWalls()
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.M, BinaryResources.GetDouble(86))
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VI, BinaryResources.GetDouble(86))
-                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.VJ, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.Moment, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.ShearI, BinaryResources.GetDouble(86))
+                    GeometryHelpers.ArrayDouble_Multiply(pGlobal.Walls(w).Settings.RES.ShearJ, BinaryResources.GetDouble(86))
                 Next w
 
             End If

@@ -10,6 +10,14 @@ Partial Module SummaryTableBuilder
             Return project.Walls(Me.Walls(wallIndex).MyWall.MyWallIndex)
         End Function
 
+        Public Sub UpdateAllPlatePositions(ByVal OptIncludeExternalRC As Boolean)
+            ' With Resume Next, a pile that fails is skipped and the loop goes on to the next one.
+            On Error Resume Next
+            For I As Integer = 0 To Anchors3.Count - 1
+                Anchors3(I).Pile.GeneratePlatePositions(OptIncludeExternalRC, CountryLookup.HelicalAnchors())
+            Next
+        End Sub
+
         Public Function WallResult(ByVal wallIndex As Integer) As WallAnalysis.WallSolver
             Return Walls(wallIndex).Settings
         End Function
