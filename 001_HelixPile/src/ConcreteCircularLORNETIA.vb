@@ -44,10 +44,10 @@ Public Class ConcreteCircularLORNETIA
         Dim stirrupsspacing As Double = 82 '   mm
         Me.concMat = 0
         Me.steelMat = 0
-        Dim fcconc As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean
-        Dim epsc0 As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
-        Dim Fys As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
+        Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim Fys As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
 
         '   Build element
         Diameter = diam
@@ -57,7 +57,7 @@ Public Class ConcreteCircularLORNETIA
         longD = 2 * Math.Sqrt(Me.longArea / Math.PI)
         Me.transarea = transversearea
         Spacing = stirrupsspacing
-        Me.ConcreteModulus = ModelData.ConcreteMaterials.concretes(concMat).E
+        Me.ConcreteModulus = AppState.ConcreteMaterials.concretes(concMat).E
 
         '   Unconfined concrete
         Me.unconfinedConcrete = New concPopovicLORNETIA(fcconc, epsc0, 3 * epsc0, Me.ConcreteModulus, rho)
@@ -92,12 +92,12 @@ Public Class ConcreteCircularLORNETIA
         Me.steelMat = steelmat
 
         '   Concrete material parameters
-        Dim fcconc As Double = ModelData.ConcreteMaterials.concretes(concmat).FcMean
-        Dim epsc0 As Double = ModelData.ConcreteMaterials.concretes(concmat).ec
+        Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concmat).FcMean
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concmat).ec
         '   Steel material parameter
-        Dim Fys As Double = ModelData.SteelMaterials.steels(steelmat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concmat).rho
-        Me.ConcreteModulus = ModelData.ConcreteMaterials.concretes(concmat).E
+        Dim Fys As Double = AppState.SteelMaterials.steels(steelmat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concmat).rho
+        Me.ConcreteModulus = AppState.ConcreteMaterials.concretes(concmat).E
 
         '   Unconfined concrete
         Me.unconfinedConcrete = New concPopovicLORNETIA(fcconc, epsc0, 3 * epsc0, Me.ConcreteModulus, rho)
@@ -121,12 +121,12 @@ Public Class ConcreteCircularLORNETIA
 
     Public Sub reloadProperties()
         '   Concrete material parameters
-        Dim fcconc As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean
-        Dim epsc0 As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
+        Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).ec
         '   Steel material parameter
-        Dim Fys As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
-        ConcreteModulus = ModelData.ConcreteMaterials.concretes(concMat).E
+        Dim Fys As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        ConcreteModulus = AppState.ConcreteMaterials.concretes(concMat).E
 
         '   Unconfined concrete
         Me.unconfinedConcrete = New concPopovicLORNETIA(fcconc, epsc0, 3 * epsc0, Me.ConcreteModulus, rho)
@@ -167,12 +167,12 @@ Public Class ConcreteCircularLORNETIA
         steelMat = words(9) - 1
 
         '   Concrete material parameters
-        Dim fcconc As Double = ModelData.ConcreteMaterials.concretes(Me.concMat).FcMean
-        Dim epsc0 As Double = ModelData.ConcreteMaterials.concretes(Me.concMat).ec
+        Dim fcconc As Double = AppState.ConcreteMaterials.concretes(Me.concMat).FcMean
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(Me.concMat).ec
         '   Steel material parameter
-        Dim Fys As Double = ModelData.SteelMaterials.steels(Me.steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(Me.concMat).rho
-        ConcreteModulus = ModelData.ConcreteMaterials.concretes(Me.concMat).E
+        Dim Fys As Double = AppState.SteelMaterials.steels(Me.steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(Me.concMat).rho
+        ConcreteModulus = AppState.ConcreteMaterials.concretes(Me.concMat).E
 
         '   Unconfined concrete
         Me.unconfinedConcrete = New concPopovicLORNETIA(fcconc, epsc0, 3 * epsc0, Me.ConcreteModulus, rho)

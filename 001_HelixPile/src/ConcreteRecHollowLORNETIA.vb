@@ -45,10 +45,10 @@ Public Class ConcreteRecHollowLORNETIA
         steelMat = 0
 
         ' get contrete properties
-        Dim FcMean As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
-        Dim FyMean As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
+        Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)
@@ -87,10 +87,10 @@ Public Class ConcreteRecHollowLORNETIA
 
     Public Sub reloadProperties()
         ' get contrete properties
-        Dim FcMean As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
-        Dim FyMean As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
+        Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)
@@ -146,10 +146,10 @@ Public Class ConcreteRecHollowLORNETIA
 
 
         ' get contrete properties
-        Dim FcMean As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
-        Dim FyMean As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
+        Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa 
@@ -207,10 +207,10 @@ Public Class ConcreteRecHollowLORNETIA
         concMat = words(15) - 1
         steelMat = words(16) - 1
         ' get contrete properties
-        Dim FcMean As Double = ModelData.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = ModelData.ConcreteMaterials.concretes(concMat).ec
-        Dim FyMean As Double = ModelData.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = ModelData.ConcreteMaterials.concretes(concMat).rho
+        Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)

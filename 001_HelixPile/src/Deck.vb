@@ -20,7 +20,7 @@ Public Class Deck
         deckPoints.Add(DeckPlanGeometry.decklength)
 
         For iendspan = 1 To deckPoints.Count - 1
-            spans.Add(New BridgeSpan(iendspan - 1, deckPoints(iendspan - 1), deckPoints(iendspan), ModelData.DeckSections.sections.Item(0)))
+            spans.Add(New BridgeSpan(iendspan - 1, deckPoints(iendspan - 1), deckPoints(iendspan), AppState.DeckSections.sections.Item(0)))
         Next
         generateDrawPoints()
     End Sub
@@ -387,7 +387,7 @@ Public Class Deck
         deckPoints.Add(DeckPlanGeometry.decklength)
 
         For iendspan = 1 To deckPoints.Count - 1
-            spans.Add(New BridgeSpan(iendspan - 1, deckPoints(iendspan - 1), deckPoints(iendspan), ModelData.DeckSections.sections.Item(0)))
+            spans.Add(New BridgeSpan(iendspan - 1, deckPoints(iendspan - 1), deckPoints(iendspan), AppState.DeckSections.sections.Item(0)))
         Next
 
     End Sub

@@ -36,9 +36,9 @@ Public Class Form_spanEdit
 
         Dim sectionNames As DataGridViewComboBoxColumn = PagesGrid.Columns(2)
 
-        For i = 0 To ModelData.DeckSections.sections.Count - 1
-            Me.PrismaticSectionBox.Items.Add(ModelData.DeckSections.sections(i).name)
-            sectionNames.Items.Add(ModelData.DeckSections.sections(i).name)
+        For i = 0 To AppState.DeckSections.sections.Count - 1
+            Me.PrismaticSectionBox.Items.Add(AppState.DeckSections.sections(i).name)
+            sectionNames.Items.Add(AppState.DeckSections.sections(i).name)
         Next
 
         Dim check As DataGridViewComboBoxColumn = PagesGrid.Columns(1)
@@ -123,9 +123,9 @@ Public Class Form_spanEdit
         sectionNames.Items.Clear()
         Me.PrismaticSectionBox.Items.Clear()
 
-        For i = 0 To ModelData.DeckSections.sections.Count - 1
-            Me.PrismaticSectionBox.Items.Add(ModelData.DeckSections.sections(i).name)
-            sectionNames.Items.Add(ModelData.DeckSections.sections(i).name)
+        For i = 0 To AppState.DeckSections.sections.Count - 1
+            Me.PrismaticSectionBox.Items.Add(AppState.DeckSections.sections(i).name)
+            sectionNames.Items.Add(AppState.DeckSections.sections(i).name)
         Next
 
     End Sub

@@ -11,9 +11,9 @@ Public Class Form_BearingSections
         PropertyTabs.ItemSize = New Drawing.Size(0, 1)
         PropertyTabs.SizeMode = TabSizeMode.Fixed
 
-        Bearingstemp = ModelData.CirclePile.copyMe()
-        For i = 0 To ModelData.CirclePile.bearings.Count - 1
-            SectionListBox.Items.Add(ModelData.CirclePile.bearings(i).Name)
+        Bearingstemp = AppState.bearingList.copyMe()
+        For i = 0 To AppState.bearingList.bearings.Count - 1
+            SectionListBox.Items.Add(AppState.bearingList.bearings(i).Name)
         Next
         SectionListBox.SelectedIndex = 0
 
@@ -71,7 +71,7 @@ Public Class Form_BearingSections
     End Sub
 
     Private Sub ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        ModelData.CirclePile = Bearingstemp
+        AppState.bearingList = Bearingstemp
         Me.Close()
     End Sub
 

@@ -14,18 +14,18 @@ Partial Public Class Form_PierSections
         ConcreteChoiceBox.Items.Clear()
         ConcreteComboBox.Items.Clear()
         a1 = 0
-        Do While a1 <= ModelData.ConcreteMaterials.concretes.Count() - 1
-            ConcreteChoiceBox.Items.Add(ModelData.ConcreteMaterials.concretes.Item(a1).Name)
-            ConcreteComboBox.Items.Add(ModelData.ConcreteMaterials.concretes.Item(a1).Name)
+        Do While a1 <= AppState.ConcreteMaterials.concretes.Count() - 1
+            ConcreteChoiceBox.Items.Add(AppState.ConcreteMaterials.concretes.Item(a1).Name)
+            ConcreteComboBox.Items.Add(AppState.ConcreteMaterials.concretes.Item(a1).Name)
             a1 = a1 + 1
         Loop
 
         a1 = 0
         SteelChoiceBox.Items.Clear()
         ProfileBox.Items.Clear()
-        Do While a1 <= ModelData.SteelMaterials.steels.Count() - 1
-            SteelChoiceBox.Items.Add(ModelData.SteelMaterials.steels.Item(a1).Name)
-            ProfileBox.Items.Add(ModelData.SteelMaterials.steels.Item(a1).Name)
+        Do While a1 <= AppState.SteelMaterials.steels.Count() - 1
+            SteelChoiceBox.Items.Add(AppState.SteelMaterials.steels.Item(a1).Name)
+            ProfileBox.Items.Add(AppState.SteelMaterials.steels.Item(a1).Name)
             a1 = a1 + 1
         Loop
         SectionList.SelectedIndex = 0

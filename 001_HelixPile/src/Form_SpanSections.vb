@@ -18,11 +18,11 @@ Public Class Form_SpanSections
         ShapeTabControl.ItemSize = New Size(0, 1)
         ShapeTabControl.SizeMode = TabSizeMode.Fixed
 
-        sections = ModelData.DeckSections.copyMe
+        sections = AppState.DeckSections.copyMe
 
         'Load data to boxes
-        For i = 0 To ModelData.DeckSections.sections.Count - 1
-            SectionListBox.Items.Add(ModelData.DeckSections.sections.Item(i).name)
+        For i = 0 To AppState.DeckSections.sections.Count - 1
+            SectionListBox.Items.Add(AppState.DeckSections.sections.Item(i).name)
             list_index.Add(i)
         Next
 
@@ -74,7 +74,7 @@ Public Class Form_SpanSections
     End Sub
 
     Private Sub ok_Click(a As Object, b As EventArgs) Handles OkButton.Click
-        ModelData.DeckSections = sections
+        AppState.DeckSections = sections
         Me.Close()
     End Sub
 

@@ -264,15 +264,15 @@ Public Class ParabolaSectionData
     Public Sub AddSection(xi, sectionid)
 
         Me.sectionid = sectionid
-        If ModelData.DeckSections.sections(sectionid).SplineParNum <> y.Count Then
+        If AppState.DeckSections.sections(sectionid).SplineParNum <> y.Count Then
             y.Clear()
-            For i = 1 To ModelData.DeckSections.sections(sectionid).SplineParNum
+            For i = 1 To AppState.DeckSections.sections(sectionid).SplineParNum
                 y.Add(New List(Of Double))
             Next
         End If
         x.Add(xi)
-        For i = 0 To ModelData.DeckSections.sections(sectionid).SplineParNum - 1
-            y(i).Add(ModelData.DeckSections.sections(sectionid).GetSplineValue(i))
+        For i = 0 To AppState.DeckSections.sections(sectionid).SplineParNum - 1
+            y(i).Add(AppState.DeckSections.sections(sectionid).GetSplineValue(i))
         Next
 
     End Sub
@@ -296,6 +296,6 @@ Public Class ParabolaSectionData
 
             MsgBox("Length parameter is out of range")
         End If
-        Return ModelData.DeckSections.sections(sectionid).getIntermediateSection(Li, Me)
+        Return AppState.DeckSections.sections(sectionid).getIntermediateSection(Li, Me)
     End Function
 End Class

@@ -31,8 +31,8 @@ Module PileAnalysisModule
             End If
 
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.cc.AnalysisType = AnalysisType
-            AP.Options.cc.HeadIsFixedForRotation = section.Footing.PileIsFixed
+            AP.Options.Multipliers.AnalysisType = AnalysisType
+            AP.Options.Multipliers.HeadIsFixedForRotation = section.Footing.PileIsFixed
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
 
@@ -128,8 +128,8 @@ Module PileAnalysisModule
             End If
 
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.cc.AnalysisType = 5
-            AP.Options.cc.HeadIsFixedForRotation = section.Footing.PileIsFixed
+            AP.Options.Multipliers.AnalysisType = 5
+            AP.Options.Multipliers.HeadIsFixedForRotation = section.Footing.PileIsFixed
 
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = False
@@ -143,25 +143,25 @@ Module PileAnalysisModule
             Dim LengthOfpile As Double = dwall / System.Math.Sin(GeometryHelpers.ToRadians(section.Footing.Element.Angle()))
             Dim axialforceAtpilehead As Double = BinaryResources.GetDouble(9)
 
-            AP.Options.cc.PYmult = New PileResultCopier.PushOverPoint(4) {}
-            AP.Options.cc.PYmult(0).PushForce = BinaryResources.GetDouble(8)
-            AP.Options.cc.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(1).Diameter = Math.Max(LengthOfpile - L, BinaryResources.GetDouble(241))
-            AP.Options.cc.PYmult(1).PushForce = BinaryResources.GetDouble(8)
-            AP.Options.cc.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(3).Diameter = Math.Max(LengthOfpile, BinaryResources.GetDouble(241))
-            AP.Options.cc.PYmult(3).PushForce = axialforceAtpilehead
-            AP.Options.cc.PYmult(3).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(4) {}
+            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(8)
+            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(1).Diameter = Math.Max(LengthOfpile - L, BinaryResources.GetDouble(241))
+            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(8)
+            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(3).Diameter = Math.Max(LengthOfpile, BinaryResources.GetDouble(241))
+            AP.Options.Multipliers.PYmult(3).PushForce = axialforceAtpilehead
+            AP.Options.Multipliers.PYmult(3).PushDisplacement = BinaryResources.GetDouble(9)
 
-            AP.Options.cc.PYmult(2).Diameter = section.Footing.Element.Pile.GetLength
-            AP.Options.cc.PYmult(2).PushForce = axialforceAtpilehead
-            AP.Options.cc.PYmult(2).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(2).Diameter = section.Footing.Element.Pile.GetLength
+            AP.Options.Multipliers.PYmult(2).PushForce = axialforceAtpilehead
+            AP.Options.Multipliers.PYmult(2).PushDisplacement = BinaryResources.GetDouble(9)
 
 
-            AP.Options.cc.UsePYmultipliers = True
-            AP.Options.cc.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.cc.DX(0) = 0.25
-            AP.Options.cc.AnalysisType = 5
+            AP.Options.Multipliers.UsePYmultipliers = True
+            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.Multipliers.DX(0) = 0.25
+            AP.Options.Multipliers.AnalysisType = 5
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}
 
             For ss = 0 To wall.GetNumberOfStages
@@ -170,7 +170,7 @@ Module PileAnalysisModule
             NHbar.SafetyFactor = LengthOfpile
 
             If LengthOfpile = BinaryResources.GetDouble(8) Then
-                AP.Options.cc.AnalysisType = 1
+                AP.Options.Multipliers.AnalysisType = 1
             End If
             Try
                 Call NHbar.AnalyzeOneStageDeepEX(pr, Stage, BH, wall, section.Footing.Element.Pile, AP.Options, outputCurve, bh1, LoadGroup, wbh, True, False, Nothing, Histoo)
@@ -204,8 +204,8 @@ Module PileAnalysisModule
                 section.Footing.Element.Pile.PileInstallMethod = 1
             End If
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.cc.AnalysisType = 0
-            AP.Options.cc.HeadIsFixedForRotation = False
+            AP.Options.Multipliers.AnalysisType = 0
+            AP.Options.Multipliers.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             NHbar.SupportElements = section.FemResults
@@ -214,16 +214,16 @@ Module PileAnalysisModule
             cult.Values.Add(BinaryResources.GetDouble(9))
 
 
-            AP.Options.cc.PYmult = New PileResultCopier.PushOverPoint(2) {}
-            AP.Options.cc.PYmult(0).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(1).Diameter = section.Lfix + section.Lfree
-            AP.Options.cc.PYmult(1).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(2) {}
+            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(1).Diameter = section.Lfix + section.Lfree
+            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
 
-            AP.Options.cc.UsePYmultipliers = False
-            AP.Options.cc.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.cc.DX(0) = 0.25
+            AP.Options.Multipliers.UsePYmultipliers = False
+            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.Multipliers.DX(0) = 0.25
 
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}
             outputCurve.Fx = New Double(wall.GetNumberOfStages) {}
@@ -271,9 +271,9 @@ Module PileAnalysisModule
                 section.Footing.Element.Pile.PileInstallMethod = 1
             End If
             Dim AP As PileProfileModule.AnalysisProfile = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(section.Footing.Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, pr.GeneralInfo)
-            AP.Options.cc.AnalysisType = -1
+            AP.Options.Multipliers.AnalysisType = -1
             AP.Options.PerformDepthAnalysis = False
-            AP.Options.cc.HeadIsFixedForRotation = False
+            AP.Options.Multipliers.HeadIsFixedForRotation = False
             Dim NHbar As New PileAnalysisModule4.PileAnalyzer()
             NHbar.IsGrouted = combination
             section.Footing.Element.Pile.GetDiameterBasic(0, wall.ProjectInfo, pr.ExtraSettings, pr.NonHelicalSections)
@@ -281,16 +281,16 @@ Module PileAnalysisModule
             cult.Values.Add(BinaryResources.GetDouble(9))
 
 
-            AP.Options.cc.PYmult = New PileResultCopier.PushOverPoint(2) {}
-            AP.Options.cc.PYmult(0).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(1).Diameter = section.Lfix + section.Lfree
-            AP.Options.cc.PYmult(1).PushForce = BinaryResources.GetDouble(9)
-            AP.Options.cc.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult = New PileResultCopier.PushOverPoint(2) {}
+            AP.Options.Multipliers.PYmult(0).PushForce = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(0).PushDisplacement = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(1).Diameter = section.Lfix + section.Lfree
+            AP.Options.Multipliers.PYmult(1).PushForce = BinaryResources.GetDouble(9)
+            AP.Options.Multipliers.PYmult(1).PushDisplacement = BinaryResources.GetDouble(9)
 
-            AP.Options.cc.UsePYmultipliers = False
-            AP.Options.cc.SetDefaultDX(wall.ProjectInfo)
-            AP.Options.cc.DX(0) = 0.25
+            AP.Options.Multipliers.UsePYmultipliers = False
+            AP.Options.Multipliers.SetDefaultDX(wall.ProjectInfo)
+            AP.Options.Multipliers.DX(0) = 0.25
 
 
             outputCurve.IsActive = New Boolean(wall.GetNumberOfStages) {}

@@ -185,7 +185,7 @@ Public Class SectionEvolution
     End Function
     Function getSectionAt(ByRef Li As Double)
         If Me.sectionIds.Count = 1 Then
-            Return ModelData.DeckSections.sections(sectionIds(0))
+            Return AppState.DeckSections.sections(sectionIds(0))
         Else
             If Me.sectionIds.Count > 1 Then
                 Return getSectionNonPrismatic(Li)
@@ -194,7 +194,7 @@ Public Class SectionEvolution
     End Function
     Function getDepthAt(ByRef Li As Double)
         If Me.sectionIds.Count = 1 Then
-            Return ModelData.DeckSections.sections(sectionIds(0)).getH()
+            Return AppState.DeckSections.sections(sectionIds(0)).getH()
         Else
             If Me.sectionIds.Count > 1 Then
                 Return getSectionNonPrismatic(Li).getH()
@@ -207,7 +207,7 @@ Public Class SectionEvolution
             If Not Li < Me.Positions(i) And Not Li > Me.Positions(i + 1) Then
                 If Me.TypeToNext(i + 1) = "l" Then             ' linear variation of depth 
                     Dim e As Double = (Li - Me.Positions(i)) / (Me.Positions(i + 1) - Me.Positions(i))
-                    Return ModelData.DeckSections.sections(sectionIds(i)).getIntermediateSectionLinear(ModelData.DeckSections.sections(Me.sectionIds(i + 1)), e)
+                    Return AppState.DeckSections.sections(sectionIds(i)).getIntermediateSectionLinear(AppState.DeckSections.sections(Me.sectionIds(i + 1)), e)
                 End If
                 If Me.TypeToNext(i + 1) = "p" Then               'parabolic variation of depth 
                     For j = 0 To Me.ParabolaSectionData.Count - 1
