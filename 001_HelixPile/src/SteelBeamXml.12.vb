@@ -303,6 +303,9 @@ Partial Friend Module SteelBeamXml
         Public IsLocalBuckling As Boolean
         Public HasOverstress As Boolean
         Public Overstress As Double
+        Public MaX, MaY, VcapXX, VcapYY, Cb, CmX, CmY, AnA, AnB As Double
+        Public IncludeWeight, UseAngleA As Boolean
+        Public SteelCode, SteelIndex As Integer
     End Structure
 
 End Module
