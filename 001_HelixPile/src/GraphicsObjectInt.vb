@@ -43,6 +43,37 @@ Public Class GraphicsObjectInt
             Wirecolors(GetInt(2) * i + GetInt(3)) = color.B / GetDouble(669)
         Next
     End Sub
+    ''' <summary>
+    ''' Wire arrow from start along dir, length long, with a two-line head of size headSize at its tip.
+    ''' A zero direction leaves no geometry.
+    ''' </summary>
+    Public Sub createArrow(ByVal start As Object, ByVal dir As Object, ByVal headSize As Double, ByVal length As Double, ByVal color As System.Drawing.Color)
+        Dim dx As Double = dir(0), dy As Double = dir(1), dz As Double = dir(2)
+        Dim n As Double = Math.Sqrt(dx * dx + dy * dy + dz * dz)
+        Wirevertices = Nothing : Wireindices = Nothing : Wirecolors = Nothing
+        If n = 0 Then Exit Sub
+        dx /= n : dy /= n : dz /= n
+        ' A side direction square to the arrow: the cross product with z, or with x for a vertical arrow.
+        Dim px As Double = dy, py As Double = -dx, pz As Double = 0
+        If Math.Abs(dz) > 0.99 Then px = 0 : py = dz : pz = -dy
+        Dim m As Double = Math.Sqrt(px * px + py * py + pz * pz)
+        px /= m : py /= m : pz /= m
+        Dim tx As Double = start(0) + dx * length, ty As Double = start(1) + dy * length, tz As Double = start(2) + dz * length
+        Dim pts() As Double = {start(0), start(1), start(2), tx, ty, tz,
+                               tx - dx * headSize + px * headSize / 2, ty - dy * headSize + py * headSize / 2, tz - dz * headSize + pz * headSize / 2,
+                               tx - dx * headSize - px * headSize / 2, ty - dy * headSize - py * headSize / 2, tz - dz * headSize - pz * headSize / 2}
+        ReDim Wirevertices(11)
+        ReDim Wirecolors(11)
+        For i As Integer = 0 To 11
+            Wirevertices(i) = CSng(pts(i))
+        Next
+        For i As Integer = 0 To 3
+            Wirecolors(3 * i) = color.R / 255.0F
+            Wirecolors(3 * i + 1) = color.G / 255.0F
+            Wirecolors(3 * i + 2) = color.B / 255.0F
+        Next
+        Wireindices = {0, 1, 1, 2, 1, 3}
+    End Sub
     Public Sub createBox(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef R As Double)
         ReDim vertices(GetInt(70) - 1)
         ReDim Wirevertices(GetInt(70) - 1)
