@@ -72,10 +72,10 @@ Partial Module PileAnalysisModule4
                 End If
                 d.Return_TempUserCode(StageIndex, UserCodeIndex, SoilCodes)
 
-                If Pile.IsNotRedundant AndAlso SoilCodes.Cases(BinaryResources.GetInt(1)).c Then
+                If Pile.IsNotRedundant AndAlso SoilCodes.Cases(BinaryResources.GetInt(1)).HasAdditionalPHIforNonRedundantPiles Then
                     Report.Add_SimpleText(TextDecoder.Decode("", 61014))
-                    Report.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 61519), Math.Round(SoilCodes.Cases(BinaryResources.GetInt(1)).d, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60246))
-                    FS_PB *= BinaryResources.GetDouble(9) / SoilCodes.Cases(BinaryResources.GetInt(1)).d
+                    Report.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 61519), Math.Round(SoilCodes.Cases(BinaryResources.GetInt(1)).PHI_NON_REDUNDANT_PILES, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60246))
+                    FS_PB *= BinaryResources.GetDouble(9) / SoilCodes.Cases(BinaryResources.GetInt(1)).PHI_NON_REDUNDANT_PILES
                     Report.Add_SimpleEqual(TextDecoder.Decode("", 60408), TextDecoder.Decode("", 62649), Math.Round(FS_PB, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58772))
                 End If
 

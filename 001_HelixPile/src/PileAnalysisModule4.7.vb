@@ -65,10 +65,10 @@ LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(18) Then
                 End If
                 projSt.Return_TempUserCode(i, OrgUserDefCodeIndex, codeSet)
                 If p_Pile.IsNotRedundant Then
-                    If codeSet.Cases(BinaryResources.GetInt(1)).c = True Then
+                    If codeSet.Cases(BinaryResources.GetInt(1)).HasAdditionalPHIforNonRedundantPiles = True Then
                         Output.Add_SimpleText(TextDecoder.Decode("", 63622))
-                        Output.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 58986), Math.Round(codeSet.Cases(BinaryResources.GetInt(1)).d, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63504))
-                        Qfront *= BinaryResources.GetDouble(9) / codeSet.Cases(BinaryResources.GetInt(1)).d
+                        Output.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 58986), Math.Round(codeSet.Cases(BinaryResources.GetInt(1)).PHI_NON_REDUNDANT_PILES, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63504))
+                        Qfront *= BinaryResources.GetDouble(9) / codeSet.Cases(BinaryResources.GetInt(1)).PHI_NON_REDUNDANT_PILES
                         Output.Add_SimpleEqual(TextDecoder.Decode("", 60979), TextDecoder.Decode("", 63040), Math.Round(Qfront, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60744))
                     End If
                 End If

@@ -97,43 +97,43 @@ Partial Module Reports
                             TXT(1, s + 2) = SoilCodeDefaults.Columns(SStageNum).Name
                             ' The "Comb. " prefix is removed only here. Case names in the other
                             ' two branches are printed as stored.
-                            TXT(2, s + 2) = SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).Name.Replace("Comb. ", "")
-                            TXT(3, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_Fr, 2).ToString
-                            TXT(4, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_C, 2).ToString
-                            TXT(5, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_Su, 2).ToString
-                            TXT(6, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_EQ, 2).ToString
-                            TXT(7, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_LP, 2).ToString
-                            TXT(8, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_LV, 2).ToString
-                            TXT(9, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_ANCH_P, 2).ToString
-                            TXT(10, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_ANCH_T, 2).ToString
-                            TXT(11, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_DriveEarth, 2).ToString
-                            TXT(12, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_RES, 2).ToString
-                            TXT(13, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_WaterDR, 2).ToString
-                            TXT(14, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_WaterRES, 2).ToString
-                            TXT(15, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_HYDgDST, 2).ToString
-                            TXT(16, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_HYDgSTAB, 2).ToString
-                            TXT(17, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_gDSTAB, 2).ToString
-                            TXT(18, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).S(uniqueCode).F_gSTAB, 2).ToString
+                            TXT(2, s + 2) = SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).Name.Replace("Comb. ", "")
+                            TXT(3, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_Fr, 2).ToString
+                            TXT(4, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_C, 2).ToString
+                            TXT(5, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_Su, 2).ToString
+                            TXT(6, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_EQ, 2).ToString
+                            TXT(7, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_LP, 2).ToString
+                            TXT(8, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_LV, 2).ToString
+                            TXT(9, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_ANCH_P, 2).ToString
+                            TXT(10, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_ANCH_T, 2).ToString
+                            TXT(11, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_DriveEarth, 2).ToString
+                            TXT(12, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_RES, 2).ToString
+                            TXT(13, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_WaterDR, 2).ToString
+                            TXT(14, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_WaterRES, 2).ToString
+                            TXT(15, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_HYDgDST, 2).ToString
+                            TXT(16, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_HYDgSTAB, 2).ToString
+                            TXT(17, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_gDSTAB, 2).ToString
+                            TXT(18, s + 2) = Math.Round(SoilCodeDefaults.Columns(SStageNum).Cases(uniqueCode).F_gSTAB, 2).ToString
                         Else
                             TXT(0, s + 2) = s.ToString
                             TXT(1, s + 2) = SoilCodeDefaults.Columns(0).Name
-                            TXT(2, s + 2) = SoilCodeDefaults.Columns(0).S(0).Name
-                            TXT(3, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_Fr, 2).ToString
-                            TXT(4, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_C, 2).ToString
-                            TXT(5, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_Su, 2).ToString
-                            TXT(6, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_EQ, 2).ToString
-                            TXT(7, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_LP, 2).ToString
-                            TXT(8, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_LV, 2).ToString
-                            TXT(9, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_ANCH_P, 2).ToString
-                            TXT(10, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_ANCH_T, 2).ToString
-                            TXT(11, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_DriveEarth, 2).ToString
-                            TXT(12, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_RES, 2).ToString
-                            TXT(13, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_WaterDR, 2).ToString
-                            TXT(14, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_WaterRES, 2).ToString
-                            TXT(15, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_HYDgDST, 2).ToString
-                            TXT(16, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_HYDgSTAB, 2).ToString
-                            TXT(17, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_gDSTAB, 2).ToString
-                            TXT(18, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).S(0).F_gSTAB, 2).ToString
+                            TXT(2, s + 2) = SoilCodeDefaults.Columns(0).Cases(0).Name
+                            TXT(3, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_Fr, 2).ToString
+                            TXT(4, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_C, 2).ToString
+                            TXT(5, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_Su, 2).ToString
+                            TXT(6, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_EQ, 2).ToString
+                            TXT(7, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_LP, 2).ToString
+                            TXT(8, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_LV, 2).ToString
+                            TXT(9, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_ANCH_P, 2).ToString
+                            TXT(10, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_ANCH_T, 2).ToString
+                            TXT(11, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_DriveEarth, 2).ToString
+                            TXT(12, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_RES, 2).ToString
+                            TXT(13, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_WaterDR, 2).ToString
+                            TXT(14, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_WaterRES, 2).ToString
+                            TXT(15, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_HYDgDST, 2).ToString
+                            TXT(16, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_HYDgSTAB, 2).ToString
+                            TXT(17, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_gDSTAB, 2).ToString
+                            TXT(18, s + 2) = Math.Round(SoilCodeDefaults.Columns(0).Cases(0).F_gSTAB, 2).ToString
                         End If
 
                     Next

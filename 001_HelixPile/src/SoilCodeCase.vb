@@ -303,6 +303,9 @@ Partial Friend Module SoilCodeDefaults
         Public FS_MR As New ValueRange
         Public FS_MR_E As New ValueRange
         Public FS_TH As New ValueRange
+        Public FS_ICA, FS_BL, FS_AccidentalEC7, FS_AS1170_Flp_WellDefined, FS_AS1170_Flp_NotWellDefined, FS_AS1170_FeU, FS_AS1170_Fe, FS_AS1170_FPND As New ValueRange
+        Public HasAdditionalPHIforNonRedundantPiles As Boolean
+        Public PHI_NON_REDUNDANT_PILES As Double
         Public FS_SNOW As New ValueRange
         Public FS_CRANE_LL As New ValueRange
         Public FS_CRANE_DL As New ValueRange

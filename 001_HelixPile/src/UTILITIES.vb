@@ -303,8 +303,8 @@ Module MOD_AreaLoad
                         F_Pos = S.FS_FR.ValMax
                         F_Neg = S.FS_FR.ValMin
                     Case 17
-                        F_Pos = S.FS_IC.ValMax
-                        F_Neg = S.FS_IC.ValMin
+                        F_Pos = S.FS_Other.ValMax
+                        F_Neg = S.FS_Other.ValMin
                     Case 18
                         F_Pos = S.FS_IM.ValMax
                         F_Neg = S.FS_IM.ValMin
