@@ -265,6 +265,25 @@ Partial Module CodeTables
         Public SecondaryEnvelope As New SectionAnalysis.SectionState
         Public HasFins As Boolean
         Public CoatingModel As New PileFinModule.PileFinArrangement
+
+        ''' <summary>
+        ''' Minimum anchor length for the helix arrangement: the initial offset plus the spacings of the
+        ''' plates after the first (all plates with different plates, plate 0's spacing otherwise).
+        ''' </summary>
+        Public Function Return_MinFixedLength() As Double
+            On Error Resume Next
+            Dim minL As Double = InitialOffset
+            If UseDifferentPlates Then
+                If Nhelix > 1 Then
+                    For i As Integer = 1 To Helices.GetUpperBound(0)
+                        minL = minL + Helices(i).Spacing
+                    Next
+                End If
+            Else
+                minL = minL + (Nhelix - 1) * Helices(0).Spacing
+            End If
+            Return minL
+        End Function
         Sub New()
             Name = String.Empty
             Manufacturer = String.Empty

@@ -106,7 +106,7 @@ DN:
 
             CHz = CHz + 1 : saHz(0, CHz) = "Helical Shaft - Type"
             Try
-                saHz(1, CHz) = CountryLookup.HelicalAnchors(Z.Index).MAN
+                saHz(1, CHz) = CountryLookup.HelicalAnchors(Z.Index).Manufacturer
             Catch ex As Exception
                 saHz(1, CHz) = "N/A"
             End Try
@@ -125,7 +125,7 @@ DN:
                 saHz(0, CHz) = "Hollow/Pipe Pile"
             End If
             Try
-                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).Dp, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish
+                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).PipeDiameter, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish
             Catch ex As Exception
                 saHz(1, CHz) = "Unknown"
             End Try
@@ -134,7 +134,7 @@ DN:
 
             CHz = CHz + 1 : saHz(0, CHz) = "Cross-sectional area - As"
             Try
-                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).A, CountryLookup.Project3D.GeneralInfo.Res_Area) & "N/A" & CountryLookup.GeneralInfo.Texture
+                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).CrossSectionArea, CountryLookup.Project3D.GeneralInfo.Res_Area) & "N/A" & CountryLookup.GeneralInfo.Texture
             Catch ex As Exception
                 saHz(1, CHz) = "Unknown"
             End Try
@@ -153,7 +153,7 @@ DN:
                 End If
             End If
 
-            CHz = CHz + 1 : saHz(0, CHz) = "Cross-sectional Shaft Capacity - Qshaft" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).Qshaft, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try
+            CHz = CHz + 1 : saHz(0, CHz) = "Cross-sectional Shaft Capacity - Qshaft" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).ShaftCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try
 
             If CountryLookup.HelicalAnchors(Z.Index).HasMechanicalConnection = True Then
                 CHz = CHz + 1 : saHz(0, CHz) = "Mechanical connection, Qy" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).QyMechanical, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try

@@ -170,7 +170,7 @@ Partial Module SummaryTableBuilder
             Dim maxLoad As Single
 
             If pile.IsHelical() Then
-                diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).Dp)
+                diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).PipeDiameter)
 
                 If pile.ShaftIsGrouted Then
                     diameter = Math.Max(diameter, pile.ShaftGroutDiameter)
