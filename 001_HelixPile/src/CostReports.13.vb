@@ -285,9 +285,9 @@ Partial Module CostReports
 
         MyUnitCosts.Factor18 = s
 
-        s = MyWall.Sheet.A * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
+        s = MyWall.Sheet.Area * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
         If MyWall.WallType = BinaryResources.GetInt(19) Then
-            s = MyWall.CombinedSheet.A * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
+            s = MyWall.CombinedSheet.Area * S_S * S_L * FEYRE * fc * Gamma0_shotcrect
         End If
         If MyWall.WallType = BinaryResources.GetInt(20) Then
             s = MyWall.MyBoxSheet.BoxSection.A * S_S * S_L * FEYRE * fc * Gamma0_shotcrect

@@ -105,7 +105,7 @@ continuefor:
                 Try
                     For J = 1 To BRacingLineFix.GetUpperBound(0)
                         If BRacingLineFix(J) = Walesegment3D.N1() Then
-                            Walesegment3D.StartPT.N1 = J
+                            Walesegment3D.StartPT.NodeIndex = J
                             GoTo NextIndex
                         End If
                     Next J
@@ -122,7 +122,7 @@ NextIndex:
                 Try
                     For J = 1 To BRacingLineFix.GetUpperBound(0)
                         If BRacingLineFix(J) = Walesegment3D.N2() Then
-                            Walesegment3D.EndPT.N1 = J
+                            Walesegment3D.EndPT.NodeIndex = J
                             GoTo continueLines
                         End If
                     Next J
@@ -532,7 +532,7 @@ Exit_label:
                         Try
                             For ReturnValue1 = 1 To BRacingLineFix.GetUpperBound(0)
                                 If BRacingLineFix(ReturnValue1) = Perimeter.NodeIndexAt(i) Then
-                                    Perimeter.Points(i).N1 = ReturnValue1
+                                    Perimeter.Points(i).NodeIndex = ReturnValue1
                                     GoTo NextIndex1
                                 End If
                             Next ReturnValue1
@@ -547,7 +547,7 @@ Exit_label:
                         Try
                             For ReturnValue1 = 1 To PerimeterFix.GetUpperBound(0)
                                 If PerimeterFix(ReturnValue1) = Perimeter.NodeIndexAt(i) Then
-                                    Perimeter.Points(i).N1 = ReturnValue1
+                                    Perimeter.Points(i).NodeIndex = ReturnValue1
                                     GoTo NextIndex1
                                 End If
                             Next ReturnValue1

@@ -86,7 +86,7 @@ Partial Module CountryLookup
                             Try
                                 For j = 0 To B_index.GetUpperBound(0)
                                     If B_index(j) = WP.SEGS(i).N1 Then
-                                        WP.SEGS(i).StartPT.N1 = j
+                                        WP.SEGS(i).StartPT.NodeIndex = j
                                         GoTo trySecondCase
                                     End If
                                 Next
@@ -100,7 +100,7 @@ trySecondCase:
                             Try
                                 For j = 0 To O_index.GetUpperBound(0)
                                     If O_index(j) = WP.SEGS(i).N1 Then
-                                        WP.SEGS(i).StartPT.N1 = j
+                                        WP.SEGS(i).StartPT.NodeIndex = j
                                         GoTo trySecond
                                     End If
                                 Next
@@ -116,7 +116,7 @@ trySecond:
                             Try
                                 For j = 0 To B_index.GetUpperBound(0)
                                     If B_index(j) = WP.SEGS(i).N2 Then
-                                        WP.SEGS(i).EndPT.N1 = j
+                                        WP.SEGS(i).EndPT.NodeIndex = j
                                         GoTo trySecondCaseB
                                     End If
                                 Next
@@ -133,7 +133,7 @@ trySecondCaseB:
                             Try
                                 For j = 0 To O_index.GetUpperBound(0)
                                     If O_index(j) = WP.SEGS(i).N2 Then
-                                        WP.SEGS(i).EndPT.N1 = j
+                                        WP.SEGS(i).EndPT.NodeIndex = j
                                         GoTo tryNext
                                     End If
                                 Next

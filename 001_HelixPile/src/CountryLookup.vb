@@ -356,7 +356,7 @@ Partial Module CountryLookup
             For J = 0 To Count
                 I = FromString.IndexOf(UserAnswerSeparator, StartIndex)
                 S = FromString.Substring(StartIndex, I - StartIndex)
-                PE.Points(J).N1 = CInt(S)
+                PE.Points(J).NodeIndex = CInt(S)
                 StartIndex += S.Length + 1
 
                 I = FromString.IndexOf(UserAnswerSeparator, StartIndex)

@@ -794,7 +794,7 @@ Partial Public Class DxLinkWrapperClass
                     Dim autoSteelBlockPresent As Boolean = False
                     If IO.File.Exists(blockFilePath) Then
                         Dim SteelBlock As New DxfConverter
-                        SteelBlock.importAsBlock(a.Project.p.getProject(), blockFilePath, dd)
+                        SteelBlock.importAsBlock(a.Project.Owner.getProject(), blockFilePath, dd)
                         autoSteelBlockPresent = True
                     End If
                     Dim p2 As ObbeNia.sVertexType
@@ -835,7 +835,7 @@ Partial Public Class DxLinkWrapperClass
                             .ScaleFactor = New ObbeNia.sVertexType(unitScale * round_txtHt, unitScale, 0)
                         }
                         insertedSteel.BlockName = dd
-                        a.Project.p.getProject().ogz.addBlockRef(insertedSteel)
+                        a.Project.Owner.getProject().ogz.addBlockRef(insertedSteel)
                     Else
                         Dim flangeOffset1 As ObbeNia.slineType = lineFlange1.calcOffset(aT1)
                         Dim webOffset As ObbeNia.slineType = lineWeb.calcOffset(aT1)

@@ -12,7 +12,7 @@ Module ExcavationHelpers
 
         Select Case FT.Walls(WallIndex).WallType
             Case 0
-                s = FT.Walls(WallIndex).Sheet.b * 11 * FT.GeneralInfo.Span
+                s = FT.Walls(WallIndex).Sheet.FlangeWidth * 11 * FT.GeneralInfo.Span
                 ExcOnGrid = True
             Case 19
                 s = FT.Walls(WallIndex).S

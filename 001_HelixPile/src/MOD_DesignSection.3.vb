@@ -393,12 +393,12 @@ Partial Module MOD_DesignSection
         Dim MyPx() As Double
         Dim MyPz() As Double
         Dim MyStage As Integer = DS.StageCur
-        Dim IPmax As Integer = DS.Surfaces(MyStage).Px.GetUpperBound(0)
+        Dim IPmax As Integer = DS.Surfaces(MyStage).ValuesX.GetUpperBound(0)
         ReDim MyPx(IPmax)
         ReDim MyPz(IPmax)
         For i = 0 To IPmax
-            MyPx(i) = DS.Surfaces(0).Px(i)
-            MyPz(i) = DS.Surfaces(0).Pz(i)
+            MyPx(i) = DS.Surfaces(0).ValuesX(i)
+            MyPz(i) = DS.Surfaces(0).ValuesZ(i)
         Next
         ' target must hold a Graphics; CType throws InvalidCastException otherwise.
         Dim g As Graphics = CType(target, Graphics)

@@ -7,13 +7,13 @@ Partial Module MOD_DesignSection
         Dim [iN] As Integer
         ' iN is an upper bound, not a count, so the arrays hold iN + 1 points and DrawDataSeries
         ' receives the same upper bound.
-        [iN] = MyS.Px.GetUpperBound(0)
+        [iN] = MyS.ValuesX.GetUpperBound(0)
         ReDim MyX([iN])
         ReDim MyY([iN])
         Dim SI As Integer = DS.StageCur
         For i = 0 To [iN]
-            MyX(i) = CDbl(MyS.Px(i))
-            MyY(i) = CDbl(MyS.Pz(i))
+            MyX(i) = CDbl(MyS.ValuesX(i))
+            MyY(i) = CDbl(MyS.ValuesZ(i))
         Next
 
         GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
@@ -38,8 +38,8 @@ Partial Module MOD_DesignSection
         ' =================== Draw Layer Surfaces ===================
         For i = 1 To DS.Surfaces.GetUpperBound(0) - 1
 
-            ix = MyS(i).Px.GetUpperBound(0)
-            ix2 = MyS(i + 1).Px.GetUpperBound(0)
+            ix = MyS(i).ValuesX.GetUpperBound(0)
+            ix2 = MyS(i + 1).ValuesX.GetUpperBound(0)
             ' The top surface runs forward and the bottom one in reverse, so with both ordered the
             ' same way the outline goes around the band. With ix = 3 and ix2 = 2, iN = 6: indices
             ' 0 to 3 come from the top, and 4 to 6 from the bottom's last point back to its first.
@@ -47,13 +47,13 @@ Partial Module MOD_DesignSection
             ReDim MyX([iN]), MyY([iN])
             'First points
             For k = 0 To ix
-                MyX(k) = CDbl(MyS(i).Px(k))
-                MyY(k) = CDbl(MyS(i).Pz(k))
+                MyX(k) = CDbl(MyS(i).ValuesX(k))
+                MyY(k) = CDbl(MyS(i).ValuesZ(k))
             Next
             'Add in reverse for bottom layer
             For k = 0 To ix2
-                MyX(ix + 1 + k) = CDbl(MyS(i + 1).Px(ix2 - k))
-                MyY(ix + 1 + k) = CDbl(MyS(i + 1).Pz(ix2 - k))
+                MyX(ix + 1 + k) = CDbl(MyS(i + 1).ValuesX(ix2 - k))
+                MyY(ix + 1 + k) = CDbl(MyS(i + 1).ValuesZ(ix2 - k))
             Next
 
             FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
@@ -71,7 +71,7 @@ Partial Module MOD_DesignSection
         Dim k As Integer
         Dim iNT As Integer
         Dim i1 As Integer = MyST.SurfaceL.GetUpperBound(0)
-        Dim i2 As Integer = MyS.Px.GetUpperBound(0)
+        Dim i2 As Integer = MyS.ValuesX.GetUpperBound(0)
         Dim Ax As Double
         Dim Az As Double
         Dim MyXT() As Double = New Double(i1) {}
@@ -146,7 +146,7 @@ Partial Module MOD_DesignSection
 
         ' Add middle X points in Surface
         For i = 0 To i2
-            Ax = CDbl(MyS.Px(i))
+            Ax = CDbl(MyS.ValuesX(i))
             For ik = 0 To i1 - 1
                 ' A ground X is inserted only when it lies strictly between two excavation points,
                 ' so an X equal to an existing point or outside the excavation's range adds
@@ -187,19 +187,19 @@ Partial Module MOD_DesignSection
         ' Z is held, and inside it Z is linear between the bracketing points, which requires Px to
         ' be ascending.
         For i = 0 To iNT
-            If (MyXT(i) <= MyS.Px(0)) Then
-                MyZS(i) = MyS.Pz(0)
-            ElseIf (MyXT(i) >= MyS.Px(i2)) Then
-                MyZS(i) = MyS.Pz(i2)
+            If (MyXT(i) <= MyS.ValuesX(0)) Then
+                MyZS(i) = MyS.ValuesZ(0)
+            ElseIf (MyXT(i) >= MyS.ValuesX(i2)) Then
+                MyZS(i) = MyS.ValuesZ(i2)
             Else
                 For ik = 0 To i2 - 1
-                    If (MyXT(i) >= MyS.Px(ik) And MyXT(i) < MyS.Px(ik + 1)) Then
+                    If (MyXT(i) >= MyS.ValuesX(ik) And MyXT(i) < MyS.ValuesX(ik + 1)) Then
                         Try
-                            Az = (MyS.Pz(ik + 1) - MyS.Pz(ik)) / (MyS.Px(ik + 1) - MyS.Px(ik))
+                            Az = (MyS.ValuesZ(ik + 1) - MyS.ValuesZ(ik)) / (MyS.ValuesX(ik + 1) - MyS.ValuesX(ik))
                         Catch
                             Az = 0
                         End Try
-                        MyZS(i) = MyS.Pz(ik) + Az * (MyXT(i) - MyS.Px(ik))
+                        MyZS(i) = MyS.ValuesZ(ik) + Az * (MyXT(i) - MyS.ValuesX(ik))
                         Exit For
                     End If
                 Next

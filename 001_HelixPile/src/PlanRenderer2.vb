@@ -1471,7 +1471,7 @@ Module PlanRenderer2
         For myC = 0 To P.Points.Count - 1
             If P.IsVAR(myC) = IsVarnode Then
                 If P.NodeIndexAt(myC) > DeletedNodindex Then
-                    P.Points.Item(myC).N1 -= 1
+                    P.Points.Item(myC).NodeIndex -= 1
                 End If
             End If
         Next

@@ -213,7 +213,7 @@ Partial Module SeismicCalculations
                             End If
                     End Select
                 Case enuWallType.SheetPile
-                    DeadWeight_Wall = Wall.Sheet.A * SteelDensity * Wall.S / Area12
+                    DeadWeight_Wall = Wall.Sheet.Area * SteelDensity * Wall.S / Area12
                 Case enuWallType.SecantWall
                     Dim TotalSecantArea As Double
                     If Wall.Secant_MultipleEmptyPiles Then
@@ -252,14 +252,14 @@ Partial Module SeismicCalculations
                 Case enuWallType.CFA_Pile_End_Bearing
                     DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Beam.A) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Beam.A * SteelDensity) / Area12
                 Case enuWallType.CombinedSheetWall
-                    DeadWeight_Wall = Wall.CombinedSheet.A * SteelDensity * Wall.S / Area12
+                    DeadWeight_Wall = Wall.CombinedSheet.Area * SteelDensity * Wall.S / Area12
                 Case enuWallType.MyBoxSheetWall
 
                     DeadWeight_Wall = Wall.MyBoxSheet.nsz.A * SteelDensity * Wall.S / Area12
                 Case enuWallType.Timber_Palanqui
                     DeadWeight_Wall = Wall.Width * Wall.S * TimberDensity
                 Case enuWallType.Screw_and_Bladed_Pile
-                    DeadWeight_Wall = Wall.Sheet.A * SteelDensity * Wall.S / Area12 / BinaryResources.GetDouble(85)
+                    DeadWeight_Wall = Wall.Sheet.Area * SteelDensity * Wall.S / Area12 / BinaryResources.GetDouble(85)
             End Select
             Return DeadWeight_Wall / Wall.S
         End Function

@@ -120,12 +120,12 @@ Module SheetPileDataReader
                             LoadWall.Swater = Nothing
                             LoadWall.Sheet.Designation = r2(0)
                             LoadWall.Sheet.Manufacturer = r2(1)
-                            LoadWall.Sheet.b = r2(3)
-                            LoadWall.Sheet.h = r2(2)
+                            LoadWall.Sheet.FlangeWidth = r2(3)
+                            LoadWall.Sheet.Height = r2(2)
                             LoadWall.Sheet.Tf = r2(15)
                             LoadWall.Sheet.Tw = r2(15)
-                            LoadWall.Sheet.A = r2(16)
-                            LoadWall.Sheet.A *= 196.133
+                            LoadWall.Sheet.Area = r2(16)
+                            LoadWall.Sheet.Area *= 196.133
                             LoadWall.Sheet.Sxx = r2(17)
                             LoadWall.Sheet.Ixx = r2(18)
                             LoadWall.SheetPile.Mallow = r2(19)
@@ -149,7 +149,7 @@ Module SheetPileDataReader
                                 UnitConversions.ModifyUnits_SheetPile(LoadWall.Sheet, uB, True)
                                 LoadWall.SheetPile.ModifyUnits(uB, True)
                             End If
-                            LoadWall.Width = System.Math.Round(LoadWall.Sheet.h / LoadStates.Scale, 2)
+                            LoadWall.Width = System.Math.Round(LoadWall.Sheet.Height / LoadStates.Scale, 2)
                             Try
                                 FileClose(fileReader)
                             Catch

@@ -59,21 +59,21 @@ Friend Class SupportDrawer
         Select Case Me.Support.Type
             'terrain
             Case 0
-                Return renderer.Project.a(Me.Support.Index).Name
+                Return renderer.Project.FrameItems(Me.Support.Index).Name
 
             Case 1, 2
 
                 Select Case Me.Support.StrutSectionType
                     Case 1
-                        Return renderer.Project.l(Me.Support.Index).Name
+                        Return renderer.Project.ImageItems(Me.Support.Index).Name
                     Case 0
-                        Return renderer.Project.b(Me.Support.Index).name
+                        Return renderer.Project.SectionItems(Me.Support.Index).name
                     Case 2
-                        Return renderer.Project.m(Me.Support.Index).Name
+                        Return renderer.Project.ToleranceItems(Me.Support.Index).Name
                 End Select
 
             Case 3
-                Return renderer.Project.c(Me.Support.Index).Name
+                Return renderer.Project.DimensionItems(Me.Support.Index).Name
 
             Case Else
                 Return Me.getTypeName
@@ -86,27 +86,27 @@ Friend Class SupportDrawer
     Friend Function getSupportHeight(ByRef renderer As SectionRenderer) As Double
         Select Case Me.Support.Type
             Case 0
-                Dim x1 As Calculations.Tieback = renderer.Project.a(Me.Support.Index)
+                Dim x1 As Calculations.Tieback = renderer.Project.FrameItems(Me.Support.Index)
                 Return renderer.convDXtoBig(x1.Dfix)
 
             Case 1, 2, 6
 
                 Select Case Me.Support.StrutSectionType
                     Case 1
-                        Dim x1 As StrutModel.Strut = renderer.Project.l(Me.Support.Index)
+                        Dim x1 As StrutModel.Strut = renderer.Project.ImageItems(Me.Support.Index)
                         Return renderer.convDXtoBig(x1.MainStrutSection.BeamData.D)
                     Case 0
-                        Dim x1 As StrutFunctions.StrutSection = renderer.Project.b(Me.Support.Index)
+                        Dim x1 As StrutFunctions.StrutSection = renderer.Project.SectionItems(Me.Support.Index)
                         Return renderer.convDXtoBig(x1.BeamData.D)
                     Case 2
-                        Dim x1 As TimberSectionLibrary.TimberSection = renderer.Project.m(Me.Support.Index)
+                        Dim x1 As TimberSectionLibrary.TimberSection = renderer.Project.ToleranceItems(Me.Support.Index)
                         Return renderer.convDXtoBig(x1.Depth)
                 End Select
 
 
             Case 3
 
-                Dim x1 As SectionModule.ConcreteSection = renderer.Project.c(Me.Support.Index)
+                Dim x1 As SectionModule.ConcreteSection = renderer.Project.DimensionItems(Me.Support.Index)
                 Return renderer.convDXtoBig(x1.Height)
 
 
@@ -341,7 +341,7 @@ Friend Class SupportDrawer
                     Dim waleralignvertical As Double = waleraligndistOff.Y
 
 
-                    Dim thiswalerSUP As WaleSectionModule.WaleSection = renderer.Project.f(thisWaler.Index)
+                    Dim thiswalerSUP As WaleSectionModule.WaleSection = renderer.Project.LayerItems(thisWaler.Index)
                     Dim AngleOfWale As Double = renderer.convertAngle(thisWaler.Angle) - renderer.convertAngle(Me.Support.Angle)
 
 
@@ -369,7 +369,7 @@ Friend Class SupportDrawer
                     Dim waleralignvertical As Double = waleraligndistOff.Y
 
 
-                    Dim thiswalerSUP As WaleSectionModule.WaleSection = renderer.Project.f(thisWaler.Index)
+                    Dim thiswalerSUP As WaleSectionModule.WaleSection = renderer.Project.LayerItems(thisWaler.Index)
                     Dim AngleOfWale As Double = renderer.convertAngle(thisWaler.Angle) - renderer.convertAngle(Me.Support.Angle)
 
 
@@ -384,7 +384,7 @@ Friend Class SupportDrawer
 
                 '*******************************************************************************************
                 ' costruzione blocco
-                Dim ThisSTrutSection As Calculations.Tieback = renderer.Project.a(Me.Support.Index)
+                Dim ThisSTrutSection As Calculations.Tieback = renderer.Project.FrameItems(Me.Support.Index)
                 Dim ThisDiameter As Double = renderer.convDXtoBig(ThisSTrutSection.Dfix)
 
                 Dim thisVertexStart As New sVertexType(HorizontalOffset, VerticalOffset)
@@ -620,12 +620,12 @@ Friend Class SupportDrawer
                 If Me.Support.StrutSectionType <> 0 Then
 
 
-                    Dim ThisSTrutSection As StrutModel.Strut = renderer.Project.l(Me.Support.Index)
+                    Dim ThisSTrutSection As StrutModel.Strut = renderer.Project.ImageItems(Me.Support.Index)
                     renderHydraulics(entities, renderer, New sVertexType(HorizontalOffset, VerticalOffset), ThisSTrutSection, LfreeTemp, False, 0, cutHeight - DistanceLfreeEnd, x_Layer)
 
                 Else
 
-                    Dim thisStrutBasic As StrutFunctions.StrutSection = renderer.Project.b(Me.Support.Index)
+                    Dim thisStrutBasic As StrutFunctions.StrutSection = renderer.Project.SectionItems(Me.Support.Index)
                     Dim DAJE As New SectionRenderer2(thisStrutBasic.BeamData)
                     DAJE.renderWithCuts(entities, renderer, HorizontalOffset, VerticalOffset, AngleOfBarOffset, LfreeTemp, cutHeight - DistanceLfreeEnd, x_Layer, 90, 90)
 
@@ -665,12 +665,12 @@ Friend Class SupportDrawer
 
                 If Me.Support.StrutSectionType <> 0 Then
 
-                    Dim ThisSTrutSection As StrutModel.Strut = renderer.Project.l(Me.Support.Index)
+                    Dim ThisSTrutSection As StrutModel.Strut = renderer.Project.ImageItems(Me.Support.Index)
                     renderHydraulics(entities, renderer, OffsetStartHstrut, ThisSTrutSection, LfreeTemp, True, Me.Support.Angle - 90, HeightToUse, x_Layer)
 
                     '*******************************************************************************************
                 Else
-                    Dim ThisStrutBasic As StrutFunctions.StrutSection = renderer.Project.b(Me.Support.Index)
+                    Dim ThisStrutBasic As StrutFunctions.StrutSection = renderer.Project.SectionItems(Me.Support.Index)
                     Dim PipeSection As New SectionRenderer2(ThisStrutBasic.BeamData)
 
                     PipeSection.renderWithCuts(entities, renderer, OffsetStartHstrut.X, OffsetStartHstrut.Y, AngleOfBarOffset, LfreeTemp, cutHeight, x_Layer, Me.Support.Angle - 90, Me.Support.Angle - 90)
@@ -691,7 +691,7 @@ Friend Class SupportDrawer
                 End If
 
                 Dim thisVertexStart As New sVertexType(HorizontalOffset, VerticalOffset)
-                Dim ThisWaler As SectionModule.ConcreteSection = renderer.Project.c(Me.Support.Index)
+                Dim ThisWaler As SectionModule.ConcreteSection = renderer.Project.DimensionItems(Me.Support.Index)
 
                 Dim DrawingDepth As Double = renderer.convDXtoBig(ThisWaler.Height)
 
@@ -1110,7 +1110,7 @@ Friend Class SupportDrawer
         Select Case waler.WalerSectionType
             Case 1
                 If Me.Support.Type = BinaryResources.GetInt(17) Then
-                    thisSectionWaler = renderer.Project.f(waler.Index)
+                    thisSectionWaler = renderer.Project.LayerItems(waler.Index)
                     Waleprofilo = New SectionRenderer2(thisSectionWaler.BM)
                 Else
                     Waleprofilo = New SectionRenderer2(jackBeams(waler.Index).PrimaryBeam)
@@ -1129,7 +1129,7 @@ Friend Class SupportDrawer
                 IndexGsl = 0 'the variable is not set by choice, but it comes from previous development
                 tclear = jackBeams(waler.Index).Cclear
             Case 0
-                thisSectionWaler = renderer.Project.f(waler.Index)
+                thisSectionWaler = renderer.Project.LayerItems(waler.Index)
                 Waleprofilo = New SectionRenderer2(thisSectionWaler.BM)
                 nBeamsToRot = thisSectionWaler.nBeams
                 isChan = thisSectionWaler.IsChannel
@@ -1256,7 +1256,7 @@ Friend Class SupportDrawer
             tclear = jackBeams(waleSupport.SectionIndex).Cclear
         Else
 
-            thisSectionWaler = renderer.Project.f(waleSupport.SectionIndex)
+            thisSectionWaler = renderer.Project.LayerItems(waleSupport.SectionIndex)
             Waleprofilo = New SectionRenderer2(thisSectionWaler.BM)
             If thisSectionWaler.UseMultipleBeams = True Then
                 nBeamsToRot = thisSectionWaler.nBeams

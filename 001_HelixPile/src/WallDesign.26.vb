@@ -296,11 +296,11 @@ Partial Module WallDesign
         Wall.Beam.Fy = Wall.FySteel
         Wall.LxUnbraced_Subgrade = 60
         Wall.Lb = Math.Round(43 * L0, 1)
-        Wall.Sheet.A = Math.Round(85 * (D0 ^ 2), 1)
-        Wall.Sheet.b = Math.Round(306 * D0, 3)
+        Wall.Sheet.Area = Math.Round(85 * (D0 ^ 2), 1)
+        Wall.Sheet.FlangeWidth = Math.Round(306 * D0, 3)
         Wall.Sheet.Country = "Eu"
         Wall.Sheet.Designation = ""
-        Wall.Sheet.h = Math.Round(306 * D0, 3)
+        Wall.Sheet.Height = Math.Round(306 * D0, 3)
         Wall.Sheet.HotRolled = "N"
         Wall.Sheet.Interlock = "JS"
         Wall.Sheet.Ixx = Double.NaN

@@ -314,7 +314,7 @@ Partial Friend Module WallDesign
                     End Select
 
                 Case 1
-                    area = section.Sheet.A * section.S / scaleSquared
+                    area = section.Sheet.Area * section.S / scaleSquared
                 Case 2
                     Dim A_concrete, E_ratio, D, CenterToCenter, L As Double
                     Dim N As Integer
@@ -365,7 +365,7 @@ Partial Friend Module WallDesign
                     area = ((section.Diaphragm(1).Area - section.Beam.A) * modularRatio + section.Diaphragm(1).RStop(1).Position2 * section.Beam.A) / scaleSquared
                 Case 8
 
-                    area = (section.CombinedSheet.A * section.S) / scaleSquared
+                    area = (section.CombinedSheet.Area * section.S) / scaleSquared
                 Case 9
                     area = (section.MyBoxSheet.nsz.A * section.S) / scaleSquared
 
@@ -375,7 +375,7 @@ Partial Friend Module WallDesign
 
                     area = section.Width * section.S
                 Case 11
-                    area = section.Sheet.A * section.S / scaleSquared / BinaryResources.GetDouble(85)
+                    area = section.Sheet.Area * section.S / scaleSquared / BinaryResources.GetDouble(85)
                 Case 12
                     area = section.CorrugatedSheet.A * section.S / scaleSquared
             End Select

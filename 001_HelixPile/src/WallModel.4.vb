@@ -234,7 +234,7 @@ Partial Friend Module WallModel
                     Case 0
                         pileStartOffset = 0
                     Case 1, 11
-                        prPile = WallData.Sheet.b * ModelScale / PlotScale
+                        prPile = WallData.Sheet.FlangeWidth * ModelScale / PlotScale
                         pileStartOffset = prPile
                     Case 2
                         prPile = WallData.S / 2

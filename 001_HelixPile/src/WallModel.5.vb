@@ -72,7 +72,7 @@ Partial Module WallModel
                             vd = True
                         Case 1
                             vd = br(i).isAlternate
-                            w1 = wss.Sheet.b * aae / aad
+                            w1 = wss.Sheet.FlangeWidth * aae / aad
                             wPoint.x += br(i).Dimension.x
                         Case 2
                             w1 = wss.S / 2
@@ -192,7 +192,7 @@ Partial Module WallModel
             Dim pp As Double = Wall.S
 
             If Wall.WallType = 1 Then
-                pp = Wall.Sheet.b * ecs.Span
+                pp = Wall.Sheet.FlangeWidth * ecs.Span
             End If
 
             wi = pt / pp

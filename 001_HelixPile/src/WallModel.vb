@@ -187,13 +187,13 @@ Partial Module WallModel
             Dim wallSegCount = SEGS.Count - 1
             REM Sets up the end point coordinates of the wall segments
             REM Note that the end points are attached to the deepex point except if the deepex point is "AT. . .'
-            SEGS(SegmentIndex).EndPT.N1 = NodeCount
-            SEGS(SegmentIndex).EndPT.a = N.TAG
+            SEGS(SegmentIndex).EndPT.NodeIndex = NodeCount
+            SEGS(SegmentIndex).EndPT.NodeTag = N.TAG
             SEGS(SegmentIndex).EndPT.IsVAR = False
 
-            SEGS(Start_Index_of_second_half).StartPT.N1 = NodeCount
+            SEGS(Start_Index_of_second_half).StartPT.NodeIndex = NodeCount
             SEGS(Start_Index_of_second_half).StartPT.IsVAR = False
-            SEGS(Start_Index_of_second_half).StartPT.a = N.TAG
+            SEGS(Start_Index_of_second_half).StartPT.NodeTag = N.TAG
             SEGS(Start_Index_of_second_half).DetectionPath = New PathDetection.PathShape(0, 0, 0, 0)
             SEGS(Start_Index_of_second_half).Name = strINGS(61262) & CStr(wallSegCount)
             ReassignWalersConnectedByTagDueToSplit(NewWalerArray, DIS1, PROJECT.Walers, SEGS(Start_Index_of_second_half))
@@ -214,7 +214,7 @@ Partial Module WallModel
             SplitWalersBelongingToSegment(SegmentIndex, PROJECT.Walers, PerimeterIndex,
                                           DIS1, DIS2, NodeCount, Start_Index_of_second_half, WALL_PersNODES, Z_PersNODES, WallPerimeters, PROJECT)
             If UsePerimeterOnly = True Then
-                If SEGS(Start_Index_of_second_half).EndPT.N1 = PROJECT.Perimeters(PER_Index).NodeIndexAt(0) Then
+                If SEGS(Start_Index_of_second_half).EndPT.NodeIndex = PROJECT.Perimeters(PER_Index).NodeIndexAt(0) Then
                     PROJECT.Perimeters(PER_Index).AddNode(NodeCount, WALL_PersNODES(NodeCount).TAG, False)
                 Else
                     Perimeter3D_InsertNode(PROJECT.Perimeters(PER_Index), SegmentIndex + 1, NodeCount, False, BinaryResources.GetDouble(8), WALL_PersNODES(NodeCount).TAG)
@@ -270,11 +270,11 @@ Partial Module WallModel
                     Walers(WalerSegmentIndexN1).CopyTo(Walers(WALERINDEX), False, PROJECT)
 
                     Walers(WALERINDEX).Name = Walers(WALERINDEX).Name & strINGS(60491) & CStr(WALERINDEX)
-                    Walers(WalerSegmentIndexN1).EndPT.N1 = NewNodeCount
-                    If Walers(WalerSegmentIndexN1).EndPT.IsVAR = False Then Walers(WalerSegmentIndexN1).EndPT.a = perSegs(NewNodeCount).TAG
+                    Walers(WalerSegmentIndexN1).EndPT.NodeIndex = NewNodeCount
+                    If Walers(WalerSegmentIndexN1).EndPT.IsVAR = False Then Walers(WalerSegmentIndexN1).EndPT.NodeTag = perSegs(NewNodeCount).TAG
                     Walers(WALERINDEX).WS_Index = SplitWallSegmentIndex
-                    Walers(WALERINDEX).StartPT.N1 = NewNodeCount
-                    If Walers(WALERINDEX).StartPT.IsVAR = False Then Walers(WALERINDEX).StartPT.a = perSegs(NewNodeCount).TAG
+                    Walers(WALERINDEX).StartPT.NodeIndex = NewNodeCount
+                    If Walers(WALERINDEX).StartPT.IsVAR = False Then Walers(WALERINDEX).StartPT.NodeTag = perSegs(NewNodeCount).TAG
                     If Walers(WalerSegmentIndexN1).EndWalerIndex >= 0 Then
                         For EW = 0 To WALERINDEX - 1
                             If EW <> WalerSegmentIndexN1 Then
@@ -509,8 +509,8 @@ Partial Module WallModel
             Dim wall3dseg = SEGS(SegmentIndex)
             With NewWaler
                 .Name = "S_" & CStr(PerimeterIndex) & "-" & CStr(SegmentIndex) & "-" & "Wl" & "-" & CStr(Math.Round(Z, 3))
-                .StartPT.N1 = wall3dseg.StartNodeId
-                .EndPT.N1 = wall3dseg.EndNodeId
+                .StartPT.NodeIndex = wall3dseg.StartNodeId
+                .EndPT.NodeIndex = wall3dseg.EndNodeId
                 .WS_Index = SegmentIndex
                 .WP_Index = PerimeterIndex
                 .WL_Index = WL_Index
