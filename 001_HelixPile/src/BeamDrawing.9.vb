@@ -158,11 +158,11 @@ Partial Module BeamDrawing
                 For iel = 0 To Me.Elevations.GetUpperBound(0)
                     iat = Find_iAtEL(sectionInfo, Me.Elevations(iel))
                     Angle = DEG(sectionInfo.ActiveSpringsB(iat).e(I))
-                    E_ksi = plateWall.CorrugatedSheet.E
-                    rx_inch = plateWall.CorrugatedSheet.rx
+                    E_ksi = plateWall.CorrugatedSheet.ElasticModulus
+                    rx_inch = plateWall.CorrugatedSheet.RadiusOfGyrationX
                     zg = Dd
-                    AreaSec = plateWall.CorrugatedSheet.A * plateWall.CorrugatedSheet.PercentEffective / 1000000.0
-                    PcrAASHTOi = Hoop_BucklingLoadAASHTO(E_ksi, rx_inch, zg, d4.GeneralInfo, Angle, plateWall.CorrugatedSheet.FySkin, AreaSec, plateWall.CorrugatedSheet.Fu)
+                    AreaSec = plateWall.CorrugatedSheet.Area * plateWall.CorrugatedSheet.PercentEffective / 1000000.0
+                    PcrAASHTOi = Hoop_BucklingLoadAASHTO(E_ksi, rx_inch, zg, d4.GeneralInfo, Angle, plateWall.CorrugatedSheet.FySkin, AreaSec, plateWall.CorrugatedSheet.UltimateStrength)
                     If Math.Abs(Math.Min(Me.AxialLoadJ(iel, I), 0.0)) <> 0.0 Then
                         Ratioi = PcrAASHTOi / Math.Abs(Math.Min(Me.AxialLoadJ(iel, I), 0.0))
                         If Ratioi < Ratio_buc1_init Then

@@ -364,6 +364,22 @@ DN:
         Public ReportAtDXlevel As Boolean
         Public DXreport As Double
 
+        ''' <summary>
+        ''' Default lateral displacement steps: metres as given for unit system 1, otherwise the steps
+        ''' scaled by ConvLD.
+        ''' </summary>
+        Public Sub SetDefaultDX(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+            Select Case MyI.UnitSystem
+                Case 1
+                    DX = {0.0#, 0.1, 0.25, 0.375, 0.5, 0.75, 1.0, 1.5, 2.0, 4.0, 10}
+                Case Else
+                    DX = {0.0#, 0.002, 0.005, 0.01, 0.015, 0.02, 0.03, 0.05, 0.07, 0.1, 0.3}
+                    For I As Integer = 0 To DX.GetUpperBound(0)
+                        DX(I) *= MyI.ConvLD
+                    Next
+            End Select
+        End Sub
+
         Public IgnoreGeorgiadisCorrect As Boolean
         Public ConvergenceMode As Integer = 0
         Public UseCustomTolerance As Boolean

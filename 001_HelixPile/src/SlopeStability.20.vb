@@ -342,9 +342,9 @@ Partial Module SlopeStability
 
         ElseIf wa.WallType = 12 Then
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 58192)
-            Emat1 = Math.Round(wa.CorrugatedSheet.E, BinaryResources.GetInt(2)) & strE
-            Emat2 = Math.Round(wa.CorrugatedSheet.Ixx, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Primer & TextDecoder.Decode("", 62569) & r.Panel & TextDecoder.Decode("", 61406) & wa.S & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 61736) & Math.Round(wa.CorrugatedSheet.Ixx * wa.S, BinaryResources.GetInt(2)) & strI
-            Es = wa.CorrugatedSheet.Ixx * wa.CorrugatedSheet.E * wa.S * h2
+            Emat1 = Math.Round(wa.CorrugatedSheet.ElasticModulus, BinaryResources.GetInt(2)) & strE
+            Emat2 = Math.Round(wa.CorrugatedSheet.MomentOfInertiaXX, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Primer & TextDecoder.Decode("", 62569) & r.Panel & TextDecoder.Decode("", 61406) & wa.S & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 61736) & Math.Round(wa.CorrugatedSheet.MomentOfInertiaXX * wa.S, BinaryResources.GetInt(2)) & strI
+            Es = wa.CorrugatedSheet.MomentOfInertiaXX * wa.CorrugatedSheet.ElasticModulus * wa.S * h2
         End If
 
         Es /= x * r.Depth

@@ -249,8 +249,8 @@ Partial Module SlopeStability
                 ReturnEffectiveWallAxisymThick = currentWall.UserBeams(0).t
                 txt = "" & Round(ReturnEffectiveWallAxisymThick, 5) & clsTXT.Panel
             Case 12
-                ReturnEffectiveWallAxisymThick = currentWall.CorrugatedSheet.A * currentWall.CorrugatedSheet.PercentEffective / 100 * clsTXT.Span / clsTXT.Scale
-                Es = currentWall.CorrugatedSheet.E
+                ReturnEffectiveWallAxisymThick = currentWall.CorrugatedSheet.Area * currentWall.CorrugatedSheet.PercentEffective / 100 * clsTXT.Span / clsTXT.Scale
+                Es = currentWall.CorrugatedSheet.ElasticModulus
                 txt = "" & ReturnEffectiveWallAxisymThick & clsTXT.Panel
         End Select
         If txt <> "" Then

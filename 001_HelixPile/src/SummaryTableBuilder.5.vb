@@ -1172,7 +1172,7 @@ Partial Module SummaryTableBuilder
                 str_list(GetInt(3)) = Wall.CorrugatedSheet.Name
                 str_list(GetInt(2)) = Decode("", 61415)
                 str_list(GetInt(15)) = XC_str
-                str_list(GetInt(16)) = CStr(Math.Round(Wall.CorrugatedSheet.Sxx, GetInt(2)))
+                str_list(GetInt(16)) = CStr(Math.Round(Wall.CorrugatedSheet.SectionModulusXX, GetInt(2)))
                 str_list(GetInt(17)) = Decode("", 62815)
                 str_list(GetInt(18)) = cal_str
                 str_list(GetInt(19)) = Decode("", 57866)

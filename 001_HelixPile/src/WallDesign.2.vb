@@ -541,7 +541,7 @@ Partial Module WallDesign
             S = ProjectInfo.Width / ProjectInfo.Spacing
         End If
 
-        Dim y As Double = MyWall.CorrugatedSheet.Ixx * MyWall.CorrugatedSheet.E * solver.Spacing * S
+        Dim y As Double = MyWall.CorrugatedSheet.MomentOfInertiaXX * MyWall.CorrugatedSheet.ElasticModulus * solver.Spacing * S
         ' The FlexuralStiffness column comes from the Iwall parameter, and both callers pass the
         ' stage index wpb there.
         SetOrAddToEI(solver, y, Iwall, ym1, _ym2, IsAdditive)

@@ -342,7 +342,7 @@ Partial Module WallDesign
             FoS = maxFoSHoopSymmetry
             For ip = 0 To RES.NodeCount()
                 If RES.RES.Excluded(ip, Stage_Number) Then Exit For
-                PcCorrugated = Hoop_BucklingLoadAASHTO(MyWall.CorrugatedSheet.E, MyWall.CorrugatedSheet.rx, Lo, GeneralInfo.GeneralInfo, GeometryHelpers.DEG(RES.ActiveSpringsB(ip).e(Stage_Number)), MyWall.CorrugatedSheet.FySkin, MyWall.CorrugatedSheet.A * MyWall.CorrugatedSheet.PercentEffective / 100.0, MyWall.CorrugatedSheet.Fu)
+                PcCorrugated = Hoop_BucklingLoadAASHTO(MyWall.CorrugatedSheet.ElasticModulus, MyWall.CorrugatedSheet.RadiusOfGyrationX, Lo, GeneralInfo.GeneralInfo, GeometryHelpers.DEG(RES.ActiveSpringsB(ip).e(Stage_Number)), MyWall.CorrugatedSheet.FySkin, MyWall.CorrugatedSheet.Area * MyWall.CorrugatedSheet.PercentEffective / 100.0, MyWall.CorrugatedSheet.UltimateStrength)
                 If Math.Abs(System.Math.Min(RES.RES.aq(ip, Stage_Number), zero)) <> zero Then
                     FoS2 = PcCorrugated / Math.Abs(System.Math.Min(RES.RES.aq(ip, Stage_Number), zero))
                     If FoS2 < FoS Then

@@ -377,7 +377,7 @@ Partial Friend Module WallDesign
                 Case 11
                     area = section.Sheet.Area * section.S / scaleSquared / BinaryResources.GetDouble(85)
                 Case 12
-                    area = section.CorrugatedSheet.A * section.S / scaleSquared
+                    area = section.CorrugatedSheet.Area * section.S / scaleSquared
             End Select
             Return area / section.S
         End Function

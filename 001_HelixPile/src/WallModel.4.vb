@@ -250,7 +250,7 @@ Partial Friend Module WallModel
                     Case 5
                         pileStartOffset = 0
                     Case 12
-                        prPile = WallData.CorrugatedSheet.L * ModelScale / PlotScale
+                        prPile = WallData.CorrugatedSheet.Length * ModelScale / PlotScale
                         pileStartOffset = prPile
                 End Select
 
