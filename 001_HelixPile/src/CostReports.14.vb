@@ -100,18 +100,18 @@ Partial Module CostReports
                     Size_Factor = Fs * (D / Inputs.C_WALL.SHP_ST_D) ^ m
                 Case 2
                     If units.UnitSystem = 1 Then
-                        D = Wall.W / BinaryResources.GetDouble(95)
+                        D = Wall.Width / BinaryResources.GetDouble(95)
                     End If
                     If units.UnitSystem = BinaryResources.GetInt(3) Then
-                        D = Wall.W * BinaryResources.GetDouble(88)
+                        D = Wall.Width * BinaryResources.GetDouble(88)
                     End If
                     Size_Factor = Fs * (D / Inputs.C_WALL.SCP_ST_D) ^ m
                 Case 3
                     If units.UnitSystem = 1 Then
-                        D = Wall.W / BinaryResources.GetDouble(95)
+                        D = Wall.Width / BinaryResources.GetDouble(95)
                     End If
                     If units.UnitSystem = BinaryResources.GetInt(3) Then
-                        D = Wall.W * BinaryResources.GetDouble(88)
+                        D = Wall.Width * BinaryResources.GetDouble(88)
                     End If
                     Size_Factor = Fs * (D / Inputs.C_WALL.SCP_ST_D) ^ m
                 Case 4

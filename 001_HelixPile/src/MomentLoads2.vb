@@ -23,7 +23,7 @@ Module MomentLoads2
                 M(i) = 10
             Next
             Z = aZ
-            X = M1.X + U.Walls(M1.MyWallIndex).W / 3
+            X = M1.X + U.Walls(M1.MyWallIndex).Width / 3
 
             WallIndex = aAnchorWallIndex
             IsPerm = False

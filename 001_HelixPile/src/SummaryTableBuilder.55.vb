@@ -211,8 +211,8 @@ Partial Module SummaryTableBuilder
                 If Me.Anchors.Count > 0 Then
                     Me.Anchors(0).SetInitialGlobalEnvelope(Me.Anchors)
                     For i = 0 To Me.Anchors.Count - 1
-                        Mmax = Math.Max(Mmax, Math.Abs(Me.Anchors(i).Span / wallList(Me.Anchors(i).WallProperty(0)).Spacing))
-                        Mmax = Math.Max(Mmax, Math.Abs(Me.Anchors(i).Depth2 / wallList(Me.Anchors(i).WallProperty(0)).Spacing))
+                        Mmax = Math.Max(Mmax, Math.Abs(Me.Anchors(i).Span / wallList(Me.Anchors(i).WallProperty(0)).S))
+                        Mmax = Math.Max(Mmax, Math.Abs(Me.Anchors(i).Depth2 / wallList(Me.Anchors(i).WallProperty(0)).S))
                     Next
                 End If
             Catch ex As Exception

@@ -48,7 +48,7 @@ Partial Module SurfaceCalculations
                     End If
                     ' The comparison is at 2 decimals, so a point within rounding of the wall face
                     ' counts as on the right surface. Right segments include both ends.
-                    If Math.Round(x, 2) >= Math.Round(MywAL.X + CountryLookup.Project3D.Walls(MywAL.MyWallIndex).W, 2) Then
+                    If Math.Round(x, 2) >= Math.Round(MywAL.X + CountryLookup.Project3D.Walls(MywAL.MyWallIndex).Width, 2) Then
                         'segment n-(n-1) is in contact with the retaining construction
                         'inclined segments in contact with wall if iyt=2
                         It0 = MyWall.RightSurface.GetUpperBound(0)
@@ -66,7 +66,7 @@ Partial Module SurfaceCalculations
                         ' first right point, that point's elevation is used.
                         Y = MyWall.RightSurface(It0).Y
                         If Math.Round(x, 2) = Math.Round(MyWall.RightSurface(0).X, 2) Then Y = MyWall.RightSurface(0).Y
-                    ElseIf x > MywAL.X And x < MywAL.X + CountryLookup.Project3D.Walls(MywAL.MyWallIndex).W Then
+                    ElseIf x > MywAL.X And x < MywAL.X + CountryLookup.Project3D.Walls(MywAL.MyWallIndex).Width Then
                         ' With ClearOutWalls, the wall top counts only when the left end and the
                         ' right start are level at 2 decimals. It is then raised to the right
                         ' surface if lower.

@@ -8,7 +8,7 @@ Partial Module WallDesign
         design.IsSeismic(stage)
 
         RebarArea = BinaryResources.GetDouble(8)
-        RebarArea = RebarArea * wall.Spacing
+        RebarArea = RebarArea * wall.S
 
         For ii = BinaryResources.GetInt(1) To section.GetElementUpperBound()
             If section.Excluded(ii, stage) = False Then
@@ -18,7 +18,7 @@ Partial Module WallDesign
                 section.MyXML(ii, stage).Formulas.AddRange(builder.Formulas)
                 If RebarArea > BinaryResources.GetDouble(8) Then
                     section.StressCheck(ii, stage) = Math.Abs(section.Moment(ii, stage)) / RebarArea
-                    section.MyXML(ii, stage).Add_FractionOneByTwoExtended("", "", "", "", "", "", "", "", "", "", "", Math.Round(section.StressCheck(ii, stage), BinaryResources.GetInt(2)), design.ProjectInfo.Packaging, Math.Round(section.Moment(ii, stage), design.ProjectInfo.Flags), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(wall.Spacing, BinaryResources.GetInt(2)), BinaryResources.GetDouble(9), Math.Round(RebarArea, design.ProjectInfo.Flags))
+                    section.MyXML(ii, stage).Add_FractionOneByTwoExtended("", "", "", "", "", "", "", "", "", "", "", Math.Round(section.StressCheck(ii, stage), BinaryResources.GetInt(2)), design.ProjectInfo.Packaging, Math.Round(section.Moment(ii, stage), design.ProjectInfo.Flags), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(wall.S, BinaryResources.GetInt(2)), BinaryResources.GetDouble(9), Math.Round(RebarArea, design.ProjectInfo.Flags))
                 Else
                     section.StressCheck(ii, stage) = CDbl(Math.Abs(section.Moment(ii, stage)) = BinaryResources.GetDouble(85))
                     section.MyXML(ii, stage).Add_SimpleText("")
@@ -374,7 +374,7 @@ eee:
                 If wall.WallType = BinaryResources.GetInt(3) And design.HasWarnings = CBool(BinaryResources.GetInt(1)) And checkStrut Then
                     For ii = BinaryResources.GetInt(1) To section.GetElementUpperBound()
                         If section.Excluded(ii, stage) = False Then
-                            Dim Vstrut As Double = Math.Max(Math.Abs(solver.NodalStressE(ii, stage)), Math.Abs(solver.NodalStressF(ii, stage))) * section.ElementStiffnessAlt(ii, stage) / wall.Spacing
+                            Dim Vstrut As Double = Math.Max(Math.Abs(solver.NodalStressE(ii, stage)), Math.Abs(solver.NodalStressF(ii, stage))) * section.ElementStiffnessAlt(ii, stage) / wall.S
                             If section.ElementStiffness(ii, stage) > BinaryResources.GetDouble(8) Then
                                 Dim Vratio As Double = Vstrut / section.ElementStiffness(ii, stage)
                                 section.StressCheckV(ii, stage) = Math.Max(section.StressCheckV(ii, stage), Vratio)

@@ -351,7 +351,7 @@ Partial Module WallDesign
         End If
 
         ' Rectangle with breadth Spacing·_H_meters and depth Width·_H_meters, I = b·h³/12.
-        Dim y As Double = MyWall.Spacing * _H_meters * (MyWall.Width * _H_meters) ^ 3 / 12 * ts.StructuralMaterials(MyWall.TimberMatIndex).ElasticModulus * S
+        Dim y As Double = MyWall.S * _H_meters * (MyWall.Width * _H_meters) ^ 3 / 12 * ts.StructuralMaterials(MyWall.TimberMatIndex).ElasticModulus * S
         SetOrAddToEI(solver, y, wpb, _ym1, _ym_2, _IsAdditive)
     End Sub
 
@@ -503,7 +503,7 @@ Partial Module WallDesign
         End If
 
         ' Combined sections use the wall's own Spacing rather than solver.Spacing.
-        Dim y As Double = MyWall.CombinedSheet.Ixx * MyWall.Esteel * MyWall.Spacing * S
+        Dim y As Double = MyWall.CombinedSheet.Ixx * MyWall.Esteel * MyWall.S * S
         ' Combination secant sheet walls add a circular concrete pile at ConcreteEffectI percent
         ' of its gross EI.
         If MyWall.WallTypeClassIndex = enumWallType.Combination_secant_sheet_pile_wall Then

@@ -6,7 +6,7 @@ Partial Module WallDesign
         Dim tensileStrength, compressiveStrength, shearStrength, shearCapacity, wallWidth, sectionModulus, factorOfSafety As Double
         Dim archWidth As Double
         Dim message As String = ""
-        archWidth = wallData.Spacing
+        archWidth = wallData.S
         message = "Define Radius of Arching of loose Cohisionless Soil" & ControlChars.NewLine
         message &= "Radius of Arching = Natural repose of side soil" & ControlChars.NewLine
         message &= "          --> 45+Angle of friction /2" & ControlChars.NewLine
