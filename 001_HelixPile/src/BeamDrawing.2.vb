@@ -206,7 +206,7 @@ Partial Module BeamDrawing
             For bw_ws_indx = 0 To oWaterFoundation.Anchors.Count - 1
                 Try
                     If oWaterFoundation.Anchors.Item(bw_ws_indx).WallIndex = WP_indx Then
-                        oWaterFoundation.Anchors(bw_ws_indx).SetElevationsFromBaseWall(oWaterFoundation.Walls(oWaterFoundation.Anchors(bw_ws_indx).WallIndex).ForcePoints, jStg)
+                        oWaterFoundation.Anchors(bw_ws_indx).SetElevationsFromBaseWall(oWaterFoundation.Walls(oWaterFoundation.Anchors(bw_ws_indx).WallIndex).Settings, jStg)
                     End If
                 Catch ex As Exception
 

@@ -9,7 +9,7 @@ Partial Friend Module SoilSpringSetup
             WallSource = CType(FD.GetWallSection(0, DP), WallDesign.Wall)
             WallDesign.CopyWallSection(WallSource, WallCopy, True, True, True)
             Try
-                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
+                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).Settings, WallCopy, DP, -1)
             Catch ex As Exception
             End Try
             Try
@@ -49,7 +49,7 @@ Partial Friend Module SoilSpringSetup
                     End If
                     GoTo RightWall
                 End Try
-                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
+                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).Settings, WallCopy, DP, -1)
             Catch ex As Exception
             End Try
             Try
@@ -90,7 +90,7 @@ RightWall:
                 WallSource = CType(FD.GetWallSection(1, DP), WallDesign.Wall)
                 WallDesign.CopyWallSection(WallSource, WallCopy, True, True, True)
                 Try
-                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
+                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).Settings, WallCopy, DP, -1)
                 Catch ex As Exception
                 End Try
                 Try
@@ -124,7 +124,7 @@ RightWall:
                         End If
                         Exit Sub
                     End Try
-                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
+                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).Settings, WallCopy, DP, -1)
                 Catch ex As Exception
                 End Try
                 Try

@@ -320,7 +320,7 @@ Partial Module SoilSpringSetup
             tuningValue1 = BinaryResources.GetDouble(83)
             tuningValue2 = BinaryResources.GetDouble(11)
 
-            converged = MSE_OptimizeReinfLength(criticalStage, section, section.ProjectInfo, section.Walls(wallIndex).Stages(criticalStage), wallIndex, section.Walls(wallIndex).Stages(criticalStage).DR_Side, project, project.Sleeves, tempCode, section.Walls(wallIndex).Stages(criticalStage).WaterData, section.Walls(wallIndex).ForcePoints, codeIndex, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), tuningValue1, tuningValue2)
+            converged = MSE_OptimizeReinfLength(criticalStage, section, section.ProjectInfo, section.Walls(wallIndex).Stages(criticalStage), wallIndex, section.Walls(wallIndex).Stages(criticalStage).DR_Side, project, project.Sleeves, tempCode, section.Walls(wallIndex).Stages(criticalStage).WaterData, section.Walls(wallIndex).Settings, codeIndex, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), tuningValue1, tuningValue2)
 
             If converged = True Then
                 Dim supportFlags As New List(Of Integer)

@@ -18,7 +18,7 @@ Partial Module SoilSpringSetup
         For Ns = 1 To myWall.GetNumberOfStages
             For Nw = 1 To myWall.GetNumberOfWalls
                 If myWall.Walls(Nw).Stages(Ns).IsCalculated Then
-                    myWall.Walls(Nw).Stages(Ns).ToeRotationFS = FS_Toe_Adjust_ForWallCapacityMode(Ns, myWall.Walls(Nw).ForcePoints, myWall.Walls(Nw).Stages(Ns), myWall.Walls(Nw).Stages(Ns).MyXML, myWall, Nw)
+                    myWall.Walls(Nw).Stages(Ns).ToeRotationFS = FS_Toe_Adjust_ForWallCapacityMode(Ns, myWall.Walls(Nw).Settings, myWall.Walls(Nw).Stages(Ns), myWall.Walls(Nw).Stages(Ns).MyXML, myWall, Nw)
                 End If
             Next
         Next

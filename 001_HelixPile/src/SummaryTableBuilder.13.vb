@@ -1024,9 +1024,9 @@ Partial Module SummaryTableBuilder
 
                     tmpMyReportLine = tmpMyReportLine + 1
 
-                    If Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMax) > Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin) Then
+                    If Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.aa) > Math.Abs(MyWallsArray(jjj).Walls(0).Settings.RES.ab) Then
 
-                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMax
+                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.aa
 
                         If UserWantsTables Then
                             Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, RingForce, 288, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
@@ -1034,19 +1034,19 @@ Partial Module SummaryTableBuilder
 
                         oSummaryArray(tmpMyReportLine, jjj) = Math.Round(RingForce, myproject.GeneralInfo.DecimalPlaces)
                         tmpMyReportLine = tmpMyReportLine + 1
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingStressMax, myproject.GeneralInfo.DecimalPlaces + 3)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.ac, myproject.GeneralInfo.DecimalPlaces + 3)
 
                     Else
 
-                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin
+                        RingForce = MyWallsArray(jjj).Walls(0).Settings.RES.ab
 
                         If UserWantsTables Then
                             Call BeamDrawing.WallElement_ReturnCriticalValues(ResultsTemp, RingForce, 288, 0, MyWallsArray(jjj).Anchors, 0, True, True, False, False, True, myproject)
                         End If
 
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingForceMin, myproject.GeneralInfo.DecimalPlaces)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.ab, myproject.GeneralInfo.DecimalPlaces)
                         tmpMyReportLine = tmpMyReportLine + 1
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.RingStressMin, myproject.GeneralInfo.DecimalPlaces + 3)
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Settings.RES.ad, myproject.GeneralInfo.DecimalPlaces + 3)
 
                     End If
 
