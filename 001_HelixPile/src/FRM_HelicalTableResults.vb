@@ -94,7 +94,7 @@ Public Class FRM_HelicalTableResults
 
             If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
 
-                section.PileElements(0).Analysis.GenerateStressPointTable(section.PileElements(0).Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
+                section.Anchors3(0).Results.GenerateStressPointTable(section.Anchors3(0).Results.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).Pile)
 
                 SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
@@ -102,7 +102,7 @@ Public Class FRM_HelicalTableResults
                 If pileCap < 0 OrElse pile < 0 Then Exit Sub
 
 
-                section.Footings(pileCap).Piles(pile).Element.Results.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Results.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
+                section.Footings(pileCap).Piles(pile).Element.Results.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Results.StressPoints(stage), S, True, section.ProjectInfo, section.Anchors3(0).Pile)
 
                 SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
