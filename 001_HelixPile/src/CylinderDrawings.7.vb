@@ -138,9 +138,9 @@ Partial Module CylinderDrawings
 
         Sub ResetLoad(ByRef Number As Integer, ByRef Value As Double, ByRef ValueLat As Double, ByRef w As Double)
 
-            MyLoads.MyLoads = New List(Of Global.Loads.BasicLoad)
-            MyLoads.MyLoads.Add(New Global.Loads.BasicLoad)
-            MyLoads.MyLoads(0) = New Global.Loads.BasicLoad
+            MyLoads.MyLoads = New List(Of Global.HelixPile.Loads.BasicLoad)
+            MyLoads.MyLoads.Add(New Global.HelixPile.Loads.BasicLoad)
+            MyLoads.MyLoads(0) = New Global.HelixPile.Loads.BasicLoad
             MyLoads.MyLoads(0).ResetStages(Number)
             MyLoads.ResizeResults(Number)
             MyLoads.MyLoads(0).IsSameAllStages = True

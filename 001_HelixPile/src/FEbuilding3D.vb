@@ -55,9 +55,9 @@ Public Class FEbuilding3D
             For c2 = C1 + 1 To beams.Count - 1
 
                 If beams(C1).PointOnEdges(beams(c2).xs, beams(c2).ys, beams(c2).zs) Then
-                    beams(C1).addBeamToBeamConnectionSprings(beams(c2).tag)
+                    beams(C1).addBeamToBeamConnectionSprings(beams(c2).tag, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000)
                 ElseIf beams(C1).PointOnEdges(beams(c2).xf, beams(c2).yf, beams(c2).zf) Then
-                    beams(C1).addBeamToBeamConnectionSprings(beams(c2).tag)
+                    beams(C1).addBeamToBeamConnectionSprings(beams(c2).tag, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000)
 
                 End If
             Next
@@ -71,9 +71,9 @@ Public Class FEbuilding3D
             For c2 = 0 To beams.Count - 1
 
                 If columns(C1).PointOnEdges(beams(c2).xs, beams(c2).ys, beams(c2).zs) Then
-                    columns(C1).addBeamToBeamConnectionSprings(beams(c2).tag)
+                    columns(C1).addBeamToBeamConnectionSprings(beams(c2).tag, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000)
                 ElseIf columns(C1).PointOnEdges(beams(c2).xf, beams(c2).yf, beams(c2).zf) Then
-                    columns(C1).addBeamToBeamConnectionSprings(beams(c2).tag)
+                    columns(C1).addBeamToBeamConnectionSprings(beams(c2).tag, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000, 1000000000)
 
                 End If
             Next

@@ -60,7 +60,7 @@ Partial Module SlopeStability
         Dim Wstage, idx, toBeFound, startIdx As Integer
 
         Try
-            ret = SummaryTableBuilder.FileToString(f)
+            ret = SummaryTableBuilder.FileToString(f, FreeFile())
             If ret = "" Then Exit Try
 
             If isAfterEarthquake Then

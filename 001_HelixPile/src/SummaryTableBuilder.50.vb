@@ -282,6 +282,41 @@ Partial Module SummaryTableBuilder
             Return BoringAtX
         End Function
 
+        ''' <summary>
+        ''' True as soon as any pile carries a horizontal X or Y load at any stage, or any stage asks for
+        ''' lateral analysis type 1. A run-time error returns what was found so far.
+        ''' </summary>
+        Public Function LateralAnalysisToBePerformed() As Boolean
+            On Error GoTo L1
+            For Each MyP As CylinderDrawings.PileRenderer In Anchors3
+                For i As Integer = 0 To MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0)
+                    If MyP.MyLoads.HorizontalXSecondary(i) <> 0 Or MyP.MyLoads.HorizontalXPrimary(i) <> 0 Then Return True
+                Next
+                For i As Integer = 0 To MyP.MyLoads.HorizontalYPrimary.GetUpperBound(0)
+                    If MyP.MyLoads.HorizontalYSecondary(i) <> 0 Or MyP.MyLoads.HorizontalYPrimary(i) <> 0 Then Return True
+                Next
+            Next
+            For Each MyST As StageListHelpers.StageSettings In Stages()
+                If MyST.GeneralInfo.Multipliers.AnalysisType = 1 Then Return True
+            Next
+L1:
+            Return False
+        End Function
+
+        ''' <summary>
+        ''' Checks only the X-direction loads at stage MyN (the last load entry past the end). Any error
+        ''' returns False.
+        ''' </summary>
+        Public Function LateralAnalysisToBePerformed(ByRef MyN As Integer) As Boolean
+            On Error GoTo L1
+            For Each MyP As CylinderDrawings.PileRenderer In Anchors3
+                Dim N As Integer = Math.Min(MyP.MyLoads.HorizontalXPrimary.GetUpperBound(0), MyN)
+                If MyP.MyLoads.HorizontalXSecondary(N) <> 0 Or MyP.MyLoads.HorizontalXPrimary(N) <> 0 Then Return True
+            Next
+L1:
+            Return False
+        End Function
+
         Public Function LateralAnalysisToBePerformed(ByRef Classes() As DesignSection) As Boolean
             For i As Integer = 0 To Classes.GetUpperBound(0)
                 If Classes(i).LateralAnalysisToBePerformed Then Return True
