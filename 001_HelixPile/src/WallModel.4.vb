@@ -234,7 +234,7 @@ Partial Friend Module WallModel
                     Case 0
                         pileStartOffset = 0
                     Case 1, 11
-                        prPile = WallData.Sheet.b * ModelScale / PlotScale
+                        prPile = WallData.Sheet.FlangeWidth * ModelScale / PlotScale
                         pileStartOffset = prPile
                     Case 2
                         prPile = WallData.S / 2
@@ -250,7 +250,7 @@ Partial Friend Module WallModel
                     Case 5
                         pileStartOffset = 0
                     Case 12
-                        prPile = WallData.CorrugatedSheet.L * ModelScale / PlotScale
+                        prPile = WallData.CorrugatedSheet.Length * ModelScale / PlotScale
                         pileStartOffset = prPile
                 End Select
 
