@@ -120,7 +120,7 @@ Partial Friend Module BuildingDamageAnalysis
 
                 Call CalculateNormals()
                 Call GenerateTriangleClearHeights()
-                Dim SlabDensity As Double = (Tslab) * mats.Concrete.Item(0).g
+                Dim SlabDensity As Double = (Tslab) * mats.Concrete(0).g
                 Call SetVerticalPressuresOnTriangles(SlabDensity)
                 Call GenerateExtudedWalls(loadCombos)
                 Call SetUniformSurchargesForNonWallTriangles(loadCombos)
@@ -179,7 +179,7 @@ Partial Friend Module BuildingDamageAnalysis
 
                 Call CalculateNormals()
                 Call GenerateTriangleClearHeights()
-                Dim SlabDensity As Double = (Tslab) * mats.Concrete.Item(0).g
+                Dim SlabDensity As Double = (Tslab) * mats.Concrete(0).g
                 Call SetVerticalPressuresOnTriangles(SlabDensity)
                 Call GenerateExtudedWalls(loadCombos)
                 Call SetUniformSurchargesForNonWallTriangles(loadCombos)
@@ -212,12 +212,12 @@ Partial Friend Module BuildingDamageAnalysis
             tWall = CountryLookup.in2m(0.36)
             Tslab = CountryLookup.in2m(1.7)
             If passloadcombos.UnitSystem > 1 Then
-                Dim UnitConvert As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable.Item(0), UnitConversions.MaterialTable.Item(passloadcombos.UnitSystem - 1))
+                Dim UnitConvert As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(0), UnitConversions.MaterialTable(passloadcombos.UnitSystem - 1))
                 LiveLoad = CountryLookup.psf2ksf(60) * UnitConvert.SectionModulus
                 DeadLoad = CountryLookup.psf2ksf(85) * UnitConvert.SectionModulus
                 Hfloor = CountryLookup.ft2m(400 * 0.302497)
                 tWall = CountryLookup.in2m(103 * 0.012675720122697146)
-                gWall = CountryLookup.Project3D.Concrete.Item(0).g
+                gWall = CountryLookup.Project3D.Concrete(0).g
                 Tslab = CountryLookup.in2m(0.36)
             End If
         End Sub

@@ -105,7 +105,7 @@ Friend Class ConcreteCirSec
         ' by Rotation, plus the parallel-axis term A·y². Internal beams count here, unlike in
         ' getA. For D=50 the concrete part alone is π·50⁴/64 ≈ 306,796.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             Dim FI As Single
             For i As Integer = 1 To n
@@ -134,7 +134,7 @@ Friend Class ConcreteCirSec
         ' Beam area is scaled by the modular ratio Ej/Ec, and only beams not flagged IsInternal
         ' are added. For D=50 the concrete area is π·50²/4 ≈ 1963.5.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
@@ -178,7 +178,7 @@ Friend Class ConcreteCirSec
         ' getA. It writes the shared Aeq field, so Aeq holds whichever of getA or getAbearing ran
         ' last.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then

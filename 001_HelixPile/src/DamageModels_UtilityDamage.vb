@@ -395,6 +395,17 @@ Partial Module DamageModels
             Profiles.Add(PRG)
 
         End Sub
+        ''' <summary>
+        ''' Cast iron: one profile from SetCastIronBase that applies at every depth (a negative
+        ''' depth is always applicable); its first joint-rotation limit is the 1 degree of the other
+        ''' jointed pipes and its shear strain limit the tensile limit of 674 micro strain.
+        ''' </summary>
+        Public Sub SetCastIron(ByRef U As ProjectInfoHelper.ProjectInfo2)
+            MAT_TYPE = CastIron
+            Name = "Cast Iron"
+            Profiles = New List(Of DamageProfile)
+            Profiles.Add(SetCastIronBase(-1, 674 / 1000000, 1, U))
+        End Sub
         Private Function SetCastIronBase(ByVal Def As Double, ByRef strainMax As Double, ByRef jrotmax As Double, ByRef U As ProjectInfoHelper.ProjectInfo2) As DamageProfile
             Dim P1 As New DamageProfileSet
             Dim EpMax As Double = 674 'micro strain

@@ -56,6 +56,51 @@ Partial Module LoadTestHelpers
         End Function
 
         ''' <summary>
+        ''' Classifies a layer description. The primary soil is the soil keyword that stands last
+        ''' and is not named as a minor component; another soil keyword is the secondary component.
+        ''' The soil keywords are read in groups of four, sand, clay, silt, gravel, which are the
+        ''' type codes 0 to 3 that EstimateSoilProperties reads; a rock name gives type 5. An empty
+        ''' keyword names nothing.
+        ''' </summary>
+        Public Shared Function ClassifySoil(ByVal description As String) As SoilClass
+            Dim result As New SoilClass With {.SoilType = Unknown, .SecondaryType = Unknown, .Consistency = -1, .Description3 = description}
+            If String.IsNullOrWhiteSpace(description) Then
+                result.N60Reference = EstimateN60FromConsistency(result)
+                Return result
+            End If
+            Dim text As String = description.Trim()
+            Dim primaryPos As Integer = -1
+            For i As Integer = 0 To _primarySoilKeywords.Length - 1
+                If String.IsNullOrEmpty(_primarySoilKeywords(i)) Then Continue For
+                Dim pos As Integer = GetLastKeywordPosition(text, _primarySoilKeywords(i))
+                If pos < 0 OrElse IsMinorComponent(text, pos) Then Continue For
+                Dim soilType As Integer = i Mod 4
+                If pos > primaryPos Then
+                    If result.SoilType <> Unknown AndAlso result.SoilType <> soilType Then result.SecondaryType = result.SoilType
+                    result.SoilType = soilType
+                    primaryPos = pos
+                ElseIf soilType <> result.SoilType Then
+                    result.SecondaryType = soilType
+                End If
+            Next
+            If NamesAny(text, RockNames) Then result.SoilType = 5
+            result.HasSecondaryComponent = result.SecondaryType <> Unknown AndAlso result.SecondaryType <> result.SoilType
+            result.IsFill = NamesAny(text, _fillKeywords)
+            result.IsOrganic = NamesAny(text, _organicKeywords)
+            result.IsWeathered = NamesAny(text, WeatheringNames)
+            result.Consistency = DetermineConsistency(text)
+            result.N60Reference = EstimateN60FromConsistency(result)
+            Return result
+        End Function
+
+        Private Shared Function NamesAny(ByVal text As String, ByVal ParamArray keywords As String()) As Boolean
+            For Each keyword As String In keywords
+                If Not String.IsNullOrEmpty(keyword) AndAlso ContainsKeyword(text, keyword) Then Return True
+            Next
+            Return False
+        End Function
+
+        ''' <summary>
         ''' Determine consistency level
         ''' </summary>
         Private Shared Function DetermineConsistency(ByVal text As String) As Integer

@@ -328,7 +328,7 @@ Module MOD_DownDrag
 
 
 
-            Dim L_Ret As Double = HRES.StressPoints(MyN).PYpileRES(myN1 - 1).D
+            Dim L_Ret As Double = HRES.StressPoints(MyN).PYpileRES(myN1 - 1).DZ
             Dim iStart As Integer
             Dim iloop As Integer
             iStart = MAx_iter

@@ -22,7 +22,7 @@ Partial Public Class DesignSection
     ''' <remarks></remarks>
     Public Function GetTunnelInstanceByTag(ByRef MyTag As String) As TunnelData.TunnelModel
         If DistributedLoads Is Nothing Then Return Nothing
-        For Each Instance In DistributedLoads
+        For Each Instance As TunnelData.TunnelModel In DistributedLoads
             If Instance.Tag = MyTag Then Return Instance
         Next
         Return Nothing
@@ -71,7 +71,7 @@ Partial Public Class DesignSection
             s.BaseOffset += DX
         Next
 
-        For Each instance In DistributedLoads
+        For Each instance As TunnelData.TunnelModel In DistributedLoads
             instance.CenterX += DX
         Next
 

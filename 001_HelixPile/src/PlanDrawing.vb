@@ -288,7 +288,7 @@ KZouKZ:
             End If
             If UnitConversions.MemberFlags(70) Or Settlements.GlobalSettlementSettings.IsEnabled Then
                 If DrawObjectsFlagNow Then
-                    If MyDrawingFlag Then Settlements.ScaleOffsets.VisiblePoints = prj.GenerateSettlementPTSvisible(drvalue, PL, Settlements.ScaleOffsets)
+                    If MyDrawingFlag Then Settlements.ScaleOffsets.ActiveIndices = prj.GenerateSettlementPTSvisible(drvalue, PL, Settlements.ScaleOffsets)
                 End If
             End If
             If UnitConversions.MemberFlags(70) Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DV(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)

@@ -1773,8 +1773,8 @@ Module ProjectExportHelpers
                     Dim newRebar As New RebarPositionedDx
                     newRebar.Position.x = ConcMat.Rebars(ci).X * MyI().Span
                     newRebar.Position.y = ConcMat.Rebars(ci).Y * MyI().Span
-                    newRebar.Diameter = ConcMat.Rebars(ci).a.D * MyI().Span
-                    newRebar.Designation = ConcMat.Rebars(ci).a.Name
+                    newRebar.Diameter = ConcMat.Rebars(ci).NodeMaterial.Diameter * MyI().Span
+                    newRebar.Designation = ConcMat.Rebars(ci).NodeMaterial.Name
                     RebarItems.Add(newRebar)
                 Next
             End If

@@ -112,27 +112,27 @@ Partial Module MOD_PyPile
                     Dim p As New SandAPI
                     p.UnderWater = False
                     p.inputSandAPI(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
                     Return p
                 Case 6
                     Dim p As New ClayMatlock
                     p.UnderWater = False
                     p.inputClayMatlock(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
                 Case 1
                     Dim p As New SandReese
                     p.UnderWater = False
                     p.inputSandReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
                 Case 2
                     Dim p As New siltReese
                     p.UnderWater = False
                     p.inputSiltReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, soil.c * convC, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
 
@@ -140,7 +140,7 @@ Partial Module MOD_PyPile
                     Dim p As New weakRockReese
                     p.UnderWater = False
                     p.inputweakRockReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.RockQu, StressVtotal, soil.gt * convG, soil.E, 0, 0.0005)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
 
@@ -148,14 +148,14 @@ Partial Module MOD_PyPile
                     Dim p As New StiffClayReeseW
                     p.UnderWater = False
                     p.inputStiffClayW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, soil.e50, lateralinfo.IsCyclicLoading)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
                 Case 3
                     Dim p As New StiffClayReeseNW
                     p.UnderWater = False
                     p.inputStiffClayNW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading, lateralinfo.NoCycles)
-                    p.zo = Depth0
+                    p.SurfaceDepth = Depth0
 
                     Return p
             End Select

@@ -258,12 +258,20 @@ Friend Module ReportPrinting
         Public FirstFlag As Boolean = False
         Public SecondFlag As Boolean = False
         Public ThirdFlag As Boolean = False
+        ''' <summary>
+        ''' Design options that the spring setup reads: wall friction on the active side, and the
+        ''' lateral arching effect in the basal stability check.
+        ''' </summary>
+        Public UseWallFriction As Boolean = False
+        Public UseArchingLateralEffect As Boolean = False
 
         Public Function Clone() As EquationOptions
             Dim com As New EquationOptions
             com.SecondFlag = Me.SecondFlag
             com.ThirdFlag = Me.ThirdFlag
             com.FirstFlag = Me.FirstFlag
+            com.UseWallFriction = Me.UseWallFriction
+            com.UseArchingLateralEffect = Me.UseArchingLateralEffect
             Return com
         End Function
 
@@ -273,6 +281,8 @@ Friend Module ReportPrinting
             w.WriteElementString("ShowCalcArrowInEquation", CStr(Me.SecondFlag))
             w.WriteElementString("Selection_InReport", CStr(Me.ThirdFlag))
             w.WriteElementString("ShowUnitInEquation", CStr(Me.FirstFlag))
+            w.WriteElementString("UseWallFriction", CStr(Me.UseWallFriction))
+            w.WriteElementString("UseArchingLateralEffect", CStr(Me.UseArchingLateralEffect))
             w.WriteEndElement()
         End Sub
         Public Sub ReadXML(ByRef XML_list As Xml.XmlNodeList)
@@ -282,6 +292,8 @@ Friend Module ReportPrinting
                     Case "ShowCalcArrowInEquation" : Me.SecondFlag = node.InnerText
                     Case "Selection_InReport" : Me.ThirdFlag = node.InnerText
                     Case "ShowUnitInEquation" : Me.FirstFlag = node.InnerText
+                    Case "UseWallFriction" : Me.UseWallFriction = node.InnerText
+                    Case "UseArchingLateralEffect" : Me.UseArchingLateralEffect = node.InnerText
                 End Select
             Next
         End Sub

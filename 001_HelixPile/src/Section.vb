@@ -7,6 +7,10 @@ Public Class Section
     Friend FlexuralRigidity As Double
     Friend IsConfined As Boolean
     Friend MaterialTag As Integer
+    ''' <summary>
+    ''' The pile section's kind, set by the pile model builder when it adds the section.
+    ''' </summary>
+    Public GENERAL_TYPE As Integer
 
     ''' <summary>
     ''' Starts empty and nothing in this class adds to it.

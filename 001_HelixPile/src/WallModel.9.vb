@@ -102,11 +102,11 @@ Partial Friend Module WallModel
                 Get_Perimeter_FEM.Add(New HelixPile.FEnode3D(0, VertexBOT.X, VertexBOT.Y, VertexBOT.Z, 0))
 
                 With CountryLookup.Project3D.WallPerimeters(WallIndex)
-                    PileTailInternalDist = .ReturnBaseWallLength(MOD_3D_Project.Project3D.DesignSections)
+                    PileTailInternalDist = ReturnBaseWallLength(CountryLookup.Project3D.WallPerimeters(WallIndex), CountryLookup.Project3D.DesignSections)
                 End With
 
                 With CountryLookup.Project3D.WallPerimeters(WallIndex)
-                    PileHeadInternalDist = .ReturnBaseWallLengthEND(MOD_3D_Project.Project3D.DesignSections)
+                    PileHeadInternalDist = ReturnBaseWallLengthEND(CountryLookup.Project3D.WallPerimeters(WallIndex), CountryLookup.Project3D.DesignSections)
                 End With
                 If Not IsSingleType Then
                     'Falls die FULLY MODELED WALL Segemt_AS_SINGLE option nicht gewählt worden ist.

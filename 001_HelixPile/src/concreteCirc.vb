@@ -20,6 +20,17 @@ Public Class concreteCirc
         _momentOfInertia += Ec / 29000 * Math.PI * D ^ 2 / 4
         FlexuralRigidity += Ec * Math.PI * D ^ 4 / 64
     End Sub
+    ''' <summary>
+    ''' The torsional term that SectionRecorder writes as the section's -GJ.
+    ''' </summary>
+    Public Property GJ As Double
+        Get
+            Return _momentOfInertia
+        End Get
+        Set(value As Double)
+            _momentOfInertia = value
+        End Set
+    End Property
     Public Overrides Sub SectionRecorder(id As Object)
         PrintSection(id, _momentOfInertia)
     End Sub

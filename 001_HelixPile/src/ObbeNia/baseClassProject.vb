@@ -145,7 +145,7 @@ Public MustInherit Class baseClassProject
 
         Dim bmp As Bitmap = getViewportBitmap(a, _width, _height)
 
-        Dim extension As String = Strings.Right(_path, 15).ToLower
+        Dim extension As String = Microsoft.VisualBasic.Strings.Right(_path, 15).ToLower
 
         Select Case extension
             Case ".jpeg"

@@ -30,7 +30,7 @@ Friend Class classContextMenuManager
             Dim item As ToolStripMenuItem = New ToolStripMenuItem(contextMenuItems(i, 0), Nothing, New EventHandler(AddressOf contextMenuItem_click))
             ' The tag keeps the initial visible/enabled state so resetContextMenu can restore it
             ' after callers change items.
-            item.Tag = New menuItemTag(_name) With {.commandTag = _command, .visible = _visible, .enabled = _enabled}
+            item.Tag = New menuItemTag(_name) With {.Command = _command, .visible = _visible, .enabled = _enabled}
             contextMenu.Items.Add(item)
             itemDictionary.Add(contextMenuItems(i, 1), item)
         Next
@@ -60,7 +60,7 @@ Friend Class classContextMenuManager
         Dim itemTag As menuItemTag = CType(menuItem.Tag, menuItemTag)
         ' The command is stored before the callback runs, so the callback can read it through
         ' getMenuCommand.
-        menuCommand = itemTag.commandTag
+        menuCommand = itemTag.Command
 
         callbackAction.Invoke()
 
