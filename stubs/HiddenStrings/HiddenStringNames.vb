@@ -216,3 +216,72 @@ Public Class LangMngr
         Return "LangMngr" & id
     End Function
 End Class
+
+' The same role under the program's own namespace: HelixPile.StringResources (which some windows
+' name in full) reaches TextDecoder, and the report lines My.ResourcesString.* read as their names.
+Namespace HelixPile
+    Public Class StringResources
+        Inherits Global.TextDecoder
+    End Class
+End Namespace
+
+Namespace HelixPile.My
+    Public Module ResourcesString
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade1 As String = "CalcFloodForceOnWallBelowGrade1"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade2 As String = "CalcFloodForceOnWallBelowGrade2"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade3 As String = "CalcFloodForceOnWallBelowGrade3"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade4 As String = "CalcFloodForceOnWallBelowGrade4"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade5 As String = "CalcFloodForceOnWallBelowGrade5"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade6 As String = "CalcFloodForceOnWallBelowGrade6"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade7 As String = "CalcFloodForceOnWallBelowGrade7"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade8 As String = "CalcFloodForceOnWallBelowGrade8"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade9 As String = "CalcFloodForceOnWallBelowGrade9"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade10 As String = "CalcFloodForceOnWallBelowGrade10"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade11 As String = "CalcFloodForceOnWallBelowGrade11"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade12 As String = "CalcFloodForceOnWallBelowGrade12"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade13 As String = "CalcFloodForceOnWallBelowGrade13"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade14 As String = "CalcFloodForceOnWallBelowGrade14"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade15 As String = "CalcFloodForceOnWallBelowGrade15"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade16 As String = "CalcFloodForceOnWallBelowGrade16"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade17 As String = "CalcFloodForceOnWallBelowGrade17"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade18 As String = "CalcFloodForceOnWallBelowGrade18"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade19 As String = "CalcFloodForceOnWallBelowGrade19"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade20 As String = "CalcFloodForceOnWallBelowGrade20"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade21 As String = "CalcFloodForceOnWallBelowGrade21"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade22 As String = "CalcFloodForceOnWallBelowGrade22"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade23 As String = "CalcFloodForceOnWallBelowGrade23"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade24 As String = "CalcFloodForceOnWallBelowGrade24"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade25 As String = "CalcFloodForceOnWallBelowGrade25"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade26 As String = "CalcFloodForceOnWallBelowGrade26"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade27 As String = "CalcFloodForceOnWallBelowGrade27"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade28 As String = "CalcFloodForceOnWallBelowGrade28"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade29 As String = "CalcFloodForceOnWallBelowGrade29"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade30 As String = "CalcFloodForceOnWallBelowGrade30"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade31 As String = "CalcFloodForceOnWallBelowGrade31"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade32 As String = "CalcFloodForceOnWallBelowGrade32"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade33 As String = "CalcFloodForceOnWallBelowGrade33"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade34 As String = "CalcFloodForceOnWallBelowGrade34"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade35 As String = "CalcFloodForceOnWallBelowGrade35"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade36 As String = "CalcFloodForceOnWallBelowGrade36"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade37 As String = "CalcFloodForceOnWallBelowGrade37"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade38 As String = "CalcFloodForceOnWallBelowGrade38"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade39 As String = "CalcFloodForceOnWallBelowGrade39"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade40 As String = "CalcFloodForceOnWallBelowGrade40"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade41 As String = "CalcFloodForceOnWallBelowGrade41"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade42 As String = "CalcFloodForceOnWallBelowGrade42"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade43 As String = "CalcFloodForceOnWallBelowGrade43"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade44 As String = "CalcFloodForceOnWallBelowGrade44"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade45 As String = "CalcFloodForceOnWallBelowGrade45"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade46 As String = "CalcFloodForceOnWallBelowGrade46"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade47 As String = "CalcFloodForceOnWallBelowGrade47"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade48 As String = "CalcFloodForceOnWallBelowGrade48"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade49 As String = "CalcFloodForceOnWallBelowGrade49"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade50 As String = "CalcFloodForceOnWallBelowGrade50"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade51 As String = "CalcFloodForceOnWallBelowGrade51"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade52 As String = "CalcFloodForceOnWallBelowGrade52"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade53 As String = "CalcFloodForceOnWallBelowGrade53"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade54 As String = "CalcFloodForceOnWallBelowGrade54"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade55 As String = "CalcFloodForceOnWallBelowGrade55"
+        Public ReadOnly Property CalcFloodForceOnWallBelowGrade56 As String = "CalcFloodForceOnWallBelowGrade56"
+    End Module
+End Namespace
