@@ -1,5 +1,8 @@
 Module UniformSurchargeTools
 
+    ' p: this file's table of the program's hidden strings (stubs/HiddenStrings).
+    Private ReadOnly p As New HiddenStringTable("p")
+
     Public Function UniformAreaSurcharges_ToString(ByRef Surcharges() As UniformSurcharge, ByRef Separator As String) As String
         Dim ReturnStr As String
         Dim ElementText As String

@@ -1,7 +1,7 @@
 ' Stand-in, part of HiddenStrings: the other names under which some files of the program read
 ' the same hidden strings by id: MSG(id) and GR(id) (ids of the TextDecoder range), and the
 ' per-table look-ups aswf(id), aswh(id), HelperLanguage.HelperMessage(id),
-' frm_MainPilePy.Messages(id), LangMngr.GetMessageByID(msgID_...) and StrId_GR(StrId_GR_enum...)
+' frm_MainPilePy.Messages(id), p.LG_anoDEFstring(id) and its kin (UniformSurchargeTools.vb), LangMngr.GetMessageByID(msgID_...) and StrId_GR(StrId_GR_enum...)
 ' (the ids msgID_... and StrId_GR_enum are numbered here in the order of their names). None of them is declared in the project; their data is absent
 ' on purpose. Nothing is decoded and no text of the program is held: MSG and GR return what
 ' TextDecoder.Decode("", id) returns; a per-table look-up returns the table's name and the id
@@ -68,6 +68,23 @@ Public Class HiddenStringTable
             Return TableName & id
         End Get
     End Property
+
+    ' The same table read under the names that UniformSurchargeTools.vb uses.
+    Public Function LG_anoDEFstring(id As Integer) As String
+        Return Item(id)
+    End Function
+
+    Public Function GR_strMessg(id As Integer) As String
+        Return Item(id)
+    End Function
+
+    Public Function Messg(id As Integer) As String
+        Return Item(id)
+    End Function
+
+    Public Function FD(id As Integer) As String
+        Return Item(id)
+    End Function
 End Class
 
 Public Class HelperLanguage
