@@ -261,7 +261,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If critical >= 0 Then
                     'write down only the critical
                     RES.MyXML(MyN).Add_SimpleText("Critical pile structural capacity equations with combined loads:")
-                    RES.MyXML(MyN).MyRow.AddRange(xtra(critical).MyRow)
+                    RES.MyXML(MyN).Formulas.AddRange(xtra(critical).Formulas)
                 End If
 
             End If

@@ -330,15 +330,15 @@ Partial Module Reports
                 ' plates exist.
                 If SP.MyRes.MyPlates IsNot Nothing Then
                     MyXML.Add_SimpleText("Tip resistance calculations:")
-                    MyXML.MyRow.AddRange(SP.MyRes.MyTipPlate.MyXML(MyN).MyRow)
+                    MyXML.Formulas.AddRange(SP.MyRes.MyTipPlate.MyXML(MyN).Formulas)
 
                     MyXML.Add_SimpleText("Invividual plate calculations for stage: " & MyN)
                     For pp = 0 To SP.MyRes.MyPlates.GetUpperBound(0)
-                        MyXML.MyRow.AddRange(SP.MyRes.MyPlates(pp).MyXML(MyN).MyRow)
+                        MyXML.Formulas.AddRange(SP.MyRes.MyPlates(pp).MyXML(MyN).Formulas)
                     Next
                 End If
 
-                MyXML.MyRow.AddRange(SP.MyRes.MyXML(MyN).MyRow)
+                MyXML.Formulas.AddRange(SP.MyRes.MyXML(MyN).Formulas)
                 rb.addSubreport(0, InsertXMLresults(MyXML))
 
                 InsertPileStageEquations = rb.getReport()
@@ -353,7 +353,7 @@ Partial Module Reports
             Dim rb = New XtraReportBuilder
             Try
 
-                If MyXML.MyRow Is Nothing Then Throw New Exception
+                If MyXML.Formulas Is Nothing Then Throw New Exception
 
                 ' MathSources is shared, so clearing it first keeps rows from an earlier call out of
                 ' this report.

@@ -25,7 +25,7 @@ Partial Module SoilReinforcement
         SetDesignFactorsForSupport(project, j, codeSet, fs, FS_Perm, FS_Temp, _
                                 UsePermanentSettings, Su, Su_D, Mu_u, Mu_p, FS_sliding, Mu_L, FS_STR_WALE, limitstates)
 
-        sup.MyXML(j).ocr.Clear()
+        sup.MyXML(j).Formulas.Clear()
 
         If sup.AuxValue11 Is Nothing Then ReDim Preserve sup.AuxValue11(sup.IsActive.GetUpperBound(0))
 

@@ -71,7 +71,7 @@ Partial Module WallDesign
             If CapRH.Excluded(Q, iStep) = False Then
                 CapRH.ReserveRatioPositive(Q, iStep) = Ms
                 CapRH.ReserveRatioNegative(Q, iStep) = Ms
-                CapRH.MyXML(Q, iStep).ocr.AddRange(Instr.Formulas)
+                CapRH.MyXML(Q, iStep).Formulas.AddRange(Instr.Formulas)
             End If
         Next
     End Sub

@@ -638,8 +638,8 @@ Line1:
                 Case BinaryResources.GetInt(0)
                     If Me.PER_INDEX >= BinaryResources.GetInt(1) AndAlso Me.PER_INDEX <= X1.Perimeters.Count - BinaryResources.GetInt(0) Then
                         Me.Points.Clear()
-                        For i = BinaryResources.GetInt(1) To X1.Perimeters(Me.PER_INDEX).PTS.Count - BinaryResources.GetInt(0)
-                            Dim node As SlabReinforcement.SlabPoint = X1.Perimeters(Me.PER_INDEX).PTS(i).ReturnNode3D(X1.Nodes, X1.Connectors)
+                        For i = BinaryResources.GetInt(1) To X1.Perimeters(Me.PER_INDEX).Points.Count - BinaryResources.GetInt(0)
+                            Dim node As SlabReinforcement.SlabPoint = X1.Perimeters(Me.PER_INDEX).Points(i).ReturnNode3D(X1.Nodes, X1.Connectors)
                             If node IsNot Nothing Then
                                 Me.Points.Add(New NodeTools.Node(BinaryResources.GetInt(1) <> 0) With {.X = node.X, .Y = node.Y, .Z = Me.zTOP})
                             End If

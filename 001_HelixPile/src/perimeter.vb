@@ -44,13 +44,13 @@ Partial Public Class FEextrudedPerimeter3D
             ExcavationType = excavationType_fill
         End If
         Dim bp As SurfaceModel.StageTopo2 = PER.ReturnStageTopoForStage(i_Stage)
-        For i = 0 To System.Perimeters(PER.PerimeterIndex).PTS.Count() - 1
+        For i = 0 To System.Perimeters(PER.PerimeterIndex).Points.Count() - 1
 
-            XInitial.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).N1(i)).X)
-            XFinal.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).N1(i)).X)
+            XInitial.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).Points(i).NodeIndex).X)
+            XFinal.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).Points(i).NodeIndex).X)
 
-            YInitial.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).N1(i)).Y)
-            YFinal.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).N1(i)).Y)
+            YInitial.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).Points(i).NodeIndex).Y)
+            YFinal.Add(System.Nodes(System.Perimeters(PER.PerimeterIndex).Points(i).NodeIndex).Y)
 
             If Surface.type = 0 Then
                 ZInitial.Add(Surface.BaseElevation)
