@@ -1532,8 +1532,8 @@ Module SupportElements
 
                 Case 4
 
-                    If Footing.Element.Pile.e Is Nothing Then Footing.Element.Pile.e = New PathDetection.PathShape
-                    Return Footing.Element.Pile.e
+                    If Footing.Element.Pile.BottomEnd Is Nothing Then Footing.Element.Pile.BottomEnd = New PathDetection.PathShape
+                    Return Footing.Element.Pile.BottomEnd
 
                 Case Else
                     If MySupport.PileModel Is Nothing Then MySupport.PileModel = New PathDetection.PathShape
