@@ -230,7 +230,7 @@ Partial Module MOD_PyPile
                     If (mesh.arcsegments(k).Active = True) Then
                         ' Selects active arcs whose two end points lie on radius R, comparing
                         ' squared distances within 0.0001.
-                        If (Math.Abs((mesh.arcsegments(k).n1.x - xc) ^ 2 + (mesh.arcsegments(k).n1.y - yc) ^ 2 - R ^ 2) <= 0.0001 AndAlso Math.Abs((mesh.arcsegments(k).n3.x - xc) ^ 2 + (mesh.arcsegments(k).n3.y - yc) ^ 2 - R ^ 2) <= 0.0001) Then
+                        If (Math.Abs((mesh.arcsegments(k).Node1.x - xc) ^ 2 + (mesh.arcsegments(k).Node1.y - yc) ^ 2 - R ^ 2) <= 0.0001 AndAlso Math.Abs((mesh.arcsegments(k).Node3.x - xc) ^ 2 + (mesh.arcsegments(k).Node3.y - yc) ^ 2 - R ^ 2) <= 0.0001) Then
                             segms.Add(mesh.arcsegments(k).id)
                         End If
                     End If

@@ -198,11 +198,11 @@ Partial Module SteelBeamXml
         n.Add_SimpleEqual(TextDecoder.Decode("", 61091), TextDecoder.Decode("", 62080), Math.Round(m.Area2, e.Alignment), e.Panel)
 
         If m_CR Then
-            n.Add_SimpleEqual(TextDecoder.Decode("", 58365), TextDecoder.Decode("", 60781), Math.Round(m.SectionModulusX, e.Decimals), e.Pattern)
+            n.Add_SimpleEqual(TextDecoder.Decode("", 58365), TextDecoder.Decode("", 60781), Math.Round(m.Sxx, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 58687), TextDecoder.Decode("", 60781), Math.Round(m.Zxx, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 61845), TextDecoder.Decode("", 62721), Math.Round(m.Ixx, e.Rounding), e.Primer)
             n.Add_SimpleEqual(TextDecoder.Decode("", 63079), TextDecoder.Decode("", 58185), Math.Round(m.rX, e.Alignment), e.Finish)
-            n.Add_SimpleEqual(TextDecoder.Decode("", 58038), TextDecoder.Decode("", 57925), Math.Round(m.SectionModulusY, e.Decimals), e.Pattern)
+            n.Add_SimpleEqual(TextDecoder.Decode("", 58038), TextDecoder.Decode("", 57925), Math.Round(m.Syy, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 61692), TextDecoder.Decode("", 57925), Math.Round(m.Zyy, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 63160), TextDecoder.Decode("", 63328), Math.Round(m.Iyy, e.Rounding), e.Primer)
             n.Add_SimpleEqual(TextDecoder.Decode("", 61583), TextDecoder.Decode("", 60344), Math.Round(m.rY, e.Alignment), e.Finish)
@@ -211,11 +211,11 @@ Partial Module SteelBeamXml
             n.Add_SimpleEqual(TextDecoder.Decode("", 58158), TextDecoder.Decode("", 60342), Math.Round(m.rT, e.Alignment), e.Finish)
 
         Else
-            n.Add_SimpleEqual(TextDecoder.Decode("", 62834), TextDecoder.Decode("", 61162), Math.Round(m.SectionModulusX, e.Decimals), e.Pattern)
+            n.Add_SimpleEqual(TextDecoder.Decode("", 62834), TextDecoder.Decode("", 61162), Math.Round(m.Sxx, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 60198), TextDecoder.Decode("", 61162), Math.Round(m.Zxx, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 61845), TextDecoder.Decode("", 61162), Math.Round(m.Ixx, e.Rounding), e.Primer)
             n.Add_SimpleEqual(TextDecoder.Decode("", 63079), TextDecoder.Decode("", 61162), Math.Round(m.rX, e.Alignment), e.Finish)
-            n.Add_SimpleEqual(TextDecoder.Decode("", 60370), TextDecoder.Decode("", 62721), Math.Round(m.SectionModulusY, e.Decimals), e.Pattern)
+            n.Add_SimpleEqual(TextDecoder.Decode("", 60370), TextDecoder.Decode("", 62721), Math.Round(m.Syy, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 62216), TextDecoder.Decode("", 62721), Math.Round(m.Zyy, e.Decimals), e.Pattern)
             n.Add_SimpleEqual(TextDecoder.Decode("", 63160), TextDecoder.Decode("", 62721), Math.Round(m.Iyy, e.Rounding), e.Primer)
             n.Add_SimpleEqual(TextDecoder.Decode("", 61583), TextDecoder.Decode("", 58185), Math.Round(m.rY, e.Alignment), e.Finish)
