@@ -59,6 +59,19 @@ Partial Module SoilSpringSetup
                 RecheckSoilSpringAct(solver, stages(q), q)
             Next
         End Sub
+        ''' <summary>
+        ''' Switches on, at stage n, the springs of nodes below the stage's ground surface (an element split
+        ''' in a new element may have left them off). None are switched off; errors skip the node.
+        ''' </summary>
+        Public Shared Sub RecheckSoilSpringAct(ByRef solver As WallAnalysis.WallSolver, ByRef stage As StageListHelpers.StageSettings, ByRef n As Integer)
+            On Error Resume Next
+            Dim y0 As Double = SurfaceCalculations.Y_Surface(solver.RES.X, stage)
+            For Each springs As SoilMath.SoilData2() In {solver.ActiveSpringsA, solver.ActiveSpringsB, solver.PassiveSpringsA, solver.PassiveSpringsB}
+                For i As Integer = 0 To springs.GetUpperBound(0)
+                    If solver.RES.EL(i) < y0 Then springs(i).IsActive(n) = True
+                Next
+            Next
+        End Sub
         Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef stageIndex As Integer, ByRef solver As WallAnalysis.WallSolver, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef stages As List(Of StageListHelpers.StageSettings), ByRef soilCode As SoilCodeDefaults.SoilCodeSet, ByRef perStage As Boolean, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             If Not perStage Then
                 For q = 1 To stages.Count - 1

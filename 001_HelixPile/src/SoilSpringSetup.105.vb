@@ -547,7 +547,7 @@ FEM_GroundFLow:
                                     If section.UseConventional Then
 
                                         If logFile IsNot Nothing Then
-                                            logFile.WriteMSG(Decode("", 59590) & idx & Decode("", 62636) & idx & Decode("", 63156), idx, project)
+                                            logFile.WriteMSG(Decode("", 59590) & idx & Decode("", 62636) & idx & Decode("", 63156))
                                         End If
 
                                         section.Walls(GetInt(1)).Stages(idx).SpringIsCalculated = GetInt(1) <> 0
@@ -754,7 +754,7 @@ FEM_GroundFLow:
                                         Update_TXTbox(detailsBox, Decode("", 62075) & sectionIndex & Decode("", 59952) & section.Name & Decode("", 58171))
 
                                         If logFile IsNot Nothing Then
-                                            logFile.WriteMSG(Decode("", 57537) & CStr(sectionIndex) & Decode("", 59952) & section.Name, idx, project)
+                                            logFile.WriteMSG(Decode("", 57537) & CStr(sectionIndex) & Decode("", 59952) & section.Name)
                                         End If
 
                                         Dim includeCodes As Integer = GetInt(1)

@@ -179,7 +179,7 @@ CodesChecked:
 
                 If MyProject.UseConventional Then
                     If ReportProgress IsNot Nothing Then
-                        ReportProgress.WriteMSG("START Analysis on Stage " & i & " of Wall " & Iw & ", Unloaded by Design Stage " & i & ".", i, d_i)
+                        ReportProgress.WriteMSG("START Analysis on Stage " & i & " of Wall " & Iw & ", Unloaded by Design Stage " & i & ".")
                     End If
 
                     MyProject.Walls(Iw).Stages(i).SpringIsCalculated = False

@@ -83,7 +83,7 @@ Partial Module SoilSpringSetup
     Public Sub RecheckSoilSpringAct(ByRef RES As WallSolver, ByRef BUILDINGS_i As List(Of StageSettings))
 
         For iii = 0 To BUILDINGS_i.Count - 1
-            RecheckSoilSpringAct(RES, BUILDINGS_i(iii), iii)
+            MseCalculator.RecheckSoilSpringAct(RES, BUILDINGS_i(iii), iii)
         Next
 
     End Sub
