@@ -158,7 +158,7 @@ Partial Public Class SoilData
             Exit Sub
         End Try
         Try
-            RoundedQS = Global.EarthPressure.Soil_EST_BondPL_FHWA2003(Lp, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            RoundedQS = Global.HelixPile.EarthPressure.Soil_EST_BondPL_FHWA2003(Lp, CountryLookup.Project3D.GeneralInfo.UnitSystem)
             RoundedQS = Math.Round(RoundedQS, UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).n)
             NR = LayerListBox.SelectedIndex + 1
             If _isDirty = False Then
@@ -222,7 +222,7 @@ Partial Public Class SoilData
             Exit Sub
         End Try
         Try
-            RoundedQS = Global.EarthPressure.Soil_EST_BondPL_FranceProject62(Lp, CountryLookup.Project3D.GeneralInfo.UnitSystem, TheProject)
+            RoundedQS = Global.HelixPile.EarthPressure.Soil_EST_BondPL_FranceProject62(Lp, CountryLookup.Project3D.GeneralInfo.UnitSystem, TheProject)
             RoundedQS = Math.Round(RoundedQS, UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).n)
             NR = LayerListBox.SelectedIndex + 1
             If _isDirty = False Then

@@ -212,7 +212,7 @@ Partial Public Class SoilData
         If k = 6 Then
             Call ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Try
-                Call Global.EarthPressure.ResetSoilsToRankine(_layers)
+                Call Global.HelixPile.EarthPressure.ResetSoilsToRankine(_layers)
             Catch ex As Exception
             End Try
         End If

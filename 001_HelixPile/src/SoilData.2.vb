@@ -236,7 +236,7 @@ Partial Public Class SoilData
 
             UpdateClassificationOptions()
             _layerCount2 = CountryLookup.Project3D.Materials.Count - 1
-            Global.EarthPressure.LayerCount = CountryLookup.Project3D.Materials.Count - 1
+            Global.HelixPile.EarthPressure.LayerCount = CountryLookup.Project3D.Materials.Count - 1
 
             For i = 1 To _layerCount2
 
