@@ -645,12 +645,12 @@ Partial Module MOD_Footings
                     Dim i, N As Integer
                     ' User perimeter points are used as local coordinates relative to the footing
                     ' center.
-                    N = UserPerimeter.PT.Count - 1
+                    N = UserPerimeter.Points.Count - 1
                     ReDim x1(N)
                     ReDim y1(N)
                     For i = 0 To N
-                        x1(i) = UserPerimeter.PT(i).X
-                        y1(i) = UserPerimeter.PT(i).Y
+                        x1(i) = UserPerimeter.Points(i).X
+                        y1(i) = UserPerimeter.Points(i).Y
                     Next
             End Select
             If ClosePath Then

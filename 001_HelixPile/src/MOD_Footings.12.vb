@@ -96,7 +96,7 @@ Partial Module MOD_Footings
             If Not tempLine Is Nothing Then
                 ' Paths with fewer than three points are ignored, which leaves the previous
                 ' perimeter and shape unchanged.
-                If tempLine.PT.Count < 3 Then Exit Sub
+                If tempLine.Points.Count < 3 Then Exit Sub
                 tempLine.Copy(tempLine, UserPerimeter)
                 ' The copied perimeter is shifted by minus the given location, so it is stored
                 ' relative to that point.

@@ -196,14 +196,14 @@ Module MOD_AreaLoad
                 Dim I As Integer
                 X1 = Nothing
                 Y1 = Nothing
-                Dim N As Integer = Me.Perim.PT.Count - 1
+                Dim N As Integer = Me.Perim.Points.Count - 1
                 ' With no perimeter points the arrays stay Nothing.
                 If N >= 0 Then
                     ReDim X1(0 To N)
                     ReDim Y1(0 To N)
                     For I = 0 To N
-                        X1(I) = Me.Perim.PT(I).X
-                        Y1(I) = Me.Perim.PT(I).Y
+                        X1(I) = Me.Perim.Points(I).X
+                        Y1(I) = Me.Perim.Points(I).Y
                     Next
                     ' The points are shifted to the footing position first and then rotated about
                     ' that position. Reversing the order would rotate them about the global origin
