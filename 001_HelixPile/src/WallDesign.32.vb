@@ -67,7 +67,7 @@ Partial Module WallDesign
 
                 Case 10
                     ' Absr is zero here, so LowerBound inside the spans is zero. |Lb| (Absr2) is
-                    ' used above the surface when there are no supports, and below PositiveIndex
+                    ' used above the surface when there are no supports, and below bb (the excavation node)
                     ' in the exception path.
                     SetFromWallResultsContinuousWall(A_Section, A_Stages, A_WallIndex, A_Step, A_StageSettings, 0.0, Math.Abs(A_Wall.Lb))
 
@@ -182,7 +182,7 @@ Partial Module WallDesign
 
                         ' k advances only after Lux(i) has been written, so the new span starts
                         ' one element after the first element past a support. Inside this branch i
-                        ' never exceeds PositiveIndex, the last entry, so k stays within
+                        ' never exceeds bb (the excavation node), the last entry, so k stays within
                         ' ElevationIndices.
                         If i > Me.ElevationIndices(k) And Me.ActiveCount > 0 Then
                             k += 1
@@ -193,12 +193,12 @@ Partial Module WallDesign
                         Me.Lux(Me.Count) = 0.0
                         Me.LowerBound(Me.Count) = 0.0
                     End If
-                    ' Applied to every element, including those below PositiveIndex.
+                    ' Applied to every element, including those below bb (the excavation node).
                     Me.Lux(i) = Math.Max(Me.Lux(i), Absr)
                     Me.LowerBound(i) = Math.Max(Me.LowerBound(i), Absr)
                 Next
             Catch ex As Exception
-                ' On failure, one span from the top to PositiveIndex covers every element down to
+                ' On failure, one span from the top to bb (the excavation node) covers every element down to
                 ' it.
                 m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.bb(A_Step))
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
@@ -217,7 +217,7 @@ Partial Module WallDesign
         ''' <summary>
         ''' Spans for continuous walls. Absr is the LowerBound inside spans and its floor when there
         ''' are no supports. Absr2 is the LowerBound above the surface when there are no supports,
-        ''' and below PositiveIndex in the exception path. Unlike the soldier-pile routine, Lux is
+        ''' and below bb (the excavation node) in the exception path. Unlike the soldier-pile routine, Lux is
         ''' not raised to Absr here.
         ''' </summary>
         Public Sub SetFromWallResultsContinuousWall(ByRef A_Section As WallAnalysis3.WallSection, ByRef A_Stages As List(Of SoilReinforcement.Support), ByRef A_WallIndex As Integer, ByRef A_Step As Integer, ByRef StageStart As StageListHelpers.StageSettings, Optional Absr As Double = 0.01, Optional Absr2 As Double = 0.01)
@@ -281,7 +281,7 @@ Partial Module WallDesign
 
             Dim lastStepIndex As Integer = A_Section.bb(A_Step)
 
-            ' Supports below the stage's PositiveIndex are dropped; the sorted order lets the
+            ' Supports below the stage's bb (the excavation node) are dropped; the sorted order lets the
             ' first one found end the list.
             For i As Integer = 0 To Me.ActiveCount
                 If Me.ElevationIndices(i) > lastStepIndex Then
@@ -309,7 +309,7 @@ Partial Module WallDesign
                         Me.Lux(i) = m_Dy
                         Me.LowerBound(i) = Absr
 
-                        ' As in the soldier-pile routine, the appended PositiveIndex keeps k in
+                        ' As in the soldier-pile routine, the appended bb (the excavation node) keeps k in
                         ' range, and the next span takes effect one element late.
                         If i > Me.ElevationIndices(k) And Me.ActiveCount > 0 Then
                             k += 1
@@ -321,7 +321,7 @@ Partial Module WallDesign
                     End If
                 Next
             Catch ex As Exception
-                ' On failure, a single span from the top to PositiveIndex is used, with Absr2
+                ' On failure, a single span from the top to bb (the excavation node) is used, with Absr2
                 ' below it.
                 m_Dy = A_Section.ElementLengths(0) - A_Section.ElementLengths(A_Section.bb(A_Step))
                 For i As Integer = 0 To A_Section.GetElementUpperBound()
