@@ -144,11 +144,11 @@ Partial Module CodeTables
                 Dim idxMaxStressCheck As Integer = -1
                 Dim maxSC As Double = BinaryResources.GetDouble(8)
                 For r1 = BinaryResources.GetInt(0) To JJ Step BinaryResources.GetInt(0)
-                    Dim dUP As Single = obj.StressPoints(prova).Diameters(CInt(r1 - BinaryResources.GetInt(0))) * AM
-                    Dim dDOWN As Single = obj.StressPoints(prova).Diameters(r1) * AM
-                    s1 = CInt(offsetX + (obj.StressPoints(prova).X(CInt(r1 - BinaryResources.GetInt(0))) - D2x) * AM)
+                    Dim dUP As Single = obj.StressPoints(prova).i(CInt(r1 - BinaryResources.GetInt(0))) * AM
+                    Dim dDOWN As Single = obj.StressPoints(prova).i(r1) * AM
+                    s1 = CInt(offsetX + (obj.StressPoints(prova).XCoord(CInt(r1 - BinaryResources.GetInt(0))) - D2x) * AM)
                     t1 = CInt(offsetY + (obj.StressPoints(prova).Z(CInt(r1 - BinaryResources.GetInt(0))) - D2y) * BE * AN)
-                    t2 = CInt(offsetX + (obj.StressPoints(prova).X(r1) - D2x) * AM)
+                    t2 = CInt(offsetX + (obj.StressPoints(prova).XCoord(r1) - D2x) * AM)
                     a3 = CInt(offsetY + (obj.StressPoints(prova).Z(r1) - D2y) * BE * AN)
 
 
@@ -182,7 +182,7 @@ Partial Module CodeTables
                 If idxMaxStressCheck >= BinaryResources.GetInt(1) Then
                     If UnitConversions.ShowMeshLines Then
                         r1 = idxMaxStressCheck
-                        t2 = CInt(offsetX + (obj.StressPoints(prova).X(r1) - D2x + obj.StressPoints(prova).Diameters(r1)) * AM)
+                        t2 = CInt(offsetX + (obj.StressPoints(prova).XCoord(r1) - D2x + obj.StressPoints(prova).i(r1)) * AM)
                         a3 = CInt(offsetY + (obj.StressPoints(prova).Z(r1) - D2y) * BE * AN)
 
                         Dim str = TextDecoder.Decode("", 60929) & Math.Round(maxSC, BinaryResources.GetInt(2))

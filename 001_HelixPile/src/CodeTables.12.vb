@@ -178,11 +178,11 @@ Partial Module CodeTables
                         NLg = 10
                         TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).OelValue, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 12
                         TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 13
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).ForceArray, CountryLookup.Project3D.GeneralInfo.ah)
                     End If
                 End If
             Next CP
@@ -281,11 +281,11 @@ Partial Module CodeTables
                         NLg = 8
                         TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 9
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).oel, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).OelValue, CountryLookup.Project3D.GeneralInfo.ah)
                         NLg = 10
                         TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         NLg = 11
-                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).e, CountryLookup.Project3D.GeneralInfo.ah)
+                        TableStr(NLg, tl) = Math.Round(bz.Anchors3(LC).Results.StageResults(CP).ForceArray, CountryLookup.Project3D.GeneralInfo.ah)
 
                     End If
                 End If

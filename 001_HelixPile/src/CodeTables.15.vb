@@ -120,13 +120,13 @@ Friend Partial Module CodeTables
                     Else
                         j1 = 1
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.Results.StageResults(n1).PYpileRES(0).Paxial, 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Max(Renderer.Results.StressPoints(n1).PYpileRES(0).Paxial, 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try
                         j1 = 2
                         Try
-                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.Results.StageResults(n1).PYpileRES(0).Paxial, 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                            Table(j1, iStageCounter) = System.Math.Round(System.Math.Abs(System.Math.Min(Renderer.Results.StressPoints(n1).PYpileRES(0).Paxial, 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         Catch ex As Exception
                             Table(j1, iStageCounter) = GeometryHelpers.avtv
                         End Try
@@ -138,11 +138,11 @@ Friend Partial Module CodeTables
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).UltimateDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).ShearArray, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).AllowableDisplacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.StageResults(n1).ResultArray, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                     End If
 
                     j1 = 4 + ExtraRows

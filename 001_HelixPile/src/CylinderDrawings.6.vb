@@ -6,9 +6,9 @@ Partial Module CylinderDrawings
 
             Dim l As New List(Of Integer)
 
-            For bj = 0 To Results.StressPoints(CInt(pileIndex)).NodeX.Count - 1
+            For bj = 0 To Results.StressPoints(CInt(pileIndex)).X3D.Count - 1
                 Dim qs As Double
-                qs = Math.Sqrt((Results.StressPoints(CInt(pileIndex)).NodeX(bj) - centerX) ^ 2 + (Results.StressPoints(CInt(pileIndex)).NodeY(bj) - centerY) ^ 2 + (Results.StressPoints(CInt(pileIndex)).NodeZ(bj) - centerZ) ^ 2)
+                qs = Math.Sqrt((Results.StressPoints(CInt(pileIndex)).X3D(bj) - centerX) ^ 2 + (Results.StressPoints(CInt(pileIndex)).Y3D(bj) - centerY) ^ 2 + (Results.StressPoints(CInt(pileIndex)).Z3D(bj) - centerZ) ^ 2)
                 If Math.Round(qs, BinaryResources.GetInt(18)) >= Math.Round(minDistance, BinaryResources.GetInt(18)) And Math.Round(qs, BinaryResources.GetInt(18)) <= Math.Round(maxDistance, BinaryResources.GetInt(18)) Then
                     l.Add(bj)
 
@@ -48,9 +48,9 @@ Partial Module CylinderDrawings
             If Angle() <> BinaryResources.GetDouble(198) Then rotatePoint(bn, bm, bl, 0, 0, 0, 0, (Pile.Angle - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
             Dim d1, d2, d3, d4, d5, d6 As Double
 
-            d1 = Results.StressPoints(CInt(pileIndex)).NodeX(l(0)) + scale * bn
-            d2 = Results.StressPoints(CInt(pileIndex)).NodeY(l(0)) + scale * bm
-            d3 = Results.StressPoints(CInt(pileIndex)).NodeZ(l(0)) + scale * bl
+            d1 = Results.StressPoints(CInt(pileIndex)).X3D(l(0)) + scale * bn
+            d2 = Results.StressPoints(CInt(pileIndex)).Y3D(l(0)) + scale * bm
+            d3 = Results.StressPoints(CInt(pileIndex)).Z3D(l(0)) + scale * bl
             d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).w
             d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).x
             d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(0)).y
@@ -83,9 +83,9 @@ Partial Module CylinderDrawings
                 bm = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
                 bl = Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
                 If Angle() <> BinaryResources.GetDouble(198) Then rotatePoint(bn, bm, bl, 0, 0, 0, 0, (Pile.Angle - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(719) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10), 0)
-                d1 = Results.StressPoints(CInt(pileIndex)).NodeX(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
-                d2 = Results.StressPoints(CInt(pileIndex)).NodeY(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
-                d3 = Results.StressPoints(CInt(pileIndex)).NodeZ(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
+                d1 = Results.StressPoints(CInt(pileIndex)).X3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DX
+                d2 = Results.StressPoints(CInt(pileIndex)).Y3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DY
+                d3 = Results.StressPoints(CInt(pileIndex)).Z3D(l(bj1)) + scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).DZ
                 d4 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).w
                 d5 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).x
                 d6 = scale * Results.StressPoints(CInt(pileIndex)).PYpileRES3D(l(bj1)).y

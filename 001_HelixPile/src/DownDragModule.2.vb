@@ -7,17 +7,17 @@ Partial Module DownDragModule
 
 #Region "Add down drag"
         Public Shared Sub PassDownDragFromShaftResistance(ByRef disp As PileResultCopier.StressPoint)
-            Dim uppb As Integer = disp.T.GetUpperBound(0)
+            Dim uppb As Integer = disp.d.GetUpperBound(0)
             Dim Ldown(uppb) As Double
 
             For H = 0 To uppb
-                disp.T_DOWN(H) = disp.T(H)
+                disp.PointValue4(H) = disp.d(H)
                 Ldown(H) = Math.Sqrt((disp.XCoord(H) - disp.XCoord(0)) ^ 2 + (disp.YCoord(H) - disp.YCoord(0)) ^ 2 + (disp.ZCoord(H) - disp.ZCoord(0)) ^ 2)
             Next
 
             disp.F_Down = New Double(uppb) {}
             For H = 1 To uppb
-                disp.F_Down(H) = 2 * (disp.T_DOWN(H) * disp.PileEccentricityRatio(H) + disp.T_DOWN(H - 1) * disp.PileEccentricityRatio(H - 1))
+                disp.F_Down(H) = 2 * (disp.PointValue4(H) * disp.PileEccentricityRatio(H) + disp.PointValue4(H - 1) * disp.PileEccentricityRatio(H - 1))
             Next
 
         End Sub
@@ -95,7 +95,7 @@ Partial Module DownDragModule
         End Function
         Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef disp As PileResultCopier.StressPoint, ByRef L_Down As Double) As List(Of Loads.StagedLoad)
 
-            Dim uppb As Integer = disp.T.GetUpperBound(0)
+            Dim uppb As Integer = disp.d.GetUpperBound(0)
             Dim Ldown(uppb) As Double
 
             For H = 0 To uppb
@@ -147,7 +147,7 @@ Partial Module DownDragModule
             Dim p1(uppbnd) As PileResultCopier.PYCurve, r1(uppbnd) As PileResultCopier.PYCurve
             Dim I As Integer, WORK1 As Double, WORK2 As Double, T_C_O_N(uppbnd) As Double, DIFFAT2 As Double, S1 As Double
             For I = 0 To uppbnd
-                ShaftDisps(I) = uliti.StressPoints(Node_).SoilSettlement(I) - uliti.StressPoints(Node_).SoilSettlement(uppbnd)
+                ShaftDisps(I) = uliti.StressPoints(Node_).LateralResult4(I) - uliti.StressPoints(Node_).LateralResult4(uppbnd)
                 TipDisp(I) = uliti.StressPoints(Node_).PYpileRES(I).DZ - uliti.StressPoints(Node_).PYpileRES(uppbnd).DZ
 
                 PileResultCopier.CopyPYresponse(uliti.StressPoints(Node_).PYResponsesP(I), p1(I))
@@ -260,7 +260,7 @@ Partial Module DownDragModule
             Dim RES As Double
             For I = 0 To uppb
                 If Find_VALatX(xpt, ypt, Ldown(I), RES, 0) = True Then
-                    disp.SoilSettlement(I) = RES
+                    disp.LateralResult4(I) = RES
                 End If
             Next
 

@@ -536,8 +536,8 @@ Partial Module LateralPileDrawing
         Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As PileResultCopier.PileAnalysis) As Double
             Dim hmax As Double = BinaryResources.GetDouble(15)
             If apileres.StageResults IsNot Nothing Then
-                For i As Integer = BinaryResources.GetInt(1) To apileres.StageResults(rchi).a.GetUpperBound(BinaryResources.GetInt(1))
-                    If apileres.StageResults(rchi).a IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).a(i).y(BinaryResources.GetInt(0)))
+                For i As Integer = BinaryResources.GetInt(1) To apileres.StageResults(rchi).PYResponses.GetUpperBound(BinaryResources.GetInt(1))
+                    If apileres.StageResults(rchi).PYResponses IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).PYResponses(i).y(BinaryResources.GetInt(0)))
                 Next
             End If
 

@@ -5,36 +5,36 @@ Partial Module PileAnalysisModule4
 
             Dim coun As Integer
 
-            For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
-                WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
-                WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+            For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
+                WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
+                WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
             Next
 
 
             If AutoFindTawo = False Then
 
-                For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
+                For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
 
 
-                    If WaveDynamicResults.StageResults(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
-                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+                    If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
+                        WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
                         Exit For
                     End If
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+                    If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Spacing = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                        WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
 
-                    ElseIf WaveDynamicResults.StageResults(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Height = True Then
+                    ElseIf WaveDynamicResults.StressPoints(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Height = True Then
 
-                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
-                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                        WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
 
                     Else
 
@@ -45,30 +45,30 @@ Partial Module PileAnalysisModule4
 
             Else
 
-                For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
+                For coun = 0 To WaveDynamicResults.StressPoints(Stage).ap.GetUpperBound(0)
 
-                    If WaveDynamicResults.StageResults(Stage).SVeff(coun) > 0 Then
-                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
-                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+                    If WaveDynamicResults.StressPoints(Stage).SVeff(coun) > 0 Then
+                        WaveDynamicResults.StressPoints(Stage).ap(coun) = 0
+                        WaveDynamicResults.StressPoints(Stage).aq(coun) = 0
                         Exit For
                     End If
 
 
                     Dim TawEff As Double
 
-                    If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= tawo Then
+                    If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= tawo Then
 
-                        If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+                        If WaveDynamicResults.StressPoints(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Spacing = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
-                            WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                            WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
 
-                        ElseIf WaveDynamicResults.StageResults(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Height = True Then
+                        ElseIf WaveDynamicResults.StressPoints(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StressPoints(Stage).ZCoord(coun) >= Taz.Height = True Then
 
-                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
-                            WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
-                            WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StressPoints(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                            WaveDynamicResults.StressPoints(Stage).ap(coun) += WaveDynamicResults.StressPoints(Stage).m(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StressPoints(Stage).aq(coun) += WaveDynamicResults.StressPoints(Stage).n(coun) * TawEff * Math.Sin(tw0)
 
                         Else
 
@@ -93,23 +93,23 @@ Partial Module PileAnalysisModule4
             End If
 
 
-            For i As Integer = 1 To WaveGlobal.ShearStressX.GetUpperBound(0)
+            For i As Integer = 1 To WaveGlobal.ap.GetUpperBound(0)
 
 
                 Dim NewTrapLoad As New Loads.StagedLoad
                 NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
                 NewTrapLoad.ResetStages(lg.GetNumberOfStages)
 
-                If WaveGlobal.ShearStressX(i) = 0 = False Or WaveGlobal.ShearStressY(i) = 0 = False Or WaveGlobal.NormalStressX(i) = 0 = False Or WaveGlobal.NormalStressY(i) = 0 = False Then
+                If WaveGlobal.ap(i) = 0 = False Or WaveGlobal.aq(i) = 0 = False Or WaveGlobal.ar(i) = 0 = False Or WaveGlobal.[as](i) = 0 = False Then
 
                     NewTrapLoad.IsActive(Stage) = True
                     NewTrapLoad.name = "Stress Load on Node " & i
                     NewTrapLoad.IsSameAllStages = False
 
-                    NewTrapLoad.Qxs(Stage) = WaveGlobal.ShearStressX(i - 1) + WaveGlobal.NormalStressX(i - 1)
-                    NewTrapLoad.Qxf(Stage) = WaveGlobal.ShearStressX(i) + WaveGlobal.NormalStressX(i)
-                    NewTrapLoad.Qys(Stage) = WaveGlobal.ShearStressY(i - 1) + WaveGlobal.NormalStressY(i - 1)
-                    NewTrapLoad.Qyf(Stage) = WaveGlobal.ShearStressY(i) + WaveGlobal.NormalStressY(i)
+                    NewTrapLoad.Qxs(Stage) = WaveGlobal.ap(i - 1) + WaveGlobal.ar(i - 1)
+                    NewTrapLoad.Qxf(Stage) = WaveGlobal.ap(i) + WaveGlobal.ar(i)
+                    NewTrapLoad.Qys(Stage) = WaveGlobal.aq(i - 1) + WaveGlobal.[as](i - 1)
+                    NewTrapLoad.Qyf(Stage) = WaveGlobal.aq(i) + WaveGlobal.[as](i)
 
                     Dim Lsi, Lfi As Double
 

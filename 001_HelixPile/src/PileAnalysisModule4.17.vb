@@ -21,18 +21,18 @@ Partial Module PileAnalysisModule4
 
             startPoint = PileSurfaceIntersect(ij, WaterTable, ThisPile)
 
-            For jk = 0 To Stratigraphy.SurfaceAngles.GetUpperBound(0)
+            For jk = 0 To Stratigraphy.LateralValue1.GetUpperBound(0)
                 xRight = startPoint.X + SideSign * BinaryResources.GetDouble(16)
                 xLeft = startPoint.X - SideSign * BinaryResources.GetDouble(16)
-                If Stratigraphy.SVeff(jk) > BinaryResources.GetDouble(8) Or Stratigraphy.Cohesion(jk) > BinaryResources.GetDouble(8) Then
+                If Stratigraphy.SVeff(jk) > BinaryResources.GetDouble(8) Or Stratigraphy.c(jk) > BinaryResources.GetDouble(8) Then
                     xRight = startPoint.X + SideSign * (startPoint.Y - Stratigraphy.ZCoord(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.FrictionResistance(ij) / BinaryResources.GetDouble(11))
                     xLeft = startPoint.X - SideSign * (startPoint.Y - Stratigraphy.ZCoord(jk)) * Math.Tan(BinaryResources.GetDouble(231) - Stratigraphy.FrictionResistance(ij) / BinaryResources.GetDouble(11))
                 End If
-                Stratigraphy.SurfaceAngles(jk) = SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xRight)
+                Stratigraphy.LateralValue1(jk) = SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xRight)
                 Dim LeftSlope As Double = -SideSign * WaterTable.ReturnSurfaceAngleAtX(ij, startPoint.X, xLeft)
 
-                Stratigraphy.ActiveCoefficients(jk) = EarthPressure.Coulomb_Ka(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), BetaTheta, LeftSlope, BinaryResources.GetDouble(8), True, False)
-                Stratigraphy.PassiveCoefficients(jk) = EarthPressure.Coulomb_Kp(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Stratigraphy.SurfaceAngles(jk), KoefTheta, BinaryResources.GetDouble(8), True, False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                Stratigraphy.LateralValue2(jk) = EarthPressure.Coulomb_Ka(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), BetaTheta, LeftSlope, BinaryResources.GetDouble(8), True, False)
+                Stratigraphy.LateralValue3(jk) = EarthPressure.Coulomb_Kp(Stratigraphy.FrictionResistance(ij) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90), Stratigraphy.LateralValue1(jk), KoefTheta, BinaryResources.GetDouble(8), True, False, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Next
         End Sub
         Public Function PileSurfaceIntersect(ByRef ij As Integer, ByRef WaterTable As SummaryTableBuilder.DesignSection, ByRef ThisPile As CodeTables.PileModel) As Point
@@ -82,22 +82,22 @@ Partial Module PileAnalysisModule4
                 ' if the layer has standard penetration test data
                 ' and SPT information has been used to estimate peak friction
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method)
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method)
                     Stratigraphy.FrictionResistance(kl) = Frictions(kl)
                     Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
-                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SoilLayers(kl), Stratigraphy.MaterialGrades(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.Cohesion(kl))
+                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SoilLayers(kl), Stratigraphy.MaterialGrades(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.c(kl))
                 End If
 
 
                 ' if undrained shear strength is estimated from the Standard Penetration Test
                 ' you can estimate undrained shear strength of clay layers
                 If Stratigraphy.SoilLayers(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SoilLayers(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
-                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), WaterTable.ProjectInfo)
-                    Stratigraphy.Cohesion(kl) = Stratigraphy.SoilLayers(kl).Cohesion
+                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), WaterTable.ProjectInfo)
+                    Stratigraphy.c(kl) = Stratigraphy.SoilLayers(kl).Cohesion
                 End If
 
                 ' if you select it to let you estimate soil's elasticity of STandard Penetration resistance
-                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses)
+                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
 
 
             Next
@@ -133,7 +133,7 @@ Partial Module PileAnalysisModule4
                 For i = 0 To LastPoint
                     ' this is that (top of pile Z coordinate) minus (ZL coordinate)
                     Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(i)
-                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StageResults(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StageResults(OriginalLayerID).SVeff(i), WaterTable.ProjectInfo)
+                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i), WaterTable.ProjectInfo)
 
                 Next
             End If
@@ -191,7 +191,7 @@ Partial Module PileAnalysisModule4
                 ' and SPT information has been used to estimate peak friction
 
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.DcpIndices(kl))
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.DcpIndices(kl))
                     Stratigraphy.FrictionResistance(kl) = Frictions(kl)
                     Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
                 End If
@@ -199,12 +199,12 @@ Partial Module PileAnalysisModule4
                 ' if undrained shear strength is estimated from the Standard Penetration Test
                 ' you can estimate undrained shear strength of clay layers
                 If Stratigraphy.SoilLayers(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SoilLayers(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
-                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.DcpIndices(kl))
-                    Stratigraphy.Cohesion(kl) = Stratigraphy.SoilLayers(kl).Cohesion
+                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.DcpIndices(kl))
+                    Stratigraphy.c(kl) = Stratigraphy.SoilLayers(kl).Cohesion
                 End If
 
                 ' if you select it to let you estimate soil's elasticity of STandard Penetration resistance
-                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StageResults(StageID).SVeff(kl), EffectiveStresses)
+                If Stratigraphy.SoilLayers(kl).SoilType <> BinaryResources.GetInt(16) AndAlso ProjectSettings.Soil_EstimateE_FromSPT Then Stratigraphy.SoilLayers(kl).ElasticModulus = ThisExcavation.SetElasticityAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses)
 
 
             Next
@@ -213,7 +213,7 @@ Partial Module PileAnalysisModule4
                 For i = 0 To LastPoint
                     ' this is that (top of pile Z coordinate) minus (ZL coordinate)
                     Top_Z_minus_ZL = TopElevation - Stratigraphy.ZCoord(i)
-                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StageResults(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StageResults(OriginalLayerID).SVeff(i))
+                    If Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(1) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(3) Or Stratigraphy.SoilLayers(i).SoilType = BinaryResources.GetInt(2) Then Stratigraphy.OverConsolidationRatio(i) = ThisExcavation.SetOCRatElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(i), TestLayer.StressPoints(StageID).SVeff(i), Stratigraphy.SptN60(i), TestLayer.StressPoints(OriginalLayerID).SVeff(i))
 
                 Next
             End If

@@ -65,19 +65,19 @@ Partial Module PileAnalysisModule4
                 Dim FirstRun As Boolean
                 For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                     If Mypiles(c).PerformSettlementAnalysis = True Then
-                        If bh.StageResults(c).b IsNot Nothing Then
-                            For A As Integer = BinaryResources.GetInt(1) To bh.StageResults(c).b.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If bh.StageResults(c).IsActiveFlags IsNot Nothing Then
+                            For A As Integer = BinaryResources.GetInt(1) To bh.StageResults(c).IsActiveFlags.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                                 ' Both the section flag in b and the global criterion flag must be
                                 ' set.
-                                If bh.StageResults(c).b(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
+                                If bh.StageResults(c).IsActiveFlags(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
                                     If FirstRun = False Then
-                                        bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).c(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).d(A)
+                                        bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).ShearArray(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).ResultArray(A)
                                         FirstRun = CBool(BinaryResources.GetInt(0))
                                     Else
                                         ' With strict less-than, a tie keeps the entry found
                                         ' first.
                                         If bh.StageResults(c).Pult(A) < bh.ck Then
-                                            bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).c(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).d(A)
+                                            bh.ck = bh.StageResults(c).Pult(A) : bh.cl = bh.StageResults(c).ShearArray(A) : bh.cm = bh.StageResults(c).Pall(A) : bh.cn = bh.StageResults(c).ResultArray(A)
                                         End If
                                     End If
                                 End If

@@ -114,7 +114,7 @@ Partial Module PileAnalysisModule4
                              pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), CalcDiameter, Settlement, pile)
                         End If
                     Else
-                        Dim L As Double = pyGrouting.StressPoints(UID).CylinderDiameters(CountNowDebugger)
+                        Dim L As Double = pyGrouting.StressPoints(UID).l(CountNowDebugger)
                         Dim perr As Double = BinaryResources.GetDouble(10) * L * MyProject.ProjectInfo.Span
                         Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
@@ -297,11 +297,11 @@ Partial Module PileAnalysisModule4
                 If PatY > 0.0# Then
                     'FIND IF IT IS NON HELICAL SECTION TO MODIFY P-Y CURVE
                     Call StressPointDistanceFromPileStart(pile, pyGrouting.StressPoints(UID), k - 1)
-                    If pile.Sections(pyGrouting.StressPoints(UID).SectionIndices(k - 1)).IsTampered = True Then
-                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)).Count(pyGrouting.StressPoints(UID).NonHelicalDepths(k - 1), pile.Sections(pyGrouting.StressPoints(UID).SectionIndices(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)).Count
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
+                    If pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).IsTampered = True Then
+                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count(pyGrouting.StressPoints(UID).ac(k - 1), pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
                     Else
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
                     End If
                 End If
             Next k

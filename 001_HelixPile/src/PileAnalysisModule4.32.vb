@@ -179,7 +179,7 @@ Partial Friend Module PileAnalysisModule4
 
                     If GroutL Then
                         Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.StressPoints(i), ii, pile, project, pier, UseFriction, Nothing)
-                        Dia_i = Math.Max(Dia_i, R.StressPoints(i).Diameters(ii))
+                        Dia_i = Math.Max(Dia_i, R.StressPoints(i).i(ii))
 
                         Dim DIA_Factor As Double = Dia_i / project.ProjectInfo.Span
 

@@ -345,9 +345,9 @@ Partial Module PileAnalysisModule4
 
         Private Function IntegrateStressPointsCylinderFriction(ByRef point As PileResultCopier.StressPoint, ByRef firstNode As Integer, ByRef secondNode As Integer, ByRef length As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             length = PileAnalysisModule4.StressPointDistanceFromNodes(firstNode, secondNode, point)
-            Dim perimeter As Double = BinaryResources.GetDouble(12) * (point.CylinderDiameter(firstNode) + point.CylinderDiameter(secondNode)) * projectInfo.Span
-            Dim angle As Double = Math.Atan((point.CylinderDiameter(firstNode) - point.CylinderDiameter(secondNode)) * projectInfo.Span * BinaryResources.GetDouble(17) / length)
-            Return BinaryResources.GetDouble(17) * length * perimeter * (point.CylinderStress(firstNode) + point.CylinderStress(secondNode)) * Math.Cos(angle)
+            Dim perimeter As Double = BinaryResources.GetDouble(12) * (point.l(firstNode) + point.l(secondNode)) * projectInfo.Span
+            Dim angle As Double = Math.Atan((point.l(firstNode) - point.l(secondNode)) * projectInfo.Span * BinaryResources.GetDouble(17) / length)
+            Return BinaryResources.GetDouble(17) * length * perimeter * (point.k(firstNode) + point.k(secondNode)) * Math.Cos(angle)
         End Function
 
         'Segmented Pile shaft springs formulation
@@ -432,7 +432,7 @@ Partial Module PileAnalysisModule4
             Dim cylinderDiameter As Double
             If cylinder Then
                 ultimate = IntegrateStressPointsCylinderFriction(analysis.StressPoints(stage), topNode, bottomNode, segmentLength, section.ProjectInfo)
-                cylinderDiameter = analysis.StressPoints(stage).CylinderDiameter(bottomNode)
+                cylinderDiameter = analysis.StressPoints(stage).l(bottomNode)
                 perimeter = BinaryResources.GetDouble(10) * cylinderDiameter * section.ProjectInfo.Span
             Else
                 ultimate = IntegrateStressPointsShaftFriction(analysis.StressPoints(stage), topNode, bottomNode, perimeter, segmentLength)

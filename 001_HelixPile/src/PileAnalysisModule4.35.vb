@@ -241,32 +241,32 @@ Partial Friend Module PileAnalysisModule4
 
         Private Sub PerformAcceptanceTests(ByRef StagesIndex As Integer, ByRef Ymax_Helical As Double, ByRef HelixSection As CodeTables.HelicalAnchor, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef LoadResults As PileResultCopier.PileAnalysis, ByRef HelixGeo As CodeTables.PileModel, ByVal MultiplePYmethods As Boolean)
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.StageResults(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.StageResults(StagesIndex).PYResponses = New PileResultCopier.PYCurve(CriteriaCount) {}
             Dim FSj As Double
             If Not MultiplePYmethods Then
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                        If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
+                        LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                        If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
                             LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                            LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                            LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
             Else
                 For j As Integer = 0 To CriteriaCount
-                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
-                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
+                    Criteria(j).SetPYgraphPYresponse(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, HelixSection, ProjectDesignCases, StagesIndex, LoadResults)
+                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYResponses(j).Displacement, BinaryResources.GetDouble(3))
                     If Criteria(j).IsUltimateCriterion Then
-                        LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                        If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
+                        LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                        If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
                             fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                             FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
                             LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                            LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                            LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                         End If
                     End If
                 Next
@@ -276,7 +276,7 @@ Partial Friend Module PileAnalysisModule4
         Private Sub PerformAcceptanceTestsNH(ByRef StagesIndex As Integer, ByRef PileProject As CountryLookup.ProjectModel, ByRef Ymax_Helical As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef ProjectDesignCases As PileAnalysisModule3.PileAnalysisSettings, ByRef fsData As SummaryTableBuilder.DesignSection, ByRef HelixGeo As CodeTables.PileModel, ByRef LoadResults As PileResultCopier.PileAnalysis, Optional ByVal MultiplePYmethods As Boolean = False)
             If Criteria Is Nothing Then Return
             Dim CriteriaCount As Integer = Criteria.GetUpperBound(0)
-            LoadResults.StageResults(StagesIndex).PYs = New PileResultCopier.PYCurve(CriteriaCount) {}
+            LoadResults.StageResults(StagesIndex).PYResponses = New PileResultCopier.PYCurve(CriteriaCount) {}
             Dim FSj As Double
             For j As Integer = 0 To CriteriaCount
                 Dim Reverse As Integer = 1
@@ -285,13 +285,13 @@ Partial Friend Module PileAnalysisModule4
                 '           Must have: Ymax_Helical as y_totalCorroded  (y_original' - y TotalAxialWear)
                 '           I.e. this input NEEDS to be the corroded ymax!!!
                 '------------------------------------------------------------------------------------
-                Criteria(j).SetPYgraphPYresponseNH(LoadResults.StageResults(StagesIndex).PYs(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
+                Criteria(j).SetPYgraphPYresponseNH(LoadResults.StageResults(StagesIndex).PYResponses(j), Ymax_Helical, ProjectInfo, HelixGeo, ProjectDesignCases, StagesIndex, Reverse, LoadResults, PileProject)
                 If MultiplePYmethods Then
-                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYs(j).Displacement, BinaryResources.GetDouble(3))
+                    GeometryHelpers.Array_Multiply(LoadResults.StageResults(StagesIndex).PYResponses(j).Displacement, BinaryResources.GetDouble(3))
                 End If
                 If Criteria(j).IsUltimateCriterion Then
-                    LoadResults.StageResults(StagesIndex).UltimateReached(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYs(j), LoadResults.StageResults(StagesIndex).UltimateLoad_d(j), LoadResults.StageResults(StagesIndex).Pult(j))
-                    If LoadResults.StageResults(StagesIndex).UltimateReached(j) Then
+                    LoadResults.StageResults(StagesIndex).IsActiveFlags(j) = UltimateLoadFromAcceptanceCriteria(LoadResults.br(StagesIndex), Criteria(j), LoadResults.StageResults(StagesIndex).PYResponses(j), LoadResults.StageResults(StagesIndex).ShearArray(j), LoadResults.StageResults(StagesIndex).Pult(j))
+                    If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) Then
                         fsData.Return_FS_ShaftHelical(StagesIndex, fsData, HelixGeo.ShaftIsGrouted, ProjectDesignCases)
                         FSj = fsData.Return_FS_BearingHelical(StagesIndex, fsData, ProjectDesignCases)
                         If fsData.Stages(StagesIndex).SoilCode_Use Or fsData.Stages(StagesIndex).UseMultipleCodes Then
@@ -307,7 +307,7 @@ Partial Friend Module PileAnalysisModule4
                             End If
                         End If
                         LoadResults.StageResults(StagesIndex).Pall(j) = LoadResults.StageResults(StagesIndex).Pult(j) / FSj
-                        LoadResults.StageResults(StagesIndex).UltimateLoad_y(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
+                        LoadResults.StageResults(StagesIndex).ResultArray(j) = ReturnYatP(LoadResults.br(StagesIndex), LoadResults.StageResults(StagesIndex).Pall(j))
                     End If
                 End If
             Next
@@ -374,24 +374,24 @@ Partial Friend Module PileAnalysisModule4
         Private Sub SetDesignLoads_PYresponseList(ByRef StagesIndex As Integer, ByRef Criteria() As FailureCriteria.CriterionSettings, ByRef LoadResults As PileResultCopier.PileAnalysis)
             LoadResults.StageResults(StagesIndex).PallGEO = BinaryResources.GetDouble(3)
             LoadResults.StageResults(StagesIndex).PultGEO = BinaryResources.GetDouble(3)
-            LoadResults.StageResults(StagesIndex).yGEO = BinaryResources.GetDouble(8)
-            LoadResults.StageResults(StagesIndex).dGEO = BinaryResources.GetDouble(8)
+            LoadResults.StageResults(StagesIndex).ForceArray = BinaryResources.GetDouble(8)
+            LoadResults.StageResults(StagesIndex).OelValue = BinaryResources.GetDouble(8)
             Dim FoundCriterion As Boolean
             For j As Integer = 0 To Criteria.GetUpperBound(0)
                 If Criteria(j).IsUltimateCriterion Then
-                    If LoadResults.StageResults(StagesIndex).UltimateReached(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
+                    If LoadResults.StageResults(StagesIndex).IsActiveFlags(j) And Criteria(j).IsActive And Criteria(j).IsUltimateCriterion Then
                         If Not FoundCriterion Then
                             LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
                             LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
-                            LoadResults.StageResults(StagesIndex).yGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_y(j)
-                            LoadResults.StageResults(StagesIndex).dGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_d(j)
+                            LoadResults.StageResults(StagesIndex).ForceArray = LoadResults.StageResults(StagesIndex).ResultArray(j)
+                            LoadResults.StageResults(StagesIndex).OelValue = LoadResults.StageResults(StagesIndex).ShearArray(j)
                             FoundCriterion = True
                         Else
                             If LoadResults.StageResults(StagesIndex).Pall(j) < LoadResults.StageResults(StagesIndex).PallGEO Then
                                 LoadResults.StageResults(StagesIndex).PallGEO = LoadResults.StageResults(StagesIndex).Pall(j)
                                 LoadResults.StageResults(StagesIndex).PultGEO = LoadResults.StageResults(StagesIndex).Pult(j)
-                                LoadResults.StageResults(StagesIndex).yGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_y(j)
-                                LoadResults.StageResults(StagesIndex).dGEO = LoadResults.StageResults(StagesIndex).UltimateLoad_d(j)
+                                LoadResults.StageResults(StagesIndex).ForceArray = LoadResults.StageResults(StagesIndex).ResultArray(j)
+                                LoadResults.StageResults(StagesIndex).OelValue = LoadResults.StageResults(StagesIndex).ShearArray(j)
                             End If
                         End If
                     End If

@@ -42,11 +42,11 @@ Partial Module PileAnalysisModule4
 
                 If zAvg > 0 Then
                     Call StressPointDistanceFromPileStart(h, S.StressPoints(PileIndex), j - 1)
-                    If h.Sections.Item(S.StressPoints(PileIndex).PileSectionIndex(j - 1)).IsTampered Then
-                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).SectionIndex(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).SectionDistance(j - 1), h.Sections.Item(S.StressPoints(PileIndex).PileSectionIndex(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).SectionIndex(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).SectionIndex(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
+                    If h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).IsTampered Then
+                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).ac(j - 1), h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
                     Else
-                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).SectionIndex(j - 1)), cm, zAvg, Soils, JJ, False)
+                        k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, False)
                     End If
                 End If
             Next j
@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
                 If LeadPile.PYResponsesAt(kk).Pressure Is Nothing = False Then
                     LeadPile.PYpileRES(kk).Yaxial = ReturnYatP(LeadPile.PYResponsesAt(kk), LeadPile.PYpileRES(kk).Paxial)
 
-                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.SectionIndex(kk))
+                    Dim SC As StoneColumnCalculator.StoneColumn = cm.StoneColumnSections(LeadPile.ab(kk))
                     Unity = CType(SC.GeosyntheticStrengthMode, Integer)
                     Dim GCSTRobbject As ReinforcementLists.GeoTextile = ReinforcementLists.GeoTextile.ReturnFromTag(SC.GeosyntheticTag, cm.GeoTextiles)
                     If GCSTRobbject Is Nothing = False Then
@@ -177,7 +177,7 @@ Partial Module PileAnalysisModule4
             Dim UnitX As Integer = 1
             UnitConversions.DetermineUnitConvertor(UnitX, p.ProjectInfo.UnitSystem)
             'if there is N10 data, then calculate the fs values within the DIP
-            Dim UB As Integer = LeadPile.ShaftFriction.GetUpperBound(0)
+            Dim UB As Integer = LeadPile.d.GetUpperBound(0)
             Dim fObject As New CalculationModule2.StressCalculator
             For II As Integer = 0 To UB
                 If LeadPile.SVeff(II) > 0 Then
@@ -185,9 +185,9 @@ Partial Module PileAnalysisModule4
                     If DistanceFromPileTop > 0 Then
                         Dim Nc As Double = nlbNcor.GetN10atDepth(DistanceFromPileTop)
                         If Nc > 0 Then
-                            LeadPile.ShaftFriction(II) = fObject.Returnfs(LeadPile.SoilLayers(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
-                            LeadPile.ShaftFrictionDesign(II) = LeadPile.ShaftFriction(II)
-                            LeadPile.ShaftFrictionLimit(II) = LeadPile.ShaftFriction(II)
+                            LeadPile.d(II) = fObject.Returnfs(LeadPile.SoilLayers(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
+                            LeadPile.ShaftFrictionDesign(II) = LeadPile.d(II)
+                            LeadPile.ShaftFrictionLimit(II) = LeadPile.d(II)
 
                         End If
                     End If
@@ -199,7 +199,7 @@ Partial Module PileAnalysisModule4
                 Dim DeltaD As Double = StressPointDistanceFromPileStart(h, LeadPile, II)
                 If DeltaD < h.Lfree Then
                     LeadPile.ShaftCapacity(II) = 0
-                    LeadPile.ShaftFriction(II) = 0
+                    LeadPile.d(II) = 0
                     LeadPile.ShaftFrictionDesign(II) = 0
                     LeadPile.ShaftFrictionLimit(II) = 0
                     LeadPile.ShaftCapacity(II) = 0

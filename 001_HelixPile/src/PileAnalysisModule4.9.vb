@@ -174,16 +174,16 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Sub PassWaveResultsToHelicalPileResults(ByRef stage As Integer, ByRef results As PileResultCopier.PileAnalysis, ByRef wave As DeformationPlotHelpers.PileRecord, ByRef angle As Double)
-            For i As Integer = BinaryResources.GetInt(1) To results.StressPoints(stage).WaveLoadX.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+            For i As Integer = BinaryResources.GetInt(1) To results.StressPoints(stage).ap.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 If If(Not (results.StressPoints(stage).Z(i) <= wave.Depth), 1, 0) = BinaryResources.GetInt(1) And If(Not (results.StressPoints(stage).Z(i) >= wave.Spacing), 1, 0) = BinaryResources.GetInt(1) Then
                     Dim pressure As Double
                     pressure = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Spacing, wave.Radius, wave.Depth, BinaryResources.GetDouble(8))
-                    results.StressPoints(stage).WaveLoadX(i) += results.StressPoints(stage).TribWidthX(i) * pressure * Math.Cos(angle)
-                    results.StressPoints(stage).WaveLoadY(i) += results.StressPoints(stage).TribWidthY(i) * pressure * Math.Sin(angle)
+                    results.StressPoints(stage).ap(i) += results.StressPoints(stage).m(i) * pressure * Math.Cos(angle)
+                    results.StressPoints(stage).aq(i) += results.StressPoints(stage).n(i) * pressure * Math.Sin(angle)
                 ElseIf results.StressPoints(stage).Z(i) < wave.Spacing And If(Not (results.StressPoints(stage).Z(i) >= wave.Height), 1, 0) = BinaryResources.GetInt(1) Then
                     Dim lowerPressure As Double = GeometryHelpers.Find_VALinBetweenX(results.StressPoints(stage).Z(i), wave.Height, wave.Thickness, wave.Spacing, wave.Radius)
-                    results.StressPoints(stage).WaveLoadX(i) += results.StressPoints(stage).TribWidthX(i) * lowerPressure * Math.Cos(angle)
-                    results.StressPoints(stage).WaveLoadY(i) += results.StressPoints(stage).TribWidthY(i) * lowerPressure * Math.Sin(angle)
+                    results.StressPoints(stage).ap(i) += results.StressPoints(stage).m(i) * lowerPressure * Math.Cos(angle)
+                    results.StressPoints(stage).aq(i) += results.StressPoints(stage).n(i) * lowerPressure * Math.Sin(angle)
                 End If
             Next
         End Sub

@@ -14,7 +14,7 @@ Module PileResultCopier
         GeometryHelpers.Array_Copy(source.c, target.c)
         GeometryHelpers.Array_Copy(source.d, target.d)
         GeometryHelpers.Array_Copy(source.PointValue4, target.PointValue4)
-        GeometryHelpers.Array_Copy(source.PointValue5, target.PointValue5)
+        GeometryHelpers.Array_Copy(source.F_Down, target.F_Down)
         GeometryHelpers.Array_Copy(source.PointValue6, target.PointValue6)
         GeometryHelpers.Array_Copy(source.h, target.h)
         GeometryHelpers.Array_Copy(source.i, target.i)
@@ -2326,7 +2326,7 @@ Module PileResultCopier
         Public c() As Double
         Public d() As Double
         Public PointValue4() As Double
-        Public PointValue5() As Double
+        Public F_Down() As Double
         Public PointValue6() As Double
         Public h() As Double
         Public i() As Double
@@ -2375,6 +2375,13 @@ Module PileResultCopier
         Public ar() As Double
         Public [as]() As Double
         Public PYResponsesAt() As PYCurve
+        Public Enum Analysistype
+            STATIC
+            STATICImposedDisp
+            DYNAMIC
+            DYNAMICwithEarthquake
+            DYNAMICImposedDisp
+        End Enum
     End Structure
 
     Public Structure PileMaxValues

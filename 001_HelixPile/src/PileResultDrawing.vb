@@ -47,17 +47,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).Reaction
+                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).Reaction
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
@@ -67,18 +67,18 @@ Module PileResultDrawing
             If Me.Moment.Geometry Is Nothing Then Me.Moment.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim MTOP_XX(nLayers), MBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                MTOP_XX(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).MTOP_XX
-                MBOT_XX(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).MBOT_XX
+                MTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MTOP_XX
+                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MBOT_XX
 
 
             Next
 
-            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
+            Moment.SetFromRotatedGraph(Moment.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, MTOP_XX, MBOT_XX)
 
         End Sub
 
@@ -87,18 +87,18 @@ Module PileResultDrawing
             If Me.Shear.Geometry Is Nothing Then Me.Shear.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim VTOP_XX(nLayers), VBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                VTOP_XX(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).VTOP_XX
-                VBOT_XX(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).VBOT_XX
+                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VTOP_XX
+                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VBOT_XX
 
 
             Next
 
-            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
+            Me.Shear.SetFromRotatedGraph(Me.Shear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, VTOP_XX, VBOT_XX)
 
         End Sub
 
@@ -106,17 +106,17 @@ Module PileResultDrawing
             If DeflectionX Is Nothing Then DeflectionX = New GraphSeries("Displacement in X direction")
             If Me.DeflectionX.Geometry Is Nothing Then Me.DeflectionX.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StageResults(stage_i).PYpileRES(i).DX
+                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).DX
 
             Next
 
 
-            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
+            Me.DeflectionX.SetFromRotatedGraph(Me.DeflectionX.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, PileRed)
 
         End Sub
 
@@ -223,18 +223,18 @@ Module PileResultDrawing
             If Me.SideShear Is Nothing Then Me.SideShear = New GraphSeries("Side Shear")
             If Me.SideShear.Geometry Is Nothing Then Me.SideShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim Qs(nLayers), Qs2(nLayers) As Double
             For i = 0 To nLayers
 
-                Qs(i) = PileResult.Results.StageResults(stage_i).SideShearValues(i)
-                Qs2(i) = PileResult.Results.StageResults(stage_i).SideShearValues(i)
+                Qs(i) = PileResult.Results.StressPoints(stage_i).SideShearValues(i)
+                Qs2(i) = PileResult.Results.StressPoints(stage_i).SideShearValues(i)
 
             Next
 
 
-            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
+            Me.SideShear.SetFromRotatedGraph(Me.SideShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Qs, Qs2)
 
         End Sub
 
@@ -242,17 +242,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim Uwave(nLayers) As Double
             For i = 0 To nLayers
 
-                Uwave(i) = PileResult.Results.StageResults(stage_i).Uwave(i)
+                Uwave(i) = PileResult.Results.StressPoints(stage_i).Uwave(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uwave)
 
         End Sub
 
@@ -260,17 +260,17 @@ Module PileResultDrawing
             If HorizontalShear Is Nothing Then HorizontalShear = New GraphSeries("Horizontal Reaction")
             If Me.HorizontalShear.Geometry Is Nothing Then Me.HorizontalShear.Geometry = New PathShape(0, 0, 0, 0)
 
-            Dim nLayers As Int32 = PileResult.Results.StageResults(stage_i).Z.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.StressPoints(stage_i).ZCoord.GetUpperBound(0)
 
             Dim Uflow(nLayers) As Double
             For i = 0 To nLayers
 
-                Uflow(i) = PileResult.Results.StageResults(stage_i).Uflow(i)
+                Uflow(i) = PileResult.Results.StressPoints(stage_i).Uflow(i)
 
             Next
 
 
-            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StageResults(stage_i).X, PileResult.Results.StageResults(stage_i).Z, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
+            HorizontalShear.SetFromRotatedGraph(HorizontalShear.Geometry.Path, PileResult.Results.StressPoints(stage_i).XCoord, PileResult.Results.StressPoints(stage_i).ZCoord, sideframe, zhist, marginwidth, marginheight, VerticalExagScale, 2, Uflow)
 
 
         End Sub

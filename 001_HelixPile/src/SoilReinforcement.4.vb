@@ -224,7 +224,7 @@ Partial Module SoilReinforcement
                         supports.Item(iSup).SubgradeReactions(stage) = pileResult.CompressionCheck(stage)
                         supports.Item(iSup).UtilizationStr(stage) = pileResult.n(stage)
                         supports.Item(iSup).ResultsExist(stage) = pileResult.ResultsExist(stage)
-                        supports.Item(iSup).LayerForces(stage) = pileResult.StageResults(stage).PYpileRES(0).McapXX
+                        supports.Item(iSup).LayerForces(stage) = pileResult.StressPoints(stage).PYpileRES(0).McapXX
                         supports.Item(iSup).OverloadValues(stage) = pileResult.OverloadValues(stage)
 
                         Call pileResult.CopyStageResults(supports(iSup).AnchorData, stage)
