@@ -2376,7 +2376,7 @@ Module PileResultCopier
         Public [as]() As Double
         Public PYResponsesAt() As PYCurve
         Public Enum Analysistype
-            STATIC
+            [STATIC]
             STATICImposedDisp
             DYNAMIC
             DYNAMICwithEarthquake
