@@ -106,10 +106,10 @@ Class BearingConnectionForm
 
 
                 'GROUPBOX_pile RIGHT or at Line
-                SxTextBox.Text = pileData.PrimaryConnection.Sx
-                SyTextBox.Text = pileData.PrimaryConnection.Sy
-                NxTextBox.Text = pileData.PrimaryConnection.nx
-                NyTextBox.Text = pileData.PrimaryConnection.ny
+                SxTextBox.Text = pileData.PrimaryConnection.SpacingX
+                SyTextBox.Text = pileData.PrimaryConnection.SpacingY
+                NxTextBox.Text = pileData.PrimaryConnection.GridCountX
+                NyTextBox.Text = pileData.PrimaryConnection.GridCountY
                 SingleBearingCombo.SelectedIndex = originalPile.PrimaryConnection.bearid
             End If
 
@@ -120,10 +120,10 @@ Class BearingConnectionForm
             Else
                 LeftMonolithicCheckBox.Checked = False
                 'Groupbox Pile Leftat Linetop generell
-                LeftSxTextBox.Text = pileData.LeftConnection.Sx
-                LeftSyTextBox.Text = pileData.LeftConnection.Sy
-                LeftNxTextBox.Text = pileData.LeftConnection.nx
-                LeftNyTextBox.Text = pileData.LeftConnection.ny
+                LeftSxTextBox.Text = pileData.LeftConnection.SpacingX
+                LeftSyTextBox.Text = pileData.LeftConnection.SpacingY
+                LeftNxTextBox.Text = pileData.LeftConnection.GridCountX
+                LeftNyTextBox.Text = pileData.LeftConnection.GridCountY
                 LeftBearingCombo.SelectedIndex = originalPile.LeftConnection.bearid
             End If
 
@@ -132,10 +132,10 @@ Class BearingConnectionForm
             Else
                 RightMonolithicCheckBox.Checked = False
                 'GROUPBOX_pile0 RIGHT or at Line
-                RightSxTextBox.Text = pileData.RightConnection.Sx
-                RightSyTextBox.Text = pileData.RightConnection.Sy
-                RightNxTextBox.Text = pileData.RightConnection.nx
-                RightNyTextBox.Text = pileData.RightConnection.ny
+                RightSxTextBox.Text = pileData.RightConnection.SpacingX
+                RightSyTextBox.Text = pileData.RightConnection.SpacingY
+                RightNxTextBox.Text = pileData.RightConnection.GridCountX
+                RightNyTextBox.Text = pileData.RightConnection.GridCountY
                 RightBearingCombo.SelectedIndex = originalPile.RightConnection.bearid
             End If
 
@@ -156,10 +156,10 @@ Class BearingConnectionForm
 
                 'GROUPBOX_pile
                 'GROUPBOX_pile RIGHT or at Line
-                pileData.PrimaryConnection.Sx = SxTextBox.Text
-                pileData.PrimaryConnection.Sy = SyTextBox.Text
-                pileData.PrimaryConnection.nx = NxTextBox.Text
-                pileData.PrimaryConnection.ny = NyTextBox.Text
+                pileData.PrimaryConnection.SpacingX = SxTextBox.Text
+                pileData.PrimaryConnection.SpacingY = SyTextBox.Text
+                pileData.PrimaryConnection.GridCountX = NxTextBox.Text
+                pileData.PrimaryConnection.GridCountY = NyTextBox.Text
                 originalPile.PrimaryConnection.bearid = SingleBearingCombo.SelectedIndex
 
             End If
@@ -173,10 +173,10 @@ Class BearingConnectionForm
                 pileData.IsLeftDisabled = False
                 'Groupbox Pile Leftat Line
 
-                pileData.LeftConnection.Sx = LeftSxTextBox.Text
-                pileData.LeftConnection.Sy = LeftSyTextBox.Text
-                pileData.LeftConnection.nx = LeftNxTextBox.Text
-                pileData.LeftConnection.ny = LeftNyTextBox.Text
+                pileData.LeftConnection.SpacingX = LeftSxTextBox.Text
+                pileData.LeftConnection.SpacingY = LeftSyTextBox.Text
+                pileData.LeftConnection.GridCountX = LeftNxTextBox.Text
+                pileData.LeftConnection.GridCountY = LeftNyTextBox.Text
                 originalPile.LeftConnection.bearid = LeftBearingCombo.SelectedIndex
             End If
 
@@ -186,10 +186,10 @@ Class BearingConnectionForm
                 pileData.IsRightDisabled = False
                 'GROUPBOX_pile RIGHT or at Line
 
-                pileData.RightConnection.Sx = RightSxTextBox.Text
-                pileData.RightConnection.Sy = RightSyTextBox.Text
-                pileData.RightConnection.nx = RightNxTextBox.Text
-                pileData.RightConnection.ny = RightNyTextBox.Text
+                pileData.RightConnection.SpacingX = RightSxTextBox.Text
+                pileData.RightConnection.SpacingY = RightSyTextBox.Text
+                pileData.RightConnection.GridCountX = RightNxTextBox.Text
+                pileData.RightConnection.GridCountY = RightNyTextBox.Text
                 originalPile.RightConnection.bearid = RightBearingCombo.SelectedIndex
             End If
 

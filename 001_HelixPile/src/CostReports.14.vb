@@ -463,7 +463,7 @@ Partial Module CostReports
 
                 For IT = 0 To NI
                     If GRID(IT) > 0 Then
-                        VGR = Project.Slots(MyTb(IT).Index).Fy
+                        VGR = Project.Slots(MyTb(IT).Index).YieldStrength
                         UNIT_RATIO = 1.0
                         If units.UnitSystem <> 1 Then
                             UNIT_RATIO = UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(units.UnitSystem - 1).E

@@ -275,9 +275,9 @@ Public Class FEfoundationslab3D
         Dim Tol As Double = 0.0000001
 
 
-        Dim u = New dpNode(0, seg1.n2.x - seg1.n1.x, seg1.n2.y - seg1.n1.y, 0)
-        Dim v = New dpNode(0, seg2.n2.x - seg2.n1.x, seg2.n2.y - seg2.n1.y, 0)
-        Dim w = New dpNode(0, seg2.n1.x - seg1.n1.x, seg2.n1.y - seg1.n1.y, 0)
+        Dim u = New dpNode(0, seg1.EndNode.x - seg1.StartNode.x, seg1.EndNode.y - seg1.StartNode.y, 0)
+        Dim v = New dpNode(0, seg2.EndNode.x - seg2.StartNode.x, seg2.EndNode.y - seg2.StartNode.y, 0)
+        Dim w = New dpNode(0, seg2.StartNode.x - seg1.StartNode.x, seg2.StartNode.y - seg1.StartNode.y, 0)
 
         ' D is zero for parallel segments. Ia = Ub / D is the parameter along seg1 and Ib = Ua
         ' / D the parameter along seg2. Example: seg1 (0,0)-(2,0) and seg2 (1,-1)-(1,1) give D
@@ -288,10 +288,10 @@ Public Class FEfoundationslab3D
 
         ' Identical segments, in either direction, are caught first so they return 0 rather
         ' than the collinear code 1.
-        If seg1.n1.x = seg2.n2.x And seg1.n1.y = seg2.n2.y And seg1.n2.x = seg2.n1.x And seg1.n2.y = seg2.n1.y Then
+        If seg1.StartNode.x = seg2.EndNode.x And seg1.StartNode.y = seg2.EndNode.y And seg1.EndNode.x = seg2.StartNode.x And seg1.EndNode.y = seg2.StartNode.y Then
             Return New Integer() {0}
 
-        ElseIf seg1.n1.x = seg2.n1.x And seg1.n1.y = seg2.n1.y And seg1.n2.x = seg2.n2.x And seg1.n2.y = seg2.n2.y Then
+        ElseIf seg1.StartNode.x = seg2.StartNode.x And seg1.StartNode.y = seg2.StartNode.y And seg1.EndNode.x = seg2.EndNode.x And seg1.EndNode.y = seg2.EndNode.y Then
             Return New Integer() {0}
 
         ElseIf Math.Abs(D) <= Tol And Math.Abs(Ua) <= Tol Then
@@ -320,7 +320,7 @@ Public Class FEfoundationslab3D
             ElseIf D <> 0 And (Ia >= 0 And Ia <= 1) And (Ib >= 0 And Ib <= 1) Then
                 ' The array literal mixes the code with rounded coordinates, so this result
                 ' holds Double values rather than Integer.
-                Return {3, Math.Round(seg1.n1.x + Ia * u.x, 8), Math.Round(seg1.n1.y + Ia * u.y, 8)}
+                Return {3, Math.Round(seg1.StartNode.x + Ia * u.x, 8), Math.Round(seg1.StartNode.y + Ia * u.y, 8)}
             Else
                 Return New Integer() {0}
             End If

@@ -115,7 +115,7 @@ Module ForceCalculation
                     Dim RES As New BeamLoadFunctions.BeamLoad 'Allocate Results container
                     RES.MomentX = Math.Max(Math.Abs(CurrentWales.Results.RES(LC_LowerBound).MI(iAtX)), Math.Abs(CurrentWales.Results.RES(LC_LowerBound).MJ(iAtX))) 'Get the Max Moment
                     RES.ShearX = Math.Max(Math.Abs(CurrentWales.Results.RES(LC_LowerBound).VI(iAtX)), Math.Abs(CurrentWales.Results.RES(LC_LowerBound).VJ(iAtX))) 'Get the Max Transverse Shear
-                    RES.ShearY = Math.Max(Math.Abs(CurrentWales.Results.RES(LC_LowerBound).a(iAtX)), Math.Abs(CurrentWales.Results.RES(LC_LowerBound).b(iAtX))) 'Get the Max Axial Strain
+                    RES.ShearY = Math.Max(Math.Abs(CurrentWales.Results.RES(LC_LowerBound).VI(iAtX)), Math.Abs(CurrentWales.Results.RES(LC_LowerBound).VJ(iAtX))) 'Get the Max Axial Strain
                     RES.AxialForce = Kx 'Add the support force in the Moment Calculation
                     Dim MySupportRes As New SteelBeamXml.BeamCheckData
                     MySupportRes.Kx = BinaryResources.GetDouble(9)

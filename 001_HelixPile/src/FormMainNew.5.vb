@@ -435,8 +435,8 @@ Partial Public Class FormMainNew
                             ShowContextMenu = BinaryResources.GetInt(1) <> 0
                             GoTo extrabjump18
                         End If
-                        For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StagedLoads.Count Step BinaryResources.GetInt(0)
-                            groupIndex = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StagedLoads(i - BinaryResources.GetInt(0)), AnchorPoint.X, AnchorPoint.Y, diameterIsComplex)
+                        For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments.Count Step BinaryResources.GetInt(0)
+                            groupIndex = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(activeSection).Anchors3(BinaryResources.GetInt(1)).Calculation.StageSegments(i - BinaryResources.GetInt(0)), AnchorPoint.X, AnchorPoint.Y, diameterIsComplex)
                             If groupIndex >= BinaryResources.GetInt(1) Then
                                 Dim trapForm As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(BinaryResources.GetInt(1)).Calculation, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
                                 trapForm.ShowDialog()

@@ -92,9 +92,9 @@ Partial Public Class FormMainNew
                             Catch ex As Exception
                             End Try
 
-                            For K = 0 To CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.LoadElements.Count - 1
+                            For K = 0 To CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.Segments.Count - 1
                                 Try
-                                    nTemp = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.LoadElements(K), AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
+                                    nTemp = PathDetection.DetectLoadGroupTrapPixel(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(0).Calculation.Segments(K), AnchorPoint.X, AnchorPoint.Y, SelectedItemChanged)
                                     Select Case nTemp
                                         Case Is >= 0
                                             If HelicalPending And HelicalEnabled Then

@@ -139,7 +139,7 @@ Partial Public Class DesignSection
             Dim number_of_materials = ds.RebarSteel.GetUpperBound(0)
             For i = 0 To ds.Slots.GetUpperBound(0)
                 ds.Slots(i).RebarMatIndex = Math.Min(ds.Slots(i).RebarMatIndex, number_of_materials)
-                ds.Slots(i).Fy = ds.RebarSteel(ds.Slots(i).RebarMatIndex).Stresses(0)
+                ds.Slots(i).YieldStrength = ds.RebarSteel(ds.Slots(i).RebarMatIndex).Stresses(0)
             Next
         Catch ex As Exception
         End Try

@@ -620,9 +620,9 @@ Partial Module PileAnalysisModule3
 
                 Select Case Adhesion.Adhesion_Mode
                     Case 0
-                        Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.aC1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c & " <= Su(Cu) < " & CStr(Math.Round(Adhesion.aC2, BinaryResources.GetInt(2))) & ": " & CStr(Math.Round(Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c
+                        Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.AdhesionAtLimit1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c & " <= Su(Cu) < " & CStr(Math.Round(Adhesion.AdhesionAtLimit2, BinaryResources.GetInt(2))) & ": " & CStr(Math.Round(Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c
                     Case 1
-                        Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.aC1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Cmult, BinaryResources.GetInt(2)))
+                        Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.AdhesionAtLimit1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Cmult, BinaryResources.GetInt(2)))
                     Case 2
                         Dim Adhere As Double = BinaryResources.GetDouble(974)
                         If CountryLookup.GeneralInfo().UnitSystem = BinaryResources.GetInt(3) Then
@@ -820,10 +820,10 @@ Partial Module PileAnalysisModule3
             Select Case Adhesion.Adhesion_Mode
                 Case 0
                     Table_AsData(BinaryResources.GetInt(1), Row) = StringSCHEME & " Input and DEFAULT" & GeometryHelpers.ConfigTextSeven & " (Average)"
-                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.aC1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c & " <= Su(Cu) < " & CStr(Math.Round(Adhesion.aC2, BinaryResources.GetInt(2))) & ": " & CStr(Math.Round(Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c
+                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.AdhesionAtLimit1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c & " <= Su(Cu) < " & CStr(Math.Round(Adhesion.AdhesionAtLimit2, BinaryResources.GetInt(2))) & ": " & CStr(Math.Round(Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits)) & CountryLookup.GeneralInfo().c
                 Case 1
                     Table_AsData(BinaryResources.GetInt(1), Row) = StringSCHEME & " Input and DEFAULT" & GeometryHelpers.ConfigTextSeven
-                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.aC1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Cmult, BinaryResources.GetInt(2)))
+                    Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Math.Round(Adhesion.AdhesionAtLimit1, BinaryResources.GetInt(2))) & ": Based on " & CStr(Math.Round(Adhesion.Cmult, BinaryResources.GetInt(2)))
                 Case 2
                     Table_AsData(BinaryResources.GetInt(1), Row) = StringSCHEME & " Input and DEFAULT" & GeometryHelpers.ConfigTextSeven
                     Dim Adhere As Double = BinaryResources.GetDouble(974)

@@ -325,6 +325,38 @@ Module PlotHelpers
             myXmlTextWriter.WriteEndDocument()
             myXmlTextWriter.Close()
         End Sub
+        Public Sub SetScale()
+            SCLX = (XmaxP - Xcp) / Xmax
+            SCLY = (YmaxP - Ycp) / Ymax
+        End Sub
+        Public Sub WriteToXML(ByRef writer As XmlWriter, ByRef S As String)
+            writer.WriteStartElement("Picker")
+            writer.WriteAttributeString("ID", S)
+            writer.WriteElementString("Xmax", CStr(Xmax))
+            writer.WriteElementString("YMax", CStr(Ymax))
+            writer.WriteElementString("XmaxP", CStr(XmaxP))
+            writer.WriteElementString("YmaxP", CStr(YmaxP))
+            writer.WriteElementString("Xcp", CStr(Xcp))
+            writer.WriteElementString("Ycp", CStr(Ycp))
+            writer.WriteElementString("SCLX", CStr(SCLX))
+            writer.WriteElementString("SCLY", CStr(SCLY))
+            writer.WriteElementString("ValMax", CStr(ValMax))
+            writer.WriteElementString("ValMin", CStr(ValMin))
+            writer.WriteElementString("ValCenter", CStr(ValCenter))
+            writer.WriteElementString("ValStep", CStr(ValStep))
+            writer.WriteElementString("XvalIsInX", CStr(XvalIsInX))
+            writer.WriteElementString("ValSector", CStr(ValSector))
+            writer.WriteElementString("Is2D", CStr(Is2D))
+            If LimitLines Is Nothing Then
+                writer.WriteElementString("NumLimitLines", "-1")
+            Else
+                writer.WriteElementString("NumLimitLines", CStr(LimitLines.GetUpperBound(0)))
+                For i As Integer = 0 To LimitLines.GetUpperBound(0)
+                    If LimitLines(i) IsNot Nothing Then LimitLines(i).WriteToXml(writer, CStr(i))
+                Next
+            End If
+            writer.WriteEndElement()
+        End Sub
         Public Sub ReadXMLnode(ByRef node As XmlNode)
             If node.HasChildNodes Then
                 LimitLines = Nothing

@@ -82,9 +82,9 @@ Partial Friend Module ReportModule
                     tabd(BinaryResources.GetInt(1), index + BinaryResources.GetInt(3)) =
                         CountryLookup.Project3D.Slots(tiebackIndex).Name
                     tabd(BinaryResources.GetInt(0), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fy, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).YieldStrength, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(3), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Fc, BinaryResources.GetInt(3)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).ConcreteStrength, BinaryResources.GetInt(3)).ToString
                     tabd(BinaryResources.GetInt(2), index + BinaryResources.GetInt(3)) =
                         Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).Dfix, BinaryResources.GetInt(2)).ToString
                     tabd(BinaryResources.GetInt(15), index + BinaryResources.GetInt(3)) =
@@ -107,7 +107,7 @@ Partial Friend Module ReportModule
                             TextDecoder.Decode("", 60449)
                     End If
                     tabd(BinaryResources.GetInt(22), index + BinaryResources.GetInt(3)) =
-                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).FSgeo, BinaryResources.GetInt(0)).ToString
+                        Math.Round(CountryLookup.Project3D.Slots(tiebackIndex).GeoSafetyFactor, BinaryResources.GetInt(0)).ToString
                     tabd(BinaryResources.GetInt(23), index + BinaryResources.GetInt(3)) =
                         CountryLookup.Project3D.Slots(tiebackIndex).UserGeoCap.ToString
                     If CountryLookup.Project3D.Slots(tiebackIndex).UserGeoCap Then

@@ -32,21 +32,21 @@ Partial Module ReportModule
                         r.addSpace(10)
                     Next
 
-                    If section.Anchors3(anchorIndex).Calculation.a.Count > 0 Then
+                    If section.Anchors3(anchorIndex).Calculation.Segments.Count > 0 Then
                         Dim combinationLabel As XRLabel = r.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextDecoder.Decode("", 58245), TitleFont)
                         combinationLabel.Borders = BorderSide.Bottom
                         combinationLabel.BorderWidth = BinaryResources.GetFloat(2)
-                        For i As Integer = 0 To section.Anchors3(anchorIndex).Calculation.a.Count - 1
+                        For i As Integer = 0 To section.Anchors3(anchorIndex).Calculation.Segments.Count - 1
 
-                            r.addLine(0, TextDecoder.Decode("", 58559) & section.Anchors3(anchorIndex).Calculation.a(i).name & TextDecoder.Decode("", 63004) & LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(section.Anchors3(anchorIndex).Calculation.a(i).Type), BodyFont)
+                            r.addLine(0, TextDecoder.Decode("", 58559) & section.Anchors3(anchorIndex).Calculation.Segments(i).name & TextDecoder.Decode("", 63004) & LoadTypeHelpers.LoadTypeCatalog.LoadTypeDescriptions(section.Anchors3(anchorIndex).Calculation.Segments(i).Type), BodyFont)
                             Dim lnbl(,) As String
-                            section.Anchors3(anchorIndex).Calculation.a(i).GenerateTable(lnbl)
+                            section.Anchors3(anchorIndex).Calculation.Segments(i).GenerateTable(lnbl)
                             Dim pw(lnbl.GetUpperBound(0)) As Integer
                             For j As Integer = 0 To pw.GetUpperBound(0)
                                 pw(j) = BinaryResources.GetInt(364)
                             Next
                             pw(0) = BinaryResources.GetInt(364)
-                            r.addTable(0, TextDecoder.Decode("", 57547) & section.Anchors3(anchorIndex).Calculation.a(i).name & TextDecoder.Decode("", 58517), pw, lnbl, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, 2, True)
+                            r.addTable(0, TextDecoder.Decode("", 57547) & section.Anchors3(anchorIndex).Calculation.Segments(i).name & TextDecoder.Decode("", 58517), pw, lnbl, CType(BinaryResources.GetInt(26), BorderSide), BodyFont, 2, True)
                             r.addLine(0, TextDecoder.Decode("", 58322), BodyFont)
                             r.addSpace(10)
                         Next

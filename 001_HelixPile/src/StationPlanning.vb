@@ -34,18 +34,18 @@ Partial Module StationPlanning
                     If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments.Count > 0 Then
                         For i As Int32 = 0 To m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments.Count - 1
                             If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.IsDetected(StartNodeFID, endNodeFID) Then
-                                If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.DetectionState = False Then
+                                If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.IsEnabled = False Then
                                     Change = True
                                 End If
-                                m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.DetectionState = True
+                                m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.IsEnabled = True
                                 Ret.Add(New PairItemModule.PairItemSelection With {.ItemId = SubwaySegmentStationOptionItemIndex, .StartValue = i})
                                 If DoSetDoDetected = False Then Continue For
                                 Return Ret
                             Else
-                                If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.DetectionState = True Then
+                                If m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.IsEnabled = True Then
                                     Change = True
                                 End If
-                                m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.DetectionState = False
+                                m.StationOptions(SubwaySegmentStationOptionItemIndex).Segments(i).ShapeMaterial.IsEnabled = False
                             End If
                         Next
                     End If
@@ -55,18 +55,18 @@ Partial Module StationPlanning
                     If m.StationOptions(mopt1).Segments.Count > 0 Then
                         For mpoint As Int32 = 0 To m.StationOptions(mopt1).Segments.Count - 1
                             If m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.IsDetected(StartNodeFID, endNodeFID) Then
-                                If m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.DetectionState = False Then
+                                If m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.IsEnabled = False Then
                                     Change = True
                                 End If
-                                m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.DetectionState = True
+                                m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.IsEnabled = True
                                 Ret.Add(New PairItemModule.PairItemSelection With {.ItemId = mopt1, .StartValue = mpoint})
                                 If DoSetDoDetected = False Then Continue For
                                 Return Ret
                             Else
-                                If m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.DetectionState = True Then
+                                If m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.IsEnabled = True Then
                                     Change = True
                                 End If
-                                m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.DetectionState = False
+                                m.StationOptions(mopt1).Segments(mpoint).ShapeMaterial.IsEnabled = False
                             End If
                         Next
                     End If

@@ -460,9 +460,9 @@ Partial Module SummaryTableBuilder
                 StrSubLimit *= UnitConversions.MaterialTable(0).E / UnitConversions.MaterialTable(ProjectInfo.UnitSystem - 1).E
                 Try
                     For k = 0 To DS.Slots.GetUpperBound(0)
-                        DS.Slots(k).FSgeo = FS_GEO
+                        DS.Slots(k).GeoSafetyFactor = FS_GEO
                         DS.Slots(k).AllSTR = FS_STR_SUB
-                        If DS.Slots(k).Fy > StrSubLimit Then
+                        If DS.Slots(k).YieldStrength > StrSubLimit Then
                             DS.Slots(k).AllSTR = FS_STR_SUBANC
                         End If
                         DS.Slots(k).Fmax = Math.Round(DS.Slots(k).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).e), 2)
@@ -473,7 +473,7 @@ Partial Module SummaryTableBuilder
 
                 Try
                     For k = 0 To Stages.Count - 1
-                        Stages(k).GeneralInfo.Adhesion.FSgeo = FS_GEO
+                        Stages(k).GeneralInfo.Adhesion.GeoSafetyFactor = FS_GEO
                         Stages(k).GeneralInfo.Adhesion.AllSTR = FS_STR_ANC
                     Next
                 Catch ex As Exception

@@ -53,8 +53,8 @@ Partial Friend Module TunnelData
 
         Public Function IsDetected(ByRef x As Integer, ByRef y As Integer) As Boolean
             For Each item In Regions
-                If item.Parameters.DW_Region IsNot Nothing Then
-                    If item.Parameters.DW_Region.IsVisible(x, y) Then Return True
+                If item.Parameters.ClipRegion IsNot Nothing Then
+                    If item.Parameters.ClipRegion.IsVisible(x, y) Then Return True
                 End If
             Next
             Return False
@@ -77,8 +77,8 @@ Partial Friend Module TunnelData
             Dim current As Integer = -1
             For Each item In Regions
                 current += 1
-                If item.Parameters.DW_Region IsNot Nothing Then
-                    If item.Parameters.DW_Region.IsVisible(x_, y_) Then detected.Add(current)
+                If item.Parameters.ClipRegion IsNot Nothing Then
+                    If item.Parameters.ClipRegion.IsVisible(x_, y_) Then detected.Add(current)
                 End If
             Next
             PrioritizeLinings(detected)

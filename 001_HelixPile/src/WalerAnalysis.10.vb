@@ -142,9 +142,9 @@ Partial Module WalerAnalysis
 
             Dim pl As Double = Me.PassLoadFromSupport(a, b, n, d)
 
-            For i As Integer = BinaryResources.GetInt(1) To Me.Results.RES(n).wi.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                Me.Results.RES(n).wi(i) = pl
-                Me.Results.RES(n).wj(i) = pl
+            For i As Integer = BinaryResources.GetInt(1) To Me.Results.RES(n).WeightI.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                Me.Results.RES(n).WeightI(i) = pl
+                Me.Results.RES(n).WeightJ(i) = pl
             Next
 
 
@@ -253,12 +253,12 @@ Partial Module WalerAnalysis
             If IStart < Me.Results.CoordX.GetUpperBound(BinaryResources.GetInt(1)) Then
                 With Me.Results.RES(n)
                     Dim pi As Integer = IStart
-                    .wj(pi) = F
+                    .WeightJ(pi) = F
                     For i As Integer = IStart + BinaryResources.GetInt(0) To Iend - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                        .wi(i) = F
-                        .wj(i) = F
+                        .WeightI(i) = F
+                        .WeightJ(i) = F
                     Next
-                    .wi(Iend) = F
+                    .WeightI(Iend) = F
                 End With
 
             End If
@@ -275,9 +275,9 @@ Partial Module WalerAnalysis
                 ' The loads are divided by |cos Beta|: at 60 degrees the cosine is 0.5, so each
                 ' load is doubled and then scaled by Pj.
                 Dim Multiplier As Double = Pj / Math.Abs(Math.Cos(GeometryHelpers.ToRadians(Beta)))
-                For i As Integer = BinaryResources.GetInt(1) To Me.Results.RES(a).wi.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    Me.Results.RES(a).wi(i) *= Multiplier
-                    Me.Results.RES(a).wj(i) *= Multiplier
+                For i As Integer = BinaryResources.GetInt(1) To Me.Results.RES(a).WeightI.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    Me.Results.RES(a).WeightI(i) *= Multiplier
+                    Me.Results.RES(a).WeightJ(i) *= Multiplier
                     ' Connected-waler loads in QL are scaled together with the distributed loads,
                     ' so this must run after they are added.
                     Me.Results.RES(a).QL(i) *= Multiplier

@@ -546,7 +546,7 @@ StartAnchors:
                 Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("UnBraced Length (Strong Axis): " & Math.Round(Results.CoordX(jtop), 2) & Project.GeneralInfo.Panel)
                 Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("UnBraced Length (Weak Axis): " & Math.Round(Results.CoordY(jtop), 2) & Project.GeneralInfo.Panel)
                 MyV = Math.Max(Math.Abs(Results.RES(MywalerIndex).VI(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop)))
-                MyV = Math.Max(Math.Abs(Results.RES(MywalerIndex).a(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop)))
+                MyV = Math.Max(Math.Abs(Results.RES(MywalerIndex).VI(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop)))
                 MyMcap = MYBMC.Mall_SteelBeam(msec.BM, SteelCodes.CodeRecords(GeneralInfo.MySteelCode), MCont, nW * Results.RES(MywalerIndex).PJ(jtop), GeneralInfo.ProjectInfo.UnitSystem, nW * Results.RES(MywalerIndex).MI(jtop), XBrace(jtop), False, msec.SteelMatIndex, Results.RES(MywalerIndex).MyXML(jtop), MyV, GeneralInfo.ProjectInfo, LBC, Nothing)
                 MyMcap = MyMcap * nB 'Convert Stress to Moment
                 Results.RES(MywalerIndex).McapL(jtop) = MyMcap / FS

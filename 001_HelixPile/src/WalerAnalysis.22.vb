@@ -73,7 +73,7 @@ Partial Module WalerAnalysis
                 Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("Y Coordinate of Joint in Input file = " & Math.Round((Me.Results.y(k)), 2) & MyPierData.ProjectInfo.pan)
 
                 Dim highestbend As Double = Math.Max(Math.Abs(Me.Results.RES(SectionIndex).VI(k)), Math.Abs(Me.Results.RES(SectionIndex).VJ(k)))
-                highestbend = Math.Max(Math.Abs(Me.Results.RES(SectionIndex).a(k)), Math.Abs(Me.Results.RES(SectionIndex).b(k)))
+                highestbend = Math.Max(Math.Abs(Me.Results.RES(SectionIndex).VI(k)), Math.Abs(Me.Results.RES(SectionIndex).VJ(k)))
                 Dim bSegType As Integer = getSegmentTypeAt(Results.l(k), Segments)
                 If Double.IsNaN(Results.RES(SectionIndex).PJ(k)) Then
                     Results.RES(SectionIndex).PJ(k) = 0

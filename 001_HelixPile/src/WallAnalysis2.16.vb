@@ -96,8 +96,8 @@ Partial Module WallAnalysis2
                     Dim n As Integer = Candidates.GetUpperBound(0)
                     Dim IsAsq(n) As Boolean
                     For i = 0 To n
-                        IsAsq(i) = Candidates(i).SoilProfile.IsActive
-                        Candidates(i).SoilProfile.IsActive = False
+                        IsAsq(i) = Candidates(i).SoilProfile.IsEnabled
+                        Candidates(i).SoilProfile.IsEnabled = False
                     Next
                     For i = 0 To Candidates.GetUpperBound(0)
                         If Candidates(i).SoilProfile.IsDetected(X, Y) Then
@@ -108,7 +108,7 @@ Partial Module WallAnalysis2
                     Next
 
                     For i = 0 To n
-                        If IsAsq(i) <> Candidates(i).SoilProfile.IsActive Then
+                        If IsAsq(i) <> Candidates(i).SoilProfile.IsEnabled Then
                             UniformArmsLayout = True
                             Return False
                         End If

@@ -86,10 +86,10 @@ Class SlabAreaLoad
     Function SegmentsIntersecting(ByVal seg1 As dpSegment, ByVal seg2 As dpSegment)
         Dim SMALL_NUM = 0.0000001
         'tolerance
-        Dim p0 = seg1.n1
-        Dim p1 = seg1.n2
-        Dim p2 = seg2.n1
-        Dim p3 = seg2.n2
+        Dim p0 = seg1.StartNode
+        Dim p1 = seg1.EndNode
+        Dim p2 = seg2.StartNode
+        Dim p3 = seg2.EndNode
         Dim u = New dpNode(0, p1.x - p0.x, p1.y - p0.y, 0)
         Dim v = New dpNode(0, p3.x - p2.x, p3.y - p2.y, 0)
         Dim w = New dpNode(0, p2.x - p0.x, p2.y - p0.y, 0)
