@@ -130,7 +130,7 @@ Public Class AbutmentDeckConnection
 
         Next
         For i = 0 To bearings.Count - 1
-            Dim toph As Object = CallByName(AppState.BridgeModel.bearings(bearings(i)), TextDecoder.Decode("file", 63530), CallType.Get)
+            Dim toph As Object = CallByName(AppState.bearingList.bearings(bearings(i)), TextDecoder.Decode("file", 63530), CallType.Get)
             TopDisps.Add(New Displacement())
             TopNodes.Add(New NodeLORNETIA(nodeid, bearLocation(i).X + xo, bearLocation(i).Y + yo, bearLocation(i).Z + toph + zo, 0, 0, 0, 0))
             nodeid += 1
@@ -293,7 +293,7 @@ Public Class AbutmentDeckConnection
         Dim h#
         Dim i%
         For i = 0 To bearings.Count - 1
-            h = Math.Max(h, CDbl(CallByName(AppState.BridgeModel.bearings(bearings(i)), TextDecoder.Decode("file", 58513), CallType.Get)))
+            h = Math.Max(h, CDbl(CallByName(AppState.bearingList.bearings(bearings(i)), TextDecoder.Decode("file", 58513), CallType.Get)))
         Next
         Return h
     End Function
@@ -301,8 +301,8 @@ Public Class AbutmentDeckConnection
     Public Sub draw(ByVal xp, ByVal yp, ByVal zp, ByVal camera)
         Dim i%
         For i = 0 To bearings.Count - 1
-            Dim h# = CallByName(AppState.BridgeModel.bearings(bearings(i)), TextDecoder.Decode("file", 58083), CallType.Get)
-            CallByName(AppState.BridgeModel.bearings(bearings(i)), TextDecoder.Decode("file", 63702), CallType.Method, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp + h, 0, 0, 0, 0, 0, 0, camera)
+            Dim h# = CallByName(AppState.bearingList.bearings(bearings(i)), TextDecoder.Decode("file", 58083), CallType.Get)
+            CallByName(AppState.bearingList.bearings(bearings(i)), TextDecoder.Decode("file", 63702), CallType.Method, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp + h, 0, 0, 0, 0, 0, 0, camera)
         Next
 
 

@@ -147,7 +147,7 @@ Partial Module BeamDesignHelpers
             Width *= U.L
             VerticalLength *= U.L
             If DoRound Then
-                eccMin = Math.Round(eccMin, U.DisplacementDecimals)
+                eccMin = Math.Round(eccMin, U.h)
                 Length = Math.Round(Length, U.h)
                 Width = Math.Round(Width, U.h)
                 VerticalLength = Math.Round(VerticalLength, U.h)

@@ -16,10 +16,10 @@ Class BearingConnectionForm
 
 
         Dim k As Integer
-        For k = 0 To AppState.BridgeModel.bearings.Count - 1
-            SingleBearingCombo.Items.Add(AppState.BridgeModel.bearings.Item(k).str)
-            LeftBearingCombo.Items.Add(AppState.BridgeModel.bearings.Item(k).str)
-            RightBearingCombo.Items.Add(AppState.BridgeModel.bearings.Item(k).str)
+        For k = 0 To AppState.bearingList.bearings.Count - 1
+            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
+            LeftBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
+            RightBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
         Next
         'Erst wenn die bearings eingetragen sind, kann der Item Index in das Dialogfenster übertragen werden
         isLoading = True
@@ -60,8 +60,8 @@ Class BearingConnectionForm
         x.ShowDialog()
         Me.SingleBearingCombo.Items.Clear()
 
-        For k = 0 To AppState.BridgeModel.bearings.Count - 1
-            SingleBearingCombo.Items.Add(AppState.BridgeModel.bearings.Item(k).tostr)
+        For k = 0 To AppState.bearingList.bearings.Count - 1
+            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).tostr)
         Next
         Me.SingleBearingCombo.SelectedIndex = 0
     End Sub

@@ -296,7 +296,7 @@ Partial Module BuildingCodeTables
             If Me.HasLowerLimit Then
                 Dim lowerLimitValue As Double = Me.LowerLimit
                 Dim checkedValue As Double = designValue
-                If project.UnitSystem <> Me.UnitSystem Then checkedValue *= UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).LengthUnitFactor / UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).LengthUnitFactor
+                If project.UnitSystem <> Me.UnitSystem Then checkedValue *= UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).L
                 If checkedValue <= lowerLimitValue Then
                     IsApplicable = BinaryResources.GetInt(1) <> 0
 
@@ -307,7 +307,7 @@ Partial Module BuildingCodeTables
             If Me.HasUpperLimit Then
                 Dim upperLimitValue As Double = Me.UpperLimit
                 Dim checkedValue2 As Double = designValue
-                If project.UnitSystem <> Me.UnitSystem Then checkedValue2 *= UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).LengthUnitFactor / UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).LengthUnitFactor
+                If project.UnitSystem <> Me.UnitSystem Then checkedValue2 *= UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(Me.UnitSystem - BinaryResources.GetInt(0)).L
                 If checkedValue2 > upperLimitValue Then
                     IsApplicable = BinaryResources.GetInt(1) <> 0
                 End If

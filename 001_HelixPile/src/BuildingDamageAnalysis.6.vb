@@ -409,7 +409,7 @@ Here112122:
             Next
             If DoRound Then
                 For Each sNode In Me.Nodes
-                    sNode.Z = Math.Round(sNode.Z, u.NodeZLength)
+                    sNode.Z = Math.Round(sNode.Z, u.h)
                 Next
             End If
             For Each sItem In Me.Triangles
@@ -426,16 +426,16 @@ Here112122:
             Me.TopEL *= u.L
             Me.Tslab *= u.L
             If DoRound Then
-                Me.BaseEL = Math.Round(Me.BaseEL, u.NodeZLength)
-                Me.BasementH = Math.Round(Me.BasementH, u.NodeZLength)
+                Me.BaseEL = Math.Round(Me.BaseEL, u.h)
+                Me.BasementH = Math.Round(Me.BasementH, u.h)
                 Me.qSLAB = Math.Round(Me.qSLAB, u.InclinationLength)
                 Me.qFOOT = Math.Round(Me.qFOOT, u.InclinationLength)
                 Me.LiveLoad = Math.Round(Me.LiveLoad, u.InclinationLength)
                 Me.DeadLoad = Math.Round(Me.DeadLoad, u.InclinationLength)
-                Me.gWall = Math.Round(Me.gWall, u.GW)
+                Me.gWall = Math.Round(Me.gWall, u.k)
 
-                Me.TopEL = Math.Round(Me.TopEL, u.NodeZLength)
-                Me.Tslab = Math.Round(Me.Tslab, u.NodeZLength)
+                Me.TopEL = Math.Round(Me.TopEL, u.h)
+                Me.Tslab = Math.Round(Me.Tslab, u.h)
             End If
             For Each sWall In Me.Walls
                 sWall.ModifyUnits(u, DoRound)

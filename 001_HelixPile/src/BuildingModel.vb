@@ -248,7 +248,7 @@ Partial Module BuildingModel
 
         'Round Off
         If DoRounding Then
-            A.ElasticModulus = Math.Round(A.ElasticModulus, uc.ModulusDecimals)
+            A.ElasticModulus = Math.Round(A.ElasticModulus, uc.ModulusDigits)
             A.BaseStrength = Math.Round(A.BaseStrength, uc.o)
             A.CompressiveStrength = Math.Round(A.CompressiveStrength, uc.o)
             For i As Integer = BinaryResources.GetInt(1) To n
@@ -257,7 +257,7 @@ Partial Module BuildingModel
                 A.Strains(i) = Math.Round(A.Strains(i), uc.o)
             Next
             A.ShearStrength = Math.Round(A.ShearStrength, uc.o)
-            A.UnitWeight = Math.Round(A.UnitWeight, uc.WeightDecimals)
+            A.UnitWeight = Math.Round(A.UnitWeight, uc.k)
         End If
     End Sub
     Public Sub Find_Ylimits_BuildingFootings(ByRef Stage As Integer, ByRef B As WallAnalysis.RetainingWall, ByRef Soils As List(Of SoilReinforcement.Support), ByRef Foot As FootingModule.Footing(,), ByRef xmin As Double, ByRef xmax As Double, ByRef L3D As SlopeStability2.SlopeSearchSettings, ByRef FromPrevious As Boolean)

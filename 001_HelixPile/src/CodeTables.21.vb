@@ -124,7 +124,7 @@ Partial Module CodeTables
                 Next
                 If DoRound Then
                     For i = BinaryResources.GetInt(1) To x1
-                        Diameters(i) = Math.Round(Diameters(i), U.DiameterRoundDigits)
+                        Diameters(i) = Math.Round(Diameters(i), U.i)
                         Factors(i) = Math.Round(Factors(i), U.FactorRoundDigits)
                     Next
                 End If

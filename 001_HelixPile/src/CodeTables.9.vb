@@ -104,16 +104,16 @@ Partial Module CodeTables
                 BelledHeight = Math.Round(BelledHeight, U.h)
                 BelledTbase = Math.Round(BelledTbase, U.h)
                 Spacing = Math.Round(Spacing, U.h)
-                ShaftGroutDiameter = Math.Round(ShaftGroutDiameter, U.Section_NumDecimals)
+                ShaftGroutDiameter = Math.Round(ShaftGroutDiameter, U.i)
                 ShaftGrout_Offset = Math.Round(ShaftGrout_Offset, U.h)
-                AxialRigidity = Math.Round(AxialRigidity, U.FORCE_NumDec)
+                AxialRigidity = Math.Round(AxialRigidity, U.rF)
                 ' The digit count is the product of the moment and inertia decimals, so 2 and 3
                 ' give 6. Math.Round throws outside 0 to 15 digits, and nothing here catches it.
-                FlexuralRigidity = Math.Round(FlexuralRigidity, U.Moment_NumDecimals * U.Inertia_NumDecimals)
+                FlexuralRigidity = Math.Round(FlexuralRigidity, U.q * U.r)
                 Try
-                    BasePileWeight = Math.Round(BasePileWeight, U.FORCE_NumDec)
+                    BasePileWeight = Math.Round(BasePileWeight, U.rF)
                     For j As Integer = 0 To Prestress.GetUpperBound(0)
-                        Prestress(j) = Math.Round(Prestress(j), U.FORCE_NumDec)
+                        Prestress(j) = Math.Round(Prestress(j), U.rF)
                     Next
                 Catch ex As Exception
 

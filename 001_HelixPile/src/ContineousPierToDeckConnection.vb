@@ -63,7 +63,7 @@ Public Class ContineousPierToDeckConnection
             nodeid += 1
         Next
         For i As Integer = 0 To bearings.Count - 1
-            Dim it = AppState.BridgeModel.bearings(bearings(i)).soffit
+            Dim it = AppState.bearingList.bearings(bearings(i)).soffit
             TopDisps.Add(New Displacement)
             TopNodes.Add(New NodeLORNETIA(nodeid, bearLocation(i).X + xo, bearLocation(i).Y + yo, bearLocation(i).Z + it + zo, 0, 0, 0, 0))
             nodeid += 1
@@ -72,7 +72,7 @@ Public Class ContineousPierToDeckConnection
     Function getThickness()
         Dim t As Double = BinaryResources.GetDouble(8)
         For i As Integer = 0 To bearings.Count - 1
-            t = Math.Max(t, AppState.BridgeModel.bearings(bearings(i)).h)
+            t = Math.Max(t, AppState.bearingList.bearings(bearings(i)).h)
         Next
         Return t
     End Function
@@ -160,14 +160,14 @@ Public Class ContineousPierToDeckConnection
     Function GetMaxBearingDimension()
         Dim t As Double = 0
         For i As Integer = 0 To bearings.Count - 1
-            t = Math.Max(t, AppState.BridgeModel.bearings(bearings(i)).x)
+            t = Math.Max(t, AppState.bearingList.bearings(bearings(i)).x)
         Next
         Return t
     End Function
     Sub draw(xp, yp, zp, camera)
         For i As Integer = 0 To bearings.Count - 1
-            Dim h As Double = AppState.BridgeModel.bearings(bearings(i)).h
-            AppState.BridgeModel.bearings(bearings(i)).draw(xp + bearLocation(i).X, yp + bearLocation(i).Y, zp, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp + h, 0, 0, 0, 0, 0, 0, camera)
+            Dim h As Double = AppState.bearingList.bearings(bearings(i)).h
+            AppState.bearingList.bearings(bearings(i)).draw(xp + bearLocation(i).X, yp + bearLocation(i).Y, zp, xp + bearLocation(i).X, yp + bearLocation(i).Y, zp + h, 0, 0, 0, 0, 0, 0, camera)
 
         Next
     End Sub

@@ -332,7 +332,7 @@ Partial Module CountryLookup
                     For j As Int32 = BinaryResources.GetInt(1) To Me.DesignSections.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         Dim count As Integer = Me.DesignSections(j).GetNumberOfWalls()
                         For i As Int32 = BinaryResources.GetInt(1) To count Step BinaryResources.GetInt(0)
-                            Me.DesignSections(j).Walls(i).GroundWater.g = BinaryResources.GetDouble(UnitScaleMetric) * UnitConversions.Sections2(BinaryResources.GetInt(0)).Gravity / UnitConversions.Sections2(newUnit).Gravity
+                            Me.DesignSections(j).Walls(i).GroundWater.g = BinaryResources.GetDouble(UnitScaleMetric) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Gravity / UnitConversions.MaterialTable(newUnit).Gravity
                         Next
 
                     Next

@@ -119,33 +119,33 @@ Partial Module EarthPressure
             'Su
             Soil.UndrainedShearStrength = Math.Round(Soil.UndrainedShearStrength, Me_CurrentUnitSystem.o)
             'Gd
-            Soil.UnitWeightDry = Math.Round(Soil.UnitWeightDry, Me_CurrentUnitSystem.Round_UnitWeight)
+            Soil.UnitWeightDry = Math.Round(Soil.UnitWeightDry, Me_CurrentUnitSystem.k)
             'Gt
-            Soil.UnitWeightTotal = Math.Round(Soil.UnitWeightTotal, Me_CurrentUnitSystem.Round_UnitWeight)
+            Soil.UnitWeightTotal = Math.Round(Soil.UnitWeightTotal, Me_CurrentUnitSystem.k)
             'Kx
             If Soil.ShearStiffnessX > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessX = Math.Round(Soil.ShearStiffnessX, Me_CurrentUnitSystem.RoundSubgradeReaction)
             'Kz
             If Soil.ShearStiffnessZ > BinaryResources.GetDouble(Sixteen) Then Soil.ShearStiffnessZ = Math.Round(Soil.ShearStiffnessZ, Me_CurrentUnitSystem.RoundSubgradeReaction)
             'Pa
-            Soil.Pa = Math.Round(Soil.Pa, Me_CurrentUnitSystem.Round_Pressure)
+            Soil.Pa = Math.Round(Soil.Pa, Me_CurrentUnitSystem.o)
             'Pref
-            Soil.Pref = Math.Round(Soil.Pref, Me_CurrentUnitSystem.Round_Pressure)
+            Soil.Pref = Math.Round(Soil.Pref, Me_CurrentUnitSystem.o)
             'E
-            Soil.ElasticModulus = Math.Round(Soil.ElasticModulus, Me_CurrentUnitSystem.Round_Pressure)
+            Soil.ElasticModulus = Math.Round(Soil.ElasticModulus, Me_CurrentUnitSystem.o)
             'Eu
-            Soil.Eu = Math.Round(Soil.Eu, Me_CurrentUnitSystem.Round_Pressure)
+            Soil.Eu = Math.Round(Soil.Eu, Me_CurrentUnitSystem.o)
             'qBearingULT
-            Soil.qBearingULT = Math.Round(Soil.qBearingULT, Me_CurrentUnitSystem.Round_Pressure)
+            Soil.qBearingULT = Math.Round(Soil.qBearingULT, Me_CurrentUnitSystem.o)
             'Ks_Nails
             Soil.Ks_Nails = Math.Round(Soil.Ks_Nails, BinaryResources.GetInt(3))
             'Kwu
             Soil.Kwu = Math.Round(Soil.Kwu, BinaryResources.GetInt(3))
             'Bond
-            Soil.Bond = Math.Round(Soil.Bond, Me_CurrentUnitSystem.Round_Bond)
+            Soil.Bond = Math.Round(Soil.Bond, Me_CurrentUnitSystem.n)
             'BondNails
-            Soil.BondNails = Math.Round(Soil.BondNails, Me_CurrentUnitSystem.Round_Bond)
+            Soil.BondNails = Math.Round(Soil.BondNails, Me_CurrentUnitSystem.n)
             'PL
-            Soil.PL = Math.Round(Soil.PL, Me_CurrentUnitSystem.Round_Bond)
+            Soil.PL = Math.Round(Soil.PL, Me_CurrentUnitSystem.n)
             'SuStart
             Soil.SuStart = Math.Round(Soil.SuStart, Me_CurrentUnitSystem.o)
         End If

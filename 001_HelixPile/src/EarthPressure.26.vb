@@ -87,7 +87,7 @@ Partial Module EarthPressure
                 e50 = GetDouble(1043)
                 ' Bond has its own factor and digit count, separate from the modulus and strength
                 ' conversions.
-                Bond = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(3) Then
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -132,7 +132,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(1845)
                 PYmodel = GetInt(17)
                 e50 = GetDouble(1043)
-                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(0) Then 'very soft clay -> VSC
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -185,7 +185,7 @@ Partial Module EarthPressure
                 ShearModulusG0 = Math.Round(GetDouble(510) * uc.SectionModulus, uc.ModulusDigits)
                 PYmodel = GetInt(17)
                 e50 = GetDouble(456)
-                Bond = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(SoilLayer2.BondParameterId) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(18) Then
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -235,7 +235,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(3215)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(240)
-                Bond = Math.Round(GetDouble(85) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(85) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(19) Then 'dredged clay
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(3), pr.UnitSystem)
@@ -282,7 +282,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2759)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(240)
-                Bond = Math.Round(GetDouble(324) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(324) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(20) Then 'sensitive clay
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -327,7 +327,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2738)
                 PYmodel = GetInt(17)
                 e50 = GetDouble(134)
-                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.n)
             ElseIf knownsoil = GetInt(22) Then 'Loamy soil
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
 
@@ -367,7 +367,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(4026)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(240)
-                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(23) Then 'laterite
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -407,7 +407,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2759)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(1841)
-                Bond = Math.Round(GetDouble(11) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(11) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(24) Then 'clayey sand
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -454,7 +454,7 @@ Partial Module EarthPressure
                 ' GetInt(15) or GetInt(17) supply e50 instead. kReese is scaled by the friction
                 ' factor but rounded to the modulus digits.
                 kReese = Math.Round(GetDouble(324) * uc.FrictionFactor, uc.ModulusDigits)
-                Bond = Math.Round(GetDouble(98) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(98) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(21) Then 'well graded sand
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -467,7 +467,7 @@ Partial Module EarthPressure
                 NormalisedOcr = GetDouble(9)
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(SoilLayer2.EurCode)
-                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.n)
 
                 UnitWeightDry = Math.Round(GetDouble(691) * uc.Gravity, uc.k)
                 UnitWeightTotal = Math.Round(GetDouble(2717) * uc.Gravity, uc.k)
@@ -478,7 +478,7 @@ Partial Module EarthPressure
                 ' Here Eoed is a fixed multiple of the converted ElasticModulus, with no OCR term
                 ' and no further unit factor. It is rounded to the oedometer digits instead of the
                 ' modulus digits.
-                Eoed = Math.Round(ElasticModulus * GetDouble(155), uc.OedometerDigits)
+                Eoed = Math.Round(ElasticModulus * GetDouble(155), uc.ModulusDigits)
                 ModulusExponent = GetDouble(17)
                 SoilType = GetInt(1)
                 Model = GetInt(0)
@@ -498,7 +498,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(454)
                 PYmodel = GetInt(0)
                 kReese = Math.Round(GetDouble(87) * uc.FrictionFactor, uc.ModulusDigits)
-                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(15) Then 'loose sand
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -537,7 +537,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(240)
                 PYmodel = GetInt(17)
                 e50 = GetDouble(456)
-                Bond = Math.Round(GetDouble(11) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(11) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(16) Then 'glacial till
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -576,7 +576,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2759)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(240)
-                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(17) Then 'calcareous soil
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -615,7 +615,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(3256)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(240)
-                Bond = Math.Round(GetDouble(92) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(92) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(25) Then 'lateritic soils
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -655,7 +655,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(3215)
                 PYmodel = GetInt(0)
                 kReese = Math.Round(GetDouble(324) * uc.FrictionFactor, uc.ModulusDigits)
-                Bond = Math.Round(GetDouble(98) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(98) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(26) Then 'laterite
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -668,7 +668,7 @@ Partial Module EarthPressure
                 NormalisedOcr = GetDouble(9)
                 PoissonRatio = GetDouble(5)
                 EurRatio = GetDouble(SoilLayer2.EurCode)
-                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(94) * uc.PressureRatio, uc.n)
 
                 UnitWeightDry = Math.Round(GetDouble(1036) * uc.Gravity, uc.k)
                 UnitWeightTotal = Math.Round(GetDouble(99) * uc.Gravity, uc.k)
@@ -678,7 +678,7 @@ Partial Module EarthPressure
                 ShearModulusG0 = Math.Round(GetDouble(86) * uc.SectionModulus, uc.ModulusDigits)
                 ' Same derivation as in the well graded sand branch: a fixed multiple of the
                 ' converted ElasticModulus, rounded to the oedometer digits.
-                Eoed = Math.Round(ElasticModulus * GetDouble(155), uc.OedometerDigits)
+                Eoed = Math.Round(ElasticModulus * GetDouble(155), uc.ModulusDigits)
                 ModulusExponent = GetDouble(17)
                 SoilType = GetInt(1)
                 Model = GetInt(0)
@@ -698,7 +698,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(454)
                 PYmodel = GetInt(0)
                 kReese = Math.Round(GetDouble(87) * uc.FrictionFactor, uc.ModulusDigits)
-                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(359) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(27) Then 'Sensitive lowground clays
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -738,7 +738,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2738)
                 PYmodel = GetInt(17)
                 e50 = GetDouble(134)
-                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(28) Then 'Varved clay
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -778,7 +778,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2738)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(249)
-                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.n)
 
             ElseIf knownsoil = GetInt(14) Then 'Varve clay
                 Dim uc = UnitConversions.DetermineUnitConvertor(GetInt(0), pr.UnitSystem)
@@ -818,7 +818,7 @@ Partial Module EarthPressure
                 Gamma70 = GetDouble(2738)
                 PYmodel = GetInt(15)
                 e50 = GetDouble(249)
-                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.BondDigits)
+                Bond = Math.Round(GetDouble(9) * uc.PressureRatio, uc.n)
             ElseIf knownsoil >= GetInt(SoilLayer2.ParamIndexCohesionOffset) AndAlso knownsoil <= GetInt(304) Then 'soil in the database
                 Dim ucs_new As SoilLayer2
                 Dim maincode As String = BoreholeImport.BoreholeRowExtractor.GetMainCodeFromKnownSoil(knownsoil)

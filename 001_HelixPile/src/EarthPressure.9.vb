@@ -458,8 +458,8 @@ Partial Module EarthPressure
                     gamma_min = BinaryResources.GetDouble(831)
                     density_ratio = Math.Min(density_ratio, BinaryResources.GetDouble(9))
             End Select
-            gamma_max *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).UnitWeightFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).UnitWeightFactor
-            gamma_min *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).UnitWeightFactor / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).UnitWeightFactor
+            gamma_max *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Gravity / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).Gravity
+            gamma_min *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Gravity / UnitConversions.MaterialTable(CInt(unit_system - BinaryResources.GetDouble(9))).Gravity
         End If
 
         If unit_system = BinaryResources.GetDouble(9) Then

@@ -53,7 +53,7 @@ Public Class FRM_3DFEM
         End If
 
         GraphicsHelpers2.loadtexture(2, graphics3Dpath & "\rotation1.png")
-        CountryLookup.Project3D.FEM3D.UseFEM3D = True
+        CountryLookup.Project3D.ModelProperties.UseFEM3D = True
         GraphicsHelpers2.loadtexture(3, graphics3Dpath & "\rotation2.png")
 
         GraphicsHelpers2.loadtexture(4, graphics3Dpath & "\rotation2_hover.png")
@@ -99,7 +99,7 @@ Public Class FRM_3DFEM
 
         If IsNothing(CountryLookup.Project3D.FeModel) Then
 
-            CountryLookup.Project3D.FEM3D.AdjustBoundariesFromWorldPerimeter(CountryLookup.Project3D)
+            CountryLookup.Project3D.ModelProperties.AdjustBoundariesFromWorldPerimeter(CountryLookup.Project3D)
             CountryLookup.Project3D.FeModel = New FeModelImporter(CountryLookup.Project3D, False, False)
         Else
             Dim SelIndex As Integer = StageTabs.SelectedIndex

@@ -197,15 +197,15 @@ Partial Public Class FRM_ModSupport
                     End If
 
                 Case 9 'timber
-                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0))
                     Dim timberSection As Object
                     If timberSection.UseFEM Then
 
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.TimberSectionList.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Stiffeners.Item(i).Name)
                         Next i
-                        If CurrentIndex <= CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0) Then
+                        If CurrentIndex <= CountryLookup.Project3D.Stiffeners.Count - NumericConstants.GetInt(0) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else

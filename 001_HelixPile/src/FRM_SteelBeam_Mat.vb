@@ -14,7 +14,7 @@ Public Class FRM_SteelBeam_Mat
 
         valFy = sender.tag
         If CountryLookup.GeneralInfo().UnitSystem <> 0 Then
-            valFy *= (UnitConversions.MaterialTable(1).unitC_UTk / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 0).unitC_UTk)
+            valFy *= (UnitConversions.MaterialTable(1).DensityFactor / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 0).DensityFactor)
 
             valFy = Math.Round(valFy, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 

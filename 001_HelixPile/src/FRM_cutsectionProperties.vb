@@ -5,27 +5,27 @@ Public Class FRM_cutsectionProperties
         Me.InitializeComponent()
         Me.Data = model
         Me.TitleLabel.Text = model.GeneralInfo.ProjectTitle
-        If Not IsNothing(model.CutSections) Then
-            Me.EnableCheckBox.Checked = model.CutSections.ShowPlaneSection
-            If model.CutSections.ShowPlaneSection Then
-                If model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_HORIZONTAL Then
+        If Not IsNothing(model.FeModel) Then
+            Me.EnableCheckBox.Checked = model.FeModel.ShowPlaneSection
+            If model.FeModel.ShowPlaneSection Then
+                If model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_HORIZONTAL Then
                     Me.RadioPlaneType0.Checked = True
-                ElseIf model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_X Then
+                ElseIf model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_X Then
                     Me.RadioPlaneType1.Checked = True
-                ElseIf model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_Y Then
+                ElseIf model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_Y Then
                     Me.RadioPlaneType3.Checked = True
                 End If
-                Me.ValueTextBox.Text = model.CutSections.PlaneSection.CutPosition
+                Me.ValueTextBox.Text = model.FeModel.PlaneSection.CutPosition
             Else
                 Me.PlaneGroup.Enabled = False
-                If model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_HORIZONTAL Then
+                If model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_HORIZONTAL Then
                     Me.RadioPlaneType0.Checked = True
-                ElseIf model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_X Then
+                ElseIf model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_X Then
                     Me.RadioPlaneType1.Checked = True
-                ElseIf model.CutSections.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_Y Then
+                ElseIf model.FeModel.PlaneSection.PLaneType = Enum_PLaneTypes.PLANE_VERTICAL_Y Then
                     Me.RadioPlaneType3.Checked = True
                 End If
-                Me.ValueTextBox.Text = model.CutSections.PlaneSection.CutPosition
+                Me.ValueTextBox.Text = model.FeModel.PlaneSection.CutPosition
 
             End If
         Else
@@ -37,30 +37,30 @@ Public Class FRM_cutsectionProperties
     End Sub
 
     Private Sub BTN_ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        If Not IsNothing(Me.Data.CutSections) Then
+        If Not IsNothing(Me.Data.FeModel) Then
 
-            Me.Data.CutSections.ShowPlaneSection = Me.EnableCheckBox.Checked
+            Me.Data.FeModel.ShowPlaneSection = Me.EnableCheckBox.Checked
             If Me.EnableCheckBox.Checked Then
                 If Me.RadioPlaneType0.Checked Then
-                    Me.Data.CutSections.PlaneSection = New PlaneSectionGraphics _
+                    Me.Data.FeModel.PlaneSection = New PlaneSectionGraphics _
                                   (Enum_PLaneTypes.PLANE_HORIZONTAL, Me.ValueTextBox.Text)
 
-                    Me.Data.CutSections.createPlaneCutTriangles()
-                    Me.Data.CutSections.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
+                    Me.Data.FeModel.createPlaneCutTriangles()
+                    Me.Data.FeModel.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
 
                 ElseIf Me.RadioPlaneType1.Checked Then
-                    Me.Data.CutSections.PlaneSection = New PlaneSectionGraphics _
+                    Me.Data.FeModel.PlaneSection = New PlaneSectionGraphics _
                                           (Enum_PLaneTypes.PLANE_VERTICAL_X, Me.ValueTextBox.Text)
 
-                    Me.Data.CutSections.createPlaneCutTriangles()
-                    Me.Data.CutSections.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
+                    Me.Data.FeModel.createPlaneCutTriangles()
+                    Me.Data.FeModel.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
 
                 ElseIf Me.RadioPlaneType3.Checked Then
-                    Me.Data.CutSections.PlaneSection = New PlaneSectionGraphics _
+                    Me.Data.FeModel.PlaneSection = New PlaneSectionGraphics _
                                   (Enum_PLaneTypes.PLANE_VERTICAL_Y, Me.ValueTextBox.Text)
 
-                    Me.Data.CutSections.createPlaneCutTriangles()
-                    Me.Data.CutSections.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
+                    Me.Data.FeModel.createPlaneCutTriangles()
+                    Me.Data.FeModel.update3DFEMpost_onlyCutSection(Me.Data.ActiveStage)
 
                 End If
             End If

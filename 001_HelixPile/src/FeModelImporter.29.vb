@@ -34,21 +34,21 @@ Partial Friend Class FeModelImporter
             Dim beam3D = DirectCast(getComponent(Project.Walers(i).Tag), FEgenericBeam3D)
 
             Dim Psi = Project.Walers(i).GetHorizontalAngleRAD(Project.Nodes, Project.Connectors, Project.WallPerimeters, False) + BinaryResources.GetDouble(12) ' rad
-            For j = 0 To Project.Walers(i).Results.l.Count - 1 Step +1
-                Project.Walers(i).Results.RES(nfi).PI(j) = -beam3D.GetN(Project.Walers(i).Results.l(j) - MeshTolerance)
-                Project.Walers(i).Results.RES(nfi).PJ(j) = -beam3D.GetN(Project.Walers(i).Results.l(j) + MeshTolerance)
+            For j = 0 To Project.Walers(i).Results.SpanLength.Count - 1 Step +1
+                Project.Walers(i).Results.RES(nfi).PI(j) = -beam3D.GetN(Project.Walers(i).Results.SpanLength(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).PJ(j) = -beam3D.GetN(Project.Walers(i).Results.SpanLength(j) + MeshTolerance)
 
-                Project.Walers(i).Results.RES(nfi).VI(j) = beam3D.GetQ2(Project.Walers(i).Results.l(j) - MeshTolerance)
-                Project.Walers(i).Results.RES(nfi).VJ(j) = beam3D.GetQ2(Project.Walers(i).Results.l(j) + MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).VI(j) = beam3D.GetQ2(Project.Walers(i).Results.SpanLength(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).VJ(j) = beam3D.GetQ2(Project.Walers(i).Results.SpanLength(j) + MeshTolerance)
 
-                Project.Walers(i).Results.RES(nfi).MI(j) = -beam3D.GetM1(Project.Walers(i).Results.l(j) - MeshTolerance)
-                Project.Walers(i).Results.RES(nfi).MJ(j) = -beam3D.GetM1(Project.Walers(i).Results.l(j) + MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).MI(j) = -beam3D.GetM1(Project.Walers(i).Results.SpanLength(j) - MeshTolerance)
+                Project.Walers(i).Results.RES(nfi).MJ(j) = -beam3D.GetM1(Project.Walers(i).Results.SpanLength(j) + MeshTolerance)
 
-                Dim dx = beam3D.GetDX(Project.Walers(i).Results.l(j) - MeshTolerance)
-                Dim dy = beam3D.GetDY(Project.Walers(i).Results.l(j) - MeshTolerance)
+                Dim dx = beam3D.GetDX(Project.Walers(i).Results.SpanLength(j) - MeshTolerance)
+                Dim dy = beam3D.GetDY(Project.Walers(i).Results.SpanLength(j) - MeshTolerance)
                 Project.Walers(i).Results.RES(nfi).DYI(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
-                dx = beam3D.GetDX(Project.Walers(i).Results.l(j) + MeshTolerance)
-                dy = beam3D.GetDY(Project.Walers(i).Results.l(j) + MeshTolerance)
+                dx = beam3D.GetDX(Project.Walers(i).Results.SpanLength(j) + MeshTolerance)
+                dy = beam3D.GetDY(Project.Walers(i).Results.SpanLength(j) + MeshTolerance)
                 Project.Walers(i).Results.RES(nfi).DYJ(j) = dx * Math.Cos(Psi) + dy * Math.Sin(Psi)
             Next j
             Project.Walers(i).SetMaxMomentShearStage(Project.Walers(i).Results.RES(nfi))

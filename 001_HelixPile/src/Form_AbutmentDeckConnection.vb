@@ -9,8 +9,8 @@ Public Class Form_AbutmentDeckConnection
         DetailTabs.ItemSize = New Size(0, 1)
         DetailTabs.SizeMode = TabSizeMode.Fixed
         DetailTabs.SelectTab(0)
-        For k = 0 To AppState.BridgeModel.bearings.Count - 1
-            BearingComboBox.Items.Add(AppState.BridgeModel.bearings(k).bearingType)
+        For k = 0 To AppState.bearingList.bearings.Count - 1
+            BearingComboBox.Items.Add(AppState.bearingList.bearings(k).bearingType)
         Next
 
         ConnectionTypeComboBox.SelectedIndex = 1
@@ -134,8 +134,8 @@ Public Class Form_AbutmentDeckConnection
         window.ShowDialog()
         BearingComboBox.Items.Clear()
 
-        For k = 0 To AppState.BridgeModel.bearings.Count - 1
-            BearingComboBox.Items.Add(AppState.BridgeModel.bearings(k).bearingType)
+        For k = 0 To AppState.bearingList.bearings.Count - 1
+            BearingComboBox.Items.Add(AppState.bearingList.bearings(k).bearingType)
         Next
         BearingComboBox.SelectedIndex = 0
 

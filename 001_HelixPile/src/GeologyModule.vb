@@ -127,12 +127,12 @@ Module GeologyModule
             Return -1
         End Function
         Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-            StartDepth *= u.LengthUnits_Exponent
+            StartDepth *= u.L
             If EndDepth >= BinaryResources.GetDouble(8) Then
-                EndDepth *= u.LengthUnits_Exponent
-                If DoRound Then EndDepth = Math.Round(EndDepth, u.LengthUnits_Exponent)
+                EndDepth *= u.L
+                If DoRound Then EndDepth = Math.Round(EndDepth, u.L)
             End If
-            If DoRound Then StartDepth = Math.Round(StartDepth, u.LengthUnits_Exponent)
+            If DoRound Then StartDepth = Math.Round(StartDepth, u.L)
             For Each g In Notes
                 g.ModifyUnits(u, DoRound)
             Next
@@ -196,8 +196,8 @@ Module GeologyModule
             Return res
         End Function
         Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-            Depth *= u.LengthUnits_Exponent
-            If DoRound Then Depth = Math.Round(Depth, u.LengthUnits_Exponent)
+            Depth *= u.L
+            If DoRound Then Depth = Math.Round(Depth, u.L)
         End Sub
     End Class
 

@@ -497,7 +497,7 @@ Test:
                     Dim relSuScale As Double = BinaryResources.GetDouble(88)
                     If op3.UnitSystem > BinaryResources.GetInt(0) Then
                         relSuScale = BinaryResources.GetDouble(96)
-                        relSuScale *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).ConversionFactor / UnitConversions.MaterialTable(op3.UnitSystem - BinaryResources.GetInt(0)).ConversionFactor
+                        relSuScale *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CohesionCoefficient / UnitConversions.MaterialTable(op3.UnitSystem - BinaryResources.GetInt(0)).CohesionCoefficient
                     End If
                     MinEL = Math.Min(MinEL, relSuScale)
                 Case 8

@@ -1923,12 +1923,12 @@ Module ItemLineModel
             GLOB.y *= u.L
             GLOB.z *= u.L
             If DoRound = True Then
-                N1.x = Math.Round(N1.x, u.RoundPrecision)
-                N1.y = Math.Round(N1.y, u.RoundPrecision)
-                N1.z = Math.Round(N1.z, u.RoundPrecision)
-                GLOB.x = Math.Round(GLOB.x, u.RoundPrecision)
-                GLOB.y = Math.Round(GLOB.y, u.RoundPrecision)
-                GLOB.z = Math.Round(GLOB.z, u.RoundPrecision)
+                N1.x = Math.Round(N1.x, u.h)
+                N1.y = Math.Round(N1.y, u.h)
+                N1.z = Math.Round(N1.z, u.h)
+                GLOB.x = Math.Round(GLOB.x, u.h)
+                GLOB.y = Math.Round(GLOB.y, u.h)
+                GLOB.z = Math.Round(GLOB.z, u.h)
             End If
             For Each iT In Me.TunnelSections
                 iT.ModifyUnits(u, DoRound)

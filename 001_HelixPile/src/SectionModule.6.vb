@@ -31,8 +31,8 @@ Partial Module SectionModule
             Dinside *= U.D
             If DoRound Then
                 ElasticModulus = Math.Round(ElasticModulus, U.ModulusDigits)
-                MomentOfInertiaX = Math.Round(MomentOfInertiaX, U.InertiaDigits)
-                InertiaY = Math.Round(InertiaY, U.InertiaDigits)
+                MomentOfInertiaX = Math.Round(MomentOfInertiaX, U.r)
+                InertiaY = Math.Round(InertiaY, U.r)
                 Area = Math.Round(Area, U.m)
                 FlangeThickness = Math.Round(FlangeThickness, U.h)
                 WebThickness = Math.Round(WebThickness, U.h)
@@ -66,7 +66,7 @@ Partial Module SectionModule
                 ShearSpacingVertical = Math.Round(ShearSpacingVertical, U.h)
                 ShearSpacingHorizontal = Math.Round(ShearSpacingHorizontal, U.h)
             End If
-            UnitConversions.UnitsConvertArray(AxialLoads, U.Moment, U.MomentDigits, DoRound)
+            UnitConversions.UnitsConvertArray(AxialLoads, U.Moment, U.q, DoRound)
             UnitConversions.UnitsConvertArray(BarDiametersY, U.PoissonRatio, U.rF, DoRound)
             AxialLoad *= U.PoissonRatio
             AxialOffset *= U.PoissonRatio

@@ -112,22 +112,22 @@ Partial Module SegmentalJointTools
             taperVerticalEnd = taperVerticalEnd * U.D
             taperVerticalStart = taperVerticalStart * U.D
             If DoRound = True Then
-                HoneyCombOffset = Math.Round(HoneyCombOffset, U.L_Dec_mm)
-                LarcEndIn = Math.Round(LarcEndIn, U.L_Dec_mm)
-                LarcEndOut = Math.Round(LarcEndOut, U.L_Dec_mm)
-                LarcStartOut = Math.Round(LarcStartOut, U.L_Dec_mm)
-                LarcStartIn = Math.Round(LarcStartIn, U.L_Dec_mm)
-                Height = Math.Round(Height, U.L_Dec_mm)
-                CenterOffsetFromStart = Math.Round(CenterOffsetFromStart, U.L_Dec_mm)
-                Thickness = Math.Round(Thickness, U.L_Dec_mm)
-                BaseRadius = Math.Round(BaseRadius, U.Rad_Dec)
-                taperLongEnd = Math.Round(taperLongEnd, U.L_Dec_mm)
-                taperLongStart = Math.Round(taperLongStart, U.L_Dec_mm)
-                taperOffsetLeft = Math.Round(taperOffsetLeft, U.L_Dec_mm)
-                taperOffsetRight = Math.Round(taperOffsetRight, U.L_Dec_mm)
-                taperVerticalEnd = Math.Round(taperVerticalEnd, U.L_Dec_mm)
-                taperVerticalStart = Math.Round(taperVerticalStart, U.L_Dec_mm)
-                width = Math.Round(width, U.L_Dec_mm)
+                HoneyCombOffset = Math.Round(HoneyCombOffset, U.i)
+                LarcEndIn = Math.Round(LarcEndIn, U.i)
+                LarcEndOut = Math.Round(LarcEndOut, U.i)
+                LarcStartOut = Math.Round(LarcStartOut, U.i)
+                LarcStartIn = Math.Round(LarcStartIn, U.i)
+                Height = Math.Round(Height, U.i)
+                CenterOffsetFromStart = Math.Round(CenterOffsetFromStart, U.i)
+                Thickness = Math.Round(Thickness, U.i)
+                BaseRadius = Math.Round(BaseRadius, U.i)
+                taperLongEnd = Math.Round(taperLongEnd, U.i)
+                taperLongStart = Math.Round(taperLongStart, U.i)
+                taperOffsetLeft = Math.Round(taperOffsetLeft, U.i)
+                taperOffsetRight = Math.Round(taperOffsetRight, U.i)
+                taperVerticalEnd = Math.Round(taperVerticalEnd, U.i)
+                taperVerticalStart = Math.Round(taperVerticalStart, U.i)
+                width = Math.Round(width, U.i)
             End If
         End Sub
 

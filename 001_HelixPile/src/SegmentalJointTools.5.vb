@@ -159,22 +159,22 @@ Partial Module SegmentalJointTools
             External_Chamfer *= U.L
             rConvex *= U.L
             If DoRound Then
-                Joint_L = Math.Round(Joint_L, U.Precision)
-                Internal_hr = Math.Round(Internal_hr, U.Precision)
-                Internal_t = Math.Round(Internal_t, U.Precision)
-                Internal_slant = Math.Round(Internal_slant, U.Precision)
-                Internal_Chamfer = Math.Round(Internal_Chamfer, U.Precision)
-                Internal_ChamferT = Math.Round(Internal_ChamferT, U.Precision)
-                External_hr = Math.Round(External_hr, U.Precision)
-                External_t = Math.Round(External_t, U.Precision)
-                External_slantOut = Math.Round(External_slantOut, U.Precision)
-                External_slantIn = Math.Round(External_slantIn, U.Precision)
-                External_hst = Math.Round(External_hst, U.Precision)
-                External_tOUT = Math.Round(External_tOUT, U.Precision)
-                External_hInsert = Math.Round(External_hInsert, U.Precision)
-                External_tInsert = Math.Round(External_tInsert, U.Precision)
-                External_Chamfer = Math.Round(External_Chamfer, U.Precision)
-                rConvex = Math.Round(rConvex, U.Precision)
+                Joint_L = Math.Round(Joint_L, U.h)
+                Internal_hr = Math.Round(Internal_hr, U.h)
+                Internal_t = Math.Round(Internal_t, U.h)
+                Internal_slant = Math.Round(Internal_slant, U.h)
+                Internal_Chamfer = Math.Round(Internal_Chamfer, U.h)
+                Internal_ChamferT = Math.Round(Internal_ChamferT, U.h)
+                External_hr = Math.Round(External_hr, U.h)
+                External_t = Math.Round(External_t, U.h)
+                External_slantOut = Math.Round(External_slantOut, U.h)
+                External_slantIn = Math.Round(External_slantIn, U.h)
+                External_hst = Math.Round(External_hst, U.h)
+                External_tOUT = Math.Round(External_tOUT, U.h)
+                External_hInsert = Math.Round(External_hInsert, U.h)
+                External_tInsert = Math.Round(External_tInsert, U.h)
+                External_Chamfer = Math.Round(External_Chamfer, U.h)
+                rConvex = Math.Round(rConvex, U.h)
             End If
         End Sub
 

@@ -41,7 +41,7 @@ Partial Friend Module SeismicCalculations
             ' Each factor comes from the converter for the project's unit system, so modulus and
             ' unit weight must each get the factor for their own quantity or the velocity units
             ' drift.
-            E50Modul *= ConvertorObj.Modul_deform
+            E50Modul *= ConvertorObj.E
             RoParamLayer *= ConvertorObj.Gravity
 
             'Перевод из * Т/м3 в кг/м3 и 
@@ -109,7 +109,7 @@ Partial Friend Module SeismicCalculations
             'Удельный вес из Т/м3 в кг/м3
             Dim ConvertorObj As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(myProject.UnitSystem, BinaryResources.GetInt(3))
 
-            E50Modul *= ConvertorObj.Modul_deform
+            E50Modul *= ConvertorObj.E
             RoParamLayer *= ConvertorObj.Gravity
 
             'Перевод из * Т/м3 в кг/м3 и 

@@ -16,7 +16,7 @@ Partial Module ShearDesign
             Dim strength As Double
 
 
-            strength = concreteSection.ConcreteStrength * UnitConversions.MaterialTable(info.UnitSystem - BinaryResources.GetInt(0)).Length_unit / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Length_unit
+            strength = concreteSection.ConcreteStrength * UnitConversions.MaterialTable(info.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).L
 
             builder.Formulas.Add("F = 12 mm, zmax = " & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2857)) & " mm")
 

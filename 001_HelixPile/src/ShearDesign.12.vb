@@ -352,7 +352,7 @@ Partial Module ShearDesign
             f.Add_TwoParameterMaxComma("A_{v \min}", TextDecoder.Decode("", 58085), "A_{v \min}", TextDecoder.Decode("", 60086), "A_{v \min}", TextDecoder.Decode("", 63572), Math.Round(pw, BinaryResources.GetInt(2)), TEXT_in2)
 
             If p.UnitSystem > BinaryResources.GetInt(0) Then
-                pw = pw * UnitConversions.MaterialTable(BinaryResources.GetInt(1)).AreaFactor / UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).AreaFactor
+                pw = pw * UnitConversions.MaterialTable(BinaryResources.GetInt(1)).CrossSectionArea / UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea
                 f.Add_SimpleEqual("A_{v \min}", TextDecoder.Decode("", 58085), Math.Round(pw, p.Precision + BinaryResources.GetInt(0)), p.Texture)
             End If
             Return pw

@@ -13,7 +13,7 @@ Partial Friend Module ShearDesign
             Dim r As Double
             r = bw
             If MySettings.UnitSystem > BinaryResources.GetInt(0) Then
-                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip
+                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio
             End If
 
             r *= BinaryResources.GetDouble(86)
@@ -26,7 +26,7 @@ Partial Friend Module ShearDesign
             Formula.Add_TwoParameterLastParenthesesPower("Concrete Compressive strength ", "<math>√f'<sub>c</sub></math> = ", fc, "",
                                      " = ", "", "", Math.Round(Vcf_Before * BinaryResources.GetDouble(86), BinaryResources.GetInt(0)), "")
 
-            Vcf_Before *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip
+            Vcf_Before *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio
             Formula.Add_SimpleEqual("√f'<sub>c</sub> * ∑Q<sub>Loads</sub>", "&phi;<sub>v</sub> * " & SubscriptFC,
                               Math.Round(Vcf_Before, MySettings.Style), MySettings.Solvent)
             ACI_318_Shear_stress_vc_times_Factor = Vcf_Before
@@ -40,8 +40,8 @@ Partial Friend Module ShearDesign
             r = bw
             Dim d = H
             If MySettings.UnitSystem > BinaryResources.GetInt(0) Then
-                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip
-                d *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromMilimToInch / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromMilimToInch
+                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio
+                d *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).D / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).D
             End If
 
             r *= BinaryResources.GetDouble(86)
@@ -54,7 +54,7 @@ Partial Friend Module ShearDesign
                                      " = ", "", "", Round(vc * BinaryResources.GetDouble(86), BinaryResources.GetInt(0)), "")
 
             Dim V2 = BinaryResources.GetDouble(IndexFifteen) * vc * d
-            vc *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip
+            vc *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio
             Formula.Add_SimpleEqual("", "  = ", Math.Round(vc, MySettings.Style), MySettings.Solvent)
 
             V2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio
@@ -67,12 +67,12 @@ Partial Friend Module ShearDesign
             Dim r As Double
             r = fc
             If MySettings.UnitSystem > BinaryResources.GetInt(0) Then
-                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip
+                r *= UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio
             End If
 
             r *= BinaryResources.GetDouble(86)
 
-            Return Sqrt(r) / BinaryResources.GetDouble(86) * (UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip)
+            Return Sqrt(r) / BinaryResources.GetDouble(86) * (UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio)
 
         End Function
 
@@ -209,7 +209,7 @@ Partial Friend Module ShearDesign
 
             br_Dig = BinaryResources.GetDouble(98)
             If MySettings.UnitSystem <> BinaryResources.GetInt(0) Then
-                br_Dig *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).FromNewtonToKip / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).FromNewtonToKip
+                br_Dig *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).PoissonRatio / UnitConversions.MaterialTable(MySettings.UnitSystem - BinaryResources.GetInt(0)).PoissonRatio
             End If
 
             Dim fcu As Double

@@ -13,8 +13,8 @@ Partial Module ShearDesign
             Dim Aw_i As Double = Aw
 
             If units.UnitSystem > BinaryResources.GetInt(0) Then
-                d_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LengthUnit
-                s_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LengthUnit
+                d_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
+                s_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
                 Av_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LargerLengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LargerLengthUnit
                 Aw_i *= UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).LargerLengthUnit / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LargerLengthUnit
             End If

@@ -11,7 +11,7 @@ Partial Module ShearDesign
             Dim u1 As Double = bo
 
             If st_unit.UnitSystem <> eUnitSystemType.mmN Then
-                u1 = u1 * (UnitConversions.MaterialTable(st_unit.UnitSystem).LengthUnitRatio / UnitConversions.MaterialTable(eUnitSystemType.mmN).LengthUnitRatio)
+                u1 = u1 * (UnitConversions.MaterialTable(st_unit.UnitSystem).L / UnitConversions.MaterialTable(eUnitSystemType.mmN).L)
             End If
 
             Dim Kr = 1.0
@@ -32,7 +32,7 @@ Partial Module ShearDesign
             Dim vrMin = System.Math.Min(V1, V2)
             Vv.Add_TwoParameterMinComma("vr", "=", "Min", "vr1", ",", "vr2", System.Math.Round(vrMin, 2), "MPa")
 
-            vrMin = vrMin * (UnitConversions.MaterialTable(eUnitSystemType.mmN).LengthUnitRatio / UnitConversions.MaterialTable(st_unit.UnitSystem).LengthUnitRatio)
+            vrMin = vrMin * (UnitConversions.MaterialTable(eUnitSystemType.mmN).L / UnitConversions.MaterialTable(st_unit.UnitSystem).L)
 
 
             Vv.Add_TwoParameterMultiply("", "", Kr, "", "", "  ", Math.Round(SqrtFc, st_unit.Style), st_unit.Solvent)

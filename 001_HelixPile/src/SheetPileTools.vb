@@ -1142,9 +1142,9 @@ Module SheetPileTools
             mAdditionalData.SectionValueB3 = Math.Round(mAdditionalData.SectionValueB3, Unitter.RoundDec)
             mAdditionalData.Perimeter = Math.Round(mAdditionalData.Perimeter, Unitter.RoundDec)
             mAdditionalData.PerimeterAlt = Math.Round(mAdditionalData.PerimeterAlt, Unitter.RoundDec)
-            mAdditionalData.Sxx1 = Math.Round(mAdditionalData.Sxx1, Unitter.RoundDecGeo)
-            mAdditionalData.Sxx2 = Math.Round(mAdditionalData.Sxx2, Unitter.RoundDecGeo)
-            mAdditionalData.SxxB2 = Math.Round(mAdditionalData.SxxB2, Unitter.RoundDecGeo)
+            mAdditionalData.Sxx1 = Math.Round(mAdditionalData.Sxx1, Unitter.Code11)
+            mAdditionalData.Sxx2 = Math.Round(mAdditionalData.Sxx2, Unitter.Code11)
+            mAdditionalData.SxxB2 = Math.Round(mAdditionalData.SxxB2, Unitter.Code11)
 
         End If
 

@@ -23,7 +23,7 @@ Partial Module SlabDesign
     End Sub
     Public Sub ModifyUnits_Rebar(ByRef item As Rebar, ByRef converter As UnitConversions.UnitConversion, ByRef round As Boolean)
         item.SteelArea *= converter.CrossSectionArea
-        item.Diameter *= converter.BarDiameter
+        item.Diameter *= converter.D
         If round <> True Then Exit Sub
         item.SteelArea = Math.Round(item.SteelArea, CInt(converter.m + BinaryResources.GetInt(3)))
         item.Diameter = Math.Round(item.Diameter, CInt(converter.h + BinaryResources.GetInt(0)))
@@ -140,7 +140,7 @@ Partial Module SlabDesign
         k0 = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
         If unitSystem >= BinaryResources.GetInt(3) Then
             section.Copy(k0)
-            kc *= converter.ModulusFactor : v *= converter.Moment
+            kc *= converter.E : v *= converter.Moment
             section.ModifyUnits(converter, BinaryResources.GetInt(1) <> 0)
         End If
         Try

@@ -336,8 +336,8 @@ Partial Module SlabReinforcement
             LengthY *= U.L
 
             If DoRound = True Then
-                LengthX = Math.Round(LengthX, U.RoundDigits)
-                LengthY = Math.Round(LengthY, U.RoundDigits)
+                LengthX = Math.Round(LengthX, U.h)
+                LengthY = Math.Round(LengthY, U.h)
             End If
             For Each el In Sections
                 If el IsNot Nothing Then el.ModifyUnits(U, DoRound)

@@ -61,7 +61,7 @@ Partial Module SlopeStability2
         Public Function Return_T_RD(ByRef fck As Double, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2) As Double
 
 
-            Dim _fck As Double = fck * UnitConversions.MaterialTable(ProjectInfo.UnitSystem - 1).UnitWeight / UnitConversions.MaterialTable(1).UnitWeight
+            Dim _fck As Double = fck * UnitConversions.MaterialTable(ProjectInfo.UnitSystem - 1).Gravity / UnitConversions.MaterialTable(1).Gravity
             Dim T_RD As Double = Nothing
             Select Case _fck
                 Case Is < BinaryResources.GetDouble(95)
@@ -83,7 +83,7 @@ Partial Module SlopeStability2
                 Case BinaryResources.GetDouble(309) To BinaryResources.GetDouble(87)
                     T_RD = GeometryHelpers.Find_VALinBetweenX(_fck, BinaryResources.GetDouble(309), BinaryResources.GetDouble(26), BinaryResources.GetDouble(87), BinaryResources.GetDouble(188))
             End Select
-            T_RD = T_RD * UnitConversions.MaterialTable(1).UnitWeight / UnitConversions.MaterialTable(ProjectInfo.UnitSystem - 1).UnitWeight
+            T_RD = T_RD * UnitConversions.MaterialTable(1).Gravity / UnitConversions.MaterialTable(ProjectInfo.UnitSystem - 1).Gravity
 
             Return T_RD
         End Function

@@ -280,7 +280,7 @@ Partial Module SlopeStability2
                 Lfix = Math.Round(Lfix, U.h)
                 DesignLoad = Math.Round(DesignLoad, U.h)
                 Spacing = Math.Round(Spacing, U.h)
-                Emat = Math.Round(Emat, U.ModulusDecimals)
+                Emat = Math.Round(Emat, U.ModulusDigits)
                 PlateConnectOffset = Math.Round(PlateConnectOffset, U.j)
                 Try
                     For i = BinaryResources.GetInt(1) To upper Step BinaryResources.GetInt(0)

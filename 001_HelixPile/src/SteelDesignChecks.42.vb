@@ -102,7 +102,7 @@ Partial Module SteelDesignChecks
             'system_units
             Dim ref_stress As Double = BinaryResources.GetDouble(1017)
             If system_unit <> BinaryResources.GetInt(3) Then
-                ref_stress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).UnitFactor / UnitConversions.MaterialTable(system_unit - BinaryResources.GetInt(0)).UnitFactor
+                ref_stress *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(system_unit - BinaryResources.GetInt(0)).SectionModulus
             End If
             Dim mysqrt As Double = Math.Sqrt(ref_stress / fy)
             Dim Web_class_limit1 As Double

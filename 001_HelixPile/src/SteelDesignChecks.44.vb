@@ -15,7 +15,7 @@ Partial Module SteelDesignChecks
             ogb.Add_TwoParameterFractionExtended("C/tw", "", TextDecoder.Decode("", 63193), "", "", TextDecoder.Decode("", 60211), TextDecoder.Decode("", 60287), "", CStr(System.Math.Round(LocalC_t, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62025), System.Math.Round(SectionB.T, EC3params.Alignment), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), System.Math.Round(SectionB.tw, EC3params.Alignment))
 
             If SectionClassGlobal <> BinaryResources.GetInt(3) Then
-                ro = ro * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).YieldFactor / UnitConversions.MaterialTable(SectionClassGlobal - BinaryResources.GetInt(0)).YieldFactor
+                ro = ro * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).DensityFactor / UnitConversions.MaterialTable(SectionClassGlobal - BinaryResources.GetInt(0)).DensityFactor
                 SubDivisionClass_Of_EC_3_5 = EC3params.Scale
                 LocalNEed = fy * EC3params.Ratio
             End If

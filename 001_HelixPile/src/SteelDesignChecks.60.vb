@@ -248,7 +248,7 @@ Partial Friend Module SteelDesignChecks
             Dim Fykpa_Unit As Double = Fy_material
 
             If IOiS.UnitSystem <> BinaryResources.GetInt(3) Then _
-                Fykpa_Unit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Fact / UnitConversions.MaterialTable(IOiS.UnitSystem - BinaryResources.GetInt(0)).Fact
+                Fykpa_Unit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).DensityFactor / UnitConversions.MaterialTable(IOiS.UnitSystem - BinaryResources.GetInt(0)).DensityFactor
 
             Dim ReEffectiveAs As Double = (AS4100_Return_Effective_Section_Area(SteelItem, Ix_SectionBucklingSlenderness, Iy_SectionBucklingSlenderness, IOiS) / SteelItem.A)
 

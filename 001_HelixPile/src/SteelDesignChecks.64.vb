@@ -20,7 +20,7 @@ Partial Module SteelDesignChecks
             Dim FlangeClass As Integer = BinaryResources.GetInt(0)
 
             If SectionForm <> BinaryResources.GetInt(3) Then
-                e = e * (UnitConversions.MaterialTable(BinaryResources.GetInt(0)).fy / UnitConversions.MaterialTable(SectionForm - BinaryResources.GetInt(0)).fy)
+                e = e * (UnitConversions.MaterialTable(BinaryResources.GetInt(0)).DensityFactor / UnitConversions.MaterialTable(SectionForm - BinaryResources.GetInt(0)).DensityFactor)
             End If
             c1 = Sqrt(e / fy)
 

@@ -10,7 +10,7 @@ Partial Module SteelDesignChecks
             Dim chk As Integer = BinaryResources.GetInt(0)
             rpt.Add_SimpleText("Local buckling requirements")
             If grade <> BinaryResources.GetInt(3) Then
-                r *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).YieldStress / UnitConversions.MaterialTable(grade - BinaryResources.GetInt(0)).YieldStress
+                r *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).DensityFactor / UnitConversions.MaterialTable(grade - BinaryResources.GetInt(0)).DensityFactor
             End If
             epsilon = Math.Sqrt(r / fy)
             If Sect.IsWelded Then

@@ -33,7 +33,7 @@ Partial Friend Module SteelDesignChecks
             Dim KT As Double
 
 
-            If FormulasDisplay_UnitSystem <> 3 Then _235Mpa = _235Mpa * UnitConversions.MaterialTable(1).Value / UnitConversions.MaterialTable(FormulasDisplay_UnitSystem - 1).Value
+            If FormulasDisplay_UnitSystem <> 3 Then _235Mpa = _235Mpa * UnitConversions.MaterialTable(1).DensityFactor / UnitConversions.MaterialTable(FormulasDisplay_UnitSystem - 1).DensityFactor
 
             KT = Math.Sqrt(_235Mpa / fy)  'έτσι για την ώρα να μην τσιτώνω την Fy που δεν ξέρω από πού έρχεται
 

@@ -216,8 +216,8 @@ Partial Module StrutModel
 
             If DoRound Then
                 Me.Lhydraulics = Math.Round(Me.Lhydraulics, U.h)
-                Me.Ahydraulics = Math.Round(Me.Ahydraulics, U.AreaDecimals)
-                Me.Efluid = Math.Round(Me.Efluid, U.ModulusDecimals)
+                Me.Ahydraulics = Math.Round(Me.Ahydraulics, U.m)
+                Me.Efluid = Math.Round(Me.Efluid, U.ModulusDigits)
                 Me.Dhydraulic = Math.Round(Me.Dhydraulic, U.i)
                 Me.DhydInner = Math.Round(Me.DhydInner, U.i)
                 Me.LHydraulicUnit = Math.Round(Me.LHydraulicUnit, U.h)

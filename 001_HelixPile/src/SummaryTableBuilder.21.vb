@@ -209,8 +209,8 @@ Partial Module SummaryTableBuilder
         mySupports.MinEccentricityY *= Units.D
 
         If TrimNumbers Then
-            mySupports.MinEccentricity = Math.Round(mySupports.MinEccentricity, Units.RoundD)
-            mySupports.MinEccentricityY = Math.Round(mySupports.MinEccentricityY, Units.RoundD)
+            mySupports.MinEccentricity = Math.Round(mySupports.MinEccentricity, Units.i)
+            mySupports.MinEccentricityY = Math.Round(mySupports.MinEccentricityY, Units.i)
         End If
         Try
             For i As Integer = BinaryResources.GetInt(1) To Stages Step BinaryResources.GetInt(0)
@@ -263,7 +263,7 @@ Partial Module SummaryTableBuilder
             mySupports.kROT = Math.Round(mySupports.kROT, BinaryResources.GetInt(16))
             mySupports.TranslationalStiffness = Math.Round(mySupports.TranslationalStiffness, BinaryResources.GetInt(19))
             mySupports.EA = Math.Round(mySupports.EA, Units.rF)
-            mySupports.EI = Math.Round(mySupports.EI, Units.RoundE * Units.RoundI)
+            mySupports.EI = Math.Round(mySupports.EI, Units.ModulusDigits * Units.r)
             mySupports.FSP_MAX = Math.Round(mySupports.FSP_MAX, Units.rF)
             mySupports.FSP_MIN = Math.Round(mySupports.FSP_MIN, Units.rF)
             mySupports.BaseSubgradeReaction = Math.Round(mySupports.BaseSubgradeReaction, Units.rF + BinaryResources.GetInt(3))

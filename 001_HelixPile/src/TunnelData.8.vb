@@ -428,7 +428,7 @@ Partial Module TunnelData
             InternalPressure *= u.SectionModulus
 
             If DoRound Then
-                InternalPressure = Math.Round(InternalPressure, u.PressureDecimals)
+                InternalPressure = Math.Round(InternalPressure, u.o)
             End If
 
         End Sub

@@ -94,7 +94,7 @@ Module WaleSectionModule
         UsedWaleSections(0).Auto_Internal = True
         'in units
         If (Section.GeneralInfo.UnitSystem <> 2) Then
-            Dim conv As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.Sections2(1), UnitConversions.Sections2(Section.GeneralInfo.UnitSystem - 1))
+            Dim conv As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(1), UnitConversions.MaterialTable(Section.GeneralInfo.UnitSystem - 1))
             Call ModifyUnits_WaleSection(UsedWaleSections(0), conv, True)
         End If
         'Materials

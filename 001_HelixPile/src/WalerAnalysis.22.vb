@@ -57,7 +57,7 @@ Partial Module WalerAnalysis
             End If
             REinforcementY = REinforcementY * FY
             Dim k As Integer
-            For k = 0 To Me.Results.x.GetUpperBound(0)
+            For k = 0 To Me.Results.CoordX.GetUpperBound(0)
                 PierCheck.Lb = Lub(k)
                 PierCheck.Lx = Lux(k)
                 PierCheck.Ly = Luy(k)
@@ -69,12 +69,12 @@ Partial Module WalerAnalysis
                 Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("Considering Steel Beam for Pier " & Name)
                 Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("Results for Joint " & k & " and Pier Section " & SectionIndex)
 
-                Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("X Coordinate of Joint in Input file = " & Math.Round((Me.Results.x(k)), 2) & MyPierData.ProjectInfo.pan)
-                Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("Y Coordinate of Joint in Input file = " & Math.Round((Me.Results.y(k)), 2) & MyPierData.ProjectInfo.pan)
+                Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("X Coordinate of Joint in Input file = " & Math.Round((Me.Results.CoordX(k)), 2) & MyPierData.ProjectInfo.pan)
+                Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleText("Y Coordinate of Joint in Input file = " & Math.Round((Me.Results.CoordY(k)), 2) & MyPierData.ProjectInfo.pan)
 
                 Dim highestbend As Double = Math.Max(Math.Abs(Me.Results.RES(SectionIndex).VI(k)), Math.Abs(Me.Results.RES(SectionIndex).VJ(k)))
                 highestbend = Math.Max(Math.Abs(Me.Results.RES(SectionIndex).VI(k)), Math.Abs(Me.Results.RES(SectionIndex).VJ(k)))
-                Dim bSegType As Integer = getSegmentTypeAt(Results.l(k), Segments)
+                Dim bSegType As Integer = getSegmentTypeAt(Results.SpanLength(k), Segments)
                 If Double.IsNaN(Results.RES(SectionIndex).PJ(k)) Then
                     Results.RES(SectionIndex).PJ(k) = 0
 
@@ -148,9 +148,9 @@ System.Math.Round(Math.Abs(Me.Results.RES(SectionIndex).PJ(k) / REinforcementX),
                 End If
                 If bSegType >= 0 Then
 
-                    If IsAtJoint(AtJoints, Results.l(k), SnapTolerance) Then
+                    If IsAtJoint(AtJoints, Results.SpanLength(k), SnapTolerance) Then
                         Dim MyJoint As String = " "
-                        Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleEqual("L", "=", System.Math.Round(Results.l(k), 2),
+                        Me.Results.RES(SectionIndex).MyXML(k).Add_SimpleEqual("L", "=", System.Math.Round(Results.SpanLength(k), 2),
                                                                      MyPierData.ProjectInfo.pan & "  is at a Joint. Therefore Check with full Inplane Unbraced Length: " & System.Math.Round(SnapTolerance, 2))
 
 
