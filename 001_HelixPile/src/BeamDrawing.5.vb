@@ -497,7 +497,7 @@ Partial Friend Module BeamDrawing
             wallThickness = PAR_GEN_WALL_TH(walls(propertyIndex), designDepth, info.UnitSystem, info, unitLabel, sectionLabel, False, mode, retainingWall, project, isFinal)
             beamMaterial = materialName
             If walls(propertyIndex).WallType = 17 Then
-                wallThickness = walls(propertyIndex).UserBeams(0).t
+                wallThickness = walls(propertyIndex).UserBeams(0).Thickness
                 beamMaterial = wz.eo & CStr(walls(propertyIndex).UserBeams(0).UserMatIndex) & wz.cp
 
             End If

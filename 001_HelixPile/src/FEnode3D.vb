@@ -29,6 +29,12 @@ Public Class FEnode3D
 
     End Sub
 
+    Sub recordOpensees()
+        PrintLine(1, "node " & id & " " & x & " " & y & " " & z & If(Ndof > 0, " -ndf " & Ndof, ""))
+    End Sub
+    Sub deleteOpensees()
+        PrintLine(1, "remove node " & id)
+    End Sub
     Public Sub AddVirtualCoord(ByVal xv As Double, ByVal yv As Double, ByVal zv As Double)
         Me.xv = xv
         Me.yv = yv

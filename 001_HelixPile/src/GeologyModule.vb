@@ -130,9 +130,9 @@ Module GeologyModule
             StartDepth *= u.L
             If EndDepth >= BinaryResources.GetDouble(8) Then
                 EndDepth *= u.L
-                If DoRound Then EndDepth = Math.Round(EndDepth, u.L)
+                If DoRound Then EndDepth = Math.Round(EndDepth, u.h)
             End If
-            If DoRound Then StartDepth = Math.Round(StartDepth, u.L)
+            If DoRound Then StartDepth = Math.Round(StartDepth, u.h)
             For Each g In Notes
                 g.ModifyUnits(u, DoRound)
             Next
@@ -197,7 +197,7 @@ Module GeologyModule
         End Function
         Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Depth *= u.L
-            If DoRound Then Depth = Math.Round(Depth, u.L)
+            If DoRound Then Depth = Math.Round(Depth, u.h)
         End Sub
     End Class
 

@@ -437,7 +437,7 @@ Module SlabHelpers
                 End Select
                 For Each pl1 In Cuts
                     If pl1.Outline.ReturnItemStageCondition(iStage).ReturnIsActiveState(False) Then
-                        PlanDrawing.PlanRenderer.DrawPerimeterLined3Dplan(pl1.Outline.PER, Pens.Black, Brushes.White, g, gs, OffX, OffY)
+                        PlanDrawing.PlanRenderer.DrawPerimeterLined3Dplan(pl1.Outline.Plan, Pens.Black, Brushes.White, g, gs, OffX, OffY)
                     End If
                 Next
             Catch ex As Exception

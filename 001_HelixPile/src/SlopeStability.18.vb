@@ -9,7 +9,7 @@ Partial Module SlopeStability
         If WT >= 2 Then Es = ParamMat.Width * ParamMat.Depth
         out = "WallMat[" & IDWALLMAT & "].Econc=" & Wall.Econc * Es & ";"
         out = out & "WallMat[" & IDWALLMAT & "].Esteel=" & Wall.Esteel * Es & ";"
-        If Wall.WallType = FPWallTypes.UserSection Then out &= "WallMat[" & IDWALLMAT & "].BeamEs=" & Wall.UserBeams(0).E * Es & ";"
+        If Wall.WallType = FPWallTypes.UserSection Then out &= "WallMat[" & IDWALLMAT & "].BeamEs=" & Wall.UserBeams(0).ElasticModulus * Es & ";"
 
         Return out
     End Function

@@ -148,7 +148,7 @@ Partial Module SlopeStability
                     WinMatE = CStr(tWall.Econc)
                 ElseIf tWall.WallType = 6 Then
                     WinMatNames = "Beam"
-                    WinMatE = CStr(tWall.UserBeams(0).E)
+                    WinMatE = CStr(tWall.UserBeams(0).ElasticModulus)
                 ElseIf tWall.WallType = 7 Then
                     WinMatNames = "CONC." & 0 & "," & ConstMat(0).Name
                 Else

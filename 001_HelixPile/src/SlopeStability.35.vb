@@ -246,7 +246,7 @@ Partial Module SlopeStability
                 txt = "" & Round(ReturnEffectiveWallAxisymThick, 5) & clsTXT.Panel
                 Es = currentWall.Econc
             Case 6
-                ReturnEffectiveWallAxisymThick = currentWall.UserBeams(0).t
+                ReturnEffectiveWallAxisymThick = currentWall.UserBeams(0).Thickness
                 txt = "" & Round(ReturnEffectiveWallAxisymThick, 5) & clsTXT.Panel
             Case 12
                 ReturnEffectiveWallAxisymThick = currentWall.CorrugatedSheet.A * currentWall.CorrugatedSheet.PercentEffective / 100 * clsTXT.Span / clsTXT.Scale

@@ -376,7 +376,7 @@ Partial Module SummaryTableBuilder
             Dim j As Integer
             For j = 0 To Pk.UserBeams.GetUpperBound(0)
                 Pk.UserBeams(j).UserMatIndex = Math.Min(Pk.UserBeams(j).UserMatIndex, s.GetUpperBound(0))
-                Pk.UserBeams(j).E = s(Pk.UserBeams(j).UserMatIndex).ElasticModulus
+                Pk.UserBeams(j).ElasticModulus = s(Pk.UserBeams(j).UserMatIndex).ElasticModulus
             Next j
         Catch ex As Exception
 

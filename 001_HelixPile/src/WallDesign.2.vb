@@ -304,7 +304,7 @@ Partial Module WallDesign
         End If
         ' Only the first user beam is used. Every node 0..NodeCount is assigned, never added,
         ' whatever node range a caller has in mind.
-        Dim i As Double = MyWall.UserBeams(0).I * MyWall.UserBeams(0).E * _S
+        Dim i As Double = MyWall.UserBeams(0).MomentOfInertia * MyWall.UserBeams(0).ElasticModulus * _S
         For ik = 0 To solver.NodeCount
             solver.FlexuralStiffness(ik, wpb) = i
         Next

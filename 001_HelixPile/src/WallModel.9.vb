@@ -59,7 +59,7 @@ Partial Friend Module WallModel
             Dim LocVertex0 As SlabPoint = GetStartVertexNode3D(VFRONT.Nodes, VFRONT.Connectors)
             Dim LocAngle As Double = GetAngleFromXrad(VFRONT.Nodes, VFRONT.Connectors)
 
-            For Each VertexCR In VCRS.Outline.PER.PT
+            For Each VertexCR In VCRS.Outline.Plan.Points
                 Dim VERTEX_LOCAL As SlabPoint = VertexCR.Clone
 
                 LOCPerimeter.Add(VERTEX_LOCAL)
