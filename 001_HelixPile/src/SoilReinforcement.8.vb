@@ -98,6 +98,15 @@ Partial Module SoilReinforcement
             SoilReinfStageParam.Add(SoilReinfStageParam(n).Clone())
 
         End Sub
+        ''' <summary> Copies the input of stage k onto stage i, the values AddStage carries over and the prestress. </summary>
+        Public Sub CopyStage(ByVal k As Integer, ByVal i As Integer)
+            IsActive(i) = IsActive(k) : AxialForces(i) = AxialForces(k)
+            IsPrestressed(i) = IsPrestressed(k) : Prestress(i) = Prestress(k)
+            IsFixedatEnd(i) = IsFixedatEnd(k) : IsFixedatWall(i) = IsFixedatWall(k) : AutoLength(i) = AutoLength(k)
+            LiveLoads(i) = LiveLoads(k) : ThermalE(i) = ThermalE(k) : Temperature(i) = Temperature(k)
+            TreatSlabAsPlug(i) = TreatSlabAsPlug(k) : PaccidentH(i) = PaccidentH(k) : PaccidentY(i) = PaccidentY(k)
+            SoilReinfStageParam(i) = SoilReinfStageParam(k).Clone()
+        End Sub
 
 
     End Class
