@@ -42,11 +42,14 @@ Partial Friend Module BoreholeChartHelpers
         Public LabelGap As Double = 9
 #End Region
 
-        Sub New(ByVal GeneratingTemplateTag As Boolean)
+        Sub New(Optional ByVal GeneratingTemplateTag As Boolean = False)
             If GeneratingTemplateTag = True Then
                 Tag = ProjectModels.GeoBaseProjectInfo.GetNextTemplateTag()
             End If
 
+        End Sub
+        Public Sub SetTagByProj()
+            Tag = ProjectModels.GeoBaseProjectInfo.GetNextTemplateTag()
         End Sub
 
         Public Overloads Shared Sub SetDefaultTemplates(ByRef Templates As List(Of BoreholeTemplate), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal TagAsWell As Boolean)

@@ -146,6 +146,15 @@ Module JointStore
 
             writer.WriteEndElement()
         End Sub
+        Public Sub ReadFromXML(ByRef node As System.Xml.XmlNode)
+            'reads back what Write_To_XML writes
+            For Each childNode As System.Xml.XmlNode In node.ChildNodes
+                Select Case childNode.LocalName
+                    Case "Strength" : Me.Stiffness = CDbl(childNode.InnerText)
+                    Case "Bearing" : Me.Strength = CDbl(childNode.InnerText)
+                End Select
+            Next
+        End Sub
 
         Public Sub CopyTo(ByRef F2 As JointStore.Frame_External_Resistance)
             If F2 Is Nothing Then F2 = New JointStore.Frame_External_Resistance

@@ -172,9 +172,9 @@ Module RedesignHelpers
                     Case ""
                         SLB_Smin = CDbl(node.InnerText)
                     Case ""
-                        ReadRebarXML(node, SLB_MaxBar)
+                        SlabDesign.ReadRebarXML(node, SLB_MaxBar)
                     Case ""
-                        ReadRebarXML(node, SLB_MinBar)
+                        SlabDesign.ReadRebarXML(node, SLB_MinBar)
                     Case ""
                         TB_Lmax = CDbl(node.InnerText)
                     Case ""
@@ -190,9 +190,9 @@ Module RedesignHelpers
                     Case ""
                         WL_SLW_DT = CDbl(node.InnerText)
                     Case ""
-                        ReadRebarXML(node, WL_MaxBar)
+                        SlabDesign.ReadRebarXML(node, WL_MaxBar)
                     Case ""
-                        ReadRebarXML(node, WL_MinBar)
+                        SlabDesign.ReadRebarXML(node, WL_MinBar)
                     Case ""
                         WL_SP_KeepWithinLimits = CBool(node.InnerText)
                     Case ""

@@ -38,6 +38,17 @@ Partial Module SlabDesign
         writer.WriteElementString(TextDecoder.Decode("", 58515), CType(bar.Standard, String))
         writer.WriteEndElement()
     End Sub
+    Public Sub ReadRebarXML(ByRef node As XmlNode, ByRef bar As Rebar)
+        'reads back what WriteRebarToXML writes
+        For Each child As XmlNode In node.ChildNodes
+            Select Case child.LocalName
+                Case TextDecoder.Decode("", 61457) : bar.Name = child.InnerText
+                Case TextDecoder.Decode("", 63180) : bar.Diameter = CDbl(child.InnerText)
+                Case TextDecoder.Decode("", 63716) : bar.SteelArea = CDbl(child.InnerText)
+                Case TextDecoder.Decode("", 58515) : bar.Standard = CInt(child.InnerText)
+            End Select
+        Next
+    End Sub
 
 #Region "#B Slab"
 
