@@ -183,8 +183,8 @@ Partial Module BuildingModel
                             It = It + 1
                             ReDim Preserve HRef(0 To It)
                             ReDim Preserve eRef(0 To It)
-                            HRef(It) = pWALL(I).RES(J).EarthquakeM.Beta
-                            eRef(It) = pWALL(I).RES(J).EarthquakeM.HorizontalStrain
+                            HRef(It) = pWALL(I).RES(J).Damage.Beta
+                            eRef(It) = pWALL(I).RES(J).Damage.HorizontalStrain
 
                         Next J
                     End If
@@ -199,8 +199,8 @@ Partial Module BuildingModel
                         It = It + 1
                         ReDim Preserve HRef(0 To It)
                         ReDim Preserve eRef(0 To It)
-                        HRef(It) = pWALL(I).RES(J).EarthquakeM.Beta
-                        eRef(It) = pWALL(I).RES(J).EarthquakeM.HorizontalStrain
+                        HRef(It) = pWALL(I).RES(J).Damage.Beta
+                        eRef(It) = pWALL(I).RES(J).Damage.HorizontalStrain
                     End If
                 Next I
 
@@ -217,7 +217,7 @@ Partial Module BuildingModel
                 For I = 0 To N
                     If pWALL(I).LoadBearingType = 1 Then
                         For J = 0 To pWALL(I).RES.Count - 1
-                            If pWALL(I).RES(J).EarthquakeM.Beta < 0 Then It = It + 1 : ReDim Preserve HRef(0 To It) : ReDim Preserve eRef(0 To It) : HRef(It) = Abs(pWALL(I).RES(J).EarthquakeM.Beta) : eRef(It) = pWALL(I).RES(J).EarthquakeM.HorizontalStrain
+                            If pWALL(I).RES(J).Damage.Beta < 0 Then It = It + 1 : ReDim Preserve HRef(0 To It) : ReDim Preserve eRef(0 To It) : HRef(It) = Abs(pWALL(I).RES(J).Damage.Beta) : eRef(It) = pWALL(I).RES(J).Damage.HorizontalStrain
                         Next J
                     End If
                 Next I
@@ -229,7 +229,7 @@ Partial Module BuildingModel
                     If pWALL(I).LoadBearingType = 1 Then
                         K = Min(ActivePointI, pWALL(I).RES.Count - 1)
                         J = K
-                        If pWALL(I).RES(J).EarthquakeM.Beta < 0 Then It = It + 1 : ReDim Preserve HRef(0 To It) : ReDim Preserve eRef(0 To It) : HRef(It) = Abs(pWALL(I).RES(J).EarthquakeM.Beta) : eRef(It) = pWALL(I).RES(J).EarthquakeM.HorizontalStrain
+                        If pWALL(I).RES(J).Damage.Beta < 0 Then It = It + 1 : ReDim Preserve HRef(0 To It) : ReDim Preserve eRef(0 To It) : HRef(It) = Abs(pWALL(I).RES(J).Damage.Beta) : eRef(It) = pWALL(I).RES(J).Damage.HorizontalStrain
                     End If
                 Next I
 

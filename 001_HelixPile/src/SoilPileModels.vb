@@ -116,6 +116,23 @@ Module SoilPileModels
             Next
 
         End Sub
+        ''' <summary>
+        ''' Copies the record into S2, which is created when Nothing. The points are cloned, so
+        ''' later edits to either record stay separate.
+        ''' </summary>
+        Public Sub CopyTo(ByRef S2 As BoreholeData)
+            If S2 Is Nothing Then S2 = New BoreholeData
+            S2.Name = Name
+            S2.MyDate = MyDate
+            S2.MyOperator = MyOperator
+            S2.MyCompany = MyCompany
+            S2.WaterEL = WaterEL
+            S2.nEfficiency = nEfficiency
+            S2.TopEL = TopEL
+            S2.TYPE = TYPE
+            S2.Points = New List(Of SptPoint)
+            If Points IsNot Nothing Then S2.Points = SptPoint.CloneList(Points)
+        End Sub
         Public Sub InsertPoint(ByRef i As Integer, ByRef Z As Double)
             Try
                 If i < 0 Then Exit Sub

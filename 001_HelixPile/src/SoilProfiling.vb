@@ -451,8 +451,8 @@ Module SoilProfiling
 
                         newPoint.StartDepth = SoilLog.LogPoints(i).StartDepth
                         newPoint.EndDepth = SoilLog.LogPoints(i).EndDepth
-                        newPoint.ConeResistance = SoilLog.LogPoints(i).a.a
-                        newPoint.SleeveFriction = SoilLog.LogPoints(i).a.b
+                        newPoint.ConeResistance = SoilLog.LogPoints(i).Correlations.ConeResistance
+                        newPoint.SleeveFriction = SoilLog.LogPoints(i).Correlations.SleeveFriction
 
                         newPoint.LayerSoil.qC = newPoint.ConeResistance
                         newPoint.LayerSoil.qS = newPoint.SleeveFriction

@@ -496,5 +496,40 @@ Partial Module SoilSpringSetup
         End If
     End Sub
 
+    ''' <summary>
+    ''' The force of the spring pressures R of stage iMat between node iTop and node iBot: each
+    ''' element adds the mean of its B value at the top and A value at the bottom times its height.
+    ''' iPhase 0 or less takes the active side and above 0 the passive side, as MultiplyWallSpringR
+    ''' does.
+    ''' </summary>
+    Public Function Integrate_PressuresR(ByRef r As WallAnalysis.WallSolver, ByVal iMat As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal iPhase As Integer) As Double
+        Dim total As Double = 0.0
+        For i As Integer = iTop To iBot - 1
+            If iPhase <= 0 Then
+                total += 0.5 * (r.ActiveSpringsB(i).R(iMat) + r.ActiveSpringsA(i + 1).R(iMat)) * (r.RES.EL(i) - r.RES.EL(i + 1))
+            Else
+                total += 0.5 * (r.PassiveSpringsB(i).R(iMat) + r.PassiveSpringsA(i + 1).R(iMat)) * (r.RES.EL(i) - r.RES.EL(i + 1))
+            End If
+        Next
+        Return total
+    End Function
+
+    ''' <summary>
+    ''' The force of the spring pressures that Drive_KaMult scales, for side SoilSide between node
+    ''' iTop and node iBot; DrivingSide -1 takes the active springs and any other value the passive
+    ''' ones.
+    ''' </summary>
+    Public Function Integrate_ActivePressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer) As Double
+        Dim total As Double = 0.0
+        For i As Integer = iTop To iBot - 1
+            If DrivingSide = -1 Then
+                total += 0.5 * (BlockModel.ActiveSpringsB(i).Pressure(SoilSide) + BlockModel.ActiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
+            Else
+                total += 0.5 * (BlockModel.PassiveSpringsB(i).Pressure(SoilSide) + BlockModel.PassiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
+            End If
+        Next
+        Return total
+    End Function
+
 
 End Module

@@ -1358,6 +1358,12 @@ Module StrutFunctions
 
     Public Class StrutSection
         Public name As String
+        ''' <summary>
+        ''' Values of a support's StrutSectionType: 0 takes the support's own section (Corners),
+        ''' as the strength check reads it; another value the main strut section of its hanger.
+        ''' </summary>
+        Public Const SPECIFIED As Integer = 0
+        Public Const GENERAL As Integer = 1
         Public IsDoubleMember As Boolean
         Public UnbracedLength As Double
         Public Hspace As Double

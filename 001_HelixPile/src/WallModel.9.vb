@@ -191,6 +191,11 @@ Partial Friend Module WallModel
         Public TOP_CONNECTED_ITEM_TAG As String = ""
         Public BOT_CONNECTION_TYPE As Integer = 0
         Public BOT_CONNECTED_ITEM_TAG As String = ""
+        ''' <summary>
+        ''' Connection type of an end that meets another wall element (its tag in *_CONNECTED_ITEM_TAG);
+        ''' the model importer joins such ends to the named element.
+        ''' </summary>
+        Public Const ConnectionTypeItem As Integer = 2
 
         Public Const FixityNone As Integer = 0
         Public Const FixityFixed As Integer = 1

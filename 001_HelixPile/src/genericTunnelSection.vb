@@ -570,7 +570,7 @@ Partial Class genericTunnelSection
             For i = 0 To ExternalSections.Count - 1
                 For j = 0 To ExternalSections(i).Items.Count - 1
                     If a - Me.Areas.Count = k Then
-                        b = ExternalSections(i).Items(j).MaterialIndex
+                        b = ExternalSections(i).Items(j).Index
                         If c Then
                             Return ExternalSections(i).Segment.Nodes
                         Else
@@ -585,7 +585,7 @@ Partial Class genericTunnelSection
             For i = 0 To InternalSections.Count - 1
                 For j = 0 To InternalSections(i).Items.Count - 1
                     If a - Me.Areas.Count - s = k Then
-                        b = InternalSections(i).Items(j).MaterialIndex
+                        b = InternalSections(i).Items(j).Index
                         If c Then
                             Return InternalSections(i).Segment.Nodes
                         Else

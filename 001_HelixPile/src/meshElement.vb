@@ -358,6 +358,17 @@ Class meshElement
     End Sub
 
 
+    ''' <summary>
+    ''' Writes this element as a pile beam between Nodei and Nodej through the section's own recorder.
+    ''' </summary>
+    Public Sub recordElement(ByRef section As Section)
+        section.elementRecorder(id, Nodei, Nodej)
+    End Sub
+
+    Public Sub recordElement3D(ByRef section As Section, ByVal geotrid As Integer)
+        section.elementRecorder3D(id, Nodei, Nodej, geotrid)
+    End Sub
+
     Public Sub recordtrapezoidalLoad()
 
         ' With no loads in Py nothing is written.
