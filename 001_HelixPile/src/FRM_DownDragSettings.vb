@@ -14,7 +14,7 @@ Public Class FRM_DownDragSettings
                 For i = 1 To MOD_3D_Project.DesignSections(iu).Stages.Count - 1
                     GetForm(MOD_3D_Project.DesignSections(iu).Stages(i).d.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(i).d)
                 Next
-                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(iu), True)
+                MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(iu), True)
                 MOD_DesignSection.ExamineAllLinks(iu, MOD_3D_Project.DesignSections())
             End If
             If ChkAllSections.Checked Then
@@ -22,7 +22,7 @@ Public Class FRM_DownDragSettings
                     For i = 1 To MOD_3D_Project.DesignSections(ii).Stages.Count - 1
                         GetForm(MOD_3D_Project.DesignSections(ii).Stages(i).d.DownDragSettings, MOD_3D_Project.DesignSections(ii).Stages(i).d)
                     Next
-                    ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(ii), True)
+                    MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(ii), True)
                 Next
             End If
         End If

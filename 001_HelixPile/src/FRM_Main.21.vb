@@ -445,7 +445,7 @@ Partial Public Class FRM_Main
         Dim mydialog As New CptForm(IndexSelected)
 
         If mydialog.GetvaluesB Then
-            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
+            MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Update_CPTListElegant(Me.CptComboBox, CountryLookup.Project3D.CPTRecords)
         End If
 
@@ -465,7 +465,7 @@ Partial Public Class FRM_Main
         Try
             Dim mydialog As New FRM_Select_SoilCode(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, UnitConversions.SelectedLoadCase)
             If mydialog.GetVals Then
-                ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
+                MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
             End If
         Catch ex As Exception
         End Try
@@ -501,7 +501,7 @@ Partial Public Class FRM_Main
         Me.CodeDropDown.SmallImages.SetImage(CType(0, Elegant.Ui.RibbonGroupState), Me.CodeButton.SmallImages.GetImage(CType(0, Elegant.Ui.RibbonGroupState)))
         Me.CodeDropDown.LargeImages.SetImage(CType(0, Elegant.Ui.RibbonGroupState), Me.CodeButton.LargeImages.GetImage(CType(0, Elegant.Ui.RibbonGroupState)))
         SummaryTableBuilder.AnalisysCodeSelection(bh, cc4, AnswerD2, hr, gr, UnitConversions.SelectedLoadCase)
-        ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
+        MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
 
         Me.AnalysisLabel.Text = Me.AnalysisLabel.Tag & en_passant
         refreshViews()

@@ -213,7 +213,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_Helical_Click(a As Object, b As EventArgs) Handles HelicalButton.Click
 
         If New FRM_Helical(0, SelectedLoadCase).GetValues Then
-            Call ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections)
+            Call MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections)
         End If
 
         FirstDigit = eForm.FRM_Helical

@@ -370,7 +370,7 @@ RefreshAll:
             g = CInt(sender.Tag)
             For x = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(x).PassStructuralCodeSettingsToDS(g, True, y, CountryLookup.Project3D)
-                ResetCalculatedDesignSection(CountryLookup.Project3D.DesignSections(x), False)
+                SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.Project3D.DesignSections(x), False)
             Next
         Catch ex As Exception
         End Try

@@ -300,7 +300,7 @@ Public Class FRM_MultipleSelect
             If RadioLineLoads.Checked Then
                 CountryLookup.DesignSections(nSection).LineLoads.RemoveAt(i)
                 mStages = CountryLookup.DesignSections(nSection).Stages()
-                ResetCalculated(mStages, LineLoads(i), True)
+                SummaryTableBuilder.ResetCalculated(mStages, LineLoads(i), True)
                 Exit Sub
             End If
             '
@@ -309,14 +309,14 @@ Public Class FRM_MultipleSelect
                 ' 
                 NewSupport.Erase_HelicalSupport(HelicalSupports(i), CountryLookup.DesignSections(nSection).Anchors3, CountryLookup.DesignSections(nSection), True)
                 mStages = CountryLookup.DesignSections(nSection).Stages()
-                ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
+                SummaryTableBuilder.ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
                 Exit Sub
             End If
             '
             If RadioSurcharges.Checked Then
                 CountryLookup.DesignSections(nSection).Surcharges.RemoveAt(i)
                 mStages = CountryLookup.DesignSections(nSection).Stages()
-                ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
+                SummaryTableBuilder.ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
                 Exit Sub
             End If
         Else

@@ -24,7 +24,7 @@ Public Class FRM_PilePlugging
                 For staNO = 0 To CountryLookup.DesignSections(parentDS).Stages.Count - 1
                     GetForm(CountryLookup.DesignSections(parentDS).Stages(staNO).GeneralInfo)
                 Next
-                ResetCalculatedDesignSection(CountryLookup.DesignSections(parentDS), False)
+                SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.DesignSections(parentDS), False)
                 MOD_DesignSection.ExamineAllLinks(parentDS, CountryLookup.DesignSections)
             End If
             'APPLY to All Design Sections
@@ -33,7 +33,7 @@ Public Class FRM_PilePlugging
                     For staNO = 0 To CountryLookup.DesignSections(ip).Stages.Count - 1
                         GetForm(CountryLookup.DesignSections(ip).Stages(staNO).GeneralInfo)
                     Next
-                    ResetCalculatedDesignSection(CountryLookup.DesignSections(ip), False)
+                    SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.DesignSections(ip), False)
                 Next
             End If
         End If

@@ -17,7 +17,7 @@ Public Class FRM_Select_SoilCode
         ShowDialog()
         If GetVals Then
             GetFRMvalues(MyN)
-            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
+            MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
         End If
     End Sub
     Public Sub New(MyN As Integer, nDES1 As Integer, ByRef ForceCodeB As Boolean, ByRef CodeIndex As Integer, ByRef CaseIndex As Integer)
@@ -32,7 +32,7 @@ Public Class FRM_Select_SoilCode
         ShowDialog()
         If GetVals Then
             GetFRMvalues(MyN)
-            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
+            MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
         End If
     End Sub
 

@@ -31,7 +31,7 @@ Public Class FRM_UpliftConeMethods
         Else
             GetFRM(DS.Stages(StageIndex).GeneralInfo)
         End If
-        ResetCalculatedDesignSection(DS, False)
+        SummaryTableBuilder.ResetCalculatedDesignSection(DS, False)
 
     End Sub
     Private Sub UpdateFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)

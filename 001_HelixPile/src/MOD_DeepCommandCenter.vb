@@ -65,7 +65,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
             ApplyWaterTidalConditions(DS(jDS), MyChoice, iST1, iST2)
 
-            ResetCalculatedDesignSection(DS(jDS), False)
+            MOD_DesignSection.ResetCalculatedDesignSection(DS(jDS), False)
 
 
             ' The parent was already updated above, so it is skipped here to avoid a second write
@@ -75,7 +75,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                 If DS(iDS).LinkToDesignSection Then
                     If DS(iDS).LinkIndex = DSindex Then
                         ApplyWaterTidalConditions(DS(iDS), MyChoice, iST1, iST2)
-                        ResetCalculatedDesignSection(DS(iDS), False)
+                        MOD_DesignSection.ResetCalculatedDesignSection(DS(iDS), False)
                     End If
                 End If
             Next
@@ -113,14 +113,14 @@ Public DeepCommandCenter As New DeepCommandCenters
 
             ApplyWaveFloodingConditions(DS(jDS), MyChoice, iST1, iST2)
 
-            ResetCalculatedDesignSection(DS(jDS), False)
+            MOD_DesignSection.ResetCalculatedDesignSection(DS(jDS), False)
 
             For iDS As Integer = 0 To DS.GetUpperBound(0)
                 If iDS = jDS Then Continue For
                 If DS(iDS).LinkToDesignSection Then
                     If DS(iDS).LinkIndex = DSindex Then
                         ApplyWaveFloodingConditions(DS(iDS), MyChoice, iST1, iST2)
-                        ResetCalculatedDesignSection(DS(iDS), False)
+                        MOD_DesignSection.ResetCalculatedDesignSection(DS(iDS), False)
                     End If
                 End If
             Next
@@ -156,7 +156,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
             ApplyFlowFloodingConditions(DS(jDS), MyChoice, iST1, iST2)
 
-            ResetCalculatedDesignSection(DS(jDS), False)
+            MOD_DesignSection.ResetCalculatedDesignSection(DS(jDS), False)
 
 
             For iDS As Integer = 0 To DS.GetUpperBound(0)
@@ -164,7 +164,7 @@ Public DeepCommandCenter As New DeepCommandCenters
                 If DS(iDS).LinkToDesignSection Then
                     If DS(iDS).LinkIndex = DSindex Then
                         ApplyFlowFloodingConditions(DS(iDS), MyChoice, iST1, iST2)
-                        ResetCalculatedDesignSection(DS(iDS), False)
+                        MOD_DesignSection.ResetCalculatedDesignSection(DS(iDS), False)
                     End If
                 End If
             Next

@@ -203,19 +203,19 @@ Partial Module MOD_DesignSection
 
             Select Case MySP(i).MyPile.GeneralType
                 Case PileGeneralType.HelicalPile
-                    MySP(i).Draw(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, 0, 0, 0)
-                    MySP(i).ControlResultDrawingsPlates(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+                    MySP(i).Draw(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, 0, 0, 0)
+                    MySP(i).ControlResultDrawingsPlates(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
                 Case PileGeneralType.DrivenPile
-                    MySP(i).MyPile.drawNH(g, NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
-                    MySP(i).ControlResultDrawingsPlatesNH(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+                    MySP(i).MyPile.drawNH(g, ModMain.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
+                    MySP(i).ControlResultDrawingsPlatesNH(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
                 Case PileGeneralType.StoneColumn
-                    MySP(i).MyPile.drawStoneColumn(g, Project3D.StoneColumnSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
+                    MySP(i).MyPile.drawStoneColumn(g, MOD_3D_Project.Project3D.StoneColumnSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
 
                     'Draw stress check graph
                     If ShowStressCheckB AndAlso (DS.IsCalculated And DS.Stages(StageCur).IsCalculated) Then _
                                 MySP(i).MyPile.drawStoneColumnStressCheck(g, MySP(i).MyRes, StageCur, MyXo, MyYo, MyG, MyFont)
 
-                    MySP(i).ControlResultDrawingsPlatesNH(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+                    MySP(i).ControlResultDrawingsPlatesNH(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
             End Select
 
             'Draw corrosion model

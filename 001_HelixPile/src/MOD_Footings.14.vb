@@ -11,7 +11,7 @@ Partial Module MOD_Footings
                 Select Case MyPile.MyPile.GeneralType
                     Case 0
                         Dim dummy As Boolean = False
-                        MyPile.MyPile.drawNH(g, NonHelicalSections, MyN, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, W, ResultOpt, MyFont, False, dummy, 0, 0, 0)
+                        MyPile.MyPile.drawNH(g, ModMain.NonHelicalSections, MyN, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, W, ResultOpt, MyFont, False, dummy, 0, 0, 0)
                         If Me.UseHeaderPlate Then
                             If MyPile.IsActive(MyN) = True Then
                                 ' The plan angle in degrees is converted to radians, and its
@@ -28,7 +28,7 @@ Partial Module MOD_Footings
                         MyPile.Draw(g, HA(MyPile.MyPile.Index), MyN, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, W, ResultOpt, MyFont, UseHeaderPlate, EmbedmentIntoCap, PlateB, PlateT)
                     Case 2
                         Dim dummy As Boolean = False
-                        MyPile.MyPile.drawStoneColumn(g, Project3D.StoneColumnSections, MyN, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, W, ResultOpt, MyFont, False, dummy, 0, 0, 0)
+                        MyPile.MyPile.drawStoneColumn(g, MOD_3D_Project.Project3D.StoneColumnSections, MyN, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, W, ResultOpt, MyFont, False, dummy, 0, 0, 0)
                 End Select
                 If DrawNameAtBottom Then
                     ' The name goes 15 pixels below the tip. Model Y is measured down from Ymax

@@ -227,11 +227,11 @@ Module MOD_SlabStripGenerator
             Select Case F.PreferredReinforcements.Category
                 Case ePileCapStripMode.AutoPileDiameterPlus
                     Dim pD As Double
-                    pD = F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, Project3D.GeneralInfo)
+                    pD = F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo)
                     ' Round to 3 decimals. Example: T 0.9 with diameter 0.4567 gives 1.357.
                     GetPileStripWidth = Math.Round(F.T + pD, 3)
                 Case ePileCapStripMode.AutoPileDiameter
-                    GetPileStripWidth = Math.Round(F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, Project3D.GeneralInfo), 3)
+                    GetPileStripWidth = Math.Round(F.Piles(iPILE).MyPile.MyPile.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo), 3)
                 Case ePileCapStripMode.UseBaseWidth
                     GetPileStripWidth = F.T
                 Case ePileCapStripMode.UseUserSelected

@@ -9,11 +9,11 @@ Partial Friend Module SlopeStability
         Else
             Select Case Stage.CoeffType
                 Case 1
-                    kprankine = Caquot_Kp(frictionAngle, 0, 0, False, False)
-                    kpString = GetKpString(ChrW(913) & "Kp = ", frictionAngle, 0, 0, 0, 0, True)
+                    kprankine = EarthPressure.Caquot_Kp(frictionAngle, 0, 0, False, False)
+                    kpString = EarthPressure.GetKpString(ChrW(913) & "Kp = ", frictionAngle, 0, 0, 0, 0, True)
                 Case Else
-                    kprankine = Kp_ButteeTable(0, 0, frictionAngle, False, True)
-                    kpString = GetKpString(ChrW(913) & "Kp = ", frictionAngle, 0, 0, 0, 0, True)
+                    kprankine = EarthPressure.Kp_ButteeTable(0, 0, frictionAngle, False, True)
+                    kpString = EarthPressure.GetKpString(ChrW(913) & "Kp = ", frictionAngle, 0, 0, 0, 0, True)
             End Select
         End If
 

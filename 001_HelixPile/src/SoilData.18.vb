@@ -210,7 +210,7 @@ Partial Public Class SoilData
         End If
         Dim k = MsgBox(msg, MsgBoxStyle.YesNo, ttl)
         If k = 6 Then
-            Call ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
+            Call MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Try
                 Call Global.HelixPile.EarthPressure.ResetSoilsToRankine(_layers)
             Catch ex As Exception

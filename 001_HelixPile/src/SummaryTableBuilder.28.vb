@@ -284,14 +284,14 @@ ByRef wphideg As Double, ByRef angle As Double) As Double
         Select Case Fr.PP
 
             Case 3
-                KpT = Lancellota_Kp(cPHIrad, cdelta, cd, True, TperNet, lNaultLan, wphideg)
+                KpT = EarthPressure.Lancellota_Kp(cPHIrad, cdelta, cd, True, TperNet, lNaultLan, wphideg)
                 If angle <> BinaryResources.GetDouble(12) Then
                     Dim k As New KpFactorModule.InclinedWallKpCalculator
                     KpT = k.Adjust_Kp_InclinedWall(KpT, cPHIrad, angle, True)
                 End If
 
             Case 1
-                KpT = Kp_ButteeTable(cdelta, cd, cPHIrad, True, True)
+                KpT = EarthPressure.Kp_ButteeTable(cdelta, cd, cPHIrad, True, True)
 
                 If angle <> BinaryResources.GetDouble(12) Then
                     Dim k As New KpFactorModule.InclinedWallKpCalculator
@@ -299,7 +299,7 @@ ByRef wphideg As Double, ByRef angle As Double) As Double
                 End If
 
             Case 2
-                KpT = Kp_CaquotKerisel(cPHIrad, cd, cdelta, True, TperNet)
+                KpT = EarthPressure.Kp_CaquotKerisel(cPHIrad, cd, cdelta, True, TperNet)
                 If angle <> BinaryResources.GetDouble(12) Then
                     Dim k As New KpFactorModule.InclinedWallKpCalculator
                     KpT = k.Adjust_Kp_InclinedWall(KpT, cPHIrad, angle, True)
@@ -317,7 +317,7 @@ ByRef wphideg As Double, ByRef angle As Double) As Double
                 KpT = Coulomb_Kp_DAS(cPHIrad, cdelta, angle, cd, True, TperNet, lNaultLan, wphideg)
 
             Case Else
-                KpT = Coulomb_Kp(cPHIrad, cdelta, angle, cd, True, TperNet, lNaultLan, wphideg)
+                KpT = EarthPressure.Coulomb_Kp(cPHIrad, cdelta, angle, cd, True, TperNet, lNaultLan, wphideg)
 
         End Select
 

@@ -15,10 +15,10 @@ Public Class FRM_LateralPileAnalysis
                 For IG = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                     GetDS_PY(CountryLookup.DesignSections(IG), iST)
                 Next
-                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
+                MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Else
                 GetDS_PY(CountryLookup.DesignSections(nDES), iST)
-                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
+                MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
             End If
         End If
     End Sub

@@ -289,7 +289,7 @@ Partial Public Class FRM_Main
 
 
                             CountryLookup.Project3D.DesignSections(i).TorqueFactorProfile = CountryLookup.Project3D.DesignSections(zIparent).TorqueFactorProfile
-                            ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(i), False)
+                            MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(i), False)
 
                         Next
                     End If
