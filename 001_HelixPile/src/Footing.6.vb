@@ -520,12 +520,12 @@ Partial Module MOD_Footings
                 Dim CSP1 As New ConcreteSection(1)
                 Dim cc As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
                 Call SectionModule.CopySections(ModMain.NonHelicalSections(cc).getConcreteSection, CSP1)
-                DET.GRP = New Drawing2D.GraphicsPath
+                DET.Outline = New Drawing2D.GraphicsPath
                 Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
-                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
-                Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.XScale, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
+                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.Outline)
+                Call DET.DrawPositionedRebarsRotated(g, DET.Rebars, False, x1, Y1, MyG.XScale, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
                 Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBeams, False, x1, Y1, MyG.XScale, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
             End If

@@ -331,7 +331,7 @@ Partial Friend Module FootingModule
                 If Not FD4.Element.Pile.IsHelical Then
 
                     FD4.Element.Pile.BottomEnd.Path.Reset()
-                    If Not FD4.ConcreteSectionDrawer.p Is Nothing Then FD4.Element.Pile.BottomEnd.Path.AddPath(FD4.ConcreteSectionDrawer.p, False)
+                    If Not FD4.ConcreteSectionDrawer.Outline Is Nothing Then FD4.Element.Pile.BottomEnd.Path.AddPath(FD4.ConcreteSectionDrawer.Outline, False)
                 End If
             Next
 

@@ -45,8 +45,8 @@ Module MOD_CPT_FHWA_GEC8_Method
         ''' </summary>
         Function Return_fsBase_FHWA(ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double) As Double
 
-            Dim fsBase As Double = CapMethodsFS(FHWA_GEC8_BaseLine).CapMethods(0).ReturnVal(qC, MyI)
-            Dim fsFull As Double = CapMethodsFS(FHWA_GEC8_UpperLimit).CapMethods(0).ReturnVal(qC, MyI)
+            Dim fsBase As Double = CapMethodsFS(FHWA_GEC8_BaseLine).ResistanceModels(0).ReturnVal(qC, MyI)
+            Dim fsFull As Double = CapMethodsFS(FHWA_GEC8_UpperLimit).ResistanceModels(0).ReturnVal(qC, MyI)
 
             Return fsBase + PercentP / 100.0 * (fsFull - fsBase)
         End Function
@@ -68,8 +68,8 @@ Module MOD_CPT_FHWA_GEC8_Method
 
             End If
 
-            Dim QTIP_BASE As Double = TipMethodsFS(GROUPCURVE1).CapMethods(0).ReturnVal(qC, MyI)
-            Dim QTIP_LIM As Double = TipMethodsFS(GROUPCURVE2).CapMethods(0).ReturnVal(qC, MyI)
+            Dim QTIP_BASE As Double = TipMethodsFS(GROUPCURVE1).ResistanceModels(0).ReturnVal(qC, MyI)
+            Dim QTIP_LIM As Double = TipMethodsFS(GROUPCURVE2).ResistanceModels(0).ReturnVal(qC, MyI)
 
             Return QTIP_BASE + (QTIP_LIM - QTIP_BASE) * PERCENTp / 100.0
 

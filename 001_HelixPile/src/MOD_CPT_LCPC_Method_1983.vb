@@ -240,15 +240,15 @@ Module MOD_CPT_LCPC_Method_1983
 
             Dim II As Integer = SelectSideCurve(SOILTYPE, PILETYPE, PILEMAT_EXT, DIAM, MyI)
 
-            ' Only the first entry of the selected curve's CapMethods is evaluated, with MyI
+            ' Only the first entry of the selected curve's ResistanceModels is evaluated, with MyI
             ' passed for unit handling.
-            Return CapMethodsFS(II).CapMethods(0).ReturnVal(qC, MyI)
+            Return CapMethodsFS(II).ResistanceModels(0).ReturnVal(qC, MyI)
         End Function
 
         Function Return_Qult(ByRef PILETYPE As Integer, ByRef qC As Double, ByRef SOILTYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' PILETYPE affects the tip result only through the group selection.
             Dim II As Integer = SelectTipCurve(SOILTYPE, PILETYPE)
-            Return TipMethodsFS(II).CapMethods(0).ReturnVal(qC, MyI)
+            Return TipMethodsFS(II).ResistanceModels(0).ReturnVal(qC, MyI)
         End Function
 
     End Class

@@ -159,13 +159,13 @@ Module MOD_CPT_LPC_Method
 
             If AC.Count > 1 Then
                 For i = 0 To AC.Count - 1
-                    Dim value As Double = CapMethodsFS(AC(i)).CapMethods(0).ReturnVal(qC, MyI)
+                    Dim value As Double = CapMethodsFS(AC(i)).ResistanceModels(0).ReturnVal(qC, MyI)
                     L1.Add(value)
                     fact += value
                 Next
                 fact /= AC.Count
             ElseIf AC.Count = 1 Then
-                fact = CapMethodsFS(AC(0)).CapMethods(0).ReturnVal(qC, MyI)
+                fact = CapMethodsFS(AC(0)).ResistanceModels(0).ReturnVal(qC, MyI)
             End If
 
             Return fact
@@ -185,7 +185,7 @@ Module MOD_CPT_LPC_Method
                     RESINDEX = Tip_SandGravel
             End Select
             If RESINDEX >= 0 Then
-                Return TipMethodsFS(RESINDEX).CapMethods(0).ReturnVal(qC, MyI)
+                Return TipMethodsFS(RESINDEX).ResistanceModels(0).ReturnVal(qC, MyI)
             End If
 
         End Function

@@ -218,11 +218,11 @@ Partial Module MOD_Footings
                 ' left with the plan path they already had.
                 If item.MyPile.MyPile.IsHelical = False Then
                     item.MyPile.MyPile.DetectPathPlan.GRP.Reset()
-                    If Not item.DET.GRP Is Nothing Then
-                        item.MyPile.MyPile.DetectPathPlan.GRP.AddPath(item.DET.GRP, False)
+                    If Not item.DET.Outline Is Nothing Then
+                        item.MyPile.MyPile.DetectPathPlan.GRP.AddPath(item.DET.Outline, False)
                     End If
                 Else
-                    If Not item.DET.GRP Is Nothing Then
+                    If Not item.DET.Outline Is Nothing Then
                     End If
                 End If
             Next

@@ -513,14 +513,14 @@ Partial Module MOD_Helical
 
                     'First generates the DEtailed Section
                     Dim MyDS As New SectionAnalysis.SectionState
-                    MyDS.GRP = New Drawing2D.GraphicsPath
+                    MyDS.Outline = New Drawing2D.GraphicsPath
                     MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
                     'Draw Concrete Section
-                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
+                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.Outline)
 
                     'Draw Rebars
-                    MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.XScale, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
+                    MyDS.DrawPositionedRebarsRotated(g, MyDS.Rebars, False, X2, Y2, MyG.XScale, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
 
                     'Draw Steel Sections
                     MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBeams, False, X2, Y2, MyG.XScale, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)

@@ -281,7 +281,7 @@ Partial Module Reports
                     ' The same scale is passed to Draw, so the drawing is fitted to the 700 by 350
                     ' pixel bitmap.
                     Dim sc As Double = MyDS.SetDrawScale(0, 0, hDraw, wDraw, myInfo)
-                    MyDS.Draw(g, False, True, sc, 0, 0, myInfo, MyDS.GRP, 0, False, True)
+                    MyDS.Draw(g, False, True, sc, 0, 0, myInfo, MyDS.Outline, 0, False, True)
                     .addImage(0, MyBmp)
                     SECTION_TEXT = C.ReturnQuickDescribeShape
                     If (SECTION_TEXT <> "") Then
@@ -358,8 +358,8 @@ Partial Module Reports
 
                 Dim WRstr1(,) As String
                 Dim WRwidths1() As Integer
-                If (MyDS.MyRB Is Nothing = False) Then
-                    If (MyDS.MyRB.Count >= 0) Then
+                If (MyDS.Rebars Is Nothing = False) Then
+                    If (MyDS.Rebars.Count >= 0) Then
                         MyDS.GenerateRebarTable(True, WRstr1, False)
                         ' One width of 120 per rebar table column. An upper bound of 4 gives 5
                         ' columns, 600 wide in total.
