@@ -254,7 +254,7 @@ Module MOD_GRPD_Design_Codes
             Dim Sxx As Double = c.Return_Sxx(False)
             ' The same modulus is passed for Sxc and Sxnc, so the Mdnc term drops out and the
             ' result is 1.6 fr Sxx whatever Mdnc is.
-            Return AASHTO_MinFactoredMoment_FromConcCracking(ModMain.Concrete.Item(c.ConcMatIndex).Fc, ModMain.Concrete.Item(c.ConcMatIndex).g, MyI, Sxx, Sxx, Mdnc)
+            Return AASHTO_MinFactoredMoment_FromConcCracking(ModMain.Concrete(c.ConcMatIndex).Fc, ModMain.Concrete(c.ConcMatIndex).g, MyI, Sxx, Sxx, Mdnc)
 
         End Function
         Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef fc As Double, ByRef gammac As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
