@@ -104,7 +104,7 @@ Partial Module PileAnalysisModule4
                         For subtip = SoilHeight_Index1 To SoilHeight_Index2
                             tip += 1
                             SoilType = CalcCPTTable.LogPoints(subtip).ReturnGeneralSoilType(CalcCPTTable.LogPoints(subtip).SBTn)
-                            A_Tip_U_Subtip(tip) = Gof.Return_qUlt(CalcCPTTable.LogPoints(subtip).Reading.Value, SoilType, Model.ProjectInfo)
+                            A_Tip_U_Subtip(tip) = Gof.Return_qUlt(CalcCPTTable.LogPoints(subtip).Correlations.ConeResistance, SoilType, Model.ProjectInfo)
                             If sseSetting.Soil_EstimateE_FromSPT = True Then
                                 E_tip_SubTips(tip) = CalcCPTTable.LogPoints(subtip).MeanEs
                             End If
@@ -139,7 +139,7 @@ Partial Module PileAnalysisModule4
 
                             SoilType = CalcCPTTable.LogPoints(subtip).ReturnGeneralSoilType(CalcCPTTable.LogPoints(subtip).SBTn)
 
-                            A_Tip_U_Subtip(tip) = Gof.Return_qUlt(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subtip).Reading.Value, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper)
+                            A_Tip_U_Subtip(tip) = Gof.Return_qUlt(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subtip).Correlations.ConeResistance, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper)
                             If sseSetting.Soil_EstimateE_FromSPT = True Then
                                 E_tip_SubTips(tip) = CalcCPTTable.LogPoints(subtip).MeanEs
                             End If
@@ -250,7 +250,7 @@ Partial Module PileAnalysisModule4
 
                             SoilType = CalcCPTTable.LogPoints(subtip).ReturnGeneralSoilType(CalcCPTTable.LogPoints(subtip).SBTn)
 
-                            A_Tip_U_Subtip(tip) = Gof.Return_Qult(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subtip).Reading.Value, SoilType, Model.ProjectInfo)
+                            A_Tip_U_Subtip(tip) = Gof.Return_Qult(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subtip).Correlations.ConeResistance, SoilType, Model.ProjectInfo)
 
                             If sseSetting.Soil_EstimateE_FromSPT = True Then
                                 E_tip_SubTips(tip) = CalcCPTTable.LogPoints(subtip).MeanEs
@@ -299,8 +299,8 @@ Partial Module PileAnalysisModule4
 
                             For subtip = SoilHeight_Index_Top To SoilHeight_Index_Bot
                                 tip += 1
-                                su(tip) = CalcCPTTable.LogPoints(subtip).Reading.Value
-                                Ztipsu(tip) = CalcCPTTable.LogPoints(subtip).Reading.Depth
+                                su(tip) = CalcCPTTable.LogPoints(subtip).Correlations.ConeResistance
+                                Ztipsu(tip) = CalcCPTTable.LogPoints(subtip).EndDepth
 
                                 If sseSetting.Soil_EstimateE_FromSPT = True Then
                                     E_tip_SubTips(tip) = CalcCPTTable.LogPoints(subtip).MeanEs
@@ -424,7 +424,7 @@ Partial Module PileAnalysisModule4
                             Zhelix_deep = Math.Max(BinaryResources.GetDouble(8), Zhelix_top - BinaryResources.GetDouble(93) * pile_Diamter * Math.Abs(Math.Sin(debug_file.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))))
                             Zhelix_deep_index = CalcCPTTable.FindIndexAtDepth(Zhelix_deep)
                             CalcCPTTable.Findaverage_qt(Zhelix_deep, Zhelix_top, qt_average_deep)
-                            Dim Tip_depth As Double = CalcCPTTable.LogPoints(SoilHeight_Index).Reading.Depth
+                            Dim Tip_depth As Double = CalcCPTTable.LogPoints(SoilHeight_Index).EndDepth
                             Dim tip_clay As Boolean = False
                             Dim su_tip As Double = BinaryResources.GetDouble(8)
                             If SoilHeight_Index >= 0 Then
@@ -536,7 +536,7 @@ Partial Module PileAnalysisModule4
                         For subshaft = SoilHeight_Index1 To SoilHeight_Index2
                             shaft += 1
                             SoilType = CalcCPTTable.LogPoints(subshaft).ReturnGeneralSoilType(CalcCPTTable.LogPoints(subshaft).SBTn)
-                            Shaft_Qult(shaft) = Gof.Return_qUlt(CalcCPTTable.LogPoints(subshaft).Reading.Value, SoilType, Model.ProjectInfo)
+                            Shaft_Qult(shaft) = Gof.Return_qUlt(CalcCPTTable.LogPoints(subshaft).Correlations.ConeResistance, SoilType, Model.ProjectInfo)
                             If sseSetting.Soil_EstimateE_FromSPT = True Then
                                 Shaft_Es(shaft) = CalcCPTTable.LogPoints(subshaft).MeanEs
                             End If
@@ -550,7 +550,7 @@ Partial Module PileAnalysisModule4
                         For subshaft = SoilHeight_Index1 To SoilHeight_Index2
                             shaft += 1
                             CalcCPTTable.LogPoints(subshaft).ReturnGeneralSoilType(CalcCPTTable.LogPoints(subshaft).SBTn)
-                            Shaft_Qult(shaft) = Gof.Return_qUlt(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subshaft).Reading.Value, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper)
+                            Shaft_Qult(shaft) = Gof.Return_qUlt(debug_file.PileInstallMethod, CalcCPTTable.LogPoints(subshaft).Correlations.ConeResistance, Model.ProjectInfo, sseSetting.CPT_fs_PercentToUpper)
                             If sseSetting.Soil_EstimateE_FromSPT = True Then
                                 Shaft_Es(shaft) = CalcCPTTable.LogPoints(subshaft).MeanEs
                             End If
