@@ -199,10 +199,10 @@ Partial Module PileAnalysisModule4
 
             Dim H As Double = Math.Max((EmbSTART - LF), 0)
 
-            Analize.Sub_NY = Nothing
-            Analize.Sub_NPg = Nothing
-            Analize.Sub_NPq = Nothing
-            Analize.Sub_lt = Nothing
+            Analize.DepthCapacity1 = Nothing
+            Analize.DepthCapacity3 = Nothing
+            Analize.DepthCapacity2 = Nothing
+            Analize.Depths = Nothing
 
             Dim RRPELIK(Piles.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
 
@@ -238,17 +238,17 @@ Partial Module PileAnalysisModule4
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.Sub_NY(coun2)
-                    ReDim Preserve Analize.Sub_NPg(coun2)
-                    ReDim Preserve Analize.Sub_NPq(coun2)
-                    ReDim Preserve Analize.Sub_WO(coun2)
-                    ReDim Preserve Analize.Sub_lt(coun2)
+                    ReDim Preserve Analize.DepthCapacity1(coun2)
+                    ReDim Preserve Analize.DepthCapacity3(coun2)
+                    ReDim Preserve Analize.DepthCapacity2(coun2)
+                    ReDim Preserve Analize.DepthCapacity4(coun2)
+                    ReDim Preserve Analize.Depths(coun2)
 
-                    Analize.Sub_lt(coun2) = LF + i
-                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
-                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+                    Analize.Depths(coun2) = LF + i
+                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
+                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
 
                     Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
 
@@ -258,33 +258,33 @@ Partial Module PileAnalysisModule4
                     Dim MyTemp As Double = 0
 
                     If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
-                        Analize.Sub_NY(coun2) = Math.Min(Analize.Sub_NY(coun2), MyTemp)
+                        Analize.DepthCapacity1(coun2) = Math.Min(Analize.DepthCapacity1(coun2), MyTemp)
                     Else
 
                     End If
 
                 Next
 
-                EndDepth = Analize.Sub_lt.GetUpperBound(0)
+                EndDepth = Analize.Depths.GetUpperBound(0)
 
-                If Analize.Sub_lt(EndDepth) < H Then
+                If Analize.Depths(EndDepth) < H Then
 
                     Piles.Lfix = Otp
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.Sub_NY(coun2)
-                    ReDim Preserve Analize.Sub_NPg(coun2)
-                    ReDim Preserve Analize.Sub_NPq(coun2)
-                    ReDim Preserve Analize.Sub_WO(coun2)
-                    ReDim Preserve Analize.Sub_lt(coun2)
+                    ReDim Preserve Analize.DepthCapacity1(coun2)
+                    ReDim Preserve Analize.DepthCapacity3(coun2)
+                    ReDim Preserve Analize.DepthCapacity2(coun2)
+                    ReDim Preserve Analize.DepthCapacity4(coun2)
+                    ReDim Preserve Analize.Depths(coun2)
 
-                    Analize.Sub_lt(coun2) = Otp
-                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
-                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+                    Analize.Depths(coun2) = Otp
+                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
+                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
 
                     Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
 
@@ -294,7 +294,7 @@ Partial Module PileAnalysisModule4
                     Dim MyTemp As Double = 0
 
                     If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
-                        Analize.Sub_NY(coun2) = Math.Min(Analize.Sub_NY(coun2), MyTemp)
+                        Analize.DepthCapacity1(coun2) = Math.Min(Analize.DepthCapacity1(coun2), MyTemp)
                     Else
 
                     End If
@@ -310,40 +310,40 @@ Partial Module PileAnalysisModule4
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.Sub_NY(coun2)
-                    ReDim Preserve Analize.Sub_NPg(coun2)
-                    ReDim Preserve Analize.Sub_NPq(coun2)
-                    ReDim Preserve Analize.Sub_WO(coun2)
-                    ReDim Preserve Analize.Sub_lt(coun2)
+                    ReDim Preserve Analize.DepthCapacity1(coun2)
+                    ReDim Preserve Analize.DepthCapacity3(coun2)
+                    ReDim Preserve Analize.DepthCapacity2(coun2)
+                    ReDim Preserve Analize.DepthCapacity4(coun2)
+                    ReDim Preserve Analize.Depths(coun2)
 
-                    Analize.Sub_lt(coun2) = LF + i
-                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
-                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+                    Analize.Depths(coun2) = LF + i
+                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
+                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
 
                 Next
 
-                EndDepth = Analize.Sub_lt.GetUpperBound(0)
+                EndDepth = Analize.Depths.GetUpperBound(0)
 
-                If Analize.Sub_lt(EndDepth) < H Then
+                If Analize.Depths(EndDepth) < H Then
 
                     Piles.Lfix = Otp
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
                     coun2 += 1
-                    ReDim Preserve Analize.Sub_NY(coun2)
-                    ReDim Preserve Analize.Sub_NPg(coun2)
-                    ReDim Preserve Analize.Sub_NPq(coun2)
-                    ReDim Preserve Analize.Sub_WO(coun2)
-                    ReDim Preserve Analize.Sub_lt(coun2)
+                    ReDim Preserve Analize.DepthCapacity1(coun2)
+                    ReDim Preserve Analize.DepthCapacity3(coun2)
+                    ReDim Preserve Analize.DepthCapacity2(coun2)
+                    ReDim Preserve Analize.DepthCapacity4(coun2)
+                    ReDim Preserve Analize.Depths(coun2)
 
-                    Analize.Sub_lt(coun2) = Otp
-                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
-                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
-                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
-                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+                    Analize.Depths(coun2) = Otp
+                    Analize.DepthCapacity1(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.DepthCapacity3(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.DepthCapacity2(coun2) = GeometryHelpers.Array_FindMin(Analize.u)
+                    Analize.DepthCapacity4(coun2) = GeometryHelpers.Array_FindMin(Analize.v)
 
                 End If
 
@@ -376,13 +376,13 @@ Partial Module PileAnalysisModule4
 
             For i As Integer = 0 To BoringPass
 
-                If Analize.Sub_NY(i) >= NeedAxial = True And Analize.Sub_NPq(i) >= NeedShear = True Then
+                If Analize.DepthCapacity1(i) >= NeedAxial = True And Analize.DepthCapacity2(i) >= NeedShear = True Then
 
-                    Piles.Lfix = Analize.Sub_lt(i) - LF
+                    Piles.Lfix = Analize.Depths(i) - LF
 
                     Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, Analize.MyXML, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
 
-                    If GeometryHelpers.Array_FindMin(Analize.StageNPq) > 0 Then
+                    If GeometryHelpers.Array_FindMin(Analize.u) > 0 Then
                         Exit For
 
                     End If

@@ -26,10 +26,10 @@ Partial Module PileAnalysisModule4
             Dim LfreeMaxHere As Double = Math.Max(LfreeMax - LfreeInitial, 0)
             Dim PileLength() As Double
 
-            H.PallMaxGEO = Nothing
-            H.PminGEO = Nothing
-            H.PileLengths = Nothing
-            GW.TorqueLengths = Nothing
+            H.DepthCapacity1 = Nothing
+            H.DepthCapacity2 = Nothing
+            H.Depths = Nothing
+            GW.TorqueDepths = Nothing
             Dim i As Integer
             ' With different plates, the spacings of every helix after the first are summed.
             If CountryLookup.HelicalAnchors(oPile.Index).UseDifferentPlates Then
@@ -64,18 +64,18 @@ Partial Module PileAnalysisModule4
                 End Try
                 i += 1
 
-                ReDim Preserve H.PallMaxGEO(i)
-                ReDim Preserve H.PminGEO(i)
+                ReDim Preserve H.DepthCapacity1(i)
+                ReDim Preserve H.DepthCapacity2(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.InstallationTorque(i)
+                ReDim Preserve GW.TorqueValues(i)
 
                 ' Stored as total length, free plus embedded.
                 PileLength(i) = LfreeInitial + Lsystem
                 ' The smallest value in PallGEO is the governing allowable for this length.
-                H.PallMaxGEO(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
-                H.PminGEO(i) = GeometryHelpers.Array_FindMin(H.u)
+                H.DepthCapacity1(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
+                H.DepthCapacity2(i) = GeometryHelpers.Array_FindMin(H.u)
                 Try
-                    GW.InstallationTorque(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
+                    GW.TorqueValues(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
                 Catch EX As Exception
                 End Try
 
@@ -94,22 +94,22 @@ Partial Module PileAnalysisModule4
 
                 CalculateCapacitiesForTorque(D, 0, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oPile, UW, H, UseNkIgnoreShaftResistance)
                 i += 1
-                ReDim Preserve H.PallMaxGEO(i)
-                ReDim Preserve H.PminGEO(i)
+                ReDim Preserve H.DepthCapacity1(i)
+                ReDim Preserve H.DepthCapacity2(i)
                 ReDim Preserve PileLength(i)
-                ReDim Preserve GW.InstallationTorque(i)
+                ReDim Preserve GW.TorqueValues(i)
 
                 PileLength(i) = LfixInitial
-                H.PallMaxGEO(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
-                H.PminGEO(i) = GeometryHelpers.Array_FindMin(H.u)
-                GW.InstallationTorque(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
+                H.DepthCapacity1(i) = GeometryHelpers.Array_FindMin(H.PallGEO)
+                H.DepthCapacity2(i) = GeometryHelpers.Array_FindMin(H.u)
+                GW.TorqueValues(i) = CalculateTorqueInstallation(0, CountryLookup.HelicalAnchors(oPile.Index), F, H.StageResults(0), oPile, UW, H)
             End If
 
-            ReDim GW.TorqueLengths(N)
+            ReDim GW.TorqueDepths(N)
 
             For i = 0 To N
-                GW.TorqueLengths(i) = PileLength(i)
-                GW.InstallationTorque(i) = GW.InstallationTorque(i)
+                GW.TorqueDepths(i) = PileLength(i)
+                GW.TorqueValues(i) = GW.TorqueValues(i)
             Next
 
         End Sub
@@ -140,10 +140,10 @@ Partial Module PileAnalysisModule4
             Dim oSoilSpecimens(Pile.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
 
             ' Cleared so each of these arrays grows from index 0 by ReDim Preserve.
-            CriticalValues.PallMaxGEO = Nothing
-            CriticalValues.PultMaxGEO = Nothing
-            CriticalValues.PminGEO = Nothing
-            CriticalValues.PileLengths = Nothing
+            CriticalValues.DepthCapacity1 = Nothing
+            CriticalValues.DepthCapacity3 = Nothing
+            CriticalValues.DepthCapacity2 = Nothing
+            CriticalValues.Depths = Nothing
 
             Dim j As Integer = -1
             Dim m As Integer
@@ -165,20 +165,20 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
                     j += 1
 
-                    ReDim Preserve CriticalValues.PallMaxGEO(j)
-                    ReDim Preserve CriticalValues.PultMaxGEO(j)
-                    ReDim Preserve CriticalValues.PminGEO(j)
-                    ReDim Preserve CriticalValues.VMaxGEO(j)
-                    ReDim Preserve CriticalValues.PileLengths(j)
+                    ReDim Preserve CriticalValues.DepthCapacity1(j)
+                    ReDim Preserve CriticalValues.DepthCapacity3(j)
+                    ReDim Preserve CriticalValues.DepthCapacity2(j)
+                    ReDim Preserve CriticalValues.DepthCapacity4(j)
+                    ReDim Preserve CriticalValues.Depths(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.PileLengths(j) = Lfree_Helical0 + Lsystem
-                    CriticalValues.PallMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.PultMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Depths(j) = Lfree_Helical0 + Lsystem
+                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
 
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.PminGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.VMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
+                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
 
                     PerformSettlementAnalysis(PYdata, Pile, F, FactorSet, CriticalValues, False, D)
 
@@ -188,7 +188,7 @@ Partial Module PileAnalysisModule4
                     Dim DesignResult_P_cr As Double = 0
                     ' The allowable is capped by the critical P-y design load whenever one is
                     ' found.
-                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.PallMaxGEO(j) = Math.Min(CriticalValues.PallMaxGEO(j), DesignResult_P_cr)
+                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.DepthCapacity1(j) = Math.Min(CriticalValues.DepthCapacity1(j), DesignResult_P_cr)
                     ' Pile.u at this length is kept per length as the pile-weight allowance used
                     ' in selection.
                     Pshear(j) = Pile.u
@@ -196,10 +196,10 @@ Partial Module PileAnalysisModule4
 
                 ' Floating-point stepping can stop short of LfreeHere; for example, LfreeHere 10
                 ' with DeltaL 3 stops at 9. The pass below then analyses the full length.
-                m = CriticalValues.PileLengths.GetUpperBound(0)
+                m = CriticalValues.Depths.GetUpperBound(0)
 
                 'WARNING
-                If CriticalValues.PileLengths(m) < Lfree_Helical0 + LfreeHere Then
+                If CriticalValues.Depths(m) < Lfree_Helical0 + LfreeHere Then
 
 
                     If Pile.PileInstallMethod = 3 Then
@@ -218,22 +218,22 @@ Partial Module PileAnalysisModule4
                     SetStressRatios_PYresponseList(F, CriticalValues, LoadsAtElevation)
 
                     j += 1
-                    ReDim Preserve CriticalValues.PallMaxGEO(j)
-                    ReDim Preserve CriticalValues.PultMaxGEO(j)
-                    ReDim Preserve CriticalValues.PminGEO(j)
-                    ReDim Preserve CriticalValues.VMaxGEO(j)
-                    ReDim Preserve CriticalValues.PileLengths(j)
+                    ReDim Preserve CriticalValues.DepthCapacity1(j)
+                    ReDim Preserve CriticalValues.DepthCapacity3(j)
+                    ReDim Preserve CriticalValues.DepthCapacity2(j)
+                    ReDim Preserve CriticalValues.DepthCapacity4(j)
+                    ReDim Preserve CriticalValues.Depths(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.PileLengths(j) = LfreeHere + Lfree_Helical0
-                    CriticalValues.PallMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.PultMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Depths(j) = LfreeHere + Lfree_Helical0
+                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.PminGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.VMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
+                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
 
                     Dim DesignResult_P_cr As Double = 0
-                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.PallMaxGEO(j) = Math.Min(CriticalValues.PallMaxGEO(j), DesignResult_P_cr)
+                    If PYresponseList_CriticalPallGEO(F, DesignResult_P_cr, CriticalValues, LoadsAtElevation) Then CriticalValues.DepthCapacity1(j) = Math.Min(CriticalValues.DepthCapacity1(j), DesignResult_P_cr)
                     Pshear(j) = Pile.u
                 End If
 
@@ -253,29 +253,29 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
-                    ReDim Preserve CriticalValues.PallMaxGEO(j)
-                    ReDim Preserve CriticalValues.PultMaxGEO(j)
-                    ReDim Preserve CriticalValues.PminGEO(j)
-                    ReDim Preserve CriticalValues.VMaxGEO(j)
-                    ReDim Preserve CriticalValues.PileLengths(j)
+                    ReDim Preserve CriticalValues.DepthCapacity1(j)
+                    ReDim Preserve CriticalValues.DepthCapacity3(j)
+                    ReDim Preserve CriticalValues.DepthCapacity2(j)
+                    ReDim Preserve CriticalValues.DepthCapacity4(j)
+                    ReDim Preserve CriticalValues.Depths(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.PileLengths(j) = Lfree_Helical0 + Lsystem
-                    CriticalValues.PallMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.PultMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Depths(j) = Lfree_Helical0 + Lsystem
+                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.PminGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.VMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
+                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
                     Pshear(j) = Pile.u
                 Next
 
                 ' Same closing pass as in the settlement branch, without settlement analysis.
-                m = CriticalValues.PileLengths.GetUpperBound(0)
+                m = CriticalValues.Depths.GetUpperBound(0)
 
                 'WARNING
                 'Criterion for warning analysis
 
-                If CriticalValues.PileLengths(m) < Lfree_Helical0 + LfreeHere Then
+                If CriticalValues.Depths(m) < Lfree_Helical0 + LfreeHere Then
 
 
                     If Pile.PileInstallMethod = 3 Then
@@ -289,19 +289,19 @@ Partial Module PileAnalysisModule4
                     CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, oSoilSpecimens, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
 
                     j += 1
-                    ReDim Preserve CriticalValues.PallMaxGEO(j)
-                    ReDim Preserve CriticalValues.PultMaxGEO(j)
-                    ReDim Preserve CriticalValues.PminGEO(j)
-                    ReDim Preserve CriticalValues.VMaxGEO(j)
-                    ReDim Preserve CriticalValues.PileLengths(j)
+                    ReDim Preserve CriticalValues.DepthCapacity1(j)
+                    ReDim Preserve CriticalValues.DepthCapacity3(j)
+                    ReDim Preserve CriticalValues.DepthCapacity2(j)
+                    ReDim Preserve CriticalValues.DepthCapacity4(j)
+                    ReDim Preserve CriticalValues.Depths(j)
                     ReDim Preserve Pshear(j)
 
-                    CriticalValues.PileLengths(j) = LfreeHere + Lfree_Helical0
-                    CriticalValues.PallMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
-                    CriticalValues.PultMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
+                    CriticalValues.Depths(j) = LfreeHere + Lfree_Helical0
+                    CriticalValues.DepthCapacity1(j) = GeometryHelpers.Array_FindMin(CriticalValues.PallGEO)
+                    CriticalValues.DepthCapacity3(j) = GeometryHelpers.Array_FindMin(CriticalValues.PultGEO)
                     'Reconsider result of uz with respect to design values(to avoid errors)
-                    CriticalValues.PminGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
-                    CriticalValues.VMaxGEO(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
+                    CriticalValues.DepthCapacity2(j) = GeometryHelpers.Array_FindMin(CriticalValues.u)
+                    CriticalValues.DepthCapacity4(j) = GeometryHelpers.Array_FindMin(CriticalValues.v)
                     Pshear(j) = Pile.u
                 End If
 
@@ -339,18 +339,18 @@ Partial Module PileAnalysisModule4
                 ' keeps the last length analysed.
                 For j = 0 To m
 
-                    If (CriticalValues.PallMaxGEO(j) >= maxGEO + Pshear(j)) And
-                        (CriticalValues.PminGEO(j) >= minGEO - Pshear(j)) Then
+                    If (CriticalValues.DepthCapacity1(j) >= maxGEO + Pshear(j)) And
+                        (CriticalValues.DepthCapacity2(j) >= minGEO - Pshear(j)) Then
 
                         ' Set before trimming, so for install method 3 the Lfix written by
                         ' TrimPileTolInverse is the one that stands.
-                        Pile.Lfix = CriticalValues.PileLengths(j) - Lfree_Helical0
+                        Pile.Lfix = CriticalValues.Depths(j) - Lfree_Helical0
 
 
                         If Pile.PileInstallMethod = 3 Then
-                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.PileLengths(j) - Lfree_Helical0)
+                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
                         Else
-                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.PileLengths(j) - Lfree_Helical0)
+                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
                         End If
 
                         CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)
@@ -361,14 +361,14 @@ Partial Module PileAnalysisModule4
 
                 For j = 0 To m
 
-                    If (CriticalValues.PallMaxGEO(j) >= maxGEO) And
-                        (CriticalValues.PminGEO(j) >= minGEO) Then
+                    If (CriticalValues.DepthCapacity1(j) >= maxGEO) And
+                        (CriticalValues.DepthCapacity2(j) >= minGEO) Then
 
-                        Pile.Lfix = CriticalValues.PileLengths(j) - Lfree_Helical0
+                        Pile.Lfix = CriticalValues.Depths(j) - Lfree_Helical0
                         If Pile.PileInstallMethod = 3 Then
-                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.PileLengths(j) - Lfree_Helical0)
+                            TrimPileTolInverse(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
                         Else
-                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.PileLengths(j) - Lfree_Helical0)
+                            TrimPileToL2(Li, Pile, Lfree_Helical0, CriticalValues.Depths(j) - Lfree_Helical0)
                         End If
 
                         CalculateCapacitiesBase(D, F, CountryLookup.HelicalAnchors, D.Borings(F.BoringIndex), PYdata, CriticalValues.MyXML, Pile, CriticalValues, N_Plates_Bearing_Capacity, FactorSet, FEMdisp, False, Nothing, Nothing, True)

@@ -36,11 +36,11 @@ Partial Friend Module PileAnalysisModule4
             End If
 
             Dim ShaftGEO As Double = Return_ShaftGEoNH(project, stressPt, pile)
-            pileAllow.ShaftUltimate(pile_step_number) = ShaftGEO
+            pileAllow.av(pile_step_number) = ShaftGEO
             '1)___________ultimate____________________
             If pile.GeneralType = BinaryResources.GetInt(3) Then
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61540))
-                pileAllow.ShaftUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+                pileAllow.av(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
             Dim StressPointPileLayerID As Integer = BinaryResources.GetInt(1)
@@ -49,78 +49,78 @@ Partial Friend Module PileAnalysisModule4
                 qpStressFraction = PileAnalysisModule4.StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), pile.HelixPlates(StressPointPileLayerID), stressPt)
             End If
 
-            pileAllow.TipUltimate(pile_step_number) = BinaryResources.GetDouble(8)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
+            pileAllow.bj(pile_step_number) = BinaryResources.GetDouble(8)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
 
             If pile.GeneralType = BinaryResources.GetInt(3) Then
-                pileAllow.TipUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+                pileAllow.bj(pile_step_number) = BinaryResources.GetDouble(8)
             End If
 
             If detailedOutput <> 0 Then
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 59562), TextDecoder.Decode("", 57410), CStr(Math.Round(qpStressFraction, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().LengthUnit, TextDecoder.Decode("", 59641))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.TipUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.bj(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
             End If
 
-            pileAllow.SideUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+            pileAllow.ay(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.SideUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.ay(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
             End If
 
             '2)___________WithFS___________________________
-            pileAllow.SideAllowable(pile_step_number) = BinaryResources.GetDouble(8)
+            pileAllow.aw(pile_step_number) = BinaryResources.GetDouble(8)
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.SideAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.SideUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.aw(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.ay(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
-            pileAllow.SideAllowableFinal(pile_step_number) = pileAllow.SideAllowable(pile_step_number)
+            pileAllow.ax(pile_step_number) = pileAllow.aw(pile_step_number)
 
             ' _______Allowable_Pile_Head_Loads______________
-            pileAllow.ShaftAllowable(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) / QsF
-            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.ShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+            pileAllow.at(pile_step_number) = pileAllow.av(pile_step_number) / QsF
+            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
 
-            pileAllow.TipAllowable(pile_step_number) = pileAllow.TipUltimate(pile_step_number) / QsF
+            pileAllow.bi(pile_step_number) = pileAllow.bj(pile_step_number) / QsF
             If detailedOutput <> 0 Then
-                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.TipAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.TipUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.bi(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.bj(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
             End If
 
-            pileAllow.ShaftAllowableUplift(pile_step_number) = pileAllow.ShaftAllowable(pile_step_number)
-            pileAllow.TipAllowableDesign(pile_step_number) = pileAllow.TipAllowable(pile_step_number)
+            pileAllow.au(pile_step_number) = pileAllow.at(pile_step_number)
+            pileAllow.bk(pile_step_number) = pileAllow.bi(pile_step_number)
 
             '4)Allowable Bearing Forces on stressPoint along the shaft
-            pileAllow.CombinedAllowable(pile_step_number) = pileAllow.SideAllowable(pile_step_number) + pileAllow.TipAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
-            pileAllow.CombinedUltimate(pile_step_number) = pileAllow.SideUltimate(pile_step_number) + pileAllow.TipUltimate(pile_step_number) + pileAllow.AddedResistance.Ultimate(pile_step_number)
-            pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.SideAllowable(pile_step_number) + pileAllow.TipAllowableDesign(pile_step_number)
-            pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.SideUltimate(pile_step_number) + pileAllow.TipUltimate(pile_step_number)
+            pileAllow.bd(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bi(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
+            pileAllow.be(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number) + pileAllow.bh.Ultimate(pile_step_number)
+            pileAllow.bf(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bk(pile_step_number)
+            pileAllow.bg(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number)
 
             '5)Uplift
             Dim Pall, Pult, PultShaft, PultPoint As Double
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60251))
-            pileAllow.UpliftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
+            pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58202))
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.UpliftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.ShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.AddedResistance.Allowable(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.az(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.Allowable(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62230))
 
-            pileAllow.UpliftUltimate(pile_step_number) = Pult + pileAllow.ShaftUltimate(pile_step_number) + pileAllow.AddedResistance.Ultimate(pile_step_number)
+            pileAllow.ba(pile_step_number) = Pult + pileAllow.av(pile_step_number) + pileAllow.bh.Ultimate(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60604))
 
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.UpliftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.AddedResistance.Ultimate(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.ba(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.Ultimate(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58572))
 
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59274))
-            pileAllow.UpliftShaftAllowable(pile_step_number) = PultShaft + pileAllow.ShaftAllowableUplift(pile_step_number)
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.UpliftShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            pileAllow.bb(pile_step_number) = PultShaft + pileAllow.au(pile_step_number)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.bb(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59160))
-            pileAllow.UpliftShaftUltimate(pile_step_number) = PultPoint + pileAllow.ShaftUltimate(pile_step_number)
+            pileAllow.bc(pile_step_number) = PultPoint + pileAllow.av(pile_step_number)
 
-            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.UpliftShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.bc(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63334))
-            pileAllow.CombinedAllowable(pile_step_number) = pileAllow.UpliftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.CombinedUltimate(pile_step_number) = pileAllow.UpliftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.UpliftShaftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.UpliftShaftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
-            pileAllow.TipAllowable(pile_step_number) = pileAllow.TipAllowable(pile_step_number)
-            pileAllow.TipUltimate(pile_step_number) = pileAllow.TipUltimate(pile_step_number)
+            pileAllow.bd(pile_step_number) = pileAllow.az(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.be(pile_step_number) = pileAllow.ba(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.bf(pile_step_number) = pileAllow.bb(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.bg(pile_step_number) = pileAllow.bc(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.bi(pile_step_number) = pileAllow.bi(pile_step_number)
+            pileAllow.bj(pile_step_number) = pileAllow.bj(pile_step_number)
 
             Dim FS_qsf As Double = BinaryResources.GetDouble(9)
             Dim FSqpf As Double = BinaryResources.GetDouble(9)
@@ -133,26 +133,26 @@ Partial Friend Module PileAnalysisModule4
                 ReturnEquivalentPhi_AASHTOtype(FS_qsf2, FSqpf2, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
                 ReturnEquivalentPhi_AASHTOtype(FS_qsf3, FSqpf3, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
 
-                pileAllow.ShaftAllowable(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) * FS_qsf
-                pileAllow.ShaftAllowableUplift(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) * FSqpf
+                pileAllow.at(pile_step_number) = pileAllow.av(pile_step_number) * FS_qsf
+                pileAllow.au(pile_step_number) = pileAllow.av(pile_step_number) * FSqpf
 
-                pileAllow.UpliftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
-                pileAllow.UpliftShaftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowableUplift(pile_step_number)
-
-
-                pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.UpliftShaftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
+                pileAllow.bb(pile_step_number) = Pall + pileAllow.au(pile_step_number)
 
 
-                pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.UpliftShaftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
-                pileAllow.CombinedAllowable(pile_step_number) = pileAllow.UpliftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.bf(pile_step_number) = pileAllow.bb(pile_step_number) + BinaryResources.GetDouble(240)
+
+
+                pileAllow.bg(pile_step_number) = pileAllow.bc(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.bd(pile_step_number) = pileAllow.az(pile_step_number) + BinaryResources.GetDouble(240)
 
             End If
 
             '6)
-            pileAllow.PallGEO(pile_step_number) = Math.Min(pileAllow.UpliftAllowable(pile_step_number), pileAllow.CombinedAllowable(pile_step_number))
-            pileAllow.PallUpliftGEO(pile_step_number) = Math.Min(pileAllow.UpliftShaftAllowable(pile_step_number), pileAllow.CombinedAllowable2(pile_step_number))
-            pileAllow.PultGEO(pile_step_number) = Math.Min(pileAllow.UpliftUltimate(pile_step_number), pileAllow.CombinedUltimate(pile_step_number))
-            pileAllow.PultUpliftGEO(pile_step_number) = Math.Min(pileAllow.UpliftShaftUltimate(pile_step_number), pileAllow.CombinedUltimate2(pile_step_number))
+            pileAllow.PallGEO(pile_step_number) = Math.Min(pileAllow.az(pile_step_number), pileAllow.bd(pile_step_number))
+            pileAllow.u(pile_step_number) = Math.Min(pileAllow.bb(pile_step_number), pileAllow.bf(pile_step_number))
+            pileAllow.PultGEO(pile_step_number) = Math.Min(pileAllow.ba(pile_step_number), pileAllow.be(pile_step_number))
+            pileAllow.v(pile_step_number) = Math.Min(pileAllow.bc(pile_step_number), pileAllow.bg(pile_step_number))
 
             If detailedOutput <> 0 Then
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
@@ -160,18 +160,18 @@ Partial Friend Module PileAnalysisModule4
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 57389))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58899))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60472))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             Else
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61689))
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63435))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62179))
-                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
             End If
 
             If pileAllow.PallGEO(pile_step_number) > BinaryResources.GetDouble(8) Then
@@ -197,11 +197,11 @@ Partial Friend Module PileAnalysisModule4
 
 
                 ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.BasePileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
-                pileAllow.PultUpliftGEO(pile_step_number) += pile.BasePileWeight
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
-                pileAllow.PallUpliftGEO(pile_step_number) += pile.BasePileWeight / Lp_favor
+                pileAllow.v(pile_step_number) += pile.BasePileWeight
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.v(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                pileAllow.u(pile_step_number) += pile.BasePileWeight / Lp_favor
 
-                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.u(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
 
 
             End If
