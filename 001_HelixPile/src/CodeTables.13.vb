@@ -87,18 +87,18 @@ Partial Module CodeTables
                 CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 If MaxCap = True Then
-                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO > 0 Then
+                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
                         j = 4
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 5
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 6
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
@@ -115,9 +115,9 @@ Partial Module CodeTables
             Dim MaxCap As Boolean
 
             cl = IsActive.GetUpperBound(0)
-            If Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing Then
+            If Not ProjectID.Anchors3(LoadingStage).Results.StageResults Is Nothing Then
                 For i = 0 To ProjectID.Anchors3(LoadingStage).PileData.IsActive.GetUpperBound(0)
-                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO > 0 Then
+                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO > 0 Then
                         MaxCap = True
                         MaxDimArray = 4
                         Exit For
@@ -190,18 +190,18 @@ Partial Module CodeTables
                 j = 5
                 CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If MaxCap = True Then
-                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO > 0 Then
+                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
                         j = 6
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 8
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 9
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
@@ -284,9 +284,9 @@ Partial Module CodeTables
             j = 3
             CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
-            If (Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing And ProjectID.Stages(MaxL).Settings.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
+            If (Not ProjectID.Anchors3(LoadingStage).Results.StageResults Is Nothing And ProjectID.Stages(MaxL).Settings.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
                 CompiledData(3, 0) = "Hel. anch. settlement"
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             End If
 
             j = 4

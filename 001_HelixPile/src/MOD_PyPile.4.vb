@@ -192,7 +192,7 @@ Partial Module MOD_PyPile
                             ' A node belongs to the first layer with zi >= z > zf. A node exactly
                             ' on zf goes to the layer below, and a node in no layer gets no
                             ' material.
-                            If SoilLayers(j - 1).zi >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).zf Then
+                            If SoilLayers(j - 1).StartDepth >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).EndDepth Then
                                 Dim dz = Math.Sqrt((-PileNodes(p - 1).z + pile.Z) ^ 2 + (-PileNodes(p - 1).x + pile.X) ^ 2)
                                 SoilLayers(j - 1).MaterialRecorder(p, PileNodes(p - 1).z, PileNodes(p - 1).D, PileNodes(p - 1).ProjectionLength, thetaSign * theta,
                                                                    SFFR * lateralinfo.ReturnPYmultsAtDepth(dz).P, lateralinfo.ReturnPYmultsAtDepth(dz).y)
@@ -204,7 +204,7 @@ Partial Module MOD_PyPile
                     If SFFR = 1 Then
                         For p = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).EndDepth Then
                                     SoilLayers(j - 1).MaterialRecorder(p, PileNodes(p - 1).z, PileNodes(p - 1).D, PileNodes(p - 1).ProjectionLength, thetaSign * theta,
                                                                         1, 1)
                                     Exit For
@@ -214,7 +214,7 @@ Partial Module MOD_PyPile
                     Else
                         For p = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(p - 1).z And PileNodes(p - 1).z > SoilLayers(j - 1).EndDepth Then
                                     SoilLayers(j - 1).MaterialRecorder(p, PileNodes(p - 1).z, PileNodes(p - 1).D, PileNodes(p - 1).ProjectionLength, thetaSign * theta,
                                                                   SFFR, 1)
 

@@ -64,7 +64,7 @@ Partial Module MOD_PyPile
                                 ' A node lying exactly on a boundary goes to the lower layer.
                                 ' Every node at or below Depth0 must match a layer, because
                                 ' otherwise P and y stay unset before createPYres reads them.
-                                If Me.SoilLayers(i - 1).zi >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).zf Then
+                                If Me.SoilLayers(i - 1).StartDepth >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).EndDepth Then
                                     Dim r As Double = Math.Sqrt((-PileNodes(j - 1).z + pile.Z) ^ 2 + (-PileNodes(j - 1).x + pile.X) ^ 2)
                                     Me.SoilLayers(i - 1).MaterialRecorderDeepFEM(P, y, 0, PileNodes(j - 1).z, PileNodes(j - 1).Dx, PileNodes(j - 1).ProjectionLength, Me.thetaSign * Me.theta, Me.lateralinfo.ReturnPYmultsAtDepth(r).P, Me.lateralinfo.ReturnPYmultsAtDepth(r).y)
 
@@ -91,7 +91,7 @@ Partial Module MOD_PyPile
                             Dim P(), y()
                             For i As Integer = 1 To SoilLayers.Count
 
-                                If Me.SoilLayers(i - 1).zi >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).zf Then
+                                If Me.SoilLayers(i - 1).StartDepth >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).EndDepth Then
                                     Me.SoilLayers(i - 1).MaterialRecorderDeepFEM(P, y, 0, PileNodes(j - 1).z, PileNodes(j - 1).Dx, PileNodes(j - 1).ProjectionLength, Me.thetaSign * Me.theta, 1, 1)
 
 
@@ -154,7 +154,7 @@ Partial Module MOD_PyPile
                                 Dim P(), y()
                                 For i As Integer = 1 To SoilLayers.Count
 
-                                    If Me.SoilLayers(i - 1).zi >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).zf Then
+                                    If Me.SoilLayers(i - 1).StartDepth >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).EndDepth Then
                                         Dim r As Double = Math.Sqrt((-PileNodes(j - 1).z + pile.Z) ^ 2 + (-PileNodes(j - 1).x + pile.X) ^ 2)
                                         Me.SoilLayers(i - 1).MaterialRecorderDeepFEM(P, y, 0, PileNodes(j - 1).z, PileNodes(j - 1).Dx, PileNodes(j - 1).ProjectionLength, Me.thetaSign * Me.theta, fsi * Me.lateralinfo.ReturnPYmultsAtDepth(r).P, Me.lateralinfo.ReturnPYmultsAtDepth(r).y)
 
@@ -177,7 +177,7 @@ Partial Module MOD_PyPile
                                 Dim P(), y()
                                 For i As Integer = 1 To SoilLayers.Count
 
-                                    If Me.SoilLayers(i - 1).zi >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).zf Then
+                                    If Me.SoilLayers(i - 1).StartDepth >= Me.PileNodes(j - 1).z And Me.PileNodes(j - 1).z > Me.SoilLayers(i - 1).EndDepth Then
                                     Me.SoilLayers(i - 1).MaterialRecorderDeepFEM(P, y, 0, PileNodes(j - 1).z, PileNodes(j - 1).Dx, PileNodes(j - 1).ProjectionLength, Me.thetaSign * Me.theta, fsi, 1)
 
                                     Exit For

@@ -45,7 +45,7 @@ Partial Module MOD_PyPile
                     If lateralinfo.UsePYmultipliers Then
                         For i = 1 To soilLayerCount
                             For j = 1 To layercount
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
 
                                     DistanceProjected = Math.Sqrt((-PileNodes(i - 1).z + pile.Z) ^ 2 + (-PileNodes(i - 1).x + pile.X) ^ 2)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, lateralinfo.ReturnPYmultsAtDepth(DistanceProjected).p, lateralinfo.ReturnPYmultsAtDepth(DistanceProjected).y)
@@ -58,7 +58,7 @@ Partial Module MOD_PyPile
                     Else
                         For i = 1 To soilLayerCount
                             For j = 1 To layercount
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, 1, 1)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, 1, 1)
                                     Exit For
@@ -94,7 +94,7 @@ Partial Module MOD_PyPile
                     If lateralinfo.UsePYmultipliers Then
                         For i = 1 To soilLayerCount
                             For j = 1 To layercount
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     DistanceProjected = Math.Sqrt((-PileNodes(i - 1).z + pile.Z) ^ 2 + (-PileNodes(i - 1).x + pile.X) ^ 2)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, p * lateralinfo.ReturnPYmultsAtDepth(DistanceProjected).p, lateralinfo.ReturnPYmultsAtDepth(DistanceProjected).y)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, p * lateralinfoY.ReturnPYmultsAtDepth(DistanceProjected).p, lateralinfoY.ReturnPYmultsAtDepth(DistanceProjected).y)
@@ -105,7 +105,7 @@ Partial Module MOD_PyPile
                     Else
                         For i = 1 To soilLayerCount
                             For j = 1 To layercount
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, p, 1)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, p, 1)
                                     Exit For

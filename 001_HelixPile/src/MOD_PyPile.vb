@@ -111,9 +111,9 @@ Partial Module MOD_PyPile
             ' water table.
             If Waterlevel < zinit And Waterlevel > zend Then
                 addselectedsoil(soil1, zinit, Waterlevel, sigo, False)
-                SoilLayers(SoilLayers.Count - 1).zo = Depth0
+                SoilLayers(SoilLayers.Count - 1).SurfaceDepth = Depth0
                 addselectedsoil(soil1, Waterlevel, zend, SoilLayers(SoilLayers.Count - 1).BottomStress(), True)
-                SoilLayers(SoilLayers.Count - 1).zo = Depth0
+                SoilLayers(SoilLayers.Count - 1).SurfaceDepth = Depth0
                 Exit Sub
             End If
 
@@ -121,10 +121,10 @@ Partial Module MOD_PyPile
             ' table exactly at zend skips the split, and the layer is treated as dry.
             If zinit <= Waterlevel Then
                 addselectedsoil(soil1, zinit, zend, sigo, True)
-                SoilLayers(SoilLayers.Count - 1).zo = Depth0
+                SoilLayers(SoilLayers.Count - 1).SurfaceDepth = Depth0
             Else
                 addselectedsoil(soil1, zinit, zend, sigo, False)
-                SoilLayers(SoilLayers.Count - 1).zo = Depth0
+                SoilLayers(SoilLayers.Count - 1).SurfaceDepth = Depth0
             End If
         End Sub
         ''' <summary>
@@ -186,7 +186,7 @@ Partial Module MOD_PyPile
             Dim RultT As Double
             Dim mirror As Double = 1.0
             'First determine the Rultimate for the top layer
-            RultT = SoilLayers(0).Rult(ZgroundTop, SoilLayers(0).zf, mirror, 0, 40.0)
+            RultT = SoilLayers(0).Rult(ZgroundTop, SoilLayers(0).EndDepth, mirror, 0, 40.0)
 
             '' then just go through the subsequent layers
             Dim hTemp As Double
@@ -194,17 +194,17 @@ Partial Module MOD_PyPile
                 ' For each lower layer, Newton-Raphson finds the depth in that layer's soil
                 ' whose resistance equals RultT, the total from all layers above. zgeor is
                 ' that equivalent depth minus the layer's actual depth below ZgroundTop.
-                hTemp = SoilLayers(ii).newtonRapshon(SoilLayers(ii).zi - ZgroundTop, RultT, mirror)
-                SoilLayers(ii).zgeor = hTemp - (SoilLayers(ii).zi - ZgroundTop)
+                hTemp = SoilLayers(ii).newtonRapshon(SoilLayers(ii).StartDepth - ZgroundTop, RultT, mirror)
+                SoilLayers(ii).GeostaticZ = hTemp - (SoilLayers(ii).StartDepth - ZgroundTop)
                 ' A shift that would put the equivalent top above the ground surface zo is
                 ' dropped.
-                If (SoilLayers(ii).zgeor + (SoilLayers(ii).zi - SoilLayers(ii).zo)) > 0 Then SoilLayers(ii).zgeor = 0
-                If Double.IsInfinity(SoilLayers(ii).zgeor) Then SoilLayers(ii).zgeor = 0   ' in the case in wich one layer is rock then the layer under it from the newtonRapshon will have -inf or +inf
-                If Double.IsNaN(SoilLayers(ii).zgeor) Then SoilLayers(ii).zgeor = 0
+                If (SoilLayers(ii).GeostaticZ + (SoilLayers(ii).StartDepth - SoilLayers(ii).SurfaceDepth)) > 0 Then SoilLayers(ii).GeostaticZ = 0
+                If Double.IsInfinity(SoilLayers(ii).GeostaticZ) Then SoilLayers(ii).GeostaticZ = 0   ' in the case in wich one layer is rock then the layer under it from the newtonRapshon will have -inf or +inf
+                If Double.IsNaN(SoilLayers(ii).GeostaticZ) Then SoilLayers(ii).GeostaticZ = 0
                 ' RultT grows only after this layer's zgeor is set. The next layer is then
                 ' matched against the sum of every layer above it, so the loop must stay in
                 ' top-down order.
-                RultT = RultT + SoilLayers(ii).Rult(SoilLayers(ii).zi, SoilLayers(ii).zf, mirror, 0, 40.0)
+                RultT = RultT + SoilLayers(ii).Rult(SoilLayers(ii).StartDepth, SoilLayers(ii).EndDepth, mirror, 0, 40.0)
             Next
 
         End Sub

@@ -37,75 +37,75 @@ Partial Friend Module CylinderDrawings
 
                     If IsFirstPlanAnalysis = False Then
                         If LoadGroupByLoadGroup = False Then
-                            CAPACitYFX = TextDecoder.Decode("", 57423) & Math.Round(Results.AllowableLoad(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 57423) & Math.Round(Results.u(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             CAPACitYGEOFX = TextDecoder.Decode("", 62742) & Math.Round(Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 59756) & Math.Round(Results.UltimateLoad(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 59756) & Math.Round(Results.v(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             CAPACitYGEOFY = TextDecoder.Decode("", 61781) & Math.Round(Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         Else
                             'With Section Capacity
-                            CAPACitYFX = TextDecoder.Decode("", 58880) & Math.Round(Results.CombAllowable(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 62351) & Math.Round(Results.CombUltimate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFY = TextDecoder.Decode("", 60294) & Math.Round(Results.CombAllowableX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFYTens = TextDecoder.Decode("", 61241) & Math.Round(Results.CombUltimateX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTensDown = TextDecoder.Decode("", 57760) & Math.Round(Results.CombAllowableY(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFYTensDown = TextDecoder.Decode("", 62179) & Math.Round(Results.CombUltimateY(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 58880) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 62351) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFY = TextDecoder.Decode("", 60294) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFYTens = TextDecoder.Decode("", 61241) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTensDown = TextDecoder.Decode("", 57760) & Math.Round(Results.az(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFYTensDown = TextDecoder.Decode("", 62179) & Math.Round(Results.ba(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
 
                             'With Soil Capacity
-                            CAPACitYGEOFX = TextDecoder.Decode("", 61174) & Math.Round(Results.CombAllowableGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYGEOFY = TextDecoder.Decode("", 62864) & Math.Round(Results.CombUltimateGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFX = TextDecoder.Decode("", 61174) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFY = TextDecoder.Decode("", 62864) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
 
                             If Not IsHelical() Then
-                                CAPACitYFX = TextDecoder.Decode("", 62938) & Math.Round(Results.CombAllowable(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 58643) & Math.Round(Results.CombUltimate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFX = TextDecoder.Decode("", 63695) & Math.Round(Results.CombAllowableGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 59526) & Math.Round(Results.CombUltimateGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 62938) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 58643) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 63695) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 59526) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
                         End If
 
-                        If Results.SettlementResults IsNot Nothing AndAlso (Results.SettlementResults(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).Parameters.DefineCapFromSettlement And Project3D.Stages(i).Parameters.PerformSettlementAnalysis) Then
-                            settlemntCap = "Pall_s=" & Math.Round(Results.SettlementResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        If Results.StageResults IsNot Nothing AndAlso (Results.StageResults(i).PallGEO > BinaryResources.GetDouble(8) And Project3D.Stages(i).Parameters.DefineCapFromSettlement And Project3D.Stages(i).Parameters.PerformSettlementAnalysis) Then
+                            settlemntCap = "Pall_s=" & Math.Round(Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                     ElseIf AxialLoadIsSet Then
                         If IsHelical() Then
                             If LateralLoadIsSet = True Then
-                                CAPACitYFX = TextDecoder.Decode("", 61291) & Math.Round(Results.CombAllowable(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 59105) & Math.Round(Results.CombUltimate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 61291) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 59105) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                             If MomentLoadIsSet Then
-                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.CombAllowableX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.CombUltimateX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                         Else
 
                             If LateralLoadIsSet Then
-                                CAPACitYFX = TextDecoder.Decode("", 57475) & Math.Round(Results.CombAllowable(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYFXTens = TextDecoder.Decode("", 62811) & Math.Round(Results.CombUltimate(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFX = TextDecoder.Decode("", 57475) & Math.Round(Results.bf(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYFXTens = TextDecoder.Decode("", 62811) & Math.Round(Results.bg(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                             If MomentLoadIsSet Then
-                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.CombAllowableX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.CombUltimateX(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFX = TextDecoder.Decode("", 59327) & Math.Round(Results.bb(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                                CAPACitYGEOFY = TextDecoder.Decode("", 60056) & Math.Round(Results.bc(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                             End If
 
                         End If
 
                     ElseIf IsHelical() Then
                         If LateralLoadIsSet Then
-                            CAPACitYFX = TextDecoder.Decode("", 60319) & Math.Round(Results.CombAllowableGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYFXTens = TextDecoder.Decode("", 59335) & Math.Round(Results.CombUltimateGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFX = TextDecoder.Decode("", 60319) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYFXTens = TextDecoder.Decode("", 59335) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                         If MomentLoadIsSet Then
-                            CAPACitYGEOFX = TextDecoder.Decode("", 58107) & Math.Round(Results.CombAllowableY(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                            CAPACitYGEOFY = TextDecoder.Decode("", 59745) & Math.Round(Results.CombUltimateY(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFX = TextDecoder.Decode("", 58107) & Math.Round(Results.az(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                            CAPACitYGEOFY = TextDecoder.Decode("", 59745) & Math.Round(Results.ba(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                         End If
 
                     ElseIf LateralLoadIsSet Then
-                        CAPACitYFX = TextDecoder.Decode("", 59089) & Math.Round(Results.CombAllowableGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
-                        CAPACitYFXTens = TextDecoder.Decode("", 61827) & Math.Round(Results.CombUltimateGeo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        CAPACitYFX = TextDecoder.Decode("", 59089) & Math.Round(Results.bd(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
+                        CAPACitYFXTens = TextDecoder.Decode("", 61827) & Math.Round(Results.be(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & TextDecoder.Decode("", 62483) & CountryLookup.GeneralInfo().ForceUnit
                     End If
 
                     If CAPACitYFX = "" Then CAPACitYFX = TextDecoder.Decode("", 62483)
@@ -205,9 +205,9 @@ Partial Friend Module CylinderDrawings
 
             Dim YminPY As Double = Project3D.Stages(Ccomb).Parameters.Settlement_Ymax
 
-            If Results.SettlementResults IsNot Nothing Then
-                For j As Integer = 0 To Results.SettlementResults(Ccomb).Points.GetUpperBound(0)
-                    If Results.SettlementResults(Ccomb).Points IsNot Nothing Then YminPY = Math.Max(YminPY, Results.SettlementResults(Ccomb).Points(j).y(1))
+            If Results.StageResults IsNot Nothing Then
+                For j As Integer = 0 To Results.StageResults(Ccomb).Points.GetUpperBound(0)
+                    If Results.StageResults(Ccomb).Points IsNot Nothing Then YminPY = Math.Max(YminPY, Results.StageResults(Ccomb).Points(j).y(1))
 
                 Next
             End If

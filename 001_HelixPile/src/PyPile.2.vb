@@ -64,7 +64,7 @@ Partial Module MOD_PyPile
                     If lateralinfo.UsePYmultipliers Then
                         For i = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     Dim wi As Double = System.Math.Sqrt((-PileNodes(i - 1).z + pile.Z) ^ 2 + (-PileNodes(i - 1).X + pile.X) ^ 2)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, lateralinfo.ReturnPYmultsAtDepth(wi).P, lateralinfo.ReturnPYmultsAtDepth(wi).y)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, lateralinfoY.ReturnPYmultsAtDepth(wi).P, lateralinfoY.ReturnPYmultsAtDepth(wi).y)
@@ -77,7 +77,7 @@ Partial Module MOD_PyPile
                     Else
                         For i = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta)
 
@@ -113,7 +113,7 @@ Partial Module MOD_PyPile
                     If lateralinfo.UsePYmultipliers Then
                         For i = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
                                     Dim wi As Double = System.Math.Sqrt((-PileNodes(i - 1).z + pile.Z) ^ 2 + (-PileNodes(i - 1).X + pile.X) ^ 2)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, fac * lateralinfo.ReturnPYmultsAtDepth(wi).P, lateralinfo.ReturnPYmultsAtDepth(wi).y)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, fac * lateralinfoY.ReturnPYmultsAtDepth(wi).P, lateralinfoY.ReturnPYmultsAtDepth(wi).y)
@@ -124,7 +124,7 @@ Partial Module MOD_PyPile
                     Else
                         For i = 1 To PileNodes.Count
                             For j = 1 To SoilLayers.Count
-                                If SoilLayers(j - 1).zi >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).zf Then
+                                If SoilLayers(j - 1).StartDepth >= PileNodes(i - 1).z And PileNodes(i - 1).z > SoilLayers(j - 1).EndDepth Then
 
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 1, PileNodes(i - 1).z, PileNodes(i - 1).Dx, PileNodes(i - 1).ProjectionLength, thetaSign * theta, fac)
                                     SoilLayers(j - 1).MaterialRecorder(matid + 2 * (i - 1) + 2, PileNodes(i - 1).z, PileNodes(i - 1).Dy, PileNodes(i - 1).ProjectionLength, thetaSign * theta, fac)

@@ -1,5 +1,6 @@
 ' Stand-in for the program's hidden strings: TextDecoder.Decode(key, id), Decode2, GetStrVal(id),
-' and the other names StringResources and StringConstants, which reach this same class.
+' and the other names StringResources, HelixPile.StringResources and StringConstants, which reach
+' this same class.
 ' The program reads its strings by id from data that is not in this project. That data is absent
 ' on purpose and is not recovered here: this class decodes nothing and holds no text of the
 ' program. It returns a plain token made from the id, "S" and the id, so distinct ids give
@@ -36,3 +37,9 @@ End Class
 Public Class StringConstants
     Inherits TextDecoder
 End Class
+
+Namespace HelixPile
+    Public Class StringResources
+        Inherits Global.TextDecoder
+    End Class
+End Namespace
