@@ -723,8 +723,8 @@ Friend Class ConcreteCirSec
         End If
 
         If NSteels Then
-            Array_Copy(DetailedSection.Menv, DetailedSectionYY.Menv)
-            Array_Copy(DetailedSection.Nenv, DetailedSectionYY.Nenv)
+            Array_Copy(DetailedSection.Strains, DetailedSectionYY.Strains)
+            Array_Copy(DetailedSection.Capacities, DetailedSectionYY.Capacities)
         Else
             DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), PHIc, MOD_3D_Project.Project3D.GeneralInfo, False, True, Math.PI / 2)
         End If

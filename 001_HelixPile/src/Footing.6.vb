@@ -525,7 +525,7 @@ Partial Module MOD_Footings
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
                 Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
-                Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.XScale, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
+                Call DET.DrawPositionedRebarsRotated(g, DET.Rebars, False, x1, Y1, MyG.XScale, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
                 Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBeams, False, x1, Y1, MyG.XScale, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
             End If

@@ -520,7 +520,7 @@ Partial Module MOD_Helical
                     MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
 
                     'Draw Rebars
-                    MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.XScale, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
+                    MyDS.DrawPositionedRebarsRotated(g, MyDS.Rebars, False, X2, Y2, MyG.XScale, SCL, -THETA * PI / 180 + PI / 2, Color.Black)
 
                     'Draw Steel Sections
                     MyDS.DrawPositionedSteelBeamsRotated(g, RC.SteelBeams, False, X2, Y2, MyG.XScale, SCL, THETA, MOD_3D_Project.Project3D.GeneralInfo)

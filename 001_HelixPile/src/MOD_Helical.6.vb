@@ -399,15 +399,15 @@ err1:
             End If
 
             If Ismatrixarray = True Then
-                Array_Copy(DetailedSection.Menv, DetailedSectionYY.Menv)
-                Array_Copy(DetailedSection.Nenv, DetailedSectionYY.Nenv)
+                Array_Copy(DetailedSection.Strains, DetailedSectionYY.Strains)
+                Array_Copy(DetailedSection.Capacities, DetailedSectionYY.Capacities)
             Else
                 DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SC, ConcreteCodes(ConcCodeIndex), PHI_MAT, MOD_3D_Project.Project3D.GeneralInfo, False, True, Math.PI / 2)
             End If
 
             ' RC receives the XX envelope, so this must follow GenerateEnvelope above.
-            Array_Copy(DetailedSection.Menv, RC.Menv)
-            Array_Copy(DetailedSection.Nenv, RC.Nenv)
+            Array_Copy(DetailedSection.Strains, RC.Menv)
+            Array_Copy(DetailedSection.Capacities, RC.Nenv)
         End Sub
 
     End Class

@@ -217,30 +217,30 @@ Partial Module MOD_ImportDingo
                     End If
 
                     myCPT.LogPoints(i) = New CptAnalysis.SoilLayer2()
-                    myCPT.LogPoints(i).MyData = New CptAnalysis.CptSample
+                    myCPT.LogPoints(i).Correlations = New CptAnalysis.CptSample
 
                     ' Map  CPT values
-                    If point.QcValue.HasValue Then myCPT.LogPoints(i).MyData.qc = point.QcValue.Value
-                    myCPT.LogPoints(i).MyData.fs = If(point.FsValue.HasValue, point.FsValue.Value, 0)
-                    myCPT.LogPoints(i).MyData.qt = If(point.QtValue.HasValue, point.QtValue.Value, 0)
-                    myCPT.LogPoints(i).MyData.u2 = If(point.U2Value.HasValue, point.U2Value.Value, 0)
+                    If point.QcValue.HasValue Then myCPT.LogPoints(i).Correlations.qc = point.QcValue.Value
+                    myCPT.LogPoints(i).Correlations.fs = If(point.FsValue.HasValue, point.FsValue.Value, 0)
+                    myCPT.LogPoints(i).Correlations.qt = If(point.QtValue.HasValue, point.QtValue.Value, 0)
+                    myCPT.LogPoints(i).Correlations.u2 = If(point.U2Value.HasValue, point.U2Value.Value, 0)
                     ' Pore pressure falls back from u2 to u0, then u1, else zero.
                     If Not point.U2Value.HasValue Then
                         If point.U0Value.HasValue Then
-                            myCPT.LogPoints(i).MyData.u2 = point.U0Value.Value
+                            myCPT.LogPoints(i).Correlations.u2 = point.U0Value.Value
                         ElseIf point.U1Value.HasValue Then
-                            myCPT.LogPoints(i).MyData.u2 = point.U1Value.Value
+                            myCPT.LogPoints(i).Correlations.u2 = point.U1Value.Value
                         End If
                     End If
 
 
                     ' Handle qc calculation
                     If point.QcValue.HasValue Then
-                        myCPT.LogPoints(i).MyData.qc = point.QcValue.Value
+                        myCPT.LogPoints(i).Correlations.qc = point.QcValue.Value
                     Else
                         ' Reached only for points that passed the filter with qt from the file, so
                         ' qc is derived from the file qt and the u2 chosen above.
-                        myCPT.LogPoints(i).MyData.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.LogPoints(i).MyData.qt, myCPT.LogPoints(i).MyData.u2, 0.775)
+                        myCPT.LogPoints(i).Correlations.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.LogPoints(i).Correlations.qt, myCPT.LogPoints(i).Correlations.u2, 0.775)
                     End If
 
                     ' Set depth
@@ -259,18 +259,18 @@ Partial Module MOD_ImportDingo
 
                     ' Handle friction ratio (Rf)
                     If point.RfValue.HasValue Then
-                        myCPT.LogPoints(i).MyData.Rf = point.RfValue.Value
-                    ElseIf myCPT.LogPoints(i).MyData.qc > 0 Then
+                        myCPT.LogPoints(i).Correlations.Rf = point.RfValue.Value
+                    ElseIf myCPT.LogPoints(i).Correlations.qc > 0 Then
                         ' Friction ratio in percent; example fs 0.05 and qc 5 give 1. With qc of
                         ' zero or less Rf is not set here.
-                        myCPT.LogPoints(i).MyData.Rf = (myCPT.LogPoints(i).MyData.fs / myCPT.LogPoints(i).MyData.qc) * 100
+                        myCPT.LogPoints(i).Correlations.Rf = (myCPT.LogPoints(i).Correlations.fs / myCPT.LogPoints(i).Correlations.qc) * 100
                     End If
 
                     ' Handle qt calculation if needed
                     If Not point.QtValue.HasValue Then
                         ' Reached only when qc came from the file, so qt is derived from the
                         ' converted qc and u2.
-                        myCPT.LogPoints(i).MyData.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.LogPoints(i).MyData.qc, myCPT.LogPoints(i).MyData.u2, 0.775)
+                        myCPT.LogPoints(i).Correlations.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.LogPoints(i).Correlations.qc, myCPT.LogPoints(i).Correlations.u2, 0.775)
                     End If
 
                     ' Process the data point to calculate soil properties
@@ -293,7 +293,7 @@ Partial Module MOD_ImportDingo
                     Try
                         Dim NetArea As Double = 10 'does not really matter in this case
                         Dim Igw As Double = 15
-                        myCPT.LogPoints(i).ProcessDataPoint(myCPT.LogPoints(i).MyData,
+                        myCPT.LogPoints(i).ProcessDataPoint(myCPT.LogPoints(i).Correlations,
                                                           EffectiveStresses, TotalStresses,
                                                           P3.GeneralInfo,
                                                           NetArea, Igw)

@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' The LCPC bearing factor depends on the general soil type derived
                             ' from each sample's SBTn.
                             GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            tipqc(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).Correlations.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
                                 EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
                             CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
+                            tipqc(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).Correlations.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
                             If HA.Soil_EstimateE_FromSPT = True Then
                                 EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
@@ -269,7 +269,7 @@ Partial Module MOD_PileSettlementAnalysis
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
                             GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
-                            tipqc(CurrentIndex) = temp.Return_Qult(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            tipqc(CurrentIndex) = temp.Return_Qult(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).Correlations.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
                                 EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
@@ -308,8 +308,8 @@ Partial Module MOD_PileSettlementAnalysis
                             CurrentIndex = -1
                             For SelectedIndex As Integer = TopEsamiFelliniusQsIndex To BottomEsamiFelliniusQsIndex
                                 CurrentIndex = CurrentIndex + 1
-                                qc(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MyData.qt
-                                fsSide(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MyData.fs
+                                qc(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).Correlations.qt
+                                fsSide(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).Correlations.fs
                                 If HA.Soil_EstimateE_FromSPT = True Then
                                     EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                                 End If
@@ -421,7 +421,7 @@ Partial Module MOD_PileSettlementAnalysis
                             CPTrec.Findaverage_qt(AboveDepth, CPT_Tip_Elevation, QaboveAverage)
                             ' Sleeve friction is read at the single sample at the tip, not
                             ' averaged.
-                            Dim fsSelect As Double = CPTrec.LogPoints(Tip_CPT_Index).MyData.fs
+                            Dim fsSelect As Double = CPTrec.LogPoints(Tip_CPT_Index).Correlations.fs
                             Dim UndrainedSoil As Boolean = False
                             Dim qos_su As Double = 0
                             ' A positive mean undrained strength at the tip sample switches
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
                             GeneralSoilTypeAt = CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
-                            tQa(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).MyData.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
+                            tQa(CurrentIndex) = lpc.Return_qUlt(CPTrec.LogPoints(SelectedIndex).Correlations.qt, GeneralSoilTypeAt, DS1.ProjectInfo)
                             If HA.Soil_EstimateE_FromSPT = True Then
                                 Es_values(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If
@@ -529,7 +529,7 @@ Partial Module MOD_PileSettlementAnalysis
                         For SelectedIndex As Integer = StartIndex To StopIndex
                             CurrentIndex = CurrentIndex + 1
                             CPTrec.LogPoints(SelectedIndex).ReturnGeneralSoilType(CPTrec.LogPoints(SelectedIndex).SBTn)
-                            tQa(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).MyData.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
+                            tQa(CurrentIndex) = FHWA.Return_qUlt(HP.PileInstallMethod, CPTrec.LogPoints(SelectedIndex).Correlations.qt, DS1.ProjectInfo, HA.CPT_fs_PercentToUpper)
                             If HA.Soil_EstimateE_FromSPT = True Then
                                 Es_values(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                             End If

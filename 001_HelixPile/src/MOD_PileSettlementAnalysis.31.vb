@@ -42,12 +42,12 @@ Partial Module MOD_PileSettlementAnalysis
             If csec.Type = 4 Then
                 ' For section type 4 with no PolyBeams and at most one MyRB entry, the swapped Y
                 ' check runs on DSEC itself. Every other case uses DSECYY.
-                If DSEC.PolyBeams.Count = 0 And DSEC.MyRB Is Nothing Then
+                If DSEC.PolyBeams.Count = 0 And DSEC.Rebars Is Nothing Then
                     OptMomentaxis = True
                 ElseIf DSEC.PolyBeams.Count = 0 Then
-                    If DSEC.MyRB Is Nothing Then
+                    If DSEC.Rebars Is Nothing Then
                         OptMomentaxis = True
-                    ElseIf DSEC.MyRB.Count <= 1 Then
+                    ElseIf DSEC.Rebars.Count <= 1 Then
                         OptMomentaxis = True
                     End If
                 End If

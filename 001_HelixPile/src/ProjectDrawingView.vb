@@ -50,13 +50,13 @@ Friend Class ProjectDrawingView
         pp(BinaryResources.GetInt(16), BinaryResources.GetInt(2)) = TextDecoder.Decode("", 59556)
 
         ContextMenu.initContextMenu(Sub() Me.contextMenuHandler(), pp)
-        ViewState.k = BinaryResources.GetDouble(9)
+        ViewState.Precision = BinaryResources.GetDouble(9)
     End Sub
 
     'GIVES ABILITY TO INIT WITHOUT MENU WHICH ALLOWS USE AS SUBMODULE WITH PANELS OF ITS OWN
     Friend Sub initNoMenu(ByVal box As PictureBox)
         MyBase.Initialize(box)
-        ViewState.k = BinaryResources.GetDouble(9)
+        ViewState.Precision = BinaryResources.GetDouble(9)
     End Sub
 
     Friend Overrides Sub contextMenuHandler()
@@ -148,8 +148,8 @@ Friend Class ProjectDrawingView
 
     Friend Overrides Sub updateStatusBar(ByVal sender As Object, ByVal e As MouseEventArgs)
         If Not IsNothing(StatusLabel) Then
-            StatusLabel.Text = e.X.ToString & TextDecoder.Decode("", 61536) & e.Y.ToString & TextDecoder.Decode("", 63299) & ((e.X - ViewState.dx) / ViewState.k).ToString & TextDecoder.Decode("", 59165) & (((BinaryResources.GetInt(1) - e.Y) + ViewState.dy) / ViewState.k).ToString & TextDecoder.Decode("", 61337) & ViewState.k.ToString & TextDecoder.Decode("", 60750) & ViewState.dx.ToString & TextDecoder.Decode("", 59165) & ViewState.dy.ToString
-            StatusLabel.Text = String.Format(TextDecoder.Decode("", 58456), ((e.X - ViewState.dx) / ViewState.k), ((BinaryResources.GetInt(1) - e.Y) + ViewState.dy) / ViewState.k) & String.Format(TextDecoder.Decode("", 57500), e.X, e.Y) & String.Format(TextDecoder.Decode("", 57648), CallByName(getProject.getCurrentSection, TextDecoder.Decode("", 61820), CallType.Get)) & String.Format(TextDecoder.Decode("", 59775), Project.Entities._lines.Count, Project.Entities._polylines.Count, Project.Entities._texts.Count, Project.Entities._hatches.Count, Project.Entities._blockReferences.Count)
+            StatusLabel.Text = e.X.ToString & TextDecoder.Decode("", 61536) & e.Y.ToString & TextDecoder.Decode("", 63299) & ((e.X - ViewState.dx) / ViewState.Precision).ToString & TextDecoder.Decode("", 59165) & (((BinaryResources.GetInt(1) - e.Y) + ViewState.dy) / ViewState.Precision).ToString & TextDecoder.Decode("", 61337) & ViewState.Precision.ToString & TextDecoder.Decode("", 60750) & ViewState.dx.ToString & TextDecoder.Decode("", 59165) & ViewState.dy.ToString
+            StatusLabel.Text = String.Format(TextDecoder.Decode("", 58456), ((e.X - ViewState.dx) / ViewState.Precision), ((BinaryResources.GetInt(1) - e.Y) + ViewState.dy) / ViewState.Precision) & String.Format(TextDecoder.Decode("", 57500), e.X, e.Y) & String.Format(TextDecoder.Decode("", 57648), CallByName(getProject.getCurrentSection, TextDecoder.Decode("", 61820), CallType.Get)) & String.Format(TextDecoder.Decode("", 59775), Project.Entities._lines.Count, Project.Entities._polylines.Count, Project.Entities._texts.Count, Project.Entities._hatches.Count, Project.Entities._blockReferences.Count)
         End If
     End Sub
 

@@ -358,8 +358,8 @@ Partial Module Reports
 
                 Dim WRstr1(,) As String
                 Dim WRwidths1() As Integer
-                If (MyDS.MyRB Is Nothing = False) Then
-                    If (MyDS.MyRB.Count >= 0) Then
+                If (MyDS.Rebars Is Nothing = False) Then
+                    If (MyDS.Rebars.Count >= 0) Then
                         MyDS.GenerateRebarTable(True, WRstr1, False)
                         ' One width of 120 per rebar table column. An upper bound of 4 gives 5
                         ' columns, 600 wide in total.

@@ -228,7 +228,7 @@ Partial Module Reports
             graph.YAxisTitle = "Axial Load N (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             ' Moments Menv go on the X axis and axial loads Nenv on the Y axis, matching the axis
             ' titles above.
-            Dim CURVE As New correlationControl.GraphCurve("P-N", Drawing.Color.Black, DET.Menv, DET.Nenv)
+            Dim CURVE As New correlationControl.GraphCurve("P-N", Drawing.Color.Black, DET.Strains, DET.Capacities)
             Call graph.addCurve(CURVE)
             Dim IMG As Drawing.Image = graph.GraphControl.GetImage
             ' The image is copied onto a fixed 600 x 400 bitmap, so the report always receives the

@@ -135,7 +135,7 @@ Class VertexCommand
         Dim myPen As New Pen(Brushes.DarkCyan, BinaryResources.GetFloat(20))
         myPen.DashStyle = CType(BinaryResources.GetInt(16), Drawing2D.DashStyle)
 
-        myPen.DashPattern = New Single() {BinaryResources.GetDouble(60) / d.ViewState.k, BinaryResources.GetDouble(60) / d.ViewState.k}
+        myPen.DashPattern = New Single() {BinaryResources.GetDouble(60) / d.ViewState.Precision, BinaryResources.GetDouble(60) / d.ViewState.Precision}
         Select Case type
             Case COMMANDS.DEPTHPILE
 

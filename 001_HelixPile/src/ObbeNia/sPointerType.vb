@@ -66,8 +66,8 @@ Public Class sPointerType
         coordinateSystem = c
 
 
-        Me.X = (Me._screenX - c.dx) / c.k
-        Me.Y = (NumberConstants.GetInt(1) - Me._screenY + c.dy) / c.k
+        Me.X = (Me._screenX - c.dx) / c.Precision
+        Me.Y = (NumberConstants.GetInt(1) - Me._screenY + c.dy) / c.Precision
 
 
     End Sub
@@ -91,14 +91,14 @@ Public Class sPointerType
         Select Case _widget
             Case NumberConstants.GetInt(3)
                 Dim myPen As New Pen(Brushes.Wheat, NumberConstants.GetFloat(20))
-                Dim Rcross As Double = NumberConstants.GetDouble(87) / (coordinateSystem.k)
+                Dim Rcross As Double = NumberConstants.GetDouble(87) / (coordinateSystem.Precision)
 
                 g.DrawLine(myPen, New PointF(X - Rcross, -Y), New PointF(X + Rcross, -Y))
                 g.DrawLine(myPen, New PointF(X, -Y - Rcross), New PointF(X, -Y + Rcross))
 
             Case NumberConstants.GetInt(2)
-                Dim myPen As New Pen(Brushes.Cyan, NumberConstants.GetDouble(9) / (coordinateSystem.k))
-                Dim R As Double = NumberConstants.GetDouble(831) / (coordinateSystem.k)
+                Dim myPen As New Pen(Brushes.Cyan, NumberConstants.GetDouble(9) / (coordinateSystem.Precision))
+                Dim R As Double = NumberConstants.GetDouble(831) / (coordinateSystem.Precision)
                 g.DrawRectangles(myPen, {New RectangleF(X - R / NumberConstants.GetDouble(11), -Y - R / NumberConstants.GetDouble(11), R, R)})
 
         End Select
@@ -108,8 +108,8 @@ Public Class sPointerType
             Select Case _snapKind
                 Case sSnapType.OFF, 2
                 Case sSnapType.ENDPOINT
-                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.k))
-                    Dim R As Double = NumberConstants.GetDouble(96) / (coordinateSystem.k)
+                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.Precision))
+                    Dim R As Double = NumberConstants.GetDouble(96) / (coordinateSystem.Precision)
 
                     Try
                         g.DrawRectangles(myPen, {New RectangleF(_snapX - R / NumberConstants.GetDouble(11), -_snapY - R / NumberConstants.GetDouble(11), R, R)})
@@ -120,8 +120,8 @@ Public Class sPointerType
 
                     Exit Select
                 Case sSnapType.POINT
-                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.k))
-                    Dim R As Double = NumberConstants.GetDouble(60) / (coordinateSystem.k)
+                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.Precision))
+                    Dim R As Double = NumberConstants.GetDouble(60) / (coordinateSystem.Precision)
 
                     Try
                         g.DrawEllipse(myPen, New RectangleF(_snapX - R, (-_snapY - R), NumberConstants.GetDouble(11) * R, NumberConstants.GetDouble(11) * R))
@@ -131,8 +131,8 @@ Public Class sPointerType
                     End Try
                     Exit Select
                 Case NumberConstants.GetInt(310)
-                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.k))
-                    Dim R As Double = NumberConstants.GetDouble(96) / (coordinateSystem.k)
+                    Dim myPen As New Pen(Brushes.Blue, NumberConstants.GetDouble(11) / (coordinateSystem.Precision))
+                    Dim R As Double = NumberConstants.GetDouble(96) / (coordinateSystem.Precision)
 
                     Try
                         g.DrawEllipse(myPen, New RectangleF(_snapX - NumberConstants.GetDouble(11), (-_snapY - NumberConstants.GetDouble(11)), NumberConstants.GetFloat(6), NumberConstants.GetFloat(6)))
