@@ -162,6 +162,92 @@ Partial Public Class ConcreteSection
 		w.WriteElementString("Fe3", CStr(ElasticModulusSteel))
 		w.WriteEndElement()
 	End Sub
+	Public Sub ReadConcreteSectionXML(ByRef node As XmlNode, Optional ByVal version As Object = Nothing)
+		UserRebars.Clear()
+		SteelBeams.Clear()
+		For Each x As XmlNode In node.ChildNodes
+			Select Case x.LocalName
+				Case "Name" : Name = x.InnerText
+				Case "SectionID" : Section = x.InnerText
+				Case "Type" : Type = x.InnerText
+				Case "TreatAsAbsoluteBeam" : IsEnabled = x.InnerText
+				Case "IsOneDirectionalSlab" : IsFlipped = x.InnerText
+				Case "Section_close_to_edge" : Section_close_to_edge = x.InnerText
+				Case "Section_At_top_of_column" : Section_At_top_of_column = x.InnerText
+				Case "Color" : MyColor = Color.FromArgb(CInt(x.InnerText))
+				Case "ClearanceType" : ClearanceType = x.InnerText
+				Case "E" : ElasticModulus = x.InnerText
+				Case "Ixx" : MomentOfInertiaX = x.InnerText
+				Case "Iyy" : InertiaY = x.InnerText
+				Case "A" : Area = x.InnerText
+				Case "Tf" : FlangeThickness = x.InnerText
+				Case "Tw" : WebThickness = x.InnerText
+				Case "Bf" : FlangeWidth = x.InnerText
+				Case "Dinside" : Dinside = x.InnerText
+				Case "H" : Height = x.InnerText
+				Case "RStop" : ReadReinforcementSetsFromXML(x.ChildNodes, RStop)
+				Case "RSbot" : ReadReinforcementSetsFromXML(x.ChildNodes, RSbot)
+				Case "RSleft" : ReadReinforcementSetsFromXML(x.ChildNodes, RSleft)
+				Case "RSright" : ReadReinforcementSetsFromXML(x.ChildNodes, RSright)
+				Case "NbarsColumnRequired" : NbarsColumnRequired = x.InnerText
+				Case "N_stirrup_legs" : N_stirrup_legs = x.InnerText
+				Case "Theta" : Theta = x.InnerText
+				Case "Alpha" : Alpha = x.InnerText
+				Case "Position" : Position = x.InnerText
+				Case "reinf_pos" : reinf_pos = x.InnerText
+				Case "ReinforcementIsDefined" : ReinforcementIsDefined = x.InnerText
+				Case "UseMultipleLayers" : UseMultipleLayers = x.InnerText
+				Case "nLayersTop", "nLtop" : nLtop = x.InnerText
+				Case "W" : Weight = x.InnerText
+				Case "Fc" : ConcreteStrength = x.InnerText
+				Case "Fcd" : ConcreteDesignStrength = x.InnerText
+				Case "Fy" : SteelYieldStrength = x.InnerText
+				Case "Fyd" : DesignSteelYield = x.InnerText
+				Case "Fall" : Fall = x.InnerText
+				Case "Fmax" : Fmax = x.InnerText
+				Case "Mmax" : Mmax = x.InnerText
+				Case "omega" : omega = x.InnerText
+				Case "Vertical_Reinf" : SlabDesign.ReadRebarXML(x, ShearRebar)
+				Case "Sv" : ShearSpacingVertical = x.InnerText
+				Case "Sh" : ShearSpacingHorizontal = x.InnerText
+				Case "Sv_crit" : Sv_crit = x.InnerText
+				Case "Sh_crit" : Sh_crit = x.InnerText
+				Case "IsSpiral" : IsSpiral = x.InnerText
+				Case "Shear_Spacing" : Shear_Spacing = x.InnerText
+				Case "Shear_Spacing_Critical" : Shear_Spacing_Critical = x.InnerText
+				Case "ConcMatIndex" : ConcMatIndex = x.InnerText
+				Case "RebarMatIndex" : RebarMatIndex = x.InnerText
+				Case "TimberMatIndex" : TimberMatIndex = x.InnerText
+				Case "TreatAsSlab" : TreatAsSlab = x.InnerText
+				Case "UseUserRebars" : UseUserRebars = x.InnerText
+				Case "Reinforcement_Layers"
+					For Each r As XmlNode In x.ChildNodes
+						UserRebars.Add(New ReinforcementLayer)
+						SteelBeamHelpers.ReadReinforcementLayerXML(r, UserRebars(UserRebars.Count - 1))
+					Next
+				Case "Tsection_DefineSideBars" : Tsection_DefineSideBars = x.InnerText
+				Case "Tsection_rebars" : SlabDesign.ReadRebarXML(x, Tsection_RBside)
+				Case "Tsection_RBspace" : Tsection_RBspace = x.InnerText
+				Case "Tsection_HasInnerFlangeReinf" : Tsection_HasInnerFlangeReinf = x.InnerText
+				Case "Tsection_InnerFlange_Layer" : SteelBeamHelpers.ReadReinforcementLayerXML(x, Tsection_InnerFlange)
+				Case "Tsection_UseWeb2ndLayer" : Tsection_UseWeb2ndLayer = x.InnerText
+				Case "Tsection_Web2ndLayer_Layer" : SteelBeamHelpers.ReadReinforcementLayerXML(x, Tsection_Web2ndLayer)
+				Case "HasSteelBeams" : HasSteelBeams = x.InnerText
+				Case "SteelSecHasConc" : SteelSecHasConc = x.InnerText
+				Case "UseFRP" : UseGFRP = x.InnerText
+				Case "FRPmatInd" : GFRPmatIndex = x.InnerText
+				Case "Prestress_Parameters" : Prestress.ReadXML(x.ChildNodes)
+				Case "SteelBeamInSection"
+					Dim oBeam As New PositionedSteelBeam With {.SteelSection = New SteelBeamXml.SteelBeamSection}
+					ReadPositionedSteelBeamToXML(oBeam, x)
+					SteelBeams.Add(oBeam)
+				Case "UseSingleLayer" : UseSingleLayer = x.InnerText
+				Case "UseFiberReinforcement" : UseFiberReinforcement = x.InnerText
+				Case "fiberReinfPercent" : fiberReinfPercent = x.InnerText
+				Case "Fe3" : ElasticModulusSteel = x.InnerText
+			End Select
+		Next
+	End Sub
 	Public Sub WritePositionedSteelBeamToXML(ByRef oBeam As PositionedSteelBeam, ByRef w As Xml.XmlWriter, ByRef onum As String)
 		w.WriteStartElement("SteelBeamInSection")
 		w.WriteAttributeString("", onum)

@@ -63,10 +63,10 @@ Partial Friend Class FeModelImporter
 						conditions(k) = cstage.ReturnIsActiveState(False)
 					End If
 				Next
-				Dim XH(f.Cuts(i).Outline.Plan.PT.Count - 1) As Double
-				Dim YH(f.Cuts(i).Outline.Plan.PT.Count - 1) As Double
-				Dim ZH(f.Cuts(i).Outline.Plan.PT.Count - 1) As Double
-				For k = 0 To f.Cuts(i).Outline.Plan.PT.Count - 1
+				Dim XH(f.Cuts(i).Outline.Plan.Points.Count - 1) As Double
+				Dim YH(f.Cuts(i).Outline.Plan.Points.Count - 1) As Double
+				Dim ZH(f.Cuts(i).Outline.Plan.Points.Count - 1) As Double
+				For k = 0 To f.Cuts(i).Outline.Plan.Points.Count - 1
 					XH(k) = ZZ(k).X
 					YH(k) = ZZ(k).Y
 					ZH(k) = ZZ(k).Z

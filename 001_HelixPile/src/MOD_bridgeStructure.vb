@@ -8,38 +8,38 @@ Module MOD_bridgeStructure
         loadBridgeAbutmentsOnForm(form, model)
     End Sub
     Sub loadBridgeGeoOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
-        form.lengthdeck.Text = model.Deck.DeckPlanGeometry.Length
+        form.LengthBox.Text = model.Deck.DeckPlanGeometry.Length
         ' Adding 1e-7 keeps the division defined, and a radius of 500 gives 0.002. A zero radius
         ' would show 10,000,000, so the next line shows 0 instead.
-        form.deckcurvature.Text = Math.Round(1 / (model.Deck.DeckPlanGeometry.RadiusCurv + 0.0000001), 5)
-        If model.Deck.DeckPlanGeometry.RadiusCurv = 0 Then form.deckcurvature.Text = 0
+        form.CurvatureBox.Text = Math.Round(1 / (model.Deck.DeckPlanGeometry.RadiusCurv + 0.0000001), 5)
+        If model.Deck.DeckPlanGeometry.RadiusCurv = 0 Then form.CurvatureBox.Text = 0
         ' Inclination is stored as a fraction and shown as a percent: 0.02 displays as 2.
-        form.deckelevation.Text = model.Deck.DeckVerticalGeometry.inclination * 100
+        form.ElevationBox.Text = model.Deck.DeckVerticalGeometry.inclination * 100
 
         'load pier locations
-        form.DGV_pierlocations.Rows.Clear()
+        form.PierGrid.Rows.Clear()
         ' A pier stands at the end of every span except the last, so n spans give n - 1 rows, and
         ' no spans give no rows.
         For i = 0 To model.Deck.spans.Count - 2
-            form.DGV_pierlocations.Rows.Add()
-            form.DGV_pierlocations.Rows(i).Cells(0).Value = "Pier " & i + 1
-            form.DGV_pierlocations.Rows(i).Cells(1).Value = model.Deck.spans(i).Lf
+            form.PierGrid.Rows.Add()
+            form.PierGrid.Rows(i).Cells(0).Value = "Pier " & i + 1
+            form.PierGrid.Rows(i).Cells(1).Value = model.Deck.spans(i).Lf
         Next
     End Sub
     Sub loadBridgeSpansOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
-        form.DGV_spans.Rows.Clear()
+        form.SpanGrid.Rows.Clear()
         For i = 0 To model.Deck.spans.Count - 1
-            form.DGV_spans.Rows.Add()
-            form.DGV_spans.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).Li & "m to " & model.Deck.spans(i).Lf & "m "
-            form.DGV_spans.Rows(i).Cells(1).Value = "edit"
+            form.SpanGrid.Rows.Add()
+            form.SpanGrid.Rows(i).Cells(0).Value = "span " & i + 1 & ", " & model.Deck.spans(i).Li & "m to " & model.Deck.spans(i).Lf & "m "
+            form.SpanGrid.Rows(i).Cells(1).Value = "edit"
         Next
     End Sub
     Sub loadBridgePiersOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
-        form.DGV_piers.Rows.Clear()
+        form.PiersGrid.Rows.Clear()
         For i = 0 To model.pierComponents.Count - 1
-            form.DGV_piers.Rows.Add()
-            form.DGV_piers.Rows(i).Cells(0).Value = "Pier " & i + 1 & ", x: " & Math.Round(model.pierComponents(i).startpoint.x, 2) & " m , y:" & Math.Round(model.pierComponents(i).startpoint.y, 2) & " m "
-            form.DGV_piers.Rows(i).Cells(1).Value = "edit"
+            form.PiersGrid.Rows.Add()
+            form.PiersGrid.Rows(i).Cells(0).Value = "Pier " & i + 1 & ", x: " & Math.Round(model.pierComponents(i).startpoint.x, 2) & " m , y:" & Math.Round(model.pierComponents(i).startpoint.y, 2) & " m "
+            form.PiersGrid.Rows(i).Cells(1).Value = "edit"
         Next
     End Sub
     Sub loadBridgeAbutmentsOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
@@ -47,12 +47,12 @@ Module MOD_bridgeStructure
     End Sub
     Sub loadBridgeGeoOnModel(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         Dim pierloc = New List(Of Double)
-        For i = 0 To form.DGV_pierlocations.Rows.Count - 1
-            pierloc.Add(form.DGV_pierlocations.Rows(i).Cells(1).Value)
+        For i = 0 To form.PierGrid.Rows.Count - 1
+            pierloc.Add(form.PierGrid.Rows(i).Cells(1).Value)
         Next
         ' This reverses the display conversions, so a curvature of 0 becomes a radius of
         ' 10,000,000. CDbl throws on non-numeric text.
-        model.addDeckPropertiesAdjustExisting(form.lengthdeck.Text, 1 / (CDbl(form.deckcurvature.Text) + 0.0000001), CDbl(form.deckelevation.Text) / 100, pierloc, True)
+        model.addDeckPropertiesAdjustExisting(form.LengthBox.Text, 1 / (CDbl(form.CurvatureBox.Text) + 0.0000001), CDbl(form.ElevationBox.Text) / 100, pierloc, True)
         model.adjustPiers(pierloc)
     End Sub
 

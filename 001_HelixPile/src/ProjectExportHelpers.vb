@@ -1068,7 +1068,7 @@ Module ProjectExportHelpers
                 Dim extractedSec As New TunnelExtractedSection
                 Dim holoOuter As New DeepExLink.Polyline3D
 
-                For Each nHolo As SlabReinforcement.SlabPoint In sectionHolo.Outline.Plan.PT
+                For Each nHolo As SlabReinforcement.SlabPoint In sectionHolo.Outline.Plan.Points
                     holoOuter.AddVertex(Node3DToVertexDX(nHolo))
                 Next
                 extractedSec.OuterPerimeter = holoOuter

@@ -348,6 +348,18 @@ Partial Module SectionModule
         End Sub
 
 
+        Public Sub ReadUserBarSettingsXML(ByRef node As System.Xml.XmlNode)
+            If node.LocalName = "UserBarsParameters" Then UserRebars.Clear()
+            For Each elem As System.Xml.XmlNode In node.ChildNodes
+                Select Case elem.LocalName
+                    Case "UserBarsParameters" : ReadUserBarSettingsXML(elem)
+                    Case "UseUserRebars" : UseUserRebars = elem.InnerText
+                    Case "UserRebar"
+                        UserRebars.Add(New ReinforcementLayer)
+                        SteelBeamHelpers.ReadReinforcementLayerXML(elem, UserRebars(UserRebars.Count - 1))
+                End Select
+            Next
+        End Sub
         Public Sub WriteReinforcementLayerToXML(ByRef a As System.Xml.XmlWriter, ByRef b As String, ByRef c As ReinforcementLayer, Optional ByVal d As String = "ReinforcementLayer")
             a.WriteStartElement(d)
             a.WriteAttributeString("ID", b)

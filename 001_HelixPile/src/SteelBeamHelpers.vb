@@ -237,6 +237,26 @@ Friend Module SteelBeamHelpers
         SlabDesign.WriteRebarToXML(writer, TextDecoder.Decode("", 61476), layer.Bar, TextDecoder.Decode("", 60659))
         writer.WriteEndElement()
     End Sub
+    Public Sub ReadReinforcementLayerXML(ByRef node As System.Xml.XmlNode, ByRef layer As SectionModule.ReinforcementLayer)
+        For Each elem As System.Xml.XmlNode In node.ChildNodes
+            Select Case elem.LocalName
+                Case "ang1", TextDecoder.Decode("", 62371) : layer.ang1 = elem.InnerText
+                Case "ang2", TextDecoder.Decode("", 62112) : layer.ang2 = elem.InnerText
+                Case "c", TextDecoder.Decode("", 61205) : layer.Cover = elem.InnerText
+                Case "a", TextDecoder.Decode("", 59468) : layer.ClearCover = elem.InnerText
+                Case "cIsToOuter", TextDecoder.Decode("", 59648) : layer.cIsToOuter = elem.InnerText
+                Case "IsCircular", TextDecoder.Decode("", 63432) : layer.IsCircular = elem.InnerText
+                Case "nBars", TextDecoder.Decode("", 63612) : layer.nBars = elem.InnerText
+                Case "b", TextDecoder.Decode("", 61890) : layer.Radius = elem.InnerText
+                Case "X1", TextDecoder.Decode("", 63284) : layer.X1 = elem.InnerText
+                Case "X2", TextDecoder.Decode("", 60337) : layer.X2 = elem.InnerText
+                Case "Y1", TextDecoder.Decode("", 57784) : layer.Y1 = elem.InnerText
+                Case "Y2", TextDecoder.Decode("", 61831) : layer.Y2 = elem.InnerText
+                Case "Placement", TextDecoder.Decode("", 57573) : layer.Placement = elem.InnerText
+                Case "Bar", TextDecoder.Decode("", 60659) : SlabDesign.ReadRebarXML(elem, layer.Bar)
+            End Select
+        Next
+    End Sub
     Public Sub CalculateSteelbeamPipe(ByRef beam As SteelBeamXml.SteelBeamSection, D As Double, t As Double)
         beam.Name = TextDecoder.Decode("", 60752) & D & TextDecoder.Decode("", 60936) & t
         beam.DES = TextDecoder.Decode("", 60752) & D & TextDecoder.Decode("", 60936) & t

@@ -4,7 +4,7 @@ Partial Module SummaryTableBuilder
     Public Function WallStringFiberReinforcement(ByRef Wall As WallDesign.Wall, ByRef UT As ProjectInfoHelper.ProjectInfo2) As String
         Dim Str As String = ""
         If Wall.Diaphragm(0).UseFiberReinforcement Then
-            Str &= ALF & "Fe3 = " & Math.Round(Wall.Diaphragm(0).Fe3, UT.Style + 1) & UT.Solvent
+            Str &= ALF & "Fe3 = " & Math.Round(Wall.Diaphragm(0).ElasticModulusSteel, UT.Style + 1) & UT.Solvent
         End If
         Return Str
     End Function

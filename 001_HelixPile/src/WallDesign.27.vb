@@ -298,7 +298,7 @@ Partial Module WallDesign
             Case 0
                 WallLaggingThick = pProject.TimberLaggings(pWall.LagIndex_Timber).Thickness
             Case 1
-                WallLaggingThick = pProject.ConcreteLaggings(pWall.LagIndex_Conc).Section.H
+                WallLaggingThick = pProject.ConcreteLaggings(pWall.LagIndex_Conc).Section.Height
             Case 2
                 WallLaggingThick = pWall.Lag_SteelT
 
