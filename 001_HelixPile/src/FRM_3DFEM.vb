@@ -62,13 +62,13 @@ Public Class FRM_3DFEM
             StageTabs.TabPages.Add("Stage " & i)
         Next
         updatefloor = True
-        CountryLookup.Project3D.Selected_FEM3D_Stage = Math.Min(CountryLookup.Project3D.Selected_FEM3D_Stage, CountryLookup.Project3D.MaxNumberOfStages())
-        If CountryLookup.Project3D.Selected_FEM3D_Stage = -1 Then
+        CountryLookup.Project3D.ActiveStage = Math.Min(CountryLookup.Project3D.ActiveStage, CountryLookup.Project3D.MaxNumberOfStages())
+        If CountryLookup.Project3D.ActiveStage = -1 Then
             StageTabs.SelectedIndex = 0
-            CountryLookup.Project3D.Selected_FEM3D_Stage = 0
+            CountryLookup.Project3D.ActiveStage = 0
         Else
 
-            StageTabs.SelectedIndex = CountryLookup.Project3D.Selected_FEM3D_Stage
+            StageTabs.SelectedIndex = CountryLookup.Project3D.ActiveStage
         End If
 
         UpdateStageTabs = False
@@ -480,7 +480,7 @@ Public Class FRM_3DFEM
     Private Sub cbx_stage_SelectedIndexChanged(ByVal a As Object, ByVal b As EventArgs) Handles StageTabs.TabIndexChanged, StageTabs.SelectedIndexChanged
         If updatefloor Then
 
-            CountryLookup.Project3D.Selected_FEM3D_Stage = StageTabs.SelectedIndex
+            CountryLookup.Project3D.ActiveStage = StageTabs.SelectedIndex
             Dim SelIndex As Integer = StageTabs.SelectedIndex
             updateGraphics(SelIndex)
             StageTabs.SelectedIndex = SelIndex

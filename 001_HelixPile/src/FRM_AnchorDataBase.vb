@@ -263,11 +263,11 @@ Public Class FRM_AnchorDataBase
             If MsgBox(S, vbYesNo, "Select Failure Mode!") = vbYes Then
 
                 .Fmax = Tult
-                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.Slots(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fult
             Else
                 .Fmax = Tyield
-                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.Slots(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fy
             End If
             .ManCountry = CountryTextBox.Text
@@ -339,11 +339,11 @@ Public Class FRM_AnchorDataBase
 
             If MsgBox(S, vbYesNo, "") = vbYes Then
                 .Fmax = Tult
-                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.Slots(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fult
             Else
                 .Fmax = Tyield
-                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.Slots(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fy
             End If
             .Fy = FySel

@@ -4,7 +4,7 @@ Partial Friend Class FeModelImporter
         Dim I, n, m As Integer
         Dim x(), y(), z() As Double
         For m = 0 To s.Cuts.Count - 1
-            Dim Pts As List(Of SlabReinforcement.SlabPoint) = s.Cuts(m).Outline.Plan.PT
+            Dim Pts As List(Of SlabReinforcement.SlabPoint) = s.Cuts(m).Outline.Plan.Points
             For n = 0 To Pts.Count - 1
                 Pts(n) = New SlabReinforcement.SlabPoint(Pts(n).X, Pts(n).Y, slabcoordinate)
             Next
@@ -17,10 +17,10 @@ Partial Friend Class FeModelImporter
                 End If
             Next
 
-            ReDim x(s.Cuts(m).Outline.Plan.PT.Count - 1)
-            ReDim y(s.Cuts(m).Outline.Plan.PT.Count - 1)
-            ReDim z(s.Cuts(m).Outline.Plan.PT.Count - 1)
-            For n = 0 To s.Cuts(m).Outline.Plan.PT.Count - 1
+            ReDim x(s.Cuts(m).Outline.Plan.Points.Count - 1)
+            ReDim y(s.Cuts(m).Outline.Plan.Points.Count - 1)
+            ReDim z(s.Cuts(m).Outline.Plan.Points.Count - 1)
+            For n = 0 To s.Cuts(m).Outline.Plan.Points.Count - 1
                 x(n) = Pts(n).X
                 y(n) = Pts(n).Y
                 z(n) = Pts(n).Z

@@ -37,27 +37,27 @@ Partial Module PlanDrawing
             If DrawObjectsFlagNow And MyDrawingFlag = False Then
                 If yysComputedNow <> yysBefore Then
                     prj.Codes = prj.GenerateListOfExtrudedStructuresWithinViewLimits(PL)
-                    prj.VisibleStruts = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+                    prj.IndexListA = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
                 End If
             End If
             continuumLevel = uniL.Span * zoom
             If MyDrawingFlag Then
                 Try
-                    prj.VisibleUtilityItems = prj.GenerateUtilityNetworksVisibleItems(drvalue, PL, prj.ItemLineGroups)
+                    prj.Groups = prj.GenerateUtilityNetworksVisibleItems(drvalue, PL, prj.ItemLineGroups)
                 Catch ex As Exception
                 End Try
             End If
 
 
             Try
-                If MyDrawingFlag Then prj.VisibleSubwayLines = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.Alignments)
+                If MyDrawingFlag Then prj.IndexListF = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.Alignments)
                 If prj.Alignments.Count > 0 Then
                     Dim drwpen As New Pen(Color.Blue, 1)
                     Dim agp As Integer
                     drwpen.DashStyle = DashStyle.Solid
 
                     If DrawObjectsFlagNow Then
-                        For Each agp In prj.VisibleSubwayLines
+                        For Each agp In prj.IndexListF
                             Dim drwPEn0 As New Pen(prj.Alignments(agp).MyColor, 1)
                             prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
                         Next agp
@@ -72,9 +72,9 @@ Partial Module PlanDrawing
             End Try
             Try
                 If prj.DamageProfiles.Count > 0 Then
-                    If MyDrawingFlag Then prj.VisibleDamageProfiles = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.DamageProfiles)
+                    If MyDrawingFlag Then prj.IndexListG = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.DamageProfiles)
                     If DrawObjectsFlagNow Then
-                        For Each agp In prj.VisibleDamageProfiles
+                        For Each agp In prj.IndexListG
                             Dim drwThick As Integer = 3
                             If prj.DamageProfiles(agp).DiameterDX > 8 Then drwThick = Math.Max(drwThick, prj.DamageProfiles(agp).DiameterDX * uniL.Span)
                             Dim drwPEn As New Pen(prj.DamageProfiles(agp).MyColor, CSng(drwThick))
@@ -152,7 +152,7 @@ Partial Module PlanDrawing
             End Try
 
             If MyDrawingFlag Then
-                prj.VisibleStruts = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+                prj.IndexListA = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
             End If
             Try
                 DrawPlan_3DStruts(gra, drvalue, prj.Struts, prj.Nodes, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, zoom, continuumLevel, prj.Walers, prj.WallPerimeters, prj.Perimeters, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, SelectedWallsforStructView, AllTrianglesNotNeeded, DrawSupportZones, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
@@ -178,7 +178,7 @@ Partial Module PlanDrawing
             End If
 
             If MyDrawingFlag Then
-                prj.VisibleConnections = prj.GenerateListOfSteelConnection3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+                prj.IndexListD = prj.GenerateListOfSteelConnection3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
             End If
             Try
                 DrawPlan_ConnectionsWalerToWaler(gra, drvalue, prj.Ledgers, prj.Walers, PL, bevre3, Bevre4, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj.AllSectionsReset, prj, DrawObjectsFlagNow)
@@ -196,11 +196,11 @@ Partial Module PlanDrawing
             Catch ex As Exception
             End Try
             If MyDrawingFlag Then
-                prj.VisibleSupportGroups = prj.GenerateSupportElementGroupsVisible(PL, prj.Excavations, drvalue)
+                prj.IndexListE = prj.GenerateSupportElementGroupsVisible(PL, prj.Excavations, drvalue)
             End If
             Try
                 If DrawObjectsFlagNow Then
-                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, prj.VisibleSupportGroups)
+                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, prj.IndexListE)
                 Else
                     DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, Nothing)
                 End If
@@ -295,20 +295,20 @@ KZouKZ:
             If Settlements.GlobalSettlementSettings.IsEnabled Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DXY_Arrows(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)
             Select Case ResultModels.OwnerResult.SharedCounter
                 Case Is = ColorCodings.Displacements_V
-                    SettlementDrawingModule.PointDrawer.DrawSettlements_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawSettlements_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
                 Case Is = ColorCodings.AxialStrains
-                    SettlementDrawingModule.PointDrawer.DrawAxialStrains_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawAxialStrains_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
                 Case Is = ColorCodings.ShearStrainsV
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsV_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsV_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
                 Case Is = ColorCodings.ShearStrainsH
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsH_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsH_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
                 Case Is = ColorCodings.ShearStrainsC
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsC_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsC_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
                 Case Is = ColorCodings.DamageScores
-                    SettlementDrawingModule.PointDrawer.DamageScorePoints_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, prj.GeneralInfo, True)
+                    SettlementDrawingModule.PointDrawer.DamageScorePoints_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, prj.GeneralInfo, True)
             End Select
             If ResultModels.OwnerResult.IsEnabled Then
-                SettlementDrawingModule.PointDrawer.DrawSettlementPointsDXY_Arrow(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                SettlementDrawingModule.PointDrawer.DrawSettlementPointsDXY_Arrow(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
             End If
             If PL.XScale > 130 Then PlanRenderer2.DrawNodes3D(prj.Nodes, gra, PL, bevre3, Bevre4)
             If MyDrawingFlag Then

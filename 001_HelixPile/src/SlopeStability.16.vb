@@ -31,14 +31,14 @@ Partial Friend Module SlopeStability
         Dim strCALCOLO As String
         Select Case rfSection.Type
             Case 8
-                curEs = mySet_max.Micropiles(rfSection.Index).E
+                curEs = mySet_max.SteelStrips(rfSection.Index).E
                 If curEs = oNaN Then
                     curEs = mySet_max.Steel(0).E
                 End If
-                PultMat = mySet_max.Micropiles(rfSection.Index).GetArea() * curEs / (wa_max * Gammap0)
+                PultMat = mySet_max.SteelStrips(rfSection.Index).GetArea() * curEs / (wa_max * Gammap0)
 
                 secINPUT = secINPUT & txt & vbTab & "Area=" & Math.Round(PultMat, ss.Precision)
-                TypeMatName = "MICROPALI" & mySet_max.Micropiles(rfSection.Index).Name
+                TypeMatName = "MICROPALI" & mySet_max.SteelStrips(rfSection.Index).Name
             Case 9
                 Dim curAss As Double = Math.Min(rfSection.AnchorLimit, rfSection.Spacing)
                 If curAss = oNaN Then curAss = rfSection.Spacing

@@ -339,13 +339,13 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.ofa, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.d, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxDz, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinDz, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.ofa, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.d, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxDz, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinDz, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -358,21 +358,21 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.q, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.r, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxSlabLoad, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinSlabLoad, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.s, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.t, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxSlabStress, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinSlabStress, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.q, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.r, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxSlabLoad, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinSlabLoad, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.s, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.t, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxSlabStress, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinSlabStress, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -385,21 +385,21 @@ Partial Module SummaryTableBuilder
                     Dim minResult As Double
                     If ModelType = 0 Then
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.k, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.l, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxStrain, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinStrain, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.m, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.n, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxPressure, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinPressure, minResult)
                         Next
                     Else
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.k, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.l, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxStrain, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinStrain, minResult)
                         Next
                         For Each capFooting As FootingModule.Footing In Footings
-                            maxResult = Math.Max(capFooting.RES.Axial.m, maxResult)
-                            minResult = Math.Min(capFooting.RES.Axial.n, minResult)
+                            maxResult = Math.Max(capFooting.RES.Axial.MaxPressure, maxResult)
+                            minResult = Math.Min(capFooting.RES.Axial.MinPressure, minResult)
                         Next
                     End If
                     minValue = minResult
@@ -411,8 +411,8 @@ Partial Module SummaryTableBuilder
                     Dim maxResult As Double
                     Dim minResult As Double
                     For Each capFooting As FootingModule.Footing In Footings
-                        maxResult = Math.Max(capFooting.RES.Axial.u, maxResult)
-                        minResult = Math.Min(capFooting.RES.Axial.v, minResult)
+                        maxResult = Math.Max(capFooting.RES.Axial.MaxReaction, maxResult)
+                        minResult = Math.Min(capFooting.RES.Axial.MinReaction, minResult)
                     Next
                     minResult = BinaryResources.GetDouble(8)
                     minValue = minResult
