@@ -521,7 +521,7 @@ Partial Module MOD_Footings
                 Dim cc As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
                 Call SectionModule.CopySections(ModMain.NonHelicalSections(cc).getConcreteSection, CSP1)
                 DET.GRP = New Drawing2D.GraphicsPath
-                Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+                Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
                 Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)

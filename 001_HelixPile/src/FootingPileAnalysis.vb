@@ -738,9 +738,9 @@ Friend Module FootingPileAnalysis
 
             For Z = BinaryResources.GetInt(1) To a.FootingPiles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                CalculatePileEffectOnWall(n, b, c, d, e, f, g, h, i, j, l, m, o, a.Analysis.cn(Z), c, a.FootingPiles(Z).Element.Pile, p, q)
+                CalculatePileEffectOnWall(n, b, c, d, e, f, g, h, i, j, l, m, o, a.Analysis.Junctions(Z), c, a.FootingPiles(Z).Element.Pile, p, q)
 
-                CalculateLateralPileEffectOnWall(n, b, c, d, e, f, g, h, i, j, l, m, o, a.Analysis.cn(Z), c, a.FootingPiles(Z).Element.Pile, q)
+                CalculateLateralPileEffectOnWall(n, b, c, d, e, f, g, h, i, j, l, m, o, a.Analysis.Junctions(Z), c, a.FootingPiles(Z).Element.Pile, q)
             Next
 
         End Sub

@@ -1209,7 +1209,7 @@ Module ItemLineModel
                                      ByRef plx_vol_loss_stage_id As Double, ByRef activeStageID_plx As String, ByRef has_added_plx_vol_loss As Boolean)
             CalcItemPoints.Clear()
             Dim tunneltemplate_exc As TunnelStages.ConstructionStage = Nothing
-            If CalculationType = 1 Then tunneltemplate_exc = TunnelStages.ConstructionStage.ReturnBasedOnTag(Me.TunnelInstallTemplateTag, CountryLookup.Project3D.TunnelTemplates)
+            If CalculationType = 1 Then tunneltemplate_exc = TunnelStages.ConstructionStage.ReturnBasedOnTag(Me.TunnelInstallTemplateTag, CountryLookup.Project3D.ConstructionStages)
 
             For ic = 0 To Items.Count - 2
                 Dim DistL As Double = Node_Distance(Me.Items(ic).N1, Me.Items(ic + 1).N1)

@@ -514,7 +514,7 @@ Partial Module MOD_Helical
                     'First generates the DEtailed Section
                     Dim MyDS As New SectionAnalysis.SectionState
                     MyDS.GRP = New Drawing2D.GraphicsPath
-                    MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+                    MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
                     'Draw Concrete Section
                     MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.XScale, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)

@@ -68,7 +68,7 @@ Partial Module PlanDrawing
                 ' here.
                 Dim RegionPen As New Pen(Color.Red)
                 RegionPen.DashStyle = CType(BinaryResources.GetInt(0), Drawing.Drawing2D.DashStyle)
-                DrawProjectRegion(myGraphics, h_center, k_center, currentGMAPctrl, MyFEMmodelData.ProjectArea, Plan_Ref_pa, RegionPen)
+                DrawProjectRegion(myGraphics, h_center, k_center, currentGMAPctrl, MyFEMmodelData.ProjectAreaInfo, Plan_Ref_pa, RegionPen)
                 Draw_ProjectPlan(myGraphics, Mystageintvar, MyFEMmodelData.WallPerimeters, MyFEMmodelData.DesignSections,
                                  MyFEMmodelData.Footings, MyFEMmodelData.FoundationElements, MyFEMmodelData.GeneralInfo, Plan_Ref_pa,
                                  PlanCC_Draw_No_Lines, PlanCC_Draw_No_Pixels, h_center, k_center, PlanCC_Draw_xmin, PlanCC_Draw_YMAX, PlanCC_Draw_k_Scale,

@@ -267,7 +267,7 @@ Partial Module Reports
                 '--------------------------------
                 ' 2.0 draw section
                 '--------------------------------
-                MyDS.SetFromConcreteSection(C, 0.0R, True, False, True, 0, C.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+                MyDS.SetFromConcreteSection(C, 0.0R, True, False, True, 0, C.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 With My_XtraReportBuilder
 
 

@@ -2254,7 +2254,7 @@ Module MOD_SlabStripGenerator
                 i = p.MyPile.MyPile.Li(0).NonHelicalIndex
                 CopySections(ModMain.NonHelicalSections(i).getConcreteSection, CSB)
                 Dim Rdetail As New SectionAnalysis.SectionState
-                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsEnabled, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
                         Select Case CSB.SteelBeams(0).BM.Type

@@ -438,10 +438,10 @@ Class SteelVarSec
         SectionConcreteSection.Height = D
         SectionConcreteSection.HasSteelBeams = True
         SectionConcreteSection.SteelSecHasConc = HasConcrete
-        SectionConcreteSection.SteelBMS.Clear()
+        SectionConcreteSection.SteelBeams.Clear()
 		Dim pos As New SectionModule.PositionedSteelBeam()
             pos.BM = steelbeam
-            SectionConcreteSection.SteelBMS.Add(pos)
+            SectionConcreteSection.SteelBeams.Add(pos)
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As SectionModule.ConcreteSection)
         Name = concretesection.Name
@@ -449,7 +449,7 @@ Class SteelVarSec
         HasConcrete = concretesection.SteelSecHasConc
         ConcreteId = concretesection.ConcMatIndex
         ' Only the first steel beam of the concrete section is taken over.
-        steelbeam = concretesection.SteelBMS(0).BM
+        steelbeam = concretesection.SteelBeams(0).BM
         SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         ' A zero modulus falls back to Steel(0).E, because getA divides by it and the fiber
         ' sections scale by it.

@@ -328,7 +328,7 @@ Partial Module SummaryTableBuilder
                             str_list(GetInt(16)) = cal_nam_fc_text
                             str_list(GetInt(17)) = Decode("", 59221)
                             str = String.Concat(str_list)
-                            str += Wall.Diaphragm(GetInt(1)).v.ReturnReinfDescribe(Prj.ProjectInfo)
+                            str += Wall.Diaphragm(GetInt(1)).Prestress.ReturnReinfDescribe(Prj.ProjectInfo)
                     End Select
                     If Wall.Diaphragm(GetInt(1)).UseFiberReinforcement Then
                         str = str & Decode("", 59221) & WallStringFiberReinforcement(Wall, Cal)
@@ -839,7 +839,7 @@ Partial Module SummaryTableBuilder
                             str_list(GetInt(15)) = CStr(Math.Round(Wall.Fc, GetInt(3)))
                             str_list(GetInt(16)) = cal_nam_fc_text
                             str = String.Concat(str_list)
-                            str = str & Wall.Diaphragm(GetInt(1)).v.ReturnReinfDescribe(Prj.ProjectInfo) & Decode("", 59221)
+                            str = str & Wall.Diaphragm(GetInt(1)).Prestress.ReturnReinfDescribe(Prj.ProjectInfo) & Decode("", 59221)
                     End Select
                 Else
                     If Wall.Diaphragm(GetInt(1)).UseUserRebars Then
@@ -953,7 +953,7 @@ Partial Module SummaryTableBuilder
                             str_list(GetInt(15)) = CStr(Math.Round(Wall.Fc, GetInt(3)))
                             str_list(GetInt(16)) = cal_nam_fc_text
                             str = String.Concat(str_list)
-                            str = str & Wall.Diaphragm(GetInt(1)).v.ReturnReinfDescribe(Prj.ProjectInfo) & Decode("", 59221)
+                            str = str & Wall.Diaphragm(GetInt(1)).Prestress.ReturnReinfDescribe(Prj.ProjectInfo) & Decode("", 59221)
                     End Select
                 End If
                 If Wall.Diaphragm(GetInt(1)).UseFiberReinforcement Then

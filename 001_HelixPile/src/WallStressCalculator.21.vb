@@ -247,11 +247,11 @@ Partial Friend Module WallStressCalculator
             ' reference value, both ends keep the uniform value.
             If p.Analysis.qMax(s) > BinaryResources.GetDouble(8) Then
                 If MirrorU Then
-                    aw_ *= BinaryResources.GetDouble(11) * p.Analysis.ca(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
-                    ax_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
+                    aw_ *= BinaryResources.GetDouble(11) * p.Analysis.SeriesCa(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
+                    ax_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
                 Else
-                    ax_ *= BinaryResources.GetDouble(11) * p.Analysis.ca(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
-                    aw_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
+                    ax_ *= BinaryResources.GetDouble(11) * p.Analysis.SeriesCa(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
+                    aw_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
                 End If
             End If
 
@@ -553,11 +553,11 @@ P_410:
 
         If p.Analysis.qMax(s) > BinaryResources.GetDouble(8) Then
             If MirrorU Then
-                aw_ *= BinaryResources.GetDouble(11) * p.Analysis.ca(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
-                ax_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
+                aw_ *= BinaryResources.GetDouble(11) * p.Analysis.SeriesCa(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
+                ax_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
             Else
-                ax_ *= BinaryResources.GetDouble(11) * p.Analysis.ca(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
-                aw_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.ca(s))
+                ax_ *= BinaryResources.GetDouble(11) * p.Analysis.SeriesCa(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
+                aw_ *= BinaryResources.GetDouble(11) * p.Analysis.qMax(s) / (p.Analysis.qMax(s) + p.Analysis.SeriesCa(s))
             End If
         End If
 
