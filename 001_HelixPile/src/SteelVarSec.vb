@@ -440,7 +440,7 @@ Class SteelVarSec
         SectionConcreteSection.SteelSecHasConc = HasConcrete
         SectionConcreteSection.SteelBeams.Clear()
 		Dim pos As New SectionModule.PositionedSteelBeam()
-            pos.BM = steelbeam
+            pos.SteelSection = steelbeam
             SectionConcreteSection.SteelBeams.Add(pos)
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As SectionModule.ConcreteSection)
@@ -449,7 +449,7 @@ Class SteelVarSec
         HasConcrete = concretesection.SteelSecHasConc
         ConcreteId = concretesection.ConcMatIndex
         ' Only the first steel beam of the concrete section is taken over.
-        steelbeam = concretesection.SteelBeams(0).BM
+        steelbeam = concretesection.SteelBeams(0).SteelSection
         SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         ' A zero modulus falls back to Steel(0).E, because getA divides by it and the fiber
         ' sections scale by it.
