@@ -196,22 +196,22 @@ Partial Public Class FRM_ModSupport
 
             Try
                 If Not CodeTables.IsPileCheckEnabled Then
-                    NrBraceStrutTable = CountryLookup.Project3D.BracingTables.GetUpperBound(0)
+                    NrBraceStrutTable = CountryLookup.Project3D.Slots.GetUpperBound(0)
                     For i As Integer = 0 To NrBraceStrutTable
-                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.BracingTables(i).Name)
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slots(i).Name)
                     Next
                 Else
                     If IsHelicalCheckBox.Checked Then
-                        NrBraceStrutTable = CountryLookup.Project3D.ColumnTables.GetUpperBound(0)
+                        NrBraceStrutTable = CountryLookup.Project3D.ExtraSettings.GetUpperBound(0)
                         For i As Integer = 0 To NrBraceStrutTable
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ColumnTables(i).Name)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ExtraSettings(i).Name)
                         Next
                     Else
-                        NrBraceStrutTable = CountryLookup.Project3D.BracingTables.GetUpperBound(0)
+                        NrBraceStrutTable = CountryLookup.Project3D.Slots.GetUpperBound(0)
                         For i As Integer = 0 To NrBraceStrutTable
-                            If CountryLookup.Project3D.BracingTables(i).Name = "" Then CountryLookup.Project3D.BracingTables(i).Name = "Table" & vbTab & vbTab & i
+                            If CountryLookup.Project3D.Slots(i).Name = "" Then CountryLookup.Project3D.Slots(i).Name = "Table" & vbTab & vbTab & i
 
-                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.BracingTables(i).Name)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slots(i).Name)
                         Next
                     End If
 
@@ -297,21 +297,21 @@ Partial Public Class FRM_ModSupport
                 SectionTypeCombo.Visible = True
                 Select Case SectionTypeCombo.SelectedIndex
                     Case 0
-                        NrBraceStrutTable = CountryLookup.Project3D.StrutTables.Count - 1
+                        NrBraceStrutTable = CountryLookup.Project3D.Corners.Count - 1
                         For i As Integer = 0 To NrBraceStrutTable
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.StrutTables(i).name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Corners(i).name)
                         Next
 
                     Case 2
-                        NrBraceStrutTable = CountryLookup.Project3D.AnchorTables.Count - 1
+                        NrBraceStrutTable = CountryLookup.Project3D.Stiffeners.Count - 1
                         For i As Integer = 0 To NrBraceStrutTable
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.AnchorTables(i).Name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Stiffeners(i).Name)
                         Next
 
                     Case 1
-                        NrBraceStrutTable = CountryLookup.Project3D.BeamTables.Count - 1
+                        NrBraceStrutTable = CountryLookup.Project3D.Hangers.Count - 1
                         For i As Integer = 0 To NrBraceStrutTable
-                            IndexComboBox.Items.Add(CountryLookup.Project3D.BeamTables(i).Name)
+                            IndexComboBox.Items.Add(CountryLookup.Project3D.Hangers(i).Name)
                         Next
 
                 End Select

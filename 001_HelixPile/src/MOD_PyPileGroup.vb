@@ -168,7 +168,7 @@ Module MOD_PyPileGroup
 
                 ' OpenSees numbers DOFs from 1, so PushoverDOF 0 becomes DOF 1, the x translation.
                 AnalysisFileIO.recordPushoverANalysisPilegroup(nodepy.id, latoptions.PushoverDOF + 1, latoptionsLPILE.DX.GetUpperBound(0) + 1, latoptions.PushoverDOF, latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
-                meshresults.pushoverDOF = latoptions.PushoverDOF
+                meshresults.CurrentIndex = latoptions.PushoverDOF
             ElseIf latoptions.AnalysisType = eST.LOADDYNA Then
                 For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
                     TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
@@ -378,7 +378,7 @@ Module MOD_PyPileGroup
 
                 Dim areas As List(Of Double) = slab.calculateAreas
 
-                meshresults.areas = slab.calculateAreas
+                meshresults.WorkBuffer = slab.calculateAreas
                 ModMain.WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
                 ModMain.WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
                 reader = New IO.StreamReader(tclSaveDir & "raftstressSlab" & foundationid & ".txt")
