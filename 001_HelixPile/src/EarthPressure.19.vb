@@ -48,14 +48,14 @@ Partial Module EarthPressure
             w.WriteElementString(TextDecoder.Decode("", 61848), Pref)
 
             w.WriteElementString(TextDecoder.Decode("", 60257), Eoed)
-            w.WriteElementString(TextDecoder.Decode("", 62823), VerticalConsolidation)
-            w.WriteElementString(TextDecoder.Decode("", 61286), HorizontalConsolidation)
-            w.WriteElementString(TextDecoder.Decode("", 58374), CompressionIndex)
-            w.WriteElementString(TextDecoder.Decode("", 57851), RecompressionIndex)
+            w.WriteElementString(TextDecoder.Decode("", 62823), Cv)
+            w.WriteElementString(TextDecoder.Decode("", 61286), Ch)
+            w.WriteElementString(TextDecoder.Decode("", 58374), Cc)
+            w.WriteElementString(TextDecoder.Decode("", 57851), Cr)
             w.WriteElementString(TextDecoder.Decode("", 59296), InitialVoidRatio)
 
             w.WriteElementString(TextDecoder.Decode("", 62341), kReese)
-            w.WriteElementString(TextDecoder.Decode("", 58998), Strain50)
+            w.WriteElementString(TextDecoder.Decode("", 58998), e50)
 
             w.WriteElementString(TextDecoder.Decode("", 61334), InterfaceFriction)
             w.WriteElementString(TextDecoder.Decode("", 61860), SpringType)
@@ -70,21 +70,21 @@ Partial Module EarthPressure
 
             w.WriteElementString(TextDecoder.Decode("", 58213), RankineActiveCoefficient)
             w.WriteElementString(TextDecoder.Decode("", 61441), RankinePassiveCoefficient)
-            w.WriteElementString(TextDecoder.Decode("", 57471), UndrainedWallFactor) 'Winkler parameter for undrained condition
+            w.WriteElementString(TextDecoder.Decode("", 57471), Kwu) 'Winkler parameter for undrained condition
             w.WriteElementString(TextDecoder.Decode("", 61514), EurRatio)
 
             w.WriteElementString(TextDecoder.Decode("", 59802), SimpleClayType)
 
-            w.WriteElementString(TextDecoder.Decode("", 57429), CoefficientVerticalSeismic)
-            w.WriteElementString(TextDecoder.Decode("", 59592), CoefficientHorizontalSeismic)
+            w.WriteElementString(TextDecoder.Decode("", 57429), Coefv)
+            w.WriteElementString(TextDecoder.Decode("", 59592), Coefh)
 
             w.WriteElementString(TextDecoder.Decode("", 63694), Pa) 'kPa, atmospheric pressure
             w.WriteElementString(TextDecoder.Decode("", 58619), KurRatio)
-            w.WriteElementString(TextDecoder.Decode("", 60831), SptCount) 'SPT CORRECTED
+            w.WriteElementString(TextDecoder.Decode("", 60831), nSPT) 'SPT CORRECTED
             '============================================================================================
-            w.WriteElementString(TextDecoder.Decode("", 62433), ConeResistance)
-            w.WriteElementString(TextDecoder.Decode("", 60263), ShaftCapacity)
-            w.WriteElementString(TextDecoder.Decode("", 61357), BearingFactorNk) 'Nk
+            w.WriteElementString(TextDecoder.Decode("", 62433), qC)
+            w.WriteElementString(TextDecoder.Decode("", 60263), qS)
+            w.WriteElementString(TextDecoder.Decode("", 61357), qNK) 'Nk
 
             w.WriteElementString(TextDecoder.Decode("", 61939), nSPTmin)
             w.WriteElementString(TextDecoder.Decode("", 61924), nSPTmax)
@@ -130,7 +130,7 @@ Partial Module EarthPressure
             '-------------------------------------------------------------------
             'PILE DRIVABILITY
             '-------------------------------------------------------------------
-            w.WriteElementString(TextDecoder.Decode("", 57968), Nsixty)
+            w.WriteElementString(TextDecoder.Decode("", 57968), N60)
             w.WriteElementString(TextDecoder.Decode("", 62799), D50)
             w.WriteElementString(TextDecoder.Decode("", 59589), DR)
 
@@ -142,16 +142,16 @@ Partial Module EarthPressure
             w.WriteElementString(TextDecoder.Decode("", 60919), PIindex)
             w.WriteElementString(TextDecoder.Decode("", 60099), ConstantVolumeFrictionAngle)
             w.WriteElementString(TextDecoder.Decode("", 60109), FRpeak)
-            w.WriteElementString(TextDecoder.Decode("", 60467), OverConsolidationRatio)
+            w.WriteElementString(TextDecoder.Decode("", 60467), OCR)
             w.WriteElementString(TextDecoder.Decode("", 62067), nHammer)
-            w.WriteElementString(TextDecoder.Decode("", 57575), PlasticLimitValue)
+            w.WriteElementString(TextDecoder.Decode("", 57575), PL)
             w.WriteElementString(TextDecoder.Decode("", 61840), Ks_Nails)
             w.WriteElementString(TextDecoder.Decode("", 57670), BondNails)
-            w.WriteElementString(TextDecoder.Decode("", 59163), GrainSize10)
-            w.WriteElementString(TextDecoder.Decode("", 61199), GrainSize30)
-            w.WriteElementString(TextDecoder.Decode("", 58833), GrainSize60)
-            w.WriteElementString(TextDecoder.Decode("", 59770), UniformityCoefficient)
-            w.WriteElementString(TextDecoder.Decode("", 62336), CurvatureCoefficient)
+            w.WriteElementString(TextDecoder.Decode("", 59163), D10)
+            w.WriteElementString(TextDecoder.Decode("", 61199), D30)
+            w.WriteElementString(TextDecoder.Decode("", 58833), D60)
+            w.WriteElementString(TextDecoder.Decode("", 59770), Cu)
+            w.WriteElementString(TextDecoder.Decode("", 62336), Ccc)
             w.WriteElementString(TextDecoder.Decode("", 57477), eVoid)
             w.WriteElementString(TextDecoder.Decode("", 58277), gSolids)
             w.WriteElementString(TextDecoder.Decode("", 62664), LLlimit)
@@ -170,7 +170,7 @@ Partial Module EarthPressure
             w.WriteElementString(TextDecoder.Decode("", 62101), WellGradedPercent)
             w.WriteElementString(TextDecoder.Decode("", 61357), RatioErock_Side)
             w.WriteElementString(TextDecoder.Decode("", 62288), RockQu)
-            w.WriteElementString(TextDecoder.Decode("", 60872), RockQualityDesignation)
+            w.WriteElementString(TextDecoder.Decode("", 60872), RQD)
             w.WriteElementString(TextDecoder.Decode("", 60361), Rock_JointsOpen)
             w.WriteElementString(TextDecoder.Decode("", 57437), UseStrainSoftening)
             w.WriteElementString(TextDecoder.Decode("", 58928), RatioResidualReduce)
@@ -179,7 +179,7 @@ Partial Module EarthPressure
             w.WriteElementString(TextDecoder.Decode("", 59212), qBearingULT)
             w.WriteElementString(TextDecoder.Decode("", 57850), eRF)
             w.WriteElementString(TextDecoder.Decode("", 58472), rF)
-            w.WriteElementString(TextDecoder.Decode("", 59682), RockModulus)
+            w.WriteElementString(TextDecoder.Decode("", 59682), Krm)
             w.WriteElementString(TextDecoder.Decode("", 63498), SandCharacter)
             w.WriteElementString(TextDecoder.Decode("", 58158), KnownSoilType)
             'Rock Mass Strength

@@ -76,18 +76,18 @@ Partial Module EarthPressure
 
                     Case "Eoed" : Eoed = CDbl(nd.InnerText)
 
-                    Case "Cv" : VerticalConsolidation = CDbl(nd.InnerText)
+                    Case "Cv" : Cv = CDbl(nd.InnerText)
 
                     '2.b HORIZONTAL
-                    Case "Ch" : HorizontalConsolidation = CDbl(nd.InnerText)
+                    Case "Ch" : Ch = CDbl(nd.InnerText)
 
-                    Case "Cc" : CompressionIndex = CDbl(nd.InnerText)
-                    Case "Cr" : RecompressionIndex = CDbl(nd.InnerText)
+                    Case "Cc" : Cc = CDbl(nd.InnerText)
+                    Case "Cr" : Cr = CDbl(nd.InnerText)
                     Case "e0" : InitialVoidRatio = CDbl(nd.InnerText)
 
 
                     Case "kReese" : kReese = CDbl(nd.InnerText)
-                    Case "e50" : Strain50 = CDbl(nd.InnerText)
+                    Case "e50" : e50 = CDbl(nd.InnerText)
                     Case "f" : InterfaceFriction = CDbl(nd.InnerText)
 
 
@@ -100,22 +100,22 @@ Partial Module EarthPressure
                     Case "KaP" : RankineActiveCoefficient = CDbl(nd.InnerText)
                     Case "KpP" : RankinePassiveCoefficient = CDbl(nd.InnerText)
 
-                    Case "Kwu" : UndrainedWallFactor = CDbl(nd.InnerText)
+                    Case "Kwu" : Kwu = CDbl(nd.InnerText)
                     Case "rEur" : EurRatio = CDbl(nd.InnerText)
 
 
                     Case "SimpleClayType" : SimpleClayType = CInt(nd.InnerText)
-                    Case "Coefv" : CoefficientVerticalSeismic = CDbl(nd.InnerText)
-                    Case "Coefh" : CoefficientHorizontalSeismic = CDbl(nd.InnerText)
+                    Case "Coefv" : Coefv = CDbl(nd.InnerText)
+                    Case "Coefh" : Coefh = CDbl(nd.InnerText)
 
                     Case "Pa" : Pa = CDbl(nd.InnerText)
 
                     Case "rkur" : KurRatio = CDbl(nd.InnerText)
 
-                    Case "nSPT" : SptCount = CDbl(nd.InnerText)
-                    Case "qC" : ConeResistance = CDbl(nd.InnerText)
-                    Case "qS" : ShaftCapacity = CDbl(nd.InnerText)
-                    Case "qNK" : BearingFactorNk = CDbl(nd.InnerText)
+                    Case "nSPT" : nSPT = CDbl(nd.InnerText)
+                    Case "qC" : qC = CDbl(nd.InnerText)
+                    Case "qS" : qS = CDbl(nd.InnerText)
+                    Case "qNK" : qNK = CDbl(nd.InnerText)
 
                     Case "nSPTmin" : nSPTmin = CDbl(nd.InnerText)
                     Case "nSPTmax" : nSPTmax = CDbl(nd.InnerText)
@@ -167,7 +167,7 @@ Partial Module EarthPressure
 
                     Case "UseParatieResistance" : UseParatieResistance = CBool(nd.InnerText)
 
-                    Case "N60" : Nsixty = CDbl(nd.InnerText)
+                    Case "N60" : N60 = CDbl(nd.InnerText)
                     Case "D50" : D50 = CDbl(nd.InnerText)
                     Case "DR" : DR = CDbl(nd.InnerText)
 
@@ -180,23 +180,23 @@ Partial Module EarthPressure
                     Case "FRcv" : ConstantVolumeFrictionAngle = CDbl(nd.InnerText)
                     Case "FRpeak" : FRpeak = CDbl(nd.InnerText)
 
-                    Case "OCR" : OverConsolidationRatio = CDbl(nd.InnerText)
+                    Case "OCR" : OCR = CDbl(nd.InnerText)
 
 
                     Case "nHammer" : nHammer = CDbl(nd.InnerText)
 
-                    Case "PL" : PlasticLimitValue = CDbl(nd.InnerText)
+                    Case "PL" : PL = CDbl(nd.InnerText)
                     Case "Ks_Nails" : Ks_Nails = CDbl(nd.InnerText)
                     Case "BondNails" : BondNails = CDbl(nd.InnerText)
 
 
-                    Case "D10" : GrainSize10 = CDbl(nd.InnerText)
-                    Case "D30" : GrainSize30 = CDbl(nd.InnerText)
-                    Case "D60" : GrainSize60 = CDbl(nd.InnerText)
+                    Case "D10" : D10 = CDbl(nd.InnerText)
+                    Case "D30" : D30 = CDbl(nd.InnerText)
+                    Case "D60" : D60 = CDbl(nd.InnerText)
 
-                    Case "Cu" : UniformityCoefficient = CDbl(nd.InnerText)
+                    Case "Cu" : Cu = CDbl(nd.InnerText)
 
-                    Case "Ccc" : CurvatureCoefficient = CDbl(nd.InnerText)
+                    Case "Ccc" : Ccc = CDbl(nd.InnerText)
                     Case "eVoid" : eVoid = CDbl(nd.InnerText)
                     Case "gSolids" : gSolids = CDbl(nd.InnerText)
 
@@ -229,7 +229,7 @@ Partial Module EarthPressure
 
                     Case "RockQu" : RockQu = CDbl(nd.InnerText)
                     Case "RockQt" : RockQt = CDbl(nd.InnerText)
-                    Case "RQD" : RockQualityDesignation = CDbl(nd.InnerText)
+                    Case "RQD" : RQD = CDbl(nd.InnerText)
 
                     Case "Rock_JointsOpen" : Rock_JointsOpen = CBool(nd.InnerText)
                     Case "UseStrainSoftening" : UseStrainSoftening = CBool(nd.InnerText)
@@ -242,7 +242,7 @@ Partial Module EarthPressure
 
                     Case "eRF" : eRF = CDbl(nd.InnerText)
                     Case "rF" : rF = CDbl(nd.InnerText)
-                    Case "Krm" : RockModulus = CDbl(nd.InnerText)
+                    Case "Krm" : Krm = CDbl(nd.InnerText)
                     Case "SandCharacter" : SandCharacter = CInt(nd.InnerText)
                     Case "KnownSoilType" : KnownSoilType = CInt(nd.InnerText)
                     Case "RockStrengthModel" : RockStrengthModel = CInt(nd.InnerText)
@@ -269,7 +269,7 @@ Partial Module EarthPressure
             If PoissonRatioUnload = 5 Then PoissonRatioUnload = 82
 
             ''Check if Laterally Loaded Pile Py model OK, E50 is often demanded
-            If SoilType = SoilBasicType.Sand AndAlso Strain50 = 5 Then Strain50 = 134
+            If SoilType = SoilBasicType.Sand AndAlso e50 = 5 Then e50 = 134
 
 
             If Double.IsNaN(FrictionAngle) Then FrictionAngle = 25 : ConstantVolumeFrictionAngle = 25 : FRpeak = 25 : KoNormallyConsolidated = 1 - Math.Sin(ToRadians(FrictionAngle))
