@@ -127,7 +127,7 @@ Partial Friend Module SettlementFitting
             Dim UseCustomLineMode = pPile.UseCustomLineMode
             Try
 
-                Return FitSoilsToSettlementCurve(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
+                Return FitSoilsToSettlementCurve_OLD(AverageWellResistance, sptSPTMM, analysis, pBoring, pMotherBoring,
                                                      pPile, pPile.Anchors3(BinaryResources.GetInt(1)).Pile, StageBACKUP, pSoilLayers, mResults, iStage, pFittingInformation.UseRestart, BinaryResources.GetInt(1) <> 0, pFittingInformation)
             Catch ex As Exception
                 method = method

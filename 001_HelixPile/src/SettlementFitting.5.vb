@@ -1,6 +1,6 @@
 Partial Module SettlementFitting
 
-    Partial Public Class ResourceInfo
+    Partial Public Class SettlementFitness
 
         Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal GeosResult As PileResultCopier.PYCurve, ByRef GeoStudioMaterials As PileAnalysisModule4.PileAnalyzer, ByRef GeoStudioMeshes As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal Importer As CodeTables.PileModel, ByVal GSTempFiles As PileAnalysisModule3.PileAnalysisSettings, ByVal BestGeosAssignmentList As List(Of EarthPressure.SoilLayer2), ByVal SoilProfile As PileResultCopier.PileAnalysis, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
 
