@@ -15,6 +15,18 @@ Partial Friend Module BoreholeChartHelpers
         Writer.WriteEndElement()
     End Sub
 
+    Public Sub FontFromXML(ByRef MyFont As Font, ByRef Nodes As XmlNodeList)
+        'reads back what FontToXML writes
+        Dim Name As String = MyFont.Name, Size As Single = MyFont.Size, Style As FontStyle = MyFont.Style
+        For Each N As XmlNode In Nodes
+            Select Case N.LocalName
+                Case "Name" : Name = N.InnerText
+                Case "Size" : Size = CSng(N.InnerText)
+                Case "Style" : Style = CType(CInt(N.InnerText), FontStyle)
+            End Select
+        Next
+        MyFont = New Font(Name, Size, Style)
+    End Sub
     Public Sub FontToXML(ByRef MyFont As Font, ByRef Writer As XmlWriter, ByRef MyTag As String, ByRef MyType As String)
         Writer.WriteStartElement(MyTag)
         Writer.WriteStartAttribute("Type", MyType)

@@ -51,6 +51,18 @@ Partial Public Class DigitalText
 
 
     End Function
+    Private Function getGraphicsZero(ByRef ls As Double, ByRef ni() As Double, ByRef nh() As Double, ByRef nv() As Double) As GraphicsObjectInt
+        'outline of a digit: an ellipse ls high and ls/2 wide, from ni along nh (width) and nv (height)
+        Dim n As Integer = 16
+        Dim x(n - 1), y(n - 1), z(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            Dim h As Double = ls * (0.25 + 0.25 * Math.Cos(2 * Math.PI * i / n))
+            Dim v As Double = ls * (0.5 + 0.5 * Math.Sin(2 * Math.PI * i / n))
+            x(i) = ni(0) + h * nh(0) + v * nv(0) : y(i) = ni(1) + h * nh(1) + v * nv(1) : z(i) = ni(2) + h * nh(2) + v * nv(2)
+        Next
+        getGraphicsZero = New GraphicsObjectInt
+        getGraphicsZero.createPerimeter(x, y, z, Drawing.Color.Black)
+    End Function
 
 
 
