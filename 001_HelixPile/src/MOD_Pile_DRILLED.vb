@@ -3,6 +3,15 @@ Option Explicit On
 
 Module MOD_Pile_DRILLED
 
+    ''' <summary> Soil type codes as the soil layers hold them (0 sand, 1 clay, 2 silt, 3 gravel, 5 rock). </summary>
+    Public Enum ESoilType
+        soilSAND = 0
+        soilDefinedCLAY = 1
+        soilSILT = 2
+        soilGRAVEL = 3
+        soilBedrock = 5
+    End Enum
+
     ''' <summary>
     ''' Each routine takes values in the project unit system. It converts them to the system its
     ''' constants are written in and returns results in project units, unless noted.
