@@ -24,7 +24,7 @@ Partial Public Class FRM_LoadGroup
         If GetVals = True Then
             GetBasicFRM(MainLoadGroup, PID)
             For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
-                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).GeneralInfo.IncludePileWeight = CBX_PileWeight.SelectedIndex
             Next
             CountryLookup.DesignSections(MyGeneralFemModel).CalculateAllLoads()
             SummaryTableBuilder.ExamineAllLinks(MyGeneralFemModel, CountryLookup.DesignSections())
@@ -69,7 +69,7 @@ Partial Public Class FRM_LoadGroup
         If GetVals = True Then
             GetBasicFRM(MainLoadGroup, PID)
             For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
-                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).GeneralInfo.IncludePileWeight = CBX_PileWeight.SelectedIndex
             Next
             CountryLookup.DesignSections(MyGeneralFemModel).CalculateAllLoads()
             SummaryTableBuilder.ExamineAllLinks(MyGeneralFemModel, CountryLookup.DesignSections())
@@ -105,7 +105,7 @@ Partial Public Class FRM_LoadGroup
         COL_Mxx.HeaderText = COL_Mxx.HeaderText + "" + MOD_3D_Project.GeneralInfo.R + "]"
         COL_Myy.HeaderText = COL_Myy.HeaderText + "" + MOD_3D_Project.GeneralInfo.R + "]"
 
-        CBX_PileWeight.SelectedIndex = CountryLookup.DesignSections(MyGeneralFemModel).Stages(CountryLookup.DesignSections(MyGeneralFemModel).CurrentStage).d.IncludePileWeight
+        CBX_PileWeight.SelectedIndex = CountryLookup.DesignSections(MyGeneralFemModel).Stages(CountryLookup.DesignSections(MyGeneralFemModel).CurrentStage).GeneralInfo.IncludePileWeight
 
     End Sub
     Private Sub GetBasicFRM(ByRef MY_LOADGROUP As Object, ByRef PID As Integer)
@@ -134,7 +134,7 @@ Partial Public Class FRM_LoadGroup
         MyLOADGROUP.CopyTo(MY_LOADGROUP)
 
         For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
-            CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+            CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).GeneralInfo.IncludePileWeight = CBX_PileWeight.SelectedIndex
         Next
     End Sub
     Private Sub UpdateLoadTypes(ByRef cbxloadtype As ComboBox)

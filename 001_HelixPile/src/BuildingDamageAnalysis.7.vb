@@ -194,8 +194,8 @@ Partial Module BuildingDamageAnalysis
                 End If
                 For Each wall In Me.Walls
                     Dim TopoPointNN1 As New ObbeNiaMark2.Dtm.sDtmVertexL
-                    TopoPointNN1.x = wall.Foot.x
-                    TopoPointNN1.y = wall.Foot.y
+                    TopoPointNN1.x = wall.Foot.CenterX
+                    TopoPointNN1.y = wall.Foot.CenterY
                     Dim CheckTriangle As List(Of ObbeNiaMark2.Dtm.sDtmTriangleL) = Dtm.FindTriangleContainingPointInRange(TopoPointNN1, True, Dtm.VertexSearchRange)
                     If Not CheckTriangle Is Nothing Then
                         If CheckTriangle.Count > 0 Then

@@ -31,7 +31,7 @@ Partial Module BuildingModel
             J = 0
             For F = 0 To F1
                 If Foot(F, J).IsActive(m) = True Then
-                    P.X = Foot(F, J).x : P.Y = Foot(F, J).y : P.Z = Foot(F, J).z
+                    P.X = Foot(F, J).CenterX : P.Y = Foot(F, J).CenterY : P.Z = Foot(F, J).BaseElevation
                     GEN3D_Building = GEN3D_Building & "FOOTPRINT      1         " & P.X & xx & P.Y & xx & P.Z & xx & vbNewLine
                 End If
             Next
@@ -39,7 +39,7 @@ Partial Module BuildingModel
             F = F1
             For J = 1 To F2
                 If Foot(F, J).IsActive(m) = True Then
-                    P.X = Foot(F, J).x : P.Y = Foot(F, J).y : P.Z = Foot(F, J).z
+                    P.X = Foot(F, J).CenterX : P.Y = Foot(F, J).CenterY : P.Z = Foot(F, J).BaseElevation
                     GEN3D_Building = GEN3D_Building & "FOOTPRINT      1         " & P.X & xx & P.Y & xx & P.Z & xx & vbNewLine
                 End If
             Next
@@ -47,7 +47,7 @@ Partial Module BuildingModel
             J = F2
             For F = F1 - 1 To 0 Step -1
                 If Foot(F, J).IsActive(m) = True Then
-                    P.X = Foot(F, J).x : P.Y = Foot(F, J).y : P.Z = Foot(F, J).z
+                    P.X = Foot(F, J).CenterX : P.Y = Foot(F, J).CenterY : P.Z = Foot(F, J).BaseElevation
                     GEN3D_Building = GEN3D_Building & "FOOTPRINT      1         " & P.X & xx & P.Y & xx & P.Z & xx & vbNewLine
                 End If
             Next
@@ -55,14 +55,14 @@ Partial Module BuildingModel
             F = 0
             For J = F2 - 1 To 1 Step -1
                 If Foot(F, J).IsActive(m) = True Then
-                    P.X = Foot(F, J).x : P.Y = Foot(F, J).y : P.Z = Foot(F, J).z
+                    P.X = Foot(F, J).CenterX : P.Y = Foot(F, J).CenterY : P.Z = Foot(F, J).BaseElevation
                     GEN3D_Building = GEN3D_Building & "FOOTPRINT      1         " & P.X & xx & P.Y & xx & P.Z & xx & vbNewLine
                 End If
             Next
 
             F = 0
             J = 0
-            P.X = Foot(F, J).x : P.Y = Foot(F, J).y : P.Z = Foot(F, J).z
+            P.X = Foot(F, J).CenterX : P.Y = Foot(F, J).CenterY : P.Z = Foot(F, J).BaseElevation
             GEN3D_Building = GEN3D_Building & "FOOTPRINT      1         " & P.X & xx & P.Y & xx & P.Z & xx & vbNewLine
 
             GEN3D_Building = GEN3D_Building & vbNewLine

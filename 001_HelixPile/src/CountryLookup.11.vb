@@ -66,7 +66,7 @@ Partial Friend Module CountryLookup
                     number += 1
                 Else
                     For Each Wall In structure_.Walls
-                        Dim X = New NodeTools.Node(False) With {.X = Wall.Foot.x, .Y = Wall.Foot.y}
+                        Dim X = New NodeTools.Node(False) With {.X = Wall.Foot.CenterX, .Y = Wall.Foot.CenterY}
 
                         If PointIsWithinDistanceFromWallTunnels(X, V_maxConsiderSearchDistance) Then
                             structure_.DamageAnalysisMode = V_AnalysisMode

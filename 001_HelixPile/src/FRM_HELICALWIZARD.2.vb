@@ -47,7 +47,7 @@ Partial Public Class FRM_HelicalWizard
                 PipeMaterialCombo.Items.Add(BuildingCodeTables.Standards(i).Title)
             Next
         End If
-        PipeMaterialCombo.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.PileSTRcode + 1
+        PipeMaterialCombo.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.PileSTRcode + 1
         groutDiameter = NumericConstants.GetDouble2(92)
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then
             groutDiameter = NumericConstants.GetDouble2(96)
@@ -215,11 +215,11 @@ Partial Public Class FRM_HelicalWizard
         End If
         CmbTimberGrade.SelectedIndex = 2
         'update CPTi method
-        CmbBm.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_fsSideMethod
-        CmbSecond.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_TipMethod
-        MainTextBox.Text = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.CPT_fs_PercentToUpper
+        CmbBm.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.CPT_fsSideMethod
+        CmbSecond.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.CPT_TipMethod
+        MainTextBox.Text = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.CPT_fs_PercentToUpper
         '3) update risk settings
-        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).Design.Risk.RiskMethod
+        CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.PileRiskRating.RiskMethod
 
         'gray out location tab 
         If AppState.UseSecondaryMethod Then

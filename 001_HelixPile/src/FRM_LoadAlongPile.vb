@@ -31,7 +31,7 @@ Partial Public Class FRM_LoadAlongPile
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
             For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
-                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).GeneralInfo.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
             CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CalculateAllLoads()
             SummaryTableBuilder.ExamineAllLinks(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections)
@@ -69,7 +69,7 @@ Partial Public Class FRM_LoadAlongPile
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
             For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
-                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+                CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).GeneralInfo.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
             CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).CalculateAllLoads()
             SummaryTableBuilder.ExamineAllLinks(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections)
@@ -98,7 +98,7 @@ Partial Public Class FRM_LoadAlongPile
         Me.ColMx.HeaderText = Me.ColMx.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
         Me.ColMy.HeaderText = Me.ColMy.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
 
-        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).b).d.IncludePileWeight
+        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).b).GeneralInfo.IncludePileWeight
     End Sub
     Private Sub GetBasicFRM(ByRef a As Object, ByRef b As Integer)
         If L_edit.MyLoads Is Nothing = False Then
@@ -114,7 +114,7 @@ Partial Public Class FRM_LoadAlongPile
         End If
         Me.L_edit.CopyTo(a)
         For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
-            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+            CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).GeneralInfo.IncludePileWeight = CmbPileWeight.SelectedIndex
         Next
     End Sub
 

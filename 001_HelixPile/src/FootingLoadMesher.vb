@@ -42,18 +42,18 @@ Friend Class FootingLoadMesher
         For i = 0 To Model.Foot.GetUpperBound(0)
             For j = 0 To Model.Foot.GetUpperBound(1)
 
-                Dim cond1 As Boolean = (Model.Foot(i, j).y <= MaxYLimit)
-                Dim cond2 As Boolean = (Model.Foot(i, j).y >= MinYLimit)
+                Dim cond1 As Boolean = (Model.Foot(i, j).CenterY <= MaxYLimit)
+                Dim cond2 As Boolean = (Model.Foot(i, j).CenterY >= MinYLimit)
                 If cond1 And cond2 Then
                     'rect
 
 
-                    Dim mnx As Double = Model.Foot(i, j).x - Model.Foot(i, j).Bx / BinaryResources.GetDouble(11)
-                    Dim mxx As Double = Model.Foot(i, j).x + Model.Foot(i, j).Bx / BinaryResources.GetDouble(11)
-                    Dim z0 As Double = Model.Foot(i, j).z
+                    Dim mnx As Double = Model.Foot(i, j).CenterX - Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11)
+                    Dim mxx As Double = Model.Foot(i, j).CenterX + Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11)
+                    Dim z0 As Double = Model.Foot(i, j).BaseElevation
 
-                    Dim pnt11 As Integer = MyMesh.CheckIfExistingElseNewPoint(mnx, Model.Foot(i, j).z, meshsize, True)
-                    Dim pnt12 As Integer = MyMesh.CheckIfExistingElseNewPoint(mxx, Model.Foot(i, j).z, meshsize, True)
+                    Dim pnt11 As Integer = MyMesh.CheckIfExistingElseNewPoint(mnx, Model.Foot(i, j).BaseElevation, meshsize, True)
+                    Dim pnt12 As Integer = MyMesh.CheckIfExistingElseNewPoint(mxx, Model.Foot(i, j).BaseElevation, meshsize, True)
 
                     MyMesh.addsegment(New MeshSegment(MyMesh.points(pnt11), MyMesh.points(pnt12)))
                 End If
@@ -89,8 +89,8 @@ Friend Class FootingLoadMesher
 
             For i = 0 To Model.Foot.GetUpperBound(0)
                 For j = 0 To Model.Foot.GetUpperBound(1)
-                    maxx = Math.Max(maxx, Model.Foot(i, j).x + Model.Foot(i, j).Bx / BinaryResources.GetDouble(11))
-                    minn = Math.Min(minn, Model.Foot(i, j).x - Model.Foot(i, j).Bx / BinaryResources.GetDouble(11))
+                    maxx = Math.Max(maxx, Model.Foot(i, j).CenterX + Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11))
+                    minn = Math.Min(minn, Model.Foot(i, j).CenterX - Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11))
                 Next
             Next
             Dim z0 As Double = Model.GradeEL - Model.BasementHeight - Model.FootT
@@ -187,11 +187,11 @@ Friend Class FootingLoadMesher
             For i = 0 To Model.Foot.GetUpperBound(0)
                 For j = 0 To Model.Foot.GetUpperBound(1)
 
-                    Dim xn As Double = Model.Foot(i, j).x - Model.Foot(i, j).Bx / BinaryResources.GetDouble(11)
-                    Dim xp As Double = Model.Foot(i, j).x + Model.Foot(i, j).Bx / BinaryResources.GetDouble(11)
-                    Dim z0 As Double = Model.Foot(i, j).z
-                    Dim subdivi As Double = BinaryResources.GetDouble(9) / Model.Foot(i, j).Bx / Model.Foot(i, j).By * (Model.Foot(i, j).By / (MaxYLimit - MinYLimit))
-                    activateLoadFooting(xls, quads, stageimportinfo, loadcasenumber, xn, xp, z0, z0, Model.Foot(i, j).P(loadcasenumber) * LoadFactors(loadcasenumber) * subdivi)
+                    Dim xn As Double = Model.Foot(i, j).CenterX - Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11)
+                    Dim xp As Double = Model.Foot(i, j).CenterX + Model.Foot(i, j).BaseWidthX / BinaryResources.GetDouble(11)
+                    Dim z0 As Double = Model.Foot(i, j).BaseElevation
+                    Dim subdivi As Double = BinaryResources.GetDouble(9) / Model.Foot(i, j).BaseWidthX / Model.Foot(i, j).BaseWidthY * (Model.Foot(i, j).BaseWidthY / (MaxYLimit - MinYLimit))
+                    activateLoadFooting(xls, quads, stageimportinfo, loadcasenumber, xn, xp, z0, z0, Model.Foot(i, j).Pressures(loadcasenumber) * LoadFactors(loadcasenumber) * subdivi)
 
                 Next j
             Next i

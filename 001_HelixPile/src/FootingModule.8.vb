@@ -209,4 +209,13 @@ Partial Module FootingModule
             Return False
         End Function
     End Class
+    ''' Row end of the footing text block (StringToFooting reads rows up to CR and skips CR LF).
+    Private Const nl As String = vbCrLf
+    ''' The two obsolete flags written after IsSurface (the reader skips them).
+    Private Const cp_ThisVersionString As String = "False"
+    Private Const cp_NoWarrantyString As String = "True"
+    ''' The 3-character line (space plus CR LF) that StringToFooting skips before the pile XML.
+    Private Const BlockBegin As String = " " & vbCrLf
+    ''' The marker that closes the pile XML block; StringToFooting finds it with IndexOf.
+    Private Const BlockEnd As String = "†"
 End Module

@@ -704,4 +704,6 @@ Partial Module MOD_Footings
 
     End Class 'Footing
 
+    ''' Marker that closes the pile XML block of a footing's text (set by FootingToString, found by StringToFooting).
+    Private DAGGER_SYMBOL As String = "†"
 End Module

@@ -685,4 +685,18 @@ Partial Module MODsoils
         Next
     End Sub
 
+    ''' <summary>
+    ''' Soil.SoilType codes as the settlement and design routines name them (0 sand, 1 clay,
+    ''' 2 sand-silt, 4 weak rock, 5 rock, as the soil description routines set them).
+    ''' </summary>
+    Public Enum SoilType As Integer
+        SAND = 0
+        CLAY = 1
+        SANDSILT = 2
+        Silt = 2
+        UNDEFINED = 3
+        ROCK1 = 4
+        ROCK2 = 5
+        VOID = 6
+    End Enum
 End Module

@@ -199,4 +199,26 @@ Module NodeSupport
         End Sub
     End Class
 
+    ''' Separator between the fields that Node.ToString writes and Node.FromString reads.
+    Private Const CNT_SPACE As Char = " "c
+    ''' File version from which the node's tag is written after its fields.
+    Private Const EXPORT_TAG As Double = 1
+
+    ''' <summary>
+    ''' Element and attribute names that Node writes to and reads from XML.
+    ''' </summary>
+    Public Class cXMLItem
+        Public Const EXML_ID_attribute As String = "ID1"
+        Public Const EXML_GenListItem As String = "Item"
+        Public Const EXML_ID As String = "ID"
+        Public Const EXML_TAG As String = "TAG"
+        Public Const EXML_L As String = "L"
+        Public Const EXML_FixityMode As String = "FixityMode"
+        Public Const EXML_UseVerticalSpringStiffness As String = "UseVerticalSpringStiffness"
+        Public Const EXML_Kvert As String = "Kvert"
+        Public Const EXML_POS As String = "POS"
+        Public Const EXML_Node3D As String = "Node3D"
+        Public Const EXML_VERT_POS As String = "VERT_POS"
+        Public Const EXML_HOR_POS As String = "HOR_POS"
+    End Class
 End Module

@@ -23,6 +23,11 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
             Try
                 Dim outTable_z As String(,)
                 Dim w As Integer()
+                ' Column widths of the summary tables (the report scales them down to the page).
+                Dim row_width As Integer = 80
+                Dim col30 As Integer = 30, col38 As Integer = 38, col40 As Integer = 40, col41 As Integer = 41, col45 As Integer = 45
+                Dim borderSide As DevExpress.XtraPrinting.BorderSide = DevExpress.XtraPrinting.BorderSide.All
+                Dim defaultFontSize As Integer = 1
 
                 Dim sect As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionIndex)
                 Dim numOfStages As Integer = sect.Stages.Count - 1 'Stage 0 is the in situ stage.

@@ -430,7 +430,7 @@ Partial Module Reports
         '
         Public Function addTable(ByVal left As Integer, ByRef columnWidths() As Integer, ByRef data(,) As String, _
                                  ByVal borders As DevExUtils.BorderSide, ByVal font As Font, ByVal headerRows As Integer, _
-                                 ByVal keepTogether As Boolean) As DevExRepUI.XRTable
+                                 Optional ByVal keepTogether As Boolean = False) As DevExRepUI.XRTable
 
             Return addTable(left, Nothing, columnWidths, data, borders, font, _
                             Color.Black, Color.White, Color.LightCyan, headerRows, Color.LightCyan, _
