@@ -46,7 +46,7 @@ Partial Public Class FRM_ModSupport
         End If
         If _currentSettings.WallIndex < 0 Then
             _currentSettings.WallIndex = 0
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X) = True And (_currentSettings.BaseOffset <= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.W) = True Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X) = True And (_currentSettings.BaseOffset <= CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(1).MyWall.WallWidth()) = True Then
                 _currentSettings.WallIndex = 1
             End If
         End If

@@ -228,7 +228,7 @@ Partial Public Class FRM_ModSupport
                 EnableGRBoxes(True)
 
                 If Me._currentSettings.WallIndex >= 0 Then
-                    Me.RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySectionIndex).Walls(Me._currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySectionIndex).Walls(Me._currentSettings.WallIndex).MyWall.W()
+                    Me.RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySectionIndex).Walls(Me._currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySectionIndex).Walls(Me._currentSettings.WallIndex).MyWall.WallWidth()
                 End If
                 Me.LfixTextBox.Enabled = True
                 Me.LeftOffsetTextBox.Enabled = True
@@ -323,7 +323,7 @@ Partial Public Class FRM_ModSupport
                 End If
 
                 EnableGRBoxes(True)
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySectionIndex2).Walls(Me._currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySectionIndex2).Walls(Me._currentSettings.WallIndex).MyWall.W()
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySectionIndex2).Walls(Me._currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySectionIndex2).Walls(Me._currentSettings.WallIndex).MyWall.WallWidth()
 
                 LfixTextBox.Enabled = False
                 LeftOffsetTextBox.Enabled = True

@@ -53,7 +53,7 @@ Partial Public Class FRM_ModSupport
                 ShowStrutSlabBoxes(BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                 SectionGroup11.Visible = BinaryResources.GetInt(1)
                 EnableGRBoxes(BinaryResources.GetInt(1))
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySec).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySec).Walls(_currentSettings.WallIndex).MyWall.W
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(MySec).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(MySec).Walls(_currentSettings.WallIndex).MyWall.WallWidth()
                 LfixTextBox.Enabled = BinaryResources.GetInt(1)
                 LeftOffsetTextBox.Enabled = BinaryResources.GetInt(0)
                 IndexComboBox.Enabled = BinaryResources.GetInt(0)
@@ -118,7 +118,7 @@ Partial Public Class FRM_ModSupport
                     IndexComboBox.SelectedIndex = BinaryResources.GetInt(1)
                 End If
 
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.W
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.WallWidth()
                 LfixTextBox.Enabled = BinaryResources.GetInt(0)
                 LeftOffsetTextBox.Enabled = BinaryResources.GetInt(0)
                 IndexComboBox.Enabled = BinaryResources.GetInt(0)
@@ -186,7 +186,7 @@ Partial Public Class FRM_ModSupport
                 ShowStrutSlabBoxes(BinaryResources.GetInt(0), BinaryResources.GetInt(0), BinaryResources.GetInt(0), BinaryResources.GetInt(1))
                 EnableGRBoxes(BinaryResources.GetInt(1))
 
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(si).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(si).Walls(_currentSettings.WallIndex).MyWall.W
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(si).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(si).Walls(_currentSettings.WallIndex).MyWall.WallWidth()
                 LfixTextBox.Enabled = BinaryResources.GetInt(1)
                 LeftOffsetTextBox.Enabled = BinaryResources.GetInt(0)
                 IndexComboBox.Enabled = BinaryResources.GetInt(0)
@@ -274,7 +274,7 @@ Partial Public Class FRM_ModSupport
             Dim SecH = _sectionIndex
             If SecH < BinaryResources.GetInt(1) Then SecH = BinaryResources.GetInt(1)
             RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X +
-                    (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.W / BinaryResources.GetDouble(11))
+                    (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.WallWidth() / BinaryResources.GetDouble(11))
             AngleTextBox.Enabled = BinaryResources.GetInt(1)
             PrestressTextBox.Enabled = BinaryResources.GetInt(1)
             PositionGroupBox.Enabled = BinaryResources.GetInt(1)
@@ -314,7 +314,7 @@ Partial Public Class FRM_ModSupport
             ModeDropDown.Enabled = DepthNumericUpDown.Enabled
             SectionGroup11.Visible = BinaryResources.GetInt(1)
             Try
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.W / BinaryResources.GetDouble(11))
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.WallWidth() / BinaryResources.GetDouble(11))
 
                 NonLinearCheckBox.Enabled = BinaryResources.GetInt(0)
                 If NonLinearCheckBox.Checked Then
@@ -349,7 +349,7 @@ Partial Public Class FRM_ModSupport
                 FixedCheckBox.Visible = BinaryResources.GetInt(1)
                 NonLinearCheckBox.Visible = CountryLookup.Project3D.DesignSections(SecH).UseSprings
             Catch ex As Exception
-                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.W / BinaryResources.GetDouble(11))
+                RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + (CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.WallWidth() / BinaryResources.GetDouble(11))
                 IndexComboBox.Enabled = BinaryResources.GetInt(1)
             End Try
             AngleTextBox.Enabled = BinaryResources.GetInt(0)
@@ -435,7 +435,7 @@ Partial Public Class FRM_ModSupport
 
             EnableGRBoxes(BinaryResources.GetInt(1))
 
-            RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.W
+            RtWallBox.Text = CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.X + CountryLookup.Project3D.DesignSections(SecH).Walls(_currentSettings.WallIndex).MyWall.WallWidth()
 
 
             LfixTextBox.Enabled = BinaryResources.GetInt(0)

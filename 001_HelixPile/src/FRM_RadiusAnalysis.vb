@@ -453,6 +453,11 @@ Public Class FRM_RadiusAnalysis
 
     End Sub
 
+    Friend Sub getCenter(ByRef Point1 As SlabReinforcement.SlabPoint, ByRef Point2 As SlabReinforcement.SlabPoint, ByRef Point2_3 As SlabReinforcement.SlabPoint, ByRef Point3 As SlabReinforcement.SlabPoint, ByRef Point4 As SlabReinforcement.SlabPoint)
+        Dim CAngle As Double, BAngle As Double
+        getCenter2(Point1, Point2, Point2_3, Point3, Point4, CAngle, BAngle)
+    End Sub
+
     Friend Function CreateNodeForSmoothing(ByRef Point1 As SlabReinforcement.SlabPoint, ByRef Point2 As SlabReinforcement.SlabPoint, ByRef VLenght As Double) As SlabReinforcement.SlabPoint
         Dim Distance = GeometryHelpers.Node_Distance(Point1, Point2)
 

@@ -307,8 +307,8 @@ SkipEndCorrection:
                                         Else
                                             Dim thisDS As Integer = thisPRoject.WallPerimeters(WP_Index).SEGS(WS_Index).DSindex
                                             Dim thisWall As Integer = thisPRoject.WallPerimeters(WP_Index).SEGS(WS_Index).WallIndex
-                                            Dim dW As Double = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.W() / BinaryResources.GetDouble(11)
-                                            MyWallWidth = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.W()
+                                            Dim dW As Double = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.WallWidth() / BinaryResources.GetDouble(11)
+                                            MyWallWidth = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.WallWidth()
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -355,7 +355,7 @@ SkipEndCorrection:
                                     Else
                                         Dim thisDS As Integer = thisPRoject.WallPerimeters(ThisStructuralwalerObject.WP_Index).SEGS(ThisStructuralwalerObject.WS_Index).DSindex
                                         Dim thisWall As Integer = thisPRoject.WallPerimeters(ThisStructuralwalerObject.WP_Index).SEGS(ThisStructuralwalerObject.WS_Index).WallIndex
-                                        W2 = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.W()
+                                        W2 = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.WallWidth()
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -461,7 +461,7 @@ SkipStructuralStart:
                                 Try
                                     Dim thisDS As Integer = thisPRoject.WallPerimeters(ThisEndStructuralwalerObject.WP_Index).SEGS(ThisEndStructuralwalerObject.WS_Index).DSindex
                                     Dim thisWall As Integer = thisPRoject.WallPerimeters(ThisEndStructuralwalerObject.WP_Index).SEGS(ThisEndStructuralwalerObject.WS_Index).WallIndex
-                                    W2 = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.W()
+                                    W2 = thisPRoject.DesignSections(thisDS).Walls(thisWall).MyWall.WallWidth()
                                 Catch ex As Exception
                                 End Try
 

@@ -122,7 +122,7 @@ Partial Module MOD_ImportDingo
                 dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .SoilTypeIndex = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string
-            SimplifyLongSoilNames(P3.Soils)
+            MODsoils.Soil.SimplifyLongSoilNames(P3.Soils)
 
         End Sub
 #End Region

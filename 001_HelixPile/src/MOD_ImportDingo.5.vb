@@ -1458,7 +1458,7 @@ Partial Module MOD_ImportDingo
             newSoil.Kx = If(newSoil.SoilType = 1, 0.00000001, 0.00001)
             newSoil.Kz = newSoil.Kx * 0.3
             ' Colour is looked up by the full code, suffix included.
-            newSoil.Color = GetGeologyColor(nm)
+            newSoil.Color = BoreholeImport.BoreholeRowExtractor.GetGeologyColor(nm)
             ' Handle parameter basedd formation
             If d IsNot Nothing AndAlso d.Parameters IsNot Nothing AndAlso d.Parameters.Count > 0 Then
                 Dim formationParam As DingoParameter

@@ -9,6 +9,17 @@ Imports Microsoft.Office.Interop
 
 
 Partial Module MOD_ImportDingo
+    ' the CPT method codes the settings hold (HelicalSettings.CPT_fsSideMethod / CPT_TipMethod:
+    ' 0/1 LCPC, 2 FHWA, 3 EC7, 4 LCPC 1982, 5 Eslami-Fellenius, 6 ductile iron, 7 Bustamante)
+    Public Enum CPTmethodsEnum
+        EC7_Method = 3
+        Eslami_Fellenius = 5
+        LCPC_BustamanteDoix = 7
+    End Enum
+    ' CPT_TipSearchMethod: 0 none, 1 manual, 2 Eslami-Fellenius, 3 FHWA (minimum over the 8D/0.7-4D range)
+    Public Enum CPTtipSearchMethodEnum
+        AutomaticMinOverDefinedRange = 3
+    End Enum
 
 #Region "Dingo Parsers"
 

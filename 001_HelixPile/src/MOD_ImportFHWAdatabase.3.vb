@@ -195,19 +195,19 @@ Partial Module MOD_ImportFHWAdatabase
         ' Convert from kN/m³ to lb/ft³ (SI to US)
 
         Select Case fromSystem
-            Case DeepFoundations.UnitSystem.eUS
+            Case eUnitSystem.eUS
                 Select Case toSystem
-                    Case DeepFoundations.UnitSystem.eUS
+                    Case eUnitSystem.eUS
                         Return value ' No conversion needed
-                    Case DeepFoundations.UnitSystem.eSI
+                    Case eUnitSystem.eSI
                         ' For example, 100 lb/ft³ gives 15.7 kN/m³.
                         Return value * 0.157  ' Convert to kN/m³
                 End Select
-            Case DeepFoundations.UnitSystem.eSI
+            Case eUnitSystem.eSI
                 Select Case toSystem
-                    Case DeepFoundations.UnitSystem.eUS
+                    Case eUnitSystem.eUS
                         Return value * 0.06242796  ' Convert to lb/ft³
-                    Case DeepFoundations.UnitSystem.eSI
+                    Case eUnitSystem.eSI
                         Return value  ' No conversion needed
                 End Select
         End Select
@@ -234,7 +234,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If s.C = 0 Then s.C = If((s.gt * 0.1) > 16, 2, 0)  ' Some cohesion for clay
                 ' 100 is used when gt exceeds 20, otherwise 50.
                 If s.Su = 0 Then s.Su = If((s.gt * 0.8) > 16, 100.0, 50.0)  ' Default undrained strength
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 25000, 170000) ' Default modulus
+                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 25000, 170000) ' Default modulus
                 s.PYmodel = Soil.soilPY.PySimple1
                 s.IsUndrained = True
                 s.e50 = 0.02
@@ -243,7 +243,7 @@ Partial Module MOD_ImportFHWAdatabase
             Case Soil.soilUSCS.soilSW  ' Sand
                 If s.FR = 0 Then s.FR = 32.0  ' Default friction angle for sand
                 If s.C = 0 Then s.C = 0.0  ' No cohesion for sand
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 30000, 200000) ' Default modulus
+                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 30000, 200000) ' Default modulus
                 s.PYmodel = Soil.soilPY.PyReese_Matlock1  ' Sand methods
                 s.IsDrained = True
                 s.m = 0.5 ' cohesionless soil
@@ -253,7 +253,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If s.FR = 0 Then s.FR = 26.0  ' Default friction angle for silt
                 ' Silt cohesion is always zeroed, even when it was already set.
                 s.C = 0.0  ' No cohesion for silt
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 20000, 140000) ' Default modulus
+                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 20000, 140000) ' Default modulus
                 s.PYmodel = Soil.soilPY.PyReese_Matlock2
                 s.m = 0.7
                 s.kReese = 8000
@@ -261,7 +261,7 @@ Partial Module MOD_ImportFHWAdatabase
             Case Soil.soilUSCS.soilGW  ' Gravel
                 If s.FR = 0 Then s.FR = 38.0  ' Default friction angle for gravel
                 If s.C = 0 Then s.C = 0.0  ' No cohesion for gravel
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 40000, 275000)
+                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 40000, 275000)
                 s.PYmodel = Soil.soilPY.PyReese_Matlock1  ' Sand methods
                 s.IsDrained = True
                 s.m = 0.5 ' cohesionless soil
@@ -269,8 +269,8 @@ Partial Module MOD_ImportFHWAdatabase
 
             Case Soil.soilUSCS.soilBR  ' Rock
                 If s.FR = 0 Then s.FR = 45.0  ' Default friction angle for rock
-                If s.C = 0 Then s.C = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 500, 3500)
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 500000, 3500000)
+                If s.C = 0 Then s.C = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500, 3500)
+                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500000, 3500000)
                 s.PYmodel = Soil.soilPY.PyAbuHejleh  ' Soft or highly weathered rock
                 ' This runs after the C default. For example, a US rock with C 0 gets C 500 and
                 ' RockQu 1000.
@@ -282,7 +282,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' 2116 and 100 both correspond to one atmosphere, in psf and kPa. KoNC below uses FR after
         ' the type defaults. For example, FR 32 gives 1 - sin 32° = 0.470, and an unlisted type
         ' with FR 0 gives 1.0.
-        If s.Pref = 0 Then s.Pref = If(P3.GeneralInfo.UnitSystem = DeepFoundations.UnitSystem.eUS, 2116.0, 100.0)  ' Default reference pressure
+        If s.Pref = 0 Then s.Pref = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 2116.0, 100.0)  ' Default reference pressure
 
         ' Calculate earth pressure coefficient
         s.KoNC = 1.0 - Math.Sin(s.FR * Math.PI / 180.0)  ' Simplified Ko calculation

@@ -682,7 +682,7 @@ Partial Module PileCapacityMethods
 
             FHWA_Rock_Fsn = FHWA_Rock_Fsn(qu_L_or_Rock_cond_C, pa, un)
 
-            Dim ae As Double = FHWA_Rock_ae(Em_Ei, bearsAny)
+            Dim ae As Double = New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS().FHWA_Rock_ae(Em_Ei, bearsAny)
 
             FHWA_Rock_Fsn *= ae
 

@@ -52,7 +52,7 @@ Partial Friend Class PolygonArea
 
         For i = 0 To XCoords.Count - 2
 
-            tmp = SegmentsIntersecting(New dpSegment(New dpNode(0, XCoords(i), YCoords(i), 0), New dpNode(0, XCoords(i + 1), YCoords(i + 1), 0)), New dpSegment(New dpNode(0, xprim, yprim, 0), New dpNode(0, px, py, 0)))
+            tmp = SlabAreaLoad.SegmentsIntersecting(New dpSegment(New dpNode(0, XCoords(i), YCoords(i), 0), New dpNode(0, XCoords(i + 1), YCoords(i + 1), 0)), New dpSegment(New dpNode(0, xprim, yprim, 0), New dpNode(0, px, py, 0)))
 
             If tmp(0) = 1 Or tmp(0) = 2 Then Return True
             If tmp(0) = 3 Then a1 += 1

@@ -21,8 +21,19 @@ Partial Friend Module SegmentalJointTools
     Public Enum eTaperDefinition
         AddRemoveFraction = 2
     End Enum
+    ' the project's unit system (GeneralInfo/ProjectInfo.UnitSystem): 1 English (in, psi, kips),
+    ' 2 kg-cm, 3 SI (kN-m); Ton_m is the first system converted from kg-cm, hence 3 too
     Public Enum eUnitSystem
-        English = 0
+        English = 1
+        US = 1
+        eUS = 1
+        IMP = 1
+        Kg_cm = 2
+        Metric = 2
+        SI = 3
+        eSI = 3
+        International = 3
+        Ton_m = 3
     End Enum
     ''' <summary>
     ''' Tunneling specific functions and procedures

@@ -1,4 +1,24 @@
 Partial Module ShearDesign
+    ' EC8 ground types A to E in the order the spectrum routines number them (ResponseSpectrum: 0 = A ...)
+    Public Enum Spectrum_Soil_type
+        A = 0
+        B = 1
+        C = 2
+        D = 3
+        E = 4
+    End Enum
+    ' main reinforcement direction of a slab (SlabReinforcement MainDirection/Direction, 0 when unset)
+    Public Enum eDirection
+        none = 0
+        X = 1
+        Y = 2
+        All = 3
+    End Enum
+    ' EC8 elastic spectrum type 1 and type 2
+    Public Enum Spectrum_Type
+        Type_1 = 1
+        Type_2 = 2
+    End Enum
 
     Partial Public Class ShearCalculator
 

@@ -247,8 +247,8 @@ Partial Module WalerAnalysis
                                         Else
                                             Dim DSindex As Integer = g_.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DSindex
                                             Dim WallIndex As Integer = g_.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallIndex
-                                            WaleCapBeamWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.W() / BinaryResources.GetDouble(11)
-                                            InitialoneDSAfterExcavation = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.W()
+                                            WaleCapBeamWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.WallWidth() / BinaryResources.GetDouble(11)
+                                            InitialoneDSAfterExcavation = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.WallWidth()
                                         End If
                                     Catch ex As Exception
 
@@ -302,7 +302,7 @@ Partial Module WalerAnalysis
                                         Else
                                             Dim DSindex As Integer = g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).DSindex
                                             Dim WallIndex As Integer = g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).WallIndex
-                                            LinkedWallWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.W()
+                                            LinkedWallWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.WallWidth()
                                         End If
                                     Catch ex As Exception
 
@@ -400,7 +400,7 @@ Partial Module WalerAnalysis
                                         Dim DSindex As Integer = g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).DSindex
                                         Dim WallIndex As Integer = g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).WallIndex
 
-                                        LinkedWallWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.W()
+                                        LinkedWallWidth = g_.DesignSections(DSindex).Walls(WallIndex).MyWall.WallWidth()
                                     Catch ex As Exception
 
                                     End Try

@@ -219,7 +219,7 @@ Partial Friend Module WallModel
                         Else
                             DSi = Math.Min(DSi, p.DesignSections(SEGS(J).DSindex).GetNumberOfWalls())
                             WallSectionIndex = p.DesignSections(SEGS(J).DSindex).MyWallIndex(DSi)
-                            WallW = p.DesignSections(SEGS(J).DSindex).Walls(DSi).MyWall.W()
+                            WallW = p.DesignSections(SEGS(J).DSindex).Walls(DSi).MyWall.WallWidth()
                         End If
 
                         Tm = SEGS(J).ReturnOffSetForDrawing(p.Walls(WallSectionIndex).Width)

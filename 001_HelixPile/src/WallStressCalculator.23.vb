@@ -140,10 +140,10 @@ Partial Module WallStressCalculator
             For STAGEindex As Integer = 0 To myDS.GetNumberOfStages
                 If myDS.Walls(MyWall).Stages(STAGEindex).IsActive Then
                     Dim fs As Double = myDS.ReturnWallFS_STR(STAGEindex)
-                    RTminHeelSlabP = Math.Max(RTminHeelSlabP, myDS.Walls(MyWall).MyWall.Deflections2(STAGEindex) * fs)
-                    RTmaxToeSlabMx = Math.Max(RTmaxToeSlabMx, myDS.Walls(MyWall).MyWall.ActiveForces(STAGEindex) * fs)
-                    RTmaxHeelSlabMx = Math.Max(RTmaxHeelSlabMx, myDS.Walls(MyWall).MyWall.ShearForces(STAGEindex) * fs)
-                    RTmaxHeelSlabP = Math.Max(RTmaxHeelSlabP, myDS.Walls(MyWall).MyWall.Forces(STAGEindex))
+                    RTminHeelSlabP = Math.Max(RTminHeelSlabP, TheProject.WallDataItems(myDS.Walls(MyWall).MyWall.MyRT_WallIndex).Deflections2(STAGEindex) * fs)
+                    RTmaxToeSlabMx = Math.Max(RTmaxToeSlabMx, TheProject.WallDataItems(myDS.Walls(MyWall).MyWall.MyRT_WallIndex).ActiveForces(STAGEindex) * fs)
+                    RTmaxHeelSlabMx = Math.Max(RTmaxHeelSlabMx, TheProject.WallDataItems(myDS.Walls(MyWall).MyWall.MyRT_WallIndex).ShearForces(STAGEindex) * fs)
+                    RTmaxHeelSlabP = Math.Max(RTmaxHeelSlabP, TheProject.WallDataItems(myDS.Walls(MyWall).MyWall.MyRT_WallIndex).Forces(STAGEindex))
                 End If
             Next
         Next
@@ -167,7 +167,7 @@ Partial Module WallStressCalculator
         Dim dsg1 As New SectionModule.ConcreteSection(0)
 
         If myDSG.UseToe Then
-            dsg1 = MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.ReturnToeSlabSection(MyWalls(ParentIndex).ProjectInfo,
+            dsg1 = TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).ReturnToeSlabSection(MyWalls(ParentIndex).ProjectInfo,
                                                                                WallStation, TheProject,
                                                                                TopLocation, BottomLocation, UseLoadFactor)
             Dim PuMy(0) As BeamLoadFunctions.BeamLoad
@@ -185,8 +185,8 @@ Partial Module WallStressCalculator
                                                                              TheProject.Concrete, "Opt.  Slab", MyWalls(ParentOfChildIndex).SizeStandard, False, False, 1, -1, BinaryResources.GetDouble(3), False)
             If ToeUpdated Then
                 If dsg1 IsNot Nothing Then
-                    MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
-                    MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
+                    TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
+                    TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
                     TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(TopLocation, dsg1.RStop(0), dsg1.FlangeWidth)
                     TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomLocation, dsg1.RSbot(0), dsg1.FlangeWidth)
                 End If
@@ -195,7 +195,7 @@ Partial Module WallStressCalculator
 
         Dim TopToeLocation As Integer = -1, BottomToeLocation As Integer = -1
         If myDSG.UseHeel Then
-            Dim dsg2 As SectionModule.ConcreteSection = MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.ReturnHeelSlabSection(MyWalls(ParentIndex).ProjectInfo,
+            Dim dsg2 As SectionModule.ConcreteSection = TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).ReturnHeelSlabSection(MyWalls(ParentIndex).ProjectInfo,
                                                                                WallStation, TheProject,
                                                                                TopToeLocation, BottomToeLocation, UseLoadFactor)
             Dim PuMy2(1) As BeamLoadFunctions.BeamLoad
@@ -215,22 +215,22 @@ Partial Module WallStressCalculator
             If HeelUpdated Then
                 If dsg2 IsNot Nothing Then
                     TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
-                    MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
+                    TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
                     If ToeUpdated Then
                         If BottomToeLocation = BottomLocation Then
                             Dim AST_Toe As Double = dsg1.RSbot(0).Bar.SteelArea * dsg1.RSbot(0).Position2
                             Dim AST_heel As Double = dsg2.RSbot(0).Bar.SteelArea * dsg2.RSbot(0).Position2
                             If AST_heel > AST_Toe Then
                                 TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
-                                MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                                TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                             End If
                         Else
                             TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
-                            MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                            TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                         End If
                     Else
                         TheProject.WallDataItems(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
-                        MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
+                        TheProject.WallDataItems(MyWalls(ParentOfChildIndex).Walls(ChildIndex).MyWall.MyRT_WallIndex).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                     End If
                 End If
 

@@ -83,7 +83,7 @@ Class SlabAreaLoad
         Next
     End Sub
 
-    Function SegmentsIntersecting(ByVal seg1 As dpSegment, ByVal seg2 As dpSegment)
+    Shared Function SegmentsIntersecting(ByVal seg1 As dpSegment, ByVal seg2 As dpSegment)
         Dim SMALL_NUM = 0.0000001
         'tolerance
         Dim p0 = seg1.n1
@@ -144,7 +144,7 @@ Class SlabAreaLoad
     Function dotProduct(ByVal u, ByVal v)
         Return u.x * v.x + u.y * v.y
     End Function
-    Function cross2D(ByVal u, ByVal v)
+    Shared Function cross2D(ByVal u, ByVal v)
         Return u.x * v.y - u.y * v.x
     End Function
     Function distance(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double)
