@@ -2,6 +2,9 @@ Partial Friend Module SlopeStability
 
     Function PAR_GEN_WIRE_FromSoilReinforcement(ByVal nameINPUTs As String, ByVal NameMATs As String, ByRef rfSection As SoilReinforcement.Support, ByRef rfSectionN As String, ByVal indexMAT As Integer, ByVal PinAVG As Double, ByRef ss As ProjectInfoHelper.ProjectInfo2, ByRef secINPUT As String, ByRef txt As String, ByRef ty As SummaryTableBuilder.DesignSection, ByRef ANGrotGeoz As Boolean, ByRef Posf As Boolean, ByRef mySet_max As CountryLookup.ProjectModel, ByRef wa_max As Double) As String
 
+        ' Unset value of a stiffness, prestress or limit; a right angle in radians (P0 / 90 turns degrees into radians).
+        Const oNaN As Double = 0
+        Const P0 As Double = Math.PI / 2
         Dim curDistribution As Double
         Dim Gammap0 As Double = 20 * lNaN
         Dim fPrestress As Double = Math.Round(rfSection.Prestress(indexMAT) / rfSection.Spacing, 4)
@@ -110,6 +113,8 @@ Partial Friend Module SlopeStability
               AnglePrestress & mypguidaSTR & " "
     End Function
     Function PAR_GEN_CELA_fromSpring(nameINPUTs As String, NameMATs As String, ByRef spring As SoilReinforcement.Support, ByRef ss As ProjectInfoHelper.ProjectInfo2) As String
+        Const oNaN As Double = 0
+        Const P0 As Double = Math.PI / 2
         Dim stxt As String = ""
         Dim kN As Double = spring.TranslationalStiffness / (spring.Spacing * ss.Span)
         Dim kROT As Double = spring.kROT / (spring.Spacing)

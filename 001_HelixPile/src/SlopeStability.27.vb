@@ -1,4 +1,14 @@
 Partial Module SlopeStability
+    ' A Kp input (delta, slope, c, phi, ground inclination) or draft left unset.
+    Private Const RefNull As Double = 0
+    ' StageMaterialChange.MatType: which list, in PAR_AddWeakMaterialCommand's parameter order, MatIndex points into.
+    Private Enum eMatType_
+        NonCE = 0
+        CE = 1
+        Bitum = 2
+        GeoSint = 3
+    End Enum
+
 
     Function PAR_Generate_DRED_WALL(ByRef WALL_ As WallDesign.Wall, ByRef Barr_ As StageListHelpers.StageSettings, ByRef k As Integer, ByRef MyPar As String, ByRef Tb1 As String, ByRef EleForSupStr As WallAnalysis.RetainingWall _
                                     , ByRef u As ProjectInfoHelper.ProjectInfo2) As String

@@ -1,5 +1,7 @@
 Partial Module SoilSpringSetup
     Partial Public Class MseCalculator
+        ' First index of the stage, node and surface-line loops (GetUpperBound(iBC1) reads the one dimension).
+        Private Const iBC1 As Integer = 0
         Public Shared Sub SetUp_SoilSpringStrengths(ByRef soil As BoringHelpers.Boring, ByRef nodes As WallAnalysis.WallSolver, ByRef stages As List(Of StageListHelpers.StageSettings), ByVal flowSettings As FlowBoundaryHelpers.FlowSettings, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef updateActivity As Boolean, ByRef sectionIndex As Integer, ByRef customLayers As Boolean, ByRef updateClayStrengths As Boolean, ByVal wall As WallAnalysis.RetainingWall, ByRef log As FileUtilities.LogFile, ByRef borings As List(Of BoringHelpers.Boring), ByRef springLayers As List(Of EarthPressure.SoilLayer2), ByRef sptRecords As List(Of SptAnalysis.BoringRecord), ByRef cptSoundings As List(Of CptAnalysis.CptSounding), ByRef project As CountryLookup.ProjectModel)
 
             If customLayers = False Then
@@ -33,7 +35,7 @@ Partial Module SoilSpringSetup
             End If
             Dim NumStages As Integer = section.GetNumberOfStages
             For step_ As Integer = 1 To NumStages
-                If stages.Item(step_).PileLayerSettings.AnalysisMode > anLE Then
+                If stages.Item(step_).PileLayerSettings.AnalysisMode > UnsatAnalysisModule.UnsatAnalysisSettings.SeepageModeOne Then
                     Call AdjustSoilSpringStrengthsForUnsaturatedBehavior(step_, section, stages, nodes, soilLayers, stages.Item(step_).ReturnFScohesion(soilCodes), project)
                 End If
             Next

@@ -1,4 +1,42 @@
 Partial Module SoilSpringSetup
+    ' StageSettings.UseKa, BelowSubgradeMethod and UsePassive, with the values that the staged
+    ' pressure set-up (Select Case on DriveMethod, BelowSubgradeMethod and ResistMethod) gives
+    ' the same routines.
+    Public Enum PressureMethods
+        FullRetained_MONONOBE_OK = 0
+        FullRetained_DIMENSIONLESS = 1
+        FullRetained_TERZAGHI = 2
+        FullRetained_TRAPEZOIDAL_OK_Greywacke = 3
+        User_Array = 4
+        FullRetained_TWOSTEPS_CLAYS_OR_LAYERED = 5
+        FullRetained_FHWA = 6
+        FullRetained_ADAPTIVEAPARENT_US_DOT = 7
+        PARTIALLY_RESTRAINED_NAVY_DM7_EL_EVOLUTION = 8
+        FullRetained_NAVY = 10
+        FullRetained_ITALIAN = 11
+        FullRetained_TWOSTEPS_USER_CLAYS = 12
+        PartlyRestrained_ICE_REAL = 13
+        FullRetained_AASHTO_TEMP_WORKS = 14
+        FullRetained_TRAPEZOIDAL_PRESET = 15
+        Schabel1982 = 16
+    End Enum
+
+    Public Enum EarthUseBelowSubgrade
+        ZeroKaKpBelowEX = 1
+        SK_Min_KHoriz_RockSocket = 2
+        PxPassive_DIVIDED_byLoadFactor = 3
+        Pactive_as_Kph = 4
+    End Enum
+
+    Public Enum PRMethPAss
+        Pass_FullRetained_Rankine_Ko = 0
+        Pass_FullRetained_Rankine_eq2330 = 1
+        Pass_FullRetained_Rankine_CoulombMultiplier = 2
+        Pass_FullRetained_Rankine_MultiplierSoil1 = 3
+        CustomizedPressures = 4
+        Pass_UserDefinedSlopes = 5
+    End Enum
+
 
 #Region "EARTH PRESSURES"
 

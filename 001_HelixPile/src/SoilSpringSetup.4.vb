@@ -1,5 +1,14 @@
 Partial Module SoilSpringSetup
     ''' <summary>
+    ''' Side of a soil change (SoilChange.TYPE): -1 upper side, 0 both sides, 1 lower side.
+    ''' </summary>
+    Public Enum t_relativ
+        less = -1
+        similar = 0
+        more = 1
+    End Enum
+
+    ''' <summary>
     ''' Recomputes spring pressures at stage WIN for every node whose soil or layer matches a change
     ''' from SOLLmoves. Each change is applied in list order, so a later matching change at the same
     ''' node overwrites an earlier one.

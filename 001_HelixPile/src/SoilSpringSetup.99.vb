@@ -25,6 +25,8 @@ Partial Module SoilSpringSetup
             Next
         End If
 
+        ' Start of the smallest-factor searches below (as the anchor tables start theirs).
+        Dim maxVal As Double = 999999
         Dim FS_PAS_Tb As Double = maxVal
         Dim FS_Rot_Tb As Double = maxVal
         Dim FS_Embed_Tb As Double = maxVal

@@ -1,5 +1,29 @@
 Partial Module WallDesign
     ''' <summary>
+    ''' Wall types as Wall.WallType holds them (0 to 12, the order of the design and drawing
+    ''' Select Case branches), and the timber and combination class indexes that
+    ''' Wall.WallTypeClassIndex holds (78 round timber pile, 172 square timber pile, 173
+    ''' combination secant sheet pile).
+    ''' </summary>
+    Private Enum enumWallType
+        SoldierPile_or_drilled_shaft_wall = 0
+        Sheet_pile_wall = 1
+        Secant_pile_wall = 2
+        Tangent_pile_wall = 3
+        Slurry_MSE_wall = 4
+        SPTC_wall = 5
+        Line_continuous_wall = 6
+        Combination_sheet_pile_wall = 8
+        Box_Sheet_Pile_wall = 9
+        Timber_Sheet_Pile_wall = 10
+        Vinyl_Sheet_Pile_wall = 11
+        Corrugated_Sheet_Pile_wall = 12
+        Timber_Pile_wall = 78
+        Timber_sheet_pile_class_wall = 172
+        Combination_secant_sheet_pile_wall = 173
+    End Enum
+
+    ''' <summary>
     ''' Base method that evaluates section EI 
     ''' </summary>
     Public Sub SetUpWallEI_BASE(ByRef solver As WallAnalysis.WallSolver, ByVal wpb As Integer, ByRef moments As Double(),
