@@ -37,9 +37,3 @@ End Class
 Public Class StringConstants
     Inherits TextDecoder
 End Class
-
-Namespace HelixPile
-    Public Class StringResources
-        Inherits Global.TextDecoder
-    End Class
-End Namespace
