@@ -127,7 +127,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.TypeButtonPanel = New Panel()
         Me.EnvironmentTab = New TabPage()
         Me.GenerateEnvButton = New Button()
-        Me.CorrelationPicker = New CorrelationValuePicker()
+        Me.CorrelationPicker = New correlationControl.CorrelationValuePicker()
         Me.LeftPanel2 = New Panel()
         Me.RightPanel2 = New Panel()
         Me.SectionGroupBox = New System.Windows.Forms.GroupBox()
