@@ -1,0 +1,39 @@
+Namespace HelixPile.Tests
+    ' The program's elastic stress solutions under surcharges (MOD_ElasticitySurcharges.vb), which the
+    ' surcharge and footing-load computations rest on, called as the program calls them.
+    Public Class SurchargeStressTests
+        Private Shared Function Corner(p As Double, z As Double, b As Double, l As Double) As Double
+            Return Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Rect_Load_Sz3D_Corner(p, z, b, l)
+        End Function
+
+        <Fact>
+        Public Sub PointLoadStressFollowsBoussinesqBelowTheLoadAndIsZeroAboveIt()
+            Dim py As Double = 100, x As Double = 0, y As Double = 0, zLoad As Double = 0, v As Double = 0.3, theta As Double = 0
+            Dim zBelow As Double = -2, zAbove As Double = 1
+            ' 3 P z^3 / (2 pi R^5) with R = z = 2: 3 * 100 / (2 pi * 4)
+            Assert.Equal(3 * 100 / (8 * Math.PI), Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Boussinesq_Sz_3D(py, x, y, zLoad, x, y, zBelow, v, theta), 6)
+            Assert.Equal(0.0, Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Boussinesq_Sz_3D(py, x, y, zLoad, x, y, zAbove, v, theta))
+        End Sub
+
+        <Fact>
+        Public Sub RectangleStressAddsCornerBlocksInsideAndSubtractsTheUnloadedOnesOutside()
+            Dim p As Double = 100, z As Double = 5, bx As Double = 2, by As Double = 2, xc As Double = 0, yc As Double = 0
+            ' Centre: four 1 by 1 corner blocks.
+            Dim x0 As Double = 0, y0 As Double = 0
+            Assert.Equal(4 * Corner(p, z, 1, 1), Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Rect_Load_Sz3D(p, z, bx, by, xc, yc, x0, y0), 9)
+            ' Beside the area at (2, 0): a 3 by 2 block less the unloaded 1 by 2 block.
+            Dim x1 As Double = 2
+            Assert.Equal(2 * Corner(p, z, 1, 3) - 2 * Corner(p, z, 1, 1), Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Rect_Load_Sz3D(p, z, bx, by, xc, yc, x1, y0), 9)
+            ' Diagonal at (2, 2): a 3 by 3 block less two 3 by 1 strips plus the 1 by 1 removed twice.
+            Dim y1 As Double = 2
+            Assert.Equal(Corner(p, z, 3, 3) - 2 * Corner(p, z, 1, 3) + Corner(p, z, 1, 1), Global.HelixPile.MOD_ElasticitySurcharges.ElasticityEquations.Rect_Load_Sz3D(p, z, bx, by, xc, yc, x1, y1), 9)
+        End Sub
+
+        <Fact>
+        Public Sub CornerStressMatchesTheInfluenceChartAndCarriesAQuarterAtTheSurface()
+            ' Newmark's corner factor for m = n = 0.4 is 0.0602.
+            Assert.Equal(6.02, Corner(100, 5, 2, 2), 2)
+            Assert.Equal(25.0, Corner(100, 0, 2, 2), 9)
+        End Sub
+    End Class
+End Namespace
