@@ -42,7 +42,7 @@ Partial Module CodeTables
         Function RecalculateArea(ByRef ap As Double, ByRef ref As ProjectInfoHelper.ProjectInfo2, Optional ByVal Aexist As Double = -1) As Double
             Dim Aout As Double
             Dim Aholes As Double = Math.PI / 4 * ap ^ 2 'full 
-            If Aexist > TOLERR Then Aholes = Aexist
+            If Aexist > Epsilon Then Aholes = Aexist
             Select Case Shape
                 Case 0
                     Aout = (ref.Span ^ 2) * (Math.PI / 4 * (HelixDiameter ^ 2) - Aholes)
@@ -53,7 +53,7 @@ Partial Module CodeTables
                 Case ShapeComposite
                     Aout = (1 * (Bext + Width) * 0.5 * HelixDiameter - Aholes) * ref.Span ^ 2
             End Select
-            Aout = Math.Max(Aout, TOLERR)
+            Aout = Math.Max(Aout, Epsilon)
             Aout = Math.Round(Aout, ref.Precision + 1)
             Return Aout
         End Function
@@ -66,7 +66,7 @@ Partial Module CodeTables
                 Case ShapeComposite
                     Return (HelixDiameter * Width + HelixDiameter * Bext) * ref.Span
                 Case Else
-                    Return TOLERR
+                    Return Epsilon
             End Select
         End Function
     End Class
@@ -160,8 +160,8 @@ Partial Module CodeTables
             ReDim PyResponsesBottom(StageCount)
             For i = 1 To StageCount
                 StageSoilLayers(i) = New EarthPressure.SoilLayer2(True)
-                StageSafetyFactors(i) = TOLERR * 100  'avoid division by zero
-                StageLimits(i) = TOLERR * 100  'avoid division by zero
+                StageSafetyFactors(i) = Epsilon * 100  'avoid division by zero
+                StageLimits(i) = Epsilon * 100  'avoid division by zero
                 MyXML(i) = New FormulaFormatting.FractionBuilder()
             Next
             'Αυτή την ρουτίνα την καλώ πριν την αρχικοποίηση των αποτελεσμάτων. Είναι απαραίτητη καθώς χρησιμοποιείται στους υπολογισμούς για αποφυγή διαίρεσης με το 0 
@@ -215,7 +215,7 @@ Partial Module CodeTables
             Output2.Y = center_y + pcVertical
         End Sub
         Function ReturnNetPastPressure(ByRef stage As Integer) As Double
-            Return Math.Max(StageSoilLayers(stage).OCR - 1, TOLERR) * StageAreas(stage) * CorrectionFactor
+            Return Math.Max(StageSoilLayers(stage).OCR - 1, Epsilon) * StageAreas(stage) * CorrectionFactor
         End Function
     End Class
     Partial Public Class HelicalAnchor
@@ -400,8 +400,8 @@ Partial Module CodeTables
         End Function
         Function AdjustPlateSTR_ForCorrosionLoss(ByRef stage As Integer, ByRef CorrTH As PileResultCopier.PileAnalysis, ByRef HP As HelixPlate) As Double
             Dim STRratio As Double = 1
-            If CorrTH.aq(stage) > TOLERR Then STRratio = (HP.HelixThickness - CorrTH.aq(stage)) / HP.HelixThickness
-            STRratio = Math.Max(STRratio, TOLERR)
+            If CorrTH.aq(stage) > Epsilon Then STRratio = (HP.HelixThickness - CorrTH.aq(stage)) / HP.HelixThickness
+            STRratio = Math.Max(STRratio, Epsilon)
             Return STRratio
         End Function
         Function Estimate_Kt(ByRef KT_user As Double, ByRef ID As Integer) As Double
