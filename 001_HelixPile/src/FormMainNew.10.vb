@@ -28,7 +28,7 @@ Partial Public Class FormMainNew
         Else '---------------detect if mouse pointer is over a support
             If MOD_3D_Project.Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 0 Then
                 If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage).IsCalculated Then
-                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GlobalXY, MouseX, MouseY)
                     If si >= 0 Then
                         HasToolTip = 1
                         strToolTipAxialCapacity = "Boring no: " & si & ControlChars.NewLine & strToolTipAxialCapacity
@@ -53,7 +53,7 @@ Partial Public Class FormMainNew
                     End If
                 Else
                     '---------------detect if mouse pointer is over a support
-                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GlobalXY, MouseX, MouseY)
                     If HelicalPending And HelicalEnabled Then
                         Dim frm As New FRM_HelicalPileSupport(si, myStage, nSectionCur, showStagedFooting)
                         HelicalPending = False
