@@ -358,7 +358,7 @@ Partial Module CodeTables
                 If ProjectID.Stages(i).Settings.ExamineDesignLife And IsActive(i) Then
                     'write design life
                     CompiledData(1, k) = ProjectID.Stages(i).Settings.TimeDesign
-                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.CumulativeLoss(i), 2) 'Cum head of steel loss
+                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.aq(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
                     CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
 

@@ -172,11 +172,11 @@ Friend Partial Module CodeTables
                         j1 += 1
                         Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CorrosionRate(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.CorrosionLoss(n1), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(Renderer.Results.aq(n1), 2)
                         j1 += 1
-                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.CorrosionLoss(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
+                        Table(j1, iStageCounter) = System.Math.Round(System.Math.Min(BinaryResources.GetDouble(88) * Renderer.Results.aq(n1) / CountryLookup.HelicalAnchors(Renderer.Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), 2)
                         j1 += 1
-                        If Renderer.Results.CorrosionLoss(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
+                        If Renderer.Results.aq(n1) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Renderer.Pile.Index).Helices(0).HelixThickness Then
                             Table(j1, iStageCounter) = GeometryHelpers.bhk
                         Else
                             Table(j1, iStageCounter) = GeometryHelpers.avtv

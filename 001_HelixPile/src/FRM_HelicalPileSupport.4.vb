@@ -223,15 +223,15 @@ Partial Public Class FRM_HelicalPileSupport
                 If HelX.ResultsExist(anIndex) = True Then
 
                     Try
-                        If HelX.br(anIndex).y IsNot Nothing Then
+                        If HelX.br(anIndex).Displacement IsNot Nothing Then
 
-                            For i As Integer = 0 To HelX.br(anIndex).y.GetUpperBound(0)
+                            For i As Integer = 0 To HelX.br(anIndex).Displacement.GetUpperBound(0)
                                 Me.CorrelationGrid2.Rows.Add()
-                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.br(anIndex).P(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.br(anIndex).y(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.CorrelationGrid2.Item(0, i).Value = Round(HelX.br(anIndex).Pressure(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.CorrelationGrid2.Item(1, i).Value = Round(HelX.br(anIndex).Displacement(i), CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
                             Next
 
-                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.br(anIndex).P, HelX.br(anIndex).y)
+                            Dim gcurve000 As New correlationControl.GraphCurve(TextDecoder.Decode("", 63488), Color.Black, HelX.br(anIndex).Pressure, HelX.br(anIndex).Displacement)
                             Me.CorrelationPicker2.addCurve(gcurve000, True)
                             Me.CorrelationPicker2.showPanel(False)
                             Me.CorrelationPicker2.GraphControl.GraphPane.YAxis.Scale.IsReverse = True

@@ -537,7 +537,7 @@ Partial Module LateralPileDrawing
             Dim hmax As Double = BinaryResources.GetDouble(15)
             If apileres.StageResults IsNot Nothing Then
                 For i As Integer = BinaryResources.GetInt(1) To apileres.StageResults(rchi).PYResponses.GetUpperBound(BinaryResources.GetInt(1))
-                    If apileres.StageResults(rchi).PYResponses IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).PYResponses(i).y(BinaryResources.GetInt(0)))
+                    If apileres.StageResults(rchi).PYResponses IsNot Nothing Then hmax = Math.Max(hmax, apileres.StageResults(rchi).PYResponses(i).Displacement(BinaryResources.GetInt(0)))
                 Next
             End If
 

@@ -102,9 +102,9 @@ Partial Friend Module PileAnalysisModule4
 
                         DD_load = New SummaryTableBuilder.LoadCalculator
                         'MATCH DOWNDRAG PROFILE WITH SHAFT RESISTANCE
-                        DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.AxialResistance(j))
+                        DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.StressPoints(j))
                         DD_load = DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(pileInfo(j).DownDragSettings,
-                                                                                            CalculationResults.AxialResistance(j),
+                                                                                            CalculationResults.StressPoints(j),
                                                                                             True,
                                                                                             firstAltFloodStageRan,
                                                                                             CalculationResults,
@@ -121,7 +121,7 @@ Partial Friend Module PileAnalysisModule4
                     End If
 
                     If soilParams.Stages(j).DesignSettings.DesignMethod > 0 Or soilParams.Stages(j).FloodSettings.CalculationMode > 0 Then
-                        waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(j), api_layers, soilParams, j)
+                        waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.StressPoints(j), api_layers, soilParams, j)
                     End If
 
                     If LateralAnalysisEnabled Then
@@ -247,9 +247,9 @@ Partial Friend Module PileAnalysisModule4
                     CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(i), pileInfo)
 
                     If CalculationResults.IsActive(i) = True Then
-                        FemtoPileresults(i, CalculationResults.AxialResistance(i))
+                        FemtoPileresults(i, CalculationResults.StressPoints(i))
 
-                        CalculateStructuralCapacityWithCodesStressPoints(i, api_layers, soilParams, deepex_settings.ExtraSettings, CalculationResults.AxialResistance(i), pileInfo, CalculationResults, LoadGroup, False, False, deepex_settings)
+                        CalculateStructuralCapacityWithCodesStressPoints(i, api_layers, soilParams, deepex_settings.ExtraSettings, CalculationResults.StressPoints(i), pileInfo, CalculationResults, LoadGroup, False, False, deepex_settings)
                     End If
                 Next
             Else
@@ -273,9 +273,9 @@ Partial Friend Module PileAnalysisModule4
                             If pileInfoList(pileInfoListREF).DownDragSettings.ANALYSIS_TYPE > 0 Then
                                 DD_load = New SummaryTableBuilder.LoadCalculator
                                 'MATCH DOWNDRAG PROFILE WITH SHAFT RESISTANCE
-                                DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.AxialResistance(i))
+                                DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.StressPoints(i))
                                 DD_load = DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(pileInfoList(pileInfoListREF).DownDragSettings,
-                                                                                                    CalculationResults.AxialResistance(i),
+                                                                                                    CalculationResults.StressPoints(i),
                                                                                                     True,
                                                                                                     firstAltFloodStageRan,
                                                                                                     CalculationResults,
@@ -292,7 +292,7 @@ Partial Friend Module PileAnalysisModule4
                             End If
 
                             If soilParams.Stages(i).DesignSettings.DesignMethod > 0 Or soilParams.Stages(i).FloodSettings.CalculationMode > 0 Then
-                                waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(i), api_layers, soilParams, i)
+                                waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.StressPoints(i), api_layers, soilParams, i)
                             End If
 
                             Dim tempMethod As Integer = pileInfo.Multipliers.AnalysisType

@@ -7,9 +7,9 @@ Partial Module PileAnalysisModule4
                 With report
                     .Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 60738), Math.Round(FactorGEOstatic_d_FBDs, BinaryResources.GetInt(2)), TextDecoder.Decode("", 60670))
                 End With
-                For i = BinaryResources.GetInt(1) To points.VDes.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    points.VDes(i) *= FactorGEOstatic_d_FBDs
-                    points.VDes_Pa_PL(i) *= FactorGEOstatic_d_FBDs
+                For i = BinaryResources.GetInt(1) To points.d.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    points.d(i) *= FactorGEOstatic_d_FBDs
+                    points.k(i) *= FactorGEOstatic_d_FBDs
                 Next
             End If
         End Sub
@@ -21,7 +21,7 @@ Partial Module PileAnalysisModule4
             unitConv = UnitConversions.DetermineUnitConvertor(BinaryResources.GetInt(0), design.ProjectInfo.UnitSystem)
             Dim installFlag As Boolean = BinaryResources.GetInt(0) <> 0
             If pile.PileInstallMethod = BinaryResources.GetInt(3) Then installFlag = BinaryResources.GetInt(1) <> 0
-            Dim lnn As Integer = points.VDes.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lnn As Integer = points.d.GetUpperBound(BinaryResources.GetInt(1))
             For w As Integer = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 If points.SVeff(w) > BinaryResources.GetDouble(8) Then
                     Dim depth As Double = YRef - points.ZCoord(w)
@@ -29,9 +29,9 @@ Partial Module PileAnalysisModule4
 
                         Dim n As Double = boring.GetSPTatDepth(depth)
                         If n >= BinaryResources.GetDouble(8) Then
-                            points.VDes(w) = SoilFormulas.BearingFormulas.SideShearULT(points.SoilLayers(w), n, unitConv.SectionModulus, installFlag, points.MyXML(w))
-                            points.qDes_RC_Conservative(w) = points.VDes(w)
-                            points.VDes_Pa_PL(w) = points.VDes(w)
+                            points.d(w) = SoilFormulas.BearingFormulas.SideShearULT(points.SoilLayers(w), n, unitConv.SectionModulus, installFlag, points.MyXML(w))
+                            points.h(w) = points.d(w)
+                            points.k(w) = points.d(w)
                         End If
                     End If
                 End If
@@ -39,11 +39,11 @@ Partial Module PileAnalysisModule4
             For t = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 Dim n As Double = StressPointDistanceFromPileStart(pile, points, t)
                 If n < pile.Lfree Then
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
-                    points.VDes(t) = BinaryResources.GetDouble(8)
-                    points.qDes_RC_Conservative(t) = BinaryResources.GetDouble(8)
-                    points.VDes_Pa_PL(t) = BinaryResources.GetDouble(8)
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
+                    points.d(t) = BinaryResources.GetDouble(8)
+                    points.h(t) = BinaryResources.GetDouble(8)
+                    points.k(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
                 End If
             Next
         End Sub
@@ -56,7 +56,7 @@ Partial Module PileAnalysisModule4
             Dim installFlag As Boolean = BinaryResources.GetInt(0) <> 0
             If pile.PileInstallMethod = BinaryResources.GetInt(3) Then installFlag = BinaryResources.GetInt(1) <> 0
 
-            Dim lnn As Integer = points.VDes.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lnn As Integer = points.d.GetUpperBound(BinaryResources.GetInt(1))
             For w As Integer = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 If points.SVeff(w) > BinaryResources.GetDouble(8) Then
                     Dim depth As Double = YRef - points.ZCoord(w)
@@ -66,9 +66,9 @@ Partial Module PileAnalysisModule4
                         If n >= BinaryResources.GetDouble(8) Then
                             Dim lRQD As Double = BinaryResources.GetDouble(3)
                             lRQD = boring.GetRQDatDepth(depth)
-                            points.VDes(w) = SoilFormulas.BearingFormulas.SideShearULT_Salman(points.SoilLayers(w), n, unitConv.SectionModulus, installFlag, points.MyXML(w), lRQD, settings.ForceHardShale)
-                            points.qDes_RC_Conservative(w) = points.VDes(w)
-                            points.VDes_Pa_PL(w) = points.VDes(w)
+                            points.d(w) = SoilFormulas.BearingFormulas.SideShearULT_Salman(points.SoilLayers(w), n, unitConv.SectionModulus, installFlag, points.MyXML(w), lRQD, settings.ForceHardShale)
+                            points.h(w) = points.d(w)
+                            points.k(w) = points.d(w)
 
                         End If
                     End If
@@ -77,11 +77,11 @@ Partial Module PileAnalysisModule4
             For t = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 Dim n As Double = StressPointDistanceFromPileStart(pile, points, t)
                 If n < pile.Lfree Then
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
-                    points.VDes(t) = BinaryResources.GetDouble(8)
-                    points.qDes_RC_Conservative(t) = BinaryResources.GetDouble(8)
-                    points.VDes_Pa_PL(t) = BinaryResources.GetDouble(8)
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
+                    points.d(t) = BinaryResources.GetDouble(8)
+                    points.h(t) = BinaryResources.GetDouble(8)
+                    points.k(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
                 End If
             Next
         End Sub
@@ -95,7 +95,7 @@ Partial Module PileAnalysisModule4
             If pile.PileInstallMethod = BinaryResources.GetInt(3) Then installFlag = BinaryResources.GetInt(1) <> 0
 
             Dim lREC As Double
-            Dim lnn As Integer = points.VDes.GetUpperBound(BinaryResources.GetInt(1))
+            Dim lnn As Integer = points.d.GetUpperBound(BinaryResources.GetInt(1))
             For w As Integer = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 If points.SVeff(w) > BinaryResources.GetDouble(8) Then
                     Dim depth As Double = YRef - points.ZCoord(w)
@@ -107,9 +107,9 @@ Partial Module PileAnalysisModule4
                             lRQD = boring.GetRQDatDepth(depth)
                             lREC = boring.GetRECatDepth(depth)
                             Dim lsh As Double = SoilFormulas.BearingFormulas.SideShearULT_Salman2024(points.SoilLayers(w), n, unitConv.SectionModulus, installFlag, points.MyXML(w), lRQD, lREC, settings.SalmanUseRockQU, design.ProjectInfo, settings.SalmanDontLimitTCPto2INCH)
-                            If lsh >= BinaryResources.GetDouble(8) Then points.VDes(w) = lsh
-                            points.qDes_RC_Conservative(w) = points.VDes(w)
-                            points.VDes_Pa_PL(w) = points.VDes(w)
+                            If lsh >= BinaryResources.GetDouble(8) Then points.d(w) = lsh
+                            points.h(w) = points.d(w)
+                            points.k(w) = points.d(w)
                         End If
                     End If
                 End If
@@ -117,11 +117,11 @@ Partial Module PileAnalysisModule4
             For t = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                 Dim n As Double = StressPointDistanceFromPileStart(pile, points, t)
                 If n < pile.Lfree Then
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
-                    points.VDes(t) = BinaryResources.GetDouble(8)
-                    points.qDes_RC_Conservative(t) = BinaryResources.GetDouble(8)
-                    points.VDes_Pa_PL(t) = BinaryResources.GetDouble(8)
-                    points.ShearStress(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
+                    points.d(t) = BinaryResources.GetDouble(8)
+                    points.h(t) = BinaryResources.GetDouble(8)
+                    points.k(t) = BinaryResources.GetDouble(8)
+                    points.q(t) = BinaryResources.GetDouble(8)
                 End If
             Next
         End Sub
@@ -135,7 +135,7 @@ Partial Module PileAnalysisModule4
                 End If
                 For t = BinaryResources.GetInt(1) To lnn Step BinaryResources.GetInt(0)
                     Dim ln1 As Double = StressPointDistanceFromPileStart(pile, points, t)
-                    If ln1 <= lL1 Then points.VDes(t) = BinaryResources.GetDouble(8) : points.qDes_RC_Conservative(t) = BinaryResources.GetDouble(8)
+                    If ln1 <= lL1 Then points.d(t) = BinaryResources.GetDouble(8) : points.h(t) = BinaryResources.GetDouble(8)
                 Next
             End If
         End Sub
@@ -175,7 +175,7 @@ Partial Module PileAnalysisModule4
                         GeoNH_bot = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).b(rk, pile.Sections(rabins).PreviousSection, False) * design.ProjectInfo.Span
                         GeoNH_bot_Foot2 = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).c(rk, pile.Sections(rabins).PreviousSection, False) * design.ProjectInfo.Span
                     End If
-                    Dim Area As Double = StressPointDistanceFromNodes(t - BinaryResources.GetInt(0), t, points) * (points.VDes(t) + points.VDes(t - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (GeoNH_Top_Foot2 + GeoNH_bot_Foot2) * BinaryResources.GetDouble(17)
+                    Dim Area As Double = StressPointDistanceFromNodes(t - BinaryResources.GetInt(0), t, points) * (points.d(t) + points.d(t - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (GeoNH_Top_Foot2 + GeoNH_bot_Foot2) * BinaryResources.GetDouble(17)
                     GeoNH += Area
                     GeoNH_Top_Foot2 = GeoNH_bot_Foot2
                 Next
@@ -217,7 +217,7 @@ Partial Module PileAnalysisModule4
                         GeoNH_bot_Foot2 = CDbl(GetPerimeterForDfinsNH(GeoNH_bot_Foot2, lStarts, lConfigs, design.ProjectInfo, points, t))
                     End If
                     points.PileEccentricityRatio(t) = GeoNH_bot_Foot2
-                    Dim Area As Double = StressPointDistanceFromNodes(t - BinaryResources.GetInt(0), t, points) * (points.VDes(t) + points.VDes(t - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (GeoNH_Top_Foot2 + GeoNH_bot_Foot2) * BinaryResources.GetDouble(17)
+                    Dim Area As Double = StressPointDistanceFromNodes(t - BinaryResources.GetInt(0), t, points) * (points.d(t) + points.d(t - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (GeoNH_Top_Foot2 + GeoNH_bot_Foot2) * BinaryResources.GetDouble(17)
                     GeoNH += Area
                     GeoNH_Top_Foot2 = GeoNH_bot_Foot2
                 Next

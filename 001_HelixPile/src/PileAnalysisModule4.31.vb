@@ -298,7 +298,7 @@ Partial Module PileAnalysisModule4
                     'FIND IF IT IS NON HELICAL SECTION TO MODIFY P-Y CURVE
                     Call StressPointDistanceFromPileStart(pile, pyGrouting.StressPoints(UID), k - 1)
                     If pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).IsTampered = True Then
-                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count(pyGrouting.StressPoints(UID).ac(k - 1), pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count
+                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count(pyGrouting.StressPoints(UID).ThicknessOfEquivalentLayer(k - 1), pile.Sections(pyGrouting.StressPoints(UID).ab(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).ab(k - 1)).Count
                         InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
                     Else
                         InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).ab(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))

@@ -340,7 +340,7 @@ Partial Module PileAnalysisModule4
 
         Private Function IntegrateStressPointsShaftFriction(ByRef point As PileResultCopier.StressPoint, ByRef firstNode As Integer, ByRef secondNode As Integer, ByRef perimeter As Double, ByRef length As Double) As Double
             length = PileAnalysisModule4.StressPointDistanceFromNodes(firstNode, secondNode, point)
-            Return BinaryResources.GetDouble(17) * length * perimeter * (point.ShaftStress(firstNode) + point.ShaftStress(secondNode))
+            Return BinaryResources.GetDouble(17) * length * perimeter * (point.d(firstNode) + point.d(secondNode))
         End Function
 
         Private Function IntegrateStressPointsCylinderFriction(ByRef point As PileResultCopier.StressPoint, ByRef firstNode As Integer, ByRef secondNode As Integer, ByRef length As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double

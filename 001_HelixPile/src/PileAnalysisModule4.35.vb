@@ -148,8 +148,8 @@ Partial Friend Module PileAnalysisModule4
                 ElseIf SectionProp.SectionType = 0 Then
                     TDi = SectionProp.PipeDiameter : TT = SectionProp.PipeThickness
                     If ProjectDesignCases.ExamineDesignLife And DL Then
-                        TDi -= LoadLifeResults.KCaccumulatedWall(PileAxialIndex) * BinaryResources.GetDouble(17)
-                        TT -= LoadLifeResults.KCaccumulatedWall(PileAxialIndex)
+                        TDi -= LoadLifeResults.aq(PileAxialIndex) * BinaryResources.GetDouble(17)
+                        TT -= LoadLifeResults.aq(PileAxialIndex)
                         If TT <= BinaryResources.GetDouble(8) Then
                             Aeffect = BinaryResources.GetDouble(8)
                         Else
@@ -171,7 +171,7 @@ Partial Friend Module PileAnalysisModule4
                     If ProjectDesignCases.ExamineDesignLife And DL Then
                         'For open Ended pipes: A = pi/4 * (D^2 - (DI)^2) = pi/4 * (2*D*T - T^2)
                         'where: D = outside diameter; T = wall thickness; DI = inside diameter  = (D-2*T) = D - 2*K*KCsteel
-                        TDi = SectionProp.PipeDiameter - BinaryResources.GetDouble(11) * LoadLifeResults.KCaccumulatedWall(PileAxialIndex)
+                        TDi = SectionProp.PipeDiameter - BinaryResources.GetDouble(11) * LoadLifeResults.aq(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
                         Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11)
                         Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11)
@@ -182,9 +182,9 @@ Partial Friend Module PileAnalysisModule4
                     End If
                 ElseIf SectionProp.SectionType = BinaryResources.GetInt(3) Then
                     If ProjectDesignCases.ExamineDesignLife And DL Then
-                        TDi = SectionProp.PipeDiameter - LoadLifeResults.KCaccumulatedWall(PileAxialIndex)
+                        TDi = SectionProp.PipeDiameter - LoadLifeResults.aq(PileAxialIndex)
                         TDi = Math.Max(TDi, BinaryResources.GetDouble(8))
-                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness + LoadLifeResults.KCaccumulatedWall(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
+                        Dim Ahelix As Double = TDi ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness + LoadLifeResults.aq(PileAxialIndex)) ^ BinaryResources.GetDouble(11)
                         Dim AEffectOriginal As Double = SectionProp.PipeDiameter ^ BinaryResources.GetDouble(11) - (SectionProp.PipeDiameter - SectionProp.PipeThickness) ^ BinaryResources.GetDouble(11)
                         Aeffect = SectionProp.CrossSectionArea * Math.Max(Ahelix / AEffectOriginal, BinaryResources.GetDouble(8))
                     End If

@@ -180,9 +180,9 @@ Partial Module PileAnalysisModule4
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.SectionLoss(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.SectionLoss(sectionIndex) / 2
-                Beam.tP -= AxialForces.SectionLoss(sectionIndex)
+            If AxialForces.aq(sectionIndex) > 0 Then
+                Beam.D -= AxialForces.aq(sectionIndex) / 2
+                Beam.tP -= AxialForces.aq(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
@@ -202,10 +202,10 @@ Partial Module PileAnalysisModule4
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
-                If AxialForces.SectionLoss(sectionIndex) > 0 Then
-                    tPext -= AxialForces.SectionLoss(sectionIndex) / 2
+                If AxialForces.aq(sectionIndex) > 0 Then
+                    tPext -= AxialForces.aq(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.SectionLoss(sectionIndex)
+                    DpExt -= AxialForces.aq(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
@@ -226,7 +226,7 @@ Partial Module PileAnalysisModule4
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
 
-            ElseIf AxialForces.SectionLoss(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+            ElseIf AxialForces.aq(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
                 If SteelPipeProperties.SectionType <> 0 Then Exit Sub
                 Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                 Beam.Iyy = Beam.Ixx
@@ -287,9 +287,9 @@ Partial Module PileAnalysisModule4
             Beam.rX = Beam.rT
             Beam.rY = Beam.rT
 
-            If AxialForces.SectionLoss(sectionIndex) > 0 Then
-                Beam.D -= AxialForces.SectionLoss(sectionIndex) / 2
-                Beam.tP -= AxialForces.SectionLoss(sectionIndex)
+            If AxialForces.aq(sectionIndex) > 0 Then
+                Beam.D -= AxialForces.aq(sectionIndex) / 2
+                Beam.tP -= AxialForces.aq(sectionIndex)
                 Beam.tP = Max(Beam.tP, 0)
             End If
 
@@ -309,10 +309,10 @@ Partial Module PileAnalysisModule4
                 Dim DpExt As Double = SteelPipeProperties.ExternalPipe.PipeDiameter
                 Dim tPext As Double = SteelPipeProperties.ExternalPipe.PipeThickness
                 Dim Iext As Double = SteelPipeProperties.ExternalPipe.MomentOfInertia
-                If AxialForces.SectionLoss(sectionIndex) > 0 Then
-                    tPext -= AxialForces.SectionLoss(sectionIndex) / 2
+                If AxialForces.aq(sectionIndex) > 0 Then
+                    tPext -= AxialForces.aq(sectionIndex) / 2
                     tPext = Max(tPext, 0)
-                    DpExt -= AxialForces.SectionLoss(sectionIndex)
+                    DpExt -= AxialForces.aq(sectionIndex)
                     Aext = StrutFunctions.PipeA(DpExt, tPext, 21)
                     Iext = StrutFunctions.PipeI(DpExt, tPext, 21)
                     If tPext = 0 Then DpExt = Beam.D
@@ -337,7 +337,7 @@ Partial Module PileAnalysisModule4
                 Beam.rY = Beam.rX
                 Beam.rT = Beam.rX
                 Exit Sub
-            ElseIf AxialForces.SectionLoss(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
+            ElseIf AxialForces.aq(sectionIndex) > 0 Then  'the axial check is done independently so we have to recalculate the properties here. The corrosion was changed internaly in DeepEx as the corrosion was changing based on the axial forcers
                 If SteelPipeProperties.SectionType = 0 Then
                     Beam.Ixx = StrutFunctions.PipeI(Beam.D, Beam.tP, 21)
                     Beam.Iyy = Beam.Ixx

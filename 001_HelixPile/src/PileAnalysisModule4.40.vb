@@ -135,10 +135,10 @@ Partial Friend Module PileAnalysisModule4
                         Dim Check As Boolean = False
                         Dim NodeA As Integer
                         Dim NodeB As Integer
-                        GetNodeIndexes(NodeA, NodeB, G.Nodes(iSoilLayer), Li, Lf)
+                        GetNodeIndexes(NodeA, NodeB, G.StressPoints(iSoilLayer), Li, Lf)
                         Dim ConcreteExtArea As Double = soilData.SteelSection_ExternalConcreteArea
                         Dim ConcreteIntArea As Double = soilData.SteelSection_InternalConcreteArea
-                        Check = IsConfinedInRock(G.Nodes(iSoilLayer), NodeA, NodeB)
+                        Check = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
                         AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).IsFilled, TextBlock, ConcreteIntArea, ConcreteExtArea, soilData.ConcreteStrength, Check))
                     Else
                         AxBearing.Add(AxialCapacityWithPileSTRcodeSteel(pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).a, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).IsFilled, TextBlock))
@@ -147,12 +147,12 @@ Partial Friend Module PileAnalysisModule4
                     Dim IsConfined As Boolean = False
                     Dim NodeA As Integer
                     Dim NodeB As Integer
-                    GetNodeIndexes(NodeA, NodeB, G.Nodes(iSoilLayer), Li, Lf)
-                    IsConfined = IsConfinedInRock(G.Nodes(iSoilLayer), NodeA, NodeB)
+                    GetNodeIndexes(NodeA, NodeB, G.StressPoints(iSoilLayer), Li, Lf)
+                    IsConfined = IsConfinedInRock(G.StressPoints(iSoilLayer), NodeA, NodeB)
                     AxBearing.Add(AxialCapacityWithPileSTRcodeConcTimb(GeneralInfo, Loads, pile, i, geoCode, constCode, CountryLookup.NonHelicalSections(pile.Sections(j - 1).NonHelicalIndex).ConcreteData, TextBlock, IsConfined, BinaryResources.GetFloat(20)))
                 End If
             Next
-            If DoApplyConcreteStress Then CalculatePcapOnStressPoints(G.Nodes(iSoilLayer), AxBearing, i, geoCode, constCode, TextBlock, pile, Loads, GeneralInfo)
+            If DoApplyConcreteStress Then CalculatePcapOnStressPoints(G.StressPoints(iSoilLayer), AxBearing, i, geoCode, constCode, TextBlock, pile, Loads, GeneralInfo)
             MinAxBearing = AxBearing(0)
             For k = 2 To AxBearing.Count
                 MinAxBearing = System.Math.Min(MinAxBearing, AxBearing(k - 1))

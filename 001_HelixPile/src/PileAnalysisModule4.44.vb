@@ -145,8 +145,8 @@ Partial Friend Module PileAnalysisModule4
                 ThLoss *= BinaryResources.GetDouble(85) * UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Dx / UnitConversions.MaterialTable(0).Dx
             End If
 
-            LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase) = CorrosionLoss
-            LaterCalcAnchor.StructuralThicknessTotalCoating(CalculatedPhase) = ThLoss
+            LaterCalcAnchor.aq(CalculatedPhase) = CorrosionLoss
+            LaterCalcAnchor.StageValue14(CalculatedPhase) = ThLoss
         End Sub
 
         Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As CodeTables.HelicalAnchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis)
@@ -154,14 +154,14 @@ Partial Friend Module PileAnalysisModule4
             Dim DsbL As Double = CAnchor.PipeThickness 'Not corroded section
             Dim DL As Double = CAnchor.PipeDiameter 'Not corroded section
             a_CSectionProcess.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
-            DL -= LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase) * BinaryResources.GetDouble(17)
+            DL -= LaterCalcAnchor.aq(CalculatedPhase) * BinaryResources.GetDouble(17)
             a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeDiameter, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
             a_CSectionProcess.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
 
             If CAnchor.SectionType = 1 Then
                 DsbL = DL / BinaryResources.GetDouble(11)
             Else
-                DsbL -= LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase)
+                DsbL -= LaterCalcAnchor.aq(CalculatedPhase)
                 a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeThickness, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
                 a_CSectionProcess.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
             End If
@@ -310,8 +310,8 @@ Partial Friend Module PileAnalysisModule4
 
         Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis, ByRef CAnchor As CodeTables.HelixPlate) As Double
             Dim AnchorPlateSTR_reducedFactor As Double = BinaryResources.GetDouble(9)
-            If LaterCalcAnchor.AnchorCorrosionLoss(idcount) > BinaryResources.GetDouble(8) Then
-                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.AnchorCorrosionLoss(idcount)) / CAnchor.HelixThickness
+            If LaterCalcAnchor.aq(idcount) > BinaryResources.GetDouble(8) Then
+                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.aq(idcount)) / CAnchor.HelixThickness
             End If
             AnchorPlateSTR_reducedFactor = Math.Max(AnchorPlateSTR_reducedFactor, BinaryResources.GetDouble(8))
             Return AnchorPlateSTR_reducedFactor

@@ -43,7 +43,7 @@ Partial Module PileAnalysisModule4
                 If zAvg > 0 Then
                     Call StressPointDistanceFromPileStart(h, S.StressPoints(PileIndex), j - 1)
                     If h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).IsTampered Then
-                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).ac(j - 1), h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
+                        Dim Ratio As Object = CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure(S.StressPoints(PileIndex).ThicknessOfEquivalentLayer(j - 1), h.Sections.Item(S.StressPoints(PileIndex).ab(j - 1)).PreviousSection, True) / CountryLookup.NonHelicalSections(S.StressPoints(PileIndex).ab(j - 1)).Return_DistributionOfMobilizedAxialCapacityAlongStructure()
                         k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, True, Ratio)
                     Else
                         k(G) = Kaxial_NH(CountryLookup.NonHelicalSections()(S.StressPoints(PileIndex).ab(j - 1)), cm, zAvg, Soils, JJ, False)
@@ -186,8 +186,8 @@ Partial Module PileAnalysisModule4
                         Dim Nc As Double = nlbNcor.GetN10atDepth(DistanceFromPileTop)
                         If Nc > 0 Then
                             LeadPile.d(II) = fObject.Returnfs(LeadPile.SoilLayers(II).SoilType, Nc, p.ProjectInfo, CPT.CPT_fs_PercentToUpper, DistanceFromPileTop, LeadPile.SVeff(II))
-                            LeadPile.ShaftFrictionDesign(II) = LeadPile.d(II)
-                            LeadPile.ShaftFrictionLimit(II) = LeadPile.d(II)
+                            LeadPile.h(II) = LeadPile.d(II)
+                            LeadPile.k(II) = LeadPile.d(II)
 
                         End If
                     End If
@@ -198,11 +198,11 @@ Partial Module PileAnalysisModule4
             For II As Integer = 0 To UB
                 Dim DeltaD As Double = StressPointDistanceFromPileStart(h, LeadPile, II)
                 If DeltaD < h.Lfree Then
-                    LeadPile.ShaftCapacity(II) = 0
+                    LeadPile.q(II) = 0
                     LeadPile.d(II) = 0
-                    LeadPile.ShaftFrictionDesign(II) = 0
-                    LeadPile.ShaftFrictionLimit(II) = 0
-                    LeadPile.ShaftCapacity(II) = 0
+                    LeadPile.h(II) = 0
+                    LeadPile.k(II) = 0
+                    LeadPile.q(II) = 0
                 End If
 
             Next

@@ -206,8 +206,8 @@ Partial Friend Module CylinderDrawings
             Dim YminPY As Double = Project3D.Stages(Ccomb).Parameters.Settlement_Ymax
 
             If Results.StageResults IsNot Nothing Then
-                For j As Integer = 0 To Results.StageResults(Ccomb).Points.GetUpperBound(0)
-                    If Results.StageResults(Ccomb).Points IsNot Nothing Then YminPY = Math.Max(YminPY, Results.StageResults(Ccomb).Points(j).y(1))
+                For j As Integer = 0 To Results.StageResults(Ccomb).PYResponses.GetUpperBound(0)
+                    If Results.StageResults(Ccomb).PYResponses IsNot Nothing Then YminPY = Math.Max(YminPY, Results.StageResults(Ccomb).PYResponses(j).y(1))
 
                 Next
             End If

@@ -73,7 +73,7 @@ Module PileResultDrawing
             For i = 0 To nLayers
 
                 MTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MTOP_XX
-                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MBOT_XX
+                MBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).MomentBottom
 
 
             Next
@@ -92,8 +92,8 @@ Module PileResultDrawing
             Dim VTOP_XX(nLayers), VBOT_XX(nLayers) As Double
             For i = 0 To nLayers
 
-                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VTOP_XX
-                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).VBOT_XX
+                VTOP_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).ShearTop
+                VBOT_XX(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).ShearBottom
 
 
             Next
@@ -203,13 +203,13 @@ Module PileResultDrawing
             If Me.DeflectionY.Geometry Is Nothing Then Me.DeflectionY.Geometry = New PathShape(0, 0, 0, 0)
 
 
-            Dim nLayers As Int32 = PileResult.Results.br(stage_i).P.GetUpperBound(0)
+            Dim nLayers As Int32 = PileResult.Results.br(stage_i).Pressure.GetUpperBound(0)
 
             Dim P(nLayers), y(nLayers) As Double
             For i = 0 To nLayers
 
-                P(i) = PileResult.Results.br(stage_i).P(i)
-                y(i) = -PileResult.Results.br(stage_i).y(i)
+                P(i) = PileResult.Results.br(stage_i).Pressure(i)
+                y(i) = -PileResult.Results.br(stage_i).Displacement(i)
 
 
             Next

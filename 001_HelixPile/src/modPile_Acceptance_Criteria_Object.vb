@@ -397,19 +397,19 @@ Public Class CriterionSettings
         PDL = Nothing
 
         'Average Diameter Calculation
-        For i = 0 To SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0)
-            dia += SplineMyPileSections.MyNHSections(0).nj(i)
+        For i = 0 To SplineMyPileSections.StressPoints(0).i.GetUpperBound(0)
+            dia += SplineMyPileSections.StressPoints(0).i(i)
         Next i
-        dia /= (SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0) + 1)
+        dia /= (SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) + 1)
 
-        Dim D(SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0) - 1) As Double
-        For i = 0 To SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0) - 1
-            dd = PileAnalysisModule4.StressPointDistanceFromNodes(i, i + 1, SplineMyPileSections.MyNHSections(Sect))
-            If Derived_Pile.Sections(SplineMyPileSections.MyNHSections(Sect).LiSeFi(i)).IsTampered Then
-                Dim FyRatio As Object = CountryLookup.NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy(SplineMyPileSections.MyNHSections(Sect).Cs(i), Derived_Pile.Sections(SplineMyPileSections.MyNHSections(Sect).LiSeFi(i)).PreviousSection, True) / CountryLookup.NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy
-                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
+        Dim D(SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) - 1) As Double
+        For i = 0 To SplineMyPileSections.StressPoints(0).i.GetUpperBound(0) - 1
+            dd = PileAnalysisModule4.StressPointDistanceFromNodes(i, i + 1, SplineMyPileSections.StressPoints(Sect))
+            If Derived_Pile.Sections(SplineMyPileSections.StressPoints(Sect).UpperLayerIndex(i)).IsTampered Then
+                Dim FyRatio As Object = CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).ab(i)).Fy(SplineMyPileSections.StressPoints(Sect).ThicknessOfEquivalentLayer(i), Derived_Pile.Sections(SplineMyPileSections.StressPoints(Sect).UpperLayerIndex(i)).PreviousSection, True) / CountryLookup.NonHelicalSections(SplineMyPileSections.StressPoints(Sect).ab(i)).Fy
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).ab(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
             Else
-                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.StressPoints(Sect).ab(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
             End If
             If D(i) > 0.005 Then Lfree = Lfree + 1000 / D(i)
         Next i
