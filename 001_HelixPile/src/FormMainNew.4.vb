@@ -22,6 +22,11 @@ Partial Public Class FormMainNew
     Dim _clickXs(), _clickYs() As Double                  'used to store mouse points for drawing plots
 
     Dim _dragStartX As Double
+    Dim IsDeleteMode As Boolean
+    Dim MenuRedrawMode As Integer
+    Dim RubberBanding_MC As Boolean
+    Dim sisImax, sisJmax As Double
+    Dim idBoring As Integer
 
 
 #Disable Warning BC40008 ' Type or member is obsolete

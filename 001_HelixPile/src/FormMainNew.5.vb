@@ -110,7 +110,7 @@ Partial Public Class FormMainNew
                                 SubItemIndex = BinaryResources.GetInt(176)
                             End If
                         End If
-                        StartX = MouseX
+                        _dragStartX = MouseX
                         StartY = MouseY
                         UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
                         GoTo extrabjump18
@@ -143,7 +143,7 @@ Partial Public Class FormMainNew
                         If itemDetected Then
                             ActionCode = BinaryResources.GetInt(17)
                             SubItemIndex = BinaryResources.GetInt(1)
-                            StartX = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).X1
+                            _dragStartX = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).X1
                             StartY = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).Stages(stageIndex).Z1
                             UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
                             GoTo extrabjump18
@@ -152,7 +152,7 @@ Partial Public Class FormMainNew
                         If itemDetected Then
                             ActionCode = BinaryResources.GetInt(17)
                             SubItemIndex = BinaryResources.GetInt(0)
-                            StartX = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).X2
+                            _dragStartX = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).X2
                             StartY = CountryLookup.Project3D.DesignSections(sectionIndex).Surcharges(ItemIndex).Stages(stageIndex).Z2
                             UnitConversions.ShowNews = BinaryResources.GetInt(0) <> 0
                             GoTo extrabjump18

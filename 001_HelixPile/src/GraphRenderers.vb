@@ -224,7 +224,7 @@ Friend Module GraphRenderers
                 ReDim Me.PixelY(xp0)
                 ReDim Me.PixelX(xp0)
                 Dim theta As Double = FindAnglefromX(X(xp0), Y(xp0), X(0), Y(0))
-                theta += rd
+                theta += ftPI_over_2
 
                 Dim dly, dlx As Double
                 dly = IndexReturned * Math.Sin(theta)
@@ -304,7 +304,7 @@ Friend Module GraphRenderers
                 ReDim Me.PixelY(xp0)
                 ReDim Me.PixelX(xp0)
                 Dim theta As Double = FindAnglefromX(X(xp0), Y(xp0), X(0), Y(0))
-                theta += rd
+                theta += ftPI_over_2
 
                 Dim dly, dlx As Double
                 dly = IndexReturned * Math.Sin(theta)

@@ -1765,11 +1765,11 @@ Module PileResultCopier
                 table(3, row) = text
                 table(4, row) = CStr(Math.Round(StressPoints(stage).PYpileRES(0).ShearBottom, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                 table(5, row) = CStr(Math.Round(StressPoints(stage).PYpileRES(0).DX, CountryLookup.Project3D.GeneralInfo.Alignment))
-                maxMoment = ReturnMaxLatMoment(stage)
+                maxMoment = GetMaxAbsMomentXX(stage)
                 table(6, row) = CStr(Math.Round(maxMoment, CountryLookup.Project3D.GeneralInfo.Flags))
                 table(7, row) = CStr(Math.Round(StressPoints(stage).PYpileRES(0).ShearYYBottom, CountryLookup.Project3D.GeneralInfo.RoundingDigits))
                 table(8, row) = CStr(Math.Round(StressPoints(stage).PYpileRES(0).DY, CountryLookup.Project3D.GeneralInfo.Alignment))
-                maxMoment = ReturnMaxLatMomentYY(stage)
+                maxMoment = GetMaxAbsMomentYY(stage)
                 table(9, row) = CStr(Math.Round(maxMoment, CountryLookup.Project3D.GeneralInfo.Flags))
             Next
         End Sub
@@ -1916,7 +1916,7 @@ Module PileResultCopier
         Public Sub UpdateLateralCriticalDX(ByRef section As SummaryTableBuilder.DesignSection, ByRef useForce As Boolean)
             CriticalX.Displacement = StressPoints(0).PYpileRES(0).DX
             CriticalX.ForceValue = Math.Abs(StressPoints(0).PYpileRES(0).ShearBottom)
-            CriticalX.MomentValue = ReturnMaxLatMoment(0)
+            CriticalX.MomentValue = GetMaxAbsMomentXX(0)
             LateralResultsX(0).ForceReport = CriticalX.ForceValue
             LateralResultsX(0).MomentReport = CriticalX.MomentValue
             LateralResultsX(0).DXreport = CriticalX.Displacement
@@ -1926,7 +1926,7 @@ Module PileResultCopier
                         If Math.Abs(CriticalX.ForceValue) < Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom) Then
                             CriticalX.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DX)
                             CriticalX.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom)
-                            CriticalX.MomentValue = ReturnMaxLatMoment(stage)
+                            CriticalX.MomentValue = GetMaxAbsMomentXX(stage)
                         End If
                     Else
                         Select Case section.Stages(stage).d.Multipliers.AnalysisType
@@ -1934,18 +1934,18 @@ Module PileResultCopier
                                 If Math.Abs(CriticalX.Displacement) < Math.Abs(StressPoints(stage).PYpileRES(0).DX) Then
                                     CriticalX.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DX)
                                     CriticalX.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom)
-                                    CriticalX.MomentValue = ReturnMaxLatMoment(stage)
+                                    CriticalX.MomentValue = GetMaxAbsMomentXX(stage)
                                 End If
                             Case 1
                                 If Math.Abs(CriticalX.ForceValue) < Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom) Then
                                     CriticalX.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DX)
                                     CriticalX.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom)
-                                    CriticalX.MomentValue = ReturnMaxLatMoment(stage)
+                                    CriticalX.MomentValue = GetMaxAbsMomentXX(stage)
                                 End If
                         End Select
                     End If
                     LateralResultsX(stage).ForceReport = Math.Abs(StressPoints(stage).PYpileRES(0).ShearBottom)
-                    LateralResultsX(stage).MomentReport = ReturnMaxLatMoment(stage)
+                    LateralResultsX(stage).MomentReport = GetMaxAbsMomentXX(stage)
                     LateralResultsX(stage).DXreport = Math.Abs(StressPoints(stage).PYpileRES(0).DX)
                 Next
             End If
@@ -1986,7 +1986,7 @@ Module PileResultCopier
         Public Sub UpdateLateralCriticalDY(ByRef section As SummaryTableBuilder.DesignSection, ByRef useForce As Boolean)
             CriticalY.Displacement = StressPoints(0).PYpileRES(0).DY
             CriticalY.ForceValue = Math.Abs(StressPoints(0).PYpileRES(0).ShearYYBottom)
-            CriticalY.MomentValue = ReturnMaxLatMomentComb(0)
+            CriticalY.MomentValue = GetMaxAbsMomentComb(0)
             LateralResultsY(0).ForceReport = CriticalY.ForceValue
             LateralResultsY(0).MomentReport = CriticalY.MomentValue
             LateralResultsY(0).DXreport = CriticalY.Displacement
@@ -1996,7 +1996,7 @@ Module PileResultCopier
                         If Math.Abs(CriticalY.ForceValue) < Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom) Then
                             CriticalY.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DY)
                             CriticalY.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom)
-                            CriticalY.MomentValue = ReturnMaxLatMomentYY(stage)
+                            CriticalY.MomentValue = GetMaxAbsMomentYY(stage)
                         End If
                     Else
                         Select Case section.Stages(stage).d.Multipliers.AnalysisType
@@ -2004,18 +2004,18 @@ Module PileResultCopier
                                 If Math.Abs(CriticalY.Displacement) < Math.Abs(StressPoints(stage).PYpileRES(0).DY) Then
                                     CriticalY.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DY)
                                     CriticalY.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom)
-                                    CriticalY.MomentValue = ReturnMaxLatMomentYY(stage)
+                                    CriticalY.MomentValue = GetMaxAbsMomentYY(stage)
                                 End If
                             Case 1
                                 If Math.Abs(CriticalY.ForceValue) < Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom) Then
                                     CriticalY.Displacement = Math.Abs(StressPoints(stage).PYpileRES(0).DY)
                                     CriticalY.ForceValue = Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom)
-                                    CriticalY.MomentValue = ReturnMaxLatMomentYY(stage)
+                                    CriticalY.MomentValue = GetMaxAbsMomentYY(stage)
                                 End If
                         End Select
                     End If
                     LateralResultsY(stage).ForceReport = Math.Abs(StressPoints(stage).PYpileRES(0).ShearYYBottom)
-                    LateralResultsY(stage).MomentReport = ReturnMaxLatMomentYY(stage)
+                    LateralResultsY(stage).MomentReport = GetMaxAbsMomentYY(stage)
                     LateralResultsY(stage).DXreport = Math.Abs(StressPoints(stage).PYpileRES(0).DY)
                 Next
             End If
@@ -2030,12 +2030,12 @@ Module PileResultCopier
         Public Sub UpdateLateralCriticalDcomb()
             CriticalCombined.Displacement = Math.Sqrt(StressPoints(0).PYpileRES(0).DX ^ 2 + StressPoints(0).PYpileRES(0).DY ^ 2)
             CriticalCombined.ForceValue = Math.Sqrt(StressPoints(0).PYpileRES(0).ShearYYBottom ^ 2 + StressPoints(0).PYpileRES(0).ShearBottom ^ 2)
-            CriticalCombined.MomentValue = ReturnMaxLatMomentComb(0)
+            CriticalCombined.MomentValue = GetMaxAbsMomentComb(0)
             If IsActive.GetUpperBound(0) > 0 Then
                 For stage As Integer = 1 To IsActive.GetUpperBound(0)
                     CriticalCombined.Displacement = Math.Max(CriticalCombined.Displacement, Math.Sqrt(StressPoints(stage).PYpileRES(0).DX ^ 2 + StressPoints(stage).PYpileRES(0).DY ^ 2))
                     CriticalCombined.ForceValue = Math.Max(CriticalCombined.ForceValue, Math.Sqrt(StressPoints(stage).PYpileRES(0).ShearYYBottom ^ 2 + StressPoints(stage).PYpileRES(0).ShearBottom ^ 2))
-                    CriticalCombined.MomentValue = Math.Max(CriticalCombined.MomentValue, ReturnMaxLatMomentComb(stage))
+                    CriticalCombined.MomentValue = Math.Max(CriticalCombined.MomentValue, GetMaxAbsMomentComb(stage))
                 Next
             End If
         End Sub

@@ -174,8 +174,8 @@ Partial Module StrutHelpers
                             Else
                                 Temp_Distance = Me.Luser
                             End If
-                            Dim TempAngle_Z As Double = AngleZ * ftPI / 180
-                            Dim TempAngle_XY As Double = AngleXY * ftPI / 180
+                            Dim TempAngle_Z As Double = AngleZ * Math.PI / 180
+                            Dim TempAngle_XY As Double = AngleXY * Math.PI / 180
                             ' The end direction is the waler angle minus 90 degrees plus AngleXY.
                             ' A waler at 0 rad with AngleXY 30 gives -60 degrees.
                             Beam_Rotation = Walers(WL1_Index).GetHorizontalAngleRAD(Nodes, EE.Connectors, WallPerimeters, False) - ftPI_over_2 + TempAngle_XY

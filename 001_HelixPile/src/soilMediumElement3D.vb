@@ -14,13 +14,13 @@ Public Class FEline3D
         Me.x2 = x2
         Me.y2 = y2
         Me.z2 = z2
-        If Abs(x1 - x2) < pe Then
+        If Abs(x1 - x2) < Epsilon Then
             Me.eq0x = True
         End If
-        If Abs(y1 - y2) < pe Then
+        If Abs(y1 - y2) < Epsilon Then
             Me.eq0y = True
         End If
-        If Abs(z1 - z2) < pe Then
+        If Abs(z1 - z2) < Epsilon Then
             Me.eq0z = True
         End If
         Me.difx = Max(Abs(x2 - x1), Abs(y2 - y1))
@@ -162,7 +162,7 @@ Public Class FEplane3D
     'plane2 (the argument provided) is the one that is compared
     Public Function SamePlane(ByRef plane2 As FEplane3D) As Boolean
 
-        Dim tollerance As Double = pe
+        Dim tollerance As Double = Epsilon
         If Abs(Me.CoefficientA - plane2.CoefficientA) <= tollerance AndAlso
             Abs(Me.CoefficientB - plane2.CoefficientB) <= tollerance AndAlso
             Abs(Me.CoefficientC - plane2.CoefficientC) <= tollerance AndAlso
