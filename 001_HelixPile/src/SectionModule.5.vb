@@ -385,8 +385,8 @@ Partial Module SectionModule
             Dim pb As New HelixPile.sNodeCl
             Dim c As Double = Me.RStop(0).CentreCoord * CountryLookup.GeneralInfo.y / CountryLookup.GeneralInfo.x
 
-            pa = GM.Slice.armax(GM.Slice.a(0).a)
-            pb = GM.Slice.armin(GM.Slice.a(0).a)
+            pa = GM.Slice.armax(GM.Slice.Contours(0).Nodes)
+            pb = GM.Slice.armin(GM.Slice.Contours(0).Nodes)
 
             UserRebars.Clear()
 
@@ -394,16 +394,16 @@ Partial Module SectionModule
                 Case 0 'rectangular
                     Me.AddReinforcementLinesFromRect(pb, pa)
                 Case 1 'L
-                    pa.x = GM.Slice.a(0).a(BinaryResources.GetInt(16)).x
-                    pb.x = GM.Slice.a(0).a(BinaryResources.GetInt(17)).x
+                    pa.x = GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(16)).x
+                    pb.x = GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(17)).x
                     AddReinforcementLinesFromRect(pb, pa)
                 Case 2 'C
-                    pa.x = GM.Slice.a(0).a(BinaryResources.GetInt(16)).x
-                    pb.x = GM.Slice.a(0).a(BinaryResources.GetInt(17)).x
+                    pa.x = GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(16)).x
+                    pb.x = GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(17)).x
                     AddReinforcementLinesFromRect(pb, pa)
                 Case 3 'I
-                    pa.x = Math.Max(GM.Slice.a(0).a(0).x, GM.Slice.a(0).a(BinaryResources.GetInt(16)).x)
-                    pb.x = Math.Min(GM.Slice.a(0).a(0).x, GM.Slice.a(0).a(BinaryResources.GetInt(16)).x)
+                    pa.x = Math.Max(GM.Slice.Contours(0).Nodes(0).x, GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(16)).x)
+                    pb.x = Math.Min(GM.Slice.Contours(0).Nodes(0).x, GM.Slice.Contours(0).Nodes(BinaryResources.GetInt(16)).x)
                     AddReinforcementLinesFromRect(pb, pa)
                 Case 4 'Circular
                     pa.x = BinaryResources.GetDouble(8)
