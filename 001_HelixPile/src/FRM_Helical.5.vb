@@ -88,8 +88,8 @@ Partial Public Class FRM_Helical
             If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 ub = 155
                 lb = 15
-                ub = ub * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
-                lb = lb * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                ub = ub * ModMain.UnitConvert(1).L / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                lb = lb * ModMain.UnitConvert(1).L / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
             End If
 
             'Validating input value
@@ -152,8 +152,8 @@ Partial Public Class FRM_Helical
             If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 ub = 217
                 lb = 31
-                ub = ub * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
-                lb = lb * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                ub = ub * ModMain.UnitConvert(1).L / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                lb = lb * ModMain.UnitConvert(1).L / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
             End If
 
             'Validating input value

@@ -229,7 +229,7 @@ Partial Public Class FRM_Helical
 
         Dim Value As Double
         Try
-            Value = UnitConversions.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -280,7 +280,7 @@ Partial Public Class FRM_Helical
         Dim Value As Double
         Try
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.OuterDiameter, CountryLookup.Project3D.GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, NumericConstants.GetDouble(426), NumericConstants.GetDouble(17) * _sections(ind).ExternalPipe.OuterDiameter, CountryLookup.Project3D.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -302,7 +302,7 @@ Partial Public Class FRM_Helical
         Try
 
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = UnitConversions.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -322,7 +322,7 @@ Partial Public Class FRM_Helical
         Try
 
             Dim ind As Int32 = Me.SectionList.SelectedIndex
-            Value = UnitConversions.ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.ValidationErrors.SetError(CType(sender, Control), ex.Message)

@@ -337,7 +337,7 @@ Public Class DetailResult
     Public useStep As Boolean
     Public steps As Integer
     Private details() As Boolean
-    Public Sub New(ByVal useStep As Boolean, ByVal steps As Integer, ByVal detailCount As Integer)
+    Public Sub New(ByVal useStep As Boolean, ByVal steps As Integer, Optional ByVal detailCount As Integer = FRM_Reports.SECN_AREA_LOADS)
         Me.useStep = useStep
         Me.steps = steps
         ReDim Me.details(detailCount - 1)
@@ -369,7 +369,7 @@ Public Class StageGraph
     Public title As String
     Public descr As String
     Dim print_graph() As Boolean
-    Public Sub New(ByRef title As String, ByVal graphCount As Integer)
+    Public Sub New(ByRef title As String, Optional ByVal graphCount As Integer = FRM_Reports.SECN_AREA_LOADS)
         Me.print = True
         Me.title = title
         Me.descr = ""
@@ -378,7 +378,7 @@ Public Class StageGraph
             print_graph(i) = False
         Next
     End Sub
-    Public Sub New(ByVal print As Boolean, ByRef title As String, ByRef description As String, ByVal graphCount As Integer)
+    Public Sub New(ByVal print As Boolean, ByRef title As String, ByRef description As String, Optional ByVal graphCount As Integer = FRM_Reports.SECN_AREA_LOADS)
         Me.print = print
         Me.title = title
         Me.descr = description

@@ -295,6 +295,8 @@ Partial Friend Class FootingDesignForm
         grid(18, row).Value = pile.PyGroup.FifthFactor
         grid(19, row).Value = pile.PyGroup.SixthFactor
 
+        ' An embedment below this is shown as 0.
+        Dim toolerance As Double = 0.000001
         If pile.EmbedmentIntoCap < toolerance Then
             grid(20, row).Value = "0"
         Else

@@ -5,6 +5,14 @@ Partial Module FootingModule
         ' 0: Use the equations which considers the location of the footing centroid with respect to the depth of piles in the calculations.
         '1: Use the equations which ignores the location of the footing centroid with respect to the depth of piles. For fixed head piles
         Public Sub FootingToString(ByRef Str As String, ByRef Cmm As String, ByRef Ver As Double)
+            ' Row end (StringToFooting reads rows up to CR and skips CR LF), the two obsolete flags
+            ' written after IsSurface, the 3-character line that StringToFooting skips before the
+            ' pile XML, and the marker that closes that block.
+            Const nl As String = vbCrLf
+            Const cp_ThisVersionString As String = "False"
+            Const cp_NoWarrantyString As String = "True"
+            Const BlockBegin As String = " " & vbCrLf
+            Const BlockEnd As String = "†"
             Dim i As Integer
             Dim UBI As Integer = IsActive.GetUpperBound(0)
             If Name = "" Then Name = "NONAME"
@@ -209,13 +217,9 @@ Partial Module FootingModule
             Return False
         End Function
     End Class
-    ''' Row end of the footing text block (StringToFooting reads rows up to CR and skips CR LF).
-    Private Const nl As String = vbCrLf
-    ''' The two obsolete flags written after IsSurface (the reader skips them).
-    Private Const cp_ThisVersionString As String = "False"
-    Private Const cp_NoWarrantyString As String = "True"
-    ''' The 3-character line (space plus CR LF) that StringToFooting skips before the pile XML.
-    Private Const BlockBegin As String = " " & vbCrLf
-    ''' The marker that closes the pile XML block; StringToFooting finds it with IndexOf.
-    Private Const BlockEnd As String = "†"
+    ''' Footing.LoadType: one load on the cap (0), or load groups placed on it (1).
+    Public Enum CapStyles As Integer
+        SingleLoad = 0
+        MultipleLoadGroups = 1
+    End Enum
 End Module

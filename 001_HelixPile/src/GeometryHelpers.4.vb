@@ -1266,7 +1266,7 @@ Partial Module GeometryHelpers
         ' Walking backwards keeps RemoveAt from shifting entries not yet visited. The list is
         ' changed in place, and the same instance is returned.
         For i = nList.Count - 1 To 0 Step -1
-            If PlanNode.NodeMatchesToPlan(nList.Item(i)) Then
+            If PlanNode.NodeMatchesToPlan(nList.Item(i), 8) Then
                 nList.RemoveAt(i)
             End If
         Next
@@ -1274,4 +1274,38 @@ Partial Module GeometryHelpers
         Return nList
     End Function
 
+    ''' <summary>
+    ''' Every crossing of the segment (X1, Y1)-(X2, Y2) with the path xarray/yarray, in path order.
+    ''' Xres and Yres are Nothing when there is none; the result tells whether there is one.
+    ''' </summary>
+    Public Function Path_Segment_Intersect_List(ByRef xarray() As Double, ByRef yarray() As Double, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double,
+                                                ByRef Xres() As Double, ByRef Yres() As Double) As Boolean
+        Xres = Nothing : Yres = Nothing
+        If xarray Is Nothing Then Return False
+        Dim xs As New List(Of Double), ys As New List(Of Double)
+        Dim ex As Double = X2 - X1, ey As Double = Y2 - Y1
+        For i As Integer = 0 To xarray.GetUpperBound(0) - 1
+            Dim px As Double = xarray(i + 1) - xarray(i), py As Double = yarray(i + 1) - yarray(i)
+            Dim den As Double = ex * py - ey * px
+            If den = 0 Then Continue For
+            Dim t As Double = ((xarray(i) - X1) * py - (yarray(i) - Y1) * px) / den
+            Dim u As Double = ((xarray(i) - X1) * ey - (yarray(i) - Y1) * ex) / den
+            If t >= 0 AndAlso t <= 1 AndAlso u >= 0 AndAlso u <= 1 Then
+                xs.Add(X1 + t * ex)
+                ys.Add(Y1 + t * ey)
+            End If
+        Next
+        If xs.Count = 0 Then Return False
+        Xres = xs.ToArray : Yres = ys.ToArray
+        Return True
+    End Function
+
+    ''' Half-width of the search range that the closed-path crossings start from (larger than any drawing).
+    Private Const max_worldSize As Double = 1.0E+20
+    ''' Results of Inter_ClosePath_ReEntrant: no valid path (the wall search reads only results above 0),
+    ''' or which polygon the path leaves at the vertex.
+    Private Const dr_NOValidPath As Integer = 0
+    Private Const dr_ReEntrantPoly1 As Integer = 1
+    Private Const dr_ReEntrantPoly2 As Integer = 2
+    Private Const dr_ReEntrantPoly3 As Integer = 3
 End Module

@@ -498,6 +498,8 @@ Partial Module GeometryHelpers
     Public Function Return_NodeFromPolarRotation(ByRef SourceNode As NodeTools.Node, ByRef R_Distance As Double, ByRef Rotation_Alpha As Double, ByRef Rotation_Beta As Double, ByVal RadToRise_Batter As Boolean) As NodeTools.Node
 
         Dim inputNode As NodeTools.Node = SourceNode
+        ' Turns angles given in degrees into the radians that Cos and Sin take.
+        Const LC_RAD_TO_DEGREE As Double = Math.PI / 180.0#
         Dim a = Rotation_Alpha
         Dim b = Rotation_Beta
         If (Not RadToRise_Batter) Then

@@ -386,4 +386,36 @@ Module MOD_DetectItems
 
     End Sub
 
+    ''' Item kinds of the section drawing's context menu (the order ProfileHitDetector handles them).
+    Public Enum ItemTypeEnum As Integer
+        LineLoad = 0
+        Surface = 1
+        Water = 2
+        Surcharge = 3
+        Stage = 4
+        Spring = 5
+        Anchor = 6
+        Strut = 7
+        Pile = 8
+        BoringLayer = 9
+        BoringSPT = 10
+    End Enum
+    ''' Commands of the item context menu; Edit is 2 as in ProfileHitDetector.Handle_ItemContextCommand.
+    Public Enum CONS_RightClickCommand As Integer
+        SetDrawItemTrue = 0
+        SetDrawItemsFalse = 1
+        Edit = 2
+        SetDrawAllOnwards = 3
+        SetDrawAllFalseOnwards = 4
+        SetDrawAllBack = 5
+        SetDrawAllFalseBack = 6
+        SetDrawAllFromMinus1 = 7
+        SetDrawNoneFromMinus1 = 8
+    End Enum
+    ''' Pile.Type values that the hit test widens (as ProfileHitDetector reads them).
+    Public Enum PileShapeEnum As Integer
+        Diaphragm = 2
+        BoredCFA = 3
+        BoredPermanentCasing = 4
+    End Enum
 End Module

@@ -519,4 +519,9 @@ Partial Module MOD_Footings
             Return Aftg
         End Function
     End Class
+    ''' Footing.MaterialType: concrete (the default, 0) or steel.
+    Private Enum Materials As Integer
+        Concrete = 0
+        Steel = 1
+    End Enum
 End Module

@@ -88,7 +88,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         Select Case HA.Soil_EstimateRQD_FromRecord
                             Case 1 'criteria to use for measuring WEATHERED ROCK / WEAK ROCK / STRONG ROCK
-                                RQDest = MySPT.GetLowRQD(ZZSoil, cri)
+                                RQDest = MySPT.GetLowRQD(ZZSoil, cri, 2)
                             Case 2
                                 RQDest = MySPT.GetRQDatDepth(ZZSoil)
 
@@ -338,7 +338,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, IsRAD:=False)
                         End If
                     End If
                 Case 1
@@ -356,7 +356,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If (SL1.SoilType = SoilType.SANDSILT Or SL1.SoilType = SoilType.UNDEFINED) Then
                         Dim MySettlement As New FHWA_CFA_Methods
-                        Ko = MySettlement.FHWA_KsandsSilts_Alt(SL1, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, MySVE, f_NC_SOILS:=False)
+                        Ko = MySettlement.FHWA_KsandsSilts_Alt(SL1, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, MySVE, IsRAD:=False)
                     ElseIf SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 AndAlso SL1.SoilType = SoilType.SAND Then
                         Dim MySettlement As New FHWA_CFA_Methods
                         Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
@@ -367,7 +367,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim MySettlement As New FHWA_CFA_Methods
                         ' The current Ko is passed in and replaced. SL1 is ByRef, so setting c to
                         ' zero below changes the caller's soil.
-                        Ko = MySettlement.FHWA_DDpiles_KsandsSilts_n60(N60_NoDepthCor, SL1, MOD_3D_Project.[Project3D].GeneralInfo, Ko, MySVE, f_NC_SOILS:=False)
+                        Ko = MySettlement.FHWA_DDpiles_KsandsSilts_n60(N60_NoDepthCor, SL1, MOD_3D_Project.[Project3D].GeneralInfo, Ko, MySVE, IsRAD:=False)
 
                         If SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
                             SL1.c = 0
@@ -377,7 +377,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, IsRAD:=False)
                         End If
                     End If
 
@@ -397,7 +397,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If SPTindex >= 0 Then
                         If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                             'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
                         End If
 
                     End If
@@ -452,7 +452,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                                 If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                                     'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
                                 End If
                             End If
                         End If

@@ -29,7 +29,7 @@ Partial Module MOD_PileSettlementAnalysis
             s = (s1 + (myPult / Apl) * (rFcreep))
             tEpsv = s
             MyE = ExponentialModel_Strain(E50, P2, tEpsv, s1, s, rv)
-            EQE = ExponentialModel_EquivalentE(tEpsv, s1, , MyE)
+            EQE = ExponentialModel_EquivalentE(tEpsv, s1, 0, MyE)
             rvf2 = (myPult / Apl) * (rFcreep)
             rvf3 = CircularFooting_Settlement(rvf2, EQE, Dplate, myV)
             ' vLast is the settlement assigned to the ultimate pressure, scaled from the threshold
@@ -52,7 +52,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' between them gives rvf3+0.5*(vLast-rvf3).
                 If tEpsv <= s Then
                     MyE = ExponentialModel_Strain(E50, P2, tEpsv, s1, s, rv)
-                    EQE = ExponentialModel_EquivalentE(tEpsv, s1, , MyE)
+                    EQE = ExponentialModel_EquivalentE(tEpsv, s1, 0, MyE)
                     rvf2 = CircularFooting_Settlement(Ptx, EQE, Dplate, myV)
                     PY.y(ic) = rvf2
                 Else

@@ -17,6 +17,16 @@ Partial Module ReportModule
 
         Dim ReportByPages As DevExpress.XtraReports.UI.XtraReport 'Report by pages
 
+        ' Where the logos are looked for (as the report builder's logo search does), and how each
+        ' section's temporary file is named from the output file (report.doc -> report3.doc).
+        Const UserInfoLocalFolder As String = "\"
+        Const userlogoFileName As String = "Default\logoDefault.jpg"
+        Const commonlogopath As String = "\..\Icons\logo.JPG"
+        Const commonLogoFileName As String = "\Icons\logo.JPG"
+        Const useLogoName As String = "logoDefault.jpg"
+        Const imagereplacedpath As String = ".doc"
+        Const imagereplacedname As String = ".doc"
+
         Dim wordapp, document, ValsCopy3 As Object 'Word-ExcelVariables
 
         Dim sect As ArrayList
