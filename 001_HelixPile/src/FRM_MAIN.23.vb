@@ -360,4 +360,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
+    ' Captions of the plan tab and of the 3D frame tab (a tab with the caption is focused, not added again).
+    Private Const _ThisCap_Plan As String = "Plan"
+    Private Const _ThisCap_Frame3D As String = "3D Frame"
 End Class

@@ -131,7 +131,7 @@ Partial Friend Class FeModelImporter
         ImportAnchors()
         ImportBuildingsDK(Diafragma)
         ImportExtrudedStructuresDK(Diafragma)
-        ImportFootings3D(CountryLookup.Project3D.Footings, , Diafragma) '2.5 import elements
+        ImportFootings3D(CountryLookup.Project3D.Footings, "", Diafragma) '2.5 import elements
         ImportTrains()
         ImportTunnels3D(Nstages, Diafragma)
         ImportSupportElementGroups(Diafragma)
@@ -194,7 +194,7 @@ Partial Friend Class FeModelImporter
         ImportBuildings()
         ImportBuildingsDK(Diafragma)
         ImportExtrudedStructuresDK(Diafragma)
-        ImportFootings3D(CountryLookup.Project3D.Footings, , Diafragma) '2.5 import elements
+        ImportFootings3D(CountryLookup.Project3D.Footings, "", Diafragma) '2.5 import elements
         ImportTrains()
         ImportTunnels3D(Nstages, Diafragma)
         ImportSupportElementGroups(Diafragma)

@@ -29,6 +29,8 @@ Partial Friend Class FeModelImporter
         Next
     End Sub
     Sub AddFEslabAreaLoad3D(ByRef slab As FEslab3D, ByRef al As WallAreaLoadModule.WallAreaLoadItem, ByRef slabcoordinate As Double, ByRef nodenumber As Integer, ByRef loadunit As SoilCodeDefaults.SoilCodeSet, ByRef Nstages As Integer, ByRef s As SlabHelpers.Slab)
+        ' The loads are meshed with the slab's own refinement.
+        Dim defaultSlabThickness As Double = slab.MeshRefinement
 
         Dim Nx(Nstages) As Double
         Dim Ny(Nstages) As Double
@@ -82,6 +84,8 @@ Partial Friend Class FeModelImporter
         End If
     End Sub
     Sub AddFEslabLinearLoad3D(ByRef slab As FEslab3D, ByRef ll As LinearLoadModule.LinearLoad, ByRef slabcoordinate As Double, ByRef nodenumber As Integer, ByRef loadunit As SoilCodeDefaults.SoilCodeSet, ByRef Nstages As Integer, ByRef s As SlabHelpers.Slab)
+        ' The loads are meshed with the slab's own refinement.
+        Dim defaultSlabThickness As Double = slab.MeshRefinement
         Dim Nx(Nstages) As Double
         Dim Ny(Nstages) As Double
 

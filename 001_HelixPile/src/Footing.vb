@@ -275,16 +275,16 @@ Partial Module FootingModule
             Dim mult As Double = Fep.FemModel.getScale()
 
             If P_FCon > 0 Then
-                Call Fep.FemModel.ao(0).slab.Plot(gf, ff0, ex, ScaleFactor, ef, P_FCon, Fep.FemModel.bm)
+                Call Fep.FemModel.Foundations(0).slab.Plot(gf, ff0, ex, ScaleFactor, ef, P_FCon, Fep.FemModel.ShellResults)
 
             End If
 
             If LateralPileDrawing.DrawingSettings.ShowStressRatios Then
-                Call Fep.FemModel.ao(0).slab.PlotOriginal(gf, ff0, ex, ScaleFactor, ef)
+                Call Fep.FemModel.Foundations(0).slab.PlotOriginal(gf, ff0, ex, ScaleFactor, ef)
             End If
 
             If UnitConversions.GroupFlag Then
-                Call Fep.FemModel.ao(0).slab.PlotDeformedMesh(gf, ff0, ex, ScaleFactor, ef, mult)
+                Call Fep.FemModel.Foundations(0).slab.PlotDeformedMesh(gf, ff0, ex, ScaleFactor, ef, mult)
             End If
 
             Dim pis As Integer = BinaryResources.GetInt(45)
@@ -295,45 +295,45 @@ Partial Module FootingModule
             Select Case P_FCon
                 Case 1
 
-                    MaxVal = Fep.FemModel.bm.Dxmax
-                    MinVal = Fep.FemModel.bm.Dxmin
+                    MaxVal = Fep.FemModel.ShellResults.Dxmax
+                    MinVal = Fep.FemModel.ShellResults.Dxmin
                     ValueString = "Dx " & mp.Finish & " [" & "cm" & "]"
 
                 Case 2
 
-                    MaxVal = Fep.FemModel.bm.Dymax
-                    MinVal = Fep.FemModel.bm.Dymin
+                    MaxVal = Fep.FemModel.ShellResults.Dymax
+                    MinVal = Fep.FemModel.ShellResults.Dymin
                     ValueString = "Dy " & mp.Finish & " [" & "cm" & "]"
 
                 Case 3
 
-                    MaxVal = Fep.FemModel.bm.Dzmax
-                    MinVal = Fep.FemModel.bm.Dzmin
+                    MaxVal = Fep.FemModel.ShellResults.Dzmax
+                    MinVal = Fep.FemModel.ShellResults.Dzmin
                     ValueString = "Dz " & mp.Finish & " [" & "cm" & "]"
 
 
                 Case 4
 
-                    MaxVal = Fep.FemModel.bm.q1max
-                    MinVal = Fep.FemModel.bm.q1min
+                    MaxVal = Fep.FemModel.ShellResults.q1max
+                    MinVal = Fep.FemModel.ShellResults.q1min
                     ValueString = "Q1 " & mp.Material & " " & mp.Panel & " [" & "kN" & "]"
 
                 Case 5
 
-                    MaxVal = Fep.FemModel.bm.q2max
-                    MinVal = Fep.FemModel.bm.q2min
+                    MaxVal = Fep.FemModel.ShellResults.q2max
+                    MinVal = Fep.FemModel.ShellResults.q2min
                     ValueString = "Q2 " & mp.Material & " " & mp.Panel & " [" & "kN" & "]"
 
                 Case 6
 
-                    MaxVal = Fep.FemModel.bm.m11max
-                    MinVal = Fep.FemModel.bm.m11min
+                    MaxVal = Fep.FemModel.ShellResults.m11max
+                    MinVal = Fep.FemModel.ShellResults.m11min
                     ValueString = "M11" & mp.Packaging & " " & mp.Panel & " [" & "kN.m" & "]"
 
                 Case 7
 
-                    MaxVal = Fep.FemModel.bm.m22max
-                    MinVal = Fep.FemModel.bm.m22min
+                    MaxVal = Fep.FemModel.ShellResults.m22max
+                    MinVal = Fep.FemModel.ShellResults.m22min
                     ValueString = "M22" & mp.Packaging & " " & mp.Panel & " [" & "kN.m" & "]"
 
                 Case 8
