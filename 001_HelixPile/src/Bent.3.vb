@@ -176,7 +176,7 @@ Partial Public Class Bent
         End If
     End Sub
 
-    Public Sub ImportDisplacementRecordersPier(url, analysisID, timestep)
+    Public Sub ImportDisplacementRecorders(url, analysisID, timestep)
         'read file
         Dim filepath As String = url + "\Bent_" & analysisID & "_DispsFor_" & Me.id & ".txt"
 
@@ -514,7 +514,7 @@ Partial Public Class Bent
         Return (True)
     End Function
 
-    Public Sub drawDeformedPier(ho As Object, scale As Object, ByVal camera As Object)
+    Public Sub drawDeformed(ho As Object, scale As Object, ByVal camera As Object)
 
         Dim hp As Double
         'point of reference for the draw

@@ -45,9 +45,9 @@ Public Class ConcreteCircularLORNETIA
         Me.concMat = 0
         Me.steelMat = 0
         Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean
-        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         Dim Fys As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
 
         '   Build element
         Diameter = diam
@@ -93,10 +93,10 @@ Public Class ConcreteCircularLORNETIA
 
         '   Concrete material parameters
         Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concmat).FcMean
-        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concmat).ec
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concmat).PeakStrain
         '   Steel material parameter
         Dim Fys As Double = AppState.SteelMaterials.steels(steelmat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concmat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concmat).Density
         Me.ConcreteModulus = AppState.ConcreteMaterials.concretes(concmat).E
 
         '   Unconfined concrete
@@ -122,10 +122,10 @@ Public Class ConcreteCircularLORNETIA
     Public Sub reloadProperties()
         '   Concrete material parameters
         Dim fcconc As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean
-        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         '   Steel material parameter
         Dim Fys As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
         ConcreteModulus = AppState.ConcreteMaterials.concretes(concMat).E
 
         '   Unconfined concrete
@@ -168,10 +168,10 @@ Public Class ConcreteCircularLORNETIA
 
         '   Concrete material parameters
         Dim fcconc As Double = AppState.ConcreteMaterials.concretes(Me.concMat).FcMean
-        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(Me.concMat).ec
+        Dim epsc0 As Double = AppState.ConcreteMaterials.concretes(Me.concMat).PeakStrain
         '   Steel material parameter
         Dim Fys As Double = AppState.SteelMaterials.steels(Me.steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(Me.concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(Me.concMat).Density
         ConcreteModulus = AppState.ConcreteMaterials.concretes(Me.concMat).E
 
         '   Unconfined concrete

@@ -46,9 +46,9 @@ Public Class ConcreteRecHollowLORNETIA
 
         ' get contrete properties
         Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)
@@ -88,9 +88,9 @@ Public Class ConcreteRecHollowLORNETIA
     Public Sub reloadProperties()
         ' get contrete properties
         Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)
@@ -147,9 +147,9 @@ Public Class ConcreteRecHollowLORNETIA
 
         ' get contrete properties
         Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa 
@@ -208,9 +208,9 @@ Public Class ConcreteRecHollowLORNETIA
         steelMat = words(16) - 1
         ' get contrete properties
         Dim FcMean As Double = AppState.ConcreteMaterials.concretes(concMat).FcMean ' in MPa
-        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).ec
+        Dim ecPeak As Double = AppState.ConcreteMaterials.concretes(concMat).PeakStrain
         Dim FyMean As Double = AppState.SteelMaterials.steels(steelMat).FyMean
-        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).rho
+        Dim rho As Double = AppState.ConcreteMaterials.concretes(concMat).Density
 
 
         Ec = 1690 * Math.Sqrt(FcMean / 86) * 86 ' in MPa Kent in 1971 found a relatio between modulus of elasticity and compressive strength based on tests for normal weight concrete as Ec=1820*Sqrt(FcMean)

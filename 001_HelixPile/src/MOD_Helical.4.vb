@@ -234,6 +234,17 @@ L0:
         Public Const SectionType_PIPE As Integer = 0
         Public Const SectionType_SS As Integer = 1
         Public Const SectionType_HollowSquare As Integer = 2
+        ' the section codes above under the names the stiffness and 3D drawing routines use
+        Public Enum SectionTypeENUM
+            PIPE = SectionType_PIPE
+            SOLID = SectionType_SS
+            CHANNEL = SectionType_HollowSquare
+        End Enum
+        Public Enum enumSectionType
+            Pipe = SectionType_PIPE
+            RollInside = SectionType_SS
+            RollOutside = SectionType_HollowSquare
+        End Enum
         '#Region "Constructors"
         Public HelicalPlateConfigs As New List(Of HelicalPlateConfiguration)
         Public PlateShape As Integer = 0

@@ -259,9 +259,9 @@ Partial Friend Module SoilSpringSetup
                         sectionInfo = section.ProjectInfo
 
                         soilLayers = New List(Of EarthPressure.SoilLayer2)
-                        For idx = GetInt(1) To project.SupplementaryMaterials.Count - GetInt(0)
+                        For idx = GetInt(1) To project.Sleeves.Count - GetInt(0)
                             soilLayers.Add(New EarthPressure.SoilLayer2(GetInt(1) <> 0))
-                            project.SupplementaryMaterials(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
+                            project.Sleeves(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
                         Next
 
                         SoilNails_SetElementsAll(section)
@@ -369,8 +369,8 @@ Jump1941:
                                 End If
 
                                 If firstPass Then
-                                    For idx = GetInt(1) To project.SupplementaryMaterials.Count - GetInt(0)
-                                        project.SupplementaryMaterials(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
+                                    For idx = GetInt(1) To project.Sleeves.Count - GetInt(0)
+                                        project.Sleeves(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
                                     Next
                                 End If
 
@@ -1020,8 +1020,8 @@ FEM_GroundFLow:
 
                             End If
 
-                            For idx = GetInt(1) To project.SupplementaryMaterials.Count - GetInt(0)
-                                project.SupplementaryMaterials(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
+                            For idx = GetInt(1) To project.Sleeves.Count - GetInt(0)
+                                project.Sleeves(idx).CopyTo(soilLayers(idx), GetInt(1) <> 0, GetInt(1) <> 0)
                             Next
 
                         End While
