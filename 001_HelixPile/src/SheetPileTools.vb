@@ -1,4 +1,6 @@
 Module SheetPileTools
+    ' Separator between ProjectFolder (held without a trailing one) and the catalogue file names.
+    Private Const tds As String = "\"
 
     Public FileBusy As Boolean
     Public Structure SheetPileSection

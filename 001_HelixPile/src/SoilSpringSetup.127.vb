@@ -2,6 +2,21 @@ Partial Module SoilSpringSetup
 
     Partial Class MseCalculator
 
+        ' Soil type 0 is the cohesive one, and StageSettings.UndrainedAnalysis runs 0 to 3, as the
+        ' side-spring set-up (SetLeftSideSprings) reads them.
+        Private Enum SoilTypeEnum
+            _Cohesive = 0
+        End Enum
+        Private Enum CSoilType
+            Cohesive = 0
+        End Enum
+        Private Enum UndrainedAnalysis_Types
+            No_Friction_Angle_Phi_Zero = 0
+            All_Soils_are_Undrained = 1
+            Only_Undrained_Soil_Layers = 2
+            Combination = 3
+        End Enum
+
         ''' <summary>
         ''' Fills strength, weight and stiffness values into the four spring sets of every wall node
         ''' for one stage, then sets the activity and water flags. Nodes run from 1 to NodeCount,

@@ -1,5 +1,18 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
+        ' Buckling curves a0 to d as the imperfection-factor look-ups number them (0.13, 0.21, 0.34, 0.49, 0.76).
+        Private Const BucklingCurve_a0 As Integer = 0
+        Private Const BucklingCurve_a As Integer = 1
+        Private Const BucklingCurve_b As Integer = 2
+        Private Const BucklingCurve_c As Integer = 3
+        Private Const BucklingCurve_d As Integer = 4
+        Private Const CurveLateralTorsional_a As Integer = 1
+        Private Const CurveLateralTorsional_b As Integer = 2
+        Private Const CurveLateralTorsional_c As Integer = 3
+        Private Const CurveLateralTorsional_d As Integer = 4
+        ' Unit system whose thicknesses are in the units of material table 0 (mm).
+        Private Const US_Metric As Integer = 0
+        Private Const Poisson_Steel As Double = 0.3
 
 
         'MEMBERS IN COMPRESSION - selection of the buckling curve

@@ -1,6 +1,19 @@
 Partial Module SurfaceLineModule
 
     Partial Public Class SurfaceLine
+        ' StageSettings.UndrainedAnalysis (0 drained, 1 undrained, 2 only the layers flagged
+        ' IsUndrained) and SoilLayer2.Model (the stiffness model), as the other soil tables read them.
+        Private Enum UndrainedAnalysis
+            Sand_Like_Behavior = 0
+            Clay_like_Behavior = 1
+            Mixed_Behavior = 2
+        End Enum
+        Private Enum modEa
+            Linear = 0
+            Linear_strain_dependent = 1
+            Proportional_Su = 2
+            ConstantValue = 4
+        End Enum
         Public Points() As GraphDrawing2.DataPoint
         Public Boundary As PathDetection.PathShape
         Public StageIndexes() As Integer

@@ -1,4 +1,18 @@
 Partial Module SurfaceLineModule
+    ' StageSettings.UndrainedAnalysis of a cohesive layer: 0 drained (c and phi), 1 undrained
+    ' (Su, phi 0), 2 undrained only where the layer is flagged IsUndrained.
+    Private Enum enumAmmissibleTractionMode
+        ShortTerm_and_LongTerm = 0
+        ShortTerm = 1
+        Correlated = 2
+    End Enum
+    ' SoilLayer2.Model, the spring stiffness model, numbered as the support drawing's soil labels read it.
+    Private Enum soil_type
+        sand = 0
+        OCR_clay = 1
+        NC_clay = 2
+        ELASTIC = 4
+    End Enum
 
 
     Public Sub DrawBoringSection(ByRef g As Graphics,

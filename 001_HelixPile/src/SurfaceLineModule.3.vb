@@ -353,6 +353,72 @@ Partial Module SurfaceLineModule
             ResetPropertyNamesIndexST(Nstage)
             CopyStageParameters(Nstage - 1, Nstage)
         End Sub
+
+        ''' <summary>
+        ''' Sizes the per-stage properties to stages 0 to LastStage (values kept) and names the
+        ''' parameters that have no name yet.
+        ''' </summary>
+        Public Sub ResetPropertyNamesIndexST(ByVal LastStage As Integer)
+            For i As Integer = 0 To Labels.GetUpperBound(0)
+                If Labels(i) = "" Then Labels(i) = "Parameter " & i
+            Next
+            If LastStage < 0 Then Exit Sub
+            ReDim Preserve Property1(LastStage)
+            ReDim Preserve Property2(LastStage)
+            ReDim Preserve Property3(LastStage)
+        End Sub
+
+        ''' <summary>Gives stage ToStage the properties of stage FromStage.</summary>
+        Public Sub CopyStageParameters(ByVal FromStage As Integer, ByVal ToStage As Integer)
+            If Property1 Is Nothing Then Exit Sub
+            Dim N As Integer = Property1.GetUpperBound(0)
+            If FromStage < 0 Or FromStage > N Or ToStage < 0 Or ToStage > N Then Exit Sub
+            Property1(ToStage) = Property1(FromStage)
+            Property2(ToStage) = Property2(FromStage)
+            Property3(ToStage) = Property3(FromStage)
+        End Sub
+
+        ''' <summary>
+        ''' Drops a deleted stage: its properties go, and the stage list loses it while later stages
+        ''' move up one.
+        ''' </summary>
+        Public Sub RemoveStage(ByVal Stage As Integer)
+            If Property1 IsNot Nothing AndAlso Stage >= 0 AndAlso Stage <= Property1.GetUpperBound(0) Then
+                GeometryHelpers.Array_RemoveItem(Property1, Stage)
+                GeometryHelpers.Array_RemoveItem(Property2, Stage)
+                GeometryHelpers.Array_RemoveItem(Property3, Stage)
+            End If
+            If StageIndexes IsNot Nothing Then
+                For i As Integer = StageIndexes.GetUpperBound(0) To 0 Step -1
+                    If StageIndexes(i) = Stage Then
+                        GeometryHelpers.Array_RemoveItem(StageIndexes, i)
+                    ElseIf StageIndexes(i) > Stage Then
+                        StageIndexes(i) -= 1
+                    End If
+                Next
+            End If
+        End Sub
+
+        ''' <summary>Puts the point (X, Y) into the line at position Index.</summary>
+        Public Sub InsertPoint(ByRef Line As SurfaceLine, ByVal Index As Integer, ByVal X As Double, ByVal Y As Double)
+            Dim N As Integer = -1
+            If Line.Points IsNot Nothing Then N = Line.Points.GetUpperBound(0)
+            If Index < 0 Then Index = 0
+            If Index > N + 1 Then Index = N + 1
+            ReDim Preserve Line.Points(N + 1)
+            For i As Integer = N + 1 To Index + 1 Step -1
+                Line.Points(i) = Line.Points(i - 1)
+            Next
+            Line.Points(Index) = New GraphDrawing2.DataPoint
+            Line.Points(Index).X = X
+            Line.Points(Index).Y = Y
+        End Sub
+
+        ''' <summary>Takes the point at position Index out of the line.</summary>
+        Public Sub RemovePoint(ByRef Line As SurfaceLine, ByVal Index As Integer)
+            If Line.Points Is Nothing Then Exit Sub
+            GeometryHelpers.Array_RemoveItem(Line.Points, Index)
+        End Sub
     End Class
 
 

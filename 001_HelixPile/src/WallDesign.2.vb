@@ -23,6 +23,19 @@ Partial Module WallDesign
         Combination_secant_sheet_pile_wall = 173
     End Enum
 
+    ' The same wall types under the names the redesign and hoop checks use (PileRakers: the
+    ' type 7 wall that gets no section check and no unbraced length).
+    Private Enum WallTypes
+        Soldier_Pile = enumWallType.SoldierPile_or_drilled_shaft_wall
+        Sheet_Pile = enumWallType.Sheet_pile_wall
+        Secant_Pile = enumWallType.Secant_pile_wall
+        Secant = enumWallType.Secant_pile_wall
+        Tangent_Pile = enumWallType.Tangent_pile_wall
+        Diaphragm_Wall = enumWallType.Slurry_MSE_wall
+        PileRakers = 7
+        Timber_Sheet_Pile = enumWallType.Timber_Sheet_Pile_wall
+    End Enum
+
     ''' <summary>
     ''' Base method that evaluates section EI 
     ''' </summary>
