@@ -274,7 +274,7 @@ Partial Public Class FRM_Main
                 Case TextDecoder.Decode("WATER", 62874)
                     zS_Text = SummaryTableBuilder.Get_SurchargeStageTreeText(a_DesignSectionIndex, a_DesignSectionStageIndex, zInd, CountryLookup.Project3D.DesignSections)
                     zZm = BinaryResources.GetInt(1)
-                    If a_Section.Surcharges(zInd).b(a_DesignSectionStageIndex).IsActive Then
+                    If a_Section.Surcharges(zInd).Stages(a_DesignSectionStageIndex).IsActive Then
                         If a_Section.Surcharges(zInd).IsOnWall Then
                             zZm = BinaryResources.GetInt(296)
                         Else

@@ -548,8 +548,8 @@ SkipStructuralEnd:
 
                     Case 2
                         Dim LLx As New SteelBeamXml.SteelBeamSection
-                        LLx.D = thisPRoject.Bearings(Me.WL_Index).D
-                        LLx.bf = thisPRoject.Bearings(Me.WL_Index).b
+                        LLx.D = thisPRoject.Bearings(Me.WL_Index).Depth
+                        LLx.bf = thisPRoject.Bearings(Me.WL_Index).Breadth
 
                         LLx.Section = CStr(BinaryResources.GetInt(3))
 

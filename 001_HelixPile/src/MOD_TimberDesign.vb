@@ -281,7 +281,7 @@ Module MOD_TimberDesign
         Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As MaterialRoutines.Material, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
             ' WideFaceLoading is always passed as False here, so the wide-face size factors are
             ' never used from this path.
-            Analyze(SEC.D, SEC.A, BC.Lx, MyL, BC, MyI, MAT, TC, SEC.b, SEC.SectionType, BC.Ly, IsCompMember, IsTempMember, False, SEC.GradeType, SEC.WoodType)
+            Analyze(SEC.Depth, SEC.Area, BC.Lx, MyL, BC, MyI, MAT, TC, SEC.Breadth, SEC.SectionType, BC.Ly, IsCompMember, IsTempMember, False, SEC.GradeType, SEC.WoodType)
         End Sub
         ''' <summary>
         ''' Repeats the bending-strength steps of Analyze without running a check. A change to one
@@ -741,16 +741,16 @@ Module MOD_TimberDesign
                 If BCC(I).StressCheck <= 1 And BCC(I).StressCheck > 0 Then
                     K = K + 1
                     ReDim Preserve ARRPOS(K), ARRAREA(K), NAV(K)
-                    If K = 0 Then AvgA = T1(I).A
+                    If K = 0 Then AvgA = T1(I).Area
                     ARRPOS(K) = I
-                    ARRAREA(K) = T1(I).A
+                    ARRAREA(K) = T1(I).Area
                     NAV(K) = T1(I).Name & ", Stress check= " & CStr(Math.Round(BCC(I).StressCheck, 3))
                     Try
                         ' AvgA starts at the first passing area and then holds the smallest one.
                         ' Because the test is <=, an equal area found later replaces the earlier
                         ' one, so ties go to the higher T1 index.
-                        If T1(I).A <= AvgA Then
-                            AvgA = T1(I).A
+                        If T1(I).Area <= AvgA Then
+                            AvgA = T1(I).Area
                             J = I
                         End If
                     Catch ex As Exception

@@ -149,7 +149,7 @@ Partial Module StrutHelpers
                     If Nu_ST <= BinaryResources.GetDouble(8) Then Nu_ST = BinaryResources.GetDouble(286)
 
                 Case 2
-                    A_ST = Pr.Stiffeners(SP_Index).A
+                    A_ST = Pr.Stiffeners(SP_Index).Area
                     E_ST = Pr.Stiffeners(SP_Index).ReturnE(Pr.GeneralInfo, Pr.StructuralMaterials)
                     Ixx_ST = Pr.Stiffeners(SP_Index).ReturnIxx
                     Iyy_ST = Pr.Stiffeners(SP_Index).ReturnIyy

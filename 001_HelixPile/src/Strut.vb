@@ -413,7 +413,7 @@ Partial Module StrutHelpers
                             ProfDim += PRS.Hangers(Me.SP_Index).MainStrutSection.Hspace
                         End If
                     Case 2
-                        ProfDim = PRS.Stiffeners(Me.SP_Index).b
+                        ProfDim = PRS.Stiffeners(Me.SP_Index).Breadth
                         ProfDim *= PRS.GeneralInfo.Span
                 End Select
             Catch ex As Exception
@@ -454,7 +454,7 @@ Partial Module StrutHelpers
 
                         ProfDim *= PRS.GeneralInfo.Span
                     Case 2
-                        ProfDim = PRS.Stiffeners(Me.SP_Index).D
+                        ProfDim = PRS.Stiffeners(Me.SP_Index).Depth
                         ProfDim *= PRS.GeneralInfo.Span
                 End Select
             Catch ex As Exception

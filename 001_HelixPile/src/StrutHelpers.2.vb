@@ -305,8 +305,8 @@ Partial Module StrutHelpers
                             br = New SolidBrush(drawColor)
                             YMIN = BinaryResources.GetDouble(8)
 
-                            oSect.D = InputData.Stiffeners(SIndex).D
-                            oSect.bf = InputData.Stiffeners(SIndex).b
+                            oSect.D = InputData.Stiffeners(SIndex).Depth
+                            oSect.bf = InputData.Stiffeners(SIndex).Breadth
                             oSect.Type = BinaryResources.GetInt(3)
                             PlanRenderer2.DrawPlan_Beam(mGraphics, oSect, CInt(DomainX), CInt(DomainY), PF, XMIN, XMAX,
                                           StartLineNode, EndLineNode, YMIN, YMAX, NoCoordinateInfo, Theta1,

@@ -191,7 +191,7 @@ Partial Module StrutHelpers
                     Section_Area = myparent.Hangers(Me.SP_Index).MainStrutSection.BeamData.A
                     E = myparent.Hangers(Me.SP_Index).MainStrutSection.BeamData.E
                 Case 2
-                    Section_Area = myparent.Stiffeners(Me.SP_Index).A
+                    Section_Area = myparent.Stiffeners(Me.SP_Index).Area
                     E = myparent.Stiffeners(Me.SP_Index).ReturnE(myparent.GeneralInfo, myparent.StructuralMaterials)
                 Case 3
                     Section_Area = myparent.Slabs(Me.SP_Index).Area

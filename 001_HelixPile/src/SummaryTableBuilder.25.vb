@@ -89,7 +89,7 @@ Partial Module SummaryTableBuilder
                 If myText <> "" Then
                     myTree.Nodes(0).Nodes(tmpROWi).Nodes(0).Nodes(tmpSTGi).Nodes.Add(myText)
                     nodeImageIndex = 0
-                    If tmpDS(tmpROWi).Surcharges(plyrTemp).b(tmpSTGi).IsActive = True Then
+                    If tmpDS(tmpROWi).Surcharges(plyrTemp).Stages(tmpSTGi).IsActive = True Then
                         If tmpDS(tmpROWi).Surcharges(plyrTemp).IsOnWall Then
                             nodeImageIndex = SAP_TreeNodeImageIndex.SoilSpring
                         Else
@@ -196,14 +196,14 @@ Partial Module SummaryTableBuilder
     Public Function Get_SurchargeStageTreeText(ByRef rowI As Integer, ByRef stgI As Integer, ByRef surchargeI As Integer, ByRef mySTGarray() As DesignSection) As String
         Dim myText As String
         If stgI = 0 Then
-            If mySTGarray(rowI).Surcharges(surchargeI).b(stgI).IsActive = True Then
-                myText = CStr(surchargeI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).b(stgI).qZ1, 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).b(stgI).qX1, 3))
+            If mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).IsActive = True Then
+                myText = CStr(surchargeI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).qZ1, 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).qX1, 3))
             End If
         Else
             myText = ""
-            If mySTGarray(rowI).Surcharges(surchargeI).b(stgI).IsActive <> mySTGarray(rowI).Surcharges(surchargeI).b(stgI - 1).IsActive Then
-                If mySTGarray(rowI).Surcharges(surchargeI).b(stgI).IsActive = True Then
-                    myText = CStr(surchargeI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).b(stgI).qZ1, 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).b(stgI).qX1, 3))
+            If mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).IsActive <> mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI - 1).IsActive Then
+                If mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).IsActive = True Then
+                    myText = CStr(surchargeI) & ": ENABLED... z=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).qZ1, 3)) & ", x=" & CStr(Math.Round(mySTGarray(rowI).Surcharges(surchargeI).Stages(stgI).qX1, 3))
                 Else
                     myText = "surcharge " & CStr(surchargeI) & " DISABLED..."
                 End If

@@ -409,7 +409,7 @@ Partial Module SummaryTableBuilder
             FS_STR_SUBANC = SteelCodes.CodeRecords(MySupportSteelCodeALL).f
             If SoilCodeDefaults.CodeModes(ii).s Then
                 FS_STR_SUB = SoilCodeDefaults.CodeModes(ii).FS_TiebackSTR
-                FS_STR_SUBANC = SoilCodeDefaults.CodeModes(ii).t
+                FS_STR_SUBANC = SoilCodeDefaults.CodeModes(ii).ModeValueT
             End If
             FS_STR_ANC = Math.Max(BinaryResources.GetDouble(247) * FS_STR_SUB, BinaryResources.GetDouble(17))
 
@@ -422,17 +422,17 @@ Partial Module SummaryTableBuilder
                     Dim choices() As String
                     Dim FormTitle As String = TextDecoder.Decode("", 57481)
                     FormLabel = TextDecoder.Decode("", 63434)
-                    idx = SoilCodeDefaults.CodeModes(ii).o.GetUpperBound(0)
+                    idx = SoilCodeDefaults.CodeModes(ii).ModeValuesO.GetUpperBound(0)
                     ReDim choices(idx)
                     For k = 0 To idx
-                        choices(k) = TextDecoder.Decode("", 58245) & CStr(Math.Round(SoilCodeDefaults.CodeModes(ii).o(k), 3)) & TextDecoder.Decode("", 59697)
+                        choices(k) = TextDecoder.Decode("", 58245) & CStr(Math.Round(SoilCodeDefaults.CodeModes(ii).ModeValuesO(k), 3)) & TextDecoder.Decode("", 59697)
                         choices(k) = choices(k).Substring(0, BinaryResources.GetInt(26))
-                        choices(k) = choices(k) & TextDecoder.Decode("", 61419) & SoilCodeDefaults.CodeModes(ii).p(k)
+                        choices(k) = choices(k) & TextDecoder.Decode("", 61419) & SoilCodeDefaults.CodeModes(ii).Labels(k)
                     Next
                     idx = Math.Max(New HelixPile.FRM_OptimizeSlabsSelect(choices, FormTitle, FormLabel).MyVAL, 0)
                     FSforceArcIndex = idx
                 End If
-                FS_GEO = SoilCodeDefaults.CodeModes(ii).o(idx)
+                FS_GEO = SoilCodeDefaults.CodeModes(ii).ModeValuesO(idx)
             End If
 
             If Propagate Then

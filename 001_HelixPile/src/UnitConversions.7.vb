@@ -517,14 +517,14 @@ Partial Friend Module UnitConversions
         If DetermineSurchargeLoadsScale = True Then
             Try
                 For i = 0 To Stage.Surcharges.Count - 1
-                    MaxX = Math.Max(MaxX, Stage.Surcharges(i).b(Stg_i).qX1)
-                    MaxZ = Math.Max(MaxZ, Stage.Surcharges(i).b(Stg_i).qZ1)
-                    MinX = Math.Min(MinX, Stage.Surcharges(i).b(Stg_i).qX1)
-                    MinZ = Math.Min(MinZ, Stage.Surcharges(i).b(Stg_i).qZ1)
-                    MaxX = Math.Max(MaxX, Stage.Surcharges(i).b(Stg_i).qX2)
-                    MaxZ = Math.Max(MaxZ, Stage.Surcharges(i).b(Stg_i).qZ2)
-                    MinX = Math.Min(MinX, Stage.Surcharges(i).b(Stg_i).qX2)
-                    MinZ = Math.Min(MinZ, Stage.Surcharges(i).b(Stg_i).qZ2)
+                    MaxX = Math.Max(MaxX, Stage.Surcharges(i).Stages(Stg_i).qX1)
+                    MaxZ = Math.Max(MaxZ, Stage.Surcharges(i).Stages(Stg_i).qZ1)
+                    MinX = Math.Min(MinX, Stage.Surcharges(i).Stages(Stg_i).qX1)
+                    MinZ = Math.Min(MinZ, Stage.Surcharges(i).Stages(Stg_i).qZ1)
+                    MaxX = Math.Max(MaxX, Stage.Surcharges(i).Stages(Stg_i).qX2)
+                    MaxZ = Math.Max(MaxZ, Stage.Surcharges(i).Stages(Stg_i).qZ2)
+                    MinX = Math.Min(MinX, Stage.Surcharges(i).Stages(Stg_i).qX2)
+                    MinZ = Math.Min(MinZ, Stage.Surcharges(i).Stages(Stg_i).qZ2)
                 Next i
             Catch ex As Exception
 

@@ -482,8 +482,8 @@ Partial Module WalerAnalysis
                         End Select
                     Case 2
                         Dim WalerSectionProperty As SteelBeamXml.SteelBeamSection
-                        WalerSectionProperty.D = g_.Bearings(Me.WL_Index).D
-                        WalerSectionProperty.bf = g_.Bearings(Me.WL_Index).b
+                        WalerSectionProperty.D = g_.Bearings(Me.WL_Index).Depth
+                        WalerSectionProperty.bf = g_.Bearings(Me.WL_Index).Breadth
 
                         WalerSectionProperty.Section = CStr(BinaryResources.GetInt(3))
 

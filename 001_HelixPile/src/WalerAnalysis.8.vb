@@ -397,7 +397,7 @@ Partial Module WalerAnalysis
                     End If
                     Return MyWidth
                 Case 2
-                    Return MyDeepExcavation.Bearings(i).D * MyDeepExcavation.GeneralInfo.Span
+                    Return MyDeepExcavation.Bearings(i).Depth * MyDeepExcavation.GeneralInfo.Span
             End Select
         End Function
         Public Function Return_MyPlanWidthNoCapEffect(ByRef NewSoldierPile_Levels As List(Of WaleSectionModule.WaleSection), ByRef b As List(Of BeamJackModule.JackBeam), ByRef i As Integer, ByRef MyDeepExcavation As CountryLookup.ProjectModel) As Double
@@ -408,7 +408,7 @@ Partial Module WalerAnalysis
                 Case 0
                     Return Return_MyPlanWidthBase(NewSoldierPile_Levels(i), MyDeepExcavation.GeneralInfo)
                 Case 2
-                    Return MyDeepExcavation.Bearings(i).D * MyDeepExcavation.GeneralInfo.Span
+                    Return MyDeepExcavation.Bearings(i).Depth * MyDeepExcavation.GeneralInfo.Span
             End Select
         End Function
         Public Function Return_MyPlanWidthBase(ByRef b As WaleSectionModule.WaleSection, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double

@@ -95,13 +95,13 @@ Partial Public Class boxgirderSection
         plgs.polygonals.Add(New PolygonalSection)
         'polygonals Set for polygonal section 1
         If matType = 0 Then
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = CountryLookup.Concrete(matId).E * CountryLookup.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = CountryLookup.Concrete(matId).g * CountryLookup.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Concrete(matId).v)
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.YoungsModulus = CountryLookup.Concrete(matId).E * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.Density = CountryLookup.Concrete(matId).g * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.ShearModulus = plgs.polygonals(BinaryResources.GetInt(1)).Material.YoungsModulus / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Concrete(matId).v)
         Else
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = CountryLookup.Steel(matId).E * CountryLookup.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = CountryLookup.Steel(matId).g * CountryLookup.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Steel(matId).v)
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.YoungsModulus = CountryLookup.Steel(matId).E * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.Density = CountryLookup.Steel(matId).g * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.ShearModulus = plgs.polygonals(BinaryResources.GetInt(1)).Material.YoungsModulus / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Steel(matId).v)
         End If
         'input poligon for polygonal section(i) and girder j
         Dim plg1 As New polygon(BinaryResources.GetInt(0))

@@ -211,11 +211,11 @@ Public Class deckGirder
     End Function
 
     Public Function getE()
-        getE = polygonals(0).Material.E
+        getE = polygonals(0).Material.YoungsModulus
     End Function
 
     Public Function getG()
-        getG = polygonals(0).Material.G
+        getG = polygonals(0).Material.ShearModulus
     End Function
 
     Public Function getmass()
@@ -223,7 +223,7 @@ Public Class deckGirder
         For j = 0 To polygonals.Count - 1
             ' Each polygonal adds its own density times its area. For example, rho 2500 with A 0.5
             ' adds 1250.
-            mass = mass + polygonals(j).Material.rho * polygonals(j).calcA()
+            mass = mass + polygonals(j).Material.Density * polygonals(j).calcA()
         Next
         getmass = mass
     End Function
