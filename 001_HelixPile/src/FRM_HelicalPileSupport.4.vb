@@ -248,9 +248,9 @@ Partial Public Class FRM_HelicalPileSupport
 
                             For i As Integer = 0 To HelX.LateralResultsX(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.SecondCorrelationGrid.Rows.Add()
-                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
                             Me.SecondCorrelationGrid.Columns.Item(0).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Finish + TextDecoder.Decode("", 59694)
@@ -280,9 +280,9 @@ Partial Public Class FRM_HelicalPileSupport
 
                             For i As Integer = 0 To HelX.LateralResultsY(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.ValueGrid.Rows.Add()
-                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
 

@@ -2422,8 +2422,8 @@ Module MOD_SlabStripGenerator
                                 If slin1.pointOnWhichSide(vert0, 0.0) <> 0 Then
                                     Dim D1 As Double
                                     Dim D2 As Double
-                                    D1 = slin1.vertex(0).distanceToVertex(vert0)
-                                    D2 = slin1.vertex(1).distanceToVertex(vert0)
+                                    D1 = slin1.Vertices(0).distanceToVertex(vert0)
+                                    D2 = slin1.Vertices(1).distanceToVertex(vert0)
                                     ' Keep an intersection only if it lies between the edge ends,
                                     ' where D1 + D2 equals the edge length. Example: on an edge of
                                     ' length 4, a point 1 and 3 from the ends gives 0 and is kept;
@@ -2728,8 +2728,8 @@ Module MOD_SlabStripGenerator
                                 If slin1.pointOnWhichSide(vert0, 0.0) <> 0 Then
                                     Dim D1 As Double
                                     Dim D2 As Double
-                                    D1 = slin1.vertex(0).distanceToVertex(vert0)
-                                    D2 = slin1.vertex(1).distanceToVertex(vert0)
+                                    D1 = slin1.Vertices(0).distanceToVertex(vert0)
+                                    D2 = slin1.Vertices(1).distanceToVertex(vert0)
                                     If D1 + D2 - slin1.length() < 0.001 Then
                                         polyInner.addVertex(vert0)
                                         contAdded += 1
@@ -2913,8 +2913,8 @@ Module MOD_SlabStripGenerator
         End Function
         Public Shared Function GetProjectionOnSegment(ByVal ver As ObbeNia.sVertexType, ByVal lin As ObbeNia.slineType) As ObbeNia.sVertexType
             Dim np As ObbeNia.sVertexType = ver.projectOnLine(lin)
-            Dim D1 As Double = np.distanceToVertex(lin.vertex(0))
-            Dim D2 As Double = np.distanceToVertex(lin.vertex(1))
+            Dim D1 As Double = np.distanceToVertex(lin.Vertices(0))
+            Dim D2 As Double = np.distanceToVertex(lin.Vertices(1))
             ' Return the foot only when it lies on the segment, that is when the distances to both
             ' ends add up to the length within 0.0001. Otherwise return Nothing.
             If D1 + D2 - lin.length < 0.0001 Then
