@@ -225,54 +225,54 @@ Partial Module CodeTables
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from geotechnical failure)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
 
             j = 2
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from structural failure)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             j = 3
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
 
             j = 4
 
             CompiledData(j, 0) = "Trans. load capacity"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from allowable deformation)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             j = 5
 
             CompiledData(j, 0) = "Trans. load capacity"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from lateral bearing capacities)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "F.S"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "Deg"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "in"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StructuralStageIndex
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStructuralIndex
 
 
-            Dim i As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
-            Dim MaxL As Integer = ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
-            Dim MaxLt As Integer = ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+            Dim i As Integer = ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
+            Dim MaxL As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
+            Dim MaxLt As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             Dim k As Integer = 3
 

@@ -393,8 +393,8 @@ Partial Public Class FRM_HelicalPileSupport
 
                 Me.LoadLabel09.Text = Round(HelX.Fx(anIndex), 1)
                 Me.LoadLabel07.Text = Round(HelX.Moment(anIndex), 1)
-                Me.LoadLabel06.Text = Round(HelX.Usage(anIndex), 1)
-                Me.SoilLabel06.Text = Round(HelX.Usage(anIndex) / hSupport.Spacing, 3)
+                Me.LoadLabel06.Text = Round(HelX.StageValue1(anIndex), 1)
+                Me.SoilLabel06.Text = Round(HelX.StageValue1(anIndex) / hSupport.Spacing, 3)
 
 
                 Me.LoadLabel06.Visible = False
@@ -465,14 +465,14 @@ Partial Public Class FRM_HelicalPileSupport
 
 
                 Me.SummaryLabel.Text = Round(HelX.Ztot(anIndex), 15)
-                Me.ResultValueLabel.Text = Round(HelX.InstallTZTB(anIndex), 3)
+                Me.ResultValueLabel.Text = Round(HelX.StageValue14(anIndex), 3)
 
 
                 Me.ResultGroup.Visible = True
                 If hSupport.ProtectionType = 0 Then
                     Me.ResultPanel2.Visible = True
 
-                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.InstallTZTB(anIndex), 3) Then
+                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.StageValue14(anIndex), 3) Then
                         Me.ResultValueLabel.ForeColor = Color.Red
                     End If
 

@@ -90,7 +90,7 @@ Partial Module ReportModule
 
                         myGraphic.Clear(Color.White)
                         CodeTables.IsPileVisible = BinaryResources.GetInt(0) <> 0
-                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).Results.CriticalStageIndex
+                        cstage = designSection.Anchors3(BinaryResources.GetInt(1)).Results.StressCheckMaxIndex
                         UnitConversions.ShowSplashOnStart = BinaryResources.GetInt(0) <> 0
 
                         Dim crst = designSection.Stages(cstage)
