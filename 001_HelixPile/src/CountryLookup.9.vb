@@ -85,7 +85,7 @@ Partial Module CountryLookup
                         If WP.SEGS(i).IsVar1 = False Then
                             Try
                                 For j = 0 To B_index.GetUpperBound(0)
-                                    If B_index(j) = WP.SEGS(i).N1 Then
+                                    If B_index(j) = WP.SEGS(i).StartPT.N1 Then
                                         WP.SEGS(i).StartPT.N1 = j
                                         GoTo trySecondCase
                                     End If
@@ -99,7 +99,7 @@ trySecondCase:
                         Else
                             Try
                                 For j = 0 To O_index.GetUpperBound(0)
-                                    If O_index(j) = WP.SEGS(i).N1 Then
+                                    If O_index(j) = WP.SEGS(i).StartPT.N1 Then
                                         WP.SEGS(i).StartPT.N1 = j
                                         GoTo trySecond
                                     End If
@@ -115,7 +115,7 @@ trySecond:
                         If WP.SEGS(i).IsVar2 = False Then
                             Try
                                 For j = 0 To B_index.GetUpperBound(0)
-                                    If B_index(j) = WP.SEGS(i).N2 Then
+                                    If B_index(j) = WP.SEGS(i).EndPT.N1 Then
                                         WP.SEGS(i).EndPT.N1 = j
                                         GoTo trySecondCaseB
                                     End If
@@ -132,7 +132,7 @@ trySecondCaseB:
                         Else
                             Try
                                 For j = 0 To O_index.GetUpperBound(0)
-                                    If O_index(j) = WP.SEGS(i).N2 Then
+                                    If O_index(j) = WP.SEGS(i).EndPT.N1 Then
                                         WP.SEGS(i).EndPT.N1 = j
                                         GoTo tryNext
                                     End If

@@ -309,9 +309,9 @@ Module MOD_PileResultsTracker
                     I = SH.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, SH.Xpixel(I), SH.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(SH.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
-                        DrawAllignedVal(g, SH.Xpixel(I), SH.Ypixel(I), MyS, MyText, SH.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, SH.PixelX(I), SH.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(SH.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                        DrawAllignedVal(g, SH.PixelX(I), SH.PixelY(I), MyS, MyText, SH.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -320,9 +320,9 @@ Module MOD_PileResultsTracker
                     I = uWave.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, uWave.Xpixel(I), uWave.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(uWave.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
-                        DrawAllignedVal(g, uWave.Xpixel(I), uWave.Ypixel(I), MyS, MyText, uWave.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, uWave.PixelX(I), uWave.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(uWave.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
+                        DrawAllignedVal(g, uWave.PixelX(I), uWave.PixelY(I), MyS, MyText, uWave.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -331,9 +331,9 @@ Module MOD_PileResultsTracker
                     I = M.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, M.Xpixel(I), M.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(M.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundM) & MOD_3D_Project.GeneralInfo.UnitM
-                        DrawAllignedVal(g, M.Xpixel(I), M.Ypixel(I), MyS, MyText, M.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, M.PixelX(I), M.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(M.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundM) & MOD_3D_Project.GeneralInfo.UnitM
+                        DrawAllignedVal(g, M.PixelX(I), M.PixelY(I), MyS, MyText, M.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -342,9 +342,9 @@ Module MOD_PileResultsTracker
                     I = V.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, V.Xpixel(I), V.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(V.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
-                        DrawAllignedVal(g, V.Xpixel(I), V.Ypixel(I), MyS, MyText, V.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, V.PixelX(I), V.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(V.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
+                        DrawAllignedVal(g, V.PixelX(I), V.PixelY(I), MyS, MyText, V.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -353,9 +353,9 @@ Module MOD_PileResultsTracker
                     I = DX.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, DX.Xpixel(I), DX.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(DX.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
-                        DrawAllignedVal(g, DX.Xpixel(I), DX.Ypixel(I), MyS, MyText, DX.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, DX.PixelX(I), DX.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(DX.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
+                        DrawAllignedVal(g, DX.PixelX(I), DX.PixelY(I), MyS, MyText, DX.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -364,11 +364,11 @@ Module MOD_PileResultsTracker
                     I = DY.Return_IndexAtPixelXY(MyX, MyY, 2)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, DY.Xpixel(I), DY.Ypixel(I), MyS, MyPEN)
+                        DrawCrossHair(g, DY.PixelX(I), DY.PixelY(I), MyS, MyPEN)
                         ' The label reads as "load@settlement". TrackY is negated again so the
                         ' settlement, stored negative for plotting, is shown as a positive number.
-                        MyText = Math.Round(DY.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF & "@" & Math.Round(-DY.TrackY(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
-                        DrawAllignedVal(g, DY.Xpixel(I), DY.Ypixel(I), MyS, MyText, DY.TrackVal(I), MyFontSmall)
+                        MyText = Math.Round(DY.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF & "@" & Math.Round(-DY.Positions(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
+                        DrawAllignedVal(g, DY.PixelX(I), DY.PixelY(I), MyS, MyText, DY.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -379,9 +379,9 @@ Module MOD_PileResultsTracker
                     I = GEOALL.Return_IndexAtPixelY(MyY)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, GEOALL.Xpixel(I), GEOALL.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(GEOALL.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
-                        DrawAllignedVal(g, GEOALL.Xpixel(I), GEOALL.Ypixel(I), MyS, MyText, GEOALL.TrackVal(I), MyFontSmall)
+                        DrawCrossHair(g, GEOALL.PixelX(I), GEOALL.PixelY(I), MyS, MyPEN)
+                        MyText = Math.Round(GEOALL.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
+                        DrawAllignedVal(g, GEOALL.PixelX(I), GEOALL.PixelY(I), MyS, MyText, GEOALL.Values(I), MyFontSmall)
                     End If
                 End If
                 If MyDrawResults(PileRes.PileTensionULT) Then
@@ -389,9 +389,9 @@ Module MOD_PileResultsTracker
                         I = GEOULT.Return_IndexAtPixelY(MyY)
                         If I >= 0 Then
                             MyPEN = Pens.Black
-                            DrawCrossHair(g, GEOULT.Xpixel(I), GEOULT.Ypixel(I), MyS, MyPEN)
-                            MyText = Math.Round(GEOULT.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
-                            DrawAllignedVal(g, GEOULT.Xpixel(I), GEOULT.Ypixel(I), MyS, MyText, GEOULT.TrackVal(I), MyFontSmall)
+                            DrawCrossHair(g, GEOULT.PixelX(I), GEOULT.PixelY(I), MyS, MyPEN)
+                            MyText = Math.Round(GEOULT.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
+                            DrawAllignedVal(g, GEOULT.PixelX(I), GEOULT.PixelY(I), MyS, MyText, GEOULT.Values(I), MyFontSmall)
                         End If
                     End If
                 End If
@@ -401,10 +401,10 @@ Module MOD_PileResultsTracker
                     I = Torque.Return_IndexAtPixelY(MyY)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, Torque.Xpixel(I), Torque.Ypixel(I), MyS, MyPEN)
+                        DrawCrossHair(g, Torque.PixelX(I), Torque.PixelY(I), MyS, MyPEN)
                         ' Torque is labelled with the moment unit, not the force unit.
-                        MyText = Math.Round(Torque.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitM
-                        DrawAllignedVal(g, Torque.Xpixel(I), Torque.Ypixel(I), MyS, MyText, Torque.TrackVal(I), MyFontSmall)
+                        MyText = Math.Round(Torque.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitM
+                        DrawAllignedVal(g, Torque.PixelX(I), Torque.PixelY(I), MyS, MyText, Torque.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -413,10 +413,10 @@ Module MOD_PileResultsTracker
                     I = tF_shaft.Return_IndexAtPixelY(MyY)
                     If I >= 0 Then
                         MyPEN = Pens.Black
-                        DrawCrossHair(g, tF_shaft.Xpixel(I), tF_shaft.Ypixel(I), MyS, MyPEN)
+                        DrawCrossHair(g, tF_shaft.PixelX(I), tF_shaft.PixelY(I), MyS, MyPEN)
                         ' Side shear is rounded to two more decimals than the force values.
-                        MyText = Math.Round(tF_shaft.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2) & MOD_3D_Project.GeneralInfo.UnitS
-                        DrawAllignedVal(g, tF_shaft.Xpixel(I), tF_shaft.Ypixel(I), MyS, MyText, tF_shaft.TrackVal(I), MyFontSmall)
+                        MyText = Math.Round(tF_shaft.Values(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2) & MOD_3D_Project.GeneralInfo.UnitS
+                        DrawAllignedVal(g, tF_shaft.PixelX(I), tF_shaft.PixelY(I), MyS, MyText, tF_shaft.Values(I), MyFontSmall)
                     End If
                 End If
             End If
@@ -432,7 +432,7 @@ Module MOD_PileResultsTracker
         Public Function IsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
             If MyDrawResults(PileRes.PileLateralSoilReaction) AndAlso SH.MyDetect.IsDetected(MyX, MyY) Then
                 SH.MyDetect.IsSelected = True
-                SH.InitStateDetect = True
+                SH.IsActive = True
                 IsDetected = True
             Else
                 ' Only the moment flag is reset here. The other curves keep whatever IsSelected
@@ -440,31 +440,31 @@ Module MOD_PileResultsTracker
                 M.MyDetect.IsSelected = False            ' The moment graphic
                 If MyDrawResults(PileRes.PileM) AndAlso M.MyDetect.IsDetected(MyX, MyY) Then
                     M.MyDetect.IsSelected = True
-                    M.InitStateDetect = True
+                    M.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileV) AndAlso V.MyDetect.IsDetected(MyX, MyY) Then
                     V.MyDetect.IsSelected = True
-                    V.InitStateDetect = True
+                    V.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileDX) AndAlso DX.MyDetect.IsDetected(MyX, MyY) Then
                     DX.MyDetect.IsSelected = True
-                    DX.InitStateDetect = True
+                    DX.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PiletSettle) AndAlso DY.MyDetect.IsDetected(MyX, MyY) Then
                     DY.MyDetect.IsSelected = True
-                    DY.InitStateDetect = True
+                    DY.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileTension) AndAlso GEOALL.MyDetect.IsDetected(MyX, MyY) Then
                     GEOALL.MyDetect.IsSelected = True
-                    GEOALL.InitStateDetect = True
+                    GEOALL.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileSerewTorque) AndAlso Torque.MyDetect.IsDetected(MyX, MyY) Then
                     Torque.MyDetect.IsSelected = True
-                    Torque.InitStateDetect = True
+                    Torque.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PilesidefrictionF) AndAlso tF_shaft.MyDetect.IsDetected(MyX, MyY) Then
                     tF_shaft.MyDetect.IsSelected = True
-                    tF_shaft.InitStateDetect = True
+                    tF_shaft.IsActive = True
                     IsDetected = True
                 End If
             End If
@@ -475,21 +475,21 @@ Module MOD_PileResultsTracker
         ''' When none differ, the function ends without a Return and so yields False.
         ''' </summary>
         Public Function ChangeIsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer) As Boolean
-            If M.MyDetect.IsSelected <> M.InitStateDetect Then
+            If M.MyDetect.IsSelected <> M.IsActive Then
                 Return True
-            ElseIf DX.MyDetect.IsSelected <> DX.InitStateDetect Then
+            ElseIf DX.MyDetect.IsSelected <> DX.IsActive Then
                 Return True
-            ElseIf DY.MyDetect.IsSelected <> DX.InitStateDetect Then
+            ElseIf DY.MyDetect.IsSelected <> DX.IsActive Then
                 Return True
-            ElseIf V.MyDetect.IsSelected <> V.InitStateDetect Then
+            ElseIf V.MyDetect.IsSelected <> V.IsActive Then
                 Return True
-            ElseIf P.MyDetect.IsSelected <> P.InitStateDetect Then
+            ElseIf P.MyDetect.IsSelected <> P.IsActive Then
                 Return True
-            ElseIf GEOALL.MyDetect.IsSelected <> GEOALL.InitStateDetect Then
+            ElseIf GEOALL.MyDetect.IsSelected <> GEOALL.IsActive Then
                 Return True
-            ElseIf Torque.MyDetect.IsSelected <> Torque.InitStateDetect Then
+            ElseIf Torque.MyDetect.IsSelected <> Torque.IsActive Then
                 Return True
-            ElseIf tF_shaft.MyDetect.IsSelected <> tF_shaft.InitStateDetect Then
+            ElseIf tF_shaft.MyDetect.IsSelected <> tF_shaft.IsActive Then
                 Return True
             End If
         End Function

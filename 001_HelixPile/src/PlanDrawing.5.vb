@@ -171,8 +171,8 @@ Partial Module PlanDrawing
                                                 Secondary_END = WS(WS_INDX1).WP_Index
 
                                                 For K5 = 0 To WP(Secondary_END).SEGS.Count - 1
-                                                    N1 = WP(Secondary_END).SEGS(K5).N1
-                                                    N2 = WP(Secondary_END).SEGS(K5).N2
+                                                    N1 = WP(Secondary_END).SEGS(K5).StartPT.N1
+                                                    N2 = WP(Secondary_END).SEGS(K5).EndPT.N1
 
                                                     If WP(Secondary_END).SEGS(K5).IsVar1 = False Then
                                                         C0 = IDSpace(N1)

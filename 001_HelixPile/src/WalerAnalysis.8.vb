@@ -262,8 +262,8 @@ Partial Module WalerAnalysis
                     If Me.WP_Index >= 0 Then
                         WPindex = Me.WP_Index
                         WSindex = Me.WS_Index
-                        N1 = AllNodes(All_Plan_Perimeters(WPindex).SEGS(WSindex).N1()).Clone(False)
-                        N2 = AllNodes(All_Plan_Perimeters(WPindex).SEGS(WSindex).N2()).Clone(False)
+                        N1 = AllNodes(All_Plan_Perimeters(WPindex).SEGS(WSindex).StartPT.N1()).Clone(False)
+                        N2 = AllNodes(All_Plan_Perimeters(WPindex).SEGS(WSindex).EndPT.N1()).Clone(False)
                     Else
                         N1 = AllNodes(Me.StartNodeId()).Clone(False)
                         N2 = AllNodes(Me.EndNodeId()).Clone(False)
