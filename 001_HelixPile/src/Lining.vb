@@ -358,3 +358,29 @@ Friend Class CorrugatedLining
 
 
 End Class
+
+''' <summary>
+''' Names of the XML elements and attributes that RebarSection and CorrugatedLining write and
+''' read back, and the name given to a new corrugated sheet-pile lining. Each name is the key itself.
+''' </summary>
+Friend NotInheritable Class Constants
+    Public Const B As String = "B"
+    Public Const H As String = "H"
+    Public Const Ixx As String = "Ixx"
+    Public Const Iyy As String = "Iyy"
+    Public Const Lattice As String = "Lattice"
+    Public Const MatId As String = "MatId"
+    Public Const [Name] As String = "Name"
+    Public Const Sheet As String = "Sheet"
+    Public Const SheetP As String = "SheetP"
+    Public Const cross As String = "cross"
+    Public Const d3 As String = "d3"
+    Public Const id As String = "id"
+    Public Const longitudinals As String = "longitudinals"
+    Public Const sheetpile As String = "sheetpile"
+    Public Const spacing As String = "spacing"
+    Public Const theta As String = "theta"
+    Public Const [type] As String = "type"
+    Public Const userdefined As String = "userdefined"
+    Public Const yc As String = "yc"
+End Class
