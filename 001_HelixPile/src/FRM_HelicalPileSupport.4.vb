@@ -248,9 +248,9 @@ Partial Public Class FRM_HelicalPileSupport
 
                             For i As Integer = 0 To HelX.LateralResultsX(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.SecondCorrelationGrid.Rows.Add()
-                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.SecondCorrelationGrid.Item(0, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.SecondCorrelationGrid.Item(1, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.SecondCorrelationGrid.Item(3, i).Value = Round(HelX.LateralResultsX(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
                             Me.SecondCorrelationGrid.Columns.Item(0).HeaderText += TextDecoder.Decode("", 58239) + CountryLookup.GeneralInfo().Finish + TextDecoder.Decode("", 59694)
@@ -280,9 +280,9 @@ Partial Public Class FRM_HelicalPileSupport
 
                             For i As Integer = 0 To HelX.LateralResultsY(anIndex).LateralPoints.GetUpperBound(0)
                                 Me.ValueGrid.Rows.Add()
-                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).DX, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
-                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Fx, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).M, CountryLookup.Project3D.GeneralInfo.MomentDigits)
+                                Me.ValueGrid.Item(0, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).Displacement, CountryLookup.Project3D.GeneralInfo.DisplacementDigits)
+                                Me.ValueGrid.Item(1, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).ForceValue, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                                Me.ValueGrid.Item(3, i).Value = Round(HelX.LateralResultsY(anIndex).LateralPoints(i).MomentValue, CountryLookup.Project3D.GeneralInfo.MomentDigits)
                             Next
 
 
@@ -393,8 +393,8 @@ Partial Public Class FRM_HelicalPileSupport
 
                 Me.LoadLabel09.Text = Round(HelX.Fx(anIndex), 1)
                 Me.LoadLabel07.Text = Round(HelX.Moment(anIndex), 1)
-                Me.LoadLabel06.Text = Round(HelX.Usage(anIndex), 1)
-                Me.SoilLabel06.Text = Round(HelX.Usage(anIndex) / hSupport.Spacing, 3)
+                Me.LoadLabel06.Text = Round(HelX.StageValue1(anIndex), 1)
+                Me.SoilLabel06.Text = Round(HelX.StageValue1(anIndex) / hSupport.Spacing, 3)
 
 
                 Me.LoadLabel06.Visible = False
@@ -465,14 +465,14 @@ Partial Public Class FRM_HelicalPileSupport
 
 
                 Me.SummaryLabel.Text = Round(HelX.Ztot(anIndex), 15)
-                Me.ResultValueLabel.Text = Round(HelX.InstallTZTB(anIndex), 3)
+                Me.ResultValueLabel.Text = Round(HelX.StageValue14(anIndex), 3)
 
 
                 Me.ResultGroup.Visible = True
                 If hSupport.ProtectionType = 0 Then
                     Me.ResultPanel2.Visible = True
 
-                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.InstallTZTB(anIndex), 3) Then
+                    If Round(hSupport.Tgalvanize, 3) <= Round(HelX.StageValue14(anIndex), 3) Then
                         Me.ResultValueLabel.ForeColor = Color.Red
                     End If
 
