@@ -102,9 +102,9 @@ Partial Friend Module CountryLookup
                             ' Items without blocks, without a detect-line perimeter, or with an
                             ' empty perimeter are skipped by these empty branches.
                             If d.Items(i).TunnelSections Is Nothing Then
-                            ElseIf d.Items(i).TunnelSections(0).DL.PER Is Nothing Then
+                            ElseIf d.Items(i).TunnelSections(0).Outline.Plan Is Nothing Then
 
-                            ElseIf d.Items(i).TunnelSections(0).DL.PER.PT.Count = 0 Then
+                            ElseIf d.Items(i).TunnelSections(0).Outline.Plan.Points.Count = 0 Then
 
                             Else 'now check if the left most most detect line is within the window
                                 _is_within_ = False
@@ -112,15 +112,15 @@ Partial Friend Module CountryLookup
                                 ' The left-most points of this item's and the next item's
                                 ' detect-line perimeter form one long edge of the band the pair
                                 ' covers. If that edge crosses the window, the pair is kept.
-                                _PG.Add(d.Items(i).TunnelSections(0).DL.PER.PT(d.Items(i).TunnelSections(0).DL.PER.iLeftMostIndex))
-                                _PG.Add(d.Items((i + 1)).TunnelSections(0).DL.PER.PT(d.Items((i + 1)).TunnelSections(0).DL.PER.iLeftMostIndex))
+                                _PG.Add(d.Items(i).TunnelSections(0).Outline.Plan.Points(d.Items(i).TunnelSections(0).Outline.Plan.MinXIndex))
+                                _PG.Add(d.Items((i + 1)).TunnelSections(0).Outline.Plan.Points(d.Items((i + 1)).TunnelSections(0).Outline.Plan.MinXIndex))
                                 If IsWithinDrawing(b, _PG(0), _PG(1)) Then _is_within_ = True
                                 If Not _is_within_ Then
                                     ' Points are added as right of i+1 and then right of i. _PG
                                     ' therefore runs left i, left i+1, right i+1, right i, which
                                     ' forms a quadrilateral whose sides do not cross.
-                                    _PG.Add(d.Items((i + 1)).TunnelSections(0).DL.PER.PT(d.Items((i + 1)).TunnelSections(0).DL.PER.iRightMostIndex))
-                                    _PG.Add(d.Items(i).TunnelSections(0).DL.PER.PT(d.Items(i).TunnelSections(0).DL.PER.iRightMostIndex))
+                                    _PG.Add(d.Items((i + 1)).TunnelSections(0).Outline.Plan.Points(d.Items((i + 1)).TunnelSections(0).Outline.Plan.EndIndex))
+                                    _PG.Add(d.Items(i).TunnelSections(0).Outline.Plan.Points(d.Items(i).TunnelSections(0).Outline.Plan.EndIndex))
                                     If IsWithinDrawing(b, _PG(3), _PG(2)) Then _is_within_ = True
                                     If Not _is_within_ Then
                                         ' When neither long edge touches the window, the band may
