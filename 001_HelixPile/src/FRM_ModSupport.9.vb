@@ -384,7 +384,7 @@ Partial Public Class FRM_ModSupport
 
 
         If support.Type = 8 Then
-            Dim blockWidth As Double = CountryLookup.Project3D.Blocks(support.Index).Width * CountryLookup.Project3D.GeneralInfo.UnitFactor
+            Dim blockWidth As Double = CountryLookup.Project3D.BearingPlates(support.Index).Width * CountryLookup.Project3D.GeneralInfo.UnitFactor
             support.Spacing = Math.Max(blockWidth, support.Spacing)
             support.AnchorLimit = blockWidth
         End If

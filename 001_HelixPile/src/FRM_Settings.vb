@@ -115,7 +115,7 @@ Public Class FRM_Settings
 		If info.UnitSystem = NumericConstants.GetInt(17) Then
 			form.UnitRadioSeventeen.Checked = NumericConstants.GetInt(0) <> 0
 		End If
-		EnableNumericCheck.Checked = AppState.AutoSaveEnabled
+		EnableNumericCheck.Checked = UnitConversions.AutoSave
 		NumericInput.Text = CStr(AppState.AutoSaveInterval)
 		SaveOnExitCheck.Checked = AppState.OpenWelcomeOnStartup
 		DisplayOptionThree.Checked = AppState.DisplayOptionThreeOn

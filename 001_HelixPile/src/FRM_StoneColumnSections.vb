@@ -12,8 +12,8 @@ Public Class FRM_StoneColumnSections
             ColumnList.Enabled = True
         Next
         '************
-        For i = 1 To CountryLookup.Project3D.SoilProfile3D.Count - 1
-            SoilComboBox.Items.Add(CountryLookup.Project3D.SoilProfile3D(i).Name)
+        For i = 1 To CountryLookup.Project3D.Sleeves.Count - 1
+            SoilComboBox.Items.Add(CountryLookup.Project3D.Sleeves(i).Name)
         Next
         UpdateGTlist(CountryLookup.Project3D.GeoTextiles, GeosyntheticComboBox)
         ProjectNameLabel.Text = CountryLookup.Project3D.GeneralInfo.pan

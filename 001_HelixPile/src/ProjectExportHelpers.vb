@@ -1175,9 +1175,9 @@ Module ProjectExportHelpers
                 Case 1
                     Dim concres As LaggingDesign.ConcreteLagging
                     If wallholo.LagIndex_Conc < 0 Then
-                        concres = deepMain.Gids(0)
+                        concres = deepMain.ConcreteLaggings(0)
                     Else
-                        concres = deepMain.Gids(wallholo.LagIndex_Conc)
+                        concres = deepMain.ConcreteLaggings(wallholo.LagIndex_Conc)
                     End If
 
                     Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(concres.Section.Height)
