@@ -98,14 +98,14 @@ Partial Module TunnelData
 
         Sub AddStagesFromTunnelInstallTemplate(ByRef n As Integer, ByRef Model As TunnelStages.ConstructionStage, InstallTemplate As Integer)
 
-            If Model.Geometry.c IsNot Nothing Then
-                If Model.Geometry.c.Count > 0 Then
+            If Model.Geometry.Regions IsNot Nothing Then
+                If Model.Geometry.Regions.Count > 0 Then
                     n += -1
                     'TakeCur count as the last set index, that set will not be installed else where 
                     'We dont have to do anything for that last. other returned ends sets are installed on the next sets to this last one
                     'Which gives the end sets activation n + 1 and so on
-                    For j As Integer = 0 To Model.Geometry.c.Count - 1 Step 1
-                        Select Case Model.Geometry.c(j).Type
+                    For j As Integer = 0 To Model.Geometry.Regions.Count - 1 Step 1
+                        Select Case Model.Geometry.Regions(j).Type
                             Case 0, 1 'DEFAULT
                                 If j = 0 Then
                                     SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, False)
@@ -119,10 +119,10 @@ Partial Module TunnelData
                             Case 2
                                 If Model.Geometry.c(j).Cuts.Count = 0 Then SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, True)
                         End Select
-                        If Model.Geometry.c(j).Cuts IsNot Nothing Then
-                            If Model.Geometry.c(j).Cuts.Count > 0 Then
-                                For i As Integer = 0 To Model.Geometry.c(j).Cuts.Count - 1 Step 1
-                                    SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Cuts(i), n, Model.Nstages, True)
+                        If Model.Geometry.Regions(j).Cuts IsNot Nothing Then
+                            If Model.Geometry.Regions(j).Cuts.Count > 0 Then
+                                For i As Integer = 0 To Model.Geometry.Regions(j).Cuts.Count - 1 Step 1
+                                    SetActivationStagesForExtractionPerimeter(Model.Geometry.Regions(j), Cuts(i), n, Model.Nstages, True)
                                 Next
                             End If
                         End If
