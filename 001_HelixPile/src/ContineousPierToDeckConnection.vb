@@ -171,6 +171,26 @@ Public Class ContineousPierToDeckConnection
 
         Next
     End Sub
+    Sub drawDeformed(xp, yp, zp, scale, camera)
+        For i As Integer = 0 To bearings.Count - 1
+            Dim h As Double = AppState.bearingList.bearings(bearings(i)).h
+            Dim db As Displacement = BottomDisps(i), dt As Displacement = TopDisps(i)
+            AppState.bearingList.bearings(bearings(i)).draw(xp + bearLocation(i).X + scale * db.TranslationX, yp + bearLocation(i).Y + scale * db.TranslationY, zp + scale * db.TranslationZ,
+                xp + bearLocation(i).X + scale * dt.TranslationX, yp + bearLocation(i).Y + scale * dt.TranslationY, zp + h + scale * dt.TranslationZ,
+                scale * db.RotationX, scale * db.RotationY, scale * db.RotationZ, scale * dt.RotationX, scale * dt.RotationY, scale * dt.RotationZ, camera)
+        Next
+    End Sub
+    Sub Export(xo, yo, zo, ByRef nodeid As Integer, ByRef elementid As Integer, ByRef materialid As Integer, ByRef sectionid As Integer)
+        generateNodes(nodeid, xo, yo, zo)
+        exportNodes()
+        elements.Clear()
+        For i As Integer = 0 To bearings.Count - 1
+            AppState.bearingList.bearings(bearings(i)).recordMaterial(materialid)
+            elements.Add(AppState.bearingList.bearings(bearings(i)).generateElement(elementid, BottomNodes(i).id, TopNodes(i).id))
+            elementid += 1
+            elements(i).record()
+        Next
+    End Sub
     Sub save()
         If predefined = True Then
             PrintLine(1, "diaphragm" & bearings(0) & "," & SpacingX & "," & SpacingY & "," & GridCountX & "," & GridCountY)
