@@ -180,7 +180,7 @@ Public Class ContineousPierToDeckConnection
                 scale * db.RotationX, scale * db.RotationY, scale * db.RotationZ, scale * dt.RotationX, scale * dt.RotationY, scale * dt.RotationZ, camera)
         Next
     End Sub
-    Sub Export(xo, yo, zo, ByRef nodeid As Integer, ByRef elementid As Integer, ByRef materialid As Integer, ByRef sectionid As Integer)
+    Sub Export(xo As Double, yo As Double, zo As Double, ByRef nodeid As Integer, ByRef elementid As Integer, ByRef materialid As Integer, ByRef sectionid As Integer)
         generateNodes(nodeid, xo, yo, zo)
         exportNodes()
         elements.Clear()
