@@ -425,4 +425,26 @@ Partial Module MOD_PileSettlementAnalysis
 
 #End Region
 
+    ''' Helical_Analysis_Settings.TXdotMethod (the TexasConeMethod_ codes).
+    Public Enum Texas_Cone_Type As Integer
+        Original_N_TxD = 0
+        Salman = 1
+        Salman_2024 = 2
+    End Enum
+    ''' Footing.VerticalGroupMode: default approach (0), user factors (1), Poulos and Davis charts (2), as the reports word them.
+    Public Enum FootingGroupMode As Integer
+        Group_using_Z = 0
+        User_defined_py_pz = 1
+        Poulos_elastic_theory = 2
+    End Enum
+    ''' Code_Selected of the reinforced concrete solvers: EC2 is 0 and ACI is 2, as the slab strips and pile sections set it.
+    Public Enum ASDdesignMethod As Integer
+        EC2 = 0
+        ACI = 2
+    End Enum
+    ''' Helical_Analysis_Settings.PlugAnalysisMethod: the automatic method (0, the default) keeps the 1.25 factor, user Kp mode (1) uses PlugKfactor.
+    Public Enum MethodPlug As Integer
+        AutomaticUserFactor = 0
+        UserInputKp = 1
+    End Enum
 End Module

@@ -147,7 +147,7 @@ Partial Module ReportModule
                 Return Nothing
             End Try
         End Function
-        ' Report lines of the lateral stress-point table and of the pile cap input.
+        ' Report lines of the lateral stress-point table and of the pile cap input (group modes as Reports.16 words them).
         Private Const TextStart_Load As String = "Stress points along the pile, output "
         Private Const TextMid_Load As String = ", load case "
         Private Const m_MaximumStressPointLoads As String = "Maximum lateral load: "
@@ -155,14 +155,14 @@ Partial Module ReportModule
         Private Const m_CorrespondingResultantMoment As String = "Corresponding moment: "
         Private Const m_PolygonRequireIntegers As String = "Polygonal pile cap (dimensions as given by its vertices)"
         Private Const m_PileCapWeightIgnored As String = "Pile cap weight is ignored. "
-        Private Const m_PileCapLateralNotModeled As String = "Lateral: pile cap not modeled. "
-        Private Const m_PileCapLateralRigid As String = "Lateral: rigid pile cap. "
-        Private Const m_PileCapLateralModeledX As String = "Lateral: pile cap modeled in X. "
-        Private Const m_PileCapLateralModeledXY As String = "Lateral: pile cap modeled in X and Y. "
-        Private Const m_PileCapVerticalModeledFirst As String = "Vertical: pile cap not modeled. "
-        Private Const m_PileCapVerticalRigid As String = "Vertical: rigid pile cap. "
-        Private Const m_PileCapVerticalUniform As String = "Vertical: uniform pressure under the pile cap. "
-        Private Const m_PileCapVerticalNonUniform As String = "Vertical: non-uniform pressure under the pile cap. "
+        Private Const m_PileCapLateralNotModeled As String = "Warning: lateral pile group interaction effects are ignored. "
+        Private Const m_PileCapLateralRigid As String = "Lateral pile group interaction effects considered with the default approach. "
+        Private Const m_PileCapLateralModeledX As String = "Lateral pile group interaction effects considered with user p factors. "
+        Private Const m_PileCapLateralModeledXY As String = "Lateral pile group interaction effects considered at the x and y axes, independent of the loading direction. "
+        Private Const m_PileCapVerticalModeledFirst As String = "Warning: vertical pile group interaction effects are ignored. "
+        Private Const m_PileCapVerticalRigid As String = "Vertical pile group interaction effects considered with the default approach. "
+        Private Const m_PileCapVerticalUniform As String = "Vertical pile group interaction effects considered with user factors. "
+        Private Const m_PileCapVerticalNonUniform As String = "Vertical pile group interaction effects from the Poulos and Davis floating pile charts. "
         Private Const m_PileCapLoading_Single As String = "Pile cap loading: single load"
         Private Const m_PileCapLoading_Multiple As String = "Pile cap loading: multiple load groups"
         Private Const m_PileCapLoadLocation As String = "Load location: "
