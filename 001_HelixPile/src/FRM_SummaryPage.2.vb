@@ -72,7 +72,7 @@ Partial Public Class FRM_SummaryPage
             Else
                 stageval = CapsSelector.SelectedIndex
                 stageval = Math.Max(0, stageval)
-                pileView = pl.Footings(stageval).AllStageResults(all_Stages_index).Renderer
+                pileView = pl.Footings(stageval).Piles(all_Stages_index).Element
             End If
 
             pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput, pl, pileView)
@@ -146,22 +146,22 @@ Partial Public Class FRM_SummaryPage
                 stageval = CapsSelector.SelectedIndex
                 stageval = Math.Max(0, stageval)
 
-                pileView = pl.Footings(stageval).AllStageResults(0).Renderer
+                pileView = pl.Footings(stageval).Piles(0).Element
                 pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
-                ReDim strOutput(strOutput2.GetUpperBound(0), pl.Footings(stageval).AllStageResults.Count * strOutput2.GetUpperBound(1))
+                ReDim strOutput(strOutput2.GetUpperBound(0), pl.Footings(stageval).Piles.Count * strOutput2.GetUpperBound(1))
                 For r = 0 To strOutput2.GetUpperBound(0)
                     For j = 0 To strOutput2.GetUpperBound(1)
                         strOutput(r, j) = strOutput2(r, j)
                     Next
                 Next
-                For g = 0 To pl.Footings(stageval).AllStageResults.Count - 1
-                    pileView = pl.Footings(stageval).AllStageResults(g).Renderer
+                For g = 0 To pl.Footings(stageval).Piles.Count - 1
+                    pileView = pl.Footings(stageval).Piles(g).Element
                     pileView.Pile.GenerateSummaryTableAllStagesReportPile(strOutput2, pl, pileView)
                     Dim cc As Integer = g + 1
                     For j = 1 To strOutput2.GetUpperBound(1)
                         For r = 0 To strOutput2.GetUpperBound(0)
                             If r = 0 Then
-                                strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = "Pile: " & pl.Footings(stageval).AllStageResults(g).Renderer.Pile.Name & " " & strOutput2(r, j)
+                                strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = "Pile: " & pl.Footings(stageval).Piles(g).Element.Pile.Name & " " & strOutput2(r, j)
                             Else
                                 strOutput(r, cc * strOutput2.GetUpperBound(1) + j - 1) = strOutput2(r, j)
                             End If
@@ -392,7 +392,7 @@ Partial Public Class FRM_SummaryPage
             If pl.DeepFNDanalysisMode = 0 Then Exit Sub
             grid.RowHeadersWidth = 364
             all_Stages_index = Math.Max(0, all_Stages_index)
-            strOutput = pl.Footings(all_Stages_index).PunchingChecks.GenerateSummaryTable(pl.ProjectInfo, False)
+            strOutput = pl.Footings(all_Stages_index).PunchingShearData.GenerateSummaryTable(pl.ProjectInfo, False)
 
 
             Dim r, c As Integer

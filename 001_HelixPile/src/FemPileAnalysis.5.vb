@@ -82,9 +82,9 @@ Partial Module FemPileAnalysis
                                     For Each intz As PairItemModule.PairItemSelection In INTnrs
                                         ' Only profiles with TYPE_GENERAL > 0 count, and the first
                                         ' match wins.
-                                        If MyALG.VerticalProfiles.Item(intz.ItemId).oki.Item(intz.StartValue).TYPE_GENERAL > 0 Then
+                                        If MyALG.VerticalProfiles.Item(intz.ItemId).Lines.Item(intz.StartValue).TYPE_GENERAL > 0 Then
                                             ' valley curve
-                                            MyEL.Points(index).INST.Mass = MyALG.VerticalProfiles.Item(intz.ItemId).oki.Item(intz.StartValue).Radius
+                                            MyEL.Points(index).INST.Mass = MyALG.VerticalProfiles.Item(intz.ItemId).Lines.Item(intz.StartValue).Radius
                                             MyEL.Points(index).INST.Length = MyEL.Points(index).INST.Mass
 
                                             Exit For
@@ -103,9 +103,9 @@ Partial Module FemPileAnalysis
                         If INTnrs IsNot Nothing Then
                             If INTnrs.Count > 0 Then
                                 For Each intz As PairItemModule.PairItemSelection In INTnrs
-                                    If MyALG.VerticalProfiles.Item(intz.ItemId).oki.Item(intz.StartValue).TYPE_GENERAL > 0 Then
+                                    If MyALG.VerticalProfiles.Item(intz.ItemId).Lines.Item(intz.StartValue).TYPE_GENERAL > 0 Then
                                         ' valley curve
-                                        MyEL.Points(index).INST.Mass = MyALG.VerticalProfiles.Item(intz.ItemId).oki.Item(intz.StartValue).Radius
+                                        MyEL.Points(index).INST.Mass = MyALG.VerticalProfiles.Item(intz.ItemId).Lines.Item(intz.StartValue).Radius
 
                                         Exit For
                                     End If
@@ -824,7 +824,7 @@ Partial Module FemPileAnalysis
 
             ' The unit weight comes from the first design section's first water entry, times
             ' GeneralInfo.Gap.
-            Dim BPdipan As SummaryTableBuilder.DesignSection = MyM.DesignSections.Item(0)
+            Dim BPdipan As SummaryTableBuilder.DesignSection = MyM.DesignSections(0)
             Dim Weight As Double = BPdipan.Water(0).Height * MyM.GeneralInfo.Gap
             Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(MyM.Materials, MyMB.Reference)
             Dim p As MaterialData.Material = MyM.Materials(index).Clone()

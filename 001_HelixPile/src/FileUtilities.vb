@@ -65,7 +65,7 @@ Module FileUtilities
                 FilePath = RootPath & "\Output.DS" & CStr(DSindex) & "" & CStr(FileNumber) & ".txt"
                 FileOpen(FileNumber, FilePath, OpenMode.Output)
             End Try
-            Dim header As String = vbTab & "Design sections name : " & CountryLookup.Project3D.DesignSections.Item(Me.DSindex).Name
+            Dim header As String = vbTab & "Design sections name : " & CountryLookup.Project3D.DesignSections(Me.DSindex).Name
             PrintLine(FileNumber, header)
             header = vbTab & "Date : " & CStr(Today)
             PrintLine(FileNumber, header)
@@ -112,6 +112,12 @@ Module FileUtilities
 
 
             End If
+        End Sub
+        ''' <summary>
+        ''' Heads the lines that follow in the log with the stage they belong to.
+        ''' </summary>
+        Public Sub WriteStageNumber(ByVal stage As Integer, ByRef project As CountryLookup.ProjectModel)
+            WriteMSG("Stage " & stage)
         End Sub
         Public Sub WriteTableDataString(ByRef TableData(,) As String)
             If Me.IsMuted = True Then

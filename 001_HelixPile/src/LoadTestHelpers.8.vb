@@ -333,7 +333,7 @@ Partial Module LoadTestHelpers
             ' Initialize
             newPile.Pile.Redim_Support_Nstages(0)
             newPile.Redim_ResultsNstages(0, False)
-            newPile.Pile.IsActive.Item(0) = True
+            newPile.Pile.IsActive(0) = True
             newPile.Pile.Angle = BinaryResources.GetDouble(198)
             newPile.Pile.IsPermanent = True
 

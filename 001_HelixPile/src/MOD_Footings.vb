@@ -25,6 +25,12 @@ Partial Module MOD_Footings
         Public Const Shape_HEX As Integer = 3
         Public Const Shape_OCT As Integer = 4
         Public Const Shape_USER As Integer = 5
+        ''' The Shape codes by name.
+        Public Enum FootingGeometry As Integer
+            Rectangular = Shape_Rect
+            Circular = Shape_CIRC
+            Triangle = Shape_TRIANGLE
+        End Enum
         ''' <summary>
         ''' IsActive, P, the loads and the load flags are indexed by stage. Footings_RecheckStages
         ''' resizes them together.

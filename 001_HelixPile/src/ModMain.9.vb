@@ -422,7 +422,7 @@ Partial Module ModMain
             Dim pt = uprof.ReturnValueAtElevation(Z)
             If pt Is Nothing Then Continue For
             ' Overwrites the strength and OCR of MySL with the profile values.
-            MySL.c = pt.Su
+            MySL.c = pt.SuValue
             MySL.OCR = pt.OCR
             Exit Sub
         Next
@@ -444,7 +444,7 @@ Partial Module ModMain
             ' MyOCR is set only when a profile point is found. Otherwise it is left as passed and
             ' InitVal is returned.
             MyOCR = pt.OCR
-            Return pt.Su
+            Return pt.SuValue
         Next
         Return InitVal
     End Function
@@ -464,7 +464,7 @@ Partial Module ModMain
             If pt Is Nothing Then Continue For
             ' Converts units and divides by the load factor. For example, Su 50, ConvC 1 and LF_SU
             ' 1.25 give 40. LF_SU must be non-zero, and MyN must lie within SP.c.
-            SP.c(MyN) = pt.Su * DS.ProjectInfo.ConvC / LF_SU
+            SP.c(MyN) = pt.SuValue * DS.ProjectInfo.ConvC / LF_SU
             MySL.OCR = pt.OCR
             Exit Sub
         Next

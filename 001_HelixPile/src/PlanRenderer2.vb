@@ -1536,4 +1536,30 @@ Module PlanRenderer2
         End If
     End Sub
 #End Region
+    ''' <summary>
+    ''' Flattens a perimeter into coordinate arrays, as MOD_Draw2DPlan does for its perimeters.
+    ''' For IsVAR points Z is taken at level MyN, clamped to the last level the node has. A closed
+    ''' perimeter gets an extra point repeating the first.
+    ''' </summary>
+    Public Sub PassPerimeter3D_ToPoints(ByRef MyN As Integer, ByRef PER As Perimeters2.Perimeter, ByRef NN As List(Of NodeTools.Node), ByRef NV As List(Of GeometryHelpers.NodeWithLayers), ByRef XP() As Double, ByRef YP() As Double, ByRef ZP() As Double)
+        Dim N As Integer = PER.Points.Count - 1
+        ReDim XP(N), YP(N), ZP(N)
+        For I As Integer = 0 To N
+            Dim pt As Perimeters2.PerimeterPoint = PER.Points(I)
+            If Not pt.IsVAR Then
+                XP(I) = NN(pt.NodeIndex).X
+                YP(I) = NN(pt.NodeIndex).Y
+                ZP(I) = NN(pt.NodeIndex).Z
+            Else
+                Dim N2 As Integer = Math.Min(MyN, NV(pt.NodeIndex).Z.GetUpperBound(0))
+                XP(I) = NV(pt.NodeIndex).X
+                YP(I) = NV(pt.NodeIndex).Y
+                ZP(I) = NV(pt.NodeIndex).Z(N2)
+            End If
+        Next
+        If Not PER.IsOpen AndAlso N >= 0 Then
+            ReDim Preserve XP(N + 1), YP(N + 1), ZP(N + 1)
+            XP(N + 1) = XP(0) : YP(N + 1) = YP(0) : ZP(N + 1) = ZP(0)
+        End If
+    End Sub
 End Module

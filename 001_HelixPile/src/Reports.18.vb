@@ -233,6 +233,15 @@ Partial Module Reports
             Return band
         End Function
 
+        ''' <summary>
+        ''' The control of the report band at index, in the order they were added.
+        ''' </summary>
+        Public ReadOnly Property Item(ByVal index As Integer) As DevExRepUI.XRControl
+            Get
+                Return band.Controls(index)
+            End Get
+        End Property
+
 
         ' AutoAdvance sets an internal flag that controls if elements are laid out in continouos
         ' mode - all elements placed after each other, each next element automatically advances the 
@@ -429,7 +438,7 @@ Partial Module Reports
         ' Table adder. 
         '
         Public Function addTable(ByVal left As Integer, ByRef columnWidths() As Integer, ByRef data(,) As String, _
-                                 ByVal borders As DevExUtils.BorderSide, ByVal font As Font, ByVal headerRows As Integer, _
+                                 ByVal borders As DevExUtils.BorderSide, ByVal font As Font, Optional ByVal headerRows As Integer = 1, _
                                  Optional ByVal keepTogether As Boolean = False) As DevExRepUI.XRTable
 
             Return addTable(left, Nothing, columnWidths, data, borders, font, _

@@ -9,7 +9,7 @@ Partial Module ShearDesign
 
             Dim fcd As Double
 
-            fcd = sSteel * CompStep * common.ConcreteSections.Item(s_count).ConcreteStrength / gammaConc
+            fcd = sSteel * CompStep * common.ConcreteSections(s_count).ConcreteStrength / gammaConc
             fcd = Math.Round(fcd, 3)
 
             If IsActive Then
@@ -79,7 +79,7 @@ Partial Module ShearDesign
         End Function
         Function Return_Fyd_with_string(ByRef CurrentSpecs As ConcreteCodeDefaults.ConcreteCode, ByRef common As SectionXmlHelper.ConcreteElement, ByRef s_count As Integer, ByRef CompStep As Double, ByRef ocr As FormulaFormatting.FractionBuilder, ByRef c_Code As ProjectInfoHelper.ProjectInfo2) As Double
             Dim fyd As Double
-            fyd = Return_Fyd_base(CurrentSpecs, common.ConcreteSections.Item(s_count).SteelYieldStrength, CompStep, c_Code)
+            fyd = Return_Fyd_base(CurrentSpecs, common.ConcreteSections(s_count).SteelYieldStrength, CompStep, c_Code)
 
             If IsActive Then
 
@@ -153,7 +153,7 @@ Partial Module ShearDesign
         Function Return_D(ByRef common As SectionXmlHelper.ConcreteElement, ByRef counter As Integer) As Double
 
             Dim h As Double = common.ConcreteSections(counter).Height
-            Dim cover As Double = common.ConcreteSections.Item(counter).RStop(0).C
+            Dim cover As Double = common.ConcreteSections(counter).RStop(0).CentreCoord
 
             Return h - cover
 

@@ -180,6 +180,22 @@ Partial Module StrutHelpers
 
         End Sub
 
+
+        ''' <summary>
+        ''' Copies this strut's data into target through the strut's own XML writer and reader, so
+        ''' the copy holds what a saved project holds. Without CopyTag the target keeps its tag.
+        ''' </summary>
+        Public Sub CopyTo(ByRef target As Strut, ByVal CopyTag As Boolean)
+            Dim keptTag As String = target.Tag
+            Dim sb As New Text.StringBuilder
+            Using wn As Xml.XmlWriter = Xml.XmlWriter.Create(sb)
+                Me.WriteToXML(wn, "Strut", "0")
+            End Using
+            Dim doc As New Xml.XmlDocument
+            doc.LoadXml(sb.ToString)
+            target.ReadXML(doc.DocumentElement.ChildNodes)
+            If Not CopyTag Then target.Tag = keptTag
+        End Sub
     End Class
 
 End Module

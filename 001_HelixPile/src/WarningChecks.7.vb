@@ -9,11 +9,11 @@ Partial Module WarningChecks
             Dim Maxstage As Integer = a.GetNumberOfStages
             For h = BinaryResources.GetInt(1) To Maxstage Step BinaryResources.GetInt(0)
                 i = CBool(BinaryResources.GetInt(1))
-                If a.Walls(BinaryResources.GetInt(1)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Stages(h).IsStageActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Stages(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
+                If a.Walls(BinaryResources.GetInt(1)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(1)).Stages(h).IsActive = True Then j = a.Walls(BinaryResources.GetInt(1)).Stages(h).FS_BasalStability : i = CBool(BinaryResources.GetInt(0)) Else j = BinaryResources.GetDouble(192) 'if basal stab. is calculated then assign real FS for stage otherwise set to fake high values 
 
                 k = BinaryResources.GetDouble(192)
                 If a.UseRightWall = True Then
-                    If a.Walls(BinaryResources.GetInt(0)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Stages(h).IsStageActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Stages(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
+                    If a.Walls(BinaryResources.GetInt(0)).Stages(h).Calculate_BasalFS And a.Walls(BinaryResources.GetInt(0)).Stages(h).IsActive = True Then i = CBool(BinaryResources.GetInt(0)) : k = a.Walls(BinaryResources.GetInt(0)).Stages(h).FS_BasalStability Else k = BinaryResources.GetDouble(192)
                 End If
                 If i = True Then
 
