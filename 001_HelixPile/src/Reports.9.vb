@@ -57,7 +57,7 @@ Partial Module Reports
                     TABLE(3, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Dp, 2).ToString
                     TABLE(4, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Tp, 2).ToString
                     ' For pipe sections the tP value written just above is replaced by N/A.
-                    If ModMain.HelicalAnchors(usedAnchors(i)).SectionType = AnchorSectionType.Pipe Then TABLE(4, i + 2) = "N/A"
+                    If ModMain.HelicalAnchors(usedAnchors(i)).SectionType = MOD_Helical.Helical_Anchor.SectionType_PIPE Then TABLE(4, i + 2) = "N/A"
                     TABLE(5, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).A, 2).ToString
                     TABLE(6, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).I, 2).ToString
                     TABLE(7, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Sxx, 2).ToString
@@ -106,12 +106,12 @@ Partial Module Reports
                         ' columns it uses. A shape not listed leaves Dhel blank.
                         TABLE(5, j + 2) = "-" : TABLE(6, j + 2) = "-"
                         Select Case ModMain.HelicalAnchors(usedAnchors(i)).PlateShape
-                            Case PlateShapeConst.Circular, PlateShapeConst.Square
+                            Case MOD_Helical.Helical_Plate.SHAPE_CIRCULAR, MOD_Helical.Helical_Plate.SHAPE_SQUARE
                                 TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
-                            Case PlateShapeConst.DoubleRectangular
+                            Case MOD_Helical.Helical_Plate.SHAPE_RECT_TWOBLADE
                                 TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
                                 TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
-                            Case PlateShapeConst.Rectangular
+                            Case MOD_Helical.Helical_Plate.SHAPE_RECT
                                 TABLE(1, j + 2) = "-"
                                 TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
                                 TABLE(6, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString

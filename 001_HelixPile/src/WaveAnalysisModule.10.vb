@@ -4,6 +4,8 @@ Partial Friend Module WaveAnalysisModule
         Public Sub GenerateWavePressureBaseValues(ByRef uid As Integer, ByRef BB As SummaryTableBuilder.DesignSection, ByRef SS As WallAnalysis.WallSolver, ByRef mwl As Double, ByRef crestLevel As Double, ByRef gen As FormulaFormatting.FractionBuilder, ByRef sea_land As Integer, ByRef q1 As Double, ByRef q4 As Double, ByRef z2 As Double, ByRef q3 As Double, ByRef q2 As Double, ByRef p3 As Double, ByRef q5 As Double, ByVal Method As Integer, ByRef p2 As Double, ByRef q7 As Double, ByRef s36 As Double, ByRef project As CountryLookup.ProjectModel, ByRef belta As Double)
             If Method = Nothing Then Return
             Dim mSTRUCTURE = BB.Stages(uid)
+            ' The stage's significant wave height (its wave settings' Hs).
+            Dim WaveHeightSignificant As Double = mSTRUCTURE.WaveSettings.Hs
 
             z2 = SS.RES.Top - SS.RES.L
             Dim Pt = SS.RES.Top

@@ -145,19 +145,19 @@ Partial Module WaveAnalysisModule
             If eurotopie <> "" Then report.Add_SimpleText(eurotopie)
             Select Case summedoption - BinaryResources.GetInt(3)
                 Case 0
-                    Return OvertopRateExponential(Hmo, drier_side_distance, project.ProjectInfo, report)
+                    Return q_EQ_6_49(Hmo, drier_side_distance, project.ProjectInfo, report)
                 Case 1
-                    Return OvertopRateSimpleExponential(Hmo, drier_side_distance, project.ProjectInfo, report)
+                    Return q_EQ_6_50(Hmo, drier_side_distance, project.ProjectInfo, report)
 
                 Case 2
-                    Return OvertopRateSlopeDepth(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
+                    Return q_EQ_6_51(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
                 Case 3
 
-                    Return OvertopRatePowerLaw(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
+                    Return q_EQ_6_52(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
                 Case 4
-                    Return OvertopRateMinRunup(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
+                    Return q_EQ_6_53(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
                 Case 5
-                    Return OvertopRateMaxRunup(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
+                    Return q_EQ_6_54(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
 
             End Select
         End Function

@@ -136,17 +136,17 @@ Partial Module WaveAnalysisModule
             If S84 <> "" Then rpt.Add_SimpleText(S84)
             Select Case EuroTopEquation_Para - BinaryResources.GetInt(3)
                 Case 0
-                    Return OvertopRateExponential(Hmo, TA_SWL, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_49(Hmo, TA_SWL, Slice.ProjectInfo, rpt)
                 Case 1
-                    Return OvertopRateSimpleExponential(Hmo, TA_SWL, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_50(Hmo, TA_SWL, Slice.ProjectInfo, rpt)
                 Case 2
-                    Return OvertopRateSlopeDepth(Hmo, TA_SWL, ToeDepth, Steepness, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_51(Hmo, TA_SWL, ToeDepth, Steepness, Slice.ProjectInfo, rpt)
                 Case 3
-                    Return OvertopRatePowerLaw(Hmo, TA_SWL, ToeDepth, Steepness, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_52(Hmo, TA_SWL, ToeDepth, Steepness, Slice.ProjectInfo, rpt)
                 Case 4
-                    Return OvertopRateMinRunup(Hmo, TA_SWL, Steepness, LW_HW, ToeDepth, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_53(Hmo, TA_SWL, Steepness, LW_HW, ToeDepth, Slice.ProjectInfo, rpt)
                 Case 5
-                    Return OvertopRateMaxRunup(Hmo, TA_SWL, Steepness, LW_HW, ToeDepth, Slice.ProjectInfo, rpt)
+                    Return q_EQ_6_54(Hmo, TA_SWL, Steepness, LW_HW, ToeDepth, Slice.ProjectInfo, rpt)
             End Select
             Return 0
 

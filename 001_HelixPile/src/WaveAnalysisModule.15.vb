@@ -10,6 +10,8 @@ Partial Friend Module WaveAnalysisModule
 
             Dim BrW As StageListHelpers.StageSettings
             BrW = BW.Walls(X).Stages(SectionIndex)
+            ' The stage's significant wave height (its wave settings' Hs).
+            Dim WaveHeightSignificant As Double = BrW.WaveSettings.Hs
 
             hb = BrW.WallBottomActive
 

@@ -170,17 +170,17 @@ Partial Friend Module WaveAnalysisModule
                 Dim OvertopRate As Double
                 Select Case Evaluate_Q - BinaryResources.GetInt(3)
                     Case 0
-                        OvertopRate = OvertopRateExponential(Hmo, Delta_zr, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_49(Hmo, Delta_zr, stage.ProjectInfo, f)
                     Case 1
-                        OvertopRate = OvertopRateSimpleExponential(Hmo, Delta_zr, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_50(Hmo, Delta_zr, stage.ProjectInfo, f)
                     Case 2
-                        OvertopRate = OvertopRateSlopeDepth(Hmo, Delta_zr, Delta_X_Berm, s_om, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_51(Hmo, Delta_zr, Delta_X_Berm, s_om, stage.ProjectInfo, f)
                     Case 3
-                        OvertopRate = OvertopRatePowerLaw(Hmo, Delta_zr, Delta_X_Berm, s_om, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_52(Hmo, Delta_zr, Delta_X_Berm, s_om, stage.ProjectInfo, f)
                     Case 4
-                        OvertopRate = OvertopRateMinRunup(Hmo, Delta_zr, s_om, DepthFromBermBigerThanZ0, Delta_X_Berm, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_53(Hmo, Delta_zr, s_om, DepthFromBermBigerThanZ0, Delta_X_Berm, stage.ProjectInfo, f)
                     Case 5
-                        OvertopRate = OvertopRateMaxRunup(Hmo, Delta_zr, s_om, DepthFromBermBigerThanZ0, Delta_X_Berm, stage.ProjectInfo, f)
+                        OvertopRate = q_EQ_6_54(Hmo, Delta_zr, s_om, DepthFromBermBigerThanZ0, Delta_X_Berm, stage.ProjectInfo, f)
                 End Select
                 ReturnVal = OvertopRate
 

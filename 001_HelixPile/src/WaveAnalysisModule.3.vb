@@ -168,4 +168,12 @@ Partial Module WaveAnalysisModule
         End Function
 
     End Class
+    ''' WaveLengthMethod: the given length L (0), or the length from the peak period Tp (1), the
+    ''' significant period T1/3 (2) or the average period (3), as MOD_WavePressures reads them.
+    Public Enum WaveSetting As Integer
+        L = 0
+        Tp = 1
+        T1_3 = 2
+        Tavg = 3
+    End Enum
 End Module

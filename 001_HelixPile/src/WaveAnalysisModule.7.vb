@@ -8,6 +8,8 @@ Partial Friend Module WaveAnalysisModule
 
             If CalcType = 0 Then Exit Sub
             Dim XS As StageSettings = PP.Stages(Stage)
+            ' The stage's significant wave height (its wave settings' Hs).
+            Dim WaveHeightSignificant As Double = XS.WaveSettings.Hs
             Dim ZLs As New List(Of SlabPoint)
             ZLs.Add(New SlabPoint With {.X = ZWL.CoordX, .Y = ZWL.CoordY, .Z = ZWL.CoordZ})
 
