@@ -494,4 +494,13 @@ Partial Friend Class FootingDesignForm
     End Sub
 
 
+    ' Footing.Shape codes by the toggle that shows them (the same toggles the footing loader presses).
+    Private Enum ShapeTypes As Integer
+        CyclicPolygon = 0
+        MultiRect = 1
+        IShape = 2
+        Polygon = 3
+        Ellips = 4
+        Rect = 5
+    End Enum
 End Class

@@ -432,4 +432,12 @@ Partial Module SectionModule
         Public IsInterior As Boolean
     End Structure
 
+    ''' Prestress.PrestressBarLayout, as the reinforcement description reads it: one layer (0), two
+    ''' lines (1), a rectangular grid (2), a set of layers (3).
+    Public Enum PrestressLayoutEnum As Integer
+        SingleLine = 0
+        TwoLine = 1
+        RectangularGrid = 2
+        ThreeOrMoreLines = 3
+    End Enum
 End Module

@@ -39,6 +39,20 @@ Partial Module SlabDesign
         writer.WriteEndElement()
     End Sub
 
+    ''' <summary>
+    ''' Reads a bar as WriteRebarToXML writes it.
+    ''' </summary>
+    Public Sub ReadRebarsXML(ByRef node As XmlNode, ByRef bar As Rebar)
+        For Each x As XmlNode In node.ChildNodes
+            Select Case x.LocalName
+                Case TextDecoder.Decode("", 61457) : bar.Name = x.InnerText
+                Case TextDecoder.Decode("", 63180) : bar.Diameter = CDbl(x.InnerText)
+                Case TextDecoder.Decode("", 63716) : bar.SteelArea = CDbl(x.InnerText)
+                Case TextDecoder.Decode("", 58515) : bar.Standard = CInt(x.InnerText)
+            End Select
+        Next
+    End Sub
+
 #Region "#B Slab"
 
     Public Function I_rect(ByVal width#, ByVal height#) As Double
