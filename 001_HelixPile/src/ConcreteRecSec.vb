@@ -1064,4 +1064,12 @@ Friend Class ConcreteRecSec
     End Sub
 
 
+    ' SteelSection.Type codes as the section drawings read them (0 I shape, 1 pipe, 2 hollow
+    ' rectangle); null_Section stands for a beam with no section.
+    Private Enum Section_Type As Integer
+        null_Section = -1
+        hssshape = 0
+        pipe_section = 1
+        HSHAPE_BECAUSabovE_SHOULD_BE_SQUARE = 2
+    End Enum
 End Class

@@ -362,4 +362,16 @@ Partial Public Class FRM_Main
             frmeditfire.ShowDialog()
         End If
     End Sub
+    ' Lateral analysis kinds behind the three lateral toggles (defined loads, pushover, dynamic),
+    ' numbered as LateralPileAnalysisAssumptions numbers them.
+    Private Enum AnalysisType As Integer
+        Winkler = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
+        Push = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_PushOver
+        Dynamic = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic
+    End Enum
+    Private Enum AnalysisTypes As Integer
+        HeadLoading = AnalysisType.Winkler
+        HeadDesignLoad = AnalysisType.Push
+        Combined = AnalysisType.Dynamic
+    End Enum
 End Class

@@ -396,4 +396,21 @@ RefreshAll:
 
 
 #End Region
+    ' Codes of the settings the pile tab shows: Adhesion_Mode (0 shows the soil adhesion inputs, 1
+    ' the alpha multiplier), the settlement curves (0 default, 1 the alternative), the torque method
+    ' (after the two basic ones) and the risk method (0 not considered).
+    Private Enum eAdhesion As Integer
+        Traditional = 0
+        AlpahWertman = 1
+        SPT_Aoki = 2
+    End Enum
+    Private Enum eSettlementAnalysisCurves As Integer
+        PLAXIS3D_Power = 1
+    End Enum
+    Private Enum eTorqueFactorMethod As Integer
+        KtzWithCapacity = 2
+    End Enum
+    Private Enum eRiskMethod As Integer
+        NotConsidered = 0
+    End Enum
 End Class

@@ -20,7 +20,7 @@ Partial Module MOD_PileSettlementAnalysis
                 For i = 0 To F.Piles.Count - 1 Step 1
                     Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
-                    pile.H.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    pile.H.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     pile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
 
                     pile.H.LateralAssume.SetDefaultDX(DS.ProjectInfo)
@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The group run switches off the separate lateral analysis and depth
                     ' analysis and switches on settlement. Only the pile head fixity comes
                     ' from the footing.
-                    hp.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    hp.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
 
 
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
                     DS.Stages(MyN).HelicalSettings.CopyTo(hp)
-                    hp.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    hp.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_SingleLoad
                     hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
                     hp.PerformSettlementAnalysis = True
                     hp.PerformDepthAnalysis = False
@@ -383,7 +383,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' unchanged.
             pg.DefineSlabandPiles(gmsh1, MND, F.T, F.x, F.y, F.z, EX * Esteel, Usteel, gsteel, Pile, xv, xy, F.IgnorePileCapWeight, F.RigidPerimeterConnection, F.THETA)
             Call pg.AddSlabPostProcessing(F, MND, iST)
-            If DS.Stages(iST).HelicalSettings.LateralAssume.AnalysisType = PyAnalysis_Type.DYN Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).HelicalSettings.LateralAssume.DYN_N)
+            If DS.Stages(iST).HelicalSettings.LateralAssume.AnalysisType = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).HelicalSettings.LateralAssume.DYN_N)
 
             If F.TreatAsPileRaft = True Then
                 ' Method 0 uses one lateral stiffness for the whole raft. Method 1 sets

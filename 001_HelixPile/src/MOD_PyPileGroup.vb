@@ -153,7 +153,7 @@ Module MOD_PyPileGroup
             Next
 
             Dim nodepy As meshNodePY
-            If latoptions.AnalysisType = eST.PUSHOVER Then
+            If latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver Then
                 nodepy = slab.getNodeActual(0, 0)
                 nodepy.recorddispRecorder(1)
                 ' Channel 2 is separate from the open script on channel 1. The file gets one
@@ -169,7 +169,7 @@ Module MOD_PyPileGroup
                 ' OpenSees numbers DOFs from 1, so PushoverDOF 0 becomes DOF 1, the x translation.
                 AnalysisFileIO.recordPushoverANalysisPilegroup(nodepy.id, latoptions.PushoverDOF + 1, latoptionsLPILE.DX.GetUpperBound(0) + 1, latoptions.PushoverDOF, latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
                 meshresults.pushoverDOF = latoptions.PushoverDOF
-            ElseIf latoptions.AnalysisType = eST.LOADDYNA Then
+            ElseIf latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then
                 For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
                     TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
                 Next
@@ -186,7 +186,7 @@ Module MOD_PyPileGroup
             AnalysisFileIO.getExitCode(tclSaveDir, 0)
 
 
-            analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = eST.PUSHOVER, "")
+            analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
             For i = 0 To Pypiles.Count - 1
                 Pypiles(i).analysisResultsPilegroup(i, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
             Next
@@ -196,13 +196,13 @@ Module MOD_PyPileGroup
             If latoptions.RunEigenAnalysis Then
                 ImportPeriods(latoptions, tclSaveDir)
                 For mode = 1 To latoptions.NumModes
-                    analysisResultsPilegroupSLabEigen(meshresults, mode, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = eST.PUSHOVER, "")
+                    analysisResultsPilegroupSLabEigen(meshresults, mode, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_PushOver, "")
                     For i = 0 To Pypiles.Count - 1
                         Pypiles(i).analysisResultsPilegroupEigen(i, mode, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
                     Next
                 Next
             End If
-            If latoptions.AnalysisType = eST.LOADDYNA Then
+            If latoptions.AnalysisType = LateralPileAnalysisAssumptions.AnalysisType_Dynamic Then
 
                 For j = 0 To latoptions.DYN_N - 1
                     analysisResultsPilegroupSLabDyn(meshresultsDYN(j), tclSaveDir, OptTreatAsRaft, False, j, "")

@@ -431,6 +431,13 @@ Partial Module Reports
         End Function
 
 
+    ' Soil.Model codes with the labels the soil tables print for them.
+    Private Enum models As Integer
+        Linear = 0
+        EXP = 1
+        [SUB] = 2
+        simc = 3
+    End Enum
     End Class
 
 End Module
