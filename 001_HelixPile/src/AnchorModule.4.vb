@@ -54,7 +54,7 @@ Partial Module AnchorModule
                             linePen.DashStyle = CType(BinaryResources.GetInt(1), DashStyle)
                             linePen.Color = Color.Crimson
                             linePen.Width = BinaryResources.GetFloat(2)
-                            linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).R.D * info.Span * scaleX)
+                            linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).Rebar.Diameter * info.Span * scaleX)
                             If useAlpha Then linePen.Color = Color.FromArgb(alpha, linePen.Color.R, linePen.Color.G, linePen.Color.B)
                             g.DrawLine(linePen, endPx, endPy, freePx, freePy)
                             linePen.Color = Color.Black
@@ -75,7 +75,7 @@ Partial Module AnchorModule
                         linePen.DashStyle = CType(BinaryResources.GetInt(1), DashStyle)
                         linePen.Color = Color.DarkGray
                         linePen.Width = BinaryResources.GetFloat(2)
-                        linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).R.D * info.Span * scaleX)
+                        linePen.Width = Math.Max(linePen.Width, project.SteelStrips(Index).Rebar.Diameter * info.Span * scaleX)
                         If useAlpha Then linePen.Color = Color.FromArgb(alpha, linePen.Color.R, linePen.Color.G, linePen.Color.B)
                         g.DrawLine(linePen, endPx, endPy, freePx, freePy)
                         linePen.Color = Color.Black

@@ -181,7 +181,7 @@ Partial Module AnchorModule
             Dim Bo As Double
             Select Case reinf.Type
                 Case 0
-                    Bo = project.SteelStrips(reinf.Index).b * section.ProjectInfo.x
+                    Bo = project.SteelStrips(reinf.Index).Width * section.ProjectInfo.x
                     Bo = System.Math.Min(reinf.GeoFactor, reinf.Spacing)
                     If Bo = BinaryResources.GetDouble(8) Then Bo = reinf.Spacing
                 Case 1, 2

@@ -19,19 +19,19 @@ Class ElementRecord2
         Index = b
     End Sub
     Public Function EquivalentModulus()
-        Return CountryLookup.Project3D.LiningSections(Index).Eeq
+        Return CountryLookup.Project3D.LiningSections(Index).ElasticModulusEq
     End Function
     Public Function EquivalentInertia()
-        Return CountryLookup.Project3D.LiningSections(Index).Ieq
+        Return CountryLookup.Project3D.LiningSections(Index).InertiaEq
     End Function
     Public Function EquivalentArea()
-        Return CountryLookup.Project3D.LiningSections(Index).Aeq
+        Return CountryLookup.Project3D.LiningSections(Index).AreaEq
     End Function
     Public Function thickness()
-        Return CountryLookup.Project3D.LiningSections(Index).heq
+        Return CountryLookup.Project3D.LiningSections(Index).HeightEq
     End Function
     Public Function Weight()
-        Return CountryLookup.Project3D.LiningSections(Index).Weq
+        Return CountryLookup.Project3D.LiningSections(Index).SectionModulusEq
     End Function
 
 

@@ -89,7 +89,7 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
         End If
 
         If PRS.PrestressType = 3 Or PRS.PrestressType = 0 Then
-            Dim D0 = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).R.D
+            Dim D0 = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).Section.Diameter
             Select Case PRS.PrestressBarLayout
 
                 Case 0

@@ -130,7 +130,7 @@ Public Class GraphicsConcreteCircularHollow
         End If
         If PRS.PrestressType = 2 Or PRS.PrestressType = 1 Then
             Dim i As Integer
-            Dim dp As Double = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).R.D
+            Dim dp As Double = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).Section.Diameter
             Select Case PRS.PrestressBarLayout
                 Case prestresslayOut.circular
                     drawCircle(GreyPen, PRS.BarDiameter, u, 0, 0)

@@ -70,7 +70,7 @@ Public Class GraphicsConcreteOCta
             End If
         End If
         If PRS.PrestressType = 2 Or PRS.PrestressType = 1 Then
-            Dim dbar As Double = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).R.D
+            Dim dbar As Double = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).Section.Diameter
             Select Case PRS.PrestressBarLayout
                 Case 0
 

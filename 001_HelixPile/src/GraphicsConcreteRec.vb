@@ -132,7 +132,7 @@ Public Class GraphicsConcreteRec
             Next
         End If 'SB
         If concCage.PrestressType = 2 Or concCage.PrestressType = 1 Then 'prestr
-            Dim pD As Double = CountryLookup.Project3D.RebarUnitEntries(concCage.PrestressBarIndex).R.D
+            Dim pD As Double = CountryLookup.Project3D.RebarUnitEntries(concCage.PrestressBarIndex).Section.Diameter
             Select Case concCage.PrestressBarLayout
                 Case 0 'circular
                     drawCircle(ldimpen, concCage.BarDiameter, scale, 0, 0)

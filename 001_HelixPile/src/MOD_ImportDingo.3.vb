@@ -170,7 +170,7 @@ Partial Module MOD_ImportDingo
                             cs.Height = p.Dimension * 100
                             cs.Type = secType
                             cs.ShearSpacingVertical = 15
-                            cs.ShearRebar = MOD_Concrete.Rebars(2)
+                            cs.ShearRebar = CountryLookup.Rebars(2)
                             ' Any positive wall thickness turns the section into hollow type 7,
                             ' whatever shape was set. For example, H = 60 and a 0.1 m wall give
                             ' Dinside = 40.
@@ -198,7 +198,7 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).Position2 = 8
                                     cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).Bar = MOD_Concrete.Rebars(8)
+                                    cs.RStop(0).Bar = CountryLookup.Rebars(8)
                                     cs.Type = secType
 
                                     If p.Material.ToLower.Contains("gewi thread bar") Then
@@ -233,7 +233,7 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).Position2 = 8
                                     cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).Bar = MOD_Concrete.Rebars(8)
+                                    cs.RStop(0).Bar = CountryLookup.Rebars(8)
                                     cs.Type = secType
 
                                 ' Rectangular: 4 bars top and 4 bottom at cover 10. For example,
@@ -247,13 +247,13 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).Position2 = 4
                                     cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).Bar = MOD_Concrete.Rebars(8)
+                                    cs.RStop(0).Bar = CountryLookup.Rebars(8)
 
 
                                     cs.RSbot(0).Position2 = 4
                                     cs.RSbot(0).CentreCoord = 10
 
-                                    cs.RSbot(0).Bar = MOD_Concrete.Rebars(8)
+                                    cs.RSbot(0).Bar = CountryLookup.Rebars(8)
                                     cs.Type = 0
                             End Select
 

@@ -204,9 +204,9 @@ Partial Module MOD_ImportFHWAdatabase
             ' Set default reinforcing
             section.RStop(0).Position2 = 8
             section.RStop(0).CentreCoord = 9
-            section.RStop(0).Bar = MOD_Concrete.Rebars(8)
+            section.RStop(0).Bar = CountryLookup.Rebars(8)
             section.ShearSpacingVertical = 15
-            section.ShearRebar = MOD_Concrete.Rebars(2)
+            section.ShearRebar = CountryLookup.Rebars(2)
 
 
             ' Set material properties
@@ -414,7 +414,7 @@ Partial Module MOD_ImportFHWAdatabase
             section.RStop(0).Position2 = 0
             section.RSbot(0).Position2 = 0
             section.ShearSpacingVertical = 0
-            section.ShearRebar = MOD_Concrete.Rebars(0)
+            section.ShearRebar = CountryLookup.Rebars(0)
 
             '------- Timber properties
             section.Area = (diameter ^ 2) * Math.PI / 4

@@ -130,15 +130,15 @@ Partial Module MOD_ImportFHWAdatabase
             ' Reinforcement configuration for square sections
             myConc.RStop(0).Position2 = 4 ' 4 corner bars for square section
             myConc.RStop(0).CentreCoord = 7.5 ' 7.5 cm cover
-            myConc.RStop(0).Bar = MOD_Concrete.Rebars(8)
+            myConc.RStop(0).Bar = CountryLookup.Rebars(8)
 
             myConc.RSbot(0).Position2 = 4 ' Same as top
             myConc.RSbot(0).CentreCoord = 7.5
-            myConc.RSbot(0).Bar = MOD_Concrete.Rebars(8)
+            myConc.RSbot(0).Bar = CountryLookup.Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.ShearSpacingVertical = 20 ' 20 cm spacing
-            myConc.ShearRebar = MOD_Concrete.Rebars(2) ' Spiral bars
+            myConc.ShearRebar = CountryLookup.Rebars(2) ' Spiral bars
 
             ' The material is set before the rebar data is read. This call may advance iConc.
             myConc.ConcMatIndex = SetFHWAPolyconcreteMarerialFixed(foundation, iConc)
@@ -329,11 +329,11 @@ Partial Module MOD_ImportFHWAdatabase
             ' Reinforcement configuration for pipe pile
             myConc.RStop(0).Position2 = 8 ' 8 bars
             myConc.RStop(0).CentreCoord = 9 ' 9 cm cover
-            myConc.RStop(0).Bar = MOD_Concrete.Rebars(8)
+            myConc.RStop(0).Bar = CountryLookup.Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.ShearSpacingVertical = 15 ' 15 cm spacing
-            myConc.ShearRebar = MOD_Concrete.Rebars(2) ' Spiral bars
+            myConc.ShearRebar = CountryLookup.Rebars(2) ' Spiral bars
 
             myConc.ConcMatIndex = SetFHWAConcreteMaterialFixed(foundation, iConc)
 
@@ -469,7 +469,7 @@ Partial Module MOD_ImportFHWAdatabase
                 myConc.RStop(0).CentreCoord = 0.05
                 ' Check for large bar size
                 If MOD_Concrete.Rebars.Length > 6 Then
-                    myConc.RStop(0).Bar = MOD_Concrete.Rebars(6) ' Larger bar size
+                    myConc.RStop(0).Bar = CountryLookup.Rebars(6) ' Larger bar size
                 End If
 
                 Console.WriteLine($"Created auger cast section: {myConc.Name}")

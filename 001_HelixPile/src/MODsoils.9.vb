@@ -127,6 +127,10 @@ Partial Module MODsoils
         Return Math.Min((1 - Math.Sin(FR)) * OCR ^ Math.Sin(FR), Kp)
 
     End Function
+    Public Function Ko_nOCR(ByRef MySL As Soil) As Double
+        ' the soil at its own overconsolidation ratio
+        Return Ko_nOCR(MySL, MySL.OCR)
+    End Function
 
     Public Function Ko_nOCR(ByRef MySL As Soil, ByRef MyOCR As Double) As Double
         ' Ko = KoNC·OCR^nOCR. With KoNC = 0.5, nOCR = 0.5 and OCR = 4 the result is 1.0; OCR = 1

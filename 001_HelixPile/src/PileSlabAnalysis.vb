@@ -132,7 +132,7 @@ Module PileSlabAnalysis
 
             analysisResultsPilegroupSLab(plot, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
+                PileGroups(n1).analysisResultsPilegroup(n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
             Next
             Me.analysisResultsSprings(path, loadCase, springs)
 
@@ -142,7 +142,7 @@ Module PileSlabAnalysis
                 For n1 = 1 To settings.ExtraLoadCount
                     analysisResultsPilegroupSLabEigen(plot, n1, path, readReactions, settings.AnalysisType = eum_AnalysisType.DisplacementControlAnalysis)
                     For n2 = 0 To PileGroups.Count - 1
-                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralResultsX(loadCase).a)
+                        PileGroups(n2).analysisResultsPilegroupEigen(n2, n1, piles(n2).Element.Results.StressPoints(loadCase), path, piles(n2).Element.Results.LateralResultsX(loadCase).LateralPoints)
                     Next
                 Next
 
@@ -160,7 +160,7 @@ Module PileSlabAnalysis
                     piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists = New List(Of PileResultCopier.PileResult())
                     For n2 = 0 To settings.DYN_N - 1
                         piles(n1).Element.Results.StressPoints(loadCase).PYpileResultLists.Add(New PileResultCopier.PileResult(piles(n1).Element.Results.StressPoints(loadCase).PYpileRES.GetUpperBound(0) + 1 - 1) {})
-                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
+                        PileGroups(n1).analysisResultsPilegroupdyna(n1, n2, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
                     Next
                 Next
             End If
@@ -228,7 +228,7 @@ Module PileSlabAnalysis
         Public Sub getresultsLORNETIA(ByRef footing As FootingModule.Footing, ByVal path As String, ByRef piles As List(Of FootingModule.FootingPile), ByRef loadCase As Integer, ByRef plot As DeformationPlotHelpers.DeformationPlot, ByRef readReactions As Boolean)
             analysisResultsPilegroupSLab(plot, path, readReactions, False, footing.id)
             For n1 = 0 To PileGroups.Count - 1
-                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).a)
+                PileGroups(n1).analysisResultsPilegroupLORNETIA(footing.Width, footing.Depth, footing.Length2, footing.id & "_" & n1, piles(n1).Element.Results.StressPoints(loadCase), path, piles(n1).Element.Results.LateralResultsX(loadCase).LateralPoints)
             Next
         End Sub
         Public Sub analysisResultsPilegroupSLab(ByRef plot As DeformationPlotHelpers.DeformationPlot, ByVal path As String, ByRef readReactions As Boolean, ByRef readCalibration As Boolean, Optional ByRef suffix As String = "")

@@ -1170,7 +1170,7 @@ Module ProjectExportHelpers
                     Return Nothing
 
                 Case 0
-                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(deepMain.TimberLaggings(wallholo.LagIndex_Timber).ntb)
+                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(deepMain.TimberLaggings(wallholo.LagIndex_Timber).Thickness)
 
                 Case 1
                     Dim concres As LaggingDesign.ConcreteLagging

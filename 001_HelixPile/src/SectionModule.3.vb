@@ -201,7 +201,7 @@ Partial Module SectionModule
         End Function
 
         Public Function ReturnReinfDescribe(ByRef cU As ProjectInfoHelper.ProjectInfo2) As String
-            Dim sBarDia As String = CountryLookup.Project3D.RebarUnitEntries(Math.Max(Me.PrestressBarIndex, 0)).Bar.Name
+            Dim sBarDia As String = CountryLookup.Project3D.RebarUnitEntries(Math.Max(Me.PrestressBarIndex, 0)).Section.Name
             Select Case PrestressBarLayout
                 Case 0
                     Return ("#" & Math.Round(BarDiameter, cU.Alignment) & cU.Finish & _

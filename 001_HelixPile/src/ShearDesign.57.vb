@@ -9,9 +9,9 @@ Partial Module ShearDesign
 
             Dim dbBotLayer As Double
             If RectReinf = False Then
-                dbBotLayer = r.Height - r.RStop(BinaryResources.GetInt(1)).C
+                dbBotLayer = r.Height - r.RStop(BinaryResources.GetInt(1)).CentreCoord
             Else
-                dbBotLayer = r.Height - r.RSbot(BinaryResources.GetInt(1)).C
+                dbBotLayer = r.Height - r.RSbot(BinaryResources.GetInt(1)).CentreCoord
             End If
 
 

@@ -1394,7 +1394,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.BottomPrimary.C * MOD_3D_Project.GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.PreferredReinforcements.BottomPrimary.CentreCoord * MOD_3D_Project.GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)

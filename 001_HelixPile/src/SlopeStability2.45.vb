@@ -688,10 +688,10 @@ CheckPointIntersections:        'Modified around 20.7.2018
                 Dim Vcap_MAX As Double = LIfunc.GetVcapAtDepth(pile_length, StageID)
                 Dim Mcap_MAX As Double = LIfunc.GetMcapAtDepth(pile_length, StageID, ReductionFlag)
 
-                For i As Integer = BinaryResources.GetInt(1) To LIfunc.LateralResultsX(StageID).a.GetUpperBound(BinaryResources.GetInt(1))
+                For i As Integer = BinaryResources.GetInt(1) To LIfunc.LateralResultsX(StageID).LateralPoints.GetUpperBound(BinaryResources.GetInt(1))
                     ' Moments are made positive in the stored results themselves, so that the
                     ' lookup at Mcap_MAX below finds the match whatever the sign.
-                    LIfunc.LateralResultsX(StageID).a(i).M = Math.Abs(LIfunc.LateralResultsX(StageID).a(i).M)
+                    LIfunc.LateralResultsX(StageID).LateralPoints(i).MomentValue = Math.Abs(LIfunc.LateralResultsX(StageID).LateralPoints(i).MomentValue)
                 Next
                 Dim MLimit As Double = LIfunc.ReturnLateralFxAtMoment(LIfunc.LateralResultsX(StageID), Mcap_MAX)
                 ' The governing value is the smaller of the shear capacity and the lateral force

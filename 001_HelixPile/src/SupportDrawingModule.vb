@@ -109,7 +109,7 @@ Partial Friend Module SupportDrawingModule
                             SupportPen.Color = System.Drawing.Color.Crimson
                             SupportPen.Width = 2
 
-                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).R.D * Wall.Span * xS))
+                            SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).Rebar.Diameter * Wall.Span * xS))
                             If IsStagewise Then SupportPen.Color = System.Drawing.Color.FromArgb(DisplacementStage, SupportPen.Color.R, SupportPen.Color.G, SupportPen.Color.B)
                             graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                             SupportPen.Color = System.Drawing.Color.Black
@@ -140,7 +140,7 @@ Partial Friend Module SupportDrawingModule
 
                         SupportPen.Width = 2
 
-                        SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).R.D * Wall.Span * xS))
+                        SupportPen.Width = CSng(Math.Max(SupportPen.Width, SoilData.SteelStrips(Support.Index).Rebar.Diameter * Wall.Span * xS))
                         If IsStagewise Then SupportPen.Color = System.Drawing.Color.FromArgb(DisplacementStage, SupportPen.Color.R, SupportPen.Color.G, SupportPen.Color.B)
                         graph.DrawLine(SupportPen, X4, Y2, X3, Y3)
                         SupportPen.Color = System.Drawing.Color.Black

@@ -114,6 +114,17 @@ Partial Module SurfaceLineModule
             Call GraphDrawing2.DrawDataSeries(g, x, y, TP, PP, Points, Points.GetUpperBound(0), Fnt)
         End Sub
 
+        Public Sub Draw(ByRef g As Drawing.Graphics, x As Integer, y As Integer, ByRef PP As GraphDrawing2.GraphSettings, ByRef LinePen As Drawing.Pen)
+            ' the surface as a plain polyline in the pen given, in the plot's scale (as GenerateDetectionPaths places it)
+            If Points Is Nothing OrElse Points.GetUpperBound(0) < 1 Then Exit Sub
+            Dim ScreenPoints(Points.GetUpperBound(0)) As Point
+            For p As Integer = 0 To Points.GetUpperBound(0)
+                ScreenPoints(p).X = x + ((Points(p).X - PP.Xmin) * PP.XScale)
+                ScreenPoints(p).Y = y + ((PP.Ymax - Points(p).Y) * PP.YScale)
+            Next
+            g.DrawLines(LinePen, ScreenPoints)
+        End Sub
+
         Public Sub GenerateDetectionPaths(ByRef x As Integer, ByRef y As Integer, ByRef PP As GraphDrawing2.GraphSettings, ByRef GEO As PathDetection.PathShape, ByRef TP As GraphDrawing2.SeriesStyle, ByRef Stage As Integer, ByRef Graphics As Drawing.Graphics)
             Dim p, UBP As Integer
             Dim KOF, KOS As Double

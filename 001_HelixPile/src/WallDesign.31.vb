@@ -250,11 +250,11 @@ Partial Friend Module WallDesign
             Dim t As Double
             Select Case section.LagType
                 Case 0
-                    t = project.TimberLaggings(section.LagIndex_Timber).ntb * project.GeneralInfo.x
-                    Return GeneratePlateFromThicknessAndMaterial(t, project.StructuralMaterials(project.TimberLaggings(section.LagIndex_Timber).b), units)
+                    t = project.TimberLaggings(section.LagIndex_Timber).Thickness * project.GeneralInfo.x
+                    Return GeneratePlateFromThicknessAndMaterial(t, project.StructuralMaterials(project.TimberLaggings(section.LagIndex_Timber).Kind), units)
                 Case LagSectionTypeEnum.Concrete
-                    t = project.ConcreteLaggings(section.LagIndex_Conc).a.H * project.GeneralInfo.x
-                    Return GeneratePlateFromThicknessAndMaterial(t, project.Concrete(project.ConcreteLaggings(section.LagIndex_Conc).a.ConcMatIndex), units)
+                    t = project.ConcreteLaggings(section.LagIndex_Conc).Section.Height * project.GeneralInfo.x
+                    Return GeneratePlateFromThicknessAndMaterial(t, project.Concrete(project.ConcreteLaggings(section.LagIndex_Conc).Section.ConcMatIndex), units)
                 Case LagSectionTypeEnum.Steel
                     t = section.Lag_SteelT * project.GeneralInfo.x
                     Return GeneratePlateFromThicknessAndMaterial(t, project.Steel(1), units)

@@ -346,9 +346,9 @@ Partial Friend Module WallModel
                     xs = X1 + SideOffset * Math.Sin(theta) + (i * prPile + pileStartOffset) * Math.Cos(theta)
                     ys = -(-Y1 - (i * prPile + pileStartOffset) * Math.Sin(theta) + SideOffset * Math.Cos(theta))
                     If WallData.LagType = 0 Then
-                        LagThick = T_secDX.TimberLaggings(WallData.LagIndex_Timber).ntb * T_secDX.GeneralInfo.x
+                        LagThick = T_secDX.TimberLaggings(WallData.LagIndex_Timber).Thickness * T_secDX.GeneralInfo.x
                     ElseIf WallData.LagType = 1 Then
-                        LagThick = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).a.H * T_secDX.GeneralInfo.x
+                        LagThick = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).Section.Height * T_secDX.GeneralInfo.x
                         LagConcN = T_secDX.ConcreteLaggings(WallData.LagIndex_Conc).ntc
                     End If
                     XX1 = xs + netTL * Math.Cos(AngleRad) + (WallData.Beam.D - WallData.Beam.tf) * ModelScale / PlotScale
