@@ -84,6 +84,55 @@ Partial Module BuildingModel
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Copies the stage data of the building and of each of its parts (footings, base area, floors,
+        ''' columns, beams, walls) from StageFrom to StageTo; both stages must already be dimensioned.
+        ''' </summary>
+        Public Sub CopyStage(ByVal StageFrom As Integer, ByVal StageTo As Integer, ByRef SI As SummaryTableBuilder.DesignSection, ByRef G As CountryLookup.ProjectModel)
+            Dim i, j, k As Integer
+            IsActive(StageTo) = IsActive(StageFrom)
+            If Foot IsNot Nothing Then
+                For i = 0 To Foot.GetUpperBound(0)
+                    For j = 0 To Foot.GetUpperBound(1)
+                        If Foot(i, j) IsNot Nothing Then Foot(i, j).CopyStage(StageFrom, StageTo, SI)
+                    Next
+                Next
+            End If
+            If BaseArea IsNot Nothing AndAlso BaseArea.IsActive IsNot Nothing AndAlso BaseArea.IsActive.GetUpperBound(0) >= Math.Max(StageFrom, StageTo) Then
+                BaseArea.IsActive(StageTo) = BaseArea.IsActive(StageFrom)
+                BaseArea.LoadValues(StageTo) = BaseArea.LoadValues(StageFrom)
+                BaseArea.Z(StageTo) = BaseArea.Z(StageFrom)
+            End If
+            If Floors IsNot Nothing Then
+                For k = 0 To Floors.GetUpperBound(2)
+                    For i = 0 To Floors.GetUpperBound(0)
+                        For j = 0 To Floors.GetUpperBound(1)
+                            If Floors(i, j, k) IsNot Nothing Then Floors(i, j, k).CopyStage(StageFrom, StageTo)
+                        Next
+                    Next
+                Next
+            End If
+            If Columns IsNot Nothing Then
+                For k = 0 To Columns.GetUpperBound(2)
+                    For i = 0 To Columns.GetUpperBound(0)
+                        For j = 0 To Columns.GetUpperBound(1)
+                            If Columns(i, j, k) IsNot Nothing Then CopyStage_BuildingColumn(Columns(i, j, k), StageFrom, StageTo)
+                        Next
+                    Next
+                Next
+            End If
+            If Beams IsNot Nothing Then
+                For i = 0 To Beams.GetUpperBound(0)
+                    If Beams(i) IsNot Nothing Then CopyStage_BuildingBeam(Beams(i), StageFrom, StageTo)
+                Next
+            End If
+            If Walls IsNot Nothing Then
+                For i = 0 To Walls.GetUpperBound(0)
+                    If Walls(i) IsNot Nothing Then CopyStage_BuildingWall(Walls(i), StageFrom, StageTo)
+                Next
+            End If
+        End Sub
+
         Sub CopyStage_BuildingWall(ByRef Wall As Wall2, ByRef StageFrom As Integer, ByRef StageTo As Integer)
             Wall.IsActive(StageTo) = Wall.IsActive(StageFrom)
         End Sub

@@ -367,6 +367,14 @@ Partial Public Class FEquadTetrahedral3D
         End If
 
     End Sub
+    Public Function FaceArea(ByVal x1 As Double, ByVal x2 As Double, ByVal x3 As Double, ByVal y1 As Double, ByVal y2 As Double, ByVal y3 As Double, ByVal z1 As Double, ByVal z2 As Double, ByVal z3 As Double) As Double
+        ' area of the triangular face through three nodes: half the length of (P2 - P1) x (P3 - P1)
+        Dim cx As Double = (y2 - y1) * (z3 - z1) - (z2 - z1) * (y3 - y1)
+        Dim cy As Double = (z2 - z1) * (x3 - x1) - (x2 - x1) * (z3 - z1)
+        Dim cz As Double = (x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1)
+        Return 0.5 * Math.Sqrt(cx * cx + cy * cy + cz * cz)
+    End Function
+
     Public Function ComputeTetrahedronVolume()
 
         Dim l(3, 3) As Double

@@ -12,6 +12,27 @@ Imports OpenTK
 Imports OpenTK.Graphics.OpenGL
 
 Public Class systematicFEMmodel3D
+    ' the lateral analysis kinds of LateralPileAnalysisAssumptions.AnalysisType
+    Public Enum enumAnalysisTypeFEM3D
+        PushOver = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_PushOver
+        Dynamic = MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions.AnalysisType_Dynamic
+    End Enum
+    ' the footing's LoadingMode: 0 one resultant at the cap centre, 1 the loads of each group at
+    ' their own points (recalculated for all stages), 2 both together
+    Public Enum enumLoading
+        SimpleLoading = 0
+        FullLoading = 1
+        CombinedLoading = 2
+    End Enum
+    ' LinearLoad.ForceType: 0 vertical (z), 1 lateral x, 2 lateral y, then the moments
+    Public Enum enumForceType
+        Vertical = 0
+        LateralX = 1
+        LateralY = 2
+        MomentX = 3
+        MomentY = 4
+        MomentTorsion = 5
+    End Enum
     Friend DS As MOD_DesignSection.DesignSection
     Public boxXi As Double
     Public boxYi As Double
