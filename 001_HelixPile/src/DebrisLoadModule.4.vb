@@ -7,6 +7,9 @@ Partial Friend Module DebrisLoadModule
 #Region "Sediment"
 
     Partial Public Class Context
+        ' acceleration of gravity (m/s²) for the flood velocity and drag pressure formulas
+        Private Const gravity As Double = 9.81
+        Private Const gravity_metric As Double = 9.81
 
         'Debris
 

@@ -113,7 +113,7 @@ Partial Module MOD_ImportDingo
 
             If DingoF IsNot Nothing Then
 
-                If P3.GeneralInfo.UnitSystem <> UnitSystem.English_ft Then
+                If P3.GeneralInfo.UnitSystem <> eUnitSystem.English Then
                     Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
                 End If
 
@@ -152,7 +152,7 @@ Partial Module MOD_ImportDingo
             Dim DingoF As DingoFile = dingoImport.ImportDingoFileExcel(filePath)
             If DingoF IsNot Nothing Then
 
-                If P3.GeneralInfo.UnitSystem <> UnitSystem.English_ft Then
+                If P3.GeneralInfo.UnitSystem <> eUnitSystem.English Then
                     Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
                 End If
 
