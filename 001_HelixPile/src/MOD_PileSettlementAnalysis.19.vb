@@ -51,7 +51,7 @@ Partial Module MOD_PileSettlementAnalysis
             HRES.MyTipPlate.Y = PileY
 
             'D-10-49
-            HRES.MyTipPlate.Diameter = P3.StoneColumnSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).Diameter
+            HRES.MyTipPlate.D = P3.StoneColumnSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).Diameter
             ' Ah is taken before the ConvLD scaling of D below, so it stays in the section's own
             ' units. For example, D = 0.6 gives Ah = 0.2827.
             HRES.MyTipPlate.Ah = Math.PI * HRES.MyTipPlate.D ^ 2 / 4

@@ -255,7 +255,7 @@ Partial Module MOD_PyPile
                             Dim LstartFin As Double = section.MyFin.GetLstart(PileLength)
                             If LstartFin >= 0 Then
                                 MyFINS.Add(MOD_3D_Project.Project3D.PileFinConfigs(Index).Clone(False))
-                                LSTARTFIN.Add(LstartFin)
+                                Me.LSTARTFIN.Add(LstartFin)
                             End If
                             HasFINS = True
                         End If

@@ -330,7 +330,7 @@ Partial Module PileAnalysisModule3
                             Case Is = 1
                                 Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Depth = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.DownDragSettings.Depth, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
                             Case Is = 0
-                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Elevation = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.DownDragSettings.EL, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
+                                Table_AsData(BinaryResources.GetInt(0), Row) = "Fixed Elevation = " & CStr(Math.Round(Sect.Stages(Stage).GeneralInfo.DownDragSettings.NeutralZoneElevation, BinaryResources.GetInt(2))) & Sect.ProjectInfo.pan
                             Case Is = 2
                                 Table_AsData(BinaryResources.GetInt(0), Row) = "Pile Tip Elevation"
                         End Select

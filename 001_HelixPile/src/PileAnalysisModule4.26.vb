@@ -637,7 +637,7 @@ Partial Module PileAnalysisModule4
                         Dim Rqn As New PileCapacityMethods.PileCapacity()
                         If Point.StageSoilLayers(iStage).SoilType = BinaryResources.GetInt(0) And Fr = BinaryResources.GetDouble(8) Then
                             Messages.Add_SimpleText(TextDecoder.Decode("", 60368))
-                            Dim Fk As New PileCapacityMethods.PileCapacity()
+                            Dim Fk As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS()
 
                             Dim LayerDB As Integer = SurfaceLineModule.LayerIndexAtEL(sFndGeom, Point.TopElevation)
                             LayerDB = Math.Max(LayerDB, BinaryResources.GetInt(0))
