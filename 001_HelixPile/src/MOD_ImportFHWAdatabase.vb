@@ -330,7 +330,7 @@ Partial Module MOD_ImportFHWAdatabase
             If s.kReese = 0.0 Then s.kReese = 5000.0
 
             ' Ensure rock properties have reasonable defaults
-            If s.SoilType = SoilTypes.Rock Then
+            If s.SoilType = ClassificationType.Rock Then
                 ' Rock-specific defaults if needed
                 If s.RockQu = 0.0 Then s.RockQu = 300
                 If s.RQD = 0.0 Then s.RQD = 45
@@ -407,13 +407,13 @@ Partial Module MOD_ImportFHWAdatabase
         ' for clay and 0.5 for all other types.
         For i = 1 To P3.Soils.Count - 1
             Select Case P3.Soils(i).SoilType
-                Case SoilTypes.Clay
+                Case ClassificationType.Clay
                     If P3.Soils(i).Su <= 0 Then P3.Soils(i).Su = 60.0
                     If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 26.0
                     If P3.Soils(i).m <= 0 Then P3.Soils(i).m = 1.0
-                Case SoilTypes.Sand
+                Case ClassificationType.Sand
                     If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 23.0
-                Case SoilTypes.Rock
+                Case ClassificationType.Rock
                     ' Handle rock-specific properties if needed
                 Case Else
                     If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 30.0
@@ -800,7 +800,7 @@ Partial Module MOD_ImportFHWAdatabase
             If soilProperties IsNot Nothing Then
                 ' Example: a lab Su of 20 against a classifier clay Su of 50 gives 50 > 40, so 50
                 ' is used.
-                If soilProperties.SoilType = SoilTypes.Clay AndAlso soilProperties.Su > 2 * s.Su Then
+                If soilProperties.SoilType = ClassificationType.Clay AndAlso soilProperties.Su > 2 * s.Su Then
                     s.Su = soilProperties.Su  ' Prefer classifier's cohesion value for clay
                 End If
             End If
