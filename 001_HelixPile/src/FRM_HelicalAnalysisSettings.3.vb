@@ -1,5 +1,6 @@
 Partial Public Class FRM_HelicalAnalysisSettings
     Inherits Form
+    Private Const NL As String = vbCrLf
 
     Private Sub BTNOk_Click(a As Object, b As System.EventArgs) Handles OkButton.Click
         Dim strR As String

@@ -319,6 +319,69 @@ Partial Public Class FRM_LoadAlongPile
         Next
     End Sub
 
+    ' the load list, detail and grid routines of the twin form FRM_LoadGroup, on this form's controls
+    Private Sub UdpateForm(ByRef A As BasicLoad, ByVal N As Integer)
+        TxtName.Text = A.Name
+        CmbType.SelectedIndex = A.Type
+        ChkIsActive.Checked = A.IsActive(N)
+        ChkApplySameAllStages.Checked = A.IsSameAllStages
+        TxtFx.Text = A.FX(N) : TxtFy.Text = A.FY(N) : TxtFz.Text = A.FZ(N)
+        TxtMx.Text = A.Mx(N) : TxtMy.Text = A.My(N)
+        ChkDynamic.Checked = A.isDynamicExcitation
+        If A.isDynamicExcitation AndAlso A.excitationMultiplierId < CmbMultiplier.Items.Count Then CmbMultiplier.SelectedIndex = A.excitationMultiplierId
+        UpdateGrid(A, GridStages)
+    End Sub
+    Private Sub getForm(ByRef A As BasicLoad)
+        A.Name = TxtName.Text
+        If CmbType.SelectedIndex >= 0 Then A.Type = CmbType.SelectedIndex
+        A.SetIsPermanent()
+        A.IsSameAllStages = ChkApplySameAllStages.Checked
+        PassSameLoadAllstages1(A)
+    End Sub
+    Private Sub RBTN_New1_Click(sender As Object, e As EventArgs)
+        L_edit.AddLoad(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1)
+        UpdateLoadList(L_edit, ListLoads)
+        ListLoads.SelectedIndex = ListLoads.Items.Count - 1
+    End Sub
+    Private Sub RBTN_Delete1_Click(sender As Object, e As EventArgs)
+        Dim SelIndex As Integer = ListLoads.SelectedIndex
+        If SelIndex < 0 Then Exit Sub
+        L_edit.MyLoads.RemoveAt(SelIndex)
+        UpdateLoadList(L_edit, ListLoads)
+        ListLoads.SelectedIndex = Math.Min(SelIndex, ListLoads.Items.Count - 1)
+    End Sub
+    Private Sub CBX_Type_SelectedItemCommitted(sender As Object, e As EventArgs)
+        If H1 OrElse ListLoads.SelectedIndex < 0 OrElse CmbType.SelectedIndex < 0 Then Exit Sub
+        Dim SelIndex As Integer = ListLoads.SelectedIndex
+        L_edit.MyLoads(SelIndex).Type = CmbType.SelectedIndex
+        L_edit.MyLoads(SelIndex).SetIsPermanent()
+        ListLoads.Items(SelIndex) = Lname1(L_edit.MyLoads(SelIndex))
+    End Sub
+    Private Sub CHK_ApplySameAllStages_Click(sender As Object, e As EventArgs)
+        If ListLoads.SelectedIndex < 0 Then Exit Sub
+        L_edit.MyLoads(ListLoads.SelectedIndex).IsSameAllStages = ChkApplySameAllStages.Checked
+        PassSameLoadAllstages1(L_edit.MyLoads(ListLoads.SelectedIndex))
+        UpdateGrid(L_edit.MyLoads(ListLoads.SelectedIndex), GridStages)
+    End Sub
+    Private Sub CHK_IsActive_Click(sender As Object, e As EventArgs)
+        If ListLoads.SelectedIndex < 0 Then Exit Sub
+        L_edit.MyLoads(ListLoads.SelectedIndex).VAL(MyN).IsActive = ChkIsActive.Checked
+        UpdateGrid(L_edit.MyLoads(ListLoads.SelectedIndex), GridStages)
+    End Sub
+    Private Sub DGR_CellValidated(sender As Object, e As DataGridViewCellEventArgs)
+        If H1 OrElse ListLoads.SelectedIndex < 0 OrElse e.RowIndex < 0 Then Exit Sub
+        Dim S As StagePointLoad = L_edit.MyLoads(ListLoads.SelectedIndex).VAL(e.RowIndex)
+        Dim V As Object = GridStages.Item(e.ColumnIndex, e.RowIndex).Value
+        Select Case e.ColumnIndex
+            Case 0 : S.IsActive = CBool(V)
+            Case 1 : S.FZ = CDbl(V)
+            Case 2 : S.FX = CDbl(V)
+            Case 3 : S.FY = CDbl(V)
+            Case 4 : S.Mxx = CDbl(V)
+            Case 5 : S.Myy = CDbl(V)
+        End Select
+    End Sub
+
     Private Sub CBX_dynamicMultipliers_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CmbMultiplier.SelectedIndexChanged
         If CmbMultiplier.SelectedIndex <= -1 Then Exit Sub
         L_edit.MyLoads(Me.ListLoads.SelectedIndex).excitationMultiplierId = CmbMultiplier.SelectedIndex

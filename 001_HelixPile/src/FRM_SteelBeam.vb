@@ -1,6 +1,11 @@
 Partial Public Class FRM_SteelBeam
     Dim StrutProperties As SteelBeamXml.SteelBeamSection
     Public GetValues As Boolean
+    ' millimetres in an inch and in a centimetre (and its square and cube), for the sizes read from a section's description
+    Private Const inch As Double = 25.4
+    Private Const cm As Double = 10.0
+    Private Const cm2 As Double = 100.0
+    Private Const cm3 As Double = 1000.0
 #Region "Initiate"
 
     Public Sub New(ByRef S As Object, ByRef EnableHS As Boolean, ByRef EnablePipes As Boolean, ByRef EnableH As Boolean, ByVal EnableIsFlatB As Boolean)

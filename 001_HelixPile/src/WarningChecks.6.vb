@@ -5,9 +5,9 @@ Partial Module WarningChecks
             Dim j As Integer, index As Integer, val1 As Double
 
             Dim Rec As String = ""
-            If i = 0 Then Rec = LanguageTool.Translation("Check Adopted Geotechnical Factor of Safety against rotation according to EC7 DAs")
-            If i = 1 Then Rec = LanguageTool.Translation("Check Ground Anchors Corrosion Protection according to EC7 DAs")
-            If i > 1 Then Rec = LanguageTool.Translation("Check Adopted Geotechnical Factor of Safety of independent Ground Anchors according to EC7 DAs") & CStr(i)
+            If i = 0 Then Rec = CountryLookup.Project3D.GeneralInfo.MultiLanguage_Access("Check Adopted Geotechnical Factor of Safety against rotation according to EC7 DAs")
+            If i = 1 Then Rec = CountryLookup.Project3D.GeneralInfo.MultiLanguage_Access("Check Ground Anchors Corrosion Protection according to EC7 DAs")
+            If i > 1 Then Rec = CountryLookup.Project3D.GeneralInfo.MultiLanguage_Access("Check Adopted Geotechnical Factor of Safety of independent Ground Anchors according to EC7 DAs") & CStr(i)
 
             For j = 1 To Contour.Count - 1
                 If Contour(j).UseMultipleCodes = True And Contour(j).SoilCode_Use = True Then
