@@ -3,6 +3,7 @@ Imports DeepEx2
 Public Module MOD_Anchor3Dintersectors
 
     Public Class Anchor3Dintesector
+        Private Shared ReadOnly dk As New HiddenStringTable("dk")
 
 
         Friend Shared Function AnchorsInteresect(ByRef ANCHOR_1 As AnchorModule2.Anchor, ByRef ANCHOR_2 As AnchorModule2.Anchor, ByRef M1 As CountryLookup.ProjectModel) As Boolean

@@ -1,5 +1,6 @@
 Partial Friend Module PlanDrawing
     Partial Public Class PlanRenderer 'general graphic functions
+        Private Shared ReadOnly dk As New HiddenStringTable("dk")
 
 #Region "Top DTM TAB Draw Methods"
         Public Shared Sub DrawElevationDTM(ByRef g As Graphics, ByRef d30 As GraphDrawing2.GraphSettings, ByRef X0 As Integer, ByRef Y0 As Integer, ByRef Mydata As CountryLookup.ProjectModel)

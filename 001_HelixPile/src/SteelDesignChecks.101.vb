@@ -2,6 +2,7 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
+        Private Shared ReadOnly nn As New NnStringTable
 
 
 

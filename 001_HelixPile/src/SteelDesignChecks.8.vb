@@ -1,5 +1,6 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
+        Private Shared ReadOnly Message As New MessageStringTable
 
         Public Sub LRFD_2_BeamCheck(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef BeamLength As SteelCodes.SteelCode, ByRef Effect As BeamLoadFunctions.BeamLoad, ByRef d As SteelBeamXml.BeamCheckData, ByRef Output As String)
             Dim ImportantNote As String = ""

@@ -85,6 +85,18 @@ Public Class HiddenStringTable
     Public Function FD(id As Integer) As String
         Return Item(id)
     End Function
+
+    ' MOD_Anchor3Dintersectors and PlanDrawing.8 read their table dk by id and language (one language here).
+    Public Function Long_Strings(id As Integer, language As Object) As String
+        Return Item(id)
+    End Function
+
+    ' A named entry read as a label's text (CostReports.13: RM_Error.Text reads "RM_Error").
+    Public ReadOnly Property Text As String
+        Get
+            Return TableName
+        End Get
+    End Property
 End Class
 
 Public Class HelperLanguage
