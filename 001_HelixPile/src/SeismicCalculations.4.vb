@@ -1,6 +1,7 @@
 Partial Module SeismicCalculations
 
     Partial Public Class EquilibriumSolver
+        Private Shared ReadOnly ip As New IpStringTable
 
         Public Shared Function Seismic_ReturnAverageKaAngle(ByRef ia As Integer, ByRef aPntsSrfc As StageListHelpers.StageSettings, ByRef aRes As WallAnalysis.WallSolver, ByVal iCase As Integer) As Object
 

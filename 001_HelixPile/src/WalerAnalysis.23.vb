@@ -8,6 +8,7 @@ Imports V = HelixPile.My.Resources.Language_Resource_Manager
 Partial Module WalerAnalysis
 
     Partial Public Class Waler
+        Private Shared ReadOnly pl As New PlStringTable
 
 
 

@@ -7,7 +7,8 @@
 ' that a file passes to its table (swSymbol(piphi)) are numbered here in the order of their names.
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
-' (SteelDesignChecks.BeamChecker), Ν and Μ (WallDesign), dk (its two callers' classes).
+' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
+' Ν and Μ (WallDesign), dk (its two callers' classes).
 Public Module HiddenStringTables
 
     ' SteelDesignChecks.72
@@ -282,6 +283,19 @@ Public Module HiddenStringTables
     ' CostReports.13 (read as it stands)
     Public ReadOnly Property RM_General_Time_Cost_Analysis_Error_in_Auto_Schedulling As String = "RM_General_Time_Cost_Analysis_Error_in_Auto_Schedulling"
 
+    ' SoilSpringSetup.17
+    Public ReadOnly Property vvmax As String = "vvmax"
+
+    ' SteelDesignChecks.49
+    Public ReadOnly Property Mcrd As String = "Mcrd"
+    Public ReadOnly Property npl_Rd As String = "npl_Rd"
+
+    ' WalerAnalysis.12
+    Public ReadOnly Property PDC_BLANK_STRING As String = "PDC_BLANK_STRING"
+    Public ReadOnly Property RL0105 As String = "RL0105"
+    Public ReadOnly Property RL0106 As String = "RL0106"
+    Public ReadOnly Property SH5 As String = "SH5"
+
     ' single names of other files
     Public ReadOnly Property ALF As String = "ALF"
     Public ReadOnly Property cDown_Drag_Load_at As String = "cDown_Drag_Load_at"
@@ -289,6 +303,7 @@ Public Module HiddenStringTables
     Public ReadOnly Property FS_Line_Mark As String = "FS_Line_Mark"
     Public ReadOnly Property GLOBALVARIABLE42Button9 As String = "GLOBALVARIABLE42Button9"
     Public ReadOnly Property GLOBALVARIABLEDR3 As String = "GLOBALVARIABLEDR3"
+    Public ReadOnly Property HoopCheck_ComputeHoop As String = "HoopCheck_ComputeHoop"
     Public ReadOnly Property HoopCheck_MaxLdc As String = "HoopCheck_MaxLdc"
     Public ReadOnly Property iPan As String = "iPan"
     Public ReadOnly Property iTheHeight As String = "iTheHeight"
@@ -300,8 +315,6 @@ Public Module HiddenStringTables
     Public ReadOnly Property Netgiatritrenphamvidam As String = "Netgiatritrenphamvidam"
     Public ReadOnly Property Netgiatritronglonhon As String = "Netgiatritronglonhon"
     Public ReadOnly Property programName As String = "programName"
-    Public ReadOnly Property RL0105 As String = "RL0105"
-    Public ReadOnly Property SH5 As String = "SH5"
     Public ReadOnly Property SupportTag As String = "SupportTag"
     Public ReadOnly Property txtIDcur As String = "txtIDcur"
     Public ReadOnly Property txtRightWall As String = "txtRightWall"
@@ -525,6 +538,21 @@ Public Class Language
     Public Shared ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
 End Class
 
+' BeamDrawing.5
+Public Class wz
+    Public Shared ReadOnly Property afd As String = "afd"
+    Public Shared ReadOnly Property awy As String = "awy"
+    Public Shared ReadOnly Property ch As String = "ch"
+    Public Shared ReadOnly Property ci As String = "ci"
+    Public Shared ReadOnly Property cj As String = "cj"
+    Public Shared ReadOnly Property cp As String = "cp"
+    Public Shared ReadOnly Property dl As String = "dl"
+    Public Shared ReadOnly Property eg As String = "eg"
+    Public Shared ReadOnly Property eo As String = "eo"
+    Public Shared ReadOnly Property fa As String = "fa"
+    Public Shared ReadOnly Property fb As String = "fb"
+End Class
+
 ' FootingLoadFactors.4
 Public Class LogMessage
     Public Shared ReadOnly Property NotDefined As String = "NotDefined"
@@ -633,6 +661,20 @@ Public Class NnStringTable
     Public ReadOnly Property QQCR_Rem_Web As String = "QQCR_Rem_Web"
     Public ReadOnly Property QQCR_Rem_Wy As String = "QQCR_Rem_Wy"
     Public ReadOnly Property QQCR_Rem_Wz As String = "QQCR_Rem_Wz"
+End Class
+
+' Declared in SeismicCalculations.EquilibriumSolver as ip (SeismicCalculations.4); other files loop over an ip.
+Public Class IpStringTable
+    Public ReadOnly Property _degree As String = "_degree"
+    Public ReadOnly Property _m As String = "_m"
+    Public ReadOnly Property _m2 As String = "_m2"
+    Public ReadOnly Property _m2_ As String = "_m2_"
+End Class
+
+' Declared in WalerAnalysis.Waler as pl (WalerAnalysis.23); other files loop over a pl.
+Public Class PlStringTable
+    Public ReadOnly Property pm As String = "pm"
+    Public ReadOnly Property pn As String = "pn"
 End Class
 
 ' SoilSpringSetup.35 imports this table (Imports DeepEx2.PhraseHelper), so its symbol ids are seen by
