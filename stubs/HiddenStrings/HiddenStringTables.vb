@@ -677,6 +677,30 @@ Public Class PlStringTable
     Public ReadOnly Property pn As String = "pn"
 End Class
 
+' WallStressCalculator.33: cf.p(0) reads "cf_p0"
+Public Class cf
+    Public Shared Function p(id As Integer) As String
+        Return "cf_p" & id
+    End Function
+End Class
+
+' SoilCodeDefaults.24: strINform_PopUp_With_more_charsq(strId_GREek.EQ) reads "strINform_PopUp_With_more_charsqEQ"
+' (the ids are numbered in the order of their names)
+Public Module HiddenStringPopUps
+    Public Function strINform_PopUp_With_more_charsq(id As strId_GREek) As String
+        Return "strINform_PopUp_With_more_charsq" & id.ToString()
+    End Function
+End Module
+
+Public Enum strId_GREek
+    ANCH_P
+    EQ
+    F_WALL
+    GSTAB
+    LP
+    LV
+End Enum
+
 ' SoilSpringSetup.35 imports this table (Imports DeepEx2.PhraseHelper), so its symbol ids are seen by
 ' that file alone: swSymbol(piphi) reads "swSymbol" and the id, phrase(Word_Initial) "phrase" and the id.
 Namespace DeepEx2
