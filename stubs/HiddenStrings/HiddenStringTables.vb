@@ -296,6 +296,14 @@ Public Module HiddenStringTables
     Public ReadOnly Property RL0106 As String = "RL0106"
     Public ReadOnly Property SH5 As String = "SH5"
 
+    ' FRM_MAIN.23 (a tab's caption)
+    Public ReadOnly Property _ThisCap_Frame3D As String = "_ThisCap_Frame3D"
+    Public ReadOnly Property _ThisCap_Plan As String = "_ThisCap_Plan"
+
+    ' SoilData.4
+    Public ReadOnly Property MH10 As String = "MH10"
+    Public ReadOnly Property MH20 As String = "MH20"
+
     ' single names of other files
     Public ReadOnly Property ALF As String = "ALF"
     Public ReadOnly Property cDown_Drag_Load_at As String = "cDown_Drag_Load_at"
@@ -306,6 +314,7 @@ Public Module HiddenStringTables
     Public ReadOnly Property HoopCheck_ComputeHoop As String = "HoopCheck_ComputeHoop"
     Public ReadOnly Property HoopCheck_MaxLdc As String = "HoopCheck_MaxLdc"
     Public ReadOnly Property iPan As String = "iPan"
+    Public ReadOnly Property iPedestals As String = "iPedestals"
     Public ReadOnly Property iTheHeight As String = "iTheHeight"
     Public ReadOnly Property LNG_LineLoad As String = "LNG_LineLoad"
     Public ReadOnly Property LNG_SurfaceLoad As String = "LNG_SurfaceLoad"
@@ -551,6 +560,30 @@ Public Class wz
     Public Shared ReadOnly Property eo As String = "eo"
     Public Shared ReadOnly Property fa As String = "fa"
     Public Shared ReadOnly Property fb As String = "fb"
+End Class
+
+' FRM_SoilCodeSummary
+Public Class Win
+    Public Shared ReadOnly Property Langstr1 As String = "Langstr1"
+End Class
+
+' FootingDesignForm.4
+Public Class mytext
+    Public Shared ReadOnly Property t_CopiedNotrecognised As String = "t_CopiedNotrecognised"
+    Public Shared ReadOnly Property t_SelectRowsToBeRemoved As String = "t_SelectRowsToBeRemoved"
+End Class
+
+' PileAnalysisModule4.37
+Public Class ReporterStrings
+    Public Shared ReadOnly Property rpt198 As String = "rpt198"
+    Public Shared ReadOnly Property rpt199 As String = "rpt199"
+End Class
+
+' AlignmentModule.13
+Public Class msolbmridt
+    Public Class Info
+        Public Shared ReadOnly Property Message0 As String = "Message0"
+    End Class
 End Class
 
 ' FootingLoadFactors.4
