@@ -280,10 +280,10 @@ Partial Module BoreholeImport
 
                     d.Stages(0).GeneralInfo.PerformDepthAnalysis = False
                     d.Stages(0).GeneralInfo.BearingCapEquation = 1
-                    d.Stages(0).GeneralInfo.DFRC = 2.0
+                    d.Stages(0).GeneralInfo.DfrCurrent = 2.0
                     'change DFRC
                     If d.Anchors3(0).Pile.PileInstallMethod = 3 Then
-                        d.Stages(0).GeneralInfo.DFRC = 1.8
+                        d.Stages(0).GeneralInfo.DfrCurrent = 1.8
                     End If
 
                     Dim indexenvelope As Integer = -1
@@ -378,8 +378,8 @@ Partial Module BoreholeImport
                     d.Geometry = d.ProjectInfo
 
                     If PhiDouble Then
-                        d.Stages(0).GeneralInfo.oef.Adhesion_Mode = 1
-                        d.Stages(0).GeneralInfo.oef.Cmult = 2.0
+                        d.Stages(0).GeneralInfo.Adhesion.Adhesion_Mode = 1
+                        d.Stages(0).GeneralInfo.Adhesion.Cmult = 2.0
                     End If
 
                     Dim newL As List(Of Integer)

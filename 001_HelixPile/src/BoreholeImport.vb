@@ -18,6 +18,10 @@ Partial Friend Module BoreholeImport
         Return defaultValue
     End Function
     Partial Public Class BoreholeRowExtractor
+        ' Unit system of the project read in SI (metres), the one the imported values are in.
+        Private Enum enumUnitSystem
+            Metric = 2
+        End Enum
         Private ReadOnly _labelTranslations As New Dictionary(Of String, String) From {
                 {"Borings", "Borings"},
                 {"Client", "Location"},
@@ -427,6 +431,10 @@ Partial Friend Module BoreholeImport
 
         End Sub
         Private Function ExtractPYDataFromDingoTests(TestList As List(Of StaticLoadTest)) As PileResultCopier.PYCurve
+            ' A reading the test lacks is taken as 0, and the curve is started at the origin (as the
+            ' other Dingo reader does); INCH is the millimetres in an inch the settlement is divided by.
+            Const BAD_NUM As Double = 0
+            Const INCH As Double = 25.4
             Dim LoadSet As PileResultCopier.PYCurve = Nothing
             With TestList
 

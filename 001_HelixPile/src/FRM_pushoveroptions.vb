@@ -8,7 +8,7 @@ Public Class FRM_pushoveroptions
         Me.sectionIndex = Nd
         Me.ist = ist
         ' Add any initialization after the InitializeComponent() call.
-        UpdateDXgrid(CountryLookup.DesignSections(Nd).Stages(ist).GeneralInfo.cc, Me.ValuesGrid)
+        UpdateDXgrid(CountryLookup.DesignSections(Nd).Stages(ist).GeneralInfo.Multipliers, Me.ValuesGrid)
 
         Me.ValuesGrid.AllowUserToAddRows = True
         Me.ValuesGrid.AllowUserToDeleteRows = True
@@ -17,7 +17,7 @@ Public Class FRM_pushoveroptions
 
     Private Sub GetDS_PY(ByRef dp As SummaryTableBuilder.DesignSection, ByRef ist As Integer)
         For ii = ist To ist
-            GetDXgrid(dp.Stages(ii).GeneralInfo.cc, Me.ValuesGrid)
+            GetDXgrid(dp.Stages(ii).GeneralInfo.Multipliers, Me.ValuesGrid)
         Next
 
     End Sub
@@ -52,7 +52,7 @@ Public Class FRM_pushoveroptions
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        Call GetDXgrid(CountryLookup.DesignSections(sectionIndex).Stages(ist).GeneralInfo.cc, ValuesGrid)
+        Call GetDXgrid(CountryLookup.DesignSections(sectionIndex).Stages(ist).GeneralInfo.Multipliers, ValuesGrid)
         Me.Close()
     End Sub
 

@@ -58,6 +58,22 @@ Partial Module PileRiskModule
 
         End Function
 
+        ''' <summary>
+        ''' AS 2159 average risk rating: the nine factor scores weighted as the risk rating of the
+        ''' helical settings (MOD_RiskRatingClass.PileRiskRating) weighs them.
+        ''' </summary>
+        Public Function Return_AverageRiskRating_AS2159_Code() As Double
+            Dim Weight() As Double = {2, 2, 2, 1, 2, 1, 2, 2, 0.5}
+            Dim Score() As Double = {GeologicalComplexity, ExtendGroundInvestigation, AmountAndQualityOfGeotechnicalData,
+                                     ExperienceWithSimilar, MethodOfAssesmentGeotechParameters, DesignAdoptedMethod,
+                                     MethodOfUtilizingInSituAndInstallation, LevelOfConstructionControl, LevelOfPerfomanceMonitoringAfterConstruction}
+            Dim sumResult As Double
+            For i As Integer = 0 To Weight.GetUpperBound(0)
+                sumResult += Weight(i) * Score(i)
+            Next
+            Return sumResult / GeometryHelpers.ArraySum(Weight)
+        End Function
+
         Public Sub WriteToXML(ByRef x As XmlWriter, ByRef ID As String)
             x.WriteStartElement(TextDecoder.Decode("PileRiskRating__<__Item", 62677))
             x.WriteStartAttribute(TextDecoder.Decode("PileRiskRating__~~__ID", 58419), ID)

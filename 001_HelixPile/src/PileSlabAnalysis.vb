@@ -3,6 +3,13 @@ Imports System.IO
 
 Module PileSlabAnalysis
     Public Class SlabPileModel
+        ' DepthMultiplierTable.AnalysisType: 0 static (load control), 1 pushover (displacement
+        ' control), 2 dynamic, as the pile Tcl writers read it.
+        Private Enum eum_AnalysisType
+            LoadControlAnalysis = 0
+            DisplacementControlAnalysis = 1
+            TimeHistoryAnalysis = 2
+        End Enum
         Public PileGroups As New List(Of PileAnalysisModule2.PileModel)
         Public slab As New PileRaftSlabModel
         Public PileX As New List(Of Single)
@@ -80,7 +87,7 @@ Module PileSlabAnalysis
             Next
             PrintLine(1, "puts" & " " & Chr(34) & "setUpAnalysis" & Chr(34))
 
-            Dim analysisSettings As PileAnalysisModule3.DepthMultiplierTable = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.cc
+            Dim analysisSettings As PileAnalysisModule3.DepthMultiplierTable = CountryLookup.DesignSections(0).Stages(0).GeneralInfo.Multipliers
             If settings.UseOriginalPY = True Then
                 plot.allocateEigenResults(settings.ExtraLoadCount)
 

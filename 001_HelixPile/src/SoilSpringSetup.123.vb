@@ -16,6 +16,8 @@ Partial Module SoilSpringSetup
         ''' </summary>
         Public Shared Sub SetLeftSideSprings(ByRef BoringData As BoringHelpers.Boring, ByRef LCase As Integer, ByRef FEMGeo As WallAnalysis.WallSolver, ByRef Soils_4Fem As List(Of EarthPressure.SoilLayer2), ByRef Combination_4FEM As List(Of StageListHelpers.StageSettings), ByRef Soils_XsptData As SoilCodeDefaults.SoilCodeSet, ByRef Soils_InitialSoilConditions As SummaryTableBuilder.DesignSection, ByRef SoilTypes_FEM As List(Of EarthPressure.SoilLayer2), ByRef Combination_FEM As List(Of ProfileStore.Profile))
 
+            ' Friction angle an undrained layer takes (phi = 0, as SoilSpringSetup.127 sets it).
+            Const U As Double = 0
             Dim Nl As Integer = BoringData.Nlayers
             Dim CurNode As Integer
 

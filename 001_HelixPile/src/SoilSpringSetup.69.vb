@@ -1,4 +1,11 @@
 Partial Module SoilSpringSetup
+    ' SoilLayer2.AnisotropyMode of strength given by angle bands (SoilSublayers), as
+    ' SetAdjustedStrength reads it (1 is the ellipse).
+    Private Enum AnisotropyTypes
+        circular_segments = 2
+    End Enum
+    ' A ratio with no finite value.
+    Private Const FplusINF As Double = Double.PositiveInfinity
 
 #Region "Friction_Earth_Pressure_Subs"
 

@@ -213,23 +213,23 @@ Partial Friend Module SummaryTableBuilder
                 Dim stn As Integer = st + 3
                 TextTable(0, stn) = Stages(st).Name
                 If Stages(st).GeneralInfo.IncludeShaftFriction And Stages(st).GeneralInfo.UseSoilBonds = False Then
-                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.DFRP, 3)
-                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.DFRC, 3)
-                    If Stages(st).GeneralInfo.oef.Adhesion_Mode = 1 Then
-                        TextTable(2, stn) = Math.Round(Stages(st).GeneralInfo.oef.Cmult, 2)
+                    TextTable(1, stn) = Math.Round(Stages(st).GeneralInfo.DfrPrimary, 3)
+                    TextTable(3, stn) = Math.Round(Stages(st).GeneralInfo.DfrCurrent, 3)
+                    If Stages(st).GeneralInfo.Adhesion.Adhesion_Mode = 1 Then
+                        TextTable(2, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Cmult, 2)
                     Else
                         TextTable(2, stn) = "N/A"
                     End If
-                    If Stages(st).GeneralInfo.oef.Adhesion_Mode <> 0 Then
+                    If Stages(st).GeneralInfo.Adhesion.Adhesion_Mode <> 0 Then
                         TextTable(15, stn) = "N/A"
                         TextTable(16, stn) = "N/A"
                         TextTable(17, stn) = "N/A"
                         TextTable(18, stn) = "N/A"
                     Else
-                        TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.oef.Clim1, 2)
-                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.oef.aC1, 2)
-                        TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.oef.Clim2, 2)
-                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.oef.aC2, 2)
+                        TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim1, 2)
+                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.aC1, 2)
+                        TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim2, 2)
+                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.aC2, 2)
                     End If
                 Else
                     TextTable(1, stn) = "N/A"

@@ -1728,6 +1728,8 @@ Module SupportElements
     End Class
 
     Public Class ElementConnector
+        ' Spring stiffness that stands for a fixed (rigid) restraint.
+        Private Const bx_Spring_HUGEVALUE As Double = 10000000000.0#
         Public Stiffness As Double
         Public TargetType As Integer
         Public TargetTag As String

@@ -1,4 +1,12 @@
 Partial Module WallDesign
+    ' File versions the user-beam and tolerance records changed at, the line end they close
+    ' with (the readers step over its two characters), and pi for the hoop buckling formulas.
+    Private Const createVersion_8_7 As Double = 8.7
+    Private Const createVersion_9_1 As Double = 9.1
+    Private Const createVersion_12_0 As Double = 12.0
+    Private Const NewLineChar As String = vbCrLf
+    Private Const lineChar As String = vbCrLf
+    Private Const PI_Number As Double = Math.PI
     ''' <summary>
     ''' Convert a user defined beam to string
     ''' </summary>

@@ -345,10 +345,10 @@ Partial Module SoilSpringSetup
             If loads.Trains.Count > GetInt(1) Then
                 ' Each train places its embankment load first and then its track stage loads.
                 For Each t In loads.Trains
-                    Call PlaceTrainEmbankmentLoadOnRTline(t, MSEWall, iZone, PYTranslator, stage, stageInt, loads, soilCodes, npI, zoneI, AtRTLine, wy, GetInt(1) <> 0, Nothing, GetInt(1), soilLayers, wall, GetDouble(9), Nothing, project, Incorporate_Traffic)
+                    Call TrainTrackLoadModule.TrainLoadCalculator.PlaceTrainEmbankmentLoadOnRTline(t, MSEWall, iZone, PYTranslator, stage, stageInt, loads, soilCodes, npI, zoneI, AtRTLine, wy, GetInt(1) <> 0, Nothing, GetInt(1), soilLayers, wall, GetDouble(9), Nothing, project, Incorporate_Traffic)
 
 
-                    Call PlaceTrainTrackStageLoadsOnRTLine(t, MSEWall, iZone, PYTranslator, stage, stageInt, loads, soilCodes, npI, zoneI, AtRTLine, wy, GetInt(1) <> 0, Nothing, GetInt(1), soilLayers, wall, GetDouble(9), Nothing, project, Incorporate_Traffic)
+                    Call TrainTrackLoadModule.TrainLoadCalculator.PlaceTrainTrackStageLoadsOnRTLine(t, MSEWall, iZone, PYTranslator, stage, stageInt, loads, soilCodes, npI, zoneI, AtRTLine, wy, GetInt(1) <> 0, Nothing, GetInt(1), soilLayers, wall, GetDouble(9), Nothing, project, Incorporate_Traffic)
                 Next
             End If
 

@@ -5,7 +5,7 @@ Public Class FRM_LateralPileAnalysis
 
         ' This call is required by the designer.
         InitializeComponent()
-        UpdatePYpileData(CountryLookup.DesignSections(nDES).Stages(iST).GeneralInfo.cc)
+        UpdatePYpileData(CountryLookup.DesignSections(nDES).Stages(iST).GeneralInfo.Multipliers)
         DxValueColumn.HeaderText = DxValueColumn.HeaderText & "" & CountryLookup.GeneralInfo.d & ""
         PyDColumn.HeaderText = PyDColumn.HeaderText & "" & CountryLookup.GeneralInfo.pan & ""
         DxReportLabel2.Text = CountryLookup.GeneralInfo.d
@@ -116,11 +116,11 @@ Public Class FRM_LateralPileAnalysis
             S2 = ds.Stages.Count - 1
         End If
         For i = s1 To S2
-            GetPYpileData(ds.Stages(i).GeneralInfo.cc)
+            GetPYpileData(ds.Stages(i).GeneralInfo.Multipliers)
         Next
         For i = 0 To ds.Stages.Count - 1
-            ds.Stages(i).GeneralInfo.cc.DXreport = DxReportBox2.Text
-            ds.Stages(i).GeneralInfo.cc.ReportAtDXlevel = ReportAtDxCheck2.Checked
+            ds.Stages(i).GeneralInfo.Multipliers.DXreport = DxReportBox2.Text
+            ds.Stages(i).GeneralInfo.Multipliers.ReportAtDXlevel = ReportAtDxCheck2.Checked
         Next
     End Sub
     Private Sub GetPYpileData(ByRef p As DepthMultiplierTable)

@@ -6,9 +6,8 @@
 '   role WallBeta.DELIMITER_Length (2, vbCrLf) plays in the reader's repeat in WallDesign.18.vb.
 ' - oIni.oProVer / oIni.oPreProVer are the file versions the readers test, each the number its name
 '   carries, as the same repeat writes them out (If Version >= 280 ...).
-' - N0, N1, N2, N3, N16, N100 and N180 are the numbers their names say; U is the friction angle an
-'   undrained layer takes (0, as the phi = 0 branch of the spring set-up in SoilSpringSetup.127.vb);
-'   qNAN is the quiet not-a-number (Double.NaN) a result that an element does not have is given.
+' - N0, N1, N2, N3, N16, N100 and N180 are the numbers their names say; qNAN is the quiet
+'   not-a-number (Double.NaN) a result that an element does not have is given.
 
 Namespace Global.DeepEx
 
@@ -74,7 +73,6 @@ Namespace Global.DeepEx
         Public Const N16 As Integer = 16
         Public Const N100 As Integer = 100
         Public Const N180 As Integer = 180
-        Public Const U As Double = 0
         Public Const qNAN As Double = Double.NaN
     End Module
 
