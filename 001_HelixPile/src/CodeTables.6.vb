@@ -156,6 +156,60 @@ Partial Module CodeTables
 
         End Sub
 
+        ''' <summary>
+        ''' Reads a helical section from a file that SaveXMLFile wrote, and converts its values from
+        ''' the file's unit system to the project's. False when the file cannot be read.
+        ''' </summary>
+        Public Function OpenFromXML(ByVal FileName As String) As Boolean
+            Try
+                Dim doc As New System.Xml.XmlDocument
+                doc.Load(FileName)
+                Dim projectUnits As Integer = CountryLookup.Project3D.GeneralInfo.UnitSystem
+                Dim fileUnits As Integer = projectUnits
+                ReadFromXML(doc.DocumentElement, fileUnits)
+                If fileUnits <> projectUnits Then
+                    ModifyUnits(UnitConversions.DetermineUnitConvertor(projectUnits, fileUnits), True)
+                End If
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' The helix plate arrangement in short: "3x400mm" for equal plates, or each diameter
+        ''' followed by "S" ("400S300S") for different plates; "N/A" when nothing can be built.
+        ''' With OptFull the shaft goes first: "PP" D x t for a pipe, "SS" D for a solid square
+        ''' bar, "HS" D x t for a hollow square section.
+        ''' </summary>
+        Public Function Return_HelixStringSummary(Optional ByVal OptFull As Boolean = False) As String
+            Dim info As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo()
+            Dim plates As String = ""
+            Try
+                If UseDifferentPlates = False Then
+                    plates = Nhelix & "x" & Math.Round(Helices(0).HelixDiameter, info.RoundDX) & info.UnitD
+                Else
+                    For i As Integer = 0 To Helices.GetUpperBound(0)
+                        plates &= Math.Round(Helices(i).HelixDiameter, info.RoundDX) & "S"
+                    Next
+                End If
+            Catch ex As Exception
+            End Try
+            If plates = "" Then plates = "N/A"
+            If Not OptFull Then Return plates
+
+            Dim shaft As String = ""
+            Select Case SectionType
+                Case 0
+                    shaft = "PP" & Math.Round(PipeDiameter, info.RoundDX) & "x" & Math.Round(PipeThickness, info.RoundDX)
+                Case 1
+                    shaft = "SS" & Math.Round(PipeDiameter, info.RoundDX)
+                Case 2
+                    shaft = "HS" & Math.Round(PipeDiameter, info.RoundDX) & "x" & Math.Round(PipeThickness, info.RoundDX)
+            End Select
+            Return shaft & " " & plates
+        End Function
+
     End Class
 
 End Module
