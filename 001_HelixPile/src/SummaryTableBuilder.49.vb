@@ -227,9 +227,9 @@ Partial Friend Module SummaryTableBuilder
                         TextTable(18, stn) = "N/A"
                     Else
                         TextTable(15, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim1, 2)
-                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.aC1, 2)
+                        TextTable(16, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.AdhesionAtLimit1, 2)
                         TextTable(17, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.Clim2, 2)
-                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.aC2, 2)
+                        TextTable(18, stn) = Math.Round(Stages(st).GeneralInfo.Adhesion.AdhesionAtLimit2, 2)
                     End If
                 Else
                     TextTable(1, stn) = "N/A"
