@@ -37,6 +37,8 @@ Public Class FEplaneContractionSoil3D
 
         Else
 
+            ' The gmsh scratch folder, as the other gmsh meshers take it (UnitConversions.ErrorMessage).
+            Dim GmshPath As String = UnitConversions.ErrorMessage & "\"
             Dim doc As New Gmsh3D
             doc.addplanarSurfaceMultiPoints(xp, yp, zp)
             doc.outMesh2Dsurfaces(GmshPath & "input.geo")

@@ -557,6 +557,7 @@ End Sub
 Sub CopyDefaultSettingsToDocFolder()
     Dim sCadm As String
     Dim sPath As String
+    Dim settingsPath As String
 
     ' The copy in the Settings folder is preferred once it exists and is never overwritten, so
     ' user edits survive.
