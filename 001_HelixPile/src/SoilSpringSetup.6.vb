@@ -353,6 +353,28 @@ Partial Module SoilSpringSetup
     End Function
 
     ''' <summary>
+    ''' Average elevation of a stage ground surface: the area under the line over its
+    ''' horizontal extent, or the mean of the point elevations where the line has no extent.
+    ''' </summary>
+    Public Function AverageStageSurfaceEL(ByRef Surface() As GraphDrawing2.DataPoint) As Double
+        If Surface Is Nothing OrElse Surface.Length = 0 Then Return 0
+        Dim n As Integer = Surface.GetUpperBound(0)
+        Dim width As Double = Surface(n).X - Surface(0).X
+        If Math.Abs(width) > 0 Then
+            Dim area As Double = 0
+            For i As Integer = 1 To n
+                area += 0.5 * (Surface(i - 1).Y + Surface(i).Y) * (Surface(i).X - Surface(i - 1).X)
+            Next
+            Return area / width
+        End If
+        Dim sum As Double = 0
+        For i As Integer = 0 To n
+            sum += Surface(i).Y
+        Next
+        Return sum / (n + 1)
+    End Function
+
+    ''' <summary>
     ''' This does nothing unless DrivingSide is -1 (active springs) or the GetInt(0) value (passive
     ''' springs).
     ''' </summary>
@@ -526,6 +548,23 @@ Partial Module SoilSpringSetup
                 total += 0.5 * (BlockModel.ActiveSpringsB(i).Pressure(SoilSide) + BlockModel.ActiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
             Else
                 total += 0.5 * (BlockModel.PassiveSpringsB(i).Pressure(SoilSide) + BlockModel.PassiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
+            End If
+        Next
+        Return total
+    End Function
+
+    ''' <summary>
+    ''' The force of the Rankine active (Ka) pressures of side SoilSide between node iTop and node
+    ''' iBot, summed as Integrate_ActivePressures sums the pressures in use, so that the two give the
+    ''' ratio of the applied to the Rankine active thrust.
+    ''' </summary>
+    Public Function IntegrateCalculate_ActiveRankinePressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer) As Double
+        Dim total As Double = 0.0
+        For i As Integer = iTop To iBot - 1
+            If DrivingSide = -1 Then
+                total += 0.5 * (BlockModel.ActiveSpringsB(i).KaPressure(SoilSide) + BlockModel.ActiveSpringsA(i + 1).KaPressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
+            Else
+                total += 0.5 * (BlockModel.PassiveSpringsB(i).KaPressure(SoilSide) + BlockModel.PassiveSpringsA(i + 1).KaPressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
             End If
         Next
         Return total

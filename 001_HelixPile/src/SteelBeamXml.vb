@@ -11,6 +11,10 @@ Partial Friend Module SteelBeamXml
     Public Const Eight As Integer = 8
     Public Const Nine As Integer = 9
     Public Const Ten As Integer = 10
+    Public Const One_Constant As Double = 1
+    Public Const Zero_Point_Thirteen_Constant As Double = 0.13
+    ' Below this a slenderness limit counts as none (the tolerance sLineEquation uses).
+    Public Const ZERO_TOLERANCE As Double = 0.0000001
 
     Public IsFileBusy As Boolean
 
