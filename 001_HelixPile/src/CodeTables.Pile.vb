@@ -373,6 +373,16 @@ Partial Module CodeTables
             ReDim Preserve IsPrestressed(N1)
             ReDim Preserve Prestress(N1)
         End Sub
+        ''' <summary>
+        ''' Gives stage ToStage the activity and prestress of stage FromStage; a stage outside the
+        ''' arrays is left as it is.
+        ''' </summary>
+        Public Sub CopyStage(ByVal FromStage As Integer, ByVal ToStage As Integer)
+            If IsActive Is Nothing OrElse FromStage < 0 OrElse ToStage < 0 Then Exit Sub
+            If FromStage <= IsActive.GetUpperBound(0) AndAlso ToStage <= IsActive.GetUpperBound(0) Then IsActive(ToStage) = IsActive(FromStage)
+            If IsPrestressed IsNot Nothing AndAlso FromStage <= IsPrestressed.GetUpperBound(0) AndAlso ToStage <= IsPrestressed.GetUpperBound(0) Then IsPrestressed(ToStage) = IsPrestressed(FromStage)
+            If Prestress IsNot Nothing AndAlso FromStage <= Prestress.GetUpperBound(0) AndAlso ToStage <= Prestress.GetUpperBound(0) Then Prestress(ToStage) = Prestress(FromStage)
+        End Sub
         Public Sub GeneratePlatePositions(ByVal placeObj As Boolean, ByRef eS() As HelicalAnchor)
             Dim I = Index
             I = System.Math.Min(I, eS.GetUpperBound(0))
