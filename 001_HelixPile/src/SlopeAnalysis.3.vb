@@ -267,6 +267,10 @@ Partial Module SlopeStability2
             ' Callers can tell from this state that the constrained variant ran last.
             intensificationState = 1
         End Sub
+        ''' <summary>The gamma function, for the Lévy step below.</summary>
+        Private Shared Function Gamma(ByVal x As Double) As Double
+            Return MathNet.Numerics.SpecialFunctions.Gamma(x)
+        End Function
         Private Function GenerateLevyStep(alpha As Double) As Double
             ' Generate Lévy stable distribution step using Mantegna's algorithm
             Dim sigma As Double =

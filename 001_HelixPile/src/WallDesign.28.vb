@@ -102,6 +102,9 @@ Partial Module WallDesign
 #End Region
 
     Partial Public Class Wall '**************************************************************************************************************************
+        ' WallType of a soldier pile (and lagging) wall and of a secant pile wall.
+        Private Const Soldier_Pile_and_Lag_Wall As Integer = 0
+        Private Const Secant_Pile_Wall As Integer = 2
 
         Public Name As String
         Public Tag As String

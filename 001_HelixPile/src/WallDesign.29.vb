@@ -58,7 +58,7 @@ Partial Module WallDesign
             wn.WriteElementString(TextDecoder.Decode("", 62766), CStr(PipesIncludeConcreteCap))
             wn.WriteElementString(TextDecoder.Decode("", 62445), CStr(Lb))
             wn.WriteElementString(TextDecoder.Decode("", 57352), CStr(Width))
-            wn.WriteElementString(TextDecoder.Decode("", 59638), CStr(Spacing))
+            wn.WriteElementString(TextDecoder.Decode("", 59638), CStr(S))
             wn.WriteElementString(TextDecoder.Decode("", 58318), CStr(Swater))
             wn.WriteElementString(TextDecoder.Decode("", 62639), CStr(Fc))
             wn.WriteElementString(TextDecoder.Decode("", 62458), CStr(Econc))

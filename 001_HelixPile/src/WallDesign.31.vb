@@ -57,6 +57,12 @@ Partial Friend Module WallDesign
 
 
     Public Class PlateGenerator
+        ' Wall.LagType: 0 timber, 1 concrete, 2 steel lagging (as the lagging export reads it).
+        Private Enum LagSectionTypeEnum
+            Timber = 0
+            Concrete = 1
+            Steel = 2
+        End Enum
 
 
         Public Shared Function GeneratePlate3DfromWallSection(ByRef section As Wall, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef project As CountryLookup.ProjectModel, ByRef label As String) As UserPlate
