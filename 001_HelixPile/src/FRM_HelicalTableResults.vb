@@ -1,4 +1,10 @@
 Public Class FRM_HelicalTableResults
+    ' DesignSection.DeepFNDanalysisMode: 0 a single pile (Anchors3(0)), 1 piles under pile caps
+    ' (Footings), as the assumption tables read it.
+    Private Enum MODEFOUNDATION
+        DEEP_BEAM_ON_ELASTIC_FOUNDATION = 0
+        BOTH_PILE_AND_DEEP = 1
+    End Enum
 
 
     Private MyN As Integer
@@ -111,6 +117,44 @@ Public Class FRM_HelicalTableResults
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' The lateral results along the pile at the stage, as the lateral stress-point report lists
+    ''' them: of the single pile, or of pile "pile" of pile cap "pileCap".
+    ''' </summary>
+    Private Sub Update_DGV_LAT(ByRef section As SummaryTableBuilder.DesignSection, ByRef grid As System.Windows.Forms.DataGridView, ByRef stage As Integer, ByRef pileCap As Integer, ByRef pile As Integer)
+        grid.Rows.Clear()
+        grid.Columns.Clear()
+        If Not section.IsCalculated Then Exit Sub
+        Dim S(,) As String = Nothing
+        If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
+            Dim results = section.Anchors3(0).Results
+            results.GenerateLateralAnalysisPointResultsTable(results.StressPoints(stage), S, True, section.ProjectInfo, stage)
+        ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
+            If pileCap < 0 OrElse pile < 0 Then Exit Sub
+            Dim results = section.Footings(pileCap).Piles(pile).Element.Results
+            results.GenerateLateralAnalysisPointResultsTable(results.StressPoints(stage), S, True, section.ProjectInfo, stage)
+        End If
+        If S IsNot Nothing Then SummaryTableBuilder.GenerateGridFromString(grid, S, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' The axial capacity of the pile by depth, as the report's depth-capacity table gives it.
+    ''' </summary>
+    Private Sub Update_DGV_AXIAL(ByRef section As SummaryTableBuilder.DesignSection, ByRef grid As System.Windows.Forms.DataGridView, ByRef stage As Integer, ByRef pileCap As Integer, ByRef pile As Integer)
+        grid.Rows.Clear()
+        grid.Columns.Clear()
+        If Not section.IsCalculated Then Exit Sub
+        Dim S(,) As String = Nothing
+        If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
+            section.Anchors3(0).Results.GenerateDepthCapacityTable(S, section.Anchors3(0).Pile)
+        ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
+            If pileCap < 0 OrElse pile < 0 Then Exit Sub
+            Dim element = section.Footings(pileCap).Piles(pile).Element
+            element.Results.GenerateDepthCapacityTable(S, element.Pile)
+        End If
+        If S IsNot Nothing Then SummaryTableBuilder.GenerateGridFromString(grid, S, True, True)
     End Sub
 
     Private Sub CopyTableToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyTableMenuItem.Click

@@ -48,6 +48,29 @@ Public Class FRM_SPT_BearingAnalysisOptions
         RockLabel.Text = CountryLookup.GeneralInfo.LengthUnit
     End Sub
 
+    ''' <summary>Reads the boxes back into the options, slot for slot as UpdateFrm fills them.</summary>
+    Private Sub GetFrm(ByRef options As SptAnalysis.SPT_Bearing_Analysis)
+        options.ParameterA(1) = CDbl(PrimaryValueBox.Text)
+        options.ParameterA(3) = CDbl(QuinaryValueBox.Text)
+        options.ParameterA(0) = CDbl(QuaternaryValueBox.Text)
+        options.ParameterA(15) = CDbl(TertiaryValueBox.Text)
+        options.ParameterA(16) = CDbl(SecondaryValueBox.Text)
+        options.ParameterA(2) = CDbl(FirstNoteValueBox.Text)
+        options.UnitFactor = CDbl(HeadingValueBox.Text)
+        options.Qmax(1) = CDbl(SandsValueBox.Text)
+        options.Qmax(3) = CDbl(SiltsValueBox.Text)
+        options.Qmax(0) = CDbl(ClaysValueBox.Text)
+        options.Qmax(15) = CDbl(IgmValueBox.Text)
+        options.Qmax(16) = CDbl(RockValueBox.Text)
+        options.Qmax(2) = CDbl(GravelValueBox.Text)
+        options.CapQmaxFlag(1) = SandsCheckBox.Checked
+        options.CapQmaxFlag(3) = SiltsCheckBox.Checked
+        options.CapQmaxFlag(0) = ClaysCheckBox.Checked
+        options.CapQmaxFlag(15) = IgmCheckBox.Checked
+        options.CapQmaxFlag(16) = RockCheckBox.Checked
+        options.CapQmaxFlag(2) = GravelCheckBox.Checked
+    End Sub
+
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         GetValues = True
 

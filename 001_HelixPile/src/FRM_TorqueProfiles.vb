@@ -47,6 +47,12 @@ Public Class FRM_TorqueProfiles
         End If
     End Sub
 
+    ''' <summary>Shows a torque factor profile: its name, then its diameters and factors.</summary>
+    Private Sub UpdateSPT(ByRef a As CodeTables.TorqueFactorProfile)
+        NameTextBox.Text = a.Name
+        UpdateSPTgrid(a)
+    End Sub
+
     Private Sub UpdateSPTgrid(ByRef a As CodeTables.TorqueFactorProfile)
         Dim i As Integer, mychanged As Boolean = False
         LckMe = True
