@@ -459,7 +459,7 @@ Module MOD_BoreholeSample
         ''' Scales every length-type field by the conversion factor in place, so calling this twice
         ''' applies the factor twice. For example, with u.L = 2, a StartDepth of 1.5 becomes 3.
         ''' </summary>
-        Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             StartDepth *= u.L
             EndDepth *= u.L
             EndDistanceNoData *= u.L
@@ -468,11 +468,11 @@ Module MOD_BoreholeSample
             ' Rounding is done only after all the values are scaled, using the digit counts that
             ' match each factor.
             If DoRound Then
-                StartDepth = Math.Round(StartDepth, u.rL)
-                EndDepth = Math.Round(EndDepth, u.rL)
-                EndDistanceNoData = Math.Round(EndDistanceNoData, u.rL)
-                StartDistanceNoData = Math.Round(StartDistanceNoData, u.rL)
-                LimitDistanceSPT = Math.Round(LimitDistanceSPT, u.rDx) 'spt limit is distance, not coordinate!
+                StartDepth = Math.Round(StartDepth, u.h)
+                EndDepth = Math.Round(EndDepth, u.h)
+                EndDistanceNoData = Math.Round(EndDistanceNoData, u.h)
+                StartDistanceNoData = Math.Round(StartDistanceNoData, u.h)
+                LimitDistanceSPT = Math.Round(LimitDistanceSPT, u.j) 'spt limit is distance, not coordinate!
             End If
         End Sub
 

@@ -2000,14 +2000,14 @@ HereFS:
             Next
             ResetStages(n - 1)
         End Sub
-        Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             'Q are pressures (kPa), Li and Lf the lengths they act on
             For i = 0 To IsActive.GetUpperBound(0)
-                Qxs(i) *= U.S : Qxf(i) *= U.S : Qys(i) *= U.S
-                Qyf(i) *= U.S : Qzs(i) *= U.S : Qzf(i) *= U.S
+                Qxs(i) *= U.SectionModulus : Qxf(i) *= U.SectionModulus : Qys(i) *= U.SectionModulus
+                Qyf(i) *= U.SectionModulus : Qzs(i) *= U.SectionModulus : Qzf(i) *= U.SectionModulus
                 Li(i) *= U.L : Lf(i) *= U.L
                 If DoRound Then
-                    Li(i) = Math.Round(Li(i), U.rL) : Lf(i) = Math.Round(Lf(i), U.rL)
+                    Li(i) = Math.Round(Li(i), U.h) : Lf(i) = Math.Round(Lf(i), U.h)
                 End If
             Next
         End Sub

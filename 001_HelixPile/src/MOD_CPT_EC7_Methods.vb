@@ -15,7 +15,7 @@ Module MOD_CPT_EC7_Methods
             Dim QTIP_MAX As Double = 15000.0
 
             '   convert units if required
-            If MyI.UnitSystem <> 2 Then QTIP_MAX *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem <> 2 Then QTIP_MAX *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
             Dim BETA As Double = 1.0
             ' BETA stays 1.0 unless Hbase > 0. Example: DpileBase 0.6 and DpileTOP 0.3 give an
@@ -102,7 +102,7 @@ Module MOD_CPT_EC7_Methods
             Dim QC_LIMIT As Double = 3000.0
 
             '   convert units if required
-            If MyI.UnitSystem <> 2 Then QC_LIMIT *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem <> 2 Then QC_LIMIT *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
             If SOIL_TYPE = 1 Then
                 If qC > QC_LIMIT Then

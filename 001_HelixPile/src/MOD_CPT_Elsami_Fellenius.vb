@@ -86,9 +86,9 @@ Module MOD_CPT_Elsami_Fellenius
             Dim TempFs As Double = fs
             Dim Tempqe As Double = qe
             If MyI.UnitSystem <> enumUnitSystem.SI Then
-                TempFs = TempFs * (ModMain.UnitConvert(MyI.UnitSystem - 1).S / ModMain.UnitConvert(1).S)
+                TempFs = TempFs * (ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(1).SectionModulus)
                 ' qe gets an extra 0.001 factor that fs does not.
-                Tempqe = Tempqe * 0.001 * (ModMain.UnitConvert(MyI.UnitSystem - 1).S / ModMain.UnitConvert(1).S)
+                Tempqe = Tempqe * 0.001 * (ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(1).SectionModulus)
             Else
                 Tempqe *= 0.001
             End If

@@ -77,11 +77,11 @@ Module MOD_CPT_LPC_Method
                     '   convert units if required
                     If MyI.UnitSystem <> 2 Then
 
-                        NO_ADJUSTMENT *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                        NO_ADJUSTMENT *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
-                        ORIGINAL_INCREASE *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                        ORIGINAL_INCREASE *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
-                        UPPER_LIMIT *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                        UPPER_LIMIT *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
                     End If
 
@@ -109,8 +109,8 @@ Module MOD_CPT_LPC_Method
 
                     '   convert units if required
                     If MyI.UnitSystem <> 2 Then
-                        SECTION_TYPE_A1_CONSTRAINT *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
-                        SECTION_TYPE_C1_CONSTRAINT *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                        SECTION_TYPE_A1_CONSTRAINT *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
+                        SECTION_TYPE_C1_CONSTRAINT *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
                     End If
 
                     ' At or below the first limit every pile type uses Curve1. Above it, type

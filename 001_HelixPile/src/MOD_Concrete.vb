@@ -771,7 +771,7 @@ Module MOD_Concrete
         ' IsMesh is not stored, so it is rebuilt from the W prefix of wire names.
         If R.Name.StartsWith("W") Then R.IsMesh = True
     End Sub
-    Public Sub ModifyUnits_Rebar(ByRef R() As Rebar, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits_Rebar(ByRef R() As Rebar, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         Dim i As Integer
         If R IsNot Nothing Then
             For i = 0 To R.GetUpperBound(0)
@@ -782,12 +782,12 @@ Module MOD_Concrete
     ''' <summary>
     ''' Scales area and diameter with the convertor. Rounding keeps rA + 2 and rD + 1 decimals.
     ''' </summary>
-    Public Sub ModifyUnits_Rebar(ByRef R As Rebar, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
-        R.Ast *= U.A
+    Public Sub ModifyUnits_Rebar(ByRef R As Rebar, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
+        R.Ast *= U.CrossSectionArea
         R.D *= U.D
         If DoRound Then
-            R.Ast = Math.Round(R.Ast, U.rA + 2)
-            R.D = Math.Round(R.D, U.rD + 1)
+            R.Ast = Math.Round(R.Ast, U.m + 2)
+            R.D = Math.Round(R.D, U.i + 1)
         End If
     End Sub
     ''' <summary>
@@ -869,7 +869,7 @@ Module MOD_Concrete
         Dim Rn As Double
         Dim Asp As Double
         Dim Ff As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim SL As New ConcreteSection(0)
         UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         SL_1.Copy(SL)
@@ -964,7 +964,7 @@ Module MOD_Concrete
 
         ' If the calculation threw before K was assigned, K is still 0 and the returned capacity
         ' is 0 rather than an exception.
-        K = K * (1.0 / UC.M)
+        K = K * (1.0 / UC.Moment)
         ' PHI_M comes from the caller. The wall redesign routines pass the Fb factor of the
         ' selected concrete code.
         Mn_Conc_Rect = PHI_M * K
@@ -999,7 +999,7 @@ Module MOD_Concrete
     ''' M the top. Any failure returns 0.
     ''' </summary>
     Public Function Ieff_ConcRect(ByRef S As ConcreteSection, ByVal Esteel As Double, ByVal M As Double,
-                                  ByRef MyU As Integer, ByRef Utemp As ModMain.UnitConversion) As Double
+                                  ByRef MyU As Integer, ByRef Utemp As UnitConversions.UnitConversion) As Double
         Dim Mcr As Double, Ig As Double, Icr As Double, Yc As Double, Ie As Double
         Dim SC As New ConcreteSection(0)
         ' S is converted in place here and written back from SC at the end. Both Try blocks catch,
@@ -1007,7 +1007,7 @@ Module MOD_Concrete
         If MyU >= 2 Then
             S.Copy(SC)
             Esteel *= Utemp.E
-            M *= Utemp.M
+            M *= Utemp.Moment
             S.ModifyUnits(Utemp, False)
         End If
         Try
@@ -1038,7 +1038,7 @@ Module MOD_Concrete
         If MyU >= 2 Then
             SC.Copy(S)
             ' Ie is returned in the caller's inertia units.
-            Ie *= UnitConvert(0).I / UnitConvert(MyU - 1).I
+            Ie *= UnitConvert(0).SecondMoment / UnitConvert(MyU - 1).SecondMoment
         End If
         Return Ie
     End Function
@@ -1210,7 +1210,7 @@ Module MOD_Concrete
         Dim PHI_M As Double = 0.9
         Dim SC As New ConcreteSection(0)
         Dim Mt As Double, Mut As Double, Pt As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         S.Copy(SC)
         Mt = M
         Mut = Mu
@@ -1219,9 +1219,9 @@ Module MOD_Concrete
         If MyU >= 2 Then UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         If MyU >= 2 Then
             SC.ModifyUnits(UC, False)
-            Mt *= UC.M
-            Mut *= UC.M
-            Pt *= UC.F
+            Mt *= UC.Moment
+            Mut *= UC.Moment
+            Pt *= UC.PoissonRatio
         End If
         Try
             X_PLCentroid_Rect(SC)
@@ -1240,8 +1240,8 @@ Module MOD_Concrete
         End Try
         If MyU >= 2 Then
             ' Mut and PuCap go back to the caller's units.
-            Mut = Mut * UnitConvert(0).M / UnitConvert(MyU - 1).M
-            PuCap *= UnitConvert(0).F / UnitConvert(MyU - 1).F
+            Mut = Mut * UnitConvert(0).Moment / UnitConvert(MyU - 1).Moment
+            PuCap *= UnitConvert(0).PoissonRatio / UnitConvert(MyU - 1).PoissonRatio
         End If
         Mu = Mut
         Return PuCap
@@ -1378,9 +1378,9 @@ Module MOD_Concrete
         Dim PHI_B As Double = 0.9
         Dim Pi1 As Double, ecc As Double, de As Double, et As Double
         Dim SC As New ConcreteSection(0)
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
-        Pa *= UC.F
+        Pa *= UC.PoissonRatio
         S.Copy(SC)
         SC.ModifyUnits(UC, False)
         Pa = Round(Pa, 3)
@@ -1435,7 +1435,7 @@ EndOfCalc:
         Catch ex As Exception
         End Try
         ' Converts the moment back from base units.
-        Mu *= 1 / UC.M
+        Mu *= 1 / UC.Moment
         Return Mu
     End Function
 
@@ -1468,7 +1468,7 @@ EndOfCalc:
     Public Function CONC_B1(ByRef Fc As Double, ByVal MyU As Integer) As Double
         Dim B1 As Double
         Dim fcp As Double = Fc
-        If MyU <> 1 Then fcp = fcp * UnitConvert(0).fc / UnitConvert(MyU - 1).fc
+        If MyU <> 1 Then fcp = fcp * UnitConvert(0).DensityFactor / UnitConvert(MyU - 1).DensityFactor
         If fcp <= 4 Then
             B1 = 0.85
         Else
@@ -1524,7 +1524,7 @@ EndOfCalc:
                                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UserFyLimit As Double = Fy
 
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         If IsGFRP Then
             ShrinkageReinforcementRatio = GFRP_DesignCode.MinShringageReinf(M, Rs, True, MyI)
             ' 18 is in unit system 1 lengths and is converted when the project uses another
@@ -1539,7 +1539,7 @@ EndOfCalc:
                 Case 0  'ACI 318-08,10.9.2 AND 2.8.4
                     If MyU <> 1 Then
                         ' The 60 ksi test is made on a converted copy of Fy.
-                        UserFyLimit *= ModMain.DetermineUnitConvertor(MyU, 1).fc
+                        UserFyLimit *= ModMain.DetermineUnitConvertor(MyU, 1).DensityFactor
                     End If
                     If UserFyLimit < 60 Then
                         ShrinkageReinforcementRatio = 0.002
@@ -1580,7 +1580,7 @@ EndOfCalc:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -1769,13 +1769,13 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
-                PP *= UC.F
-                M *= UC.M
+                PP *= UC.PoissonRatio
+                M *= UC.Moment
                 S.Copy(SL_P)
                 SL_P.ModifyUnits(UC, False)
 
 ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
-                W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
+                W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
@@ -1904,7 +1904,7 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -2066,12 +2066,12 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
-                PP *= UC.F
-                M *= UC.M
+                PP *= UC.PoissonRatio
+                M *= UC.Moment
                 S.Copy(SL_P)
                 SL_P.ModifyUnits(UC, False)
 
-ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
+ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
                 nzcviz = -1
                 For Smini = Smin To Smax Step DS
@@ -2188,7 +2188,7 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -2360,12 +2360,12 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.D
                 DmaxUC = Dmax / UC.D
-                PP *= UC.F
-                M *= UC.M
+                PP *= UC.PoissonRatio
+                M *= UC.Moment
                 S.Copy(SL_P)
                 SL_P.ModifyUnits(UC, False)
 
-ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
+ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.Gravity)
                 DividedM = M * MyFS
                 asreq = (SL_P.Height - 2 * SL_P.RStop(0).CentreCoord) * PI
                 nzcviz = -1
@@ -3629,7 +3629,7 @@ EndOfFunction:
         Dim ST As New SectionModule.ConcreteSection(0)
         Dim P1 As Double
         Dim PMAX As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim MM As ProjectInfoHelper.ProjectInfo2
         Dim EyREB As Double
         Dim FspyConv As Double
@@ -3645,7 +3645,7 @@ EndOfFunction:
             UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
             ST.ModifyUnits(UC, False)
             EyREB *= UC.E
-            Paxial *= UC.F
+            Paxial *= UC.PoissonRatio
             FspyConv = ST.SteelYieldStrength
         End If
         Call ResetProjectInfo(MM, 1)
@@ -3653,7 +3653,7 @@ EndOfFunction:
             CIRCOL_MultCONV = 0
         Else
             CIRCOL_MultCONV = CIRCOL_Mult(ST, 1, P1, IsSpiral, FspyConv, Asp, EyREB, MM)
-            If MyU >= 2 Then CIRCOL_MultCONV *= 1 / UC.M
+            If MyU >= 2 Then CIRCOL_MultCONV *= 1 / UC.Moment
         End If
 
     End Function
@@ -3864,7 +3864,7 @@ firstExit:
         Dim Smax As Double
         Dim VsMax As Double
         Dim Ag As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         Dim FY_1 As Double
         Dim VuTOT As Double
 
@@ -3878,11 +3878,11 @@ firstExit:
         If MyU >= 2 Then
             UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
             SL1.ModifyUnits(UC, False)
-            Vu *= UC.F
-            Nu *= UC.F
-            Mu *= UC.M
+            Vu *= UC.PoissonRatio
+            Nu *= UC.PoissonRatio
+            Mu *= UC.Moment
             Sv *= UC.Dx
-            Av *= UC.A
+            Av *= UC.CrossSectionArea
         End If
         'get verticals contribution
         PHI_V = CC.AllowShear
@@ -3958,7 +3958,7 @@ exhand:
         Smax1 = Smax
         ' The returned shear and spacing are converted back to the caller's units.
         If MyU >= 2 Then
-            VuTOT *= 1 / UC.F
+            VuTOT *= 1 / UC.PoissonRatio
             Smax1 *= 1 / UC.Dx
         End If
 
@@ -4074,7 +4074,7 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = Av1
         Dim Sv As Double = Sv1
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         SL.Copy(S)
         Try
             If MyI.UnitSystem >= 2 Then 'make an L1 replica
@@ -4082,7 +4082,7 @@ exhand:
                 UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) ' converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
-                Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
+                Av *= UnitConvert(UN - 1).CrossSectionArea / UnitConvert(0).CrossSectionArea
             End If
             Fcp = S.ConcreteStrength * 1000.0 'Psi
             Fyp = S.SteelYieldStrength * 1000.0
@@ -4105,7 +4105,7 @@ exhand:
             Vcr = 0.0#
         End Try
         Vcr /= 1000
-        If MyI.UnitSystem >= 2 Then Vcr *= (1 / UC.F)
+        If MyI.UnitSystem >= 2 Then Vcr *= (1 / UC.PoissonRatio)
         Vconc_Cap_Slab = Vcr   'in global units
     End Function
 
@@ -4123,7 +4123,7 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = 0.0#
         Dim Sv As Double = SL.ShearSpacingVertical
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversions.UnitConversion
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
@@ -4139,7 +4139,7 @@ exhand:
                 UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) '0=L1 converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
-                Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
+                Av *= UnitConvert(UN - 1).CrossSectionArea / UnitConvert(0).CrossSectionArea
             End If
             Fcp = S.ConcreteStrength * 1000.0 'Psi
             Fyp = S.SteelYieldStrength * 1000.0
@@ -4164,7 +4164,7 @@ exhand:
             Vcr = 0.0#
         End Try
         Vcr /= 1000.0#
-        If MyI.UnitSystem >= 2 Then Vcr *= (1 / UC.F)
+        If MyI.UnitSystem >= 2 Then Vcr *= (1 / UC.PoissonRatio)
         Vconc_Cap_Slab = Vcr 'in global units
     End Function
 
@@ -4185,14 +4185,14 @@ exhand:
                 Case 1
                     EL = 1000.0#
                 Case Is >= 2
-                    EL = 1000.0# * UnitConvert(MyU - 1).fc / UnitConvert(0).fc
+                    EL = 1000.0# * UnitConvert(MyU - 1).DensityFactor / UnitConvert(0).DensityFactor
             End Select
 
             L *= EL
             'FOR NORMAL CONCRETE = 2.0 * Math.Sqrt(L)
             T = FR * 2.0 * Math.Sqrt(L)
             T /= 1000.0#
-            If MyU >= 2 Then T *= UnitConvert(0).fc / UnitConvert(MyU - 1).fc
+            If MyU >= 2 Then T *= UnitConvert(0).DensityFactor / UnitConvert(MyU - 1).DensityFactor
         End If
         VFrFvc_ACI318 = T
     End Function

@@ -198,7 +198,7 @@ Module MOD_DCP
         ''' Depths are always rounded to 3 decimals, while the two elevations use the unit set's own
         ''' rounding U.rL.
         ''' </summary>
-        Public Sub ConvertUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ConvertUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             TopEL *= U.L
             WaterEL *= U.L
             If DP IsNot Nothing Then
@@ -213,8 +213,8 @@ Module MOD_DCP
             End If
 
             If DoRound = True Then
-                TopEL = Math.Round(TopEL, U.rL)
-                WaterEL = Math.Round(WaterEL, U.rL)
+                TopEL = Math.Round(TopEL, U.h)
+                WaterEL = Math.Round(WaterEL, U.h)
             End If
         End Sub
 
@@ -660,7 +660,7 @@ L0:
                             Dim N72 As Double
                             Dim EneffCorrDCP As Double = 100.0#
                             If MyI.UnitSystem <> 2 Then
-                                EneffCorrDCP = EneffCorrDCP * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                                EneffCorrDCP = EneffCorrDCP * UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
                             End If
                             N72 = MODsoils.Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, EneffCorrDCP, MyXL)
                             'Estimate cohesion-less soil shear strength parameter % FA

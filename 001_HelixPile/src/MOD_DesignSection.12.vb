@@ -326,7 +326,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub ModifyUnits_Supports(ByRef S As ModMain.Support, U As ModMain.UnitConversion, DoRound As Boolean, ByRef DS As DesignSection)
+    Public Sub ModifyUnits_Supports(ByRef S As ModMain.Support, U As UnitConversions.UnitConversion, DoRound As Boolean, ByRef DS As DesignSection)
 
         Dim i As Integer
 
@@ -340,27 +340,27 @@ Partial Module MOD_DesignSection
         S.S *= U.L
 
         ' Kx and kT are per displacement per length, so they take F/(Dx*L).
-        S.Kx *= (U.F / (U.Dx * U.L))
-        S.kROT *= (U.F / (U.L))
-        S.kT *= (U.F / (U.Dx * U.L))
-        S.EA *= U.F
-        S.EI *= (U.E * U.I)
-        S.FSP_MAX *= U.F
-        S.FSP_MIN *= U.F
+        S.Kx *= (U.PoissonRatio / (U.Dx * U.L))
+        S.kROT *= (U.PoissonRatio / (U.L))
+        S.kT *= (U.PoissonRatio / (U.Dx * U.L))
+        S.EA *= U.PoissonRatio
+        S.EI *= (U.E * U.SecondMoment)
+        S.FSP_MAX *= U.PoissonRatio
+        S.FSP_MIN *= U.PoissonRatio
 
         ' A failure partway stops the loop, leaving later stages and later fields of that stage
         ' unconverted while earlier ones stay converted.
         Try
             For i = 0 To DS.Stages.GetUpperBound(0)
-                S.Prestress(i) *= U.F
-                S.Pall(i) *= U.F
-                S.PallGEO(i) *= U.F
-                S.PallSTR(i) *= U.F
-                S.Pult(i) *= U.F
-                S.PultGEO(i) *= U.F
-                S.PultSTR(i) *= U.F
-                S.Fx(i) *= U.F
-                S.wL(i) *= U.S
+                S.Prestress(i) *= U.PoissonRatio
+                S.Pall(i) *= U.PoissonRatio
+                S.PallGEO(i) *= U.PoissonRatio
+                S.PallSTR(i) *= U.PoissonRatio
+                S.Pult(i) *= U.PoissonRatio
+                S.PultGEO(i) *= U.PoissonRatio
+                S.PultSTR(i) *= U.PoissonRatio
+                S.Fx(i) *= U.PoissonRatio
+                S.wL(i) *= U.SectionModulus
             Next
         Catch ex As Exception
         End Try
@@ -368,13 +368,13 @@ Partial Module MOD_DesignSection
         ' Math.Round accepts 0 to 15 digits, so rL and rF outside that range throw here, outside
         ' any Try.
         If DoRound Then
-            S.Z = Math.Round(S.Z, U.rL)
-            S.X = Math.Round(S.X, U.rL)
-            S.Lfix = Math.Round(S.Lfix, U.rL)
-            S.Lfree = Math.Round(S.Lfree, U.rL)
-            S.LuH = Math.Round(S.LuH, U.rL)
-            S.LuV = Math.Round(S.LuV, U.rL)
-            S.S = Math.Round(S.S, U.rL)
+            S.Z = Math.Round(S.Z, U.h)
+            S.X = Math.Round(S.X, U.h)
+            S.Lfix = Math.Round(S.Lfix, U.h)
+            S.Lfree = Math.Round(S.Lfree, U.h)
+            S.LuH = Math.Round(S.LuH, U.h)
+            S.LuV = Math.Round(S.LuV, U.h)
+            S.S = Math.Round(S.S, U.h)
 
 
             ' These stiffnesses round to fixed digit counts instead of unit settings.
@@ -382,7 +382,7 @@ Partial Module MOD_DesignSection
             S.kROT = Math.Round(S.kROT, 5)
             S.kT = Math.Round(S.kT, 8)
             S.EA = Math.Round(S.EA, U.rF)
-            S.EI = Math.Round(S.EI, U.rE * U.rI)
+            S.EI = Math.Round(S.EI, U.ModulusDigits * U.r)
             S.FSP_MAX = Math.Round(S.FSP_MAX, U.rF)
             S.FSP_MIN = Math.Round(S.FSP_MIN, U.rF)
             Try

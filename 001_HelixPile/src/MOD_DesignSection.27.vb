@@ -459,7 +459,7 @@ Partial Module MOD_DesignSection
             End If
         End Sub
 
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             On Error Resume Next
             For i = 0 To Me.myLoads.Count - 1
                 Me.myLoads(i).ModifyUnits(U, DoRound)

@@ -564,7 +564,7 @@ Partial Module MOD_DesignSection
             Else
                 ' UnitConvert must have valid entries at index 1 and at UnitSystem - 1. With UCF
                 ' 1, the two values round to 3.77 and 1.89.
-                UCF = (UnitConvert(1).S) / (UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S)
+                UCF = (UnitConvert(1).SectionModulus) / (UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).SectionModulus)
                 ST(i).Drive_TwoStep_RM1 = Math.Round(9.58 / 2.54 * UCF, 2)
                 ST(i).Drive_TwoStep_RM2 = Math.Round(4.79 / 2.54 * UCF, 2)
             End If

@@ -100,14 +100,14 @@ Module MOD_DownDrag
         ''' DP.X is a length along the pile and scales by u.L, while DP.Y is a settlement and scales
         ''' by u.D. Rounding runs after conversion.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Depth *= u.L
             EL *= u.L
             InitialDepth *= u.L
             If DoRound Then
-                Depth = Math.Round(Depth, u.rL)
-                InitialDepth = Math.Round(InitialDepth, u.rL)
-                EL = Math.Round(EL, u.rL)
+                Depth = Math.Round(Depth, u.h)
+                InitialDepth = Math.Round(InitialDepth, u.h)
+                EL = Math.Round(EL, u.h)
             End If
 
 
@@ -117,9 +117,9 @@ Module MOD_DownDrag
             Next
             If DoRound Then
                 For Each p1 As GraphDrawing2.DataPoint In DP
-                    p1.X = Math.Round(p1.X, u.rL)
+                    p1.X = Math.Round(p1.X, u.h)
                     ' Settlements keep one more decimal than the unit's standard rounding.
-                    p1.Y = Math.Round(p1.Y, u.rD + 1)
+                    p1.Y = Math.Round(p1.Y, u.i + 1)
                 Next
             End If
 

@@ -1123,13 +1123,13 @@ L0:
     ''' Coordinates are scaled by U.L and then optionally rounded to U.rL decimals. N is ByRef, so
     ''' the caller's node is changed.
     ''' </summary>
-    Public Sub Node_ModifyUnits(ByRef N As NodeTools.NODE, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+    Public Sub Node_ModifyUnits(ByRef N As NodeTools.NODE, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         N.X *= U.L : N.Y *= U.L : N.Z *= U.L
         If DoRound Then
-            N.X = Math.Round(N.X, U.rL) : N.Y = Math.Round(N.Y, U.rL) : N.Z = Math.Round(N.Z, U.rL)
+            N.X = Math.Round(N.X, U.h) : N.Y = Math.Round(N.Y, U.h) : N.Z = Math.Round(N.Z, U.h)
         End If
     End Sub
-    Public Sub NodeVAR_ModifyUnits(ByRef N As GeometryHelpers.NodeWithLayers, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+    Public Sub NodeVAR_ModifyUnits(ByRef N As GeometryHelpers.NodeWithLayers, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         Dim I As Integer
         N.X *= U.L : N.Y *= U.L
         If N.Z IsNot Nothing Then
@@ -1138,10 +1138,10 @@ L0:
             Next
         End If
         If DoRound Then
-            N.X = Math.Round(N.X, U.rL) : N.Y = Math.Round(N.Y, U.rL)
+            N.X = Math.Round(N.X, U.h) : N.Y = Math.Round(N.Y, U.h)
             If N.Z IsNot Nothing Then
                 For I = 0 To N.Z.GetUpperBound(0)
-                    N.Z(I) = Math.Round(N.Z(I), U.rL)
+                    N.Z(I) = Math.Round(N.Z(I), U.h)
                 Next
             End If
         End If

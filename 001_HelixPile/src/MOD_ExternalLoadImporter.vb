@@ -1021,7 +1021,7 @@ Module MOD_ExternalLoadImporter
                 Case "MM" : Lsap = 2 : mult = 0.001
                 Case "FT", "FEET" : Lsap = 1 : mult = 1
             End Select
-            Dim uconv As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
+            Dim uconv As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
             convL = uconv.L * mult
             convM = convL * convF
 
@@ -1462,7 +1462,7 @@ Module MOD_ExternalLoadImporter
                 Case "FT", "FEET" : Lsap = 1 : mult = 1
             End Select
 
-            Dim uconv As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
+            Dim uconv As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
             convL = uconv.L * mult
             convM = convL * convF
 
@@ -1501,7 +1501,7 @@ Module MOD_ExternalLoadImporter
             ElseIf u.Contains("M") Or u.Contains("NETER") Then
                 Lsap = 2 : mult = 1
             End If
-            Dim uconv As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
+            Dim uconv As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
             convL = uconv.L * mult
             convM = convL * convF
 
@@ -1736,9 +1736,9 @@ Module MOD_ExternalLoadImporter
                     forceConversion = 0.001 'N to kN
                     momentConversion = 0.001 'Nm to kNm
                     If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem > 2 Then
-                        Dim ucon As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(2, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
-                        forceConversion *= ucon.F
-                        momentConversion *= ucon.M
+                        Dim ucon As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(2, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                        forceConversion *= ucon.PoissonRatio
+                        momentConversion *= ucon.Moment
                     End If
                 End If
 

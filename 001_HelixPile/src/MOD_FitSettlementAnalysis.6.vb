@@ -575,14 +575,14 @@ Partial Module MOD_FitSettlementAnalysis
                 ' Set adjustments for US units
                 If DS.ProjectInfo.UnitSystem > 1 Then
                     ' Convert values  to US customary units
-                    Dim rock_conv As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
-                    SU_MIN = SU_MIN * rock_conv.c
+                    Dim rock_conv As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+                    SU_MIN = SU_MIN * rock_conv.CohesionCoefficient
                     Cohesion_MIN = Cohesion_MIN * rock_conv.E
                     Saturated_E_MIN = Saturated_E_MIN * rock_conv.E
                     Cohesive_E_MIN = Cohesive_E_MIN * rock_conv.E
-                    Cohres_MIN = Cohres_MIN * rock_conv.c
-                    BondDefaultMultiMin = BondDefaultMultiMin * rock_conv.PR
-                    rockQuMin = rockQuMin * rock_conv.S
+                    Cohres_MIN = Cohres_MIN * rock_conv.CohesionCoefficient
+                    BondDefaultMultiMin = BondDefaultMultiMin * rock_conv.PressureRatio
+                    rockQuMin = rockQuMin * rock_conv.SectionModulus
                 End If
 
                 ' Apply appropriate mutations based on soil type

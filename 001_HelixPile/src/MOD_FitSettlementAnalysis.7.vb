@@ -684,12 +684,12 @@ Partial Module MOD_FitSettlementAnalysis
 
                 ' Convert the limits to the project units
                 If DS.ProjectInfo.UnitSystem > 1 Then
-                    Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
-                    su_min *= UC.c
-                    e_min_nc *= UC.S
-                    e_min_c *= UC.S
-                    RockBond_min *= UC.PR
-                    RockQu_min *= UC.S
+                    Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+                    su_min *= UC.CohesionCoefficient
+                    e_min_nc *= UC.SectionModulus
+                    e_min_c *= UC.SectionModulus
+                    RockBond_min *= UC.PressureRatio
+                    RockQu_min *= UC.SectionModulus
                 End If
 
                 ' Adaptive mutation factor

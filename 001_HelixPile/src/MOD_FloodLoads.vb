@@ -1040,28 +1040,28 @@ Module MOD_FloodLoads
         ''' Lengths and velocities scale by U.L and forces by U.F. Ke is force per length, so it
         ''' scales by U.F / U.L.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             SWEL100 *= U.L
             Vuser *= U.L
             DebrisHeightUser *= U.L
             Zdatum *= U.L
             DSLR *= U.L
             DebrisDistributionWidth *= U.L
-            Wdebris *= U.F
+            Wdebris *= U.PoissonRatio
             ' Ke_debris is rounded with the force digits U.rF.
-            Ke_debris *= (U.F / U.L)
+            Ke_debris *= (U.PoissonRatio / U.L)
             HoverGWTtoApply *= U.L
 
             If DoRound = True Then
-                SWEL100 = Math.Round(SWEL100, U.rL)
-                Vuser = Math.Round(Vuser, U.rL)
-                DebrisHeightUser = Math.Round(DebrisHeightUser, U.rL)
-                Zdatum = Math.Round(Zdatum, U.rL)
-                DSLR = Math.Round(DSLR, U.rL)
-                DebrisDistributionWidth = Math.Round(DebrisDistributionWidth, U.rL)
+                SWEL100 = Math.Round(SWEL100, U.h)
+                Vuser = Math.Round(Vuser, U.h)
+                DebrisHeightUser = Math.Round(DebrisHeightUser, U.h)
+                Zdatum = Math.Round(Zdatum, U.h)
+                DSLR = Math.Round(DSLR, U.h)
+                DebrisDistributionWidth = Math.Round(DebrisDistributionWidth, U.h)
                 Wdebris = Math.Round(Wdebris, U.rF)
                 Ke_debris = Math.Round(Ke_debris, U.rF)
-                HoverGWTtoApply = Math.Round(HoverGWTtoApply, U.rL)
+                HoverGWTtoApply = Math.Round(HoverGWTtoApply, U.h)
             End If
         End Sub
 

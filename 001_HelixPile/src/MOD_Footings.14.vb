@@ -104,7 +104,7 @@ Partial Module MOD_Footings
             ' example, Z=0 and L=10 give -10 at 90 degrees and about -8.66 at 60 degrees.
             Return MyPile.Z - L * Math.Sin(ToRadians(MyPile.MyPile.Angle))
         End Function
-        Public Sub modifyunits(ByRef Utemp As ModMain.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             With Utemp
                 Me.localX *= .L
                 Me.localY *= .L
@@ -116,12 +116,12 @@ Partial Module MOD_Footings
                 If Me.PlateB > 0 Then Me.PlateB *= .D
                 If Me.PlateT > 0 Then Me.PlateT *= .D
                 If DoRound Then
-                    Me.EmbedmentIntoCap = Math.Round(Me.EmbedmentIntoCap, .rD)
+                    Me.EmbedmentIntoCap = Math.Round(Me.EmbedmentIntoCap, .i)
                     ' A negative embedment is stored as -1 after rounding. The plate path treats
                     ' any value of zero or below as no embedment.
                     If EmbedmentIntoCap < 0 Then EmbedmentIntoCap = -1
-                    If Me.PlateB > 0 Then Me.PlateB = Math.Round(Me.PlateB, .rD)
-                    If Me.PlateT > 0 Then Me.PlateT = Math.Round(Me.PlateT, .rD)
+                    If Me.PlateB > 0 Then Me.PlateB = Math.Round(Me.PlateB, .i)
+                    If Me.PlateT > 0 Then Me.PlateT = Math.Round(Me.PlateT, .i)
                 End If
             End With
         End Sub

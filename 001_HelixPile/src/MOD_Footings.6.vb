@@ -373,7 +373,7 @@ Partial Module MOD_Footings
         ''' Lengths are scaled by U.L, forces by U.F and moments by U.M. Rounding happens after
         ''' scaling, to the decimals given by rL, rF and rM.
         ''' </summary>
-        Public Sub UnitConvert_Footing(ByVal U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Public Sub UnitConvert_Footing(ByVal U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             Dim NST1 As Integer
             Bx *= U.L
             By *= U.L
@@ -391,40 +391,40 @@ Partial Module MOD_Footings
 
             NST1 = IsActive.GetUpperBound(0)
             For i = 0 To NST1
-                P(i) *= U.F
-                Mx(i) *= U.M
-                Myy(i) *= U.M
-                Vx(i) *= U.F
-                Vy(i) *= U.F
-                Torsion(i) *= U.M
+                P(i) *= U.PoissonRatio
+                Mx(i) *= U.Moment
+                Myy(i) *= U.Moment
+                Vx(i) *= U.PoissonRatio
+                Vy(i) *= U.PoissonRatio
+                Torsion(i) *= U.Moment
 
             Next
             If DoRound = True Then
-                Bx = Math.Round(Bx, U.rL)
-                By = Math.Round(By, U.rL)
-                Dx = Math.Round(Dx, U.rL)
-                Dy = Math.Round(Dy, U.rL)
-                Dyw = Math.Round(Dyw, U.rL)
-                L = Math.Round(L, U.rL)
-                T = Math.Round(T, U.rL)
-                x = Math.Round(x, U.rL)
-                y = Math.Round(y, U.rL)
-                z = Math.Round(z, U.rL)
+                Bx = Math.Round(Bx, U.h)
+                By = Math.Round(By, U.h)
+                Dx = Math.Round(Dx, U.h)
+                Dy = Math.Round(Dy, U.h)
+                Dyw = Math.Round(Dyw, U.h)
+                L = Math.Round(L, U.h)
+                T = Math.Round(T, U.h)
+                x = Math.Round(x, U.h)
+                y = Math.Round(y, U.h)
+                z = Math.Round(z, U.h)
 
-                Hwalls = Math.Round(Hwalls, U.rL)
-                Twalls = Math.Round(Twalls, U.rL)
+                Hwalls = Math.Round(Hwalls, U.h)
+                Twalls = Math.Round(Twalls, U.h)
 
                 For i = 0 To NST1
                     P(i) = Math.Round(P(i), U.rF)
-                    Mx(i) = Math.Round(Mx(i), U.rM)
-                    Myy(i) = Math.Round(Myy(i), U.rM)
+                    Mx(i) = Math.Round(Mx(i), U.q)
+                    Myy(i) = Math.Round(Myy(i), U.q)
                     Vx(i) = Math.Round(Vx(i), U.rF)
                     Vy(i) = Math.Round(Vy(i), U.rF)
-                    Torsion(i) = Math.Round(Torsion(i), U.rM)
+                    Torsion(i) = Math.Round(Torsion(i), U.q)
                 Next
             End If
         End Sub
-        Public Sub modifyunits(ByRef Utemp As ModMain.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             UnitConvert_Footing(Utemp, DoRound)
             For Each FP In Piles
                 FP.modifyunits(Utemp, DoRound, DS)

@@ -234,15 +234,15 @@ Module MOD_GRPD_Design_Codes
             ' The 0.24 and 7.5 factors are applied to unit system 1 values, so fc and gammac are
             ' converted in and fr is converted back at the end.
             If MyI.UnitSystem > 1 Then
-                Convertfc = Convertfc * (ModMain.UnitConvert(MyI.UnitSystem - 1).fc / ModMain.UnitConvert(0).fc)
-                ConvertG = ConvertG * ((ModMain.UnitConvert(MyI.UnitSystem - 1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).L) / (ModMain.UnitConvert(0).S / ModMain.UnitConvert(0).L))
+                Convertfc = Convertfc * (ModMain.UnitConvert(MyI.UnitSystem - 1).DensityFactor / ModMain.UnitConvert(0).DensityFactor)
+                ConvertG = ConvertG * ((ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).L) / (ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(0).L))
             End If
 
             ' LamdaW is held between 0.75 and 1.0. For example, gammac = 0.145 gives 1.0875,
             ' capped to 1.0, and 0.11 gives 0.825.
             LamdaW = Math.Max(Math.Min(7.5 * ConvertG, 1.0), 0.75)
             AASHTO_concrete_fr = 0.24 * LamdaW * Math.Sqrt(Convertfc)
-            If MyI.UnitSystem > 1 Then AASHTO_concrete_fr = AASHTO_concrete_fr * (ModMain.UnitConvert(0).fc / ModMain.UnitConvert(MyI.UnitSystem - 1).fc)
+            If MyI.UnitSystem > 1 Then AASHTO_concrete_fr = AASHTO_concrete_fr * (ModMain.UnitConvert(0).DensityFactor / ModMain.UnitConvert(MyI.UnitSystem - 1).DensityFactor)
         End Function
 
 
@@ -293,9 +293,9 @@ Module MOD_GRPD_Design_Codes
             ' The 3132 constant is applied to unit system 1 values, so Fy and E are converted
             ' first.
             If MyI.UnitSystem <> 1 Then
-                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
-                Fy = MyC.fc * Fy
-                E = E * MyC.fc
+                Dim MyC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Fy = MyC.DensityFactor * Fy
+                E = E * MyC.DensityFactor
             End If
             ' The ratio is clamped to 0.0014..0.0036, so a computed 0.001 returns 0.0014.
             Return Math.Min(Math.Max(3132.0# / (E * Fy), 0.0014), 0.0036)
@@ -316,7 +316,7 @@ Module MOD_GRPD_Design_Codes
             Dim DBARMAX As Double = 0.375
 
             If MyI.UnitSystem > 1 Then
-                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
+                Dim MyC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 MAXDIAM = MAXDIAM * MyC.Dx
                 DBARMIN = DBARMIN * MyC.Dx
                 DBARMIN = Math.Round(DBARMIN, 6)
@@ -334,7 +334,7 @@ Module MOD_GRPD_Design_Codes
         Public Shared Function MinShearReinSpacing(ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Min1 As Double = 1.0
             If MyI.UnitSystem > 1 Then
-                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
+                Dim MyC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 Min1 = Min1 * MyC.Dx
             End If
             ' For example, Db = 0.5 gives 1.5 in unit system 1.
@@ -365,7 +365,7 @@ Module MOD_GRPD_Design_Codes
             Dim Minff1 As Double
             Dim Minff2 As Double
             Dim MaxMinff As Double
-            Dim MyC As ModMain.UnitConversion
+            Dim MyC As UnitConversions.UnitConversion
 
             ' Minff1 first holds the factored bar stress, always with the service, in-ground
             ' factor of 0.21.
@@ -373,8 +373,8 @@ Module MOD_GRPD_Design_Codes
 
             If MyI.UnitSystem > 1 Then
                 MyC = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
-                fc = fc * MyC.fc
-                Minff1 = Minff1 * MyC.fc
+                fc = fc * MyC.DensityFactor
+                Minff1 = Minff1 * MyC.DensityFactor
                 S = S * MyC.Dx
                 bw = bw * MyC.Dx
             End If
@@ -389,7 +389,7 @@ Module MOD_GRPD_Design_Codes
             If MyI.UnitSystem <> 1 Then
                 MyC = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 ' The area is converted back from unit system 1 with the area factor.
-                MaxMinff = MaxMinff * MyC.A
+                MaxMinff = MaxMinff * MyC.CrossSectionArea
 
             End If
 
@@ -402,7 +402,7 @@ Module MOD_GRPD_Design_Codes
             Dim Min15 As Double
             Dim Min30 As Double
             Dim OTHER As Double
-            Dim MyC As ModMain.UnitConversion
+            Dim MyC As UnitConversions.UnitConversion
             Min15 = c.Height
             Min30 = 12.0#
             ' For example, a rectangle with H = 24 and dv = 20 gives min(24, 12, 5) = 5.

@@ -238,7 +238,7 @@ Partial Module MOD_Helical
         ' UnitConvert(MyU - 1). Only new entries are converted, so existing ones are not converted
         ' twice.
         If MyU <> 1 Then
-            Dim MyUnitConv As ModMain.UnitConversion
+            Dim MyUnitConv As UnitConversions.UnitConversion
             MyUnitConv = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
             For I = IniB To B
                 H(I).ModifyUnits(MyUnitConv, True)

@@ -55,7 +55,7 @@ Partial Module MOD_Helical
             End If
         End Function
 
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             S *= U.L
             Dh *= U.Dx
 
@@ -66,9 +66,9 @@ Partial Module MOD_Helical
             ' Area scales with the square of the length factor, so its rounding uses twice the
             ' length digits.
             AhelixEffective *= (U.L) ^ 2
-            Qs *= U.F
+            Qs *= U.PoissonRatio
 
-            QsAll *= U.F
+            QsAll *= U.PoissonRatio
             ' H, B and Bext use U.D, while Dh, Th and Pitch use U.Dx.
             H *= U.D
 
@@ -77,21 +77,21 @@ Partial Module MOD_Helical
 
             'Can return rounded values for security on input only
             If DoRound = True Then
-                S = Math.Round(S, U.rL)
-                Dh = Math.Round(Dh, U.rDx)
+                S = Math.Round(S, U.h)
+                Dh = Math.Round(Dh, U.j)
 
-                Th = Math.Round(Th, U.rDx)
+                Th = Math.Round(Th, U.j)
 
-                AhelixEffective = Math.Round(AhelixEffective, 2 * U.rL)
-                Pitch = Math.Round(Pitch, U.rDx)
+                AhelixEffective = Math.Round(AhelixEffective, 2 * U.h)
+                Pitch = Math.Round(Pitch, U.j)
 
                 Qs = Math.Round(Qs, U.rF)
                 QsAll = Math.Round(QsAll, U.rF)
 
-                H = Math.Round(H, U.rD)
-                B = Math.Round(B, U.rD)
+                H = Math.Round(H, U.i)
+                B = Math.Round(B, U.i)
 
-                Bext = Math.Round(Bext, U.rD)
+                Bext = Math.Round(Bext, U.i)
             End If
         End Sub
 

@@ -411,76 +411,76 @@ L0:
         ''' Multiplies every value by its factor, so calling it twice converts twice. ExternalPipe
         ''' and every MyPlates entry are used without a Nothing check.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Dp *= U.Dx
             Tp *= U.Dx
-            A *= U.A
-            I *= U.I
-            Sxx *= U.Sx
-            Sxy *= U.Sx
-            Zxx *= U.Sx
+            A *= U.CrossSectionArea
+            I *= U.SecondMoment
+            Sxx *= U.EnergyFactor
+            Sxy *= U.EnergyFactor
+            Zxx *= U.EnergyFactor
             r *= U.Dx
-            J *= U.I
-            Ty *= U.M
-            Tplastic *= U.M
+            J *= U.SecondMoment
+            Ty *= U.Moment
+            Tplastic *= U.Moment
             InitialOffset *= U.L
-            Fy *= U.fc
-            Fu *= U.fc
-            Fc *= U.fc
-            QuT *= U.F
-            Qshaft *= U.F
-            QyMechanical *= U.F
+            Fy *= U.DensityFactor
+            Fu *= U.DensityFactor
+            Fc *= U.DensityFactor
+            QuT *= U.PoissonRatio
+            Qshaft *= U.PoissonRatio
+            QyMechanical *= U.PoissonRatio
             E *= U.E
             Ec *= U.E
             ' kT is per unit length, so it takes the inverse of the length factor.
             kT *= 1 / U.L
-            TorqueRating *= U.M
+            TorqueRating *= U.Moment
             PerimeterUser *= U.Dx
 
             ExternalPipe.Dp *= U.Dx
             ExternalPipe.Tp *= U.Dx
-            ExternalPipe.A *= U.A
-            ExternalPipe.I *= U.I
-            ExternalPipe.Sxx *= U.Sx
-            ExternalPipe.Zxx *= U.Sx
+            ExternalPipe.A *= U.CrossSectionArea
+            ExternalPipe.I *= U.SecondMoment
+            ExternalPipe.Sxx *= U.EnergyFactor
+            ExternalPipe.Zxx *= U.EnergyFactor
             ExternalPipe.r *= U.Dx
-            ExternalPipe.J *= U.I
+            ExternalPipe.J *= U.SecondMoment
 
             If DoRound = True Then
-                Dp = Math.Round(Dp, U.rDx)
-                Tp = Math.Round(Tp, U.rDx)
-                A = Math.Round(A, U.rA)
+                Dp = Math.Round(Dp, U.j)
+                Tp = Math.Round(Tp, U.j)
+                A = Math.Round(A, U.m)
                 ' Inertia and torsion constants keep 3 more decimals than the unit's rounding
                 ' setting.
-                I = Math.Round(I, U.rI + 3)
-                Sxx = Math.Round(Sxx, U.rSx)
-                Sxy = Math.Round(Sxy, U.rSx)
-                Zxx = Math.Round(Zxx, U.rSx)
-                r = Math.Round(r, U.rDx)
-                J = Math.Round(J, U.rI + 3)
-                Ty = Math.Round(Ty, U.rM)
-                Tplastic = Math.Round(Tplastic, U.rM)
-                InitialOffset = Math.Round(InitialOffset, U.rL)
-                Fy = Math.Round(Fy, U.rfc)
-                Fc = Math.Round(Fc, U.rfc)
-                Fu = Math.Round(Fu, U.rfc)
+                I = Math.Round(I, U.r + 3)
+                Sxx = Math.Round(Sxx, U.Code11)
+                Sxy = Math.Round(Sxy, U.Code11)
+                Zxx = Math.Round(Zxx, U.Code11)
+                r = Math.Round(r, U.j)
+                J = Math.Round(J, U.r + 3)
+                Ty = Math.Round(Ty, U.q)
+                Tplastic = Math.Round(Tplastic, U.q)
+                InitialOffset = Math.Round(InitialOffset, U.h)
+                Fy = Math.Round(Fy, U.n)
+                Fc = Math.Round(Fc, U.n)
+                Fu = Math.Round(Fu, U.n)
                 QuT = Math.Round(QuT, U.rF)
                 Qshaft = Math.Round(Qshaft, U.rF)
                 QyMechanical = Math.Round(QyMechanical, U.rF)
-                E = Math.Round(E, U.rfc)
-                Ec = Math.Round(Ec, U.rfc)
+                E = Math.Round(E, U.n)
+                Ec = Math.Round(Ec, U.n)
 
                 TorqueRating = Math.Round(TorqueRating, U.rF)
-                PerimeterUser = Math.Round(PerimeterUser, U.rDx)
+                PerimeterUser = Math.Round(PerimeterUser, U.j)
 
-                ExternalPipe.Dp = Math.Round(ExternalPipe.Dp, U.rDx)
-                ExternalPipe.Tp = Math.Round(ExternalPipe.Tp, U.rDx)
-                ExternalPipe.A = Math.Round(ExternalPipe.A, U.rA)
-                ExternalPipe.I = Math.Round(ExternalPipe.I, U.rI)
-                ExternalPipe.Sxx = Math.Round(ExternalPipe.Sxx, U.rSx)
-                ExternalPipe.Zxx = Math.Round(ExternalPipe.Zxx, U.rSx)
-                ExternalPipe.r = Math.Round(ExternalPipe.r, U.rDx)
-                ExternalPipe.J = Math.Round(ExternalPipe.J, U.rI)
+                ExternalPipe.Dp = Math.Round(ExternalPipe.Dp, U.j)
+                ExternalPipe.Tp = Math.Round(ExternalPipe.Tp, U.j)
+                ExternalPipe.A = Math.Round(ExternalPipe.A, U.m)
+                ExternalPipe.I = Math.Round(ExternalPipe.I, U.r)
+                ExternalPipe.Sxx = Math.Round(ExternalPipe.Sxx, U.Code11)
+                ExternalPipe.Zxx = Math.Round(ExternalPipe.Zxx, U.Code11)
+                ExternalPipe.r = Math.Round(ExternalPipe.r, U.j)
+                ExternalPipe.J = Math.Round(ExternalPipe.J, U.r)
             End If
 
             For k As Integer = 0 To MyPlates.GetUpperBound(0)
@@ -494,7 +494,7 @@ L0:
             End If
             If MyFin IsNot Nothing Then
                 MyFin.LSTART *= U.L
-                If DoRound = True Then MyFin.LSTART = Math.Round(MyFin.LSTART, U.rL)
+                If DoRound = True Then MyFin.LSTART = Math.Round(MyFin.LSTART, U.h)
             End If
 
         End Sub

@@ -107,7 +107,7 @@ err_:
             If CompatibilityMode <> MOD_3D_Project.GeneralInfo.UnitSystem Then
                 ' Conversion runs once, after all nodes are read, from the unit system held in
                 ' CompatibilityMode to the current one.
-                Dim MyUnitConversion As ModMain.UnitConversion
+                Dim MyUnitConversion As UnitConversions.UnitConversion
                 Dim b As Boolean
                 ' Unit system codes are 1-based here, since both are shifted down by one to index
                 ' UnitConvert.

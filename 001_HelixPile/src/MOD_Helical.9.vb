@@ -3,7 +3,7 @@ Partial Module MOD_Helical
 
     Partial Public Class Helical_Pile
 
-        Public Sub ModifyUnits(ByVal U As ModMain.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub ModifyUnits(ByVal U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
 
             ' Values are scaled in place, so each further call with the same factors multiplies
             ' them again.
@@ -53,8 +53,8 @@ Partial Module MOD_Helical
             LuV *= U.L
             S *= U.L
 
-            EA *= U.F
-            EI *= (U.E * U.I)
+            EA *= U.PoissonRatio
+            EI *= (U.E * U.SecondMoment)
             ShaftGroutDiameter *= U.Dx
 
             '2014/06/30 ----------------------------------------------------
@@ -63,9 +63,9 @@ Partial Module MOD_Helical
                 ' Any exception here is caught, so PileWeight and the remaining Prestress entries
                 ' may stay unscaled.
                 Dim last As Integer = DS.Stages.GetUpperBound(0)
-                PileWeight *= U.F
+                PileWeight *= U.PoissonRatio
                 For i As Integer = 0 To last
-                    Prestress(i) *= U.F
+                    Prestress(i) *= U.PoissonRatio
                 Next
             Catch ex As Exception
 
@@ -77,25 +77,25 @@ Partial Module MOD_Helical
             Next
 
             If DoRound Then
-                Z = Math.Round(Z, U.rL)
-                X = Math.Round(X, U.rL)
-                Lfix = Math.Round(Lfix, U.rL)
-                Lfree = Math.Round(Lfree, U.rL)
-                Lexternal = Math.Round(Lexternal, U.rL)
-                LrcONLY = Math.Round(LrcONLY, U.rL)
-                LuH = Math.Round(LuH, U.rL)
-                LuV = Math.Round(LuV, U.rL)
+                Z = Math.Round(Z, U.h)
+                X = Math.Round(X, U.h)
+                Lfix = Math.Round(Lfix, U.h)
+                Lfree = Math.Round(Lfree, U.h)
+                Lexternal = Math.Round(Lexternal, U.h)
+                LrcONLY = Math.Round(LrcONLY, U.h)
+                LuH = Math.Round(LuH, U.h)
+                LuV = Math.Round(LuV, U.h)
 
-                BelledDiam = Math.Round(BelledDiam, U.rL)
-                BelledHeight = Math.Round(BelledHeight, U.rL)
-                BelledTbase = Math.Round(BelledTbase, U.rL)
+                BelledDiam = Math.Round(BelledDiam, U.h)
+                BelledHeight = Math.Round(BelledHeight, U.h)
+                BelledTbase = Math.Round(BelledTbase, U.h)
 
-                S = Math.Round(S, U.rL)
-                ShaftGroutDiameter = Math.Round(ShaftGroutDiameter, U.rDx)
+                S = Math.Round(S, U.h)
+                ShaftGroutDiameter = Math.Round(ShaftGroutDiameter, U.j)
                 EA = Math.Round(EA, U.rF)
                 ' Math.Round accepts 0 to 15 digits, so the product U.rE * U.rI must stay in that
                 ' range. This call is outside the Try.
-                EI = Math.Round(EI, U.rE * U.rI)
+                EI = Math.Round(EI, U.ModulusDigits * U.r)
 
                 Try
                     PileWeight = Math.Round(PileWeight, U.rF)
@@ -107,7 +107,7 @@ Partial Module MOD_Helical
                 End Try
 
                 For Each CCF As MOD_PileFins.PileFinArrangement In MyFins
-                    CCF.LSTART = Math.Round(CCF.LSTART, U.rL)
+                    CCF.LSTART = Math.Round(CCF.LSTART, U.h)
                 Next
 
             End If

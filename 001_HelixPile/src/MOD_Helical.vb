@@ -626,7 +626,7 @@ Partial Module MOD_Helical
         ' index into UnitConvert.
         If MyU = 1 Then Exit Sub 'no unit conversion is needed
         'convert units
-        Dim MyConvertor As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
+        Dim MyConvertor As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
         For K = 0 To ModMain.HelicalAnchors.GetUpperBound(0)
             ' ModMain.HelicalAnchors sets this bound as well. ModifyUnits runs once per entry
             ' after the defaults loop, so QuT, E and InitialOffset are converted along with the

@@ -431,15 +431,15 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Settlement_Ymax = 5.0 * ModMain.UnitConvert(1).Dx / ModMain.UnitConvert(MyI.UnitSystem - 1).Dx
                 ' Clim1 and Clim2 are stresses and are scaled by the S ratio. With a ratio of 2.5,
                 ' Clim1 goes from 1.0 to 2.5 and Clim2 from 2.0 to 5.0.
-                MyTB.Clim1 *= (ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S)
-                MyTB.Clim2 *= (ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S)
+                MyTB.Clim1 *= (ModMain.UnitConvert(1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus)
+                MyTB.Clim2 *= (ModMain.UnitConvert(1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus)
                 ' Only Clim1 and Clim2 are rounded here, to 3 decimals. Settlement_Ymax and
                 ' Pressure keep full precision.
                 MyTB.Clim1 = Math.Round(MyTB.Clim1, 3)
                 MyTB.Clim2 = Math.Round(MyTB.Clim2, 3)
                 ' Pressure carries an extra 0.001 on top of the S ratio. With equal S factors,
                 ' 20.0 becomes 0.02.
-                MyTB.Pressure *= (0.001 * ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S)
+                MyTB.Pressure *= (0.001 * ModMain.UnitConvert(1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus)
 
             End If
 
@@ -708,20 +708,20 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' run exactly once per change of units. For example, a U.L of 0.5 turns DeltaDepth 1.0
         ''' into 0.5, and a second call would give 0.25.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
 
             ' TorqueRating is scaled by U.M. Stress limits use U.S, depths use U.L, and the
             ' settlement displacement uses U.Dx, matching the factor types used in the
             ' constructor.
-            TorqueRating *= U.M
+            TorqueRating *= U.Moment
 
             MyTB.aC1 = 0.8
             MyTB.aC2 = 0.5
 
-            MyTB.Clim1 *= U.S
-            MyTB.Clim2 *= U.S
+            MyTB.Clim1 *= U.SectionModulus
+            MyTB.Clim2 *= U.SectionModulus
 
-            LimitSVE *= U.S
+            LimitSVE *= U.SectionModulus
 
             DeltaDepth *= U.L
             MaxDepth *= U.L
@@ -734,10 +734,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' after scaling.
             If DoRound = True Then
                 TorqueRating = Math.Round(TorqueRating, U.rF)
-                DeltaDepth = Math.Round(DeltaDepth, U.rL)
-                MaxDepth = Math.Round(MaxDepth, U.rL)
-                Settlement_Ymax = Math.Round(Settlement_Ymax, U.rDx)
-                PlugDepthUser = Math.Round(PlugDepthUser, U.rL)
+                DeltaDepth = Math.Round(DeltaDepth, U.h)
+                MaxDepth = Math.Round(MaxDepth, U.h)
+                Settlement_Ymax = Math.Round(Settlement_Ymax, U.j)
+                PlugDepthUser = Math.Round(PlugDepthUser, U.h)
             End If
             ' Nested settings convert themselves with the same U and DoRound. They are skipped
             ' when Nothing, for example LateralAssume after the parameterless constructor.

@@ -645,7 +645,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                         ' 1).S, rounded to RoundF + 1 digits.
                         Dim muls As Double = 1.12
                         If MOD_3D_Project.GeneralInfo.UnitSystem = 2 Then muls = 56.2
-                        If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                        If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).SectionModulus, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                         S(1, L) = muls & MOD_3D_Project.GeneralInfo.UnitS & "/(Su or c')"
 
                     Case = 3
@@ -840,7 +840,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA
                     Dim muls As Double = 1.12
                     If MOD_3D_Project.GeneralInfo.UnitSystem = 2 Then muls = 56.2
-                    If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                    If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).SectionModulus, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                     S(1, L) = muls & MOD_3D_Project.GeneralInfo.UnitS & "/(Su or c')"
 
                 Case = 3

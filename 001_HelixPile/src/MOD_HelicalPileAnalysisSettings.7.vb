@@ -555,7 +555,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' happens only after scaling, to the matching decimals. Arrays that are Nothing are
         ''' skipped.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
 
             If DX IsNot Nothing Then
                 For i As Integer = 0 To DX.GetUpperBound(0)
@@ -564,7 +564,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If DoRound Then
                     For i As Integer = 0 To DX.GetUpperBound(0)
 
-                        DX(i) = Math.Round(DX(i), U.rDx)
+                        DX(i) = Math.Round(DX(i), U.j)
 
                     Next
                 End If
@@ -576,7 +576,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Next
                 If DoRound Then
                     For i As Integer = 0 To PYmult.GetUpperBound(0)
-                        PYmult(i).D = Math.Round(PYmult(i).D, U.rL)
+                        PYmult(i).D = Math.Round(PYmult(i).D, U.h)
                     Next
                 End If
             End If

@@ -119,7 +119,7 @@ Partial Module MOD_Helical
             T(1) = New TorqueFactorProfile
             T(1).SetDefaultUserLargeDiameter()
             If MyI.UnitSystem > 1 Then
-                Dim U As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
+                Dim U As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
                 T(0).ModifyUnits(U, True)
                 T(1).ModifyUnits(U, True)
             End If
@@ -175,7 +175,7 @@ Partial Module MOD_Helical
         ''' of length. With U.L = 2, a factor of 10 becomes 5. Rounding uses U.rDx and U.rL as the
         ''' decimal places.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             If DIAM Is Nothing Then
                 Exit Sub
             End If
@@ -188,8 +188,8 @@ Partial Module MOD_Helical
             Next i
             If DoRound Then
                 For i = 0 To N
-                    DIAM(i) = Math.Round(DIAM(i), U.rDx)
-                    FACTOR(i) = Math.Round(FACTOR(i), U.rL)
+                    DIAM(i) = Math.Round(DIAM(i), U.j)
+                    FACTOR(i) = Math.Round(FACTOR(i), U.h)
                 Next i
             End If
         End Sub
@@ -415,14 +415,14 @@ Partial Module MOD_Helical
                         ' read. UnitSystem must come before the plates, or the comparison uses the
                         ' previous MyU.
                         If MyU <> MyUnits Then
-                            Dim U As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(MyUnits - 1))
+                            Dim U As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(MyUnits - 1))
                             HP.ModifyUnits(U, True)
                         End If
                         PL.Add(HP)
                 End Select
             Next C
         End Sub
-        Public Sub ModifyUnits(ByRef Utemp As ModMain.UnitConversion, DoRound As Boolean, ByRef MyUnits As Integer)
+        Public Sub ModifyUnits(ByRef Utemp As UnitConversions.UnitConversion, DoRound As Boolean, ByRef MyUnits As Integer)
             ' MyU is set to the target system, so a later ReadFromXML or save reports the
             ' converted units.
             MyU = MyUnits

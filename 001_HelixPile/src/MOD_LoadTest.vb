@@ -268,19 +268,19 @@ MyErr:
         ''' Scaling is applied on every call, so calling twice applies the factors twice. Rounding
         ''' happens after scaling: 12.345 with F=2 and rF=1 gives 24.7.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             If PY.P IsNot Nothing Then
                 Dim UB As Integer
                 Dim i As Integer
                 UB = PY.P.GetUpperBound(0)
                 For i = 0 To UB
-                    PY.P(i) *= U.F
+                    PY.P(i) *= U.PoissonRatio
                     PY.y(i) *= U.Dx
                 Next
                 If DoRound Then
                     For i = 0 To PY.P.GetUpperBound(0)
                         PY.P(i) = Math.Round(PY.P(i), U.rF)
-                        PY.y(i) = Math.Round(PY.y(i), U.rDx)
+                        PY.y(i) = Math.Round(PY.y(i), U.j)
                     Next
                 End If
             End If

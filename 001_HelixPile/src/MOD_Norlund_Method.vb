@@ -302,7 +302,7 @@ Module MOD_Norlund_Method
             Dim CuAD As Double = Cu
             If Cu > 100 Then Cu = Cu
             If MyI.UnitSystem > 1 Then
-                CuAD = CuAD * UnitConvert(MyI.UnitSystem - 1).S / UnitConvert(0).S
+                CuAD = CuAD * UnitConvert(MyI.UnitSystem - 1).SectionModulus / UnitConvert(0).SectionModulus
             End If
             Select Case PILE_MAT
                 ' Materials 1 and 3, and any code not listed, leave LOW_D and HIGH_D at 0, so the
@@ -327,7 +327,7 @@ Module MOD_Norlund_Method
                 DD = Find_VALinBetweenX(LbyD, 10, LOW_D, 40, HIGH_D)
             End If
             If MyI.UnitSystem > 1 Then
-                Return DD * UnitConvert(0).S / UnitConvert(MyI.UnitSystem - 1).S
+                Return DD * UnitConvert(0).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
             End If
             Return DD
         End Function

@@ -90,7 +90,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 2
                         Dim CHyperbolic As Double = 1.12
                         If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then CHyperbolic = 56.2
-                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then CHyperbolic = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then CHyperbolic = Math.Round(56.2 * UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                         .Add_SimpleText("Alternative FHWA GEC 4 approach assumed, with hyperbolic method where:")
                         .Add_TwoParameterFraction(GREEK_ALPHA, "c.Hyperbolic", CHyperbolic & MOD_3D_Project.GeneralInfo().UnitS, "", "c or S", "u", " adhesion factor, per FHWA GEC 4", " ")
                         .Add_SimpleText("But maximum factor is limited to 3.5")

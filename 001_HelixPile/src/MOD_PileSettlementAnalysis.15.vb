@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_SimpleText("Texas DOT methods used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            Dim ConversionLengthEngSI As UnitConversions.UnitConversion = New UnitConversions.UnitConversion
             ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             ' Only augered-grout installs pass False as grav; every other install method passes
             ' True.
@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Continue For
                 End If
 
-                STRP.tf_shaft(i) = TXDOTpileCap.SideShearULT(STRP.SL(i), sptValue, ConversionLengthEngSI.S, grav, STRP.myXML(i))
+                STRP.tf_shaft(i) = TXDOTpileCap.SideShearULT(STRP.SL(i), sptValue, ConversionLengthEngSI.SectionModulus, grav, STRP.myXML(i))
                 STRP.tf_shaftForTorque(i) = STRP.tf_shaft(i)
                 STRP.tf_cylinder(i) = STRP.tf_shaft(i)
             Next i
@@ -64,7 +64,7 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            Dim ConversionLengthEngSI As UnitConversions.UnitConversion = New UnitConversions.UnitConversion
             ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             Dim grav As Boolean = True
             If HP.PileInstallMethod = PileInstallType.Augered_grout Then grav = False
@@ -82,7 +82,7 @@ Partial Module MOD_PileSettlementAnalysis
                 RQDvalue = -1.0#
                 RQDvalue = SPT.GetRQDatDepth(th)
 
-                STRP.tf_shaft(i) = TXDOTpileCap.SideShearULT_Salman(STRP.SL(i), sptValue, ConversionLengthEngSI.S, grav, STRP.myXML(i), RQDvalue, HA.ForceHardShale)
+                STRP.tf_shaft(i) = TXDOTpileCap.SideShearULT_Salman(STRP.SL(i), sptValue, ConversionLengthEngSI.SectionModulus, grav, STRP.myXML(i), RQDvalue, HA.ForceHardShale)
                 STRP.tf_shaftForTorque(i) = STRP.tf_shaft(i)
                 STRP.tf_cylinder(i) = STRP.tf_shaft(i)
             Next i
@@ -111,7 +111,7 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            Dim ConversionLengthEngSI As UnitConversions.UnitConversion = New UnitConversions.UnitConversion
             ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             Dim grav As Boolean = True
             If HP.PileInstallMethod = PileInstallType.Augered_grout Then grav = False
@@ -131,7 +131,7 @@ Partial Module MOD_PileSettlementAnalysis
                 RQDvalue = SPT.GetRQDatDepth(th)
                 RECvalue = SPT.GetRECatDepth(th)
 
-                Ult_shear_tempResult = TXDOTpileCap.SideShearULT_Salman2024(STRP.SL(i), sptValue, ConversionLengthEngSI.S, grav, STRP.myXML(i), RQDvalue, RECvalue, HA.SalmanUseRockQU, DS.ProjectInfo, HA.SalmanDontLimitTCPto2INCH)
+                Ult_shear_tempResult = TXDOTpileCap.SideShearULT_Salman2024(STRP.SL(i), sptValue, ConversionLengthEngSI.SectionModulus, grav, STRP.myXML(i), RQDvalue, RECvalue, HA.SalmanUseRockQU, DS.ProjectInfo, HA.SalmanDontLimitTCPto2INCH)
                 ' A negative result leaves tf_shaft at its earlier value. The torque and cylinder
                 ' arrays are still copied from tf_shaft, so they take that earlier value too.
                 If Ult_shear_tempResult >= 0.0# Then

@@ -511,10 +511,10 @@ Partial Module MOD_PileSettlementAnalysis
             FINALOSS *= Max(timeDes, 0.0#)
             FINALOSS *= 0.1   'mm to cm
 
-            If MyI.UnitSystem = ModMain.UnitConversion.enumUnitSystem.SI Then
+            If MyI.UnitSystem = UnitConversions.UnitConversion.enumUnitSystem.SI Then
             Else
                 ' Only non-SI projects convert from cm; SI returns cm as is.
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(1), UnitConvert(MyI.UnitSystem - 1))
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(1), UnitConvert(MyI.UnitSystem - 1))
                 FINALOSS *= (UC.Dx)
             End If
             Return FINALOSS

@@ -5,7 +5,7 @@ Module MOD_Pile_CFA
             Dim Pa As Double = 2.12
             ' Pa is given in unit system 1 and rescaled by the ratio of stress factors for any
             ' other system, so Su must be in the project's stress units.
-            If MyI.UnitSystem <> 1 Then Pa = Pa * UnitConvert(0).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem <> 1 Then Pa = Pa * UnitConvert(0).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
             Return FHWA_adhesion_alpha(Su, Pa)
         End Function
         ''' <summary>
@@ -30,7 +30,7 @@ Module MOD_Pile_CFA
             Dim Pa As Double = 101.0#
             ' The base here is unit system 2, not system 1 as in the adhesion routine, so
             ' UnitConvert(1) is the reference.
-            If MyI.UnitSystem <> 2 Then Pa = Pa * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem <> 2 Then Pa = Pa * UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
             Return FHWA_Nc(EsAVE, SuAVE, RAT_LbyD, Pa)
         End Function
         Public Function FHWA_Nc(ByRef EsAVE As Double, ByRef SuAVE As Double, ByRef RAT_LbyD As Double, ByRef Pa As Double) As Double
@@ -93,7 +93,7 @@ Module MOD_Pile_CFA
                 mZ = MyDepth * 0.3048
                 Bmax = 4
             End If
-            If MyI.UnitSystem > 2 Then Bmax = Bmax * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem > 2 Then Bmax = Bmax * UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
             FHWA_BsandsSilts_Alt = FHWA_BsandsSilts_Alt(MySL, mZ)
             ' This caps beta times MySVE at Bmax: beta 1.0 at MySVE 250 drops to 0.8. A MySVE of
             ' zero never trips the cap.
@@ -140,7 +140,7 @@ Module MOD_Pile_CFA
             If MyI.UnitSystem > 1 Then
                 ' Constants are in system 1 units and are scaled together after the grading
                 ' adjustments.
-                Dim r As Double = UnitConvert(0).S / UnitConvert(MyI.UnitSystem - 1).S
+                Dim r As Double = UnitConvert(0).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
                 b = b * r : c = c * r : a = a * r
             End If
             Return Math.Min(b * n60_1 + a, c)
@@ -164,7 +164,7 @@ Module MOD_Pile_CFA
             End If
 
             If MyI.UnitSystem > 1 Then
-                Dim r As Double = UnitConvert(0).S / UnitConvert(MyI.UnitSystem - 1).S
+                Dim r As Double = UnitConvert(0).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
                 b = b * r : c = c * r : a = a * r
             End If
 

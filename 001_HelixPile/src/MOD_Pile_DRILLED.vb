@@ -53,7 +53,7 @@ Module MOD_Pile_DRILLED
             ' the ratio of UnitConvert stress factors so that Su/Pa stays dimensionless.
             Dim Pa As Double = 100.0
             If MyI.UnitSystem <> 2 Then
-                Pa *= (UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S)
+                Pa *= (UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus)
             End If
 
             Return FHWA_adhesion_alpha(Su, Pa)
@@ -94,7 +94,7 @@ Module MOD_Pile_DRILLED
 
             Dim Pa As Double = 100.0
             If MyI.UnitSystem <> 2 Then
-                Pa *= (UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S)
+                Pa *= (UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus)
             End If
 
             Return FHWA_Nc(EsAVE, SuAVE, RAT_LbyD, Pa)
@@ -143,7 +143,7 @@ Module MOD_Pile_DRILLED
             Dim fsn As Double
             qp = 100.0
             If MyI.UnitSystem <> 2 Then
-                qp *= (UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S)
+                qp *= (UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus)
             End If
             ' fsn = Pa x C x sqrt(qu/Pa). Example in system 2: C = 0.65 and qu = 2500 give
             ' sqrt(25) = 5, so fsn = 325.
@@ -230,8 +230,8 @@ Module MOD_Pile_DRILLED
             Pa = 2.166
             gammaW = 150.0
             If MyI.UnitSystem > 1 Then
-                Pa *= UnitConvert(0).S / UnitConvert(1).S
-                gammaW *= UnitConvert(0).g / UnitConvert(1).g
+                Pa *= UnitConvert(0).SectionModulus / UnitConvert(1).SectionModulus
+                gammaW *= UnitConvert(0).Gravity / UnitConvert(1).Gravity
             End If
 
             ' The result is 0.65 x unit weight x capped depth / Pa, times ConvG. Example in system
@@ -255,7 +255,7 @@ Module MOD_Pile_DRILLED
 
             Qa = qU
             If MyI.UnitSystem <> 2 Then
-                Qa *= UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                Qa *= UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
             End If
             ' qu is taken in unit system 2, divided by 1000, and capped at 5 before the Hu and bu
             ' fits are evaluated. Ra is capped at 0.5.
@@ -310,7 +310,7 @@ Module MOD_Pile_DRILLED
             If MyI.UnitSystem = 1 Then
                 Return 80.0
             Else
-                Return 80.0 * ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1)).S
+                Return 80.0 * ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1)).SectionModulus
             End If
         End Function
         Public Function FHWA_1999_TipResistanceSPT(ByRef n60 As Double,
@@ -396,11 +396,11 @@ Module MOD_Pile_DRILLED
             ' Stresses are moved into unit system 1 so the 2.12 reference applies. ConvF =
             ' 1/ConvU.S then returns the result to project units.
             If MyI.UnitSystem > 1 Then
-                Dim ConvU As ModMain.UnitConversion
+                Dim ConvU As UnitConversions.UnitConversion
                 ConvU = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
-                ConvF = 1 / ConvU.S
-                fcRock *= ConvU.fc
-                quRock *= ConvU.S
+                ConvF = 1 / ConvU.SectionModulus
+                fcRock *= ConvU.DensityFactor
+                quRock *= ConvU.SectionModulus
 
             End If
 

@@ -258,13 +258,13 @@ Module MOD_Pile_Settlement_Acceptance
                 Me.MaxNetSettlement *= CF1
                 ' mSlope gets the length ratio times the ratio of the S factors between the same
                 ' two unit sets.
-                Me.mSlope *= CF1 * UnitConvert(0).S / UnitConvert(MyU - 1).S
+                Me.mSlope *= CF1 * UnitConvert(0).SectionModulus / UnitConvert(MyU - 1).SectionModulus
             End If
         End Sub
         ''' <summary>
         ''' Only the fixed offset a is scaled here. MaxNetSettlement and mSlope are left unchanged.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef Utemp As ModMain.UnitConversion)
+        Public Sub ModifyUnits(ByRef Utemp As UnitConversions.UnitConversion)
             Me.a *= Utemp.Dx
         End Sub
         Public Function ReturnYatP(ByRef P As Double, ByRef Dp As Double, ByRef Ds As Double, ByRef Kpile As Double,

@@ -34,7 +34,7 @@ Module MOD_SPT
                 Lamda = 6.2 'SI units
             End If
 
-            If MyI.UnitSystem > 2 Then Lamda = 6.2 * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+            If MyI.UnitSystem > 2 Then Lamda = 6.2 * UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
 
             Dim i As Integer = 0
             Lamda_Ave(i) = 12
@@ -72,12 +72,12 @@ Module MOD_SPT
         ''' Only the stress-bearing values are scaled; the Lamda_Ave, Lamda_Low and Lamda_High
         ''' factors are unitless.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion)
-            Lamda *= U.S
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion)
+            Lamda *= U.SectionModulus
             If Qmax IsNot Nothing Then
                 If Qmax.Count > 0 Then
                     For i = 0 To Qmax.GetUpperBound(0)
-                        Qmax(i) *= U.S
+                        Qmax(i) *= U.SectionModulus
                     Next
                 End If
             End If
@@ -416,7 +416,7 @@ Module MOD_SPT
         ''' <summary>
         ''' Z is always rounded to 3 decimals, while elevations use the unit's own precision U.rL.
         ''' </summary>
-        Public Sub ConvertUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ConvertUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Dim i As Integer
             TopEL *= U.L
             WaterEL *= U.L
@@ -432,8 +432,8 @@ Module MOD_SPT
                 End If
             End If
             If DoRound Then
-                TopEL = Math.Round(TopEL, U.rL)
-                WaterEL = Math.Round(WaterEL, U.rL)
+                TopEL = Math.Round(TopEL, U.h)
+                WaterEL = Math.Round(WaterEL, U.h)
             End If
         End Sub
 
@@ -1053,7 +1053,7 @@ L0:
                             ' The reference value 100 is used directly in unit system 2 and scaled
                             ' by the UnitConvert stress ratio for any other system.
                             If MyI.UnitSystem <> 2 Then
-                                Temp2 = Temp2 * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
+                                Temp2 = Temp2 * UnitConvert(1).SectionModulus / UnitConvert(MyI.UnitSystem - 1).SectionModulus
                             End If
 
                             Dim N60corr As Double = MODsoils.Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, Temp2, MyXL)

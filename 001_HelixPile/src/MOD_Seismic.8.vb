@@ -267,7 +267,7 @@ Partial Module MOD_Seismic
             'first convert to metric
             With ModMain.DetermineUnitConvertor(MyI.UnitSystem, 2)
                 E = E * .E
-                GammaBulk = GammaBulk * .g
+                GammaBulk = GammaBulk * .Gravity
             End With
             E = E * 1000.0   'to kPa from MPa
             GammaBulk = GammaBulk * 101.4
@@ -299,7 +299,7 @@ Partial Module MOD_Seismic
             'first convert to metric
             With ModMain.DetermineUnitConvertor(MyI.UnitSystem, 2)
                 E = E * .E
-                GammaBulk = GammaBulk * .g
+                GammaBulk = GammaBulk * .Gravity
             End With
             E = E * 1000.0   'to kPa from MPa
             GammaBulk = GammaBulk * 101.4

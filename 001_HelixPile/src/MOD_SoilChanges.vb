@@ -580,18 +580,18 @@ Module MOD_SoilChanges
     ''' S / L and permeability by L. Angles, coefficients, the multiplier and drainage flags stay
     ''' unchanged. Example: VAR 0 with g = 0.5 turns 120 into 60.
     ''' </summary>
-    Public Sub ModifyUnits_SoilChange(ByRef S As SOIL_CHANGE, ByVal Utemp As ModMain.UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_SoilChange(ByRef S As SOIL_CHANGE, ByVal Utemp As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
         Dim AA As Double
 
         Select Case S.VAR
             Case Is = 0 'gamma d
-                AA = Utemp.g
+                AA = Utemp.Gravity
             Case Is = 1 'gamma his
-                AA = Utemp.g
+                AA = Utemp.Gravity
             Case Is = 2 'gamma w 
-                AA = Utemp.g
+                AA = Utemp.Gravity
             Case Is = 3 'effective cohesion"
-                AA = Utemp.S
+                AA = Utemp.SectionModulus
             Case Is = 4 'effective friction angle"
                 AA = 1
             Case Is = 5 'Cuulon Ka
@@ -601,11 +601,11 @@ Module MOD_SoilChanges
             Case Is = 7 'Stifness Multiplier
                 AA = 1
             Case Is = 8 'undrained shear
-                AA = Utemp.S
+                AA = Utemp.SectionModulus
             Case Is = 9 'Es/Eu
-                AA = Utemp.S
+                AA = Utemp.SectionModulus
             Case Is = 10 'Kwu"
-                AA = Utemp.S / Utemp.L
+                AA = Utemp.SectionModulus / Utemp.L
             Case Is = 11 'Drained
                 AA = 1
             Case Is = 12 'Undrained

@@ -8,7 +8,7 @@ Module MOD_Strands
         ''' call stores the factor actually used.
         ''' </summary>
         Public AeffectPercent As Double = 0.767
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Call MOD_Concrete.ModifyUnits_Rebar(R, U, DoRound)
         End Sub
         ''' <summary>

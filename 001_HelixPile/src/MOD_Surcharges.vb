@@ -334,7 +334,7 @@ Module MOD_Surcharges
         ''' Lengths scale by U.L and loads by U.S. Rounding to U.rL and U.rS places comes only after
         ''' every value is scaled, so no precision is lost before multiplying.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, DoRound As Boolean)
             Dim NST As Integer = Q.Count - 1
             Dim i As Integer
             X1 *= U.L
@@ -344,10 +344,10 @@ Module MOD_Surcharges
             L1 *= U.L
             L2 *= U.L
             For i = 0 To NST
-                Q(i).qX1 *= U.S
-                Q(i).qX2 *= U.S
-                Q(i).qZ1 *= U.S
-                Q(i).qZ2 *= U.S
+                Q(i).qX1 *= U.SectionModulus
+                Q(i).qX2 *= U.SectionModulus
+                Q(i).qZ1 *= U.SectionModulus
+                Q(i).qZ2 *= U.SectionModulus
                 Q(i).Z1 *= U.L
                 Q(i).Z2 *= U.L
             Next
@@ -355,22 +355,22 @@ Module MOD_Surcharges
             If DoRound = False Then Exit Sub
             ' Math.Round rounds midpoints to even by default, so 2.5 at 0 places becomes 2.
             For i = 0 To NST
-                Q(i).qX1 = Math.Round(Q(i).qX1, U.rS)
-                Q(i).qX2 = Math.Round(Q(i).qX2, U.rS)
-                Q(i).qZ1 = Math.Round(Q(i).qZ1, U.rS)
-                Q(i).qZ2 = Math.Round(Q(i).qZ2, U.rS)
+                Q(i).qX1 = Math.Round(Q(i).qX1, U.o)
+                Q(i).qX2 = Math.Round(Q(i).qX2, U.o)
+                Q(i).qZ1 = Math.Round(Q(i).qZ1, U.o)
+                Q(i).qZ2 = Math.Round(Q(i).qZ2, U.o)
 
-                Q(i).Z1 = Math.Round(Q(i).Z1, U.rL)
-                Q(i).Z2 = Math.Round(Q(i).Z2, U.rL)
+                Q(i).Z1 = Math.Round(Q(i).Z1, U.h)
+                Q(i).Z2 = Math.Round(Q(i).Z2, U.h)
             Next
-            XkeepBack = Math.Round(XkeepBack, U.rL)
+            XkeepBack = Math.Round(XkeepBack, U.h)
 
-            X1 = Math.Round(X1, U.rL)
-            X2 = Math.Round(X2, U.rL)
-            Z1 = Math.Round(Z1, U.rL)
-            Z2 = Math.Round(Z2, U.rL)
-            L1 = Math.Round(L1, U.rL)
-            L2 = Math.Round(L2, U.rL)
+            X1 = Math.Round(X1, U.h)
+            X2 = Math.Round(X2, U.h)
+            Z1 = Math.Round(Z1, U.h)
+            Z2 = Math.Round(Z2, U.h)
+            L1 = Math.Round(L1, U.h)
+            L2 = Math.Round(L2, U.h)
         End Sub
 
         ''' <summary>

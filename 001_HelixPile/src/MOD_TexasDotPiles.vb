@@ -560,10 +560,10 @@ Module MOD_TexasDotPiles
             ' MyC.g, the soil's rock Qu by MyC.S, and the result back by 1 / MyC.S. The converted
             ' soil Qu is discarded when Qu is recomputed from TCP.
             If MyI.UnitSystem > 1 Then
-                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
-                dt *= MyC.g
-                ConvRealToMetric = 1 / MyC.S
-                QuResult *= MyC.S
+                Dim MyC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                dt *= MyC.Gravity
+                ConvRealToMetric = 1 / MyC.SectionModulus
+                QuResult *= MyC.SectionModulus
             End If
             If ForceQUfromSoils = False Then
                 QuResult = Qun_FromTCP(rocktype_1, TCP, RQD_1, REC_1, MC_1, dt, MyXML)
@@ -620,10 +620,10 @@ Module MOD_TexasDotPiles
             ' Unit systems above 1 are brought to US units: unit weight by MyC.g, the soil's rock
             ' Qu by MyC.S, and the result back by 1 / MyC.S.
             If MyI.UnitSystem > 1 Then
-                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
-                dt *= MyC.g
-                ConvRealToMetric = 1 / MyC.S
-                QuResult *= MyC.S
+                Dim MyC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                dt *= MyC.Gravity
+                ConvRealToMetric = 1 / MyC.SectionModulus
+                QuResult *= MyC.SectionModulus
             End If
             If ForceQUfromSoils = False Then
                 QuResult = Qun_FromTCP(rocktype_1, TCP, RQD_1, REC_1, MC_1, dt, MyXML)

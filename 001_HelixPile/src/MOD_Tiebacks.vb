@@ -306,7 +306,7 @@ Module MOD_Tiebacks
                         Dim numerator As Double = 1.12 'Developed for 402 triaxial data with c< 200 psf
                         If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then numerator = 56.2
 
-                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
                         Cadh = numerator / c
                         Cadh = Math.Min(Cadh, 3.0#)
                         Cadh = Math.Max(Cadh, 0.25)
@@ -382,9 +382,9 @@ Module MOD_Tiebacks
                     ' The limits are given in unit-system 2 stress and rescaled for every other
                     ' system.
                     If MOD_3D_Project.GeneralInfo().UnitSystem <> 2 Then
-                        C1 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
-                        C2 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
-                        C3 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        C1 *= UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
+                        C2 *= UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
+                        C3 *= UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
                     End If
 
                     ' The factor falls from 1.1 at c = 0 to 0.8 at C1, then from 0.8 to 0.68 at
@@ -423,7 +423,7 @@ Module MOD_Tiebacks
 
                 Case Tieback.Adhesion_Mode_Oneil_Reise_Drilled_1987 'Drilled'
                     Dim atm As Double = 100.0#
-                    If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then atm *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                    If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then atm *= UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
                     Dim qu_by_pa = c / atm
                     ' 0.55 up to c/atm = 1.5, linear to 0.45 at 2.5, then 0.45; c/atm = 2 gives
                     ' 0.50.
@@ -439,8 +439,8 @@ Module MOD_Tiebacks
                     Dim pa1 = 0.5
                     Dim pa2 = 1.5
                     If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then
-                        pa1 *= UnitConvert(0).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
-                        pa2 *= UnitConvert(0).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        pa1 *= UnitConvert(0).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
+                        pa2 *= UnitConvert(0).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
                     End If
 
                     ' Linear from 1.0 at c = pa1 to 0.5 at c = pa2, clamped to that range; c
@@ -1938,7 +1938,7 @@ Module MOD_Tiebacks
                     If c > 0.0# Then
                         Dim numerator As Double = 1.12 'Developed for 402 triaxial data with c< 200 psf
                         If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then numerator = 56.2
-                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).SectionModulus / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
                         Cadh = numerator / c
                         Cadh = Math.Min(Cadh, 3.0#)
                         Cadh = Math.Max(Cadh, 0.25)

@@ -515,9 +515,9 @@ Module MOD_TimberDesign
             ' Dimensions are converted into unit system 1 so the thresholds of 12 compare in that
             ' system's length unit.
             If MyI.UnitSystem > 1 Then
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
-                Fb = Fb * UC.fc
+                Fb = Fb * UC.DensityFactor
                 DIMx *= UC.Dx
             End If
             Select Case WoodType
@@ -560,9 +560,9 @@ Module MOD_TimberDesign
             DIMx = b
             Fb = Fbo
             If MyI.UnitSystem > 1 Then
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
-                Fb = Fb * UC.fc
+                Fb = Fb * UC.DensityFactor
                 DIMx *= UC.Dx
             End If
             Select Case WoodType
@@ -602,9 +602,9 @@ Module MOD_TimberDesign
             DIMx = b
             Fb = Fbo
             If MyI.UnitSystem > 1 Then
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
-                Fb = Fb * UC.fc
+                Fb = Fb * UC.DensityFactor
                 DIMx *= UC.Dx
             End If
             Select Case WoodType
@@ -645,9 +645,9 @@ Module MOD_TimberDesign
             [DIM] = d
             Fb = Fbo * Cf
             If MyI.UnitSystem > 1 Then
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
-                Fb = Fb * UC.fc
+                Fb = Fb * UC.DensityFactor
             End If
             ' The threshold compares Fbo times Cf in unit system 1. Above it, only members 4 or
             ' less deep are reduced, to 0.85.
@@ -668,9 +668,9 @@ Module MOD_TimberDesign
             [DIM] = d
             Fb = Fco * Cf
             If MyI.UnitSystem > 1 Then
-                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
-                Fb = Fb * UC.fc
+                Fb = Fb * UC.DensityFactor
             End If
             ' Depths above 4 get 0.91 on either side of the 0.75 threshold. The threshold only
             ' changes the factor for depths of 4 or less: 1 at or below it, 0.8 above.

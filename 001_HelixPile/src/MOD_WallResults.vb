@@ -159,7 +159,7 @@ Module MOD_WallResults
         ''' Lengths scale by U.L and the tolerance by U.Dx, then are rounded to U.rL or U.rDx
         ''' digits. Calling this twice scales twice. CIRC_TOL must exist.
         ''' </summary>
-        Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Top *= U.L
             L *= U.L
             X *= U.L
@@ -167,19 +167,19 @@ Module MOD_WallResults
             ELpass *= U.L
             CIRC_TOL.TOL_MIN *= U.Dx
             If DoRound = True Then
-                Top = Math.Round(Top, U.rL)
-                L = Math.Round(L, U.rL)
-                CIRC_TOL.TOL_MIN = Math.Round(CIRC_TOL.TOL_MIN, U.rDx)
-                X = Math.Round(X, U.rL)
-                Y = Math.Round(Y, U.rL)
-                ELpass = Math.Round(ELpass, U.rL)
+                Top = Math.Round(Top, U.h)
+                L = Math.Round(L, U.h)
+                CIRC_TOL.TOL_MIN = Math.Round(CIRC_TOL.TOL_MIN, U.j)
+                X = Math.Round(X, U.h)
+                Y = Math.Round(Y, U.h)
+                ELpass = Math.Round(ELpass, U.h)
             End If
             If Not BaseFoot Is Nothing Then
                 BaseFoot.Width *= U.L
                 BaseFoot.T *= U.L
                 If DoRound = True Then
-                    BaseFoot.Width = Math.Round(BaseFoot.Width, U.rL)
-                    BaseFoot.T = Math.Round(BaseFoot.T, U.rL)
+                    BaseFoot.Width = Math.Round(BaseFoot.Width, U.h)
+                    BaseFoot.T = Math.Round(BaseFoot.T, U.h)
                 End If
             End If
         End Sub

@@ -326,7 +326,7 @@ Partial Module MOD_WavePressures
         ''' so call it once per unit change. For example, with U.L = 2, Hs 3 becomes 6 and L 100
         ''' becomes 200.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             Hdesign *= U.L
             H *= U.L
             ho *= U.L
@@ -340,15 +340,15 @@ Partial Module MOD_WavePressures
             ' Rounding to U.rL decimals happens after scaling. For example, with U.rL = 1, a
             ' scaled Hs of 9.84252 is stored as 9.8, and that lost precision stays in the field.
             If DoRound Then
-                Hdesign = Math.Round(Hdesign, U.rL)
-                H = Math.Round(H, U.rL)
-                ho = Math.Round(ho, U.rL)
-                H1_10 = Math.Round(H1_10, U.rL)
-                H1_3 = Math.Round(H1_3, U.rL)
-                Hs = Math.Round(Hs, U.rL)
-                Hsi = Math.Round(Hsi, U.rL)
-                Hmo = Math.Round(Hmo, U.rL)
-                L = Math.Round(L, U.rL)
+                Hdesign = Math.Round(Hdesign, U.h)
+                H = Math.Round(H, U.h)
+                ho = Math.Round(ho, U.h)
+                H1_10 = Math.Round(H1_10, U.h)
+                H1_3 = Math.Round(H1_3, U.h)
+                Hs = Math.Round(Hs, U.h)
+                Hsi = Math.Round(Hsi, U.h)
+                Hmo = Math.Round(Hmo, U.h)
+                L = Math.Round(L, U.h)
 
             End If
 

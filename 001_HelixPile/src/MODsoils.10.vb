@@ -478,13 +478,13 @@ Partial Module MODsoils
                 gd = 18.0 * 224.809 / 35.0
                 ' This local c is the unit converter and hides the cohesion field c until End If,
                 ' so an assignment to c inside this block would not change the soil's cohesion.
-                Dim c As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                Dim c As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                 ModifyUnits_Soil(Me, c, True)
                 ' These lines set the final unit weights. They replace both the values assigned
                 ' before ModifyUnits_Soil and whatever the conversion left in gt and gd. With
                 ' UnitSystem 2 the ratio of g values is 1, giving gt = 19.0 and gd = 18.5.
-                gt = 19.0 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
-                gd = 18.5 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
+                gt = 19.0 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
+                gd = 18.5 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
             End If
 
             'AASHTO 2012 Table C3.11.4-1 Back of the envelope values coefficient of lateral earth pressure
@@ -594,12 +594,12 @@ Partial Module MODsoils
                 gt = 21.0 * 224.809 / 35.0
                 gd = 20.0 * 224.809 / 35.0
                 ' As in the relief soil, this local c hides the cohesion field c until End If.
-                Dim c As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                Dim c As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                 ModifyUnits_Soil(Me, c, True)
                 ' With UnitSystem 2 the g ratio is 1, giving gt = 21.0 and gd = 20.0. These
                 ' replace the values set before and during the conversion.
-                gt = 21.0 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
-                gd = 20.0 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
+                gt = 21.0 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
+                gd = 20.0 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
             End If
 
         End Sub
@@ -696,12 +696,12 @@ Partial Module MODsoils
                 gt = 19.0 * 224.809 / 35.0
                 gd = 18.0 * 224.809 / 35.0
                 ' As in the relief soil, this local c hides the cohesion field c until End If.
-                Dim c As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                Dim c As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                 ModifyUnits_Soil(Me, c, True)
                 ' With UnitSystem 2 the g ratio is 1, giving gt = 19.0 and gd = 18.5. These
                 ' replace the values set before and during the conversion.
-                gt = 19.0 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
-                gd = 18.5 * UnitConvert(1).g / UnitConvert(MyI.UnitSystem - 1).g
+                gt = 19.0 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
+                gd = 18.5 * UnitConvert(1).Gravity / UnitConvert(MyI.UnitSystem - 1).Gravity
             End If
 
         End Sub

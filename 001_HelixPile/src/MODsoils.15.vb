@@ -18,7 +18,7 @@ Partial Module MODsoils
             Dim ShowMessages As Boolean = False
             ' TempU is assigned only inside a case. In the imported range it is assigned only when
             ' the project does not use system 2.
-            Dim TempU As ModMain.UnitConversion
+            Dim TempU As UnitConversions.UnitConversion
             '
             ' Default Units: kN/m3, kN/m3, deg, kN/m2, kN/m2, kN/m2, , kN/m2,  
             '       m2/s, m2/s, , ,%, % ,      , , , , m/m,       ,       , , deg
@@ -40,17 +40,17 @@ Partial Module MODsoils
                     nOCR = 0.75
                     v = 0.35
                     rEur = 4.5
-                    gd = Math.Round(14.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(14.0# * TempU.Gravity, TempU.k)
                     ' gd and gt use the same weight factor and rounding. The cases that write gt =
                     ' gd copy the already rounded value.
-                    gt = Math.Round(16.0# * TempU.g, TempU.rg)
-                    Su = Math.Round(20.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(100.0# * TempU.S, TempU.rS)
-                    E = Math.Round(2500.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(6000 * TempU.S, TempU.rS)
+                    gt = Math.Round(16.0# * TempU.Gravity, TempU.k)
+                    Su = Math.Round(20.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(100.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(2500.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(6000 * TempU.SectionModulus, TempU.o)
                     ' Eoed reads both E and OCR, so it must come after both are set. With OCR 1.2
                     ' the factor OCR^0.6 is about 1.116.
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     ' In every fixed case KnownSoilType is written back as the same number that
@@ -70,7 +70,7 @@ Partial Module MODsoils
                     g70 = 0.0012
                     PYmodel = 6
                     e50 = 0.04
-                    Bond = Math.Round(5.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(5.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 2 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 2
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -83,13 +83,13 @@ Partial Module MODsoils
                     nOCR = 0.75
                     v = 0.35
                     rEur = 4.0#
-                    gd = Math.Round(95.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(100.0# * TempU.g, TempU.rg)
-                    Su = Math.Round(400.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(250.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(600.0# * TempU.S, TempU.rS)
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    gd = Math.Round(95.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(100.0# * TempU.Gravity, TempU.k)
+                    Su = Math.Round(400.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(250.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(600.0# * TempU.SectionModulus, TempU.o)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 2
@@ -109,7 +109,7 @@ Partial Module MODsoils
                     g70 = 0.0015
                     PYmodel = 6
                     e50 = 0.04
-                    Bond = Math.Round(1.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(1.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 1
                     ' 1 =Compton Clay-Shale
@@ -124,11 +124,11 @@ Partial Module MODsoils
                     c = 0.0#
                     OCR = 1.0
                     nOCR = 0.8
-                    gd = Math.Round(117.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(117.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(1000.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(575.0# * TempU.E, TempU.rE)
+                    Su = Math.Round(1000.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(575.0# * TempU.E, TempU.ModulusDigits)
                     ' Go is assigned again further down in this case, and that later assignment is
                     ' the one kept.
                     Go = 2000.0#
@@ -138,7 +138,7 @@ Partial Module MODsoils
                     ' OCR is assigned a second time here, and the Eoed on the next line uses this
                     ' 1.1. That gives a factor of 1.1^0.6, about 1.059.
                     OCR = 1.1
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     m = 0.8
                     v = 0.2
                     rEur = 5.0#
@@ -155,10 +155,10 @@ Partial Module MODsoils
                     g70 = 0.001
                     ' This replaces the 2000 set earlier, so Go leaves this case as 1200 times
                     ' TempU.S, rounded to TempU.rS digits.
-                    Go = Math.Round(1200.0# * TempU.S, TempU.rS)
+                    Go = Math.Round(1200.0# * TempU.SectionModulus, TempU.o)
                     PYmodel = 6
                     e50 = 0.02
-                    Bond = Math.Round(5.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(5.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 7
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -168,18 +168,18 @@ Partial Module MODsoils
                     FRpeak = 21.5
                     SetAsCohesive = True
                     nOCR = 0.8
-                    gd = Math.Round(120.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(120.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    c = Math.Round(200 * TempU.c, TempU.rc)
-                    Su = Math.Round(3000 * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(575.0# * TempU.E, TempU.rE)
+                    c = Math.Round(200 * TempU.CohesionCoefficient, TempU.p)
+                    Su = Math.Round(3000 * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(575.0# * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 7
                     ' OCR is set before Eoed reads it. With OCR 3 the factor 3^0.6 is about 1.933.
                     OCR = 3
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     m = 0.8
                     v = 0.2
                     rEur = 5.0#
@@ -192,11 +192,11 @@ Partial Module MODsoils
                     Kx = Math.Round(4.52755905511811E-08 * TempU.L, 10)
                     Kz = Math.Round(1.3349737532808398E-08 * TempU.L, 10)
                     Cv = Math.Round(0.72744768 * TempU.L ^ 2, 4)
-                    Go = Math.Round(1000.0# * TempU.S, TempU.rS)
+                    Go = Math.Round(1000.0# * TempU.SectionModulus, TempU.o)
                     g70 = 0.0006
                     PYmodel = 4
                     e50 = 0.001
-                    Bond = Math.Round(10.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(10.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 8
                     TempU = ModMain.DetermineUnitConvertor(2, MyI.UnitSystem)
@@ -209,15 +209,15 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.25
                     rEur = 7.0#
-                    gd = Math.Round(20.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(20.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    c = Math.Round(5 * TempU.c, TempU.rc)
-                    Su = Math.Round(150.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(100.0# * TempU.S, TempU.rS)
-                    E = Math.Round(45000.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(50000 * TempU.S, TempU.rS)
+                    c = Math.Round(5 * TempU.CohesionCoefficient, TempU.p)
+                    Su = Math.Round(150.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(100.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(45000.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(50000 * TempU.SectionModulus, TempU.o)
                     ' With OCR 5 the factor 5^0.6 is about 2.627.
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     m = 0.8
                     SoilType = 1
                     Model = 1
@@ -234,7 +234,7 @@ Partial Module MODsoils
                     g70 = 0.0008
                     PYmodel = 4
                     e50 = 0.001
-                    Bond = Math.Round(80.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(80.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 2 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 9
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -247,14 +247,14 @@ Partial Module MODsoils
                     nOCR = 0.75
                     v = 0.25
                     rEur = 4.5
-                    gd = Math.Round(107.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(107.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(600.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(138.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(500.0# * TempU.S, TempU.rS)
+                    Su = Math.Round(600.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(138.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(500.0# * TempU.SectionModulus, TempU.o)
                     m = 1.0#
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 9
@@ -270,7 +270,7 @@ Partial Module MODsoils
                     g70 = 0.0012
                     PYmodel = 6
                     e50 = 0.03
-                    Bond = Math.Round(1.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(1.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 11
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -283,15 +283,15 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.30
                     rEur = 6.0#
-                    gd = Math.Round(110.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(110.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(2000.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(800.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(2500.0# * TempU.S, TempU.rS)
+                    Su = Math.Round(2000.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(800.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(2500.0# * TempU.SectionModulus, TempU.o)
                     ' This case uses the square root of OCR rather than the 0.6 power. With OCR 5
                     ' that is about 2.236. Cases 5, 13 and 14 also use 0.5, and case 6 uses 0.55.
-                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.ModulusDigits)
                     m = 0.7
                     SoilType = 1
                     Model = 1
@@ -308,7 +308,7 @@ Partial Module MODsoils
                     g70 = 0.0007000000000000001
                     PYmodel = 4
                     e50 = 0.001
-                    Bond = Math.Round(7.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(7.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 12
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -321,13 +321,13 @@ Partial Module MODsoils
                     nOCR = 0.75
                     v = 0.25
                     rEur = 5.0#
-                    gd = Math.Round(115.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(115.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(1200.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(600.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(2000.0# * TempU.S, TempU.rS)
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Su = Math.Round(1200.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(600.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(2000.0# * TempU.SectionModulus, TempU.o)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     m = 0.7
                     SoilType = 1
                     Model = 1
@@ -344,7 +344,7 @@ Partial Module MODsoils
                     g70 = 0.0008
                     PYmodel = 4
                     e50 = 0.003
-                    Bond = Math.Round(2.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(2.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 13
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -359,14 +359,14 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.30
                     rEur = 6.0#
-                    gd = Math.Round(125.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(125.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    c = Math.Round(300.0# * TempU.c, TempU.rc)
-                    Su = Math.Round(3000.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(1200.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(3500.0# * TempU.S, TempU.rS)
-                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.rE)
+                    c = Math.Round(300.0# * TempU.CohesionCoefficient, TempU.p)
+                    Su = Math.Round(3000.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(1200.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(3500.0# * TempU.SectionModulus, TempU.o)
+                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.ModulusDigits)
                     m = 0.4
                     SoilType = 0
                     Model = 1
@@ -385,8 +385,8 @@ Partial Module MODsoils
                     ' With PYmodel 1 the case sets kReese rather than e50. kReese is scaled by
                     ' TempU.Fsub and rounded to TempU.rS digits. The cases using PYmodel 4 or 6
                     ' set e50 instead.
-                    kReese = Math.Round(80.0# * TempU.Fsub, TempU.rS)
-                    Bond = Math.Round(60.0# * TempU.PR, TempU.rfc)
+                    kReese = Math.Round(80.0# * TempU.FrictionFactor, TempU.o)
+                    Bond = Math.Round(60.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case 10
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -401,16 +401,16 @@ Partial Module MODsoils
                     rEur = 3.0#
                     ' Bond is assigned again later in this case with the same value, so the later
                     ' line is the one that counts.
-                    Bond = Math.Round(40.0# * TempU.PR, TempU.rfc)
-                    gd = Math.Round(130.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(135.0# * TempU.g, TempU.rg)
+                    Bond = Math.Round(40.0# * TempU.PressureRatio, TempU.n)
+                    gd = Math.Round(130.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(135.0# * TempU.Gravity, TempU.k)
                     Su = 0.0#
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(2931.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(5000.0# * TempU.S, TempU.rS)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(2931.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(5000.0# * TempU.SectionModulus, TempU.o)
                     ' Here Eoed does not depend on OCR. It is 0.8 times the already converted E,
                     ' rounded to TempU.rE digits.
-                    Eoed = Math.Round(E * 0.8, TempU.rE)
+                    Eoed = Math.Round(E * 0.8, TempU.ModulusDigits)
                     m = 0.5
                     SoilType = 0
                     Model = 1
@@ -426,8 +426,8 @@ Partial Module MODsoils
                     Cv = 0.0#
                     g70 = 0.0005
                     PYmodel = 1
-                    kReese = Math.Round(50.0# * TempU.Fsub, TempU.rS)
-                    Bond = Math.Round(40.0# * TempU.PR, TempU.rfc)
+                    kReese = Math.Round(50.0# * TempU.FrictionFactor, TempU.o)
+                    Bond = Math.Round(40.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 4
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -440,13 +440,13 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.35
                     rEur = 4.5
-                    gd = Math.Round(100.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(110.0# * TempU.g, TempU.rg)
-                    Su = Math.Round(500.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(300.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(800.0# * TempU.S, TempU.rS)
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    gd = Math.Round(100.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(110.0# * TempU.Gravity, TempU.k)
+                    Su = Math.Round(500.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(300.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(800.0# * TempU.SectionModulus, TempU.o)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 4
@@ -462,7 +462,7 @@ Partial Module MODsoils
                     g70 = 0.001
                     PYmodel = 6
                     e50 = 0.02
-                    Bond = Math.Round(2.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(2.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 5
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -475,14 +475,14 @@ Partial Module MODsoils
                     nOCR = 0.65
                     v = 0.3
                     rEur = 5.5
-                    gd = Math.Round(100.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(120.0# * TempU.g, TempU.rg)
-                    Su = Math.Round(2000.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(1000.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(3000.0# * TempU.S, TempU.rS)
+                    gd = Math.Round(100.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(120.0# * TempU.Gravity, TempU.k)
+                    Su = Math.Round(2000.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(1000.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(3000.0# * TempU.SectionModulus, TempU.o)
                     ' With OCR 4 the factor OCR^0.5 is exactly 2.
-                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 5
@@ -498,7 +498,7 @@ Partial Module MODsoils
                     g70 = 0.0008
                     PYmodel = 4
                     e50 = 0.001
-                    Bond = Math.Round(7.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(7.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 6 ' Lignite Clay
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -511,14 +511,14 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.3
                     rEur = 5.0#
-                    gd = Math.Round(110.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(125.0# * TempU.g, TempU.rg)
-                    Su = Math.Round(1500.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(800.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(2800.0# * TempU.S, TempU.rS)
+                    gd = Math.Round(110.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(125.0# * TempU.Gravity, TempU.k)
+                    Su = Math.Round(1500.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(800.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(2800.0# * TempU.SectionModulus, TempU.o)
                     ' With OCR 3.5 the factor OCR^0.55 is about 1.992.
-                    Eoed = Math.Round(E * OCR ^ 0.55 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.55 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 6
@@ -534,7 +534,7 @@ Partial Module MODsoils
                     g70 = 0.0009
                     PYmodel = 4
                     e50 = 0.001
-                    Bond = Math.Round(6.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(6.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 14
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -547,14 +547,14 @@ Partial Module MODsoils
                     nOCR = 0.7
                     v = 0.3
                     rEur = 6.0#
-                    gd = Math.Round(135.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(135.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    c = Math.Round(500.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(1200.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(3500.0# * TempU.S, TempU.rS)
+                    c = Math.Round(500.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(1200.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(3500.0# * TempU.SectionModulus, TempU.o)
                     ' With OCR 3 the factor OCR^0.5 is about 1.732.
-                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.5 * TempU.E, TempU.ModulusDigits)
                     m = 0.4
                     SoilType = 0
                     Model = 1
@@ -570,8 +570,8 @@ Partial Module MODsoils
                     Cv = Math.Round(0.09302400000000001 * TempU.L ^ 2, 4)
                     g70 = 0.0006
                     PYmodel = 1
-                    kReese = Math.Round(80.0# * TempU.Fsub, TempU.rS)
-                    Bond = Math.Round(60.0# * TempU.PR, TempU.rfc)
+                    kReese = Math.Round(80.0# * TempU.FrictionFactor, TempU.o)
+                    Bond = Math.Round(60.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 15
                     ' 07/23/13
@@ -588,14 +588,14 @@ Partial Module MODsoils
                     rEur = 3.0#
                     ' Bond is set again near the end of this case, and that later 40 times
                     ' TempU.PR replaces this 7.
-                    Bond = Math.Round(7.0# * TempU.PR, TempU.rfc)
-                    gd = Math.Round(115.0# * TempU.g, TempU.rg)
-                    gt = Math.Round(120.0# * TempU.g, TempU.rg)
+                    Bond = Math.Round(7.0# * TempU.PressureRatio, TempU.n)
+                    gd = Math.Round(115.0# * TempU.Gravity, TempU.k)
+                    gt = Math.Round(120.0# * TempU.Gravity, TempU.k)
                     Su = 0.0#
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(500.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(1000.0# * TempU.S, TempU.rS)
-                    Eoed = Math.Round(E * 0.8, TempU.rE)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(500.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(1000.0# * TempU.SectionModulus, TempU.o)
+                    Eoed = Math.Round(E * 0.8, TempU.ModulusDigits)
                     m = 0.5
                     SoilType = 0
                     Model = 1
@@ -611,8 +611,8 @@ Partial Module MODsoils
                     Cv = 0.0#
                     g70 = 0.0005
                     PYmodel = 1
-                    kReese = Math.Round(50.0# * TempU.Fsub, TempU.rS)
-                    Bond = Math.Round(40.0# * TempU.PR, TempU.rfc)
+                    kReese = Math.Round(50.0# * TempU.FrictionFactor, TempU.o)
+                    Bond = Math.Round(40.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 16
                     ' 10/24/15
@@ -626,14 +626,14 @@ Partial Module MODsoils
                     nOCR = 0.75
                     v = 0.25
                     rEur = 4.5
-                    gd = Math.Round(115.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(115.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(1250.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(300.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(500.0# * TempU.S, TempU.rS)
+                    Su = Math.Round(1250.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(300.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(500.0# * TempU.SectionModulus, TempU.o)
                     m = 1.0#
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 16
@@ -649,7 +649,7 @@ Partial Module MODsoils
                     g70 = 0.0012
                     PYmodel = 6
                     e50 = 0.03
-                    Bond = Math.Round(1.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(1.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 17
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -662,15 +662,15 @@ Partial Module MODsoils
                     nOCR = 0.29
                     v = 0.25
                     rEur = 5.8
-                    gd = Math.Round(115.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(115.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(3500.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(617.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(1800.0# * TempU.S, TempU.rS)
+                    Su = Math.Round(3500.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(617.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(1800.0# * TempU.SectionModulus, TempU.o)
                     m = 1.0#
                     ' With OCR 3.2 the factor OCR^0.6 is about 2.010.
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 17
@@ -686,7 +686,7 @@ Partial Module MODsoils
                     g70 = 0.0012
                     PYmodel = 4
                     e50 = 0.005
-                    Bond = Math.Round(1.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(1.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 Case Is = 18
                     TempU = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -699,15 +699,15 @@ Partial Module MODsoils
                     nOCR = 0.29
                     v = 0.25
                     rEur = 5.8
-                    gd = Math.Round(115.0# * TempU.g, TempU.rg)
+                    gd = Math.Round(115.0# * TempU.Gravity, TempU.k)
                     gt = gd
-                    Su = Math.Round(2500.0# * TempU.c, TempU.rc)
-                    Pref = Math.Round(2.0# * TempU.S, TempU.rS)
-                    E = Math.Round(617.0# * TempU.E, TempU.rE)
-                    Go = Math.Round(1800.0# * TempU.S, TempU.rS)
+                    Su = Math.Round(2500.0# * TempU.CohesionCoefficient, TempU.p)
+                    Pref = Math.Round(2.0# * TempU.SectionModulus, TempU.o)
+                    E = Math.Round(617.0# * TempU.E, TempU.ModulusDigits)
+                    Go = Math.Round(1800.0# * TempU.SectionModulus, TempU.o)
                     m = 1.0#
                     ' With OCR 2.8 the factor OCR^0.6 is about 1.855.
-                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.rE)
+                    Eoed = Math.Round(E * OCR ^ 0.6 * TempU.E, TempU.ModulusDigits)
                     SoilType = 1
                     Model = 1
                     KnownSoilType = 18
@@ -723,7 +723,7 @@ Partial Module MODsoils
                     g70 = 0.0012
                     PYmodel = 4
                     e50 = 0.005
-                    Bond = Math.Round(1.0# * TempU.PR, TempU.rfc)
+                    Bond = Math.Round(1.0# * TempU.PressureRatio, TempU.n)
                     If MyI.UnitSystem <> 1 Then Call MODsoils.ModifyUnits_Soil(Me, TempU, True)
                 ' Every type from 19 up to ASTMcode_SM inclusive is built by DingoImporter rather
                 ' than set from fixed values. None of the fixed cases falls in this range.

@@ -80,7 +80,7 @@ Partial Module MODsoils
             ' Every value above is in unit system 1. Any new assignment must stay before this
             ' block so that it is passed to the conversion.
             If MyI.UnitSystem <> 1 Then
-                Dim MyU As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
+                Dim MyU As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
 
                 MODsoils.ModifyUnits_Soil(Me, MyU, True)
             End If

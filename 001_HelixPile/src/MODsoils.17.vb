@@ -143,13 +143,13 @@ Partial Module MODsoils
         ''' Only the strengths c and Su are scaled. FR and the angle bounds are in degrees and need
         ''' no conversion. Each call scales again, so calling it twice applies the factor twice.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
-            c *= u.c
-            Su *= u.c
+        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
+            c *= u.CohesionCoefficient
+            Su *= u.CohesionCoefficient
             If DoRound = True Then
                 ' Rounds to u.rc decimal places.
-                c = System.Math.Round(c, u.rc)
-                Su = System.Math.Round(Su, u.rc)
+                c = System.Math.Round(c, u.p)
+                Su = System.Math.Round(Su, u.p)
             End If
         End Sub
         ''' <summary>

@@ -593,7 +593,7 @@ jump1:
         ' Results are in kPa. Unit system 2 returns them as is, while others are rescaled by the
         ' ratio of the UnitConvert .S factors.
         If MyU <> 2 Then
-            esoil = esoil * UnitConvert(1).S / UnitConvert(MyU - 1).S
+            esoil = esoil * UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         End If
         Soil_EST_E_RandolphNSPT = Math.Round(esoil, 1)
     End Function
@@ -602,7 +602,7 @@ jump1:
         ' For N = 20 this gives (18 + 15) · 1000 = 33,000 kPa.
         esoil = (18 + 0.75 * Nspt) * 1000
         If MyU <> 2 Then
-            esoil = esoil * UnitConvert(1).S / UnitConvert(MyU - 1).S
+            esoil = esoil * UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         End If
         Soil_EST_E_DApollonia1970 = Math.Round(esoil, 1)
     End Function
@@ -611,7 +611,7 @@ jump1:
         ' For N = 10 this gives 1.2 · 16 · 1000 = 19,200 kPa.
         esoil = (1.2 * (Nspt + 6) * 1000)   ' Kpa '[Bowles (1996) quoting Schmertmate (1970)]
         If MyU <> 2 Then
-            esoil = esoil * UnitConvert(1).S / UnitConvert(MyU - 1).S
+            esoil = esoil * UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         End If
         Soil_EST_E_BowlesSandGravel1 = Math.Round(esoil, 1)
     End Function
@@ -620,7 +620,7 @@ jump1:
         ' For N = 20 this gives 7,000 kPa, with no ×1000 factor.
         esoil = (350 * Nspt)   ' Kpa '([Bowles (1996) from Bazaraa (1969)].
         If MyU <> 2 Then
-            esoil = esoil * UnitConvert(1).S / UnitConvert(MyU - 1).S
+            esoil = esoil * UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         End If
         Soil_EST_E_Mudstone = Math.Round(esoil, 1)
     End Function
@@ -633,7 +633,7 @@ jump1:
             esoil = ((0.6 * (Nspt + 6) + 2) * 1000)
         End If
         If MyU <> 2 Then
-            esoil = esoil * UnitConvert(1).S / UnitConvert(MyU - 1).S
+            esoil = esoil * UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         End If
         Soil_EST_E_BowlesSandGravel2 = Math.Round(esoil, 1)
     End Function

@@ -24,7 +24,7 @@ Partial Module MODsoils
         '----------------------------------------------------------------------------------------------------
         ' unit conversion check
         '----------------------------------------------------------------------------------------------------
-        If MyU <> 2 Then MyVal *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then MyVal *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         '----------------------------------------------------------------------------------------------------
 
         ' finalize 
@@ -40,7 +40,7 @@ Partial Module MODsoils
         ' unit conversion check
         '----------------------------------------------------------------------------------------------------
         ' Pa 
-        If MyU <> 2 Then MyVal *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then MyVal *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         '----------------------------------------------------------------------------------------------------
 
         ' finalize 
@@ -56,7 +56,7 @@ Partial Module MODsoils
         '----------------------------------------------------------------------------------------------------
         ' unit conversion check
         '----------------------------------------------------------------------------------------------------
-        If MyU <> 2 Then MyVal *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then MyVal *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         '----------------------------------------------------------------------------------------------------
 
         ' finalize 
@@ -88,7 +88,7 @@ Partial Module MODsoils
         PR = 98.07 'KPa
         Try
             ' unit conversion
-            If MyU <> 2 Then PR *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+            If MyU <> 2 Then PR *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
             ' Example in system 2: qC 10000, SVE 100 gives 68*(log10(10000/99.03) - 1) = 68.3 %.
             ' PR is rescaled first so that qC, SVE and PR share one unit system.
             MyVal = 68.0 * (Math.Log10((qC / Math.Sqrt(PR * SVE))) - 1)
@@ -114,8 +114,8 @@ Partial Module MODsoils
         If MyU > 1 Then
             MinSu = 10.0
             PA = 101.3
-            MinSu *= UnitConvert(1).c / UnitConvert(MyU - 1).c
-            PA *= UnitConvert(1).c / UnitConvert(MyU - 1).c
+            MinSu *= UnitConvert(1).CohesionCoefficient / UnitConvert(MyU - 1).CohesionCoefficient
+            PA *= UnitConvert(1).CohesionCoefficient / UnitConvert(MyU - 1).CohesionCoefficient
         End If
         ' Example in system 2: N 10 gives 0.06*10*101.3 = 60.78, while N 1 gives 6.08 and is
         ' raised to the 10 floor. System 1 uses 2116 and 200 in place of 101.3 and 10. Conversion
@@ -138,8 +138,8 @@ Partial Module MODsoils
         If MyU > 1 Then
             MinSu = 10.0
             PA = 101.3
-            MinSu *= UnitConvert(1).c / UnitConvert(MyU - 1).c
-            PA *= UnitConvert(1).c / UnitConvert(MyU - 1).c
+            MinSu *= UnitConvert(1).CohesionCoefficient / UnitConvert(MyU - 1).CohesionCoefficient
+            PA *= UnitConvert(1).CohesionCoefficient / UnitConvert(MyU - 1).CohesionCoefficient
         End If
         With MyXL
 
@@ -260,8 +260,8 @@ Partial Module MODsoils
                     MyVal = Math.Min(MyVal, 1.0)
             End Select
             ' unit conversion
-            g1 *= UnitConvert(1).g / UnitConvert(MyU - 1).g
-            g2 *= UnitConvert(1).g / UnitConvert(MyU - 1).g
+            g1 *= UnitConvert(1).Gravity / UnitConvert(MyU - 1).Gravity
+            g2 *= UnitConvert(1).Gravity / UnitConvert(MyU - 1).Gravity
         End If
         ' unit conversion check case Rock
         If MyU = 1 Then
@@ -325,7 +325,7 @@ Partial Module MODsoils
         'unit conversion check
         Dim PAcon As Double
         PAcon = 1.0
-        If MyU <> 2 Then PAcon *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then PAcon *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         ' PA is ByRef and is set before the Try, so the caller gets the converted reference
         ' pressure even when the estimate fails.
         PA *= PAcon
@@ -349,7 +349,7 @@ Partial Module MODsoils
         'unit conversion check
         Dim PAcon As Double
         PAcon = 1.0
-        If MyU <> 2 Then PAcon *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then PAcon *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         PA *= PAcon
         Try
             ' EST da NSPT
@@ -399,7 +399,7 @@ Partial Module MODsoils
         'unit conversion check
         Dim PAcon As Double
         PAcon = 1.0
-        If MyU <> 2 Then PAcon *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+        If MyU <> 2 Then PAcon *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
         PA *= PAcon
         Try
             ' EST da NSPT
@@ -418,14 +418,14 @@ Partial Module MODsoils
         Try
             PLcon = PL
             ' unit conversion check 
-            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).fc / UnitConvert(1).fc
+            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).DensityFactor / UnitConvert(1).DensityFactor
             ' This is a parabola that is zero at PL 0 and 6 and peaks at PL 3 (126). PL 2 gives
             ' 14*2*4 = 112. The clamp below turns PL above 6 into 0.
             MyVal = 14 * PLcon * (6 - PLcon)
             MyVal = Math.Max(MyVal, 0.0)
             ' unit conversion check 
             If MyU > 2 Then
-                MyVal *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+                MyVal *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
                 ' kNm2 to tnm2
                 If MyU = 5 Then
                     MyVal *= 0.0001
@@ -433,7 +433,7 @@ Partial Module MODsoils
                 ' kPa
             ElseIf MyU = 1 Then
                 ' For system 1 the stress ratio is followed by *1000 and /144.
-                MyVal *= UnitConvert(1).S / UnitConvert(MyU - 1).S
+                MyVal *= UnitConvert(1).SectionModulus / UnitConvert(MyU - 1).SectionModulus
                 ' pnl in kPa
                 MyVal *= 1000.0
                 ' psi to psf
@@ -443,7 +443,7 @@ Partial Module MODsoils
         End Try
         ' A failure inside the Try is swallowed, so the result is whatever MyVal held when it
         ' stopped, starting at 0. The result is rounded to the rS digits of the target system.
-        Soil_EST_BondPL_FHWA2003 = Math.Round(MyVal, UnitConvert(MyU - 1).rS)
+        Soil_EST_BondPL_FHWA2003 = Math.Round(MyVal, UnitConvert(MyU - 1).o)
     End Function
 
     '23.1.14 Soil_EST_BondPL_FranceProject62
@@ -452,7 +452,7 @@ Partial Module MODsoils
         Try
             PLcon = PL
             ' unit conversion check 
-            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).fc / UnitConvert(1).fc
+            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).DensityFactor / UnitConvert(1).DensityFactor
             ' PAR Loss Y/N 
             If GraphNumber >= 1 And GraphNumber <= 4 Then
                 ' points 
@@ -485,15 +485,15 @@ Partial Module MODsoils
             MyVal *= 1000.0
             ' unit conversion check 17
             If MyU > 2 Then
-                MyVal *= UnitConvert(1).PR / UnitConvert(MyU - 1).PR
+                MyVal *= UnitConvert(1).PressureRatio / UnitConvert(MyU - 1).PressureRatio
             ElseIf MyU = 1 Then
                 MyVal *= 0.001
-                MyVal *= UnitConvert(1).fc / UnitConvert(MyU - 1).fc * 1000.0
+                MyVal *= UnitConvert(1).DensityFactor / UnitConvert(MyU - 1).DensityFactor * 1000.0
             End If
         Catch ex As Exception
         End Try
         ' A GraphNumber outside 1 to 7 leaves MyVal at 0.
-        Soil_EST_BondPL_FranceProject62 = Math.Round(MyVal, UnitConvert(MyU - 1).rS)
+        Soil_EST_BondPL_FranceProject62 = Math.Round(MyVal, UnitConvert(MyU - 1).o)
     End Function
 
     '23.1.15 Soil_EST_BondPL_Bustamante
@@ -502,7 +502,7 @@ Partial Module MODsoils
         Try
             PLcon = PL
             ' unit conversion check 
-            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).fc / UnitConvert(1).fc
+            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).DensityFactor / UnitConvert(1).DensityFactor
             ' PL in KPa Y/N 
             Select Case GraphNumber
                 Case 1
@@ -536,14 +536,14 @@ Partial Module MODsoils
             MyVal *= 1000.0
             ' unit conversion check 17
             If MyU > 2 Then
-                MyVal *= UnitConvert(1).PR / UnitConvert(MyU - 1).PR
+                MyVal *= UnitConvert(1).PressureRatio / UnitConvert(MyU - 1).PressureRatio
             ElseIf MyU = 1 Then
                 MyVal *= 0.001
-                MyVal *= UnitConvert(1).fc / UnitConvert(MyU - 1).fc * 1000.0
+                MyVal *= UnitConvert(1).DensityFactor / UnitConvert(MyU - 1).DensityFactor * 1000.0
             End If
         Catch ex As Exception
         End Try
-        Soil_EST_BondPL_Bustamante = Math.Round(MyVal, UnitConvert(MyU - 1).rS)
+        Soil_EST_BondPL_Bustamante = Math.Round(MyVal, UnitConvert(MyU - 1).o)
     End Function
     '23.1.16 Soil_EST_BondPL_Xp_P_94_240
     Function Soil_EST_BondPL_Xp_P_94_240(ByRef PL As Double, ByVal MyU As Integer, ByVal GraphNumber As Integer) As Double
@@ -551,7 +551,7 @@ Partial Module MODsoils
         Try
             PLcon = PL
             ' unit conversion check 
-            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).fc / UnitConvert(1).fc
+            If MyU <> 2 Then PLcon *= UnitConvert(MyU - 1).DensityFactor / UnitConvert(1).DensityFactor
             ' PL in KPa Y/N 
             Select Case GraphNumber
                 Case 1
@@ -584,14 +584,14 @@ Partial Module MODsoils
             MyVal *= 1000.0
             ' unit conversion check 17
             If MyU > 2 Then
-                MyVal *= UnitConvert(1).PR / UnitConvert(MyU - 1).PR
+                MyVal *= UnitConvert(1).PressureRatio / UnitConvert(MyU - 1).PressureRatio
             ElseIf MyU = 1 Then
                 MyVal *= 0.001
-                MyVal *= UnitConvert(1).fc / UnitConvert(MyU - 1).fc * 1000.0
+                MyVal *= UnitConvert(1).DensityFactor / UnitConvert(MyU - 1).DensityFactor * 1000.0
             End If
         Catch ex As Exception
         End Try
-        Soil_EST_BondPL_Xp_P_94_240 = Math.Round(MyVal, UnitConvert(MyU - 1).rS)
+        Soil_EST_BondPL_Xp_P_94_240 = Math.Round(MyVal, UnitConvert(MyU - 1).o)
     End Function
     '23.1.17  Print_SoilUsedTable
     Sub Print_SoilStatTable(ByRef SL() As Soil, ByRef g As System.Drawing.Graphics, _
@@ -684,55 +684,55 @@ Partial Module MODsoils
     ''' Every field is multiplied in place, so each call compounds. Apply U once per change of unit
     ''' system.
     ''' </summary>
-    Sub ModifyUnits_Soil(ByRef S As Soil, U As ModMain.UnitConversion, DoRound As Boolean)
-        S.c *= U.c
-        S.Su *= U.c
-        S.gd *= U.g
-        S.gt *= U.g
+    Sub ModifyUnits_Soil(ByRef S As Soil, U As UnitConversions.UnitConversion, DoRound As Boolean)
+        S.c *= U.CohesionCoefficient
+        S.Su *= U.CohesionCoefficient
+        S.gd *= U.Gravity
+        S.gt *= U.Gravity
         S.Kx *= U.L
         S.Kz *= U.L
-        S.Pa *= U.S
-        S.E *= U.S
-        S.Eu *= U.S
-        S.Pref *= U.S
-        S.RockQu *= U.S
-        S.qBearingULT *= U.S
-        S.f *= U.S / U.L
-        S.kReese *= U.Fsub
-        S.Kwu *= U.S / U.L
-        S.Ks_Nails *= U.S / U.L
-        S.Bond *= U.PR
-        S.BondNails *= U.PR
-        S.qC *= U.S
-        S.qS *= U.S
-        S.SVeff *= U.S
-        S.SVtot *= U.S
-        S.PL *= U.fc
-        S.SuStart *= U.S
+        S.Pa *= U.SectionModulus
+        S.E *= U.SectionModulus
+        S.Eu *= U.SectionModulus
+        S.Pref *= U.SectionModulus
+        S.RockQu *= U.SectionModulus
+        S.qBearingULT *= U.SectionModulus
+        S.f *= U.SectionModulus / U.L
+        S.kReese *= U.FrictionFactor
+        S.Kwu *= U.SectionModulus / U.L
+        S.Ks_Nails *= U.SectionModulus / U.L
+        S.Bond *= U.PressureRatio
+        S.BondNails *= U.PressureRatio
+        S.qC *= U.SectionModulus
+        S.qS *= U.SectionModulus
+        S.SVeff *= U.SectionModulus
+        S.SVtot *= U.SectionModulus
+        S.PL *= U.DensityFactor
+        S.SuStart *= U.SectionModulus
         S.RockJoint_Thickness *= U.Dx
         S.RockJoint_Spacing *= U.Dx
         ' RockQu, qC, qS, SVeff, SVtot, f, kReese and the joint sizes are scaled but never
         ' rounded.
         If DoRound Then
-            S.c = Math.Round(S.c, U.rc)
-            S.Su = Math.Round(S.Su, U.rc)
-            S.gd = Math.Round(S.gd, U.rg)
-            S.gt = Math.Round(S.gt, U.rg)
+            S.c = Math.Round(S.c, U.p)
+            S.Su = Math.Round(S.Su, U.p)
+            S.gd = Math.Round(S.gd, U.k)
+            S.gt = Math.Round(S.gt, U.k)
             ' Permeabilities of 0.1 or less are left unrounded so that small values are not
             ' rounded to zero.
-            If S.Kx > 0.1 Then S.Kx = Math.Round(S.Kx, U.rD)
-            If S.Kz > 0.1 Then S.Kz = Math.Round(S.Kz, U.rD)
-            S.Pa = Math.Round(S.Pa, U.rS)
-            S.Pref = Math.Round(S.Pref, U.rS)
-            S.E = Math.Round(S.E, U.rS)
-            S.Eu = Math.Round(S.Eu, U.rS)
-            S.qBearingULT = Math.Round(S.qBearingULT, U.rS)
+            If S.Kx > 0.1 Then S.Kx = Math.Round(S.Kx, U.i)
+            If S.Kz > 0.1 Then S.Kz = Math.Round(S.Kz, U.i)
+            S.Pa = Math.Round(S.Pa, U.o)
+            S.Pref = Math.Round(S.Pref, U.o)
+            S.E = Math.Round(S.E, U.o)
+            S.Eu = Math.Round(S.Eu, U.o)
+            S.qBearingULT = Math.Round(S.qBearingULT, U.o)
             S.Ks_Nails = Math.Round(S.Ks_Nails, 2)
             S.Kwu = Math.Round(S.Kwu, 2)
-            S.Bond = Math.Round(S.Bond, U.rfc)
-            S.BondNails = Math.Round(S.BondNails, U.rfc)
-            S.PL = Math.Round(S.PL, U.rfc)
-            S.SuStart = Math.Round(S.SuStart, U.rc)
+            S.Bond = Math.Round(S.Bond, U.n)
+            S.BondNails = Math.Round(S.BondNails, U.n)
+            S.PL = Math.Round(S.PL, U.n)
+            S.SuStart = Math.Round(S.SuStart, U.p)
         End If
     End Sub
 #End Region

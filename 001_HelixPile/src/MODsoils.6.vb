@@ -20,7 +20,7 @@ Partial Module MODsoils
         ' pl is built in the units of unit system 2 and rescaled to MyU. Example: Nspt = 30 for
         ' clay gives 1.5 before scaling.
         If MyU <> 2 Then
-            mycoef = ModMain.UnitConvert(1).fc / ModMain.UnitConvert(MyU - 1).fc
+            mycoef = ModMain.UnitConvert(1).DensityFactor / ModMain.UnitConvert(MyU - 1).DensityFactor
             pl *= mycoef
         End If
         Return pl
@@ -35,7 +35,7 @@ Partial Module MODsoils
         Dim sve As Double = SVE1
         Const Patm As Double = 0.048
         If MyI.UnitSystem > 1 Then
-            sve *= ModMain.UnitConvert(MyI.UnitSystem - 1).S / ModMain.UnitConvert(0).S
+            sve *= ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(0).SectionModulus
         End If
         sve *= 1000
 
@@ -60,7 +60,7 @@ Partial Module MODsoils
         Dim sve As Double = SVE1
         Const Patm As Double = 0.048
         If MyI.UnitSystem > 1 Then
-            sve *= ModMain.UnitConvert(MyI.UnitSystem - 1).S / ModMain.UnitConvert(0).S
+            sve *= ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus / ModMain.UnitConvert(0).SectionModulus
         End If
         sve *= 1000
 
@@ -82,7 +82,7 @@ Partial Module MODsoils
         If MyI.UnitSystem <> 2 Then
             ' Patm is 100 in unit system 2 and is rescaled so that SVE1 / Patm has no units in any
             ' system.
-            Patm *= ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
+            Patm *= ModMain.UnitConvert(1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
         End If
         ' Example: N = 20 and SVE1 = Patm give (20 / 32.5)^0.34 = 0.848, and atan gives 0.703 rad
         ' = 40.3 deg.
@@ -97,7 +97,7 @@ Partial Module MODsoils
     Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsRad As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
         Dim Patm As Double = 100
         If MyI.UnitSystem <> 2 Then
-            Patm *= ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
+            Patm *= ModMain.UnitConvert(1).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
         End If
         Dim ft As Double = (N / (12.2 + 20.3 * SVE1 / Patm)) ^ 0.34
 
@@ -137,7 +137,7 @@ Partial Module MODsoils
         ' 35 deg gives 320 * 0.700 - 152.38 = 71.7 before unit scaling.
         k = Math.Max(k, 10)
         If MyU > 1 Then
-            k *= ModMain.UnitConvert(0).Fsub / ModMain.UnitConvert(MyU - 1).Fsub
+            k *= ModMain.UnitConvert(0).FrictionFactor / ModMain.UnitConvert(MyU - 1).FrictionFactor
         End If
         Return k
     End Function
@@ -146,7 +146,7 @@ Partial Module MODsoils
         Dim su2 As Double = Su
         ' The table below is in unit system 1, so Su is converted to it first.
         If MyU > 1 Then
-            su2 *= ModMain.UnitConvert(0).c / ModMain.UnitConvert(MyU - 1).c
+            su2 *= ModMain.UnitConvert(0).CohesionCoefficient / ModMain.UnitConvert(MyU - 1).CohesionCoefficient
         End If
         Dim x(7) As Double
         Dim y(7) As Double
@@ -203,7 +203,7 @@ Partial Module MODsoils
         ' Patm follows the project's unit system from GeneralInfo, not any MyI passed to a caller.
         ' Example: N160 = 16, m = 0.6 gives 0.47 * 2.1162 * 16^0.6 = 5.25 in unit system 1.
         If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then
-            patm *= ModMain.UnitConvert(0).S / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+            patm *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).SectionModulus
         End If
         Dim m As Double = 0.6
 
@@ -237,8 +237,8 @@ Partial Module MODsoils
         ' The floor stress is the dry weight over a depth of 7.5, in unit system 1 before scaling.
         Dim SVE100 As Double = SL.gd * MyI.ConvG * 7.5
         If MyI.UnitSystem <> 1 Then
-            Pa *= ModMain.UnitConvert(0).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
-            SVE100 *= ModMain.UnitConvert(0).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
+            Pa *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
+            SVE100 *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
         End If
         ' Flooring the stress caps the correction factor. Example: N60 = 20 and stress = 2 * Pa
         ' give 14.1 for type 1 and 16.8 otherwise.
@@ -254,8 +254,8 @@ Partial Module MODsoils
         ' A fixed floor of 0.8625 in unit system 1 replaces the weight-based one.
         Dim SVE100 As Double = 0.8625
         If MyI.UnitSystem <> 1 Then
-            Pa *= ModMain.UnitConvert(0).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
-            SVE100 *= ModMain.UnitConvert(0).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
+            Pa *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
+            SVE100 *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
         End If
         SVE100 = Math.Max(SVE100, SVeff1)
         Return N60 * (Math.Sqrt(Pa / SVE100)) ^ Eta
@@ -657,7 +657,7 @@ Partial Module MODsoils
         Next
         ' The converter maps unit system 1, in which the defaults were entered, to the project's
         ' unit system.
-        Dim myconvert As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
+        Dim myconvert As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
 
         For i As Integer = 0 To Soils.Count - 1
             ModifyUnits_Soil(Soils(i), myconvert, True)

@@ -452,7 +452,7 @@ Partial Module MODsoils
 
         ' The defaults above are written in the units of UnitConvert(0). UnitSystem is 1-based, so
         ' UnitSystem 1 maps to index 0.
-        Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
+        Dim UC As UnitConversions.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
         ' Conversion runs once, after all derived values are filled, so those values are converted
         ' too. Running it twice would apply the conversion twice.
         For I = 0 To MySoils.Count - 1

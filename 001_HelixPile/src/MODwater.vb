@@ -137,7 +137,7 @@ Module MODwater
         ' system just after.
         MyW.g = 62.4
         MyW.Vary = False
-        Dim Cnv As ModMain.UnitConversion
+        Dim Cnv As UnitConversions.UnitConversion
 
         Cnv = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
         ModifyUnits_GroundWater(MyW, Cnv, True, DS)
@@ -1335,15 +1335,15 @@ Module MODwater
     ''' Only g is converted: it is multiplied by U.g and, when DoRound is set, rounded to U.rg
     ''' digits. Stage levels are not touched.
     ''' </summary>
-    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As ModMain.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
         Dim N As Integer = DS.Stages.GetUpperBound(0)
 
 
         With GW
-            .g *= U.g
+            .g *= U.Gravity
 
             If DoRound Then
-                .g = Math.Round(.g, U.rg)
+                .g = Math.Round(.g, U.k)
             End If
         End With
 

@@ -193,68 +193,68 @@ Partial Module ModMain
     ''' 0.3937.
     ''' </summary>
     Public Sub SetUnitConversion(ByRef U() As UnitConversion)
-        U(0).A = 0.15500031000062               'A=Area
-        U(0).c = 20.876826722338205
+        U(0).CrossSectionArea = 0.15500031000062               'A=Area
+        U(0).CohesionCoefficient = 20.876826722338205
         U(0).D = 0.39370078740157477            'D bearing
         U(0).Dx = 0.39370078740157477           'D bearing Xdir
         U(0).E = 0.14492753623188406            'E=Youngs Modulus
-        U(0).F = 0.2247191011235955             'F=Load in kip
-        U(0).fc = 0.145					        'Yield Stress
-        U(0).g = 6.369426751592357				'unit weight
-        U(0).I = 0.024025096100288298           'I=Moments of inertia 
+        U(0).PoissonRatio = 0.2247191011235955             'F=Load in kip
+        U(0).DensityFactor = 0.145					        'Yield Stress
+        U(0).Gravity = 6.369426751592357				'unit weight
+        U(0).SecondMoment = 0.024025096100288298           'I=Moments of inertia 
         U(0).L = 3.280839895013123              'Length as feet
-        U(0).M = 0.7374631268436578				'Moment as kip.ft
-        U(0).S = 0.020876826722338204			'Stress
-        U(0).Sx = 0.061023744094732275			'Section modulus Sx
-        U(0).W = 68.54009595613434				'unit weight
-        U(0).PR = 0.145							'Pore Pressure
-        U(0).Fsub = 0.0729224348
-        U(0).rA = 2
-        U(0).rc = 3
-        U(0).rD = 3
-        U(0).rDx = 3
-        U(0).rE = 1
+        U(0).Moment = 0.7374631268436578				'Moment as kip.ft
+        U(0).SectionModulus = 0.020876826722338204			'Stress
+        U(0).EnergyFactor = 0.061023744094732275			'Section modulus Sx
+        U(0).Weight = 68.54009595613434				'unit weight
+        U(0).PressureRatio = 0.145							'Pore Pressure
+        U(0).FrictionFactor = 0.0729224348
+        U(0).m = 2
+        U(0).p = 3
+        U(0).i = 3
+        U(0).j = 3
+        U(0).ModulusDigits = 1
         U(0).rF = 3
-        U(0).rfc = 1
-        U(0).rg = 3
-        U(0).rI = 1
-        U(0).rL = 3
-        U(0).rM = 2
-        U(0).rS = 4
-        U(0).rSx = 1
-        U(0).rW = 2
+        U(0).n = 1
+        U(0).k = 3
+        U(0).r = 1
+        U(0).h = 3
+        U(0).q = 2
+        U(0).o = 4
+        U(0).Code11 = 1
+        U(0).t = 2
 
 
-        U(1).A = 6.4516
-        U(1).c = 0.0479
+        U(1).CrossSectionArea = 6.4516
+        U(1).CohesionCoefficient = 0.0479
         U(1).D = 2.54		'in to cm 2.54 cm/in
         U(1).Dx = 2.54		'in to cm 2.54 cm/in
         U(1).E = 6.9		'6.9 MPa/kip/sq. in
-        U(1).F = 4.45		'1 kip =4.45 kN
-        U(1).fc = 6.8965517241379315				'Yield Stress
-        U(1).g = 0.157
-        U(1).I = 41.623142560000005
+        U(1).PoissonRatio = 4.45		'1 kip =4.45 kN
+        U(1).DensityFactor = 6.8965517241379315				'Yield Stress
+        U(1).Gravity = 0.157
+        U(1).SecondMoment = 41.623142560000005
         U(1).L = 0.3048         'ft to m
-        U(1).M = 1.356			'tonnef.m = 1.356 kip.ft
-        U(1).S = 47.9
-        U(1).Sx = 16.387064000000002
-        U(1).W = 0.01459
-        U(1).PR = 6.8965517241379315
-        U(1).Fsub = 13.713200920164558
-        U(1).rA = 2
-        U(1).rc = 3
-        U(1).rD = 3
-        U(1).rDx = 3
-        U(1).rE = 1
+        U(1).Moment = 1.356			'tonnef.m = 1.356 kip.ft
+        U(1).SectionModulus = 47.9
+        U(1).EnergyFactor = 16.387064000000002
+        U(1).Weight = 0.01459
+        U(1).PressureRatio = 6.8965517241379315
+        U(1).FrictionFactor = 13.713200920164558
+        U(1).m = 2
+        U(1).p = 3
+        U(1).i = 3
+        U(1).j = 3
+        U(1).ModulusDigits = 1
         U(1).rF = 3
-        U(1).rfc = 1
-        U(1).rg = 3
-        U(1).rI = 1
-        U(1).rL = 3
-        U(1).rM = 2
-        U(1).rS = 4
-        U(1).rSx = 1
-        U(1).rW = 2
+        U(1).n = 1
+        U(1).k = 3
+        U(1).r = 1
+        U(1).h = 3
+        U(1).q = 2
+        U(1).o = 4
+        U(1).Code11 = 1
+        U(1).t = 2
     End Sub
     Public Sub SetNewUnitConversions(ByRef U() As UnitConversion)
 
@@ -267,237 +267,237 @@ Partial Module ModMain
 
         N = 0
 
-        U(N).A = 6.4516
-        U(N).c = 0.0479
+        U(N).CrossSectionArea = 6.4516
+        U(N).CohesionCoefficient = 0.0479
         U(N).D = 2.54		'in to cm 2.54 cm/in
         U(N).Dx = 2.54		'in to cm 2.54 cm/in
-        U(N).Dmm = 1 / 25.4
+        U(N).Area = 1 / 25.4
         U(N).E = 6.9		'6.9 MPa/kip/sq. in
-        U(N).F = 4.45		'1 kip =4.45 kN
-        U(N).fc = 6.8965517241379315				'Yield Stress
-        U(N).g = 0.157
-        U(N).I = 41.623142560000005
+        U(N).PoissonRatio = 4.45		'1 kip =4.45 kN
+        U(N).DensityFactor = 6.8965517241379315				'Yield Stress
+        U(N).Gravity = 0.157
+        U(N).SecondMoment = 41.623142560000005
         U(N).L = 0.3048         'ft to m
-        U(N).M = 1.356			'tonnef.m = 1.356 kip.ft
-        U(N).S = 47.9
-        U(N).Sx = 16.387064000000002
-        U(N).W = 0.01459
-        U(N).PR = 6.8965517241379315
-        U(N).Fsub = 271.5556612215587
-        U(N).rA = 3
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).Moment = 1.356			'tonnef.m = 1.356 kip.ft
+        U(N).SectionModulus = 47.9
+        U(N).EnergyFactor = 16.387064000000002
+        U(N).Weight = 0.01459
+        U(N).PressureRatio = 6.8965517241379315
+        U(N).FrictionFactor = 271.5556612215587
+        U(N).m = 3
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 4
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 4
+        U(N).Code11 = 1
+        U(N).t = 2
 
         ' All factors in this set are 1, so it acts as the reference set that the other sets are
         ' measured against.
         N = 1
-        U(N).A = 1
-        U(N).c = 1
+        U(N).CrossSectionArea = 1
+        U(N).CohesionCoefficient = 1
         U(N).D = 1
         U(N).Dx = 1
-        U(N).Dmm = 1
+        U(N).Area = 1
         U(N).E = 1
-        U(N).F = 1
-        U(N).fc = 1
-        U(N).g = 1
-        U(N).I = 1
+        U(N).PoissonRatio = 1
+        U(N).DensityFactor = 1
+        U(N).Gravity = 1
+        U(N).SecondMoment = 1
         U(N).L = 1
-        U(N).M = 1
-        U(N).S = 1
-        U(N).Sx = 1
-        U(N).W = 1
-        U(N).PR = 1
-        U(N).Fsub = 1
-        U(N).rA = 2
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).Moment = 1
+        U(N).SectionModulus = 1
+        U(N).EnergyFactor = 1
+        U(N).Weight = 1
+        U(N).PressureRatio = 1
+        U(N).FrictionFactor = 1
+        U(N).m = 2
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 4
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 4
+        U(N).Code11 = 1
+        U(N).t = 2
 
         N = 2
-        U(N).A = 0.01
-        U(N).c = 0.001
+        U(N).CrossSectionArea = 0.01
+        U(N).CohesionCoefficient = 0.001
         U(N).D = 0.1
         U(N).Dx = 0.1
         U(N).E = 1
-        U(N).F = 0.001
-        U(N).fc = 1
-        U(N).g = 0.001
-        U(N).I = 0.00010000000000000002
+        U(N).PoissonRatio = 0.001
+        U(N).DensityFactor = 1
+        U(N).Gravity = 0.001
+        U(N).SecondMoment = 0.00010000000000000002
         U(N).L = 1
-        U(N).M = 0.001
-        U(N).S = 0.001
-        U(N).Sx = 0.0010000000000000002
-        U(N).W = 0.001
-        U(N).PR = 1000
+        U(N).Moment = 0.001
+        U(N).SectionModulus = 0.001
+        U(N).EnergyFactor = 0.0010000000000000002
+        U(N).Weight = 0.001
+        U(N).PressureRatio = 1000
         ' Fsub copies F, so this line must stay after F is set.
-        U(N).Fsub = U(N).F
-        U(N).rA = 2
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).FrictionFactor = U(N).PoissonRatio
+        U(N).m = 2
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 4
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 4
+        U(N).Code11 = 1
+        U(N).t = 2
 
 
         N = 3
-        U(N).A = 1
-        U(N).c = 9.80665
+        U(N).CrossSectionArea = 1
+        U(N).CohesionCoefficient = 9.80665
         U(N).D = 1
         U(N).Dx = 1
         U(N).E = 0.00980665
-        U(N).F = 9.80665
-        U(N).fc = 0.0098065
-        U(N).g = 9.80665
-        U(N).I = 1
+        U(N).PoissonRatio = 9.80665
+        U(N).DensityFactor = 0.0098065
+        U(N).Gravity = 9.80665
+        U(N).SecondMoment = 1
         U(N).L = 1
-        U(N).M = 9.80665
-        U(N).S = 9.80665
-        U(N).Sx = 1
-        U(N).W = 9.80665
-        U(N).PR = 9.80665
-        U(N).Fsub = U(N).F
-        U(N).rA = 2
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).Moment = 9.80665
+        U(N).SectionModulus = 9.80665
+        U(N).EnergyFactor = 1
+        U(N).Weight = 9.80665
+        U(N).PressureRatio = 9.80665
+        U(N).FrictionFactor = U(N).PoissonRatio
+        U(N).m = 2
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 2
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 3
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 2
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 3
+        U(N).Code11 = 1
+        U(N).t = 2
 
         N = 4
-        U(N).A = 1
-        U(N).c = 0.00980665
+        U(N).CrossSectionArea = 1
+        U(N).CohesionCoefficient = 0.00980665
         U(N).D = 1
         U(N).Dx = 1
         U(N).E = 0.0980665
-        U(N).F = 0.00980665
-        U(N).fc = 0.0980665
-        U(N).g = 0.00980665
-        U(N).I = 1
+        U(N).PoissonRatio = 0.00980665
+        U(N).DensityFactor = 0.0980665
+        U(N).Gravity = 0.00980665
+        U(N).SecondMoment = 1
         U(N).L = 1
-        U(N).M = 0.00980665
-        U(N).S = 0.00980665
-        U(N).Sx = 1
-        U(N).W = 0.00980665
-        U(N).PR = 98.06649999999999
-        U(N).Fsub = U(N).F
-        U(N).rA = 2
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).Moment = 0.00980665
+        U(N).SectionModulus = 0.00980665
+        U(N).EnergyFactor = 1
+        U(N).Weight = 0.00980665
+        U(N).PressureRatio = 98.06649999999999
+        U(N).FrictionFactor = U(N).PoissonRatio
+        U(N).m = 2
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 4
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 4
+        U(N).Code11 = 1
+        U(N).t = 2
 
         N = 5
 
-        U(N).A = 10000
-        U(N).c = 1
+        U(N).CrossSectionArea = 10000
+        U(N).CohesionCoefficient = 1
         U(N).D = 100
         U(N).Dx = 100
         U(N).E = 1
-        U(N).F = 1
-        U(N).fc = 1
+        U(N).PoissonRatio = 1
+        U(N).DensityFactor = 1
 
-        U(N).g = 1
-        U(N).I = 100000000.0
+        U(N).Gravity = 1
+        U(N).SecondMoment = 100000000.0
         U(N).L = 1
-        U(N).M = 1
-        U(N).S = 1
-        U(N).Sx = 1000000.0
-        U(N).W = 1
-        U(N).PR = 1
-        U(N).Fsub = U(N).F
-        U(N).rA = 8
-        U(N).rc = 6
-        U(N).rD = 6
-        U(N).rDx = 6
-        U(N).rE = 1
+        U(N).Moment = 1
+        U(N).SectionModulus = 1
+        U(N).EnergyFactor = 1000000.0
+        U(N).Weight = 1
+        U(N).PressureRatio = 1
+        U(N).FrictionFactor = U(N).PoissonRatio
+        U(N).m = 8
+        U(N).p = 6
+        U(N).i = 6
+        U(N).j = 6
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 6
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 3
-        U(N).rSx = 6
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 6
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 3
+        U(N).Code11 = 6
+        U(N).t = 2
 
 
         N = 6
-        U(N).A = 0.01
-        U(N).c = 0.001
+        U(N).CrossSectionArea = 0.01
+        U(N).CohesionCoefficient = 0.001
         U(N).D = 0.1
         U(N).Dx = 0.1
         U(N).E = 1
-        U(N).F = 1
-        U(N).fc = 1
-        U(N).g = 1
-        U(N).I = 0.00010000000000000002
+        U(N).PoissonRatio = 1
+        U(N).DensityFactor = 1
+        U(N).Gravity = 1
+        U(N).SecondMoment = 0.00010000000000000002
         U(N).L = 1
-        U(N).M = 1
-        U(N).S = 1
-        U(N).Sx = 0.0010000000000000002
-        U(N).W = 1
-        U(N).PR = 1
-        U(N).Fsub = U(N).F
-        U(N).rA = 2
-        U(N).rc = 3
-        U(N).rD = 3
-        U(N).rDx = 3
-        U(N).rE = 1
+        U(N).Moment = 1
+        U(N).SectionModulus = 1
+        U(N).EnergyFactor = 0.0010000000000000002
+        U(N).Weight = 1
+        U(N).PressureRatio = 1
+        U(N).FrictionFactor = U(N).PoissonRatio
+        U(N).m = 2
+        U(N).p = 3
+        U(N).i = 3
+        U(N).j = 3
+        U(N).ModulusDigits = 1
         U(N).rF = 3
-        U(N).rfc = 1
-        U(N).rg = 3
-        U(N).rI = 1
-        U(N).rL = 3
-        U(N).rM = 2
-        U(N).rS = 4
-        U(N).rSx = 1
-        U(N).rW = 2
+        U(N).n = 1
+        U(N).k = 3
+        U(N).r = 1
+        U(N).h = 3
+        U(N).q = 2
+        U(N).o = 4
+        U(N).Code11 = 1
+        U(N).t = 2
 
     End Sub
     ''' <summary>
@@ -508,23 +508,23 @@ Partial Module ModMain
     Public Function DetermineUnitConvertor(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As UnitConversion
         DetermineUnitConvertor = U2
 
-        DetermineUnitConvertor.A = U1.A / U2.A
-        DetermineUnitConvertor.c = U1.c / U2.c
+        DetermineUnitConvertor.CrossSectionArea = U1.CrossSectionArea / U2.CrossSectionArea
+        DetermineUnitConvertor.CohesionCoefficient = U1.CohesionCoefficient / U2.CohesionCoefficient
         DetermineUnitConvertor.D = U1.D / U2.D						'D bearing (PileSet lateral spacing)
         DetermineUnitConvertor.Dx = U1.Dx / U2.Dx						'D bearing (PileSet lateral spacing)
-        DetermineUnitConvertor.Dmm = U1.Dmm / U2.Dmm
+        DetermineUnitConvertor.Area = U1.Area / U2.Area
         DetermineUnitConvertor.E = U1.E / U2.E
-        DetermineUnitConvertor.F = U1.F / U2.F
-        DetermineUnitConvertor.fc = U1.fc / U2.fc						'Yield Stress
-        DetermineUnitConvertor.g = U1.g / U2.g
-        DetermineUnitConvertor.I = U1.I / U2.I
+        DetermineUnitConvertor.PoissonRatio = U1.PoissonRatio / U2.PoissonRatio
+        DetermineUnitConvertor.DensityFactor = U1.DensityFactor / U2.DensityFactor						'Yield Stress
+        DetermineUnitConvertor.Gravity = U1.Gravity / U2.Gravity
+        DetermineUnitConvertor.SecondMoment = U1.SecondMoment / U2.SecondMoment
         DetermineUnitConvertor.L = U1.L / U2.L
-        DetermineUnitConvertor.M = U1.M / U2.M
-        DetermineUnitConvertor.S = U1.S / U2.S
-        DetermineUnitConvertor.Sx = U1.Sx / U2.Sx
-        DetermineUnitConvertor.W = U1.W / U2.W
-        DetermineUnitConvertor.PR = U1.PR / U2.PR
-        DetermineUnitConvertor.Fsub = U1.Fsub / U2.Fsub
+        DetermineUnitConvertor.Moment = U1.Moment / U2.Moment
+        DetermineUnitConvertor.SectionModulus = U1.SectionModulus / U2.SectionModulus
+        DetermineUnitConvertor.EnergyFactor = U1.EnergyFactor / U2.EnergyFactor
+        DetermineUnitConvertor.Weight = U1.Weight / U2.Weight
+        DetermineUnitConvertor.PressureRatio = U1.PressureRatio / U2.PressureRatio
+        DetermineUnitConvertor.FrictionFactor = U1.FrictionFactor / U2.FrictionFactor
 
     End Function
     ''' <summary>
@@ -535,7 +535,7 @@ Partial Module ModMain
         Return DetermineUnitConvertor(UnitConvert(U1 - 1), UnitConvert(U2 - 1))
     End Function
     Public Function DetermineUnitConvertorStress(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As Double
-        Return U1.S / U2.S
+        Return U1.SectionModulus / U2.SectionModulus
     End Function
     Public Function DetermineUnitConvertorStress(ByRef U1 As Integer, ByRef U2 As Integer) As Double
         Return DetermineUnitConvertorStress(UnitConvert(U1 - 1), UnitConvert(U2 - 1))
@@ -544,24 +544,24 @@ Partial Module ModMain
         Return DetermineUnitConvertorForce(UnitConvert(MyU1 - 1), UnitConvert(MyU2 - 1))
     End Function
     Public Function DetermineUnitConvertorForce(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As Double
-        Return U1.F / U2.F
+        Return U1.PoissonRatio / U2.PoissonRatio
     End Function
     Public Function DetermineUnitConvertorFy(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As Double
-        Return U1.fc / U2.fc						'Yield Stress
+        Return U1.DensityFactor / U2.DensityFactor						'Yield Stress
 
     End Function
     Public Function DetermineUnitConvertorCohesion(ByRef MyU1 As Integer, ByRef MyU2 As Integer) As Double
         Return DetermineUnitConvertorCohesion(UnitConvert(MyU1 - 1), UnitConvert(MyU2 - 1))
     End Function
     Public Function DetermineUnitConvertorCohesion(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As Double
-        Return U1.c / U2.c
+        Return U1.CohesionCoefficient / U2.CohesionCoefficient
 
     End Function
     Public Function DetermineUnitConvertorDensity(ByRef MyU1 As Integer, ByRef MyU2 As Integer) As Double
         Return DetermineUnitConvertorDensity(UnitConvert(MyU1 - 1), UnitConvert(MyU2 - 1))
     End Function
     Public Function DetermineUnitConvertorDensity(ByRef U1 As UnitConversion, ByRef U2 As UnitConversion) As Double
-        Return U1.g / U2.g
+        Return U1.Gravity / U2.Gravity
         'Unit weight
 
     End Function

@@ -61,7 +61,7 @@ Partial Module ModMain
 
         Try
             For Each Fin In MOD_3D_Project.Project3D.PileFinConfigs
-                Fin.ModifyUnits(U.D, DoRound, U.rD)
+                Fin.ModifyUnits(U.D, DoRound, U.i)
             Next
 
         Catch ex As Exception
@@ -343,7 +343,7 @@ Partial Module ModMain
                     ' The factor 10 is taken to be in unit system 1 and rescaled by the g ratio of
                     ' the target. The global UnitConvert is used here, not UC. With equal g
                     ' factors the result stays 10.
-                    DS(III).Water.g = 10 * UnitConvert(1).g / UnitConvert(MyU2).g
+                    DS(III).Water.g = 10 * UnitConvert(1).Gravity / UnitConvert(MyU2).Gravity
                 Next
             End If
         End If
@@ -395,15 +395,15 @@ Partial Module ModMain
         For I = 0 To UB
             ' This is stress per length. For example, 3 with U.S = 2 and U.L = 0.5 becomes 3 * 4 =
             ' 12.
-            ST(I).Drive_TwoStep_RM1 *= U.S / U.L
-            ST(I).Drive_TwoStep_RM2 *= U.S / U.L
+            ST(I).Drive_TwoStep_RM1 *= U.SectionModulus / U.L
+            ST(I).Drive_TwoStep_RM2 *= U.SectionModulus / U.L
             If DoRound = True Then
                 ST(I).Drive_TwoStep_RM1 = Math.Round(ST(I).Drive_TwoStep_RM1, 4)
                 ST(I).Drive_TwoStep_RM2 = Math.Round(ST(I).Drive_TwoStep_RM2, 4)
             End If
 
-            ST(I).EQ_Ubot *= U.S
-            ST(I).EQ_Utop *= U.S
+            ST(I).EQ_Ubot *= U.SectionModulus
+            ST(I).EQ_Utop *= U.SectionModulus
             ST(I).EQ_Zbot *= U.L
             ST(I).EQ_Ztop *= U.L
             ST(I).EQ_DXallowDes *= U.Dx
@@ -411,14 +411,14 @@ Partial Module ModMain
             ST(I).EQ_vMax *= U.L
 
             If DoRound = True Then
-                ST(I).EQ_DXallowDes = Math.Round(ST(I).EQ_DXallowDes, U.rDx)
-                ST(I).EQ_aMax = Math.Round(ST(I).EQ_aMax, U.rL)
-                ST(I).EQ_vMax = Math.Round(ST(I).EQ_vMax, U.rL)
+                ST(I).EQ_DXallowDes = Math.Round(ST(I).EQ_DXallowDes, U.j)
+                ST(I).EQ_aMax = Math.Round(ST(I).EQ_aMax, U.h)
+                ST(I).EQ_vMax = Math.Round(ST(I).EQ_vMax, U.h)
 
             End If
 
-            ST(I).PassiveMaxPressure *= U.S
-            If DoRound Then ST(I).PassiveMaxPressure = Math.Round(ST(I).PassiveMaxPressure, U.rS)
+            ST(I).PassiveMaxPressure *= U.SectionModulus
+            If DoRound Then ST(I).PassiveMaxPressure = Math.Round(ST(I).PassiveMaxPressure, U.o)
 
         Next
         For I = 0 To UB
@@ -436,42 +436,42 @@ Partial Module ModMain
         S.Dfix *= U.Dx
         S.Dinternal *= U.Dx
         S.Dstrand *= U.Dx
-        S.Afree *= U.A
-        S.Astrand *= U.A
-        S.Afix *= U.A
+        S.Afree *= U.CrossSectionArea
+        S.Astrand *= U.CrossSectionArea
+        S.Afix *= U.CrossSectionArea
         ' Moment of inertia is length to the fourth power. For example, Dx = 10 scales Ixx by
         ' 10,000.
         S.Ixx *= U.Dx ^ 4
-        S.Sxx *= U.Sx
+        S.Sxx *= U.EnergyFactor
         S.Efix *= U.E
         S.Efree *= U.E
-        S.Fc *= U.fc
-        S.Fy *= U.fc
-        S.Pressure *= U.PR
-        S.Clim1 *= U.S
-        S.Clim2 *= U.S
-        S.Fall *= U.F
-        S.FallGEO *= U.F
-        S.Fmax *= U.F
-        S.FmaxGEO *= U.F
+        S.Fc *= U.DensityFactor
+        S.Fy *= U.DensityFactor
+        S.Pressure *= U.PressureRatio
+        S.Clim1 *= U.SectionModulus
+        S.Clim2 *= U.SectionModulus
+        S.Fall *= U.PoissonRatio
+        S.FallGEO *= U.PoissonRatio
+        S.Fmax *= U.PoissonRatio
+        S.FmaxGEO *= U.PoissonRatio
         If DoRound = True Then
-            S.Dfix = Math.Round(S.Dfix, U.rD)
-            S.Dinternal = Math.Round(S.Dinternal, U.rD)
-            S.Dstrand = Math.Round(S.Dstrand, U.rD)
+            S.Dfix = Math.Round(S.Dfix, U.i)
+            S.Dinternal = Math.Round(S.Dinternal, U.i)
+            S.Dstrand = Math.Round(S.Dstrand, U.i)
             ' Afree keeps two more decimals than the other areas, and Ixx and Sxx keep three more
             ' than their base precision.
-            S.Afree = Math.Round(S.Afree, U.rA + 2)
-            S.Astrand = Math.Round(S.Astrand, U.rA)
-            S.Afix = Math.Round(S.Afix, U.rA)
-            S.Ixx = Math.Round(S.Ixx, U.rI + 3)
-            S.Sxx = Math.Round(S.Sxx, U.rSx + 3)
-            S.Efix = Math.Round(S.Efix, U.rE)
-            S.Efree = Math.Round(S.Efree, U.rE)
-            S.Fc = Math.Round(S.Fc, U.rfc)
-            S.Fy = Math.Round(S.Fy, U.rfc)
+            S.Afree = Math.Round(S.Afree, U.m + 2)
+            S.Astrand = Math.Round(S.Astrand, U.m)
+            S.Afix = Math.Round(S.Afix, U.m)
+            S.Ixx = Math.Round(S.Ixx, U.r + 3)
+            S.Sxx = Math.Round(S.Sxx, U.Code11 + 3)
+            S.Efix = Math.Round(S.Efix, U.ModulusDigits)
+            S.Efree = Math.Round(S.Efree, U.ModulusDigits)
+            S.Fc = Math.Round(S.Fc, U.n)
+            S.Fy = Math.Round(S.Fy, U.n)
             S.Pressure = Math.Round(S.Pressure, 2)
-            S.Clim1 = Math.Round(S.Clim1, U.rS)
-            S.Clim2 = Math.Round(S.Clim2, U.rS)
+            S.Clim1 = Math.Round(S.Clim1, U.o)
+            S.Clim2 = Math.Round(S.Clim2, U.o)
             S.Fall = Math.Round(S.Fall, U.rF)
             S.FallGEO = Math.Round(S.FallGEO, U.rF)
             S.Fmax = Math.Round(S.Fmax, U.rF)
@@ -489,8 +489,8 @@ Partial Module ModMain
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         For J = 0 To UB
             ' Line loads are force per length. For example, 5 with U.F = 4 and U.L = 2 becomes 10.
-            L.PxLoads(J) *= U.F / U.L
-            L.PzLoads(J) *= U.F / U.L
+            L.PxLoads(J) *= U.PoissonRatio / U.L
+            L.PzLoads(J) *= U.PoissonRatio / U.L
             L.ZPositions(J) *= U.L
         Next
 
@@ -499,10 +499,10 @@ Partial Module ModMain
             For J = 0 To UB
                 L.PxLoads(J) = Math.Round(L.PxLoads(J), 3)
                 L.PzLoads(J) = Math.Round(L.PzLoads(J), 3)
-                L.ZPositions(J) = Math.Round(L.ZPositions(J), U.rL + 1)
+                L.ZPositions(J) = Math.Round(L.ZPositions(J), U.h + 1)
 
             Next
-            L.XPosition = Math.Round(L.XPosition, U.rL)
+            L.XPosition = Math.Round(L.XPosition, U.h)
 
         End If
     End Sub
@@ -510,10 +510,10 @@ Partial Module ModMain
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         ' Only the unit weight is converted here. Stage water levels are scaled in
         ' ModifyUnits_Stage.
-        GW.g *= U.g
+        GW.g *= U.Gravity
 
         If DoRound = True Then
-            GW.g = Math.Round(GW.g, U.rg)
+            GW.g = Math.Round(GW.g, U.k)
         End If
     End Sub
 
@@ -559,7 +559,7 @@ Partial Module ModMain
                 G(I, J).H *= U.L
                 G(I, J).Ho *= U.L
                 G(I, J).Hp *= U.L
-                G(I, J).u *= U.S
+                G(I, J).u *= U.SectionModulus
                 ' Permeabilities use the Dx factor, not the L factor, and are rounded to 9
                 ' decimals.
                 G(I, J).kx *= U.Dx
@@ -572,10 +572,10 @@ Partial Module ModMain
         If DoRound = True Then
             For I = 0 To UBI
                 For J = 0 To UBJ
-                    G(I, J).H = Math.Round(G(I, J).H, U.rL)
-                    G(I, J).Ho = Math.Round(G(I, J).Ho, U.rL)
-                    G(I, J).Hp = Math.Round(G(I, J).Hp, U.rL)
-                    G(I, J).u = Math.Round(G(I, J).u, U.rS)
+                    G(I, J).H = Math.Round(G(I, J).H, U.h)
+                    G(I, J).Ho = Math.Round(G(I, J).Ho, U.h)
+                    G(I, J).Hp = Math.Round(G(I, J).Hp, U.h)
+                    G(I, J).u = Math.Round(G(I, J).u, U.o)
                     G(I, J).kx = Math.Round(G(I, J).kx, 9)
                     G(I, J).ky = Math.Round(G(I, J).ky, 9)
                 Next J

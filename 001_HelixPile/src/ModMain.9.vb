@@ -119,42 +119,6 @@ Partial Module ModMain
         Public TOL_MIN As Double
     End Structure
 
-    Public Structure UnitConversion
-        Public Name As String
-        Public L As Double
-        Public D As Double
-        Public Dx As Double
-        Public Dmm As Double
-        Public g As Double
-        Public F As Double
-        Public E As Double
-        Public A As Double
-        Public fc As Double
-        Public S As Double
-        Public c As Double
-        Public M As Double
-        Public I As Double
-        Public Sx As Double
-        Public W As Double
-        Public PR As Double
-        Public Fsub As Double
-        Public rL As Integer
-        Public rD As Integer
-        Public rDx As Integer
-        Public rg As Integer
-        Public rF As Integer
-        Public rE As Integer
-        Public rA As Integer
-        Public rfc As Integer
-        Public rS As Integer
-        Public rc As Integer
-        Public rM As Integer
-        Public rI As Integer
-        Public rSx As Integer
-        Public rW As Integer
-
-    End Structure
-
 #Region "CHECKACCESS"
     Public Sub Exdmvrbychkfil()
         Try

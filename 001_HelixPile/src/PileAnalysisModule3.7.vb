@@ -80,14 +80,14 @@ Partial Module PileAnalysisModule3
         End Sub
 
 
-        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             If DX IsNot Nothing Then
                 For i = 0 To DX.GetUpperBound(0)
                     DX(i) *= U.Dx
                 Next
                 If DoRound Then
                     For i = 0 To DX.GetUpperBound(0)
-                        DX(i) = Math.Round(DX(i), U.rDx)
+                        DX(i) = Math.Round(DX(i), U.j)
                     Next
                 End If
             End If
@@ -97,7 +97,7 @@ Partial Module PileAnalysisModule3
                 Next
                 If DoRound Then
                     For i = 0 To PYmult.GetUpperBound(0)
-                        PYmult(i).Diameter = Math.Round(PYmult(i).Diameter, U.rL)
+                        PYmult(i).Diameter = Math.Round(PYmult(i).Diameter, U.h)
                     Next
                 End If
             End If

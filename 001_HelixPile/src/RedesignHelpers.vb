@@ -337,7 +337,7 @@ Module RedesignHelpers
 
     End Sub
 
-    Public Sub ModifyUnits_RedesignParameters(ByRef a As RedesignSettings, ByRef Cs_Active As ModMain.UnitConversion, ByRef ConvertValues As Boolean)
+    Public Sub ModifyUnits_RedesignParameters(ByRef a As RedesignSettings, ByRef Cs_Active As UnitConversions.UnitConversion, ByRef ConvertValues As Boolean)
         a.STR_Dplus *= Cs_Active.Dx
         a.STR_Dminus *= Cs_Active.Dx
         a.STR_DPmax *= Cs_Active.Dx

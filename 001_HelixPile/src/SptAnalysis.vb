@@ -302,7 +302,7 @@ Friend Module SptAnalysis
             Me.Points(i).RQD = rqd
         End Sub
 
-        Public Sub ConvertUnits(ByRef conversion As ModMain.UnitConversion, ByRef roundValues As Boolean)
+        Public Sub ConvertUnits(ByRef conversion As UnitConversions.UnitConversion, ByRef roundValues As Boolean)
             Dim i As Integer
             Dim j As Integer
             Dim lastIndex As Integer
@@ -323,8 +323,8 @@ Friend Module SptAnalysis
             End If
 
             If roundValues = True Then
-                Me.TopEL = Math.Round(Me.TopEL, conversion.rL)
-                Me.WaterEL = Math.Round(Me.WaterEL, conversion.rL)
+                Me.TopEL = Math.Round(Me.TopEL, conversion.h)
+                Me.WaterEL = Math.Round(Me.WaterEL, conversion.h)
             End If
         End Sub
 

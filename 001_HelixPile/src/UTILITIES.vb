@@ -521,7 +521,7 @@ Module MOD_AreaLoad
 
         End Function
 
-        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Dim L As StageAreaLoadParameters
             For Each L In Me.Load
                 L.ModifyUnits(u, DoRound)
@@ -586,9 +586,9 @@ Module MOD_AreaLoad
         ''' Only the stage pressures are converted. Rounding uses the digit count given by the
         ''' conversion.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
-            q *= u.S
-            If DoRound = True Then q = Math.Round(q, u.rS)
+        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
+            q *= u.SectionModulus
+            If DoRound = True Then q = Math.Round(q, u.o)
         End Sub
     End Class
 End Module
