@@ -92,9 +92,9 @@ Friend Class ConcreteOctaSec
         Me.D = 50
         Me.hc = 5
         Me.Nlong = 20
-        Me.Along = MOD_Concrete.Rebars(3).Ast
+        Me.Along = MOD_Concrete.Rebars(3).SteelArea
         Me.Nbundle = 1
-        Me.Atrans = MOD_Concrete.Rebars(1).Ast
+        Me.Atrans = MOD_Concrete.Rebars(1).SteelArea
         Me.Strans = 10
         Me.ShearSpace = 6
         ParametrizationConcreteSection()
@@ -547,12 +547,12 @@ Friend Class ConcreteOctaSec
     End Sub
     Public Function GetChecks(ByVal Myl, ByVal Fstr1) As Object
         ' A one-element array that Calculate_CombinedSTRChecks fills.
-        Dim ConcreteChecks(0) As Concrete_Check
+        Dim ConcreteChecks(0) As ConcreteCheckResults
         Me.DetailedSection.Calculate_CombinedSTRChecks(Myl, ConcreteChecks, Fstr1, True)
         Return ConcreteChecks
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1) As Object
-        Dim ConcreteChecks(0) As Concrete_Check
+        Dim ConcreteChecks(0) As ConcreteCheckResults
         Me.DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, ConcreteChecks, Fstr1, True)
         Return ConcreteChecks
     End Function

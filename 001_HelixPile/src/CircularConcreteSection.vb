@@ -58,9 +58,9 @@ Friend Class CircularConcreteSection
         Diameter = BinaryResources.GetDouble(87)
         Height = BinaryResources.GetDouble(60)
         Nlong = BinaryResources.GetFloat(14)
-        Along = MOD_Concrete.Rebars(3).Ast
+        Along = MOD_Concrete.Rebars(3).SteelArea
         Nbundle = 1
-        Atrans = MOD_Concrete.Rebars(1).Ast
+        Atrans = MOD_Concrete.Rebars(1).SteelArea
         Strans = BinaryResources.GetFloat(14)
         ShearSpace = Height * 2
         ShearSpaceSecondary = ShearSpace
@@ -409,7 +409,7 @@ Friend Class CircularConcreteSection
         Along = barArea
         Nlong = barCount
         nameLong = barName
-        Atrans = MOD_Concrete.Rebars(0).Ast
+        Atrans = MOD_Concrete.Rebars(0).SteelArea
         nameTrans = MOD_Concrete.Rebars(0).Name
         ConcreteId = concreteIndex
         SteelRebarId = steelIndex

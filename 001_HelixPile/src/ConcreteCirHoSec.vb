@@ -33,9 +33,9 @@ Friend Class ConcreteCirHoSec
         Me.D = 50.0
         Me.hc = 5.0
         Me.Nlong = 20.0
-        Me.Along = MOD_Concrete.Rebars(3).Ast
+        Me.Along = MOD_Concrete.Rebars(3).SteelArea
         Me.Nbundle = 1.0
-        Me.Atrans = MOD_Concrete.Rebars(1).Ast
+        Me.Atrans = MOD_Concrete.Rebars(1).SteelArea
         Me.Strans = 10.0
         Me.ParametrizationConcreteSection()
     End Sub
@@ -424,12 +424,12 @@ Friend Class ConcreteCirHoSec
     ''' Nothing until then. myKatsa starts with one element and is filled by the check routine.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        Dim myKatsa(0) As Concrete_Check
+        Dim myKatsa(0) As ConcreteCheckResults
         DetailedSection.Calculate_CombinedSTRChecks(Myl, myKatsa, Fstr1, True)
         Return myKatsa
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim myKatsa(0) As Concrete_Check
+        Dim myKatsa(0) As ConcreteCheckResults
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, myKatsa, Fstr1, True)
         Return myKatsa
     End Function

@@ -66,9 +66,9 @@ Friend Class ConcreteCirSec
         Me.D = 50
         Me.hc = 5
         Me.Nlong = 10
-        Me.Along = MOD_Concrete.Rebars(3).Ast
+        Me.Along = MOD_Concrete.Rebars(3).SteelArea
         Me.Nbundle = 1
-        Me.Atrans = MOD_Concrete.Rebars(1).Ast
+        Me.Atrans = MOD_Concrete.Rebars(1).SteelArea
         Me.Strans = 10
         Me.ShearSpace = Me.hc * 2
         Me.sh = Me.ShearSpace
@@ -657,7 +657,7 @@ Friend Class ConcreteCirSec
         Me.Nlong = Nlong
         Me.nameLong = barName
 
-        Atrans = MOD_Concrete.Rebars(0).Ast
+        Atrans = MOD_Concrete.Rebars(0).SteelArea
         nameTrans = MOD_Concrete.Rebars(0).Name
 
         Me.ConcreteId = concreteIndex
@@ -735,7 +735,7 @@ Friend Class ConcreteCirSec
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
 
         ' con is a one-element array for the callee to fill, and it is returned whole.
-        Dim con(0) As Concrete_Check
+        Dim con(0) As ConcreteCheckResults
 
         DetailedSection.Calculate_CombinedSTRChecks(Myl, con, Fstr1, True)
 
@@ -745,7 +745,7 @@ Friend Class ConcreteCirSec
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
 
-        Dim con(0) As Concrete_Check
+        Dim con(0) As ConcreteCheckResults
 
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, con, Fstr1, True)
 

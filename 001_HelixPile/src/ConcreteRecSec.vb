@@ -83,15 +83,15 @@ Friend Class ConcreteRecSec
         NlongLeft = 0
         NlongRight = 0
 
-        DlongTop = MOD_Concrete.Rebars(3).D
-        DlongBottom = MOD_Concrete.Rebars(3).D
+        DlongTop = MOD_Concrete.Rebars(3).Diameter
+        DlongBottom = MOD_Concrete.Rebars(3).Diameter
         DlongRight = 0
         DlongLeft = 0
 
         NameLongTop = MOD_Concrete.Rebars(3).Name
         NameLongBottom = MOD_Concrete.Rebars(3).Name
         NameTrans = MOD_Concrete.Rebars(1).Name
-        Atrans = MOD_Concrete.Rebars(1).Ast
+        Atrans = MOD_Concrete.Rebars(1).SteelArea
 
         Strans = 10
         Nstirrups = 1
@@ -499,7 +499,7 @@ Friend Class ConcreteRecSec
         ' The name lookup only matters when NameTrans resolves to a bar with a positive area. In
         ' that case its area replaces the Atrans just read, so the stirrup area follows the bar
         ' table rather than the file.
-        Dim TransRebarDiameter As Double = MOD_Concrete.RebarFrom(MOD_Concrete.Rebars, NameTrans).Ast
+        Dim TransRebarDiameter As Double = MOD_Concrete.RebarFrom(MOD_Concrete.Rebars, NameTrans).SteelArea
         If TransRebarDiameter > 0 And TransRebarDiameter <> Atrans Then
             Atrans = TransRebarDiameter
         End If
@@ -643,7 +643,7 @@ Friend Class ConcreteRecSec
         Me.NlongBottom = Nlong
         Me.NameLongTop = namelong
         Me.NameLongBottom = namelong
-        Me.Atrans = MOD_Concrete.Rebars(0).Ast
+        Me.Atrans = MOD_Concrete.Rebars(0).SteelArea
         Me.NameTrans = MOD_Concrete.Rebars(0).Name
         Me.ConcreteId = concreteId
         Me.SteelRebarId = steelrebarId
@@ -692,14 +692,14 @@ Friend Class ConcreteRecSec
         'end
     End Sub
     Function GetChecks(Myl, Fstr1)
-        Dim checks(0) As Concrete_Check
+        Dim checks(0) As ConcreteCheckResults
         ' ParametrizationConcreteDetailedSection must have run first, otherwise DetailedSection is
         ' Nothing here.
         DetailedSection.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function
     Function GetChecksYY(Myl, Fstr1)
-        Dim checks(0) As Concrete_Check
+        Dim checks(0) As ConcreteCheckResults
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function

@@ -11,85 +11,37 @@ Imports HelixPile.MOD_GFRP_Material
 ''' </summary>
 Module MOD_Concrete
     'SECTION: TYPE DEFINITIONS
-    Public Structure Concrete_Check
-        Public AnA As Double
-        Public AnB As Double
-        Public UseAngleA As Boolean
-        Public IncludeWeight As Boolean
-        Public Position As Double
-        Public Lx As Double
-        Public Ly As Double
-        Public Ltotal As Double
-        Public Kx As Double
-        Public Ky As Double
-        Public StressCheck As Double
-        Public StressCheckM As Double
-        Public StressCheckV As Double
-        Public StressCheckVX As Double
-        Public FIC As Double
-        Public FIS As Double
-        Public Pcap As Double
-        Public McapXtop As Double
-        Public McapXbot As Double
-        Public McapYtop As Double
-        Public McapYbot As Double
-        Public VcapX As Double
-        Public VcapY As Double
-        Public Shear_MinShearAreaCode As Double
-        Public Shear_ShearAreaProvided As Double
-        Public Shear_MaxSpaceV As Double
-        Public Shear_MinSpacev As Double
-        Public Shear_MinSize As Double
-        Public Shear_MeetsSpacing As Boolean
-        Public Shear_MeetsMinSize As Boolean
-        Public Crack_Checked As Boolean
-        Public Crack_IsTop As Boolean
-        Public Crack_Good As Boolean
-        Public Crack_Width As Double
-    End Structure
-
-    ''' <summary>
-    ''' Catalogue entry, with D and Ast in the project's units. Standard groups the catalogue: 1 is
-    ''' US bars and wires, 2 metric, and 5 Chinese and threaded bars. IsMesh marks wires.
-    ''' </summary>
-    Public Structure Rebar
-        Public Name As String
-        Public D As Double
-        Public Ast As Double
-        Public Standard As Integer
-        Public IsMesh As Boolean
-    End Structure
     'SECTION: VARIABLE DEFINITIONS
     'SECTION: GLOBAL FUNCTIONS
     'SECTION: FUNCTION DEFINITIONS
-    Public Sub Reset_ConcreteCheckResults(ByRef C As Concrete_Check)
+    Public Sub Reset_ConcreteCheckResults(ByRef C As ConcreteCheckResults)
         ' Clears only ratios and capacities; geometry, shear spacing and crack fields keep their
         ' values.
         With C
             .StressCheck = 0.0
             .StressCheckM = 0
             .StressCheckV = 0
-            .StressCheckVX = 0.0
-            .FIC = 0.0
-            .FIS = 0.0
+            .Moment = 0.0
+            .Shear = 0.0
+            .Axial = 0.0
             .Pcap = 0.0
-            .McapXtop = 0
-            .McapXbot = 0
-            .McapYtop = 0
-            .McapYbot = 0
-            .VcapX = 0
-            .VcapY = 0
+            .Eccentricity = 0
+            .SlendernessRatio = 0
+            .Deflection = 0
+            .Stiffness = 0
+            .Inertia = 0
+            .Radius = 0
         End With
     End Sub
-    Public Sub ConcreteCheck_PassMaxChecksToC1(ByRef C1 As Concrete_Check, ByRef C2 As Concrete_Check)
+    Public Sub ConcreteCheck_PassMaxChecksToC1(ByRef C1 As ConcreteCheckResults, ByRef C2 As ConcreteCheckResults)
         ' Envelope merge: each ratio keeps the larger of the two, and the capacities in C1 are
         ' left as they are.
         C1.StressCheck = Math.Max(C1.StressCheck, C2.StressCheck)
         C1.StressCheckM = Math.Max(C1.StressCheckM, C2.StressCheckM)
         C1.StressCheckV = Math.Max(C1.StressCheckV, C2.StressCheckV)
-        C1.StressCheckVX = Math.Max(C1.StressCheckVX, C2.StressCheckVX)
-        C1.FIC = Math.Max(C1.FIC, C2.FIC)
-        C1.FIS = Math.Max(C1.FIS, C2.FIS)
+        C1.Moment = Math.Max(C1.Moment, C2.Moment)
+        C1.Shear = Math.Max(C1.Shear, C2.Shear)
+        C1.Axial = Math.Max(C1.Axial, C2.Axial)
     End Sub
 
 #Region "Rebar Sizes/Materials"
@@ -137,45 +89,45 @@ Module MOD_Concrete
         R(13).Name = "#28"
         R(14).Name = "#32"
 
-        R(0).Ast = 0.11
-        R(1).Ast = 0.2
-        R(2).Ast = 0.31
-        R(3).Ast = 0.44
-        R(4).Ast = 0.6
-        R(5).Ast = 0.79
-        R(6).Ast = 1.0
-        R(7).Ast = 1.27
-        R(8).Ast = 1.56
-        R(9).Ast = 2.25
-        R(10).Ast = 4.0
-        R(11).Ast = 4.91
-        R(12).Ast = 6.82
-        R(13).Ast = 9.61
-        R(14).Ast = 12.56
+        R(0).SteelArea = 0.11
+        R(1).SteelArea = 0.2
+        R(2).SteelArea = 0.31
+        R(3).SteelArea = 0.44
+        R(4).SteelArea = 0.6
+        R(5).SteelArea = 0.79
+        R(6).SteelArea = 1.0
+        R(7).SteelArea = 1.27
+        R(8).SteelArea = 1.56
+        R(9).SteelArea = 2.25
+        R(10).SteelArea = 4.0
+        R(11).SteelArea = 4.91
+        R(12).SteelArea = 6.82
+        R(13).SteelArea = 9.61
+        R(14).SteelArea = 12.56
 
-        R(0).D = 0.375
-        R(1).D = 0.5
-        R(2).D = 0.625
-        R(3).D = 0.75
-        R(4).D = 0.875
-        R(5).D = 1.0
-        R(6).D = 1.128
-        R(7).D = 1.27
-        R(8).D = 1.41
-        R(9).D = 1.693
-        R(10).D = 2.257
-        R(11).D = 2.5
-        R(12).D = 3.0
-        R(13).D = 3.5
-        R(14).D = 4.0
+        R(0).Diameter = 0.375
+        R(1).Diameter = 0.5
+        R(2).Diameter = 0.625
+        R(3).Diameter = 0.75
+        R(4).Diameter = 0.875
+        R(5).Diameter = 1.0
+        R(6).Diameter = 1.128
+        R(7).Diameter = 1.27
+        R(8).Diameter = 1.41
+        R(9).Diameter = 1.693
+        R(10).Diameter = 2.257
+        R(11).Diameter = 2.5
+        R(12).Diameter = 3.0
+        R(13).Diameter = 3.5
+        R(14).Diameter = 4.0
 
         ' The table values are in inches and in2. The Dx ratio rescales them to unit system MyU,
         ' squared for areas. For MyU = 1 the factor is 1.
         For i = 0 To R.GetUpperBound(0)
-            R(i).D *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx)
-            R(i).Ast *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx) ^ 2
+            R(i).Diameter *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx)
+            R(i).SteelArea *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx) ^ 2
             R(i).Standard = 1
-            R(i).IsMesh = False
+            R(i).IsTension = False
         Next i
 
     End Sub
@@ -213,17 +165,17 @@ Module MOD_Concrete
             If MyU = 1 Then
                 ' Unit system 1 stores inches (mm/25.4). Other systems start from mm/10 and
                 ' rescale from the UnitConvert(1) length base.
-                R(n).D = DD / 25.4
+                R(n).Diameter = DD / 25.4
             Else
-                R(n).D = DD / 10
-                R(n).D *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
+                R(n).Diameter = DD / 10
+                R(n).Diameter *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
             End If
             ' The area comes from the unrounded diameter before D is rounded. For phi12 in unit
             ' system 1, D = 0.4724 gives Ast = 0.175, and D is then rounded to 0.472.
-            R(n).Ast = Math.Round((R(n).D ^ 2) * PI / (4), DefU)
-            R(n).D = Math.Round(R(n).D, DefRoundD)
+            R(n).SteelArea = Math.Round((R(n).Diameter ^ 2) * PI / (4), DefU)
+            R(n).Diameter = Math.Round(R(n).Diameter, DefRoundD)
             R(n).Standard = 2
-            R(n).IsMesh = False
+            R(n).IsTension = False
         Next
 
         ' phi25 sits between 24 and 26, so it takes the next slot on its own.
@@ -231,13 +183,13 @@ Module MOD_Concrete
         DD = 25
         R(n).Name = GREEK_PHI & Math.Round(DD, 0)
         If MyU = 1 Then
-            R(n).D = DD / 25.4
+            R(n).Diameter = DD / 25.4
         Else
-            R(n).D = DD / 10
-            R(n).D *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
+            R(n).Diameter = DD / 10
+            R(n).Diameter *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
         End If
-        R(n).Ast = Math.Round((R(n).D ^ 2) * PI / (4), DefU)
-        R(n).D = Math.Round(R(n).D, 3)
+        R(n).SteelArea = Math.Round((R(n).Diameter ^ 2) * PI / (4), DefU)
+        R(n).Diameter = Math.Round(R(n).Diameter, 3)
         R(n).Standard = 2
 
         'number rebars added @ end
@@ -248,13 +200,13 @@ Module MOD_Concrete
             DD = 6 + i * 2
             R(n).Name = GREEK_PHI & Math.Round(DD, 0)
             If MyU = 1 Then
-                R(n).D = DD / 25.4
+                R(n).Diameter = DD / 25.4
             Else
-                R(n).D = DD / 10
-                R(n).D *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
+                R(n).Diameter = DD / 10
+                R(n).Diameter *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
             End If
-            R(n).Ast = Math.Round((R(n).D ^ 2) * PI / (4), DefU)
-            R(n).D = Math.Round(R(n).D, DefRoundD)
+            R(n).SteelArea = Math.Round((R(n).Diameter ^ 2) * PI / (4), DefU)
+            R(n).Diameter = Math.Round(R(n).Diameter, DefRoundD)
             R(n).Standard = 2
 
         Next i
@@ -295,15 +247,15 @@ Module MOD_Concrete
             DD = Mots(i)
             R(n).Name = "GB-" & Math.Round(DD, 1)
             If MyU = 1 Then
-                R(n).D = DD / 25.4
+                R(n).Diameter = DD / 25.4
             Else
-                R(n).D = DD / 10
-                R(n).D *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
+                R(n).Diameter = DD / 10
+                R(n).Diameter *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
             End If
-            R(n).Ast = Math.Round((R(n).D ^ 2) * PI / (4), DefU)
-            R(n).D = Math.Round(R(n).D, DefRoundD)
+            R(n).SteelArea = Math.Round((R(n).Diameter ^ 2) * PI / (4), DefU)
+            R(n).Diameter = Math.Round(R(n).Diameter, DefRoundD)
             R(n).Standard = 5
-            R(n).IsMesh = False
+            R(n).IsTension = False
         Next
 
     End Sub
@@ -348,15 +300,15 @@ Module MOD_Concrete
             End If
 
             If MyU = 1 Then
-                R(n).D = DD / 25.4
+                R(n).Diameter = DD / 25.4
             Else
-                R(n).D = DD / 10
-                R(n).D *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
+                R(n).Diameter = DD / 10
+                R(n).Diameter *= (UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx)
             End If
-            R(n).Ast = Math.Round((R(n).D ^ 2) * PI / (4), DefU)
-            R(n).D = Math.Round(R(n).D, DefRoundD)
+            R(n).SteelArea = Math.Round((R(n).Diameter ^ 2) * PI / (4), DefU)
+            R(n).Diameter = Math.Round(R(n).Diameter, DefRoundD)
             R(n).Standard = 5
-            R(n).IsMesh = False
+            R(n).IsTension = False
         Next
 
     End Sub
@@ -379,46 +331,46 @@ Module MOD_Concrete
 
         i = n + 1
         R(i).Name = "W1.4"
-        R(i).D = 0.135
+        R(i).Diameter = 0.135
         i += 1
         R(i).Name = "W2.0"
-        R(i).D = 0.16
+        R(i).Diameter = 0.16
         i += 1
         R(i).Name = "W2.5"
-        R(i).D = 0.178
+        R(i).Diameter = 0.178
         i += 1
         R(i).Name = "W2.9"
-        R(i).D = 0.192
+        R(i).Diameter = 0.192
         i += 1
         R(i).Name = "W3.0"
-        R(i).D = 0.198
+        R(i).Diameter = 0.198
         i += 1
         R(i).Name = "W3.5"
-        R(i).D = 0.211
+        R(i).Diameter = 0.211
         i += 1
         R(i).Name = "W4.0"
-        R(i).D = 0.225
+        R(i).Diameter = 0.225
         i += 1
         R(i).Name = "W4.5"
-        R(i).D = 0.239
+        R(i).Diameter = 0.239
         i += 1
         R(i).Name = "W5.0"
-        R(i).D = 0.252
+        R(i).Diameter = 0.252
         i += 1
         R(i).Name = "W5.5"
-        R(i).D = 0.264
+        R(i).Diameter = 0.264
         i += 1
         R(i).Name = "W6.0"
-        R(i).D = 0.276
+        R(i).Diameter = 0.276
 
         For i = n + 1 To n + 11
             ' The area comes from the inch diameter, rounded to 3 decimals, and is then converted.
             ' W4.0 gives pi*0.225^2/4, about 0.040.
-            R(i).Ast = Round(PI * (R(i).D ^ 2) / 4.0, 3)
+            R(i).SteelArea = Round(PI * (R(i).Diameter ^ 2) / 4.0, 3)
             R(i).Standard = 1
-            R(i).D *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx)
-            R(i).Ast *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx) ^ 2
-            R(i).IsMesh = True
+            R(i).Diameter *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx)
+            R(i).SteelArea *= (UnitConvert(0).Dx / UnitConvert(MyU - 1).Dx) ^ 2
+            R(i).IsTension = True
         Next i
 
     End Sub
@@ -508,7 +460,7 @@ Module MOD_Concrete
         For I = 0 To Source.GetUpperBound(0) Step 1
             ' Rounding the difference to 6 decimals lets a bar equal to D within rounding count as
             ' a zero difference.
-            DTemp = Round(Source(I).D - D, 6)
+            DTemp = Round(Source(I).Diameter - D, 6)
             If DTemp < DLast And DTemp >= 0 Then
                 DLast = DTemp
                 N2 = I
@@ -539,14 +491,14 @@ Module MOD_Concrete
             Case -1
                 For i = 0 To N2
                     If Standard = 0 Then  'Normal Rebars only
-                        If Source(i).IsMesh = False Then ' Only normal Rebar
+                        If Source(i).IsTension = False Then ' Only normal Rebar
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         If Standard <> 5 Then  ' Non threaded?
                             Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
                         End If
-                        If Source(i).Standard = Standard And Source(i).IsMesh = False Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension = False Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -569,12 +521,12 @@ Module MOD_Concrete
                 'OptMesh=1 >> MESH Standard Elem: meshed or not
                 For i = 0 To N2
                     If Standard = 0 Then
-                        If Source(i).IsMesh Then  ' only wire meshed
+                        If Source(i).IsTension Then  ' only wire meshed
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
-                        If Source(i).Standard = Standard And Source(i).IsMesh Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -594,14 +546,14 @@ Module MOD_Concrete
             Case -1
                 For i = 0 To N2
                     If Standard = 0 Then  'Normal Rebars only
-                        If Source(i).IsMesh = False Then ' Only normal Rebar
+                        If Source(i).IsTension = False Then ' Only normal Rebar
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         If Standard <> 5 Then  ' Non threaded?
                             Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
                         End If
-                        If Source(i).Standard = Standard And Source(i).IsMesh = False Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension = False Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -624,12 +576,12 @@ Module MOD_Concrete
                 'OptMesh=1 >> MESH Standard Elem: meshed or not
                 For i = 0 To N2
                     If Standard = 0 Then
-                        If Source(i).IsMesh Then  ' only wire meshed
+                        If Source(i).IsTension Then  ' only wire meshed
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
-                        If Source(i).Standard = Standard And Source(i).IsMesh Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -647,14 +599,14 @@ Module MOD_Concrete
             Case -1
                 For i = 0 To N2
                     If Standard = 0 Then  'Normal Rebars only
-                        If Source(i).IsMesh = False Then ' Only normal Rebar
+                        If Source(i).IsTension = False Then ' Only normal Rebar
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         If Standard <> 5 Then  ' Non threaded?
                             Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
                         End If
-                        If Source(i).Standard = Standard And Source(i).IsMesh = False Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension = False Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -677,12 +629,12 @@ Module MOD_Concrete
                 'OptMesh=1 >> MESH Standard Elem: meshed or not
                 For i = 0 To N2
                     If Standard = 0 Then
-                        If Source(i).IsMesh Then  ' only wire meshed
+                        If Source(i).IsTension Then  ' only wire meshed
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
-                        If Source(i).Standard = Standard And Source(i).IsMesh Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -703,14 +655,14 @@ Module MOD_Concrete
             Case -1
                 For i = 0 To N2
                     If Standard = 0 Then  'Normal Rebars only
-                        If Source(i).IsMesh = False Then ' Only normal Rebar
+                        If Source(i).IsTension = False Then ' Only normal Rebar
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         If Standard <> 5 Then  ' Non threaded?
                             Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
                         End If
-                        If Source(i).Standard = Standard And Source(i).IsMesh = False Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension = False Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -733,12 +685,12 @@ Module MOD_Concrete
                 'OptMesh=1 >> MESH Standard Elem: meshed or not
                 For i = 0 To N2
                     If Standard = 0 Then
-                        If Source(i).IsMesh Then  ' only wire meshed
+                        If Source(i).IsTension Then  ' only wire meshed
                             target.Items.Add(Source(i).Name)
                         End If
                     Else
                         Standard = Min(Standard, 2) 'proceed with Global standard (2); no mixing
-                        If Source(i).Standard = Standard And Source(i).IsMesh Then 'add it to combobox
+                        If Source(i).Standard = Standard And Source(i).IsTension Then 'add it to combobox
                             target.Items.Add(Source(i).Name)
                         End If
                     End If
@@ -755,7 +707,7 @@ Module MOD_Concrete
         ' A blank name is written as one space so the field is not empty. R is ByRef, so the
         ' caller's bar changes too.
         If R.Name = "" Then R.Name = " "
-        RebarToString = R.Name & DIVS & R.Standard & DIVS & R.D & DIVS & R.Ast & vbCrLf
+        RebarToString = R.Name & DIVS & R.Standard & DIVS & R.Diameter & DIVS & R.SteelArea & vbCrLf
     End Function
     Public Sub RebarFromString(ByRef e As String, ByRef R As Rebar, ByRef DIVS As String, ByRef n As Integer)
         R.Name = ModMain.GetTextToCharNew(e, n, DIVS)
@@ -765,11 +717,11 @@ Module MOD_Concrete
         If R.Name.StartsWith("F") Then R.Name = R.Name.Replace("F", GREEK_PHI)
 
         R.Standard = ModMain.GetTextToCharNew(e, n, DIVS)
-        R.D = ModMain.GetTextToCharNew(e, n, DIVS)
-        R.Ast = ModMain.GetTextToCharNew(e, n)
-        R.IsMesh = False
+        R.Diameter = ModMain.GetTextToCharNew(e, n, DIVS)
+        R.SteelArea = ModMain.GetTextToCharNew(e, n)
+        R.IsTension = False
         ' IsMesh is not stored, so it is rebuilt from the W prefix of wire names.
-        If R.Name.StartsWith("W") Then R.IsMesh = True
+        If R.Name.StartsWith("W") Then R.IsTension = True
     End Sub
     Public Sub ModifyUnits_Rebar(ByRef R() As Rebar, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         Dim i As Integer
@@ -783,11 +735,11 @@ Module MOD_Concrete
     ''' Scales area and diameter with the convertor. Rounding keeps rA + 2 and rD + 1 decimals.
     ''' </summary>
     Public Sub ModifyUnits_Rebar(ByRef R As Rebar, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-        R.Ast *= U.CrossSectionArea
-        R.D *= U.D
+        R.SteelArea *= U.CrossSectionArea
+        R.Diameter *= U.D
         If DoRound Then
-            R.Ast = Math.Round(R.Ast, U.m + 2)
-            R.D = Math.Round(R.D, U.i + 1)
+            R.SteelArea = Math.Round(R.SteelArea, U.m + 2)
+            R.Diameter = Math.Round(R.Diameter, U.i + 1)
         End If
     End Sub
     ''' <summary>
@@ -797,8 +749,8 @@ Module MOD_Concrete
         x.WriteStartElement(GENNAME)
         x.WriteAttributeString("id", id)
         x.WriteElementString("Name", R.Name)
-        x.WriteElementString("Diameter", R.D)
-        x.WriteElementString("Ast", R.Ast)
+        x.WriteElementString("Diameter", R.Diameter)
+        x.WriteElementString("Ast", R.SteelArea)
         x.WriteElementString("Standard", R.Standard)
         x.WriteEndElement()
     End Sub
@@ -810,8 +762,8 @@ Module MOD_Concrete
         For Each X In xL.ChildNodes
             Select Case X.LocalName
                 Case "Name" : R.Name = X.InnerText
-                Case "Diameter" : R.D = X.InnerText
-                Case "Ast" : R.Ast = X.InnerText
+                Case "Diameter" : R.Diameter = X.InnerText
+                Case "Ast" : R.SteelArea = X.InnerText
                 Case "Standard" : R.Standard = X.InnerText
             End Select
         Next X
@@ -1570,7 +1522,7 @@ EndOfCalc:
     ''' </summary>
     Public Function Redesign_WallSlab_Bottom(ByRef S As SectionModule.ConcreteSection,
                                              ByVal M As Double, ByVal P As Double,
-                                             ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
+                                             ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As SlabDesign.Rebar, ByVal Smin As Double,
                                              ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                              ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                              ByRef MCONC() As MaterialRoutines.Material)
@@ -1891,7 +1843,7 @@ EndOfFunction:
     ''' </summary>
     Public Function Redesign_WallSlab_Top(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
-                                          ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
+                                          ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As SlabDesign.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                           ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByRef MCONC() As MaterialRoutines.Material)
@@ -2174,7 +2126,7 @@ EndOfFunction:
     ''' </summary>
     Public Function Redesign_WallSlab_CIRcolTop(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
-                                          ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
+                                          ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As SlabDesign.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                           ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByRef MCONC() As MaterialRoutines.Material,
@@ -3035,7 +2987,7 @@ EndOfFunction:
     ''' <summary>
     ''' Places nBar bars along X from xDraw, spaced Twidth/(nBar - 1), at height Yinit.
     ''' </summary>
-    Sub DrawVerticalReinforcementAtSpace(ByRef g As Drawing.Graphics, ByRef RS As MOD_Concrete.Rebar,
+    Sub DrawVerticalReinforcementAtSpace(ByRef g As Drawing.Graphics, ByRef RS As SlabDesign.Rebar,
                                ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                    ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                    ByRef Yinit As Double, ByRef nBar As Integer)
@@ -3314,13 +3266,13 @@ EndOfFunction:
     ''' The radius in pixels is D*SCL/2 rounded. Under 1 pixel nothing is drawn.
     ''' </summary>
     Public Sub Draw_Rebar(ByRef g As Drawing.Graphics, ByRef R As Rebar, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double, ByRef Fcolor As Drawing.Color)
-        Dim D As Integer = R.D * SCL / 2
+        Dim D As Integer = R.Diameter * SCL / 2
         Dim BRUSH As New Drawing.SolidBrush(Fcolor)
         If D < 1 Then Exit Sub
         g.FillEllipse(BRUSH, Xo - D, Yo - D, 2 * D, 2 * D)
     End Sub
     Public Sub Draw_Rebar(ByRef g As Drawing.Graphics, ByRef R As Rebar, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double, ByRef Fcolor As Drawing.Color, ByRef GRP As Drawing.Drawing2D.GraphicsPath)
-        Dim D As Integer = R.D * SCL / 2
+        Dim D As Integer = R.Diameter * SCL / 2
         Dim BRUSH As New Drawing.SolidBrush(Fcolor)
         ' GRP is emptied first, so a skipped bar leaves an empty path.
         GRP.Reset()

@@ -31,15 +31,15 @@ Module MOD_GRPD_Design_Codes
         Public Shared Function Return_Vf_LRFD_DET(ByRef M As MaterialLibrary.Laminate, ByRef PHI_MAT As Double,
                                                   ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal OptLookAtBot As Boolean,
                                                   ByRef myxml As FormulaFormatting.FractionBuilder, ByRef dv As Double, ByRef Av As Double,
-                                                  ByRef Rv As MOD_Concrete.Rebar, ByRef sv As Double) As Double
+                                                  ByRef Rv As SlabDesign.Rebar, ByRef sv As Double) As Double
 
 
-            Dim rbent As Double = 3.0# * Rv.D
+            Dim rbent As Double = 3.0# * Rv.Diameter
             Dim COounts_As_Col_Tie As Boolean
             If SEC.Type = ConcSectionTypes.Round_Column Or SEC.Type = ConcSectionTypes.Round_Spiral_Column Or SEC.Type = ConcSectionTypes.Square_Column Then
                 ' Column ties take the bend radius as half the core width inside the cover. For
                 ' example, H = 24, c = 3 and Db = 0.5 give 0.5*(24 - 6 - 0.5) = 8.75.
-                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.D)
+                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.Diameter)
                 Call myxml.Add_SimpleEqual("r", "bent", "0.5(D - 2 c - Dbar) =" & Math.Round(rbent, MyI.RoundDX), MyI.UnitD)
                 COounts_As_Col_Tie = True
             Else
@@ -51,14 +51,14 @@ Module MOD_GRPD_Design_Codes
                     MinD = MinD * (ModMain.UnitConvert(0).Dx / ModMain.UnitConvert(MyI.UnitSystem - 1).Dx)
                 End If
                 ' Bars over the limit get the larger 4 Db bend radius.
-                If Rv.D > MinD Then
+                If Rv.Diameter > MinD Then
                     Call myxml.Add_SimpleText("Shear bar greater than one inch, bent set to:")
-                    rbent = 4.0# * Rv.D
+                    rbent = 4.0# * Rv.Diameter
                     Call myxml.Add_TwoParameterMultiply("r", "bent", "4", "", "D", "bar", Math.Round(rbent, MyI.RoundDX), MyI.UnitD)
                 End If
 
             End If
-            Dim Fy As Double = M.GetFy(Rv.D)
+            Dim Fy As Double = M.GetFy(Rv.Diameter)
             Call myxml.Add_SimpleEqual("f", "y.bar", Math.Round(Fy, MyI.RoundF + 1), MyI.UnitFy & ", depends on bar size for GFRP")
             Call myxml.Add_SimpleEqual(GREEK_PHI, "mat", Math.Round(PHI_MAT, 3),
                                    " material strength reduction factor")
@@ -67,7 +67,7 @@ Module MOD_GRPD_Design_Codes
 
             ' The bend factor grows with r/Db. At the default r = 3 Db it is 0.05*3 + 0.3 = 0.45,
             ' and at 4 Db it is 0.5.
-            Dim EmbedLengthFail As Double = (0.05 * rbent / Rv.D + 0.3) * ffv
+            Dim EmbedLengthFail As Double = (0.05 * rbent / Rv.Diameter + 0.3) * ffv
             Call myxml.Add_TwoParameterMultiply("f", "fb", "f", "fd", "(0.05 r.bent/Db + 0.3)", "", Math.Round(EmbedLengthFail, MyI.RoundF + 1), MyI.UnitFy & ", Eq. 2.7.3.5.-3 ")
 
             ' Column ties bent around the core can reach r/Db above 14, where the factor passes
@@ -100,29 +100,29 @@ Module MOD_GRPD_Design_Codes
         ''' but scales Fy by the Ce passed in instead of PHI_MAT. Keep both in step when either rule
         ''' changes.
         ''' </summary>
-        Public Shared Function Return_ffv(ByRef M As MaterialLibrary.Laminate, ByRef Av As Double, ByRef Rv As MOD_Concrete.Rebar, ByRef dv As Double, ByRef sv As Double,
+        Public Shared Function Return_ffv(ByRef M As MaterialLibrary.Laminate, ByRef Av As Double, ByRef Rv As SlabDesign.Rebar, ByRef dv As Double, ByRef sv As Double,
                                           ByRef myxml As FormulaFormatting.FractionBuilder, ByRef Ce As Double, ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             'ffv = (0.05 r.bent/Db + 0.3) f
             '  where f is Ce*Fy
 
-            Dim rbent As Double = 3.0# * Rv.D
+            Dim rbent As Double = 3.0# * Rv.Diameter
 
             If SEC.Type = ConcSectionTypes.Round_Column Or SEC.Type = ConcSectionTypes.Round_Spiral_Column Or SEC.Type = ConcSectionTypes.Square_Column Then
-                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.D)
+                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.Diameter)
             Else
                 Dim MinD As Double = 1.0#
                 If MyI.UnitSystem > 1 Then
                     MinD *= ModMain.UnitConvert(0).Dx / ModMain.UnitConvert(MyI.UnitSystem - 1).Dx
                 End If
-                If Rv.D > MinD Then
-                    rbent = 4.0# * Rv.D
+                If Rv.Diameter > MinD Then
+                    rbent = 4.0# * Rv.Diameter
                 End If
             End If
 
             Dim f, ffv As Double
-            f = M.GetFy(Rv.D) * Ce
-            ffv = (0.05 * rbent / Rv.D + 0.3) * f
+            f = M.GetFy(Rv.Diameter) * Ce
+            ffv = (0.05 * rbent / Rv.Diameter + 0.3) * f
 
             ffv = Math.Min(ffv, f)
 
@@ -281,11 +281,11 @@ Module MOD_GRPD_Design_Codes
         ' minimum temperature and shringage mesh
         ' Pavement design per 9.7.3.16.1-1
 
-        Public Shared Function MinShringageReinf(ByRef M As MaterialLibrary.Laminate, ByRef Rs As MOD_Concrete.Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Shared Function MinShringageReinf(ByRef M As MaterialLibrary.Laminate, ByRef Rs As SlabDesign.Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Page 9-152
             ' Rs=min[max[3132/(E*Fy), 0.0014], 0.0036]
 
-            Dim Fy As Double = M.GetFy(Rs.D)
+            Dim Fy As Double = M.GetFy(Rs.Diameter)
             Dim E As Double
             ' Always uses the service factor, so Fy is scaled by 0.21 in ground or 0.24 above it.
             Fy = Return_PHI_MAT(True, IsInGround) * Fy       '  adds phi

@@ -523,7 +523,7 @@ Partial Module MOD_PileSettlementAnalysis
             If myPult = 0 Then
                 ' With no capacity, the curve becomes a zero-load line of displacements. The point
                 ' count is Dplate / Rebars(0).D converted to Integer, with a minimum of 20.
-                Dim jUB As Integer = Math.Max(Dplate / MOD_Concrete.Rebars(0).D, 20)
+                Dim jUB As Integer = Math.Max(Dplate / MOD_Concrete.Rebars(0).Diameter, 20)
                 ReDim PY.P(jUB)
                 ReDim PY.y(jUB)
                 'Let us make a squiggly line that goes to our plate diameter as k increases:()

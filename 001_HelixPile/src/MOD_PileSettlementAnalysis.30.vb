@@ -223,8 +223,8 @@ Partial Module MOD_PileSettlementAnalysis
                     FS2 = DS.Stages(MyN).FS_STR_Wall
                     MyXL.Add_SimpleEqual("Safety factor LF", "user", Math.Round(FS2, 3), " since using concrete design code)")
                 End If
-                Dim CO() As Concrete_Check = {New Concrete_Check}
-                Dim CO_YY() As Concrete_Check = {New Concrete_Check}
+                Dim CO() As ConcreteCheckResults = {New ConcreteCheckResults}
+                Dim CO_YY() As ConcreteCheckResults = {New ConcreteCheckResults}
                 Dim BeamLoadX() As BeamLoad = {New BeamLoad}
                 Dim BeamLoadYY() As BeamLoad = {New BeamLoad}
                 BeamLoadX(0) = BeamLoad
@@ -268,10 +268,10 @@ Partial Module MOD_PileSettlementAnalysis
                     CO_YY = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecksYY(BeamLoadYY, FS2)
                 End If
 
-                STRP.PYpileRES(iSTRP).McapXX = Math.Abs(Math.Min(CO(0).McapXbot, CO(0).McapXtop))
+                STRP.PYpileRES(iSTRP).McapXX = Math.Abs(Math.Min(CO(0).SlendernessRatio, CO(0).Eccentricity))
                 ' The YY loads were swapped into the X fields, so the YY capacity is read from the
                 ' X fields of CO_YY.
-                STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CO_YY(0).McapXbot, CO_YY(0).McapXtop))
+                STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CO_YY(0).SlendernessRatio, CO_YY(0).Eccentricity))
                 STRP.PYpileRES(iSTRP).Pcap = Math.Abs(CO(0).Pcap)
                 Dim pileMy As New FormulaFormatting.FractionBuilder
                 Dim ShearFlag As Boolean

@@ -4,8 +4,8 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As SectionAnalysis.SectionState, ByRef DSECYY As SectionAnalysis.SectionState, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim LF As Double = 1
-            Dim CC() As MOD_Concrete.Concrete_Check
-            Dim CCYY() As MOD_Concrete.Concrete_Check
+            Dim CC() As SlabDesign.ConcreteCheckResults
+            Dim CCYY() As SlabDesign.ConcreteCheckResults
             Dim BML2() As BeamLoadFunctions.BeamLoad
             Dim BMLYY() As BeamLoadFunctions.BeamLoad
             Dim OptMomentaxis As Boolean
@@ -58,8 +58,8 @@ Partial Module MOD_PileSettlementAnalysis
                 CCYY = DSECYY.GetChecks(BMLYY, LF)
             End If
 
-            STRP.PYpileRES(iSTRP).McapXX = Math.Abs(Math.Min(CC(0).McapXbot, CC(0).McapXtop))
-            STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CCYY(0).McapXbot, CCYY(0).McapXtop))
+            STRP.PYpileRES(iSTRP).McapXX = Math.Abs(Math.Min(CC(0).SlendernessRatio, CC(0).Eccentricity))
+            STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CCYY(0).SlendernessRatio, CCYY(0).Eccentricity))
             STRP.PYpileRES(iSTRP).Pcap = Math.Abs(CC(0).Pcap)
 
             Myxml2 = New FormulaFormatting.FractionBuilder

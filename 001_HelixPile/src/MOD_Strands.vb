@@ -1,7 +1,7 @@
 Module MOD_Strands
     Public SteelStrands As New List(Of SteelStrand)
     Public Class SteelStrand
-        Public R As MOD_Concrete.Rebar
+        Public R As SlabDesign.Rebar
         Public MultStandards As New List(Of Integer)
         ''' <summary>
         ''' Ratio of effective to gross circular area. It holds this default only until a SetStrand
@@ -129,8 +129,8 @@ Module MOD_Strands
                 ' keeps inches unchanged.
                 MyD = MyD * (UnitConvert(0).Dx / UnitConvert(MyI.UnitSystem - 1).Dx)
             End If
-            R.D = MyD
-            R.Ast = Math.PI / 4 * MyD ^ 2 * Aeff
+            R.Diameter = MyD
+            R.SteelArea = Math.PI / 4 * MyD ^ 2 * Aeff
             ' The name uses the input diameter, not the converted one, so names stay the same
             ' across unit systems and ReturnMatch still finds them.
             R.Name = Math.Round(Dinch, 3) & " in"
@@ -145,8 +145,8 @@ Module MOD_Strands
             Else
                 MyD = MyD * (UnitConvert(1).Dx / UnitConvert(MyI.UnitSystem - 1).Dx)
             End If
-            R.D = MyD
-            R.Ast = Math.PI / 4 * MyD ^ 2 * Aeff
+            R.Diameter = MyD
+            R.SteelArea = Math.PI / 4 * MyD ^ 2 * Aeff
             R.Name = Math.Round(Dmm, 1) & " mm"
             AeffectPercent = Aeff
         End Sub
@@ -157,8 +157,8 @@ Module MOD_Strands
             Else
                 MyD = MyD * (UnitConvert(1).Dx / UnitConvert(MyI.UnitSystem - 1).Dx)
             End If
-            R.D = MyD
-            R.Ast = Math.PI / 4 * MyD ^ 2 * Aeff
+            R.Diameter = MyD
+            R.SteelArea = Math.PI / 4 * MyD ^ 2 * Aeff
             R.Name = BaseName1 & Math.Round(Dmm, 1) & " mm"
             AeffectPercent = Aeff
         End Sub

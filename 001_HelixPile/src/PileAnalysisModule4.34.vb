@@ -486,7 +486,7 @@ Partial Module PileAnalysisModule4
                 ' displacement grows as (j/N)^1.5 up to Depth. Example: Depth 10 and Rebars(0).D 2
                 ' give N = 5 and displacements 0, 0.894, 2.53, 4.65, 7.16, 10. N is never below 3,
                 ' and a fractional ratio is rounded when it is stored in the Integer.
-                Dim Npoints As Integer = Max(Depth / MOD_Concrete.Rebars(0).D, 3)
+                Dim Npoints As Integer = Max(Depth / MOD_Concrete.Rebars(0).Diameter, 3)
                 ReDim P.Pressure(Npoints + 0)
                 ReDim P.Displacement(Npoints + 0)
                 P.Displacement(Npoints) = Depth

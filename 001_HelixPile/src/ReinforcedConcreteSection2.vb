@@ -42,9 +42,9 @@ Friend Class ReinforcedConcreteSection2
         Depth = 1000 'diameter
         CoverDepth = 150 'recoprimento
         Nlong = 17  'N° barras long
-        Along = CSng(MOD_Concrete.Rebars(3).Ast)
+        Along = CSng(MOD_Concrete.Rebars(3).SteelArea)
         Nbundle = 1 'N° feixes
-        Atrans = MOD_Concrete.Rebars(1).Ast
+        Atrans = MOD_Concrete.Rebars(1).SteelArea
         Strans = 200 'transversal rebar spacing
         ShearSpace = 500
         ParametrizationConcreteSection()

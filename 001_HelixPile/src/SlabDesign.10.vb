@@ -361,6 +361,10 @@ Partial Module SlabDesign
         Dim Margin As Double
     End Structure
 
+    ''' <summary>
+    ''' Catalogue entry, with Diameter and SteelArea in the project's units. Standard groups the catalogue: 1
+    ''' is US bars and wires, 2 metric, and 5 Chinese and threaded bars. IsTension marks wires.
+    ''' </summary>
     Public Structure Rebar
         Dim Name As String
         Dim Diameter As Double
