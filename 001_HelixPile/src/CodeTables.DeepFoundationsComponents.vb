@@ -4,6 +4,33 @@ Partial Module CodeTables
 
 #Region "Construction Method"
 
+        ' Construction method codes: the numbers are those of ConstructionMethodShortCode and
+        ' ConstructionMethodShortDescription (0 DIHA ... 6 BTR); the later ones follow in the order the callers list them.
+        Public Const CONSTRUCTION_METHOD_DriveInPlace As Integer = 0
+        Public Const CONSTRUCTION_METHOD_DRIVE_IN_PLACE As Integer = CONSTRUCTION_METHOD_DriveInPlace
+        Public Const CONSTRUCTION_METHOD_TopWorkingToePositioned As Integer = 1
+        Public Const CONSTRUCTION_METHOD_CastInPlace As Integer = 2
+        Public Const CONSTRUCTION_METHOD_TOP_WORKING_TOE_NOT_POSITIONED As Integer = 3
+        Public Const CONSTRUCTION_METHOD_TOP_WORKING_TOE_DRIVEN As Integer = 4
+        Public Const CONSTRUCTION_METHOD_BOTTOM_WORKING_TOE_POSITIONED As Integer = 5
+        Public Const CONSTRUCTION_METHOD_BottomWorkingToePositioned As Integer = CONSTRUCTION_METHOD_BOTTOM_WORKING_TOE_POSITIONED
+        Public Const CONSTRUCTION_METHOD_BOTTOM_WORKING_TOE_NOT_POSITIONED As Integer = 6
+        Public Const CONSTRUCTION_METHOD_BOTTOM_WORKING_TOE_DRIVEN As Integer = 7
+        Public Const CONSTRUCTION_METHOD_Shell_and_Core As Integer = 8
+        Public Const CONSTRUCTION_METHOD_post_installed_concrete_filled As Integer = 9
+        Public Const CONSTRUCTION_METHOD_post_installed_grouted As Integer = 10
+        Public Const CONSTRUCTION_METHOD_POST_INSTALLED_WITH_PILE_CAP As Integer = 11
+        Public Const CONSTRUCTION_METHOD_post_installed_without_pile_cap As Integer = 12
+        Public Const CONSTRUCTION_METHOD_post_installed_without_pile_cap_grouted As Integer = 13
+        Public Const CONSTRUCTION_METHOD_MicroPile_DRILLED As Integer = 14
+        ' Geometry codes as in DeepFoundationGeometryCode (0 Abstract, 1 Circular, 2 Rectangular).
+        Public Const DEEP_FOUNDATION_GEOMETRY_ABSTRACT As Integer = 0
+        Public Const DEEP_FOUNDATION_GEOMETRY_CIRCULAR As Integer = 1
+        Public Const DEEP_FOUNDATION_GEOMETRY_RECTANGULAR As Integer = 2
+        ' General deep foundation type: 0 is the driven/positioned family of GetFHWAconstructionMethodCodeFromGeneralTYpe.
+        Public Const DEEP_FOUNDATION_TYPE_MICROPILE As Integer = 1
+
+
         Public Shared Function GetConstructionMethodConstant(a As String) As Integer
 
             If a Is Nothing Then

@@ -215,6 +215,7 @@ Partial Module EarthPressure
         Public FactorJ As Double
         Public userDefinedFEMmodel As Boolean
         Public FEMmodel As Integer
+        Public UnDrainedType As Integer = 1 ' 0: effective c and FR, 1: undrained Su (as MODsoils.Soil)
         Public FemModelIndex As Integer
         Public Const FemModelZero As Integer = 0
         Public Const FemModelOne As Integer = 1

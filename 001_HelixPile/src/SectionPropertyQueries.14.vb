@@ -3,15 +3,40 @@ Imports DeepEx
 Partial Module SectionPropertyQueries
 #Region "FHWA"
 
+    ' Pile.PileInstallMethod codes as MOD_DesignSection names them (-1 Helical, 1 Drilled,
+    ' 2 Driven, 3 Caisson, 5 CFA; 0 is none).
+    Private Enum InstallMethodEnum
+        Undefined = 0
+        Push_In = -1
+        Drilled_Shaft = 1
+        Driven = 2
+        Drilled_Shaft_Sound_Socket = 3
+        Cast_In_Place = 5
+    End Enum
+    ' Pile.PileTipPlugCondition: PileTipIsPlugged counts positive codes as plugged.
+    Private Enum PileTipPlugConditionEnum
+        Undefined = 0
+        Closed_Sealed = 1
+        Open_Unsealed = -1
+    End Enum
+    ' LoadTestData.LoadTestType: the ASTM static tests are static load tests; the alternate
+    ' method follows the four LoadTestData types.
+    Private Enum LoadTestTypeEnum
+        ASTM_D_1143 = LoadTestModule.LoadTestData.LoadTypeStatic
+        ASTM_D_3689 = LoadTestModule.LoadTestData.LoadTypeStatic
+        Alternate_Method = 4
+    End Enum
+
     Private Sub SetFHWAPilePositionFixed(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord, c As FhwaProject)
+        Dim t As Double
         If b.WallThickness.HasValue Then
-            Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , xInDeepFndUnits.LengthUnit)
+            Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , CountryLookup.GeneralInfo().LengthUnit)
             If z.HasValue Then
                 a.Pile.CoordZ = z.Value
                 Console.WriteLine($"Z position {b.WallThickness}ft {z.Value}m converted")
             End If
         ElseIf c.ProjectInfo.SiteElevation.HasValue Then
-            Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , xInDeepFndUnits.LengthUnit)
+            Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , CountryLookup.GeneralInfo().LengthUnit)
             If value.HasValue Then
                 a.Pile.CoordZ = value.Value
             End If
@@ -20,8 +45,8 @@ Partial Module SectionPropertyQueries
         End If
 
         If b.Latitude.HasValue And b.Longitude.HasValue Then
-            Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , xInDeepFndUnits.LengthUnit)
-            Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , xInDeepFndUnits.LengthUnit)
+            Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
+            Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , CountryLookup.GeneralInfo().LengthUnit)
             If x.HasValue Then
                 a.Pile.CoordX = x.Value
             End If
@@ -101,10 +126,11 @@ Partial Module SectionPropertyQueries
     End Sub
     Private Sub ImportLoadTestsFromFHWA(a As FhwaProject, ByRef b As CountryLookup.ProjectModel, c As ProjectRepository)
         Dim arr As New List(Of LoadTestModule.LoadTestData)
+        Dim t As Double
         For Each lt In a.Tests
             Try
                 Dim lx As New LoadTestModule.LoadTestData
-                Dim pileRecord = a.Piles.FirstOrDefault(Function(v) v.JobNumber = lt.CycleCount AndAlso v.PnpNumber = lt.TestNumber) 'jobno, pnp
+                Dim pileRecord = a.Piles.FirstOrDefault(Function(v) v.SectionCount = lt.CycleCount AndAlso v.PileNumber = lt.TestNumber) 'jobno, pnp
                 If pileRecord IsNot Nothing Then
                     lx.Name = $"{pileRecord.PileGroup} - {lt.TestType}"
                     lx.PileID = pileRecord.PileGroup
@@ -125,15 +151,15 @@ Partial Module SectionPropertyQueries
 
                 Select Case lt.[Operator]?.ToUpper()
                     Case "C", "COMPRESSIVE", "COMPRESSION"
-                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Compression
+                        lx.SortOrder = LoadTestModule.LoadTestData.DirectionCompression
                         lx.IsTensionTest = False
                     Case "T", "TENSILE", "TENSION"
-                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Tension
+                        lx.SortOrder = LoadTestModule.LoadTestData.DirectionTension
                         lx.IsTensionTest = True
                     Case "H"
                         lx.IsCompressionTest = True
                     Case Else
-                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Compression
+                        lx.SortOrder = LoadTestModule.LoadTestData.DirectionCompression
                 End Select
 
                 Dim points = c.GetLoadTestDataPoints(lt.CycleCount, lt.TestNumber, a.ProjectInfo.ProjectNumber) ' jobno, pnp, project number
@@ -169,7 +195,7 @@ Partial Module SectionPropertyQueries
             For i = 0 To lf.Count - 1
                 b.LoadTestRecords(i) = lf(i)
                 b.LoadTestRecords(i).SortOrder = b.LoadTestRecords(i).GetLoadTypeFromDisplacementSum()
-                If b.LoadTestRecords(i).SortOrder = ComplexPileLoadTestOrientationEnum.Tension Then b.LoadTestRecords(i).IsTensionTest = True
+                If b.LoadTestRecords(i).SortOrder = LoadTestModule.LoadTestData.DirectionTension Then b.LoadTestRecords(i).IsTensionTest = True
             Next
             Console.WriteLine($"Load Tests: {lf.Count}")
         End If

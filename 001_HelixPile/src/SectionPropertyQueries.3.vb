@@ -204,6 +204,21 @@ Partial Friend Module SectionPropertyQueries
 
         End If
     End Sub
+    ' SoilLayer2.SoilType codes as EnsureValidUnitWeight reads them (0 sand, 1 clay, 2 rock,
+    ' 3 peat); that table holds one clay code, so soft and stiff clay share it.
+    Private Enum SoilTypeEnum
+        Sand = 0
+        ClaySoft = 1
+        ClayStiff = 1
+        Rock = 2
+        Peat_OrganicSoil = 3
+    End Enum
+    ' SoilLayer2.ColorCode water states; 0 (dry) is the default set for an empty code.
+    Private Enum WetEnum
+        Dry = 0
+        SatDrained = 1
+        SatUndrained = 2
+    End Enum
     Private Sub MapUSCSToASTMCode(ByRef da As EarthPressure.SoilLayer2, ByVal db As String)
 
         'sand general 

@@ -1,5 +1,9 @@
 Partial Module SoilReinforcement
     Partial Public Class StrutChecker
+        ' Value of a stage force, moment or limit that is not set or not computed: the stage
+        ' arrays start at 0 and nothing stores another marker in them.
+        Private Const dxError As Double = 0
+
 
         ''' <summary>
         ''' Fills the stage-i output slots of Slab from the section envelope. Every pass of the loop
