@@ -7,6 +7,73 @@ Imports DeepEx.modDrill_LogData
 Partial Friend Module BoreholeChartHelpers
     Partial Public Class BoreholeTemplate
 
+        ' Column kinds and test sub-items under the names the builders below use; they take the
+        ' codes BoreholeColumn holds (tests are shown as text items, the piezometer as the water
+        ' table item). RQD and TCR have no code there and follow SubItemLast.
+        Public Enum ColumnType
+            TESTS = BoreholeColumn.ItemText
+            GRAPH = BoreholeColumn.ItemGraph
+            PEIZOMETER_INSTL = BoreholeColumn.ItemWaterTable
+            TESTS_STRENGTH = BoreholeColumn.SubItemStrength
+            TESTS_FINES = BoreholeColumn.SubItemGrainSize
+            TESTS_MOISTURECONTENT = BoreholeColumn.SubItemMoisture
+            TESTS_DRYDENSITY = BoreholeColumn.SubItemDryDensity
+            GRAPH_RQD = BoreholeColumn.SubItemLast + 1
+            GRAPH_TCR = BoreholeColumn.SubItemLast + 2
+        End Enum
+        Private Const COL_GRAPH As Integer = BoreholeColumn.ItemGraph
+        Private Const TESTS_COL_ATTER_LL As Integer = BoreholeColumn.SubItemLimit
+
+        ' Marker styles of a column graph axis, in the order the builders name them.
+        Public Enum PointStyle
+            TRIANGLEDOWN = 0
+            SQUARE = 1
+            CIRCLE = 2
+            LINE = 3
+        End Enum
+
+        ' Sizes in pixels at 96 dpi; the header heights are those the other column builders set.
+        Private Const HALF_INCH_WIDTH_TO_PIXEL As Integer = 48
+        Private Const THREE_PERIOD_ONE_INCH As Integer = 298
+        Private Const ONE_MAIN_COLUMN_HEADER_HEIGHT As Integer = 35
+        Private Const SECOND_PAGE_COLUMN_HEADER_HEIGHT As Integer = 1521
+        ' Font of the column texts: the family of the axis fonts, the tiny size their title size.
+        Private Const DEFAULT_FONT_NAME As String = "Calibri"
+        Private Const FONT_TINY As Single = 5
+        Private Const FONT_MEDIUM_SMALL As Single = 8
+
+        Private Const VARY_SMALL As Double = 0.000001
+        ' Project unit systems: 0 is the US/English one, as the template builders compare it.
+        Private Enum UnitsSystem
+            US = 0
+        End Enum
+        Private Enum UnitSys
+            English = 0
+        End Enum
+
+        ' XML names of a saved template; a column is read under the element name that
+        ' BoreholeColumn.WriteToXML writes, a note under the one HeaderBox.WriteToXML writes.
+        Private Const ELEMENT_TEMPLATES As String = "BoreholeTemplates"
+        Private Const ELEMENT_TEMPLATE As String = "BoreholeTemplate"
+        Private Const COLUMN_TEMP As String = ELEMENT_TEMPLATE
+        Private Const ELEMENT_COUNT As String = "Count"
+        Private Const ATTRIBUTE_ID As String = "ID"
+        Private Const COLUMN_NAME As String = "Name"
+        Private Const TEMP_DEPTHAXISSTYLE As String = "DepthAxisStyle"
+        Private Const TEMP_DEPTHSTEP As String = "DepthStep"
+        Private Const TEMP_DEPTHMAJORTICKS As String = "DepthMajorTicks"
+        Private Const TEMP_DEPTHMINORTICKS As String = "DepthMinorTicks"
+        Private Const TEMP_DEPTHINC As String = "DepthInc"
+        Private Const TEMP_WIDTH As String = "Width"
+        Private Const TEMP_HEIGHT As String = "Height"
+        Private Const TEMP_COLSTARTY As String = "ColumnStartY"
+        Private Const TEMP_COLENDY As String = "ColumnEndY"
+        Private Const TEMP_DEPTHCOLALIGN As String = "DepthColAlignment"
+        Private Const TEMP_TAG As String = "Tag"
+        Private Shared ReadOnly COLUMN_ELE As String = TextDecoder.Decode("", 62635)
+        Private Const NOTE_ELE As String = "HeaderBox"
+
+
         Public Sub AddTestsSuStrength()
             Dim c As New BoreholeColumn
             c.Type = ColumnType.TESTS

@@ -570,6 +570,25 @@ Partial Friend Module BoreholeChartHelpers
         Public Const SubItemBoring As Integer = 24
         Public Const SubItemLast As Integer = 24
 
+        ' Column kinds and sub-items under the names the default template builders use.
+        Public Enum ColType
+            Depth = DepthColumn
+            Sampler = ItemSample
+            Samples = ItemText
+            Description = ItemDescription
+        End Enum
+        Public Enum ItemType
+            BoringMethod = SubItemBoring
+            Sampler = SubItemSample
+            Samples_3 = SubItemCount
+            SamplesNspt = SubItemCount
+            MaterialDescriptions = ItemDescription
+            MaterialGraphic = ItemSymbol
+            MaterialIdentification = GeoTechnicalType
+            AtterbergLimits = SubItemLimit
+            Strength = SubItemStrength
+        End Enum
+
         Public Sub WriteToXML(ByRef w As XmlWriter, ByRef ID As String)
             w.WriteStartElement(TextDecoder.Decode("", 62635))
             w.WriteStartAttribute(TextDecoder.Decode("", 58985), ID)

@@ -1,6 +1,37 @@
 Imports System.Xml
 
 Module RedesignHelpers
+    ' Project unit systems: 0 is the US one (kip, in), the Swiss kN-m one comes next; the
+    ' metric systems above it take the metric rebars.
+    Private Enum UnitSystemEnum
+        US_Kip_In = 0
+        CH_KN_M = 1
+    End Enum
+    ' Support.Type codes as the support form lists them (0 tieback, 1 strut, 2 raker, 3 slab,
+    ' 4 fixed, 5 spring, 6 wale support).
+    Private Enum SupportEnum
+        Tieback = 0
+        Strut = 1
+        Strut_Horizontal = 2
+        RCslab = 3
+        HingedCornerSouthEast = 4
+        SpringedCornerSouthEast = 5
+        WalerBeam = 6
+    End Enum
+    ' Support.StrutSectionType: 0 a steel section of the Corners list, 2 a concrete one.
+    Private Enum StrutSupportSectionTypeEnum
+        Steel = 0
+        ConcreteSection = 2
+    End Enum
+    ' Wall.WallType codes as the wall export reads them (1 sheet pile, 4 diaphragm (RC) wall,
+    ' 5 mixed wall); soil nail walls take the first code that list leaves free.
+    Private Enum WallEnum
+        SheetPile = 1
+        RCWall = 4
+        CompositeWall = 5
+        SoilNails = 6
+    End Enum
+
     Public Class RedesignSettings
         Public STR_KeepSame As Boolean
         Public STR_Dplus As Double

@@ -48,7 +48,7 @@ Partial Module SectionPropertyQueries
             AddFHWAFieldUnit("Sleeve", "Length1", "m", True, "Metric", "Metric", 3, "Metric", 17)
             AddFHWAFieldUnit("Sleeve", "e", "mm", True, "Metric", "Metric", 1, "Metric", 1)
         End Sub
-        Public Shared Function ConvertFHWAFieldToDeepFND(ByVal value As Double?, ByVal category As String, ByVal fieldName As String) As Double?
+        Public Shared Function ConvertFHWAFieldToDeepFND(ByVal value As Double?, Optional ByVal category As String = "", Optional ByVal fieldName As String = "") As Double?
             If value Is Nothing OrElse value = BinaryResources.GetDouble(8) Then
                 Return value
             End If

@@ -1,4 +1,11 @@
 Partial Friend Module SoilReinforcement
+    ' Support.Type codes of the supports that carry thermal loads and an out-of-plane angle
+    ' (0 tieback, 1 strut, 3 slab, as the support form lists them).
+    Private Enum WallEnum
+        IceDiscOrStr = 0
+        GRID = 1
+        SLAB = 3
+    End Enum
     Public Class StrutChecker
         ''' <summary>
         ''' Generates the required output files for the one-slab design model
