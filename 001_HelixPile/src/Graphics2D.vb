@@ -1,4 +1,13 @@
 Public Class Graphics2D
+    ' SteelSection.Type codes as lining2DGraphics draws them (0 I, 1 pipe, 2 box, 3 channel);
+    ' the double (back to back) section follows them.
+    Private Enum eSteelBeamSectionType
+        I = 0
+        Pipe = 1
+        steelBox = 2
+        Channel = 3
+        Joue = 4
+    End Enum
 
     Friend _bufferContext As System.Drawing.BufferedGraphicsContext = BufferedGraphicsManager.Current
 

@@ -202,13 +202,13 @@ Partial Module MOD_DesignSection
             End If
 
             Select Case MySP(i).MyPile.GeneralType
-                Case PileGeneralType.HelicalPile
+                Case Helical_Pile.GeneralType_HELICAL
                     MySP(i).Draw(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, 0, 0, 0)
                     MySP(i).ControlResultDrawingsPlates(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
-                Case PileGeneralType.DrivenPile
+                Case Helical_Pile.GeneralType_PILE
                     MySP(i).MyPile.drawNH(g, ModMain.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
                     MySP(i).ControlResultDrawingsPlatesNH(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
-                Case PileGeneralType.StoneColumn
+                Case Helical_Pile.GeneralType_STONECOLUMN
                     MySP(i).MyPile.drawStoneColumn(g, MOD_3D_Project.Project3D.StoneColumnSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
 
                     'Draw stress check graph

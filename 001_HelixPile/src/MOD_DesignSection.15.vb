@@ -11,6 +11,16 @@ Imports System.Text.Json
 Imports DevExpress.XtraPrinting.Native
 
 Partial Module MOD_DesignSection
+    ' Indexes of DrawMyResults that the side panel reads; UpdateExcavationStages reads the same
+    ' flags, in the same order, by number (12, 11, 16, 17, 15 for the flow net, 25 for the ratios).
+    Private Enum ResultOptions
+        PliftC = 11
+        PliftA = 12
+        PliftMin = 15
+        PliftInf = 16
+        PliftMax = 17
+        Safety_bis = 25
+    End Enum
 
 
     ''' <summary>

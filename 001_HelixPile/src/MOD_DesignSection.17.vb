@@ -2,6 +2,16 @@ Imports System.Math
 Imports System.Xml
 
 Partial Module MOD_DesignSection
+    ' NonHelicalSection SectionType codes as the section classes set them (ConcreteCirSec 0,
+    ' ConcreteRecSec 1, ConcreteOctaSec 2, SteelVarSec 3, TimberCirSec 4, ConcreteCirHoSec 8).
+    Private Enum SectionType
+        CircularConcreteSection = 0
+        RectangularConcreteSection = 1
+        SquareOctagonalConcreteSection = 2
+        SteelVariableSection = 3
+        TimberSectionCircular = 4
+        HollowConcreteSection = 8
+    End Enum
 
     ''' <summary>
     ''' Element order matters on load because children are handled in document order. DesignSections

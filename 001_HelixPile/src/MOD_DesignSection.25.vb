@@ -19,6 +19,13 @@ Imports HelixPile.MOD_StoneColumn
 Imports HelixPile.MOD_SoilChanges
 
 Partial Module MOD_DesignSection
+    ' How a stage varies Su of clays with depth (MOD_StageClass.Stage.UndrainedAnalysis), in the
+    ' order SoilSuAt_XYZ lists the options: the first keeps Su of the layer (c).
+    Private Enum UstrengthOption
+        UseTopOFlayerSu = 0
+        UseFixedFraction = 1
+        InterpolateSUbetweenTopOfLayers = 2
+    End Enum
 
     Partial Public Class DesignSection
 
@@ -507,7 +514,7 @@ L0:
                     If Z < YW Then Uat = MODwater.Water_UatXYZ(MyN, DS, X, Z, Z, DS.ProjectInfo)
                     SU1 = ModMain.SVE(updateAtStage, X, Z, YW, Uat, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, False, MOD_3D_Project.Project3D)
 
-                    If MySoil.SoilType = SoilClass.Clay Then
+                    If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                         Select Case MyST.UndrainedAnalysis
                             Case UstrengthOption.UseTopOFlayerSu
                                 Su = MySoil.c
@@ -551,7 +558,7 @@ L0:
                 End If
 
                 FsuModfactor = 1
-                If MySoil.SoilType = SoilClass.Clay Then
+                If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                     Select Case MyST.UndrainedAnalysis
                         Case UstrengthOption.UseTopOFlayerSu
                             Su /= FsuModfactor
@@ -570,7 +577,7 @@ L2:
                     FsuModfactor = 1
                     ' With multiple codes, the factor is read from the first case of tempUserCode.
                     F_Su = tempUserCode.Cases(0).F_Su
-                    If MySoil.SoilType = SoilClass.Clay Then
+                    If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                         Select Case MyST.UndrainedAnalysis
                             Case UstrengthOption.UseTopOFlayerSu
                                 Su /= FsuModfactor

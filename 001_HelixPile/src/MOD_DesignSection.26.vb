@@ -104,11 +104,11 @@ Partial Module MOD_DesignSection
 
             '  Evaluating Dside of shaft
             Select Case ProtoPile.GeneralType
-                Case Is = GeneralPileType.NonHelical
+                Case Is = Helical_Pile.GeneralType_PILE
                     myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, False) * ProjectInfo.ConvDX
-                Case Is = GeneralPileType.Helical
+                Case Is = Helical_Pile.GeneralType_HELICAL
                     myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
-                Case Is = GeneralPileType.StoneColumn
+                Case Is = Helical_Pile.GeneralType_STONECOLUMN
                     ' The stone column diameter is used as stored, without ConvDX. If GeneralType
                     ' matches no case, myDside stays 0.
                     myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
@@ -191,11 +191,11 @@ Partial Module MOD_DesignSection
             FF.Shape = MOD_Footings.Footing.FootingGeometry.Triangle
 
             Select Case ProtoPile.GeneralType
-                Case GeneralPileType.NonHelical
+                Case Helical_Pile.GeneralType_PILE
                     myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
-                Case GeneralPileType.Helical
+                Case Helical_Pile.GeneralType_HELICAL
                     myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
-                Case GeneralPileType.StoneColumn
+                Case Helical_Pile.GeneralType_STONECOLUMN
                     myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
             End Select
             'Checking for additional plates
@@ -264,11 +264,11 @@ Partial Module MOD_DesignSection
             FF.r = D1 / 2
 
             Select Case ProtoPile.GeneralType
-                Case GeneralPileType.NonHelical
+                Case Helical_Pile.GeneralType_PILE
                     myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
-                Case GeneralPileType.Helical
+                Case Helical_Pile.GeneralType_HELICAL
                     myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
-                Case GeneralPileType.StoneColumn
+                Case Helical_Pile.GeneralType_STONECOLUMN
                     myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).Diameter
             End Select
 

@@ -23,6 +23,20 @@ Imports netDxf.Objects
 
 
 Partial Module MOD_DesignSection
+    ' Option codes of the stage settings that the assumption texts spell out.
+    Private Class clsINCis
+        ' StageSettings.UndrainedAnalysis: codes above 1 take Su for clays, 3 decides per layer.
+        Public Enum clsUndrainedAnalysisOption
+            Drained = 0
+            Undrained = 2
+            [Partial] = 3
+        End Enum
+        ' StageSettings.EQ_kFlag besides -1 (automatic EC8).
+        Public Enum Global_WMpermeabilityOpt
+            Impervious = 0
+            Pervious = 1
+        End Enum
+    End Class
     ''' <summary>
     ''' Builds the stage's assumption table and draws it at (XoT, ZoT). ZoT is then replaced by the
     ''' value DrawTableGR returns.

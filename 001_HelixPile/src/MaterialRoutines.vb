@@ -289,6 +289,19 @@ Module MaterialRoutines
         w.WriteEndElement()
     End Sub
 
+    ''' <summary>Reads what MaterialsToXML wrote: one material for each MAT element, in order; none gives Nothing.</summary>
+    Public Sub MaterialsFromXML(ByRef xL As Xml.XmlNode, ByRef Materials() As Material)
+        Dim L As New List(Of Material)
+        For Each x As Xml.XmlNode In xL.ChildNodes
+            If x.Name = "MAT" Then
+                Dim M As New Material
+                ReadStructuralMaterialXML(M, x)
+                L.Add(M)
+            End If
+        Next
+        Materials = If(L.Count > 0, L.ToArray, Nothing)
+    End Sub
+
     ''' <summary>
     ''' One line: name, type, E, v, g, f'c, FcTP, Fb, Fv, ultimate strain, then the count of
     ''' stress points and each stress with its strain, separated by Spacer and ended by vbCrLf.

@@ -39,6 +39,8 @@ Partial Module ModMain
     ''' Holds 53 flags, indexed 0 to 52.
     ''' </summary>
     Public DrawMyResults(52) As Boolean
+    ''' <summary>Torque installation factor profiles of the project, saved with it as TorqueInstallationFactors.</summary>
+    Public TorqueInstallationProfiles() As MOD_Helical.TorqueFactorProfile
 
     Public ShowBoringOnSide As Boolean = True
     Public Show_MinMax As Boolean = True
