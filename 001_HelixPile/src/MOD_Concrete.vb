@@ -10,6 +10,19 @@ Imports HelixPile.MOD_GFRP_Material
 ''' for psi. They then convert results back to the caller's units.
 ''' </summary>
 Module MOD_Concrete
+    ' ConcreteSection.Type codes as the section describes its shape (ReturnDescribeShape: 0
+    ' rectangle, 1 T beam, 4 circle, 7 and 8 the circular columns with bars); the flanged shapes
+    ' take the codes of the reinforcement layout (2 C/U, 3 I), the L shape the next free one.
+    Private Enum ConcType
+        Simple = 0
+        T_Beam = 1
+        UP_IBeam = 2
+        IMinus_beam = 3
+        CircCol = 4
+        LCurvedI = 5
+        CircBarCol = 7
+        CircBarColSpecial = 8
+    End Enum
     'SECTION: TYPE DEFINITIONS
     Public Structure Concrete_Check
         Public AnA As Double

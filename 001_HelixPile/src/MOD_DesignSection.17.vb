@@ -4,7 +4,7 @@ Imports System.Xml
 Partial Module MOD_DesignSection
     ' NonHelicalSection SectionType codes as the section classes set them (ConcreteCirSec 0,
     ' ConcreteRecSec 1, ConcreteOctaSec 2, SteelVarSec 3, TimberCirSec 4, ConcreteCirHoSec 8).
-    Private Enum SectionType
+    Private Enum NonHelicalSectionType
         CircularConcreteSection = 0
         RectangularConcreteSection = 1
         SquareOctagonalConcreteSection = 2
@@ -429,17 +429,17 @@ line22:
                         End Select
                     Next
 
-                    If Sectype = SectionType.CircularConcreteSection Then
+                    If Sectype = NonHelicalSectionType.CircularConcreteSection Then
                         H.Add(New ConcreteCirSec("new"))
-                    ElseIf Sectype = SectionType.SquareOctagonalConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionType.SquareOctagonalConcreteSection Then
                         H.Add(New ConcreteOctaSec("new"))
-                    ElseIf Sectype = SectionType.RectangularConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionType.RectangularConcreteSection Then
                         H.Add(New ConcreteRecSec("new"))
-                    ElseIf Sectype = SectionType.HollowConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionType.HollowConcreteSection Then
                         H.Add(New ConcreteCirHoSec("new"))
-                    ElseIf Sectype = SectionType.SteelVariableSection Then
+                    ElseIf Sectype = NonHelicalSectionType.SteelVariableSection Then
                         H.Add(New SteelVarSec("new"))
-                    ElseIf Sectype = SectionType.TimberSectionCircular Then
+                    ElseIf Sectype = NonHelicalSectionType.TimberSectionCircular Then
                         H.Add(New TimberCirSec("new"))
 
                     End If

@@ -19,8 +19,8 @@ Imports HelixPile.MOD_StoneColumn
 Imports HelixPile.MOD_SoilChanges
 
 Partial Module MOD_DesignSection
-    ' How a stage varies Su of clays with depth (MOD_StageClass.Stage.UndrainedAnalysis), in the
-    ' order SoilSuAt_XYZ lists the options: the first keeps Su of the layer (c).
+    ' How a stage takes Su of clays (MOD_StageClass.Stage.UndrainedAnalysis, 0 drained, 1 all
+    ' cohesive layers undrained, 2 only the flagged ones, as SoilAt_XYZ_BASE reads it).
     Private Enum UstrengthOption
         UseTopOFlayerSu = 0
         UseFixedFraction = 1

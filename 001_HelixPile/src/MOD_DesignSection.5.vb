@@ -25,13 +25,14 @@ Imports netDxf.Objects
 Partial Module MOD_DesignSection
     ' Option codes of the stage settings that the assumption texts spell out.
     Private Class clsINCis
-        ' StageSettings.UndrainedAnalysis: codes above 1 take Su for clays, 3 decides per layer.
+        ' MOD_StageClass.Stage.UndrainedAnalysis as SoilAt_XYZ_BASE reads it: 0 drained, 1 every
+        ' cohesive layer undrained, 2 only the layers flagged undrained.
         Public Enum clsUndrainedAnalysisOption
             Drained = 0
-            Undrained = 2
-            [Partial] = 3
+            Undrained = 1
+            [Partial] = 2
         End Enum
-        ' StageSettings.EQ_kFlag besides -1 (automatic EC8).
+        ' Stage.EQ_kFlag besides -1 (automatic EC8).
         Public Enum Global_WMpermeabilityOpt
             Impervious = 0
             Pervious = 1

@@ -55,7 +55,7 @@ Partial Module ModMain
             End If
             MySoil = MySoils(MyB.MyLayerIndex(L)).Clone(False)
             Dim IS_Undrained_HERE As Boolean = False
-            If MySoils(MyB.MyLayerIndex(L)).SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+            If MySoils(MyB.MyLayerIndex(L)).SoilType = MODsoils.SoilType.CLAY Then
                 ' 0 keeps drained c and FR. 1 turns every cohesive layer into phi = 0 with c = Su.
                 ' 2 does this only for layers flagged IsUndrained; the others keep their drained
                 ' values.
@@ -94,7 +94,7 @@ Partial Module ModMain
             RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
             RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
             'DETERMINES THE UNDRINED SHEAR STRENGTH
-            If MySoils(MyB.MyLayerIndex(L)).SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+            If MySoils(MyB.MyLayerIndex(L)).SoilType = MODsoils.SoilType.CLAY Then
                 Select Case MyST.UndrainedAnalysis
                     Case 0            'Drained
                         RSLIP = RC
@@ -136,7 +136,7 @@ Partial Module ModMain
                 RC = tempUserCode.Cases(0).F_C
                 RSu = tempUserCode.Cases(0).F_Su
                 'DETERMINES THE UNDRINED SHEAR STRENGTH
-                If MySoils(MyB.MyLayerIndex(L)).SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+                If MySoils(MyB.MyLayerIndex(L)).SoilType = MODsoils.SoilType.CLAY Then
                     Select Case MyST.UndrainedAnalysis
                         Case 0            'Drained
                             RSLIP = RC
@@ -175,7 +175,7 @@ Partial Module ModMain
         MySoil_OUT.gd = 0
         MySoil_OUT.gt = 0
         MySoil_OUT = MySoil.Clone(False)
-        If MySoil.SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+        If MySoil.SoilType = MODsoils.SoilType.CLAY Then
             Select Case MyST.UndrainedAnalysis
                 Case 0            'Drained
                     MySoil_OUT.c = MySoil.c
@@ -199,7 +199,7 @@ Partial Module ModMain
             RC = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
             RSu = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
             'DETERMINES THE UNDRINED SHEAR STRENGTH
-            If MySoil.SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+            If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                 Select Case MyST.UndrainedAnalysis
                     Case 0            'Drained
                         RSLIP = RC
@@ -230,7 +230,7 @@ Partial Module ModMain
                 RC = tempUserCode.Cases(0).F_C
                 RSu = tempUserCode.Cases(0).F_Su
                 'DETERMINES THE UNDRINED SHEAR STRENGTH
-                If MySoil.SoilType = MOD_SoilCodes.SoilTYPE.COESIVE Then
+                If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                     Select Case MyST.UndrainedAnalysis
                         Case 0            'Drained
                             RSLIP = RC

@@ -3,7 +3,7 @@ Imports System.Xml
 Module RedesignHelpers
     ' Project unit systems: 0 is the US one (kip, in), the Swiss kN-m one comes next; the
     ' metric systems above it take the metric rebars.
-    Private Enum UnitSystemEnum
+    Private Enum RedesignUnitSystem
         US_Kip_In = 0
         CH_KN_M = 1
     End Enum
@@ -249,7 +249,7 @@ Module RedesignHelpers
 
     Public Sub Reset_RedesignParameters(ByRef a As RedesignSettings, ByVal ProjInfo As ProjectInfoHelper.ProjectInfo2)
         Select Case ProjInfo.UnitSystem
-            Case UnitSystemEnum.CH_KN_M
+            Case RedesignUnitSystem.CH_KN_M
                 a.STR_KeepSame = False
                 a.STR_Dplus = BinaryResources.GetDouble(83)
                 a.STR_Dminus = BinaryResources.GetDouble(83)
@@ -286,7 +286,7 @@ Module RedesignHelpers
 
                 a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.83kg/m ; A=4.91cm²]")
                 a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.88kg/m ; A=24.13cm²]")
-            Case UnitSystemEnum.US_Kip_In
+            Case RedesignUnitSystem.US_Kip_In
                 a.STR_KeepSame = False
                 a.STR_Dplus = BinaryResources.GetDouble(15)
                 a.STR_Dminus = BinaryResources.GetDouble(15)
@@ -323,7 +323,7 @@ Module RedesignHelpers
 
                 a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
                 a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²]")
-            Case Is > UnitSystemEnum.US_Kip_In
+            Case Is > RedesignUnitSystem.US_Kip_In
                 'Steel Supports
                 a.STR_KeepSame = False
                 a.STR_Dplus = BinaryResources.GetDouble(15) * ProjInfo.Scale / BinaryResources.GetDouble(88)
@@ -462,7 +462,7 @@ Module RedesignHelpers
         Else
 
             Select Case ProjInfo.UnitSystem
-                Case Is > UnitSystemEnum.CH_KN_M
+                Case Is > RedesignUnitSystem.CH_KN_M
                     a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø20 [m=9.63kg/m ; A=9.42cm²] (Rebar Torkret)")
                     a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.98kg/m ; A=24.13cm²] (Rebar Torkret)")
                     a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.89kg/m ; A=4.91cm²] (Rebar Torkret)")
@@ -582,7 +582,7 @@ Module RedesignHelpers
             SlabDesign.RebarFromString(s, a.SLB_MaxBar, Vt, y)
             SlabDesign.RebarFromString(s, a.SLB_MinBar, Vt, y)
         Else
-            If pi.UnitSystem = UnitSystemEnum.CH_KN_M Then
+            If pi.UnitSystem = RedesignUnitSystem.CH_KN_M Then
                 a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø20 [m=9.82kg/m ; A=9.42cm²] (Rebar Torkret)")
                 a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=20.37kg/m ; A=24.13cm²] (Rebar Torkret)")
                 a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.94kg/m ; A=4.91cm²] (Rebar Torkret)")
@@ -1265,7 +1265,7 @@ L0:
             Dim i As Integer = 0
             Dim BarDT(3) As Double
             Dim rbmx(2) As SlabDesign.Rebar
-            If ProjInfo.UnitSystem = UnitSystemEnum.CH_KN_M Then
+            If ProjInfo.UnitSystem = RedesignUnitSystem.CH_KN_M Then
                 BarDT(0) = BinaryResources.GetDouble(15)
                 BarDT(1) = BinaryResources.GetDouble(92)
                 BarDT(2) = BinaryResources.GetDouble(93)

@@ -1,4 +1,15 @@
 Partial Module SectionPropertyQueries
+    ' Project unit systems as ModifyUnitsNew reads them (0 British/US, 1 SI); -1 marks none set.
+    Private Enum E_UnitSystem
+        NotSet = -1
+        US = 0
+    End Enum
+    ' SoilLayer2.SoilType classes, the codes of SoilTypeEnum (0 sand, 1 clay, 2 rock).
+    Private Enum E_SoilClass
+        friction = SoilTypeEnum.Sand
+        cohesion = SoilTypeEnum.ClaySoft
+        Rock = SoilTypeEnum.Rock
+    End Enum
 
 #Region "Import from FHWA Database Files"
 
