@@ -23,6 +23,21 @@ Imports netDxf.Objects
 
 
 Partial Module MOD_DesignSection
+    ' Option codes of the stage settings that the assumption texts spell out.
+    Private Class clsINCis
+        ' MOD_StageClass.Stage.UndrainedAnalysis as SoilAt_XYZ_BASE reads it: 0 drained, 1 every
+        ' cohesive layer undrained, 2 only the layers flagged undrained.
+        Public Enum clsUndrainedAnalysisOption
+            Drained = 0
+            Undrained = 1
+            [Partial] = 2
+        End Enum
+        ' Stage.EQ_kFlag besides -1 (automatic EC8).
+        Public Enum Global_WMpermeabilityOpt
+            Impervious = 0
+            Pervious = 1
+        End Enum
+    End Class
     ''' <summary>
     ''' Builds the stage's assumption table and draws it at (XoT, ZoT). ZoT is then replaced by the
     ''' value DrawTableGR returns.
