@@ -378,6 +378,63 @@ Partial Module SummaryTableBuilder
         'FILE OPERATIONS - FILE OPERATIONS - FILE OPERATIONS - FILE OPERATIONS
 
         'Write To XML
+        Public Sub AddStage()
+            EditStages(-1, True)
+        End Sub
+        Public Sub InsertStage(ByVal index As Integer)
+            EditStages(index, True)
+        End Sub
+        Public Sub DeleteStage(ByVal index As Integer)
+            EditStages(index, False)
+        End Sub
+        Public Sub CopyStage(ByVal fromStage As Integer, ByVal toStage As Integer)
+            For Each list As List(Of Loads.StagedLoad) In {Segments, StageSegments}
+                If list Is Nothing Then Continue For
+                For Each s As Loads.StagedLoad In list
+                    s.Qxs(toStage) = s.Qxs(fromStage)
+                    s.Qxf(toStage) = s.Qxf(fromStage)
+                    s.Qys(toStage) = s.Qys(fromStage)
+                    s.Qyf(toStage) = s.Qyf(fromStage)
+                    s.Qzs(toStage) = s.Qzs(fromStage)
+                    s.Qzf(toStage) = s.Qzf(fromStage)
+                    s.Li(toStage) = s.Li(fromStage)
+                    s.Lf(toStage) = s.Lf(fromStage)
+                    s.IsActive(toStage) = s.IsActive(fromStage)
+                Next
+            Next
+        End Sub
+        'index -1 adds a copy of the last stage; otherwise a copy of stage index is inserted before it, or stage index is removed
+        Private Sub EditStages(ByVal index As Integer, ByVal insert As Boolean)
+            For Each list As List(Of Loads.StagedLoad) In {Segments, StageSegments}
+                If list Is Nothing Then Continue For
+                For Each s As Loads.StagedLoad In list
+                    Dim i As Integer = If(index < 0, s.IsActive.GetUpperBound(0), index)
+                    Dim at As Integer = If(index < 0, i + 1, i)
+                    If insert Then
+                        GeometryHelpers.Array_InsertPoint(s.Qxs, s.Qxs(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Qxf, s.Qxf(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Qys, s.Qys(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Qyf, s.Qyf(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Qzs, s.Qzs(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Qzf, s.Qzf(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Li, s.Li(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.Lf, s.Lf(i), at)
+                        GeometryHelpers.Array_InsertPoint(s.IsActive, s.IsActive(i), at)
+                    Else
+                        GeometryHelpers.Array_RemoveItem(s.Qxs, i)
+                        GeometryHelpers.Array_RemoveItem(s.Qxf, i)
+                        GeometryHelpers.Array_RemoveItem(s.Qys, i)
+                        GeometryHelpers.Array_RemoveItem(s.Qyf, i)
+                        GeometryHelpers.Array_RemoveItem(s.Qzs, i)
+                        GeometryHelpers.Array_RemoveItem(s.Qzf, i)
+                        GeometryHelpers.Array_RemoveItem(s.Li, i)
+                        GeometryHelpers.Array_RemoveItem(s.Lf, i)
+                        GeometryHelpers.Array_RemoveItem(s.IsActive, i)
+                    End If
+                Next
+            Next
+        End Sub
+
         Public Sub WriteToXML(ByRef x As XmlWriter, ByRef ID As String)
 
             x.WriteStartElement("Structure_Loads")
