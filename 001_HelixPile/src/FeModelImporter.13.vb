@@ -6,10 +6,10 @@ Partial Friend Class FeModelImporter
                                             ByVal CrownTiebacks As Boolean) As List(Of FEtieback3D)
         Dim ring_nodes As New List(Of SlabReinforcement.SlabPoint)
 
-        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.a).Clone)
-        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.a).Clone)
-        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.b).Clone)
-        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.b).Clone)
+        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.MinXIndex).Clone)
+        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.MinXIndex).Clone)
+        ring_nodes.Add(DX_RING_END.Plan.Points(DX_RING_END.Plan.EndIndex).Clone)
+        ring_nodes.Add(DX_RING_START.Plan.Points(DX_RING_START.Plan.EndIndex).Clone)
 
         Dim mylist As New List(Of FEtieback3D)
 

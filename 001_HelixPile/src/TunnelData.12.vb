@@ -108,16 +108,16 @@ Partial Module TunnelData
                         Select Case Model.Geometry.Regions(j).Type
                             Case 0, 1 'DEFAULT
                                 If j = 0 Then
-                                    SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, False)
+                                    SetActivationStagesForExtractionPerimeter(Model.Geometry.Regions(j), Outline, n, Model.Nstages, False)
                                 Else
-                                    If Model.Geometry.c(j).Cuts.Count > 0 Then
-                                        SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, False)
+                                    If Model.Geometry.Regions(j).Cuts.Count > 0 Then
+                                        SetActivationStagesForExtractionPerimeter(Model.Geometry.Regions(j), Outline, n, Model.Nstages, False)
                                     End If
                                 End If
                             Case 3
-                                If Model.Geometry.c(j).Cuts.Count = 0 Then SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, True)
+                                If Model.Geometry.Regions(j).Cuts.Count = 0 Then SetActivationStagesForExtractionPerimeter(Model.Geometry.Regions(j), Outline, n, Model.Nstages, True)
                             Case 2
-                                If Model.Geometry.c(j).Cuts.Count = 0 Then SetActivationStagesForExtractionPerimeter(Model.Geometry.c(j), Outline, n, Model.Nstages, True)
+                                If Model.Geometry.Regions(j).Cuts.Count = 0 Then SetActivationStagesForExtractionPerimeter(Model.Geometry.Regions(j), Outline, n, Model.Nstages, True)
                         End Select
                         If Model.Geometry.Regions(j).Cuts IsNot Nothing Then
                             If Model.Geometry.Regions(j).Cuts.Count > 0 Then
