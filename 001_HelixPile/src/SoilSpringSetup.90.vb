@@ -1,6 +1,8 @@
 Partial Module SoilSpringSetup
 
     Public Function FS_Toe_MULTI_PAS_TOTAL(ByVal StageNo As Integer, ByRef FS_Grid As WallSolver, ByRef Stage As StageSettings, ByVal AncholIndex As Integer, ByVal FailLayer As Integer, ByRef FH() As Double, ByVal L As Double, ByVal FAILANCHORLAYER As Integer, ByRef R As Double, ByRef Alpha As Double, ByRef Beta As Double, ByRef SINGLE_Force As Boolean, ByRef Mobile As Double, ByRef Total_Force As Double, ByRef FS_TEXT As String, ByRef FS_Parameter As String, ByRef PrintProcess As Boolean, ByRef PRC As FractionBuilder, ByRef HASFORCE As Boolean, ByRef VIEW_Force As Double, ByRef WALL As RetainingWall, ByRef OPT As ProjectInfoHelper.ProjectInfo2) As Double
+        ' Line end between the lines of the FS_TEXT record.
+        Const FS_Line_Mark As String = vbCrLf
         Dim FS As Double
         Dim BottomEL As Double = L
         If WALL.UseElPass = True Then
