@@ -65,8 +65,8 @@ Partial Public Class FRM_HelicalWizard
         If UnitConversions.ShowWarnings And UnitConversions.EnableLogging = False Then
             HelicalPileRadio2.Enabled = False
             HelicalPileRadio1.Checked = True
-            If SettingsStore.StartupState.StartupType = -1 Then
-                SettingsStore.StartupState.StartupType = 1
+            If SettingsStore.Current.Value = -1 Then
+                SettingsStore.Current.Value = 1
             End If
         End If
         LengthTextBox.Text = groutDiameter * NumericConstants.GetDouble2(11)
@@ -83,11 +83,11 @@ Partial Public Class FRM_HelicalWizard
         DrivenHTypeRadio2.Checked = True
         If OptUseStartUpType Then
             If UnitConversions.ShowWarnings Then
-                If SettingsStore.StartupState.StartupType = -1 Then
+                If SettingsStore.Current.Value = -1 Then
                     HelicalPileRadio2.Checked = True
                 Else
                     HelicalPileRadio1.Checked = True
-                    Select Case SettingsStore.StartupState.StartupType
+                    Select Case SettingsStore.Current.Value
                         Case 1
                             DrivenHTypeRadio4.Checked = True
                         Case 2
