@@ -231,7 +231,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------activate a surcharge
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -244,7 +244,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------deactivate a surcharge
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -269,7 +269,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
             Try
-                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
         End If
@@ -282,7 +282,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
             Try
-                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
@@ -297,7 +297,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineThirdTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
@@ -308,7 +308,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFourthTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
@@ -324,7 +324,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
             Try
-                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
@@ -338,7 +338,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
             Try
-                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
