@@ -22,7 +22,7 @@ Partial Public Class FormMainNew
         End If
         Dim showStagedFooting As Boolean = False
         '-------------detect if mouse pointer is over an StagePoint
-        si = ProfileHitDetector.DetectStagePointL(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage), MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(mySectionParent))
+        si = MOD_DetectItems.DetectStagePointL(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage), MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(mySectionParent))
         If si >= 0 Then
             strToolTipAxialCapacity = "StagePoint: " & si
         Else '---------------detect if mouse pointer is over a support
