@@ -17,7 +17,7 @@ Partial Module PileAnalysisModule4
         End Sub
         Public Sub SetPYshaftSprings(ByRef i As Integer, ByRef structureID As CodeTables.HelicalAnchor, ByRef supportFemInfo As SummaryTableBuilder.DesignSection, ByRef iW As Integer, ByRef islastZone As Boolean, ByRef isAutomate As Boolean, ByRef countSection As Integer, ByRef ActivePile As CodeTables.PileModel, ByRef rebarSpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByVal addFins As Boolean)
             Dim isFirstZone As Boolean
-            If rebarMeshes.CompressionLevel(i) < rebarMeshes.CompressionLimit(i) Then
+            If rebarMeshes.be(i) < rebarMeshes.ba(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
@@ -76,7 +76,7 @@ Partial Module PileAnalysisModule4
             ' countSection.
             Dim Tshaft As Double = -1
             Dim isFirstZone As Boolean
-            If rebarMeshes.TensionLevel(i) < rebarMeshes.TensionLimit(i) Then
+            If rebarMeshes.bg(i) < rebarMeshes.bc(i) Then
                 isFirstZone = True
             End If
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
@@ -435,12 +435,12 @@ Partial Module PileAnalysisModule4
             If ActivePile.HelixPlates.GetUpperBound(0) = 0 Then Exit Sub
 
             Dim ZmaxIndex As Integer = ActivePile.HelixPlates.GetUpperBound(0)
-            If rebarMeshes.CompressionLevel(i) < rebarMeshes.CompressionLimit(i) Then
+            If rebarMeshes.be(i) < rebarMeshes.ba(i) Then
                 If j > 0 Then
                     Temp1factor = 0
                 End If
             End If
-            If rebarMeshes.TensionLevel(i) < rebarMeshes.TensionLimit(i) Then
+            If rebarMeshes.bg(i) < rebarMeshes.bc(i) Then
                 If j < ZmaxIndex Then
                     Temp2factor = 0
                 End If

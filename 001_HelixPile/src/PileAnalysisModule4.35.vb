@@ -301,8 +301,8 @@ Partial Friend Module PileAnalysisModule4
                                 End If
                             Else
                                 'Reversed Loads
-                                If Math.Abs(LoadResults.PallGEO_Reverse(StagesIndex)) > BinaryResources.GetDouble(8) Then
-                                    FSj = Math.Abs(LoadResults.PultGEO_Reverse(StagesIndex) / LoadResults.PallGEO_Reverse(StagesIndex))
+                                If Math.Abs(LoadResults.u(StagesIndex)) > BinaryResources.GetDouble(8) Then
+                                    FSj = Math.Abs(LoadResults.v(StagesIndex) / LoadResults.u(StagesIndex))
                                 End If
                             End If
                         End If
@@ -406,8 +406,8 @@ Partial Friend Module PileAnalysisModule4
                 For k As Integer = 0 To StagesCount
                     If LoadResults.StageResults(k).PallGEO > BinaryResources.GetDouble(8) Then
                         StressRatio = Math.Max(LoadCase.AxialPrimary(k), BinaryResources.GetDouble(8)) / LoadResults.StageResults(k).PallGEO
-                        LoadResults.SettlementRatio(k) = Math.Max(LoadResults.SettlementRatio(k), StressRatio)
-                        LoadResults.CompressionRatio(k) = Math.Max(LoadResults.CompressionRatio(k), StressRatio)
+                        LoadResults.l(k) = Math.Max(LoadResults.l(k), StressRatio)
+                        LoadResults.CompressionCheck(k) = Math.Max(LoadResults.CompressionCheck(k), StressRatio)
                         LoadResults.StressCheck(k) = Math.Max(LoadResults.StressCheck(k), StressRatio)
                     End If
                 Next

@@ -59,10 +59,10 @@ Partial Friend Module PileAnalysisModule4
                 Dim PileTipText As String
                 If Sim.IsHelical Then
                     SetPlate_Strengths(Stage, pro.Stages(Stage), Nodes(Sim.Index), tiebackItem, Sim, bore, pro.Stages(Stage).WaterData, pro.ProjectInfo.UnitSystem, soilLayers, LoadsList1, pro, EffFS_bearing_A, EffFS_shaft_A, SoilCalcs.PallGEO(Stage), pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, Sim, calcOptions, SoilCalcs, proj, PrintAndAddToReport)
-                    SetAllStressPoints(proj, Stage, bore, SnapToThisMesh, soilLayers, LoadsList1, pro, calcOptions.UseSoilBonds, pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PileTipText, SoilCalcs.PallStress(Stage), EffFS_shaft_A, EffFS_bearing_A, lg, Sim, calcOptions, SoilCalcs, CalcCritSurf, PrintFactors)
+                    SetAllStressPoints(proj, Stage, bore, SnapToThisMesh, soilLayers, LoadsList1, pro, calcOptions.UseSoilBonds, pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PileTipText, SoilCalcs.StressPoints(Stage), EffFS_shaft_A, EffFS_bearing_A, lg, Sim, calcOptions, SoilCalcs, CalcCritSurf, PrintFactors)
                 Else
                     SetTipPlate_StrengthsNH(proj, Stage, pro.Stages(Stage), tiebackItem, Sim, bore, pro.Stages(Stage).WaterData, pro.ProjectInfo.UnitSystem, soilLayers, LoadsList1, pro, EffFS_bearing_A, EffFS_shaft_A, SoilCalcs.PallGEO(Stage), pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, calcOptions, SoilCalcs, BinaryResources.GetDouble(9))
-                    SetAllStressPointsNH(proj, Stage, bore, SnapToThisMesh, soilLayers, LoadsList1, pro, calcOptions.UseSoilBonds, pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PileTipText, SoilCalcs.PallStress(Stage), EffFS_shaft_A, EffFS_bearing_A, lg, Sim, calcOptions, SoilCalcs, CalcCritSurf, zmax, BinaryResources.GetInt(1) <> 0)
+                    SetAllStressPointsNH(proj, Stage, bore, SnapToThisMesh, soilLayers, LoadsList1, pro, calcOptions.UseSoilBonds, pro.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PileTipText, SoilCalcs.StressPoints(Stage), EffFS_shaft_A, EffFS_bearing_A, lg, Sim, calcOptions, SoilCalcs, CalcCritSurf, zmax, BinaryResources.GetInt(1) <> 0)
                 End If
 
                 Dim EffectiveFS_A As Double
@@ -88,10 +88,10 @@ Partial Friend Module PileAnalysisModule4
                 End If
                 SoilCalcs.Pall(Stage) = Math.Min(SoilCalcs.PallSTR(Stage), SoilCalcs.PallGEO(Stage))
                 SoilCalcs.Pult(Stage) = Math.Min(SoilCalcs.PultSTR(Stage), SoilCalcs.PultGEO(Stage))
-                SoilCalcs.pileAllNom(Stage) = SoilCalcs.PultSTR(Stage)
-                SoilCalcs.pileAllDes(Stage) = SoilCalcs.PallSTR(Stage)
-                SoilCalcs.pileAllNomDes(Stage) = Math.Min(SoilCalcs.pileAllDes(Stage), SoilCalcs.pileAll(Stage))
-                SoilCalcs.pileUltCurr(Stage) = Math.Min(SoilCalcs.pileAllNom(Stage), SoilCalcs.pileUlt(Stage))
+                SoilCalcs.x(Stage) = SoilCalcs.PultSTR(Stage)
+                SoilCalcs.w(Stage) = SoilCalcs.PallSTR(Stage)
+                SoilCalcs.y(Stage) = Math.Min(SoilCalcs.w(Stage), SoilCalcs.u(Stage))
+                SoilCalcs.z(Stage) = Math.Min(SoilCalcs.x(Stage), SoilCalcs.v(Stage))
                 SoilCalcs.ResultsExist(Stage) = BinaryResources.GetInt(0) <> 0
             Else
                 SoilCalcs.ResultsExist(Stage) = BinaryResources.GetInt(1) <> 0
