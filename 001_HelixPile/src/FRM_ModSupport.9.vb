@@ -1,5 +1,6 @@
 Partial Public Class FRM_ModSupport
     Inherits System.Windows.Forms.Form
+    Private Shared ReadOnly Language As New LanguageStringTable
 
     Private Sub GetSupport(ByRef support As SoilReinforcement.Support, ByVal stage As Int32)
         '===================================================

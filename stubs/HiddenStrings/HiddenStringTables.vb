@@ -8,7 +8,7 @@
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
 ' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
-' Ν and Μ (WallDesign), dk (its two callers' classes).
+' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes).
 Public Module HiddenStringTables
 
     ' SteelDesignChecks.72
@@ -530,23 +530,6 @@ Public Class ePar
     Public Shared ReadOnly Property VerticalStressIni As String = "VerticalStressIni"
 End Class
 
-' FRM_ModSupport.9
-Public Class Language
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_103 As String = "Data1_LANG_ID_DATA_103"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_141 As String = "Data1_LANG_ID_DATA_141"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_142 As String = "Data1_LANG_ID_DATA_142"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_168 As String = "Data1_LANG_ID_DATA_168"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_169 As String = "Data1_LANG_ID_DATA_169"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_265 As String = "Data1_LANG_ID_DATA_265"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_67 As String = "Data1_LANG_ID_DATA_67"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_68 As String = "Data1_LANG_ID_DATA_68"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_69 As String = "Data1_LANG_ID_DATA_69"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_70 As String = "Data1_LANG_ID_DATA_70"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_71 As String = "Data1_LANG_ID_DATA_71"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_72 As String = "Data1_LANG_ID_DATA_72"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
-End Class
-
 ' BeamDrawing.5
 Public Class wz
     Public Shared ReadOnly Property afd As String = "afd"
@@ -733,6 +716,24 @@ Public Enum strId_GREek
     LP
     LV
 End Enum
+
+' Declared in FRM_ModSupport as Language (FRM_ModSupport.9), where a global name would hide the
+' program's own My.Resources.Language from the files that import My.Resources.
+Public Class LanguageStringTable
+    Public ReadOnly Property Data1_LANG_ID_DATA_103 As String = "Data1_LANG_ID_DATA_103"
+    Public ReadOnly Property Data1_LANG_ID_DATA_141 As String = "Data1_LANG_ID_DATA_141"
+    Public ReadOnly Property Data1_LANG_ID_DATA_142 As String = "Data1_LANG_ID_DATA_142"
+    Public ReadOnly Property Data1_LANG_ID_DATA_168 As String = "Data1_LANG_ID_DATA_168"
+    Public ReadOnly Property Data1_LANG_ID_DATA_169 As String = "Data1_LANG_ID_DATA_169"
+    Public ReadOnly Property Data1_LANG_ID_DATA_265 As String = "Data1_LANG_ID_DATA_265"
+    Public ReadOnly Property Data1_LANG_ID_DATA_67 As String = "Data1_LANG_ID_DATA_67"
+    Public ReadOnly Property Data1_LANG_ID_DATA_68 As String = "Data1_LANG_ID_DATA_68"
+    Public ReadOnly Property Data1_LANG_ID_DATA_69 As String = "Data1_LANG_ID_DATA_69"
+    Public ReadOnly Property Data1_LANG_ID_DATA_70 As String = "Data1_LANG_ID_DATA_70"
+    Public ReadOnly Property Data1_LANG_ID_DATA_71 As String = "Data1_LANG_ID_DATA_71"
+    Public ReadOnly Property Data1_LANG_ID_DATA_72 As String = "Data1_LANG_ID_DATA_72"
+    Public ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
+End Class
 
 ' SoilSpringSetup.35 imports this table (Imports DeepEx2.PhraseHelper), so its symbol ids are seen by
 ' that file alone: swSymbol(piphi) reads "swSymbol" and the id, phrase(Word_Initial) "phrase" and the id.
