@@ -1,6 +1,7 @@
 Partial Module SoilSpringSetup
 
     Public Sub Calculate_VerticalStresses_SoilLeftSide(StageIndex As Integer, ByRef BC As WallAnalysis.WallSolver, ByRef Cs As BoringHelpers.Boring, ByRef EX As StageListHelpers.StageSettings, ByRef FWL As FlowBoundaryHelpers.FlowSettings, ByRef gwCounter As Integer, ByRef cG As List(Of EarthPressure.SoilLayer2), ByRef MAN As ProjectInfoHelper.ProjectInfo2, ByRef MF As SummaryTableBuilder.DesignSection, ByRef PHItoE As Integer, ByRef MSFflag As Boolean, ByRef UseGroundwaterSeepageFlag As SoilCodeDefaults.SoilCodeSet, ByRef shoMSFsettings As Boolean, ByRef oReport As FormulaFormatting.FractionBuilder, ByRef DX As WallAnalysis.RetainingWall, ByRef Project As CountryLookup.ProjectModel)
+        Dim phi As New PhiStringTable
         '---------------------------------------------------------------------------------------------------Calculate Vertical stresses on wall
         Dim i As Integer
         Dim j As Integer
@@ -126,6 +127,7 @@ Partial Module SoilSpringSetup
     End Sub
 
     Public Sub Calculate_VerticalStresses_SoilRightSide(StageIndex As Integer, ByRef BC As WallAnalysis.WallSolver, ByRef Cs As BoringHelpers.Boring, ByRef EX As StageListHelpers.StageSettings, ByRef FWL As FlowBoundaryHelpers.FlowSettings, ByRef gwCounter As Integer, ByRef cG As List(Of EarthPressure.SoilLayer2), ByRef MAN As ProjectInfoHelper.ProjectInfo2, ByRef MF As SummaryTableBuilder.DesignSection, ByRef PHItoE As Integer, ByRef MSFflag As Boolean, ByRef UseGroundwaterSeepageFlag As SoilCodeDefaults.SoilCodeSet, ByRef shoMSFsettings As Boolean, ByRef oReport As FormulaFormatting.FractionBuilder, ByRef DX As WallAnalysis.RetainingWall, ByRef Project As CountryLookup.ProjectModel)
+        Dim phi As New PhiStringTable
         '---------------------------------------------------------------------------------------------------Calculate Vertical stresses on wall
         Dim i As Integer
         Dim j As Integer

@@ -8,7 +8,8 @@
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
 ' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
-' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes).
+' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes), phi (SoilSpringSetup.45's
+' two methods).
 Public Module HiddenStringTables
 
     ' SteelDesignChecks.72
@@ -733,6 +734,14 @@ Public Class LanguageStringTable
     Public ReadOnly Property Data1_LANG_ID_DATA_71 As String = "Data1_LANG_ID_DATA_71"
     Public ReadOnly Property Data1_LANG_ID_DATA_72 As String = "Data1_LANG_ID_DATA_72"
     Public ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
+End Class
+
+' Declared as phi in the two methods of SoilSpringSetup.45 that read it: a member of SoilSpringSetup would
+' hide the symbol id phi that SoilSpringSetup.35 imports, and a global name is a loop variable elsewhere.
+Public Class PhiStringTable
+    Public ReadOnly Property Gamma As String = "Gamma"
+    Public ReadOnly Property Sigma As String = "Sigma"
+    Public ReadOnly Property TemporaryLetterZ As String = "TemporaryLetterZ"
 End Class
 
 ' SoilSpringSetup.35 imports this table (Imports DeepEx2.PhraseHelper), so its symbol ids are seen by
