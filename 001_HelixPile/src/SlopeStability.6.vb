@@ -1,6 +1,7 @@
 Imports DeepEx
 
 Partial Module SlopeStability
+    Private ReadOnly fb As String = HiddenNames.fb
 
 
     Public Function PAR_GEN_TRUS_HYD(ByRef [ctype] As String, ByRef s As SoilReinforcement.Support, ByRef bs As StrutModel.Strut, ByRef zlabel As String, ByVal FromParams As Boolean, ByVal StageIndex As Integer, ByVal StageIndex_VB As Integer, ByRef p As ProjectInfoHelper.ProjectInfo2, ByRef Strs_TRUS_Hyd As String, ByRef ss As String, ByRef DrawStiffness As Boolean, ByRef sc As CountryLookup.ProjectModel) As String

@@ -1,5 +1,5 @@
 Partial Module WallDesign
-    Private ReadOnly Ν As String = HiddenLetters.Ν, Μ As String = HiddenLetters.Μ
+    Private ReadOnly Ν As String = HiddenNames.Ν, Μ As String = HiddenNames.Μ
 
     Public Function CalculateIntersectionSpanDistance(D As Double, x1 As Double, x2 As Double, nSegs As Integer) As IntersectionSpanResult
         Dim skip As Double, Retval As New IntersectionSpanResult

@@ -8,8 +8,8 @@
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
 ' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
-' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes), phi (SoilSpringSetup.45's
-' two methods).
+' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes), fb
+' (SlopeStability), phi (SoilSpringSetup.45's two methods).
 Public Module HiddenStringTables
 
     ' SteelDesignChecks.72
@@ -304,6 +304,35 @@ Public Module HiddenStringTables
     ' SoilData.4
     Public ReadOnly Property MH10 As String = "MH10"
     Public ReadOnly Property MH20 As String = "MH20"
+
+    ' SlopeStability.5
+    Public ReadOnly Property SAP_SPACE As String = "SAP_SPACE"
+    Public ReadOnly Property STR_DL_AXITA_plane As String = "STR_DL_AXITA_plane"
+    Public ReadOnly Property STR_DL_DEGREE As String = "STR_DL_DEGREE"
+    Public ReadOnly Property STR_DL_DUALCHECK_W_Plane As String = "STR_DL_DUALCHECK_W_Plane"
+    Public ReadOnly Property STR_DL_EQUALTOSP As String = "STR_DL_EQUALTOSP"
+    Public ReadOnly Property STR_DL_FOLDER As String = "STR_DL_FOLDER"
+    Public ReadOnly Property STR_DL_STEEL_W_Plane As String = "STR_DL_STEEL_W_Plane"
+
+    ' SlopeStability.6 (fb is declared in SlopeStability itself)
+    Public ReadOnly Property cAformat As String = "cAformat"
+    Public ReadOnly Property cAformat_brief As String = "cAformat_brief"
+    Public ReadOnly Property cAng45 As String = "cAng45"
+    Public ReadOnly Property cAngleDegSym As String = "cAngleDegSym"
+    Public ReadOnly Property cAngleSym As String = "cAngleSym"
+    Public ReadOnly Property cComma As String = "cComma"
+    Public ReadOnly Property cEleAreaAsMin As String = "cEleAreaAsMin"
+    Public ReadOnly Property cEqual As String = "cEqual"
+    Public ReadOnly Property cFrom As String = "cFrom"
+    Public ReadOnly Property cLength As String = "cLength"
+    Public ReadOnly Property cLineBreak As String = "cLineBreak"
+    Public ReadOnly Property cNumTiny As String = "cNumTiny"
+    Public ReadOnly Property cPersent As String = "cPersent"
+    Public ReadOnly Property cSection As String = "cSection"
+    Public ReadOnly Property cSlave As String = "cSlave"
+    Public ReadOnly Property cTiebackFormat As String = "cTiebackFormat"
+    Public ReadOnly Property cTiebackFormat_brief As String = "cTiebackFormat_brief"
+    Public ReadOnly Property scolon As String = "scolon"
 
     ' single names of other files
     Public ReadOnly Property ALF As String = "ALF"
@@ -785,9 +814,10 @@ Namespace DeepEx2
     End Class
 End Namespace
 
-' Two letters of WallDesign.13's message that other files use as loop variables (ν, μ): WallDesign
-' declares them itself, reading them here.
-Public Class HiddenLetters
+' Named entries that other files use as loop variables (ν, μ, FB), so that their callers declare
+' them, reading them here: two letters of WallDesign.13's message, and SlopeStability.6's fb.
+Public Class HiddenNames
     Public Shared ReadOnly Property Ν As String = "Ν"
     Public Shared ReadOnly Property Μ As String = "Μ"
+    Public Shared ReadOnly Property fb As String = "fb"
 End Class
