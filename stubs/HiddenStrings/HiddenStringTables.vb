@@ -32,7 +32,6 @@ Public Module HiddenStringTables
     Public ReadOnly Property getV_f As String = "getV_f"
 
     ' RedesignHelpers
-    Public ReadOnly Property Pana As String = "Pana"
     Public ReadOnly Property Vn As String = "Vn"
 
     ' FRM_StructuralMaterials.2 (the tables read by GetWords)
@@ -443,49 +442,10 @@ Public Class ConutryConstant
     Public Shared ReadOnly Property Str_Square_root As String = "Str_Square_root"
 End Class
 
-' EarthPressure.2.2, EarthPressure.3.2, EarthPressure.31
+' EarthPressure.2.2, EarthPressure.31 (labels; the codes qc.Code... that EarthPressure.3.2 matches against input are not text)
 Public Class qc
     Public Shared ReadOnly Property Angulo As String = "Angulo"
     Public Shared ReadOnly Property Code As String = "Code"
-    Public Shared ReadOnly Property CodeARCILLA_ARENOSA As String = "CodeARCILLA_ARENOSA"
-    Public Shared ReadOnly Property CodeARCILLA_LIMOSA As String = "CodeARCILLA_LIMOSA"
-    Public Shared ReadOnly Property CodeARENA_ARCILLOSA As String = "CodeARENA_ARCILLOSA"
-    Public Shared ReadOnly Property CodeARENA_LIMOSA As String = "CodeARENA_LIMOSA"
-    Public Shared ReadOnly Property CodeBoreHole As String = "CodeBoreHole"
-    Public Shared ReadOnly Property CodeCH As String = "CodeCH"
-    Public Shared ReadOnly Property CodeCL As String = "CodeCL"
-    Public Shared ReadOnly Property CodeCPT As String = "CodeCPT"
-    Public Shared ReadOnly Property CodeDMT As String = "CodeDMT"
-    Public Shared ReadOnly Property CodeGC As String = "CodeGC"
-    Public Shared ReadOnly Property CodeGM As String = "CodeGM"
-    Public Shared ReadOnly Property CodeGP As String = "CodeGP"
-    Public Shared ReadOnly Property CodeGRAVA_ARCILLOSA As String = "CodeGRAVA_ARCILLOSA"
-    Public Shared ReadOnly Property CodeGRAVA_LIMOSA As String = "CodeGRAVA_LIMOSA"
-    Public Shared ReadOnly Property CodeGW As String = "CodeGW"
-    Public Shared ReadOnly Property CodeLIMO As String = "CodeLIMO"
-    Public Shared ReadOnly Property CodeLIMO_ARCILLOSO As String = "CodeLIMO_ARCILLOSO"
-    Public Shared ReadOnly Property CodeLIMO_ARENOSO As String = "CodeLIMO_ARENOSO"
-    Public Shared ReadOnly Property CodeMATERIAL_ARTIFICIAL As String = "CodeMATERIAL_ARTIFICIAL"
-    Public Shared ReadOnly Property CodeMATERIAL_DESECHO As String = "CodeMATERIAL_DESECHO"
-    Public Shared ReadOnly Property CodeMH As String = "CodeMH"
-    Public Shared ReadOnly Property CodeML As String = "CodeML"
-    Public Shared ReadOnly Property CodeOH As String = "CodeOH"
-    Public Shared ReadOnly Property CodeOL As String = "CodeOL"
-    Public Shared ReadOnly Property CodeOther As String = "CodeOther"
-    Public Shared ReadOnly Property CodePresuremeter As String = "CodePresuremeter"
-    Public Shared ReadOnly Property CodePT As String = "CodePT"
-    Public Shared ReadOnly Property CodeROCA As String = "CodeROCA"
-    Public Shared ReadOnly Property CodeROCA_CON_HUECOS As String = "CodeROCA_CON_HUECOS"
-    Public Shared ReadOnly Property CodeROCA_DURA As String = "CodeROCA_DURA"
-    Public Shared ReadOnly Property CodeROCA_DURA_METEORIZADA As String = "CodeROCA_DURA_METEORIZADA"
-    Public Shared ReadOnly Property CodeROCA_MEDIA As String = "CodeROCA_MEDIA"
-    Public Shared ReadOnly Property CodeSC As String = "CodeSC"
-    Public Shared ReadOnly Property CodeSM As String = "CodeSM"
-    Public Shared ReadOnly Property CodeSP As String = "CodeSP"
-    Public Shared ReadOnly Property CodeSPT As String = "CodeSPT"
-    Public Shared ReadOnly Property CodeSUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES As String = "CodeSUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES"
-    Public Shared ReadOnly Property CodeSW As String = "CodeSW"
-    Public Shared ReadOnly Property CodeVane As String = "CodeVane"
     Public Shared ReadOnly Property Description As String = "Description"
     Public Shared ReadOnly Property DescriptionBoreHole As String = "DescriptionBoreHole"
     Public Shared ReadOnly Property DescriptionCPT As String = "DescriptionCPT"
