@@ -8,7 +8,8 @@
 ' Names that a declaration seen by every file would capture (loops or locals of the same name in
 ' other files) are declared in their caller's type instead, pointing here: Message and nn
 ' (SteelDesignChecks.BeamChecker), ip (SeismicCalculations.EquilibriumSolver), pl (WalerAnalysis.Waler),
-' Ν and Μ (WallDesign), dk (its two callers' classes).
+' Language (FRM_ModSupport), Ν and Μ (WallDesign), dk (its two callers' classes), fb
+' (SlopeStability), phi (SoilSpringSetup.45's two methods).
 Public Module HiddenStringTables
 
     ' SteelDesignChecks.72
@@ -31,7 +32,6 @@ Public Module HiddenStringTables
     Public ReadOnly Property getV_f As String = "getV_f"
 
     ' RedesignHelpers
-    Public ReadOnly Property Pana As String = "Pana"
     Public ReadOnly Property Vn As String = "Vn"
 
     ' FRM_StructuralMaterials.2 (the tables read by GetWords)
@@ -304,6 +304,35 @@ Public Module HiddenStringTables
     Public ReadOnly Property MH10 As String = "MH10"
     Public ReadOnly Property MH20 As String = "MH20"
 
+    ' SlopeStability.5
+    Public ReadOnly Property SAP_SPACE As String = "SAP_SPACE"
+    Public ReadOnly Property STR_DL_AXITA_plane As String = "STR_DL_AXITA_plane"
+    Public ReadOnly Property STR_DL_DEGREE As String = "STR_DL_DEGREE"
+    Public ReadOnly Property STR_DL_DUALCHECK_W_Plane As String = "STR_DL_DUALCHECK_W_Plane"
+    Public ReadOnly Property STR_DL_EQUALTOSP As String = "STR_DL_EQUALTOSP"
+    Public ReadOnly Property STR_DL_FOLDER As String = "STR_DL_FOLDER"
+    Public ReadOnly Property STR_DL_STEEL_W_Plane As String = "STR_DL_STEEL_W_Plane"
+
+    ' SlopeStability.6 (fb is declared in SlopeStability itself)
+    Public ReadOnly Property cAformat As String = "cAformat"
+    Public ReadOnly Property cAformat_brief As String = "cAformat_brief"
+    Public ReadOnly Property cAng45 As String = "cAng45"
+    Public ReadOnly Property cAngleDegSym As String = "cAngleDegSym"
+    Public ReadOnly Property cAngleSym As String = "cAngleSym"
+    Public ReadOnly Property cComma As String = "cComma"
+    Public ReadOnly Property cEleAreaAsMin As String = "cEleAreaAsMin"
+    Public ReadOnly Property cEqual As String = "cEqual"
+    Public ReadOnly Property cFrom As String = "cFrom"
+    Public ReadOnly Property cLength As String = "cLength"
+    Public ReadOnly Property cLineBreak As String = "cLineBreak"
+    Public ReadOnly Property cNumTiny As String = "cNumTiny"
+    Public ReadOnly Property cPersent As String = "cPersent"
+    Public ReadOnly Property cSection As String = "cSection"
+    Public ReadOnly Property cSlave As String = "cSlave"
+    Public ReadOnly Property cTiebackFormat As String = "cTiebackFormat"
+    Public ReadOnly Property cTiebackFormat_brief As String = "cTiebackFormat_brief"
+    Public ReadOnly Property scolon As String = "scolon"
+
     ' single names of other files
     Public ReadOnly Property ALF As String = "ALF"
     Public ReadOnly Property cDown_Drag_Load_at As String = "cDown_Drag_Load_at"
@@ -413,49 +442,10 @@ Public Class ConutryConstant
     Public Shared ReadOnly Property Str_Square_root As String = "Str_Square_root"
 End Class
 
-' EarthPressure.2.2, EarthPressure.3.2, EarthPressure.31
+' EarthPressure.2.2, EarthPressure.31 (labels; the codes qc.Code... that EarthPressure.3.2 matches against input are not text)
 Public Class qc
     Public Shared ReadOnly Property Angulo As String = "Angulo"
     Public Shared ReadOnly Property Code As String = "Code"
-    Public Shared ReadOnly Property CodeARCILLA_ARENOSA As String = "CodeARCILLA_ARENOSA"
-    Public Shared ReadOnly Property CodeARCILLA_LIMOSA As String = "CodeARCILLA_LIMOSA"
-    Public Shared ReadOnly Property CodeARENA_ARCILLOSA As String = "CodeARENA_ARCILLOSA"
-    Public Shared ReadOnly Property CodeARENA_LIMOSA As String = "CodeARENA_LIMOSA"
-    Public Shared ReadOnly Property CodeBoreHole As String = "CodeBoreHole"
-    Public Shared ReadOnly Property CodeCH As String = "CodeCH"
-    Public Shared ReadOnly Property CodeCL As String = "CodeCL"
-    Public Shared ReadOnly Property CodeCPT As String = "CodeCPT"
-    Public Shared ReadOnly Property CodeDMT As String = "CodeDMT"
-    Public Shared ReadOnly Property CodeGC As String = "CodeGC"
-    Public Shared ReadOnly Property CodeGM As String = "CodeGM"
-    Public Shared ReadOnly Property CodeGP As String = "CodeGP"
-    Public Shared ReadOnly Property CodeGRAVA_ARCILLOSA As String = "CodeGRAVA_ARCILLOSA"
-    Public Shared ReadOnly Property CodeGRAVA_LIMOSA As String = "CodeGRAVA_LIMOSA"
-    Public Shared ReadOnly Property CodeGW As String = "CodeGW"
-    Public Shared ReadOnly Property CodeLIMO As String = "CodeLIMO"
-    Public Shared ReadOnly Property CodeLIMO_ARCILLOSO As String = "CodeLIMO_ARCILLOSO"
-    Public Shared ReadOnly Property CodeLIMO_ARENOSO As String = "CodeLIMO_ARENOSO"
-    Public Shared ReadOnly Property CodeMATERIAL_ARTIFICIAL As String = "CodeMATERIAL_ARTIFICIAL"
-    Public Shared ReadOnly Property CodeMATERIAL_DESECHO As String = "CodeMATERIAL_DESECHO"
-    Public Shared ReadOnly Property CodeMH As String = "CodeMH"
-    Public Shared ReadOnly Property CodeML As String = "CodeML"
-    Public Shared ReadOnly Property CodeOH As String = "CodeOH"
-    Public Shared ReadOnly Property CodeOL As String = "CodeOL"
-    Public Shared ReadOnly Property CodeOther As String = "CodeOther"
-    Public Shared ReadOnly Property CodePresuremeter As String = "CodePresuremeter"
-    Public Shared ReadOnly Property CodePT As String = "CodePT"
-    Public Shared ReadOnly Property CodeROCA As String = "CodeROCA"
-    Public Shared ReadOnly Property CodeROCA_CON_HUECOS As String = "CodeROCA_CON_HUECOS"
-    Public Shared ReadOnly Property CodeROCA_DURA As String = "CodeROCA_DURA"
-    Public Shared ReadOnly Property CodeROCA_DURA_METEORIZADA As String = "CodeROCA_DURA_METEORIZADA"
-    Public Shared ReadOnly Property CodeROCA_MEDIA As String = "CodeROCA_MEDIA"
-    Public Shared ReadOnly Property CodeSC As String = "CodeSC"
-    Public Shared ReadOnly Property CodeSM As String = "CodeSM"
-    Public Shared ReadOnly Property CodeSP As String = "CodeSP"
-    Public Shared ReadOnly Property CodeSPT As String = "CodeSPT"
-    Public Shared ReadOnly Property CodeSUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES As String = "CodeSUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES"
-    Public Shared ReadOnly Property CodeSW As String = "CodeSW"
-    Public Shared ReadOnly Property CodeVane As String = "CodeVane"
     Public Shared ReadOnly Property Description As String = "Description"
     Public Shared ReadOnly Property DescriptionBoreHole As String = "DescriptionBoreHole"
     Public Shared ReadOnly Property DescriptionCPT As String = "DescriptionCPT"
@@ -528,23 +518,6 @@ Public Class ePar
     Public Shared ReadOnly Property VerticalStress As String = "VerticalStress"
     Public Shared ReadOnly Property VerticalStressInc As String = "VerticalStressInc"
     Public Shared ReadOnly Property VerticalStressIni As String = "VerticalStressIni"
-End Class
-
-' FRM_ModSupport.9
-Public Class Language
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_103 As String = "Data1_LANG_ID_DATA_103"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_141 As String = "Data1_LANG_ID_DATA_141"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_142 As String = "Data1_LANG_ID_DATA_142"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_168 As String = "Data1_LANG_ID_DATA_168"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_169 As String = "Data1_LANG_ID_DATA_169"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_265 As String = "Data1_LANG_ID_DATA_265"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_67 As String = "Data1_LANG_ID_DATA_67"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_68 As String = "Data1_LANG_ID_DATA_68"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_69 As String = "Data1_LANG_ID_DATA_69"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_70 As String = "Data1_LANG_ID_DATA_70"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_71 As String = "Data1_LANG_ID_DATA_71"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_72 As String = "Data1_LANG_ID_DATA_72"
-    Public Shared ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
 End Class
 
 ' BeamDrawing.5
@@ -734,6 +707,32 @@ Public Enum strId_GREek
     LV
 End Enum
 
+' Declared in FRM_ModSupport as Language (FRM_ModSupport.9), where a global name would hide the
+' program's own My.Resources.Language from the files that import My.Resources.
+Public Class LanguageStringTable
+    Public ReadOnly Property Data1_LANG_ID_DATA_103 As String = "Data1_LANG_ID_DATA_103"
+    Public ReadOnly Property Data1_LANG_ID_DATA_141 As String = "Data1_LANG_ID_DATA_141"
+    Public ReadOnly Property Data1_LANG_ID_DATA_142 As String = "Data1_LANG_ID_DATA_142"
+    Public ReadOnly Property Data1_LANG_ID_DATA_168 As String = "Data1_LANG_ID_DATA_168"
+    Public ReadOnly Property Data1_LANG_ID_DATA_169 As String = "Data1_LANG_ID_DATA_169"
+    Public ReadOnly Property Data1_LANG_ID_DATA_265 As String = "Data1_LANG_ID_DATA_265"
+    Public ReadOnly Property Data1_LANG_ID_DATA_67 As String = "Data1_LANG_ID_DATA_67"
+    Public ReadOnly Property Data1_LANG_ID_DATA_68 As String = "Data1_LANG_ID_DATA_68"
+    Public ReadOnly Property Data1_LANG_ID_DATA_69 As String = "Data1_LANG_ID_DATA_69"
+    Public ReadOnly Property Data1_LANG_ID_DATA_70 As String = "Data1_LANG_ID_DATA_70"
+    Public ReadOnly Property Data1_LANG_ID_DATA_71 As String = "Data1_LANG_ID_DATA_71"
+    Public ReadOnly Property Data1_LANG_ID_DATA_72 As String = "Data1_LANG_ID_DATA_72"
+    Public ReadOnly Property Data1_LANG_ID_DATA_73 As String = "Data1_LANG_ID_DATA_73"
+End Class
+
+' Declared as phi in the two methods of SoilSpringSetup.45 that read it: a member of SoilSpringSetup would
+' hide the symbol id phi that SoilSpringSetup.35 imports, and a global name is a loop variable elsewhere.
+Public Class PhiStringTable
+    Public ReadOnly Property Gamma As String = "Gamma"
+    Public ReadOnly Property Sigma As String = "Sigma"
+    Public ReadOnly Property TemporaryLetterZ As String = "TemporaryLetterZ"
+End Class
+
 ' SoilSpringSetup.35 imports this table (Imports DeepEx2.PhraseHelper), so its symbol ids are seen by
 ' that file alone: swSymbol(piphi) reads "swSymbol" and the id, phrase(Word_Initial) "phrase" and the id.
 Namespace DeepEx2
@@ -775,9 +774,10 @@ Namespace DeepEx2
     End Class
 End Namespace
 
-' Two letters of WallDesign.13's message that other files use as loop variables (ν, μ): WallDesign
-' declares them itself, reading them here.
-Public Class HiddenLetters
+' Named entries that other files use as loop variables (ν, μ, FB), so that their callers declare
+' them, reading them here: two letters of WallDesign.13's message, and SlopeStability.6's fb.
+Public Class HiddenNames
     Public Shared ReadOnly Property Ν As String = "Ν"
     Public Shared ReadOnly Property Μ As String = "Μ"
+    Public Shared ReadOnly Property fb As String = "fb"
 End Class
