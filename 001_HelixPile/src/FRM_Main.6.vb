@@ -272,6 +272,26 @@ Partial Public Class FRM_Main
 
     End Function
 
+    ''' <summary>
+    ''' Calculates every design section of the project with the project's soils. Silent leaves the
+    ''' screen as it is (the export commands calculate before they write); otherwise the views are
+    ''' redrawn with the results.
+    ''' </summary>
+    Private Sub PerformAllCalcs(ByVal Silent As Boolean)
+        Dim P3 As MOD_3D_Project.Project3D_Deep = MOD_3D_Project.Project3D
+        If P3.DesignSections Is Nothing Then Exit Sub
+        Dim oldCursor As Cursor = Me.Cursor
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            For i As Integer = 0 To P3.DesignSections.GetUpperBound(0)
+                P3.DesignSections(i).CalculateDesignSection(P3.Soils, i, P3)
+            Next
+        Finally
+            Me.Cursor = oldCursor
+        End Try
+        If Not Silent Then refreshViews()
+    End Sub
+
     Private Sub btnCalcAll_Click(sender As Object, e As EventArgs) Handles CalcAllButton.Click
         If SkipAnalysisDueToConsistencyChecks Then Exit Sub
         PerformAllCalcs(False)

@@ -312,4 +312,30 @@ Partial Public Class FRM_Main
         MyTabsAreUpdatingNow = False
     End Sub
 
+    ' Stage.UndrainedAnalysis as the three drained/undrained buttons set it (0, 1 and 3).
+    Private Enum UndrainedAnalysisMethod As Integer
+        φ_zero = 0
+        Combined_φc_Su_zero = 1
+        β = 3
+    End Enum
+    ' Codes the design section tab shows by toggle: the deep foundation analysis mode (toggles 0
+    ' and 1), the model type (Winkler 0, FEM 1, as their click handlers set it) and the Texas cone
+    ' method (the TexasConeMethod_ codes).
+    Private Class Eds
+        Public Enum AnalysisMode As Integer
+            NewMode = 0
+            AllLimited = 1
+        End Enum
+        Public Enum ModelTypeDeepFND As Integer
+            Pile_Model = 0
+            Pier_Model = 1
+        End Enum
+        Public Class TechFHWA_LRFD
+            Public Enum Technical_t_x_q As Integer
+                ICP_Method = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TexasConeMethod_TXDOT
+                API_OC_Method = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TexasConeMethod_Salman_2021
+                Salman_Method = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TexasConeMethod_Salman_2024
+            End Enum
+        End Class
+    End Class
 End Class

@@ -377,7 +377,7 @@ Partial Module MOD_PileSettlementAnalysis
                         SPT_Record.SetEffectiveCohesionMudstonesEtc(STRP.SL(i), STRP.N60_NotDepthCorrected(i), DS.ProjectInfo, tempUserCode, STRP.c(i))
                     End If
 
-                    If STRP.SL(i).SoilType = enumSoilType.CLAY Then 'Soil_EstimateSu_FromSPT
+                    If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then 'Soil_EstimateSu_FromSPT
                         If HA.Soil_EstimateSu_FromSPT Then
                             ' Su is estimated only where FR is still zero after the friction step
                             ' above, so friction must be set from SPT before this check. Moving

@@ -69,7 +69,7 @@ Partial Module MOD_PileSettlementAnalysis
                         STRP.fr(i) = STRP.SL(i).FR
                         ' Clay cohesion is replaced by the CPT-derived Su before any factors are
                         ' applied.
-                        If STRP.SL(i).SoilType = MyLayer.enumSoilLayerType.ClaySoil Then STRP.c(i) = STRP.SL(i).Su
+                        If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then STRP.c(i) = STRP.SL(i).Su
                         ' The factor divides tan(phi), not phi. 30° with F_Fr 1.25 gives
                         ' atan(0.577 / 1.25) ≈ 24.8°. A factor of 1 or a non-positive factor is
                         ' skipped.
@@ -82,7 +82,7 @@ Partial Module MOD_PileSettlementAnalysis
                             STRP.SL(i).FR = STRP.fr(i)
                         End If
 
-                        If STRP.SL(i).SoilType = MyLayer.enumSoilLayerType.ClaySoil Then
+                        If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then
                             ' An undrained stage models clay with phi = 0 and c = Su, before the
                             ' Su factor is applied.
                             If DS.Stages(MyN).UndrainedAnalysis > 0 Then
@@ -263,7 +263,7 @@ Partial Module MOD_PileSettlementAnalysis
                         MySu = MyCPT.LogPoints(indxI).MeanSu
                         If MySu > 0 Then IsClay = True
                     Else
-                        If STRP.SL(i).SoilType = MyLayer.enumSoilLayerType.ClaySoil Then IsClay = True
+                        If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then IsClay = True
                     End If
                     ' The percent-to-upper setting comes from stage MyN1, not from HA.
                     STRP.tf_shaft(i) = CPT_GermanCode.Return_fs(MyPileInstallMethod, STRP.SL(i).qC, IsClay, DS.ProjectInfo, DS.Stages(MyN1).HelicalSettings.CPT_fs_PercentToUpper, IsPlugged, IsInnerPlug, MySu, IsServiceValue)
