@@ -522,4 +522,29 @@ Partial Public Class FRM_HelicalWizard
 
     End Sub
 
+
+    ''' <summary>
+    ''' Takes the project data typed in the wizard (the boxes the wizard fills from the project) into
+    ''' info and into the project.
+    ''' </summary>
+    Private Sub GetProjectInfo(ByRef info As ProjectInfoHelper.ProjectInfo2)
+        info.Comments = GeneralInfoAmBox.Text
+        info.Remarks = MapTextBox.Text
+        info.Keywords = GeneralInfoAoBox.Text
+        info.Reference = GeneralInfoApBox.Text
+        CountryLookup.Project3D.GeneralInfo.Comments = info.Comments
+        CountryLookup.Project3D.GeneralInfo.Remarks = info.Remarks
+        CountryLookup.Project3D.GeneralInfo.Keywords = info.Keywords
+        CountryLookup.Project3D.GeneralInfo.Reference = info.Reference
+    End Sub
+
+    ''' <summary>
+    ''' Shows the project data of info in the wizard's boxes.
+    ''' </summary>
+    Private Sub UpdateProjectInfo(ByRef info As ProjectInfoHelper.ProjectInfo2)
+        GeneralInfoAmBox.Text = info.Comments
+        MapTextBox.Text = info.Remarks
+        GeneralInfoAoBox.Text = info.Keywords
+        GeneralInfoApBox.Text = info.Reference
+    End Sub
 End Class

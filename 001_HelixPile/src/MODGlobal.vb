@@ -1,0 +1,17 @@
+' Codes that the settlement analysis names through the module names of its older version.
+
+Module MODGlobal
+    ''' Helical_Pile.GeneralType: 1 is a helical pile (as reading an isHelical file sets it).
+    Public Enum HPgeneralType As Integer
+        HelicalPile = 1
+    End Enum
+End Module
+
+Module MODsettlementAnalysis
+    ''' Helical_Analysis_Settings.SettlementAnalysisCurves: the p-y spring approach (0, the default)
+    ''' or the O'Neill-Reese curves (1), as the newer pile analysis reads them.
+    Public Enum SettlementShapeCurveMethods As Integer
+        PySpringApproach = 0
+        OneilReese = 1
+    End Enum
+End Module
