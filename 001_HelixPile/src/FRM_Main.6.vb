@@ -302,4 +302,10 @@ Partial Public Class FRM_Main
 
 #End Region
 
+    ' The tree part a closing form asks to redraw (FirstDigit, as the project tree numbers its
+    ' parts: 2 the soils, 3 the helical piles).
+    Private Enum eForm As Integer
+        Soils = 2
+        FRM_Helical = 3
+    End Enum
 End Class

@@ -19,14 +19,14 @@ Partial Friend Class FeModelImporter
                              & " , alpha_BFGS=" & Me.StageProperties(i).over_relaxation)
                 Dim Nsteps As Integer
                 Dim Dt As Double
-                If StageProperties(i).AnalysisType = FEanalysisTypeEnumn.Consolidation Then
+                If StageProperties(i).AnalysisType = FEM3D_Stage_properties.Analysistype_Consolidation Then
                     Nsteps = 76
                     Dt = Me.StageProperties(i).Cons_Duration / Nsteps
                     sw.WriteLine("substeps of type 2, for N=" & Nsteps & ", maxTime=" & Dt)
                     recordConsolidationboundaries(i, sw)
                 ElseIf StageProperties(i).AnalysisType = FEanalysisTypeEnumn.Disconnected Then
                     sw.WriteLine("this is a new hydrological regime")
-                ElseIf StageProperties(i).AnalysisType = FEanalysisTypeEnumn.Dynamic Then
+                ElseIf StageProperties(i).AnalysisType = FEM3D_Stage_properties.Analysistype_Dynamic Then
                     sw.WriteLine("substeps of type 1, for substeps=" & StageProperties(i).dynaN & ", increment=" & StageProperties(i).dynaDt)
 
                 End If

@@ -366,4 +366,9 @@ Partial Friend Class FeModelImporter
 
     End Sub
 
+    ' DamageAnalysisMode from which the building displacements come from the FE model (3, as the
+    ' results reader beside this one tests it).
+    Private Enum Damage_Analysis_mode As Integer
+        FEM_GuilloteneModel = 3
+    End Enum
 End Class

@@ -4,6 +4,7 @@ Module MODGlobal
     ''' Helical_Pile.GeneralType: 1 is a helical pile (as reading an isHelical file sets it).
     Public Enum HPgeneralType As Integer
         HelicalPile = 1
+        HPL_HELICAL = 1
     End Enum
 End Module
 

@@ -447,4 +447,10 @@ Partial Module MOD_PileSettlementAnalysis
         AutomaticUserFactor = 0
         UserInputKp = 1
     End Enum
+    ''' Helical_Pile.GeneralType of a plain pile (0) and of a stone column (2, the type whose
+    ''' support form fills the stone column grid).
+    Public Enum HelicalPileGeometryType As Integer
+        RegularPile = 0
+        X_StoneColumn = 2
+    End Enum
 End Module
