@@ -1300,6 +1300,19 @@ Partial Module GeometryHelpers
         Return True
     End Function
 
+    ''' <summary>
+    ''' The same crossings added to points as plan points (Z 0), in path order.
+    ''' </summary>
+    Public Function Path_Segment_Intersect_List(ByRef xarray() As Double, ByRef yarray() As Double, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double,
+                                                ByRef points As List(Of SlabReinforcement.SlabPoint)) As Boolean
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        If Not Path_Segment_Intersect_List(xarray, yarray, X1, Y1, X2, Y2, xs, ys) Then Return False
+        For i As Integer = 0 To xs.GetUpperBound(0)
+            points.Add(New SlabReinforcement.SlabPoint(xs(i), ys(i), 0))
+        Next
+        Return True
+    End Function
+
     ''' Half-width of the search range that the closed-path crossings start from (larger than any drawing).
     Private Const max_worldSize As Double = 1.0E+20
     ''' Results of Inter_ClosePath_ReEntrant: no valid path (the wall search reads only results above 0),
