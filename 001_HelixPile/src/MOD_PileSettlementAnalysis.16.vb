@@ -124,7 +124,7 @@ Partial Module MOD_PileSettlementAnalysis
             ans = H.DP * Math.PI * DS.ProjectInfo.ConvDX
 
             ' Non-tubular sections use the user perimeter instead of π·DP.
-            If H.SectionType <> HELICALSECTIONTYPE.TUBULAR Then
+            If H.SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                 ans = H.PerimeterUser * DS.ProjectInfo.ConvDX
             End If
 
@@ -134,7 +134,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If HP.ShaftGroutLimitLength = False Then
                     ShaftDIAMETER = Math.Max(ShaftDIAMETER, HP.ShaftGroutDiameter * DS.ProjectInfo.ConvDX)
 
-                    If H.SectionType <> HELICALSECTIONTYPE.TUBULAR Then
+                    If H.SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                         ' A non-tubular section whose own size is at least the grout diameter
                         ' keeps its user perimeter.
                         If H.DP >= HP.ShaftGroutDiameter Then
@@ -147,7 +147,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim lgrs As Double = HP.Lfix + HP.Lfree - HP.ShaftGrout_Offset
                     If l <= lgrs Then
                         ShaftDIAMETER = Math.Max(ShaftDIAMETER, HP.ShaftGroutDiameter * DS.ProjectInfo.ConvDX)
-                        If H.SectionType <> HELICALSECTIONTYPE.TUBULAR Then
+                        If H.SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                             If H.DP >= HP.ShaftGroutDiameter Then
                                 ans = H.PerimeterUser * DS.ProjectInfo.ConvDX
                             Else
@@ -675,13 +675,13 @@ Partial Module MOD_PileSettlementAnalysis
                         zH(ii) = Math.Sqrt((SP.X(0) - HP.MyPlates(iP).X) ^ 2 + (SP.Z(0) - HP.MyPlates(iP).Z) ^ 2 + (SP.Y(0) - HP.MyPlates(iP).Y) ^ 2)
                         DH(ii) = HP.MyPlates(iP).D * DS.ProjectInfo.ConvDX
                         Select Case HP.MyPlates(iP).Shape
-                            Case HelixPlateShape.RectangularHelix
+                            Case MOD_Helical.Helical_Plate.SHAPE_RECT
                                 ' This is the circle with the same perimeter as the rectangle: D =
                                 ' 0.3 and B = 0.2 give 1.0 / π ≈ 0.318.
                                 DH(ii) = (2 * DH(ii) + 2 * HP.MyPlates(iP).B * DS.ProjectInfo.ConvDX) / Math.PI 'circumference
-                            Case HelixPlateShape.Helicoidal
+                            Case MOD_Helical.Helical_Plate.SHAPE_RECT_TWOBLADE
                                 DH(ii) = 2 * (HP.MyPlates(iP).Bext + 0.5 * (HP.MyPlates(iP).B + HP.MyPlates(iP).Bext) * DS.ProjectInfo.ConvDX) / Math.PI
-                            Case HelixPlateShape.CircularHelix
+                            Case MOD_Helical.Helical_Plate.SHAPE_CIRCULAR
                                 'dl is defined as the diameter of a circle having the same area as the flat projected area of the helical plate.
                                 DH(ii) = 4 * DH(ii) / Math.PI
                         End Select

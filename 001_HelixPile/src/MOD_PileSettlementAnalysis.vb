@@ -453,4 +453,20 @@ Partial Module MOD_PileSettlementAnalysis
         RegularPile = 0
         X_StoneColumn = 2
     End Enum
+    ''' Helical_Pile.PileInstallMethod codes by install (as GetPileTypeDescription names them:
+    ''' -1 helical, 1 drilled, 2 driven, 5 CFA).
+    Public Enum PileInstallMethodType As Integer
+        TorqueDown = -1
+        Drilled = 1
+        DrivenOpen = 2
+        Cast_in_place_pile_using_hollow_stem_auger = 5
+    End Enum
+    ''' The augered, grouted install: the CFA code.
+    Public Enum PileInstallType As Integer
+        Augered_grout = PileInstallMethodType.Cast_in_place_pile_using_hollow_stem_auger
+    End Enum
+    ''' Helical_Pile.PileTipPlugCondition: 0 plugged (1 unplugged, 2 calculated, as the settings table words them).
+    Public Enum PileTipPlugConditionType As Integer
+        Plugged = 0
+    End Enum
 End Module
