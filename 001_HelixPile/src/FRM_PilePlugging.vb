@@ -25,7 +25,7 @@ Public Class FRM_PilePlugging
                     GetForm(CountryLookup.DesignSections(parentDS).Stages(staNO).GeneralInfo)
                 Next
                 ResetCalculatedDesignSection(CountryLookup.DesignSections(parentDS), False)
-                MOD_DesignSection.ExamineAllLinks(parentDS, CountryLookup.DesignSections)
+                SummaryTableBuilder.ExamineAllLinks(parentDS, CountryLookup.DesignSections())
             End If
             'APPLY to All Design Sections
             If ApplyToAllSectionsCheckBox.Checked Then

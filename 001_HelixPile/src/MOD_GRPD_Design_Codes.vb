@@ -251,7 +251,7 @@ Module MOD_GRPD_Design_Codes
         ' where Mcr is cracking moment for prestressed members, or the moment causing
         ' a tensile stress in the concrete equal to modulus of rupture, Fr for concrete not prestressed
         Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef c As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal Mdnc As Double = 0) As Object
-            Dim Sxx As Double = c.Return_Sxx(False)
+            Dim Sxx As Double = c.Return_Sxx(False, MyI)
             ' The same modulus is passed for Sxc and Sxnc, so the Mdnc term drops out and the
             ' result is 1.6 fr Sxx whatever Mdnc is.
             Return AASHTO_MinFactoredMoment_FromConcCracking(ModMain.Concrete.Item(c.ConcMatIndex).Fc, ModMain.Concrete.Item(c.ConcMatIndex).g, MyI, Sxx, Sxx, Mdnc)

@@ -67,7 +67,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If HP.PileInstallMethod = PileInstallMethodType.DrivenOpen Then
                             ' Applies only to regular, pluggable, plugged, driven-open piles, and
                             ' runs before the shaft friction is read below.
-                            AdjustTipResistanceForDrivenOpenPilesAuto(P3, MyN, MyB, nF, MySoils, tempUserCode, DS,,
+                            AdjustTipResistanceForDrivenOpenPilesAuto(P3, MyN, MyB, nF, MySoils, tempUserCode, DS, UseSoilBonds,
                                                            UseCustomLineMode, UseSlopeCodeB, tempECHO, STRP, MyXL, HP, HA, HRES, True)
                         End If
                     End If

@@ -390,7 +390,7 @@ Partial Module Reports
             Dim My_XtraReportBuilder As New XtraReportBuilder
             Try
                 'CALCULATION STAGES
-                Dim mydesignSection As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim mydesignSection As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 ' Nstages is the upper bound, not the count, so 0 To Nstages covers every stage.
                 Dim Nstages As Integer = mydesignSection.Stages.GetUpperBound(0)
                 Dim fname As String = MyProjectFilename

@@ -20,7 +20,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim thisDs As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 ' Long project paths are shortened to the first 5 characters, "..", and the last
@@ -280,7 +280,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim thisDs As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 If myFilename.Length > 60 Then

@@ -21,7 +21,7 @@ Partial Module Reports
             Try
 
 
-                Dim MyDesignSection As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim MyDesignSection As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim NumStages = (MyDesignSection.Stages.GetUpperBound(0))
                 Dim DATA(,) As String
 
