@@ -524,4 +524,8 @@ Partial Module MOD_Footings
         Concrete = 0
         Steel = 1
     End Enum
+    ''' The steel code as the settlement analysis names it.
+    Public Enum FootingMaterial As Integer
+        Steal = Materials.Steel
+    End Enum
 End Module

@@ -816,8 +816,8 @@ Module MOD_HelicalPileResults
                 ' Without settlement criteria, PY and the other criterion arrays of each stage
                 ' stay Nothing.
                 PYcriteria(i).PY = Nothing
-                If MOD_Helical.PileSettlementCriteria IsNot Nothing Then
-                    Dim iPB As Integer = MOD_Helical.PileSettlementCriteria.GetUpperBound(0)
+                If CodeTables.PileSettlementCriteria IsNot Nothing Then
+                    Dim iPB As Integer = CodeTables.PileSettlementCriteria.GetUpperBound(0)
                     ReDim PYcriteria(i).PY(iPB)
                     ReDim PYcriteria(i).Pall(iPB)
                     ReDim PYcriteria(i).Pult(iPB)
