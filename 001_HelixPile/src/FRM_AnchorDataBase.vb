@@ -1,5 +1,7 @@
 Imports System.IO
 Public Class FRM_AnchorDataBase
+    ' a pipe's wall thickness is half the difference of its outer and inner diameters
+    Private Const CPipeT As Double = 2.0
 
     Public Di As Double
     Public Dout As Double

@@ -19,6 +19,21 @@ Module KpFactorModule
             Return Kp * kpInclined / kpVertical
         End Function
 
+        ''' <summary>
+        ''' Kp of a wall inclined by Inclination degrees behind a horizontal surface, read from the
+        ''' DM7 Fig. 5 curves (-30° to +40° in steps of 10°, curve index 0 to 7): linear between the
+        ''' two neighbouring curves, the end curve outside that range.
+        ''' </summary>
+        Public Function Caquot_Kp_InclinedWall_HorizontalSurface(ByRef Phi As Double, ByRef Inclination As Double) As Double
+            Dim position As Double = Math.Max(0.0, Math.Min(7.0, (Inclination + 30.0) / 10.0))
+            Dim lower As Integer = CInt(Math.Floor(position))
+            Dim upper As Integer = Math.Min(lower + 1, 7)
+            Dim kpLower As Double = DM7KpInclined_BASE(lower, Phi)
+            If upper = lower Then Return kpLower
+            Dim kpUpper As Double = DM7KpInclined_BASE(upper, Phi)
+            Return kpLower + (kpUpper - kpLower) * (position - lower)
+        End Function
+
         Private Function DM7KpInclined_BASE(ByRef CurveIndex As Integer, ByRef Phi As Double) As Double
             Dim res As Double
             Select Case CurveIndex

@@ -11,7 +11,7 @@ Module PileCapacityCalculations
             Dim NFactorClayCreep As Double = 80
             If info.UnitSystem <> 2 Then NFactorClayCreep *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(info.UnitSystem - 1).SectionModulus
             Dim m As Double = 0.4352
-            If stage_iPfAv > 20 Then m = BcoeffCalculation((allpointsPfb / allpointsPfa) ^ 10, HkMiddleOfSubLayer * allpointsPfa / allpointsPfb)
+            If stage_iPfAv > 20 Then m = New MOD_CPT_EC7_Methods.CPT_EC7_Method().BcoeffCalculation((allpointsPfb / allpointsPfa) ^ 10, HkMiddleOfSubLayer * allpointsPfa / allpointsPfb)
             Dim NQFactorNormal As Double = Return_factor_alphaP_Sands_GravellySands_Clays(Id_SandGroup, Id_subSubLayer)
             Return Math.Min(4 * NQFactorNormal * m * AbminderungsFaktorSandMeyerhof * ((AverageEffectiveCone_Resistance + LocalIterationPenetrationDepth) / 10 + qbk), NFactorClayCreep)
 

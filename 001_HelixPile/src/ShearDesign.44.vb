@@ -13,7 +13,7 @@ Partial Module ShearDesign
             Dim IGxx As Double, Xcg As Double
             Dim Ixx As Double = sec.RECT_IgrossXX(Esh, Xcg, IGxx)
 
-            Dim fctm As Double = TensileStrengthMean(fc.CompressiveStrength, D)
+            Dim fctm As Double = ACI_318_fctm(fc.CompressiveStrength, D)
             Dim Ht As Double = sec.Height - Xcg
             If qcstt Then Ht = Xcg
             sec.McrackingRECT(fctm, Ixx, D, BinaryResources.GetDouble(8), IGxx, Ht)
