@@ -406,7 +406,7 @@ Partial Friend Module MOD_ImportDingo
             ' project's unit system. If it does not exist, nothing is set.
             If PileSettlementCriteria IsNot Nothing Then
                 ReDim Preserve PileSettlementCriteria(0)
-                PileSettlementCriteria(0) = New PileSettlementAcceptance()
+                PileSettlementCriteria(0) = New FailureCriteria.CriterionSettings()
                 PileSettlementCriteria(0).SetFrom_Davisson(P3.GeneralInfo.UnitSystem)
             End If
 

@@ -378,7 +378,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Keeps only the first slot and replaces it with a new Davisson-based criterion.
                 ' When the array is Nothing, no criterion is set.
                 ReDim Preserve PileSettlementCriteria(0)
-                PileSettlementCriteria(0) = New PileSettlementAcceptance()
+                PileSettlementCriteria(0) = New FailureCriteria.CriterionSettings()
                 PileSettlementCriteria(0).SetFrom_Davisson(2)
             End If
 

@@ -232,6 +232,12 @@ Partial Module SlopeStability2
             End With
         End Sub
 
+        Public Shared Sub DeleteStage(ByRef Idx As Integer, ByRef Fs As List(Of NailFacing))
+            For Each F As NailFacing In Fs
+                F.DeleteStage(Idx)
+            Next
+        End Sub
+
         Public Sub Copy(ByRef F1 As List(Of NailFacing), ByRef F2 As List(Of NailFacing))
             Try
                 F2.Clear()
