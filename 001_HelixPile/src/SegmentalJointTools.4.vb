@@ -127,7 +127,7 @@ Partial Module SegmentalJointTools
                     If dovrc AndAlso os.TAPER_DEFINITION = oSect_YOld.TAPER_DEFINITION Then
 
                         Select Case os.TAPER_DEFINITION
-                            Case TAPER_ANGLEBASED
+                            Case TaperByAngle
                                 If os.taperAngleLeft = oSect_YOld.taperAngleLeft And os.taperAngleRight = oSect_YOld.taperAngleRight Then
                                     reversed = True
                                     Return value
@@ -136,7 +136,7 @@ Partial Module SegmentalJointTools
                                     Return value
                                 End If
 
-                            Case TAPER_OFFSETBASED
+                            Case TaperByOffset
                                 If os.taperOffsetLeft = oSect_YOld.taperOffsetLeft And os.taperOffsetRight = oSect_YOld.taperOffsetRight Then
                                     reversed = True
                                     Return value

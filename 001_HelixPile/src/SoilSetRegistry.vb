@@ -674,7 +674,7 @@ Module SoilSetRegistry
             Dim min As Double = div * Math.Round(Me.Minimum / div, SNcount)
             If Me.Minimum < min Then min += -div
             Dim max As Double = div * (BinaryResources.GetDouble(9) + Math.Round(Me.Maximum / div, SNcount))
-            For current = min To max - div Step div
+            For current As Double = min To max - div Step div
                 Dim tempSet As New ValueRange
                 tempSet.ValMax = current + div
                 tempSet.ValMin = current

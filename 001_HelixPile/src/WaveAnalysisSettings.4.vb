@@ -265,7 +265,7 @@ Partial Module MOD_WavePressures
                     ' Both bounds are exclusive.
                     Dim range1 As Double = 1.3
                     Dim range2 As Double = 0.5
-                    If DS.ProjectInfo.UnitSystem = UnitSystemType.English Then
+                    If DS.ProjectInfo.UnitSystem = eUnitSystem.English Then
                         range1 = range1 * 3.280839895013123
                         range2 = range2 * 3.280839895013123
                     End If
