@@ -1,4 +1,30 @@
 Partial Module SoilSpringSetup
+    ''' <summary>
+    ''' Active earth force on the wall between two nodes at a stage: the wall solver's integral of
+    ''' the active pressures (Side 1 or less: active side, otherwise passive side springs).
+    ''' </summary>
+    Public Function Integrate_ActivePressures(ByRef solver As WallAnalysis.WallSolver, ByRef stage As Integer, ByRef UpperNode As Integer, ByRef BottomNode As Integer, ByRef Side As Integer) As Double
+        Return solver.ActiveLinearPressureThrust(stage, UpperNode, BottomNode, Side)
+    End Function
+
+    ''' <summary>
+    ''' Force of the springs' pressures R between two nodes at a stage, integrated over the element
+    ''' lengths as the solver's other thrusts are (Side 1 or less: active side springs, otherwise
+    ''' passive side springs); inactive springs add nothing.
+    ''' </summary>
+    Public Function Integrate_PressuresR(ByRef solver As WallAnalysis.WallSolver, ByRef stage As Integer, ByRef UpperNode As Integer, ByRef BottomNode As Integer, ByRef Side As Integer) As Double
+        Dim result As Double
+        With solver
+            For j As Integer = UpperNode To BottomNode - 1
+                If Side <= 1 Then
+                    result += (.RES.ElementLengths(j) - .RES.ElementLengths(j + 1)) * 0.5 * Math.Abs(.ActiveSpringsB(j).R(stage) * CInt(.ActiveSpringsB(j).IsActive(stage)) + .ActiveSpringsA(j + 1).R(stage) * CInt(.ActiveSpringsA(j + 1).IsActive(stage)))
+                Else
+                    result += (.RES.ElementLengths(j) - .RES.ElementLengths(j + 1)) * 0.5 * Math.Abs(.PassiveSpringsB(j).R(stage) * CInt(.PassiveSpringsB(j).IsActive(stage)) + .PassiveSpringsA(j + 1).R(stage) * CInt(.PassiveSpringsA(j + 1).IsActive(stage)))
+                End If
+            Next
+        End With
+        Return result
+    End Function
     Public Sub Drive_AdaptiveAparent(ByRef wallIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef solver As WallAnalysis.WallSolver, ByRef stageSettings As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef supports As List(Of SoilReinforcement.Support), ByVal boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef stage As Integer, ByVal extraFlag As Boolean, ByRef basalFlag As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef clayFlag As Boolean, ByRef angle As Double, ByRef wall As WallAnalysis.RetainingWall, ByRef logFile As FileUtilities.LogFile, ByRef model As CountryLookup.ProjectModel)
 
         Dim ExcavBottomElev As Double
