@@ -1,5 +1,5 @@
 ' Codes of the deep foundation soil records that the FHWA import sets.
-Module DeepFoundations
+Public Class DeepFoundations
     ' the spring type a soil holds (SoilLayer2.SpringType, read by GetEatSVE): 0 constant modulus
     ' (sands and gravels), 1 modulus growing with stress, 2 interface friction (clays)
     Public Enum LateralSpringType
@@ -7,4 +7,4 @@ Module DeepFoundations
         eBilinearSand = 1
         eTZsmithPYsand = 2
     End Enum
-End Module
+End Class

@@ -1,6 +1,12 @@
 Imports System.Text.RegularExpressions
 
 Partial Module MOD_ImportFHWAdatabase
+    ' the load test kinds of MOD_LoadTest.LoadTest.LoadTestType that the FHWA test types map to
+    Public Enum LoadTestTypes
+        [Static] = MOD_LoadTest.LoadTest.LoadTestType_STD
+        STATNAMIC = MOD_LoadTest.LoadTest.LoadTestType_STA
+        CAPWAP = MOD_LoadTest.LoadTest.LoadTestType_CAP
+    End Enum
 
     ''' <summary>
     ''' Set FHWA pile position in DeepFND coordinate system

@@ -197,7 +197,7 @@ Partial Module MOD_PileSettlementAnalysis
                 PDistY.Add(F.Piles(i5).MyPile.Y)
             Next
             Dim ECF As Double
-            If MOD_3D_Project.GeneralInfo.UnitSystem = UnitType.English Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem = eUnitSystem.English Then
                 ECF = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
                 ECF = MOD_3D_Project.GeneralInfo.ConvE

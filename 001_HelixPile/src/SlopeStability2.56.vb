@@ -14,8 +14,8 @@ Partial Friend Module SlopeStability2
                 Dim softCohesionThreshold As Double = 316
                 Dim softRatioThreshold As Double = 0.95
 
-                If f.ProjectInfo.UnitSystem <> UnitType.SI Then
-                    softCohesionThreshold *= UnitConversions.DetermineUnitConvertorStress(UnitType.SI, f.ProjectInfo.UnitSystem)
+                If f.ProjectInfo.UnitSystem <> eUnitSystem.SI Then
+                    softCohesionThreshold *= UnitConversions.DetermineUnitConvertorStress(eUnitSystem.SI, f.ProjectInfo.UnitSystem)
                 End If
 
                 ' The search band extends 60 units past each side of the section. It reaches down
@@ -174,8 +174,8 @@ Partial Friend Module SlopeStability2
                 Dim softCohesionThreshold As Double = 316
                 Dim softRatioThreshold As Double = 0.95
 
-                If f.ProjectInfo.UnitSystem <> UnitType.SI Then
-                    softCohesionThreshold *= UnitConversions.DetermineUnitConvertorStress(UnitType.SI, f.ProjectInfo.UnitSystem)
+                If f.ProjectInfo.UnitSystem <> eUnitSystem.SI Then
+                    softCohesionThreshold *= UnitConversions.DetermineUnitConvertorStress(eUnitSystem.SI, f.ProjectInfo.UnitSystem)
                 End If
 
                 ' محاسبه ارتفاع دامنه بررسی

@@ -1,5 +1,5 @@
 ' Codes that the slope checks name under dp.
-Module dp
+Public Class dp
     ' a stage's slope category (StageSettings.SlopeCharacterize): 0 general, 1 excavation,
     ' 2 temporary, 3 permanent, 4 extreme earthquake, 5 extreme water, as the code case's
     ' FS_SlopeMinRequired_0General ... _5ExtremeWater number them
@@ -11,4 +11,4 @@ Module dp
         Soil_04 = 4
         Soil_05 = 5
     End Enum
-End Module
+End Class
