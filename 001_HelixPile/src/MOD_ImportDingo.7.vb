@@ -16,6 +16,12 @@ Partial Module MOD_ImportDingo
         Eslami_Fellenius = 5
         LCPC_BustamanteDoix = 7
     End Enum
+    ' the drilling fluid codes RecognizeDrillingFluid gives (Water=0, Bentonite=1, Polymer=2)
+    Public Enum DrillingFluidType
+        Water = 0
+        Bentonite = 1
+        Polymer = 2
+    End Enum
     ' CPT_TipSearchMethod: 0 none, 1 manual, 2 Eslami-Fellenius, 3 FHWA (minimum over the 8D/0.7-4D range)
     Public Enum CPTtipSearchMethodEnum
         AutomaticMinOverDefinedRange = 3

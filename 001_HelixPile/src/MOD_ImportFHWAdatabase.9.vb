@@ -7,6 +7,12 @@ Partial Module MOD_ImportFHWAdatabase
         STATNAMIC = MOD_LoadTest.LoadTest.LoadTestType_STA
         CAPWAP = MOD_LoadTest.LoadTest.LoadTestType_CAP
     End Enum
+    ' the SPT friction angle methods of HelicalSettings.SoilFrictionFromSPT: 0 none, 3 Kulhawy 2007
+    ' as FHWA GEC 10 gives it
+    Public Enum SoilInputType
+        None = 0
+        FHWA = 3
+    End Enum
 
     ''' <summary>
     ''' Set FHWA pile position in DeepFND coordinate system
