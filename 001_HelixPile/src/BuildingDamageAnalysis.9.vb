@@ -8,6 +8,8 @@ Imports DeepEx.ArrayTools
 
 
 Partial Module BuildingDamageAnalysis
+    Private Const cFT2M As Double = 0.3048 ' feet to metres
+    Private Const small_tol As Double = 0.000001 ' below this a length or cost counts as zero
     Partial Class Wall2
         '======================================================================================================
         Public Sub ReadXML(ByRef Nodes As Xml.XmlNodeList)

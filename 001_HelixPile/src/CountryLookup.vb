@@ -17,6 +17,9 @@ Partial Module CountryLookup
     Public Function psf2ksf(ByVal psf As Double) As Double
         Return psf / 1000
     End Function
+    Public Function lb2kip(ByVal lb As Double) As Double
+        Return lb / 1000
+    End Function
 
     Public Function GeneralInfo() As ProjectInfoHelper.ProjectInfo2
         Return Project3D.GeneralInfo

@@ -4,7 +4,7 @@ Imports System.Xml
 Partial Module MOD_DesignSection
     ' NonHelicalSection SectionType codes as the section classes set them (ConcreteCirSec 0,
     ' ConcreteRecSec 1, ConcreteOctaSec 2, SteelVarSec 3, TimberCirSec 4, ConcreteCirHoSec 8).
-    Private Enum NonHelicalSectionType
+    Private Enum NonHelicalSectionCode
         CircularConcreteSection = 0
         RectangularConcreteSection = 1
         SquareOctagonalConcreteSection = 2
@@ -429,17 +429,17 @@ line22:
                         End Select
                     Next
 
-                    If Sectype = NonHelicalSectionType.CircularConcreteSection Then
+                    If Sectype = NonHelicalSectionCode.CircularConcreteSection Then
                         H.Add(New ConcreteCirSec("new"))
-                    ElseIf Sectype = NonHelicalSectionType.SquareOctagonalConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionCode.SquareOctagonalConcreteSection Then
                         H.Add(New ConcreteOctaSec("new"))
-                    ElseIf Sectype = NonHelicalSectionType.RectangularConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionCode.RectangularConcreteSection Then
                         H.Add(New ConcreteRecSec("new"))
-                    ElseIf Sectype = NonHelicalSectionType.HollowConcreteSection Then
+                    ElseIf Sectype = NonHelicalSectionCode.HollowConcreteSection Then
                         H.Add(New ConcreteCirHoSec("new"))
-                    ElseIf Sectype = NonHelicalSectionType.SteelVariableSection Then
+                    ElseIf Sectype = NonHelicalSectionCode.SteelVariableSection Then
                         H.Add(New SteelVarSec("new"))
-                    ElseIf Sectype = NonHelicalSectionType.TimberSectionCircular Then
+                    ElseIf Sectype = NonHelicalSectionCode.TimberSectionCircular Then
                         H.Add(New TimberCirSec("new"))
 
                     End If

@@ -1,5 +1,7 @@
 Partial Module MOD_HelicalPileAnalysisSettings
     Partial Public Class Helical_Analysis_Settings
+        ' Whether IntegrityTestSoilForPY warns about linear elastic soil models; the user can turn it off.
+        Public AskElasticityNL As Boolean = True
 
 #Region "settlement info for non-helical foundations"
         ''' <summary>

@@ -1,6 +1,19 @@
 Imports System.Xml
 Imports HelixPile.MOD_HelicalPileResults
 Partial Module MOD_HelicalPileAnalysisSettings
+    ' Project unit systems counted from 1 (UnitConvert(UnitSystem - 1)): 1 imperial, 2 the metric
+    ' system whose deflections are in cm; SetDefaultPY rescales the later ones from it.
+    Private Enum UnitTypes
+        imperial = 1
+        metric_cm = 2
+    End Enum
+    ' Helical_Pile.ProtectionType as the corrosion loss reads it: 0 zinc galvanising (with
+    ' Tgalvanize), 1 bare steel, 2 powder coated (no loss for the first 16 years).
+    Private Enum Pile_ProtectionMethods
+        GalvanisingZinc = 0
+        BareSteel = 1
+        PowderCoated = 2
+    End Enum
 
     Partial Class Helical_Analysis_Settings
         '''''Piles==

@@ -1,4 +1,36 @@
 Module MOD_SlabStripGenerator
+    ' PreferredReinforcements.Category: how the strip width over a pile is taken, in the order
+    ' GetPileStripWidth lists the modes.
+    Private Enum ePileCapStripMode
+        AutoPileDiameterPlus = 0
+        AutoPileDiameter = 1
+        UseBaseWidth = 2
+        UseUserSelected = 3
+    End Enum
+    ' Footing.MaterialType: 0 concrete and 1 steel as the footing routines read them; rock next.
+    Private Enum eMaterialType
+        Concrete = 0
+        Steel = 1
+        Rock = 2
+    End Enum
+    ' DesignSection.DeepFNDanalysisMode as the 3D view reads it: 0 single pile, 1 pile cap,
+    ' 2 the FE (bridge) model.
+    Private Enum eDeepFNDanalysisMode
+        SinglePile = 0
+        CAP_RIGID = 1
+        CAP_FE_MESH = 2
+    End Enum
+    ' ConcreteSection.Type: 0 rectangle; 7 the circular section with a core (ReturnDescribeShape).
+    Private Enum eConcreteSectionType
+        Rectangular = 0
+        Circular_Composite_RC = 7
+    End Enum
+    ' Placement of a bar: a leader starts at the offsets Length1/Length2, as the strip segments'
+    ' offset placement.
+    Private Enum ePlacemenType
+        None = StripModel.StripSegment.PlacementNone
+        Leader = StripModel.StripSegment.PlacementOffset
+    End Enum
     Public Class SlabStripGenerator
 
         Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)

@@ -433,6 +433,8 @@ Partial Module SoilReinforcement
 
 
     Partial Public Class StrutChecker
+        ' Ratio given when there is no capacity to divide by, as Perform_SupportStressChecks gives.
+        Private Const StressVeryHigh As Double = 99
 
         ''' <summary>
         ''' Determine the FoS for each ASD component based on the interaction diagram approach for an RC Slab Support Rod or Bolt Support

@@ -285,6 +285,10 @@ Partial Module StageArrayUtils
         Dim StepValue As Double
         Dim HasDefault As Boolean
         Dim DefaultValue As Double
+        ' Stage wedge settings read by the wedge analysis (StageSettings.WedgeSettings).
+        Dim PGA As Double
+        Dim MomentRedistributionPercentage As Double
+        Dim OccupiedBuildingLDF As Double
     End Structure
 
 #End Region
