@@ -10,6 +10,7 @@ Imports DeepEx.ArrayTools
 Partial Module BuildingDamageAnalysis
     Private Const cFT2M As Double = 0.3048 ' feet to metres
     Private Const small_tol As Double = 0.000001 ' below this a length or cost counts as zero
+    Private Const cDIV2 As Double = 0.5 ' half, for midpoints
     Partial Class Wall2
         '======================================================================================================
         Public Sub ReadXML(ByRef Nodes As Xml.XmlNodeList)

@@ -20,6 +20,9 @@ Partial Module CountryLookup
     Public Function lb2kip(ByVal lb As Double) As Double
         Return lb / 1000
     End Function
+    Public Function pcf2kipft3(ByVal pcf As Double) As Double
+        Return pcf / 1000
+    End Function
 
     Public Function GeneralInfo() As ProjectInfoHelper.ProjectInfo2
         Return Project3D.GeneralInfo

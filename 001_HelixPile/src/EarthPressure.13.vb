@@ -1,4 +1,11 @@
 Partial Module EarthPressure
+    ' SoilLayer2.Model: 0 linear elastic, 1 the stress-dependent (exponential) model the users are
+    ' offered for non-rock soils, 2 the other power-law model (the FE export writes 0 and 2 alike).
+    Private Enum SoilModels
+        ElasticIsotropic = 0
+        Hyperbolic = 1
+        RambergOsgood = 2
+    End Enum
 
 #Region "SOils"
 

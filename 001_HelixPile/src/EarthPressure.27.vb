@@ -202,6 +202,25 @@ Partial Friend Module EarthPressure
             End If
             Return result
         End Function
+        ''' <summary>
+        ''' Cohesion bands as MODsoils.Soil has them: below 15 cohesionless, below 100 slightly
+        ''' cohesive, below 200 cohesive, from 200 up very cohesive (the bands are scaled to the
+        ''' project's cohesion unit after the first system).
+        ''' </summary>
+        Public Function ReturnSandCohesionDesciption(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
+            Dim SuCut() As Double = {15.0, 100.0, 200.0, 400.0}
+            Dim SuDes() As String = {"cohesionless", "slightly cohesive", "cohesive", "very cohesive"}
+            If MyI.UnitSystem > 1 Then
+                Dim CF As Double = ModMain.DetermineUnitConvertorCohesion(1, MyI.UnitSystem)
+                For i As Integer = 0 To SuCut.GetUpperBound(0)
+                    SuCut(i) *= CF
+                Next i
+            End If
+            For i As Integer = 0 To SuCut.GetUpperBound(0)
+                If Cohesion < SuCut(i) Then Return SuDes(i)
+            Next i
+            Return SuDes(SuDes.GetUpperBound(0))
+        End Function
         Public Function ReturnStrengthDescriptionFromFrictionAngle(Optional ByVal offset As Double = 0) As String
             If FrictionAngle <= BinaryResources.GetDouble(1048) - offset Then
                 Return TextDecoder.Decode("", 60349)

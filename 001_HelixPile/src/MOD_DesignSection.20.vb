@@ -46,7 +46,7 @@ Module MOD_DesignSection
                 Catch ex As Exception
 
                 End Try
-                tempUserCode.Factors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Factors)
+                tempUserCode.Factors = SoilCodeDefaults.AdditionalLoad.CloneList(SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Factors)
                 'check if we are using multiple codes
             ElseIf Me.Stages(i).UseMultipleCodes = True And Stages(i).Mult_Codes(SoilCodeIndex1) = True Then
                 tempUserCode.Cases(0) = SoilCodeDefaults.ColumnList(SoilCodeIndex1).Cases(0).Clone
@@ -74,7 +74,7 @@ Module MOD_DesignSection
                     Next
                 Catch ex As Exception
                 End Try
-                tempUserCode.Factors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.ColumnList(SoilCodeIndex1).Factors)
+                tempUserCode.Factors = SoilCodeDefaults.AdditionalLoad.CloneList(SoilCodeDefaults.ColumnList(SoilCodeIndex1).Factors)
             End If
             If Me.ConsequenceIndex >= 0 Then
                 If tempUserCode.Factors Is Nothing = False Then

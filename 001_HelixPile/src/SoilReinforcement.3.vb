@@ -2,6 +2,18 @@ Imports GeometryLibNet
 Imports System.Numerics
 
 Partial Module SoilReinforcement
+    ' Support.Type codes of the nailed supports (8 to 10, the MSE and nail codes the slope
+    ' analysis groups), in the order the callers list them.
+    Private Enum enumSupportType
+        SoilNail_wall = 8
+        Horizontal_Soil_Nail = 9
+        Inclined_SoilNail_Wall = 10
+    End Enum
+    ' Project unit systems (0 British, 1 SI as ModifyUnitsNew counts them).
+    Private Enum LENGTH_FORCE_UNITS
+        US_kip = 0
+        SI_kN = 1
+    End Enum
 
     ''' <summary>
     ''' Returns 0 when no stage is active, the same value as when stage 0 is the first active one.

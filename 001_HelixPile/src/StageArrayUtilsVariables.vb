@@ -289,6 +289,9 @@ Partial Module StageArrayUtils
         Dim PGA As Double
         Dim MomentRedistributionPercentage As Double
         Dim OccupiedBuildingLDF As Double
+        Dim UseSeismic As Boolean
+        Dim UseMomentRedistribution As Boolean
+        Dim ActiveColX As Boolean
     End Structure
 
 #End Region

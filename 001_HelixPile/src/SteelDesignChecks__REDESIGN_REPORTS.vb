@@ -3,6 +3,12 @@ Imports DeepEx2.PostProcessing.AASHTO
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
+        ' SteelBeamSection.Type codes as the section drawings read them (2 box/tube, 3 channel).
+        Private Enum AASHTOshapeType
+            RECT_TUBE = 2
+            SQR_TUBE = 2
+            CHANNEL = 3
+        End Enum
         Function AASHTO_9th_A_EFFECTIVE(ByRef section As SteelBeamXml.SteelBeamSection, ByRef flangeOption As Integer, ByRef webOption As Integer,
                                         ByRef report As FormulaFormatting.FractionBuilder,
                                         ByRef info As ProjectInfoHelper.ProjectInfo2,

@@ -2,6 +2,7 @@
 ''' Class holding tunnel results in segment of lining
 ''' </summary>
 Public Class TunnelSegmentResults
+    Private Const ID_ATRIBUTE As String = "ID" ' the id attribute, named as the other XML writers name it
     Public sectionId As Integer
     ''' <summary>
     ''' coordinates X,Y 
