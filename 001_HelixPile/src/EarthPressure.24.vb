@@ -32,6 +32,7 @@ Partial Module EarthPressure
                 Dim strLabel As String = strMatch.Groups(1).Value.Trim
                 Dim strValue As String = strMatch.Groups(4).Value.Trim
                 Dim dblValue As Double
+                Dim dblTrue As Double = 1 ' a flag written as a number is set when it reads 1
                 If Double.TryParse(strValue, dblValue) Then
                     Select Case strLabel.ToLower
                         Case "soiltype"

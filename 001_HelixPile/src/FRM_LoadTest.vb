@@ -403,6 +403,34 @@ Public Class FRM_LoadTest
         FileClose(35)
         DialogOpenFile.ShowDialog()
     End Sub
+    ''' <summary>
+    ''' Reads the load-displacement points of the selected test from the file chosen after Import:
+    ''' one point a line, load then displacement, separated by commas, semicolons, tabs or spaces.
+    ''' Lines that do not start with two numbers (headers) are skipped; a file with no point leaves
+    ''' the test as it was.
+    ''' </summary>
+    Private Sub OpenFileDialog1_FileOk(a As Object, b As CancelEventArgs)
+        If BL Is Nothing OrElse ListLoadTests.SelectedIndex < 0 Then Exit Sub
+        Dim loads As New List(Of Double), displacements As New List(Of Double)
+        FileOpen(35, DialogOpenFile.FileName, OpenMode.Input)
+        Try
+            Do While Not EOF(35)
+                Dim parts() As String = LineInput(35).Split(New Char() {","c, ";"c, ControlChars.Tab, " "c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim x, y As Double
+                If parts.Length >= 2 AndAlso Double.TryParse(parts(0), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, x) AndAlso
+                   Double.TryParse(parts(1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, y) Then
+                    loads.Add(x)
+                    displacements.Add(y)
+                End If
+            Loop
+        Finally
+            FileClose(35)
+        End Try
+        If loads.Count = 0 Then Exit Sub
+        BL(ListLoadTests.SelectedIndex).Curve.Pressure = loads.ToArray
+        BL(ListLoadTests.SelectedIndex).Curve.Displacement = displacements.ToArray
+        UpdateSPTgrid(BL(ListLoadTests.SelectedIndex))
+    End Sub
     Private Sub ExamineDSforLST(ByRef a() As SummaryTableBuilder.DesignSection, ByRef b() As Integer)
         For i = 0 To a.GetUpperBound(0)
             ExamineDSforLST(a(i), b)

@@ -166,9 +166,9 @@ Partial Public Class FRM_Main
 
     Private Sub RibbonButton7_Click(a As Object, b As EventArgs) Handles RibbonButton7Toggle.Click
         Try
-            Dim oldSHSL As Boolean = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.showLabel
-            CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.showLabel = RibbonButton7Toggle.Pressed
-            If oldSHSL <> CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.showLabel Then
+            Dim oldSHSL As Boolean = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.ShowLabels
+            CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.ShowLabels = RibbonButton7Toggle.Pressed
+            If oldSHSL <> CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile.ShowLabels Then
                 refreshViews()
             End If
 

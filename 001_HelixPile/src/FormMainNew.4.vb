@@ -188,8 +188,8 @@ Partial Public Class FormMainNew
             Me.AnchorPoint.X = e.X
             Me.AnchorPoint.Y = e.Y
 
-            Me.MouseX = (Me.MouseX - Me.HitIndex) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.ScaleX + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Xmin
-            Me.MouseY = (Me.HitColumn - Me.MouseY) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.ScaleY + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Ymax
+            Me.MouseX = (Me.MouseX - Me.HitIndex) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.XScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Xmin
+            Me.MouseY = (Me.HitColumn - Me.MouseY) / CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale + CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.Ymax
 
 
             If Me.MouseX < CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left Then Me.MouseX = CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left
@@ -216,8 +216,8 @@ Partial Public Class FormMainNew
             InfoStatusBar.Panels.Item(1).Text = "   X: " & Me.MouseX
             InfoStatusBar.Panels.Item(3).Text = "   Y: " & Me.MouseY
 
-            InfoStatusBar.Panels.Item(17).Text = Math.Round((CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.ScaleX /
-                                                  CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.ScaleY), 3) & " "
+            InfoStatusBar.Panels.Item(17).Text = Math.Round((CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.XScale /
+                                                  CountryLookup.Project3D.DesignSections(nSectionCur).GroundProfile.YScale), 3) & " "
 
             If Not CBool(UnitConversions.DrawButtonsArePushed()) Then
                 InfoStatusBar.Panels.Item(2).Text = ""

@@ -165,7 +165,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             S(0, i) = "Pile diameter O.D."
             ' This read sits outside a Try, so an exception from an invalid index reaches the
             ' caller after i has already been advanced.
-            If ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.Circular Then
+            If ModMain.HelicalAnchors(MyPile.Index).SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                 S(0, i) = "Square size D"
             End If
             Try
@@ -242,7 +242,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 S(1, i) = Math.Round(MyPile.ShaftGroutDiameter, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
                 ' Ec is listed only for grouted shafts, when settlement analysis is on and the
                 ' section is not PipeAndDriven.
-                If PerformSettlementAnalysis AndAlso ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.PipeAndDriven Then
+                If PerformSettlementAnalysis AndAlso ModMain.HelicalAnchors(MyPile.Index).SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                     i += 1
                     S(0, i) = "Grout fill Ec"
                     S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Ec, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitE
@@ -371,9 +371,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 riskM = OverrideRiskMethod
             End If
             Select Case riskM
-                Case RiskMethods.ignore
+                Case MOD_RiskRatingClass.PileRiskRating.RiskMethod_None
                     Return 0.0
-                Case RiskMethods.AS2159
+                Case MOD_RiskRatingClass.PileRiskRating.Risk_Method_AS2159_2009
                     Return Return_PHI_g_AS2159_ULT(r.IsHighRedundancy)
             End Select
             ' An ignored or unrecognised risk method gives 0.0, not a factor near 1.

@@ -113,7 +113,7 @@ Partial Friend Module SoilCodeDefaults
             End If
         End Sub
 
-        Public Sub ResetCases(ByRef CaseCount As Integer)
+        Public Sub ResetCases(Optional ByRef CaseCount As Integer = 0)
             Cases.Clear()
             For I As Integer = 0 To CaseCount
                 Cases.Add(New SoilCodeCase)

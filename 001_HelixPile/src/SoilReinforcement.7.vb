@@ -92,6 +92,30 @@ Partial Module SoilReinforcement
         Public UtilizationStr() As Double
         ''' <summary> For the axial support directions, this is the max. stress check at any distance along the support. For struts acting in bending, this stores the required geotechnical resistance for actual conditions? </summary>
         Public StressCheckMax As Double
+        ''' <summary> Largest geotechnical stress check (StressCheck) over the stages; 0 with none. </summary>
+        Public ReadOnly Property StressCheckMaxGEO As Double
+            Get
+                Dim m As Double = 0
+                If StressCheck IsNot Nothing Then
+                    For Each v As Double In StressCheck
+                        m = Math.Max(m, v)
+                    Next
+                End If
+                Return m
+            End Get
+        End Property
+        ''' <summary> Largest structural utilization (UtilizationStr) over the stages; 0 with none. </summary>
+        Public ReadOnly Property StressCheckMaxSTR As Double
+            Get
+                Dim m As Double = 0
+                If UtilizationStr IsNot Nothing Then
+                    For Each v As Double In UtilizationStr
+                        m = Math.Max(m, v)
+                    Next
+                End If
+                Return m
+            End Get
+        End Property
         Public LoadFactor As Double
         Public StressLimitB As Double
 
