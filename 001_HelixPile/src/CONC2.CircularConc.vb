@@ -11,13 +11,13 @@ Imports MOD_GRPD_Design_Codes
 Imports MOD_SteelBeams
 
 Friend Class ConcreteOctaSec
+    Inherits ParentSection
     ' SteelSection.Type codes as lining2DGraphics draws them: 0 I/W beam, 1 pipe, 2 box (RHS).
     Private Enum ST_Beam_Type
         Wbox = 0
         Pipe = 1
         RHS = 2
     End Enum
-    Inherits ParentSection
 
     Public SectionType As Integer = 2
 

@@ -56,6 +56,12 @@ Partial Module MOD_DesignSection
         Public meshraftFEM As Double = 1
 
         Public DeepFNDanalysisMode As Integer = 0
+        ' DeepFNDanalysisMode codes as the 3D view reads them: 0 single pile, 1 pile cap, 2 bridge.
+        Public Enum enumDeepFNDAnalysisMode
+            SinglePile = 0
+            PileCap = 1
+            Bridge = 2
+        End Enum
         Public UseDefaultPileAnalysisProfiles As Boolean = False
         ''' <summary>
         ''' Evaluates to 2.

@@ -2,6 +2,7 @@ Partial Friend Module SettlementFitting
 
 #If Not CLOUDDATA Then
     Partial Public Class FitState
+        Public PlungeLength As Double ' settlement length taken as plunging, in project units
 
         ' Constants for calibration thresholds
 

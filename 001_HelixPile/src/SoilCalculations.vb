@@ -525,7 +525,7 @@ Module SoilCalculations
                         Case 1
                             Dim paRef As Double = BinaryResources.GetDouble(88)
                             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then paRef *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
-                            ReturnVal = EarthPressure.EstimateFrictionFromSPT(SPTc, svc, pinfo, UseETCForFHWA_OCR_Ka, frmyxml)
+                            ReturnVal = MODsoils.EstimateFrictionFromSPT(SPTc, svc, pinfo, UseETCForFHWA_OCR_Ka, frmyxml)
                         Case 2
                             ReturnVal = EarthPressure.EstimateFrictionFromSPT_Ftc(SPTc1, svc, pinfo, UseETCForFHWA_OCR_Ka, frmyxml)
                         Case 3

@@ -331,7 +331,7 @@ Module SoilPileModels
                             Dim N60 As Double = 88
                             If MyUnitsAnalysis.UnitSystem <> 3 Then N60 *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(MyUnitsAnalysis.UnitSystem - 1).SectionModulus
                             Dim EstN60 As Double = EarthPressure.Soil_EST_N60_LiaoWhitman(n10, XDist, nEfficiency, CountryLookup.Project3D.GeneralInfo.UnitSystem, N60, SXR)
-                            SetFrictionAtElevation = EarthPressure.EstimateFrictionFromSPT(EstN60, XDist, CountryLookup.Project3D.GeneralInfo, Use_Gradation)
+                            SetFrictionAtElevation = MODsoils.EstimateFrictionFromSPT(EstN60, XDist, CountryLookup.Project3D.GeneralInfo, Use_Gradation)
                         Case BoringPile_FS_on_Sand_Ftc
                             SetFrictionAtElevation = EarthPressure.EstimateFrictionFromSPT_Ftc(n10, XDist, CountryLookup.Project3D.GeneralInfo, Use_Gradation, SXR)
                         Case BoringPile_FS_on_Sand_Ks_Kullhawy
