@@ -615,7 +615,7 @@ Friend Module FootingPileAnalysis
         Public Shared Function FindIsurPile(ByRef a As PileResultCopier.PileAnalysis, ByRef b As Integer) As Integer
             '1 is first soil above surface
             For z = BinaryResources.GetInt(1) To a.StressPoints(b).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                If a.StressPoints(b).SoilLayers(z).c > BinaryResources.GetDouble(8) Or a.StressPoints(b).FrictionResistance(z) > BinaryResources.GetDouble(8) Then
+                If a.StressPoints(b).SoilLayers(z).Cohesion > BinaryResources.GetDouble(8) Or a.StressPoints(b).FrictionResistance(z) > BinaryResources.GetDouble(8) Then
                     Return z
                 End If
             Next

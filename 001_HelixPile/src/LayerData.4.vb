@@ -92,7 +92,7 @@ Partial Public Class LayerData
         _boringList(HBORING).Layers(h).OCR = kq
         LayerGrid(_layerIndex, 3) = kq
         _boringList(HBORING).Layers(h).Ko = Math.Round(
-                  CountryLookup.Project3D.Sleeves(_boringList(HBORING).Layers(h).SoilTypeIndex).KoNC * (_boringList(HBORING).Layers(h).OCR) ^ (CountryLookup.Project3D.Sleeves(_boringList(HBORING).Layers(h).SoilTypeIndex).nOCR), 2)
+                  CountryLookup.Project3D.Sleeves(_boringList(HBORING).Layers(h).SoilTypeIndex).KoNormallyConsolidated * (_boringList(HBORING).Layers(h).OCR) ^ (CountryLookup.Project3D.Sleeves(_boringList(HBORING).Layers(h).SoilTypeIndex).NormalisedOcr), 2)
         LayerGrid(_layerIndex, 2) = _boringList(HBORING).Layers(h).Ko
 
         KoTextBox.Text = _boringList(HBORING).Layers(h).Ko

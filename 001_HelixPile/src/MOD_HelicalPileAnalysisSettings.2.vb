@@ -299,6 +299,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
         Public SalmanUseRockQU As Boolean ' use 0.04 for salman method
         Public SalmanDontLimitTCPto2INCH As Boolean
+        Public IgnoreCPTsoilStrengths As Boolean ' the stage toggle of the main form; as GeneralInfo.IgnoreCPTsoilStrengths
 
         'TEMPORARY
         Public TimberPilesUseCMI As Boolean '//TOKENS_CMI timber piles 

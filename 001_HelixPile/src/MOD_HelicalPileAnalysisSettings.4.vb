@@ -184,8 +184,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     Case "ForceHardShale" : ForceHardShale = iNode.InnerText
 
                         'Timber Piles 1/13/2021
-                    Case "DaldetraUseRockQU" : DaldetraUseRockQU = iNode.InnerText 'need to see if the method is conservative when qu is high
-                    Case "DaldetraDontLimitTCPto2INCH" : DaldetraDontLimitTCPto2INCH = iNode.InnerText
+                    Case "DaldetraUseRockQU", "SalmanUseRockQU" : SalmanUseRockQU = iNode.InnerText 'need to see if the method is conservative when qu is high
+                    Case "DaldetraDontLimitTCPto2INCH", "SalmanDontLimitTCPto2INCH" : SalmanDontLimitTCPto2INCH = iNode.InnerText
                     Case "TimberPilesUseCMI" : TimberPilesUseCMI = iNode.InnerText
 
                         'Torque and Plug Analysis July 1, 2022

@@ -127,6 +127,8 @@ Partial Module ModMain
     Public ShowAllFactors As Boolean
     Public Show_Envelopes As Boolean
     Public Show_GlobalEnvelopes As Boolean
+    Public Show_ResultAllGEOvalues As Boolean ' pile drawings show every geotechnical capacity value, not only the governing one
+    Public Show_CPT_SBTN As Boolean ' the section drawing shows the CPT soil behaviour type graph
     Public Show_Soil_CF As Boolean
 
     Public Codes() As MOD_Concrete.DesignCode

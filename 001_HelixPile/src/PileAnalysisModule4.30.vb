@@ -244,7 +244,7 @@ Partial Module PileAnalysisModule4
                 If SL > BinaryResources.GetDouble(8) Then
                     ' Model is derived from the layer's E at the effective vertical stress and its
                     ' Poisson ratio v.
-                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SoilLayers(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SoilLayers(m).v)
+                    Model = EarthPressure.SoilModel_ReturnE(bh.StressPoints(i).SoilLayers(m), bh.StressPoints(i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.StressPoints(i).SoilLayers(m).PoissonRatio)
                     'Create PY response for the pile
                     If OUTOFGROUTARE = 0 Then
                         If GroutVer Then

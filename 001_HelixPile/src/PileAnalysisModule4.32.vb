@@ -173,7 +173,7 @@ Partial Friend Module PileAnalysisModule4
                 IntegratedStress_i = IntegrateStressPointsShaftFriction(R.StressPoints(i), ii - 1, ii, CircumferenceAppliedToShaftFriction, IntegratedStress_iMINUS1)
                 AXIAL_Strain += IntegratedStress_i
                 PassPtoPYresponse(FricD(cnt), IntegratedStress_i, nStep, BinaryResources.GetDouble(478), False, 0, BinaryResources.GetDouble(9))
-                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.StressPoints(i).SoilLayers(ii), R.StressPoints(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.StressPoints(i).SoilLayers(ii).v)
+                Dim SoilModulus As Double = EarthPressure.SoilModel_ReturnE(R.StressPoints(i).SoilLayers(ii), R.StressPoints(i).SVeff(ii - 1), False) / 2 * (BinaryResources.GetDouble(9) + R.StressPoints(i).SoilLayers(ii).PoissonRatio)
 
                 If IntegratedStress_i > 0 Then
 

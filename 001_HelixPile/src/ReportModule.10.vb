@@ -81,7 +81,7 @@ Partial Friend Module ReportModule
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59122)
                         Case 1
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 60502)
-                            cells(BinaryResources.GetInt(RowHeight), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).m, BinaryResources.GetInt(2)))
+                            cells(BinaryResources.GetInt(RowHeight), row + BinaryResources.GetInt(3)) = CStr(Math.Round(CountryLookup.Project3D.Sleeves(soilIndex).ModulusExponent, BinaryResources.GetInt(2)))
                         Case 2
                             cells(BinaryResources.GetInt(18), row + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 62099)
                         Case 3

@@ -1,4 +1,6 @@
 Partial Module SectionPropertyQueries
+    ' Value of a load test reading the database does not give; 0.0 as the step readers default it.
+    Private Const NullReal As Double = 0.0
     Partial Public Class ProjectRepository
 
         Private Function GetStatnamicLoadTestDataWithCleaning(connection As IDbConnection, pileProgressId As Integer, projectId As Integer, testId As Integer, Optional preference As StatnamicAnalysisPreference = StatnamicAnalysisPreference.Conservative,

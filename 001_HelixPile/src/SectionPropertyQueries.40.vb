@@ -192,6 +192,11 @@ Partial Friend Module SectionPropertyQueries
             Middendorp = 3             ' Average curves - Middendorp method
             MaximumCapacity = 4        ' High nominal resistance values - maximum capacity
             DataAvailability = 5       ' Based on what data is available in the database
+            Auto = DataAvailability    ' the reader picks by the data it finds
+            ProrationInterpolation = 6 ' value orders of SelectBestStatnamicValue
+            RaymondInterpolation = 7
+            SmithMullins = 8
+            All = 9
         End Enum
 
     End Class

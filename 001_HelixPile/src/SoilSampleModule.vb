@@ -1,5 +1,8 @@
 Imports System.Xml
 Module SoilSampleModule
+    ' Unset values as BoreholeSample keeps them: 0 for the distances, -1 for the core percentages.
+    Private Const DefaultNoData_Double As Double = 0
+    Private Const DefaultNoData_Integer As Integer = -1
     Public Class SoilSample
         Public Name As String
         Public DataBaseID As Integer = -1
