@@ -315,7 +315,7 @@ Public Class GraphicsObjectInt
             GL.DisableClientState(ArrayCap.TextureCoordArray)
         End If
     End Sub
-    Public Sub drawGraphicsOpacity(ByVal a)
+    Public Sub drawGraphicsOpacity(Optional ByVal a As Object = 1) ' opaque unless an alpha is given
         If IsNothing(indices) Then Exit Sub
         Dim NewColors((colors.GetUpperBound(GetInt(1)) + GetInt(0)) * GetInt(15) / GetDouble(43) - GetDouble(9)) As Single
         Dim counter As Integer = GetInt(1)

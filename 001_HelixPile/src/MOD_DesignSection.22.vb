@@ -14,6 +14,10 @@ Imports DeepExLinkCsharp
 Imports HelixPile.MOD_DesignDWALL
 Imports HelixPile.MOD_Footings
 Partial Module MOD_DesignSection
+    ' Project unit systems counted from 1, as the design sections keep them: 1 is imperial.
+    Private Enum myUnits
+        imperialUnits = 1
+    End Enum
     Partial Public Class DesignSection
 
         ''' <summary>
@@ -43,7 +47,7 @@ Partial Module MOD_DesignSection
                     Case "AngleFromY" : AngleFromY = xn.InnerText
                     Case "Nstages" : Nstages = xn.InnerText
                     Case "ProjectInfo"
-                        MODprojectInfo.ProjectInfoFromXML(xn, ProjectInfo)
+                        ProjectInfoHelper.ProjectInfoFromXML(xn, ProjectInfo)
                         MyInfo = ProjectInfo
                         ModMain.SetDefaultGlobal(GlobalXY, MyInfo)
 

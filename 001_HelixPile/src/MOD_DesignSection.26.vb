@@ -663,7 +663,7 @@ Partial Module MOD_DesignSection
             Try
                 For Each P In Supports
                     P.MyLoads.CalculateAllLoadsAllStages(Me)
-                    P.myLoadsTrap.CalculateAllLoadsAllStages(Me)
+                    P.myLoadsTrap.CalculateAllLoadsAllStages(Me, Supports.IndexOf(P))
                 Next
             Catch ex As Exception
 

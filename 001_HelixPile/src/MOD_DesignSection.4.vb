@@ -590,7 +590,7 @@ Partial Module MOD_DesignSection
         Dim HideAASHTO As Boolean
         Dim HideEurocode As Boolean
         Dim UseAASHTOdefs As Boolean
-        Dim CF As MOD_SoilCodes.ConsequenceFactor
+        Dim CF As SoilCodeDefaults.AdditionalLoad
         Dim BIncludeQR As Boolean
         Dim RedundencyCases As Boolean
         Dim pileType_In_GTswo As Integer

@@ -392,7 +392,7 @@ Err_:
         ''' differ and stays continuous when they match. VALI sets how many stations are drawn, so
         ''' VALJ, W.X and W.Z each need at least that many entries.
         ''' </summary>
-        Sub Draw_Along_Points(ByRef g As System.Drawing.Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean)
+        Sub Draw_Along_Points(ByRef g As System.Drawing.Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, Optional ByRef Show_MinMaxB As Boolean = True)
             '--------------------------------------------------------------------
             'This subroutine plot the pile
             '--------------------------------------------------------------------

@@ -111,7 +111,7 @@ Partial Friend Module SlabReinforcement
             Next
         End Sub
 
-        Shared Sub WriteListToXML(ByRef writer As XmlWriter, ByRef nodes As List(Of SlabPoint), ByRef Name As String, attributeValue As String)
+        Shared Sub WriteListToXML(ByRef writer As XmlWriter, ByRef nodes As List(Of SlabPoint), ByRef Name As String, Optional attributeValue As String = "0")
             writer.WriteStartElement(Name)
             writer.WriteAttributeString(TextDecoder.Decode("", 62923), attributeValue)
             If Not nodes Is Nothing Then
@@ -124,7 +124,7 @@ Partial Friend Module SlabReinforcement
             writer.WriteEndElement()
         End Sub
 
-        Sub WriteXML(ByRef writer As XmlWriter, ByRef elementName As String, ByRef index As String)
+        Sub WriteXML(ByRef writer As XmlWriter, ByRef elementName As String, Optional ByRef index As String = "0")
             writer.WriteStartElement(elementName)
             writer.WriteAttributeString(TextDecoder.Decode("", 58720), index)
             writer.WriteElementString(TextDecoder.Decode("", 62059), Name)

@@ -229,7 +229,7 @@ Module StrutFunctions
 
         e.WriteEndElement()
     End Sub
-    Public Sub WriteStrutToXML(ByRef e As XmlWriter, ByRef ts As StrutSection, ByRef i As String, Optional ByRef sName As String = "StrutSection")
+    Public Sub WriteStrutToXML(ByRef e As XmlWriter, ByRef ts As StrutSection, Optional ByRef i As String = "0", Optional ByRef sName As String = "StrutSection")
 
         e.WriteStartElement(sName)
         e.WriteAttributeString(TextDecoder.Decode("", 58715), i)
