@@ -70,7 +70,7 @@ Partial Module SoilSpringSetup
 
             Case PressureMethods.FullRetained_TRAPEZOIDAL_OK_Greywacke
 
-                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Elevation = WALL.RightSurface(BinaryResources.GetInt(1)).Elevation Then GoTo BAD1Overburden
+                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y = WALL.RightSurface(BinaryResources.GetInt(1)).Y Then GoTo BAD1Overburden
                 Drive_Ka_Trap(i, RES, LE, WALL.Drive_Ka_Mult, WALL.Drive_Ka_HtriBot, WALL.Drive_Ka_Htri, WALL.UseWallFRA, WALL, surcharges, d01, slop, UseNEMonPasSide, S_FHWAPressureDiagramType, FHWA_PresssureDiagramType, TW_EP1, PRESS, WallModulus, WAIN, BinaryResources.GetInt(0) <> 0, ProjData.Sleeves)
 
 
@@ -120,13 +120,13 @@ Partial Module SoilSpringSetup
 
             Case PressureMethods.FullRetained_TRAPEZOIDAL_PRESET
 
-                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Elevation = WALL.RightSurface(BinaryResources.GetInt(1)).Elevation Then GoTo BAD1Overburden
+                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y = WALL.RightSurface(BinaryResources.GetInt(1)).Y Then GoTo BAD1Overburden
                 Drive_Ka_Trap(i, RES, LE, BinaryResources.GetDouble(52), BinaryResources.GetDouble(97), BinaryResources.GetDouble(8), WALL.UseWallFRA, WALL, surcharges, d01, slop, UseNEMonPasSide, S_FHWAPressureDiagramType, FHWA_PresssureDiagramType, TW_EP1, PRESS, WallModulus, WAIN, BinaryResources.GetInt(0) <> 0, ProjData.Sleeves)
 
             Case PressureMethods.Schabel1982
 
                 Dim stringofText As String
-                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Elevation = WALL.RightSurface(BinaryResources.GetInt(1)).Elevation Then
+                If WALL.LeftSurface(WALL.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y = WALL.RightSurface(BinaryResources.GetInt(1)).Y Then
                     stringofText = ""
                     If IsNothing(ThreeDInputs) = False Then ThreeDInputs.WriteMSG(FHWA_PresssureDiagramType & TextDecoder.Decode("", 61528) & i)
                     TW_EP1.Add_SimpleText(TextDecoder.Decode("", 62330))
