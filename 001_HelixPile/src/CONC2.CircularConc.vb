@@ -12,6 +12,12 @@ Imports MOD_SteelBeams
 
 Friend Class ConcreteOctaSec
     Inherits ParentSection
+    ' SteelSection.Type codes as lining2DGraphics draws them: 0 I/W beam, 1 pipe, 2 box (RHS).
+    Private Enum ST_Beam_Type
+        Wbox = 0
+        Pipe = 1
+        RHS = 2
+    End Enum
 
     Public SectionType As Integer = 2
 

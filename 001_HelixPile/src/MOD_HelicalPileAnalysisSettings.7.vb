@@ -1,6 +1,19 @@
 Imports System.Xml
 Imports HelixPile.MOD_HelicalPileResults
 Partial Module MOD_HelicalPileAnalysisSettings
+    ' Project unit systems counted from 1 (UnitConvert(UnitSystem - 1)): 1 imperial, 2 the metric
+    ' system whose deflections are in cm; SetDefaultPY rescales the later ones from it.
+    Private Enum UnitTypes
+        imperial = 1
+        metric_cm = 2
+    End Enum
+    ' Helical_Pile.ProtectionType as the corrosion loss reads it: 0 zinc galvanising (with
+    ' Tgalvanize), 1 bare steel, 2 powder coated (no loss for the first 16 years).
+    Private Enum Pile_ProtectionMethods
+        GalvanisingZinc = 0
+        BareSteel = 1
+        PowderCoated = 2
+    End Enum
 
     Partial Class Helical_Analysis_Settings
         '''''Piles==
@@ -152,7 +165,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             S(0, i) = "Pile diameter O.D."
             ' This read sits outside a Try, so an exception from an invalid index reaches the
             ' caller after i has already been advanced.
-            If ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.Circular Then
+            If ModMain.HelicalAnchors(MyPile.Index).SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                 S(0, i) = "Square size D"
             End If
             Try
@@ -229,7 +242,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 S(1, i) = Math.Round(MyPile.ShaftGroutDiameter, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
                 ' Ec is listed only for grouted shafts, when settlement analysis is on and the
                 ' section is not PipeAndDriven.
-                If PerformSettlementAnalysis AndAlso ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.PipeAndDriven Then
+                If PerformSettlementAnalysis AndAlso ModMain.HelicalAnchors(MyPile.Index).SectionType <> MOD_Helical.Helical_Anchor.SectionType_PIPE Then
                     i += 1
                     S(0, i) = "Grout fill Ec"
                     S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Ec, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitE
@@ -358,9 +371,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 riskM = OverrideRiskMethod
             End If
             Select Case riskM
-                Case RiskMethods.ignore
+                Case MOD_RiskRatingClass.PileRiskRating.RiskMethod_None
                     Return 0.0
-                Case RiskMethods.AS2159
+                Case MOD_RiskRatingClass.PileRiskRating.Risk_Method_AS2159_2009
                     Return Return_PHI_g_AS2159_ULT(r.IsHighRedundancy)
             End Select
             ' An ignored or unrecognised risk method gives 0.0, not a factor near 1.

@@ -285,6 +285,13 @@ Partial Module StageArrayUtils
         Dim StepValue As Double
         Dim HasDefault As Boolean
         Dim DefaultValue As Double
+        ' Stage wedge settings read by the wedge analysis (StageSettings.WedgeSettings).
+        Dim PGA As Double
+        Dim MomentRedistributionPercentage As Double
+        Dim OccupiedBuildingLDF As Double
+        Dim UseSeismic As Boolean
+        Dim UseMomentRedistribution As Boolean
+        Dim ActiveColX As Boolean
     End Structure
 
 #End Region
