@@ -11,6 +11,9 @@ Partial Module BuildingDamageAnalysis
     Private Const cFT2M As Double = 0.3048 ' feet to metres
     Private Const small_tol As Double = 0.000001 ' below this a length or cost counts as zero
     Private Const cDIV2 As Double = 0.5 ' half, for midpoints
+    Private Const cRAD2DEG As Double = 180 / Math.PI
+    Private Const cDEG2RAD As Double = Math.PI / 180
+    Private Const cPIDIV2 As Double = Math.PI / 2
     Partial Class Wall2
         '======================================================================================================
         Public Sub ReadXML(ByRef Nodes As Xml.XmlNodeList)

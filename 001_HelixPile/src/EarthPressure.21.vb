@@ -269,7 +269,7 @@ Partial Module EarthPressure
             If PoissonRatioUnload = 5 Then PoissonRatioUnload = 82
 
             ''Check if Laterally Loaded Pile Py model OK, E50 is often demanded
-            If SoilType = SoilBasicType.Sand AndAlso e50 = 5 Then e50 = 134
+            If SoilType = MODsoils.SoilType.SAND AndAlso e50 = 5 Then e50 = 134
 
 
             If Double.IsNaN(FrictionAngle) Then FrictionAngle = 25 : ConstantVolumeFrictionAngle = 25 : FRpeak = 25 : KoNormallyConsolidated = 1 - Math.Sin(ToRadians(FrictionAngle))

@@ -203,6 +203,25 @@ Partial Friend Module EarthPressure
             Return result
         End Function
         ''' <summary>
+        ''' Consistency of a clay from its undrained strength, with the bands of MODsoils.Soil: below
+        ''' 350 very soft, 500 soft, 800 medium stiff, 1500 stiff, 2500 very stiff, else hard (scaled
+        ''' to the project's cohesion unit after the first system).
+        ''' </summary>
+        Public Function ReturnClayDesciptionFromSu(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
+            Dim SuCut() As Double = {350.0, 500.0, 800.0, 1500.0, 2500.0}
+            Dim SuDes() As String = {"very soft", "soft", "medium stiff", "stiff", "very stiff", "hard"}
+            If MyI.UnitSystem > 1 Then
+                Dim CF As Double = ModMain.DetermineUnitConvertorCohesion(1, MyI.UnitSystem)
+                For i As Integer = 0 To SuCut.GetUpperBound(0)
+                    SuCut(i) *= CF
+                Next i
+            End If
+            For i As Integer = 0 To SuCut.GetUpperBound(0)
+                If UndrainedShearStrength < SuCut(i) Then Return SuDes(i)
+            Next i
+            Return SuDes(SuDes.GetUpperBound(0))
+        End Function
+        ''' <summary>
         ''' Cohesion bands as MODsoils.Soil has them: below 15 cohesionless, below 100 slightly
         ''' cohesive, below 200 cohesive, from 200 up very cohesive (the bands are scaled to the
         ''' project's cohesion unit after the first system).

@@ -150,7 +150,7 @@ Partial Module EarthPressure
             If _dictionaryProprieta.Count > 1 Then _dictionarySoil.Add("ProprietaGeotecniche", _dictionaryProprieta)
 
             ' Aggiunta delle proprietà roccia
-            If SoilType = SoilsType.Roccia Or SoilType = SoilsType.RoccIncoerenteAlterata Then 'se è roccia
+            If SoilType = MODsoils.SoilType.ROCK2 Or SoilType = MODsoils.SoilType.ROCK1 Then 'se è roccia
 
                 ' Aggiunta delle proprietà roccia
                 Dim _DictionaryPropRoccia As New Dictionary(Of String, Object) From {

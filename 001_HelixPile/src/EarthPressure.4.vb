@@ -164,7 +164,7 @@ Partial Friend Module EarthPressure
             i = i + Temp.Length + 3                                ' Su
 
         Else
-            If pSoil.SoilType = TypeOfSoils.CLAY Then
+            If pSoil.SoilType = MODsoils.SoilType.CLAY Then
                 pSoil.UndrainedShearStrength = pSoil.Cohesion
                 pSoil.Cohesion = 0
             Else
