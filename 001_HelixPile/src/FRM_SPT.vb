@@ -405,6 +405,33 @@ Public Class FRM_SPT
       FileClose(ift)
       ImportFileDialog.ShowDialog()
    End Sub
+   ''' <summary>
+   ''' Reads the SPT points of the selected record from the file chosen after Import: one point a
+   ''' line, depth then blow count, optionally RQD and recovery, separated by commas, semicolons,
+   ''' tabs or spaces. Lines that do not start with two numbers (headers) are skipped; a file with
+   ''' no point leaves the record as it was.
+   ''' </summary>
+   Private Sub OpenFileDialog1_Ok(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs)
+      If spt_db Is Nothing OrElse BoringList.SelectedIndex < 0 Then Exit Sub
+      Dim pts As New List(Of SptAnalysis.SPT_Point)
+      FileOpen(289, ImportFileDialog.FileName, OpenMode.Input)
+      Try
+         Do While Not EOF(289)
+            Dim parts() As String = LineInput(289).Split(New Char() {","c, ";"c, ControlChars.Tab, " "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim v(3) As Double
+            Dim n As Integer = 0
+            Do While n < Math.Min(parts.Length, 4) AndAlso Double.TryParse(parts(n), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v(n))
+               n += 1
+            Loop
+            If n >= 2 Then pts.Add(New SptAnalysis.SPT_Point With {.Z = v(0), .SPT = v(1), .RQD = v(2), .REC = v(3)})
+         Loop
+      Finally
+         FileClose(289)
+      End Try
+      If pts.Count = 0 Then Exit Sub
+      spt_db(BoringList.SelectedIndex).Points = pts.ToArray
+      UpdateSPTgrid(spt_db(BoringList.SelectedIndex))
+   End Sub
    Private Sub ExamineDSforSPT(ByRef dss() As SummaryTableBuilder.DesignSection, ByRef ind() As Integer)
       Dim i2 As Integer = dss.GetUpperBound(0)
       For i As Integer = 0 To i2
