@@ -441,6 +441,10 @@ Partial Module GraphDrawing2
         Public LogXAxis As Boolean
         Public HasCustomPosition As Boolean
         Public CustomPosition As Point
+        Public ProjectName As String ' title and subtitle the graph is drawn for
+        Public ProjectSubtitle As String
+        Public ShowRulers As Boolean
+        Public ShowGridLabels As Boolean
     End Structure
 
     Public Structure SeriesStyle

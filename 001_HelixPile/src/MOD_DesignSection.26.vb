@@ -585,7 +585,7 @@ Partial Module MOD_DesignSection
         Public Function CalculateCost()
             ''This function returns the building cost of a design section
 
-            If DeepFNDanalysisMode = DeepFoundationsCharacterization._1DFEM Then
+            If DeepFNDanalysisMode = enumDeepFNDAnalysisMode.SinglePile Then
                 ' Only 1D FEM mode prices the section, from the first support's pile. Every other
                 ' mode reports 0.
                 CalculateCost = Supports(0).MyPile.calculateCost
@@ -595,7 +595,7 @@ Partial Module MOD_DesignSection
             End If
         End Function
         Public Function CalculateCostGradient()
-            If DeepFNDanalysisMode = DeepFoundationsCharacterization._1DFEM Then
+            If DeepFNDanalysisMode = enumDeepFNDAnalysisMode.SinglePile Then
                 CalculateCostGradient = Supports(0).MyPile.CalculatesinglepileCostGradient
             Else
                 CalculateCostGradient = 0
