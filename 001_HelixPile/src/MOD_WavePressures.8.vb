@@ -9,6 +9,11 @@ Imports HelixPile.MOD_Layers
 
 
 Partial Module MOD_WavePressures
+    ' WaveAnalysisSettings.RubbleMoundReductions: 1 takes the Takahashi rubble mound lambdas, as
+    ' the Goda routine of MOD_WavePressures.5 reads it.
+    Private Enum RubbleMound
+        NoReductionForWavesRepresentationsOverTheRubbleMount = 1
+    End Enum
 
 
     Partial Public Class WaveAnalysisSettings

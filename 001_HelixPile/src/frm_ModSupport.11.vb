@@ -3,6 +3,10 @@ Imports DevExpress.Utils.Frames
 
 Partial Public Class FRM_ModSupport
     Inherits Form
+    ' Support type codes as the mode selector lists them (7 is the pile).
+    Private Enum BaseSupportTypes
+        Pile = 7
+    End Enum
 
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles BTN_SupportType.Click
