@@ -30,6 +30,19 @@ Module BoltCatalog
             Return bb
         End Function
 
+        ''' <summary> Bar area from the diameter, by the relation SetDefaultASTMbolts uses. </summary>
+        Public Function ComputeBoltAst_FromD() As Double
+            Return BinaryResources.GetDouble(231) * Diam ^ BinaryResources.GetDouble(11)
+        End Function
+        ''' <summary> Hex head width across flats from the diameter, as SetDefaultASTMbolts sets it. </summary>
+        Public Function ComputeHexHeadWidthAcrossFlats_FromD() As Double
+            Return Diam + BinaryResources.GetDouble(17)
+        End Function
+        ''' <summary> Hex head thickness, as SetDefaultASTMbolts sets it. </summary>
+        Public Function ComputeHexHeadThickness_FromD() As Double
+            Return BinaryResources.GetDouble(9)
+        End Function
+
         Public Const BoltType0 As Integer = 0
         Public Const BoltType1 As Integer = 1
         Public Const BoltType2 As Integer = 2

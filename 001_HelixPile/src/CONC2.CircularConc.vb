@@ -533,7 +533,7 @@ Friend Class ConcreteOctaSec
     ''' </summary>
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
         DetailedSection = New SectionAnalysis.SectionState
-        Dim phi_bar As Double = GFRP_DesignCode.Return_PHI_MAT()
+        Dim phi_bar As Double = GFRP_DesignCode.Return_PHI_MAT(True, True)
         SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
 
         SectionConcreteSection.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))

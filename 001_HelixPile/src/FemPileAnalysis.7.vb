@@ -2,6 +2,9 @@ Option Explicit On
 Imports System.Xml
 
 Partial Module FemPileAnalysis
+    ' Name of the id attribute of the XML writers of this module, as the other writers name it.
+    Private Const XML_ATT_ID As String = "ID"
+    Private Const Xmlid As String = XML_ATT_ID
 
 #Region "FEM_CLASS_b"
     Partial Public Class CalculationInputs
