@@ -203,8 +203,8 @@ Partial Module CountryLookup
                 DesignSections(i).GroundProfile.Ymax = DesignSections(i).ProjectInfo.Top
                 DesignSections(i).GroundProfile.Ymin = DesignSections(i).ProjectInfo.Bottom
 
-                DesignSections(i).GroundProfile.aj = TextDecoder.Decode("", 59965) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
-                DesignSections(i).GroundProfile.ak = TextDecoder.Decode("", 61782) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
+                DesignSections(i).GroundProfile.XLabel = TextDecoder.Decode("", 59965) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
+                DesignSections(i).GroundProfile.YLabel = TextDecoder.Decode("", 61782) & DesignSections(i).Geometry.Panel & TextDecoder.Decode("", 59999)
 
                 pn = DesignSections(i).Stages()
                 UnitConversions.Recheck_StagesDeepFND(pn, DesignSections(i).ProjectInfo, DesignSections(i), Me)
