@@ -431,4 +431,16 @@ Module MOD_GRPD_Design_Codes
 
     End Class
 
+    ' ConcreteSection.Type codes as the section descriptions and the section modulus read them:
+    ' 0 rectangle (b x h), 1 T (then the other flanged shapes), 4 round (a diameter), 8 square (a
+    ' side). W, Box and the spiral column are placed by that order.
+    Private Enum ConcSectionTypes As Integer
+        Rectangle = 0
+        T = 1
+        W = 2
+        Box = 3
+        Round_Column = 4
+        Round_Spiral_Column = 5
+        Square_Column = 8
+    End Enum
 End Module

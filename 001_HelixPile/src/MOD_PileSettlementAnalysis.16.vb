@@ -786,6 +786,15 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Function
 
+        ''' ConcreteSection.Type codes as the section descriptions read them: 4 round, 7 round with a
+        ''' void, 8 square, 9 the section of steel beams.
+        Private Enum CONCRETESECTIONTYPE As Integer
+            CIRCULAR = 4
+            CIRCULARVOID = 7
+            SQUARE = 8
+            BMS = 9
+            STEELBEAM = BMS
+        End Enum
     End Class
 
 End Module
