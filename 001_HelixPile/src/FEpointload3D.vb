@@ -237,6 +237,18 @@ Public Px() As Double
   Public loadElement As FElinearTriangle3D
   
   Public isActive() As Boolean
+
+  ''' <summary>
+  ''' The load vectors at the three nodes of element (x, y, z each), active in the stages flagged.
+  ''' </summary>
+  Public Sub New(ByRef q1() As Double, ByRef q2() As Double, ByRef q3() As Double, ByRef isActive() As Boolean, ByRef element As FElinearTriangle3D)
+   Me.Q1 = q1 : Me.Q2 = q2 : Me.Q3 = q3
+   P1x = q1(0) : P1y = q1(1) : P1z = q1(2)
+   P2x = q2(0) : P2y = q2(1) : P2z = q2(2)
+   P3x = q3(0) : P3y = q3(1) : P3z = q3(2)
+   Me.isActive = isActive
+   Me.loadElement = element
+  End Sub
   
   
   	Private q1_toline() As Double

@@ -120,7 +120,7 @@ Partial Friend Class FeModelImporter
 
             For Each w As BuildingModel.Building In Project.FoundationElements
                 If w.DamageAnalysisMode >= Damage_Analysis_mode.FEM_GuilloteneModel Then
-                    If w.IsActive(Math.Min(w.IsActive.GetUpperBound(0), stageindex)) = True Then
+                    If w.IsActive(Math.Min(w.IsActive.GetUpperBound(0), CInt(stageindex))) = True Then
                         GetDdisplacement_BuildingWallResults(w, stageindex, TetraElements)
                     End If
                 End If

@@ -732,7 +732,7 @@ over:
         Else
 
             If Math.Min(p2.X, p3.X) <= p0.X And Math.Max(p2.X, p3.X) >= p0.X Then
-                Dim y As Double = Find_VALinBetweenX(p0.X, p2, p3)
+                Dim y As Double = Find_VALinBetweenX(p0.X, p2.X, p2.Y, p3.X, p3.Y)
                 ' Rounding to 15 decimals, the most Math.Round allows, trims noise in the last
                 ' digits before the bounds test.
                 If Math.Round(y, 15) <= Math.Round(Math.Max(p0.Y, p1.Y), 15) And
