@@ -381,4 +381,27 @@ Partial Public Class FRM_SummaryPage
     End Sub
 
 
+
+    ''' <summary>
+    ''' Fills the summary of all design sections and the tables of design section dsIndex (its
+    ''' piles one by one, or all of them when allPiles is set), as choosing a section does.
+    ''' </summary>
+    Private Sub PassInitialSummaryResults(ByVal dsIndex As Integer, ByVal allPiles As Boolean)
+        Try
+            Me.ResultsGrid.Rows.Clear()
+            PassResultsToGridAllDesignSectionsExtended(Me.ResultsGrid, CountryLookup.DesignSections())
+            Dim section As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
+            Me.DetailGrid.Rows.Clear()
+            If allPiles Then
+                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, section)
+            Else
+                PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, section, 0)
+            End If
+            Me.PageGrid.Rows.Clear()
+            PassResultsToGridPYcriteriaOneDS(Me.PageGrid, section, 0)
+            Me.CapsGrid.Rows.Clear()
+            PassResultsToGridPileCapStageSummary(Me.CapsGrid, section, 0)
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class
