@@ -1,6 +1,7 @@
 Imports GeometryLibNet
 
 Partial Module CalculationModule
+    Private Const BSM As Double = 0.0 ' zero: the start of live loads and lengths of a new support, and the sign test of its angle
     Partial Public Class CommandHandler
         Sub AddNewRaker(ByRef pr As CountryLookup.ProjectModel, ByRef su_syz_s As List(Of SoilReinforcement.Support), ByVal l As Double, _
                         ByVal h As Double, ByVal l0 As Double, ByVal h0 As Double, ByVal s As Double, _

@@ -2,6 +2,15 @@ Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
 
         ''' <summary>
+        ''' Wall side of the spring routines (MySide). -1 is the first side, as the block model's
+        ''' Drive_KaKo reads its DrivingSide; the other side takes the opposite sign.
+        ''' </summary>
+        Public Enum udtSoilDirectionType As Integer
+            MyLeft = -1
+            MyRight = 1
+        End Enum
+
+        ''' <summary>
         ''' Multiplies the at-rest pressure So for load case MyN on all four spring sets, in place,
         ''' for every node from 0 to GetNd inclusive. A second call applies LF again, so LF=1.1
         ''' twice gives 1.21 times the original.

@@ -82,7 +82,7 @@ Partial Module MOD_DeepCalculator
                                 c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                             End If
 
-                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
+                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
                                 MyW.SpLI(iD).InitialUndrained(MyN) = False
                                 MyW.SpRI(iD).InitialUndrained(MyN) = False
                                 MyW.SpLJ(iD).InitialUndrained(MyN) = False
@@ -94,11 +94,11 @@ Partial Module MOD_DeepCalculator
                                 MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                             End If
 
-                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
-                                MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
-                                MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
-                                MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
-                                MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
+                            If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
+                                MyW.SpLI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.SpLJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.SpRI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                                MyW.SpRJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
 
                                 ' Case 3 reduces the undrained angle FRu by SUcode, not by FRcode.
                                 ' Any other value leaves c and Fr as computed above.
@@ -237,7 +237,7 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                         End If
 
-                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
                             MyW.SpLJ(iD).InitialUndrained(MyN) = False
                             MyW.SpRJ(iD).InitialUndrained(MyN) = False
                         Else
@@ -245,9 +245,9 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
-                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
-                            MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
-                            MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
+                            MyW.SpLJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.SpRJ(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
 
                             Select Case MyST.UndrainedAnalysis
                                 Case 0 'drained
@@ -338,7 +338,7 @@ Partial Module MOD_DeepCalculator
                             c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
                         End If
 
-                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> SoilTypes.Clay Then
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
                             MyW.SpLI(iD).InitialUndrained(MyN) = False
                             MyW.SpRI(iD).InitialUndrained(MyN) = False
                         Else
@@ -346,9 +346,9 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained
                         End If
 
-                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = SoilTypes.Clay Then
-                            MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
-                            MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
+                        If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType = MODsoils.SoilType.CLAY Then
+                            MyW.SpLI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
+                            MyW.SpRI(iD).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST.UndrainedAnalysis
                                 Case 0 'drained
                                     c = c / Scode

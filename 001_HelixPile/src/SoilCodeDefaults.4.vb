@@ -2,6 +2,19 @@ Option Compare Text
 
 Partial Module SoilCodeDefaults
 
+    ''' <summary>
+    ''' AASHTO LRFD case indexes of a SoilCodeSet, each numbered as its name says; the two LRFD 8th
+    ''' edition entries are the case counts ResetCases takes.
+    ''' </summary>
+    Private Enum CaseCodes As Integer
+        _0_AASHTO_STRENGTH_I_a_b = 0
+        _1_AASHTO_STRENGTH_I_a_b_Minimum = 1
+        _2_AASHTO_STRENGTH_III = 2
+        _3_AASHTO_STRENGTH_IV = 3
+        _24_AASHTO_CASE_LRFD_8TH = 24
+        _25_AASHTO_CASE_LRFD_8TH_EXTENDED = 25
+    End Enum
+
 
     Public Sub Set_AASHTO_LRFD8(ByRef s As SoilCodeSet, Optional name As String = "", Optional ByVal UseExtendedAASHTOdefinitions As Boolean = False)
 

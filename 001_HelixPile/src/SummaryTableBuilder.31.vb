@@ -6,6 +6,14 @@ Imports WallAnalysis
 Imports MathNet.Numerics
 
 Partial Module SummaryTableBuilder
+
+    ' Wall.WallType codes of the redesign routines, as the wall design module numbers them
+    ' (0 soldier pile, 1 sheet pile, 10 timber sheet pile).
+    Private Enum enumWallType
+        SoldierPile = 0
+        SheetPile = 1
+        TimberSheetPile = 10
+    End Enum
     Public Sub RedesignWallNew(ByRef i As Integer, ByRef j As Integer, ByRef DoNotReDesign_Center As Boolean, ByRef vn As Integer, ByRef vI() As DesignSection, ByRef DoNotFixToCriteria As Boolean, ByRef MainOutput As String, ByRef ExgenInfo As CountryLookup.ProjectModel, ByRef UseMultiThreadOptimize As Boolean, Optional ByVal numOfThreads As Integer = -1)
         Dim sMessage As String = ""
         If vI(j).Walls(i).MyWall.UseRT_Wall = True Then

@@ -7,6 +7,16 @@ Partial Friend Module SummaryTableBuilder
     Partial Public Class DesignSection
         Public UseSoilBonds As Boolean
 
+        ''' <summary>
+        ''' Resistance-table index of a pile for the soil codes, as the design-section twin of
+        ''' Return_SoilCodePileType numbers it (0 micropile, 1 general, 2 the table's third column).
+        ''' </summary>
+        Public Enum pilem As Integer
+            Micropile = 0
+            General = 1
+            T_0 = 2
+        End Enum
+
 #Region "Report Tables"
         Function Return_SoilCodePileType(ByRef st As Integer, ByRef sds As DesignSection, ByRef LtU As Integer) As Integer
             Dim result As Integer = pilem.T_0

@@ -2,6 +2,17 @@ Partial Module SummaryTableBuilder
 
     Partial Public Class DesignSection
 
+        ''' <summary>
+        ''' Support.Type codes of the reinforced-soil tables: 0 is the tieback (the support form's first
+        ''' mode), 10 the geotextile (the support form's 'geotextile mode); the geogrid one sits just
+        ''' before the geotextile, as the support form lists steel strips, geogrids, geotextiles.
+        ''' </summary>
+        Public Enum SupportType
+            TieBack = 0
+            Nailed = 9
+            GeoTextile = 10
+        End Enum
+
         Public Sub MoveToProjectXY(ByRef newX As Double, ByRef newY As Double, ByRef angle As Double)
 
 

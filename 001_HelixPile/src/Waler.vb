@@ -25,6 +25,20 @@ Partial Module WalerAnalysis
         Public Tag As String
         Public Const UnitStep As Integer = 1
         ''' <summary>
+        ''' Section family of a waler (WalerSectionType): 0 is the steel beam of DesignLoads(WL_Index).BM,
+        ''' as the weld and beam-count routines read it; concrete and timber follow in the order the
+        ''' capacity routines list them.
+        ''' </summary>
+        Public Enum ag
+            STEELSECTION = 0
+            CONCRETESECTION = 1
+            TIMBERSECTION = 2
+        End Enum
+        ''' <summary>
+        ''' Unit value: the start of a factor of safety, effective length factor or beam count.
+        ''' </summary>
+        Private Const XZ As Double = 1.0
+        ''' <summary>
         ''' Flag that determines if the starting connection is loaded from adjacent waler or is fixed
         ''' </summary>
         Public StartConnectionIsLoadedFromPreviousWaler As Boolean
