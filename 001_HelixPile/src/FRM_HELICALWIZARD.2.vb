@@ -32,7 +32,7 @@ Partial Public Class FRM_HelicalWizard
             ProtectionValueTextBox.Text = 2
             ProtectionTextBox.Text = 2
         End If
-        If AppState.UseSecondaryMethod Then
+        If UnitConversions.UseSecondaryMethod Then
             Me.Text = Me.Text & StringResources.Decode2("", 61132)
         End If
         PileSectionComboBox.SelectedIndex = 0
@@ -222,7 +222,7 @@ Partial Public Class FRM_HelicalWizard
         CmbRiskBased.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.PileRiskRating.RiskMethod
 
         'gray out location tab 
-        If AppState.UseSecondaryMethod Then
+        If UnitConversions.UseSecondaryMethod Then
             CmbCptList.Enabled = 0
             CmbSpts.Enabled = 0
         End If

@@ -116,7 +116,7 @@ Public Class FRM_Settings
 			form.UnitRadioSeventeen.Checked = NumericConstants.GetInt(0) <> 0
 		End If
 		EnableNumericCheck.Checked = UnitConversions.AutoSave
-		NumericInput.Text = CStr(AppState.AutoSaveInterval)
+		NumericInput.Text = CStr(ModMain.AutoSaveTime)
 		SaveOnExitCheck.Checked = AppState.OpenWelcomeOnStartup
 		DisplayOptionThree.Checked = AppState.DisplayOptionThreeOn
 		DisplayOptionTwo.Checked = AppState.DisplayOptionTwoOn
@@ -253,7 +253,7 @@ Public Class FRM_Settings
 	Private Sub OpenDefault()
 		Dim content As String = Nothing
 		Dim position As Integer
-		Dim value As String = AppState.InstallFolder & StringResources.Decode("", 60634)
+		Dim value As String = UnitConversions.ProjectFolder & StringResources.Decode("", 60634)
 		Dim line As String
 		Dim lastIndex As Integer
 		Dim unitValue As Integer

@@ -50,7 +50,7 @@ Partial Module SlopeStability2
             End If
             If DrawForces Then
                 For J = BinaryResources.GetInt(1) To LastSlice
-                    If Not (DrawLineLoads) OrElse S.Slices(J).Material.g Then
+                    If Not (DrawLineLoads) OrElse S.Slices(J).Material.IsHighlighted Then
                         YTop = IMP_Y_Offset + (DP.Ymax - S.Slices(J).LeftHead) * ScaleY
                         YBottom = IMP_Y_Offset + (DP.Ymax - S.Slices(J).BottomLeftY) * ScaleY
                         YTemp = IMP_Y_Offset + (DP.Ymax - S.Slices(J).RightHead) * ScaleY
@@ -147,7 +147,7 @@ Partial Module SlopeStability2
                 Next
             Else
                 For J = BinaryResources.GetInt(1) To LastSlice
-                    If Not (DrawLineLoads) OrElse S.Slices(J).Material.g Then
+                    If Not (DrawLineLoads) OrElse S.Slices(J).Material.IsHighlighted Then
                         YTop = IMP_Y_Offset + (DP.Ymax - S.Slices(J).LeftHead) * ScaleY
                         YBottom = IMP_Y_Offset + (DP.Ymax - S.Slices(J).BottomLeftY) * ScaleY
                         YTemp = IMP_Y_Offset + (DP.Ymax - S.Slices(J).RightHead) * ScaleY

@@ -220,8 +220,8 @@ smr1:
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Length.a Then
-                                    If _SD.Walls(j).Stages(k).bt < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Length.b Then
+                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Length.Enabled Then
+                                    If _SD.Walls(j).Stages(k).bt < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Length.Value Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -232,8 +232,8 @@ smr1:
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Rotation.a Then
-                                    If _SD.Walls(j).Stages(k).bn < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Rotation.b Then
+                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Rotation.Enabled Then
+                                    If _SD.Walls(j).Stages(k).bn < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Rotation.Value Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -246,8 +246,8 @@ smr1:
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Circular.a Then
-                                    If _SD.Walls(j).Stages(k).bx < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Circular.b Then
+                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Circular.Enabled Then
+                                    If _SD.Walls(j).Stages(k).bx < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Circular.Value Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -259,8 +259,8 @@ smr1:
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Passive.a Then
-                                    If _SD.Walls(j).Stages(k).bq < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Passive.b Then
+                                If _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Passive.Enabled Then
+                                    If _SD.Walls(j).Stages(k).bq < _SD.Walls(j).Stages(k).CodeSettings.FS_toe_Passive.Value Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -291,9 +291,9 @@ smr1:
                             GoTo smrfin
                         End If
 
-                        If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.a = True Then
+                        If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.Enabled = True Then
                             If _SD.Walls(j).Stages(k).FS_BasalStability > 0.00001 Then
-                                If _SD.Walls(j).Stages(k).FS_BasalStability < _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.b Then
+                                If _SD.Walls(j).Stages(k).FS_BasalStability < _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.Value Then
                                     counter = 3
                                     GoTo smrfin
                                 End If
@@ -306,20 +306,20 @@ smr1:
                                 If testval > Epsilon Then
                                     Select Case _SD.Walls(j).Stages(k).cy(y).nvh
                                         Case enu_BasalFSMethod.Bishop
-                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.a Then
-                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.b
+                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.Enabled Then
+                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal.Value
                                             End If
                                         Case enu_BasalFSMethod.Circular
-                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Circular.a Then
-                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Circular.b
+                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Circular.Enabled Then
+                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Circular.Value
                                             End If
                                         Case enu_BasalFSMethod.Prandtl
-                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Prandtl.a Then
-                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Prandtl.b
+                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Prandtl.Enabled Then
+                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_Prandtl.Value
                                             End If
                                         Case enu_BasalFSMethod.PrandtlCN
-                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_PrandtlCN.a Then
-                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_PrandtlCN.b
+                                            If _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_PrandtlCN.Enabled Then
+                                                min_check = _SD.Walls(j).Stages(k).CodeSettings.FS_Basal_PrandtlCN.Value
                                             End If
                                     End Select
                                     If min_check > Epsilon Then

@@ -191,13 +191,13 @@ Module SupportGroupUtils
                     If myList(indx).Items.Count > 0 Then
                         For i = 0 To myList(indx).Items.Count - 1
                             If myList(indx).Items(i).MyDetect.IsDetected(vStart, vEnd) Then
-                                If Not myList(indx).Items(i).MyDetect.g Then ResetItem = True
-                                myList(indx).Items(i).MyDetect.g = True
+                                If Not myList(indx).Items(i).MyDetect.IsHighlighted Then ResetItem = True
+                                myList(indx).Items(i).MyDetect.IsHighlighted = True
                                 myB.Add(New PairItemSelection With {.ItemId = indx, .StartValue = i})
                                 If ReturnFirst Then Return myB
                             Else
-                                If myList(indx).Items(i).MyDetect.g Then ResetItem = True
-                                myList(indx).Items(i).MyDetect.g = False
+                                If myList(indx).Items(i).MyDetect.IsHighlighted Then ResetItem = True
+                                myList(indx).Items(i).MyDetect.IsHighlighted = False
                             End If
                         Next
                     End If
@@ -207,13 +207,13 @@ Module SupportGroupUtils
                     If myList(iClass).Items.Count > 0 Then
                         For i = 0 To myList(iClass).Items.Count - 1
                             If myList(iClass).Items(i).MyDetect.IsDetected(vStart, vEnd) Then
-                                If Not myList(iClass).Items(i).MyDetect.g Then ResetItem = True
-                                myList(iClass).Items(i).MyDetect.g = True
+                                If Not myList(iClass).Items(i).MyDetect.IsHighlighted Then ResetItem = True
+                                myList(iClass).Items(i).MyDetect.IsHighlighted = True
                                 myB.Add(New PairItemSelection With {.ItemId = iClass, .StartValue = i})
                                 If ReturnFirst Then Return myB
                             Else
-                                If myList(iClass).Items(i).MyDetect.g Then ResetItem = True
-                                myList(iClass).Items(i).MyDetect.g = False
+                                If myList(iClass).Items(i).MyDetect.IsHighlighted Then ResetItem = True
+                                myList(iClass).Items(i).MyDetect.IsHighlighted = False
                             End If
                         Next
                     End If

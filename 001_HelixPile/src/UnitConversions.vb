@@ -1,4 +1,16 @@
 Partial Module UnitConversions
+    ' Design-code protection (SoilSpringSetup.SetDesignCodeAdvancedParameters, AmplifyResults,
+    ' AmplifyPileResults). Nothing in this program sets the pad, the advanced flag or the advanced
+    ' parameters, and no design code node is loaded: they keep the answer of a program without a
+    ' licence, and SetDesignCodeAdvancedParameters picks the method from them.
+    Public IsPadEnabled As Boolean
+    Public IsAdvancedFlagActive As Boolean
+    Public IsAdvancedParametersSet As Boolean
+    Public UseAlternativeMethod As Boolean
+    Public UseSecondaryMethod As Boolean
+    Public UseTertiaryMethod As Boolean
+    Public DesignCodeNode As GeometryHelpers.NodeWithLayers
+    Public DesignCodeNodeSource As GeometryHelpers.NodeWithLayers
     Public AnalysisCheckEnabled As Boolean = BinaryResources.GetInt(0) <> 0
     Public ShowWarnings As Boolean = BinaryResources.GetInt(0) <> 0
     Public EnableLogging As Boolean = BinaryResources.GetInt(0) <> 0

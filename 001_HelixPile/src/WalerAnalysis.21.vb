@@ -570,6 +570,14 @@ StartAnchors:
 
         End Sub
 
+        ''' <summary>
+        ''' Structural factor of safety of the waler at a stage: the wall's structural factor of the
+        ''' design section (its own or its user soil code's), as the section's other members use.
+        ''' </summary>
+        Public Function GetFS_Structural(ByVal stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection) As Double
+            Return section.ReturnWallFS_STR(stageIndex)
+        End Function
+
     End Class
 
 End Module
