@@ -132,7 +132,7 @@ Partial Public Class ConcreteSection
 		w.WriteElementString("UseUserRebars", CStr(UseUserRebars))
 		w.WriteStartElement("Reinforcement_Layers")
 		w.WriteAttributeString("Type", "Array")
-		last = -1
+		Dim last As Integer = -1
 		For Each u As ReinforcementLayer In UserRebars
 			last += 1
 			WriteReinforcementLayerToXML(w, last, u, "N_stirrup_legs")

@@ -2,6 +2,19 @@ Imports System.Math
 
 Partial Module SummaryTableBuilder
 
+    ' Force and load case of a support's stress colour, numbered as the other SupportStressColor
+    ' routines (CodeTables, SupportDrawingModule) branch on them.
+    Private Enum enuSupportForce
+        Hor = 0
+        Lat = 1
+        Vert = 2
+    End Enum
+    Private Enum enuLoadCase
+        BasicOrMin = 0
+        Max = 1
+        Accident = 2
+    End Enum
+
     Public Sub DrawTieback(ByRef g As Graphics, ByVal sp As SoilReinforcement.Support, ByVal cl As Calculations.Tieback, ByVal i As Integer, ByVal LEdge As Integer, ByVal TopEdge As Integer, ByRef t As GraphDrawing2.GraphSettings, ByVal tool As ProjectInfoHelper.ProjectInfo2, ByRef isPrinting As Boolean, ByRef ColorCode As Integer, ByRef isPrinting_stress As Boolean, ByRef stress_type As Integer, ByRef txtFont As Font)
         Dim tempPen As New Pen(Color.DimGray)
         Dim tx, ty As Single

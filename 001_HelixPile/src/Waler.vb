@@ -39,6 +39,10 @@ Partial Module WalerAnalysis
         ''' </summary>
         Private Const XZ As Double = 1.0
         ''' <summary>
+        ''' Zero: the lower bound of a position along the waler and of a capacity that can be divided by.
+        ''' </summary>
+        Private Const XW As Double = 0.0
+        ''' <summary>
         ''' Flag that determines if the starting connection is loaded from adjacent waler or is fixed
         ''' </summary>
         Public StartConnectionIsLoadedFromPreviousWaler As Boolean

@@ -2,6 +2,14 @@ Imports DeepEx2
 
 Partial Module WallStressCalculator
 
+    ' RetainingWall.DFrictionType: the wall friction delta as Return_ActiveWallFrictionDeltaRAD
+    ' reads it (0 none, 1 a ratio of the soil's friction angle, 2 the user's angle).
+    Private Enum SoilFrictionDeltaType
+        IsZero = 0
+        SoilMatch = 1
+        UserSpecified = 2
+    End Enum
+
     ''' <summary>
     '''     计算挡土墙 c·Cot(phi)
     ''' </summary>
