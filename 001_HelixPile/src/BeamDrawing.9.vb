@@ -293,4 +293,9 @@ Partial Module BeamDrawing
 
 
     End Class
+    ''' <summary>Plate wall kinds of Wall.WallType (12 corrugated sheet pile wall)</summary>
+    Private Enum eWall
+        Corrugated = 12
+        SCBF = 13
+    End Enum
 End Module

@@ -469,4 +469,14 @@ Partial Friend Module BoreholeImport
         End Function
     End Class
 
+    ''' <summary>Load test standard of a LoadTestData</summary>
+    Private Enum LoadTestType
+        TypeL = 0
+        typeASTM = 1
+    End Enum
+    ''' <summary>Load test kinds; Pull_Slow is the tension direction that GetLoadTypeFromDisplacementSum returns</summary>
+    Private Enum enumLoadTestType
+        PY = 0
+        Pull_Slow = 2
+    End Enum
 End Module

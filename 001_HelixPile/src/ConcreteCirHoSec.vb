@@ -809,4 +809,10 @@ Friend Class ConcreteCirHoSec
         sectionId = sectionId + 1
         materialId = materialId + 3 + PositionedBeams.Count
     End Sub
+    ''' <summary>Steel member shapes of SteelBeamSection.Type (0 I section, 1 pipe, as the section readers set them; 4 square hollow, as sType.SHS)</summary>
+    Private Enum SteelBeamType
+        IBeam = 0
+        Pipe = 1
+        HsSection = 4
+    End Enum
 End Class

@@ -232,4 +232,16 @@ Partial Module SlopeStability
 
 
 
+    ''' <summary>Material list a spring support's MatIndex points into (its MatType)</summary>
+    Private Enum SpringSupportMaterialType
+        Girt = 0
+        Soil = 1
+        Diaphragm = 2
+        Rebar = 3
+    End Enum
+    ''' <summary>Kinds of Supports2 items</summary>
+    Private Enum SupportType
+        Spring = 0
+        TieBack = 1
+    End Enum
 End Module

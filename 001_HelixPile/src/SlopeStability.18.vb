@@ -370,4 +370,14 @@ ByRef EndSupportLevelIndexList As Integer(), ByRef Structures As List(Of SoilRei
         End If
 
     End Function
+    ''' <summary>Structure kinds written to the FP model</summary>
+    Private Enum FPStructureTypes
+        Puntone_Orizzontale = 0
+        Puntone_Inclinato = 1
+        Ancoraggio_Attivo = 2
+    End Enum
+    ''' <summary>Wall kinds written to the FP model</summary>
+    Private Enum FPWallTypes
+        UserSection = 0
+    End Enum
 End Module

@@ -148,4 +148,12 @@ Partial Module SlopeStability
         End If
     End Function
 
+    ''' <summary>Soil spring laws of SoilLayer2.SpringType</summary>
+    Private Enum eSpringType
+        Linear = 0
+        Elastic = 1
+        HyperbolicIncrease = 2
+        Inelastic = 3
+        Jang = 4
+    End Enum
 End Module

@@ -279,4 +279,9 @@ Partial Module SoilSpringSetup
         Next
 
     End Sub
+    ''' <summary>Wall.WallType codes the code checks name (3 tangent/contiguous pile wall, 1 sheet pile wall)</summary>
+    Private Enum CODE_WALL_TYPE
+        NON_KEYED_STEEL_SHEET_PILE = 1
+        CONTIGUOUS_PILE_WALL = 3
+    End Enum
 End Module

@@ -407,4 +407,17 @@ Partial Module SoilSpringSetup
         End Function
     End Class
 
+    ''' <summary>Kinds of support elements</summary>
+    Private Enum enumSupportElementType
+        Pile = 0
+    End Enum
+    ''' <summary>Pile install methods that pick a pile analysis profile</summary>
+    Private Enum enumPile_Design_Cases
+        Direct_Cast_In_Place = 0
+        Direct_Drive_Open_End = 1
+    End Enum
+    ''' <summary>Earth pressure state of a pile analysis profile</summary>
+    Private Enum GROUNDWATER_ANALYSIS_TYPE
+        AT_REST = 0
+    End Enum
 End Module

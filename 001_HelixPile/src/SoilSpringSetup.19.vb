@@ -327,4 +327,8 @@ Partial Module SoilSpringSetup
     End Sub
 
 
+    ''' <summary>Soil conditions of the EC7 passive coefficient</summary>
+    Private Enum EC7Conditions
+        Dry_DryLoose = 0
+    End Enum
 End Module

@@ -615,4 +615,20 @@ Partial Module SoilSpringSetup
 #End Region
 
 
+    ''' <summary>Stage.UndrainedAnalysis: 0 drained, 3 undrained total stress (as the stage checks read it)</summary>
+    Private Enum UndrainedMethod
+        UndrainedEffectiveStress = 1
+        UndrainedEffectiveStress_UseCorrection = 2
+        UndrainedTotalStress = 3
+    End Enum
+    ''' <summary>Kinds of soil a spring stage stands for</summary>
+    Private Enum SoilTypes
+        Soil_Spring = 0
+    End Enum
+    ''' <summary>Member kinds of the spring support members</summary>
+    Private Enum SectionType
+        Angel = 0
+        Tieback = 1
+        Unloading = 2
+    End Enum
 End Module

@@ -238,4 +238,14 @@ Partial Module SoilSpringSetup
             Next
         End If
     End Function
+    ''' <summary>Support types as Support.Type holds them; Fix 0 and Fix_bot 4 as the Select Case notes them, 7 to 10 are the further types those cases take by number</summary>
+    Private Enum supp_Type
+        Fix = 0
+        Hinge = 1
+        Hinge_top = 2
+        Hinge_bot = 3
+        Fix_bot = 4
+        Fix_top_Fy_Fx = 5
+        Fix_top_Fy_Fx_Fz = 6
+    End Enum
 End Module

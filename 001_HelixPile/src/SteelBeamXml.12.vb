@@ -308,4 +308,8 @@ Partial Friend Module SteelBeamXml
         Public SteelCode, SteelIndex As Integer
     End Structure
 
+    ''' <summary>Element slenderness class (0 and 1 set by the compact and non-compact branches)</summary>
+    Private Enum PhysicsType
+        Slender = 2
+    End Enum
 End Module

@@ -188,4 +188,9 @@ Partial Friend Module SteelDesignChecks
             End If
         End Function
     End Class
+    ''' <summary>Sheet pile shapes of EN 1993-5 as SheetPileSection.Shape holds them</summary>
+    Private NotInheritable Class EN_1993_1_5
+        Public Const z As String = "Z"
+        Public Const u As String = "U"
+    End Class
 End Module

@@ -343,4 +343,12 @@ Partial Module SteelDesignChecks
     End Class
 
 
+    ''' <summary>Profile shapes as SteelBeamSection.Type holds them (0 I section, 1 pipe, 2 channel, as the section readers set them)</summary>
+    Private Enum SteelProfileType
+        I_H_Shaped = 0
+        HollowSection = 1
+        Channel = 2
+        Angle = 3
+        Tsection = 4
+    End Enum
 End Module

@@ -177,4 +177,10 @@ Partial Module SteelDesignChecks
         End Sub
 
     End Class
+    ''' <summary>Hollow section kinds of SteelBeamSection.Type (1 pipe as the section readers set it)</summary>
+    Private Enum sType
+        Pipe = 1
+        SHS = 4
+        RHS = 5
+    End Enum
 End Module

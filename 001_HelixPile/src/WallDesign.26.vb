@@ -415,4 +415,13 @@ Partial Module WallDesign
         Return WallUsesRC
     End Function
 
+    ''' <summary>Reinforced concrete wall kinds that Wall.WallType holds for the RC wall class</summary>
+    Private Enum WallTypeENUM
+        Undefined = 0
+        UserCustom = 1
+        WALL_RC_S = 2
+        WALL_RC_S1 = 3
+        WALL_RC_RD1 = 4
+        WALL_RC_D1C = 5
+    End Enum
 End Module

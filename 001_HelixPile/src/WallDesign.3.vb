@@ -265,4 +265,19 @@ L0:
         End If
     End Sub
 
+    ''' <summary>Wall.WallType codes in the order of the capacity Select Case (0 bored/soldier pile wall to 12 corrugated sheet pile wall, 7 being the pile rakers)</summary>
+    Private Enum ProjectInfo
+        BoredWall = 0
+        SheetWall = 1
+        ContiguosPile = 2
+        GebexD = 3
+        DiaphragmWall = 4
+        D800x2Pile = 5
+        RetainingWall = 6
+        CombinedSheetWall = 8
+        ChineseSheetWall = 9
+        PilaParoiaColata = 10
+        VinylSheetWall = 11
+        CorrugatedSheetWall = 12
+    End Enum
 End Module

@@ -413,4 +413,8 @@ Partial Friend Module WallDesign
 
     End Class
 
+    ''' <summary>Unit systems (1 English, as the project defaults note it)</summary>
+    Private Enum UnitSystemENUM
+        Imperial = 1
+    End Enum
 End Module
