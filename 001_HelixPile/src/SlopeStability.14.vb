@@ -239,9 +239,4 @@ Partial Module SlopeStability
         Diaphragm = 2
         Rebar = 3
     End Enum
-    ''' <summary>Kinds of Supports2 items</summary>
-    Private Enum SupportType
-        Spring = 0
-        TieBack = 1
-    End Enum
 End Module

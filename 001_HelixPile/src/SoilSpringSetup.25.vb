@@ -461,4 +461,41 @@ Partial Module SoilSpringSetup
         End If
 
     End Sub
+    ''' <summary>
+    ''' Ignores the resisting pressures of stage stage over the top Depth of the resisting soil on
+    ''' side iiel (-1 the active springs, 1 the passive ones, as Resist_LimitMaxPressure takes it):
+    ''' every active spring whose point lies less than Depth below the first active spring of that
+    ''' side gets no resistance (q and R set to zero). With WriteReport the ignored depth is written
+    ''' to Report.
+    ''' </summary>
+    Public Sub Resist_Kp_IgnorePassiveOverDepth(ByRef wg As WallAnalysis.WallSolver, ByVal stage As Integer, ByVal iiel As Integer, ByRef Settings As StageListHelpers.StageSettings, ByVal Depth As Double, ByVal WriteReport As Boolean, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Info As ProjectInfoHelper.ProjectInfo2)
+        If Depth <= 0 OrElse (iiel <> -1 AndAlso iiel <> 1) Then Exit Sub
+        Dim springsA() As SoilMath.SoilData2 = If(iiel = -1, wg.ActiveSpringsA, wg.PassiveSpringsA)
+        Dim springsB() As SoilMath.SoilData2 = If(iiel = -1, wg.ActiveSpringsB, wg.PassiveSpringsB)
+        Dim nLast As Integer = Math.Min(wg.NodeCount, springsA.GetUpperBound(0))
+        Dim topEL As Double = Double.NaN
+        For de As Integer = 0 To nLast
+            If springsA(de).IsActive(stage) OrElse springsB(de).IsActive(stage) Then
+                topEL = wg.RES.EL(de)
+                Exit For
+            End If
+        Next
+        If Double.IsNaN(topEL) Then Exit Sub
+        Dim cutEL As Double = topEL - Depth
+        For de As Integer = 0 To nLast
+            If wg.RES.EL(de) <= cutEL Then Exit For
+            If springsA(de).IsActive(stage) Then
+                springsA(de).q(stage) = 0
+                springsA(de).R(stage) = 0
+            End If
+            If springsB(de).IsActive(stage) AndAlso (de = nLast OrElse wg.RES.EL(de + 1) >= cutEL) Then
+                springsB(de).q(stage) = 0
+                springsB(de).R(stage) = 0
+            End If
+        Next
+        If WriteReport AndAlso Report IsNot Nothing Then
+            Report.Add_SimpleText("Resistance ignored from El. " & Math.Round(topEL, 3) & Info.Panel & " to El. " & Math.Round(cutEL, 3) & Info.Panel)
+        End If
+    End Sub
+
 End Module

@@ -676,4 +676,23 @@ Partial Module SoilSpringSetup
         Loop
     End Sub
 
+    ''' <summary>
+    ''' The surcharge of the Newton-Raphson active wedge (CFS) solution, as case 2 of
+    ''' CalculateSurchargesFromWedgeSolution takes it from the plain wedge: the solution is run on two
+    ''' copies of pSolver, without and with the additional loads (the flag that
+    ''' Calculate_ActiveP_Slope_Wall_WithActiveCFS_NewtonRapson's callers pass as ConsiderAddPos), and
+    ''' the difference of the two is written into pSolver's surcharges (SplitSurcharges as
+    ''' SetSurchargesFromSaDifferenceWithSmoothing takes it). CSt is the calculation step of the caller.
+    ''' </summary>
+    Public Sub Calculate_ActiveP_Slope_Wall_WithActiveCFS_NewtonRapson_AndSurcharge(ByVal StageIndex As Integer, ByVal Side As Integer, ByRef pSolver As WallAnalysis.WallSolver, ByRef pOptions As FlowBoundaryHelpers.AnalysisOptions, ByRef pStage As StageListHelpers.StageSettings, ByRef pReferenceStage As StageListHelpers.StageSettings, ByRef pBoring As BoringHelpers.Boring, ByVal phyOrDrive As Boolean, ByRef Ka() As Double, ByRef iCalcCount As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef pSection As SummaryTableBuilder.DesignSection, ByRef v1stTimeCal As Boolean, ByRef textbox_i As TextBox, ByRef bSmoothActiveProfileDistributions As Boolean, ByRef pbeam As WallAnalysis.RetainingWall, ByRef pLog As FileUtilities.LogFile, ByRef pProject As CountryLookup.ProjectModel, ByRef iMatMesh As Integer, ByVal SplitSurcharges As Boolean, ByRef CSt As Integer)
+        Dim tmpSection As New WallAnalysis.WallSolver
+        Dim tmpSection_with_Surch As New WallAnalysis.WallSolver
+        Dim withoutLoads As Integer = CInt(False)
+        Dim withLoads As Integer = CInt(True)
+        pSolver.CopyTo(tmpSection, False, False, False, False)
+        Calculate_ActiveP_Slope_Wall_WithActiveCFS_NewtonRapson(StageIndex, Side, tmpSection, pOptions, pStage, pReferenceStage, pBoring, phyOrDrive, Ka, iCalcCount, SoilLayers, CodeSet, pSection, v1stTimeCal, textbox_i, bSmoothActiveProfileDistributions, pbeam, pLog, pProject, iMatMesh, withoutLoads, False)
+        pSolver.CopyTo(tmpSection_with_Surch, False, False, False, False)
+        Calculate_ActiveP_Slope_Wall_WithActiveCFS_NewtonRapson(StageIndex, Side, tmpSection_with_Surch, pOptions, pStage, pReferenceStage, pBoring, phyOrDrive, Ka, iCalcCount, SoilLayers, CodeSet, pSection, v1stTimeCal, textbox_i, bSmoothActiveProfileDistributions, pbeam, pLog, pProject, iMatMesh, withLoads, False)
+        SetSurchargesFromSaDifferenceWithSmoothing(tmpSection, tmpSection_with_Surch, Side, StageIndex, pSolver, SplitSurcharges, pSection.ProjectInfo.UnitSystem)
+    End Sub
 End Module

@@ -571,4 +571,27 @@ Partial Module SoilSpringSetup
     End Function
 
 
+    ''' <summary>
+    ''' The force of the clay pressure that the m factor of the clay (mClay) gives back to the
+    ''' pressures of side SoilSide between node iTop and node iBot: of the 2c that cohesion takes off
+    ''' a Rankine active pressure, the share (1 - mClay) stays on the wall, so that mClay = 1 adds
+    ''' nothing. Summed as Integrate_ActivePressures sums; DrivingSide -1 takes the active springs
+    ''' and any other value the passive ones.
+    ''' </summary>
+    Public Function Integrate_mClayPressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer, ByVal mClay As Double) As Double
+        Dim total As Double = 0.0
+        Dim cTop, cBot As Double
+        For i As Integer = iTop To iBot - 1
+            If DrivingSide = -1 Then
+                cTop = BlockModel.ActiveSpringsB(i).c(SoilSide)
+                cBot = BlockModel.ActiveSpringsA(i + 1).c(SoilSide)
+            Else
+                cTop = BlockModel.PassiveSpringsB(i).c(SoilSide)
+                cBot = BlockModel.PassiveSpringsA(i + 1).c(SoilSide)
+            End If
+            total += 0.5 * (2.0 * (1.0 - mClay) * (Math.Max(cTop, 0.0) + Math.Max(cBot, 0.0))) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
+        Next
+        Return total
+    End Function
+
 End Module

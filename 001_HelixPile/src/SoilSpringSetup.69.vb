@@ -621,14 +621,4 @@ Partial Module SoilSpringSetup
         UndrainedEffectiveStress_UseCorrection = 2
         UndrainedTotalStress = 3
     End Enum
-    ''' <summary>Kinds of soil a spring stage stands for</summary>
-    Private Enum SoilTypes
-        Soil_Spring = 0
-    End Enum
-    ''' <summary>Member kinds of the spring support members</summary>
-    Private Enum SectionType
-        Angel = 0
-        Tieback = 1
-        Unloading = 2
-    End Enum
 End Module

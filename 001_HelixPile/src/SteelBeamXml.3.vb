@@ -347,10 +347,4 @@ Partial Module SteelBeamXml
     End Function
 
 
-    ''' <summary>How a saved steel section was made (stored in its Type column)</summary>
-    Private Enum EnumSteelSectionType
-        BUILD = 0
-        INDEX = 1
-        SECTION = 2
-    End Enum
 End Module

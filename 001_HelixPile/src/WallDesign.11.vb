@@ -42,6 +42,29 @@ Partial Module WallDesign
 
     End Sub
 
+    ''' <summary>
+    ''' Shear capacity of a soldier pile wall whose piles are steel beams (mywall.Beam), for every
+    ''' element of stage i: the shear capacity of the beam as Vcap_SoldierPile gives it, with the
+    ''' design's steel code and the overstress factor gamma_t, in both directions. With
+    ''' IsVerification a lower capacity already set stays, as VSPsteelPlate_Wall does.
+    ''' </summary>
+    Public Sub VSP_Wall(ByRef MySoilProfile As WallAnalysis3.WallSection, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByVal IsVerification As Boolean, ByRef mywall As Wall, ByVal gamma_t As Double)
+        Dim VplRd As Double
+        Dim IsInPileCap As Boolean = False
+        Dim steelCode As SteelCodes.SteelCode = SteelCodes.CodeRecords(myFoundation.MySteelCode)
+        For j As Integer = BinaryResources.GetInt(1) To MySoilProfile.GetElementUpperBound()
+            If MySoilProfile.Excluded(j, i) = True Then Continue For
+            VplRd = Vcap_SoldierPile(mywall.Beam, myFoundation.MySteelCode, jj, MySoilProfile.MyXML(j, i), steelCode, myFoundation.ProjectInfo, IsInPileCap, gamma_t)
+            If IsVerification Then
+                MySoilProfile.ReserveRatioPositive(j, i) = Math.Min(VplRd, MySoilProfile.ReserveRatioPositive(j, i))
+                MySoilProfile.ReserveRatioNegative(j, i) = Math.Min(VplRd, MySoilProfile.ReserveRatioNegative(j, i))
+            Else
+                MySoilProfile.ReserveRatioPositive(j, i) = VplRd
+                MySoilProfile.ReserveRatioNegative(j, i) = VplRd
+            End If
+        Next
+    End Sub
+
     Public Function Tall_Steel(ByVal MatIndex As Integer, l As Double, ByRef myXML As FormulaFormatting.FractionBuilder, ByRef MyReportSetup As ProjectInfoHelper.ProjectInfo2, ByRef IsInPileCap As Boolean, Optional ByVal gamma_t As Double = 1) As Double
         Dim t As Double = BinaryResources.GetDouble(9)
 

@@ -829,10 +829,4 @@ Partial Module WallDesign
             Next i
         End If
     End Sub
-    ''' <summary>Beam shapes of a wall's SteelBeamSection.Type (0 I section, 2 channel); None when the wall has no beam</summary>
-    Private Enum enumSectionType
-        [None] = -1
-        IPE = 0
-        Channel = 2
-    End Enum
 End Module

@@ -413,8 +413,4 @@ Partial Friend Module WallDesign
 
     End Class
 
-    ''' <summary>Unit systems (1 English, as the project defaults note it)</summary>
-    Private Enum UnitSystemENUM
-        Imperial = 1
-    End Enum
 End Module
