@@ -1,6 +1,21 @@
 Partial Friend Module BoreholeImport
 
 	Partial Public Class BoreholeRowExtractor
+		''' <summary>Column headers of the borehole data tables, as the rows are keyed by them (the header text itself, as the pile table reader names its columns)</summary>
+		Private Const ChKey02孔號 As String = "孔號"
+		Private Const ChKey02開孔日期 As String = "開孔日期"
+		Private Const ChKey02竣工日期 As String = "竣工日期"
+		Private Const ChKey02備註 As String = "備註"
+		Private Const ChKey02土層代號 As String = "土層代號"
+		Private Const ChKey02土層編號 As String = "土層編號"
+		Private Const ChKey02孔隙比 As String = "孔隙比"
+		Private Const ChKey02地質描述 As String = "地質描述"
+		Private Const ChKey02起始深度 As String = "起始深度"
+		Private Const ChKey021工程編號 As String = "工程編號"
+		Private Const ChKeyTypeE As String = "E"
+		Private Const ChKeyTypeY As String = "Y"
+		Private Const ChKeyTypeX As String = "X"
+
 		Private Function ExtractProjectInfoOLD(table As BoringTable) As ProjectDetails
 			Dim project As New ProjectDetails()
 			If table Is Nothing OrElse table.Rows.Count = 0 Then Return project

@@ -7,6 +7,10 @@ Friend Class LiningRectangularSection
     Public Depth As Double
     Public Styp As Double
 
+    ''' <summary>Kinds of lining section (LiningSection.type)</summary>
+    Private Enum eLiningSectionType
+        Rectangular = 0
+    End Enum
     Friend Sub New(sectionName As String)
         type = eLiningSectionType.Rectangular
         name = sectionName

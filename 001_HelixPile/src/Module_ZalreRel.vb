@@ -167,6 +167,11 @@ Sub WriteAllDesignSectionsToXML(ByRef x As Xml.XmlWriter, ByRef D() As DesignSec
 End Sub
 
 
+''' <summary>Kinds of pile a design section's support pile has (its GeneralType)</summary>
+Private Enum Pile_Types
+    Drilled_Pile = 0
+    Reinforced_Concrete = 1
+End Enum
 Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As DesignSection)
 
     Dim i As Integer

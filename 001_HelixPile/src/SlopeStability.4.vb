@@ -31,6 +31,10 @@ Partial Module SlopeStability
         Return PAR_ADD_MAT
     End Function
 
+    ''' <summary>Base spring methods of a support (BaseSpringMethod, the index of its combo box)</summary>
+    Private Enum eMainSpringConstant
+        Tributary = 0
+    End Enum
     Public Function PAR_GEN_SLAB(ByRef SlabName As String, ByRef Sup As SoilReinforcement.Support,
                            ByRef Section As SectionModule.ConcreteSection, ByVal MomentID As Integer, ByVal IsInner As Boolean,
                            ByVal SpName As String, ByVal grade As Double, ByVal AnalysisType As Integer,

@@ -1,6 +1,10 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
+        ''' <summary>Steel section shapes of SteelBeamSection.Type (4 square hollow, as sType.SHS)</summary>
+        Private Enum Shape_Type
+            HSS_Box = 4
+        End Enum
         Public Function AASHTO_9TH_H_MnxLocal(ByRef mSteelType As SteelBeamXml.SteelBeamSection, ByRef mShape As SteelBeamXml.BeamCheckData, ByRef mDeckType As ProjectInfoHelper.ProjectInfo2, ByRef OCR_Report As FormulaFormatting.FractionBuilder, ByRef Eta_bendingCoefficient As Double) As Double
 
             OCR_Report.Add_SimpleText(Add_FootnoteAASHTO_Load & AASHTO_LRFD_Article_Title & ": 6.10.8.2.2-5~6.6.10.8.2.2.2-1")

@@ -1,6 +1,10 @@
 #Region "Section Samples"
 
 Partial Module WallDesign
+    ''' <summary>Kinds of a wall's diaphragm slab (Diaphragm.Type)</summary>
+    Private Enum eSlabType
+        StayInPlace = 0
+    End Enum
     ''' <summary>
     ''' Reads a wall instance from its text and returns the position after it.
     ''' Values missing from older versions get their defaults.
