@@ -232,4 +232,11 @@ Partial Module SlopeStability
 
 
 
+    ''' <summary>Material list a spring support's MatIndex points into (its MatType)</summary>
+    Private Enum SpringSupportMaterialType
+        Girt = 0
+        Soil = 1
+        Diaphragm = 2
+        Rebar = 3
+    End Enum
 End Module

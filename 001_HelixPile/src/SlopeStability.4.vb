@@ -31,6 +31,10 @@ Partial Module SlopeStability
         Return PAR_ADD_MAT
     End Function
 
+    ''' <summary>Base spring methods of a support (BaseSpringMethod, the index of its combo box)</summary>
+    Private Enum eMainSpringConstant
+        Tributary = 0
+    End Enum
     Public Function PAR_GEN_SLAB(ByRef SlabName As String, ByRef Sup As SoilReinforcement.Support,
                            ByRef Section As SectionModule.ConcreteSection, ByVal MomentID As Integer, ByVal IsInner As Boolean,
                            ByVal SpName As String, ByVal grade As Double, ByVal AnalysisType As Integer,
@@ -148,4 +152,12 @@ Partial Module SlopeStability
         End If
     End Function
 
+    ''' <summary>Soil spring laws of SoilLayer2.SpringType</summary>
+    Private Enum eSpringType
+        Linear = 0
+        Elastic = 1
+        HyperbolicIncrease = 2
+        Inelastic = 3
+        Jang = 4
+    End Enum
 End Module

@@ -615,4 +615,10 @@ Partial Module SoilSpringSetup
 #End Region
 
 
+    ''' <summary>Stage.UndrainedAnalysis: 0 drained, 3 undrained total stress (as the stage checks read it)</summary>
+    Private Enum UndrainedMethod
+        UndrainedEffectiveStress = 1
+        UndrainedEffectiveStress_UseCorrection = 2
+        UndrainedTotalStress = 3
+    End Enum
 End Module
