@@ -11,7 +11,7 @@ Partial Public Class FRM_Main
             If a = CBool(BinaryResources.GetInt(0)) Then
                 conditionIsMet = BinaryResources.GetInt(1)
                 addCodeIsMet = BinaryResources.GetInt(1)
-                enableFt = SoilCodeDefaults.CodeModes(CInt(b)).l
+                enableFt = SoilCodeDefaults.CodeModes(CInt(b)).Depth
             Else
                 conditionIsMet = BinaryResources.GetInt(0)
                 addCodeIsMet = BinaryResources.GetInt(0)

@@ -454,18 +454,18 @@ Partial Module MOD_DesignSection
             Dim FS_STRwall As Double = 1.7
             Dim FS_STRhorizontalCompBrace As Double = 0.5
 
-            ConcreteCodeIndex = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_CONC
-            SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportALL_STEEL
-            SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportULT_STEEL
+            ConcreteCodeIndex = SoilCodeDefaults.CodeModes(GeneralType).ConcCodeIndex
+            SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).MinLength
+            SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).MaxLength
             FS_ULT = SoilCodeDefaults.CodeModes(GeneralType).FS_ULT
             FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
 
-            j = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_STEEL
-            FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GEO
+            j = SoilCodeDefaults.CodeModes(GeneralType).SteelCodeIndex
+            FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FsGeo
 
-            FS_STRwall = SoilCodeDefaults.CodeModes(GeneralType).FS_ULTservice
+            FS_STRwall = SoilCodeDefaults.CodeModes(GeneralType).ModeValueK
             '05/31/2022
-            FS_STRhorizontalCompBrace = SoilCodeDefaults.CodeModes(GeneralType).FS_MinClassicToe
+            FS_STRhorizontalCompBrace = SoilCodeDefaults.CodeModes(GeneralType).MinValue
 
             ConcCodeIndex = ConcreteCodeIndex
             MySupportConcCodeALL = ConcreteCodeIndex
@@ -477,15 +477,15 @@ Partial Module MOD_DesignSection
 
             FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
             FS_STRhighstrength = SteelCodes.CodeRecords(MySupportSteelCodeALL).RtbFULT
-            If SoilCodeDefaults.CodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
+            If SoilCodeDefaults.CodeModes(GeneralType).Active Then
                 FS_STR = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTR
-                FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTRhighstrength
+                FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).ModeValueT
             End If
             ' The brace factor is 90 percent of the tieback factor, with a floor of 0.5. 0.6 gives
             ' 0.54, and 0.5 gives 0.5.
             FS_STRhorizontalCompBrace = Math.Max(0.9 * FS_STR, 0.5)
             Dim k As Integer
-            If SoilCodeDefaults.CodeModes(GeneralType).HasFS_GeoCustomRecommendations Then
+            If SoilCodeDefaults.CodeModes(GeneralType).Hollow Then
                 ' PreselectGeoRecommend is ByRef. After a selection, later calls using the same
                 ' variable skip the dialog. A preselected value must be within the bounds of
                 ' FS_GeoRecommend.
@@ -497,15 +497,15 @@ Partial Module MOD_DesignSection
                     Str1 = "Multiple recommendations for skin resistance of ground anchors."
                     Dim STR_M As String = "Design code has multiple recommendations for skin resistance of ground anchors, please select one."
 
-                    k = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend.GetUpperBound(0)
+                    k = SoilCodeDefaults.CodeModes(GeneralType).ModeValuesO.GetUpperBound(0)
                     ReDim MySelStr(k)
                     For i = 0 To k
-                        MySelStr(i) = "FS.qSkin = " & Math.Round(SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(i), 3) & Space(100)
+                        MySelStr(i) = "FS.qSkin = " & Math.Round(SoilCodeDefaults.CodeModes(GeneralType).ModeValuesO(i), 3) & Space(100)
                         ' Pads and cuts the label to 15 characters so the descriptions line up.
                         ' This leaves four characters for the number: 2.5 gives "FS.qSkin = 2.5 ",
                         ' and 1.375 shows as "FS.qSkin = 1.37".
                         MySelStr(i) = MySelStr(i).Substring(0, 15)
-                        MySelStr(i) = MySelStr(i) & ": " & SoilCodeDefaults.CodeModes(GeneralType).FS_GeoDescribe(i)
+                        MySelStr(i) = MySelStr(i) & ": " & SoilCodeDefaults.CodeModes(GeneralType).Labels(i)
                     Next
 
                     Dim FrmtmpX As New FRM_OptimizeSlabsSelect(MySelStr, Str1, STR_M)
@@ -513,7 +513,7 @@ Partial Module MOD_DesignSection
                     k = Math.Max(FrmtmpX.MyVAL, 0)
                     PreselectGeoRecommend = k
                 End If
-                FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(k)
+                FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).ModeValuesO(k)
             End If
 
             If MakeAllItemsConsistentB Then

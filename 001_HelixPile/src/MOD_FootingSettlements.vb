@@ -284,7 +284,7 @@ Module MOD_FootingSettlements
             ' When E > 0 this equals the soil's rEur, since Eur = E * rEur.
             If cL.E > 0 Then rur = cL.Eur / cL.E Else rur = 3
             expCorrect = ExpSoilModel_FEadjust(cL.v, rur, qRatio)
-            If (cL.PHIrad = 0) And (cL.c > 0) And (Soils(cL.SoilIndx).SoilType = MODsoils.SoilClass.Cohesive) Then
+            If (cL.PHIrad = 0) And (cL.c > 0) And (Soils(cL.SoilIndx).SoilType = MODsoils.SoilType.CLAY) Then
                 ' For undrained cohesive elements the factor is scaled by 0.32 at zero load ratio,
                 ' rising to 1.82 at a ratio of 1.
                 expCorrect = (1.5 * qRatio + 0.3207) * expCorrect

@@ -699,4 +699,24 @@ Partial Module MODsoils
         ROCK2 = 5
         VOID = 6
     End Enum
+    ''' <summary>
+    ''' Soil.SoilType codes as the CPT profiler (Soil_Type) and the FHWA import set them: 0 sand,
+    ''' 1 clay, 2 silt, 3 gravel, 4 intermediate geomaterial, 5 rock.
+    ''' </summary>
+    Public Const SoilTypeSAND As Integer = 0
+    Public Const SoilTypeCLAY As Integer = 1
+    Public Const SoilTypeSILT As Integer = 2
+    Public Const SoilTypeGRAVEL As Integer = 3
+    Public Const SoilTypeINTERMEDIATEGEO As Integer = 4
+    Public Const SoilTypeROCK As Integer = 5
+    ''' <summary>
+    ''' Soil.Model codes as the settlement and earth pressure routines read them: 0 linear
+    ''' elastic, 1 and above stress-dependent stiffness E*(sv/Pref)^m (SetSoilColE).
+    ''' </summary>
+    Public Enum SoilModels As Integer
+        Elastic = 0
+        ElasticIsotropic = 0
+        Hyperbolic = 1
+        RambergOsgood = 2
+    End Enum
 End Module

@@ -351,7 +351,7 @@ Partial Module ModMain
     ''' </summary>
     Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
         If DS.SuProfileTags.Count = 0 Then Return Nothing
-        If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return Nothing
+        If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return Nothing
         For Each t In DS.SuProfileTags
             Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
@@ -374,7 +374,7 @@ Partial Module ModMain
     End Sub
     Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         If SuTags.Count = 0 Then Exit Sub
-        If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
+        If MySL.SoilType <> MODsoils.SoilType.CLAY Then Exit Sub
         For Each t In SuTags
             Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
@@ -394,7 +394,7 @@ Partial Module ModMain
     End Sub
     Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
         If DS.SuProfileTags.Count = 0 Then Return InitVal
-        If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return InitVal
+        If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return InitVal
         For Each t In DS.SuProfileTags
             Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
@@ -415,7 +415,7 @@ Partial Module ModMain
 
     Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
-        If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
+        If MySL.SoilType <> MODsoils.SoilType.CLAY Then Exit Sub
         For Each t In DS.SuProfileTags
             Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For

@@ -47,7 +47,7 @@ Partial Module MOD_PileSettlementAnalysis
             If DS1.SuProfileTags.Count > 0 Then 'look for su profiles
                 ' Su averaging applies only to undrained fine-grained soil. Other soils at the
                 ' plate keep their strength unchanged.
-                If s.SoilType = MODsoils.SoilTypes.FineGrained_Undrained Then
+                If s.SoilType = MODsoils.SoilType.CLAY Then
                     ' Half the plate diameter, converted by ConvDX into the units of P.Z.
                     Dim D_P = P.D * DS1.ProjectInfo.ConvDX / 2
                     Dim SL As New List(Of Double)
@@ -58,7 +58,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim P_El = P.Z - D_P
                         Dim s1 = ModMain.SoilAt_XYZ(MyN, P.X, P_El, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
-                        If s1.SoilType = MODsoils.SoilTypes.FineGrained_Undrained Then
+                        If s1.SoilType = MODsoils.SoilType.CLAY Then
                             SL.Add(s1.c)
                         End If
                     Next
@@ -112,7 +112,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim is_Clay_drained = False
 
             If HA.Soil_EstimateSu_FromSPT = True And DS1.SPTindex >= 0 Then
-                If s.SoilType = MODsoils.SoilTypes.FineGrained_Undrained Then
+                If s.SoilType = MODsoils.SoilType.CLAY Then
                     ' Stage mode 1 always takes Su from SPT, mode 2 follows the soil's
                     ' IsUndrained, and mode 0 never does. Any other mode leaves the flag False.
                     Select Case DS1.Stages(MyN).UndrainedAnalysis
@@ -139,7 +139,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             End If
             'estimate friction angle using N-SPT
-            If HA.SoilFrictionFromSPT > 0 And s.SoilType <> MODsoils.SoilTypes.FineGrained_Undrained And DS1.SPTindex >= 0 Then
+            If HA.SoilFrictionFromSPT > 0 And s.SoilType <> MODsoils.SoilType.CLAY And DS1.SPTindex >= 0 Then
                 Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in = el_at_in - P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' Besides the angle, this call fills vv, ss and FRspt. FRspt is then passed on for
                 ' effective cohesion.
@@ -176,7 +176,7 @@ Partial Module MOD_PileSettlementAnalysis
             c = s.c / convF
 
             'installation effects on Su or c
-            If IncludeSuInstallEffects And s.SoilType = MODsoils.SoilTypes.FineGrained_Undrained Then
+            If IncludeSuInstallEffects And s.SoilType = MODsoils.SoilType.CLAY Then
                 MyXL.Add_SimpleText("Helical pile installation effects considered on bearing capacity for clay soil.")
                 MyXL.Add_SimpleText("Effects considered on Su or c with adhesion equations for general pile.")
                 ' The adhesion fraction is capped at 1, so installation effects can only lower
@@ -197,7 +197,7 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_SimpleText("Soil type: " & s.Name)
 
             If is_SPT_Used_4_Su = False Then
-                If s.SoilType <> MODsoils.SoilTypes.FineGrained_Undrained Then
+                If s.SoilType <> MODsoils.SoilType.CLAY Then
                     MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
                 Else
                     ' A fine-grained soil with a friction angle above zero is reported as drained
@@ -594,7 +594,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End Select
 
                 'optional limit on bearing capacity
-                If HA.OptionLimitBearingDgamma AndAlso s.SoilType <> MODsoils.SoilTypes.FineGrained_Undrained Then
+                If HA.OptionLimitBearingDgamma AndAlso s.SoilType <> MODsoils.SoilType.CLAY Then
                     ' Uses gamma_cap as it stands after the case above, with the plate diameter
                     ' divided by convL.
                     Dim qMax As Double = gamma_cap * HA.LimitFactorBearingDgamma * (Nq - 1) * P.D / convL

@@ -284,4 +284,16 @@ Partial Module PileAnalysisModule2
         End Sub
 
     End Class
+    ''' <summary>
+    ''' PYmodel codes of a soil layer, as MOD_PyPile and the result tables read them.
+    ''' </summary>
+    Public Enum SoilPYmodelTypeEnum As Integer
+        SandAPI = 0
+        SandReese = 1
+        SiltReese = 2
+        StiffClayReeseNW = 3
+        StiffClayReeseW = 4
+        WeakRockReese = 5
+        ClayMatlock = 6
+    End Enum
 End Module

@@ -294,7 +294,7 @@ Partial Module Reports
                     TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).c, 2).ToString
                     ' Undrained strength and the peak and constant-volume friction angles are
                     ' shown only for clay. Other soil types print N/A.
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilTypes.CLAY Then
+                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
                         TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Su, 2).ToString
                         TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRpeak, 2).ToString
                         TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRcv, 2).ToString
@@ -310,7 +310,7 @@ Partial Module Reports
                     TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpP, 2).ToString
                     ' The constant-volume earth-pressure coefficients are likewise shown for clay
                     ' only.
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilTypes.CLAY Then
+                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
                         TXTTT(12, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KaCV, 2).ToString
                         TXTTT(13, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpCV, 2).ToString
                     Else
@@ -391,7 +391,7 @@ Partial Module Reports
                     TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).v, 2).ToString
                     ' Minimum Ka and minimum sh apply to clays only, as their headers state. Other
                     ' soils print "-".
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilTypes.CLAY Then
+                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
                         TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).MinK, 3).ToString
                         TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).MinSh, 3).ToString
                     Else

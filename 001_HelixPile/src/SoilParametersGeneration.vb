@@ -187,6 +187,8 @@ Public Class SoilParametersGeneration
     Public Const SimilarityMode_BasicDescription As Integer = 0
     Public Const SimilarityMode_DetailedDescriptionOnly As Integer = 1
     Public Const SimilarityMode_DetainedDescriptionWithGoodGeotechData As Integer = 2
+    ' Key of the fitted-soil block in the soil parameter service's JSON, and prefix of its array keys; as in map_params, the value is its name.
+    Private Const OneDArrayLocationFittedSoilDeg As String = "OneDArrayLocationFittedSoilDeg"
 
     Public SimilarLocationProjects As New List(Of String)
     Public ListOfLocationProjectsnames As New List(Of String)

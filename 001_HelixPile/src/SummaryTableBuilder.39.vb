@@ -387,14 +387,14 @@ Partial Module SummaryTableBuilder
             Dim FS_STR_WALL As Double = BinaryResources.GetDouble(475)
             Dim FS_STR_ANC As Double = BinaryResources.GetDouble(17)
 
-            ConcCase = SoilCodeDefaults.CodeModes(ii).e
-            FS_STR_CASE_ALL = SoilCodeDefaults.CodeModes(ii).f
-            FS_STR_CASE_ULT = SoilCodeDefaults.CodeModes(ii).g
+            ConcCase = SoilCodeDefaults.CodeModes(ii).ConcCodeIndex
+            FS_STR_CASE_ALL = SoilCodeDefaults.CodeModes(ii).MinLength
+            FS_STR_CASE_ULT = SoilCodeDefaults.CodeModes(ii).MaxLength
             FS_STR_ULT = SoilCodeDefaults.CodeModes(ii).FS_ULT
             FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).e
-            SteelCase = SoilCodeDefaults.CodeModes(ii).d
-            FS_GEO = SoilCodeDefaults.CodeModes(ii).FS_GEO
-            FS_STR_WALL = SoilCodeDefaults.CodeModes(ii).k
+            SteelCase = SoilCodeDefaults.CodeModes(ii).SteelCodeIndex
+            FS_GEO = SoilCodeDefaults.CodeModes(ii).FsGeo
+            FS_STR_WALL = SoilCodeDefaults.CodeModes(ii).ModeValueK
 
             ConcCodeIndex = ConcCase
             MySupportConcCodeALL = ConcCase
@@ -407,14 +407,14 @@ Partial Module SummaryTableBuilder
             ''UPDATE TIEBACK CODE
             FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).e
             FS_STR_SUBANC = SteelCodes.CodeRecords(MySupportSteelCodeALL).f
-            If SoilCodeDefaults.CodeModes(ii).s Then
+            If SoilCodeDefaults.CodeModes(ii).Active Then
                 FS_STR_SUB = SoilCodeDefaults.CodeModes(ii).FS_TiebackSTR
                 FS_STR_SUBANC = SoilCodeDefaults.CodeModes(ii).ModeValueT
             End If
             FS_STR_ANC = Math.Max(BinaryResources.GetDouble(247) * FS_STR_SUB, BinaryResources.GetDouble(17))
 
             Dim k As Integer, idx As Integer, codeIndex As Integer, caseIndex As Integer
-            If SoilCodeDefaults.CodeModes(ii).n Then
+            If SoilCodeDefaults.CodeModes(ii).Hollow Then
                 If FSforceArcIndex >= 0 Then
                     idx = FSforceArcIndex
                 Else

@@ -60,7 +60,7 @@ Partial Module SurfaceLineModule
                 SI = prj.SurfaceLines(q).ReturnMyIndex(prj.SurfaceLines(q), Stageindex)
                 COL(p) = New SolidBrush(SoilCollection(SI).Color)
                 SPT = CStr(Math.Round(SoilCollection(SI).Cohesion, 2)) : Cu = CStr(Math.Round(SoilCollection(SI).UndrainedShearStrength, 2)) : PHI = CStr(Math.Round(SoilCollection(SI).FrictionAngle, 1))
-                If SoilCollection(SI).SoilType = SoilType.Cohesionless Then
+                If SoilCollection(SI).SoilType = SoilType.SAND Then
                     SPT = "-"
                     Select Case prj.Stages(Stageindex).UndrainedAnalysis
                         Case UndrainedAnalysis.Sand_Like_Behavior
@@ -95,7 +95,7 @@ Partial Module SurfaceLineModule
                     CELLS = SpringCol
                     p = q + 2
                     SI = prj.SurfaceLines(q).ReturnMyIndex(prj.SurfaceLines(q), Stageindex)
-                    If SoilCollection(SI).SoilType = SoilType.Cohesionless Then
+                    If SoilCollection(SI).SoilType = SoilType.SAND Then
                         m(CELLS, p) = CStr(Math.Round(SoilCollection(SI).ConstantVolumeFrictionAngle, 1))
                         m(CELLS + 1, p) = CStr(Math.Round(SoilCollection(SI).FRpeak, 1))
                     Else
