@@ -34,11 +34,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' factor-of-safety settings.
             If HA.PileSTRcode >= 0 Then
 
-                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
+                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).Decribe)
 
-                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, myT, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
+                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, myT, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
                 MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", CStr(Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), DS.ProjectInfo.UnitF)
-                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
+                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
             Else
                 ' STRcodeMethod = 0
                 Dim myFS As Double = 1.0#
@@ -77,8 +77,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim myVal As Double
             If HA.PileSTRcode >= 0 Then
-                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
-                myVal = PileSTRCodes(HA.PileSTRcode).ReturnDesignAlpha(1, DS.ProjectInfo, HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2, False, "f", "y", MyXL)
+                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).Decribe)
+                myVal = BuildingCodeTables.Standards(HA.PileSTRcode).ReturnDesignAlpha(1, DS.ProjectInfo, HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2, False, "f", "y", MyXL)
             Else
                 ' STRcodeMethod = 0
                 myVal = HA.MyTB.AllSTR

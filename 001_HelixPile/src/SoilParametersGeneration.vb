@@ -189,6 +189,8 @@ Public Class SoilParametersGeneration
     Public Const SimilarityMode_DetainedDescriptionWithGoodGeotechData As Integer = 2
     ' Key of the fitted-soil block in the soil parameter service's JSON, and prefix of its array keys; as in map_params, the value is its name.
     Private Const OneDArrayLocationFittedSoilDeg As String = "OneDArrayLocationFittedSoilDeg"
+    ' Rock name that the service gives a layer without rock (the column reader below counts "" as no rock).
+    Private Const NotAvailable As String = ""
 
     Public SimilarLocationProjects As New List(Of String)
     Public ListOfLocationProjectsnames As New List(Of String)
