@@ -44,11 +44,11 @@ Partial Module PileAnalysisModule4
                 End If
             End If
 
-            Results.SLsurface = Nothing
-            Results.SMTsurface = Nothing
-            Results.SMCsurface = Nothing
-            Results.MTsurface = Nothing
-            Results.MCsurface = Nothing
+            Results.DepthCapacity1 = Nothing
+            Results.DepthCapacity3 = Nothing
+            Results.DepthCapacity2 = Nothing
+            Results.DepthCapacity4 = Nothing
+            Results.Depths = Nothing
             If CurMultiSupport.IsHelical() Then
                 CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, AllLoads, Ls)
             End If
@@ -57,7 +57,7 @@ Partial Module PileAnalysisModule4
             Results.DetermineCriticalLoadsAndStages()
 
             Me.IsCalculated = True
-            Results.IsFreeHeadAnalysis = False
+            Results.bt = False
             For ia = 0 To Results.IsActive.GetUpperBound(0)
                 Results.Redim_LateralStageResults(Results.LateralResultsX(ia), UserInput)
                 If Results.IsActive(ia) Then
@@ -114,7 +114,7 @@ Partial Module PileAnalysisModule4
 
             End If
 
-            Results.IsFreeHeadAnalysis = False
+            Results.bt = False
             If CurMultiSupport.IsHelical() Then
                 If Not (UserInput.TorqueFactorProfile < 0) And UserInput.ApplyPileWeightCorrection Then
                     CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, UserInput, Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Nothing)
@@ -257,7 +257,7 @@ Partial Module PileAnalysisModule4
             PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, StageDividers, Results, PerformFREEheadAnalysis, STR2DFEM)
             SettlementAnalysis_PassCriticalValuesToDS(Results, StageDividers)
             SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
-            Results.IsFreeHeadAnalysis = False
+            Results.bt = False
             If CurMultiSupport.IsHelical() Then
                 If Not (StageDividers(0).TorqueFactorProfile < 0) And StageDividers(0).ApplyPileWeightCorrection Then
                     FileUtilities.DefaultLog.WriteMSG("Net Installation Torque Analysis")
@@ -365,11 +365,11 @@ Partial Module PileAnalysisModule4
 
         Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
-            Results.SLsurface = Nothing
-            Results.SMTsurface = Nothing
-            Results.SMCsurface = Nothing
-            Results.MTsurface = Nothing
-            Results.MCsurface = Nothing
+            Results.DepthCapacity1 = Nothing
+            Results.DepthCapacity3 = Nothing
+            Results.DepthCapacity2 = Nothing
+            Results.DepthCapacity4 = Nothing
+            Results.Depths = Nothing
 
 
             CalculateCapacitiesBase(STR2DFEM, MyStages, CountryLookup.HelicalAnchors(), SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, UserInput, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, LateralLoadsX, LateralLoadsY, InitialValue)
@@ -378,11 +378,11 @@ Partial Module PileAnalysisModule4
 
         Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
 
-            Results.SLsurface = Nothing
-            Results.SMTsurface = Nothing
-            Results.SMCsurface = Nothing
-            Results.MTsurface = Nothing
-            Results.MCsurface = Nothing
+            Results.DepthCapacity1 = Nothing
+            Results.DepthCapacity3 = Nothing
+            Results.DepthCapacity2 = Nothing
+            Results.DepthCapacity4 = Nothing
+            Results.Depths = Nothing
 
 
             CalculateCapacitiesBase(STR2DFEM, MyStages, STR2DFEM.ExtraSettings, SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, New List(Of PileAnalysisModule3.PileAnalysisSettings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
@@ -391,11 +391,11 @@ Partial Module PileAnalysisModule4
 
         Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
 
-            Results.SLsurface = Nothing
-            Results.SMTsurface = Nothing
-            Results.SMCsurface = Nothing
-            Results.MTsurface = Nothing
-            Results.MCsurface = Nothing
+            Results.DepthCapacity1 = Nothing
+            Results.DepthCapacity3 = Nothing
+            Results.DepthCapacity2 = Nothing
+            Results.DepthCapacity4 = Nothing
+            Results.Depths = Nothing
             Select Case CurMultiSupport.GeneralType
                 Case 1
                     CalculateSupportCapacityDepthAnalysis(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)

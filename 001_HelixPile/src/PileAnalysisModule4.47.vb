@@ -70,21 +70,21 @@ Partial Module PileAnalysisModule4
                 End If
                 ' Helix responses are optional. Forward and reverse curves of each helix get the
                 ' same factor.
-                If piles(pileIndex).Element.Results.HelixResponses IsNot Nothing Then
-                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.HelixResponses.GetUpperBound(0)
+                If piles(pileIndex).Element.Results.ar IsNot Nothing Then
+                    For helixIndex As Integer = 0 To piles(pileIndex).Element.Results.ar.GetUpperBound(0)
                         If pyFactors(pileIndex).IsValid = True Then
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).ReversePYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesTop(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesBottom(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                         Else
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
-                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.HelixResponses(helixIndex).ReversePYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesTop(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                            Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.ar(helixIndex).PyResponsesBottom(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                         End If
                     Next
                 End If
                 If pyFactors(pileIndex).IsValid = True Then
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.TipResponse.PYCurves(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.bh.PyResponsesTop(stage), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / pyFactors(pileIndex).Values(stage), 0)
                 Else
-                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.TipResponse.PYCurves(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
+                    Call AdjustPYresponseByFactors(piles(pileIndex).Element.Results.bh.PyResponsesTop(stage), pyFactors(pileIndex).Values(stage), BinaryResources.GetDouble(9), 0)
                 End If
                 Dim pileSoilModel As New PileAnalysisModule2.PileModel
                 Dim multipliersX As New PileAnalysisModule3.DepthMultiplierTable

@@ -74,22 +74,22 @@ Partial Module PileAnalysisModule4
 
                 ' Helix up and down curves get the same PZ scaling as the tip, so a helical pile's
                 ' shaft, helices and tip stay consistent.
-                If Piles(lc1).Element.Results.HelixResponses IsNot Nothing Then
-                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.HelixResponses.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If Piles(lc1).Element.Results.ar IsNot Nothing Then
+                    For lc2 = BinaryResources.GetInt(1) To Piles(lc1).Element.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If UserCodePZ(lc1).IsValid Then
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).DownCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesTop(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesBottom(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.HelixResponses(lc2).DownCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesTop(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(Piles(lc1).Element.Results.ar(lc2).PyResponsesBottom(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 If UserCodePZ(lc1).IsValid Then
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.TipResponse.UpCurves(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.bh.PyResponsesTop(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.TipResponse.UpCurves(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(Piles(lc1).Element.Results.bh.PyResponsesTop(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim clsa As New PileAnalysisModule2.PileModel
