@@ -104,8 +104,8 @@ Partial Public Class FRM_AxialSpringResults
 
         ResultsGrid.Rows.Clear()
         If (a.Stages(b).IsCalculated = True) Then
-            UpdateDGV_PY(a.Anchors3(0).Results.[As](b), ResultsGrid)
-            UpdateDGV_PY_LAT(a.Anchors3(0).Results.cu)
+            UpdateDGV_PY(a.Anchors3(0).Results.StressPoints(b), ResultsGrid)
+            UpdateDGV_PY_LAT(a.Anchors3(0).Results.PYCurves2)
             UpdateDGV_PLATES(a.Anchors3(0).Results, PlatesGrid, b)
         End If
 
@@ -194,10 +194,10 @@ Partial Public Class FRM_AxialSpringResults
             If AxialOnXCheck.Checked = True Then
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.[As](MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord(k), 2)
+                        UpdateMyGraphsPY(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).PYResponsesP(k), c)
                     End If
                 Next
 
@@ -209,10 +209,10 @@ Partial Public Class FRM_AxialSpringResults
             Else
 
                 'plotto la linea dei p vs y
-                For k = 0 To a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord.Count - 1
+                For k = 0 To a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord.Count - 1
                     If ResultsGrid(0, k).Value = "1" Then
-                        Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.[As](MyStage).ZCoord(k), 2)
-                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.[As](MyStage).PYResponsesP(k), c)
+                        Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " z=" & Math.Round(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).ZCoord(k), 2)
+                        UpdateMyGraphsYP(a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).PYResponsesP(k), c)
                     End If
                 Next
 
@@ -244,10 +244,10 @@ Partial Public Class FRM_AxialSpringResults
         If a(MyDesign).IsCalculated = True Then
 
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).Anchors3(0).Results.cu.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim c As String = a(MyDesign).Anchors3(0).Results.[As](MyStage).SoilLayers(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.cu(k).POS, 2)
-                    UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).Results.cu(k), c)
+                    Dim c As String = a(MyDesign).Anchors3(0).Results.StressPoints(MyStage).SoilLayers(k).Name & " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
+                    UpdateMyGraphsPY_lat(a(MyDesign).Anchors3(0).Results.PYCurves2(k), c)
                 End If
             Next
 
@@ -627,19 +627,19 @@ Partial Public Class FRM_AxialSpringResults
 
         If a(MyDesign).IsCalculated = True Then
 
-            Dim b(a(MyDesign).Anchors3(0).Results.cu.Count - 1) As List(Of String)
+            Dim b(a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1) As List(Of String)
             'plotto la linea dei p vs y
-            For k = 0 To a(MyDesign).Anchors3(0).Results.cu.Count - 1
+            For k = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2.Count - 1
                 b(k) = New List(Of String)
                 If LateralGrid.Item(0, k).Value = "1" Then
-                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.cu(k).POS, 2)
+                    Dim pos As String = " - Y=" & Math.Round(a(MyDesign).Anchors3(0).Results.PYCurves2(k).POS, 2)
 
                     b(k).Add("P" & pos & vbTab & "y" & pos & vbTab)
 
-                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.cu(k).Pressure.Count)
+                    maxNr = Math.Max(maxNr, a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure.Count)
 
-                    For i = 0 To a(MyDesign).Anchors3(0).Results.cu(k).Pressure.GetUpperBound(0)
-                        b(k).Add(a(MyDesign).Anchors3(0).Results.cu(k).Displacement(i) & vbTab & a(MyDesign).Anchors3(0).Results.cu(k).Pressure(i) & vbTab)
+                    For i = 0 To a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure.GetUpperBound(0)
+                        b(k).Add(a(MyDesign).Anchors3(0).Results.PYCurves2(k).Displacement(i) & vbTab & a(MyDesign).Anchors3(0).Results.PYCurves2(k).Pressure(i) & vbTab)
                     Next
 
                 End If

@@ -94,7 +94,7 @@ Partial Module PileAnalysisModule4
 
             Dim MidSlabMovement As Boolean = BinaryResources.GetInt(1) <> 0
             If Pile.IsHelical() Then
-                If Pres.EmbedmentDepth(istage) < Pres.MinimumEmbedment(istage) Then MidSlabMovement = BinaryResources.GetInt(0) <> 0
+                If Pres.be(istage) < Pres.bc(istage) Then MidSlabMovement = BinaryResources.GetInt(0) <> 0
             End If
 
 
@@ -102,7 +102,7 @@ Partial Module PileAnalysisModule4
             axi = UnitConversions.LineSeparator
             If Sect.ModelType = BinaryResources.GetInt(1) Or Sect.DeepFNDanalysisMode > BinaryResources.GetInt(1) Then
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60080))
-                eq.ParseMeshsingle3D(Pres.StressPoints(istage), istage, Pres.FEMresults, Pres.NumberOfNodesInElement, MidSlabMovement)
+                eq.ParseMeshsingle3D(Pres.StressPoints(istage), istage, Pres.bh, Pres.ar, MidSlabMovement)
 
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
                 FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
@@ -114,7 +114,7 @@ Partial Module PileAnalysisModule4
                     FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
                     existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResultsY(istage).LateralPoints, BinaryResources.GetInt(0))
                 End If
-                Pres.LateralPYsprings = eq.getLateralPYsprings(Pile, SurcargeLoadOnWaterTable)
+                Pres.PYCurves2 = eq.getLateralPYsprings(Pile, SurcargeLoadOnWaterTable)
             End If
 
             Pres.SetCombinedStressPointResults()
@@ -185,7 +185,7 @@ Partial Module PileAnalysisModule4
             Dim sp = New List(Of CodeTables.PileModel)
             Dim stResults As PileProfileModule.AnalysisProfile
             For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                Capi.Piles(i).Element.Results.FEMresults.RedimStages(current_stage)
+                Capi.Piles(i).Element.Results.bh.RedimStages(current_stage)
                 If Optimize Then
                     stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
                 End If
@@ -233,15 +233,15 @@ Partial Module PileAnalysisModule4
                 Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Results, BH, Piloadlist(i), BeamElementloadlist(i),
                                  BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
 
-                Capi.Piles(i).Element.Results.CriticalLateralPoint.Displacement = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.CriticalLateralPoint.MomentValue = BinaryResources.GetDouble(8)
-                Capi.Piles(i).Element.Results.CriticalLateralPoint.ForceValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalCombined.Displacement = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalCombined.MomentValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Results.CriticalCombined.ForceValue = BinaryResources.GetDouble(8)
 
 
-                ReDim Preserve Capi.Piles(i).Element.Results.LateralResults(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Preserve Capi.Piles(i).Element.Results.LateralResultsX(nstages + BinaryResources.GetInt(0) - 1)
                 For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResults(j), st(j))
-                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResults2(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResultsX(j), st(j))
+                    Call Capi.Piles(i).Element.Results.Redim_LateralStageResults(Capi.Piles(i).Element.Results.LateralResultsY(j), st(j))
 
                 Next
 
