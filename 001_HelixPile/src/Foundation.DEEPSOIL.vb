@@ -391,19 +391,19 @@ goToExit:
             Me.PileCapResults.Mmax = 0
             Me.PileCapResults.Dmax = 0
             Me.PileCapResults.Pmax = 0
-            Me.PileCapResults.Hmax = 0
+            Me.PileCapResults.i = 0
             For Each footing As FootingModule.Footing In Footings
                 footing.RES.CalculatePileCapSummary(footing)
                 Me.PileCapResults.Dxmax = Math.Max(Me.PileCapResults.Dxmax, footing.RES.Summary.Dxmax)
                 Me.PileCapResults.Dymax = Math.Max(Me.PileCapResults.Dymax, footing.RES.Summary.Dymax)
                 Me.PileCapResults.Dmax = Math.Max(Me.PileCapResults.Dmax, footing.RES.Summary.Dmax)
-                Me.PileCapResults.MaxValue3 = Math.Max(Me.PileCapResults.MaxValue3, footing.RES.Summary.MxMax)
-                Me.PileCapResults.MaxValue4 = Math.Max(Me.PileCapResults.MaxValue4, footing.RES.Summary.MyMax)
+                Me.PileCapResults.MaxValue3 = Math.Max(Me.PileCapResults.MaxValue3, footing.RES.Summary.MaxValue3)
+                Me.PileCapResults.MaxValue4 = Math.Max(Me.PileCapResults.MaxValue4, footing.RES.Summary.MaxValue4)
                 Me.PileCapResults.Mmax = Math.Max(Me.PileCapResults.Mmax, footing.RES.Summary.Mmax)
-                Me.PileCapResults.MaxValue5 = Math.Max(Me.PileCapResults.MaxValue5, footing.RES.Summary.CapMxMax)
-                Me.PileCapResults.MaxValue6 = Math.Max(Me.PileCapResults.MaxValue6, footing.RES.Summary.CapMyMax)
-                Me.PileCapResults.MaxValue1 = Math.Max(Me.PileCapResults.MaxValue1, footing.RES.Summary.VxMax)
-                Me.PileCapResults.MaxValue2 = Math.Max(Me.PileCapResults.MaxValue2, footing.RES.Summary.VyMax)
+                Me.PileCapResults.MaxValue5 = Math.Max(Me.PileCapResults.MaxValue5, footing.RES.Summary.MaxValue5)
+                Me.PileCapResults.MaxValue6 = Math.Max(Me.PileCapResults.MaxValue6, footing.RES.Summary.MaxValue6)
+                Me.PileCapResults.MaxValue1 = Math.Max(Me.PileCapResults.MaxValue1, footing.RES.Summary.MaxValue1)
+                Me.PileCapResults.MaxValue2 = Math.Max(Me.PileCapResults.MaxValue2, footing.RES.Summary.MaxValue2)
                 Me.PileCapResults.Pmax = Math.Max(Me.PileCapResults.Pmax, footing.RES.Summary.Pmax)
             Next
             Me.PileCapResults.Vmax = Math.Max(Me.PileCapResults.MaxValue1, Me.PileCapResults.MaxValue2)
