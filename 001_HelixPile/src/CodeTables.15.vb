@@ -262,17 +262,17 @@ Friend Partial Module CodeTables
                 Table(1, n1) = System.Math.Round(HelixPlates(i).Allowance, 3)
                 Table(2, n1) = System.Math.Round(HelixPlates(i).PositionX, 3)
                 Table(3, n1) = System.Math.Round(HelixPlates(i).TopElevation, 3)
-                If Analysis.ar(i).SafetyFactor(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.ar(i).SafetyFactor(StageIndex), 2)
+                If Analysis.ar(i).StageSafetyFactors(StageIndex) >= 0 Then
+                    Table(4, n1) = System.Math.Round(Analysis.ar(i).StageSafetyFactors(StageIndex), 2)
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.ar(i).Soil(StageIndex).FR, 2)
-                Table(6, n1) = System.Math.Round(Analysis.ar(i).Soil(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.ar(i).BearingFactor(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.ar(i).Overburden(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.ar(i).Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.ar(i).AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(5, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).FR, 2)
+                Table(6, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).Cohesion, 3)
+                Table(7, n1) = System.Math.Round(Analysis.ar(i).StageStresses(StageIndex), 3)
+                Table(8, n1) = System.Math.Round(Analysis.ar(i).StageAreas(StageIndex), 3)
+                Table(9, n1) = System.Math.Round(Analysis.ar(i).StageCapacities(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(10, n1) = System.Math.Round(Analysis.ar(i).StageLoads(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             Next
 
             If Design.Stages(StageIndex).GeneralInfo.IncludeTipResistance Then
@@ -281,17 +281,17 @@ Friend Partial Module CodeTables
                 Table(1, n1) = System.Math.Round(Me.Section.Allowance, 3)
                 Table(2, n1) = System.Math.Round(Me.Section.PositionX, 3)
                 Table(3, n1) = System.Math.Round(Me.Section.TopElevation, 3)
-                If Analysis.bh.SafetyFactor(StageIndex) >= 0 Then
-                    Table(4, n1) = System.Math.Round(Analysis.bh.SafetyFactor(StageIndex), 2)
+                If Analysis.bh.StageSafetyFactors(StageIndex) >= 0 Then
+                    Table(4, n1) = System.Math.Round(Analysis.bh.StageSafetyFactors(StageIndex), 2)
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.bh.Soil(StageIndex).FR, 2)
-                Table(6, n1) = System.Math.Round(Analysis.bh.Soil(StageIndex).Cohesion, 3)
-                Table(7, n1) = System.Math.Round(Analysis.bh.BearingFactor(StageIndex), 3)
-                Table(8, n1) = System.Math.Round(Analysis.bh.Overburden(StageIndex), 3)
-                Table(9, n1) = System.Math.Round(Analysis.bh.Capacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
-                Table(10, n1) = System.Math.Round(Analysis.bh.AllowableCapacity(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(5, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).FR, 2)
+                Table(6, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).Cohesion, 3)
+                Table(7, n1) = System.Math.Round(Analysis.bh.StageStresses(StageIndex), 3)
+                Table(8, n1) = System.Math.Round(Analysis.bh.StageAreas(StageIndex), 3)
+                Table(9, n1) = System.Math.Round(Analysis.bh.StageCapacities(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Table(10, n1) = System.Math.Round(Analysis.bh.StageLoads(StageIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             End If
         End Sub
     End Class

@@ -534,7 +534,7 @@ Friend Module FootingPileAnalysis
                     Dim aa As Double = BinaryResources.GetDouble(231) * dd ^ BinaryResources.GetDouble(11)
                     If z = w Then
                         'Last pile is considered a point load
-                        aa = q.bh.a
+                        aa = q.bh.CorrectionFactor
                         x = q.StressPoints(r).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim ch As Double = Math.Sqrt(aa)
@@ -769,7 +769,7 @@ Friend Module FootingPileAnalysis
                     Dim v As Double = BinaryResources.GetDouble(231) * v1 ^ BinaryResources.GetDouble(11)
                     If z = s Then
                         'Last pile is considered a point load
-                        v = n.bh.a
+                        v = n.bh.CorrectionFactor
                         t = n.StressPoints(o).PYpileRES(z - BinaryResources.GetInt(0)).Paxial
                     End If
                     Dim v2 As Double = Math.Sqrt(v)

@@ -107,15 +107,15 @@ Partial Module PileAnalysisModule4
             ' Full capacity counts every helix at this stage. The capacity to depth below counts
             ' only the first helix.
             For helix = BinaryResources.GetInt(1) To analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                helixSum = helixSum + analysis.ar(helix).e(stageIndex)
+                helixSum = helixSum + analysis.ar(helix).StageCapacities(stageIndex)
             Next
-            fullCapacity = helixSum + shaftCapacity + analysis.bh.e(stageIndex)
+            fullCapacity = helixSum + shaftCapacity + analysis.bh.StageCapacities(stageIndex)
             ' The depth-limited shaft is measured from the reference node down to the last helix
             ' in ar. ar must hold at least one helix, since it is indexed here and on the next
             ' lines without a check.
             Dim depthToPlate As Double = StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), analysis.ar(analysis.ar.GetUpperBound(BinaryResources.GetInt(1))), points)
             shaftToDepth = Return_ShaftForTorqueGEO(anchor, section, points, depthToPlate, pile)
-            capacityToDepth = analysis.ay(stageIndex) + analysis.ar(BinaryResources.GetInt(1)).e(stageIndex) + shaftToDepth + analysis.bh.e(stageIndex)
+            capacityToDepth = analysis.ay(stageIndex) + analysis.ar(BinaryResources.GetInt(1)).StageCapacities(stageIndex) + shaftToDepth + analysis.bh.StageCapacities(stageIndex)
 
             ' The lower of the two capacities is used unless capacityMode selects the higher.
             Dim capacity As Double = Math.Min(capacityToDepth, fullCapacity)
@@ -213,14 +213,14 @@ Partial Module PileAnalysisModule4
                 shaftTorque += segment
             Next
             ' FR is held in degrees and must be converted before Math.Tan.
-            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.bh.k(stageIndex).FR)
+            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.bh.StageSoilLayers(stageIndex).FR)
             ' Every cohesion term in this method is scaled by Offset, so a new cohesion term needs
             ' the same scaling to stay in consistent units.
-            Dim cohesion As Double = analysis.bh.k(stageIndex).c * section.ProjectInfo.Offset
+            Dim cohesion As Double = analysis.bh.StageSoilLayers(stageIndex).c * section.ProjectInfo.Offset
             Dim shaftDiameter As Double = anchor.PipeDiameter * scale
 
             Dim endArea As Double = BinaryResources.GetDouble(12) * shaftDiameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
-            Dim tipFriction As Double = analysis.bh.e(stageIndex) * (shaftDiameter / BinaryResources.GetDouble(92)) * Math.Tan(frictionAngle)
+            Dim tipFriction As Double = analysis.bh.StageCapacities(stageIndex) * (shaftDiameter / BinaryResources.GetDouble(92)) * Math.Tan(frictionAngle)
 
             Dim adhesionFactor As Double = BinaryResources.GetDouble(690)
             Dim tipCohesion As Double = adhesionFactor * cohesion * endArea * (shaftDiameter / BinaryResources.GetDouble(92))
@@ -241,8 +241,8 @@ Partial Module PileAnalysisModule4
             For helix = BinaryResources.GetInt(1) To analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 ' The annulus uses the helix diameter scaled by Span, the same scaling as
                 ' shaftDiameter, so the shaft area is subtracted in matching units.
-                helixCohesion = section.ProjectInfo.Offset * analysis.ar(helix).k(stageIndex).c * ((analysis.ar(helix).D * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
-                helixFriction = analysis.ar(helix).i(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.ar(helix).k(stageIndex).FR) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.ar(helix).D * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
+                helixCohesion = section.ProjectInfo.Offset * analysis.ar(helix).StageSoilLayers(stageIndex).c * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
+                helixFriction = analysis.ar(helix).StageAreas(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.ar(helix).StageSoilLayers(stageIndex).FR) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
                 cohesionSum += helixCohesion
                 frictionSum += helixFriction
             Next
@@ -256,22 +256,22 @@ Partial Module PileAnalysisModule4
             End If
 
             ' The plate bearing terms below use the first helix only.
-            Dim helixDiameter As Double = analysis.ar(BinaryResources.GetInt(1)).D * scale
+            Dim helixDiameter As Double = analysis.ar(BinaryResources.GetInt(1)).Depth * scale
             Dim plateCohesion As Double
             ' Plate cohesion stays 0 unless cohesion exceeds the threshold. Plate friction has its
             ' own test, so soil with both cohesion and friction contributes both terms.
-            If analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).c > BinaryResources.GetDouble(8) Then
-                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).c * section.ProjectInfo.Offset / referenceStress
+            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c > BinaryResources.GetDouble(8) Then
+                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c * section.ProjectInfo.Offset / referenceStress
 
-                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).c * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).T * scale
+                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
             End If
 
             'USE NEXT IF SOIL TYPE SAND OR SILT
             Dim plateFriction As Double
-            If analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).FR > BinaryResources.GetDouble(8) Then
-                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).FR
+            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR > BinaryResources.GetDouble(8) Then
+                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR
 
-                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.ar(BinaryResources.GetInt(1)).k(stageIndex).FR)) * analysis.ar(BinaryResources.GetInt(1)).i(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).T * scale
+                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR)) * analysis.ar(BinaryResources.GetInt(1)).StageAreas(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
             End If
 
             ' All parts are already scaled by Span or Offset here, so they are summed without

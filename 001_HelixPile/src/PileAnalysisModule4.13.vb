@@ -87,23 +87,23 @@ Partial Friend Module PileAnalysisModule4
             pileAllow.bk(pile_step_number) = pileAllow.bi(pile_step_number)
 
             '4)Allowable Bearing Forces on stressPoint along the shaft
-            pileAllow.bd(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bi(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
-            pileAllow.be(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number) + pileAllow.bh.Ultimate(pile_step_number)
+            pileAllow.bd(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bi(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
+            pileAllow.be(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number) + pileAllow.bh.StageCapacities(pile_step_number)
             pileAllow.bf(pile_step_number) = pileAllow.aw(pile_step_number) + pileAllow.bk(pile_step_number)
             pileAllow.bg(pile_step_number) = pileAllow.ay(pile_step_number) + pileAllow.bj(pile_step_number)
 
             '5)Uplift
             Dim Pall, Pult, PultShaft, PultPoint As Double
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60251))
-            pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
+            pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58202))
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.az(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.Allowable(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.az(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.at(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.StageLoads(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62230))
 
-            pileAllow.ba(pile_step_number) = Pult + pileAllow.av(pile_step_number) + pileAllow.bh.Ultimate(pile_step_number)
+            pileAllow.ba(pile_step_number) = Pult + pileAllow.av(pile_step_number) + pileAllow.bh.StageCapacities(pile_step_number)
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60604))
 
-            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.ba(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.Ultimate(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.ba(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.av(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.bh.StageCapacities(pile_step_number), pns.GeneralInfo.FractionDigits))
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58572))
 
             ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59274))
@@ -136,7 +136,7 @@ Partial Friend Module PileAnalysisModule4
                 pileAllow.at(pile_step_number) = pileAllow.av(pile_step_number) * FS_qsf
                 pileAllow.au(pile_step_number) = pileAllow.av(pile_step_number) * FSqpf
 
-                pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.Allowable(pile_step_number)
+                pileAllow.az(pile_step_number) = Pall + pileAllow.at(pile_step_number) + pileAllow.bh.StageLoads(pile_step_number)
                 pileAllow.bb(pile_step_number) = Pall + pileAllow.au(pile_step_number)
 
 

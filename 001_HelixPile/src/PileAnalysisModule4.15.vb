@@ -125,7 +125,7 @@ Partial Module PileAnalysisModule4
 
             psp1 = PileProperties.HelixPlates.GetUpperBound(0)
             If PileProperties.HelixPlates(psp1).IsEnabled Then
-                If Math.Sqrt((PileResults.ar(psp1).X - PileResults.ar(psp1 - 1).X) ^ 2 + (PileResults.ar(psp1).Z - PileResults.ar(psp1 - 1).Z) ^ 2 + (PileResults.ar(psp1).Y - PileResults.ar(psp1 - 1).Y) ^ 2) > PileProperties.HelixPlates(psp1).Depth * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
+                If Math.Sqrt((PileResults.ar(psp1).PositionX - PileResults.ar(psp1 - 1).PositionX) ^ 2 + (PileResults.ar(psp1).TopElevation - PileResults.ar(psp1 - 1).TopElevation) ^ 2 + (PileResults.ar(psp1).PositionY - PileResults.ar(psp1 - 1).PositionY) ^ 2) > PileProperties.HelixPlates(psp1).Depth * 101.6 * HelModule.ProjectInfo.x Then psp1 -= 1
             End If
             Dim StressPoint_DistanceToPlate As Double = StressPointDistanceToHelicalPlate(0, PileProperties.HelixPlates(psp1), StressPointRec)
 
@@ -161,61 +161,61 @@ Partial Module PileAnalysisModule4
             PileResults.bk(index_StressPoint) = PileResults.bi(index_StressPoint)
             psp = PileProperties.HelixPlates.GetUpperBound(0)
 
-            PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(0).d(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.bh.d(index_StressPoint)
+            PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(0).StageLoads(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 57780))
-                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62136), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61172), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63050), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).d(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bi(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.d(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bd(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62136), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61172), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63050), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bi(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bd(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.be(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(0).e(index_StressPoint) + PileResults.bj(index_StressPoint) + PileResults.bh.e(index_StressPoint)
+            PileResults.be(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(0).StageCapacities(index_StressPoint) + PileResults.bj(index_StressPoint) + PileResults.bh.StageCapacities(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 60733))
-                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59145), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58561), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59480), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).e(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.e(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.be(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_FourParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 59145), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58561), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59480), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(0).StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.be(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.bf(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(psp).f(index_StressPoint) + PileResults.bk(index_StressPoint)
+            PileResults.bf(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.ar(psp).StageAngles(index_StressPoint) + PileResults.bk(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59865))
-                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 60031), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).f(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bk(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bf(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60920), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60829), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 60031), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 62152), "", Math.Round(PileResults.aw(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).StageAngles(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bk(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bf(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
-            PileResults.bg(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(psp).g(index_StressPoint) + PileResults.bj(index_StressPoint)
+            PileResults.bg(index_StressPoint) = PileResults.ay(index_StressPoint) + PileResults.ar(psp).StageLengths(index_StressPoint) + PileResults.bj(index_StressPoint)
             If IsReporting Then
                 IO_Module.Add_SimpleText(TextDecoder.Decode("", 59613))
-                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 58868), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).g(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bg(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60555), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 60857), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 61457) & CStr(psp + 1) & TextDecoder.Decode("", 58868), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58203), "", Math.Round(PileResults.ay(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.ar(psp).StageLengths(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bj(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.bg(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             End If
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 57567))
             For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                SumAllowable += PileResults.ar(h).d(index_StressPoint)
-                SumUltimate += PileResults.ar(h).e(index_StressPoint)
-                SumAllowable2 += PileResults.ar(h).f(index_StressPoint)
-                SumUltimate2 += PileResults.ar(h).g(index_StressPoint)
+                SumAllowable += PileResults.ar(h).StageLoads(index_StressPoint)
+                SumUltimate += PileResults.ar(h).StageCapacities(index_StressPoint)
+                SumAllowable2 += PileResults.ar(h).StageAngles(index_StressPoint)
+                SumUltimate2 += PileResults.ar(h).StageLengths(index_StressPoint)
             Next
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 63083))
             For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 62994), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 59606), CStr(Math.Round(PileResults.ar(h).d(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 62994), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 59606), CStr(Math.Round(PileResults.ar(h).StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
             IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 61307), TextDecoder.Decode("", 63407), CStr(Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
-            PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.d(index_StressPoint)
+            PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 60879))
-            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57623), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63407), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59448), "", Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.at(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.d(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.az(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 57623), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 63407), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 61072), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 59448), "", Math.Round(SumAllowable, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.at(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageLoads(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.az(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 58103))
             For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 57792), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 61084), CStr(Math.Round(PileResults.ar(h).e(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 57792), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 61084), CStr(Math.Round(PileResults.ar(h).StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
-            PileResults.ba(index_StressPoint) = SumUltimate + PileResults.av(index_StressPoint) + PileResults.bh.e(index_StressPoint)
+            PileResults.ba(index_StressPoint) = SumUltimate + PileResults.av(index_StressPoint) + PileResults.bh.StageCapacities(index_StressPoint)
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 60359))
-            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58795), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58039), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60087), "", Math.Round(SumUltimate, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.e(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.ba(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+            IO_Module.Add_ThreeParameterAdd(TextDecoder.Decode("", 61313), TextDecoder.Decode("", 58795), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 58039), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61313), TextDecoder.Decode("", 63591), "", TextDecoder.Decode("", 60580), TextDecoder.Decode("", 61032), TextDecoder.Decode("", 60087), "", Math.Round(SumUltimate, CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.av(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), Math.Round(PileResults.bh.StageCapacities(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CStr(Math.Round(PileResults.ba(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 57433))
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 62709))
             For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 60748), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 60031), CStr(Math.Round(PileResults.ar(h).f(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 60748), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 60031), CStr(Math.Round(PileResults.ar(h).StageAngles(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
             PileResults.bb(index_StressPoint) = SumAllowable2 + PileResults.au(index_StressPoint)
@@ -223,7 +223,7 @@ Partial Module PileAnalysisModule4
 
             IO_Module.Add_SimpleText(TextDecoder.Decode("", 61102))
             For h = 0 To PileProperties.HelixPlates.GetUpperBound(0)
-                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 58634), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 58868), CStr(Math.Round(PileResults.ar(h).g(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                IO_Module.Add_SimpleEqual(TextDecoder.Decode("", 58634), TextDecoder.Decode("", 61457) & CStr(h + 1) & TextDecoder.Decode("", 58868), CStr(Math.Round(PileResults.ar(h).StageLengths(index_StressPoint), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
             Next
 
             PileResults.bc(index_StressPoint) = SumUltimate2 + PileResults.av(index_StressPoint)
@@ -249,11 +249,11 @@ Partial Module PileAnalysisModule4
                 PileResults.bk(index_StressPoint) = PileResults.bj(index_StressPoint) * PhiFactorF
                 PileResults.aw(index_StressPoint) = PileResults.ay(index_StressPoint) * PhiFactorA
                 PileResults.ax(index_StressPoint) = PileResults.ay(index_StressPoint) * PhiFactorB
-                PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.ar(0).d(index_StressPoint) + PileResults.bh.d(index_StressPoint)
-                PileResults.bf(index_StressPoint) = PileResults.ax(index_StressPoint) + PileResults.bk(index_StressPoint) + PileResults.ar(psp).d(index_StressPoint)
+                PileResults.bd(index_StressPoint) = PileResults.aw(index_StressPoint) + PileResults.bi(index_StressPoint) + PileResults.ar(0).StageLoads(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
+                PileResults.bf(index_StressPoint) = PileResults.ax(index_StressPoint) + PileResults.bk(index_StressPoint) + PileResults.ar(psp).StageLoads(index_StressPoint)
                 PileResults.at(index_StressPoint) = PileResults.av(index_StressPoint) * PhiFactorA
                 PileResults.au(index_StressPoint) = PileResults.av(index_StressPoint) * PhiFactorB
-                PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.d(index_StressPoint)
+                PileResults.az(index_StressPoint) = SumAllowable + PileResults.at(index_StressPoint) + PileResults.bh.StageLoads(index_StressPoint)
                 PileResults.bb(index_StressPoint) = SumAllowable + PileResults.au(index_StressPoint)
             End If
 

@@ -299,7 +299,7 @@ Partial Friend Module PileAnalysisModule4
                 Dim aj As Double
                 Dim bc As Double
                 For l As Integer = GetInt(1) To ps_.ar.GetUpperBound(GetInt(1)) Step GetInt(0)
-                    bi = Sqrt(Pow((ps_.ar(l).X - z.XCoord(GetInt(1))), GetDouble(11)) + Pow((ps_.ar(l).Y - z.YCoord(GetInt(1))), GetDouble(11)) + Pow((ps_.ar(l).Z - z.ZCoord(GetInt(1))), GetDouble(11)))
+                    bi = Sqrt(Pow((ps_.ar(l).PositionX - z.XCoord(GetInt(1))), GetDouble(11)) + Pow((ps_.ar(l).PositionY - z.YCoord(GetInt(1))), GetDouble(11)) + Pow((ps_.ar(l).TopElevation - z.ZCoord(GetInt(1))), GetDouble(11)))
                     If zo >= GetInt(3) Then
                         For k As Integer = GetInt(3) To zo Step GetInt(0)
                             aj = Sqrt(Pow((z.XCoord(k) - z.XCoord(GetInt(1))), GetDouble(11)) + Pow((z.YCoord(k) - z.YCoord(GetInt(1))), GetDouble(11)) + Pow((z.ZCoord(k) - z.ZCoord(GetInt(1))), GetDouble(11)))

@@ -65,20 +65,20 @@ Partial Module PileAnalysisModule4
                     For l = BinaryResources.GetInt(1) To MyPiles(mpi).Element.Results.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
 
                         If T11(mpi).IsValid = True Then
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).q(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesTop(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesBottom(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                         Else
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
-                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).q(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesTop(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                            AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.ar(l).PyResponsesBottom(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                         End If
                     Next
                 End If
 
                 ' The bh curve is scaled with the same T11 rule as the ar curves above.
                 If T11(mpi).IsValid = True Then
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.p(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.PyResponsesTop(g), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9) / T11(mpi).Values(g), BinaryResources.GetInt(1))
                 Else
-                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.p(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
+                    AdjustPYresponseByFactors(MyPiles(mpi).Element.Results.bh.PyResponsesTop(g), T11(mpi).Values(g), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
                 Dim TimorProgram As New PileAnalysisModule2.PileModel

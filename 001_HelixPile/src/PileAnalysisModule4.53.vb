@@ -60,7 +60,7 @@ Partial Module PileAnalysisModule4
 
                 Dim BearingFractionByTheMethod = 0.0
 
-                Dim pa = pileRes.bh.e(i)
+                Dim pa = pileRes.bh.StageCapacities(i)
 
                 Select Case settingsFDN0.PlugAnalysisMethod
                     Case 0
@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
 
                             Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                            Dim GssDr = pileRes.bh.e(i) / PILE_DSGN.Section.peu
+                            Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
 
                             Dim Qxm = 138.0 * Math.Exp(0.3042 * Hr)
                             Dim Qx = Math.Exp(0.3042 * Hr)
@@ -90,7 +90,7 @@ Partial Module PileAnalysisModule4
 
                             Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                            Dim GssDr = pileRes.bh.e(i) / PILE_DSGN.Section.peu
+                            Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
 
                             df = Math.Max(df, 0.5)
                             df = Math.Min(df, 0.9)
@@ -110,7 +110,7 @@ Partial Module PileAnalysisModule4
 
                         Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                        Dim GssDr = pileRes.bh.e(i) / PILE_DSGN.Section.peu
+                        Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
 
                         Dim Qzc = GssDr * dn
                         Dim Rz = GssDr * H
@@ -123,7 +123,7 @@ Partial Module PileAnalysisModule4
 
                         Dim Ro = CDbl(CalculatePlugInnerResistance(pgr, i, pn, il, R, s0, Pp, pr0, pmp0, pyou0, groupname, stpnt, piledsgn0, PILE_DSGN, settingsFDN0, pileRes, vvf))
 
-                        Dim GssDr = pileRes.bh.e(i) / PILE_DSGN.Section.peu
+                        Dim GssDr = pileRes.bh.StageCapacities(i) / PILE_DSGN.Section.peu
 
                         Dim Qzc = LuekingPlug_Nb(Hr)
                         Dim Qzp = LuekingPlug_Ns(Hr)
@@ -140,10 +140,10 @@ Partial Module PileAnalysisModule4
 
                 If BearingFractionByTheMethod >= 0 Then
 
-                    pileRes.bh.e(i) = BearingFractionByTheMethod
+                    pileRes.bh.StageCapacities(i) = BearingFractionByTheMethod
                     Dim resvdef = BearingFractionByTheMethod / pa
 
-                    pileRes.bh.d(i) = Math.Min(BearingFractionByTheMethod, pa)
+                    pileRes.bh.StageLoads(i) = Math.Min(BearingFractionByTheMethod, pa)
 
                 End If
 
@@ -317,15 +317,15 @@ Partial Module PileAnalysisModule4
 
                 Next
 
-                Dim Q0 = stp.ar(a0).g(np)
-                Dim qr = (stp.ar(a0).g(np) / stp.ar(a0).f(np))
+                Dim Q0 = stp.ar(a0).StageLengths(np)
+                Dim qr = (stp.ar(a0).StageLengths(np) / stp.ar(a0).StageAngles(np))
 
                 Dim x = UpliftResistanceMeyerhoffAdams(p0, stp.StressPoints(np), b6, np, hpnx, prjInfo, piledsgn0)
 
                 If x < Q0 Then
 
-                    stp.ar(a0).g(np) = x
-                    stp.ar(a0).f(np) = (x / qr)
+                    stp.ar(a0).StageLengths(np) = x
+                    stp.ar(a0).StageAngles(np) = (x / qr)
 
                 End If
 

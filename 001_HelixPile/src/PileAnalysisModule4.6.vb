@@ -81,8 +81,8 @@ Partial Module PileAnalysisModule4
 
                 Dim TipAnchor As Calculations.Tieback
                 SetTipPlate_StrengthsNH(U, StageIndex, d.Stages(StageIndex), TipAnchor, Pile, SoilBoring, d.Stages(StageIndex).WaterData, d.ProjectInfo.UnitSystem, SoilLayers, SoilCodes, d, FS_PB, FS_GEO, Results.PallGEO(StageIndex), d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), AnalysisSettings, Results, KDfactor)
-                Results.bh.g(StageIndex) = BinaryResources.GetDouble(8)
-                Results.bh.f(StageIndex) = BinaryResources.GetDouble(8)
+                Results.bh.StageLengths(StageIndex) = BinaryResources.GetDouble(8)
+                Results.bh.StageAngles(StageIndex) = BinaryResources.GetDouble(8)
                 Dim PointLabel As String
                 SetAllStressPointsNH(U, StageIndex, SoilBoring, D_PY, SoilLayers, SoilCodes, d, AnalysisSettings.UseSoilBonds, d.UseCustomLineMode, CBool(BinaryResources.GetInt(1)), PointLabel, Results.StressPoints(StageIndex), FS_GEO, FS_PB, Report, Pile, AnalysisSettings, Results, ByOverStress0, TotalMultiplier, CBool(BinaryResources.GetInt(1)))
 

@@ -75,8 +75,8 @@ LREFDpileInfo.BearingCapEquation = BinaryResources.GetInt(18) Then
 
                 SetTipPlate_StrengthsStoneC(p_Project, i, projSt.Stages(i), tipTieback, p_Pile, p_Boring, projSt.Stages(i).WaterData, projSt.ProjectInfo.UnitSystem, ListOfSoilLayers, codeSet, projSt, Qfront, Qf_UpperClay,
 LREFDPileResults.PallGEO(i), projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, LREFDpileInfo, LREFDPileResults, FSreduce)
-                LREFDPileResults.bh.g(i) = BinaryResources.GetDouble(8)
-                LREFDPileResults.bh.f(i) = BinaryResources.GetDouble(8)
+                LREFDPileResults.bh.StageLengths(i) = BinaryResources.GetDouble(8)
+                LREFDPileResults.bh.StageAngles(i) = BinaryResources.GetDouble(8)
                 SetAllStressPointsNH(p_Project, i, p_Boring, NplotPointY, ListOfSoilLayers, codeSet, projSt, LREFDpileInfo.UseSoilBonds, projSt.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, PulloutV,
 LREFDPileResults.StressPoints(i), Qf_UpperClay, Qfront, Output, p_Pile, LREFDpileInfo, LREFDPileResults, Reduction, Multi_VieAdwin, BinaryResources.GetInt(1) <> 0)
                 Dim Settlement_ConfiningPressure As Double = BinaryResources.GetDouble(92)
