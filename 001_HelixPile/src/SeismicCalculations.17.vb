@@ -279,4 +279,18 @@ Partial Module SeismicCalculations
         End Function
     End Class
 
+    ' Wall types of WallDesign.Wall.WallType, numbered as WallDesign.WallAxialArea handles the same sections.
+    Public Enum enuWallType
+        SoilMixing = 0
+        SheetPile = 1
+        SecantWall = 2
+        Diaphragm = 3
+        BlockOfConcrete = 4
+        CFA_Pile_End_Bearing = 5
+        CombinedSheetWall = 8
+        MyBoxSheetWall = 9
+        Timber_Palanqui = 10
+        Screw_and_Bladed_Pile = 11
+    End Enum
+
 End Module
