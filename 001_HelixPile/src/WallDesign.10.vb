@@ -33,6 +33,36 @@ Partial Module WallDesign
 
     End Sub
 
+    ''' <summary>
+    ''' Moment capacity of a steel sheet pile wall (wall.Sheet) for every element of stage stage:
+    ''' the sheet is taken as a beam (Transfer_Sheet_To_Beam, as Optimize_Sheet_Pile takes it) and
+    ''' its allowable moment under the element's axial load and moment is the one the steel checker
+    ''' gives (Mall_SteelBeam, with the design's steel code), the same in both directions; StressCheck
+    ''' is the moment over it, as CorrugatedSheet_Mcapacity sets it. The caller divides by the wall
+    ''' factor afterwards (Mcap_DIVIDE).
+    ''' </summary>
+    Public Sub SHEETWALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef support As PlateSupportData, ByRef retWall As WallAnalysis.RetainingWall)
+        Dim beam As New SteelBeamXml.SteelBeamSection
+        Dim unitSystem As Integer = design.ProjectInfo.UnitSystem
+        SheetPileTools.Transfer_Sheet_To_Beam(wall.Sheet, beam, wall.Esteel, wall.FySteel, unitSystem, wall.S)
+        Dim checker As New SteelDesignChecks.BeamChecker
+        Dim code As SteelCodes.SteelCode = SteelCodes.CodeRecords(design.MySteelCode)
+        Dim Mcap, axial, shearX, shearY As Double
+        Dim tryAgain As Boolean
+        Dim slenderElements As Integer
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Dim check As New SteelBeamXml.BeamCheckData
+            axial = 0
+            If axialLoads IsNot Nothing AndAlso ii <= axialLoads.GetUpperBound(0) Then axial = axialLoads(ii)
+            Mcap = Math.Abs(checker.Mall_SteelBeam(beam, code, check, axial, unitSystem, Math.Abs(section.Moment(ii, stage)), 0, tryAgain, slenderElements, section.MyXML(ii, stage), shearX, design.ProjectInfo, shearY, wall.Sheet))
+            section.CapacityPositive(ii, stage) = Mcap
+            section.CapacityNegative(ii, stage) = Mcap
+            If Mcap > 0 Then section.StressCheck(ii, stage) = Math.Abs(section.Moment(ii, stage)) / Mcap
+            section.StressCheckM(ii, stage) = section.StressCheck(ii, stage)
+        Next
+    End Sub
+
     Public Sub Update_WallCapacity_V(ByRef wall As Wall, ByRef Vallow() As Double, ByVal stage As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByVal wallIndex As Integer, ByRef applyFactor As Boolean, ByVal factor As Double, ByRef codeIndex As Integer, ByRef section As WallAnalysis3.WallSection, ByRef skipDesign As Boolean, ByRef project As CountryLookup.ProjectModel, ByRef solver As WallAnalysis.WallSolver)
         Dim checkStrut As Boolean
         Dim minSpacing As Double
