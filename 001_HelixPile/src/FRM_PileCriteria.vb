@@ -290,6 +290,44 @@ Public Class FRM_PileCriteria
     End Sub
 #End Region
 
+#Region "Criterion Selection and Flags"
+    Private Sub LST_SelectedIndexChanged(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        If ps Is Nothing OrElse i < 0 OrElse i > ps.GetUpperBound(0) Then Exit Sub
+        UpdatePS(ps(i))
+    End Sub
+
+    Private Sub CHK_Visible_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).IsVisible = VisibleCheckBox.Checked
+    End Sub
+
+    Private Sub CHK_Active_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).IsActive = ActiveCheckBox.Checked
+    End Sub
+
+    Private Sub CHK_DetermineLoad_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).DetermineLoad = DetermineLoadCheckBox.Checked
+    End Sub
+
+    Private Sub CHK_Ultimate_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).IsUltimateCriterion = UltimateCheckBox.Checked
+    End Sub
+
+    Private Sub CBX_Dplate_Type_SelectedValue(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).DplateType = DplateTypeComboBox.SelectedIndex
+    End Sub
+
+    Private Sub CHK_HasMaxNetSettlement_Click(ByVal a As System.Object, ByVal b As System.EventArgs)
+        Dim i As Integer = PileListBox.SelectedIndex
+        ps(i).HasMaxNetSettlement = HasMaxNetCheckBox.Checked
+    End Sub
+#End Region
+
 #Region "Slope Criterion"
     Private Sub CHK_UseSlope_CheckedChanged(ByVal a As System.Object, ByVal b As System.EventArgs) Handles UseSlopeCheckBox.CheckedChanged
         SlopePanel.Visible = UseSlopeCheckBox.Checked

@@ -2,6 +2,19 @@ Option Compare Text
 
 Partial Module SoilCodeDefaults
 
+    ' Case index of SetCanadianCSA_S6_19_CaseFactors (cases 0 to 9), in the order the CSA S6-19
+    ' cases are listed ("ULS 1" to "ULS 3", then "ULS-special A" to "E"; B takes 5).
+    Private Enum DefaultFSbooleanParamsCode
+        ULS = 0
+        ULS_RESISTANCES_ULS_OTHERS_SLS_TRANSIENT_LOADS = 1
+        ULS_RESISTANCES_SLS_OTHERS_ULS_TRANSIENT_LOADS = 2
+        ULS_OTHERS_SLS_TRANSIENT_LOADS_ULS_RESISTANCES = 3
+        ULS_SPECIAL_CASE_A = 4
+        ULS_SPECIAL_CASE_C = 6
+        ULS_SPECIAL_CASE_D = 7
+        ULS_SPECIAL_CASE_E = 8
+    End Enum
+
 
 #Region "Codes"
 
