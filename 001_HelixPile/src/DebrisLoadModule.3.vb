@@ -129,8 +129,8 @@ Partial Friend Module DebrisLoadModule
             End If
             '---------------FLOOD IN UNIT LOAD---------------------
             For ii As Integer = 0 To SplitIndex
-                OutputPileStructure.StressPoints(stage_index).Floodxs(ii) = BinaryResources.GetDouble(8)
-                OutputPileStructure.StressPoints(stage_index).Floodys(ii) = BinaryResources.GetDouble(8)
+                OutputPileStructure.StressPoints(stage_index).ar(ii) = BinaryResources.GetDouble(8)
+                OutputPileStructure.StressPoints(stage_index).[as](ii) = BinaryResources.GetDouble(8)
             Next
             If IsDistributedLoad = True Then
                 Call render.Add_SimpleText("FLOOD Dynamic GF incorporated to total load")
@@ -140,8 +140,8 @@ Partial Friend Module DebrisLoadModule
                 Call render.Add_SimpleText(TextDecoder.Decode("", 62271))
                 For ii As Integer = 0 To SplitIndex
                     If (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile) Then
-                        OutputPileStructure.StressPoints(stage_index).Floodxa(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
-                        OutputPileStructure.StressPoints(stage_index).Floodya(ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).ap(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).aq(ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
                     End If
                 Next
             Else
@@ -152,8 +152,8 @@ Partial Friend Module DebrisLoadModule
                 Call render.Add_SimpleText(TextDecoder.Decode("", 62271))
                 For ii As Integer = 0 To SplitIndex
                     If (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) <= Elevation_waterSurface) And (OutputPileStructure.StressPoints(stage_index).ZCoord(ii) >= Elevation_TopPile) Then
-                        OutputPileStructure.StressPoints(stage_index).Floodxs(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
-                        OutputPileStructure.StressPoints(stage_index).Floodys(ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).ar(ii) += (OutputPileStructure.StressPoints(stage_index).m(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Cos(FloodAngle)
+                        OutputPileStructure.StressPoints(stage_index).[as](ii) += (OutputPileStructure.StressPoints(stage_index).n(ii) * FloodPressureAtDepth(ii) * Factor_FloodWall + pressureDragExtra(ii) * Factor_Debris) * Sin(FloodAngle)
                     End If
                 Next
             End If

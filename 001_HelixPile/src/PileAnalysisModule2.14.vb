@@ -317,7 +317,7 @@ Partial Module PileAnalysisModule2
                 point.PYpileRES3D(idx).ShearYYBottom = wUpper * point.PYpileRES(upper).ShearYYBottom + wLower * point.PYpileRES(lower).ShearYYBottom
                 point.PYpileRES3D(idx).ShearYYTop = wUpper * point.PYpileRES(upper).ShearYYTop + wLower * point.PYpileRES(lower).ShearYYTop
                 point.PYpileRES3D(idx).Paxial = wUpper * point.PYpileRES(upper).Paxial + wLower * point.PYpileRES(lower).Paxial
-                point.PYpileRES3D(idx).AxialStress = wUpper * point.PYpileRES(upper).AxialStress + wLower * point.PYpileRES(lower).AxialStress
+                point.PYpileRES3D(idx).AxialLoad = wUpper * point.PYpileRES(upper).AxialLoad + wLower * point.PYpileRES(lower).AxialLoad
 
                 point.Precision = Math.Max(point.Precision, Math.Abs(point.PYpileRES3D(idx).MTOP_XX))
                 point.PrecisionY = Math.Max(point.PrecisionY, Math.Abs(point.PYpileRES3D(idx).MomentYYTop))
@@ -352,7 +352,7 @@ Partial Module PileAnalysisModule2
                 target.PYpileRES(CInt(pos)).ShearYYBottom = wUpper * source.PYpileRES(upper).ShearYYBottom + wLower * source.PYpileRES(lower).ShearYYBottom
                 target.PYpileRES(CInt(pos)).ShearYYTop = wUpper * source.PYpileRES(upper).ShearYYTop + wLower * source.PYpileRES(lower).ShearYYTop
                 target.PYpileRES(CInt(pos)).Paxial = wUpper * source.PYpileRES(upper).Paxial + wLower * source.PYpileRES(lower).Paxial
-                target.PYpileRES(CInt(pos)).AxialStress = wUpper * source.PYpileRES(upper).AxialStress + wLower * source.PYpileRES(lower).AxialStress
+                target.PYpileRES(CInt(pos)).AxialLoad = wUpper * source.PYpileRES(upper).AxialLoad + wLower * source.PYpileRES(lower).AxialLoad
 
                 target.Precision = Math.Max(target.Precision, Math.Abs(target.PYpileRES(CInt(pos)).MTOP_XX))
                 target.PrecisionY = Math.Max(target.PrecisionY, Math.Abs(target.PYpileRES(CInt(pos)).MomentYYTop))

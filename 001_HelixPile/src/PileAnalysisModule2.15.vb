@@ -35,7 +35,7 @@ Partial Module PileAnalysisModule2
                 pnt.PYpileRES3D(i).ShearYYBottom = pj * pnt.PYpileRES(JUP).ShearYYBottom + plj * pnt.PYpileRES(jdown).ShearYYBottom
                 pnt.PYpileRES3D(i).ShearYYTop = pj * pnt.PYpileRES(JUP).ShearYYTop + plj * pnt.PYpileRES(jdown).ShearYYTop
                 pnt.PYpileRES3D(i).Paxial = pj * pnt.PYpileRES(JUP).Paxial + plj * pnt.PYpileRES(jdown).Paxial
-                pnt.PYpileRES3D(i).Rotation = pj * pnt.PYpileRES(JUP).Rotation + plj * pnt.PYpileRES(jdown).Rotation
+                pnt.PYpileRES3D(i).AxialLoad = pj * pnt.PYpileRES(JUP).AxialLoad + plj * pnt.PYpileRES(jdown).AxialLoad
                 'envelope
                 pnt.Precision = Math.Max(pnt.Precision, Math.Abs(pnt.PYpileRES3D(i).MTOP_XX))
                 pnt.PrecisionY = Math.Max(pnt.PrecisionY, Math.Abs(pnt.PYpileRES3D(i).MomentYYTop))
@@ -62,8 +62,8 @@ Partial Module PileAnalysisModule2
                 Dim index = CInt(i * (pnt.PYpileRES.GetUpperBound(0)) / (n - 1))
                 pnt.PYpileRES3D(i).McapXX = pnt.PYpileRES(index).McapXX
                 pnt.PYpileRES3D(i).McapYY = pnt.PYpileRES(index).McapYY
-                pnt.PYpileRES3D(i).Mumax = pnt.PYpileRES(index).Mumax
-                pnt.PYpileRES3D(i).mlmax = pnt.PYpileRES(index).mlmax
+                pnt.PYpileRES3D(i).Vcap = pnt.PYpileRES(index).Vcap
+                pnt.PYpileRES3D(i).MinorAxisShearCap = pnt.PYpileRES(index).MinorAxisShearCap
             Next i
 
 

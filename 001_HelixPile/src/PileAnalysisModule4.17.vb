@@ -82,10 +82,10 @@ Partial Module PileAnalysisModule4
                 ' if the layer has standard penetration test data
                 ' and SPT information has been used to estimate peak friction
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method)
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.PointValue14(kl), Stratigraphy.w(kl), ProjectSettings.Shaft_Friction_Method)
                     Stratigraphy.FrictionResistance(kl) = Frictions(kl)
                     Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
-                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SoilLayers(kl), Stratigraphy.MaterialGrades(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.c(kl))
+                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Stratigraphy.SoilLayers(kl), Stratigraphy.w(kl), WaterTable.ProjectInfo, EffectiveStresses, Stratigraphy.c(kl))
                 End If
 
 
@@ -191,7 +191,7 @@ Partial Module PileAnalysisModule4
                 ' and SPT information has been used to estimate peak friction
 
                 If ReadDatFile > 0 Then
-                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.FrictionInputs(kl), Stratigraphy.MaterialGrades(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.DcpIndices(kl))
+                    Frictions(kl) = ThisExcavation.SetFrictionAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, ReadDatFile, False, CountryLookup.GeneralInfo(), Stratigraphy.MyXML(kl), Stratigraphy.SptN60(kl), Stratigraphy.PointValue14(kl), Stratigraphy.w(kl), ProjectSettings.Shaft_Friction_Method, Stratigraphy.PointValue15(kl))
                     Stratigraphy.FrictionResistance(kl) = Frictions(kl)
                     Stratigraphy.SoilLayers(kl).FrictionAngle = Frictions(kl)
                 End If
@@ -199,7 +199,7 @@ Partial Module PileAnalysisModule4
                 ' if undrained shear strength is estimated from the Standard Penetration Test
                 ' you can estimate undrained shear strength of clay layers
                 If Stratigraphy.SoilLayers(kl).SoilType = BinaryResources.GetInt(0) AndAlso ProjectSettings.Soil_EstimateSu_FromSPT AndAlso Stratigraphy.SoilLayers(kl).FrictionAngle = BinaryResources.GetDouble(8) Then
-                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.DcpIndices(kl))
+                    Stratigraphy.SoilLayers(kl).Cohesion = ThisExcavation.SetUndrainedStrengthAtElevation(Top_Z_minus_ZL, Stratigraphy.SoilLayers(kl), TestLayer.StressPoints(StageID).SVeff(kl), EffectiveStresses, Stratigraphy.MyXML(kl), Stratigraphy.PointValue15(kl))
                     Stratigraphy.c(kl) = Stratigraphy.SoilLayers(kl).Cohesion
                 End If
 

@@ -193,7 +193,7 @@ Partial Module PileAnalysisModule4
                         End If
                     End If
                 Next
-                If points.FinLength(Math.Max(iLfix - BinaryResources.GetInt(0), BinaryResources.GetInt(1))) > BinaryResources.GetDouble(8) Then
+                If points.j(Math.Max(iLfix - BinaryResources.GetInt(0), BinaryResources.GetInt(1))) > BinaryResources.GetDouble(8) Then
                     GeoNH_Top_Foot2 = CDbl(GetPerimeterForDfinsNH(GeoNH_Top_Foot2, lStarts, lConfigs, design.ProjectInfo, points, Math.Max(iLfix - BinaryResources.GetInt(0), BinaryResources.GetInt(1))))
                 End If
                 For t = iLfix + BinaryResources.GetInt(0) To points.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -213,7 +213,7 @@ Partial Module PileAnalysisModule4
                         GeoNH_bot = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).b(rk, pile.Sections(rabins).PreviousSection, False) * design.ProjectInfo.Span
                         GeoNH_bot_Foot2 = CountryLookup.NonHelicalSections(pile.Sections(rabins).NonHelicalIndex).c(rk, pile.Sections(rabins).PreviousSection, False) * design.ProjectInfo.Span
                     End If
-                    If points.FinLength(t) > BinaryResources.GetDouble(8) Then
+                    If points.j(t) > BinaryResources.GetDouble(8) Then
                         GeoNH_bot_Foot2 = CDbl(GetPerimeterForDfinsNH(GeoNH_bot_Foot2, lStarts, lConfigs, design.ProjectInfo, points, t))
                     End If
                     points.PileEccentricityRatio(t) = GeoNH_bot_Foot2

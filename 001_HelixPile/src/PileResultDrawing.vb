@@ -52,7 +52,7 @@ Module PileResultDrawing
             Dim PileRed(nLayers) As Double
             For i = 0 To nLayers
 
-                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).Reaction
+                PileRed(i) = PileResult.Results.StressPoints(stage_i).PYpileRES(i).SoilReactionX
 
             Next
 
@@ -228,8 +228,8 @@ Module PileResultDrawing
             Dim Qs(nLayers), Qs2(nLayers) As Double
             For i = 0 To nLayers
 
-                Qs(i) = PileResult.Results.StressPoints(stage_i).SideShearValues(i)
-                Qs2(i) = PileResult.Results.StressPoints(stage_i).SideShearValues(i)
+                Qs(i) = PileResult.Results.StressPoints(stage_i).d(i)
+                Qs2(i) = PileResult.Results.StressPoints(stage_i).d(i)
 
             Next
 
@@ -247,7 +247,7 @@ Module PileResultDrawing
             Dim Uwave(nLayers) As Double
             For i = 0 To nLayers
 
-                Uwave(i) = PileResult.Results.StressPoints(stage_i).Uwave(i)
+                Uwave(i) = PileResult.Results.StressPoints(stage_i).ap(i)
 
             Next
 
@@ -265,7 +265,7 @@ Module PileResultDrawing
             Dim Uflow(nLayers) As Double
             For i = 0 To nLayers
 
-                Uflow(i) = PileResult.Results.StressPoints(stage_i).Uflow(i)
+                Uflow(i) = PileResult.Results.StressPoints(stage_i).ar(i)
 
             Next
 
