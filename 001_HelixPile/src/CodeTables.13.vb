@@ -82,7 +82,7 @@ Partial Module CodeTables
                 j = 1
                 CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 2
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSettlement(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.v(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 3
                 CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
@@ -92,13 +92,13 @@ Partial Module CodeTables
                         CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 5
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 6
                         CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
@@ -186,7 +186,7 @@ Partial Module CodeTables
                 CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 j = 4
-                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallDeformation(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.u(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 5
                 CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If MaxCap = True Then
@@ -195,13 +195,13 @@ Partial Module CodeTables
                         CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 8
                         CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 9
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
@@ -290,7 +290,7 @@ Partial Module CodeTables
             End If
 
             j = 4
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallDeformation(MaxLt), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.u(MaxLt), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
             j = 5
             CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
@@ -299,10 +299,10 @@ Partial Module CodeTables
             CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StressCheckMax, 3)
 
             j = j + 1
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Rotation, 3)
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.CriticalStructural, 3)
 
             j = j + 1
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.NeckDisplacement, 3)
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.CriticalCompression, 3)
 
         End Sub
 
