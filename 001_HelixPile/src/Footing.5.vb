@@ -137,20 +137,20 @@ Partial Module FootingModule
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
                 returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                If Math.Abs(Me.Piles(i).Element.Results.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.Results.Mxx(CurrentStage)) Then
+                If Math.Abs(Me.Piles(i).Element.Results.Fx(CurrentStage)) >= Math.Abs(Me.Piles(i).Element.Results.Deflection(CurrentStage)) Then
                     returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Fx(CurrentStage), ProjInfo.Style))
                 Else
-                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Mxx(CurrentStage), ProjInfo.Style))
+                    returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.Deflection(CurrentStage), ProjInfo.Style))
 
                 End If
 
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).Area, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).Ap, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).Core, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).Bulb, ProjInfo.Style))
-                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DZ, ProjInfo.Alignment))
-                returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DX, ProjInfo.Alignment))
-                returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StageResults(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DY, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).ShearBottom, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).ShearYYBottom, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).Precision, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PrecisionY, ProjInfo.Style))
+                returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DZ, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(18), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DX, ProjInfo.Alignment))
+                returnarray(BinaryResources.GetInt(19), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.StressPoints(CurrentStage).PYpileRES(BinaryResources.GetInt(1)).DY, ProjInfo.Alignment))
             Next
             Return returnarray
         End Function

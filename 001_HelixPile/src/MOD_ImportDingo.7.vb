@@ -188,7 +188,7 @@ Partial Module MOD_ImportDingo
                 Dim myCPT As New CptAnalysis.CptSounding(2)
                 myCPT.Name = locationName
                 myCPT.WaterDepth = 0
-                myCPT.nKT = 15
+                myCPT.BearingCapacityFactor = 15
 
                 ' Sort points by depth
                 Dim sortedPoints = (From p In group
@@ -231,27 +231,27 @@ Partial Module MOD_ImportDingo
                     myCPT.LogPoints(i).Correlations = New CptAnalysis.CptSample
 
                     ' Map  CPT values
-                    If point.QcValue.HasValue Then myCPT.LogPoints(i).Correlations.qc = point.QcValue.Value
-                    myCPT.LogPoints(i).Correlations.fs = If(point.FsValue.HasValue, point.FsValue.Value, 0)
+                    If point.QcValue.HasValue Then myCPT.LogPoints(i).Correlations.ConeResistance = point.QcValue.Value
+                    myCPT.LogPoints(i).Correlations.SleeveFriction = If(point.FsValue.HasValue, point.FsValue.Value, 0)
                     myCPT.LogPoints(i).Correlations.qt = If(point.QtValue.HasValue, point.QtValue.Value, 0)
-                    myCPT.LogPoints(i).Correlations.u2 = If(point.U2Value.HasValue, point.U2Value.Value, 0)
+                    myCPT.LogPoints(i).Correlations.PoreWaterPressure = If(point.U2Value.HasValue, point.U2Value.Value, 0)
                     ' Pore pressure falls back from u2 to u0, then u1, else zero.
                     If Not point.U2Value.HasValue Then
                         If point.U0Value.HasValue Then
-                            myCPT.LogPoints(i).Correlations.u2 = point.U0Value.Value
+                            myCPT.LogPoints(i).Correlations.PoreWaterPressure = point.U0Value.Value
                         ElseIf point.U1Value.HasValue Then
-                            myCPT.LogPoints(i).Correlations.u2 = point.U1Value.Value
+                            myCPT.LogPoints(i).Correlations.PoreWaterPressure = point.U1Value.Value
                         End If
                     End If
 
 
                     ' Handle qc calculation
                     If point.QcValue.HasValue Then
-                        myCPT.LogPoints(i).Correlations.qc = point.QcValue.Value
+                        myCPT.LogPoints(i).Correlations.ConeResistance = point.QcValue.Value
                     Else
                         ' Reached only for points that passed the filter with qt from the file, so
                         ' qc is derived from the file qt and the u2 chosen above.
-                        myCPT.LogPoints(i).Correlations.qc = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.LogPoints(i).Correlations.qt, myCPT.LogPoints(i).Correlations.u2, 0.775)
+                        myCPT.LogPoints(i).Correlations.ConeResistance = CptAnalysis.SoilLayer2.Calculate_qc(myCPT.LogPoints(i).Correlations.qt, myCPT.LogPoints(i).Correlations.PoreWaterPressure, 0.775)
                     End If
 
                     ' Set depth
@@ -270,18 +270,18 @@ Partial Module MOD_ImportDingo
 
                     ' Handle friction ratio (Rf)
                     If point.RfValue.HasValue Then
-                        myCPT.LogPoints(i).Correlations.Rf = point.RfValue.Value
-                    ElseIf myCPT.LogPoints(i).Correlations.qc > 0 Then
+                        myCPT.LogPoints(i).Correlations.FrictionRatio = point.RfValue.Value
+                    ElseIf myCPT.LogPoints(i).Correlations.ConeResistance > 0 Then
                         ' Friction ratio in percent; example fs 0.05 and qc 5 give 1. With qc of
                         ' zero or less Rf is not set here.
-                        myCPT.LogPoints(i).Correlations.Rf = (myCPT.LogPoints(i).Correlations.fs / myCPT.LogPoints(i).Correlations.qc) * 100
+                        myCPT.LogPoints(i).Correlations.FrictionRatio = (myCPT.LogPoints(i).Correlations.SleeveFriction / myCPT.LogPoints(i).Correlations.ConeResistance) * 100
                     End If
 
                     ' Handle qt calculation if needed
                     If Not point.QtValue.HasValue Then
                         ' Reached only when qc came from the file, so qt is derived from the
                         ' converted qc and u2.
-                        myCPT.LogPoints(i).Correlations.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.LogPoints(i).Correlations.qc, myCPT.LogPoints(i).Correlations.u2, 0.775)
+                        myCPT.LogPoints(i).Correlations.qt = CptAnalysis.SoilLayer2.Calculate_qt(myCPT.LogPoints(i).Correlations.ConeResistance, myCPT.LogPoints(i).Correlations.PoreWaterPressure, 0.775)
                     End If
 
                     ' Process the data point to calculate soil properties

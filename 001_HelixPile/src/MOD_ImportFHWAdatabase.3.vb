@@ -699,7 +699,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' GroupBy never yields an empty group, so the upper bound Count - 1 is at least 0.
                 logEntry.LogPoints = New CptAnalysis.SoilLayer2(cptPoints.Count - 1) {}
-                logEntry.nKT = 15.0  ' Default cone factor
+                logEntry.BearingCapacityFactor = 15.0  ' Default cone factor
 
                 Dim prevDepth As Double = 0.0
                 Dim iMaxLastPoint As Integer = cptPoints.Count - 1
@@ -770,15 +770,15 @@ Partial Module MOD_ImportFHWAdatabase
 
                         If PP IsNot Nothing Then
                             ' The stress divisor is applied on top of the converter's result.
-                            logEntry.LogPoints(i).Correlations.u2 = PP.Value / stressConversionMultiplier
+                            logEntry.LogPoints(i).Correlations.PoreWaterPressure = PP.Value / stressConversionMultiplier
                         Else
                             ' Conversion failed - use unit detection
                             If cptPoints(i).PorePressure > 1000 Then
                                 ' Likely Pa units -> convert to kPa
-                                logEntry.LogPoints(i).Correlations.u2 = cptPoints(i).PorePressure.Value / 1000.0
+                                logEntry.LogPoints(i).Correlations.PoreWaterPressure = cptPoints(i).PorePressure.Value / 1000.0
                             Else
                                 ' Already likely in kPa
-                                logEntry.LogPoints(i).Correlations.u2 = cptPoints(i).PorePressure.Value
+                                logEntry.LogPoints(i).Correlations.PoreWaterPressure = cptPoints(i).PorePressure.Value
                             End If
                         End If
 
@@ -789,10 +789,10 @@ Partial Module MOD_ImportFHWAdatabase
                             ' Hydrostatic pressure uses 10 kN/m³. For example, a depth of 8 m with
                             ' the water table at 3 m gives 50 kPa. At or above the water table, u2
                             ' is 0.
-                            logEntry.LogPoints(i).Correlations.u2 = water_unit_weight * (iDepth - groundwaterDepth)
-                            Console.WriteLine($"Calculated u2 = {logEntry.LogPoints(i).Correlations.u2:F1} kPa at depth {iDepth:F1}m (GWT at {groundwaterDepth:F1}m)")
+                            logEntry.LogPoints(i).Correlations.PoreWaterPressure = water_unit_weight * (iDepth - groundwaterDepth)
+                            Console.WriteLine($"Calculated u2 = {logEntry.LogPoints(i).Correlations.PoreWaterPressure:F1} kPa at depth {iDepth:F1}m (GWT at {groundwaterDepth:F1}m)")
                         Else
-                            logEntry.LogPoints(i).Correlations.u2 = 0.0
+                            logEntry.LogPoints(i).Correlations.PoreWaterPressure = 0.0
                         End If
                     End If
 
@@ -800,7 +800,7 @@ Partial Module MOD_ImportFHWAdatabase
                     Dim qt As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(cptPoints(i).ConeResistance, "tbl_ExplorationCPT", "dbl_UncorrectedTipResistance")
 
                     If qt IsNot Nothing Then
-                        logEntry.LogPoints(i).Correlations.qc = qt.Value / stressConversionMultiplier
+                        logEntry.LogPoints(i).Correlations.ConeResistance = qt.Value / stressConversionMultiplier
                     Else
                         If cptPoints(i).CorrectedQT IsNot Nothing Then
                             Dim qc_corr As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(cptPoints(i).CorrectedQT, "tbl_ExplorationCPT", "dbl_qtCorrectedConeTipResistance")
@@ -808,12 +808,12 @@ Partial Module MOD_ImportFHWAdatabase
                             ' example, qt 5000 with u2 100 gives qc 4980. This line needs the
                             ' corrected tip conversion to return a value.
                             logEntry.LogPoints(i).Correlations.qt = qc_corr.Value / stressConversionMultiplier
-                            logEntry.LogPoints(i).Correlations.qc = logEntry.LogPoints(i).Correlations.qt - 0.2 * logEntry.LogPoints(i).Correlations.u2
+                            logEntry.LogPoints(i).Correlations.ConeResistance = logEntry.LogPoints(i).Correlations.qt - 0.2 * logEntry.LogPoints(i).Correlations.PoreWaterPressure
                         Else
-                            logEntry.LogPoints(i).Correlations.qc = 0.0
+                            logEntry.LogPoints(i).Correlations.ConeResistance = 0.0
                             ' Without any converted tip value, only raw values above 100000 are
                             ' kept (divided by 1000). Anything else leaves qc at 0.
-                            If cptPoints(i).ConeResistance > 100000 Then logEntry.LogPoints(i).Correlations.qc = cptPoints(i).ConeResistance.Value / 1000.0
+                            If cptPoints(i).ConeResistance > 100000 Then logEntry.LogPoints(i).Correlations.ConeResistance = cptPoints(i).ConeResistance.Value / 1000.0
                         End If
                     End If
 
@@ -824,15 +824,15 @@ Partial Module MOD_ImportFHWAdatabase
                     ' whole log, not just this point.
                     Dim fs As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(cptPoints(i).SleeveFriction, "tbl_ExplorationCPT", "dbl_SleeveFriction")
                     If fs IsNot Nothing Then
-                        logEntry.LogPoints(i).Correlations.fs = fs.Value / stressConversionMultiplier
+                        logEntry.LogPoints(i).Correlations.SleeveFriction = fs.Value / stressConversionMultiplier
                     Else
-                        logEntry.LogPoints(i).Correlations.fs = cptPoints(i).SleeveFriction / stressConversionMultiplier
+                        logEntry.LogPoints(i).Correlations.SleeveFriction = cptPoints(i).SleeveFriction / stressConversionMultiplier
                     End If
 
                     ' ===== FRICTION RATIO (Usually Dimensionless Ratio) =====
                     If cptPoints(i).FrictionRatio IsNot Nothing Then
                         ' Rf is copied without scaling.
-                        logEntry.LogPoints(i).Correlations.Rf = cptPoints(i).FrictionRatio  ' Usually in %, keep as percentage
+                        logEntry.LogPoints(i).Correlations.FrictionRatio = cptPoints(i).FrictionRatio  ' Usually in %, keep as percentage
                     End If
 
                     ' =====  Process Data Point

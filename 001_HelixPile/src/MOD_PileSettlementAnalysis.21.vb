@@ -309,7 +309,7 @@ Partial Module MOD_PileSettlementAnalysis
                             For SelectedIndex As Integer = TopEsamiFelliniusQsIndex To BottomEsamiFelliniusQsIndex
                                 CurrentIndex = CurrentIndex + 1
                                 qc(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).Correlations.qt
-                                fsSide(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).Correlations.fs
+                                fsSide(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).Correlations.SleeveFriction
                                 If HA.Soil_EstimateE_FromSPT = True Then
                                     EsArray(CurrentIndex) = CPTrec.LogPoints(SelectedIndex).MeanEs
                                 End If
@@ -421,7 +421,7 @@ Partial Module MOD_PileSettlementAnalysis
                             CPTrec.Findaverage_qt(AboveDepth, CPT_Tip_Elevation, QaboveAverage)
                             ' Sleeve friction is read at the single sample at the tip, not
                             ' averaged.
-                            Dim fsSelect As Double = CPTrec.LogPoints(Tip_CPT_Index).Correlations.fs
+                            Dim fsSelect As Double = CPTrec.LogPoints(Tip_CPT_Index).Correlations.SleeveFriction
                             Dim UndrainedSoil As Boolean = False
                             Dim qos_su As Double = 0
                             ' A positive mean undrained strength at the tip sample switches
