@@ -267,7 +267,7 @@ Friend Partial Module CodeTables
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).FR, 2)
+                Table(5, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).FrictionAngle, 2)
                 Table(6, n1) = System.Math.Round(Analysis.ar(i).StageSoilLayers(StageIndex).Cohesion, 3)
                 Table(7, n1) = System.Math.Round(Analysis.ar(i).StageStresses(StageIndex), 3)
                 Table(8, n1) = System.Math.Round(Analysis.ar(i).StageAreas(StageIndex), 3)
@@ -286,7 +286,7 @@ Friend Partial Module CodeTables
                 Else
                     Table(4, n1) = GeometryHelpers.awux
                 End If
-                Table(5, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).FR, 2)
+                Table(5, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).FrictionAngle, 2)
                 Table(6, n1) = System.Math.Round(Analysis.bh.StageSoilLayers(StageIndex).Cohesion, 3)
                 Table(7, n1) = System.Math.Round(Analysis.bh.StageStresses(StageIndex), 3)
                 Table(8, n1) = System.Math.Round(Analysis.bh.StageAreas(StageIndex), 3)

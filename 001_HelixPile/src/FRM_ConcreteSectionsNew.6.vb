@@ -554,4 +554,26 @@ Partial Public Class FRM_ConcreteSectionsNew
     End Sub
 
 
+    ' ConcreteSection.Type: 0 square (flange width = web thickness) and 4 circle (height from the radius box), as the form reads and writes them;
+    ' the other kinds have no number in the files and follow in the order the form first names them.
+    Private Enum SectionType
+        Square = 0
+        Steel = 1
+        Timber = 2
+        SteelGrouted = 3
+        circle = 4
+        Tapered_Concrete = 5
+        HelicalPrestress = 6
+    End Enum
+    ' Prestress.PrestressType and PrestressLayoutComboBox.SelectedIndex, in the order the form lists them.
+    Private Enum PrestressType
+        NoPrestress = 0
+        PostTension = 1
+        PreTension = 2
+    End Enum
+    Private Enum PrestressBarLayout
+        Regular = 0
+        VerticalX = 1
+        Custom = 2
+    End Enum
 End Class

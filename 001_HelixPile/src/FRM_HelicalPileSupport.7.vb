@@ -448,4 +448,10 @@ Partial Public Class FRM_HelicalPileSupport
         End Select
 
     End Sub
+    ' The pile kinds of SectionComboBox, by its index (0 helical, 1 pile, 2 stone column, as the form's load selects them).
+    Private Enum PileType
+        Helical_Anchor = 0
+        TOWER = 1
+        SecantPile = 2
+    End Enum
 End Class

@@ -213,10 +213,10 @@ Partial Module PileAnalysisModule4
                 shaftTorque += segment
             Next
             ' FR is held in degrees and must be converted before Math.Tan.
-            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.bh.StageSoilLayers(stageIndex).FR)
+            Dim frictionAngle As Double = GeometryHelpers.ToRadians(analysis.bh.StageSoilLayers(stageIndex).FrictionAngle)
             ' Every cohesion term in this method is scaled by Offset, so a new cohesion term needs
             ' the same scaling to stay in consistent units.
-            Dim cohesion As Double = analysis.bh.StageSoilLayers(stageIndex).c * section.ProjectInfo.Offset
+            Dim cohesion As Double = analysis.bh.StageSoilLayers(stageIndex).Cohesion * section.ProjectInfo.Offset
             Dim shaftDiameter As Double = anchor.PipeDiameter * scale
 
             Dim endArea As Double = BinaryResources.GetDouble(12) * shaftDiameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
@@ -241,8 +241,8 @@ Partial Module PileAnalysisModule4
             For helix = BinaryResources.GetInt(1) To analysis.ar.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                 ' The annulus uses the helix diameter scaled by Span, the same scaling as
                 ' shaftDiameter, so the shaft area is subtracted in matching units.
-                helixCohesion = section.ProjectInfo.Offset * analysis.ar(helix).StageSoilLayers(stageIndex).c * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
-                helixFriction = analysis.ar(helix).StageAreas(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.ar(helix).StageSoilLayers(stageIndex).FR) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
+                helixCohesion = section.ProjectInfo.Offset * analysis.ar(helix).StageSoilLayers(stageIndex).Cohesion * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(92)
+                helixFriction = analysis.ar(helix).StageAreas(stageIndex) * helixFactor * (Math.Tan(GeometryHelpers.ToRadians(analysis.ar(helix).StageSoilLayers(stageIndex).FrictionAngle) * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43)) * ((analysis.ar(helix).Depth * scale) ^ BinaryResources.GetDouble(43) - shaftDiameter ^ BinaryResources.GetDouble(43))) / BinaryResources.GetDouble(92)
                 cohesionSum += helixCohesion
                 frictionSum += helixFriction
             Next
@@ -260,18 +260,18 @@ Partial Module PileAnalysisModule4
             Dim plateCohesion As Double
             ' Plate cohesion stays 0 unless cohesion exceeds the threshold. Plate friction has its
             ' own test, so soil with both cohesion and friction contributes both terms.
-            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c > BinaryResources.GetDouble(8) Then
-                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c * section.ProjectInfo.Offset / referenceStress
+            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion > BinaryResources.GetDouble(8) Then
+                Dim cohesionFactor As Double = BinaryResources.GetDouble(9) + analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion * section.ProjectInfo.Offset / referenceStress
 
-                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).c * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
+                plateCohesion = BinaryResources.GetDouble(304) * cohesionFactor * bearingFactor * adhesionFactor * section.ProjectInfo.Offset * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).Cohesion * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
             End If
 
             'USE NEXT IF SOIL TYPE SAND OR SILT
             Dim plateFriction As Double
-            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR > BinaryResources.GetDouble(8) Then
-                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR
+            If analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle > BinaryResources.GetDouble(8) Then
+                Dim frictionFactor As Double = BinaryResources.GetDouble(434) * analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle
 
-                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FR)) * analysis.ar(BinaryResources.GetInt(1)).StageAreas(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
+                plateFriction = BinaryResources.GetDouble(304) * frictionFactor * bearingFactor * FoundationMath.BearingCapacity.Vesic_Nq(GeometryHelpers.ToRadians(analysis.ar(BinaryResources.GetInt(1)).StageSoilLayers(stageIndex).FrictionAngle)) * analysis.ar(BinaryResources.GetInt(1)).StageAreas(stageIndex) * (helixDiameter - shaftDiameter) * (BinaryResources.GetDouble(11) * helixDiameter - shaftDiameter) * analysis.ar(BinaryResources.GetInt(1)).Thickness * scale
             End If
 
             ' All parts are already scaled by Span or Offset here, so they are summed without

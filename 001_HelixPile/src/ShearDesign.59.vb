@@ -101,18 +101,18 @@ Partial Module ShearDesign
             RectSectionSimpleCrackWidth = Nothing
             Dim crackState As Object
             Dim crackText As String
-            Select Case Lb.GeneralType
-                Case eDesignStandard.ACI
+            Select Case True
+                Case Lb.IsACI()
                     RectSectionSimpleCrackWidth = ACI_RectCrackWidth(gradeConc, lRebar, rRebar, sttUnit, Ast, d, ooPsi, θ, 0.47)
-                Case eDesignStandard.CSA
+                Case Lb.IsCSA()
                     Dim fcr = CalculateCsaTensileStrength(lRebar.CompressiveStrength, sttUnit)
                     RectSectionSimpleCrackWidth = ACI_RectCrackWidth(gradeConc, lRebar, rRebar, sttUnit, Ast, d, ooPsi, θ, fcr)
-                Case eDesignStandard.EC2
+                Case Lb.IsEC2()
                     Dim srm = RECT_Simple_RebarStress(gradeConc, lRebar, rRebar, sttUnit, Ast, d, ooPsi, θ) / (rRebar.BaseStrength * sttUnit.Ratio)
 
                     RectSectionSimpleCrackWidth = EC7_CrackWidth(Lb, gradeConc, True, ooPsi, srm, sttUnit, Psi, crackText, crackState, rRebar) * 240
                     RectSectionSimpleCrackWidth *= sttUnit.Scale
-                Case eDesignStandard.AS3600, eDesignStandard.IS456
+                Case Lb.IsAS3600(), Lb.IsIS456()
                     Dim fcr = ConcreteTensileStrength(lRebar.CompressiveStrength, sttUnit)
                     RectSectionSimpleCrackWidth = ACI_RectCrackWidth(gradeConc, lRebar, rRebar, sttUnit, Ast, d, ooPsi, θ, fcr)
 
@@ -122,4 +122,8 @@ Partial Module ShearDesign
 
     End Class
 
+    ' ProjectInfo2.UnitSystem numbers (1-based, MaterialTable index + 1): 3 is the N-mm set (Dx 0.1, E 1) of SetNewUnitConversions.
+    Public Enum eUnitSystemType
+        mmN = 3
+    End Enum
 End Module
