@@ -1,8 +1,9 @@
 ' Stand-in, part of HiddenStrings: the other names under which some files of the program read
 ' the same hidden strings by id: MSG(id) and GR(id) (ids of the TextDecoder range), and the
 ' per-table look-ups aswf(id), aswh(id), HelperLanguage.HelperMessage(id),
-' frm_MainPilePy.Messages(id), p.LG_anoDEFstring(id) and its kin (UniformSurchargeTools.vb), LangMngr.GetMessageByID(msgID_...) and StrId_GR(StrId_GR_enum...)
-' (the ids msgID_... and StrId_GR_enum are numbered here in the order of their names). None of them is declared in the project; their data is absent
+' frm_MainPilePy.Messages(id), p.LG_anoDEFstring(id) and its kin (UniformSurchargeTools.vb), LangMngr.GetMessageByID(msgID_...) and StrId_GR(StrId_GR_enum...),
+' RM.ObtenerCadena(RK.Strings, id) (FRM_Reports.4) and Messages.Message.MessagesEnglish.GetPhraseEnglish(PhraseEnum...)
+' (WarningChecks.8) (the ids msgID_..., StrId_GR_enum and PhraseEnum are numbered here in the order of their names). None of them is declared in the project; their data is absent
 ' on purpose. Nothing is decoded and no text of the program is held: MSG and GR return what
 ' TextDecoder.Decode("", id) returns; a per-table look-up returns the table's name and the id
 ' (e.g. "aswf1"), so distinct tables and ids stay distinct.
@@ -244,6 +245,43 @@ Public Class LangMngr
     Public Shared Function GetMessageByID(id As Integer) As String
         Return "LangMngr" & id
     End Function
+End Class
+
+Public Class RK
+    Public Shared ReadOnly Property Strings As String = "Strings"
+End Class
+
+Public Class RM
+    Public Shared Function ObtenerCadena(table As String, id As Integer) As String
+        Return table & id
+    End Function
+End Class
+
+Public Enum PhraseEnum
+    ph5510
+    ph5516
+End Enum
+
+Public Class Messages
+    Public Class Message
+        Public Class MessagesEnglish
+            Public Shared Function GetPhraseEnglish(id As PhraseEnum) As String
+                Return "MessagesEnglish" & id.ToString()
+            End Function
+        End Class
+    End Class
+End Class
+
+' Named notes of SteelDesignChecks.4's report lines, read like the tables above: each reads as its name.
+Public Class ReportNotes
+    Public Shared ReadOnly Property BoxNonCompact As String = "BoxNonCompact"
+    Public Shared ReadOnly Property BoxNote As String = "BoxNote"
+    Public Shared ReadOnly Property BoxSlender As String = "BoxSlender"
+    Public Shared ReadOnly Property Compact As String = "Compact"
+    Public Shared ReadOnly Property NonCompact As String = "NonCompact"
+    Public Shared ReadOnly Property Note As String = "Note"
+    Public Shared ReadOnly Property Slender As String = "Slender"
+    Public Shared ReadOnly Property TubeSlender As String = "TubeSlender"
 End Class
 
 ' The same role under the program's own namespace: HelixPile.StringResources (which some windows
