@@ -4,7 +4,7 @@
 ' (stubs/HiddenStrings) each reads as its own name (GeometryHelpers.avtv reads "avtv",
 ' GeometryHelpers.DumText.y reads "y"). PrefixText and SuffixText are the values that ShearDesign
 ' sets on SlabReinforcement under the same names. Not held here, because a module member would
-' capture a loop or local of the same name in other files: gal and p (loops/locals elsewhere).
+' capture the loops of the same name in other files: gal, it and p.
 Partial Module GeometryHelpers
 
     Public ReadOnly Property PlateNumberCol As String = "PlateNumberCol"

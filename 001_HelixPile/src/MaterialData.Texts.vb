@@ -2,6 +2,8 @@
 ' checks) and that no file held. They are the program's hidden strings under other names; their
 ' text is absent on purpose and nothing is decoded: under the hidden-strings stand-in
 ' (stubs/HiddenStrings) each reads as its own name (MaterialData.LoadCase reads "LoadCase").
+' Not held here, because a module member would capture the loops or the module members of the
+' same name in other files: As, Eq, mm, Point, Stage and Tb.
 Partial Module MaterialData
 
     Public ReadOnly Property ApPreload As String = "ApPreload"

@@ -68,3 +68,11 @@ Namespace HelixPile
         Inherits Global.BinaryResources
     End Class
 End Namespace
+
+' The hidden numbers that SegmentalJointTools.8 reads under names instead of by id (a start value
+' and a factor of its ring checks). They read 0, as the guide asks of a hidden number: the start
+' does not read them.
+Public Module HiddenNumberNames
+    Public ReadOnly Property singleIni As Single = 0
+    Public ReadOnly Property single3 As Single = 0
+End Module

@@ -389,6 +389,8 @@ Public Module HiddenStringTables
     Public ReadOnly Property GLOBALVARIABLES7HELP As String = "GLOBALVARIABLES7HELP"
     Public ReadOnly Property m138 As String = "m138"
     Public ReadOnly Property m139 As String = "m139"
+    ' SoilData.17 (a message box's caption)
+    Public ReadOnly Property sMsgBoxCaption As String = "sMsgBoxCaption"
 
     ' CostReports.13 (read by .Text)
     Public ReadOnly RM_Error As New HiddenStringTable("RM_Error")
@@ -418,6 +420,11 @@ Public Module HiddenStringTables
 
     Public Function Npa(id As Integer) As String
         Return "Npa" & id
+    End Function
+
+    ' CalculationModule.4: GetCaption("EPC") reads "GetCaptionEPC" (a look-up by its key)
+    Public Function GetCaption(key As String) As String
+        Return "GetCaption" & key
     End Function
 
     ' FRM_StructuralMaterials.2: GetWords(Titels, 127) reads "Titels127"
