@@ -337,6 +337,29 @@ Public Module HiddenStringTables
     Public ReadOnly Property ALF As String = "ALF"
     Public ReadOnly Property cDown_Drag_Load_at As String = "cDown_Drag_Load_at"
     Public ReadOnly Property eng0120 As String = "eng0120"
+    ' FRM_Main.13 (window titles and messages)
+    Public ReadOnly Property ara0098 As String = "ara0098"
+    Public ReadOnly Property ara0099 As String = "ara0099"
+    Public ReadOnly Property ara0100 As String = "ara0100"
+    Public ReadOnly Property eng0022 As String = "eng0022"
+    Public ReadOnly Property eng0091 As String = "eng0091"
+    Public ReadOnly Property eng0095 As String = "eng0095"
+    Public ReadOnly Property eng0096 As String = "eng0096"
+    Public ReadOnly Property eng0098 As String = "eng0098"
+    Public ReadOnly Property eng0099 As String = "eng0099"
+    Public ReadOnly Property eng0100 As String = "eng0100"
+    Public ReadOnly Property eng0180 As String = "eng0180"
+    Public ReadOnly Property eng0182 As String = "eng0182"
+    Public ReadOnly Property eng0183 As String = "eng0183"
+    Public ReadOnly Property eng0185 As String = "eng0185"
+    Public ReadOnly Property eng0186 As String = "eng0186"
+    Public ReadOnly Property eng0187 As String = "eng0187"
+    Public ReadOnly Property eng0220 As String = "eng0220"
+    Public ReadOnly Property eng0380 As String = "eng0380"
+    Public ReadOnly Property eng0489 As String = "eng0489"
+    Public ReadOnly Property eng0490 As String = "eng0490"
+    Public ReadOnly Property eng0492 As String = "eng0492"
+    Public ReadOnly Property eng0645 As String = "eng0645"
     Public ReadOnly Property FS_Line_Mark As String = "FS_Line_Mark"
     Public ReadOnly Property GLOBALVARIABLE42Button9 As String = "GLOBALVARIABLE42Button9"
     Public ReadOnly Property GLOBALVARIABLEDR3 As String = "GLOBALVARIABLEDR3"
@@ -360,6 +383,14 @@ Public Module HiddenStringTables
     Public ReadOnly Property UNIT_OF_MOMENT As String = "UNIT_OF_MOMENT"
     Public ReadOnly Property X_Axis_subscript As String = "X_Axis_subscript"
     Public ReadOnly Property Y_Axis_subscript As String = "Y_Axis_subscript"
+    ' FRM_Main.21, FRM_SeismicNew.2
+    Public ReadOnly Property GLOBALVARIABLE43CommandButton9 As String = "GLOBALVARIABLE43CommandButton9"
+    Public ReadOnly Property GLOBALVARIABLE44MsgBox5 As String = "GLOBALVARIABLE44MsgBox5"
+    Public ReadOnly Property GLOBALVARIABLES7HELP As String = "GLOBALVARIABLES7HELP"
+    Public ReadOnly Property m138 As String = "m138"
+    Public ReadOnly Property m139 As String = "m139"
+    ' SoilData.17 (a message box's caption)
+    Public ReadOnly Property sMsgBoxCaption As String = "sMsgBoxCaption"
 
     ' CostReports.13 (read by .Text)
     Public ReadOnly RM_Error As New HiddenStringTable("RM_Error")
@@ -389,6 +420,11 @@ Public Module HiddenStringTables
 
     Public Function Npa(id As Integer) As String
         Return "Npa" & id
+    End Function
+
+    ' CalculationModule.4: GetCaption("EPC") reads "GetCaptionEPC" (a look-up by its key)
+    Public Function GetCaption(key As String) As String
+        Return "GetCaption" & key
     End Function
 
     ' FRM_StructuralMaterials.2: GetWords(Titels, 127) reads "Titels127"
