@@ -70,9 +70,9 @@ Namespace HelixPile
 End Namespace
 
 ' The hidden numbers that SegmentalJointTools.8 reads under names instead of by id (a start value
-' and a factor of its ring checks). They read 0, as the guide asks of a hidden number: the start
-' does not read them.
+' and a factor of its ring checks). They are stored in Doubles as a start value and factors of
+' safety, not font sizes: they read 1, the neutral value, as the whole-number and double reads do.
 Public Module HiddenNumberNames
-    Public ReadOnly Property singleIni As Single = 0
-    Public ReadOnly Property single3 As Single = 0
+    Public ReadOnly Property singleIni As Single = 1
+    Public ReadOnly Property single3 As Single = 1
 End Module
