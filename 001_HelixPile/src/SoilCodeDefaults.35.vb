@@ -1,5 +1,12 @@
 Partial Module SoilCodeDefaults
 
+    ' FEM_GlobalMultiplierMode (the load combination form's GlobalComboBox index). The callers name
+    ' only its first entry, the one set with UseGlobalMultiplierInParatie off; the other
+    ' routines treat any mode above 0 as a global multiplier in use.
+    Private Enum enFEM_GlobalMultiplierMode
+        [Single] = 0
+    End Enum
+
     Public Sub SetAREMALRFDLOADS(ByRef a As SoilCodeCase, ByRef b As Integer)
         a.F_EQ = 0.0R
         a.FS_EQ.SetValues(0.0R, 0.0R)

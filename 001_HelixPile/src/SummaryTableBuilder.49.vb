@@ -17,6 +17,25 @@ Partial Friend Module SummaryTableBuilder
             T_0 = 2
         End Enum
 
+        ''' <summary>
+        ''' Bearing capacity equation of a stage (GeneralInfo.BearingCapEquation). No caller gives
+        ''' the numbers: they follow the order of the report table's list.
+        ''' </summary>
+        Private Enum AxialBCEquation As Integer
+            Meyerhof_1976 = 0
+            Terzaghi_1943 = 1
+            Alm_Hamp2015 = 2
+            Vesic_1963 = 3
+            Vesic_1970 = 4
+            Vesic_1975 = 5
+            Hansen_1970 = 6
+            Jaky_Hansen_Meyerhof_1948_53_63_70 = 7
+            Prandtl1920_Reissner1924 = 8
+            AASHTO_Article_10_6_3 = 9
+            Table_5_4_FHWA_GEC_12_07 = 10
+            IELM6180 = 11
+        End Enum
+
 #Region "Report Tables"
         Function Return_SoilCodePileType(ByRef st As Integer, ByRef sds As DesignSection, ByRef LtU As Integer) As Integer
             Dim result As Integer = pilem.T_0
