@@ -142,14 +142,14 @@ Partial Module CountryLookup
 
         Public Function HasFEM3DInput() As Boolean
 
-            If IsNothing(FEM3Dstages) Then Return False
+            If IsNothing(FeModel) Then Return False
             Return True
 
         End Function
 
         Public Sub update3DFEM(ByRef SR As Integer)
 
-            If IsNothing(FEM3Dstages) = True Then Exit Sub
+            If IsNothing(FeModel) = True Then Exit Sub
             If CountryLookup.IsDirty = False Or Me.ModelProperties.UseFEM3D = False Then Exit Sub
             UpdateFromProject3D(SR)
 
@@ -178,11 +178,11 @@ Partial Module CountryLookup
         Public Function HasFEM3Dresults() As Boolean
 
             If CountryLookup.IsDirty = False Then Return False
-            If FEM3Dstages Is Nothing Then Return False
-            If FEM3Dstages.IsCalculated Is Nothing Then Return False
+            If FeModel Is Nothing Then Return False
+            If FeModel.IsCalculated Is Nothing Then Return False
 
-            For i As Integer = 0 To FEM3Dstages.IsCalculated.GetUpperBound(0)
-                If FEM3Dstages.IsCalculated(i) = True Then Return True
+            For i As Integer = 0 To FeModel.IsCalculated.GetUpperBound(0)
+                If FeModel.IsCalculated(i) = True Then Return True
             Next
 
             Return False
