@@ -406,11 +406,11 @@ Partial Friend Module CountryLookup
                 zt = Return_3D_LowestLevel(FEM_STAGE, Walers, Anchors)
             End If
 
-            Struts3DvisibleIndexes = GenerateListOfStruts3DwithinViewLimits(FEM_STAGE, zoomedLimits)
+            IndexListA = GenerateListOfStruts3DwithinViewLimits(FEM_STAGE, zoomedLimits)
 
 
             StructureIndices = GenerateListOfWaleSegments3DwithinViewLimits(FEM_STAGE, zoomedLimits, zt)
-            SteelConnections3DvisibleIndexes = GenerateListOfSteelConnection3DwithinViewLimits(FEM_STAGE, zoomedLimits, zt)
+            IndexListD = GenerateListOfSteelConnection3DwithinViewLimits(FEM_STAGE, zoomedLimits, zt)
 
             Anchors3DvisibleIndexes = GenerateListOfAnchors3DwithinViewLimits(FEM_STAGE, zoomedLimits, zt)
 

@@ -337,7 +337,7 @@ Partial Module CountryLookup
 
                 For Each G As SupportElements.SupportElement In EG.Items
 
-                    If G.Type = pr3d.Pile Then Return True
+                    If G.Type = SupportElements.SupportElement.TypePile Then Return True
 
                 Next
             Next
