@@ -479,7 +479,7 @@ Partial Friend Module CountryLookup
             Perimeter3DclearMatchingStartEndNodes()
             Dim _strt = 0, _end = MaxNumberOfStages()
             For Each bnd In TopoSurfaces
-                If bnd.Type = BoundaryConditionType.Excavaton Then
+                If bnd.Type = SurfaceModel.Surface3D.TypeExcavation Then
                     bnd.AdjustStagesToNMAX(nmax:=_end) : Exit For
                 End If
             Next
