@@ -153,7 +153,7 @@ Partial Friend Module BoreholeImport
                     UnitConversions.ModifyUnitsNew(UI.GeneralInfo.UnitSystem - 1, 1, UnitConversions.MaterialTable, False, UI.DesignSections, False)
                 End If
                 UI.LoadTestRecords = Nothing
-                UI.SAP2000records = Nothing
+                UI.SecondaryLoadTests = Nothing
                 CountryLookup.NonHelicalSections.Clear()
 
                 SetProjectInfoFromInfo(imortInfo, UI.GeneralInfo)
@@ -183,7 +183,7 @@ Partial Friend Module BoreholeImport
                     UnitConversions.ModifyUnitsNew(UI.GeneralInfo.UnitSystem - 1, 1, UnitConversions.MaterialTable, False, UI.DesignSections, False)
                 End If
                 UI.LoadTestRecords = Nothing
-                UI.SAP2000records = Nothing
+                UI.SecondaryLoadTests = Nothing
                 UI.CptRecords = New List(Of CptAnalysis.CptSounding)
                 UI.SptRecords = New List(Of SptAnalysis.BoringRecord)
                 CountryLookup.NonHelicalSections.Clear()
@@ -420,10 +420,10 @@ Partial Friend Module BoreholeImport
 
             'now add the tension tests to the data
             If processedExtraTestsPU.Count > 0 Then
-                ReDim DFND.SAP2000records(processedExtraTestsPU.Count - 1)
+                ReDim DFND.SecondaryLoadTests(processedExtraTestsPU.Count - 1)
                 For i = 0 To processedExtraTestsPU.Count - 1
-                    DFND.SAP2000records(i) = processedExtraTestsPU(i)
-                    DFND.SAP2000records(i).IsCompressionTest = False
+                    DFND.SecondaryLoadTests(i) = processedExtraTestsPU(i)
+                    DFND.SecondaryLoadTests(i).IsCompressionTest = False
 
 
                 Next

@@ -208,9 +208,9 @@ Partial Public Class FRM_HelicalWizard
             SixthTextBox.Text = 0
             FifthTextBox.Text = 0
         End If
-        If CountryLookup.Project3D.TimberGrades IsNot Nothing Then
-            For i = 0 To CountryLookup.Project3D.TimberGrades.GetUpperBound(0)
-                CmbTimberGrade.Items.Add(CountryLookup.Project3D.TimberGrades(i).Name)
+        If CountryLookup.Project3D.StructuralMaterials IsNot Nothing Then
+            For i = 0 To CountryLookup.Project3D.StructuralMaterials.GetUpperBound(0)
+                CmbTimberGrade.Items.Add(CountryLookup.Project3D.StructuralMaterials(i).Name)
             Next
         End If
         CmbTimberGrade.SelectedIndex = 2
