@@ -19,12 +19,12 @@ Partial Friend Module CountryLookup
         Public NextProfileTagIndex As Integer = BinaryResources.GetInt(1)
         Public AnchorCount As Integer = BinaryResources.GetInt(1)
         Public BoringIdCounter As Integer = BinaryResources.GetInt(1)
-        Public AuxIndexA As Integer = BinaryResources.GetInt(1)
-        Public AuxIndexB As Integer = BinaryResources.GetInt(1)
+        Public EmbankmentTemplateTAG_counter As Integer = BinaryResources.GetInt(1)
+        Public SubwayLineTemplateTAG_counter As Integer = BinaryResources.GetInt(1)
         Public RowIndex As Integer = BinaryResources.GetInt(1)
-        Public AuxIndexC As Integer = BinaryResources.GetInt(1)
+        Public BasementWallTemplateTAG_counter As Integer = BinaryResources.GetInt(1)
         Public SlopeSearches As Integer = BinaryResources.GetInt(1)
-        Public AuxIndexD As Integer = BinaryResources.GetInt(1)
+        Public TunnelBoltTAG_counter As Integer = BinaryResources.GetInt(1)
         Public ViewIndex As Integer = BinaryResources.GetInt(1)
         Public SelectedIndex As Integer = -1
         Public Shared HasVisibleItems As Boolean = BinaryResources.GetInt(1)
@@ -479,7 +479,7 @@ Partial Friend Module CountryLookup
             Perimeter3DclearMatchingStartEndNodes()
             Dim _strt = 0, _end = MaxNumberOfStages()
             For Each bnd In TopoSurfaces
-                If bnd.Type = BoundaryConditionType.Excavaton Then
+                If bnd.Type = SurfaceModel.Surface3D.TypeExcavation Then
                     bnd.AdjustStagesToNMAX(nmax:=_end) : Exit For
                 End If
             Next
