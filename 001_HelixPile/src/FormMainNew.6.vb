@@ -61,42 +61,42 @@ Partial Public Class FormMainNew
                             Select Case SubItemIndex - BinaryResources.GetInt(176)
                                 Case 0
                                     If MouseX <> MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X Then
-                                        If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
-                                        Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
+                                        If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
+                                        Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
                                             dl = Math.Sqrt(Math.Pow((MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X), 2) + Math.Pow((MouseY - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Z), 2))
                                             a = FindAnglefromX(MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X, MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Z) - BinaryResources.GetDouble(10)
                                             a *= BinaryResources.GetDouble(194)
                                             DZ = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree + MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfix
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Lfree *= dl / DZ
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Lfix *= dl / DZ
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Angle = a
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfix *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle = a
                                             relink = True
                                         End If
                                     End If
                                 Case 1
-                                    If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
-                                    Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
+                                    If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
+                                    Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
                                         dl = -MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree * Math.Cos(MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) ' projection of length free along global x
                                         MM = MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X ' length of projection along X
                                         If dl = 0 Then
                                         Else
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Lfree = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
                                             If MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree < 0 Then
-                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Angle = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle + BinaryResources.GetDouble(90)
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle + BinaryResources.GetDouble(90)
                                                 If MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle >= BinaryResources.GetDouble(719) Then
-                                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Angle += BinaryResources.GetDouble(720)
+                                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle += BinaryResources.GetDouble(720)
                                                 End If
-                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Lfree = Math.Abs(MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree)
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree = Math.Abs(MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree)
                                             End If
                                         End If
 
                                         relink = True
                                     End If
                                 Case 2
-                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Z += DZ
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Z += DZ
                                     relink = True
                                 Case 3
-                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).oen.Z = MouseY
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Z = MouseY
                                     relink = True
 
                             End Select
