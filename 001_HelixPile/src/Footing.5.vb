@@ -182,10 +182,10 @@ Partial Module FootingModule
             For i As Integer = BinaryResources.GetInt(1) To lastpile Step BinaryResources.GetInt(0)
                 rownum += BinaryResources.GetInt(0)
                 returnarray(BinaryResources.GetInt(1), rownum) = Me.Piles(i).Element.Pile.Name
-                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.GroupTDLG.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.GroupTDSG.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.GroupKx.Values(CurrentStage), BinaryResources.GetInt(2)))
-                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.GroupKy.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(0), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries3.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(3), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries4.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(2), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries1.Values(CurrentStage), BinaryResources.GetInt(2)))
+                returnarray(BinaryResources.GetInt(15), rownum) = CStr(Math.Round(Me.Piles(i).Element.Results.LoadSeries2.Values(CurrentStage), BinaryResources.GetInt(2)))
                 returnarray(BinaryResources.GetInt(16), rownum) = CStr(Math.Round(Me.Piles(i).Element.Lfree, BinaryResources.GetInt(2)))
                 returnarray(BinaryResources.GetInt(17), rownum) = CStr(Math.Round(Me.Piles(i).Element.Pile.GetLength, BinaryResources.GetInt(2)))
 

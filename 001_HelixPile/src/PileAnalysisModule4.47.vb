@@ -167,10 +167,10 @@ Partial Module PileAnalysisModule4
                 Dim footingPile As FootingModule.FootingPile = footing.Piles(pileIndex)
                 ' Each call appends one entry per pile and nothing is cleared here, so running the
                 ' same stage again adds another entry.
-                footingPile.Element.Results.FactorsXHistory.Values.Add(factorsX(pileIndex).Values(stage))
-                footingPile.Element.Results.FactorsYHistory.Values.Add(factorsY(pileIndex).Values(stage))
-                footingPile.Element.Results.AxialFactorsHistory.Values.Add(axialFactors(pileIndex).Values(stage))
-                footingPile.Element.Results.PYFactorsHistory.Values.Add(pyFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.LoadSeries1.Values.Add(factorsX(pileIndex).Values(stage))
+                footingPile.Element.Results.LoadSeries2.Values.Add(factorsY(pileIndex).Values(stage))
+                footingPile.Element.Results.LoadSeries3.Values.Add(axialFactors(pileIndex).Values(stage))
+                footingPile.Element.Results.LoadSeries4.Values.Add(pyFactors(pileIndex).Values(stage))
             Next
             slabModel = New PileSlabAnalysis.SlabPileModel
             pileXs = New List(Of Single)

@@ -182,11 +182,11 @@ Partial Module PileAnalysisModule4
             ' These lists are appended on every call, not replaced. Each run adds one entry per
             ' pile, holding the factor for stage SerialKey.
             For lc1 As Integer = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                theFooting.Piles(lc1).Element.Results.MXPlanFactors.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.MYPlanFactors.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.LoadSeries1.Values.Add(UserCodeMX_Plan(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.LoadSeries2.Values.Add(UserCodeMY_Plan(lc1).Values(SerialKey))
 
-                theFooting.Piles(lc1).Element.Results.PYFactors.Values.Add(UserCodePY(lc1).Values(SerialKey))
-                theFooting.Piles(lc1).Element.Results.PZFactors.Values.Add(UserCodePZ(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.LoadSeries3.Values.Add(UserCodePY(lc1).Values(SerialKey))
+                theFooting.Piles(lc1).Element.Results.LoadSeries4.Values.Add(UserCodePZ(lc1).Values(SerialKey))
             Next
 
             ' A fresh slab model replaces the previous stage's model. It must exist before the
