@@ -132,14 +132,14 @@ Module PileResultDrawing
 
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.GeoAllPlus(i)
+                    GEOALL(i) = PileResult.Results.DepthCapacity2(i)
                     Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOALL(i) = PileResult.Results.GeoAllMinus(i)
+                    GEOALL(i) = PileResult.Results.DepthCapacity1(i)
                     Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
@@ -160,14 +160,14 @@ Module PileResultDrawing
 
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.GeoUltPlus(i)
+                    GEOULT(i) = PileResult.Results.DepthCapacity4(i)
                     Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next
             Else
                 For i = 0 To nLayers
 
-                    GEOULT(i) = PileResult.Results.GeoUltMinus(i)
+                    GEOULT(i) = PileResult.Results.DepthCapacity3(i)
                     Z(i) = PileResult.ZCoordinate - PileResult.Results.Depths(i)
 
                 Next

@@ -1,4 +1,15 @@
 Partial Module SectionAnalysis
+    ''' <summary>
+    ''' SteelSection.Type codes as the section drawings read them (Graphics2D: I/H 0, pipe 1,
+    ''' box 2, channel 3, the fifth shape 4).
+    ''' </summary>
+    Public Enum enSteelBeamTypes As Integer
+        typeH = 0
+        typePipe = 1
+        typeHS = 2
+        typeC = 3
+        typeDoubleH8 = 4
+    End Enum
 
     Partial Public Class SectionState
 
