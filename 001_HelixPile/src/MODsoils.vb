@@ -719,4 +719,8 @@ Partial Module MODsoils
         Hyperbolic = 1
         RambergOsgood = 2
     End Enum
+    ''' <summary>Model code of the default soils (the list builder above sets the same soils to 0).</summary>
+    Public Enum DistributionShape As Integer
+        ConstantK = 0
+    End Enum
 End Module

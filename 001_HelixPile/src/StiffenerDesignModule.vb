@@ -1,8 +1,6 @@
 Imports System.Math
 
 Partial Module StiffenerDesignModule
-    ' Places in StiffenerResults.Pflange of the flange forces per strut, numbered in the order the design routine fills them.
-    Public Const ePflange_Compression_Strut1 As Integer = 0, ePflange_Compression_Strut2 As Integer = 1, ePflange_Tension_Strut1 As Integer = 2, ePflange_Tension_Strut2 As Integer = 3
     Partial Public Class StiffenerDesigner
 
         Public CheckMode As Integer = 2
@@ -482,4 +480,6 @@ Partial Module StiffenerDesignModule
 
         End Sub
     End Class
+    ' Places in StiffenerResults.Pflange of the flange forces per strut, numbered in the order the design routine fills them.
+    Public Const ePflange_Compression_Strut1 As Integer = 0, ePflange_Compression_Strut2 As Integer = 1, ePflange_Tension_Strut1 As Integer = 2, ePflange_Tension_Strut2 As Integer = 3
 End Module
