@@ -250,10 +250,10 @@ Partial Module MOD_PileSettlementAnalysis
                 If CBool(DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getConcreteSection, ConcreteSection).Type = ConcreteSectionType.DetailedSection) Then
                     DetailedRebar = CType(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getDetailedSection, ConcreteDetailedSection)
                     ' Comparing Count with Nothing tests for an empty collection.
-                    If DetailedRebar.PolyBeams.Count = Nothing And DetailedRebar.Rebars Is Nothing Then 'default value are created properties are not symmetric
+                    If DetailedRebar.Slices.Count = Nothing And DetailedRebar.Rebars Is Nothing Then 'default value are created properties are not symmetric
                         rebarIsSymmetric = True
                     Else
-                        If DetailedRebar.PolyBeams.Count = Nothing Then
+                        If DetailedRebar.Slices.Count = Nothing Then
                             If DetailedRebar.Rebars Is Nothing Then
                                 rebarIsSymmetric = True
                             ElseIf DetailedRebar.Rebars.Count <= 1 Then

@@ -42,9 +42,9 @@ Partial Module MOD_PileSettlementAnalysis
             If csec.Type = 4 Then
                 ' For section type 4 with no PolyBeams and at most one MyRB entry, the swapped Y
                 ' check runs on DSEC itself. Every other case uses DSECYY.
-                If DSEC.PolyBeams.Count = 0 And DSEC.Rebars Is Nothing Then
+                If DSEC.Slices.Count = 0 And DSEC.Rebars Is Nothing Then
                     OptMomentaxis = True
-                ElseIf DSEC.PolyBeams.Count = 0 Then
+                ElseIf DSEC.Slices.Count = 0 Then
                     If DSEC.Rebars Is Nothing Then
                         OptMomentaxis = True
                     ElseIf DSEC.Rebars.Count <= 1 Then
