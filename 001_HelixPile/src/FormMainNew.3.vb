@@ -64,7 +64,7 @@ Partial Public Class FormMainNew
 
                 ElseIf MyText = "Set_Default_PREF" Then
                     Dim mPref As Double = BinaryResources.GetDouble(11)
-                    If CountryLookup.Project3D.GeneralInfo.UnitSystem = UnitsSystemEnum.EnglishSustem Then
+                    If CountryLookup.Project3D.GeneralInfo.UnitSystem = eUnitSystem.English Then
                         mPref = BinaryResources.GetDouble(88)
                     End If
 

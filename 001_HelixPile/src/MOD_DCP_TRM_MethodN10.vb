@@ -45,8 +45,8 @@ Module MOD_DCP_TRM_MethodN10
 
 
             ' The factors are imperial, so only non-English projects are converted.
-            If MyI.UnitSystem <> UnitSystemType.English Then
-                Dim unitConversionFact As Double = ModMain.DetermineUnitConvertorStress(UnitSystemType.English, MyI.UnitSystem) ' from English to Metric/SI
+            If MyI.UnitSystem <> eUnitSystem.English Then
+                Dim unitConversionFact As Double = ModMain.DetermineUnitConvertorStress(eUnitSystem.English, MyI.UnitSystem) ' from English to Metric/SI
 
                 res = res * unitConversionFact
 

@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule2
             Dim xPow4 As Double = (CountryLookup.GeneralInfo.x) ^ (4)
             Dim xPow2 As Double = CountryLookup.GeneralInfo.x ^ 2
             Dim lengthFactor As Double = CountryLookup.GeneralInfo.x
-            If CountryLookup.GeneralInfo.UnitSystem = UnitSystemEnum.kN_m_C Or CountryLookup.GeneralInfo.UnitSystem = UnitSystemEnum.kips_in_F Or CountryLookup.GeneralInfo.UnitSystem = UnitSystemEnum.ton_m_C Then
+            If CountryLookup.GeneralInfo.UnitSystem = eUnitSystem.SI Or CountryLookup.GeneralInfo.UnitSystem = eUnitSystem.English Or CountryLookup.GeneralInfo.UnitSystem = eUnitSystem.Ton_m Then
                 Lc = 1000000 / CountryLookup.GeneralInfo.x ^ 2
             Else
                 Lc = CountryLookup.GeneralInfo.s

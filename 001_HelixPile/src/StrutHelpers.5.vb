@@ -358,7 +358,7 @@ Partial Module StrutHelpers
             Dim W_w As New Double
 
             Dim M As Double = 1000
-            If GI.UnitSystem = enumUnits.Metric Then
+            If GI.UnitSystem = eUnitSystem.Metric Then
                 M = 100
             End If
             W_w = LfreeN * MainSection.BeamData.A * (GI.Span ^ 2) * M
