@@ -7,7 +7,7 @@ Partial Module PileAnalysisModule4
 #Region "Classes: Stress check NH piles"
         Public Sub CalculateStructuralCapacityWithCodesStressPointNH(ByRef StageIndex As Integer, ByRef Pile As CodeTables.PileModel, ByRef Design As SummaryTableBuilder.DesignSection, ByRef PileData As CodeTables.HelicalAnchor(), ByRef myXML As FormulaFormatting.FractionBuilder, ByRef PointResults As PileResultCopier.StressPoint, ByRef StressPointIndex As Integer, ByVal CheckForBoundaryStresses As Boolean, ByRef Analysis As PileResultCopier.PileAnalysis, ByRef LoadComb As Loads.LoadGroup, ByRef GetCapOnly As Boolean, ByRef AXresult As Double(), ByRef MomentResult As Double(), ByRef Model As CountryLookup.ProjectModel)
 
-            Dim StressPointLocation As Double = StressPointDistanceFromStart(StressPointIndex, Analysis.StressPointsLocations(StageIndex))
+            Dim StressPointLocation As Double = StressPointDistanceFromStart(StressPointIndex, Analysis.StressPoints(StageIndex))
             Dim SectionIndex As Integer
             Dim SectionIndexWithinPile As Integer = 0
             For I = 1 To Pile.Sections.Count

@@ -409,7 +409,7 @@ Partial Module PileAnalysisModule4
 
         Public Sub PassBeamCheckOptions(ByRef SteelDesign As SteelBeamXml.BeamCheckData, ByRef i As Integer, ByRef ConcreteCapacity As SummaryTableBuilder.DesignSection, ByRef ResultsFromCPTs As PileResultCopier.PileAnalysis)
 
-            SteelDesign.Ltotal = ResultsFromCPTs.UnbracedLengths(i)
+            SteelDesign.Ltotal = ResultsFromCPTs.StageValue33(i)
             SteelDesign.Ltotal = Max(SteelDesign.Ltotal, 279.5)
             SteelDesign.Ly = SteelDesign.Ltotal
             SteelDesign.Lx = SteelDesign.Ltotal
