@@ -480,4 +480,6 @@ Partial Module StiffenerDesignModule
 
         End Sub
     End Class
+    ' Places in StiffenerResults.Pflange of the flange forces per strut, numbered in the order the design routine fills them.
+    Public Const ePflange_Compression_Strut1 As Integer = 0, ePflange_Compression_Strut2 As Integer = 1, ePflange_Tension_Strut1 As Integer = 2, ePflange_Tension_Strut2 As Integer = 3
 End Module
