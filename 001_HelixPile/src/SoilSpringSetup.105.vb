@@ -1261,6 +1261,22 @@ Jump1k:
 
         End Sub
 
+        ''' <summary>
+        ''' After the analysis of a section, a support that is not active at a stage carries no load
+        ''' there: its support loads (AxialForces, AxialForces2) of those stages are set to zero, before
+        ''' the net loads on the walls and the wall capacities are worked out from them.
+        ''' </summary>
+        Private Shared Sub ResetSupportInactiveReactions(ByRef section As SummaryTableBuilder.DesignSection)
+            For Each support As SoilReinforcement.Support In section.Supports2
+                If support.IsActive Is Nothing Then Continue For
+                For stage As Integer = 0 To support.IsActive.GetUpperBound(0)
+                    If support.IsActive(stage) Then Continue For
+                    If support.AxialForces IsNot Nothing AndAlso stage <= support.AxialForces.GetUpperBound(0) Then support.AxialForces(stage) = 0
+                    If support.AxialForces2 IsNot Nothing AndAlso stage <= support.AxialForces2.GetUpperBound(0) Then support.AxialForces2(stage) = 0
+                Next
+            Next
+        End Sub
+
     End Class
 
 End Module

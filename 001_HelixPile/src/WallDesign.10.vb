@@ -63,6 +63,218 @@ Partial Module WallDesign
         Next
     End Sub
 
+    ''' <summary>
+    ''' Allowable moment of a steel member taken as a beam, for every element of stage stage, as
+    ''' SHEETWALL_Mcapacity takes it: Mall_SteelBeam with the design's steel code under the element's
+    ''' axial load and moment, the same in both directions. Returns the capacities by element.
+    ''' </summary>
+    Private Function SteelMember_Mcapacities(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByRef beam As SteelBeamXml.SteelBeamSection, ByVal sheet As SheetPileTools.SheetPileSection) As Double()
+        Dim unitSystem As Integer = design.ProjectInfo.UnitSystem
+        Dim checker As New SteelDesignChecks.BeamChecker
+        Dim code As SteelCodes.SteelCode = SteelCodes.CodeRecords(design.MySteelCode)
+        Dim axial, shearX, shearY As Double
+        Dim tryAgain As Boolean
+        Dim slenderElements As Integer
+        Dim Mcap(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Dim check As New SteelBeamXml.BeamCheckData
+            axial = 0
+            If axialLoads IsNot Nothing AndAlso ii <= axialLoads.GetUpperBound(0) Then axial = axialLoads(ii)
+            Mcap(ii) = Math.Abs(checker.Mall_SteelBeam(beam, code, check, axial, unitSystem, Math.Abs(section.Moment(ii, stage)), 0, tryAgain, slenderElements, section.MyXML(ii, stage), shearX, design.ProjectInfo, shearY, sheet))
+        Next
+        Return Mcap
+    End Function
+
+    ''' <summary>
+    ''' Sets the capacities of stage stage to Mcap (positive) and McapNeg (negative) by element and
+    ''' StressCheck to the moment over the capacity of its side (WALL_STR_CHECK with factor 1), as
+    ''' SHEETWALL_Mcapacity and CorrugatedSheet_Mcapacity set them.
+    ''' </summary>
+    Private Sub SetWallMcapacities(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef Mcap() As Double, ByRef McapNeg() As Double)
+        Dim one As Double = 1
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            section.CapacityPositive(ii, stage) = Mcap(ii)
+            section.CapacityNegative(ii, stage) = McapNeg(ii)
+            If Mcap(ii) > 0 OrElse McapNeg(ii) > 0 Then section.StressCheck(ii, stage) = WALL_STR_CHECK(section.Moment(ii, stage), Mcap(ii), McapNeg(ii), one)
+            section.StressCheckM(ii, stage) = section.StressCheck(ii, stage)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a soldier pile wall whose piles are steel beams (wall.Beam): the beam's
+    ''' allowable moment from the steel checker, as SHEETWALL_Mcapacity does for a sheet.
+    ''' </summary>
+    Public Sub SPWALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef support As PlateSupportData)
+        Dim Mcap() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, wall.Beam, Nothing)
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a contiguous/secant pile wall or a twin pile wall without reinforcement,
+    ''' whose bending member is the steel beam set in each pile (wall.Beam): as SPWALL_Mcapacity.
+    ''' </summary>
+    Public Sub SPTC_WALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef support As PlateSupportData)
+        Dim Mcap() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, wall.Beam, Nothing)
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a combined sheet pile wall (king piles with sheets): the combined system
+    ''' section (wall.CombinedSheet, the section its weight and stiffness are taken from) turned into a
+    ''' beam and checked as SHEETWALL_Mcapacity checks wall.Sheet.
+    ''' </summary>
+    Public Sub COMBINEDSHEETWALL_Mcapacity(ByVal stage As Integer, ByRef wall As Wall, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef section As WallAnalysis3.WallSection, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef support As PlateSupportData, ByRef retWall As WallAnalysis.RetainingWall)
+        Dim beam As New SteelBeamXml.SteelBeamSection
+        SheetPileTools.Transfer_Sheet_To_Beam(wall.CombinedSheet, beam, wall.Esteel, wall.FySteel, design.ProjectInfo.UnitSystem, wall.S)
+        Dim Mcap() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, beam, wall.CombinedSheet)
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a steel plate wall: no capacity helper exists for a plate anywhere, so the
+    ''' plate (thickness wall.Width, one unit of width per wall.S) is taken as a flat sheet section and
+    ''' checked as SHEETWALL_Mcapacity checks a sheet (the nearest type).
+    ''' </summary>
+    Public Sub STEELPLATEWALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef support As PlateSupportData, ByRef retWall As WallAnalysis.RetainingWall)
+        Dim scale As Double = design.ProjectInfo.Scale
+        Dim t As Double = wall.Width * scale
+        Dim plate As New SheetPileTools.SheetPileSection
+        plate.Height = t
+        plate.Tf = t
+        plate.Tw = t
+        plate.FlangeWidth = scale
+        plate.Area = t * scale
+        plate.Ixx = scale * t ^ 3 / 12
+        plate.Sxx = scale * t ^ 2 / 6
+        plate.Zxx = scale * t ^ 2 / 4
+        Dim beam As New SteelBeamXml.SteelBeamSection
+        SheetPileTools.Transfer_Sheet_To_Beam(plate, beam, wall.Esteel, wall.FySteel, design.ProjectInfo.UnitSystem, wall.S)
+        Dim Mcap() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, beam, plate)
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a vinyl sheet pile wall: the allowable moment of the vinyl section per unit
+    ''' width (wall.SheetPile.Mallow) over the wall width wall.S, as VvinylSheetPile_Wall takes Vallow.
+    ''' </summary>
+    Public Sub VinylSHEETWALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByVal useWallAxial As Boolean, ByRef axialLoads() As Double, ByVal unitSystem As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef support As PlateSupportData)
+        Dim Mcap(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            Mcap(ii) = wall.SheetPile.Mallow * wall.S
+        Next
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a timber member of depth d and width b (rectangular) or diameter d (round):
+    ''' the bending strength of the timber code (DesignCalculator.ReturnFb, as the summary table takes
+    ''' it) times the section modulus (DesignCalculator.Mn_Section).
+    ''' </summary>
+    Private Function Timber_Mcapacity(ByRef project As CountryLookup.ProjectModel, ByRef design As SummaryTableBuilder.DesignSection, ByRef wall As Wall, ByVal d As Double, ByVal b As Double, ByVal isRound As Boolean, ByRef xml As FormulaFormatting.FractionBuilder) As Double
+        Dim calc As New TimberDesignModule.DesignCalculator
+        Dim info As ProjectInfoHelper.ProjectInfo2 = design.ProjectInfo
+        Dim code As TimberDesignModule.TimberDesignCode = TimberDesignModule.TimberDesignCodes(design.ConcCodeUlt)
+        Dim scale As Double = info.Scale
+        Dim fb As Double = CDbl(calc.ReturnFb(d, info, project.StructuralMaterials(wall.TimberMatIndex), code, scale, 0, True, False, False, 3, 1))
+        Dim modulus As Double
+        If isRound Then
+            modulus = Math.PI * d ^ 3 / 32
+        Else
+            modulus = b * d ^ 2 / 6
+        End If
+        Return calc.Mn_Section(fb, modulus, info, xml, "")
+    End Function
+
+    ''' <summary>
+    ''' Moment capacity of a soldier pile wall whose piles are timber: round piles of diameter
+    ''' wall.Width, or square ones (isSquare) of side wall.Width, one per wall.S.
+    ''' </summary>
+    Public Sub SPWALLtimber_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef project As CountryLookup.ProjectModel, ByVal isSquare As Boolean, ByRef support As PlateSupportData)
+        Dim d As Double = wall.Width * design.ProjectInfo.Scale
+        Dim Mcap(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Mcap(ii) = Timber_Mcapacity(project, design, wall, d, d, Not isSquare, section.MyXML(ii, stage))
+        Next
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a timber sheet (net) wall: a rectangular timber board of thickness
+    ''' wall.Width over the wall width wall.S.
+    ''' </summary>
+    Public Sub TIMBERSHEETWALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef wall As Wall, ByRef project As CountryLookup.ProjectModel, ByRef support As PlateSupportData)
+        Dim scale As Double = design.ProjectInfo.Scale
+        Dim Mcap(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Mcap(ii) = Timber_Mcapacity(project, design, wall, wall.Width * scale, wall.S * scale, False, section.MyXML(ii, stage))
+        Next
+        SetWallMcapacities(stage, section, Mcap, Mcap)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a secant wall with steel beams in the primary piles and reinforced secondary
+    ''' piles: the beam's allowable moment (as SPWALL_Mcapacity) plus the secondary pile's allowable
+    ''' moments from its interaction envelope, taken as SecantPile_2ndReinf_Mcapacity takes them.
+    ''' </summary>
+    Public Sub SECANT_BEAM_REINF_WALL_Mcapacity(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef settings As StageListHelpers.StageSettings, ByRef axialLoads() As Double, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef aConcrete() As MaterialRoutines.Material, ByRef aSteel() As MaterialRoutines.Material, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef wall As Wall, ByRef fStress_Cap As Double, ByRef project As CountryLookup.ProjectModel, ByRef support As PlateSupportData)
+        Dim McapBeam() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, wall.Beam, Nothing)
+        Dim gP As New ShearDesign.ShearCalculator
+        Dim codeIndex As Integer = design.ConcCodeIndex
+        wall.SecondaryPile.ConcreteDesignStrength = gP.Return_Fcd(wall.SecondaryPile.ConcreteStrength, SlabDesign.MaterialCodes(codeIndex).gConc, SlabDesign.MaterialCodes(codeIndex).TensionStrength, gP.Return_kt(project.GeneralInfo, SlabDesign.MaterialCodes(codeIndex)))
+        wall.SecondaryPile.DesignSteelYield = gP.Return_Fyd(SlabDesign.MaterialCodes(codeIndex), wall.SecondaryPile.SteelYieldStrength, SlabDesign.MaterialCodes(codeIndex).gSteel, design.ProjectInfo)
+        Dim env As New SectionAnalysis.SectionState
+        env.SetFromConcreteSection(wall.SecondaryPile, 0.0#, True, True, True, 0, True, 1, aConcrete, aSteel, design.ProjectInfo)
+        env.GenerateEnvelope(aSteel, aConcrete, wall.SecondaryPile, code, fStress_Cap, project.GeneralInfo, False, False, 0.0#)
+        GeometryHelpers.Array_Copy(env.Strains, wall.SecondaryPile.AxialLoads, BinaryResources.GetDouble(3))
+        GeometryHelpers.Array_Copy(env.Capacities, wall.SecondaryPile.BarDiametersY, BinaryResources.GetDouble(3))
+        Dim secondaryPos As Double = 0, secondaryNeg As Double = 0
+        SectionModule.DetermineAllowableMomentsFromEnvelope(wall.SecondaryPile, secondaryPos, secondaryNeg, 0.0#, True)
+        If wall.Secant_MultipleEmptyPiles Then
+            secondaryPos *= wall.Secant_NemptyPiles
+            secondaryNeg *= wall.Secant_NemptyPiles
+        End If
+        Dim Mcap(section.GetElementUpperBound()) As Double, McapNeg(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            Mcap(ii) = McapBeam(ii) + Math.Abs(secondaryPos)
+            McapNeg(ii) = McapBeam(ii) + Math.Abs(secondaryNeg)
+        Next
+        SetWallMcapacities(stage, section, Mcap, McapNeg)
+    End Sub
+
+    ''' <summary>
+    ''' Moment capacity of a combined sheet pile wall filled with reinforced concrete: the concrete
+    ''' fill's allowable moments (its sections wall.Diaphragm by Concrete_Pile_Mcapacity) plus the
+    ''' steel combined section's (as COMBINEDSHEETWALL_Mcapacity takes them); StressCheck is then the
+    ''' moment over the sum on its side.
+    ''' </summary>
+    Public Sub COMBINEDSHEETWALL_FILLED_RC_Mcapacity_RCSOLVER(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByVal axialLoads() As Double, ByVal wallIndex As Integer, ByRef concretes() As MaterialRoutines.Material, ByRef rebars() As MaterialRoutines.Material, ByRef design As SummaryTableBuilder.DesignSection, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef factor As Double, ByRef wall As Wall, ByRef fStress_Cap As Double, ByRef isService As Boolean, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef steels() As MaterialRoutines.Material)
+        Concrete_Pile_Mcapacity(stage, section, axialLoads, concretes, rebars, design, code, factor, wall, fStress_Cap, isService, info)
+        Dim beam As New SteelBeamXml.SteelBeamSection
+        SheetPileTools.Transfer_Sheet_To_Beam(wall.CombinedSheet, beam, wall.Esteel, wall.FySteel, info.UnitSystem, wall.S)
+        Dim McapSteel() As Double = SteelMember_Mcapacities(stage, section, axialLoads, design, beam, wall.CombinedSheet)
+        Dim Mcap(section.GetElementUpperBound()) As Double, McapNeg(section.GetElementUpperBound()) As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Mcap(ii) = section.CapacityPositive(ii, stage) + McapSteel(ii)
+            McapNeg(ii) = section.CapacityNegative(ii, stage) + McapSteel(ii)
+        Next
+        SetWallMcapacities(stage, section, Mcap, McapNeg)
+    End Sub
+
+    ''' <summary>
+    ''' The same for the steel codes that take the section solver: the design's concrete code and the
+    ''' material factor the caller's other branches take (Return_PHI_MAT of the code case).
+    ''' </summary>
+    Public Sub COMBINEDSHEETWALL_FILLED_RC_Mcapacity(ByVal stage As Integer, ByRef wall As Wall, ByRef settings As StageListHelpers.StageSettings, ByRef supports As List(Of SoilReinforcement.Support), ByRef axialLoads() As Double, ByVal unitSystem As Integer, ByVal wallIndex As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByVal factor As Double, ByRef section As WallAnalysis3.WallSection, ByRef codeCase As SoilCodeDefaults.SoilCodeCase, ByRef concretes() As MaterialRoutines.Material, ByRef rebars() As MaterialRoutines.Material)
+        Dim isService As Boolean = codeCase.IsService
+        Dim phiSagging As Double = CodeSettings.CodeSetting.Return_PHI_MAT(isService, BinaryResources.GetInt(0) <> 0)
+        COMBINEDSHEETWALL_FILLED_RC_Mcapacity_RCSOLVER(stage, section, axialLoads, wallIndex, concretes, rebars, design, SlabDesign.MaterialCodes(design.ConcCodeIndex), factor, wall, phiSagging, isService, design.ProjectInfo, Nothing)
+    End Sub
+
     Public Sub Update_WallCapacity_V(ByRef wall As Wall, ByRef Vallow() As Double, ByVal stage As Integer, ByRef design As SummaryTableBuilder.DesignSection, ByVal wallIndex As Integer, ByRef applyFactor As Boolean, ByVal factor As Double, ByRef codeIndex As Integer, ByRef section As WallAnalysis3.WallSection, ByRef skipDesign As Boolean, ByRef project As CountryLookup.ProjectModel, ByRef solver As WallAnalysis.WallSolver)
         Dim checkStrut As Boolean
         Dim minSpacing As Double

@@ -220,6 +220,168 @@ Partial Module WallDesign
 41:
     End Sub
 
+    ''' <summary>
+    ''' Shear capacity of reinforced concrete wall sections for every element of stage stage, as
+    ''' Vcapacity_SlurryWall takes it: the section of the element's slab (sections(SlabIndex), in the
+    ''' units of the concrete routines), its shear reinforcement Av/Sv, the element's moment and shear,
+    ''' times the code's AllowShear; round sections by Vconc_Cap_CIRC, rectangular ones by
+    ''' Vconc_Cap_Rect (with the element's axial pressure where useWallAxial). With addToExisting the
+    ''' capacity is added to the one already set (a second pile of the same wall).
+    ''' </summary>
+    Private Sub ConcreteWall_Vcapacity(ByRef section As WallAnalysis3.WallSection, ByVal stage As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal useWallAxial As Boolean, ByRef sections() As SectionModule.ConcreteSection, ByVal isRound As Boolean, ByVal addToExisting As Boolean)
+        Dim unitSystem As Integer = info.UnitSystem
+        Dim sw As Double = BinaryResources.GetDouble(9)
+        Dim Puu As Double = BinaryResources.GetDouble(9)
+        Dim Mut As Double = BinaryResources.GetDouble(9)
+        Dim iww As UnitConversions.UnitConversion
+        Dim convert As Boolean = unitSystem >= BinaryResources.GetInt(3)
+        If convert Then
+            iww = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(unitSystem - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(1)))
+            sw = BinaryResources.GetDouble(9) / iww.PoissonRatio
+            Puu = iww.PoissonRatio
+            Mut = iww.Moment
+        End If
+        Dim Rf As Double = code.AllowShear
+        Dim vf As SectionModule.ConcreteSection = Nothing
+        Dim slabIndex As Integer = -1
+        Dim Amed, Smed, Vu, Mu, Nu, Vcap As Double
+        For ii As Integer = BinaryResources.GetInt(1) To section.GetElementUpperBound()
+            If section.Excluded(ii, stage) Then Continue For
+            Dim k As Integer = 0
+            If section.SlabIndex IsNot Nothing AndAlso ii <= section.SlabIndex.GetUpperBound(0) Then k = Math.Min(Math.Max(section.SlabIndex(ii), 0), sections.GetUpperBound(0))
+            If k <> slabIndex Then
+                slabIndex = k
+                vf = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
+                sections(k).Copy(vf)
+                If convert Then vf.ModifyUnits(iww, CBool(BinaryResources.GetInt(1)))
+                Amed = BinaryResources.GetDouble(8)
+                If vf.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Then Amed = vf.ShearRebar.SteelArea * vf.FlangeWidth / vf.ShearSpacingHorizontal
+                Smed = vf.ShearSpacingVertical
+            End If
+            If Math.Abs(section.ShearI(ii, stage)) >= Math.Abs(section.ShearJ(ii, stage)) Then
+                Vu = Puu * section.ShearI(ii, stage)
+            Else
+                Vu = Puu * section.ShearJ(ii, stage)
+            End If
+            Mu = Mut * section.Moment(ii, stage)
+            Nu = 0
+            If useWallAxial Then Nu = Puu * section.Pressure(ii, stage)
+            If isRound Then
+                Vcap = Rf * sw * SlabDesign.Vconc_Cap_CIRC(vf, Amed, Smed, Mu, Vu)
+            Else
+                Vcap = Rf * sw * SlabDesign.Vconc_Cap_Rect(vf, Amed, Smed, Mu, Vu, Nu, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)))
+            End If
+            If addToExisting Then
+                section.ReserveRatioPositive(ii, stage) += Vcap
+                section.ReserveRatioNegative(ii, stage) += Vcap
+            Else
+                section.ReserveRatioPositive(ii, stage) = Vcap
+                section.ReserveRatioNegative(ii, stage) = Vcap
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a wall of reinforced round piles (soldier, secant or contiguous piles with
+    ''' reinforcement): the piles' sections wall.Diaphragm, by ConcreteWall_Vcapacity.
+    ''' </summary>
+    Public Sub VSP_CIRCOL_NEW(ByRef section As WallAnalysis3.WallSection, ByVal stage As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal useWallAxial As Boolean, ByRef wall As Wall, ByVal isService As Boolean)
+        ConcreteWall_Vcapacity(section, stage, info, code, useWallAxial, wall.Diaphragm, True, False)
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a diaphragm wall: its rectangular panel sections wall.Diaphragm, by
+    ''' ConcreteWall_Vcapacity as Vcapacity_SlurryWall does with useRect.
+    ''' </summary>
+    Public Sub VSP_DIAPHRAGM_RECT(ByRef wall As Wall, ByVal stage As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal useWallAxial As Boolean, ByRef section As WallAnalysis3.WallSection, ByVal isService As Boolean)
+        ConcreteWall_Vcapacity(section, stage, info, code, useWallAxial, wall.Diaphragm, False, False)
+    End Sub
+
+    ''' <summary>
+    ''' Shear of the reinforced secondary piles of a secant wall (wall.SecondaryPile, round): their
+    ''' capacity is added to the primary piles' capacity that the caller has just set, as
+    ''' SecantPile_2ndReinf_Mcapacity adds the secondary pile's moments (times the number of secondary
+    ''' piles where there are several).
+    ''' </summary>
+    Public Sub VSP_SECANT_SECONDARY(ByRef wall As Wall, ByVal stage As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByVal IsVerification As Boolean, ByRef section As WallAnalysis3.WallSection, ByVal isService As Boolean)
+        If wall.SecondaryPile Is Nothing Then Exit Sub
+        Dim piles As Integer = 1
+        If wall.Secant_MultipleEmptyPiles AndAlso wall.Secant_NemptyPiles > 1 Then piles = wall.Secant_NemptyPiles
+        Dim secondary() As SectionModule.ConcreteSection = {wall.SecondaryPile}
+        For n As Integer = 1 To piles
+            ConcreteWall_Vcapacity(section, stage, info, code, False, secondary, True, True)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a steel sheet pile wall (wall.Sheet) for every element of stage stage, as
+    ''' Vcap_SheetPile gives it with the design's steel code and the overstress factor gamma_t.
+    ''' </summary>
+    Public Sub VSheetPile_Wall(ByRef mywall As Wall, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByRef MySoilProfile As WallAnalysis3.WallSection, ByVal gamma_t As Double)
+        SheetWall_Vcapacity(mywall, i, myFoundation, MySoilProfile, {mywall.Sheet}, gamma_t)
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a combined sheet pile wall: its combined system section (wall.CombinedSheet)
+    ''' by Vcap_SheetPile, as VSheetPile_Wall takes wall.Sheet.
+    ''' </summary>
+    Public Sub VCombinedSheetPile_Wall(ByRef mywall As Wall, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByRef MySoilProfile As WallAnalysis3.WallSection, ByRef retWall As WallAnalysis.RetainingWall)
+        SheetWall_Vcapacity(mywall, i, myFoundation, MySoilProfile, {mywall.CombinedSheet}, 1.0)
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a box sheet pile wall: the two sheets that form the box (wall.MyBoxSheet
+    ''' Primary and Secondary) each by Vcap_SheetPile, summed.
+    ''' </summary>
+    Public Sub VBoxSheetPile_Wall(ByRef mywall As Wall, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByRef MySoilProfile As WallAnalysis3.WallSection)
+        SheetWall_Vcapacity(mywall, i, myFoundation, MySoilProfile, {mywall.MyBoxSheet.Primary, mywall.MyBoxSheet.Secondary}, 1.0)
+    End Sub
+
+    Private Sub SheetWall_Vcapacity(ByRef mywall As Wall, ByVal i As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByRef MySoilProfile As WallAnalysis3.WallSection, ByVal sheets() As SheetPileTools.SheetPileSection, ByVal gamma_t As Double)
+        Dim IsInPileCap As Boolean = False
+        Dim Vallow As Double
+        For j As Integer = BinaryResources.GetInt(1) To MySoilProfile.GetElementUpperBound()
+            If MySoilProfile.Excluded(j, i) = True Then Continue For
+            Vallow = 0
+            For Each sheet As SheetPileTools.SheetPileSection In sheets
+                If sheet.Height > 0 AndAlso sheet.FlangeWidth > 0 Then Vallow += Vcap_SheetPile(sheet, myFoundation.MySteelCode, mywall, j, MySoilProfile.MyXML(j, i), myFoundation.ProjectInfo, IsInPileCap, gamma_t)
+            Next
+            MySoilProfile.ReserveRatioPositive(j, i) = Vallow
+            MySoilProfile.ReserveRatioNegative(j, i) = Vallow
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Shear capacity of a timber wall, as VSPsteelPlate_Wall takes it for a steel plate: the shear
+    ''' area (a timber net wall's board of thickness mywall.Width over mywall.S, or with
+    ''' ConsiderGamma False a soldier pile of round section, diameter mywall.Width) times the timber's
+    ''' shear strength with the timber code's shear factor, by DesignCalculator.ShearStrength. With
+    ''' IsVerification a lower capacity already set stays.
+    ''' </summary>
+    Public Sub VSPtimber_Wall(ByRef MyProject As CountryLookup.ProjectModel, ByRef MySoilProfile As WallAnalysis3.WallSection, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByVal IsVerification As Boolean, ByRef mywall As Wall, Optional ByVal ConsiderGamma As Boolean = True)
+        Dim info As ProjectInfoHelper.ProjectInfo2 = myFoundation.ProjectInfo
+        Dim area As Double
+        If ConsiderGamma Then
+            area = mywall.Width * info.Scale ^ BinaryResources.GetDouble(11) * mywall.S
+        Else
+            area = Math.PI * (mywall.Width * info.Scale) ^ 2 / 4
+        End If
+        Dim fv As Double = MyProject.StructuralMaterials(mywall.TimberMatIndex).Fv * TimberDesignModule.TimberDesignCodes(myFoundation.ConcCodeUlt).ShearFactor
+        Dim calc As New TimberDesignModule.DesignCalculator
+        Dim Vn As Double
+        For j As Integer = BinaryResources.GetInt(1) To MySoilProfile.GetElementUpperBound()
+            If MySoilProfile.Excluded(j, i) = True Then Continue For
+            Vn = calc.ShearStrength(fv, area, info, MySoilProfile.MyXML(j, i))
+            If IsVerification Then
+                MySoilProfile.ReserveRatioPositive(j, i) = Math.Min(Vn, MySoilProfile.ReserveRatioPositive(j, i))
+                MySoilProfile.ReserveRatioNegative(j, i) = Math.Min(Vn, MySoilProfile.ReserveRatioNegative(j, i))
+            Else
+                MySoilProfile.ReserveRatioPositive(j, i) = Vn
+                MySoilProfile.ReserveRatioNegative(j, i) = Vn
+            End If
+        Next
+    End Sub
+
     Public Sub Set_Dummy_ConcreteSectionsFromWall(ByRef myfoundation As ShearDesign.ShearCalculator, ByRef myWall As Wall, ByRef DiaphragmConcreteSection() As SectionModule.ConcreteSection, ByRef index_op As Integer, ByVal TreatAsSlab As Boolean, ByVal TypeOfUsage As Integer, ByRef IsSecant As Boolean, ByRef MyReportSetup As ProjectInfoHelper.ProjectInfo2)
 
         Dim i As Integer

@@ -107,6 +107,22 @@ Partial Friend Module WallStressCalculator
 
     End Sub
 
+    Public Sub Calc_RT_Line_BuildingsSur(ByRef nosc As Integer, ByRef buildings As List(Of BuildingModel.Building), ByRef ysur As SectionGeometry.RtLine, ByRef Omega As WallAnalysis.WallSolver, ByRef DL As Double, ByRef FS As Double, ByRef SP As StageListHelpers.StageSettings,
+                                   ByRef nom As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef Sect As SummaryTableBuilder.DesignSection, ByRef SoilCode As SoilCodeDefaults.SoilCodeSet,
+                                   ByRef SP_DesignEdgePressure As WallAnalysis.RetainingWall, ByRef uf As CountryLookup.ProjectModel, ByRef GammaDense As Double, ByVal Is_EnvM As Boolean)
+        'It calculates the foundation load of the buildings active at stage nosc: their footings (Foot) as line loads, as Calc_RT_LineFootingsSur does for the project's footings
+        If buildings Is Nothing Then Exit Sub
+        For Each building As BuildingModel.Building In buildings
+            If building.IsActive Is Nothing OrElse nosc > building.IsActive.GetUpperBound(0) OrElse Not building.IsActive(nosc) Then Continue For
+            If building.Foot Is Nothing Then Continue For
+            Dim ftgs As New List(Of FootingModule.Footing)
+            For Each ftg As FootingModule.Footing In building.Foot
+                If ftg IsNot Nothing Then ftgs.Add(ftg)
+            Next
+            Calc_RT_LineFootingsSur(nosc, ysur, ftgs, Omega, DL, FS, SP, nom, SoilLayers, Sect, SoilCode, SP_DesignEdgePressure, uf, GammaDense, Is_EnvM)
+        Next
+    End Sub
+
     Public Sub Calc_RT_Wall_FootingsOnTop(ByRef nosc As Integer, ByRef ftgs As List(Of FootingModule.Footing), ByRef WL As WallData, ByRef SP_DesignEdgePressure As WallAnalysis.RetainingWall, ByRef SP As StageListHelpers.StageSettings, ByRef nom As Integer,
                                         ByRef DL As Double, ByRef FS As Double, ByRef P_Stripftgwithsur As Double, ByRef PF_Stripftgwithsur As Double, ByRef P_Stripfootingsurforces As Double, ByRef PF_Stripfootingsurforces As Double, ByRef PL_Stripfootingsurforces As Double, ByRef DLoffoot As Double, ByRef DLfootoffoot As Double, ByRef uf As CountryLookup.ProjectModel)
 
