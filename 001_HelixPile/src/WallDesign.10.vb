@@ -88,8 +88,8 @@ Partial Module WallDesign
 
     ''' <summary>
     ''' Sets the capacities of stage stage to Mcap (positive) and McapNeg (negative) by element and
-    ''' StressCheck to the moment over the capacity of its side (WALL_STR_CHECK with factor 1), as
-    ''' SHEETWALL_Mcapacity and CorrugatedSheet_Mcapacity set them.
+    ''' StressCheck to the moment over the capacity of its side (WALL_STR_CHECK with factor 1, NaN
+    ''' where that side has no capacity), as SHEETWALL_Mcapacity and CorrugatedSheet_Mcapacity set them.
     ''' </summary>
     Private Sub SetWallMcapacities(ByVal stage As Integer, ByRef section As WallAnalysis3.WallSection, ByRef Mcap() As Double, ByRef McapNeg() As Double)
         Dim one As Double = 1
@@ -97,7 +97,7 @@ Partial Module WallDesign
             If section.Excluded(ii, stage) Then Continue For
             section.CapacityPositive(ii, stage) = Mcap(ii)
             section.CapacityNegative(ii, stage) = McapNeg(ii)
-            If Mcap(ii) > 0 OrElse McapNeg(ii) > 0 Then section.StressCheck(ii, stage) = WALL_STR_CHECK(section.Moment(ii, stage), Mcap(ii), McapNeg(ii), one)
+            section.StressCheck(ii, stage) = WALL_STR_CHECK(section.Moment(ii, stage), Mcap(ii), McapNeg(ii), one)
             section.StressCheckM(ii, stage) = section.StressCheck(ii, stage)
         Next
     End Sub

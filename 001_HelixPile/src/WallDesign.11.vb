@@ -334,6 +334,7 @@ Partial Module WallDesign
     ''' Primary and Secondary) each by Vcap_SheetPile, summed.
     ''' </summary>
     Public Sub VBoxSheetPile_Wall(ByRef mywall As Wall, ByVal i As Integer, ByVal jj As Integer, ByRef myFoundation As SummaryTableBuilder.DesignSection, ByRef MySoilProfile As WallAnalysis3.WallSection)
+        If mywall.MyBoxSheet Is Nothing Then Exit Sub
         SheetWall_Vcapacity(mywall, i, myFoundation, MySoilProfile, {mywall.MyBoxSheet.Primary, mywall.MyBoxSheet.Secondary}, 1.0)
     End Sub
 
