@@ -364,4 +364,20 @@ Partial Module DebrisLoadModule
         End Function
 
     End Class
+    ' The wall kinds that the drag coefficient reads from WallDesign.Wall.WallType: 0 the soldier pile (a concrete
+    ' pile or a steel beam, as WallAxialArea's case 0), then the others in the order the drag routine lists them.
+    Public NotInheritable Class WallBuilding
+        Public Enum WType
+            PileType = 0
+            FreeType = 1
+            CW_Diaphragm = 2
+            PierType_W = 3
+            PierType_X = 4
+            PierType_X_capped = 5
+            PierType_X_braced = 6
+            StraightType = 7
+            StraightType_SkewedPierSegs = 8
+            StraightType_SkewedBraced = 9
+        End Enum
+    End Class
 End Module
