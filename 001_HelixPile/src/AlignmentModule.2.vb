@@ -192,6 +192,30 @@ Partial Module AlignmentModule
                 Next
             End If
         End Sub
+        ''' <summary>
+        ''' Plan view of the alignment: its path (arcs included) from the plan coordinates X, Y, in the plan's
+        ''' convention (x0 + (X - Xmin) * XScale, y0 + (Ymax - Y) * YScale). The drawn line becomes the detection
+        ''' outline that the plan's pick tests read. A station index of 0 or more marks that point.
+        ''' </summary>
+        Public Sub Draw(ByVal gr As Graphics, ByVal GraphSet As GraphDrawing2.GraphSettings, ByVal MyPen As Pen, ByVal SelectedPoint As Integer, ByRef x0 As Integer, ByRef y0 As Integer)
+            If Points.Count < 2 Then Exit Sub
+            Dim PathPoints As List(Of SlabReinforcement.SlabPoint) = GenereratePathPointList()
+            If PathPoints.Count < 2 Then Exit Sub
+            Dim Pixels(PathPoints.Count - 1) As Point
+            For L As Integer = 0 To PathPoints.Count - 1
+                Pixels(L) = New Point(x0 + (PathPoints(L).X - GraphSet.Xmin) * GraphSet.XScale, y0 + (GraphSet.Ymax - PathPoints(L).Y) * GraphSet.YScale)
+            Next
+            gr.DrawLines(MyPen, Pixels)
+            Detection.Path = New Drawing2D.GraphicsPath
+            Detection.Path.AddLines(Pixels)
+            Detection.Path.Widen(New Pen(Color.Black, Math.Max(MyPen.Width, 6)))
+            SecondaryBoundary.Path = CType(Detection.Path.Clone, Drawing2D.GraphicsPath)
+            If SelectedPoint >= 0 AndAlso SelectedPoint < Points.Count Then
+                Dim xs As Integer = x0 + (Points(SelectedPoint).Point.X - GraphSet.Xmin) * GraphSet.XScale
+                Dim ys As Integer = y0 + (GraphSet.Ymax - Points(SelectedPoint).Point.Y) * GraphSet.YScale
+                gr.DrawRectangle(MyPen, xs - 4, ys - 4, 8, 8)
+            End If
+        End Sub
         '''<summary>
         ''' تعیین نقاط روی محور مرکزی
         '''</summary>

@@ -38,6 +38,37 @@ Public Class PileCapResults3D
         Range(Reaction, Recmin, Recmax)
     End Sub
 
+    ''' <summary>Lower end of the colour bar for the slab result that SLabFEMresults selects (1-3 displacements,
+    ''' 4-5 shear forces, 6-7 moments, 8 reactions, as the slab colours its nodes).</summary>
+    Public Function getminValue() As Double
+        Select Case SLabFEMresults
+            Case 1 : Return Dxmin
+            Case 2 : Return Dymin
+            Case 3 : Return Dzmin
+            Case 4 : Return q1min
+            Case 5 : Return q2min
+            Case 6 : Return m11min
+            Case 7 : Return m22min
+            Case 8 : Return Recmin
+        End Select
+        Return 0
+    End Function
+
+    ''' <summary>Upper end of the colour bar for the slab result that SLabFEMresults selects.</summary>
+    Public Function getmaxValue() As Double
+        Select Case SLabFEMresults
+            Case 1 : Return Dxmax
+            Case 2 : Return Dymax
+            Case 3 : Return Dzmax
+            Case 4 : Return q1max
+            Case 5 : Return q2max
+            Case 6 : Return m11max
+            Case 7 : Return m22max
+            Case 8 : Return Recmax
+        End Select
+        Return 0
+    End Function
+
     Private Shared Sub Range(ByRef values As List(Of Double), ByRef min As Double, ByRef max As Double)
         If values.Count = 0 Then min = 0 : max = 0 : Exit Sub
         min = values(0) : max = values(0)
