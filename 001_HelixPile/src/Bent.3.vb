@@ -42,6 +42,65 @@ Partial Public Class Bent
     Public PierTopConFragily As New Fragility
     Public PierBottomSteelFragily As New Fragility
     Public PierBottomConFragily As New Fragility
+    ' Performance recorders of the pier at its two monitored locations (GetPerformanceMonitoredLocations): "0" the
+    ' top of the pier (first element, first integration point), "1" its foot (last element, last integration point).
+    ' The section there writes and reads the recorder files, as the bridge hands each call on.
+    Private Function PerformanceElement(ByVal location As Integer)
+        If location = 0 Then Return Elements(0)
+        Return Elements(Elements.Count - 1)
+    End Function
+    Private Function PerformanceIntPoint(ByVal location As Integer) As Integer
+        If location = 0 Then Return 1
+        Return NumIntg
+    End Function
+    Private Function PerformanceSection(ByVal location As Integer)
+        If location = 0 Then Return SectionEvolution.getSectionAt(Nodes(0).z)
+        Return SectionEvolution.getSectionAt(Nodes(Nodes.Count - 2).z)
+    End Function
+
+    Public Sub exportPerformanceFileOpen(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportPerformanceFileOpen(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub exportPerformanceRecorders(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportPerformanceRecorders(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub exportPerformanceFileClose(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportPerformanceFileClose(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub exportFragilityFilesOpen(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportFragilityFilesOpen(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub exportFragility(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportFragility(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub exportFragilityFiles(analysisID)
+        For k = 0 To 1
+            PerformanceSection(k).exportFragilityFiles(analysisID, PerformanceIntPoint(k), Me.id, PerformanceElement(k).eletag)
+        Next
+    End Sub
+    Public Sub ImportPerformanceRecorders(url, analysisID, timestep)
+        PerformanceSection(0).ImportPerformanceRecorders(url, analysisID, Me.id, PerformanceElement(0).eletag, timestep, PierTopStrain)
+        PerformanceSection(1).ImportPerformanceRecorders(url, analysisID, Me.id, PerformanceElement(1).eletag, timestep, PierBottomStrain)
+    End Sub
+    Public Sub ChartTHperformance(Chart2, PerformanceLocation, url, analysisid, dt)
+        Dim k As Integer = CInt(PerformanceLocation)
+        PerformanceSection(k).chartTHperformance(Chart2, PerformanceLocation, url, analysisid, Me.id, PerformanceElement(k).eletag, dt)
+    End Sub
+    Public Sub getChartSeries(Chart2, PerformanceLocation, url, analysisid, dt, ByRef vlist, ByRef namelist)
+        Dim k As Integer = CInt(PerformanceLocation)
+        PerformanceSection(k).getChartSeries(Chart2, PerformanceLocation, url, analysisid, Me.id, PerformanceElement(k).eletag, dt, vlist, namelist)
+    End Sub
+
 #End Region
 
 #Region "Initialization"
