@@ -54,7 +54,7 @@ Partial Module BasalFootingCalculator
 
             If PushOver.Walls(BinaryResources.GetInt(1)).Stages(nkType).co Then
                 Try
-                    Dim dyPush As Double = PushOver.Walls(BinaryResources.GetInt(1)).Stages(nkType).WallSpacing.onl
+                    Dim dyPush As Double = PushOver.Walls(BinaryResources.GetInt(1)).Stages(nkType).WallSpacing.Offset
                     fex &= frmopst & TextDecoder.Decode("", 59834) & Math.Round(dyPush, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 63698)
                     cPF = dyPush
                     If Create_LoadDisp Then

@@ -27,9 +27,9 @@ Partial Friend Module SlopeStability2
                 For c As Integer = BinaryResources.GetInt(1) To USet.GetNumberOfStages() Step BinaryResources.GetInt(0)
 
                     If USet.Walls(BinaryResources.GetInt(1)).Stages(c).co Then
-                        If USet.Walls(BinaryResources.GetInt(1)).Stages(c).WallSpacing.onl < Critic_B Then
+                        If USet.Walls(BinaryResources.GetInt(1)).Stages(c).WallSpacing.Offset < Critic_B Then
                             Critical_Stage = c
-                            Critic_B = USet.Walls(BinaryResources.GetInt(1)).Stages(c).WallSpacing.onl
+                            Critic_B = USet.Walls(BinaryResources.GetInt(1)).Stages(c).WallSpacing.Offset
                         End If
                     End If
 

@@ -472,7 +472,7 @@ Partial Module SummaryTableBuilder
                 Try
                     nDS += 1
                     If MySoil.Walls(0).Stages.Item(i).co = True Then
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).WallSpacing.onl, 2)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).WallSpacing.Offset, 2)
                     Else
                         MySoilArray(nDS, i) = "Not Calculated"
                     End If

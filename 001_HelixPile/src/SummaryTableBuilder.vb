@@ -341,7 +341,7 @@ smr1:
                     min_check = Epsilon
                     If _SD.Walls(1).Stages(k).FSslopeMinSuggested > Epsilon Then min_check = _SD.Walls(1).Stages(k).FSslopeMinSuggested
 
-                    If _SD.Walls(1).Stages(k).WallSpacing.onl < min_check Then
+                    If _SD.Walls(1).Stages(k).WallSpacing.Offset < min_check Then
                         counter = 3
                         GoTo smrfin
                     End If
