@@ -554,16 +554,17 @@ Partial Public Class FRM_ConcreteSectionsNew
     End Sub
 
 
-    ' ConcreteSection.Type: 0 square (flange width = web thickness) and 4 circle (height from the radius box), as the form reads and writes them;
-    ' the other kinds have no number in the files and follow in the order the form first names them.
+    ' ConcreteSection.Type: 0 square (flange width = web thickness) and 4 circle (height from the radius box), as the form
+    ' reads and writes them; 9 steel pipe, 10 timber and 20 the concrete-filled steel pipe, as the importers set them.
+    ' The tapered and helical prestressed kinds have no number in the files and take the free numbers after the circle.
     Private Enum SectionType
         Square = 0
-        Steel = 1
-        Timber = 2
-        SteelGrouted = 3
         circle = 4
         Tapered_Concrete = 5
         HelicalPrestress = 6
+        Steel = 9
+        Timber = 10
+        SteelGrouted = 20
     End Enum
     ' Prestress.PrestressType and PrestressLayoutComboBox.SelectedIndex, in the order the form lists them.
     Private Enum PrestressType

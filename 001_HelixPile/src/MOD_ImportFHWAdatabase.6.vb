@@ -519,4 +519,8 @@ Partial Module MOD_ImportFHWAdatabase
         End Try
     End Sub
 
+    ' ConcreteSection.Type of the round reinforced concrete section: 4, as the importer sets it for a drilled shaft.
+    Private Enum cSecShape
+        RCcircularSection = 4
+    End Enum
 End Module

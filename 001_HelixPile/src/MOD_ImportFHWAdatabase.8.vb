@@ -612,4 +612,12 @@ Partial Module MOD_ImportFHWAdatabase
 
 #End Region
 
+    ' ConcreteSection.Type of the imported concrete piles: 0 the solid square (flange width = web thickness, as the
+    ' sections form reads it) and 18 the round section with a bore (Dinside), as the default pile section sets it.
+    ' No file numbers the octagonal section; it takes 1, the next number after the square.
+    Private Enum SectionShape
+        HSS = 0
+        OCT_Pipe = 1
+        Circular_pipe = 18
+    End Enum
 End Module

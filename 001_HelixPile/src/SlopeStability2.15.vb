@@ -244,4 +244,11 @@ Partial Module SlopeStability2
 
     End Sub
 
+    ' SlopeSearchSettings.Type as the assumptions sketch names it; no file numbers the cases, so they follow
+    ' the order the sketch lists them.
+    Public Enum SlopeEnum
+        Active = 0
+        Passive = 1
+        Countercheck = 2
+    End Enum
 End Module

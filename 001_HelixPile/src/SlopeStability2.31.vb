@@ -641,4 +641,9 @@ Partial Module SlopeStability2
 
     End Class
 
+    ' WallDesign.Wall.WallType of a section with no wall (an open cut), the type the slope search skips
+    ' when it clears ground points inside walls.
+    Public Enum eWallType
+        NoWallOpenCut = 18
+    End Enum
 End Module

@@ -237,4 +237,11 @@ Label2:
 
     End Class
 
+    ' SlopeSearchSettings.VER_Type, the vertical-slice model; no file numbers them, so they follow the order
+    ' the slice routine lists them.
+    Public Enum Vertical_Type
+        Generic = 0
+        Rigid = 1
+        Flextensible = 2
+    End Enum
 End Module
