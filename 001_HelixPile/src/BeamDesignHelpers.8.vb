@@ -1,5 +1,10 @@
 Partial Module BeamDesignHelpers
     Partial Public Class LoadRecord
+        ' ToString ends its last fields with this and FromString reads them back up to ChrW(24).
+        Private Const elimitador As String = ChrW(24)
+        ' LineInput drops the line end; it is put back, as UnitConversions.ReadFileLineAndResetN does, so that the
+        ' readers that search for a line end find the end of the last field.
+        Private Const disEOL As String = vbCrLf
         Public Sub PassSupportCoordinates(ByRef st As SummaryTableBuilder.DesignSection, ByRef stageindex As Integer, ByRef BeamList As List(Of WaleSectionModule.WaleSection), ByRef BeamIndex As Integer, Optional ByRef WallStation As List(Of BeamJackModule.JackBeam) = Nothing, Optional ByRef ChannelSectionsB As List(Of TimberSectionLibrary.TimberSection) = Nothing, Optional ByRef sectionOptions As CountryLookup.ProjectModel = Nothing)
             Dim rot As Double
             Dim sprt As Integer = Supportindex

@@ -2,6 +2,9 @@ Imports Microsoft.VisualBasic.CompilerServices
 
 Public Class ConcreteRec
     Inherits InelasticSection
+    ' Field separator of the element lines that the recorders print; the sister sections (ConcreteOct,
+    ' ConcreteCirHollow, ElasticSection) separate the same fields with a comma.
+    Private Const ConcatSep As String = ","
     Dim XC As Single
     Public Overrides Sub inputConcreteRectangular(ConfinedConcreteID, _
                                                   UnconfinedConcreteID, _

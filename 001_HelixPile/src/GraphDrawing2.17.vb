@@ -7,6 +7,22 @@ Imports GeometryLib.Math
 
 Partial Module GraphDrawing2
 
+    ' Separators of the settings strings that this module writes and reads back itself (GraphSettingsToString/StringToGraphSetting,
+    ' DataSeriesSettingToString/StringToDataSeries, PenToString/StringToPen). The readers step over ge and a.e with "index + 1"
+    ' (one character) and over gf, cs.b and d with "index + 2" (two characters); the values are numbers, Booleans and titles,
+    ' so a tab ends a field and a line break ends a group.
+    Private Const ge As String = vbTab
+    Private Const gf As String = vbCrLf
+    Private Const d As String = vbCrLf
+    Private Class cs
+        Public Const b As String = vbCrLf
+        ' PenToString writes 0 where a pen has no custom cap; StringToPen sets the cap only when the field is not this.
+        Public Const l As String = "0"
+    End Class
+    Private Class a
+        Public Const e As String = vbTab
+    End Class
+
 #Region "Graph"
     Public Function GraphSettingsToString(ByRef settings As GraphSettings) As String
         Dim text As String : Dim penText As String
@@ -26,7 +42,7 @@ Partial Module GraphDrawing2
         penText = PenToString(settings.FramePen) : text += penText
         text += settings.Xmax & ge & settings.Xmin & ge & settings.XLabel & gf
         penText = PenToString(settings.AxisPen) : text += penText
-        text += ge & settings.Ymax & ge & settings.Ymin & ge & settings.YLabel & gf
+        text += settings.Ymax & ge & settings.Ymin & ge & settings.YLabel & gf
         Return text
 
     End Function
