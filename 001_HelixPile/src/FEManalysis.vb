@@ -1,6 +1,13 @@
 Imports System.IO
 
 Public Class FEManalysis
+    ' Folders and program file of the outside plastic solver run by SolvePLastic, under UnitConversions.ColumnHeaderText and
+    ' the program's folder. The code names them only by these names, so each value is its name: the input files are written to
+    ' spr_FemWorkingPath ("-d"), the results read back from spr_FemSolvingPath ("-o"), the solver runs in spr_FemAnalysisExe.
+    Private Const spr_FemWorkingPath As String = "\FemWorkingPath"
+    Private Const spr_FemSolvingPath As String = "\FemSolvingPath"
+    Private Const spr_FemAnalysisExe As String = "\FemAnalysisExe"
+    Private Const FEMSolver_exe2D As String = "\FEMSolver_exe2D.exe"
     Public isplastic As Boolean = False ' or True if Full Plastic
     Public nodelist As New List(Of FemNode)
     Public elementlist As New List(Of Object)

@@ -4,6 +4,11 @@ Imports System.Xml
 
 Partial Public Class FRM_Reports
     Inherits System.Windows.Forms.Form
+    ' Filter of the template open/save dialogs: ReportTemplate.save/load write and read XML, so the files are *.xml
+    ' (the filter's display part is the extension itself; "*" & templateExtension gives the default file name).
+    Private Const templateExtension As String = ".xml|*.xml"
+    ' The code names no folder for the templates: they stand in the program's own folder.
+    Private Const templateFolder As String = ""
 
     Public Sub applyTemplate(ByRef tpl As ReportTemplate)
         template = tpl

@@ -1,4 +1,14 @@
 Partial Module SlopeStability
+    ' Extensions of the files that an outside wall analysis leaves beside its project (PAR_DeleteAnalysisFiles removes them).
+    ' No file of the program writes or names them otherwise, so each is read from its name.
+    Private Const PAR_In2 As String = ".In2"
+    Private Const PAR_Run As String = ".Run"
+    Private Const PAR_Output As String = ".Output"
+    Private Const PAR_Out_LTF As String = ".Out.LTF"
+    Private Const PAR_Par_LTX As String = ".Par.LTX"
+    Private Const PAR_Run_prt As String = ".Run.prt"
+    Private Const PAR_Par_TXT As String = ".Par.TXT"
+    Private Const PAR_prt As String = ".prt"
 
     Public PrimaryLabel As String = ""
     Public SecondaryLabel As String = ""

@@ -2,6 +2,11 @@ Imports System.Reflection
 Imports ETABSv1
 
 Partial Friend Module SoilCodeDefaults
+    ' Ends a list entry in the soil code string: SoilCodesToString writes it, and its reader StringToSoilCodes
+    ' (SoilCodeDefaults.25.vb) looks for the same hidden string, 59585, at those places.
+    Private ReadOnly ListSeparator As String = TextDecoder.Decode("", 59585)
+    ' Breaks a report cell into lines (the seismic coefficient's name above its value).
+    Private Const NeweLineForSaveString As String = vbCrLf
     Public Const FactorPs As Integer = 21
     Public Const FactorBr As Integer = 23
     Public Const DelimiterCode As Integer = 24

@@ -90,6 +90,9 @@ Partial Friend Module WallModel
 
 
     Partial Public Class WallPerimeter
+        ' Ends a group in the string of a perimeter: ToString writes it and StringToWallPerimeter finds it with IndexOf and
+        ' steps over it with "+ 2" (two characters), like the project's other two-character separator (My.Resources.SDokanAlt).
+        Private Const SSEP As String = vbCrLf
         Public Tag As String = ""
         Public SEGS As New List(Of WallSegment)
 
