@@ -442,7 +442,7 @@ Public Class ConutryConstant
     Public Shared ReadOnly Property Str_Square_root As String = "Str_Square_root"
 End Class
 
-' EarthPressure.2.2, EarthPressure.31 (labels; the codes qc.Code... that EarthPressure.3.2 matches against input are not text)
+' EarthPressure.2.2, EarthPressure.31 (labels; the codes qc.Code... that EarthPressure.2.2 and .3.2 match against input are not text: they close the class)
 Public Class qc
     Public Shared ReadOnly Property Angulo As String = "Angulo"
     Public Shared ReadOnly Property Code As String = "Code"
@@ -460,6 +460,48 @@ Public Class qc
     Public Shared ReadOnly Property pkN As String = "pkN"
     Public Shared ReadOnly Property pth As String = "pth"
     Public Shared ReadOnly Property Su As String = "Su"
+    ' Not text: the codes of an exploration type (EarthPressure.2.2) and of a soil class (EarthPressure.3.2) that
+    ' their readers match against the upper-cased, trimmed code read in (code.Trim().ToUpper()); each is its name
+    ' after "Code", upper-cased, so a code written from this list is read back as the same type or class.
+    Public Const CodeBoreHole As String = "BOREHOLE"
+    Public Const CodeSPT As String = "SPT"
+    Public Const CodeCPT As String = "CPT"
+    Public Const CodeVane As String = "VANE"
+    Public Const CodeDMT As String = "DMT"
+    Public Const CodePresuremeter As String = "PRESUREMETER"
+    Public Const CodeOther As String = "OTHER"
+    Public Const CodeGW As String = "GW"
+    Public Const CodeGP As String = "GP"
+    Public Const CodeGM As String = "GM"
+    Public Const CodeGC As String = "GC"
+    Public Const CodeSW As String = "SW"
+    Public Const CodeSP As String = "SP"
+    Public Const CodeSM As String = "SM"
+    Public Const CodeSC As String = "SC"
+    Public Const CodeCL As String = "CL"
+    Public Const CodeCH As String = "CH"
+    Public Const CodeOL As String = "OL"
+    Public Const CodeOH As String = "OH"
+    Public Const CodeML As String = "ML"
+    Public Const CodeMH As String = "MH"
+    Public Const CodePT As String = "PT"
+    Public Const CodeLIMO As String = "LIMO"
+    Public Const CodeGRAVA_LIMOSA As String = "GRAVA_LIMOSA"
+    Public Const CodeGRAVA_ARCILLOSA As String = "GRAVA_ARCILLOSA"
+    Public Const CodeARENA_LIMOSA As String = "ARENA_LIMOSA"
+    Public Const CodeARENA_ARCILLOSA As String = "ARENA_ARCILLOSA"
+    Public Const CodeLIMO_ARENOSO As String = "LIMO_ARENOSO"
+    Public Const CodeLIMO_ARCILLOSO As String = "LIMO_ARCILLOSO"
+    Public Const CodeARCILLA_LIMOSA As String = "ARCILLA_LIMOSA"
+    Public Const CodeARCILLA_ARENOSA As String = "ARCILLA_ARENOSA"
+    Public Const CodeROCA As String = "ROCA"
+    Public Const CodeROCA_DURA As String = "ROCA_DURA"
+    Public Const CodeROCA_MEDIA As String = "ROCA_MEDIA"
+    Public Const CodeROCA_DURA_METEORIZADA As String = "ROCA_DURA_METEORIZADA"
+    Public Const CodeROCA_CON_HUECOS As String = "ROCA_CON_HUECOS"
+    Public Const CodeMATERIAL_DESECHO As String = "MATERIAL_DESECHO"
+    Public Const CodeMATERIAL_ARTIFICIAL As String = "MATERIAL_ARTIFICIAL"
+    Public Const CodeSUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES As String = "SUELOS_U_OTROS_CON_CARACTERISTICAS_ESPECIALES"
 End Class
 
 ' WarningChecks.7
