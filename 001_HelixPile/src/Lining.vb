@@ -1,4 +1,6 @@
 Friend Class RebarSection
+    ' Cells of a line of the lattice data file that loadDataLatticeInSection reads: separated by a semicolon, as the name says.
+    Private Shared ReadOnly StringSplitSemicolon As String() = {";"}
     Public Const TypeDouble = 0
     Public Const TypeSingle = 1
 

@@ -2,6 +2,10 @@ Option Strict Off
 Option Explicit On
 
 Partial Module TunnelData
+	' Attribute keys of the XML that the classes of this module write; the writers name them only here, so each value is its name.
+	Private Class class_XMLkeywords
+		Public Const NodeID As String = "NodeID"
+	End Class
 
 	Partial Public Class TunnelInstanceStageProperties
 
