@@ -2,9 +2,6 @@ Imports Microsoft.VisualBasic.CompilerServices
 
 Public Class ConcreteRec
     Inherits InelasticSection
-    ' Field separator of the element lines that the recorders print; the sister sections (ConcreteOct,
-    ' ConcreteCirHollow, ElasticSection) separate the same fields with a comma.
-    Private Const ConcatSep As String = ","
     Dim XC As Single
     Public Overrides Sub inputConcreteRectangular(ConfinedConcreteID, _
                                                   UnconfinedConcreteID, _
@@ -114,4 +111,7 @@ Public Class ConcreteRec
         PrintLine(n, "element nonlinearBeamColumn" & ConcatSep & id & ConcatSep & nodei & ConcatSep & nodej & ConcatSep & 2 & ConcatSep & sectionid & ConcatSep & TransfTag)
 
     End Sub
+    ' Field separator of the element lines that the recorders print; the sister sections (ConcreteOct,
+    ' ConcreteCirHollow, ElasticSection) separate the same fields with a comma.
+    Private Const ConcatSep As String = ","
 End Class

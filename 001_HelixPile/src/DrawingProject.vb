@@ -395,4 +395,28 @@ Friend Class DrawingProject
         End If
         Return Nothing
     End Function
+    ' File, folder, layout and viewport names of the drawing; ObbeNia.classProject, the twin of this class, names the same
+    ' things in place and gives each its value here (its export viewport, its "layout_" viewports, its font and layer
+    ' definition files by layout, its "DXFtemplates" folder of ".dxf.xml" templates, the text defaults of sTextType).
+    Private Class g_csts
+        Public Const DEFAULT_LASTVIEWPORT As String = "exportViewport"
+        Public Const DEFAULT_VIEWPORT As String = "layout_"
+        Public Const DEFAULT_DEEPEX_FONTNAME As String = "TXTdata\DxfRes\ARCHITEC.ttf"
+        Public Const VIEWPORT_LAYOUTNAME_WALL As String = "dxfViewTop"
+        Public Const VIEWPORT_LAYOUTNAME_PROFILE As String = "dxfViewProfile"
+        Public Const VIEWPORT_LAYOUTNAME_PRESSURE As String = "dxfViewPressure"
+        Public Const DEFAULT_DEEPEX_WALLCFG As String = "TXTdata\DxfRes\LAYERDEF\LAYERDEF_TOP.txt"
+        Public Const DEFAULT_DEEPEX_PROFILECFG As String = "TXTdata\DxfRes\LAYERDEF\LAYERDEF_PROFILE.txt"
+        Public Const DEFAULT_DEEPEX_DSCFG As String = "TXTdata\DxfRes\LAYERDEF\LAYERDEF_PRESSURES.txt"
+        Public Const DEFAULT_DEEPEX_BLOCKCFG As String = "TXTdata\DxfRes\LAYERDEF\LAYERDEF_default.txt"
+        Public Const DB_DEEPEXT_FOLDER As String = "DXFtemplates"
+        Public Const DB_DEEPEXT_EXT As String = ".dxf.xml"
+        Public Const DEFAULT_TEXT_STYLE As String = "0"
+        Public Const DEFAULT_TEXT_LAYER As String = "ByLayer"
+        ' The twin has no find-points list: getDirList matches this against the lower-cased request and takes it as the
+        ' sub-folder's name, lists every file in it, and with ext keeps those beside which a file with CLOUD_FP_EXT stands.
+        Public Const DB_FINDPOINTS As String = "findpoints"
+        Public Const CLOUD_DB_FILENAME As String = "*"
+        Public Const CLOUD_FP_EXT As String = ".fp"
+    End Class
 End Class

@@ -4,15 +4,6 @@ Imports System.Xml
 
 Partial Public Class FRM_Reports
     Inherits System.Windows.Forms.Form
-    ' Filter of the template open/save dialogs: ReportTemplate.save/load write and read XML, so the files are *.xml
-    ' (the filter's display part is the extension itself; "*" & templateExtension gives the default file name).
-    Private Const templateExtension As String = ".xml|*.xml"
-    ' The code names no folder for the templates: they stand in the program's own folder.
-    Private Const templateFolder As String = ""
-    ' The report strings file that the form reads at its start: dir & REPORT_XML_DIR & project name & REPORT_XML_FILE_NAME.
-    ' The code names no folder for it, and it is XML, so it is the project's name with the .xml extension beside the program.
-    Private Const REPORT_XML_DIR As String = ""
-    Private Const REPORT_XML_FILE_NAME As String = ".xml"
 
     Public Sub applyTemplate(ByRef tpl As ReportTemplate)
         template = tpl
@@ -401,4 +392,13 @@ Partial Public Class FRM_Reports
         Return extractFileName
     End Function
 
+    ' Filter of the template open/save dialogs: ReportTemplate.save/load write and read XML, so the files are *.xml
+    ' (the filter's display part is the extension itself; "*" & templateExtension gives the default file name).
+    Private Const templateExtension As String = ".xml|*.xml"
+    ' The code names no folder for the templates: they stand in the program's own folder.
+    Private Const templateFolder As String = ""
+    ' The report strings file that the form reads at its start: dir & REPORT_XML_DIR & project name & REPORT_XML_FILE_NAME.
+    ' The code names no folder for it, and it is XML, so it is the project's name with the .xml extension beside the program.
+    Private Const REPORT_XML_DIR As String = ""
+    Private Const REPORT_XML_FILE_NAME As String = ".xml"
 End Class

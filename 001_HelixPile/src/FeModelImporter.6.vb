@@ -1,7 +1,4 @@
 Partial Friend Class FeModelImporter
-    ' Joins the names of two connected elements into the key of the pair (both orders are listed, so each pair is joined once);
-    ' a character that element names do not use.
-    Private Const NotationSplit As String = "|"
 
     Public Sub Import3DpointsoilLoad(ByRef Nload As Integer, ByRef lds As Loads.LoadGroup)
         Dim Px As Double() = New Double(Nload + 0) {}
@@ -540,4 +537,7 @@ Partial Friend Class FeModelImporter
 
     End Sub
 
+    ' Joins the names of two connected elements into the key of the pair (both orders are listed, so each pair is joined once);
+    ' a character that element names do not use.
+    Private Const NotationSplit As String = "|"
 End Class

@@ -1,9 +1,6 @@
 Imports System.Xml
 
 Module RedesignHelpers
-    ' Ends a group of fields in the redesign settings string: RedesignToString writes it after each group, and
-    ' StringToRedesign reads each group's last field up to it and steps over it with "y += vv.Length + 2" (two characters).
-    Private Const Pana As String = vbCrLf
     ' Project unit systems: 0 is the US one (kip, in), the Swiss kN-m one comes next; the
     ' metric systems above it take the metric rebars.
     Private Enum RedesignUnitSystem
@@ -1363,4 +1360,7 @@ L0:
 
     End Sub
 
+    ' Ends a group of fields in the redesign settings string: RedesignToString writes it after each group, and
+    ' StringToRedesign reads each group's last field up to it and steps over it with "y += vv.Length + 2" (two characters).
+    Private Const Pana As String = vbCrLf
 End Module
