@@ -111,4 +111,7 @@ Public Class ConcreteRec
         PrintLine(n, "element nonlinearBeamColumn" & ConcatSep & id & ConcatSep & nodei & ConcatSep & nodej & ConcatSep & 2 & ConcatSep & sectionid & ConcatSep & TransfTag)
 
     End Sub
+    ' Field separator of the element lines that the recorders print; the sister sections (ConcreteOct,
+    ' ConcreteCirHollow, ElasticSection) separate the same fields with a comma.
+    Private Const ConcatSep As String = ","
 End Class

@@ -537,4 +537,7 @@ Partial Friend Class FeModelImporter
 
     End Sub
 
+    ' Joins the names of two connected elements into the key of the pair (both orders are listed, so each pair is joined once);
+    ' a character that element names do not use.
+    Private Const NotationSplit As String = "|"
 End Class

@@ -1360,4 +1360,7 @@ L0:
 
     End Sub
 
+    ' Ends a group of fields in the redesign settings string: RedesignToString writes it after each group, and
+    ' StringToRedesign reads each group's last field up to it and steps over it with "y += vv.Length + 2" (two characters).
+    Private Const Pana As String = vbCrLf
 End Module
