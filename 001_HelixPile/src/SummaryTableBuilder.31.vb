@@ -15,6 +15,8 @@ Partial Module SummaryTableBuilder
         TimberSheetPile = 10
     End Enum
     Public Sub RedesignWallNew(ByRef i As Integer, ByRef j As Integer, ByRef DoNotReDesign_Center As Boolean, ByRef vn As Integer, ByRef vI() As DesignSection, ByRef DoNotFixToCriteria As Boolean, ByRef MainOutput As String, ByRef ExgenInfo As CountryLookup.ProjectModel, ByRef UseMultiThreadOptimize As Boolean, Optional ByVal numOfThreads As Integer = -1)
+        ' p: this routine's table of the program's hidden strings (stubs/HiddenStrings).
+        Dim p As New HiddenStringTable("p")
         Dim sMessage As String = ""
         If vI(j).Walls(i).MyWall.UseRT_Wall = True Then
             If DoNotFixToCriteria = True Then
