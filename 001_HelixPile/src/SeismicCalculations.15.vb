@@ -299,5 +299,32 @@ L2:
             End If
         End Sub
 
+        ''' <summary>
+        ''' Assigns the seismic pressures EQI, EQJ (nodes 0 to n) to column MyN of the wall's seismic arrays
+        ''' (EarthquakeAc, EarthquakeAd), the sign reversed when the soil is retained on the right (DR_SIDE = 1).
+        ''' With the excavation-height option, the pressure ends at node n and the nodes below get none.
+        ''' </summary>
+        Public Shared Sub EQ_PassToWall(ByRef MyW As WallAnalysis.WallSolver, ByRef MyN As Integer, ByRef DR_SIDE As Integer,
+                                        ByRef EQI() As Double, ByRef EQJ() As Double, ByRef ST As StageListHelpers.StageSettings, ByRef n As Integer)
+            Select Case DR_SIDE
+                Case 0, -1
+                    For i As Integer = 0 To n
+                        MyW.EarthquakeAc(i, MyN) = EQI(i)
+                        MyW.EarthquakeAd(i, MyN) = EQJ(i)
+                    Next i
+                Case 1
+                    For i As Integer = 0 To n
+                        MyW.EarthquakeAc(i, MyN) = -EQI(i)
+                        MyW.EarthquakeAd(i, MyN) = -EQJ(i)
+                    Next i
+            End Select
+            If ST.EQ_Hexc = True Then
+                MyW.EarthquakeAd(n, MyN) = 0.0# 'excavation at surface
+                For i As Integer = n + 1 To MyW.NodeCount() - 1
+                    MyW.EarthquakeAc(i, MyN) = 0
+                    MyW.EarthquakeAd(i, MyN) = 0
+                Next i
+            End If
+        End Sub
     End Class
 End Module

@@ -89,4 +89,12 @@ Partial Module SlopeStability2
     End Class
 
 
+    ' The footing load factor choice of a load combination (not defined, default, favourable yes, no). No file
+    ' numbers it, so the choices follow the order the footing check lists them.
+    Public Enum stdYNDefault
+        uNotDefined = 0
+        uDefault = 1
+        uYes = 2
+        uno = 3
+    End Enum
 End Module
