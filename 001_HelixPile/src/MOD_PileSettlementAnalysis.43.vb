@@ -204,28 +204,28 @@ Partial Module MOD_PileSettlementAnalysis
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
                 Dim c As New DeformationPlotHelpers.DeformationPlot
-                c.AoMax = P.slab.PileCapResults.AoMax
-                c.AoMin = P.slab.PileCapResults.AoMin
-                c.ApMax = P.slab.PileCapResults.ApMax
-                c.ApMin = P.slab.PileCapResults.ApMin
-                c.ArMax = P.slab.PileCapResults.ArMax
-                c.ArMin = P.slab.PileCapResults.ArMin
-                c.AsMax = P.slab.PileCapResults.AsMax
-                c.AsMin = P.slab.PileCapResults.AsMin
+                c.AoMax = P.slab.PileCapResults.m11max
+                c.AoMin = P.slab.PileCapResults.m11min
+                c.ApMax = P.slab.PileCapResults.m22max
+                c.ApMin = P.slab.PileCapResults.m22min
+                c.ArMax = P.slab.PileCapResults.q1max
+                c.ArMin = P.slab.PileCapResults.q1min
+                c.AsMax = P.slab.PileCapResults.q2max
+                c.AsMin = P.slab.PileCapResults.q2min
                 c.Dxmax = P.slab.PileCapResults.Dxmax
                 c.Dxmin = P.slab.PileCapResults.Dxmin
                 c.Dymax = P.slab.PileCapResults.Dymax
                 c.Dymin = P.slab.PileCapResults.Dymin
-                c.AgMax = P.slab.PileCapResults.AgMax
-                c.AgMin = P.slab.PileCapResults.AgMin
+                c.AgMax = P.slab.PileCapResults.Dzmax
+                c.AgMin = P.slab.PileCapResults.Dzmin
 
 
-                c.MaxMomentX = P.slab.PileCapResults.MaxMomentX
-                c.MinMomentX = P.slab.PileCapResults.MinMomentX
-                c.MaxMomentY = P.slab.PileCapResults.MaxMomentY
-                c.MinMomentY = P.slab.PileCapResults.MinMomentY
-                c.MaxStress = P.slab.PileCapResults.MaxStress
-                c.MinStress = P.slab.PileCapResults.MinStress
+                c.MaxMomentX = P.slab.PileCapResults.m11max
+                c.MinMomentX = P.slab.PileCapResults.m11min
+                c.MaxMomentY = P.slab.PileCapResults.m22max
+                c.MinMomentY = P.slab.PileCapResults.m22min
+                c.MaxStress = P.slab.PileCapResults.Recmax
+                c.MinStress = P.slab.PileCapResults.Recmin
 
                 F.CapMeshResults.Add(c)
             Next

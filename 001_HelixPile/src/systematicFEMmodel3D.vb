@@ -634,7 +634,7 @@ Public Class systematicFEMmodel3D
             Dim coloBAr As colorbarGraphics3d
 
 
-            coloBAr = New colorbarGraphics3d(Arial14, SoilResults.getDesctiption, SoilResults.getminValue, SoilResults.getmaxValue, 0.05 * glcontrol1.Width, 0.05 * glcontrol1.Width, 80, 180)
+            coloBAr = New colorbarGraphics3d(Arial14, SoilResults.getDesctiption(SoilFEMresults, CountryLookup.Project3D), SoilResults.getminValue(SoilFEMresults), SoilResults.getmaxValue(SoilFEMresults), 0.05 * glcontrol1.Width, 0.05 * glcontrol1.Width, 80, 180)
             ' These result ids show the colour bar reversed.
             If SoilFEMresults = 2 Or SoilFEMresults = 1 Or SoilFEMresults = 0 Or SoilFEMresults = 8 Then coloBAr.reversebarvalues = True
             coloBAr.renderColorbar()
