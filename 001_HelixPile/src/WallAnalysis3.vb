@@ -6,6 +6,19 @@ Module WallAnalysis3
         Public Y As Double
         Public W As Double
         Public Top As Double
+        Public Bot As Double
+        Public SD_m_MaxTop As Double
+        Public SD_m_MinBot As Double
+        Public SD_N_MaxTop As Double
+        Public SD_N_MinBot As Double
+        Public HasPlateDesign As Boolean
+        Public RequiredPlateDepth As Double
+        Public RequiredDepthAfterPlates As Double
+        Public MaxBendingUtilization As Double
+        Public MaxShearUtilization As Double
+        Public MaxCombinedUtilization As Double
+        Public ForceSide1(,) As Double
+        Public ForceSide2(,) As Double
         Public L As Double
         Public Thickness As Double
         Public Spacing As Double

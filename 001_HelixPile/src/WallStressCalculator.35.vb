@@ -300,6 +300,47 @@ fineeee:
         Public ExtraValuesC() As Double
         Public ReinfCenterHeightsWater() As Double  'Reinf Height (center reinforcement) against the water
         Public Yields() As Double  'Width of Reinforcement against the water
+        Public SlidingFactors() As Double
+        Public AddedMoments() As Double
+        Public VerticalSeismicCoefficients() As Double
+        Public UpliftPressures() As Double
+        Public UpliftFactors() As Double
+        Public StemShears() As Double
+        Public StemMoments() As Double
+        Public SteelStresses() As Double
+        Public StabilityThrusts() As Double
+        Public StabilityHeights() As Double
+        Public ShotPressures() As Double
+        Public ShearVelocities() As Double
+        Public ShearStresses() As Double
+        Public SeismicPressures() As Double
+        Public SeismicIncrements() As Double
+        Public SeismicHeights() As Double
+        Public SeismicAngles() As Double
+        Public PorePressures() As Double
+        Public OverturningFactors() As Double
+        Public NetMoments() As Double
+        Public LiquefactionLoads() As Double
+        Public LeverArms() As Double
+        Public HorizontalCoefficients() As Double
+        Public GlobalFactors() As Double
+        Public FinalSeismicCoefficients() As Double
+        Public ConcreteStresses() As Double
+        Public BondStresses() As Double
+        Public BearingFactors() As Double
+        Public ValuesAk() As Double
+        Public ValuesAl() As Double
+        Public ValuesAm() As Double
+        Public ValuesAo() As Double
+        Public ValuesAp() As Double
+        Public ValuesAq() As Double
+        Public ValuesAr() As Double
+        Public ValuesAt() As Double
+        Public ValuesAu() As Double
+        Public WallWeight As Double
+        Public TopSpacingMin As Double 'width of the wall top
+        Public ExtentHeightMin As Double
+        Public LinkedWall As WallData
         Public ConcMatIndex As Integer
         Public ConcSteelIndex As Integer
         Public UseGFRP As Boolean
