@@ -525,7 +525,7 @@ Partial Public Class FRM_Main
 
             If value_sptBased = CountryLookup.Project3D.DesignSections(x).Stages(y).GeneralInfo.Soil_EstimateE_FromSPT Then Exit Sub
 
-            CountryLookup.Project3D.DesignSections(x).Options.EstimateEFromSpt = value_sptBased
+            CountryLookup.Project3D.DesignSections(x).Options.EstimateE_FromSPT = value_sptBased
 
             i01 = y
             i02 = i01

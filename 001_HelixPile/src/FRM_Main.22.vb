@@ -14,7 +14,7 @@ Partial Public Class FRM_Main
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = OcrKoFromSptCheckBox.Checked
             If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateOCR_FromSPT Then Exit Sub
-            CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateOCR_FromSPT = val
+            CountryLookup.Project3D.DesignSections(myDS).Options.EstimateKoOCR_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
@@ -39,7 +39,7 @@ Partial Public Class FRM_Main
             Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = SuFromSptCheckBox.Checked
             If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).GeneralInfo.Soil_EstimateSu_FromSPT Then Exit Sub
-            CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateSu_FromSPT = val
+            CountryLookup.Project3D.DesignSections(myDS).Options.EstimateSu_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
             If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
@@ -72,7 +72,7 @@ Partial Public Class FRM_Main
                 upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
-                CountryLookup.Project3D.DesignSections(myDS).Options.SoilFrictionFromSPTL = newindex
+                CountryLookup.Project3D.DesignSections(myDS).Options.SoilFrictionSPT_Equation = newindex
                 For i As Integer = lower To upper
                     CountryLookup.Project3D.DesignSections(myDS).Stages(i).GeneralInfo.SoilFrictionFromSPT = newindex
                 Next

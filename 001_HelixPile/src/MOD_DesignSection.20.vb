@@ -221,7 +221,7 @@ Module MOD_DesignSection
             End If
 
             If Me.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = True Then
-                Me.Soil_Equation.EstimateE_FromSPT = True
+                Me.Soil_Equation.EstimateSu_FromSPT = True
             End If
 
             If Me.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT = True Then

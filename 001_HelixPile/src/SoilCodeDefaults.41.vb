@@ -2,6 +2,29 @@ Partial Module SoilCodeDefaults
 
     Partial Public Class SoilCodeCase
 
+        ' Load-combination views handled by SetAREMALRFDLOADS; numbered in the order it lists them.
+        Public Enum enView
+            AASHTO_LRFD_9th = 0
+            AASHTO_LRFD_8th = 1
+            UKNRA_CD622_ULSa = 2
+            UKNRA_CD622_ULSb = 3
+            AASHTO_LRFD9th_Seismic = 4
+            UKNRA_CD622_Seismic = 5
+            A3006_2023_ULS_SLS = 6
+            EQ_Unfactored = 7
+            Strength_I = 8
+            Strength_II = 9
+            AREMA_2024_ASD_GroupI_Normal = 10
+            AREMA_2024_ASD_GroupI_Overstress = 11
+            AREMA_2024_ASD_GroupII_Nsym = 12
+            AREMA_2024_ASD_GroupII_Overstress = 13
+            AREMA_2024_ASD_Extreme_Eq = 14
+            AREMA_2024_ASD_Extreme_Wind = 15
+            AREMA_2024_ASD_Construction_Eh = 16
+            AREMA_2024_ASD_Construction_Wind = 17
+            AREMA_2024_ASD_Construction_Other = 18
+        End Enum
+
         Public Function Clone() As SoilCodeCase
             Return New SoilCodeCase With {
                 .Name = Name,

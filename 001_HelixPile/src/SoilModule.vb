@@ -19,6 +19,12 @@ Module SoilModule
         Public IsActive As Boolean
         Public Density As Double = BinaryResources.GetDouble(97)
         Public SoilType As Integer = 0
+        ' Soil equations a design section applies to its SPT data (copied from the stage's HelicalSettings).
+        Public SoilFrictionSPT_Equation As Integer
+        Public EstimateE_FromSPT As Boolean
+        Public EstimateSu_FromSPT As Boolean
+        Public EstimateKoOCR_FromSPT As Boolean
+        Public CPT_AnalysisMode As Integer
 
         Public Function SoilFrictionFromSPT() As Integer
             Return SptCount
@@ -31,6 +37,11 @@ Module SoilModule
             S.IsSaturated = Me.IsSaturated
             S.Density = Me.Density
             S.SoilType = Me.SoilType
+            S.SoilFrictionSPT_Equation = Me.SoilFrictionSPT_Equation
+            S.EstimateE_FromSPT = Me.EstimateE_FromSPT
+            S.EstimateSu_FromSPT = Me.EstimateSu_FromSPT
+            S.EstimateKoOCR_FromSPT = Me.EstimateKoOCR_FromSPT
+            S.CPT_AnalysisMode = Me.CPT_AnalysisMode
         End Sub
 
         Public Overloads Function ToString(ByRef aSeparator As String, ByRef aVersion As Double) As String

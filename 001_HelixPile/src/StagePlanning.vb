@@ -1,5 +1,17 @@
 Module StagePlanning
 
+    ' CPT side-friction and tip methods that a stage's GeneralInfo stores; numbered in the order the callers list them.
+    Public Enum CPT_sidefriction_method
+        XML_CoDe_Approved_method = 0
+        Universal_All_Soil_Types = 1
+        ASInBoroughApproved = 2
+    End Enum
+
+    ' CPT tip search window (GeneralInfo.CPT_TipSearchMethod).
+    Public Enum CPT_search_method
+        nMinus10_Times_All_Stresses = 0
+    End Enum
+
     ' Saves the information for different runs
     ' for all the foundations
     Public Class StagePlan

@@ -1,5 +1,17 @@
 Partial Module WalerAnalysis
 
+    ' How a waler end joins the waler at its start or end (ConnectionTypeToStartWaler/EndWaler).
+    Public Enum connectiontype
+        NoConnection = 0
+        StartOnly = 1
+        StartEndConnection = 2
+    End Enum
+
+    ' Waler layout read from WalerSectionType; straight is the steel wale section (0) that WL_Index points into.
+    Public Enum walertype
+        straight = 0
+    End Enum
+
     Partial Public Class Waler
         Public WP_Index As Integer
         Public WS_Index As Integer
