@@ -127,22 +127,22 @@ Partial Module DeformationPlotHelpers
 
                 Next
 
-                ' Field names differ between the two records (s goes to j, t goes to l, and so
+                ' Field names differ between the two records (AgMax goes to j, AgMin goes to l, and so
                 ' on). Keep each pairing when editing either side.
-                Me.Stages(i).j = footing.PileSprings(i).s
-                Me.Stages(i).l = footing.PileSprings(i).t
-                Me.Stages(i).k = footing.PileSprings(i).u
-                Me.Stages(i).m = footing.PileSprings(i).v
-                Me.Stages(i).p = footing.PileSprings(i).y
-                Me.Stages(i).MaxValue14 = footing.PileSprings(i).z
-                Me.Stages(i).q = footing.PileSprings(i).aa
-                Me.Stages(i).MaxValue15 = footing.PileSprings(i).ab
+                Me.Stages(i).j = footing.PileSprings(i).AgMax
+                Me.Stages(i).l = footing.PileSprings(i).AgMin
+                Me.Stages(i).k = footing.PileSprings(i).AkMax
+                Me.Stages(i).m = footing.PileSprings(i).AkMin
+                Me.Stages(i).p = footing.PileSprings(i).AiMax
+                Me.Stages(i).MaxValue14 = footing.PileSprings(i).AiMin
+                Me.Stages(i).q = footing.PileSprings(i).AjMax
+                Me.Stages(i).MaxValue15 = footing.PileSprings(i).AjMin
 
                 Me.Stages(i).MaxValue24 = footing.PileSprings(i).Dmax
                 Me.Stages(i).MaxValue18 = footing.PileSprings(i).Dxmax
-                Me.Stages(i).MaxValue19 = footing.PileSprings(i).a
+                Me.Stages(i).MaxValue19 = footing.PileSprings(i).DxMin
                 Me.Stages(i).MaxValue20 = footing.PileSprings(i).Dymax
-                Me.Stages(i).MaxValue21 = footing.PileSprings(i).b
+                Me.Stages(i).MaxValue21 = footing.PileSprings(i).DyMin
 
                 Summary.Dmax = Math.Max(Summary.Dmax, Me.Stages(i).Dmax)
 

@@ -627,13 +627,13 @@ Module OpenSeesOperator
             Dim i As Integer = 0
             ' The lists are cleared first, so a new run replaces earlier curves; a missing file
             ' leaves the old values in place.
-            PY.Spush.Clear()
-            PY.Upush.Clear()
+            PY.Moment.Clear()
+            PY.Load.Clear()
             Do While sr.EndOfStream = False
                 stringa = sr.ReadLine.Split({" ", "   "}, StringSplitOptions.RemoveEmptyEntries)
 
-                PY.Spush.Add(stringa(0))
-                PY.Upush.Add(stringa(1))
+                PY.Moment.Add(stringa(0))
+                PY.Load.Add(stringa(1))
 
                 i += 1
             Loop

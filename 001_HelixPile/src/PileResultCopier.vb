@@ -2425,6 +2425,10 @@ Module PileResultCopier
         Public ae As Double
         Public af As Double
         Public ag As Double
+        Public Hu As Double
+        Public Hd As Double
+        Public Md As Double
+        Public uG As Double
     End Structure
 
     Public Structure PileResult
