@@ -272,8 +272,8 @@ Partial Friend Module PileAnalysisModule4
             ElseIf modelProjectSettings.IsEC2 Then
                 mycg = 0
             End If
-            analysisconcrete.cg = mycg
-            analysisconcrete.p = p
+            analysisconcrete.Code_Selected = mycg
+            analysisconcrete.CurrentConcreteCode = p
             Dim myelementrates As Double
             Dim myuseGFRP As Boolean
             Dim mylocHBS As Boolean
@@ -302,8 +302,8 @@ Partial Friend Module PileAnalysisModule4
             ElseIf modelProjectSettings.IsEC2 Then
                 mycg = 0
             End If
-            analysisconcrete.cg = mycg
-            analysisconcrete.p = p
+            analysisconcrete.Code_Selected = mycg
+            analysisconcrete.CurrentConcreteCode = p
             If msectionL.HasSteelBeams = False And msectionL.UseGFRP Then PileBuildingCasingExists = True
             msectionL.SetReinforcementLayerAreas()
             Dim myelementrates As Double

@@ -73,6 +73,10 @@ Partial Module ShearDesign
 
         Public CodeLabel As String = ""
         Public DisplayMode As Integer
+        Public Code_Selected As Integer 'design method of the selected concrete code (ACI, EC2)
+        Public CurrentConcreteCode As Integer 'index of the concrete code
+        Public TS As Integer 'rebar size standard
+        Public Code As Integer 'rebar mode
 
         Public Const ConcreteEC2 As Integer = (0)
         Public Const CodeOption1 As Integer = (1)
