@@ -2,6 +2,23 @@ Partial Friend Module SummaryTableBuilder
 
 Partial Public Class DesignSection
 
+    ' Support.Type codes met in this file (Slab 3 and the grid 1 as SoilReinforcement's
+    ' StrutChecker reads them; the others numbered in the order the routines here list them).
+    Private Enum St
+        GeoGrid = 1
+        Slab = 3
+        GeoSpring = 4
+        GeoNailGrid = 5
+        GeoPile = 6
+        GeoPatchReinf = 7
+    End Enum
+    ' Control point (soil reinforcement) Type codes: 0 to 2 are the strip, geogrid and
+    ' geotextile of AnchorModule's Type field; rock and plate numbered after them.
+    Private Enum St_Geo
+        Geogrid_Primary = 1
+        Rock = 3
+        GeoPlate = 4
+    End Enum
     Public ConvergeIterations As Integer
     Public IsDesignCheckPassed As Boolean
 

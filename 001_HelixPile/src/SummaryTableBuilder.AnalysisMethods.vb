@@ -390,6 +390,20 @@ Partial Module SummaryTableBuilder
         End Function
 #End Region
 
+        ''' <summary>
+        ''' Returns the angle in radians of the chord between the surface points at MyX1 and MyX2.
+        ''' Equal X values or any error return 0.
+        ''' </summary>
+        Public Function ReturnSurfaceAngleAtX(ByRef MyN As Integer, ByRef MyX1 As Double, ByRef MyX2 As Double) As Double
+            On Error GoTo L0
+            If MyX1 <> MyX2 Then
+                Dim Z1 As Double = SurfaceCalculations.Y_SurfaceGeneral(MyN, MyX1, Me)
+                Dim Z2 As Double = SurfaceCalculations.Y_SurfaceGeneral(MyN, MyX2, Me)
+                Return Math.Atan((Z2 - Z1) / (MyX2 - MyX1))
+            End If
+L0:
+        End Function
+
     End Class
 
     Partial Public Class LoadCalculator
