@@ -25,6 +25,17 @@ Partial Module DownDragModule
         Public SettlementPoints As New List(Of GraphDrawing2.DataPoint)
         Public InitialDepth As Double
         Public Tolerance As Double = kINCREMENT_FORCE
+        ' XML names of the settings (the element name is the one PileAnalysisSettings reads back).
+        Private Const cDOWN_DRAG_ANALYSIS_SETTINGS As String = "DownDragAnalysisSettings"
+        Private Const cID As String = "ID"
+        Private Const C_cANALYSIS_TYPE As String = "ANALYSIS_TYPE"
+        Private Const C_cNeutralZoneDefinition As String = "NeutralZoneDefinition"
+        Private Const C_cEL As String = "EL"
+        Private Const C_cDepth As String = "Depth"
+        Private Const cDP As String = "DP"
+        Private Const cP As String = "P"
+        Private Const C_cInitialDepth As String = "InitialDepth"
+        Private Const C_cTOL As String = "TOL"
         Public Function Clone() As DownDragAnalysisSettings
             Dim copy As New DownDragAnalysisSettings
             copy.ANALYSIS_TYPE = Me.ANALYSIS_TYPE

@@ -412,7 +412,7 @@ Partial Module PileAnalysisModule4
         Public Shared Function GetPileCapCriticalSummary(ByRef PileCaps As List(Of FootingModule.Footing)) As DeformationPlotHelpers.AxialCapacityTotals
             Dim R As DeformationPlotHelpers.AxialCapacityTotals = New DeformationPlotHelpers.AxialCapacityTotals
             For Each Footing In PileCaps
-                Dim F = Footing.RES.Summary
+                Dim F = Footing.RES.Axial
                 R.Dmax = Math.Max(R.Dmax, F.Dmax)
                 R.Dxmax = Math.Max(R.Dxmax, F.Dxmax)
                 R.MinDx = Math.Min(R.MinDx, F.MinDx)

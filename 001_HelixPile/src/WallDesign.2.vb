@@ -36,6 +36,14 @@ Partial Module WallDesign
         Timber_Sheet_Pile = enumWallType.Timber_Sheet_Pile_wall
     End Enum
 
+    ' Beam.Type codes of the wall's steel section as the steel beam list loads them (0 the
+    ' I shapes, 2 a channel); None marks a wall without a steel section.
+    Private Enum enumSectionType
+        None = -1
+        IPE = 0
+        Channel = 2
+    End Enum
+
     ''' <summary>
     ''' Base method that evaluates section EI 
     ''' </summary>
