@@ -670,9 +670,9 @@ Friend Class ConcreteCirSec
             layer.X1 = 0
             layer.Y1 = 0
             layer.nBars = 1
-            layer.Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+            layer.Bar.Diameter = Math.Sqrt((4 * Along) / Math.PI)
             layer.Bar.Name = barName
-            layer.Bar.Ast = Along
+            layer.Bar.SteelArea = Along
             UserRebars.Add(layer)
         Else
             hasUserDefinedReinforcement = False

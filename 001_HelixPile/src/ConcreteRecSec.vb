@@ -656,9 +656,9 @@ Friend Class ConcreteRecSec
             ReinfL.X1 = 0
             ReinfL.Y1 = 0
             ReinfL.nBars = 1
-            ReinfL.Bar.D = Dlong
+            ReinfL.Bar.Diameter = Dlong
             ReinfL.Bar.Name = namelong
-            ReinfL.Bar.Ast = Math.PI * Dlong ^ 2 / 4
+            ReinfL.Bar.SteelArea = Math.PI * Dlong ^ 2 / 4
             UserRebars.Add(ReinfL)
         Else
             Me.hasUserDefinedReinforcement = False

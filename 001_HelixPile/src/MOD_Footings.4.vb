@@ -380,7 +380,7 @@ Partial Module MOD_Footings
 
             ' The bar diameter is converted to pixels and rounded to a whole width, at least 1 px,
             ' so thin bars still show.
-            Dim PenWidth As Integer = R3.Rebar.D * MOD_3D_Project.GeneralInfo().ConvDX * MyG.XScale
+            Dim PenWidth As Integer = R3.Rebar.Diameter * MOD_3D_Project.GeneralInfo().ConvDX * MyG.XScale
             PenWidth = Max(PenWidth, 1)
             Dim MyPEN As Pen = New Pen(MyColor, PenWidth)
 

@@ -86,7 +86,7 @@ Partial Module MOD_Footings
         Public Sub updateRebarSet3D(ByRef L As List(Of StripModel.PlacedRebar))
             Dim r As Double
             For Each R0 In L
-                r = R0.Rebar.D * MOD_3D_Project.GeneralInfo.ConvDX
+                r = R0.Rebar.Diameter * MOD_3D_Project.GeneralInfo.ConvDX
                 Dim ccx As New List(Of Double), cxy As New List(Of Double), cxZ As New List(Of Double)
                 Dim ND As SlabReinforcement.SlabPoint
                 For Each ND In R0.Points
