@@ -465,7 +465,7 @@ Partial Module PlanDrawing
                                     If currentWaler.ReturnIsActive(Mystageintvar) And currentStrut.IsActive(Mystageintvar) Then
                                         Dim showText As Boolean = BinaryResources.GetInt(0) <> 0
                                         ConnectionLayout.ConnectionDrawer.DrawBasePlateWelds(ExcavationConnection, showText, myGraphics, Plan_Ref_pa, plotxlocation,
-                                               plotylocation, ExcavationConnection.Catalog.Plan_Cut_length_ConnectionDisplay2,
+                                               plotylocation, ExcavationConnection.Catalog.Path,
                                                ShowVertically_Infill, Mystageintvar, Tempmyprojectdata.AllSectionsReset)
                                     End If
                                 End If
@@ -480,7 +480,7 @@ Partial Module PlanDrawing
                             If ExcavationConnection.STRUT_TAG_TYPE = BinaryResources.GetInt(0) Then
                                 Dim showText As Boolean = BinaryResources.GetInt(0) <> 0
                                 ConnectionLayout.ConnectionDrawer.DrawBasePlateWelds(ExcavationConnection, showText, myGraphics, Plan_Ref_pa, plotxlocation,
-                                       plotylocation, ExcavationConnection.Catalog.Plan_Cut_length_ConnectionDisplay2,
+                                       plotylocation, ExcavationConnection.Catalog.Path,
                                        ShowVertically_Infill, Mystageintvar, Tempmyprojectdata.AllSectionsReset)
                             End If
                         Next
@@ -494,7 +494,7 @@ Partial Module PlanDrawing
                                         If GeometryHelpers.VAL_IsWithinTolerance(currentWaler.Elevation, Plot_dX, BinaryResources.GetDouble(17)) Then
                                             Dim showText As Boolean = BinaryResources.GetInt(0) <> 0
                                             ConnectionLayout.ConnectionDrawer.DrawBasePlateWelds(ExcavationConnection, showText, myGraphics, Plan_Ref_pa, plotxlocation,
-                                                plotylocation, ExcavationConnection.Catalog.Plan_Cut_length_ConnectionDisplay2,
+                                                plotylocation, ExcavationConnection.Catalog.Path,
                                                 ShowVertically_Infill, Mystageintvar, Tempmyprojectdata.AllSectionsReset)
                                         End If
                                     End If

@@ -12,7 +12,7 @@ Partial Friend Module SupportDrawingModule
                         Case 0
                             DrawStrut(graph, Support, SoilInputData.Corners(Support.Index), Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design)
                         Case 1
-                            SoilInputData.Hangers(Support.Index).DrawStrutSupport(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design, Support.PileModel.StrutDisplayMode)
+                            SoilInputData.Hangers(Support.Index).DrawStrutSupport(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design, Support.PileModel.Path)
                         Case 2
                             DrawStrut(graph, Support, SoilInputData.Stiffeners(Support.Index), Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design)
 
@@ -22,7 +22,7 @@ Partial Friend Module SupportDrawingModule
                         Case 0
                             DrawRaker(graph, Support, SoilInputData.Corners(Support.Index), Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design)
                         Case 1
-                            SoilInputData.Hangers(Support.Index).DrawStrutSupport(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design, Support.PileModel.StrutDisplayMode)
+                            SoilInputData.Hangers(Support.Index).DrawStrutSupport(graph, Support, Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design, Support.PileModel.Path)
                         Case 2
                             DrawRaker(graph, Support, SoilInputData.Stiffeners(Support.Index), Stagecount, Left, BottomLevel, Coord, Wall, IsStagewise, DisplacementStage, ShowStress, SelectedParam, FontType, Design)
                     End Select

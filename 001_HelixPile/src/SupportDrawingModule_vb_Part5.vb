@@ -473,7 +473,7 @@ Partial Friend Module SupportDrawingModule
 								DrawStrut(gx, externalsupports(ii), ThisGeometry.Corners(externalsupports(ii).Index), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_)
 							Case = 1
 								Dim mys As StrutModel.Strut = ThisGeometry.Hangers(externalsupports(ii).Index)
-								mys.DrawStrutSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_, externalsupports(ii).PileModel.f)
+								mys.DrawStrutSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_, externalsupports(ii).PileModel.Path)
 							Case = 2
 								DrawStrut(gx, externalsupports(ii), ThisGeometry.Stiffeners(externalsupports(ii).Index), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_)
 						End Select
@@ -484,7 +484,7 @@ Partial Friend Module SupportDrawingModule
 								DrawRaker(gx, externalsupports(ii), ThisGeometry.Corners(externalsupports(ii).Index), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_)
 							Case = 1
 								Dim mys As StrutModel.Strut = ThisGeometry.Hangers(externalsupports(ii).Index)
-								mys.DrawStrutSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_, externalsupports(ii).PileModel.f)
+								mys.DrawStrutSupport(gx, externalsupports(ii), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_, externalsupports(ii).PileModel.Path)
 							Case = 2
 								DrawRaker(gx, externalsupports(ii), ThisGeometry.Stiffeners(externalsupports(ii).Index), numstage, x, z, expar, DrawingData, _ShowOCR, dxx, islayer, i_layer1, expf, core_)
 						End Select
