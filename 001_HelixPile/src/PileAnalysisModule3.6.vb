@@ -141,12 +141,12 @@ DN:
 
             If CountryLookup.HelicalAnchors(Z.Index).HasExternalPipe = True Then
                 CHz = CHz + 1 : saHz(0, CHz) = "Pipe - Diameter"
-                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).b.Dp, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish & " / " & Math.Round(CountryLookup.HelicalAnchors(Z.Index).b.Tp, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish
+                saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).ExternalPipe.OuterDiameter, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish & " / " & Math.Round(CountryLookup.HelicalAnchors(Z.Index).ExternalPipe.WallThickness, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish
                 saHz(1, CHz) = saHz(1, CHz) & "   Height = " & Math.Round(Z.Lexternal, 3) & CountryLookup.GeneralInfo.Panel
             End If
 
             If CountryLookup.HelicalAnchors(Z.Index).HasExternalRC = True Then
-                CHz = CHz + 1 : saHz(0, CHz) = "Reinforced Concrete - Section" : saHz(1, CHz) = CountryLookup.HelicalAnchors(Z.Index).RC.ReturnQuickDescribeShape
+                CHz = CHz + 1 : saHz(0, CHz) = "Reinforced Concrete - Section" : saHz(1, CHz) = CountryLookup.HelicalAnchors(Z.Index).ConcreteSection.ReturnQuickDescribeShape
                 saHz(1, CHz) = saHz(1, CHz) & "   Height = " & Math.Round(Z.Lexternal, 3) & CountryLookup.GeneralInfo.Panel
                 If Z.LrcONLY > BinaryResources.GetDouble(8) Then
                     saHz(1, CHz) = saHz(1, CHz) & "   (rc from " & Math.Round(Z.LrcONLY, 3) & CountryLookup.GeneralInfo.Panel
@@ -159,13 +159,13 @@ DN:
                 CHz = CHz + 1 : saHz(0, CHz) = "Mechanical connection, Qy" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).QyMechanical, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try
             End If
 
-            CHz = CHz + 1 : saHz(0, CHz) = "Shear strength, QuT" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).QuT, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try
+            CHz = CHz + 1 : saHz(0, CHz) = "Shear strength, QuT" : Try : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).TipCapacity, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Material : Catch ex As Exception : saHz(1, CHz) = "N/A" : End Try
 
             If Z.ShaftIsGrouted = True Then
                 CHz = CHz + 1 : saHz(0, CHz) = "Diameter of grout" : saHz(1, CHz) = Math.Round(Z.ShaftGroutDiameter, CountryLookup.Project3D.GeneralInfo.Res_Dia) & "N/A" & CountryLookup.GeneralInfo.Finish
                 If PerformSettlementAnalysis = True Then
                     If CountryLookup.HelicalAnchors(Z.Index).SectionType <> 1 Then
-                        CHz = CHz + 1 : saHz(0, CHz) = "Modulus of Elasticity, Ec" : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).Ec, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Hardener
+                        CHz = CHz + 1 : saHz(0, CHz) = "Modulus of Elasticity, Ec" : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).ConcreteModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & "N/A" & CountryLookup.GeneralInfo.Hardener
                     End If
                 End If
             End If
@@ -189,7 +189,7 @@ DN:
             End If
 
             CHz = CHz + 1 : A = "N/A"
-            saHz(0, CHz) = "Yield strength, Ty = As * min(fy, Sy)" : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).Ty, CountryLookup.Project3D.GeneralInfo.Res_StructStress) & "N/A" & CountryLookup.GeneralInfo.Packaging
+            saHz(0, CHz) = "Yield strength, Ty = As * min(fy, Sy)" : saHz(1, CHz) = Math.Round(CountryLookup.HelicalAnchors(Z.Index).YieldTorque, CountryLookup.Project3D.GeneralInfo.Res_StructStress) & "N/A" & CountryLookup.GeneralInfo.Packaging
 
 
         End Sub

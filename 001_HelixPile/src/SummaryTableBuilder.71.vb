@@ -181,7 +181,7 @@ Partial Module SummaryTableBuilder
                 End If
 
                 If CountryLookup.HelicalAnchors(pile.Index).HasExternalRC = True Then
-                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).RC.H)
+                    diameter = Math.Max(diameter, CountryLookup.HelicalAnchors(pile.Index).ConcreteSection.Height)
                 End If
 
             Else
