@@ -58,7 +58,7 @@ Public Class PlotterQuad
         b3 = y3 / 4 - y2 / 4 - y1 / 4 + y4 / 4
         b4 = y1 / 4 - y2 / 4 + y3 / 4 - y4 / 4
     End Sub
-    Public Sub extrapolateToNodes()
+    Public Sub allocateStressesandRotate()
         extrapolateM11()
         extrapolateM22()
         extrapolateM12()

@@ -9,6 +9,27 @@ Partial Module SummaryTableBuilder
         Public StageSegments As List(Of Loads.StagedLoad)
         Public IsEnabled As Boolean
 
+        Public Sub CalculateAllLoadsAllStages(ByRef section As DesignSection, ByRef anchorIndex As Integer)
+            ' Factors the loads of every stage with that stage's user code (its first case); with
+            ' Resume Next a stage that throws keeps what it had reached and the rest still run.
+            On Error Resume Next
+            Dim nCase As Integer = section.Return_UserCodeIndex()
+            Dim TempCode As SoilCodeDefaults.SoilCodeSet = Nothing
+            For i As Integer = 0 To section.GetNumberOfStages()
+                section.Return_TempUserCode(i, nCase, TempCode)
+                calculateLoadFactors(i, TempCode.Cases(0), section, anchorIndex)
+            Next
+        End Sub
+
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
+            On Error Resume Next
+            For i As Integer = 0 To Me.Segments.Count - 1
+                Me.Segments(i).ModifyUnits(U, DoRound)
+            Next
+            For i As Integer = 0 To Me.StageSegments.Count - 1
+                Me.StageSegments(i).ModifyUnits(U, DoRound)
+            Next
+        End Sub
         Public Sub calculateLoadFactors(ByVal stage As Integer, ByRef codeCase As SoilCodeDefaults.SoilCodeCase,
                                         ByRef section As DesignSection, ByRef anchorIndex As Integer)
 
