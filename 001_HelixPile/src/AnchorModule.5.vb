@@ -183,7 +183,7 @@ Partial Module AnchorModule
         Function Return_FS_GEO(ByRef pf As SummaryTableBuilder.DesignSection, ByRef I1 As Integer, ByRef I2 As Integer, ByRef SoilCodes As SoilCodeDefaults.SoilCodeSet, ByVal IsStage0 As Boolean) As Double
             Dim qFSmin As Double
 
-            qFSmin = pf.Walls(I1).Stages(I2).LoadSettings.FS_GEO
+            qFSmin = pf.Walls(I1).Stages(I2).LoadSettings.GeosyntheticFactorOfSafety
             If pf.Walls(I1).Stages(I2).SoilCode_Use Then
                 qFSmin = SoilCodes.Cases(0).F_QskinNails
                 If SoilCodes.Cases(0).UseSoilReinf_FS_GEO Then

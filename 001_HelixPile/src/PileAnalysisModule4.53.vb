@@ -1,6 +1,8 @@
 Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
+        Private Const INC_2_CM As Double = 2.54 ' inch to centimetre
+        Private Const INC_2_MM As Double = 25.4 ' inch to millimetre
 
         Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef pgr As CountryLookup.ProjectModel, i As Integer, pn As BoringHelpers.Boring, il As Integer, ByRef R As List(Of EarthPressure.SoilLayer2), ByRef s0 As SoilCodeDefaults.SoilCodeSet, ByRef Pp As SummaryTableBuilder.DesignSection, ByRef pr0 As Boolean, ByRef pmp0 As Boolean, ByRef pyou0 As Boolean, ByRef groupname As String, ByRef stpnt As PileResultCopier.StressPoint, ByRef piledsgn0 As FormulaFormatting.FractionBuilder, ByRef PILE_DSGN As CodeTables.PileModel, ByRef settingsFDN0 As PileAnalysisModule3.PileAnalysisSettings, ByRef pileRes As PileResultCopier.PileAnalysis, vvf As Boolean)
             Dim fsni = PILE_DSGN.Sections(PILE_DSGN.Sections.Count - 1).NonHelicalIndex

@@ -38,7 +38,7 @@ Partial Module SoilReinforcement
             If useEquivalentBoring = True Then
                 design.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(stage, arrays.XValues(BinaryResources.GetInt(0)), design, boring, soils, project)
             End If
-            fsGeo = design.Walls(wallNumber).Stages(stage).LoadSettings.FS_GEO
+            fsGeo = design.Walls(wallNumber).Stages(stage).LoadSettings.GeosyntheticFactorOfSafety
             If design.Walls(wallNumber).Stages(stage).LoadSettings.Mode > BinaryResources.GetInt(1) Then
                 fsGeo = SoilReinfStageParam(stage).GeosyntheticFactorOfSafety
             End If

@@ -122,7 +122,7 @@ Partial Module SoilReinforcement
         End If
 
         If soil.Type = enumSupportType.SoilNail_wall Or soil.Type = enumSupportType.Horizontal_Soil_Nail Or soil.Type = enumSupportType.Inclined_SoilNail_Wall Then
-            soil.SetSoilReinfElementsAllStages(soil.SoilReinfStageParam(0).nDIV, soil.SoilReinfStageParam(0).DL, Nstages, True)
+            soil.SetSoilReinfElementsAllStages(soil.SoilReinfStageParam(0).nDIV, soil.SoilReinfStageParam(0).DesignLoad, Nstages, True)
         End If
 
         ReDim soil.AuxValue13(Nstages)
@@ -288,7 +288,7 @@ Partial Module SoilReinforcement
             ' uses 42 divisions and a length of 20, or 2 when the unit system is beyond SI_kN.
             Try
                 rD = support.SoilReinfStageParam(0).nDIV
-                rdy = support.SoilReinfStageParam(0).DL
+                rdy = support.SoilReinfStageParam(0).DesignLoad
             Catch ex As Exception
                 rD = 42
                 rdy = 20
