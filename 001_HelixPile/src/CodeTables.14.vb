@@ -130,11 +130,11 @@ Partial Module CodeTables
                         r = r + BinaryResources.GetInt(0)
                         exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.yi(i), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.a50(i), BinaryResources.GetInt(3)))
+                        exStrings(r, i1) = CStr(Math.Round(Stratigraphy.Anchors3(cStage).Results.aq(i), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        exStrings(r, i1) = CStr(Math.Round(Math.Min(BinaryResources.GetDouble(88) * Stratigraphy.Anchors3(cStage).Results.a50(i) / CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), BinaryResources.GetInt(3)))
+                        exStrings(r, i1) = CStr(Math.Round(Math.Min(BinaryResources.GetDouble(88) * Stratigraphy.Anchors3(cStage).Results.aq(i) / CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).PipeThickness, BinaryResources.GetDouble(88)), BinaryResources.GetInt(3)))
                         r = r + BinaryResources.GetInt(0)
-                        If Stratigraphy.Anchors3(cStage).Results.a50(i) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).Helices(BinaryResources.GetInt(1)).HelixThickness Then
+                        If Stratigraphy.Anchors3(cStage).Results.aq(i) > BinaryResources.GetDouble(17) * CountryLookup.HelicalAnchors(Stratigraphy.Anchors3(cStage).Pile.Index).Helices(BinaryResources.GetInt(1)).HelixThickness Then
                             exStrings(r, i1) = ""
                         Else
                             exStrings(r, i1) = "n.a."

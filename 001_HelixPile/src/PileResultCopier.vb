@@ -366,6 +366,63 @@ Module PileResultCopier
         Public MaxDxy As Double
         Public MaxDz As Double
         Public MinDz As Double
+        Public StageRatioA() As Double
+        Public StageRatioB() As Double
+        Public EnvelopeRatioA As Double
+        Public EnvelopeRatioB As Double
+        Public StageInclination() As Double
+        Public ShowTorqueGraph As Boolean
+        Public frcCOMPARISON() As Double
+        Public m_FX_mainPile() As Double
+        Public m_FXcomp() As Double
+        Public QuCompression() As Double
+        Public QuTension() As Double
+        Public QStatic() As Double
+        Public QLimit() As Double
+        Public SecondaryStressCheck() As Double
+        Public TopCalculation() As String
+        Public BottomCalculation() As String
+        Public Ztot() As Double
+        Public ImpactEnergy As Double
+        Public ToePenetration() As Double
+        Public HasFEM As Boolean
+        Public Fy() As Double
+        Public Fy_Grouted() As Double
+        Public DurationFactors() As Double
+        Public Beta() As Double
+        Public UNFACTOREDCRACKINGCapacity() As Double
+        Public InstallationStressCheck() As Double
+        Public InstallationStressCheckPlastic() As Double
+        Public HasCapacityRatio As Boolean
+        Public CapacityRatio As Double
+        Public SelectedStageIndex As Integer
+        Public OverloadValues() As Double
+        Public PermanentGEO() As PermanentGeoCheck
+        Public PallAPI() As Double
+        Public Pld() As Double
+        Public PAxu() As Double
+        Public PAxk() As Double
+        Public Ke0() As Double
+        Public Eta() As Double
+        Public KFactor() As Double
+        Public Bpan() As Double
+        Public yi() As Double
+        Public USEDdz() As DesignDisplacement
+        Public UltimateSTR() As Double
+        Public FactoredLoad() As Double
+        Public DesignLoad() As Double
+        Public GeoCapacity() As Double
+        Public StrCapacity() As Double
+        Public StabilityRatio() As Double
+        Public LengthRatio() As Double
+        Public CriticalLength() As Double
+        Public CorrosionRate() As Double
+        Public HeadResponse() As PileEndResponse
+        Public TipResponse() As PileEndResponse
+        Public CumulativeLossFactored() As Double
+        Public staticLoadSolSummary As LoadSolutionSummary
+        Public FoundationAnalysis As LoadSolutionSummary
+        Public AnalysisResults() As LateralStiffnessResult
 
         Public Sub UpdateCorrelationControlPYlateral(ByRef results As LateralStageResult, ByRef picker As correlationControl.CorrelationValuePicker, ByRef stage As Integer)
             If ResultsExist(stage) Then
@@ -641,6 +698,52 @@ Module PileResultCopier
             ReDim bj(lastStage)
             ReDim bk(lastStage)
             ReDim StageValue33(lastStage)
+            ReDim StageRatioA(lastStage)
+            ReDim StageRatioB(lastStage)
+            ReDim StageInclination(lastStage)
+            ReDim frcCOMPARISON(lastStage)
+            ReDim m_FX_mainPile(lastStage)
+            ReDim m_FXcomp(lastStage)
+            ReDim QuCompression(lastStage)
+            ReDim QuTension(lastStage)
+            ReDim QStatic(lastStage)
+            ReDim QLimit(lastStage)
+            ReDim SecondaryStressCheck(lastStage)
+            ReDim TopCalculation(lastStage)
+            ReDim BottomCalculation(lastStage)
+            ReDim Ztot(lastStage)
+            ReDim ToePenetration(lastStage)
+            ReDim Fy(lastStage)
+            ReDim Fy_Grouted(lastStage)
+            ReDim DurationFactors(lastStage)
+            ReDim Beta(lastStage)
+            ReDim UNFACTOREDCRACKINGCapacity(lastStage)
+            ReDim InstallationStressCheck(lastStage)
+            ReDim InstallationStressCheckPlastic(lastStage)
+            ReDim OverloadValues(lastStage)
+            ReDim PermanentGEO(lastStage)
+            ReDim PallAPI(lastStage)
+            ReDim Pld(lastStage)
+            ReDim PAxu(lastStage)
+            ReDim PAxk(lastStage)
+            ReDim Ke0(lastStage)
+            ReDim Eta(lastStage)
+            ReDim KFactor(lastStage)
+            ReDim Bpan(lastStage)
+            ReDim yi(lastStage)
+            ReDim USEDdz(lastStage)
+            ReDim UltimateSTR(lastStage)
+            ReDim FactoredLoad(lastStage)
+            ReDim DesignLoad(lastStage)
+            ReDim GeoCapacity(lastStage)
+            ReDim StrCapacity(lastStage)
+            ReDim StabilityRatio(lastStage)
+            ReDim LengthRatio(lastStage)
+            ReDim CriticalLength(lastStage)
+            ReDim CorrosionRate(lastStage)
+            ReDim HeadResponse(lastStage)
+            ReDim TipResponse(lastStage)
+            ReDim CumulativeLossFactored(lastStage)
             ReDim br(lastStage)
             ReDim MyXML(lastStage)
             For i = 0 To lastStage
@@ -2526,6 +2629,36 @@ Module PileResultCopier
         Dim Displacement As Double
         Dim MomentValue As Double
         Dim ForceValue As Double
+    End Structure
+
+    Public Structure PermanentGeoCheck
+        Dim PallGEO As Double
+        Dim PultGEO As Double
+        Dim PermanentAngle As Double
+        Dim EfficiencyFactor As Double
+    End Structure
+
+    Public Structure DesignDisplacement
+        Dim DXreport As Double
+        Dim Displacement As Double
+        Dim Deformation As Double
+    End Structure
+
+    Public Structure PileEndResponse
+        Dim DXreport As Double
+        Dim Shear As Double
+        Dim Rotation As Double
+    End Structure
+
+    Public Structure LoadSolutionSummary
+        Dim DX As Double
+        Dim Fx As Double
+        Dim M As Double
+    End Structure
+
+    Public Structure LateralStiffnessResult
+        Dim LateralDisp() As Double
+        Dim PrvdStiffness() As Double
     End Structure
 
 End Module

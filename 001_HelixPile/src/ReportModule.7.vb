@@ -274,7 +274,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         outTable_z = Nothing
 
-                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).Results.CriticalStructuralStage
+                        Dim EncGofSelectedStage As Integer = sect.Anchors3(1).Results.CriticalStructuralIndex
 
                         sect.Anchors3(1).Pile.GenerateSummaryTable_IndividualPlates(outTable_z, sect,
                                                             EncGofSelectedStage, sect.Anchors3(1).Results)
@@ -303,11 +303,11 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
 
                         End If
 
-                        If sect.Anchors3.Item(1).Results.CriticalTotalStage <> EncGofSelectedStage Then
+                        If sect.Anchors3.Item(1).Results.CriticalTotalIndex <> EncGofSelectedStage Then
 
                             outTable_z = Nothing
 
-                            EncGofSelectedStage = sect.Anchors3(1).Results.CriticalTotalStage
+                            EncGofSelectedStage = sect.Anchors3(1).Results.CriticalTotalIndex
 
                             If sect.Anchors3.Item(1).IsHelical Then
 
