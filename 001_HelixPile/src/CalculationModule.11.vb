@@ -263,8 +263,8 @@ Partial Module CalculationModule
                     If ItemUpdateOption = BinaryResources.GetInt(80) Then
                         x.Walls(iWall).Stages(iStage).WaterData.UseLining = Lock_or_Unlock
 
-                        K = Math.Max(x.Walls(iWall).Stages(iStage).WaterData.a, x.Walls(iWall).Stages(iStage).WaterData.Z)
-                        x.Walls(iWall).Stages(iStage).WaterData.a = K
+                        K = Math.Max(x.Walls(iWall).Stages(iStage).WaterData.PrimaryValue, x.Walls(iWall).Stages(iStage).WaterData.Z)
+                        x.Walls(iWall).Stages(iStage).WaterData.PrimaryValue = K
                         x.Walls(iWall).Stages(iStage).WaterData.Z = K
                         x.Walls(iWall).Stages(iStage).WaterData.Type = BinaryResources.GetInt(3)
 
@@ -470,8 +470,8 @@ Partial Module CalculationModule
                 SetSurfaceLevelRight(MyDS, MyDS.Walls(nWalls).Stages(pi).GetSurfaceELleft, pi, nWalls, x, True)
             Next
             For pi = 0 To nStages
-                MyDS.Walls(nWalls).Stages(pi).WaterData.Z = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.a
-                MyDS.Walls(nWalls).Stages(pi).WaterData.a = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.a
+                MyDS.Walls(nWalls).Stages(pi).WaterData.Z = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.PrimaryValue
+                MyDS.Walls(nWalls).Stages(pi).WaterData.PrimaryValue = MyDS.Walls(nWalls - 1).Stages(pi).WaterData.PrimaryValue
             Next
 
             AddTiebacksAndStagesToWall(x, MyDS, iWall, nWalls, STA _
@@ -496,7 +496,7 @@ Partial Module CalculationModule
             If Not SurfBarrierRangeElev.Count = 0 Then 'no stages added if no barrier ranges are added
                 Dim kF As Integer = -1
                 Dim ub = SurfBarrierRangeElev.Count - 1
-                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.a
+                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.PrimaryValue
                 For ip = 0 To ELFilteredIRange.Count - 1
                     MyDS.AddStage(x, "")
                     nMyStages = MyDS.GetNumberOfStages
@@ -504,7 +504,7 @@ Partial Module CalculationModule
                         SetSurfaceLevelRight(MyDS, ELFilteredIRange(ip), nMyStages, nWalls, x, True)
                         SetWaterLevelMultWalls(MyDS, -1, nMyStages, SimulationElev, False, nWalls)
                         MyDS.Walls(nWalls).Stages(nMyStages).WaterData.Z = SimulationElev
-                        MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.a = SimulationElev
+                        MyDS.Walls(nWalls - 1).Stages(nMyStages).WaterData.PrimaryValue = SimulationElev
                     End If
                     kF = kF + 1
                     If kF <= ub Then
@@ -527,7 +527,7 @@ Partial Module CalculationModule
                     Dim Ek = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELleft
                     Dim Ep = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELright
                     MyDS.Walls(iWall).Stages(iStage).WaterData.Z = Math.Min(Ek, STA)
-                    MyDS.Walls(iWall).Stages(iStage).WaterData.a = Math.Min(Ep, STA)
+                    MyDS.Walls(iWall).Stages(iStage).WaterData.PrimaryValue = Math.Min(Ep, STA)
 
                 Next
             Next

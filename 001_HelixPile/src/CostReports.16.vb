@@ -350,11 +350,11 @@ DeleteDoubles:
         Dim X_Elevation As Double
         Dim QR_Elevation As Double
         X_Elevation = Stages(s_P).WaterData.Z
-        QR_Elevation = Stages(s_P).WaterData.a
+        QR_Elevation = Stages(s_P).WaterData.PrimaryValue
         Dim X_Elevation_V As Double
         Dim QR_Elevation_V As Double
         X_Elevation_V = Stages(s_n).WaterData.Z
-        QR_Elevation_V = Stages(s_n).WaterData.a
+        QR_Elevation_V = Stages(s_n).WaterData.PrimaryValue
         ' A flag is set when stage s_n sits below stage s_P for that elevation.
         If X_Elevation_V < X_Elevation Then
             blDifference_R = True

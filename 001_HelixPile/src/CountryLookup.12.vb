@@ -175,17 +175,17 @@ Partial Module CountryLookup
                 DesignSections(i).Geometry.UnitSystem = newUnit + BinaryResources.GetInt(0)
                 DesignSections(i).ProjectInfo.UnitSystem = newUnit + BinaryResources.GetInt(0)
                 If DesignSections(i).Geometry.UnitSystem >= BinaryResources.GetInt(3) Then
-                    DesignSections(i).GroundProfile.ab = BinaryResources.GetDouble(11)
-                    DesignSections(i).GroundProfile.ac = BinaryResources.GetDouble(9)
+                    DesignSections(i).GroundProfile.Offset = BinaryResources.GetDouble(11)
+                    DesignSections(i).GroundProfile.Spacing = BinaryResources.GetDouble(9)
 
-                    DesignSections(i).GroundProfile.w = BinaryResources.GetDouble(11)
-                    DesignSections(i).GroundProfile.x = BinaryResources.GetDouble(9)
+                    DesignSections(i).GroundProfile.MinValue = BinaryResources.GetDouble(11)
+                    DesignSections(i).GroundProfile.MaxValue = BinaryResources.GetDouble(9)
                 Else
-                    DesignSections(i).GroundProfile.ab = BinaryResources.GetDouble(UnitScaleMetric)
-                    DesignSections(i).GroundProfile.ac = BinaryResources.GetDouble(DtmPadding)
+                    DesignSections(i).GroundProfile.Offset = BinaryResources.GetDouble(UnitScaleMetric)
+                    DesignSections(i).GroundProfile.Spacing = BinaryResources.GetDouble(DtmPadding)
 
-                    DesignSections(i).GroundProfile.w = BinaryResources.GetDouble(UnitScaleMetric)
-                    DesignSections(i).GroundProfile.x = BinaryResources.GetDouble(DtmPadding)
+                    DesignSections(i).GroundProfile.MinValue = BinaryResources.GetDouble(UnitScaleMetric)
+                    DesignSections(i).GroundProfile.MaxValue = BinaryResources.GetDouble(DtmPadding)
 
                 End If
                 DesignSections(i).Geometry.UnitSystem = newUnit + BinaryResources.GetInt(0)

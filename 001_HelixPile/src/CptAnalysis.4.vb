@@ -175,6 +175,45 @@ Partial Friend Module CptAnalysis
             Next
 
         End Sub
+        Public Sub Copy(ByVal C1 As CptSounding, ByRef C2 As CptSounding)
+            C2.Name = C1.Name
+            C2.Number_of_Samples = C1.Number_of_Samples
+            C2.Units = C1.Units
+            C2.alpha = C1.alpha
+            C2.CoordinateX = C1.CoordinateX
+            C2.CoordinateY = C1.CoordinateY
+            C2.CoordinateZ = C1.CoordinateZ
+            C2.Latitude = C1.Latitude
+            C2.Longitude = C1.Longitude
+            C2.ExplorationTypeCPT = C1.ExplorationTypeCPT
+            C2.Test_Depth = C1.Test_Depth
+            C2.WaterDepth = C1.WaterDepth
+            C2.BearingCapacityFactor = C1.BearingCapacityFactor
+            C2.MaxConeResistance = C1.MaxConeResistance
+            C2.Maxfs = C1.Maxfs
+            C2.MaxU = C1.MaxU
+            C2.MinU = C1.MinU
+            C2.HasGeoReference = C1.HasGeoReference
+            C2.LogPoints = Nothing
+            If C1.LogPoints IsNot Nothing Then
+                ReDim C2.LogPoints(C1.LogPoints.GetUpperBound(0))
+                For i As Integer = 0 To C1.LogPoints.GetUpperBound(0)
+                    If C1.LogPoints(i) IsNot Nothing Then
+                        C2.LogPoints(i) = New SoilLayer2
+                        C1.LogPoints(i).Copy(C1.LogPoints(i), C2.LogPoints(i))
+                    End If
+                Next
+            End If
+        End Sub
+        Public Sub copyCPTlogs(ByRef Source As List(Of CptSounding), ByRef Target As List(Of CptSounding))
+            If Target Is Nothing Then Target = New List(Of CptSounding) Else Target.Clear()
+            If Source Is Nothing Then Exit Sub
+            For Each C1 As CptSounding In Source
+                Dim C2 As New CptSounding
+                Copy(C1, C2)
+                Target.Add(C2)
+            Next
+        End Sub
         Public Sub ImportAcsDrillingRecord(ByRef sr As Integer, ByRef US As ProjectInfoHelper.ProjectInfo2)
             Dim s2 As String
             Dim Cntr As Integer = -1

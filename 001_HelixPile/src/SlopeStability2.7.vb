@@ -95,7 +95,7 @@ RecheckWall:
         End If
 
         If xsect.Walls(0).Stages(PhaseNo).WaterData.UseWaterLine Then
-            If InsertPointsForSurfaceLineWater(XUniverse, YUniverse, ZUniverse, xsect.Walls(0).Stages(PhaseNo).WaterData.WaterLine) Then ReturnValue = True
+            If InsertPointsForSurfaceLineWater(XUniverse, YUniverse, ZUniverse, xsect.Walls(0).Stages(PhaseNo).WaterData.CustomSurface) Then ReturnValue = True
         End If
         For i = 0 To xsect.GetNumberOfWalls
             If xsect.Walls(i).Stages(PhaseNo).IsActive Then

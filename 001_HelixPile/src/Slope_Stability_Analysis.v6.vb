@@ -188,6 +188,14 @@ Partial Module FlowBoundaryHelpers
         Public Const ModeSingle As Int32 = 1
         Public Const ModeMulti As Int32 = 2
 
+        Public Y_Input_mode As Double
+
+        Public ReadOnly Property IsDisabled As Boolean
+            Get
+                Return Mode = ModeNone
+            End Get
+        End Property
+
         Public UnitWeight As Double = BinaryResources.GetDouble(9)
         Public Friction As Double = BinaryResources.GetDouble(16)
         Public Saturation2 As Double = BinaryResources.GetDouble(9)

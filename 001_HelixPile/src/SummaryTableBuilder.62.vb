@@ -35,7 +35,7 @@ Partial Module SummaryTableBuilder
                     If Me.Walls.Item(j).Stages(i).WaterData.Mode = enuWATER.POINTS Then
 
                         Dim El As Double = Me.Walls.Item(j).Stages(i).WaterData.Z
-                        Dim El2 As Double = Me.Walls.Item(j).Stages(i).WaterData.a
+                        Dim El2 As Double = Me.Walls.Item(j).Stages(i).WaterData.PrimaryValue
 
                         For k = 1 To Me.Walls.Item(j).Settings.GetNd
                             If Me.Walls.Item(j).Settings.RES.EL(k) < El Then

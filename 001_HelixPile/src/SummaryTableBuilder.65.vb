@@ -226,14 +226,14 @@ Partial Module SummaryTableBuilder
                                 F_GEN_NEW_LINE = True
 
                                 If UseCalculatedBC Then
-                                    ProjectInfo.Walls(0).Stages(js).WaterData.f = False
+                                    ProjectInfo.Walls(0).Stages(js).WaterData.UseWaterLine = False
                                     ProjectInfo.Walls(0).Stages(js).WaterData.Z = BC_ActiveEarthPressure
-                                    ProjectInfo.Walls(0).Stages(js).WaterData.a = PC_Passive
+                                    ProjectInfo.Walls(0).Stages(js).WaterData.PrimaryValue = PC_Passive
                                     If (EMB.UseWall = True) Then
                                         ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
                                         ProjectInfo.Walls(0).Stages(js).WaterData.Mode = 3
                                         If (BC_ActiveEarthPressure > PC_Passive) Then
-                                            ProjectInfo.Walls(0).Stages(js).WaterData.a = Math.Max(ProjectInfo.Walls(0).Stages(js).WaterData.a, TempNewEmbSurface(3).Y)
+                                            ProjectInfo.Walls(0).Stages(js).WaterData.PrimaryValue = Math.Max(ProjectInfo.Walls(0).Stages(js).WaterData.PrimaryValue, TempNewEmbSurface(3).Y)
                                         Else
                                             ProjectInfo.Walls(0).Stages(js).WaterData.Z = Math.Max(ProjectInfo.Walls(0).Stages(js).WaterData.Z, TempNewEmbSurface(0).Y)
                                         End If
@@ -253,8 +253,8 @@ Partial Module SummaryTableBuilder
                                                     PS.Points(3).X = ProjectInfo.Walls(0).Stages(js).GetRightXLimit() : PS.Points(3).Y = Math.Max(PC_Passive, TempNewEmbSurface(3).Y)
                                                 End If
                                                 PS.MyName = ""
-                                                PS.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.e)
-                                                ProjectInfo.Walls(0).Stages(js).WaterData.f = True
+                                                PS.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.CustomSurface)
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.UseWaterLine = True
                                                 ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
                                             End If
                                         Else
@@ -276,8 +276,8 @@ Partial Module SummaryTableBuilder
                                                 PS2.Points(2).X = GeometryHelpers.Find_xVALinBetweenY(PC_Passive, TempNewEmbSurface(2), TempNewEmbSurface(3)) : PS2.Points(2).Y = PC_Passive
                                                 PS2.Points(3).X = ProjectInfo.Walls(0).Stages(js).GetRightXLimit() : PS2.Points(3).Y = PC_Passive
                                                 PS2.MyName = ""
-                                                PS2.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.e)
-                                                ProjectInfo.Walls(0).Stages(js).WaterData.f = True
+                                                PS2.Copy(ProjectInfo.Walls(0).Stages(js).WaterData.CustomSurface)
+                                                ProjectInfo.Walls(0).Stages(js).WaterData.UseWaterLine = True
                                                 ProjectInfo.Walls(0).Stages(js).WaterData.Type = 2
                                             End If
                                         End If

@@ -37,11 +37,11 @@ Partial Friend Module SummaryTableBuilder
                     sout.Add("連續壁深度: " & Math.Round(dMax, 3) & " " & ProjectInfo.pan)
                     sout.Add("連續壁頂部坐標: " & Me.Walls(0).MyWall.Top & " " & ProjectInfo.pan)
                     sout.Add("連續壁X坐標: " & Math.Round(Me.Walls(0).MyWall.X, 3) & " " & ProjectInfo.pan)
-                    sout.Add("第一階段開挖面底部坐標: " & Math.Min(Me.Walls(0).Stages(numStage).WaterData.Z, Me.Walls(0).Stages(numStage).WaterData.a) & " " & ProjectInfo.pan)
+                    sout.Add("第一階段開挖面底部坐標: " & Math.Min(Me.Walls(0).Stages(numStage).WaterData.Z, Me.Walls(0).Stages(numStage).WaterData.PrimaryValue) & " " & ProjectInfo.pan)
                     If ShapeType = 0 Then
                         Select Case wallTypes(0)
                             Case 1, BinaryResources.GetInt(19)
-                                If Me.Walls(0).Stages(numStage).WaterData.a > Me.Walls(0).Stages(numStage).RightSurface(0).Y Then
+                                If Me.Walls(0).Stages(numStage).WaterData.PrimaryValue > Me.Walls(0).Stages(numStage).RightSurface(0).Y Then
                                     sout.Add("x-z: 開挖邊坡")
                                 End If
                         End Select
@@ -101,7 +101,7 @@ Partial Friend Module SummaryTableBuilder
                     For i = 0 To numWall
                         sout.Add("Wall " & i + 1 & " Top location: " & Me.Walls(i).MyWall.Top & " " & ProjectInfo.pan)
                     Next
-                    sout.Add("第二階段開挖面底部坐標: " & Math.Min(Me.Walls(1).Stages(numStage).WaterData.Z, Me.Walls(1).Stages(numStage).WaterData.a) & " " & ProjectInfo.pan)
+                    sout.Add("第二階段開挖面底部坐標: " & Math.Min(Me.Walls(1).Stages(numStage).WaterData.Z, Me.Walls(1).Stages(numStage).WaterData.PrimaryValue) & " " & ProjectInfo.pan)
                     For i = 0 To numWall
                         sout.Add("連續壁" & i + 1)
                         sout.Add("連續壁參數-壁體" & GetWallString(i, myRetainingWalls))

@@ -81,10 +81,10 @@ Partial Module SummaryTableBuilder
                     Else
                         objWallDescription.Add(TurkishText.JSON_ShapeType, If(shapeDescription <> "", shapeDescription, TurkishText.JSON_ExcavationFree))
                     End If
-                    objWallDescription.Add(TextDecoder.Decode("", 61618), Math.Min(Walls(0).Stages(ns).WaterData.Z, Walls(0).Stages(ns).WaterData.a))
+                    objWallDescription.Add(TextDecoder.Decode("", 61618), Math.Min(Walls(0).Stages(ns).WaterData.Z, Walls(0).Stages(ns).WaterData.PrimaryValue))
                     If ShapeType = 0 Then
                         If type(0) = 1 OrElse type(0) = 19 Then
-                            If Walls(0).Stages(ns).WaterData.a > Walls(0).Stages(ns).RightSurface(0).Y Then
+                            If Walls(0).Stages(ns).WaterData.PrimaryValue > Walls(0).Stages(ns).RightSurface(0).Y Then
                                 objWallDescription.Add(TextDecoder.Decode("", 60338), TextDecoder.Decode("", 61547))
                             End If
                         End If
@@ -179,7 +179,7 @@ Partial Module SummaryTableBuilder
                     Next
 
                     objWallDescription.Add(TurkishText.JSON_Objects, WallMainArray)
-                    objWallDescription.Add(TurkishText.JSON_ExcavationZ, Math.Min(Walls(1).Stages(ns).WaterData.Z, Walls(1).Stages(ns).WaterData.a))
+                    objWallDescription.Add(TurkishText.JSON_ExcavationZ, Math.Min(Walls(1).Stages(ns).WaterData.Z, Walls(1).Stages(ns).WaterData.PrimaryValue))
 
                     Dim ExcavationArray As New List(Of Dictionary(Of String, Object))
                     For i = 0 To nw

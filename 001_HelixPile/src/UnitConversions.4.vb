@@ -217,15 +217,15 @@ Partial Module UnitConversions
             foundation(n).ProjectInfo.UnitSystem = iu + 1
 
             If foundation(n).Geometry.UnitSystem >= 2 Then
-                foundation(n).GroundProfile.ab = BinaryResources.GetDouble(11)
-                foundation(n).GroundProfile.ac = BinaryResources.GetDouble(9)
-                foundation(n).GroundProfile.w = BinaryResources.GetDouble(11)
-                foundation(n).GroundProfile.x = BinaryResources.GetDouble(9)
+                foundation(n).GroundProfile.Offset = BinaryResources.GetDouble(11)
+                foundation(n).GroundProfile.Spacing = BinaryResources.GetDouble(9)
+                foundation(n).GroundProfile.MinValue = BinaryResources.GetDouble(11)
+                foundation(n).GroundProfile.MaxValue = BinaryResources.GetDouble(9)
             Else
-                foundation(n).GroundProfile.ab = 0.3
-                foundation(n).GroundProfile.ac = BinaryResources.GetDouble(60)
-                foundation(n).GroundProfile.w = 0.3
-                foundation(n).GroundProfile.x = BinaryResources.GetDouble(60)
+                foundation(n).GroundProfile.Offset = 0.3
+                foundation(n).GroundProfile.Spacing = BinaryResources.GetDouble(60)
+                foundation(n).GroundProfile.MinValue = 0.3
+                foundation(n).GroundProfile.MaxValue = BinaryResources.GetDouble(60)
             End If
             foundation(n).Geometry.UnitSystem = iu + 1
 

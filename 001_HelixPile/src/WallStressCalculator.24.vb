@@ -112,7 +112,7 @@ Partial Module WallStressCalculator
         Dim wY As Double
         'get the water level once
         If Not project Is Nothing Then
-            wY = Math.Min(project.Walls(levelIndex).Stages(stageIndex).WaterData.Z, project.Walls(levelIndex).Stages(stageIndex).WaterData.a)
+            wY = Math.Min(project.Walls(levelIndex).Stages(stageIndex).WaterData.Z, project.Walls(levelIndex).Stages(stageIndex).WaterData.PrimaryValue)
         End If
 
 
@@ -167,7 +167,7 @@ Partial Module WallStressCalculator
                         gr.DrawRectangle(Pens.Black, R3)
                         'draw water level if it exists
                         If Not project Is Nothing Then
-                            If project.Walls(0).Stages(stageIndex).WaterData.f Then
+                            If project.Walls(0).Stages(stageIndex).WaterData.UseWaterLine Then
                                 wY = FlowBoundaryHelpers.Y_water(stageIndex, project.Walls(0).Stages(stageIndex).WaterData, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
                             End If
                             If wY <= eFill = True And wY > Bot1 Then

@@ -198,23 +198,23 @@ Partial Public Class SlopeAnalysis
             ' Wall levels shifted by PF_ShiftedSliced are inserted into the path. Level a goes in
             ' only when it differs from Z. A later wall's levels go in only when they differ from
             ' the previous wall's, so the same level is not inserted twice.
-            If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.f = False Then
+            If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.UseWaterLine = False Then
                 Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                 GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
 
-                If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z Then
-                    Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.a + PF_ShiftedSliced
+                If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z Then
+                    Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.PrimaryValue + PF_ShiftedSliced
                     GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                 End If
 
                 If sSliceProperties.UseRightWall = True Then
                     For LeftWallIDG = 1 To sSliceProperties.GetNumberOfWalls()
-                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.a Then
+                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.PrimaryValue Then
                             Zlg = sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                             GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                         End If
-                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(1).Stages(CurrentSlice).WaterData.a Then
-                            If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.a Then
+                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(1).Stages(CurrentSlice).WaterData.PrimaryValue Then
+                            If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.PrimaryValue Then
                                 Zlg = sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                                 GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                             End If
@@ -235,23 +235,23 @@ Partial Public Class SlopeAnalysis
 
             ' This is the same wall-level insertion as for a given surface. It runs after the
             ' crack and zone points so that those are already in place.
-            If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.f = False Then
+            If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.UseWaterLine = False Then
                 Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                 GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
 
-                If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z Then
-                    Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.a + PF_ShiftedSliced
+                If sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.Z Then
+                    Zlg = sSliceProperties.Walls(0).Stages(CurrentSlice).WaterData.PrimaryValue + PF_ShiftedSliced
                     GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                 End If
 
                 If sSliceProperties.UseRightWall = True Then
                     For LeftWallIDG = 1 To sSliceProperties.GetNumberOfWalls()
-                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.a Then
+                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.PrimaryValue Then
                             Zlg = sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                             GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                         End If
-                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(1).Stages(CurrentSlice).WaterData.a Then
-                            If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.a <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.a Then
+                        If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.Z <> sSliceProperties.Walls(1).Stages(CurrentSlice).WaterData.PrimaryValue Then
+                            If sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z And sSliceProperties.Walls(LeftWallIDG).Stages(CurrentSlice).WaterData.PrimaryValue <> sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.PrimaryValue Then
                                 Zlg = sSliceProperties.Walls(LeftWallIDG - 1).Stages(CurrentSlice).WaterData.Z + PF_ShiftedSliced
                                 GeometryHelpers.Path_Insert_Xintersect(YPointsCustom, XPointsCustom, Zlg)
                             End If
