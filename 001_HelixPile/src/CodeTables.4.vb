@@ -88,6 +88,7 @@ Partial Module CodeTables
         Public Height As Double
         Public Width As Double
         Public Bext As Double
+        Public peu As Double
         Sub Draw(ByRef lw As Integer, ByRef Graphic As Graphics, ByRef oGraph As PileModel, ByVal HzeroPix As Integer, ByVal VzeroPix As Integer,
                  ByRef Dscale As GraphDrawing2.GraphSettings, ByVal PlateUnit As ProjectInfoHelper.ProjectInfo2, ByVal PlatePen As Pen)
             Dim scale11 As Double = Dscale.XScale

@@ -335,12 +335,12 @@ Partial Friend Module CountryLookup
 
             If ss.StationOptions.Count > 0 Then
                 For i As Integer = 0 To ss.StationOptions.Count - 1
-                    If ss.StationOptions(i).ArchPointsCenterLine.Count > 0 Then
-                        Dim _MidPoint As SlabReinforcement.SlabPoint = GeometryHelpers.FindMidPoint(ss.StationOptions(i).ArchPointsCenterLine(0), ss.StationOptions(i).ArchPointsDrawLimit(0))
+                    If ss.StationOptions(i).Nodes.Count > 0 Then
+                        Dim _MidPoint As SlabReinforcement.SlabPoint = GeometryHelpers.FindMidPoint(ss.StationOptions(i).Nodes(0), ss.StationOptions(i).Obstacles(0))
                         ' The option is tested with the segment from the first centre-line point
                         ' to the first draw-limit point, so ArchPointsDrawLimit must then hold at
                         ' least one point.
-                        If Me.IsWithinDrawing(vl, ss.StationOptions(i).ArchPointsCenterLine(0), ss.StationOptions(i).ArchPointsDrawLimit(0)) Then _return.Add(i)
+                        If Me.IsWithinDrawing(vl, ss.StationOptions(i).Nodes(0), ss.StationOptions(i).Obstacles(0)) Then _return.Add(i)
                     End If
                 Next
             End If

@@ -44,7 +44,7 @@ Partial Public Class FRM_HelicalWizard
         PipeMaterialCombo.Items.Add(StringResources.Decode2("", 58494))
         If BuildingCodeTables.Standards.Count > 0 Then
             For i = 0 To BuildingCodeTables.Standards.Count - 1
-                PipeMaterialCombo.Items.Add(BuildingCodeTables.Standards(i).Title)
+                PipeMaterialCombo.Items.Add(BuildingCodeTables.Standards(i).CodeName)
             Next
         End If
         PipeMaterialCombo.SelectedIndex = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(0).GeneralInfo.PileSTRcode + 1

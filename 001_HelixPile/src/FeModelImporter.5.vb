@@ -404,9 +404,9 @@ Partial Friend Class FeModelImporter
                     points.Add(New FEnode3D(0, Project.UniformSurcharges(i).X(in1), Project.UniformSurcharges(i).Y(in1), Project.UniformSurcharges(i).Z(0), 0))
                 Next
 
-                Dim Nstages1 As Integer = Project.UniformSurcharges(i).qZ.GetUpperBound(0)
+                Dim Nstages1 As Integer = Project.UniformSurcharges(i).LoadValues.GetUpperBound(0)
                 PlaneLoads.Add(New FEplaneloadSoil3D("Lala" & PlaneLoads.Count,
-                                             points, New Double(Nstages1) {}, New Double(Nstages1) {}, Project.UniformSurcharges(i).qZ, Project.UniformSurcharges(i).IsActive, BinaryResources.GetDouble(85),
+                                             points, New Double(Nstages1) {}, New Double(Nstages1) {}, Project.UniformSurcharges(i).LoadValues, Project.UniformSurcharges(i).IsActive, BinaryResources.GetDouble(85),
                                              Nstages))
             Next
         End If

@@ -205,7 +205,7 @@ Friend Class FootingLoadMesher
         Dim maxx As Double = GeometryHelpers.Array_FindMax(Model.BaseArea.X)
         Dim z0t As Double = Model.BaseArea.Z(0)
 
-        activateLoadFooting(xls, quads, stageimportinfo, loadcasenumber, minn, maxx, z0t, z0t, Model.BaseArea.qZ(loadcasenumber))
+        activateLoadFooting(xls, quads, stageimportinfo, loadcasenumber, minn, maxx, z0t, z0t, Model.BaseArea.LoadValues(loadcasenumber))
 
 
     End Sub

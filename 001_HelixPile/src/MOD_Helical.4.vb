@@ -563,4 +563,10 @@ L0:
 
     End Class
 
+    ' Helical_Anchor.SectionType codes: None is the plain round pipe (SectionType_PIPE), whose
+    ' perimeter is pi times the diameter; the other shapes carry a user perimeter.
+    Public Enum SectionTypes
+        None = Helical_Anchor.SectionType_PIPE
+    End Enum
+
 End Module

@@ -133,6 +133,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Public DefineCapFromSettlement As Boolean '=False
         Public Settlement_Shaft_RM As Double ' 4.0   'shaft resistance multiplier
         Public Settlement_Shaft_EXP As Double ' 1.0  'curve exponent
+        Public FL_ShaftFricResistFactor As Double = 3 'approximate plasticity factor of the shaft friction response, as the other shaft callers pass it
 
         ''' <summary>
         ''' A displacement, converted with the Dx factor in the constructor and in ModifyUnits. The

@@ -44,7 +44,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim ConcIncCap As Double = 0
             Dim Hexternal As Double 'Min or casing and section diameter
 
-            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.Decribe)
+            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.CodeName)
 
             '.................................................timber
             If CSEC.Type = 10 Then
@@ -300,7 +300,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim CheckInternalSection As Integer = 2
             If OptBeamIsInt = True Then CheckInternalSection = 1
 
-            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.Decribe)
+            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.CodeName)
 
             'structural section
 

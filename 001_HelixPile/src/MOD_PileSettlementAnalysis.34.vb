@@ -25,7 +25,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim E_EXT As Double, E_INT As Double
 
 
-            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.Decribe)
+            MyXML.Add_SimpleText("Calculate axial structural pile capacity per " & C.CodeName)
 
             Dim t, Area As Double
             t = BM.D ' Pile Diameter used for lambda factor

@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' factor-of-safety settings.
             If HA.PileSTRcode >= 0 Then
 
-                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).Decribe)
+                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).CodeName)
 
                 RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, myT, BuildingCodeTables.Standards(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
                 MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", CStr(Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), DS.ProjectInfo.UnitF)
@@ -77,7 +77,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim myVal As Double
             If HA.PileSTRcode >= 0 Then
-                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).Decribe)
+                MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & BuildingCodeTables.Standards(HA.PileSTRcode).CodeName)
                 myVal = BuildingCodeTables.Standards(HA.PileSTRcode).ReturnDesignAlpha(1, DS.ProjectInfo, HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2, False, "f", "y", MyXL)
             Else
                 ' STRcodeMethod = 0

@@ -266,7 +266,7 @@ Partial Module PileAnalysisModule3
             If Sect.Stages(Stage).GeneralInfo.PileSTRcode >= BinaryResources.GetInt(1) Then
                 Row = Row + BinaryResources.GetInt(0)
                 Table_AsData(BinaryResources.GetInt(1), Row) = "Pile Code Equation"
-                Table_AsData(BinaryResources.GetInt(0), Row) = BuildingCodeTables.Standards(Sect.Stages(Stage).GeneralInfo.PileSTRcode).Name
+                Table_AsData(BinaryResources.GetInt(0), Row) = BuildingCodeTables.Standards(Sect.Stages(Stage).GeneralInfo.PileSTRcode).CodeName
             End If
 
             If Sect.Stages(BinaryResources.GetInt(1)).GeneralInfo.PerformDepthAnalysis Then

@@ -174,8 +174,8 @@ Partial Module SectionPropertyQueries
                         Console.WriteLine($"{i} {lx.Curve.Pressure(i)} kN {lx.Curve.Displacement(i)} mm")
                     Next
                     If (lx.Curve.Pressure(0) <> t Or lx.Curve.Displacement(0) <> t) Then
-                        lx.Curve.Pressure.Array_InsertPoint(t, 0)
-                        lx.Curve.Displacement.Array_InsertPoint(t, 0)
+                        GeometryHelpers.Array_InsertPoint(lx.Curve.Pressure, t, 0)
+                        GeometryHelpers.Array_InsertPoint(lx.Curve.Displacement, t, 0)
                     End If
                     Console.WriteLine($"{lx.Name} load test with {lx.Curve.Pressure.Length} points imported")
                 Else

@@ -338,7 +338,7 @@ Partial Module SlopeStability
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 58814)
             Emat1 = Math.Round(wa.Esteel, BinaryResources.GetInt(2)) & strE
             Emat2 = Math.Round(wa.Sheet.Ixx, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Primer & TextDecoder.Decode("", 62569) & r.Panel & TextDecoder.Decode("", 61406) & wa.S & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 61736) & Math.Round(wa.Sheet.Ixx * wa.S, BinaryResources.GetInt(2)) & strI
-            Es = wa.Sheet.Ixx * wa.SheetPile.E * wa.S * h2
+            Es = wa.Sheet.Ixx * wa.SheetPile.ElasticModulus * wa.S * h2
 
         ElseIf wa.WallType = 12 Then
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 58192)

@@ -18,6 +18,10 @@ Partial Module SteelConnection
         Public PlateThickness As Double = BinaryResources.GetDouble(17)
         Public SecondaryBeam As SteelBeamXml.SteelBeamSection
         Public SectionIndex As Integer
+        Public Enum ColumnMember
+            InteriorColumn
+            InteriorPanel
+        End Enum
         Public Const ModeNone As Integer = 0
         Public Const ModeFirst As Integer = 1
         Public Const ModeSecond As Integer = 2

@@ -374,6 +374,26 @@ Partial Module StrutHelpers
 
         End Function
         ''' <summary>
+        ''' The level of the strut, read the way IsWithinElevation tests it: a strut joined to
+        ''' other struts takes the level of the first one found, the type with its own elevations
+        ''' its first one, any other the waler it sits on, else its start node.
+        ''' </summary>
+        Public Function ReturnMyElevation(ByRef Nodes As List(Of NodeTools.Node), ByRef WL As List(Of WalerAnalysis.Waler), ByRef ListOfStruts As List(Of Strut)) As Double
+            If Me.GENERALTYPE = BinaryResources.GetInt(2) Then
+                Dim ConnectedStrut As Strut = ReturnFromTag(ListOfStruts, StartConnectionItemTag)
+                If ConnectedStrut Is Nothing Then ConnectedStrut = ReturnFromTag(ListOfStruts, EndConnectionItemTag)
+                If ConnectedStrut IsNot Nothing AndAlso ConnectedStrut IsNot Me Then
+                    Return ConnectedStrut.ReturnMyElevation(Nodes, WL, ListOfStruts)
+                End If
+            ElseIf Me.GENERALTYPE = BinaryResources.GetInt(16) Then
+                Return ElevationOne
+            Else
+                If UseWaleN1 Then Return WL(WL1_Index).Elevation
+                If UseWaleN2 Then Return WL(WL2_Index).Elevation
+            End If
+            Return Nodes(StartNodeIndex).Z
+        End Function
+        ''' <summary>
         ''' The width is the profile dimension scaled by GeneralInfo.Span. Any lookup exception
         ''' returns the resource default, and a section type other than 0, 1 or 2 returns 0.
         ''' </summary>

@@ -1150,7 +1150,7 @@ Partial Module SummaryTableBuilder
                 str_list(GetInt(0)) = Decode("", 62350)
                 str_list(GetInt(3)) = FyStr
                 str_list(GetInt(2)) = Decode("", 60478)
-                str_list(GetInt(15)) = CStr(Math.Round(Wall.SheetPile.Fy, GetInt(3)))
+                str_list(GetInt(15)) = CStr(Math.Round(Wall.SheetPile.YieldStress, GetInt(3)))
                 str_list(GetInt(16)) = Decode("", 62815)
                 str_list(GetInt(17)) = cal_nam_fc_text
                 str_list(GetInt(18)) = Decode("", 59221)

@@ -1362,6 +1362,26 @@ Module SupportElements
             End Try
 
         End Sub
+        Public Sub AddStage(Optional ByVal vStart As Integer = -1)
+
+            Dim SPE2 As New SupportElementStageParameters
+            Dim last As Integer = StageInput.Count - 1
+            If vStart < 0 Or vStart > last Then vStart = last
+            If vStart >= 0 Then StageInput(vStart).CopyTo(SPE2)
+            StageInput.Add(SPE2)
+
+            Dim i = StageInput.Count - 1
+            If MySupport IsNot Nothing Then
+                MySupport.AddStage(i)
+            End If
+
+            If Footing IsNot Nothing Then
+                If Footing.Element IsNot Nothing Then
+                    Footing.Element.AddStage(i)
+                End If
+            End If
+
+        End Sub
         Public Sub InsertStage(ByRef k As Integer)
 
             Dim SPE2 As New SupportElementStageParameters

@@ -561,7 +561,7 @@ Partial Module WallDesign
 
         If FU >= 2 Then S = NA.Width / NA.Spacing
 
-        Dim y As Double = MyWall.Sheet.Ixx * MyWall.SheetPile.E * solver.Spacing * S
+        Dim y As Double = MyWall.Sheet.Ixx * MyWall.SheetPile.ElasticModulus * solver.Spacing * S
         SetOrAddToEI(solver, y, wpb, ym1, _ym2, IsAdditive)
     End Sub
 
