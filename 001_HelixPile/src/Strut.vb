@@ -20,6 +20,21 @@ Partial Module StrutHelpers
         ''' </summary>
         Public IsActive() As Boolean
         Public GENERALTYPE As Integer
+        ' GENERALTYPE codes as SetStartAndEndNodes names them: 0 strut between walers, 1 at an angle
+        ' from the start waler with the section's free length, 2 splay ending on another strut,
+        ' 3 starting on another strut, 4 above a waler with both angles 0 (as SetStrutAngles and
+        ' RemoveNonConnectedStrutSplaysAndStrutsToStruts read them); the last three have no
+        ' number in the files and take the next free ones.
+        Public Enum mConnectTypes
+            ToWallByDist = 0
+            AtAngleWithStart = 1
+            ToWallDirectionToStrut = 2
+            AtAngleWithStartAtPoint = 3
+            StruthAboveWalerDirectionToWall = 4
+            ToWallPerpendicular = 5
+            ConnWallToGeneralConnection = 6
+            ToWallUserAngle2 = 7
+        End Enum
 
         Public Const TypeTwo As Integer = 2
         Public Const TypeThree As Integer = 3
