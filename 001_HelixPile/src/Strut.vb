@@ -20,6 +20,21 @@ Partial Module StrutHelpers
         ''' </summary>
         Public IsActive() As Boolean
         Public GENERALTYPE As Integer
+        ' GENERALTYPE codes as SetStartAndEndNodes names them: 0 strut between walers, 1 at an angle
+        ' from the start waler with the section's free length, 2 splay ending on another strut,
+        ' 3 starting on another strut, 4 above a waler with both angles 0 (as SetStrutAngles and
+        ' RemoveNonConnectedStrutSplaysAndStrutsToStruts read them); the last three have no
+        ' number in the files and take the next free ones.
+        Public Enum mConnectTypes
+            ToWallByDist = 0
+            AtAngleWithStart = 1
+            ToWallDirectionToStrut = 2
+            AtAngleWithStartAtPoint = 3
+            StruthAboveWalerDirectionToWall = 4
+            ToWallPerpendicular = 5
+            ConnWallToGeneralConnection = 6
+            ToWallUserAngle2 = 7
+        End Enum
 
         Public Const TypeTwo As Integer = 2
         Public Const TypeThree As Integer = 3
@@ -372,6 +387,26 @@ Partial Module StrutHelpers
 
             Return False
 
+        End Function
+        ''' <summary>
+        ''' The level of the strut, read the way IsWithinElevation tests it: a strut joined to
+        ''' other struts takes the level of the first one found, the type with its own elevations
+        ''' its first one, any other the waler it sits on, else its start node.
+        ''' </summary>
+        Public Function ReturnMyElevation(ByRef Nodes As List(Of NodeTools.Node), ByRef WL As List(Of WalerAnalysis.Waler), ByRef ListOfStruts As List(Of Strut)) As Double
+            If Me.GENERALTYPE = BinaryResources.GetInt(2) Then
+                Dim ConnectedStrut As Strut = ReturnFromTag(ListOfStruts, StartConnectionItemTag)
+                If ConnectedStrut Is Nothing Then ConnectedStrut = ReturnFromTag(ListOfStruts, EndConnectionItemTag)
+                If ConnectedStrut IsNot Nothing AndAlso ConnectedStrut IsNot Me Then
+                    Return ConnectedStrut.ReturnMyElevation(Nodes, WL, ListOfStruts)
+                End If
+            ElseIf Me.GENERALTYPE = BinaryResources.GetInt(16) Then
+                Return ElevationOne
+            Else
+                If UseWaleN1 Then Return WL(WL1_Index).Elevation
+                If UseWaleN2 Then Return WL(WL2_Index).Elevation
+            End If
+            Return Nodes(StartNodeIndex).Z
         End Function
         ''' <summary>
         ''' The width is the profile dimension scaled by GeneralInfo.Span. Any lookup exception
