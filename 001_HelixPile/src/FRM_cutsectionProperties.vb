@@ -1,4 +1,10 @@
 Public Class FRM_cutsectionProperties
+    ' The radio choices as PlaneSectionGraphics cut types (z is the elevation axis).
+    Private Enum Enum_PLaneTypes
+        PLANE_VERTICAL_X = PlaneSectionGraphics.PlaneType_xct
+        PLANE_VERTICAL_Y = PlaneSectionGraphics.PlaneType_yct
+        PLANE_HORIZONTAL = PlaneSectionGraphics.PlaneType_zct
+    End Enum
     Dim Data As CountryLookup.ProjectModel
     Friend Sub New(ByRef model As CountryLookup.ProjectModel)
         ' This call is required by the designer.

@@ -3,6 +3,11 @@ Imports System.Drawing.Drawing2D
 
 Partial Module StrutModel
     Partial Public Class Strut
+        ' Kinds of hydraulic-strut component: a standard-length strut segment is type 0, the jack type 1
+        ' (as the waler's auto-complete writes them).
+        Private Enum ConnectionType
+            Strut = StrutHelpers.HydraulicComponent.TypeZero
+        End Enum
 
         'Λίστα μεταβάσεων στο αριστερό άκρο
         'Λίστα μεταβάσεων στο δεξί άκρο

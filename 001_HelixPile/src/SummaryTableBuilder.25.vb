@@ -5,6 +5,15 @@ Imports GroupBox = System.Windows.Forms.GroupBox
 
 Partial Module SummaryTableBuilder
 
+    ' Image indexes of the stage-assumption tree nodes; numbered in the order the routines below use them.
+    Private Enum SAP_TreeNodeImageIndex
+        Loading = 0
+        Spring_Active = 1
+        SoilSpring = 2
+        SoilLink = 3
+        LineLoad_Active = 4
+        LineLoad2_Active = 5
+    End Enum
 
     Public Sub Update_GenTreeStageAssumptions(ByRef tmpROWi As Integer, ByRef tmpSTGi As Integer, ByRef tmpDS() As DesignSection, ByRef myTree As TreeView)
         Dim myText As String

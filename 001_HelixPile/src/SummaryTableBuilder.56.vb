@@ -566,3 +566,34 @@ Partial Module SummaryTableBuilder
     End Class
 
 End Module
+
+' Codes the breakwater builder writes into the project; values from the embankment builder's
+' literals (SummaryTableBuilder.65) and CalculationModule.12's subgrade modes.
+Module modEnum
+    Public Enum SubgradeElevationMode
+        UseEmbankmentSubgrade = 0
+        UseWallSubgrade = 1
+    End Enum
+
+    ' WaterData.Mode
+    Public Enum enum_cSoil
+        [Custom] = 0
+        Square = 3
+    End Enum
+
+    ' WaterData.Type
+    Public Enum enum_STRUCT
+        other = 2
+    End Enum
+
+    ' Supports(0).Type
+    Public Enum layEnum
+        StoneColumn = 3
+        CLAY = 3
+    End Enum
+
+    ' ProjectModel.ProblemType
+    Public Enum enumProb
+        Seepage = 2
+    End Enum
+End Module
