@@ -10,6 +10,12 @@ Partial Module MOD_DeepCalculator
 
 
     Partial Public Class DeepCalculatorSimple
+        ' Stage.UndrainedAnalysis as the drained/undrained buttons set it (0, 1 and 3).
+        Private Enum enumUndrainedAnalysis
+            Drained = 0
+            Undrained = 1
+            Auto = 3
+        End Enum
 
 
 

@@ -3,6 +3,16 @@ Option Explicit On
 
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
+        ' Helical_Pile.PileInstallMethod codes; numbered in the order ReturnPileConcreteType lists them
+        ' (the wizard's concrete CFA pile sets 1).
+        Private Enum InstallMethod
+            PRECAST = 0
+            PileBIO_CFA = 1
+            HELICAL = 2
+            EXTERNAL_CASING = 3
+            PileBIO_CFA_EXT_CASING = 4
+            HYBRID = 5
+        End Enum
 
         ''' <summary>
         ''' Returns the steel capacity FY x A x ConvFY. When LoadType is not negative, it adds the

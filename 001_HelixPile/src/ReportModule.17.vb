@@ -318,7 +318,7 @@ Partial Module ReportModule
 
                 ElseIf If(DF.ActiveStage < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And If(DF.ActiveStage2 < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
 
-                    pileData = DF.Footings(DF.ActiveStage).q(DF.ActiveStage2).a
+                    pileData = DF.Footings(DF.ActiveStage).Piles(DF.ActiveStage2).Element
 
                 End If
 

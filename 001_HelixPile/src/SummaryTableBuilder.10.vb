@@ -23,7 +23,7 @@ Partial Module SummaryTableBuilder
                 Dim showOEdata As Boolean
                 Select Case dev.DeepFNDanalysisMode
                     Case 0 : showOEdata = dev.Anchors3(0).Pile.IsNotRedundant
-                    Case 1 : If dev.Footings(0).q.Count = 1 Then showOEdata = 1
+                    Case 1 : If dev.Footings(0).Piles.Count = 1 Then showOEdata = 1
                     Case 2
                 End Select
                 SoilCodeDefaults.GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(table, proj.Cases(side), 1, proj.Name, UnitConversions.IsReadOnly, dev.Anchors3(0).MyLoads, Settings_Stage0, proj.Reinforcements(pileTypeAASHTO), pileTypeAASHTO, dev.Stages(Settings_Stage0).GeneralInfo.Shaft_Friction_Method, showOEdata)

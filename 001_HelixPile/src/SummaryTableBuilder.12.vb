@@ -175,11 +175,11 @@ Partial Module SummaryTableBuilder
                 iFND = DS(i).Anchors3(0)
             Else
                 If DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0 Then
-                    iFND = DS(i).Footings(DS(i).ActiveStage).Items(DS(i).ActiveStage2).Embedded_Wall
+                    iFND = DS(i).Footings(DS(i).ActiveStage).Piles(DS(i).ActiveStage2).Element
                 Else
                     If DS(i).Footings.Count > 0 Then
-                        If DS(i).Footings(0).Items.Count > 0 Then
-                            iFND = DS(i).Footings(0).Items(0).Embedded_Wall
+                        If DS(i).Footings(0).Piles.Count > 0 Then
+                            iFND = DS(i).Footings(0).Piles(0).Element
                         End If
                     End If
                 End If

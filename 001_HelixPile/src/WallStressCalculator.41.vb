@@ -471,10 +471,10 @@ Partial Module WallStressCalculator
             For i = j To 0 Step -1
                 irow += 1
                 dd(0, irow) = i + 1
-                dd(1, irow) = Math.Round((Anchors(i).RES(l).MaxAbsP), 3)
-                dd(2, irow) = Math.Round((Anchors(i).RES(l).MinP), 3)
-                dd(3, irow) = Math.Round((Anchors(i).RES(l).Vmax), osettings.Style + 1)
-                dd(4, irow) = Math.Round((Anchors(i).RES(l).specificEf), osettings.Style + 1)
+                dd(1, irow) = Math.Round((Anchors(i).RES(l).SlopeA), 3)
+                dd(2, irow) = Math.Round((Anchors(i).RES(l).FsSlide), 3)
+                dd(3, irow) = Math.Round((Anchors(i).RES(l).SlopeB), osettings.Style + 1)
+                dd(4, irow) = Math.Round((Anchors(i).RES(l).FsRot), osettings.Style + 1)
             Next
             Return dd
         End Function
@@ -505,18 +505,18 @@ Partial Module WallStressCalculator
                 Dim minpval As Double = 999999
                 For k As Integer = 0 To thescn.Stages.Count - 1
                     If thescn.Stages(k).fa Then
-                        If Anchors(i).RES(k).MaxAbsP < maxval Then
+                        If Anchors(i).RES(k).SlopeA < maxval Then
                             imaxbl = k
-                            maxval = Anchors(i).RES(k).MaxAbsP
+                            maxval = Anchors(i).RES(k).SlopeA
                         End If
-                        minpval = Math.Min(Anchors(i).RES(k).MinP, minpval)
+                        minpval = Math.Min(Anchors(i).RES(k).FsSlide, minpval)
                     End If
                 Next
                 If imaxbl >= 0 Then
                     dd(1, irow) = Math.Round((maxval), 3)
                     dd(2, irow) = Math.Round((minpval), 3)
-                    dd(3, irow) = Math.Round((Anchors(i).RES(imaxbl).Vmax), osettings.Style + 1)
-                    dd(4, irow) = Math.Round((Anchors(i).RES(imaxbl).specificEf), osettings.Style + 1)
+                    dd(3, irow) = Math.Round((Anchors(i).RES(imaxbl).SlopeB), osettings.Style + 1)
+                    dd(4, irow) = Math.Round((Anchors(i).RES(imaxbl).FsRot), osettings.Style + 1)
                 Else
                     dd(1, irow) = ("NO Activation")
                     dd(2, irow) = ("NO Activation")
