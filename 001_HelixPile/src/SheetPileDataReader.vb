@@ -130,7 +130,7 @@ Module SheetPileDataReader
                             LoadWall.Sheet.Ixx = r2(18)
                             LoadWall.SheetPile.Mallow = r2(19)
                             LoadWall.SheetPile.Mult = r2(20)
-                            LoadWall.Sheet.W = r2(23)
+                            LoadWall.Sheet.Mass = r2(23)
                             LoadWall.Sheet.Alpha = Nothing
                             LoadWall.Sheet.Shape = r2(25)
                             LoadWall.SheetPile.YieldStress = Nothing

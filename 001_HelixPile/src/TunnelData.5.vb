@@ -506,7 +506,7 @@ Partial Module TunnelData
 
                     TunnelSegment.CenterLine = New Path2
                     TunnelSegment.CenterLine = genericsec.GetCenterlineExternal(i, Me.CenterX, Me.BaseElevation)
-                    TunnelSegment.LiningSectionIndex = genericsec.ExternalSections(i).Items(j).a
+                    TunnelSegment.LiningSectionIndex = genericsec.ExternalSections(i).Items(j).Index
 
                     Regions.Add(TunnelSegment)
                 Next
@@ -523,7 +523,7 @@ Partial Module TunnelData
 
                     TunnelSegment.CenterLine = New Path2
                     TunnelSegment.CenterLine = genericsec.GetCenterlineInternal(i, Me.CenterX, Me.BaseElevation)
-                    TunnelSegment.LiningSectionIndex = genericsec.InternalSections(i).Items(j).a
+                    TunnelSegment.LiningSectionIndex = genericsec.InternalSections(i).Items(j).Index
                     Regions.Add(TunnelSegment)
                 Next
             Next

@@ -310,7 +310,7 @@ Partial Module WallDesign
         Wall.Sheet.Sxx = 0
         Wall.Sheet.Tf = Math.Round(17 * D0, 3)
         Wall.Sheet.Tw = Math.Round(17 * D0, 3)
-        Wall.Sheet.W = 1
+        Wall.Sheet.Mass = 1
         Wall.Sheet.Alpha = 0
         ReDim Wall.Diaphragm(0)
         Wall.Diaphragm(0) = New SectionModule.ConcreteSection(0)
