@@ -4,6 +4,9 @@ Partial Friend Module CountryLookup
 
     Partial Public Class ProjectModel
 
+        ' Indexes of the borings inside the plan view's zoomed limits (GenerateBoringsVisible), drawn by DrawPlanBorings.
+        Public VisibleBorings As New List(Of Integer)
+
         Public Shared Sub SetTopoElevationsOnAlignmentNodeList(ByRef nodeItems As List(Of AlignmentModule.AlignmentPoint), ByRef X As ProjectModel)
             If X.TopoSurfaces IsNot Nothing Then
                 If X.TopoSurfaces(0).TopoPoints Is Nothing Then
