@@ -57,7 +57,7 @@ Partial Module MOD_DeepCalculator
                             Scode = 1
                             SUcode = 1
                             FRcode = 1
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                             If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                                 SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
@@ -79,7 +79,7 @@ Partial Module MOD_DeepCalculator
                                 ' With no code applied, all factors stay 1, so the later divisions
                                 ' by Scode leave c unchanged. Fr is in radians on every branch.
                                 Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                                c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                                c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                             End If
 
                             If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -141,8 +141,8 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).Fr(n) = Fr
                             MyW.SpRI(iD).c(n) = c
                             'densities
-                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
-                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
+                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
+                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
 
                             'other stuff
                             MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
@@ -218,7 +218,7 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
@@ -234,7 +234,7 @@ Partial Module MOD_DeepCalculator
                             Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
                         Else
                             Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -276,8 +276,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).c(n) = c
 
                         MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
-                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
+                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
+                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
 
                         ' e50 is stored divided by 100, so 0.7 becomes 0.007.
                         MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
@@ -320,7 +320,7 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
@@ -335,7 +335,7 @@ Partial Module MOD_DeepCalculator
                             Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
                         Else
                             Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c() / cF
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -376,8 +376,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(iD).c(n) = c
 
                         MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt() / cF
-                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd() / cF
+                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
+                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
 
                         MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
                         MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
