@@ -88,7 +88,7 @@ Partial Module BasalFootingCalculator
             Case 2
                 gy_CoeffOfEarthPressure = BinaryResources.GetDouble(85)
             Case Is >= 3
-                gy_CoeffOfEarthPressure = BinaryResources.GetDouble(85) * UnitConversions.MaterialTable(1).pak / UnitConversions.MaterialTable(i_Settings.UnitSystem - 1).pak
+                gy_CoeffOfEarthPressure = BinaryResources.GetDouble(85) * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(i_Settings.UnitSystem - 1).SectionModulus
         End Select
 
         'Store values

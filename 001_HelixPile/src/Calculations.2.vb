@@ -246,9 +246,9 @@ Partial Module Calculations
 
                     Case 2 'alphamethod
                         mystr = mySection.Walls(0).Stages(maxx).FS_TiebackSTR
-                        If SteelCodes.CodeRecords(mySection.SteelCodeIndex).Check AndAlso Not (SteelCodes.CodeRecords(mySection.SteelCodeIndex).MyCodeSupport Is Nothing) Then
+                        If SteelCodes.CodeRecords(mySection.SteelCodeIndex).IsFlagged AndAlso Not (SteelCodes.CodeRecords(mySection.SteelCodeIndex).Profile Is Nothing) Then
 
-                            mystr = SteelCodes.CodeRecords(mySection.SteelCodeIndex).MyCodeSupport.ReturnAlphaTieback(myProject.Slots(Tiebacks(iBarC).Index), mySection.ProjectInfo)
+                            mystr = SteelCodes.CodeRecords(mySection.SteelCodeIndex).Profile.ReturnAlphaTieback(myProject.Slots(Tiebacks(iBarC).Index), mySection.ProjectInfo)
 
                         End If
                         Pincreased = True
@@ -364,7 +364,7 @@ JUMPOUT:
                     iBar.Astrand = thisno.SteelArea
                     iBar.Dstrand = thisno.Diameter
                 End If
-                iBar.Fmax = iBar.TiebackFmax(myunits, SteelCodes.CodeRecords(myCode).EC3_EN)
+                iBar.Fmax = iBar.TiebackFmax(myunits, SteelCodes.CodeRecords(myCode).Yield)
                 iBar.Fall = iBar.TiebackFmax(myunits, Astr)
 
             End If

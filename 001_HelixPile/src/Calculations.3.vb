@@ -235,8 +235,8 @@ Finish:
                         useAlpha = BinaryResources.GetInt(0) <> 0
                     Case 2
                         strFactor = sections(critSection).Walls(BinaryResources.GetInt(1)).Stages(critStage).FS_TiebackSTR
-                        If SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).UseAlphaTieback AndAlso SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).AlphaProvider IsNot Nothing Then
-                            strFactor = SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).AlphaProvider.ReturnAlphaTieback(tiebacks(primaryIndex), sections(critSection).ProjectInfo)
+                        If SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).IsFlagged AndAlso SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).Profile IsNot Nothing Then
+                            strFactor = SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).Profile.ReturnAlphaTieback(tiebacks(primaryIndex), sections(critSection).ProjectInfo)
                         End If
                         useAlpha = BinaryResources.GetInt(0) <> 0
                     Case 0

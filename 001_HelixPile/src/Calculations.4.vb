@@ -90,8 +90,8 @@ Partial Module Calculations
                         Redesign = True
                     Case 2
                         AverageAngle = DS.Walls(0).Stages(FindCollectorStage).FS_TiebackSTR
-                        If CodeRecords(DS.SteelCodeIndex).v AndAlso CodeRecords(DS.SteelCodeIndex).w IsNot Nothing Then
-                            AverageAngle = CodeRecords(DS.SteelCodeIndex).w.ReturnAlphaTieback(UNITSBook.Slots(TiebackSelected), DS.ProjectInfo)
+                        If CodeRecords(DS.SteelCodeIndex).IsFlagged AndAlso CodeRecords(DS.SteelCodeIndex).Profile IsNot Nothing Then
+                            AverageAngle = CodeRecords(DS.SteelCodeIndex).Profile.ReturnAlphaTieback(UNITSBook.Slots(TiebackSelected), DS.ProjectInfo)
                         End If
                         Redesign = True
                     Case 0
@@ -486,8 +486,8 @@ Partial Module Calculations
             Try
                 For TiebackMatIndex = 0 To MyConcreteTiebackList.Slots.GetUpperBound(0)
                     If MyConcreteTiebackList.Slots(TiebackMatIndex).AllSTR > BinaryResources.GetDouble(9) Then
-                        MyConcreteTiebackList.Slots(TiebackMatIndex).AllSTR = CodeRecords(TheDS(0).MySupportSteelCodeALL).e
-                        MyConcreteTiebackList.Slots(TiebackMatIndex).Fmax = Math.Round(MyConcreteTiebackList.Slots(TiebackMatIndex).TiebackFmax(TheDS(0).ProjectInfo, CodeRecords(TheDS(0).MySupportSteelCodeULT).e), 2)
+                        MyConcreteTiebackList.Slots(TiebackMatIndex).AllSTR = CodeRecords(TheDS(0).MySupportSteelCodeALL).Yield
+                        MyConcreteTiebackList.Slots(TiebackMatIndex).Fmax = Math.Round(MyConcreteTiebackList.Slots(TiebackMatIndex).TiebackFmax(TheDS(0).ProjectInfo, CodeRecords(TheDS(0).MySupportSteelCodeULT).Yield), 2)
                         MyConcreteTiebackList.Slots(TiebackMatIndex).Fall = Math.Round(MyConcreteTiebackList.Slots(TiebackMatIndex).TiebackFmax(TheDS(0).ProjectInfo, MyConcreteTiebackList.Slots(TiebackMatIndex).AllSTR), 2)
                     End If
                 Next

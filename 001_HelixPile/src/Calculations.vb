@@ -67,8 +67,8 @@ Partial Friend Module Calculations
             project.Slots(index).Efix = CountryLookup.Concrete(project.Concrete.GetUpperBound(BinaryResources.GetInt(1))).E
             project.Slots(index).YieldStrength = CountryLookup.RebarSteel(project.RebarSteel.GetUpperBound(BinaryResources.GetInt(1))).Ft(BinaryResources.GetInt(1))
             project.Slots(index).ConcreteStrength = CountryLookup.Concrete(project.Concrete.GetUpperBound(BinaryResources.GetInt(1))).Fc
-            project.Slots(index).AllSTR = SteelCodes.CodeRecords(project.DesignSections(BinaryResources.GetInt(1)).MySupportSteelCodeALL).e
-            project.Slots(index).Fmax = Math.Round(project.Slots(index).TiebackFmax(info, SteelCodes.CodeRecords(project.DesignSections(BinaryResources.GetInt(1)).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            project.Slots(index).AllSTR = SteelCodes.CodeRecords(project.DesignSections(BinaryResources.GetInt(1)).MySupportSteelCodeALL).Yield
+            project.Slots(index).Fmax = Math.Round(project.Slots(index).TiebackFmax(info, SteelCodes.CodeRecords(project.DesignSections(BinaryResources.GetInt(1)).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
             project.Slots(index).Fall = Math.Round(project.Slots(index).TiebackFmax(info, project.Slots(index).AllSTR), BinaryResources.GetInt(3))
             project.Slots(index).Pressure = BinaryResources.GetDouble(85)
             project.Slots(index).IsPressured = BinaryResources.GetInt(1) <> 0

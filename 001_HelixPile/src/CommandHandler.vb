@@ -68,7 +68,7 @@ Partial Friend Module CalculationModule
                         If tieback IsNot Nothing Then
                             steelcodeindex = tieback.SteelCodeIndex
                         End If
-                        gen.Slots(index).Fmax = Math.Round(gen.Slots(index).TiebackFmax(gen.GeneralInfo, SteelCodes.CodeRecords(steelcodeindex).e), BinaryResources.GetInt(3))
+                        gen.Slots(index).Fmax = Math.Round(gen.Slots(index).TiebackFmax(gen.GeneralInfo, SteelCodes.CodeRecords(steelcodeindex).Yield), BinaryResources.GetInt(3))
                         gen.Slots(index).Fmax = Math.Round(gen.Slots(index).TiebackFmax(gen.GeneralInfo, gen.Slots(index).AllSTR), BinaryResources.GetInt(3))
                         SENew.SectionIndex = index
                     End If

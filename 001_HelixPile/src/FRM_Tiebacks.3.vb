@@ -80,7 +80,7 @@ Partial Public Class FRM_Tiebacks
         Try
             _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
 
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).Fall, BinaryResources.GetInt(3))
             _tiebacks(index).Fmax = Round(_tiebacks(index).Fmax, BinaryResources.GetInt(3))
@@ -108,8 +108,8 @@ Partial Public Class FRM_Tiebacks
         _tiebacks(index).Afree = sender.Text
         Try
             _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeALL).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeALL).Yield), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
         Catch ex As Exception
@@ -131,7 +131,7 @@ Partial Public Class FRM_Tiebacks
         _tiebacks(index).AllSTR = sender.Text
         Try
             _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
@@ -181,7 +181,7 @@ Partial Public Class FRM_Tiebacks
         AfixBox.Text = Round(_tiebacks(index).Afix, BinaryResources.GetInt(3))
         Try
             _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
@@ -214,7 +214,7 @@ Partial Public Class FRM_Tiebacks
         End If
         EfixTextBox.Text = _tiebacks(index).Efix
         Try
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall

@@ -22,7 +22,7 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).YieldStrength = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
@@ -201,7 +201,7 @@ Partial Public Class FRM_Tiebacks
 
         Try
             _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
@@ -260,7 +260,7 @@ Partial Public Class FRM_Tiebacks
         IxxTextBox.Text = _tiebacks(L).Ixx
         Try
             _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
@@ -309,7 +309,7 @@ Partial Public Class FRM_Tiebacks
         AfreeTextBox.Text = _tiebacks(L).Afree
         Try
             _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
@@ -355,7 +355,7 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).Efree = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
@@ -395,7 +395,7 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).Efix = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), NumericConstants.GetInt(3))
             _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall

@@ -12,7 +12,7 @@ Partial Public Class FRM_Tiebacks
                 Dim tempFy As Double = sender.Text
                 _tiebacks(GroupIndex).YieldStrength = tempFy
 
-                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), 3)
                 _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                 FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
@@ -105,7 +105,7 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), 3)
                     _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
                     _tiebacks(GroupIndex).Tieback_SetSxxZxxIxx(CountryLookup.GeneralInfo)
                     IxxTextBox.Text = CStr(_tiebacks(GroupIndex).Ixx)
@@ -207,7 +207,7 @@ Partial Public Class FRM_Tiebacks
                 Try
                     DstrandCombo.Text = CStr(_tiebacks(GroupIndex).Dstrand)
                     AfreeTextBox.Text = CStr(_tiebacks(GroupIndex).Afree)
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), 3)
                     _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
@@ -320,7 +320,7 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).Yield), 3)
                     _tiebacks(pileNr).Fall = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(pileNr).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(pileNr).Fmax)

@@ -458,7 +458,7 @@ Partial Module MOD_DesignSection
             SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).MinLength
             SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).MaxLength
             FS_ULT = SoilCodeDefaults.CodeModes(GeneralType).FS_ULT
-            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
+            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Yield
 
             j = SoilCodeDefaults.CodeModes(GeneralType).SteelCodeIndex
             FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FsGeo
@@ -475,8 +475,8 @@ Partial Module MOD_DesignSection
             MySupportSteelCodeALL = SteelCodeIndexALL
             MySupportSteelCodeULT = SteelCodeIndexULT
 
-            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Rtb
-            FS_STRhighstrength = SteelCodes.CodeRecords(MySupportSteelCodeALL).RtbFULT
+            FS_STR = SteelCodes.CodeRecords(SteelCodeIndexALL).Yield
+            FS_STRhighstrength = SteelCodes.CodeRecords(MySupportSteelCodeALL).Ultimate
             If SoilCodeDefaults.CodeModes(GeneralType).Active Then
                 FS_STR = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTR
                 FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).ModeValueT
@@ -560,7 +560,7 @@ Partial Module MOD_DesignSection
                         ' Fmax uses the ULT steel code factor and Fall uses the base FS_STR, even
                         ' when AllSTR was raised for high strength. Both are rounded to 2
                         ' decimals.
-                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).Rtb), 2)
+                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).Yield), 2)
                         Tiebacks(i).Fall = Math.Round(Tiebacks(i).TiebackFmax(ProjectInfo, FS_STR), 2)
                     Next
                 Catch ex As Exception

@@ -346,7 +346,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 If LangNumber = 1 Then S(1, L) = "N/A"
             End Try
 
-            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD = True Or SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEC3code = True Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEnabled = True Or SteelCodes.CodeRecords(DS.SteelCodeIndex).IsService = True Then
                 If DS.Stages(MyN).FS_STR_Wall > 1 And DS.Stages(MyN).UseWallFS = True Then
                     S(1, L) = S(1, L) & "/ FS= " & Math.Round(DS.Stages(MyN).FS_STR_Wall, 3)
                 End If

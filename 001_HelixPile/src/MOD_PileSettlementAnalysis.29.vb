@@ -108,7 +108,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             LoadFactor = 1
-            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEnabled And DS.Stages(MyN).UseWallFS Then
                 LoadFactor = DS.Stages(MyN).FS_STR_Wall
 
                 ' Scaling MyBeamLoad here means both Analyze_SteelBeamComb calls below see the

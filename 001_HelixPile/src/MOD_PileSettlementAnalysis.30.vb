@@ -84,7 +84,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim FS As Double = 1
                 ' The load factor applies only under an LRFD steel code when the stage enables the
                 ' wall factor. Otherwise FS stays 1 and the division below is skipped.
-                If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+                If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEnabled And DS.Stages(MyN).UseWallFS Then
                     FS = DS.Stages(MyN).FS_STR_Wall
                     MultiplyBeamLoadsByFactor(BeamLoad, FS)
                     MyXL.Add_SimpleEqual("Multiply loads by load factor LF", "user", Math.Round(FS, 3), " since design code is LRFD")

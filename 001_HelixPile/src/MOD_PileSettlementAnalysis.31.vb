@@ -493,7 +493,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleText("Pile has a mechanical connection (bolts etc) for tension.")
                 TcapqF = HA.QyMechanical
                 MyXL.Add_SimpleEqual("Nominal mechanical capacity P","mech", Math.Round(TcapqF,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
-                rTL = SC.Rtb
+                rTL = SC.Yield
                 rTL= HAA.MyTB.AllSTR
                 MyXL.Add_SimpleEqual("Design stress factor "&GeometryHelpers.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
                 ' The factor is capped at 1 so it can only reduce capacity. For example, Qy 100

@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
             LFactor = 1.0
             ' Loads are factored only when the code is LRFD and the stage uses the wall factor.
             ' Otherwise LFactor stays 1 and capacities are left as computed.
-            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsLRFD And DS.Stages(MyN).UseWallFS Then
+            If SteelCodes.CodeRecords(DS.SteelCodeIndex).IsEnabled And DS.Stages(MyN).UseWallFS Then
                 LFactor = DS.Stages(MyN).FS_STR_Wall
                 MultiplyBeamLoadsByFactor(MYL, LFactor)
                 MyXL.Add_SimpleEqual("Multiply loads by load factor LF", "user", Round(LFactor, 3), " since design code is LRFD")

@@ -117,8 +117,8 @@ Module MOD_Tiebacks
                 .Fy = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).Ft(0)
                 .Fc = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).Fc
                 ' AllSTR must be set before Fall, which reads it.
-                .AllSTR = SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
-                .Fmax = Math.Round(.TiebackFmax(MyI, SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
+                .AllSTR = SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Yield
+                .Fmax = Math.Round(.TiebackFmax(MyI, SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Yield), 2)
                 .Fall = Math.Round(.TiebackFmax(MyI, .AllSTR), 2)
 
                 .Pressure = 10.0#
@@ -248,10 +248,10 @@ Module MOD_Tiebacks
             Efix = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).E
             Fy = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).Ft(0)
             Fc = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).Fc
-            AllSTR = SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
+            AllSTR = SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Yield
             ' Fmax uses the ultimate code's Rtb and Fall the allowable one; both need Afree and
             ' Fy, which are set above.
-            Fmax = Math.Round(TiebackFmax(MyI, SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
+            Fmax = Math.Round(TiebackFmax(MyI, SteelCodes.CodeRecords(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Yield), 2)
             Fall = Math.Round(TiebackFmax(MyI, AllSTR), 2)
             Pressure = 10.0#
             IsPressured = False
@@ -901,8 +901,8 @@ Module MOD_Tiebacks
                 For i = 0 To Tiebacks.GetUpperBound(0)
                     If Tiebacks(i).AllSTR > 1.0# Then
                         ' AllSTR must be updated before Fall reads it.
-                        Tiebacks(i).AllSTR = SteelCodes.CodeRecords(DS(0).MySupportSteelCodeALL).Rtb
-                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(DS(0).ProjectInfo, SteelCodes.CodeRecords(DS(0).MySupportSteelCodeULT).Rtb), 2)
+                        Tiebacks(i).AllSTR = SteelCodes.CodeRecords(DS(0).MySupportSteelCodeALL).Yield
+                        Tiebacks(i).Fmax = Math.Round(Tiebacks(i).TiebackFmax(DS(0).ProjectInfo, SteelCodes.CodeRecords(DS(0).MySupportSteelCodeULT).Yield), 2)
                         Tiebacks(i).Fall = Math.Round(Tiebacks(i).TiebackFmax(DS(0).ProjectInfo, Tiebacks(i).AllSTR), 2)
                     End If
                 Next

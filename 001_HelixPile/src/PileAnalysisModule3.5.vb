@@ -361,7 +361,7 @@ Partial Module PileAnalysisModule3
             End Try
 
 
-            If (SteelCodes.CodeRecords(Sect.SteelCodeIndex).IsService Or SteelCodes.CodeRecords(Sect.SteelCodeIndex).s) AndAlso (Sect.Stages(Stage).FS_STR_Wall > BinaryResources.GetDouble(9) And Sect.Stages(Stage).UseWallFS) Then
+            If (SteelCodes.CodeRecords(Sect.SteelCodeIndex).IsService Or SteelCodes.CodeRecords(Sect.SteelCodeIndex).IsEnabled) AndAlso (Sect.Stages(Stage).FS_STR_Wall > BinaryResources.GetDouble(9) And Sect.Stages(Stage).UseWallFS) Then
                 Table_AsData(BinaryResources.GetInt(0), Row) = Table_AsData(BinaryResources.GetInt(0), Row) & ", FS = " & CStr(Math.Round(Sect.Stages(Stage).FS_STR_Wall, BinaryResources.GetInt(2)))
             End If
 

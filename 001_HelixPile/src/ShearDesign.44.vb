@@ -47,8 +47,8 @@ Partial Module ShearDesign
 
             If D.UnitSystem > BinaryResources.GetInt(0) Then
                 nHc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).d
-                nEc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).pak / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).pak
-                fPc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).pak / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).pak
+                nEc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
+                fPc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus
                 nTTensionZone *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).CrossSectionArea
                 nfw *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).D / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).D
                 mMu *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).M / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).M

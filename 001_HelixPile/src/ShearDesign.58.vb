@@ -68,7 +68,7 @@ Partial Module ShearDesign
             VMax = BinaryResources.GetDouble(IndexFifteen) * Sqrt(Conc_new.ConcreteStrength * BinaryResources.GetDouble(86)) * Av_dvc / BinaryResources.GetDouble(86)
 
             If UnitType.UnitSystem > BinaryResources.GetInt(0) Then
-                VMax = VMax * UnitConversions.MaterialTable(BinaryResources.GetInt(1)).pak / UnitConversions.MaterialTable(UnitType.UnitSystem - BinaryResources.GetInt(0)).pak
+                VMax = VMax * UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(UnitType.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
             End If
 
             ACI_318_Shear_stress_MaxSteelForce(Conc_new.ConcreteStrength, Av_dvc, Report, UnitType)

@@ -48,8 +48,8 @@ Partial Module SlopeStability2
                 Case BinaryResources.GetInt(3)
 
                     Dim TempFS As Double = MySoil.Walls(BinaryResources.GetInt(1)).Stages(i).FS_TiebackSTR
-                    If SteelCodes.CodeRecords(MySoil.SteelCodeIndex).v AndAlso SteelCodes.CodeRecords(MySoil.SteelCodeIndex).w IsNot Nothing Then
-                        TempFS = SteelCodes.CodeRecords(MySoil.SteelCodeIndex).w.ReturnAlphaTieback(Tieback(TiebackIndex), MySoil.ProjectInfo)
+                    If SteelCodes.CodeRecords(MySoil.SteelCodeIndex).IsFlagged AndAlso SteelCodes.CodeRecords(MySoil.SteelCodeIndex).Profile IsNot Nothing Then
+                        TempFS = SteelCodes.CodeRecords(MySoil.SteelCodeIndex).Profile.ReturnAlphaTieback(Tieback(TiebackIndex), MySoil.ProjectInfo)
                         PallSTR(i) = Tieback(TiebackIndex).TiebackFmax(MySoil.ProjectInfo, TempFS)
                     End If
             End Select

@@ -15,9 +15,9 @@ Partial Module SlopeStability2
         Public Function BendingStrengthPlate(ByRef ProjInfo As SummaryTableBuilder.DesignSection, ByRef UseSLS As Boolean, ByRef Outstr As String, ByRef MaterialListSteelCurrent() As MaterialRoutines.Material) As Double
             Dim fyusi As Double = BinaryResources.GetDouble(9)
             If UseSLS Then
-                fyusi = SteelCodes.CodeRecords(ProjInfo.MySupportSteelCodeALL).fy
+                fyusi = SteelCodes.CodeRecords(ProjInfo.MySupportSteelCodeALL).Yield
             Else
-                fyusi = SteelCodes.CodeRecords(ProjInfo.MySupportSteelCodeULT).fy
+                fyusi = SteelCodes.CodeRecords(ProjInfo.MySupportSteelCodeULT).Yield
             End If
 
             'section modulus

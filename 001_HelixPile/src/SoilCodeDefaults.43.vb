@@ -88,9 +88,9 @@ Partial Module SoilCodeDefaults
 
                 For i As Integer = 0 To CountryLookup.Project3D.Slots.GetUpperBound(0)
                     CountryLookup.Project3D.Slots(i).GeoSafetyFactor = codeMode.FsGeo
-                    CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY
-                    If CountryLookup.Project3D.Slots(i).YieldStrength > E_ton_sq Then CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).FY_Ex
-                    CountryLookup.Project3D.Slots(i).Fmax = Math.Round(CountryLookup.Project3D.Slots(i).TiebackFmax(sections(0).ProjectInfo, SteelCodes.CodeRecords(sections(0).MySupportSteelCodeULT).FY), 2)
+                    CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).Yield
+                    If CountryLookup.Project3D.Slots(i).YieldStrength > E_ton_sq Then CountryLookup.Project3D.Slots(i).AllSTR = SteelCodes.CodeRecords(sections(0).MySupportSteelCodeALL).Ultimate
+                    CountryLookup.Project3D.Slots(i).Fmax = Math.Round(CountryLookup.Project3D.Slots(i).TiebackFmax(sections(0).ProjectInfo, SteelCodes.CodeRecords(sections(0).MySupportSteelCodeULT).Yield), 2)
                     CountryLookup.Project3D.Slots(i).Fall = Math.Round(CountryLookup.Project3D.Slots(i).TiebackFmax(sections(0).ProjectInfo, CountryLookup.Project3D.Slots(i).AllSTR), 2)
                 Next
             Catch ex As Exception

@@ -91,8 +91,8 @@ Partial Module SoilReinforcement
 
 
                         Dim FS_TiebackSTR As Double = DeepExcavation.Walls(0).Stages(k).FS_TiebackSTR
-                        If SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).IsSteelAnchorCode = True AndAlso SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).AnchorCode IsNot Nothing Then
-                            FS_TiebackSTR = SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).AnchorCode.ReturnAlphaTieback(iTbk.Slots(uBND), DeepExcavation.ProjectInfo)
+                        If SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).IsFlagged = True AndAlso SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).Profile IsNot Nothing Then
+                            FS_TiebackSTR = SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).Profile.ReturnAlphaTieback(iTbk.Slots(uBND), DeepExcavation.ProjectInfo)
                         End If
 
                         SliceI.PallSTR(k) = iTbk.Slots(uBND).TiebackFmax(DeepExcavation.ProjectInfo, FS_TiebackSTR)

@@ -325,8 +325,8 @@ Partial Module SummaryTableBuilder
             TBSA(i).Efix = Parameters.Concrete(Parameters.Concrete.GetUpperBound(0)).E
             TBSA(i).YieldStrength = Parameters.RebarSteel(Parameters.RebarSteel.GetUpperBound(0)).Ft(0)
             TBSA(i).ConcreteStrength = Parameters.Concrete(Parameters.Concrete.GetUpperBound(0)).Fc
-            TBSA(i).AllSTR = SteelCodes.CodeRecords(Parameters.DesignSections(0).MySupportSteelCodeALL).Fb
-            TBSA(i).Fmax = Math.Round(TBSA(i).TiebackFmax(UnitConversion, SteelCodes.CodeRecords(Parameters.DesignSections(0).MySupportSteelCodeULT).Fb), 3)
+            TBSA(i).AllSTR = SteelCodes.CodeRecords(Parameters.DesignSections(0).MySupportSteelCodeALL).Yield
+            TBSA(i).Fmax = Math.Round(TBSA(i).TiebackFmax(UnitConversion, SteelCodes.CodeRecords(Parameters.DesignSections(0).MySupportSteelCodeULT).Yield), 3)
             TBSA(i).Fall = Math.Round(TBSA(i).TiebackFmax(UnitConversion, TBSA(i).AllSTR), 3)
             TBSA(i).Pressure = 1.0
             TBSA(i).IsPressured = True

@@ -391,7 +391,7 @@ Partial Module SummaryTableBuilder
             FS_STR_CASE_ALL = SoilCodeDefaults.CodeModes(ii).MinLength
             FS_STR_CASE_ULT = SoilCodeDefaults.CodeModes(ii).MaxLength
             FS_STR_ULT = SoilCodeDefaults.CodeModes(ii).FS_ULT
-            FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).e
+            FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).Yield
             SteelCase = SoilCodeDefaults.CodeModes(ii).SteelCodeIndex
             FS_GEO = SoilCodeDefaults.CodeModes(ii).FsGeo
             FS_STR_WALL = SoilCodeDefaults.CodeModes(ii).ModeValueK
@@ -405,8 +405,8 @@ Partial Module SummaryTableBuilder
             MySupportSteelCodeULT = FS_STR_CASE_ULT
 
             ''UPDATE TIEBACK CODE
-            FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).e
-            FS_STR_SUBANC = SteelCodes.CodeRecords(MySupportSteelCodeALL).f
+            FS_STR_SUB = SteelCodes.CodeRecords(FS_STR_CASE_ALL).Yield
+            FS_STR_SUBANC = SteelCodes.CodeRecords(MySupportSteelCodeALL).Yield
             If SoilCodeDefaults.CodeModes(ii).Active Then
                 FS_STR_SUB = SoilCodeDefaults.CodeModes(ii).FS_TiebackSTR
                 FS_STR_SUBANC = SoilCodeDefaults.CodeModes(ii).ModeValueT
@@ -465,7 +465,7 @@ Partial Module SummaryTableBuilder
                         If DS.Slots(k).YieldStrength > StrSubLimit Then
                             DS.Slots(k).AllSTR = FS_STR_SUBANC
                         End If
-                        DS.Slots(k).Fmax = Math.Round(DS.Slots(k).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).e), 2)
+                        DS.Slots(k).Fmax = Math.Round(DS.Slots(k).TiebackFmax(ProjectInfo, SteelCodes.CodeRecords(MySupportSteelCodeULT).Yield), 2)
                         DS.Slots(k).Fall = Math.Round(DS.Slots(k).TiebackFmax(ProjectInfo, FS_STR_SUB), 2)
                     Next
                 Catch ex As Exception

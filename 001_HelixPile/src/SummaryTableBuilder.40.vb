@@ -69,7 +69,7 @@ Partial Module SummaryTableBuilder
 
         Public Sub ExamineCodeCompatibility()
             If MySupportSteelCodeALL <> MySupportSteelCodeULT Then
-                If SteelCodes.CodeRecords(MySupportSteelCodeALL).IsLimitStateCode Then
+                If SteelCodes.CodeRecords(MySupportSteelCodeALL).IsEnabled Then
                     MySupportSteelCodeULT = MySupportSteelCodeALL
                 End If
             End If

@@ -146,6 +146,10 @@ tstart:
         Dim r As Integer
         Dim Code11 As Integer
         Dim t As Integer
+        ' Project unit system numbers (GeneralInfo.UnitSystem): SI is the one whose table entry is 1.
+        Enum enumUnitSystem
+            SI = 2
+        End Enum
     End Structure
 
     Public Structure ProfilePoint
