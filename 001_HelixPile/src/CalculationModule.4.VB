@@ -3,6 +3,20 @@ Imports GeometryLibNet
 Partial Module CalculationModule
     Private Const BSM As Double = 0.0 ' zero: the start of live loads and lengths of a new support, and the sign test of its angle
     Partial Public Class CommandHandler
+        ' Driving side codes as SoilSpringSetup.DrivingSideBasic returns them: -1 when the left
+        ' surface is higher, 1 when the right one is.
+        Private Const DRIVeLeftSide As Integer = -1
+        Private Const DRIVeRightSide As Integer = 1
+        ' Support.Type codes as the support form lists them (2 raker, 3 slab, 4 fixed, 5 spring);
+        ' a tiedown link (SupportElement.Type 0) starts at a support (connection 33), as
+        ' DesignSection.HasTiedowns reads them.
+        Private Const elmRaker As Integer = 2
+        Private Const ELmPileL2 As Integer = 2
+        Private Const elmBottomLink As Integer = 3
+        Private Const ELmFiXITY As Integer = 4
+        Private Const ELmFiXITY2 As Integer = 5
+        Private Const LINKSUPPORT2 As Integer = 0
+        Private Const TIDEStart As Integer = 33
         Sub AddNewRaker(ByRef pr As CountryLookup.ProjectModel, ByRef su_syz_s As List(Of SoilReinforcement.Support), ByVal l As Double, _
                         ByVal h As Double, ByVal l0 As Double, ByVal h0 As Double, ByVal s As Double, _
                         ByVal su As StrutFunctions.StrutSection, ByVal stageIndex As Integer, _

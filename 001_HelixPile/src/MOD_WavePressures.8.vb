@@ -62,7 +62,7 @@ Partial Module MOD_WavePressures
             ' setting.
             Dim DesignMethod_Seaward_LD As Integer = DesignMethod_Seaward
 
-            If MyDesignMethod = DesignMethod.DesignPressures.PROVERBS Then
+            If MyDesignMethod = DesignMethod_PROVERBS Then
                 ' A negative result only raises a warning, and the Select below then runs with
                 ' that value. The seaward method is forced to landward in the local copy, which
                 ' leaves the class setting unchanged.
@@ -77,10 +77,10 @@ Partial Module MOD_WavePressures
             If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("d", "water", Math.Round(DEPTH, 3), DS.ProjectInfo.UnitL)
 
             Select Case MyDesignMethod
-                Case DesignMethod.DesignPressures.CROSS, DesignMethod.DesignPressures.GODA_AND_MOD_GODA
-                    If MyDesignMethod = DesignMethod.DesignPressures.CROSS Then
+                Case DesignMethod_Goda, DesignMethod_ModifiedGoda
+                    If MyDesignMethod = DesignMethod_Goda Then
                         If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
-                    ElseIf MyDesignMethod = DesignMethod.DesignPressures.GODA_AND_MOD_GODA Then
+                    ElseIf MyDesignMethod = DesignMethod_ModifiedGoda Then
                         If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
                     End If
                     Dim Hinc As Double = Return_Hinc(MyXML, DS.ProjectInfo)
@@ -190,10 +190,10 @@ Partial Module MOD_WavePressures
                     Dim Alpha_2 As Double = Goda_a2(b_far, Hinc, SW_DEPTH, MyXML)
                     Dim Alpha_3 As Double = Goda_a3(h1, MIDH1, Twave, MyXML)
 
-                    ' Standard Goda uses alpha2. Only GODA_AND_MOD_GODA may raise it.
+                    ' Standard Goda uses alpha2. Only the modified Goda method may raise it.
                     Dim Alpha_Goda As Double = Alpha_2
 
-                    If MyDesignMethod = DesignMethod.DesignPressures.GODA_AND_MOD_GODA Then
+                    If MyDesignMethod = DesignMethod_ModifiedGoda Then
                         Dim BermW_top As Double = Return_BermWidthTop(MyN, ST, SIDE, Wres.RES.x)
                         Dim Takahashi_alpha_i0_cusp As Double = Takahashi_alpha_i0(Hinc, DEPTH)
                         Dim Takahashi_d11L As Double = Takahashi_d11(BermW_top, Twave, b_far, DEPTH)
@@ -253,7 +253,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", " ", "", "p", "2.bot.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " bottom pressure seaward")
 
 
-                Case DesignMethod.DesignPressures.ALLSOP ' use Alsop towards wall and SainFlou seaward direction
+                Case DesignMethod_Allsop ' use Alsop towards wall and SainFlou seaward direction
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with Allsop towards wall and SainFlou for seaward:")
                     ' SetSainFlouValues fills every output first. This branch then overwrites
                     ' p1_max, EL_TOP, EL_MAX and p2_bot, so ELBOT, p3_lowWave, EL_3 and p2_seaward
@@ -308,7 +308,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base", " ", "", "p", "2.bot", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure")
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", " ", "", "p", "2.bot.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure seaward")
 
-                Case DesignMethod.DesignPressures.CUOMO_2010
+                Case DesignMethod_Cuomo_2010
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate impact wave pressures with Cuomo 2010 towards wall, no seaward pressures:")
                     ' The SainFlou values are set before the range checks below, so an early Exit
                     ' Sub leaves those SainFlou outputs in place instead of Cuomo values.
@@ -380,7 +380,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("p", "1.max", Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " from integrating trapezoidal pressures to give Qwh total load and force location")
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base", " ", "", "p", "2.bot", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure")
 
-                Case DesignMethod.DesignPressures.ASCE_16
+                Case DesignMethod_ASCE_7_16
                     ' This branch never calls SetSainFlouValues, so ELBOT, p3_lowWave, EL_3,
                     ' p2_seaward and pu_base_seaward keep the values the caller passed in.
                     ' Example: d=2, Cp=2.8, g=9.81 gives p1=4.0*2*9.81=78.48 and
@@ -402,7 +402,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base", " ", "", "p", "2.bot", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure")
 
 
-                Case DesignMethod.DesignPressures.ASCE_22 'ASCE 7-22 Addendum 2
+                Case DesignMethod_ASCE_7_22 'ASCE 7-22 Addendum 2
 
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures ASCE 7-22 Addendum 2 approach:")
 

@@ -3,6 +3,27 @@ Partial Friend Module SoilCodeDefaults
     Public Const FactorIndexBk As Integer = 59
     Public Const FactorIndexBl As Integer = 60
     Public Const FactorWa As Integer = 70
+    ' Load type codes as SetSoilCaseLoadFactors reads them: WS ends the basic set (a > 72 is
+    ' extended), SNOW and the crane dead loads as its extended branches list them, the AS1170
+    ' live loads 127 to 136 and the additional AS1170 factors 173 to 177.
+    Private Const WS As Integer = 72
+    Private Const SNOW As Integer = 86
+    Private Const CRANE_DL_P As Integer = 88
+    Private Const CRANE_DL_V As Integer = 85
+    Private Const LVU_DL_DIS_F1 As Integer = 127
+    Private Const LVU_DL_DIS_F2 As Integer = 128
+    Private Const LVU_DL_DIS_R1 As Integer = 129
+    Private Const LVU_DL_DIS_R2 As Integer = 130
+    Private Const LVU_DL_CON_F1 As Integer = 131
+    Private Const LVU_DL_CON_F2 As Integer = 132
+    Private Const LVU_DL_CON_R1 As Integer = 133
+    Private Const LVU_DL_CON_R2 As Integer = 134
+    Private Const LVU_DL_CON_R3 As Integer = 135
+    Private Const LVU_DL_LOT As Integer = 136
+    Private Const LVU_DL_FL_P1_1 As Integer = 173
+    Private Const LVU_DL_FL_P3_CTMA_ As Integer = 177
+    ' Rows the risk-based (LRFD) pile capacity adds to the table: the one varies-with-combination row.
+    Private Const countLRFDlines As Integer = 1
 
     Public Sub GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(ByRef descriptionTABLE(,) As String, ByRef var As SoilCodeCase, ByVal CalculateLoadsNow As Boolean, ByVal SoilCode As String, ByRef UserGivenLoadCase As Boolean,
                                                          ByRef GivenLoadCase As Loads.LoadGroup, ByRef StageIndex As Integer, ByRef DeepFoundationQUlt As PileResistanceFactor, ByRef StatusIndex As Integer, ByRef DcIndex As Integer, ByRef IS_FIRST_PILE_WITH_DRAG As Boolean)

@@ -1,6 +1,11 @@
 Imports System.Math
 
 Partial Module SummaryTableBuilder
+    ' Project unit system numbers as the wall checks below compare them: the systems above SI
+    ' take the metric rebars, and SI is also the MaterialTable entry the sizes scale from.
+    Private Enum UnitsSystem
+        SI = 1
+    End Enum
 
     ''' <summary>
     ''' Determines the unbraced length in a retaining structure

@@ -1,6 +1,24 @@
 Imports HelixPile.ObbeNia
 
 Class VertexCommand
+    ' Command ids a VertexCommand is made for, numbered in the order isCompleted lists them.
+    Friend Enum COMMANDS As Long
+        STEELPORTAL
+        VECTORTEXT
+        ARROWSYMBOL
+        LINEADIMENSION
+        ULTRASAONDE
+        DRAWRECTANGLE
+        FORMAVARIABILE
+        INCASTRO
+        DEPTHPILE
+        BOREPROBATUBE
+        ALIGNVERTEX
+        IRREGULARSHAPE
+        MARKER
+        POL
+        ULTRASONICMEASURE
+    End Enum
     Friend type As Long
     Friend _vertices As List(Of sVertexType)
     Friend _anchor As sVertexType

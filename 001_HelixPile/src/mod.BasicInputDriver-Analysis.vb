@@ -1,5 +1,6 @@
 Module WallAnalysisHelpers
     Public Class WallAnalyzer
+        Private Const mm2m As Double = 0.001 ' millimetres to metres
 
         Sub Analyze(ByRef d1 As WallAnalysis.WallSolver,
                     ByRef iMat As Integer,
