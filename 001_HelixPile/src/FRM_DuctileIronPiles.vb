@@ -33,7 +33,7 @@ Public Class FRM_DuctileIronPiles
 
     Private Sub UpdateDataGrid(ByRef DataGRD As DataGridView, ByRef GenDATA As ProjectInfoHelper.ProjectInfo2)
 
-        Dim TabFullPath As String = AppState.AnFiles + "Pvc_DUCTILE_TABLES.CSV"
+        Dim TabFullPath As String = UnitConversions.ProjectFolder + "Pvc_DUCTILE_TABLES.CSV"
 
         If My.Computer.FileSystem.FileExists(TabFullPath) Then
             Dim file As Integer = 375

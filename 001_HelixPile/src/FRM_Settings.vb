@@ -132,7 +132,7 @@ Public Class FRM_Settings
 		Dim leftType, rightType As Integer
 		Try
 			index = NumericConstants.GetInt(1)
-			Select Case AppState.DiagramSettings(NumericConstants.GetInt(19)).Mode
+			Select Case UnitConversions.GroundLayers(NumericConstants.GetInt(19)).Priority
 				Case 0
 					index = NumericConstants.GetInt(1)
 				Case 2
@@ -145,8 +145,8 @@ Public Class FRM_Settings
 		End Try
 		Try
 			layerIndex = NumericConstants.GetInt(1)
-			showLeft = AppState.DiagramSettings(layerIndex).ShowLeft
-			showRight = AppState.DiagramSettings(layerIndex).ShowRight
+			showLeft = UnitConversions.GroundLayers(layerIndex).FillArea
+			showRight = UnitConversions.GroundLayers(layerIndex).ShowBars
 		Catch ex As Exception
 		End Try
 		index = NumericConstants.GetInt(1)
@@ -230,7 +230,7 @@ Public Class FRM_Settings
 		content = content & CStr(AppState.OptionIndex) & StringResources.Decode("", 59496)
 		content = content & CStr(unitIndex) & StringResources.Decode("", 59496)
 		AppState.OpenWelcomeOnStartup = SaveOnExitCheck.Checked
-		fileName = AppState.DefaultsFolder & StringResources.Decode("", 61878)
+		fileName = UnitConversions.ProjectFolder & StringResources.Decode("", 61878)
 		Dim folder As String
 		Try
 			FileClose(NumericConstants.GetInt(45))

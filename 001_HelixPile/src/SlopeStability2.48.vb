@@ -421,4 +421,16 @@ Partial Friend Module SlopeStability2
             End If
         End Function
     End Class
+
+    ''' <summary>
+    ''' Makes a trial slip surface of numPoints segments from xStart to xEnd for the stage, with
+    ''' SlopeAnalysis.GenerateAdvancedInitialSurface, checked against the stage's ground line.
+    ''' Returns False when the surface it makes is not valid.
+    ''' </summary>
+    Public Function GenerateReasonableCustomSurfaceNew(ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByVal xStart As Double, ByVal xEnd As Double, ByRef surface As SurfaceLineModule.SurfaceLine, ByVal numPoints As Integer, ByRef side As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef settings As SlopeSearchSettings, ByRef project As CountryLookup.ProjectModel) As Boolean
+        Dim groundX() As Double = Nothing
+        Dim groundY() As Double = Nothing
+        SlopeAnalysis.SetGroundSurfaceArray(stage, section, groundX, groundY, True)
+        Return New SlopeAnalysis().GenerateAdvancedInitialSurface(stage, section, xStart, xEnd, surface, numPoints, side, codeSet, boringData, layers, settings, project, groundX, groundY)
+    End Function
 End Module
