@@ -292,7 +292,7 @@ Partial Friend Class FeModelImporter
             For j = 0 To Project.Piles(i).RES.Count - 1
                 For k = 0 To Project.Piles(i).RES(j).RES.Count - 1
                     If UseContinuousWallModelForWallSegment(Project.WallPerimeters(i).SEGS(j), Project.WallPerimeters(i)) = False Then
-                        Dim beamm As HelixPile.FEgenericBeam3D = getComponent(Project.Piles(i).RES(j).GetFEMtag(Project.Piles(i).npv, k))
+                        Dim beamm As HelixPile.FEgenericBeam3D = getComponent(Project.Piles(i).RES(j).GetFEMtag(Project.Piles(i).WallIndex, k))
 
                         Project.Piles(i).RES(j).RES(k).RedimResults(Nstages, beamm.beamNodes.Count - 1)
                     Else

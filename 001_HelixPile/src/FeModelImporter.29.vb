@@ -6,7 +6,7 @@ Partial Friend Class FeModelImporter
                 For S = 0 To Project.Piles(i).RES.Count - 1 Step +1
                     If UseContinuousWallModelForWallSegment(Project.WallPerimeters(i).SEGS(S), Project.WallPerimeters(i)) = False Then
                         For j = 0 To Project.Piles(i).RES(S).RES.Count - 1 Step +1
-                            Dim beam3D = DirectCast(getComponent(Project.Piles(i).RES(S).GetFEMtag(Project.Piles(i).npv, j)), FEgenericBeam3D)
+                            Dim beam3D = DirectCast(getComponent(Project.Piles(i).RES(S).GetFEMtag(Project.Piles(i).WallIndex, j)), FEgenericBeam3D)
                             With Project.Piles(i).RES(S).RES(j)
                                 For k = 0 To .ElementLengths.Count - 1 Step +1
                                     .ElementLengths(k) = beam3D.beamNodes(k).zv

@@ -203,14 +203,14 @@ Partial Friend Class FeModelImporter
 
         Dim ffdis As Double = 500
         Dim fdis As Double = 500
-        If bw.ConnectionBot.npa = 80 Then
-            Dim flor As SlabHelpers.Slab = SlabHelpers.Slab.ReturnFromTag(Me.Project.DesignSectionLinks, bw.ConnectionBot.b)
+        If bw.ConnectionBot.ItemIndex = 80 Then
+            Dim flor As SlabHelpers.Slab = SlabHelpers.Slab.ReturnFromTag(Me.Project.DesignSectionLinks, bw.ConnectionBot.ItemName)
             If flor IsNot Nothing Then
                 walls(idx).addSlabToSlabConnection(flor.Tag, 3, 500.0, 500.0, ffdis, fdis, fdis, fdis)
             End If
         End If
-        If bw.ConnectionTop.npa = 80 Then
-            Dim flor As SlabHelpers.Slab = SlabHelpers.Slab.ReturnFromTag(Me.Project.DesignSectionLinks, bw.ConnectionTop.b)
+        If bw.ConnectionTop.ItemIndex = 80 Then
+            Dim flor As SlabHelpers.Slab = SlabHelpers.Slab.ReturnFromTag(Me.Project.DesignSectionLinks, bw.ConnectionTop.ItemName)
             If flor IsNot Nothing Then
                 walls(idx).addSlabToSlabConnection(flor.Tag, 3, 500.0, 500.0, ffdis, fdis, fdis, fdis)
             End If

@@ -48,9 +48,9 @@ Partial Friend Module PileAnalysisModule4
                 If Sim.IsNotRedundant Then
                     If LoadsList1.Cases(BinaryResources.GetInt(1)).Enabled Then
                         lg.Add_SimpleText("Case B:")
-                        lg.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, "Resistance Factor", CStr(Math.Round(LoadsList1.Cases(BinaryResources.GetInt(1)).ResistanceFactor, BinaryResources.GetInt(2))), "for shaft capacity")
+                        lg.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, "Resistance Factor", CStr(Math.Round(LoadsList1.Cases(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(2))), "for shaft capacity")
 
-                        EffFS_bearing_A *= BinaryResources.GetDouble(9) / LoadsList1.Cases(BinaryResources.GetInt(1)).ResistanceFactor
+                        EffFS_bearing_A *= BinaryResources.GetDouble(9) / LoadsList1.Cases(BinaryResources.GetInt(1)).F_RES
                         lg.Add_SimpleEqual(TextDecoder.Decode("", 62887), TextDecoder.Decode("", 62965), CStr(Math.Round(EffFS_bearing_A, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62976))
 
                     End If

@@ -2,6 +2,9 @@ Partial Friend Module SectionModule
 
     Partial Public Class ConcreteSection
 
+        ' Set by the shear-capacity routines for an internally post-tensioned section with no external casing.
+        Public IsDrilledPile As Boolean
+
         '-Section Definitions------------------------------------------------------------
         '---------------------------------------------------------------------------------
         '---------------------------------------------------------------------------------
