@@ -263,6 +263,9 @@ Partial Module UnitConversions
     Public MemberCount As Integer = BinaryResources.GetInt(76)
     Public ColumnHeaderText As String = TextDecoder.Decode("", 60156)
     Public RowHeaderText As String = TextDecoder.Decode("", 61760)
+    ' Folders the start-up routine assigns (SummaryTableBuilder.27) beside the library folders above.
+    Public DefaultSoilThumbnailDirectory As String
+    Public DefaultTemporaryFileFolder As String
     Public ErrorMessage As String = TextDecoder.Decode("", 58908)
     Public WarningMessage As String = TextDecoder.Decode("", 62449)
     Public InfoMessage As String = TextDecoder.Decode("", 61406)
