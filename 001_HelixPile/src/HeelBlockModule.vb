@@ -398,6 +398,30 @@ Partial Module HeelBlockModule
         Public Sub ResetResults(ByRef stages As Integer)
             ReDim StageResults(stages)
         End Sub
+        ''' <summary>
+        ''' Copies the block's input (the fields ToString saves, its stage activity, tag and links) to target.
+        ''' </summary>
+        Public Sub CopyTo(ByRef target As HeelBlock)
+            target.Name = Name
+            target.Btop = Btop
+            target.Bbot = Bbot
+            target.Height = Height
+            target.LookLeft = LookLeft
+            target.Elevation = Elevation
+            target.PositionX = PositionX
+            target.IsContinuous = IsContinuous
+            target.Spacing = Spacing
+            target.Width = Width
+            target.PassiveHeffect = PassiveHeffect
+            target.ConcIndex = ConcIndex
+            target.DesignFrictionRatio = DesignFrictionRatio
+            target.Cadh = Cadh
+            target.TAG = TAG
+            If IsActive IsNot Nothing Then target.IsActive = CType(IsActive.Clone, Boolean())
+            If LinkedIndices IsNot Nothing Then target.LinkedIndices = CType(LinkedIndices.Clone, Integer())
+            target.Points = CType(Points.Clone, GraphDrawing2.DataPoint())
+            If target.PathCache Is Nothing Then target.PathCache = New PathDetection.PathShape(0, 0, 0, 0)
+        End Sub
         Public Overloads Function ToString(ByRef version As Double, ByRef separator As String) As String
             If Name = "" Then Name = "HeelBlockTag"
             Dim s As String
