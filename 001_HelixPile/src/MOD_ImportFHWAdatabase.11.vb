@@ -28,6 +28,9 @@ Partial Module MOD_ImportFHWAdatabase
         Public Property MaxDisplacement As Double?
         Public Property TestProcedure As String
         Public Property Contractor As String
+        Public Property PileKey As String
+        Public Property Easting As Double?
+        Public Property Northing As Double?
         ''' <summary>
         ''' Starts as an empty list, so a test with no recorded steps iterates zero times.
         ''' </summary>

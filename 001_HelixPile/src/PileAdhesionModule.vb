@@ -253,6 +253,17 @@ Friend Module PileAdhesionModule
 
 			End Try
 		End Function
+
+		''' <summary>
+		''' Kd and Cd come from the fitted curves held by MOD_Norlund_Method.NorlundMethod; the pile itself is not read there.
+		''' </summary>
+		Public Function getKdvalues(ByRef pile As CodeTables.PileModel, frictionAngle As Double, NorlundPileType As Integer, ByVal V As Double, ByVal omega As Double, ByRef proj As ProjectInfoHelper.ProjectInfo2) As Double
+			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getKdvalues(Nothing, frictionAngle, NorlundPileType, V, omega, proj))
+		End Function
+
+		Public Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef proj As ProjectInfoHelper.ProjectInfo2) As Double
+			Return CDbl(New MOD_Norlund_Method.NorlundMethod().getCdValues(frictionAngle, DtoF, proj))
+		End Function
 	End Class
 
 End Module
