@@ -5,6 +5,11 @@ Imports HelixPile.ObbeNia.geometryKit
 Friend Class CommandHandler2
     Inherits CommandHandler
 
+    ' Command ids of the viewport commands (0 is no command in CommandHandler), numbered in the order initCommand takes them; ADD_VIEWPORT + 1 follows.
+    Private Const sCMD_SELECT_CURRENT_VIEWPORT As Long = 1
+    Private Const sCMD_SELECT_VIEWPORTS As Long = 2
+    Private Const sCMD_ADD_VIEWPORT As Long = 3
+
     Public Sub New(project As DrawingProject, drawingUI As ProjectDrawingView)
         _project = project
         _drawingUI = drawingUI

@@ -23,6 +23,15 @@ Friend Class CompositeLiningSection
     Public fiberReinfPercent As Double = BinaryResources.GetDouble(16)
     Public FiberFactor As Double = BinaryResources.GetDouble(8)
 
+    ' LiningSection.type of this kind: LiningRectangularSection is 0, and the tunnel checks take 0 and 1 as the reinforced linings they redesign.
+    Private Enum LiningType
+        Lattice = 1
+    End Enum
+    ' SteelSection.Type of the rib: an HEB I section, code 0 in the section drawings.
+    Private Enum BMType
+        Rib = 0
+    End Enum
+
     Friend Sub New(ByVal name As String)
         Me.type = LiningType.Lattice
         Me.name = name
@@ -522,7 +531,7 @@ Friend Class CompositeLiningSection
             count = 1
             concreteSection1 = New SectionModule.ConcreteSection(count)
             concreteSection1.Name = name
-            concreteSection1.Type = BeamType.Rectang
+            concreteSection1.Type = SectionModule.ConcreteSection.TypeRectangular
             concreteSection1.ConcMatIndex = Me.concId
             concreteSection1.RebarMatIndex = Me.steelrebarId
             concreteSection1.FlangeWidth = calculateSdesign()
@@ -533,7 +542,7 @@ Friend Class CompositeLiningSection
             count = 1
             concreteSection1 = New SectionModule.ConcreteSection(count)
             concreteSection1.Name = name
-            concreteSection1.Type = BeamType.Rectang
+            concreteSection1.Type = SectionModule.ConcreteSection.TypeRectangular
             concreteSection1.ConcMatIndex = Me.concId
             concreteSection1.RebarMatIndex = Me.steelrebarId
             concreteSection1.FlangeWidth = calculateSdesign()
@@ -544,7 +553,7 @@ Friend Class CompositeLiningSection
             count = 1
             concreteSection1 = New SectionModule.ConcreteSection(count)
             concreteSection1.Name = name
-            concreteSection1.Type = BeamType.Rectang
+            concreteSection1.Type = SectionModule.ConcreteSection.TypeRectangular
             concreteSection1.ConcMatIndex = Me.concId
             concreteSection1.RebarMatIndex = Me.steelrebarId
             concreteSection1.FlangeWidth = calculateSdesign()
