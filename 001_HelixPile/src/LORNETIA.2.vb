@@ -23,6 +23,7 @@ Public Class FiberElement
 
     End Sub
     Sub recordGravityLoad(q, dir)
+        Dim g As Double = 9.81 ' gravity, as ElasticBeam.recordGravityLoad takes it
         Dim P = mass * g + q
 
         If dir = "2" Or dir = "1" Then
