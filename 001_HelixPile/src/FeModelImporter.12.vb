@@ -22,7 +22,7 @@ Partial Friend Class FeModelImporter
                 Next
 
 
-                If AP.Geometry.Shapes.Count = 1 And doesactualvolumeloss_exist = True Then
+                If AP.Geometry.Areas.Count = 1 And doesactualvolumeloss_exist = True Then
 
                     For Each SLAB1 In ring.Items
                         'dislacement
@@ -36,9 +36,9 @@ Partial Friend Class FeModelImporter
                             For ist = 0 To Nstages
                                 If AddThisVL(ist) = True Then
 
-                                    Dim f0 As Double = Math.Sqrt((AP.Geometry.Shapes(0).calcArea) / Math.PI) - Math.Sqrt((AP.Geometry.Shapes(0).calcArea * (1.0 - VL1(ist))) / Math.PI)
+                                    Dim f0 As Double = Math.Sqrt((AP.Geometry.Areas(0).calcArea) / Math.PI) - Math.Sqrt((AP.Geometry.Areas(0).calcArea * (1.0 - VL1(ist))) / Math.PI)
 
-                                    Dim f0start As Double = Math.Sqrt((AP.Geometry.Shapes(0).calcArea) / Math.PI) - Math.Sqrt((AP.Geometry.Shapes(0).calcArea * (1.0 - VL2(ist))) / Math.PI)
+                                    Dim f0start As Double = Math.Sqrt((AP.Geometry.Areas(0).calcArea) / Math.PI) - Math.Sqrt((AP.Geometry.Areas(0).calcArea * (1.0 - VL2(ist))) / Math.PI)
 
                                     .ImposedDisplacementField.FactorField(ist) = New FEfactorField3D_Linear(
                                         {CP2.N1.x, CP2.N1.y, CP2.N1.z},
@@ -76,7 +76,7 @@ Partial Friend Class FeModelImporter
                     End If
                 Next
 
-                If AP.Geometry.Shapes.Count = 1 And doesactualvolumeloss_exist = True Then
+                If AP.Geometry.Areas.Count = 1 And doesactualvolumeloss_exist = True Then
 
                     Dim enodelist3333 As New List(Of FEnode3D)
                     Dim dkstep As Integer = st_rangeii

@@ -74,6 +74,55 @@ Public Class GraphicsObjectInt
         Next
         Wireindices = {0, 1, 1, 2, 1, 3}
     End Sub
+    ''' <summary>
+    ''' Result diagram band (M, N, Q) along a member: the quad from the axis points p1, p2 out to the
+    ''' result points r1, r2, shaded with color1 at the first end and color2 at the second.
+    ''' </summary>
+    Public Sub CreateMNQ(ByVal p1() As Double, ByVal p2() As Double, ByVal r1() As Double, ByVal r2() As Double, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color)
+        renderingStyle = Quadrendering
+        setMNQfaces({p1, p2, r2, r1}, {color1, color2, color2, color1}, {0, 1, 2, 3})
+    End Sub
+    ''' <summary>
+    ''' Result diagram band whose value changes sign along the member: two triangles meeting at the
+    ''' zero point f on the axis, the first (p1, f, r1) in color1, the second (f, p2, r2) in color2.
+    ''' </summary>
+    Public Sub CreateMNQCross(ByVal p1() As Double, ByVal p2() As Double, ByVal f() As Double, ByVal r1() As Double, ByVal r2() As Double, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color)
+        renderingStyle = Trianglerendering
+        setMNQfaces({p1, f, r1, f, p2, r2}, {color1, color1, color1, color2, color2, color2}, {0, 1, 2, 3, 4, 5})
+    End Sub
+    Private Sub setMNQfaces(ByVal pts()() As Double, ByVal clr() As System.Drawing.Color, ByVal idx() As Integer)
+        Dim n As Integer = pts.Length
+        ReDim vertices(3 * n - 1)
+        ReDim colors(3 * n - 1)
+        ReDim normals(3 * n - 1)
+        ReDim Wirevertices(3 * n - 1)
+        ReDim Wirecolors(3 * n - 1)
+        ReDim Wireindices(2 * n - 1)
+        indices = idx
+        ' one normal and one outline for each face (the quad, or each triangle), from its corners
+        Dim per As Integer = If(renderingStyle = Quadrendering, 4, 3)
+        For k As Integer = 0 To n - 1 Step per
+            Dim a() As Double = pts(k), b() As Double = pts(k + 1), c() As Double = pts(k + 2)
+            Dim ux As Double = b(0) - a(0), uy As Double = b(1) - a(1), uz As Double = b(2) - a(2)
+            Dim vx As Double = c(0) - a(0), vy As Double = c(1) - a(1), vz As Double = c(2) - a(2)
+            Dim nx As Double = uy * vz - uz * vy, ny As Double = uz * vx - ux * vz, nz As Double = ux * vy - uy * vx
+            Dim m As Double = Math.Sqrt(nx * nx + ny * ny + nz * nz)
+            If m > 0 Then nx /= m : ny /= m : nz /= m
+            For i As Integer = k To k + per - 1
+                normals(3 * i) = CSng(nx) : normals(3 * i + 1) = CSng(ny) : normals(3 * i + 2) = CSng(nz)
+                Wireindices(2 * i) = i
+                Wireindices(2 * i + 1) = If(i = k + per - 1, k, i + 1)
+            Next
+        Next
+        For i As Integer = 0 To n - 1
+            For j As Integer = 0 To 2
+                vertices(3 * i + j) = CSng(pts(i)(j))
+                Wirevertices(3 * i + j) = CSng(pts(i)(j))
+            Next
+            colors(3 * i) = clr(i).R / 255.0F : colors(3 * i + 1) = clr(i).G / 255.0F : colors(3 * i + 2) = clr(i).B / 255.0F
+            Wirecolors(3 * i) = colors(3 * i) : Wirecolors(3 * i + 1) = colors(3 * i + 1) : Wirecolors(3 * i + 2) = colors(3 * i + 2)
+        Next
+    End Sub
     Public Sub createBox(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef R As Double)
         ReDim vertices(GetInt(70) - 1)
         ReDim Wirevertices(GetInt(70) - 1)
