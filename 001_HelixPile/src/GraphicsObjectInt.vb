@@ -123,6 +123,100 @@ Public Class GraphicsObjectInt
             Wirecolors(3 * i) = colors(3 * i) : Wirecolors(3 * i + 1) = colors(3 * i + 1) : Wirecolors(3 * i + 2) = colors(3 * i + 2)
         Next
     End Sub
+    ''' <summary>
+    ''' Wire moment arrow about the axis dir through start: three quarters of a circle of radius
+    ''' length in the plane square to dir, turning the right-hand way, with a two-line head of size
+    ''' headSize at its end. A zero moment leaves no geometry.
+    ''' </summary>
+    Public Sub createArcMoment(ByVal start As Object, ByVal dir As Object, ByVal headSize As Double, ByVal length As Double, ByVal color As System.Drawing.Color)
+        Dim dx As Double = dir(0), dy As Double = dir(1), dz As Double = dir(2)
+        Dim n As Double = Math.Sqrt(dx * dx + dy * dy + dz * dz)
+        Wirevertices = Nothing : Wireindices = Nothing : Wirecolors = Nothing
+        If n = 0 Then Exit Sub
+        dx /= n : dy /= n : dz /= n
+        ' p square to the axis (as in createArrow), q = dir x p completes the plane of the arc
+        Dim px As Double = dy, py As Double = -dx, pz As Double = 0
+        If Math.Abs(dz) > 0.99 Then px = 0 : py = dz : pz = -dy
+        Dim m As Double = Math.Sqrt(px * px + py * py + pz * pz)
+        px /= m : py /= m : pz /= m
+        Dim qx As Double = dy * pz - dz * py, qy As Double = dz * px - dx * pz, qz As Double = dx * py - dy * px
+        Const nSeg As Integer = 24
+        Dim nPts As Integer = nSeg + 3
+        ReDim Wirevertices(3 * nPts - 1)
+        ReDim Wirecolors(3 * nPts - 1)
+        ReDim Wireindices(2 * (nSeg + 2) - 1)
+        Dim t As Double
+        For i As Integer = 0 To nSeg
+            t = 1.5 * Math.PI * i / nSeg
+            Wirevertices(3 * i) = CSng(start(0) + length * (Math.Cos(t) * px + Math.Sin(t) * qx))
+            Wirevertices(3 * i + 1) = CSng(start(1) + length * (Math.Cos(t) * py + Math.Sin(t) * qy))
+            Wirevertices(3 * i + 2) = CSng(start(2) + length * (Math.Cos(t) * pz + Math.Sin(t) * qz))
+            If i < nSeg Then Wireindices(2 * i) = i : Wireindices(2 * i + 1) = i + 1
+        Next
+        ' the head: two lines back from the arc's end along its tangent, spread along its radius
+        Dim tx As Double = -Math.Sin(t) * px + Math.Cos(t) * qx, ty As Double = -Math.Sin(t) * py + Math.Cos(t) * qy, tz As Double = -Math.Sin(t) * pz + Math.Cos(t) * qz
+        Dim rx As Double = Math.Cos(t) * px + Math.Sin(t) * qx, ry As Double = Math.Cos(t) * py + Math.Sin(t) * qy, rz As Double = Math.Cos(t) * pz + Math.Sin(t) * qz
+        For h As Integer = 0 To 1
+            Dim s As Double = If(h = 0, 0.5, -0.5) * headSize
+            Wirevertices(3 * (nSeg + 1 + h)) = CSng(Wirevertices(3 * nSeg) - tx * headSize + rx * s)
+            Wirevertices(3 * (nSeg + 1 + h) + 1) = CSng(Wirevertices(3 * nSeg + 1) - ty * headSize + ry * s)
+            Wirevertices(3 * (nSeg + 1 + h) + 2) = CSng(Wirevertices(3 * nSeg + 2) - tz * headSize + rz * s)
+            Wireindices(2 * (nSeg + h)) = nSeg
+            Wireindices(2 * (nSeg + h) + 1) = nSeg + 1 + h
+        Next
+        For i As Integer = 0 To nPts - 1
+            Wirecolors(3 * i) = color.R / 255.0F
+            Wirecolors(3 * i + 1) = color.G / 255.0F
+            Wirecolors(3 * i + 2) = color.B / 255.0F
+        Next
+    End Sub
+    ''' <summary>
+    ''' Round bar of radius r along the polyline (xp, yp, zp): an eight-sided tube of quads, each
+    ''' ring square to its segment, with the rings' outlines as its wire.
+    ''' </summary>
+    Public Sub createPolyCircle(ByVal r As Double, ByVal xp As List(Of Double), ByVal yp As List(Of Double), ByVal zp As List(Of Double), ByVal color As System.Drawing.Color)
+        Const nSide As Integer = 8
+        Dim nP As Integer = xp.Count
+        vertices = Nothing : indices = Nothing : colors = Nothing : normals = Nothing
+        Wirevertices = Nothing : Wireindices = Nothing : Wirecolors = Nothing
+        If nP < 2 Then Exit Sub
+        renderingStyle = Quadrendering
+        ReDim vertices(3 * nP * nSide - 1)
+        ReDim normals(3 * nP * nSide - 1)
+        ReDim colors(3 * nP * nSide - 1)
+        ReDim indices(4 * (nP - 1) * nSide - 1)
+        ReDim Wireindices(2 * nP * nSide - 1)
+        For i As Integer = 0 To nP - 1
+            ' the ring's axis: the segment from this point, or into it at the last point
+            Dim a As Integer = Math.Min(i, nP - 2)
+            Dim dx As Double = xp(a + 1) - xp(a), dy As Double = yp(a + 1) - yp(a), dz As Double = zp(a + 1) - zp(a)
+            Dim n As Double = Math.Sqrt(dx * dx + dy * dy + dz * dz)
+            If n > 0 Then dx /= n : dy /= n : dz /= n Else dz = 1
+            Dim px As Double = dy, py As Double = -dx, pz As Double = 0
+            If Math.Abs(dz) > 0.99 Then px = 0 : py = dz : pz = -dy
+            Dim m As Double = Math.Sqrt(px * px + py * py + pz * pz)
+            px /= m : py /= m : pz /= m
+            Dim qx As Double = dy * pz - dz * py, qy As Double = dz * px - dx * pz, qz As Double = dx * py - dy * px
+            For k As Integer = 0 To nSide - 1
+                Dim t As Double = 2 * Math.PI * k / nSide
+                Dim ux As Double = Math.Cos(t) * px + Math.Sin(t) * qx, uy As Double = Math.Cos(t) * py + Math.Sin(t) * qy, uz As Double = Math.Cos(t) * pz + Math.Sin(t) * qz
+                Dim v As Integer = i * nSide + k
+                vertices(3 * v) = CSng(xp(i) + r * ux) : vertices(3 * v + 1) = CSng(yp(i) + r * uy) : vertices(3 * v + 2) = CSng(zp(i) + r * uz)
+                normals(3 * v) = CSng(ux) : normals(3 * v + 1) = CSng(uy) : normals(3 * v + 2) = CSng(uz)
+                colors(3 * v) = color.R / 255.0F : colors(3 * v + 1) = color.G / 255.0F : colors(3 * v + 2) = color.B / 255.0F
+                Wireindices(2 * v) = v : Wireindices(2 * v + 1) = i * nSide + (k + 1) Mod nSide
+                If i < nP - 1 Then
+                    Dim f As Integer = 4 * ((i * nSide) + k)
+                    indices(f) = v
+                    indices(f + 1) = i * nSide + (k + 1) Mod nSide
+                    indices(f + 2) = (i + 1) * nSide + (k + 1) Mod nSide
+                    indices(f + 3) = v + nSide
+                End If
+            Next
+        Next
+        Wirevertices = vertices
+        Wirecolors = colors
+    End Sub
     Public Sub createBox(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef R As Double)
         ReDim vertices(GetInt(70) - 1)
         ReDim Wirevertices(GetInt(70) - 1)
