@@ -140,7 +140,7 @@ Partial Friend Module SoilSpringSetup
             c_xco(c + 1) = c_xco(0)
             c_yco(c + 1) = c_yco(0)
 
-            GeometryHelpers.ToRadians(STAGEdata.WaveSettings.Direction)
+            GeometryHelpers.ToRadians(STAGEdata.WaveSettings.ReferenceDepth)
             Dim Sd As Integer = STAGEdata.WaveSettings.Side
             Dim Linelength As Integer = BinaryResources.GetInt(3)
             Dim SegmentLength As Double = BinaryResources.GetDouble(476)
@@ -235,7 +235,7 @@ Partial Friend Module SoilSpringSetup
             c_yco(c + 1) = c_yco(0)
 
             Dim alpha, segment_length, total_length As Double
-            alpha = GeometryHelpers.ToRadians(STAGEdata.WaveSettings.Direction)
+            alpha = GeometryHelpers.ToRadians(STAGEdata.WaveSettings.ReferenceDepth)
             Dim SideID As Integer = STAGEdata.WaveSettings.Side
 
             If SideID = BinaryResources.GetInt(3) Then alpha = BinaryResources.GetDouble(10)

@@ -375,8 +375,8 @@ Public Class systematicFEMmodel3D
                     Dim lx2 As Double = LL(ii).EndX
                     Dim ly1 As Double = LL(ii).StartY
                     Dim ly2 As Double = LL(ii).EndY
-                    Dim S_Q1 As Double = LL(ii).Stages(iload).q1
-                    Dim S_Q2 As Double = LL(ii).Stages(iload).q2
+                    Dim S_Q1 As Double = LL(ii).Stages(iload).StartValue
+                    Dim S_Q2 As Double = LL(ii).Stages(iload).EndValue
                     P.slab.addSlabLoad(iload, LL(ii).ForceType, S_Q1, S_Q2, lx1, ly1, P.slab.zc, lx2, ly2, P.slab.zc, LL(ii).isDynamicExcitation, LL(ii).excitationMultiplierId)
 
                 End If
