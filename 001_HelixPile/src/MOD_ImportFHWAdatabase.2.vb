@@ -36,7 +36,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' on with the next exploration.
             Try
                 ' Find the FHWA boring for this exploration
-                Dim fhwaBoring = projectData.Borings.FirstOrDefault(Function(b) b.ExplorationName = explorationGroup.Key)
+                Dim fhwaBoring = projectData.Borings.FirstOrDefault(Function(b) b.BoringName = explorationGroup.Key)
 
                 Dim newBoring As New BoringHelpers.Boring(False)
                 newBoring.Name = explorationGroup.Key

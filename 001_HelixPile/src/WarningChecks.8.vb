@@ -17,7 +17,7 @@ Partial Module WarningChecks
                         If section.Beams(v).StressCheck(r) > BinaryResources.GetDouble(9) Then
                             dess = String.Empty
                             stitle = String.Empty
-                            stitle = "Wale Beam" & Math.Round(section.Beams(v).z, 3) & section.ProjectInfo.Panel & " at x= " & Math.Round(section.Beams(v).x, 3)
+                            stitle = "Wale Beam" & Math.Round(section.Beams(v).PositionZ, 3) & section.ProjectInfo.Panel & " at x= " & Math.Round(section.Beams(v).PositionX, 3)
                             stitle = stitle & " and support level Index= " & section.Beams(v).Supportindex
                             st = BinaryResources.GetInt(1089)
                             e = Math.Abs(Math.Round(section.Beams(v).StressCheck(r), 3))
