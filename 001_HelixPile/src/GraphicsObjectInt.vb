@@ -74,6 +74,149 @@ Public Class GraphicsObjectInt
         Next
         Wireindices = {0, 1, 1, 2, 1, 3}
     End Sub
+    ''' <summary>
+    ''' Result diagram band (M, N, Q) along a member: the quad from the axis points p1, p2 out to the
+    ''' result points r1, r2, shaded with color1 at the first end and color2 at the second.
+    ''' </summary>
+    Public Sub CreateMNQ(ByVal p1() As Double, ByVal p2() As Double, ByVal r1() As Double, ByVal r2() As Double, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color)
+        renderingStyle = Quadrendering
+        setMNQfaces({p1, p2, r2, r1}, {color1, color2, color2, color1}, {0, 1, 2, 3})
+    End Sub
+    ''' <summary>
+    ''' Result diagram band whose value changes sign along the member: two triangles meeting at the
+    ''' zero point f on the axis, the first (p1, f, r1) in color1, the second (f, p2, r2) in color2.
+    ''' </summary>
+    Public Sub CreateMNQCross(ByVal p1() As Double, ByVal p2() As Double, ByVal f() As Double, ByVal r1() As Double, ByVal r2() As Double, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color)
+        renderingStyle = Trianglerendering
+        setMNQfaces({p1, f, r1, f, p2, r2}, {color1, color1, color1, color2, color2, color2}, {0, 1, 2, 3, 4, 5})
+    End Sub
+    Private Sub setMNQfaces(ByVal pts()() As Double, ByVal clr() As System.Drawing.Color, ByVal idx() As Integer)
+        Dim n As Integer = pts.Length
+        ReDim vertices(3 * n - 1)
+        ReDim colors(3 * n - 1)
+        ReDim normals(3 * n - 1)
+        ReDim Wirevertices(3 * n - 1)
+        ReDim Wirecolors(3 * n - 1)
+        ReDim Wireindices(2 * n - 1)
+        indices = idx
+        ' one normal and one outline for each face (the quad, or each triangle), from its corners
+        Dim per As Integer = If(renderingStyle = Quadrendering, 4, 3)
+        For k As Integer = 0 To n - 1 Step per
+            Dim a() As Double = pts(k), b() As Double = pts(k + 1), c() As Double = pts(k + 2)
+            Dim ux As Double = b(0) - a(0), uy As Double = b(1) - a(1), uz As Double = b(2) - a(2)
+            Dim vx As Double = c(0) - a(0), vy As Double = c(1) - a(1), vz As Double = c(2) - a(2)
+            Dim nx As Double = uy * vz - uz * vy, ny As Double = uz * vx - ux * vz, nz As Double = ux * vy - uy * vx
+            Dim m As Double = Math.Sqrt(nx * nx + ny * ny + nz * nz)
+            If m > 0 Then nx /= m : ny /= m : nz /= m
+            For i As Integer = k To k + per - 1
+                normals(3 * i) = CSng(nx) : normals(3 * i + 1) = CSng(ny) : normals(3 * i + 2) = CSng(nz)
+                Wireindices(2 * i) = i
+                Wireindices(2 * i + 1) = If(i = k + per - 1, k, i + 1)
+            Next
+        Next
+        For i As Integer = 0 To n - 1
+            For j As Integer = 0 To 2
+                vertices(3 * i + j) = CSng(pts(i)(j))
+                Wirevertices(3 * i + j) = CSng(pts(i)(j))
+            Next
+            colors(3 * i) = clr(i).R / 255.0F : colors(3 * i + 1) = clr(i).G / 255.0F : colors(3 * i + 2) = clr(i).B / 255.0F
+            Wirecolors(3 * i) = colors(3 * i) : Wirecolors(3 * i + 1) = colors(3 * i + 1) : Wirecolors(3 * i + 2) = colors(3 * i + 2)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Wire moment arrow about the axis dir through start: three quarters of a circle of radius
+    ''' length in the plane square to dir, turning the right-hand way, with a two-line head of size
+    ''' headSize at its end. A zero moment leaves no geometry.
+    ''' </summary>
+    Public Sub createArcMoment(ByVal start As Object, ByVal dir As Object, ByVal headSize As Double, ByVal length As Double, ByVal color As System.Drawing.Color)
+        Dim dx As Double = dir(0), dy As Double = dir(1), dz As Double = dir(2)
+        Dim n As Double = Math.Sqrt(dx * dx + dy * dy + dz * dz)
+        Wirevertices = Nothing : Wireindices = Nothing : Wirecolors = Nothing
+        If n = 0 Then Exit Sub
+        dx /= n : dy /= n : dz /= n
+        ' p square to the axis (as in createArrow), q = dir x p completes the plane of the arc
+        Dim px As Double = dy, py As Double = -dx, pz As Double = 0
+        If Math.Abs(dz) > 0.99 Then px = 0 : py = dz : pz = -dy
+        Dim m As Double = Math.Sqrt(px * px + py * py + pz * pz)
+        px /= m : py /= m : pz /= m
+        Dim qx As Double = dy * pz - dz * py, qy As Double = dz * px - dx * pz, qz As Double = dx * py - dy * px
+        Const nSeg As Integer = 24
+        Dim nPts As Integer = nSeg + 3
+        ReDim Wirevertices(3 * nPts - 1)
+        ReDim Wirecolors(3 * nPts - 1)
+        ReDim Wireindices(2 * (nSeg + 2) - 1)
+        Dim t As Double
+        For i As Integer = 0 To nSeg
+            t = 1.5 * Math.PI * i / nSeg
+            Wirevertices(3 * i) = CSng(start(0) + length * (Math.Cos(t) * px + Math.Sin(t) * qx))
+            Wirevertices(3 * i + 1) = CSng(start(1) + length * (Math.Cos(t) * py + Math.Sin(t) * qy))
+            Wirevertices(3 * i + 2) = CSng(start(2) + length * (Math.Cos(t) * pz + Math.Sin(t) * qz))
+            If i < nSeg Then Wireindices(2 * i) = i : Wireindices(2 * i + 1) = i + 1
+        Next
+        ' the head: two lines back from the arc's end along its tangent, spread along its radius
+        Dim tx As Double = -Math.Sin(t) * px + Math.Cos(t) * qx, ty As Double = -Math.Sin(t) * py + Math.Cos(t) * qy, tz As Double = -Math.Sin(t) * pz + Math.Cos(t) * qz
+        Dim rx As Double = Math.Cos(t) * px + Math.Sin(t) * qx, ry As Double = Math.Cos(t) * py + Math.Sin(t) * qy, rz As Double = Math.Cos(t) * pz + Math.Sin(t) * qz
+        For h As Integer = 0 To 1
+            Dim s As Double = If(h = 0, 0.5, -0.5) * headSize
+            Wirevertices(3 * (nSeg + 1 + h)) = CSng(Wirevertices(3 * nSeg) - tx * headSize + rx * s)
+            Wirevertices(3 * (nSeg + 1 + h) + 1) = CSng(Wirevertices(3 * nSeg + 1) - ty * headSize + ry * s)
+            Wirevertices(3 * (nSeg + 1 + h) + 2) = CSng(Wirevertices(3 * nSeg + 2) - tz * headSize + rz * s)
+            Wireindices(2 * (nSeg + h)) = nSeg
+            Wireindices(2 * (nSeg + h) + 1) = nSeg + 1 + h
+        Next
+        For i As Integer = 0 To nPts - 1
+            Wirecolors(3 * i) = color.R / 255.0F
+            Wirecolors(3 * i + 1) = color.G / 255.0F
+            Wirecolors(3 * i + 2) = color.B / 255.0F
+        Next
+    End Sub
+    ''' <summary>
+    ''' Round bar of radius r along the polyline (xp, yp, zp): an eight-sided tube of quads, each
+    ''' ring square to its segment, with the rings' outlines as its wire.
+    ''' </summary>
+    Public Sub createPolyCircle(ByVal r As Double, ByVal xp As List(Of Double), ByVal yp As List(Of Double), ByVal zp As List(Of Double), ByVal color As System.Drawing.Color)
+        Const nSide As Integer = 8
+        Dim nP As Integer = xp.Count
+        vertices = Nothing : indices = Nothing : colors = Nothing : normals = Nothing
+        Wirevertices = Nothing : Wireindices = Nothing : Wirecolors = Nothing
+        If nP < 2 Then Exit Sub
+        renderingStyle = Quadrendering
+        ReDim vertices(3 * nP * nSide - 1)
+        ReDim normals(3 * nP * nSide - 1)
+        ReDim colors(3 * nP * nSide - 1)
+        ReDim indices(4 * (nP - 1) * nSide - 1)
+        ReDim Wireindices(2 * nP * nSide - 1)
+        For i As Integer = 0 To nP - 1
+            ' the ring's axis: the segment from this point, or into it at the last point
+            Dim a As Integer = Math.Min(i, nP - 2)
+            Dim dx As Double = xp(a + 1) - xp(a), dy As Double = yp(a + 1) - yp(a), dz As Double = zp(a + 1) - zp(a)
+            Dim n As Double = Math.Sqrt(dx * dx + dy * dy + dz * dz)
+            If n > 0 Then dx /= n : dy /= n : dz /= n Else dz = 1
+            Dim px As Double = dy, py As Double = -dx, pz As Double = 0
+            If Math.Abs(dz) > 0.99 Then px = 0 : py = dz : pz = -dy
+            Dim m As Double = Math.Sqrt(px * px + py * py + pz * pz)
+            px /= m : py /= m : pz /= m
+            Dim qx As Double = dy * pz - dz * py, qy As Double = dz * px - dx * pz, qz As Double = dx * py - dy * px
+            For k As Integer = 0 To nSide - 1
+                Dim t As Double = 2 * Math.PI * k / nSide
+                Dim ux As Double = Math.Cos(t) * px + Math.Sin(t) * qx, uy As Double = Math.Cos(t) * py + Math.Sin(t) * qy, uz As Double = Math.Cos(t) * pz + Math.Sin(t) * qz
+                Dim v As Integer = i * nSide + k
+                vertices(3 * v) = CSng(xp(i) + r * ux) : vertices(3 * v + 1) = CSng(yp(i) + r * uy) : vertices(3 * v + 2) = CSng(zp(i) + r * uz)
+                normals(3 * v) = CSng(ux) : normals(3 * v + 1) = CSng(uy) : normals(3 * v + 2) = CSng(uz)
+                colors(3 * v) = color.R / 255.0F : colors(3 * v + 1) = color.G / 255.0F : colors(3 * v + 2) = color.B / 255.0F
+                Wireindices(2 * v) = v : Wireindices(2 * v + 1) = i * nSide + (k + 1) Mod nSide
+                If i < nP - 1 Then
+                    Dim f As Integer = 4 * ((i * nSide) + k)
+                    indices(f) = v
+                    indices(f + 1) = i * nSide + (k + 1) Mod nSide
+                    indices(f + 2) = (i + 1) * nSide + (k + 1) Mod nSide
+                    indices(f + 3) = v + nSide
+                End If
+            Next
+        Next
+        Wirevertices = vertices
+        Wirecolors = colors
+    End Sub
     Public Sub createBox(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef R As Double)
         ReDim vertices(GetInt(70) - 1)
         ReDim Wirevertices(GetInt(70) - 1)
