@@ -215,6 +215,32 @@ Public Class FRM_SlabSections
             a.BottomRebars2(0).Name = "Empty"
         End Try
     End Sub
+    Private Sub CBX_ConcMat_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim Index As Integer = LstSections.SelectedIndex
+        If Index >= 0 AndAlso CbxConcreteMaterial.SelectedIndex >= 0 Then ConcreteSections(Index).ConcMatIndex = CbxConcreteMaterial.SelectedIndex
+    End Sub
+    Private Sub CBX_ConcMat_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        'Updates the concrete grade from the selected concrete material
+        Dim ConcInd As Integer = CbxConcreteMaterial.SelectedIndex
+        If ConcInd < 0 Then Exit Sub
+        Try
+            CbxConcreteGrade.Text = CStr(CountryLookup.Project3D.Concrete(ConcInd).Fc)
+        Catch ex As Exception
+        End Try
+    End Sub
+    Private Sub CBX_RebarMat_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim Index As Integer = LstSections.SelectedIndex
+        If Index >= 0 AndAlso CbxRebarMaterial.SelectedIndex >= 0 Then ConcreteSections(Index).RebarMatIndex = CbxRebarMaterial.SelectedIndex
+    End Sub
+    Private Sub CBX_RebarMat_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        'Updates the rebar grade from the selected reinforcing steel material
+        Dim SteelInd As Integer = CbxRebarMaterial.SelectedIndex
+        If SteelInd < 0 Then Exit Sub
+        Try
+            CbxRebarGrade.Text = CStr(CountryLookup.Project3D.RebarSteel(SteelInd).Ft(0))
+        Catch ex As Exception
+        End Try
+    End Sub
     Private Sub CBX_Rx_SelectedIndexChanged(ByVal a As System.Object, ByVal b As System.EventArgs) Handles CbxBottomRebar.SelectedIndexChanged
         Dim Index As Integer
         Dim Index_c As Integer

@@ -295,6 +295,38 @@ Partial Module PileAnalysisModule4
             Return Math.Max(27.2 * Math.Exp(0.163 * tmp), 0.9)
         End Function
 
+        ' Meyerhof and Adams (1968) uplift factors of anchors, tabulated by friction angle (deg)
+        Private Shared ReadOnly MeyerhoffAdamsPhi() As Double = {20, 25, 30, 35, 40, 45, 48}
+        Private Shared ReadOnly MeyerhoffAdamsM() As Double = {0.05, 0.1, 0.15, 0.25, 0.35, 0.5, 0.6}
+        Private Shared ReadOnly MeyerhoffAdamsMaxS() As Double = {1.12, 1.3, 1.6, 2.25, 3.45, 5.5, 7.6}
+        Private Shared ReadOnly MeyerhoffAdamsKu() As Double = {0.856, 0.888, 0.92, 0.936, 0.951, 0.962, 0.971}
+
+        Private Shared Function MeyerhoffAdamsTable(ByRef phi As Double, ByRef b As Boolean, ByRef values() As Double) As Double
+            Dim tmp = phi
+            If b Then tmp = GeometryHelpers.DEG(phi)
+            Dim n = MeyerhoffAdamsPhi.GetUpperBound(0)
+            If tmp <= MeyerhoffAdamsPhi(0) Then Return values(0)
+            If tmp >= MeyerhoffAdamsPhi(n) Then Return values(n)
+            For i = 1 To n
+                If tmp <= MeyerhoffAdamsPhi(i) Then
+                    Return values(i - 1) + (values(i) - values(i - 1)) * (tmp - MeyerhoffAdamsPhi(i - 1)) / (MeyerhoffAdamsPhi(i) - MeyerhoffAdamsPhi(i - 1))
+                End If
+            Next
+            Return values(n)
+        End Function
+
+        Shared Function Meyerhoff_m(ByRef phi As Double, ByRef b As Boolean) As Double
+            Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsM)
+        End Function
+
+        Shared Function Meyerhoff_maxS(ByRef phi As Double, ByRef b As Boolean) As Double
+            Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsMaxS)
+        End Function
+
+        Shared Function Meyrhoff_Ku(ByRef phi As Double, ByRef b As Boolean) As Double
+            Return MeyerhoffAdamsTable(phi, b, MeyerhoffAdamsKu)
+        End Function
+
         Shared Sub UpliftResistance_RIL_Code_Helicals(ByRef p0 As CodeTables.PileModel, ByRef stp As PileResultCopier.PileAnalysis, ByRef settingsFDN0 As PileAnalysisModule3.PileAnalysisSettings, ByRef np As Integer, ByRef j As CodeTables.HelicalAnchor, ByRef prjInfo As ProjectInfoHelper.ProjectInfo2, b As Boolean, ByRef piledsgn0 As FormulaFormatting.FractionBuilder)
 
             If ((p0.IsHelical() AndAlso settingsFDN0.BearingCapEquation = SOIL_SPRINGS_METHODS.COYLE_CASTELLO2.AZARI_GADDESHAH_1994_COMBINED) AndAlso Not (b And j.HasExternalRC)) Then
