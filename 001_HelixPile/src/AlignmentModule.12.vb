@@ -258,7 +258,7 @@ Partial Module AlignmentModule
                         Case 2
                             aa.MyColor = Color.IndianRed
                     End Select
-                    Dim absevca3 As Alignment = CType(My.Forms.AngleSmoother.CalculateAllAnglesCalled(mystationradius, aa), Alignment)
+                    Dim absevca3 As Alignment = CType(My.Forms.FRM_RadiusAnalysis.CalculateAllAnglesCalled(mystationradius, aa), Alignment)
 
                     If Not (aa Is Nothing) Then
                         aa.MyColor = Color.DarkBlue

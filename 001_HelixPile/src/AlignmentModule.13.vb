@@ -458,7 +458,7 @@ Partial Module AlignmentModule
         ''' </summary>
         Public Shared Sub smoothAligment(ByRef A As Alignment, Optional MySmoothTreshold As Double = 400.0)
             Dim bf As Alignment
-            bf = My.Forms.AngleSmoother.CalculateAllAnglesCalled(MySmoothTreshold, A)
+            bf = My.Forms.FRM_RadiusAnalysis.CalculateAllAnglesCalled(MySmoothTreshold, A)
             If Not bf Is Nothing Then
                 A.Points = bf.Points
             Else

@@ -334,7 +334,7 @@ Partial Module AlignmentModule
                 Next
                 element.Points.Clear()
                 element.Points = r9
-                Dim tr As Alignment = My.Forms.AngleSmoother.CalculateAllAnglesCalled(interval, element)
+                Dim tr As Alignment = My.Forms.FRM_RadiusAnalysis.CalculateAllAnglesCalled(interval, element)
                 If tr IsNot Nothing Then
                     retr.Add(tr.Clone(True))
                 End If
@@ -399,7 +399,7 @@ Partial Module AlignmentModule
                 Dim r9 As New List(Of AlignmentPoint)
                 ' Only alignments for which the angle calculation returns a result are returned,
                 ' and each is returned as a clone.
-                Dim tr As Alignment = My.Forms.AngleSmoother.CalculateAllAnglesCalled(interval, element)
+                Dim tr As Alignment = My.Forms.FRM_RadiusAnalysis.CalculateAllAnglesCalled(interval, element)
                 If tr IsNot Nothing Then
                     ret.Add(tr.Clone(True))
                 End If

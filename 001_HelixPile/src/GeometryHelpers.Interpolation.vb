@@ -39,6 +39,38 @@ Partial Module GeometryHelpers
     End Sub
 
     ''' <summary>
+    ''' Point on the segment from nodeA to nodeB where the value, valueA at nodeA and valueB at nodeB,
+    ''' is zero. False (and zeroNode left as it is) when both values have the same sign.
+    ''' </summary>
+    Public Function Find_ZeroValFromNodes(ByRef nodeA As sNodeCl, ByRef nodeB As sNodeCl, ByVal valueA As Double, ByVal valueB As Double, ByRef zeroNode As sNodeCl) As Boolean
+        If valueA * valueB > 0 OrElse (valueA = 0 AndAlso valueB = 0) Then Return False
+        If zeroNode Is Nothing Then zeroNode = nodeA.clone
+        Find_InterValPoint(0, nodeA.x, nodeA.y, valueA, nodeB.x, nodeB.y, valueB, zeroNode.x, zeroNode.y)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Centre of the circle of the given radius that touches both legs of the corner at vertex, the
+    ''' legs running from vertex to pointA and from vertex to pointC (the fillet of that corner).
+    ''' Legs in one line leave the centre at the vertex.
+    ''' </summary>
+    Public Sub FindCircleCenterWithRadiusDK(ByVal pointA As System.Drawing.PointF, ByVal vertex As System.Drawing.PointF, ByVal pointC As System.Drawing.PointF,
+                                            ByVal radius As Double, ByRef center As System.Drawing.PointF)
+        Dim ax As Double = pointA.X - vertex.X, ay As Double = pointA.Y - vertex.Y
+        Dim cx As Double = pointC.X - vertex.X, cy As Double = pointC.Y - vertex.Y
+        Dim la As Double = Math.Sqrt(ax * ax + ay * ay), lc As Double = Math.Sqrt(cx * cx + cy * cy)
+        center = vertex
+        If la = 0 OrElse lc = 0 Then Exit Sub
+        ax /= la : ay /= la : cx /= lc : cy /= lc
+        Dim sx As Double = ax + cx, sy As Double = ay + cy
+        Dim lb As Double = Math.Sqrt(sx * sx + sy * sy)
+        If lb < Epsilon Then Exit Sub
+        Dim halfAngle As Double = Math.Acos(Math.Max(-1, Math.Min(1, ax * cx + ay * cy))) / 2
+        Dim d As Double = radius / Math.Sin(halfAngle)
+        center = New System.Drawing.PointF(CSng(vertex.X + sx / lb * d), CSng(vertex.Y + sy / lb * d))
+    End Sub
+
+    ''' <summary>
     ''' Distance below the top edge of a trapezoid of height h, with the value topValue at its top
     ''' and bottomValue at its bottom, to its centroid. A zero sum of values gives mid-height.
     ''' </summary>
