@@ -93,7 +93,7 @@ Public Class Form_spanEdit
 
                 For r = 0 To PagesGrid.Rows.Count - 1
 
-                    Me.span.SectionEvolution.L.Add(PagesGrid.Rows(r).Cells(0).Value)
+                    Me.span.SectionEvolution.Positions.Add(PagesGrid.Rows(r).Cells(0).Value)
                     Me.span.SectionEvolution.TypeToNext.Add(PagesGrid.Rows(r).Cells(1).Value)
                     Dim sectionNames As DataGridViewComboBoxColumn = PagesGrid.Columns(2)
 
@@ -167,7 +167,7 @@ Public Class Form_spanEdit
             Dim sectionNames As DataGridViewComboBoxColumn = PagesGrid.Columns(2)
 
             Dim price As Object = sectionNames.Items.Item(span.SectionEvolution.sectionIds.Item(r))
-            PagesGrid.Rows.Add(New String() {span.SectionEvolution.L.Item(r), span.SectionEvolution.TypeToNext.Item(r), price})
+            PagesGrid.Rows.Add(New String() {span.SectionEvolution.Positions.Item(r), span.SectionEvolution.TypeToNext.Item(r), price})
 
         Next
         Me.span.SectionEvolution.CalculatesParabolaData()
