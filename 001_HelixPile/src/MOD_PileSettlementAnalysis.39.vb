@@ -247,7 +247,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim GMSHdir As String = GMSHdirectory
 
             'define slab and piles
-            P.slab.FEMslab = True
+            P.slab.RaftAnalysisEnabled = True
             ' The concrete modulus is multiplied by ECF. In English units this is 1/ConvDX^2;
             ' otherwise it is ConvE.
             P.DefineSlabandPiles(GMSHdir, popPathX, F.T, (ECF * ModMain.Concrete(F.ConcMatIndex).E), ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.x, F.y, F.z, F.THETA)
@@ -255,7 +255,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' boring.
             P.defineSoilMedium(DS.BoringAtX(F.x, iST, MySoils), DS.ProjectInfo, MySoils, F)
             'assign boring based on the middle section
-            P.slab.treatasraft = F.TreatAsPileRaft
+            P.slab.RaftEnabled = F.TreatAsPileRaft
             'mesh
 
             Call P.GenerateMesh(GMSHdir)

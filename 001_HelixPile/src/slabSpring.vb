@@ -71,6 +71,24 @@ Public Class slabSpring
         forceZ = fz
     End Sub
 
+    ' Plan symbol of the spring at (xc, yc): a small circle with a cross and the spring's name.
+    ' The symbol is the same at every stage and for every rotation of its footing.
+    Public Sub Draw(ByRef gr As System.Drawing.Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
+        Const r As Integer = 5
+        Dim px As Integer = CInt(x0 + (xc - graph.Xmin) * graph.XScale)
+        Dim py As Integer = CInt(y0 + (graph.Ymax - yc) * graph.XScale)
+        Using pen As New System.Drawing.Pen(System.Drawing.Color.DarkGreen)
+            gr.DrawEllipse(pen, px - r, py - r, 2 * r, 2 * r)
+            gr.DrawLine(pen, px - r, py, px + r, py)
+            gr.DrawLine(pen, px, py - r, px, py + r)
+        End Using
+        If name <> "" Then
+            Using f As New System.Drawing.Font(System.Drawing.SystemFonts.DefaultFont.FontFamily, 7)
+                gr.DrawString(name, f, System.Drawing.Brushes.DarkGreen, px + r, py + r)
+            End Using
+        End If
+    End Sub
+
     Public Sub WriteToXML(ByRef x As XmlWriter, ByRef ID As String)
         x.WriteStartElement("Spring")
         x.WriteElementString("Name", name)
