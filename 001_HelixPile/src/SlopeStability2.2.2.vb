@@ -22,6 +22,11 @@ Partial Module SlopeStability2
         Public MainForm As HelixPile.FormMainNew
         Public Stage As Integer = 0
         Public IncludeWater As Boolean = False
+        ' The last successful evaluation of this context: its result and slices, the solver that gave
+        ' them, and whether the context changed since (clean only after a success).
+        Public Result As New SlopeAnalysis
+        Public Solver As SlopeAnalysis
+        Public IsDirty As Boolean = True
     End Class
 
     Public Structure SlopeSearchSettings

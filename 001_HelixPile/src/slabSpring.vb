@@ -73,7 +73,7 @@ Public Class slabSpring
 
     ' Plan symbol of the spring at (xc, yc): a small circle with a cross and the spring's name.
     ' The symbol is the same at every stage and for every rotation of its footing.
-    Public Sub Draw(ByRef gr As System.Drawing.Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
+    Friend Sub Draw(ByRef gr As System.Drawing.Graphics, ByRef graph As GraphDrawing2.GraphSettings, stage As Integer, x0 As Double, y0 As Double, ByRef info As ProjectInfoHelper.ProjectInfo2, Optional ByVal RotDEG As Double = 0)
         Const r As Integer = 5
         Dim px As Integer = CInt(x0 + (xc - graph.Xmin) * graph.XScale)
         Dim py As Integer = CInt(y0 + (graph.Ymax - yc) * graph.XScale)
