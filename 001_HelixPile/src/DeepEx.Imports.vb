@@ -174,7 +174,7 @@ Partial Module BoreholeImport
                         mapRef.Address = PIn.Comments
                         mapRef.City = PIn.Remarks
                         mapRef.Country = PIn.Reference
-                        Dim cordWGS = (New CoordinateConverter).ConvertOSGBToWGS84(x, y)
+                        Dim cordWGS = (New MOD_ImportDingo.OSGBToWGS84PreciseConverter).ConvertOSGBToWGS84(x, y)
                         mapRef.RefLatitude = cordWGS.Latitude
                         mapRef.RefLongitude = cordWGS.Longitude
                         Exit Sub

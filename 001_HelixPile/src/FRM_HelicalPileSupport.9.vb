@@ -107,7 +107,7 @@ Partial Public Class FRM_HelicalPileSupport
                 caption = UnitConversions.AppTitle & " - Waarschuwing"
             End If
 
-            If (CountryLookup.DesignSections(RowCount).Details.UnitSystem = 1) Then
+            If (CountryLookup.DesignSections(RowCount).ProjectInfo.UnitSystem = 1) Then
                 If PropertyValue < 60 Then
 
                     message = "The value entered is relatively small" & vbCrLf
