@@ -55,10 +55,10 @@ Partial Public Class FRM_ModSupport
         _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.Top
         _bottomLimit = _stepValue - CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex).MyWall.L
         Try
-            If CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs.Count = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors.Count = 0 Then
             Else
-                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
-                _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors, _currentSettings.WallIndex))
+                _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).Walls(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Anchors, _currentSettings.WallIndex))
             End If
 
 
@@ -123,11 +123,11 @@ Partial Public Class FRM_ModSupport
             If CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).WallIndex < 0 Then CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP).WallIndex = _currentSettings.WallIndex
 
             Try
-                If CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count = 0 Then
+                If CountryLookup.Project3D.DesignSections(_sectionIndex).Beams.Count = 0 Then
                 Else
-                    For mySSI As Integer = 0 To CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count - 1
-                        If CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).Supportindex = MyCurrentSP Then
-                            CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).PassSupportCoordinates(CountryLookup.Project3D.DesignSections(_sectionIndex), MyStage, CountryLookup.Project3D.Center3DX, mySSI, CountryLookup.Project3D.Mintiken, CountryLookup.Project3D.Maxtiken, CountryLookup.Project3D)
+                    For mySSI As Integer = 0 To CountryLookup.Project3D.DesignSections(_sectionIndex).Beams.Count - 1
+                        If CountryLookup.Project3D.DesignSections(_sectionIndex).Beams(mySSI).Supportindex = MyCurrentSP Then
+                            CountryLookup.Project3D.DesignSections(_sectionIndex).Beams(mySSI).PassSupportCoordinates(CountryLookup.Project3D.DesignSections(_sectionIndex), MyStage, CountryLookup.Project3D.Center3DX, mySSI, CountryLookup.Project3D.Mintiken, CountryLookup.Project3D.Maxtiken, CountryLookup.Project3D)
                         End If
                     Next
                 End If

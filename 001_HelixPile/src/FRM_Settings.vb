@@ -185,9 +185,9 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 59179)
 		End If
-		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company = CompanyTextBox.Text
-		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
-		CountryLookup.Project3D.GeneralInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company = CompanyTextBox.Text
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company
+		CountryLookup.Project3D.GeneralInfo.Company = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company
 		UnitConversions.AuthorName = EngineerTextBox.Text
 		AppState.UseAsDefault = NumericConstants.GetInt(0) <> 0
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
@@ -203,8 +203,8 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 62032)
 		End If
-		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company = CompanyTextBox.Text
-		UnitConversions.CompanyName = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company
+		CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company = CompanyTextBox.Text
+		UnitConversions.CompanyName = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company
 		UnitConversions.AuthorName = EngineerTextBox.Text
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
 		If UnitRadioZero.Checked Then
@@ -225,7 +225,7 @@ Public Class FRM_Settings
 		If UnitRadioSeventeen.Checked Then
 			unitIndex = NumericConstants.GetInt(17)
 		End If
-		content = content & CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ReportInfo.Company & StringResources.Decode("", 59496)
+		content = content & CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Company & StringResources.Decode("", 59496)
 		content = content & UnitConversions.AuthorName & StringResources.Decode("", 59496)
 		content = content & CStr(AppState.OptionIndex) & StringResources.Decode("", 59496)
 		content = content & CStr(unitIndex) & StringResources.Decode("", 59496)
@@ -307,7 +307,7 @@ Public Class FRM_Settings
 		End If
 		CountryLookup.Project3D.GeneralInfo.Engineer = EngineerTextBox.Text
 		For sectionIndex As Integer = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1)) Step NumericConstants.GetInt(0)
-			CountryLookup.Project3D.DesignSections(sectionIndex).ReportInfo.Engineer = EngineerTextBox.Text
+			CountryLookup.Project3D.DesignSections(sectionIndex).ProjectInfo.Engineer = EngineerTextBox.Text
 			CountryLookup.Project3D.DesignSections(sectionIndex).ProjectInfo.Engineer = EngineerTextBox.Text
 		Next
 	End Sub

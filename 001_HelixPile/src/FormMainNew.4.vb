@@ -119,7 +119,7 @@ Partial Public Class FormMainNew
                             Me._clickYs(1) = my
 
                             Try
-                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LLoads, False, _
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LineLoads, False, _
                                                          Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
 
                                 SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
@@ -127,9 +127,9 @@ Partial Public Class FormMainNew
                             Catch ex1 As Exception
 
                                 Me.CachedStageIndex = 0
-                                SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(iq).LLoads, _
+                                SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(iq).LineLoads, _
                                                     CountryLookup.Project3D.DesignSections(iq).Stages.Count - 1)
-                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LLoads, True, _
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LineLoads, True, _
                                                          Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
 
                                 SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
