@@ -1,5 +1,8 @@
 Friend Module ConsolidationTools
     Public Class ConsolidationCalculator
+        ' Unit weight of water in the program's base (US) units, as MODwater.ResetWater starts it;
+        ' other unit systems scale it by their gravity convertor.
+        Private Const UnitWeightWater As Double = 62.4
         Public Shared Sub CalculateAll(ByRef CalcRawData As ConsolidationData.ConsolidationRawData, ByRef PrefsAr As ProjectInfoHelper.ProjectInfo2)
             Dim ddwet As Object = InitialWetDensity(CalcRawData, PrefsAr)
             If ddwet Is Nothing Then Exit Sub

@@ -47,7 +47,7 @@ Public Class FRM_Geotextiles
                 Next
             End If
 
-            UpdateMyUnits(.DesignSections(NsectionCur).GetUnitType)
+            UpdateMyUnits(.DesignSections(NsectionCur).ProjectInfo)
             If SteelStrapList.Count <> 0 Then
                 'Populate List Box
                 Call UpdateSSlist(SteelStrapList)

@@ -16,7 +16,7 @@ Partial Public Class FRM_ModSupport
         _sectionIndex = nSectionCur1
 
         _sectionIndex = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, _sectionIndex)
-        UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).MyUnits)
+        UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo)
         _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).Supports2(MyCurrentSP)
         _criticalIndex = MyCurrentSP
         If ModMain.LangNumber = 1 Then

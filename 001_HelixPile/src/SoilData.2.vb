@@ -229,7 +229,7 @@ Partial Public Class SoilData
 
 
 
-                UpdateSoilUnits(CountryLookup.DesignSections(_currentRow).SectionDes.UnitSystem)
+                UpdateSoilUnits(CountryLookup.DesignSections(_currentRow).ProjectInfo.UnitSystem)
             Catch ex As Exception
 
             End Try
