@@ -4,6 +4,17 @@ Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
 
+    ' A project name made fit for a file name: characters a file name cannot hold become '_'.
+    Private Shared Function CleanFileName(ByVal name As String) As String
+        If name Is Nothing Then Return ""
+        Dim chars() As Char = name.ToCharArray()
+        Dim invalid() As Char = System.IO.Path.GetInvalidFileNameChars()
+        For i As Integer = 0 To chars.Length - 1
+            If Array.IndexOf(invalid, chars(i)) >= 0 Then chars(i) = "_"c
+        Next
+        Return New String(chars).Trim()
+    End Function
+
     ''' <summary>
     ''' Batch import a range of FHWA projects from the database, saving each one as a project file.
     ''' </summary>

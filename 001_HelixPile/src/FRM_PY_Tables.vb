@@ -33,6 +33,12 @@ Partial Public Class FRM_PY_Tables
         UpdateSTG(CountryLookup.DesignSections(SectionComboBox.SelectedIndex))
         StageComboBox.SelectedIndex = 0
     End Sub
+    Private Sub CBX_Stage_SelectedIndexChanged(sender As Object, e As EventArgs)
+        If SectionComboBox.SelectedIndex < 0 OrElse StageComboBox.SelectedIndex < 0 Then Exit Sub
+        Dim DS As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(SectionComboBox.SelectedIndex)
+        UpdateMyTable(DS.Anchors3(0), StageComboBox.SelectedIndex)
+        UpdateMyGraph(DS, StageComboBox.SelectedIndex)
+    End Sub
     Private Sub UpdateSTG(ByRef DS As SummaryTableBuilder.DesignSection)
         StageComboBox.Items.Clear()
         For i = 0 To DS.Stages.Count - 1
