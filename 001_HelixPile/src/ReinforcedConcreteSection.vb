@@ -581,7 +581,7 @@ Friend Class ReinforcedConcreteSection
                 If Me.SectionConcreteSection IsNot Nothing Then
                     Dim reinf As Double = Me.SectionConcreteSection.ReturnReinforcementPercent
                     If reinf > 0.005 Then
-                        res = res & " " & GeometryHelpers.p & "" & Math.Round(reinf, 2) & " Reinfrocement"
+                        res = res & " " & GeometryHelpers.GREEK_R & "" & Math.Round(reinf, 2) & " Reinfrocement"
                     End If
                 End If
         End Select
@@ -617,7 +617,7 @@ Friend Class ReinforcedConcreteSection
         If Me.SectionConcreteSection IsNot Nothing Then
             Dim reinf As Double = Me.SectionConcreteSection.ReturnReinforcementPercent
             If reinf > 0.005 Then
-                res(2, 1) = res(2, 1) & " " & GeometryHelpers.p & "" & Math.Round(reinf, 2) & TextDecoder.Decode("", 62960)
+                res(2, 1) = res(2, 1) & " " & GeometryHelpers.GREEK_R & "" & Math.Round(reinf, 2) & TextDecoder.Decode("", 62960)
             End If
         End If
 

@@ -201,7 +201,7 @@ Partial Module WallStressCalculator
             If w.FootingPiles.Count > 0 Then
                 s = s & "<Piles>" & vbCrLf
                 s = s & w.writePilesXMLString & vbCrLf
-                s = s & GeometryHelpers.BlockClose & vbCrLf
+                s = s & GeometryHelpers.DaggerSearchText & vbCrLf
             End If
         End If
 
@@ -219,7 +219,7 @@ Partial Module WallStressCalculator
             If w.InfillZones.Count > 0 Then
                 s = s & "<InfillZones>" & vbCrLf
                 s = s & w.WriteInfillZonesXMLstring & vbCrLf
-                s = s & GeometryHelpers.BlockClose & vbCrLf
+                s = s & GeometryHelpers.DaggerSearchText & vbCrLf
             End If
         End If
 
@@ -228,7 +228,7 @@ Partial Module WallStressCalculator
             If w.Blocks.Count > 0 Then
                 s = s & "<Blocks>" & vbCrLf
                 s = s & SegmentGeometry.SegmentBlock.WriteSegmentBlockXMLstring(w.Blocks) & vbCrLf
-                s = s & GeometryHelpers.BlockClose & vbCrLf
+                s = s & GeometryHelpers.DaggerSearchText & vbCrLf
             End If
         End If
 
