@@ -225,7 +225,7 @@ RefreshOnly:
                 hg = frm_MainPilePy.Messages(119)
                 msg = frm_MainPilePy.Messages(125)
             End If
-            Dim ed As FRM_GenericInput = New FRM_GenericInput(hg, msg, Project3D.DesignSections(id).Name)
+            Dim ed As FRM_GenericInput = New FRM_GenericInput(hg, msg, MOD_3D_Project.Project3D.DesignSections(id).Name)
             If ed.ShowDialog = Windows.Forms.DialogResult.OK And ed.getValue <> "" Then
                 MOD_3D_Project.Project3D.DesignSections(id).Name = ed.getValue()
                 Try
