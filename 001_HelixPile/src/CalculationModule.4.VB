@@ -2,6 +2,7 @@ Imports GeometryLibNet
 
 Partial Module CalculationModule
     Private Const BSM As Double = 0.0 ' zero: the start of live loads and lengths of a new support, and the sign test of its angle
+    Private Const UNIT_SYSTEM_SI As Integer = 2 ' ProjectInfo2.UnitSystem of the mm/kN units (ProjectInfoHelper.ResetProjectInfo, Case 2)
     Partial Public Class CommandHandler
         ' Driving side codes as SoilSpringSetup.DrivingSideBasic returns them: -1 when the left
         ' surface is higher, 1 when the right one is.

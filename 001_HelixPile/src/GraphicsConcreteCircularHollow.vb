@@ -132,7 +132,7 @@ Public Class GraphicsConcreteCircularHollow
             Dim i As Integer
             Dim dp As Double = CountryLookup.Project3D.RebarUnitEntries(PRS.PrestressBarIndex).Section.Diameter
             Select Case PRS.PrestressBarLayout
-                Case prestresslayOut.circular
+                Case PrestressLayoutEnum.SingleLine
                     drawCircle(GreyPen, PRS.BarDiameter, u, 0, 0)
                     For j = 1 To PRS.PrestressSet_NbarsX
                         x1 = 2 * PI * (j - 1) / PRS.PrestressSet_NbarsX
@@ -140,7 +140,7 @@ Public Class GraphicsConcreteCircularHollow
                         Y = (PRS.BarDiameter - dp / CSng(2)) / CSng(2) * Cos(x1)
                         drawFillCircle(Pen, Brushes.Magenta, dp, u, X, Y)
                     Next
-                Case prestresslayOut.rectangular1
+                Case PrestressLayoutEnum.TwoLine
                     drawRectangular(Pen, Brushes.LightGray, PRS.BarDiameter, PRS.BarDiameter, u, u, 0, 0)
                     For j = 0 To PRS.PrestressSet_NbarsX - 1
                         X = -(PRS.BarDiameter - dp / CSng(2)) / CSng(2) + (PRS.BarDiameter - dp / CSng(2)) * j / (PRS.PrestressSet_NbarsX - 1)
@@ -156,7 +156,7 @@ Public Class GraphicsConcreteCircularHollow
                         X = (PRS.BarDiameter - dp / CSng(2)) / CSng(2)
                         drawFillCircle(Pen, Brushes.Magenta, dp, u, X, Y)
                     Next
-                Case prestresslayOut.rectangular2
+                Case PrestressLayoutEnum.RectangularGrid
                     drawRectangular(Pen, Brushes.LightGray, PRS.BarDiameter, PRS.BarSpacing, u, u, 0, 0)
                     For j = 0 To PRS.PrestressSet_NbarsX - 1
                         X = -(PRS.BarDiameter - dp / CSng(2)) / CSng(2) + (PRS.BarDiameter - dp / CSng(2)) * j / (PRS.PrestressSet_NbarsX - 1)
@@ -172,7 +172,7 @@ Public Class GraphicsConcreteCircularHollow
                         X = (PRS.BarDiameter - dp / CSng(2)) / CSng(2)
                         drawFillCircle(Pen, Brushes.Magenta, dp, u, X, Y)
                     Next
-                Case prestresslayOut.userpoints_n_layers
+                Case PrestressLayoutEnum.ThreeOrMoreLines
                     For layer = 1 To PRS.Layers.Count
                         For k = 1 To PRS.Layers(layer - 1).nBars
                             x1 = PRS.Layers(layer - 1).X1 + (k - 1) / PRS.Layers(layer - 1).nBars * (PRS.Layers(layer - 1).X2 - PRS.Layers(layer - 1).X1)
