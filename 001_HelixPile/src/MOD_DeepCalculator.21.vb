@@ -3,6 +3,14 @@ Option Explicit On
 
 Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
+        ' LoadFactor.Factor codes of a load combination, as FootingLoadFactors and SoilSpringSetup read them:
+        ' -1 ignored, 0 unfavourable (primary factor), 1 favourable (secondary factor), 3 automatic (a new LoadFactor's default).
+        Private Enum BehaveType
+            BT__Ignore = -1
+            BT_Unfavorable = 0
+            BT_Favorable = 1
+            BT_Auto = 3
+        End Enum
 
         ''' <summary>
         ''' This returns the factor for one strip surcharge in stage MyN1. An explicit

@@ -375,7 +375,7 @@ Partial Module SummaryTableBuilder
             Return tempPathD
         End Function
         Private Sub AddPointIfNotDuplicate(ByRef path As PathD, ByVal x As Double, ByVal y As Double)
-            Dim Point15 = 15 * prEpsilon
+            Dim Point15 = 15 * GeometryHelpers.Epsilon
             Dim newPoint As New PointD(x, y)
             If path.Count = 0 Then
                 path.Add(newPoint)
@@ -407,7 +407,7 @@ Partial Module SummaryTableBuilder
         End Function
         Private Function GetPolygonHeight(path As PathD) As Double
 
-            If path Is Nothing OrElse path.Count = 0 Then Return prEpsilon
+            If path Is Nothing OrElse path.Count = 0 Then Return GeometryHelpers.Epsilon
 
 
             Dim minY = path(0).y
