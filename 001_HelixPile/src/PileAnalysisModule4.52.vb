@@ -1,6 +1,8 @@
 Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
+        ' Start of the running minimum of a stone column's capacities: any capacity found is lower.
+        Private Const noValue As Double = Double.MaxValue
 
         Public Shared Function ConsistencyChecks(ByRef Layers As List(Of EarthPressure.SoilLayer2)) As List(Of String)
             Dim ErrorList As New List(Of String)

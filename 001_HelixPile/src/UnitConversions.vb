@@ -266,6 +266,13 @@ Partial Module UnitConversions
     ' Folders the start-up routine assigns (SummaryTableBuilder.27) beside the library folders above.
     Public DefaultSoilThumbnailDirectory As String
     Public DefaultTemporaryFileFolder As String
+    ' The folder OpenSees runs in (ModMain.OpenSeesDIR, which the folder set-up assigns with a
+    ' closing backslash), without that backslash, as FRM_Main's OpenSees copy appends "\name.exe".
+    Public ReadOnly Property OpensPathTemp As String
+        Get
+            Return ModMain.OpenSeesDIR.TrimEnd("\"c)
+        End Get
+    End Property
     Public ErrorMessage As String = TextDecoder.Decode("", 58908)
     Public WarningMessage As String = TextDecoder.Decode("", 62449)
     Public InfoMessage As String = TextDecoder.Decode("", 61406)
