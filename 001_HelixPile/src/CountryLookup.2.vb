@@ -480,16 +480,16 @@ Partial Friend Module CountryLookup
             Dim _strt = 0, _end = MaxNumberOfStages()
             For Each bnd In TopoSurfaces
                 If bnd.Type = SurfaceModel.Surface3D.TypeExcavation Then
-                    bnd.AdjustStagesToNMAX(nmax:=_end) : Exit For
+                    bnd.AdjustStagesToNMAX(_end) : Exit For
                 End If
             Next
 
             _strt = MaxNumberOfStages()
             For Each ss In Me.Struts
-                ss.RecheckStages(nmax:=_strt)
+                ss.RecheckStages(_strt)
             Next
             For Each nl In Me.Walers
-                nl.RecheckStages(nmax:=_strt)
+                nl.RecheckStages(_strt)
             Next
             For Each lrg In Me.Anchors
                 lrg.RecheckStages(nmax:=_strt)

@@ -26,7 +26,7 @@ Public Class FRM_3DVIEW
         RenderTimer.Start()
         Viewport.MakeCurrent()
         BoldFont3D.load14Font()
-        loadtexture(2, ay & "\Resources\s.BMP")
+        loadtexture(2, UnitConversions.ProjectFolder & "\Resources\s.BMP")
         Dim stagesize = CountryLookup.Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
         For js = 1 To stagesize
             StageTabs.TabPages.Add("Stage " & js)
@@ -40,7 +40,7 @@ Public Class FRM_3DVIEW
         RenderTimer.Start()
         Viewport.MakeCurrent()
         BoldFont3D.load14Font()
-        loadtexture(2, ay & "\Resources\BG.BMP")
+        loadtexture(2, UnitConversions.ProjectFolder & "\Resources\BG.BMP")
         Dim stagesize = CountryLookup.Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
         For js = 1 To stagesize
             StageTabs.TabPages.Add("Stagedsa " & js)

@@ -234,7 +234,7 @@ Partial Module MOD_PyPile
                     For Each fin As MOD_PileFins.PileFinArrangement In pile.MyFins
                         Dim Index As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
                         If Index >= 0 Then
-                            Dim lsia As Double = fin.GetLstart(PileLength)
+                            Dim lsia As Double = fin.GetLstart(PileLength, 0.0#)
                             If lsia >= 0.0 Then
                                 MyFINS.Add(MOD_3D_Project.Project3D.PileFinConfigs(Index).Clone(False))
                                 LSTARTFIN.Add(lsia)
@@ -252,7 +252,7 @@ Partial Module MOD_PyPile
                             ' Only helical-pile fins set a start angle; for other piles
                             ' FINstartTHETA stays 0.
                             FINstartTHETA = section.MyFin.THETA_DEG
-                            Dim LstartFin As Double = section.MyFin.GetLstart(PileLength)
+                            Dim LstartFin As Double = section.MyFin.GetLstart(PileLength, 0.0#)
                             If LstartFin >= 0 Then
                                 MyFINS.Add(MOD_3D_Project.Project3D.PileFinConfigs(Index).Clone(False))
                                 Me.LSTARTFIN.Add(LstartFin)
