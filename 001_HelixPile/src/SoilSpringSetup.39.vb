@@ -19,8 +19,8 @@ Partial Module SoilSpringSetup
                                            ByRef StructuralSoilGroup As List(Of EarthPressure.SoilLayer2),
                                            ByRef UserDefinedSoilProperties As CountryLookup.ProjectModel)
 
-        Dim InterpolatedBoring As New BoringHelpers.Boring(CavitationControlled:=False, AutoAdjustCavitationUnitWeight:=False)
-        Dim InterpolatedLeftSoilCondition As New BoringHelpers.Boring(CavitationControlled:=False, AutoAdjustCavitationUnitWeight:=False)
+        Dim InterpolatedBoring As New BoringHelpers.Boring(False, False)
+        Dim InterpolatedLeftSoilCondition As New BoringHelpers.Boring(False, False)
 
         Call BoringSPT.CopyTo(InterpolatedBoring, False, False)
         Call InterpolatedBoring.Nlayers()

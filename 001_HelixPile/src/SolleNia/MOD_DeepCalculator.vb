@@ -58,7 +58,7 @@ Partial Module MOD_DeepCalculator
                     Dim thX As Double = R.RES.xAxisRAD + Math.PI
                     If Math.Round(thX, 4) >= (2 * Math.PI) Then thX += -(2 * Math.PI)
 
-                    Dim nodeColl As New List(Of Node3D)
+                    Dim nodeColl As New List(Of SlabReinforcement.SlabPoint)
                     AdditionalOffset = 0
                     AdditionalOffsetY = 0
                     If j = 0 Then
@@ -83,7 +83,7 @@ Partial Module MOD_DeepCalculator
 
                     If Path_Segment_Intersect_List(x, y, xs, ys, xr, yr, nodeColl) Then
 
-                        Dim tempProfileNode As New Node3D
+                        Dim tempProfileNode As New SlabReinforcement.SlabPoint
                         tempProfileNode.X = R.RES.x
                         tempProfileNode.Y = R.RES.y
 
@@ -94,8 +94,8 @@ Partial Module MOD_DeepCalculator
                         ' the point still gets pressures.
                         If nodeColl.Count = 1 AndAlso (j = 0 Or j = lastI) Then
 
-                            Dim nd As Node3D = nodeColl(0)
-                            Dim tempPlanPoint1 As Node3D = New Node3D With {.X = R.RES.x, .Y = R.RES.y}
+                            Dim nd As SlabReinforcement.SlabPoint = nodeColl(0)
+                            Dim tempPlanPoint1 As SlabReinforcement.SlabPoint = New SlabReinforcement.SlabPoint With {.X = R.RES.x, .Y = R.RES.y}
                             Dim tempIndex As Integer = 3
                             If nd.NodeMatchesToPlan(tempPlanPoint1, tempIndex) Then
                                 nodeColl.Clear()
@@ -104,7 +104,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                         If nodeColl.Count = 0 Then
-                            Dim xRESULT As New MyXML_Result
+                            Dim xRESULT As New FormulaFormatting.FractionBuilder
                             Try
                                 MySt.WaveSettings.CalculateWavePressuresSideWalls(MyN, DS, xRESULT, R, P3, LinearWaveLoadOptimizationMode, tempUserCode, UseStandardFactor, StandardFactor)
                             Catch ex As Exception
@@ -204,7 +204,7 @@ Partial Module MOD_DeepCalculator
                     Dim thX As Double = R.RES.xAxisRAD + Math.PI
                     If Math.Round(thX, 4) >= (2 * Math.PI) Then thX += -(2 * Math.PI)
 
-                    Dim nodeColl As New List(Of Node3D)
+                    Dim nodeColl As New List(Of SlabReinforcement.SlabPoint)
                     ' Unlike the wave case, end results are not nudged here.
                     Dim xs As Double = R.RES.x - (0.1) * Math.Cos(thX)
                     Dim ys As Double = R.RES.y - (0.1) * Math.Sin(thX)
@@ -213,14 +213,14 @@ Partial Module MOD_DeepCalculator
 
                     If Path_Segment_Intersect_List(x, y, xs, ys, xr, yr, nodeColl) Then
 
-                        Dim tempProfileNode As New Node3D
+                        Dim tempProfileNode As New SlabReinforcement.SlabPoint
                         tempProfileNode.X = R.RES.x
                         tempProfileNode.Y = R.RES.y
 
                         NodeListRemoveMatchingPlanNodes(nodeColl, tempProfileNode)
 
                         If nodeColl.Count = 0 Then
-                            Dim xRESULT As New MyXML_Result
+                            Dim xRESULT As New FormulaFormatting.FractionBuilder
                             Try
 
                                 MOD_FloodLoads.FloodLoadCalculatorASCE7.CalculateFloodPressuresOnWallResults(DS, MyN, R, tempUserCode.Cases(0), UseStandardFactor, StandardFactor, False, True, xRESULT, Shape, Bs, Lp, dirAlpha, LinearWaveLoadOptimizationMode)
@@ -287,7 +287,7 @@ Partial Module MOD_DeepCalculator
             ' load spans result i to i + 1.
             If p.RES.Count = 0 Then Return Nothing
             Dim CL As New List(Of LinearLoad)
-            Dim ll As MOD_LineLoading.LinearLoad
+            Dim ll As LinearLoad
             Dim qSl1 As Double
             Dim qSl2 As Double
 
@@ -298,12 +298,12 @@ Partial Module MOD_DeepCalculator
 
                 'X LOADS 
                 ll = New LinearLoad With {.IsSameAllStages = False}
-                ll.x1 = p.RES(i).RES.x
-                ll.y1 = p.RES(i).RES.y
-                ll.x2 = p.RES(i + 1).RES.x
-                ll.y2 = p.RES(i + 1).RES.y
+                ll.StartX = p.RES(i).RES.x
+                ll.StartY = p.RES(i).RES.y
+                ll.EndX = p.RES(i + 1).RES.x
+                ll.EndY = p.RES(i + 1).RES.y
                 ll.ForceType = 1
-                ll.Load.Clear()
+                ll.Stages.Clear()
 
                 'Y LOADS
                 Dim ll2 = New LinearLoad With {.IsSameAllStages = False}
@@ -367,10 +367,10 @@ Partial Module MOD_DeepCalculator
                         'ADDED THE LOADS IN NEW LINEAR LOAD VECTORS
                         If qSl1x <> 0 Or qSl2x <> 0 Then
                             Dim dqwx As New StageLinearLoadParameters With {.IsActive = True, .StartValue = qSl1x, .EndValue = qSl2x}
-                            ll.Load.Add(dqwx)
+                            ll.Stages.Add(dqwx)
                             hasLoading1 = True
                         Else
-                            ll.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                            ll.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         End If
 
                         If qSl1y <> 0 Or qSl2y <> 0 Then
@@ -423,7 +423,7 @@ Partial Module MOD_DeepCalculator
                         End If
 
                     Else
-                        ll.Load.Add(New StageLinearLoadParameters With {.IsActive = False})
+                        ll.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         ll2.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         ll3.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
                         ll4.Stages.Add(New StageLinearLoadParameters With {.IsActive = False})
@@ -515,7 +515,7 @@ Partial Module MOD_DeepCalculator
                 If Math.Cos(dirFlowToStr - normAngle) > 0.05 Then
                     For Each wr As WallResults In pw.RES
 
-                        Dim planNodes As New List(Of Node3D)
+                        Dim planNodes As New List(Of SlabReinforcement.SlabPoint)
                         ' The ray starts 0.01 along the flow from the result point, and any hit
                         ' matching the point is still removed below.
                         Dim xs As Double = wr.x + (0.01) * Math.Cos(dirFlowToStr)
@@ -525,19 +525,19 @@ Partial Module MOD_DeepCalculator
 
                         If Path_Segment_Intersect_List(s1, s2, xs, ys, xr, yr, planNodes) Then
 
-                            Dim tempNode As New Node3D With {.X = wr.x, .Y = wr.y}
+                            Dim tempNode As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
                             Call NodeListRemoveMatchingPlanNodes(planNodes, tempNode)
 
                             If planNodes.Count > 0 Then
 
-                                tempNode = New Node3D With {.X = wr.x, .Y = wr.y}
+                                tempNode = New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
                                 ' The uplift load runs from this result point to the nearest
                                 ' remaining crossing. The wall result closest to that crossing
                                 ' supplies the far-end value.
                                 Dim indexMIN As Integer = tempNode.FindClosestPlanNodeIndex(planNodes)
                                 Dim wrF As WallResults = ReturnClosestWallResultToNode3D(planNodes(indexMIN), F)
                                 If wrF IsNot Nothing Then
-                                    Dim node3DFu As New Node3D With {.X = wr.x, .Y = wr.y}
+                                    Dim node3DFu As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
                                     Dim wLL As LinearLoad = CType(GenerateUpliftLinearWaveLoad(wr, wrF, node3DFu, planNodes(indexMIN), F.IsActive), LinearLoad)
                                     If wLL IsNot Nothing Then upliftLoads.Add(wLL)
                                 End If
@@ -571,7 +571,7 @@ Partial Module MOD_DeepCalculator
                 indexOR = -1
                 For Each wr As WallResults In pw.RES
                     indexOR += 1
-                    Dim nn As New Node3D With {.X = wr.x, .Y = wr.y}
+                    Dim nn As New SlabReinforcement.SlabPoint With {.X = wr.x, .Y = wr.y}
                     Dim DistR As Double = Node_DistancePlan(n, nn)
                     If DistR <= OptDist Then
                         IndexPointOP = indexOP
@@ -650,7 +650,7 @@ Partial Module MOD_DeepCalculator
                 x += 1
                 For Each wr As WallResults In pw.RES
                     jW += 1
-                    Dim sp As slabSpring = GenerateSoilSlabSpringForWallresult(MyN, wr, 0, SL, nST)
+                    Dim sp As slabSpring = Global.HelixPile.MOD_DeepCalculator.DeepCalculatorSimple.GenerateSoilSlabSpringForWallresult(MyN, wr, 0, SL, nST)
                     If sp IsNot Nothing Then
                         sp.SideIndex = x
                         sp.WresIndex = jW
