@@ -140,7 +140,7 @@ Partial Module MOD_DeepCalculator
                 ' This is the factored change of load per unit x. With Qz going from 100 to 200
                 ' over x from 0 to 10 and LF = 1.5, the slope is 15.
                 VisibleDistributionSlope = LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) / (S1.x(1) - S1.x(0))
-                Dim UnitSystem As MOD_ClassProjectInfo.enumUnit = DS.ProjectInfo.UnitSystem
+                Dim UnitSystem As Integer = DS.ProjectInfo.UnitSystem
                 Dim UBE As Integer = EL.GetUpperBound(0)
                 Dim M As Double = -System.Math.Tan(THETArad)
                 Dim tempxintJ As Double
@@ -163,7 +163,7 @@ Partial Module MOD_DeepCalculator
                     i2 = xInt.GetUpperBound(0)
                     ' When the spread line from the wall bottom hits the strip path, loading
                     ' starts at EL(UBE) with the load interpolated at xVertical.
-                    If Mod_Math.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
+                    If GeometryHelpers.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
                         firstIndex = 0
                         For i = 0 To i2
                             If xInt(i) >= xVertical Then
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
                     ' The right side mirrors the left, walking the path points from i1 down to
                     ' index 0.
                     i2 = xInt.GetUpperBound(0)
-                    If Mod_Math.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
+                    If GeometryHelpers.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
                         firstIndex = 0
                         For i = 0 To i2
                             If xInt(i) >= xVertical Then
