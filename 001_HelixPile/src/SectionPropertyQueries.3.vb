@@ -78,7 +78,7 @@ Partial Friend Module SectionPropertyQueries
                         newSoil.IsUndrained = descriptionBasedSoil.IsUndrained
                         newSoil.IsDrained = descriptionBasedSoil.IsDrained
                         newSoil.ModulusExponent = descriptionBasedSoil.ModulusExponent
-                        newSoil.Pref = Pref
+                        newSoil.Pref = descriptionBasedSoil.Pref
                         newSoil.FRpeak = descriptionBasedSoil.FRpeak
                         newSoil.ConstantVolumeFrictionAngle = descriptionBasedSoil.ConstantVolumeFrictionAngle
                         newSoil.NormalisedOcr = descriptionBasedSoil.NormalisedOcr
