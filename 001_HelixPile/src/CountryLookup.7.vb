@@ -337,12 +337,12 @@ Partial Module CountryLookup
             Dim stageIndex As Integer
             SummaryTableBuilder.FindAllChildrenIndexes(children, sectionIndex, Me)
             parentIndex = MOD_DesignSection.GetMyDSparent(DesignSections, sectionIndex)
-            SummaryTableBuilder.ResetCalculatedDesignSectionSlope(DesignSections(sectionIndex))
+            SummaryTableBuilder.ResetCalculatedDesignSection(DesignSections(sectionIndex), True)
             If children IsNot Nothing Then
                 For i As Integer = 0 To children.GetUpperBound(0)
                     Try
                         childIndex = children(i)
-                        SummaryTableBuilder.ResetCalculatedDesignSectionSlope(DesignSections(childIndex))
+                        SummaryTableBuilder.ResetCalculatedDesignSection(DesignSections(childIndex), True)
                         SlopeStability2.CopySlopeSearch(DesignSections(parentIndex).Supports(0), DesignSections(childIndex).Supports(0), False)
                     Catch ex As Exception
                     End Try

@@ -10,6 +10,7 @@ Class ElementRecord2
     Public stg_hasContraction() As Double
     Public stg_HydrostaticPressure() As Double
     Public StageThickness() As Double
+    Public StiffnessValues() As Double
 
     Public Sub New()
 
@@ -45,6 +46,7 @@ Class ElementRecord2
         ReDim Me.stg_hasContraction(n - 1)
         ReDim Me.stg_HydrostaticPressure(n - 1)
         ReDim Me.StageThickness(n - 1)
+        ReDim Me.StiffnessValues(n - 1)
     End Sub
     Public Sub WriteToXML(ByRef v As Xml.XmlWriter, ByRef ID As String)
         v.WriteStartElement("MaterialInfo")

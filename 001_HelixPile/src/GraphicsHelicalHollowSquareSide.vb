@@ -102,7 +102,7 @@ Public Class GraphicsHelicalHollowSquareSide
         drawline(penCenterline, -(h / 2 + 2 * mezzo / 1), -(h / 2 + 2 * mezzo / 1), (L / 2 - (1 - r) * L), (L / 2 - (1 - r) * L / 2 - 5 / ScaleY), ScaleX, ScaleY)
         drawline(penCenterline, -(h / 2 + 2 * mezzo / 1) - 4 / ScaleX, -(h / 2 + 2 * mezzo / 1) + 4 / ScaleX, L / 2, L / 2, ScaleX, ScaleY)
         drawline(penCenterline, -(h / 2 + 2 * mezzo / 1) - 4 / ScaleX, -(h / 2 + 2 * mezzo / 1) + 4 / ScaleX, (L / 2 - (1 - r) * L), (L / 2 - (1 - r) * L), ScaleX, ScaleY)
-        drawtext(System.Math.Round(((1 - r) * L), 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter, -(h / 2 + 2 * mezzo / 1) - 4 / ScaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, ScaleX, ScaleY)
+        drawtext(System.Math.Round(((1 - r) * L), 2) & CountryLookup.DesignSections(0).ProjectInfo.d, -(h / 2 + 2 * mezzo / 1) - 4 / ScaleX, L / 2 - (1 - r) * L / 2 + 4 / ScaleY, ScaleX, ScaleY)
 
         ' Line3
         drawline(penCenterline, (h / 2 + 2 * mezzo / 1), (h / 2 + 2 * mezzo / 1), -L / 2, (Math.PI * L / (7 ^ 2 / 3)), ScaleX, ScaleY)
@@ -110,7 +110,7 @@ Public Class GraphicsHelicalHollowSquareSide
         drawline(penCenterline, (h / 2 + 2 * mezzo / 1), (h / 2 + 2 * mezzo / 1), L / 2, (Math.PI * 3 * L / (7 ^ 2 / 3)), ScaleX, ScaleY)
         drawline(penCenterline, (h / 2 + 2 * mezzo / 1) - 4 / ScaleX, (h / 2 + 2 * mezzo / 1) + 4 / ScaleX, -L / 2, -L / 2, ScaleX, ScaleY)
         drawline(penCenterline, (h / 2 + 2 * mezzo / 1) - 4 / ScaleX, (h / 2 + 2 * mezzo / 1) + 4 / ScaleX, L / 2, L / 2, ScaleX, ScaleY)
-        drawtext(System.Math.Round(L, 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter, (h / 2 + 2 * mezzo / 1) - 4 / ScaleX, 8 / ScaleY, ScaleX, ScaleY)
+        drawtext(System.Math.Round(L, 2) & CountryLookup.DesignSections(0).ProjectInfo.d, (h / 2 + 2 * mezzo / 1) - 4 / ScaleX, 8 / ScaleY, ScaleX, ScaleY)
 
 
     End Sub

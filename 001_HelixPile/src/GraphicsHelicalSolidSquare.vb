@@ -44,7 +44,7 @@ Public Class GraphicsHelicalSolidSquare
                                 Dgrout / 2,
                                 DforScale / 2 + TraWhistorigrafico * 234.0,
                                 DforScale / 2 + TraWhistorigrafico * 234.0,
-                                Math.Round(Dgrout, 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter,
+                                Math.Round(Dgrout, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)
 
@@ -58,7 +58,7 @@ Public Class GraphicsHelicalSolidSquare
                                 D_Rc / 2,
                                 DforScale / 2 + TraWhistorigrafico * 234.0,
                                 DforScale / 2 + TraWhistorigrafico * 234.0,
-                                Math.Round(D_Rc, 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter,
+                                Math.Round(D_Rc, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)
             Dim Rcd, SinD As Double
@@ -76,7 +76,7 @@ Public Class GraphicsHelicalSolidSquare
                                     SSwidth / 2,
                                     DforScale / 2 + TraWhistorigrafico * 1.0,
                                     DforScale / 2 + TraWhistorigrafico * 1.0,
-                                    Math.Round(SSwidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter,
+                                    Math.Round(SSwidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                     scale,
                                     scale)
 
@@ -89,7 +89,7 @@ Public Class GraphicsHelicalSolidSquare
                                 Dex / 2,
                                 DforScale / 2 + TraWhistorigrafico * 177.0,
                                 DforScale / 2 + TraWhistorigrafico * 177.0,
-                                Math.Round(Dex, 2) & CountryLookup.DesignSections(0).ProjectInfo.diameter,
+                                Math.Round(Dex, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)
 

@@ -270,6 +270,11 @@ Partial Friend Module SteelBeamXml
         Public WarpingRatio As Double
         Public FyRebar As Double
         Public IsSeismic As Boolean
+        ''' <summary>Values of Type (I/H shape 0, box 2, as the section drawings number them)</summary>
+        Public Enum Profile As Integer
+            I = 0
+            box = 2
+        End Enum
     End Structure
 
     Public Structure BeamCheckData

@@ -2,6 +2,8 @@ Imports System.Math
 
 Partial Module TunnelData
     Partial Public Class TunnelModel
+        ' start value of the minimum searches below: negative until the first loaded segment sets it
+        Private Const dV As Double = -1
 
         Public Function GetMaxY() As Double
             Dim aX = Me.BaseElevation
