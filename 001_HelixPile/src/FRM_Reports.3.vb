@@ -441,7 +441,7 @@ Partial Public Class FRM_Reports
     Private Sub brep111_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrepSplitButton.ButtonClick, FirstReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = ReportModule.createReportQuickSummary(CURRENT_DESIGN_SECTION, True, True)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummary(UnitConversions.SelectedLoadCase, True, True)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -471,7 +471,7 @@ Partial Public Class FRM_Reports
     Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SeventhReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(CURRENT_DESIGN_SECTION, CountryLookup.DesignSections(CURRENT_DESIGN_SECTION).results)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(UnitConversions.SelectedLoadCase, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).results)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -487,7 +487,7 @@ Partial Public Class FRM_Reports
     Private Sub brep211_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReportSplitButton.ButtonClick, EighthReportButton.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = ReportModule.createReportFromTemplate(template, CURRENT_DESIGN_SECTION, True, True, OptionIncludeWallElementsB)
+        Dim rp As XtraReport = ReportModule.createReportFromTemplate(template, UnitConversions.SelectedLoadCase, True, True, OptionIncludeWallElementsB)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)

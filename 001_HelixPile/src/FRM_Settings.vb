@@ -297,6 +297,11 @@ Public Class FRM_Settings
 		SaveOnExitCheck.Checked = AppState.OpenWelcomeOnStartup
 	End Sub
 
+	Private Sub BTNOk_Click(sender As Object, e As EventArgs)
+		SaveDefault()
+		Me.Hide()
+	End Sub
+
 	Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
 		Me.Hide()
 	End Sub
