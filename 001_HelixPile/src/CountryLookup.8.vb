@@ -104,7 +104,7 @@ continuefor:
                 Dim TotalItems As Integer = -1
                 Try
                     For J = 1 To BRacingLineFix.GetUpperBound(0)
-                        If BRacingLineFix(J) = Walesegment3D.N1() Then
+                        If BRacingLineFix(J) = Walesegment3D.StartPT.NodeIndex Then
                             Walesegment3D.StartPT.NodeIndex = J
                             GoTo NextIndex
                         End If
@@ -121,7 +121,7 @@ NextIndex:
 
                 Try
                     For J = 1 To BRacingLineFix.GetUpperBound(0)
-                        If BRacingLineFix(J) = Walesegment3D.N2() Then
+                        If BRacingLineFix(J) = Walesegment3D.EndPT.NodeIndex Then
                             Walesegment3D.EndPT.NodeIndex = J
                             GoTo continueLines
                         End If
