@@ -518,4 +518,38 @@ NextSection:
         End Try
     End Sub
 
+    Function CheckDSisParent(
+                             ByRef DS As DesignSection(),
+                             ByRef DSindex As Integer) As Boolean
+
+        CheckDSisParent = True
+        Try
+            If DS(DSindex).LinkToDesignSection = True Then
+                Dim ChildIndex As Integer = DS(DSindex).LinkIndex
+                ' A self-link sets LinkIndex to 0, while a link to a linked section sets it to -1.
+                If ChildIndex = DSindex Then
+                    DS(DSindex).LinkToDesignSection = False
+                    DS(DSindex).LinkIndex = 0
+                    Exit Function
+                Else
+                    If DS(ChildIndex).LinkToDesignSection = True Then
+                        DS(DSindex).LinkToDesignSection = False
+                        DS(DSindex).LinkIndex = -1
+                        Exit Function
+                    Else
+                        If ChildIndex > DS.GetUpperBound(0) Or ChildIndex < 0 Then
+                            DS(DSindex).LinkToDesignSection = False
+                            DS(DSindex).LinkIndex = 0
+                            Exit Function
+                        End If
+                    End If
+                End If
+                CheckDSisParent = False
+
+            End If
+        Catch ex As Exception
+        End Try
+
+    End Function
+
 End Module
