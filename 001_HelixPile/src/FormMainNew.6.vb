@@ -103,12 +103,12 @@ Partial Public Class FormMainNew
 
                         Case 5
                             If Not MOD_3D_Project.Project3D.DesignSections(iDS).LineLoads(ItemIndex).IsOnWall Then
-                                MOD_3D_Project.Project3D.DesignSections(iDS).LineLoads(ItemIndex).X = MouseX
+                                MOD_3D_Project.Project3D.DesignSections(iDS).LineLoads(ItemIndex).XPosition = MouseX
                                 relink = True
                             End If
                             For nStage = 0 To MOD_3D_Project.Project3D.DesignSections(iDS).Stages.Count - 1 ' nStage is a counter
 
-                                MOD_3D_Project.Project3D.DesignSections(iDS).LineLoads(ItemIndex).Z(nStage) = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).LineLoads(ItemIndex).ZPositions(nStage) = MouseY
                             Next
                             SummaryTableBuilder.AdjustSurfaceLoads(MOD_3D_Project.Project3D.DesignSections(iDS))
 

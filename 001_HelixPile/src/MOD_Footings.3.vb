@@ -90,7 +90,7 @@ Partial Module MOD_Footings
                 ' Only the first two points are labelled, both with the same line intensity. Fewer
                 ' than two points raises an index error, which the Catch below absorbs.
                 For i As Integer = 0 To 1
-                    Dim myStr As String = L.q1(MyN) & MOD_3D_Project.GeneralInfo.UnitF & "/" & MOD_3D_Project.GeneralInfo.UnitL
+                    Dim myStr As String = L.GetStartLoad(MyN) & MOD_3D_Project.GeneralInfo.UnitF & "/" & MOD_3D_Project.GeneralInfo.UnitL
                     Dim P2 As PointF
                     P2.X = MyXo + (x1(i) - MyG.Xmin) * SCLP
                     P2.Y = MyYo + (MyG.Ymax - y1(i)) * SCLP

@@ -15,6 +15,8 @@ Partial Module MOD_ImportFHWAdatabase
         ''' than Nothing.
         ''' </summary>
         Public Property SectionProperties As New Dictionary(Of String, Object)
+        Public Property Easting As Double?
+        Public Property Northing As Double?
 
     End Class
 
