@@ -22,6 +22,13 @@ Public Class FEgenericBeam3D
     Public Line As FEline3D      'element's line segment
     Dim addMeshRefinementOption As Boolean = False
     Dim meshrefinement As Double
+    Dim geotol As Double 'node tolerance handed in by ConstructModel, read by getNode
+    ' Connection kinds, numbered as the connection classes' own constants: 1 translational
+    ' (hinged; the soil connection's 3-DOF springs), 2 elastic springs.
+    Public Enum FEconnectionTYpe
+        Hinged = 1
+        elasticConnection = 2
+    End Enum
     Public beamToBeamConnections As New List(Of ConnectionBeamToBeam)
     Public beamToShellConnections As New List(Of ConnectionBeamToShell)
     Public EmbbededinSoil As Boolean = False
@@ -196,6 +203,7 @@ Public Class FEgenericBeam3D
         End If
     End Sub
     Public Sub ConstructModel(ByRef mesh3D As Gmsh3D, ByRef nodes As List(Of FEnode3D), ByRef NodeId As Integer, ByRef EleId As Integer, ByRef geotol As Double)
+        Me.geotol = geotol
         If MeshType = MeshType_lineSeg Then
             ConstructNodes_lineseg(mesh3D, nodes, NodeId, EleId, geotol)
         ElseIf MeshType = MeshType_EdgePoints Then

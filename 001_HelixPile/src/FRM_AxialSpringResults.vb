@@ -136,6 +136,15 @@ Partial Public Class FRM_AxialSpringResults
     End Sub
 
     ''' <summary>
+    ''' Evento: aggiorna tabelle e grafico al cambiamento dello stage
+    ''' </summary>
+    Private Sub CBX_Stage_SelectedIndexChanged(sender As Object, e As EventArgs)
+        If DesignSectionBox.SelectedIndex < 0 OrElse StageBox.SelectedIndex < 0 Then Exit Sub
+        UpdateMyTable(CountryLookup.Project3D.DesignSections(DesignSectionBox.SelectedIndex), StageBox.SelectedIndex)
+        UpdateMyGraph(CountryLookup.Project3D.DesignSections)
+    End Sub
+
+    ''' <summary>
     ''' Aggiorna gli stages
     ''' </summary>
     ''' <param name="a"></param>

@@ -15,8 +15,6 @@ Partial Module MOD_ImportFHWAdatabase
         ''' than Nothing.
         ''' </summary>
         Public Property SectionProperties As New Dictionary(Of String, Object)
-        Public Property Easting As Double?
-        Public Property Northing As Double?
 
     End Class
 

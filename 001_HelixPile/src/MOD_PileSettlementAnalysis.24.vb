@@ -31,6 +31,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim noPoints As Integer = 10
             Dim noPointsSS As Integer = 10
+            Dim NTYPE As Integer
             Dim yInput(GeometryHelpers.Maxy_c2) As Double
 
             '----Define the Tip Plates Nonlinear Response
