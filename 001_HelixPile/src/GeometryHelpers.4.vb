@@ -1313,6 +1313,31 @@ Partial Module GeometryHelpers
         Return True
     End Function
 
+    ''' <summary>
+    ''' The same crossings into lists, each with the index of the path point that follows it
+    ''' (the place where the crossing is inserted into the path).
+    ''' </summary>
+    Public Function Path_Segment_Intersect_ArrayList(ByRef xarray() As Double, ByRef yarray() As Double, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double,
+                                                     ByRef Xres As List(Of Double), ByRef Yres As List(Of Double), ByRef Indexes As List(Of Integer)) As Boolean
+        If xarray Is Nothing Then Return False
+        Dim found As Boolean = False
+        Dim ex As Double = X2 - X1, ey As Double = Y2 - Y1
+        For i As Integer = 0 To xarray.GetUpperBound(0) - 1
+            Dim px As Double = xarray(i + 1) - xarray(i), py As Double = yarray(i + 1) - yarray(i)
+            Dim den As Double = ex * py - ey * px
+            If den = 0 Then Continue For
+            Dim t As Double = ((xarray(i) - X1) * py - (yarray(i) - Y1) * px) / den
+            Dim u As Double = ((xarray(i) - X1) * ey - (yarray(i) - Y1) * ex) / den
+            If t >= 0 AndAlso t <= 1 AndAlso u >= 0 AndAlso u <= 1 Then
+                Xres.Add(X1 + t * ex)
+                Yres.Add(Y1 + t * ey)
+                Indexes.Add(i + 1)
+                found = True
+            End If
+        Next
+        Return found
+    End Function
+
     ''' Half-width of the search range that the closed-path crossings start from (larger than any drawing).
     Private Const max_worldSize As Double = 1.0E+20
     ''' Results of Inter_ClosePath_ReEntrant: no valid path (the wall search reads only results above 0),
