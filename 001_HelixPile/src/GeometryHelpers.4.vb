@@ -1338,6 +1338,16 @@ Partial Module GeometryHelpers
         Return found
     End Function
 
+    ''' <summary>
+    ''' Length of the first of n segments, as a share of the whole, when each segment is ratio
+    ''' times the one before and together they fill the whole: 1 / (1 + ratio + ... + ratio^(n-1)).
+    ''' </summary>
+    Public Function ExponentialSegmentFactorLength(ByVal n As Integer, ByVal ratio As Double) As Double
+        If n <= 0 Then Return 0
+        If ratio = 1 Then Return 1 / n
+        Return (ratio - 1) / (ratio ^ n - 1)
+    End Function
+
     ''' Half-width of the search range that the closed-path crossings start from (larger than any drawing).
     Private Const max_worldSize As Double = 1.0E+20
     ''' Results of Inter_ClosePath_ReEntrant: no valid path (the wall search reads only results above 0),
