@@ -129,8 +129,8 @@ Friend Class LiningRectangularSection
             .clearBackGround()
             Dim Scale As Double = getScale(illustration)
             Dim hs As New HatchBrush(System.Drawing.Drawing2D.HatchStyle.Percent25, Color.Black, ._backColor)
-            .drawFillRectangular(pen1, hs, 0.3 / Scale, Styp, Scale, Scale, -Depth / 2 - 0.3 / Scale / 2)
-            .drawFillRectangular(pen1, Brushes.DarkGray, Depth, Styp, Scale, Scale)
+            .drawFillRectangular(pen1, hs, 0.3 / Scale, Styp, Scale, Scale, -Depth / 2 - 0.3 / Scale / 2, 0)
+            .drawFillRectangular(pen1, Brushes.DarkGray, Depth, Styp, Scale, Scale, 0, 0)
             Dim text = Math.Round(Depth, CountryLookup.Project3D.GeneralInfo.Alignment) & CountryLookup.Project3D.GeneralInfo.Finish
             .drawHorDim(-Depth / 2, -Styp / 2, Depth / 2, -Styp / 2, text, 10 / Scale, Scale)
             Dim pen2 As New Pen(Brushes.Black) With {.DashStyle = System.Drawing.Drawing2D.DashStyle.DashDotDot, .Width = 0.3}
