@@ -267,7 +267,7 @@ tstart:
 
             w.WriteElementString("NAME", Me.Name)
 
-            XmlStore.WriteDpointListToXML(w, Me.Points)
+            XmlStore.WriteDpointListToXML(w, Me.Points, "PTS")
             w.WriteEndElement()
         End Sub
         Public Sub ReadFromXML(ByRef x As System.Xml.XmlNodeList)
