@@ -519,49 +519,15 @@ Partial Module SoilSpringSetup
     End Sub
 
     ''' <summary>
-    ''' The force of the spring pressures R of stage iMat between node iTop and node iBot: each
-    ''' element adds the mean of its B value at the top and A value at the bottom times its height.
-    ''' iPhase 0 or less takes the active side and above 0 the passive side, as MultiplyWallSpringR
-    ''' does.
-    ''' </summary>
-    Public Function Integrate_PressuresR(ByRef r As WallAnalysis.WallSolver, ByVal iMat As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal iPhase As Integer) As Double
-        Dim total As Double = 0.0
-        For i As Integer = iTop To iBot - 1
-            If iPhase <= 0 Then
-                total += 0.5 * (r.ActiveSpringsB(i).R(iMat) + r.ActiveSpringsA(i + 1).R(iMat)) * (r.RES.EL(i) - r.RES.EL(i + 1))
-            Else
-                total += 0.5 * (r.PassiveSpringsB(i).R(iMat) + r.PassiveSpringsA(i + 1).R(iMat)) * (r.RES.EL(i) - r.RES.EL(i + 1))
-            End If
-        Next
-        Return total
-    End Function
-
-    ''' <summary>
-    ''' The force of the spring pressures that Drive_KaMult scales, for side SoilSide between node
-    ''' iTop and node iBot; DrivingSide -1 takes the active springs and any other value the passive
-    ''' ones.
-    ''' </summary>
-    Public Function Integrate_ActivePressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer) As Double
-        Dim total As Double = 0.0
-        For i As Integer = iTop To iBot - 1
-            If DrivingSide = -1 Then
-                total += 0.5 * (BlockModel.ActiveSpringsB(i).Pressure(SoilSide) + BlockModel.ActiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
-            Else
-                total += 0.5 * (BlockModel.PassiveSpringsB(i).Pressure(SoilSide) + BlockModel.PassiveSpringsA(i + 1).Pressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
-            End If
-        Next
-        Return total
-    End Function
-
-    ''' <summary>
     ''' The force of the Rankine active (Ka) pressures of side SoilSide between node iTop and node
-    ''' iBot, summed as Integrate_ActivePressures sums the pressures in use, so that the two give the
-    ''' ratio of the applied to the Rankine active thrust.
+    ''' iBot, summed over the elements as the wall solver's thrusts are, so that with
+    ''' Integrate_ActivePressures it gives the ratio of the applied to the Rankine active thrust;
+    ''' DrivingSide 1 or less takes the active springs, a greater value the passive ones.
     ''' </summary>
     Public Function IntegrateCalculate_ActiveRankinePressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer) As Double
         Dim total As Double = 0.0
         For i As Integer = iTop To iBot - 1
-            If DrivingSide = -1 Then
+            If DrivingSide <= 1 Then
                 total += 0.5 * (BlockModel.ActiveSpringsB(i).KaPressure(SoilSide) + BlockModel.ActiveSpringsA(i + 1).KaPressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
             Else
                 total += 0.5 * (BlockModel.PassiveSpringsB(i).KaPressure(SoilSide) + BlockModel.PassiveSpringsA(i + 1).KaPressure(SoilSide)) * (BlockModel.RES.EL(i) - BlockModel.RES.EL(i + 1))
@@ -575,14 +541,14 @@ Partial Module SoilSpringSetup
     ''' The force of the clay pressure that the m factor of the clay (mClay) gives back to the
     ''' pressures of side SoilSide between node iTop and node iBot: of the 2c that cohesion takes off
     ''' a Rankine active pressure, the share (1 - mClay) stays on the wall, so that mClay = 1 adds
-    ''' nothing. Summed as Integrate_ActivePressures sums; DrivingSide -1 takes the active springs
-    ''' and any other value the passive ones.
+    ''' nothing. Summed over the elements as the wall solver's thrusts are; DrivingSide 1 or less takes
+    ''' the active springs and a greater value the passive ones, as Integrate_ActivePressures does.
     ''' </summary>
     Public Function Integrate_mClayPressures(ByRef BlockModel As WallAnalysis.WallSolver, ByVal SoilSide As Integer, ByVal iTop As Integer, ByVal iBot As Integer, ByVal DrivingSide As Integer, ByVal mClay As Double) As Double
         Dim total As Double = 0.0
         Dim cTop, cBot As Double
         For i As Integer = iTop To iBot - 1
-            If DrivingSide = -1 Then
+            If DrivingSide <= 1 Then
                 cTop = BlockModel.ActiveSpringsB(i).c(SoilSide)
                 cBot = BlockModel.ActiveSpringsA(i + 1).c(SoilSide)
             Else
