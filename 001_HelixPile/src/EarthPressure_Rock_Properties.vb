@@ -146,7 +146,7 @@ Partial Friend Module EarthPressure
 
         Public Shared Function EstimateRockParameters(ByVal RockTypeCode As Integer,
                        ByVal RockStrengthType As Integer,
-                       ByRef Units As ProjectInfo2,
+                       ByRef Units As ProjectInfoHelper.ProjectInfo2,
                        Optional ByVal RockStrengthModel As Integer = 0) As SoilLayer2
 
             Dim EstimatedRockParameters As New SoilLayer2(True) With {

@@ -38,7 +38,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ResultsTab = MyTabPage
             FRM_planview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -58,7 +58,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ResultsTab = MyTabPage
             FRM_planview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -186,7 +186,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ResultsTab = MyTabPage
             FRM_3dview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -203,7 +203,7 @@ Partial Public Class FRM_Main
         Try
             Dim DesignSelectionKey = SelectedLoadCase
             DesignSelectionKey = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DesignSelectionKey)
-            MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).UseDefaultPileAnalysisProfiles = UsePileAnalysisProfilesCheck.Checked
+            MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).UseDeepFoundation = UsePileAnalysisProfilesCheck.Checked
             MOD_DesignSection.ExamineAllLinks(DesignSelectionKey, MOD_3D_Project.Project3D.DesignSections)
         Catch ex As Exception
         End Try
@@ -215,7 +215,7 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
             Dim ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
-            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim theselect = HelicalDisturbanceComboBox.SelectedIndex - 1
             If Not MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).StructuralProperties.NSD_type = theselect Then
                 Dim i0 As Integer = l
@@ -249,7 +249,7 @@ Partial Public Class FRM_Main
             ReportModule.SelectConfigTextByIndex(ls)
             ls = 2258
             ReportModule.SelectConfigTextByIndex(ls)
-            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             ds = SelectedLoadCase
             ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_Use = EquipmentCheck.Checked
@@ -267,7 +267,7 @@ Partial Public Class FRM_Main
         Try
             ds = SelectedLoadCase
             ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
-            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ax = Convert.ToDouble(AxNumericUpDown.Value)
         Catch ex As Exception
         End Try
@@ -293,7 +293,7 @@ Partial Public Class FRM_Main
         Try
             ds = SelectedLoadCase
             ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
-            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ay = Convert.ToDouble(AyNumericUpDown.Value)
         Catch ex As Exception
         End Try
@@ -321,7 +321,7 @@ Partial Public Class FRM_Main
         Try
             ds = SelectedLoadCase
             ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
-            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_az = Convert.ToDouble(AzNumericUpDown.Value)
         Catch ex As Exception
         End Try

@@ -152,7 +152,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 0
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -171,7 +171,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 1
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -189,7 +189,7 @@ RefreshOnly:
         Try
             index = SelectedLoadCase
             index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
-            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 3
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
@@ -274,7 +274,7 @@ RefreshOnly:
             SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
 
-            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(ik), MOD_3D_Project.Project3D.DesignSections(ik).Stages(MOD_3D_Project.Project3D.DesignSections(ik).StageCur))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(ik), MOD_3D_Project.Project3D.DesignSections(ik).Stages(MOD_3D_Project.Project3D.DesignSections(ik).CurrentStage))
 
         Catch ex As Exception
 
@@ -312,7 +312,7 @@ RefreshOnly:
 
                 DesignSectionTabs.TabPages.Add(newTabPage)
                 DesignSectionTabs.SelectTab(newTabPage)
-                MOD_3D_Project.Project3D.DesignSections(d2).BaseTab = newTabPage
+                MOD_3D_Project.Project3D.DesignSections(d2).ResultsTab = newTabPage
 
                 tabFormHash.Add(newTabPage, fm)
             End If
@@ -334,7 +334,7 @@ RefreshOnly:
 
             Call SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
-            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(d2), MOD_3D_Project.Project3D.DesignSections(d2).Stages(MOD_3D_Project.Project3D.DesignSections(d2).StageCur))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(d2), MOD_3D_Project.Project3D.DesignSections(d2).Stages(MOD_3D_Project.Project3D.DesignSections(d2).CurrentStage))
 
         Catch ex As Exception
 

@@ -18,7 +18,7 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Integer
 
-            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Y = X
 
@@ -71,7 +71,7 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Double
 
-            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Y = X
             ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).HelicalSettings.CPT_fs_PercentToUpper
 
@@ -121,7 +121,7 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Boolean
 
-            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Y = X
 
@@ -177,7 +177,7 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Boolean
 
-            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).StageCur
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Y = X
 

@@ -20,7 +20,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' This call is required by the designer.
         InitializeComponent()
         Dim ID As Integer = UnitConversions.SelectedLoadCase
-        Dim ds() As MOD_DesignSection.DesignSection = CountryLookup.DesignSections()
+        Dim ds() As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))
@@ -40,7 +40,7 @@ Public Class FRM_OptimizeSlabsSelect
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Dim ID As Integer = UnitConversions.SelectedLoadCase
-        Dim ds() As MOD_DesignSection.DesignSection = CountryLookup.DesignSections()
+        Dim ds() As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))

@@ -13,7 +13,7 @@ Public Class FRM_SPT_BearingAnalysisOptions
 
         If GetValues Then
             GetFrm(SptAnalysis.Analysis)
-            Dim DesignSections As MOD_DesignSection.DesignSection() = CountryLookup.DesignSections
+            Dim DesignSections As SummaryTableBuilder.DesignSection() = CountryLookup.DesignSections
             MOD_DesignSection.ResetALLDesignSections(DesignSections)
         End If
 

@@ -12,7 +12,7 @@ Partial Public Class FormMainNew
         Dim mySectionParent As Integer  'needed because no Support exist on this Settlement Section
         Dim DSFpendingID As Integer  'CutSection Pending Footing Index
         DSFpendingID = nSectionCur
-        myStage = MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur
+        myStage = MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage
         mySectionParent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DSFpendingID)
         If mySectionParent < 0 Then
             mySectionParent = nSectionCur
@@ -28,7 +28,7 @@ Partial Public Class FormMainNew
         Else '---------------detect if mouse pointer is over a support
             If MOD_3D_Project.Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 0 Then
                 If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage).IsCalculated Then
-                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GlobalXY, MouseX, MouseY)
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GroundProfile, MouseX, MouseY)
                     If si >= 0 Then
                         HasToolTip = 1
                         strToolTipAxialCapacity = "Boring no: " & si & ControlChars.NewLine & strToolTipAxialCapacity
@@ -53,7 +53,7 @@ Partial Public Class FormMainNew
                     End If
                 Else
                     '---------------detect if mouse pointer is over a support
-                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GlobalXY, MouseX, MouseY)
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).GroundProfile, MouseX, MouseY)
                     If HelicalPending And HelicalEnabled Then
                         Dim frm As New FRM_HelicalPileSupport(si, myStage, nSectionCur, showStagedFooting)
                         HelicalPending = False
@@ -98,7 +98,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupportItem.Click
         '---------------------------------------------cSupport, activate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -112,7 +112,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupportItem.Click
         '---------------------------------------------cSupport, deactivate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -123,7 +123,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStageItem.Click
         '---------------------------------------------cSupport, activate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -134,7 +134,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -146,7 +146,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStageItem.Click
         '---------------------------------------------cSupport, activate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -157,7 +157,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -168,7 +168,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateAllStagesItem.Click
         '---------------------------------------------cSupport, Activate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
             MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -181,7 +181,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateAllStagesItem.Click
         '--------------------------------------------cSupport, Deactivate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
             MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -196,7 +196,7 @@ Partial Public Class FormMainNew
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Dim showStagedFooting As Boolean
         Try
-            Dim frm As New FRM_HelicalPileSupport(SelectedSupportIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, nSectionCur, showStagedFooting)
+            Dim frm As New FRM_HelicalPileSupport(SelectedSupportIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, nSectionCur, showStagedFooting)
         Catch ex As System.Exception
             MsgBox(ex.ToString, , "Mouse Move Error")
         End Try
@@ -231,7 +231,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------activate a surcharge
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -244,7 +244,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------deactivate a surcharge
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -257,7 +257,7 @@ Partial Public Class FormMainNew
     '*******************************
     Private Sub SUR_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SurEditItem.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, oMySection)
+        Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, oMySection)
         b_EsistonoMenu = True
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
@@ -267,9 +267,9 @@ Partial Public Class FormMainNew
     'Menu Item Squares
     Private Sub SUR_FromActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFirstTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             Try
-                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
         End If
@@ -280,9 +280,9 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub SUR_FromDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSecondTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             Try
-                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+                MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
@@ -297,7 +297,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineThirdTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
@@ -308,7 +308,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFourthTarget.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
@@ -322,7 +322,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_AllActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFifthTarget.Click
         '--------------------------------------------surcharge, Activate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             Try
                 MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
@@ -336,7 +336,7 @@ Partial Public Class FormMainNew
     Private Sub SUR_AllDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSixthTarget.Click
         '---------------------------------------------surcharge, Deactivate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             Try
                 MOD_DesignSection.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
@@ -353,7 +353,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------activate a line load
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -366,7 +366,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------deactivate a line load
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur)
+            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
@@ -380,7 +380,7 @@ Partial Public Class FormMainNew
     '*******************************
     Private Sub LineL_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineEditItem.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        Dim frm As New FRM_EditLineLoad(Geometry, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, oMySection)
+        Dim frm As New FRM_EditLineLoad(Geometry, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, oMySection)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -388,9 +388,9 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub LineL_fromAct_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFromActItem.Click
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur >= 0 Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
             Try
-                SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur, MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages)
+                SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages)
             Catch ex As Exception
             End Try
         End If

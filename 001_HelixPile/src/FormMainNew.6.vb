@@ -23,7 +23,7 @@ Partial Public Class FormMainNew
         Dim MM As Double
         Dim dl As Double
         Dim a As Double
-        Dim ProjectCScurrentSection = MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur
+        Dim ProjectCScurrentSection = MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage
         Dim iDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, iDS)
         SummaryTableBuilder.PrimaryLabel = TextDecoder.Decode("", 63269)
         Dim relink As Boolean

@@ -46,7 +46,7 @@ Partial Class Form_pierComponentEdit
 
     Private Sub BTN_editCommonFoundation_Click(sender As Object, e As EventArgs) Handles BTN_editCommonFoundation.Click
         Dim frm As FootingDesignForm
-        frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).commonfoundation, MOD_3D_Project.Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, MOD_3D_Project.Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
+        frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).commonfoundation, MOD_3D_Project.Project3D.DesignSections(nDesignSection).Geometry.UnitSystem, MOD_3D_Project.Project3D.DesignSections(nDesignSection).CurrentStage, False, -1, -1, -1, nDesignSection)
 
     End Sub
 
@@ -102,7 +102,7 @@ Partial Class Form_pierComponentEdit
                 frm.ShowDialog()
             ElseIf e.ColumnIndex = 2 Then
                 Dim frm As FootingDesignForm
-                frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bentfoundations(e.RowIndex), MOD_3D_Project.Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, MOD_3D_Project.Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
+                frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bentfoundations(e.RowIndex), MOD_3D_Project.Project3D.DesignSections(nDesignSection).Geometry.UnitSystem, MOD_3D_Project.Project3D.DesignSections(nDesignSection).CurrentStage, False, -1, -1, -1, nDesignSection)
             End If
         End If
     End Sub

@@ -354,7 +354,7 @@ Partial Module MOD_Helical
                 Next
             End If
         End Sub
-        Public Function ReturnPYmultiliers(ByRef pst As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As LateralPYmult
+        Public Function ReturnPYmultiliers(ByRef pst As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As LateralPYmult
             ' Any error jumps to Whoa with no message. The unit multipliers set below are then
             ' what the caller gets, so a failed depth lookup behaves as no reduction.
             On Error GoTo Whoa

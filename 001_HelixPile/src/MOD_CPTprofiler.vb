@@ -39,7 +39,7 @@ Module MOD_CPTprofiler
         Public HsameLayer As Double
 
 #Region "set up cpt profile and change soil layering and soil properties based on analyzing cpt results"
-        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep)
             '
             Dim u As Integer = c.Count - 1
             Dim C1(u) As CPTprofilerList
@@ -238,7 +238,7 @@ Module MOD_CPTprofiler
                     ' set design section for new CPTs
                     MOD_DesignSection.ADD_DesignSection(DS, False)
                     ' The new section is read as the last element of DS after ADD_DesignSection.
-                    Dim ds1 As MOD_DesignSection.DesignSection
+                    Dim ds1 As SummaryTableBuilder.DesignSection
                     ds1 = DS(DS.GetUpperBound(0))
                     ds1.BoringIndex = oldC + 1 + i2 ' boring index
                     ds1.CPTindex = i2 ' cpt index

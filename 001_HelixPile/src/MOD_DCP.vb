@@ -260,7 +260,7 @@ Module MOD_DCP
             Return Array_FindMin(N10)
         End Function
         Public Function GetLowBearingPressure(ByRef MyN As Integer,
-                                               ByRef DS1 As MOD_DesignSection.DesignSection,
+                                               ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                ByRef ST As MOD_StageClass.Stage,
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of Soil),
@@ -361,7 +361,7 @@ Module MOD_DCP
         End Function
 
         Public Function GetAverageBearingPressure(ByRef MyN As Integer,
-                                               ByRef DS1 As MOD_DesignSection.DesignSection,
+                                               ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                ByRef ST As MOD_StageClass.Stage,
                                                ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of Soil),
@@ -460,7 +460,7 @@ Module MOD_DCP
                          ByRef Xo As Integer, ByRef Yo As Integer,
                          ByRef MyFontTitle As Font, ByRef MyFont As Font,
                          ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings,
-                         ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
+                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0, and the rest of the graph is skipped without notice.
             On Error GoTo L0
             Dim MYGRAPH As GraphDrawing2.GraphSettings

@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData,
                                                             ByRef MySoils As List(Of MODsoils.Soil),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
-                                                            ByRef DS As MOD_DesignSection.DesignSection,
+                                                            ByRef DS As SummaryTableBuilder.DesignSection,
                                                             ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance,
                                                             ByRef Soils As List(Of MODsoils.Soil),
                                                             ByRef P3 As MOD_3D_Project.Project3D_Deep)
@@ -42,7 +42,7 @@ Partial Module MOD_DeepCalculator
             ConvLD = Math.Pow(DS.ProjectInfo.ConvLD, 2)
 
             'get equivalent boring at first line
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, MySoils, P3)
             ' GenerateEquivalentBoringAtX rebuilds MyB at the wall's x, so the layer count must be
             ' read again after it. The value read at the start is overwritten.
             Nlayers = MyB.Nlayers
@@ -360,7 +360,7 @@ Partial Module MOD_DeepCalculator
             End Select
 
             '' Right side
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, MySoils, P3)
 
             ' MyB is rebuilt again before the right side, so Nlayers is read afresh.
             Nlayers = MyB.Nlayers
@@ -643,7 +643,7 @@ Partial Module MOD_DeepCalculator
                 ' and IsSubmerged below are written at that slot while Fr and c above went to slot
                 ' MyN. If reading the count throws, the error is swallowed and i keeps the value
                 ' MyN. An empty list makes i equal -1.
-                i = DS.Soil_Changes.Count - 1
+                i = DS.SoilChanges.Count - 1
 
             Catch ex As Exception
 

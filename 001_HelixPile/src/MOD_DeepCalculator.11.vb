@@ -196,7 +196,7 @@ Partial Module MOD_DeepCalculator
                                           0, 0, w.RES.x, w.RES.y, False, 0)
         End Function
 
-        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection)
             If F.UseSideWalls = False Then Exit Sub
             ' Stages are indexed 0 through GetNumberOfStages inclusive.
             For s As Integer = 0 To DS.GetNumberOfStages()
@@ -280,7 +280,7 @@ Partial Module MOD_DeepCalculator
             Return FindAnglefromX(xx, yy, xo, yo)
         End Function
 
-        Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As SummaryTableBuilder.DesignSection,
                                          ByRef F As MOD_Footings.Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of Soil),
@@ -303,7 +303,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
 
             Dim xx As Boolean = True
 
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -364,7 +364,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets standard spring properties once with the code from Return_TempUserCode(0), then
         ''' recomputes pressures for each stage.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
             Dim tempStages As New List(Of MOD_StageClass.Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
         ''' active, at-rest and passive stresses that read Sv, then seismic pressures. Soil-code
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are

@@ -192,7 +192,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing,
-                                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil),
+                                                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySoils As List(Of MODsoils.Soil),
                                                                      ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                                                      ByRef UserSoilCase1 As Integer, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                      ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double)
@@ -270,7 +270,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub Calculate_StripSurcharges(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage,
-                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
+                                                    ByRef DS As SummaryTableBuilder.DesignSection, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
                                                     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double,
                                                     AddFieldSurchargesAsVerticalToWallB As Boolean, IgnoreFieldSurcargesB As Boolean,

@@ -14,7 +14,7 @@ Imports HelixPile.MODgraphs
 Imports HelixPile.MOD_DesignSection
 Imports HelixPile.MOD_3D_Project
 Imports HelixPile.MOD_XmlResults
-Imports HelixPile.MOD_DesignSection.DesignSection
+Imports HelixPile.SummaryTableBuilder.DesignSection
 Imports System.Math
 Imports HelixPile.MOD_Logboek
 Imports HelixPile.MOD_CrossStructures
@@ -35,7 +35,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub Calculate_StripSurcharge(ByVal MyN As Integer,
                                                    ByRef MyW As WallResults,
                                                    ByRef MyST As MOD_StageClass.Stage,
-                                                   ByRef DS As MOD_DesignSection.DesignSection,
+                                                   ByRef DS As SummaryTableBuilder.DesignSection,
                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                    ByRef SoilCase1 As Integer,
                                                    ByRef EchoString As String,

@@ -27,7 +27,7 @@ Partial Module MOD_DeepCalculator
                                     ByRef v As Double,
                                     ByRef ST As MOD_StageClass.Stage,
                                     ByRef MyW As MOD_WallResults.WallResults,
-                                    ByRef DS As MOD_DesignSection.DesignSection,
+                                    ByRef DS As SummaryTableBuilder.DesignSection,
                                     ByRef qPermCalculated As Double,
                                     ByRef IncludeFieldSurchargesB As Boolean,
                                     ByRef sc As SoilCodeDefaults.SoilCodeCase,

@@ -372,7 +372,7 @@ EndSub:
 
         '''<summary>Calculate vertical stress produced by all line loads</summary>
         Public Shared Function Calculate_SZ_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
-                                ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+                                ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection,
                                 ByRef qPermCalc As Double, ByRef s As SoilCodeCase) As Double
 
             Dim f As Integer
@@ -412,7 +412,7 @@ EndSub:
 
         Public Shared Function Calculate_SH_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
                         ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
-                        ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnoreSide As Integer, ByRef S As SoilCodeCase, ByRef mElastic As Double,
+                        ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnoreSide As Integer, ByRef S As SoilCodeCase, ByRef mElastic As Double,
                         ByRef P3 As Project3D_Deep) As Double
 
             If L.Count = 0 Then Exit Function
@@ -525,7 +525,7 @@ EndSub:
         ''' <summary>
         ''' everything else is done in SurchargeApplyLateralFromVertical
         ''' </summary>
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of Soil), ByRef MyB As BoringHelpers.Boring,
@@ -556,7 +556,7 @@ EndSub:
 
         End Sub
 
-        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double)
 
             ' All four arrays use EL's upper bound, so their indices match the wall result levels.

@@ -23,7 +23,7 @@ Partial Module MOD_DeepCalculator
         ' ChApp = x in NormalX_ShearZ When thrust Applied on left side
         ' ChApp = x in NormalX_ShearZ When thrust Applied on right side
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
+                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
                                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
 
@@ -108,7 +108,7 @@ Partial Module MOD_DeepCalculator
 
         ' Apply stripSurcharges According to Vertical stress DISTRIBUTION
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
@@ -122,7 +122,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
@@ -152,7 +152,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef MyLF As Double)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
 
         ' Return SV on point and subm Xlim
         Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
-                                             ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
+                                             ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection,
                                              ByRef xLimL As Double, ByRef xLimR As Double,
                                              ByRef THETArad As Double, ByRef LF As Double) As Double
             Dim SVtoApply As Double
@@ -297,7 +297,7 @@ Partial Module MOD_DeepCalculator
         ' Integrates load on the nodes of Shell.LT.STRIP
         Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef z As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double,
-            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection) As Double
+            ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection) As Double
 
             Dim SV As Double
 
@@ -575,7 +575,7 @@ Partial Module MOD_DeepCalculator
         ' FOR BOTH STRIP AND DESIGN SECTION DISTRIBUTION. The Array is transferred to be used in SLOPE.LT.STAB.
 
         Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallResults,
-            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+            ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,

@@ -2,7 +2,7 @@ Partial Module MOD_DeepCalculator
 
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim i1, i2 As Integer
             Dim TTT As Double = THETAxRad1
@@ -123,7 +123,7 @@ Partial Module MOD_DeepCalculator
             SVI(i2) += q2
         End Sub
 
-        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
+        Public Shared Function IntegrateStripSurchargeDistributionOneDIR(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef EL() As Double, ByRef SVI() As Double, ByRef SVJ() As Double, ByRef MySide As Integer, ByRef LF As Double) As Double
             Dim xInt(1) As Double
             Dim zInt(1) As Double
             xInt(0) = S1.x(0)
@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.

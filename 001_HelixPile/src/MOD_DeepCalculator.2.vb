@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' levels on each face. Nodes below WallBottomActive get zero pressure, but their HTL/HTR
         ''' entries are not written and keep whatever they held before.
         ''' </summary>
-        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Hydrostatic(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             Dim Nstages As Integer = DS.GetNumberOfStages
             Dim S As Integer
             Dim convert As Double = 1000.0
@@ -654,7 +654,7 @@ Partial Module MOD_DeepCalculator
         ''' above the wall bottom, each face is replaced between its start node and the wall bottom
         ''' by a straight line to a common toe pressure.
         ''' </summary>
-        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
+        Public Shared Sub Water_Balanced1D(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyScratch As FileUtilities.LogFile)
             'find water level
             Dim x As Double
             Dim xr As Double

@@ -14,7 +14,7 @@ Partial Module MOD_DeepCalculator
         ''' factors first, then a load-combination override, otherwise selection by load position or
         ''' push direction, and finally optional division by StandardFactor.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As MOD_Surcharges.Surcharge, ByRef MyIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyST As MOD_StageClass.Stage,
     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String,
     ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder

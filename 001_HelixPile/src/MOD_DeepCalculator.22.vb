@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef x As Double, ByRef y As Double,
                                                           ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
-                                                          ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+                                                          ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
                                                           ByRef StandardFactor As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep)
             Dim TempFactor, TempSXfooting, tempSX As Double
@@ -44,7 +44,7 @@ Partial Module MOD_DeepCalculator
         ''' returns footing stress at X Y Z
         ''' </summary>
         Public Shared Sub Footing_Sx(ByRef F As MOD_Footings.Footing, ByVal MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
-                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep)
             Dim tempQ As Double = 0
             Dim L As Double
             Dim tempMyN As Integer

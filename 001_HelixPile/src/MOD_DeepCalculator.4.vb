@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills SvTR and SvR for stage MyN on the right wall side only, using the ground and
         ''' water elevations at XRight. Earlier values for this stage are overwritten.
         ''' </summary>
-        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             'this sbr should ONLY be used for right side sressures... water from right side
             'this initializes SvTR and SvR
             Dim Indx As Integer
@@ -176,7 +176,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Activate_Springs(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
             'called after all other springs are activated
 
             Dim I As Integer
@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then
@@ -300,8 +300,8 @@ Partial Module MOD_DeepCalculator
             SetUp_SoilSpringSoilTypes(MyW, MySoils, MyST.Count - 1)
             ' These must run after the base setup and the soil types call, since they replace
             ' values those set.
-            SetUp_SoilSpringStrengthsSPT_DS(MyW, DS.Soil_Equation, True, DS.ProjectInfo, DS, UserSoilCode1, SPT_Records)
-            SetUp_SoilSpringStrengthsCPT_DS(MyW, DS.Soil_Equation, False, DS.ProjectInfo, DS, UserSoilCode1, CPTlogs, MySoils, Borings)
+            SetUp_SoilSpringStrengthsSPT_DS(MyW, DS.Options, True, DS.ProjectInfo, DS, UserSoilCode1, SPT_Records)
+            SetUp_SoilSpringStrengthsCPT_DS(MyW, DS.Options, False, DS.ProjectInfo, DS, UserSoilCode1, CPTlogs, MySoils, Borings)
 
             If (OptCheckSuSVE_LEM = True) Then
                 'this next call updates su at every stage using sf ONLY when Usve = 1... however, most wall anbalysis users do not select this and instead, use st. not, sv! it makes a VERY huge change!
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
         ''' against the ground is redone only when CheckActivationsB is True, while submergence
         ''' is always redone.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE(ByVal MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths
@@ -420,7 +420,7 @@ Partial Module MOD_DeepCalculator
         ''' Works on a copy so the caller's boring keeps its layers. The equivalent boring is
         ''' built once from the first layer line at the wall x and used for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             'We are using dynamic layer creation here
             Dim myN As Integer
@@ -438,7 +438,7 @@ Partial Module MOD_DeepCalculator
             Dim IP As Integer
 
 
-            Dim MyLeftSurf As SurfaceLineModule.SurfaceLine = DS.LayerLines(0)
+            Dim MyLeftSurf As SurfaceLineModule.SurfaceLine = DS.SurfaceLines(0)
             MyLeftSurf.GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, myB, MySoils, P3)
             Nlayers = myB.Nlayers
 
@@ -522,7 +522,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds springs from a boring adjusted for the soil zones of each stage at the wall
         ''' x, then sets activation and submergence as in SetUp_SoilSpringStrengths_BASE.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetUp_SoilSpringStrengths_BASE_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             'we calculate p soil spring strength numbers with this sbr
             'called from SetUp_SoilSpringStrengths

@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
        ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
        ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
-      ByRef DS As MOD_DesignSection.DesignSection,
+      ByRef DS As SummaryTableBuilder.DesignSection,
       ByRef CheckActivationsB As Boolean,
        ByRef Windex As Integer,
         ByRef Soils As List(Of Soil),
@@ -49,7 +49,7 @@ Partial Module MOD_DeepCalculator
 
             Dim LL As SurfaceLine
 
-            LL = DS.LayerLines(0)
+            LL = DS.SurfaceLines(0)
             ' The equivalent boring is built from the first layer line only, at the wall x, and is
             ' reused for every stage.
             Call LL.GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, B_Equiv, MySoils, P3)
@@ -62,7 +62,7 @@ Partial Module MOD_DeepCalculator
                 Call SetLeftSideSprings(B, j, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
             Next j
 
-            LL = DS.LayerLines(0)
+            LL = DS.SurfaceLines(0)
             ' The boring is rebuilt from the first layer line before the right side pass, so that
             ' side starts from the same unzoned boring.
             Call LL.GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, B_Equiv, MySoils, P3)
@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean

@@ -5,7 +5,7 @@ Imports TriaxialDll.Soils_Engineering
 Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nLayers As Integer
             Dim KayRI As Integer
             Dim nn As Integer
@@ -347,7 +347,7 @@ Partial Module MOD_DeepCalculator
         ''' silently when the list is missing or empty, the index is negative, or no soil equations
         ''' are given.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of MOD_SPT.SPT_Record))
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As List(Of MOD_SPT.SPT_Record))
             If MySPT Is Nothing Then Exit Sub
             If MySPT.Count = 0 Then Exit Sub
             If DS.SPTindex < 0 Then Exit Sub
@@ -363,7 +363,7 @@ Partial Module MOD_DeepCalculator
         ''' UserSoilCode1. Otherwise each stage loads its own temporary code into basecode1, and
         ''' that one object is refilled for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As MOD_SPT.SPT_Record)
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MySPT As MOD_SPT.SPT_Record)
 
             Dim Ncodes As Integer
             Dim Nstages As Integer
@@ -390,7 +390,7 @@ Partial Module MOD_DeepCalculator
         ''' soil equations, or CPT_AnalysisMode is 0. The index is clamped and stored back on DS,
         ''' and the whole log list is passed on.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
 
             If MyCPT Is Nothing Then Exit Sub
             If DS.CPTindex < 0 Then Exit Sub
@@ -406,7 +406,7 @@ Partial Module MOD_DeepCalculator
         ''' picks between the shared user code and a per-stage temporary code in a single reused
         ''' object. Each stage also passes its own Stage object.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
             Dim Ncodes As Integer
             Dim Nstages As Integer
             Dim MyN1 As Integer

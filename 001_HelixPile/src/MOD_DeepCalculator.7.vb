@@ -72,7 +72,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
-        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection,
                                                        ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
                                                        ByRef Borings As List(Of BoringHelpers.Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
@@ -317,7 +317,7 @@ Partial Module MOD_DeepCalculator
 
 
         Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                             ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+                                                             ByRef MySoils As List(Of Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
 
@@ -345,7 +345,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean,
+                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
             Dim ns As Integer = MyST.Count - 1
@@ -363,7 +363,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                                      ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
+                                                                      ByRef MySoils As List(Of Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
             Dim T1 As Double
@@ -453,7 +453,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
         Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                                       ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+                                                                       ByRef MySoils As List(Of Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As Project3D_Deep)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
 
@@ -472,7 +472,7 @@ Partial Module MOD_DeepCalculator
             Dim ns As Integer = MyST.Count - 1
 
             'Generate boring at wall coordinate
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB, MySoils, P3)
 
             For I0 = 0 To ns
                 Setup_LeftSoilSpringsStandardOneStage(MyB, MyW, MySoils, I0, DS)
@@ -480,7 +480,7 @@ Partial Module MOD_DeepCalculator
 
             ' The boring is generated again so the right side starts from a freshly generated
             ' boring, just as the left side did.
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB, MySoils, P3)
 
             MyB.Nlayers() ' count the number of layerds '
             For I0 = 0 To ns

@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
         ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
         ''' every per-stage array on the springs must hold that many entries.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim Myi, Myj As Integer
 
@@ -36,7 +36,7 @@ Partial Module MOD_DeepCalculator
             Dim AmtWaterExc As Double
 
             Dim Bx = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
             For Myi = 0 To MyST.Count - 1
                 ' Each stage restarts from the unzoned boring Bx before its zones are applied.
                 ' This keeps zone changes for one stage out of the next.
@@ -45,7 +45,7 @@ Partial Module MOD_DeepCalculator
                 Call Setup_LeftSoilSpringsStandardOneStage(B, MyW, MySoils, Myi, DS)
             Next
 
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
             For Myi = 0 To MyST.Count - 1
                 Bx.CopyTo(B)
                 Call SoilModel.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
@@ -131,7 +131,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets left-side soil properties for stage MyN from boring MyB. Layers are indexed from 1,
         ''' and nodes run from 0 to MyW.Nd.
         ''' </summary>
-        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Myi As Integer
             Dim MyLayers As Integer = MyB.Nlayers
             Dim CLayer As Integer = 1
@@ -368,7 +368,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets right-side soil properties for stage MyN. The layer walks and the boundary rules
         ''' match the left side.
         ''' </summary>
-        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Myi As Integer
 
             Dim MyLayers As Integer = MyB.Nlayers
@@ -536,7 +536,7 @@ Partial Module MOD_DeepCalculator
         ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
         ''' standard mode does not use it.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then

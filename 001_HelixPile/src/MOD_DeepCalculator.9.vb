@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
                                             ByRef MyST As MOD_StageClass.Stage,
                                             ByRef MyGWT As MODwater.GroundWaterStageData,
                                             ByRef MySoils As List(Of MODsoils.Soil),
-                                            ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
+                                            ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
 
             Dim n, nsoils, J As Integer
             nsoils = MyB.Nlayers
@@ -408,7 +408,7 @@ Partial Module MOD_DeepCalculator
                 ' Up to here n equals the stage index MyN. From this line on, the active and
                 ' submerged flags are written at the last Soil_Changes index instead. If reading
                 ' Soil_Changes throws, n stays MyN. An empty list gives n = -1.
-                n = DS.Soil_Changes.Count - 1
+                n = DS.SoilChanges.Count - 1
             Catch ex As Exception
 
             End Try

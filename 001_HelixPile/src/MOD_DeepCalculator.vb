@@ -48,7 +48,7 @@ Partial Module MOD_DeepCalculator
     End Sub
     Partial Public Class DeepCalculatorSimple
         Public Shared OptionIgnoreParatieCommentsB As Boolean = True
-        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As SummaryTableBuilder.DesignSection, ByRef F As MOD_Footings.Footing, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim myStages As Integer = DS.GetNumberOfStages()
             ' Side walls are generated and given elevations only when UseSideWalls is set.
             ' Otherwise F is left as is.
@@ -68,7 +68,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUpSideWallElevations(ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
+        Public Shared Sub SetUpSideWallElevations(ByRef MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
             Dim myStages As Integer = DS.GetNumberOfStages()
             '
             Dim ELsurface As Double
@@ -315,7 +315,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="P3">3D projects</param>
         Public Shared Sub CalculateLEM_WaterPressuresAndVerticalStresses(ByRef MyN As Integer,
                                                                         ByRef MyW As MOD_WallResults.WallResults,
-                                                                            ByRef DS As MOD_DesignSection.DesignSection,
+                                                                            ByRef DS As SummaryTableBuilder.DesignSection,
                                                                             ByRef MyST As MOD_StageClass.Stage,
                                                                             ByRef MyGWT As MODwater.GroundWater,
                                                                             ByRef MyB As BoringHelpers.Boring,
@@ -342,17 +342,17 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                                   ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
+                                                   ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
                                                     ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             Dim MyMsg As String
-            With DS.GlobalXY
+            With DS.GroundProfile
                 ' Flow, FShyd = -1 and FShydIsCalculated are reset before the mode branch. A mode
                 ' that does not compute them therefore leaves these values, not those of an
                 ' earlier stage.
                 MyST.QwaterFlow = 0
-                Dim UnitMode As Integer = DS.MyInfo.UnitSystem
+                Dim UnitMode As Integer = DS.Geometry.UnitSystem
                 .Xmax = MyI.Right
                 .Xmin = MyI.Left
                 .Ymax = MyI.Top
@@ -395,8 +395,8 @@ Partial Module MOD_DeepCalculator
                                 x2 = MyW.RES.x + MyW.RES.W
                             End If
                             '
-                            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyBoring, MySoils, P3)
-                            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, x2, DS, MyBoring_rm, MySoils, P3)
+                            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyBoring, MySoils, P3)
+                            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(0, x2, DS, MyBoring_rm, MySoils, P3)
                             '
                             If DS.SoilZones.Count > 0 Then
                                 SoilModel.SoilZone.AdjustBoringForZones(MyBoring, n, MyW.RES.x, MySoils, DS.SoilZones)

@@ -45,7 +45,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         ''' Writes the tidal flag to the parent section and to every section whose LinkIndex equals
         ''' DSindex, then resets each section it changed.
         ''' </summary>
-        Public Sub ApplyWaterTidalConditions(ByRef DS As MOD_DesignSection.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
+        Public Sub ApplyWaterTidalConditions(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
                                          ByRef iST As Integer, OptAskApplyToAllStages As Boolean)
 
 
@@ -84,7 +84,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         ''' <summary>
         ''' Inclusive range. If MyN1 &gt; MyN2 nothing is written, and Stages must hold index MyN2.
         ''' </summary>
-        Public Sub ApplyWaterTidalConditions(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyChoice As Boolean,
+        Public Sub ApplyWaterTidalConditions(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyChoice As Boolean,
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
@@ -97,7 +97,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         ''' <summary>
         ''' Same flow as the tidal version, for the wave flag.
         ''' </summary>
-        Public Sub ApplyWaveFloodingConditions(ByRef DS As MOD_DesignSection.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
+        Public Sub ApplyWaveFloodingConditions(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
                                          ByRef iST As Integer, OptAskApplyToAllStages As Boolean)
 
             Dim iST1 As Integer = iST
@@ -127,7 +127,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
         End Sub
 
-        Public Sub ApplyWaveFloodingConditions(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyChoice As Boolean,
+        Public Sub ApplyWaveFloodingConditions(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyChoice As Boolean,
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
@@ -139,7 +139,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         ''' <summary>
         ''' Same flow as the tidal version, for the flow flag.
         ''' </summary>
-        Public Sub ApplyFlowFloodingConditions(ByRef DS As MOD_DesignSection.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
+        Public Sub ApplyFlowFloodingConditions(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef DSindex As Integer, ByRef MyChoice As Boolean,
                                          ByRef iST As Integer, OptAskApplyToAllStages As Boolean)
 
 
@@ -171,7 +171,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
         End Sub
 
-        Public Sub ApplyFlowFloodingConditions(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyChoice As Boolean,
+        Public Sub ApplyFlowFloodingConditions(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyChoice As Boolean,
                                         ByRef MyN1 As Integer, ByRef MyN2 As Integer)
 
             For i As Integer = MyN1 To MyN2
@@ -184,7 +184,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
 #Region "Surface Surcharges"
 
-        Public Sub AddNewSurfaceSurchargeWithForm(ByRef DS As MOD_DesignSection.DesignSection(), DS_Index As Integer,
+        Public Sub AddNewSurfaceSurchargeWithForm(ByRef DS As SummaryTableBuilder.DesignSection(), DS_Index As Integer,
                                                 MyX1 As Double, MyY1 As Double, MyX2 As Double, MyY2 As Double,
                                                 MyQz As Double, MyQx As Double, ByRef StageCur As Integer,
                                                 Optional LaunchForm As Boolean = False)
@@ -202,7 +202,7 @@ Public DeepCommandCenter As New DeepCommandCenters
         ''' <summary> Add a new Surface Surcharge to the List. </summary>
         Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge),
                                MyX1 As Double, MyY1 As Double, MyX2 As Double, MyY2 As Double,
-                               MyQz As Double, MyQx As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef StageCur As Integer)
+                               MyQz As Double, MyQx As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef StageCur As Integer)
 
 
             ' The stage count is refreshed first because it sizes the per-stage load arrays below.

@@ -8,7 +8,7 @@ Partial Module MOD_DesignSection
     ''' step that throws is simply left out and the rest still draws. Later steps paint over earlier
     ''' ones, so the order of the blocks sets what lies on top.
     ''' </summary>
-    Public Sub UpdateExcavationStages(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
+    Public Sub UpdateExcavationStages(ByRef DS As SummaryTableBuilder.DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
 
         Dim Project = MOD_3D_Project.Project3D
 
@@ -22,7 +22,7 @@ Partial Module MOD_DesignSection
         Dim LoadScale_Base As Double = 20
         Dim LoadScale As Double = 20
 
-        If DS.MyInfo.UnitSystem >= 2 Then
+        If DS.Geometry.UnitSystem >= 2 Then
             LoadScale_Base /= 40
         End If
 
@@ -184,10 +184,10 @@ Partial Module MOD_DesignSection
         End If
 
 
-        MyG.Xmax = DS.MyInfo.Right
-        MyG.Xmin = DS.MyInfo.Left
-        MyG.Ymax = DS.MyInfo.Top
-        MyG.Ymin = DS.MyInfo.Bottom
+        MyG.Xmax = DS.Geometry.Right
+        MyG.Xmin = DS.Geometry.Left
+        MyG.Ymax = DS.Geometry.Top
+        MyG.Ymin = DS.Geometry.Bottom
 
         If ShowInfoOnSideB = False And Show_AssumptionsInBottomB Then SectionGraphHeight += -20
 
@@ -229,14 +229,14 @@ Partial Module MOD_DesignSection
                     If Not (DS.Stages(MyN).IsCalculated And Show_ToeFS = True) Then
                         Dim SS As SurfaceLine
 
-                        SS = DS.LayerLines(0)
+                        SS = DS.SurfaceLines(0)
 
                         SS.DrawSoilPropertyTable(g, DS, MyN, Xo + 40, Zo + 30, DS.ProjectInfo, MyG, SmallFont, Color.White, Project.Soils)
                     End If
                 End If
 
             Else
-                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
+                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.Geometry, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
 
             End If
         Catch ex As Exception
@@ -245,7 +245,7 @@ Partial Module MOD_DesignSection
 
         If DS.UseCustomLineMode = False Then
             Try
-                DrawLayers(g, MyWidth, MyHeight, DS.Stages(MyN), MyG, DS.MyInfo, Xo, Zo, DS.BoringIndex, ShowBoringTransparentB, ShowBoringIndex, DS.UseRightWall, DS.ProjectInfo.Bottom, Project)
+                DrawLayers(g, MyWidth, MyHeight, DS.Stages(MyN), MyG, DS.Geometry, Xo, Zo, DS.BoringIndex, ShowBoringTransparentB, ShowBoringIndex, DS.UseRightWall, DS.ProjectInfo.Bottom, Project)
             Catch ex As Exception
 
             End Try
@@ -255,7 +255,7 @@ Partial Module MOD_DesignSection
 
         Try
             If DS.UseCustomLineMode Then
-                DrawCustomSoilLayers(g, MyG, DS.StageCur, DS, Xo, Zo, ShowBoringTransparentB, ShowBoringIndex)
+                DrawCustomSoilLayers(g, MyG, DS.CurrentStage, DS, Xo, Zo, ShowBoringTransparentB, ShowBoringIndex)
                 DrawCustomLayerLines(g, DS, MyG, Xo, Zo, MyFontSmall)
             End If
 
@@ -268,7 +268,7 @@ Partial Module MOD_DesignSection
             ' Borings are drawn again after layers and pore pressure lines so they end up on top
             ' of them.
             If Not (ShowBoringOnSide And DS.UseCustomLineMode) Then
-                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
+                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.Geometry, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
             End If
 
         Catch ex As Exception
@@ -291,18 +291,18 @@ Partial Module MOD_DesignSection
                 ' The CPT graphs step 65 px apart. With the 60 px shift, SBTN sits at 60, then qt
                 ' at 125, fs at 190 and u2 at 255. Every CPT graph reads EL(1) of boring
                 ' DS.BoringIndex.
-                If Show_CPT_SBTN Then Project.CPTlogs(DS.CPTindex).DrawSBTNgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                If Show_CPT_SBTN Then Project.CPTlogs(DS.CPTindex).DrawSBTNgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 If DrawMyResults(45) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_qtgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_qtgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(46) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_fsgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_fsgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(47) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_u2graph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CPTlogs(DS.CPTindex).Draw_u2graph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
 
             End If
@@ -347,12 +347,12 @@ Partial Module MOD_DesignSection
                         End If
 
 
-                        Project.SPT_Records(DS.SPTindex).DrawSPTgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
+                        Project.SPT_Records(DS.SPTindex).DrawSPTgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
 
                         If Project.SPT_Records(DS.SPTindex).MaxRQD > 0 Then
                             ' The RQD graph appears only when the record holds RQD and sits 50 px
                             ' right of the SPT graph.
-                            Project.SPT_Records(DS.SPTindex).DrawRQDgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
+                            Project.SPT_Records(DS.SPTindex).DrawRQDgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
                         End If
 
                     End If
@@ -395,7 +395,7 @@ Partial Module MOD_DesignSection
                         End If
 
 
-                        Project.DCP_Records(DS.DCP_Index).DrawDCPgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
+                        Project.DCP_Records(DS.DCP_Index).DrawDCPgraph(g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
 
 
                     End If
@@ -410,7 +410,7 @@ Partial Module MOD_DesignSection
         End Try
 
         Try
-            DrawStageSurface(g, Xo, Zo, DS.Stages(MyN), DS.MyInfo, MyG, DS, SmallFont)
+            DrawStageSurface(g, Xo, Zo, DS.Stages(MyN), DS.Geometry, MyG, DS, SmallFont)
         Catch ex As Exception
 
         End Try
@@ -420,7 +420,7 @@ Partial Module MOD_DesignSection
             ' stage.
             If DS.Stages(MyN).FlowNetIsCalculated And MyDrawMyResults(14) Then  'Draw Seepage
                 Try
-                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).Pwp, MyG, DS.MyInfo, Xo, Zo)
+                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).Pwp, MyG, DS.Geometry, Xo, Zo)
                 Catch ex As Exception
 
                 End Try
@@ -428,19 +428,19 @@ Partial Module MOD_DesignSection
         End If
 
         Try
-            MODwater.DrawGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.MyInfo, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
+            MODwater.DrawGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.Geometry, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
         Catch ex As Exception
 
         End Try
 
         Try
-            DrawSurcharges(g, DS.Surcharges, DS.Stages, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale_Base, DS, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
+            DrawSurcharges(g, DS.Surcharges, DS.Stages, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale_Base, DS, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
         Catch ex As Exception
 
         End Try
 
         Try
-            DrawLineLoads(g, DS.LineLoads, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
+            DrawLineLoads(g, DS.LineLoads, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale, ShowBoringTransparentB, LoadTransparencyIndex, MediumFont)
         Catch ex As Exception
 
         End Try
@@ -474,9 +474,9 @@ Partial Module MOD_DesignSection
             End If
             ' Mode 0 draws single pile supports; any other mode draws pile caps.
             If DS.DeepFNDanalysisMode = 0 Then
-                DrawPileSupports(g, DS.Supports, MyG, DS.MyInfo, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS)
+                DrawPileSupports(g, DS.Supports, MyG, DS.Geometry, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS)
             Else
-                DrawPileCaps(g, DS.Footings, MyG, DS.MyInfo, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS, ConsiderYlims, Y3Dmin_Local, Y3Dmax_Local)
+                DrawPileCaps(g, DS.Footings, MyG, DS.Geometry, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS, ConsiderYlims, Y3Dmin_Local, Y3Dmax_Local)
             End If
 
         Catch ex As Exception
@@ -490,9 +490,9 @@ Partial Module MOD_DesignSection
                     ' Each support's arrows may be reversed to follow its own controlling or
                     ' tension result.
                     Dim ReverseIt As Boolean = S.MyLoads.DetermineLoadDirection(MyN, DS, S.MyRes, Show_ResultControling, Show_ResultTension)
-                    S.MyLoads.Draw(g, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide, OptShowY)
-                    S.myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, DS.MyInfo, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide)
-                    S.MyLoads.DrawMoment(g, MyN, MyG.XScale, MyG.YScale, Xo, Zo, DS.MyInfo, LoadScale, SmallFont)
+                    S.MyLoads.Draw(g, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide, OptShowY)
+                    S.myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, DS.Geometry, LoadScale, False, LoadTransparencyIndex, MediumFont, S.MyPile, ReverseIt, LoadTextOnRightSide)
+                    S.MyLoads.DrawMoment(g, MyN, MyG.XScale, MyG.YScale, Xo, Zo, DS.Geometry, LoadScale, SmallFont)
                 Next
             End If
 
@@ -521,7 +521,7 @@ Partial Module MOD_DesignSection
                         ' is drawn.
                         PlanGraph_Ycnt = 60
 
-                        DS.Supports(0).DrawDepthCapGraph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
+                        DS.Supports(0).DrawDepthCapGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
                     End If
                 End If
 
@@ -537,7 +537,7 @@ Partial Module MOD_DesignSection
 
                             ' The torque graph sits GraphSpacing to the right of the depth graph
                             ' position.
-                            DS.Supports(0).MyRes.DrawTorqueGraph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Supports(0))
+                            DS.Supports(0).MyRes.DrawTorqueGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Supports(0))
 
                         End If
                     End If
@@ -553,7 +553,7 @@ Partial Module MOD_DesignSection
                 If MyDrawMyResults(24) And DS.IsCalculated Then
                     If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis Then
 
-                        DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
+                        DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
 
                     End If
                 End If
@@ -576,7 +576,7 @@ Partial Module MOD_DesignSection
                         If Show_Ratio_Moment Then LoadNote = "RAT(Mom.)"
                         If Show_Ratio_Shear Then LoadNote = "RAT(Shear)"
 
-                        MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, Text_Location.X, Text_Location.Y, 15, 130, DS.STRmax, LoadNote, 8, SmallFont)
+                        MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, Text_Location.X, Text_Location.Y, 15, 130, DS.MaxDemand, LoadNote, 8, SmallFont)
 
                         ' ShowLineOnRightSide is never set True in this method, so legends always
                         ' step along X by LegendWidth.
@@ -626,7 +626,7 @@ Partial Module MOD_DesignSection
                         Try
 
                             If DS.Stages(MyN).EQ_Use Then
-                                Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GlobalXY, Xo, Zo - 60, Xo + MyWidth, MediumFont)
+                                Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GroundProfile, Xo, Zo - 60, Xo + MyWidth, MediumFont)
                             End If
                         Catch ex As Exception
 
@@ -710,7 +710,7 @@ Partial Module MOD_DesignSection
                         WWW = MyWidth - MyG.XScale * (MyG.Xmax - MyG.Xmin) - Xo
                     End If
 
-                    DrawDesignSectionResultLegend(g, DS.GlobalXY, Zo, Zo + 30, MyWidth, DrawMyResults, DrawResultsSettings, True, SmallFont, MakeExcavateTable, WWW, DS)
+                    DrawDesignSectionResultLegend(g, DS.GroundProfile, Zo, Zo + 30, MyWidth, DrawMyResults, DrawResultsSettings, True, SmallFont, MakeExcavateTable, WWW, DS)
 
                 End If
             End If
@@ -731,12 +731,12 @@ Partial Module MOD_DesignSection
                                 Case Is = 0
                                     Xo_Local = Xo + 10
                                 Case Is = 1
-                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.XScale - 10)
+                                    Xo_Local = CInt(Xo + (DS.Geometry.Right - DS.Geometry.Left) * MyG.XScale - 10)
                                 Case Is = 2
-                                    Xo_Local = CInt(Xo + (DS.MyInfo.Right - DS.MyInfo.Left) * MyG.XScale - 10)
-                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
+                                    Xo_Local = CInt(Xo + (DS.Geometry.Right - DS.Geometry.Left) * MyG.XScale - 10)
+                                    Zo_Local = CInt(Zo + (DS.Geometry.Top - DS.Geometry.Bottom) * MyG.YScale - 10)
                                 Case Is = 3
-                                    Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
+                                    Zo_Local = CInt(Zo + (DS.Geometry.Top - DS.Geometry.Bottom) * MyG.YScale - 10)
                             End Select
                             SurfaceLineModule.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
                         End If
@@ -776,14 +776,14 @@ Partial Module MOD_DesignSection
             ' The excavation outline is previewed at the clicked point only while a click is
             ' pending. The backfill preview below draws the same outline.
             If PushExcavate And ClickXY > 0 And UseClickedXY Then
-                DrawExcavate(g, ClickedX, ClickedY, MyN, Xo, Zo, MyG, DS.MyInfo, DS, Color.Black)
+                DrawExcavate(g, ClickedX, ClickedY, MyN, Xo, Zo, MyG, DS.Geometry, DS, Color.Black)
             End If
         Catch ex As Exception
 
         End Try
         Try
             If PushBackfill And ClickXY > 0 And UseClickedXY Then
-                DrawExcavate(g, ClickedX, ClickedY, MyN, Xo, Zo, MyG, DS.MyInfo, DS, Color.Black)
+                DrawExcavate(g, ClickedX, ClickedY, MyN, Xo, Zo, MyG, DS.Geometry, DS, Color.Black)
             End If
         Catch ex As Exception
 

@@ -13,7 +13,7 @@ Partial Module MOD_DesignSection
     'Draws A Typical Stage of the Excavation
     Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As MOD_StageClass.Stage,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Zo As Integer,
-                                ByRef MyWidth As Integer, ByRef MyHeight As Integer, Show_Env As Boolean, Fill_Env As Boolean, ByRef DS As DesignSection,
+                                ByRef MyWidth As Integer, ByRef MyHeight As Integer, Show_Env As Boolean, Fill_Env As Boolean, ByRef DS As SummaryTableBuilder.DesignSection,
                                 ByRef Show_InfoOnSideB As Boolean, ByVal Show_AssumtionsInBottomB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean)
 
 
@@ -47,25 +47,25 @@ Partial Module MOD_DesignSection
 
     Sub DrawStageSurface(ByRef g As Graphics, ByVal MyXo As Integer, ByVal MyZo As Integer,
                          ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                         ByRef MyG As GraphDrawing2.GraphSettings, ByRef DS As DesignSection, ByRef MyFont As Font)
+                         ByRef MyG As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
 
         Dim npL As Integer
         ' ''''''''''' Draw Surface Curves
         If Show_XY = True Then
-            DS.SurfaceSettings(0).ShowDataLabels = True
-            DS.SurfaceSettings(0).ShowCaption = True
+            DS.SoilLayers(0).ShowDataLabels = True
+            DS.SoilLayers(0).ShowCaption = True
         Else
-            DS.SurfaceSettings(0).ShowDataLabels = False
-            DS.SurfaceSettings(0).ShowCaption = False
+            DS.SoilLayers(0).ShowDataLabels = False
+            DS.SoilLayers(0).ShowCaption = False
         End If
 
         ' This is the upper bound of SurfaceL, i.e. the last index, not the element count.
         npL = MyS.SurfaceL.GetUpperBound(0)
 
         ' Paper style sets the stored mark style to 0 and never sets it back.
-        If OptionDrawPaperStyle Then DS.SurfaceSettings(0).LineWidth = 0
+        If OptionDrawPaperStyle Then DS.SoilLayers(0).LineWidth = 0
 
-        DrawDataSeries(g, MyXo, MyZo, DS.SurfaceSettings(0), MyG, MyS.SurfaceL, npL, MyFont)
+        DrawDataSeries(g, MyXo, MyZo, DS.SoilLayers(0), MyG, MyS.SurfaceL, npL, MyFont)
 
     End Sub
 
@@ -172,7 +172,7 @@ Partial Module MOD_DesignSection
                                 ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
-                                ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection)
+                                ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As SummaryTableBuilder.DesignSection)
 
         Dim no As Integer
         Dim i As Integer
@@ -239,7 +239,7 @@ Partial Module MOD_DesignSection
                             ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
-                                ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection, ByRef OptConsiderYlims As Boolean, ByRef y1Min As Double, ByRef y1Max As Double)
+                                ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptConsiderYlims As Boolean, ByRef y1Min As Double, ByRef y1Max As Double)
 
         Dim no As Integer
         Dim i As Integer
@@ -264,7 +264,7 @@ skipfc:
     Public Sub DrawPile(ByRef g As Graphics, ByVal MySP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings,
                         MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal SCLLOAD As Double,
                         ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
-                        ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean)
+                        ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean)
 
         Dim tempTransparent As Double = Math.Max(ShowTransparentMinSupports, TranLevel1)
         If OptionDrawPaperStyle Then

@@ -4,7 +4,7 @@ Partial Module MOD_DesignSection
 
     Public Sub DrawPileAndLateralResult(ByRef g As Graphics, ByRef MyPIL As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer,
                                        SCLLOAD As Double, ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
-                                       ByRef MyFont As System.Drawing.Font, ByRef DS As DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean, ByRef OptResultIntg As Integer,
+                                       ByRef MyFont As System.Drawing.Font, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean, ByRef OptResultIntg As Integer,
                                        ByRef myGRAPHwidth As Integer, ByRef OptAxisType As Integer, ByRef OptShowCapacityV As Boolean)
         Dim MyXPos As Integer = 0
 
@@ -106,7 +106,7 @@ Partial Module MOD_DesignSection
     Public Sub DrawSupport(ByRef g As Graphics, MySP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings,
                            MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer,
                            SCLLOAD As Double, ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
-                           ByRef MyFont As System.Drawing.Font, ByRef DS As DesignSection)
+                           ByRef MyFont As System.Drawing.Font, ByRef DS As SummaryTableBuilder.DesignSection)
 
         ' Any error in either draw call is skipped and the sub returns without raising.
         On Error Resume Next
@@ -306,7 +306,7 @@ Partial Module MOD_DesignSection
     ''' The view scales about its center; Z below 1 zooms in, e.g. Left 0, Right 10 and Z 0.5 give
     ''' 2.5 to 7.5.
     ''' </summary>
-    Public Sub Zoom_InOut(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Z As Double, ByRef DS As DesignSection)
+    Public Sub Zoom_InOut(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Z As Double, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim NewXl As Double
         Dim NewXR As Double
         Dim Center As Double
@@ -314,8 +314,8 @@ Partial Module MOD_DesignSection
         Center = 0.5 * (MyI.Left + MyI.Right)
         NewXl = Center - (Center - MyI.Left) * Factor
         NewXR = Center + (MyI.Right - Center) * Factor
-        DS.MyInfo.Left = NewXl
-        DS.MyInfo.Right = NewXR
+        DS.Geometry.Left = NewXl
+        DS.Geometry.Right = NewXR
 
         ' The vertical extent scales about the midpoint of Top and Bottom with the same factor.
         Center = 0.5 * (MyI.Top + MyI.Bottom)
@@ -326,7 +326,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub ModifyUnits_Supports(ByRef S As ModMain.Support, U As UnitConversions.UnitConversion, DoRound As Boolean, ByRef DS As DesignSection)
+    Public Sub ModifyUnits_Supports(ByRef S As ModMain.Support, U As UnitConversions.UnitConversion, DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
 
         Dim i As Integer
 

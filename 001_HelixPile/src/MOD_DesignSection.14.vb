@@ -5,7 +5,7 @@ Partial Module MOD_DesignSection
     ''' model. Every drawing step has its own Try block, so a failing part is skipped and the rest
     ''' is still drawn.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPile(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer,
+    Public Sub UpdateExcavationStagesOnlyPile(ByRef DS As SummaryTableBuilder.DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer,
 ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer,
                                              ByVal Xo As Integer, ByVal Zo As Integer, ShowInfoOnSideB As Boolean,
 Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean,
@@ -205,7 +205,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                     If Show_Ratio_Moment Then StageText = "RAT(Mom.)"
                     If Show_Ratio_Shear Then StageText = "RAT(Shear)"
                     Call MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, PointStartColumnCheck.X,
-                                          PointStartColumnCheck.Y, 15, 130, DS.STRmax, StageText, 8, MyFontSmall)
+                                          PointStartColumnCheck.Y, 15, 130, DS.MaxDemand, StageText, 8, MyFontSmall)
                     ' Moves the next scale one column sideways, or DX2_Width pixels down when
                     ' ratios are stacked below the model.
                     If RatiosBelowModel = False Then
@@ -234,7 +234,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                     If Show_AssumptionsInBottomB = False Then
                         Call Draw_ClassicalAssumptions(g, MyN, DS.Stages(MyN), MyG, Xo - 60, Zo - 60, Xo - 60, DS.Stages(MyN).Water, DS.ProjectInfo, DS, MyFontSmall)
                         Try
-                            If DS.Stages(MyN).EQ_Use = True Then Call Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GlobalXY, Xo, Zo - 60, Xo + MyWidth, MyFontMedium)
+                            If DS.Stages(MyN).EQ_Use = True Then Call Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GroundProfile, Xo, Zo - 60, Xo + MyWidth, MyFontMedium)
                         Catch ex As Exception
 
                         End Try
@@ -301,7 +301,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                 If ModMain.ShowResultLegend Then
                     ' The legend needs results of both the section and this stage.
                     If DS.Stages(MyN).IsCalculated And DS.IsCalculated Then
-                        Call DrawDesignSectionResultLegend(g, DS.GlobalXY, Zo, Zo + 30, MyWidth,
+                        Call DrawDesignSectionResultLegend(g, DS.GroundProfile, Zo, Zo + 30, MyWidth,
                                                            ModMain.DrawMyResults, ModMain.DrawResultsSettings, True, MyFontSmall, False, 0, DS)
                     End If
                 End If

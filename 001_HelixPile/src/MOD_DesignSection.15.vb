@@ -28,7 +28,7 @@ Partial Module MOD_DesignSection
     ''' ratio scale, the assumptions and soil code tables, the legend, the axes and the title. Each
     ''' part sits in its own Try, so a failure in one still lets the others draw.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As MOD_PileClass.Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As SummaryTableBuilder.DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As MOD_PileClass.Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
 
         Dim GraphScaleGeneral As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
         Dim GraphScaleGeneralM As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
@@ -276,7 +276,7 @@ Partial Module MOD_DesignSection
                     If Show_Ratio_Moment Then S = "RAT(Mom.)"
                     If Show_Ratio_Shear Then S = "RAT(Shear)"
 
-                    MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, StageRightPosition.X, StageRightPosition.Y, 15, 130, DS.STRmax, S, 8, MyFontSmall)
+                    MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, StageRightPosition.X, StageRightPosition.Y, 15, 130, DS.MaxDemand, S, 8, MyFontSmall)
 
                     If Not Show_AssumptionsOnSideB Then
                         StageRightPosition.X = StageRightPosition.X + Yspace
@@ -316,7 +316,7 @@ Partial Module MOD_DesignSection
                         Try
                             'Draw seismic acceleration
                             If DS.Stages(MyN).EQ_Use Then ' add seismic analysis
-                                Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GlobalXY, Xo, Zo - 60,
+                                Draw_SeismicAccel(g, MyN, DS.Stages(MyN), DS.GroundProfile, Xo, Zo - 60,
                                                                           Xo + MyWidth, MyFontMedium)
 
                             End If
@@ -410,7 +410,7 @@ Partial Module MOD_DesignSection
             ' The legend is drawn only when both the stage and the section are calculated.
             If ShowResultLegend AndAlso (DS.Stages(MyN).IsCalculated And DS.IsCalculated) Then
 
-                DrawDesignSectionResultLegend(g, DS.GlobalXY, Zo, Zo + 30, MyWidth, ModMain.DrawMyResults, ModMain.DrawResultsSettings, True, MyFontSmall, False, 0, DS)
+                DrawDesignSectionResultLegend(g, DS.GroundProfile, Zo, Zo + 30, MyWidth, ModMain.DrawMyResults, ModMain.DrawResultsSettings, True, MyFontSmall, False, 0, DS)
 
             End If
         Catch ex As Exception
@@ -441,19 +441,19 @@ Partial Module MOD_DesignSection
     ''' Shifts the selected parts of a design section by DX horizontally and DZ vertically. Each
     ''' group is in its own Try, so a failure in one group does not stop the others from moving.
     ''' </summary>
-    Public Sub Move_All(DX As Double, DZ As Double, ByRef DS As DesignSection, MoveProjectInfoB As Boolean, MoveCurrentBoringB As Boolean, MoveAllBoringsB As Boolean, MoveStagesB As Boolean, MoveWallB As Boolean, MoveSupportsB As Boolean, MoveSurchargesB As Boolean, Move3DloadsB As Boolean)
+    Public Sub Move_All(DX As Double, DZ As Double, ByRef DS As SummaryTableBuilder.DesignSection, MoveProjectInfoB As Boolean, MoveCurrentBoringB As Boolean, MoveAllBoringsB As Boolean, MoveStagesB As Boolean, MoveWallB As Boolean, MoveSupportsB As Boolean, MoveSurchargesB As Boolean, Move3DloadsB As Boolean)
 
         ' move project information
         If MoveProjectInfoB Then
             Try
                 Move_ProjectInfo(DS.ProjectInfo, DX, DZ)
-                Move_ProjectInfo(DS.MyInfo, DX, DZ)
+                Move_ProjectInfo(DS.Geometry, DX, DZ)
             Catch Excep_Second0 As Exception
             End Try
 
             ' move graph settings
             Try
-                Move_GraphSetting(DS.GlobalXY, DX, DZ)
+                Move_GraphSetting(DS.GroundProfile, DX, DZ)
             Catch Excep_Second0 As Exception
                 ' Only a graph-setting failure is reported to the user. Every other group fails
                 ' silently.
@@ -560,7 +560,7 @@ Partial Module MOD_DesignSection
     ''' Swaps the design sections at IndexInitial and IndexNew. Nothing changes when the array has a
     ''' single entry, the indexes are equal, or either index is outside 0..N.
     ''' </summary>
-    Public Function MoveDesignSection(ByRef DS() As DesignSection, ByRef IndexInitial As Integer, ByRef IndexNew As Integer)
+    Public Function MoveDesignSection(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef IndexInitial As Integer, ByRef IndexNew As Integer)
         Dim I As Integer
         Dim MyResult As Object
 
@@ -578,7 +578,7 @@ Partial Module MOD_DesignSection
                             LinkIndexSave(I) = DS(I).LinkIndex
                             LinkToDSsave(I) = DS(I).LinkToDesignSection
                         Next
-                        Dim TempDS As DesignSection
+                        Dim TempDS As SummaryTableBuilder.DesignSection
                         ' Three-way copy through TempDS, so neither section is lost while the
                         ' other overwrites it.
                         Copy_DesignSection(DS(IndexNew), TempDS, True, True, True, True, True, True, True, True, True, True)

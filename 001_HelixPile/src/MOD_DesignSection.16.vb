@@ -23,7 +23,7 @@ Partial Module MOD_DesignSection
     ''' root node 1 (soils) and 3 rebuilds root node 3 (anchors). The root nodes must already exist,
     ''' or that group's block fails silently.
     ''' </summary>
-    Public Sub Update_GenTree(ByRef TR As TreeView, ByRef DS() As DesignSection, ByRef SL As List(Of MODsoils.Soil), ByRef MyB As List(Of BoringHelpers.Boring), ByVal UpdateALL As Boolean, ByVal UpdateItem1 As Integer, ByVal ExpandItem1 As Boolean)
+    Public Sub Update_GenTree(ByRef TR As TreeView, ByRef DS() As SummaryTableBuilder.DesignSection, ByRef SL As List(Of MODsoils.Soil), ByRef MyB As List(Of BoringHelpers.Boring), ByVal UpdateALL As Boolean, ByVal UpdateItem1 As Integer, ByVal ExpandItem1 As Boolean)
         Dim i2 As Integer
         Dim DesignSectionStageBlockICO As Integer
         Dim a1, ax As Integer
@@ -282,7 +282,7 @@ Partial Module MOD_DesignSection
     ''' something changes. It assumes the stage node already exists under root 0 / section i / group
     ''' 0. Only the first removal loop is guarded, so any other failure reaches the caller.
     ''' </summary>
-    Public Sub Update_GenTreeStageAssumptions(ByRef i As Integer, ByRef i1 As Integer, ByRef DS() As DesignSection, ByRef TR As TreeView)
+    Public Sub Update_GenTreeStageAssumptions(ByRef i As Integer, ByRef i1 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection, ByRef TR As TreeView)
         Dim i6 As Integer
         Dim a As String
         'Assumptions Node
@@ -444,7 +444,7 @@ Partial Module MOD_DesignSection
     ''' report only a change of IsActive from stage i1-1. Any exception is swallowed and yields no
     ''' event.
     ''' </summary>
-    Public Function Get_SupportStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As DesignSection) As String
+    Public Function Get_SupportStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection) As String
         Dim b As String = ""
 
         Try
@@ -474,7 +474,7 @@ Partial Module MOD_DesignSection
     ''' Water label and elevation rounded to 2 decimals. The icon number is worked out here but not
     ''' returned. A mode outside 1 to 4 gives only the elevation text.
     ''' </summary>
-    Public Function Get_WaterStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As DesignSection) As String
+    Public Function Get_WaterStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection) As String
         Dim b As String
         Dim DesignSectionStageBlockICO As Integer
         DesignSectionStageBlockICO = 46
@@ -521,7 +521,7 @@ Partial Module MOD_DesignSection
     ''' decimals. Removals show the index only. Unlike the pile version, exceptions are not caught
     ''' here.
     ''' </summary>
-    Public Function Get_SurchargeStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As DesignSection) As String
+    Public Function Get_SurchargeStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection) As String
         Dim b As String
         If i1 = 0 Then
             If DS(i).Surcharges(i6).Q(i1).IsActive = True Then
@@ -547,7 +547,7 @@ Partial Module MOD_DesignSection
     ''' Same change rule for line loads, using Pz and Px of stage i1 rounded to 3 decimals.
     ''' Exceptions are not caught here.
     ''' </summary>
-    Public Function Get_LineLoadStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As DesignSection) As String
+    Public Function Get_LineLoadStageTreeText(ByRef i As Integer, ByRef i1 As Integer, ByRef i6 As Integer, ByRef DS() As SummaryTableBuilder.DesignSection) As String
         Dim b As String
         If i1 = 0 Then
             If DS(i).LineLoads(i6).IsActive(i1) = True Then

@@ -1,18 +1,18 @@
 Partial Module MOD_DesignSection
 #Region "SURCHARGE: draw"
-    Public Sub Copy_DesignSection(ByRef DS1 As DesignSection, ByRef DS2 As DesignSection, ByVal CopyMethods As Boolean, ByVal CopyWalls As Boolean, ByVal CopyWaters As Boolean, _
+    Public Sub Copy_DesignSection(ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef DS2 As SummaryTableBuilder.DesignSection, ByVal CopyMethods As Boolean, ByVal CopyWalls As Boolean, ByVal CopyWaters As Boolean, _
                               ByVal CopySurfaces As Boolean, ByVal CopyLoads As Boolean, ByVal CopyBLGDindexes As Boolean, ByVal CopyNames As Boolean, ByVal CopySoilCodeOptionsB As Boolean, ByVal CopyLoadCombinationsB As Boolean, ByVal OptionCopySlopeCodeCase As Boolean)
         Try
             Dim i, j, n1, n2, NStages As Integer
             Dim SoilCodeIndex() As Integer
             Dim SoilCodeCase() As Integer
             Dim SoilCodeUse() As Boolean
-            If DS2 Is Nothing Then DS2 = New DesignSection
+            If DS2 Is Nothing Then DS2 = New SummaryTableBuilder.DesignSection
             If CopyNames Then DS2.Name = DS1.Name
-            DS2.MyInfo = DS1.ProjectInfo
+            DS2.Geometry = DS1.ProjectInfo
             DS2.ProjectInfo = DS1.ProjectInfo
-            ModMain.SetDefaultGlobal(DS2.GlobalXY, DS2.MyInfo)
-            DS2.GlobalXY = DS1.GlobalXY
+            ModMain.SetDefaultGlobal(DS2.GroundProfile, DS2.Geometry)
+            DS2.GroundProfile = DS1.GroundProfile
             DS2.OptionNoTension = DS1.OptionNoTension
             DS2.AngleFromY = DS1.AngleFromY
             DS2.Auto_Redesign_Supports = DS1.Auto_Redesign_Supports
@@ -26,13 +26,13 @@ Partial Module MOD_DesignSection
             DS2.MySupportConcCodeALL = DS1.MySupportConcCodeALL  ' stay 
             DS2.MySupportConcCodeULT = DS1.MySupportConcCodeULT
             DS2.MySteelCode = DS1.MySteelCode  ' stays
-            DS2.TimberCodeIndex = DS1.TimberCodeIndex
+            DS2.ConcCodeUlt = DS1.ConcCodeUlt
             DS2.ControlESP = DS1.ControlESP
             DS2.CopyParatieDirectory = DS1.CopyParatieDirectory
-            DS2.UseDefaultPileAnalysisProfiles = DS1.UseDefaultPileAnalysisProfiles
+            DS2.UseDeepFoundation = DS1.UseDeepFoundation
             DS2.MySupportSteelCodeALL = DS1.MySupportSteelCodeALL
             DS2.MySupportSteelCodeULT = DS1.MySupportSteelCodeULT
-            DS1.Soil_Equation.CopyTo(DS2.Soil_Equation)
+            DS1.Options.CopyTo(DS2.Options)
             DS2.SizeStandard = DS1.SizeStandard
             DS2.UseSoilBonds = DS1.UseSoilBonds
             DS2.StackDiagramsTypeL = DS1.StackDiagramsTypeL
@@ -55,7 +55,7 @@ Partial Module MOD_DesignSection
             DS2.UseCustomResultAxisElevation = DS1.UseCustomResultAxisElevation
             DS2.CustomAxisElevationDifference = DS1.CustomAxisElevationDifference
             DS2.TorqueFactorProfile = DS1.TorqueFactorProfile 'stays
-            DS2.PerformTorqueAnalysis = DS1.PerformTorqueAnalysis  'stays
+            DS2.UseCpt = DS1.UseCpt  'stays
             DS2.CPTindex = DS1.CPTindex 'stays
             DS2.DeepFNDanalysisMode = DS1.DeepFNDanalysisMode
             DS2.ModelType = DS1.ModelType
@@ -74,13 +74,13 @@ Partial Module MOD_DesignSection
             ' A failure is swallowed and the copy carries on with whatever layer lines were added.
             Try
                 DS2.UseCustomLineMode = DS1.UseCustomLineMode
-                If DS1.LayerLines Is Nothing Then
-                    DS2.LayerLines.Clear()
+                If DS1.SurfaceLines Is Nothing Then
+                    DS2.SurfaceLines.Clear()
                 Else
-                    NStages = DS1.LayerLines.Count - 1
+                    NStages = DS1.SurfaceLines.Count - 1
                     For i = 0 To NStages
-                        DS2.LayerLines.Add(New SurfaceLine())
-                        DS1.LayerLines(i).Copy(DS1.LayerLines(i), DS2.LayerLines(i))
+                        DS2.SurfaceLines.Add(New SurfaceLine())
+                        DS1.SurfaceLines(i).Copy(DS1.SurfaceLines(i), DS2.SurfaceLines(i))
                     Next
                 End If
             Catch ex As Exception
@@ -152,31 +152,31 @@ Partial Module MOD_DesignSection
             Next
             ' Surfaces are not copied. The target gets one surface rebuilt from the borings.
             ReDim DS2.Surfaces(0)
-            DetermineSurface(DS2.Surfaces(0), True, DS2.GlobalXY, DS2.MyInfo, MOD_3D_Project.Project3D.Borings)
+            DetermineSurface(DS2.Surfaces(0), True, DS2.GroundProfile, DS2.Geometry, MOD_3D_Project.Project3D.Borings)
             Try
-                NStages = DS1.SurfaceSettings.GetUpperBound(0)
-                ReDim DS2.SurfaceSettings(NStages)
+                NStages = DS1.SoilLayers.GetUpperBound(0)
+                ReDim DS2.SoilLayers(NStages)
                 For i = 0 To NStages
-                    If DS2.SurfaceSettings(i).LinePen Is Nothing Then DS2.SurfaceSettings(i).LinePen = New Pen(Color.Black)
-                    DS2.SurfaceSettings(i) = DS1.SurfaceSettings(i)
+                    If DS2.SoilLayers(i).LinePen Is Nothing Then DS2.SoilLayers(i).LinePen = New Pen(Color.Black)
+                    DS2.SoilLayers(i) = DS1.SoilLayers(i)
                 Next
             Catch ex As Exception
             End Try
             Try
-                NStages = DS1.LayerLineSettings.GetUpperBound(0)
-                ReDim DS2.LayerLineSettings(NStages)
+                NStages = DS1.Ties.GetUpperBound(0)
+                ReDim DS2.Ties(NStages)
                 For i = 0 To NStages
-                    DS2.LayerLineSettings(i).LinePen = New Pen(Color.LightGray)
-                    DS2.LayerLineSettings(i) = DS1.LayerLineSettings(i)
+                    DS2.Ties(i).LinePen = New Pen(Color.LightGray)
+                    DS2.Ties(i) = DS1.Ties(i)
                 Next
             Catch ex As Exception
             End Try
             Try
-                NStages = DS1.WaterSettings.GetUpperBound(0)
-                ReDim DS2.WaterSettings(NStages)
+                NStages = DS1.BearingLayers.GetUpperBound(0)
+                ReDim DS2.BearingLayers(NStages)
                 For i = 0 To NStages
-                    DS2.WaterSettings(i).LinePen = New Pen(Color.Blue)
-                    DS2.WaterSettings(i) = DS1.WaterSettings(i)
+                    DS2.BearingLayers(i).LinePen = New Pen(Color.Blue)
+                    DS2.BearingLayers(i) = DS1.BearingLayers(i)
                 Next
             Catch ex As Exception
             End Try
@@ -215,34 +215,34 @@ Partial Module MOD_DesignSection
             Catch ex As Exception
             End Try
             Try
-                n1 = DS1.BuildingUsed.GetUpperBound(0)
-                NStages = DS1.BuildingUsed.GetUpperBound(1)
-                ReDim DS2.BuildingUsed(n1, NStages)
+                n1 = DS1.ActiveStages.GetUpperBound(0)
+                NStages = DS1.ActiveStages.GetUpperBound(1)
+                ReDim DS2.ActiveStages(n1, NStages)
                 For i = 0 To n1
                     For j = 0 To NStages
-                        DS2.BuildingUsed(i, j) = DS1.BuildingUsed(i, j)
+                        DS2.ActiveStages(i, j) = DS1.ActiveStages(i, j)
                     Next
                 Next
             Catch ex As Exception
                 ' A missing or failing source table leaves the target's table as Nothing instead
                 ' of a stale copy.
                 Try
-                    DS2.BuildingUsed = Nothing
+                    DS2.ActiveStages = Nothing
                 Catch ex2 As Exception
                 End Try
             End Try
             Try
-                n1 = DS1.FootingUsed.GetUpperBound(0)
-                NStages = DS1.FootingUsed.GetUpperBound(1)
-                ReDim DS2.FootingUsed(n1, NStages)
+                n1 = DS1.SteelFlags.GetUpperBound(0)
+                NStages = DS1.SteelFlags.GetUpperBound(1)
+                ReDim DS2.SteelFlags(n1, NStages)
                 For i = 0 To n1
                     For j = 0 To NStages
-                        DS2.FootingUsed(i, j) = DS1.FootingUsed(i, j)
+                        DS2.SteelFlags(i, j) = DS1.SteelFlags(i, j)
                     Next
                 Next
             Catch ex As Exception
                 Try
-                    DS2.FootingUsed = Nothing
+                    DS2.SteelFlags = Nothing
                 Catch ex2 As Exception
                 End Try
             End Try
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
         End Try
 
     End Sub
-    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As MOD_StageClass.Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As MOD_StageClass.Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
         ' Each surcharge is drawn in its own Try, so one failure does not stop the rest.
         ' Surcharges on the wall are not drawn here.

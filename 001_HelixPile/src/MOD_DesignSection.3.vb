@@ -344,7 +344,7 @@ Partial Module MOD_DesignSection
     MyB As List(Of BoringHelpers.Boring),
     ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2,
     MyXo As Integer,
-    MyYo As Integer, MyNst As Integer, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of MODsoils.Soil))
+    MyYo As Integer, MyNst As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of MODsoils.Soil))
         Dim NB As Integer = MyB.Count - 1
         Dim xo As Integer
         Dim BoringIsDrawnOnRight As Boolean = False
@@ -388,11 +388,11 @@ Partial Module MOD_DesignSection
         ' table-format call.
         BoringIsDrawnOnRightB = BoringIsDrawnOnRight
     End Sub
-    Public Sub DrawSurface(ByRef target As Object, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyFont As Font)
+    Public Sub DrawSurface(ByRef target As Object, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
         Dim i As Integer
         Dim MyPx() As Double
         Dim MyPz() As Double
-        Dim MyStage As Integer = DS.StageCur
+        Dim MyStage As Integer = DS.CurrentStage
         Dim IPmax As Integer = DS.Surfaces(MyStage).ValuesX.GetUpperBound(0)
         ReDim MyPx(IPmax)
         ReDim MyPz(IPmax)
@@ -402,7 +402,7 @@ Partial Module MOD_DesignSection
         Next
         ' target must hold a Graphics; CType throws InvalidCastException otherwise.
         Dim g As Graphics = CType(target, Graphics)
-        DrawDataSeries(g, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyPx, MyPz, IPmax, MyFont)
+        DrawDataSeries(g, MyXo, MyYo, DS.SoilLayers(0), DS.GroundProfile, MyPx, MyPz, IPmax, MyFont)
         target = g
     End Sub
     ''' <summary>

@@ -1,6 +1,6 @@
 Partial Module MOD_DesignSection
 
-    Public Sub DrawLayerSurface(ByRef target As Object, ByRef MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub DrawLayerSurface(ByRef target As Object, ByRef MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
         Dim MyX() As Double
         Dim MyY() As Double
         Dim i As Integer
@@ -10,15 +10,15 @@ Partial Module MOD_DesignSection
         [iN] = MyS.ValuesX.GetUpperBound(0)
         ReDim MyX([iN])
         ReDim MyY([iN])
-        Dim SI As Integer = DS.StageCur
+        Dim SI As Integer = DS.CurrentStage
         For i = 0 To [iN]
             MyX(i) = CDbl(MyS.ValuesX(i))
             MyY(i) = CDbl(MyS.ValuesZ(i))
         Next
 
-        GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+        GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SoilLayers(0), DS.GroundProfile, MyX, MyY, [iN], MyFont)
     End Sub
-    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
 
         ' =================== INITIALIZE ===================
         Dim i As Integer
@@ -28,7 +28,7 @@ Partial Module MOD_DesignSection
         Dim [iN] As Integer
         Dim MyX() As Double = New Double() {0}
         Dim MyY() As Double = New Double() {0}
-        Dim SI As Integer = DS.StageCur
+        Dim SI As Integer = DS.CurrentStage
         Dim ScaleX As Double
         Dim ScaleY As Double
         Dim SP As Integer
@@ -56,8 +56,8 @@ Partial Module MOD_DesignSection
                 MyY(ix + 1 + k) = CDbl(MyS(i + 1).ValuesZ(ix2 - k))
             Next
 
-            FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
-            GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+            FillDataSeries(g, target, MyXo, MyYo, DS.SoilLayers(0), DS.GroundProfile, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
+            GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SoilLayers(0), DS.GroundProfile, MyX, MyY, [iN], MyFont)
         Next
 
     End Sub
@@ -345,7 +345,7 @@ Partial Module MOD_DesignSection
     ''' stage otherwise. RowStageIndex -1 marks an all-stages row, and RowCodeIndex -1 means no soil
     ''' code (service design) while -2 marks a multiple-codes section.
     ''' </summary>
-    Public Sub GenerateSoilCodeTableAllDesignSections(ByRef DS() As DesignSection, ByRef S(,) As String, ByRef IncludeIntegerDS As Boolean, ByRef RowCodeIndex() As Integer, ByRef RowCaseIndex() As Integer, ByRef RowDSindex() As Integer, ByRef RowStageIndex() As Integer)
+    Public Sub GenerateSoilCodeTableAllDesignSections(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef S(,) As String, ByRef IncludeIntegerDS As Boolean, ByRef RowCodeIndex() As Integer, ByRef RowCaseIndex() As Integer, ByRef RowDSindex() As Integer, ByRef RowStageIndex() As Integer)
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim iStage As Integer
@@ -482,7 +482,7 @@ Partial Module MOD_DesignSection
     ''' Same layout as the soil table, but keyed on UseWallFS and FS_STR_Wall. RowCaseIndex is never
     ''' written here, so it stays 0 after each ReDim Preserve.
     ''' </summary>
-    Public Sub GenerateSteelCodeTableAllDesignSections(ByRef DS() As DesignSection, ByRef S(,) As String, ByRef IncludeIntegerDS As Boolean, ByRef RowCodeIndex() As Integer, ByRef RowCaseIndex() As Integer, ByRef RowDSindex() As Integer, ByRef RowStageIndex() As Integer)
+    Public Sub GenerateSteelCodeTableAllDesignSections(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef S(,) As String, ByRef IncludeIntegerDS As Boolean, ByRef RowCodeIndex() As Integer, ByRef RowCaseIndex() As Integer, ByRef RowDSindex() As Integer, ByRef RowStageIndex() As Integer)
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim iStage As Integer
@@ -584,7 +584,7 @@ Partial Module MOD_DesignSection
     ''' Draws the table for case CaseIndex of SC at (XoT, ZoT). MyN indexes DS.Stages and is passed
     ''' on to the AASHTO table, and any exception skips drawing without notice.
     ''' </summary>
-    Public Sub Draw_SoilCodeTableOnSide(ByRef g As Graphics, ByRef SC As SoilCodeDefaults.SoilCodeSet, ByRef CaseIndex As Integer, ByRef XoT As Integer, ByRef ZoT As Integer, ByRef TableWidth As Integer, ByRef FontSizeT As Integer, MyFontTitle As Font, MyFontCells As Font, ByRef UseFillColorB As Boolean, ByRef MyFillColor As Color, ByRef DS As DesignSection, ByRef MyN As Integer)
+    Public Sub Draw_SoilCodeTableOnSide(ByRef g As Graphics, ByRef SC As SoilCodeDefaults.SoilCodeSet, ByRef CaseIndex As Integer, ByRef XoT As Integer, ByRef ZoT As Integer, ByRef TableWidth As Integer, ByRef FontSizeT As Integer, MyFontTitle As Font, MyFontCells As Font, ByRef UseFillColorB As Boolean, ByRef MyFillColor As Color, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer)
         Dim tmpS(,) As String
         Dim SC2 As SoilCodeDefaults.SoilCodeSet
         Dim HideAASHTO As Boolean
@@ -601,10 +601,10 @@ Partial Module MOD_DesignSection
 
             ' CF is taken only when the section's consequence index lies within
             ' SC.ConsequenceFactors, otherwise Nothing is passed on.
-            If (DS.ConsequenceIndex >= 0) Then
+            If (DS.DesignIndex >= 0) Then
                 If Not (SC.Factors Is Nothing) Then
-                    If (DS.ConsequenceIndex <= SC.Factors.Count - 1) Then
-                        CF = SC.Factors(DS.ConsequenceIndex).Clone()
+                    If (DS.DesignIndex <= SC.Factors.Count - 1) Then
+                        CF = SC.Factors(DS.DesignIndex).Clone()
                     End If
                 End If
             End If

@@ -44,7 +44,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Public Sub Draw_GeneralAssumptionTableOnSide(ByRef g As Graphics,
      ByRef MyN As Integer,
-     ByRef DS As DesignSection,
+     ByRef DS As SummaryTableBuilder.DesignSection,
      ByRef XoT As Integer,
      ByRef ZoT As Integer,
      ByRef TableWidth As Integer,
@@ -80,7 +80,7 @@ Partial Module MOD_DesignSection
                                         ByRef SCODES As List(Of SoilCodeDefaults.SoilCodeSet), ByRef XoT As Integer, ByRef ZoT As Integer,
                                         ByRef TableWidth As Integer, ByRef FontSizeT As Integer, ByVal MyFontTitle As Font, ByVal MyFontCells As Font,
                                        ByRef UseFillColorB As Boolean, ByRef MyFillColor As Color,
-                                      ByRef DS As DesignSection)
+                                      ByRef DS As SummaryTableBuilder.DesignSection)
         Dim MyScode(,) As String
 
         Dim ShowLivingCodeFS As Boolean
@@ -199,7 +199,7 @@ Partial Module MOD_DesignSection
                                  ByRef Xloc As Integer,
                                  ByRef GWT As GroundWaterStageData,
                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                 ByRef DS As DesignSection,
+                                 ByRef DS As SummaryTableBuilder.DesignSection,
                                  ByRef MyFont As Font)
         Dim s0 As String
         Dim MyBrushB As New SolidBrush(Color.Black)
@@ -368,7 +368,7 @@ Partial Module MOD_DesignSection
     ''' Fills S as a two-column table, with the label in S(0, i) and the value in S(1, i).
     ''' LangNumber 1 gives Italian text; any other value gives English.
     ''' </summary>
-    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As Font)
         Dim MyBrushB As New SolidBrush(Color.Black)
         Dim MyWIDTH As Integer
         Dim Xloc As Integer
@@ -390,7 +390,7 @@ Partial Module MOD_DesignSection
 
         ' Otherwise LayLineSTRING stays Nothing. The & operator treats Nothing as empty text, so
         ' the Drive and Resist labels carry no suffix.
-        If DS.UseCustomLineMode AndAlso DS.LayerLines IsNot Nothing Then LayLineSTRING = "-Wedge"
+        If DS.UseCustomLineMode AndAlso DS.SurfaceLines IsNot Nothing Then LayLineSTRING = "-Wedge"
 
         ' Ntot is the highest row index of S, and each group adds its row count before the ReDim.
         ' A row written below must be counted here, or its index passes the upper bound.

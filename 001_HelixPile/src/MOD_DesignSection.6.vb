@@ -91,7 +91,7 @@ Partial Module MOD_DesignSection
     ''' ReDim discards whatever s held. For three sections the upper bound is 2 and s becomes (17,
     ''' 3), with the sections in columns 1 to 3.
     ''' </summary>
-    Public Sub GenerateSummaryTableAllDS(ByRef DS() As DesignSection, ByRef s(,) As String, OptionPassPileCap As Boolean)
+    Public Sub GenerateSummaryTableAllDS(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef s(,) As String, OptionPassPileCap As Boolean)
 
         Dim i As Integer
         Dim istring As String
@@ -129,7 +129,7 @@ Partial Module MOD_DesignSection
             ii = i + 1 'j + 1 --> starts from 1 since the first row is heading
             MystateS = "N/A"
             ' States outside 0 to 3 show "N/A", and LangNumber 1 selects the Italian text.
-            Select Case DS(i).CalculationState
+            Select Case DS(i).StageCount
                 Case 0 : If LangNumber = 1 Then MystateS = "Non analizzato" Else MystateS = "Not analyzed"
                 Case 1 : If LangNumber = 1 Then MystateS = "Risolto con successo" Else MystateS = "Calculation successful"
                 Case 2 : If LangNumber = 1 Then MystateS = "Risolto. Alcune verifiche non soddisfatte" Else MystateS = "Calculation successful, however items may be unsafe"
@@ -144,8 +144,8 @@ Partial Module MOD_DesignSection
             If DS(i).DeepFNDanalysisMode = 0 Then
                 MyPile = DS(i).Supports(0)
             Else
-                If (DS(i).iCritFoot >= 0 And DS(i).iCritFTpile >= 0) Then
-                    MyPile = DS(i).Footings(DS(i).iCritFoot).Piles(DS(i).iCritFTpile).MyPile
+                If (DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0) Then
+                    MyPile = DS(i).Footings(DS(i).ActiveStage).Piles(DS(i).ActiveStage2).MyPile
                 Else
                     If DS(i).Footings.Count > 0 AndAlso DS(i).Footings(0).Piles.Count > 0 Then MyPile = DS(i).Footings(0).Piles(0).MyPile
                 End If
@@ -170,25 +170,25 @@ Partial Module MOD_DesignSection
             ' Only a section with a critical footing pile is labelled as a pile cap.
             If DS(i).DeepFNDanalysisMode > 0 Then
                 'pile cap
-                If (DS(i).iCritFoot >= 0 And DS(i).iCritFTpile >= 0) Then MatStr = "Pile cap, pile:" & MyPile.MyPile.Name & "," & MatStr
+                If (DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0) Then MatStr = "Pile cap, pile:" & MyPile.MyPile.Name & "," & MatStr
             End If
 
             s(2, ii) = MatStr
             If DS(i).IsCalculated Then
-                s(3, ii) = Math.Round(DS(i).FmaxComp, 1)
-                s(4, ii) = Math.Round(DS(i).RmaxComp, 1)
-                s(5, ii) = Math.Round(DS(i).FmaxTension, 1)
-                s(6, ii) = Math.Round(DS(i).RmaxTension, 1)
-                s(7, ii) = Math.Round(DS(i).STRmax, 3)
+                s(3, ii) = Math.Round(DS(i).BaseLevel, 1)
+                s(4, ii) = Math.Round(DS(i).CriticalPullGeo, 1)
+                s(5, ii) = Math.Round(DS(i).CriticalOverhang, 1)
+                s(6, ii) = Math.Round(DS(i).CriticalUplift, 1)
+                s(7, ii) = Math.Round(DS(i).MaxDemand, 3)
                 ' With OptionPassPileCap, the force and capacity rows come from the critical
                 ' footing's cap summary instead of the section values. The stress check row is
                 ' left as is.
                 If OptionPassPileCap = True And DS(i).DeepFNDanalysisMode > 0 Then
-                    If (DS(i).iCritFoot >= 0 And DS(i).iCritFTpile >= 0) Then
-                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.FreactionCompMax, 1)
-                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.Cap_RDES_COMP, 1)
-                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.FreactionTensMax, 1)
-                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).iCritFoot).RES.Axial.Cap_RDES_TENS, 1)
+                    If (DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0) Then
+                        s(3, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.FreactionCompMax, 1)
+                        s(4, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.Cap_RDES_COMP, 1)
+                        s(5, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.FreactionTensMax, 1)
+                        s(6, ii) = Math.Round(DS(i).Footings(DS(i).ActiveStage).RES.Axial.Cap_RDES_TENS, 1)
                     End If
                 End If
                 s(8, ii) = Math.Round(MyPile.Lfix + MyPile.Lfree, 3)
@@ -206,16 +206,16 @@ Partial Module MOD_DesignSection
                 End If
                 ' A negative RmaxComp_PY blanks all four P-y rows together, so capacity and
                 ' displacement never appear half filled.
-                If DS(i).RmaxComp_PY < 0 Then
+                If DS(i).DisplacementX < 0 Then
                     s(11, ii) = "N/A" 'not defined
                     s(12, ii) = "N/A" 'not defined
                     s(13, ii) = "N/A" 'not defined
                     s(14, ii) = "N/A" 'not defined
                 Else
-                    s(11, ii) = Math.Round(DS(i).RmaxComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                    s(12, ii) = Math.Round(DS(i).YmaxComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
-                    s(13, ii) = Math.Round(DS(i).RallComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                    s(14, ii) = Math.Round(DS(i).YallComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    s(11, ii) = Math.Round(DS(i).DisplacementX, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(12, ii) = Math.Round(DS(i).CutLevel, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    s(13, ii) = Math.Round(DS(i).MinDepth, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(14, ii) = Math.Round(DS(i).GlobalScale, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 End If
                 ' Mode 0 reads the critical lateral result, while footing modes read the combined
                 ' one.
@@ -587,7 +587,7 @@ ContSTEPS:
     ''' <summary>
     ''' Errors are ignored, so if the boring lookup or the generation fails the sub simply ends.
     ''' </summary>
-    Public Sub GenerateSurfaceLines(ByRef DS As DesignSection, ByRef Angle As Double)
+    Public Sub GenerateSurfaceLines(ByRef DS As SummaryTableBuilder.DesignSection, ByRef Angle As Double)
         On Error Resume Next
         Dim MySLU As New SurfaceLine
         MySLU.GenerateFromDSAndBorings(MOD_3D_Project.Project3D.Borings(DS.BoringIndex), DS, 0, Angle, True, MOD_3D_Project.Project3D.Soils)
@@ -599,19 +599,19 @@ ContSTEPS:
     ''' ModMain.Show_XY on each call. Any exception, including LayerLines being Nothing, silently
     ''' stops drawing and leaves the remaining lines undrawn.
     ''' </summary>
-    Public Sub DrawCustomLayerLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font)
+    Public Sub DrawCustomLayerLines(ByRef g As Graphics, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font)
 
         Try
 
             Dim Ncut As Integer
             Dim i As Integer
 
-            Ncut = DS.LayerLines.Count - 1
+            Ncut = DS.SurfaceLines.Count - 1
 
-            DS.LayerLineSettings(0).ShowCaption = ModMain.Show_XY
-            DS.LayerLineSettings(0).ShowDataLabels = ModMain.Show_XY
+            DS.Ties(0).ShowCaption = ModMain.Show_XY
+            DS.Ties(0).ShowDataLabels = ModMain.Show_XY
             For i = 0 To Ncut
-                DS.LayerLines(i).Draw(g, Xo, Yo, DS.MyInfo, DS.LayerLineSettings(0), MyG, MyFont)
+                DS.SurfaceLines(i).Draw(g, Xo, Yo, DS.Geometry, DS.Ties(0), MyG, MyFont)
             Next
         Catch ex As Exception
 
@@ -623,7 +623,7 @@ ContSTEPS:
     ''' <summary>
     ''' Drawing errors are swallowed and nothing is reported to the caller.
     ''' </summary>
-    Public Sub DrawCustomSoilLayers(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Double, ByRef Zo As Double, ByRef ShowTranLevelB As Boolean, ByRef TranLevel As Integer)
+    Public Sub DrawCustomSoilLayers(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Xo As Double, ByRef Zo As Double, ByRef ShowTranLevelB As Boolean, ByRef TranLevel As Integer)
         Dim MySLU As New SurfaceLine
         Try
 
@@ -639,17 +639,17 @@ ContSTEPS:
     ''' Pore-pressure lines are drawn dashed blue. A Nothing list draws nothing, and an exception
     ''' partway through skips the remaining lines.
     ''' </summary>
-    Public Sub DrawPorePressureLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font, ByRef MyN As Integer)
+    Public Sub DrawPorePressureLines(ByRef g As Graphics, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font, ByRef MyN As Integer)
 
-        If DS.PorePressureLines IsNot Nothing Then
+        If DS.AlternateSurfaceLines IsNot Nothing Then
             Try
                 Dim Ncut As Integer
                 Dim i As Integer
-                Ncut = DS.PorePressureLines.Count - 1
+                Ncut = DS.AlternateSurfaceLines.Count - 1
                 Dim MyPEN As New Pen(Drawing.Color.Blue)
                 MyPEN.DashStyle = Drawing2D.DashStyle.Dash
                 For i = 0 To Ncut
-                    DS.PorePressureLines(i).Draw(g, Xo, Yo, MyG, MyPEN)
+                    DS.AlternateSurfaceLines(i).Draw(g, Xo, Yo, MyG, MyPEN)
                 Next
             Catch ex As Exception
 
@@ -664,15 +664,15 @@ ContSTEPS:
     ''' index is -1 when there are no lines and is not the count, so two lines give mode, DIVS, "1",
     ''' and a reader must take that number as an upper index.
     ''' </summary>
-    Public Function CustomSurfaceLinesToString(ByRef DS As DesignSection, ByRef DIVS As String, ByRef MyVER As Double) As String
+    Public Function CustomSurfaceLinesToString(ByRef DS As SummaryTableBuilder.DesignSection, ByRef DIVS As String, ByRef MyVER As Double) As String
         Dim i1 As Integer
         Dim Ncut As Integer
         CustomSurfaceLinesToString = ""
         CustomSurfaceLinesToString &= "* CUSTOM SURFACE LINE DATA" & ControlChars.CrLf
-        If DS.LayerLines Is Nothing Then
+        If DS.SurfaceLines Is Nothing Then
             Ncut = -1
         Else
-            Ncut = DS.LayerLines.Count - 1
+            Ncut = DS.SurfaceLines.Count - 1
         End If
 
         CustomSurfaceLinesToString &= DS.UseCustomLineMode & DIVS & Ncut & ControlChars.CrLf
@@ -681,7 +681,7 @@ ContSTEPS:
             Dim STR As String
             For i1 = 0 To Ncut
                 CustomSurfaceLinesToString &= "* LAYER SURFACE LINE " & i1 & ControlChars.CrLf
-                STR = DS.LayerLines(i1).ToString(DIVS, MyVER)
+                STR = DS.SurfaceLines(i1).ToString(DIVS, MyVER)
                 CustomSurfaceLinesToString &= STR
             Next
         End If

@@ -12,7 +12,7 @@ Partial Module MOD_DesignSection
     ''' CRLF and n then moves past it by its length plus 2. The first line read is the block header
     ''' and is skipped.
     ''' </summary>
-    Public Sub StringToCustomSurfaceLines(ByRef e As String, ByRef n As Integer, ByRef DS As DesignSection, ByRef DIVS As String, ByRef MyVER As Double)
+    Public Sub StringToCustomSurfaceLines(ByRef e As String, ByRef n As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef DIVS As String, ByRef MyVER As Double)
         Dim ir, idot, NL As Integer
         Dim MyV As String
         ir = e.IndexOf(ControlChars.NewLine, n)
@@ -30,7 +30,7 @@ Partial Module MOD_DesignSection
         ' follow and -1 means none.
         NL = CInt(MyV)
         n += MyV.Length + 2
-        DS.LayerLines.Clear()
+        DS.SurfaceLines.Clear()
         ' With no lines, custom mode is forced off whatever flag was read. The end marker is still
         ' consumed so n stays aligned for the next block.
         If NL < 0 Then
@@ -41,13 +41,13 @@ Partial Module MOD_DesignSection
             Exit Sub
         End If
         For idot = 0 To NL
-            DS.LayerLines.Add(New SurfaceLine)
+            DS.SurfaceLines.Add(New SurfaceLine)
             ' Each line is preceded by its own header line, which is skipped before FromString
             ' reads the data and advances n.
             ir = e.IndexOf(ControlChars.NewLine, n)
             MyV = e.Substring(n, ir - n)
             n += MyV.Length + 2
-            DS.LayerLines(idot).FromString(e, DIVS, n, MyVER)
+            DS.SurfaceLines(idot).FromString(e, DIVS, n, MyVER)
         Next idot
         ' Skips the end marker of the block.
         ir = e.IndexOf(ControlChars.NewLine, n)
@@ -60,28 +60,28 @@ Partial Module MOD_DesignSection
     ''' Writes the layout that StringToCustomPorePressureLines reads: header, upper bound, then a
     ''' header plus data for each line, then an end marker.
     ''' </summary>
-    Public Function CustomPorePressureLinesToString(ByRef DS As DesignSection, ByRef DIVS As String, ByRef MyVER As Double) As String
+    Public Function CustomPorePressureLinesToString(ByRef DS As SummaryTableBuilder.DesignSection, ByRef DIVS As String, ByRef MyVER As Double) As String
         Dim stmp As String
         Dim i, n As Integer
         CustomPorePressureLinesToString = vbNullString
         CustomPorePressureLinesToString &= "* CUSTOM PORE PRESSURE LINE DATA" & vbCrLf
-        If DS.PorePressureLines Is Nothing Then
+        If DS.AlternateSurfaceLines Is Nothing Then
             ' A missing list is written the same way as an empty one, as an upper bound of -1.
             n = -1
         Else
-            n = DS.PorePressureLines.Count - 1
+            n = DS.AlternateSurfaceLines.Count - 1
         End If
         CustomPorePressureLinesToString &= CStr(n) & vbCrLf
         If n >= 0 Then
             For i = 0 To n
                 CustomPorePressureLinesToString &= "* PORE PRESSURE LINE " & CStr(i) & vbCrLf
-                stmp = DS.PorePressureLines(i).ToString(DIVS, MyVER)
+                stmp = DS.AlternateSurfaceLines(i).ToString(DIVS, MyVER)
                 CustomPorePressureLinesToString &= stmp
             Next i
         End If
         CustomPorePressureLinesToString &= "*END CUSTOM PORE PRESSURE LINE DATA" & vbCrLf
     End Function
-    Public Sub StringToCustomPorePressureLines(ByRef e As String, ByRef n As Integer, ByRef DS As DesignSection, ByRef DIVS As String, ByRef MyVER As Double)
+    Public Sub StringToCustomPorePressureLines(ByRef e As String, ByRef n As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef DIVS As String, ByRef MyVER As Double)
         Dim ir, idot, NL As Integer
         Dim MyV As String
         ' Files older than 8.177 have no pore pressure block. n is left untouched and the existing
@@ -94,17 +94,17 @@ Partial Module MOD_DesignSection
         MyV = e.Substring(n, ir - n)
         NL = CInt(MyV)
         n += MyV.Length + 2
-        DS.PorePressureLines.Clear()
+        DS.AlternateSurfaceLines.Clear()
         ' An upper bound below zero leaves the list empty, but the end marker below is still
         ' consumed.
         If NL < 0 Then
         Else
             For idot = 0 To NL
-                DS.PorePressureLines.Add(New SurfaceLine)
+                DS.AlternateSurfaceLines.Add(New SurfaceLine)
                 ir = e.IndexOf(ControlChars.NewLine, n)
                 MyV = e.Substring(n, ir - n)
                 n += MyV.Length + 2
-                DS.PorePressureLines(idot).FromString(e, DIVS, n, MyVER)
+                DS.AlternateSurfaceLines(idot).FromString(e, DIVS, n, MyVER)
             Next idot
         End If
         ir = e.IndexOf(ControlChars.NewLine, n)
@@ -120,7 +120,7 @@ Partial Module MOD_DesignSection
             Dim idot, inew As Integer
             Dim nStages1, StageCur As Integer
             nStages1 = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages
-            StageCur = MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur
+            StageCur = MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage
 
             If FirstLoad = False Then
                 inew = MyL.Count - 1
@@ -164,7 +164,7 @@ Partial Module MOD_DesignSection
             Dim nStages1, StageCur As Integer
 
             nStages1 = MOD_3D_Project.DesignSections(nSectionCur).Nstages
-            StageCur = MOD_3D_Project.DesignSections(nSectionCur).StageCur
+            StageCur = MOD_3D_Project.DesignSections(nSectionCur).CurrentStage
 
             Dim NS As New MOD_Surcharges.Surcharge
             Dim inew As Integer
@@ -208,7 +208,7 @@ Partial Module MOD_DesignSection
             MySUR.Add(NS)
     End Sub
 
-    Public Sub SetDefaultSurcharges(ByRef DS As DesignSection)
+    Public Sub SetDefaultSurcharges(ByRef DS As SummaryTableBuilder.DesignSection)
 
     End Sub
 
@@ -216,7 +216,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Resets the list to a single surcharge with stage data sized to the section's stages.
     ''' </summary>
-    Public Sub RedimMySurcharges(ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef DS As DesignSection)
+    Public Sub RedimMySurcharges(ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef DS As SummaryTableBuilder.DesignSection)
         SUR.Clear()
         Dim nStages1 As Integer
         nStages1 = DS.Stages.GetUpperBound(0)
@@ -230,7 +230,7 @@ Partial Module MOD_DesignSection
     ''' For each stage, sets Z1 and Z2 to the ground elevation under X1 and X2 on that stage's
     ''' surface. MyS.Q needs at least as many entries as MyST.
     ''' </summary>
-    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim JS As Integer
 
         Dim nStages1 As Integer
@@ -248,7 +248,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef MySTR() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef MySTR() As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
 
     End Sub
     ''' <summary>
@@ -266,7 +266,7 @@ Partial Module MOD_DesignSection
     End Sub
 #End Region
 #Region "other"
-    Public Sub SetDefaultLineLoads(ByRef DS As DesignSection)
+    Public Sub SetDefaultLineLoads(ByRef DS As SummaryTableBuilder.DesignSection)
 
     End Sub
     Public Sub RedimMyLineLoads(ByRef L As List(Of LineLoads.LineLoad), ByRef nSTages1 As Integer)
@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
     ''' Sets the load's elevation in each stage to the ground surface under its X. Loads that are
     ''' not surface loads keep their Z.
     ''' </summary>
-    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyST() As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim JS, nStages1 As Integer
 
         nStages1 = MyST.GetUpperBound(0)
@@ -332,7 +332,7 @@ Partial Module MOD_DesignSection
 
     End Function
 
-    Public Sub AdjustSurfaceLoads(ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceLoads(ByRef DS As SummaryTableBuilder.DesignSection)
         Dim j, iL As Integer
 
         ' Surcharges and line loads have separate Try blocks so a failure in one list does not
@@ -431,7 +431,7 @@ Partial Module MOD_DesignSection
     End Sub
 
 
-    Public Sub SetDefaultSupports(ByRef SP As List(Of MOD_PileClass.Pile), nStages1 As Integer, ByRef DS As DesignSection)
+    Public Sub SetDefaultSupports(ByRef SP As List(Of MOD_PileClass.Pile), nStages1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
         ' Default supports are only created in the demo. Otherwise SP is left untouched.
         If VersionDemo Then
 
@@ -476,7 +476,7 @@ Partial Module MOD_DesignSection
     ''' Resets the section to a single default pile. The loop runs once, with ik = 0, so Z = 92 and
     ''' Lfree = 40.
     ''' </summary>
-    Public Sub RedimMySupports(ByRef DS As DesignSection)
+    Public Sub RedimMySupports(ByRef DS As SummaryTableBuilder.DesignSection)
 
         DS.Supports.Clear()
         Dim nStages1 As Integer
@@ -500,7 +500,7 @@ Partial Module MOD_DesignSection
         Next ik
 
     End Sub
-    Public Sub RedimMySupports(ByRef SP() As ModMain.Support, ByRef DS As DesignSection)
+    Public Sub RedimMySupports(ByRef SP() As ModMain.Support, ByRef DS As SummaryTableBuilder.DesignSection)
 
         ' ReDim without Preserve discards all existing supports and leaves exactly one.
         ReDim SP(0)
@@ -628,7 +628,7 @@ Partial Module MOD_DesignSection
     End Sub
  
   
-    Public Sub DrawExcavate(ByRef g As Graphics, ByRef MyXP() As Double, ByRef MyYP() As Double, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyPenColor As Color)
+    Public Sub DrawExcavate(ByRef g As Graphics, ByRef MyXP() As Double, ByRef MyYP() As Double, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyPenColor As Color)
         Dim j, nn As Integer
         Dim myLINESsolid As New Pen(MyPenColor)
         myLINESsolid.Width = 1
@@ -671,7 +671,7 @@ Partial Module MOD_DesignSection
 
                         iy1 = Yo + (MyG.Ymax - MyYP(j)) * MySY
                         ix1 = Xo + (MyXP(j) - MyG.Xmin) * MySX
-                        DrawMark(g, ix1, iy1, DS.SurfaceSettings(0))
+                        DrawMark(g, ix1, iy1, DS.SoilLayers(0))
 
                     Next j
                 End If
@@ -687,7 +687,7 @@ Partial Module MOD_DesignSection
     ''' listed result displays is on. Each check returns True as soon as it matches, so their order
     ''' does not change the result.
     ''' </summary>
-    Public Function ResultsAreShown(ByRef DS As DesignSection, ByRef MyN As Integer, ByRef DR_Results As Boolean()) As Boolean
+    Public Function ResultsAreShown(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef DR_Results As Boolean()) As Boolean
         ResultsAreShown = False
 
         ' Any exception, such as a DR_Results array too short for an index, returns False.

@@ -233,7 +233,7 @@ Partial Module MOD_DesignSection
 
         End Try
     End Function
-    Public Sub DrawDesignSectionResultLegend(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyWidth As Integer, ByRef DRB() As Boolean, ByRef MyDS() As GraphDrawing2.SeriesStyle, ByRef AllignToBottom As Boolean, ByRef MyFont As System.Drawing.Font, ByRef DoNotDrawOnRightB As Boolean, ByRef Xaddition As Integer, ByRef DS As DesignSection)
+    Public Sub DrawDesignSectionResultLegend(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyWidth As Integer, ByRef DRB() As Boolean, ByRef MyDS() As GraphDrawing2.SeriesStyle, ByRef AllignToBottom As Boolean, ByRef MyFont As System.Drawing.Font, ByRef DoNotDrawOnRightB As Boolean, ByRef Xaddition As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim DrawALegend As Boolean
         ' DRB2 starts all False, so only flags copied across below reach the legend. DRB needs an
         ' upper bound of at least 48, and the design section needs Stages(0) and Supports(0). If
@@ -340,7 +340,7 @@ Partial Module MOD_DesignSection
     ''' swallowed and the loop moves on to the next child. The parent is not inside a Try, so its
     ''' errors reach the caller.
     ''' </summary>
-    Public Sub AddStageDS(ByRef DS() As DesignSection, ByRef nSection As Integer)
+    Public Sub AddStageDS(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef nSection As Integer)
         Dim i As Integer, Icur As Integer
         Dim MyChildren() As Integer, A As Integer
         FindAllChildrenIndexes(MyChildren, nSection)
@@ -375,7 +375,7 @@ Partial Module MOD_DesignSection
 
 
 
-    Public Sub AddStageDS(ByRef DS As DesignSection)
+    Public Sub AddStageDS(ByRef DS As SummaryTableBuilder.DesignSection)
         ' Calculated results are cleared, because existing results no longer match the stage list.
         ResetCalculatedDesignSection(DS, False)
         ' Nstages is the upper bound of Stages (count - 1), not the count. It is read again first
@@ -384,9 +384,9 @@ Partial Module MOD_DesignSection
         DS.AddStage(DS.Stages, DS.Nstages + 1)
         DS.Nstages = DS.Stages.GetUpperBound(0)
         ' The new last stage becomes the current stage.
-        DS.StageCur = DS.Nstages
+        DS.CurrentStage = DS.Nstages
     End Sub
-    Public Sub DeleteStageDS(ByRef DS() As DesignSection, ByRef nSection As Integer, ByRef MyN As Integer, ByRef ResetStageCur As Boolean)
+    Public Sub DeleteStageDS(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef nSection As Integer, ByRef MyN As Integer, ByRef ResetStageCur As Boolean)
         Dim i As Integer, Icur As Integer
         Dim MyChildren() As Integer, A As Integer
         FindAllChildrenIndexes(MyChildren, nSection)
@@ -402,7 +402,7 @@ Partial Module MOD_DesignSection
                     If ResetStageCur = True Then
                         ' This clamps the current stage so it stays a valid index. For example,
                         ' StageCur 4 with an upper bound of 3 after the delete becomes 3.
-                        DS(Icur).StageCur = Math.Min(DS(Icur).StageCur, DS(Icur).Stages.GetUpperBound(0))
+                        DS(Icur).CurrentStage = Math.Min(DS(Icur).CurrentStage, DS(Icur).Stages.GetUpperBound(0))
                     End If
                 Catch ex As Exception
                 End Try
@@ -411,10 +411,10 @@ Partial Module MOD_DesignSection
         '3. delete the stage from the main selected design section
         DeleteStageDS(DS(A), MyN)
         If ResetStageCur = True Then
-            DS(A).StageCur = Math.Min(DS(A).StageCur, DS(A).Stages.GetUpperBound(0))
+            DS(A).CurrentStage = Math.Min(DS(A).CurrentStage, DS(A).Stages.GetUpperBound(0))
         End If
     End Sub
-    Public Sub DeleteStageDS(ByRef DS As DesignSection, ByRef MyN As Integer)
+    Public Sub DeleteStageDS(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer)
         Dim i As Integer
         ' The global calculated flag is cleared before the delete, so it is cleared even if the
         ' delete fails.
@@ -438,7 +438,7 @@ Partial Module MOD_DesignSection
     ''' This follows the add pattern: children are copied from the parent and the stage is inserted
     ''' at MyN in each. Failures on a child are swallowed. The current stage is not changed here.
     ''' </summary>
-    Public Sub InsertStageDS(ByRef DS() As DesignSection, ByRef nSection As Integer, ByRef MyN As Integer)
+    Public Sub InsertStageDS(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef nSection As Integer, ByRef MyN As Integer)
         Dim i As Integer, Icur As Integer
         Dim MyChildren() As Integer, A As Integer
         FindAllChildrenIndexes(MyChildren, nSection)
@@ -477,7 +477,7 @@ Partial Module MOD_DesignSection
     ''' Nstages1 is always 0 here and ST is rebuilt with a single stage, so any stages passed in are
     ''' discarded.
     ''' </summary>
-    Public Sub SetUpDefaultStages(ByRef ST() As MOD_StageClass.Stage, ByRef Nstages1 As Integer, ByRef DS As DesignSection)
+    Public Sub SetUpDefaultStages(ByRef ST() As MOD_StageClass.Stage, ByRef Nstages1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         Dim I1 As Integer
         Dim I2 As Integer
@@ -697,7 +697,7 @@ Partial Module MOD_DesignSection
             ' In demo mode, the project top is set 20 above the initial ground surface, and the
             ' section copies that value.
             MOD_3D_Project.Project3D.GeneralInfo.Top = ST(0).SurfaceL(0).Y + 20
-            DS.MyInfo.Top = MOD_3D_Project.GeneralInfo.Top
+            DS.Geometry.Top = MOD_3D_Project.GeneralInfo.Top
             DS.ProjectInfo.Top = MOD_3D_Project.GeneralInfo.Top
         End If
 

@@ -9,7 +9,7 @@ Partial Module MOD_DesignSection
     ''' case CodeCase. Returns -1 when none matches or when iBase is itself linked. Only stage 0's
     ''' UseMultipleCodes flag is checked.
     ''' </summary>
-    Function ReturnLinkedDSindexWithSameSoilCode(ByRef DS As DesignSection(),
+    Function ReturnLinkedDSindexWithSameSoilCode(ByRef DS As SummaryTableBuilder.DesignSection(),
                                                  ByRef iBase As Integer,
                                                  ByRef CodeIndex As Integer,
                                                  ByRef CodeCase As Integer) As Integer
@@ -53,7 +53,7 @@ Partial Module MOD_DesignSection
     Sub AnalisysCodeSelection(code1 As Integer, codeCase1 As Integer, n1 As Integer, ByVal useCodeB As Boolean, ByVal useCodeMultB As Boolean, ByRef nDES As Integer)
 
         Dim ns, StageStart, StageEnd As Integer
-        StageStart = MOD_3D_Project.DesignSections(nDES).StageCur
+        StageStart = MOD_3D_Project.DesignSections(nDES).CurrentStage
         StageEnd = StageStart
         If n1 = 6 Then
             StageStart = 0
@@ -88,10 +88,10 @@ Partial Module MOD_DesignSection
     ''' Same as the index overload, but it works on the section passed in instead of a
     ''' DesignSections entry.
     ''' </summary>
-    Sub AnalisysCodeSelection(code1 As Integer, codeCase1 As Integer, n1 As Integer, ByVal useCodeB As Boolean, ByVal useCodeMultB As Boolean, ByRef DS As DesignSection)
+    Sub AnalisysCodeSelection(code1 As Integer, codeCase1 As Integer, n1 As Integer, ByVal useCodeB As Boolean, ByVal useCodeMultB As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
 
         Dim ns, StageStart, StageEnd As Integer
-        StageStart = DS.StageCur
+        StageStart = DS.CurrentStage
         StageEnd = StageStart
         If n1 = 6 Then
             StageStart = 0
@@ -119,7 +119,7 @@ Partial Module MOD_DesignSection
     ''' returns DS_Current with tempB False. In both cases computed results are reset on the section
     ''' and on every section tied to it through the link.
     ''' </summary>
-    Function CheckLinkedDS_Limitations(ByRef DS As DesignSection(),
+    Function CheckLinkedDS_Limitations(ByRef DS As SummaryTableBuilder.DesignSection(),
                                        ByRef DS_Current As Integer,
                                        ByRef iST As Integer,
                                        ByRef iW As Integer,
@@ -216,7 +216,7 @@ Partial Module MOD_DesignSection
     ''' nothing. With ShowWarningsB True it only tells the user to edit the base, and it returns
     ''' DS_Current with tempB False. Otherwise it returns the base index with tempB True.
     ''' </summary>
-    Function CheckLinkedDS_Limitations(ByRef DS As DesignSection(),
+    Function CheckLinkedDS_Limitations(ByRef DS As SummaryTableBuilder.DesignSection(),
                                        ByRef DS_Current As Integer,
                                        ByRef iST As Integer,
                                        ByRef iW As Integer,
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
     ''' Behaves the same as the CheckLinkedDS_Limitations overload whose sixth argument is Boolean,
     ''' without its last parameter.
     ''' </summary>
-    Function CheckLinkedDS_Limitations_Simple(ByRef DS As DesignSection(),
+    Function CheckLinkedDS_Limitations_Simple(ByRef DS As SummaryTableBuilder.DesignSection(),
                                               ByRef DS_Current As Integer,
                                               ByRef iST As Integer,
                                               ByRef iW As Integer,
@@ -313,7 +313,7 @@ Partial Module MOD_DesignSection
     ''' linked section are cleared here, so the call can change DS.
     ''' </summary>
     Function CheckDSisParent(
-                             ByRef DS As DesignSection(),
+                             ByRef DS As SummaryTableBuilder.DesignSection(),
                              ByRef DSindex As Integer) As Boolean
 
         CheckDSisParent = True
@@ -350,28 +350,8 @@ Partial Module MOD_DesignSection
     ''' has its flag cleared and DSindex is returned. LinkIndex is left unchanged in those cases.
     ''' </summary>
     Function GetMyDSparent(
-                             ByRef DS As DesignSection(),
+                             ByRef DS As SummaryTableBuilder.DesignSection(),
                              ByRef DSindex As Integer) As Integer
-
-        GetMyDSparent = DSindex
-        If DS(DSindex).LinkToDesignSection = True Then
-            Dim ChildIndex As Integer = DS(DSindex).LinkIndex
-            If ChildIndex > DS.GetUpperBound(0) Or ChildIndex < 0 Then
-                DS(DSindex).LinkToDesignSection = False
-            ElseIf ChildIndex = DSindex Then
-                DS(DSindex).LinkToDesignSection = False
-            ElseIf DS(ChildIndex).LinkToDesignSection = True Then
-                DS(DSindex).LinkToDesignSection = False
-            Else
-                GetMyDSparent = ChildIndex
-            End If
-        End If
-
-    End Function
-    ''' <summary>
-    ''' The same for the design sections of SummaryTableBuilder.
-    ''' </summary>
-    Function GetMyDSparent(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef DSindex As Integer) As Integer
 
         GetMyDSparent = DSindex
         If DS(DSindex).LinkToDesignSection = True Then
@@ -412,7 +392,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Nstages holds the upper bound, not the count: four stages give Nstages = 3.
     ''' </summary>
-    Sub ResetCalculatedDesignSection(ByRef DS As DesignSection, ByRef ResetOnlySlopeB As Boolean)
+    Sub ResetCalculatedDesignSection(ByRef DS As SummaryTableBuilder.DesignSection, ByRef ResetOnlySlopeB As Boolean)
 
         Dim nst As Integer = DS.Stages.GetUpperBound(0)
         DS.Nstages = nst
@@ -434,7 +414,7 @@ Partial Module MOD_DesignSection
         End Try
 
     End Sub
-    Sub ResetCalculatedDesignSection(ByVal DS As DesignSection())
+    Sub ResetCalculatedDesignSection(ByVal DS As SummaryTableBuilder.DesignSection())
         Try
             Dim ii As Integer
             For ii = 0 To DS.GetUpperBound(0)
@@ -473,7 +453,7 @@ L0:
     ''' and recopied in DS. Each child is reset, copied again from the base and has its plate
     ''' positions updated. A failure on one child does not stop the others.
     ''' </summary>
-    Sub ExamineAllLinks(ByRef nSection As Integer, ByRef DS As DesignSection())
+    Sub ExamineAllLinks(ByRef nSection As Integer, ByRef DS As SummaryTableBuilder.DesignSection())
         '  when MainDS is changed this updates all children sections
 
         If DS IsNot Nothing Then
@@ -506,7 +486,7 @@ L0:
     ''' <summary>
     ''' The loop bound comes from the global DesignSections, so DS must be at least that long.
     ''' </summary>
-    Sub ResetALLDesignSections(ByRef DS As DesignSection())
+    Sub ResetALLDesignSections(ByRef DS As SummaryTableBuilder.DesignSection())
         Dim ii As Integer
         For ii = 0 To MOD_3D_Project.DesignSections.GetUpperBound(0)
             ResetCalculatedDesignSection(DS(ii), False)
@@ -519,7 +499,7 @@ L0:
     ''' on all stages and linked back to nDES. A linked nDES is refused, which keeps links one level
     ''' deep. An empty case list adds nothing.
     ''' </summary>
-    Sub GenerateAllSoilCodeCases(ByRef DS As DesignSection(), ByRef nDES As Integer, ByRef CodeIndex As Integer)
+    Sub GenerateAllSoilCodeCases(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef nDES As Integer, ByRef CodeIndex As Integer)
         Dim i, n As Integer
         Dim n0 As Integer = nDES
         Try
@@ -551,7 +531,7 @@ L0:
     ''' new section copies the last one; with sections 0 to 2, the copy lands at 3 and is named "New
     ''' Section 3". If DS is Nothing, the error box is shown and nothing is added.
     ''' </summary>
-    Sub ADD_DesignSection(ByRef DS As DesignSection(), ByRef CopyLoadCombsB As Boolean)
+    Sub ADD_DesignSection(ByRef DS As SummaryTableBuilder.DesignSection(), ByRef CopyLoadCombsB As Boolean)
 
         Try
             Dim nDS As Integer = DS.GetUpperBound(0)
@@ -571,7 +551,7 @@ L0:
     ''' Copies section nDES instead of the last one. Copying section 1 into slot 3 gives "New
     ''' Section 3 copied from 1".
     ''' </summary>
-    Sub ADD_DesignSection(ByRef DS As DesignSection(), nDES As Integer, ByRef CopyLoadCombsB As Boolean)
+    Sub ADD_DesignSection(ByRef DS As SummaryTableBuilder.DesignSection(), nDES As Integer, ByRef CopyLoadCombsB As Boolean)
 
         Try
             Dim nDS As Integer = DS.GetUpperBound(0)

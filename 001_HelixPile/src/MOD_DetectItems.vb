@@ -12,7 +12,7 @@ Module MOD_DetectItems
         Next
         Return retval
     End Function
-    Public Function DetectSupport(ByRef DS As MOD_DesignSection.DesignSection, ByRef GLXY As GraphDrawing2.GraphSettings, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectSupport(ByRef DS As SummaryTableBuilder.DesignSection, ByRef GLXY As GraphDrawing2.GraphSettings, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim retval As Integer = -1
         Dim nMax As Integer = DS.Supports.Count - 1
         ' With no supports, -1 is returned before any scale is read.
@@ -22,7 +22,7 @@ Module MOD_DetectItems
         Dim Lp As Double
         Dim Xo As Double, Zo As Double, Xe As Double, Ze As Double, Ys As Double
         Dim tol As Double = 0.5
-        If DS.MyInfo.UnitSystem = 2 Then tol = 0.15
+        If DS.Geometry.UnitSystem = 2 Then tol = 0.15
         Dim sX As Double = GLXY.XScale
         Dim sy As Double = GLXY.YScale
         For i = 0 To nMax
@@ -74,7 +74,7 @@ Module MOD_DetectItems
         Next
         Return retval
     End Function
-    Public Function DetectSurcharges(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectSurcharges(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         ' Any exception during the scan leaves retval at -1, so a failed test reads as no hit.
@@ -101,7 +101,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectLineLoads(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectLineLoads(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         Try
@@ -115,7 +115,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectWater(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectWater(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         Try
@@ -126,7 +126,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+    Public Function DetectSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim imem As Integer
         Dim R As Double
         Dim DistP As Double
@@ -194,11 +194,11 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+    Public Function DetectSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim i As Integer
         Dim R As Double
         Dim dY As Double = 1
-        If DS.MyInfo.UnitSystem = 2 Then dY = 0.3
+        If DS.Geometry.UnitSystem = 2 Then dY = 0.3
         Dim DistP As Double
 
         Dim IsFound As Boolean = False
@@ -224,9 +224,9 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectWallSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+    Public Function DetectWallSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim dY As Double = 1
-        If DS.MyInfo.UnitSystem = 2 Then dY = 0.3
+        If DS.Geometry.UnitSystem = 2 Then dY = 0.3
         Dim IsFound As Boolean = False
         Dim nPoints As Integer = 0
         If MySU.IsOnWall = True Then
@@ -250,10 +250,10 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectLineLoad(ByVal MyL As LineLoads.LineLoad, ByRef MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+    Public Function DetectLineLoad(ByVal MyL As LineLoads.LineLoad, ByRef MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         ' The 6-pixel box is turned into drawing units. The Max with 1 caps it at 6 units when
         ' zoomed out below one pixel per unit. At scales 12 and 20 the box is ±0.5.
-        Dim DY As Double = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
+        Dim DY As Double = 6 / Math.Max(Math.Min(DS.GroundProfile.YScale, DS.GroundProfile.XScale), 1)
         Dim IsFound As Boolean = False
         Dim Xo, YO As Double
         YO = MyL.ZPositions(MyStage)
@@ -265,9 +265,9 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectStagePointL(ByVal MyST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Integer
+    Public Function DetectStagePointL(ByVal MyST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Integer
         Dim dY As Double = 1
-        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
+        dY = 6 / Math.Max(Math.Min(DS.GroundProfile.YScale, DS.GroundProfile.XScale), 1)
         Dim IsFound As Integer = -1
         Dim imem As Integer
         ' Returns the first surface point whose square box holds the cursor, or -1.
@@ -281,9 +281,9 @@ Module MOD_DetectItems
         Next
         Return IsFound
     End Function
-    Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+    Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
         Dim dY As Double = 1
-        dY = 6 / Math.Max(Math.Min(DS.GlobalXY.YScale, DS.GlobalXY.XScale), 1)
+        dY = 6 / Math.Max(Math.Min(DS.GroundProfile.YScale, DS.GroundProfile.XScale), 1)
         Dim IsFound As Boolean = False
         ' Only height is tested, so any X along the water line matches.
         If Y <= MyW.Z + dY And Y >= MyW.Z - dY Then
@@ -303,7 +303,7 @@ Module MOD_DetectItems
         Return IsFound
     End Function
     Sub Handle_ItemContextCommand(ByVal ItemType As Integer, ByVal ItemIndex As Integer, ByRef CommandType As Integer, _
-                                      ByRef MyN As Integer, ByRef nStageMax As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+                                      ByRef MyN As Integer, ByRef nStageMax As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
         Try
             If CommandType <> CONS_RightClickCommand.Edit Then
                 Select Case ItemType

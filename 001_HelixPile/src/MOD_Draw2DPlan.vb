@@ -21,7 +21,7 @@ Module MOD_Draw2DPlan
     Public D3_ShowAllLevels As Boolean = False
     Public D3_ShowBlackWhite As Boolean = False
 
-    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim myXP As Double, myYP As Double
         Dim myColor As Color = Color.Empty
         Call Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)
@@ -421,7 +421,7 @@ Module MOD_Draw2DPlan
     ''' for nothing. An exception, such as DS.Footings being Nothing, just leaves the earlier result
     ''' in place.
     ''' </summary>
-    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInfoHelper.ProjectInfo2, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MouseCur As Point)
+    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInfoHelper.ProjectInfo2, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MouseCur As Point)
 
         SEL_T = -1
         Dim J As Integer, I As Integer
@@ -569,7 +569,7 @@ Module MOD_Draw2DPlan
     Public Function Lnodes3D(ByRef N1 As NodeTools.NODE, ByRef N2 As NodeTools.NODE) As Double
         Return Math.Sqrt((N2.X - N1.X) ^ 2 + (N2.Y - N1.Y) ^ 2 + (N2.Z - N1.Z) ^ 2)
     End Function
-    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef F As List(Of MOD_Footings.Footing), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef F As List(Of MOD_Footings.Footing), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim MyFontNodes As New Font("Verdana", 7)
         Dim MyFont As New Font("Verdana", 9)
         Dim MyFontL As New Font("Verdana", 11)

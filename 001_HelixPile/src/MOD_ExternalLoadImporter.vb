@@ -464,7 +464,7 @@ Module MOD_ExternalLoadImporter
                     ' bound. It is written back to the item so later passes skip creation.
                     DSindex = P3.DesignSections.GetUpperBound(0)
                     e.DSindex = DSindex
-                    Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(DSindex)
+                    Dim DS As SummaryTableBuilder.DesignSection = P3.DesignSections(DSindex)
                     For Each sg In DS.Stages
                         sg.HelicalSettings.LateralAssume.MomentDirectionXX = -1
                         sg.HelicalSettings.LateralAssume.MomentDirectionYY = -1
@@ -616,7 +616,7 @@ Module MOD_ExternalLoadImporter
         ''' Pushes one connection's load into its design section: a support load for DeepFNDTYPE 0,
         ''' a footing load group for 1. Missing stages are added so every imported case has a stage.
         ''' </summary>
-        Public Shared Sub ImportExternalLoadConnectionToDesignSections(ByRef DS As MOD_DesignSection.DesignSection, ByRef o As ExternalLoadConnection)
+        Public Shared Sub ImportExternalLoadConnectionToDesignSections(ByRef DS As SummaryTableBuilder.DesignSection, ByRef o As ExternalLoadConnection)
             Select Case o.DeepFNDTYPE
                 Case 0
                     ' For case 0, ItemIndex must be a valid index into DS.Supports.

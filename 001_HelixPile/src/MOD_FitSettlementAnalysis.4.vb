@@ -31,7 +31,7 @@ Partial Module MOD_FitSettlementAnalysis
                                           ByRef P3 As Project3D_Deep,
                                           PYsettlement As PYresponse,
                                           SP As Helical_Pile,
-                                          ByRef DS As MOD_DesignSection.DesignSection,
+                                          ByRef DS As SummaryTableBuilder.DesignSection,
                                           MyST As Helical_Analysis_Settings,
                                           RES As HelicalPileResults,
                                           stageNum As Integer,
@@ -160,7 +160,7 @@ Partial Module MOD_FitSettlementAnalysis
                                                           ByRef MyCalc As PileAnalysisCalculator,
                                                           ByRef P3 As Project3D_Deep,
                                                           ByVal MyB As BoringHelpers.Boring,
-                                                          ByVal DS As MOD_DesignSection.DesignSection,
+                                                          ByVal DS As SummaryTableBuilder.DesignSection,
                                                           ByVal SP As Helical_Pile,
                                                           ByVal MyST As Helical_Analysis_Settings,
                                                           ByVal MySoilsInit As List(Of Soil),
@@ -803,7 +803,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Get initial baseline ratio for adaptive parameter initialization
         ''' IMPROVEMENT STRATEGY 3: Baseline ratio measurement for adaptive initialization
         ''' </summary>
-        Private Function GetInitialSPTRatio(DS As MOD_DesignSection.DesignSection,
+        Private Function GetInitialSPTRatio(DS As SummaryTableBuilder.DesignSection,
                                        PYsettlement As PYresponse,
                                        stageNum As Integer,
                                        P3 As Project3D_Deep,

@@ -119,7 +119,7 @@ Partial Module MOD_FitSettlementAnalysis
                       sptParams As SPTOptimizationParameters,
                       PYsettlement As PYresponse,
                       SP As Helical_Pile,
-                      ByRef DS As MOD_DesignSection.DesignSection,
+                      ByRef DS As SummaryTableBuilder.DesignSection,
                       MyST As Helical_Analysis_Settings,
                       RES As HelicalPileResults,
                       stageNum As Integer,
@@ -194,7 +194,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' </summary>
         Private Function ApplySPTParameters(bestParams As SPTOptimizationParameters,
                       originalSoils As List(Of Soil),
-                      DS As MOD_DesignSection.DesignSection,
+                      DS As SummaryTableBuilder.DesignSection,
                       stageNum As Integer,
                       SP As Helical_Pile,
                       MyST As Helical_Analysis_Settings) As List(Of Soil)
@@ -214,7 +214,7 @@ Partial Module MOD_FitSettlementAnalysis
 
         End Function
 
-        Private Function PerformSPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection,
+        Private Function PerformSPTBasedFitting(ByRef DS As SummaryTableBuilder.DesignSection,
                                                ByRef MyN As Integer,
                                                ByRef P3 As Project3D_Deep,
                                                ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
@@ -296,7 +296,7 @@ Partial Module MOD_FitSettlementAnalysis
         End Function
 
         'PERFORMS SOIL FITTING FOR SINGLE PILE NOT INCLUDING SPT-BASED
-        Public Function PerformFitForStage(ByRef DS As MOD_DesignSection.DesignSection,
+        Public Function PerformFitForStage(ByRef DS As SummaryTableBuilder.DesignSection,
                                      ByRef MyN As Integer,
                                      ByRef P3 As Project3D_Deep,
                                      ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)

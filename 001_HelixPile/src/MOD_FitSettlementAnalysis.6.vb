@@ -4,7 +4,7 @@ Partial Module MOD_FitSettlementAnalysis
         Public Function FitSoilsToSettlementCurve(ByVal pileBaseElevation As Double,
         ByVal PYsettlement As MOD_HelicalPileResults.PYresponse,
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef P3 As MOD_3D_Project.Project3D_Deep,
-        ByVal MyB As BoringHelpers.Boring, ByVal DS As MOD_DesignSection.DesignSection,
+        ByVal MyB As BoringHelpers.Boring, ByVal DS As SummaryTableBuilder.DesignSection,
         ByVal SP As MOD_Helical.Helical_Pile, ByVal MyST As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
         ByVal MySoilsInit As List(Of MODsoils.Soil), ByVal RES As MOD_HelicalPileResults.HelicalPileResults,
         Optional ByVal stageNum As Integer = 0, Optional ByVal enableResidualStrength As Boolean = False, Optional ByVal OptIncludeExternalRC As Boolean = True,
@@ -463,7 +463,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' leaves the multiplier at 1.0 and the pitch at 0.15.
         ''' </summary>
         Private Function CreateIndividual(ByVal baseSoils As List(Of MODsoils.Soil), ByVal MyB As BoringHelpers.Boring,
-                               ByVal DS As MOD_DesignSection.DesignSection, ByVal stageNum As Integer,
+                               ByVal DS As SummaryTableBuilder.DesignSection, ByVal stageNum As Integer,
                                ByVal pileBaseElevation As Double, ByVal random As Random, ByVal enableResidualStrength As Boolean, Optional ByVal ratINIT As Double = -1) As List(Of MODsoils.Soil)
 
             ' Create a new individual with varied soil properties based on layers

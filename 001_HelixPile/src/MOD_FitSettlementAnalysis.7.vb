@@ -8,7 +8,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Modified to pass current ratio to fitness evaluation
         ''' </summary>
         Private Function EvaluateFitness(ByRef P3 As Project3D_Deep, ByVal soils As List(Of Soil), ByVal PYsettlement As PYresponse,
-                                       ByVal SP As Helical_Pile, ByVal DS As MOD_DesignSection.DesignSection,
+                                       ByVal SP As Helical_Pile, ByVal DS As SummaryTableBuilder.DesignSection,
                                        MyST As Helical_Analysis_Settings, RES As HelicalPileResults,
                                        ByVal stageNum As Integer, ByVal OptIncludeExternalRC As Boolean,
                                        ByRef myCalc As PileAnalysisCalculator,
@@ -34,22 +34,22 @@ Partial Module MOD_FitSettlementAnalysis
                 ' These assignments write into DS.Soil_Equation directly rather than into a copy,
                 ' so they persist after this call and apply to every later evaluation that uses
                 ' this DS.
-                DS.Soil_Equation.SoilFrictionSPT_Equation = DS.Stages(0).HelicalSettings.SoilFrictionFromSPT
+                DS.Options.SoilFrictionSPT_Equation = DS.Stages(0).HelicalSettings.SoilFrictionFromSPT
             End If
 
             ' If the soil variation should use SPT-based E, set the flag
             If DS.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT Then
-                DS.Soil_Equation.EstimateE_FromSPT = True
+                DS.Options.EstimateE_FromSPT = True
             End If
 
             ' If the soil variation should use SPT-based Su, set the flag
             If DS.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT Then
-                DS.Soil_Equation.EstimateE_FromSPT = True
+                DS.Options.EstimateE_FromSPT = True
             End If
 
             ' If the soil variation should use SPT-based OCR, set the flag
             If DS.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT Then
-                DS.Soil_Equation.EstimateKoOCR_FromSPT = True
+                DS.Options.EstimateKoOCR_FromSPT = True
             End If
 
             ' The range is inclusive, so DS.Stages must hold NumStages + 1 entries. Every copied
@@ -607,7 +607,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Enhanced mutation method. Mutates different types of soil based on the adjustment factor (currentRatio)
         ''' which is the ratio of measured to model displacement.
         ''' </summary>
-        Private Sub Mutate(ByVal soils As List(Of Soil), ByVal MyB As BoringHelpers.Boring, ByVal DS As MOD_DesignSection.DesignSection, ByVal stageNum As Integer,
+        Private Sub Mutate(ByVal soils As List(Of Soil), ByVal MyB As BoringHelpers.Boring, ByVal DS As SummaryTableBuilder.DesignSection, ByVal stageNum As Integer,
                                    ByVal pileBaseElevation As Double, ByVal rnd As Random, ByVal mutationRate As Double,
                                    ByVal adaptiveStep As Double, Optional ByVal currentRatio As Double = -1,
                                    Optional ByVal acceptableRange As Double = 0.01)
@@ -1129,7 +1129,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Get the initial capacity ratio between the measured PYsettlement and the calculated value from DS
         ''' </summary>
-        Public Shared Function ReturnInitialRatio(ByRef DS As MOD_DesignSection.DesignSection, ByRef PYsettlement As PYresponse, ByRef StageNum As Integer) As Double
+        Public Shared Function ReturnInitialRatio(ByRef DS As SummaryTableBuilder.DesignSection, ByRef PYsettlement As PYresponse, ByRef StageNum As Integer) As Double
             ' The ratio uses Supports(0) only. An uncalculated section returns -1, which callers
             ' treat as having no ratio.
             If Not DS.IsCalculated Then Return -1

@@ -97,7 +97,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Stage-wise parameter fitting with in-situ test logic.
         ''' Automatically detects whether CPT or SPT-based fitting is needed.
         ''' </summary>
-        Public Function PerformFitForStageWithInSituTestlogic(ByRef DS As MOD_DesignSection.DesignSection,
+        Public Function PerformFitForStageWithInSituTestlogic(ByRef DS As SummaryTableBuilder.DesignSection,
             ByRef MyN As Integer,
             ByRef P3 As Project3D_Deep,
             ByRef g As GeneticParametersSettlementAnalysis
@@ -130,7 +130,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' CPT-based parameter fitting using direct search optimization
         ''' </summary>
-        Private Function PerformCPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef P3 As Project3D_Deep, ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        Private Function PerformCPTBasedFitting(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef P3 As Project3D_Deep, ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
 
             ' Missing records and a load-test index outside the array both return Nothing, the
@@ -202,7 +202,7 @@ Partial Module MOD_FitSettlementAnalysis
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
         ByRef P3 As Project3D_Deep,
         ByVal MyB As BoringHelpers.Boring,
-        ByVal DS As MOD_DesignSection.DesignSection,
+        ByVal DS As SummaryTableBuilder.DesignSection,
         ByVal SP As Helical_Pile,
         ByVal MyST As Helical_Analysis_Settings,
         ByVal MySoilsInit As List(Of Soil),
@@ -344,7 +344,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
             ByRef P3 As Project3D_Deep,
         ByVal PYsettlement As PYresponse,
         ByVal SP As Helical_Pile,
-        ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
+        ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
             ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
             ByVal MySoils As List(Of Soil), ByRef evalCount As Integer) As CPTOptimizationResults
 
@@ -453,7 +453,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
         ByRef P3 As Project3D_Deep,
     ByVal PYsettlement As PYresponse,
     ByVal SP As Helical_Pile,
-    ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
+    ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
         ByVal RES As HelicalPileResults,
         ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
         ByVal MySoils As List(Of Soil), ByRef evalCount As Integer) As CPTOptimizationResults
@@ -554,7 +554,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
         ByRef P3 As Project3D_Deep,
     ByVal PYsettlement As PYresponse,
     ByVal SP As Helical_Pile,
-    ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
+    ByRef DS As SummaryTableBuilder.DesignSection, ByVal MyST As Helical_Analysis_Settings,
         ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
             ByVal MySoils As List(Of Soil), ByRef evalCount As Integer, ByVal maxEvals As Integer) As CPTOptimizationResults
 

@@ -8,7 +8,7 @@ Module MOD_FloodLoads
         ''' MyN. It writes each step to the report and adds the factored pressures to either the
         ''' wave or the flow pressure arrays.
         ''' </summary>
-        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef tempCASE As SoilCodeCase,
+        Public Shared Sub CalculateFloodPressuresOnWallResults(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef tempCASE As SoilCodeCase,
                                                              ByVal Standardize As Boolean,
                                                              ByVal StandardFactor As Double,
                                                              ByVal AddToWavePressures As Boolean,
@@ -265,7 +265,7 @@ Module MOD_FloodLoads
         ''' Same calculation for one pile at stage MyN. Pressures are turned into line loads through
         ''' the node widths and split into X and Y by the local flow angle.
         ''' </summary>
-        Public Shared Sub CalculateFloodPressuresOnPileElement(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef MyPILE As Helical_Pile, ByRef MyPileX As Double, ByRef MyPileY As Double, ByRef MyPileAnglePlanRAD As Double,
+        Public Shared Sub CalculateFloodPressuresOnPileElement(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef MyPILE As Helical_Pile, ByRef MyPileX As Double, ByRef MyPileY As Double, ByRef MyPileAnglePlanRAD As Double,
                                                              ByRef Wres As HelicalPileResults, ByRef tempCASE As SoilCodeCase,
                                                              ByVal Standardize As Boolean,
                                                              ByVal StandardFactor As Double,
@@ -659,7 +659,7 @@ Module MOD_FloodLoads
             Return 0.5 * a * p_unit * Cd * v ^ 2 * (B * Df)
         End Function
 
-        Public Shared Sub AdjustVesselImpactLoad(ByRef FL As FloodAnalysisSettings, ByRef df As Double, ByRef Windex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+        Public Shared Sub AdjustVesselImpactLoad(ByRef FL As FloodAnalysisSettings, ByRef df As Double, ByRef Windex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                            ByRef DR_SIDE As Integer, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
             If FL.DebrisImpactMode <> FloodAnalysisSettings.DebrisMode_None Then

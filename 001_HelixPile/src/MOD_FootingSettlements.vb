@@ -8,7 +8,7 @@ Module MOD_FootingSettlements
     ''' q, and ElementSettlement needs ptf.
     ''' </summary>
     Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
-                                    ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
+                                    ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FC As FootingSettlementCalculator,
                                     ByRef OptUseBearingLimit As Boolean, ByRef OptConsiderOnlyPositiveIncrement As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, qRatio As Double,
                                     ByRef Soils As List(Of MODsoils.Soil))
         ' MySoils is used for the stiffness; Soils is passed on only for the cohesive-soil check
@@ -42,7 +42,7 @@ Module MOD_FootingSettlements
     ''' the bearing limit of the element.
     ''' </summary>
     Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
-                                               ByRef Pult As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
+                                               ByRef Pult As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FC As FootingSettlementCalculator,
                                                ByRef OptConsiderPosStress As Boolean, ByRef LoadMethod As Integer, OptConsiderDepthLim As Double, ByRef Zlim As Double, ByRef qADD As Double, ByRef qSlope As Double)
         c.dsv_qBearingCap = FC.StressSzIncreaseAtPoint(x, y, c.z, B, zSurface, MySoils, Pult, BottomEL, DS, OptConsiderPosStress, LoadMethod)
         ' OptConsiderDepthLim receives a Boolean from SettlementFromLoadList, and True converts to
@@ -74,7 +74,7 @@ Module MOD_FootingSettlements
                                       ByRef MySoils As List(Of MODsoils.Soil),
                                       ByRef Qfinal As Double,
                                       ByRef DQ As Double,
-                                      ByRef DS As MOD_DesignSection.DesignSection,
+                                      ByRef DS As SummaryTableBuilder.DesignSection,
                                       ByRef OptUseBearingLimit As Boolean,
                                       ByRef LoadMethod As Integer,
                                       qExpCorrectionMethod As Integer,
@@ -150,7 +150,7 @@ Module MOD_FootingSettlements
             MyQ.P(nQ) = Qfinal
             Return MyQ
         End Function
-        Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection) As Double
+        Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As SummaryTableBuilder.DesignSection) As Double
             'set soil transition condition
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
@@ -243,7 +243,7 @@ Module MOD_FootingSettlements
         ''' load set and Pult the ultimate one.
         ''' </summary>
         Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
+                                               ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
             Dim OptOnlyPosQincrement As Boolean = True 'flag to indicate that only positive stress increments are considered in the model. false would add up both unloading and loading increments
@@ -339,7 +339,7 @@ Module MOD_FootingSettlements
         ''' stress routines give zero vertical increase to elements at or above the loads.
         ''' </summary>
         Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef bottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
+                                               ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
             'Start from the footing bottom and write all the soil column elements
             Dim val As New List(Of SimpleSoilCol)
             Dim Zmax As Double
@@ -358,7 +358,7 @@ Module MOD_FootingSettlements
             Return val
         End Function
         Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
-                                             ByRef B As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+                                             ByRef B As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim H As Double = EL1 - EL2
             If H > 0 Then
                 ' Integer conversion rounds, and DELTAZ must be positive. Example: H 5 and DELTAZ
@@ -403,7 +403,7 @@ Module MOD_FootingSettlements
         End Sub
         Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                ByRef DS As MOD_DesignSection.DesignSection, ConsiderOnlyPositiveIncrement As Boolean, LoadMethod As Integer) As Double
+                                                ByRef DS As SummaryTableBuilder.DesignSection, ConsiderOnlyPositiveIncrement As Boolean, LoadMethod As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0
@@ -450,7 +450,7 @@ Module MOD_FootingSettlements
 
         Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                     ByRef DS As MOD_DesignSection.DesignSection, ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
+                                                     ByRef DS As SummaryTableBuilder.DesignSection, ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0
@@ -547,7 +547,7 @@ Module MOD_FootingSettlements
         End Function
         Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
+                                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0
@@ -640,7 +640,7 @@ Module MOD_FootingSettlements
         End Function
         Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                      ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                     ByRef DS As MOD_DesignSection.DesignSection) As Double
+                                                     ByRef DS As SummaryTableBuilder.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0
@@ -662,7 +662,7 @@ Module MOD_FootingSettlements
         End Function
         Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                 ByRef DS As MOD_DesignSection.DesignSection) As Double
+                                                 ByRef DS As SummaryTableBuilder.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0
@@ -684,7 +684,7 @@ Module MOD_FootingSettlements
         End Function
         Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                                 ByRef DS As MOD_DesignSection.DesignSection) As Double
+                                                 ByRef DS As SummaryTableBuilder.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
             'a soil modulus is interpolater fromthe column MySoilsCol
             If PL Is Nothing Then Return 0

@@ -128,7 +128,7 @@ Partial Module MOD_Footings
             ' Add new instance to the list of piles
             Piles.Add(tempFP)
         End Sub
-        Public Sub AddPile(ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub AddPile(ByRef DS As SummaryTableBuilder.DesignSection)
             ' Create a new instance of class pile
             Dim tempFP As New FootingPile
             ' Calculate and store values to class MyPile
@@ -517,7 +517,7 @@ Partial Module MOD_Footings
 
             Return F
         End Function
-        Public Sub GetPositiveLoadingDirections(ByRef iST As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef POS_DIRZ As Integer, ByRef POS_DIRX As Integer, ByRef POS_DIRY As Integer)
+        Public Sub GetPositiveLoadingDirections(ByRef iST As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef POS_DIRZ As Integer, ByRef POS_DIRX As Integer, ByRef POS_DIRY As Integer)
             If GetLoadAxial(iST) < 0 Then POS_DIRZ = -1
             ' Update Loads
             If LoadingMode = 1 Then
@@ -548,7 +548,7 @@ Partial Module MOD_Footings
             ' reflects the updated loads; a load of exactly zero counts as positive.
             If GetLoadAxial(iST) >= 0 Then POS_DIRZ = 1 Else POS_DIRZ = -1
         End Sub
-        Public Sub CalculateAllLoads(ByRef ds As MOD_DesignSection.DesignSection)
+        Public Sub CalculateAllLoads(ByRef ds As SummaryTableBuilder.DesignSection)
             ' Update Loads
             Try
                 ' The Try wraps the whole loop, so an exception stops the pass at that group,

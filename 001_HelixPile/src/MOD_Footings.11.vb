@@ -104,7 +104,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SCLLoad As Double)
 
             'Helix/Pile/Anchor detectin path side view
 
@@ -168,7 +168,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SCLLoad As Double)
 
 
             'Helix/Pile/Anchor detectin path plan view
@@ -363,7 +363,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Sub DrawReportPlan(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub DrawReportPlan(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0)
 
 
@@ -397,7 +397,7 @@ Partial Module MOD_Footings
             DrawPlan(g, System.Drawing.Color.LightGray, MyN, MyGraph, 0, 0, NewScale, True, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
                     False, False, False, 0, False, LateralPileDrawing.DrawingSettings.UseMetricUnits)
         End Sub
-        Public Sub DrawReportPlanReinforcements(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub DrawReportPlanReinforcements(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0,
                                                 Optional ShowStrips As Boolean = False, Optional ShowTopR As Boolean = False, Optional ShowBotR As Boolean = False, Optional SlabResultVis As Integer = 0, Optional ShowRnames As Boolean = False)
 
@@ -428,7 +428,7 @@ Partial Module MOD_Footings
                      )
         End Sub
 
-        Public Sub DrawReportSideView(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef yMin As Double, ByRef yMax As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyDrawResults() As Boolean, ByVal OptShowYY As Boolean)
+        Public Sub DrawReportSideView(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef yMin As Double, ByRef yMax As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyDrawResults() As Boolean, ByVal OptShowYY As Boolean)
 
             Dim MyI As ProjectInfoHelper.ProjectInfo2 = DS.ProjectInfo
             Dim Myg As GraphDrawing2.GraphSettings

@@ -49,7 +49,7 @@ Partial Module MOD_Footings
         ''' the head to T. Example: level 12, z 10, T 1.5 gives a head of 2 for a raft and 1.5
         ''' otherwise, each multiplied by DS.Water.g and ConvG.
         ''' </summary>
-        Public Function UpliftWaterPressure(ByRef DS As MOD_DesignSection.DesignSection, ByRef iST As Integer) As Double
+        Public Function UpliftWaterPressure(ByRef DS As SummaryTableBuilder.DesignSection, ByRef iST As Integer) As Double
             Dim uYAVE As Integer
             Dim uY As Double = MODwater.Water_EL(iST, x, DS, uYAVE)
             If (uY <= z) Then Return 0

@@ -104,7 +104,7 @@ Partial Module MOD_Footings
             ' example, Z=0 and L=10 give -10 at 90 degrees and about -8.66 at 60 degrees.
             Return MyPile.Z - L * Math.Sin(ToRadians(MyPile.MyPile.Angle))
         End Function
-        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             With Utemp
                 Me.localX *= .L
                 Me.localY *= .L

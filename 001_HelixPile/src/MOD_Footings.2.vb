@@ -2,7 +2,7 @@ Imports System.Drawing.Drawing2D
 
 Partial Module MOD_Footings
     Partial Public Class Footing
-        Public Sub Draw(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptConsiderYlims As Boolean, ByRef y1Min As Double, ByRef y1Max As Double, ByVal OptShowPileNames As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub Draw(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptConsiderYlims As Boolean, ByRef y1Min As Double, ByRef y1Max As Double, ByVal OptShowPileNames As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             'JUST DRAW 3D SCHEMATIC
             Dim MyPen1 As Pen
             Dim MyFont1 As Font
@@ -272,7 +272,7 @@ Partial Module MOD_Footings
         Public Sub DrawPlan(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer,
                     ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer,
                             ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean,
-                            ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LAT_RES As Integer, OptShowStrips As Boolean, OptShowBotReinf As Boolean, OptShowTopReinf As Boolean, ByRef MyStripResultVisible As Integer, OptShowReinfNames As Boolean, Optional OptShowLoadReactions As Boolean = False)
+                            ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef LAT_RES As Integer, OptShowStrips As Boolean, OptShowBotReinf As Boolean, OptShowTopReinf As Boolean, ByRef MyStripResultVisible As Integer, OptShowReinfNames As Boolean, Optional OptShowLoadReactions As Boolean = False)
             'a pile size is x,y and defined by NEW SWvarious
             'DRAWS THE PILE ON A PLAN IN GENERIC FORM
             Dim IndexStage As Integer

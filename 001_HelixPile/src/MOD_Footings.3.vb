@@ -222,7 +222,7 @@ Partial Module MOD_Footings
         ''' Reads results from the pile group indexed by this footing's id, so id must be a valid
         ''' index in DS.systematicFEMmodel.pilegroups.
         ''' </summary>
-        Public Sub DrawMeshFEM(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySlabFEMResults As Integer)
+        Public Sub DrawMeshFEM(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySlabFEMResults As Integer)
 
             Dim MyZ = Math.Min(MyN, Me.IsActive.GetUpperBound(0))
             Dim MyBrush As New SolidBrush(Fcolor)
@@ -374,7 +374,7 @@ Partial Module MOD_Footings
             End Try
         End Sub
 
-        Public Sub DrawFullAreaLoads(ByRef g As Graphics, ByRef MyN As Integer, ByRef Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptShowFactored As Boolean, ByRef y1Max As Double, ByRef y1Min As Double)
+        Public Sub DrawFullAreaLoads(ByRef g As Graphics, ByRef MyN As Integer, ByRef Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, ByRef DS As SummaryTableBuilder.DesignSection, ByVal OptShowFactored As Boolean, ByRef y1Max As Double, ByRef y1Min As Double)
             If Me.MyAreaLoads.Count = 0 Then Exit Sub
             Dim x1 As New List(Of Double)
             Dim x2 As Double

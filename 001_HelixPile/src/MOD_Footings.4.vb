@@ -312,7 +312,7 @@ Partial Module MOD_Footings
                 SlabStrips(i).RegenerateSegmentPositions(x, y, THETA)
             Next
         End Sub
-        Public Sub DrawSlabStripResults(ByRef MyN As Integer, ByRef ResToView As Integer, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub DrawSlabStripResults(ByRef MyN As Integer, ByRef ResToView As Integer, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
 
             Dim blfIND_Others As Double = 0.1
 

@@ -36,7 +36,7 @@ Partial Module MOD_Footings
             'currentstage corresponds to the index of the pilecap res
             Me.graphicObjectsSlab.Clear()
             Me.graphicsObjectsSlabReinf.Clear()
-            Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(currentDS)
+            Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(currentDS)
             If Not DS.IsCalculated Then
                 'update slab transparent slab for areas      
                 Dim wireoffset As Double = 0
@@ -105,7 +105,7 @@ Partial Module MOD_Footings
             'currentstage corresponds to the index of the pilecap res
             Me.graphicObjects3dSoil.Clear()
 
-            Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(currentDS)
+            Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(currentDS)
             If Not DS.IsCalculated Then
                 Exit Sub
             End If

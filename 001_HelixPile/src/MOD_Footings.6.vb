@@ -53,7 +53,7 @@ Partial Module MOD_Footings
         ''' Appends one stage at upper bound n and fills it from stage n - 1. This assumes the
         ''' arrays currently end at n - 1.
         ''' </summary>
-        Public Sub Add_Stage(ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub Add_Stage(ByRef DS As SummaryTableBuilder.DesignSection)
             Dim n As Integer
             n = DS.GetNumberOfStages
             RedimStages(n, True)
@@ -63,7 +63,7 @@ Partial Module MOD_Footings
         ''' Order matters: each pile must get its new row before CopyStage, because CopyStage also
         ''' copies pile stage n - 1 into n.
         ''' </summary>
-        Public Sub Add_Stage(ByRef n As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub Add_Stage(ByRef n As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             RedimStages(n, True)
             For Each FP In Piles
                 FP.MyPile.MyPile.AddStage(n) 'Adauga un rand in pilot
@@ -84,7 +84,7 @@ Partial Module MOD_Footings
         ''' Moves every stage after n down one slot, then drops the last slot. When n is already the
         ''' last stage, it is only dropped.
         ''' </summary>
-        Public Sub Erase_Stage(ByRef n As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub Erase_Stage(ByRef n As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim i As Integer
             Dim ns As Integer 'number of stages
             ' P is taken as the stage reference: its upper bound is the index of the last stage.
@@ -96,7 +96,7 @@ Partial Module MOD_Footings
             End If
             RedimStages(ns - 1, True)
         End Sub
-        Public Sub Insert_Stage(ByRef n As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub Insert_Stage(ByRef n As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim i As Integer
             Dim myUB As Integer
             myUB = P.GetUpperBound(0)
@@ -294,7 +294,7 @@ Partial Module MOD_Footings
         ''' Only surface footings follow the ground. Their z is read from the stage 0 surface at the
         ''' footing's x.
         ''' </summary>
-        Public Sub AdjustFootingLevel(ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub AdjustFootingLevel(ByRef DS As SummaryTableBuilder.DesignSection)
             If IsSurface = True Then
                 z = ModMain.Y_Surface(0, x, DS.Stages(0))
             End If
@@ -322,7 +322,7 @@ Partial Module MOD_Footings
         ''' Pile stage rows are copied along with the footing loads, so piles and footing stay
         ''' aligned by stage index.
         ''' </summary>
-        Public Sub CopyStage(ByVal i1 As Integer, ByVal i2 As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub CopyStage(ByVal i1 As Integer, ByVal i2 As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             CopyStageBasic(i1, i2)
             For Each FP In Piles
                 FP.MyPile.MyPile.CopyStage(i1, i2)
@@ -332,7 +332,7 @@ Partial Module MOD_Footings
         ''' nST is read before any removal because the pile call needs the stage count as it was
         ''' before the delete.
         ''' </summary>
-        Public Sub DeleteStage(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub DeleteStage(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
 
             Dim nST As Integer = IsActive.GetUpperBound(0)
 
@@ -424,7 +424,7 @@ Partial Module MOD_Footings
                 Next
             End If
         End Sub
-        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub modifyunits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             UnitConvert_Footing(Utemp, DoRound)
             For Each FP In Piles
                 FP.modifyunits(Utemp, DoRound, DS)

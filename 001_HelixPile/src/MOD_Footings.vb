@@ -161,7 +161,7 @@ Partial Module MOD_Footings
     End Class
     Public Footings As New List(Of Footing)
 
-    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
+    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
         Dim i As Integer
         For i = 0 To FF.Count - 1
 
@@ -182,7 +182,7 @@ Partial Module MOD_Footings
     ''' Returns the vertical force a footing puts on the slice spanning x1..x2 and y1..y2. It
     ''' returns 0 when the footing is inactive in stage MyN or when any step throws.
     ''' </summary>
-    Function P_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef zB1 As Double, ByRef zB2 As Double, ByRef P3 As Project3D_Deep) As Double
+    Function P_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef zB1 As Double, ByRef zB2 As Double, ByRef P3 As Project3D_Deep) As Double
         Dim FX As Double = 0
         Dim L1, X5, Y5 As Double
         If F1.IsActive(MyN) = True Then
@@ -246,7 +246,7 @@ Partial Module MOD_Footings
         End If
         Return FX
     End Function
-    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
+    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As SummaryTableBuilder.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
         If F1.Count = 0 Then Exit Sub
         Dim i, J As Integer
         Dim UB As Integer = S.Abscissas.GetUpperBound(0)
@@ -352,7 +352,7 @@ Partial Module MOD_Footings
         Catch ex As Exception
         End Try
     End Sub
-    Sub Footings_RecheckStages(ByRef DS() As MOD_DesignSection.DesignSection, ByRef F As List(Of Footing))
+    Sub Footings_RecheckStages(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef F As List(Of Footing))
         If F Is Nothing = True Then Exit Sub
         Dim maxNstages As Integer = -1
         Dim i, J As Integer
@@ -385,7 +385,7 @@ Partial Module MOD_Footings
     ''' Reinforcement is designed on footing iFT of section DSindex, then copied to footing iFT of
     ''' each linked, calculated section. The index must refer to the same footing in all of them.
     ''' </summary>
-    Sub FootingOptimizeReinforcement(ByRef DS() As MOD_DesignSection.DesignSection, ByRef iFT As Integer, ByRef DSindex As Integer)
+    Sub FootingOptimizeReinforcement(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef iFT As Integer, ByRef DSindex As Integer)
         If ModMain.EnablePileCapDesign = False Then
             MsgBox("Pile cap design module not active. Please visit www.foundationsoftware.example to purchase", MsgBoxStyle.YesNo, ModMain.MyProgName & ": Warning")
             Exit Sub

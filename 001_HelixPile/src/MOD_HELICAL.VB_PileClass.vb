@@ -5,7 +5,7 @@ Partial Module MOD_PileClass
     Partial Public Class Pile
 
 
-        Public Sub DrawSettlementPY_Graph(ByRef MyN As Integer, ByRef g As Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyHeight As Integer, ByVal AddYtitle As Integer)
+        Public Sub DrawSettlementPY_Graph(ByRef MyN As Integer, ByRef g As Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyHeight As Integer, ByVal AddYtitle As Integer)
             ' Any runtime error, including one inside a called drawing routine, jumps to L0 and
             ' returns silently, leaving whatever was already drawn.
             On Error GoTo L0
@@ -301,7 +301,7 @@ L0:
         ''' whatever the load sign. The load-test curve is drawn whenever its record index is in
         ''' range, and no structural capacity lines are added.
         ''' </summary>
-        Public Sub DrawSettlementPY_GraphOnly(ByRef MyN As Integer, ByRef g As Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal AddYtitle As Integer)
+        Public Sub DrawSettlementPY_GraphOnly(ByRef MyN As Integer, ByRef g As Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByVal AddYtitle As Integer)
             On Error GoTo L0
             Dim P         As GraphDrawing2.GraphSettings
             Dim Xmin      As Double
@@ -489,7 +489,7 @@ L0:
         ''' when torque results exist, Width2. Width2 is left untouched otherwise. For example, 600
         ''' px gives SplitWidth 480 and Width1 440; with torque, Width1 is 215 and Width2 is 119.
         ''' </summary>
-        Public Sub SetGraphPositionsFromRight(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef Width1 As Integer, ByRef Width2 As Integer, ByRef MyDR() As Boolean)
+        Public Sub SetGraphPositionsFromRight(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef Width1 As Integer, ByRef Width2 As Integer, ByRef MyDR() As Boolean)
 
             Dim SplitWidth As Integer = (DS.ProjectInfo.Right - DS.Supports(0).MyPile.X) * MyGS.XScale
             SplitWidth = SplitWidth - 120
@@ -516,7 +516,7 @@ L0:
         ''' Returns the larger of the stage's Settlement_Ymax and the second y value of each
         ''' criteria curve.
         ''' </summary>
-        Public Function SettlementPY_ReturnYmax(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As Double
+        Public Function SettlementPY_ReturnYmax(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As Double
             'April 3rd, 2013
             Dim Ymax  As Double
             Dim I     As Integer

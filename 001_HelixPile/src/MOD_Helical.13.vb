@@ -325,7 +325,7 @@ Partial Module MOD_Helical
             Me.Z += DZ
         End Sub
 
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double) As Object
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double) As Object
             Dim TMPCODE As New SoilCodeDefaults.SoilCodeSet, TC As Integer
             'Created to generate FIGs ONLY, not for Design
             TMPCODE.ResetCases(0)
@@ -333,7 +333,7 @@ Partial Module MOD_Helical
             DS.Return_TempUserCode(MyN, TC, TMPCODE)
             Return Return_DesignPileWeight(MyN, DS, LOADTYPE, MyXL, FS_SHAFT, TMPCODE)
         End Function
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim DESQ As Double
             Return_DesignPileWeight = Me.PileWeight
             DESQ = FS_SHAFT
@@ -418,7 +418,7 @@ Partial Module MOD_Helical
             End Select
         End Function
 
-        Public Function PileSurfaceIntersect(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As Point
+        Public Function PileSurfaceIntersect(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As Point
             Dim XG As Double, YG As Double
             Dim XS As Double, YS As Double
             'From Rigid pile curve, find the intersection with the ground surface
@@ -432,7 +432,7 @@ Partial Module MOD_Helical
             End If
         End Function
 
-        Public Sub GenerateSummaryTableAllStages(ByRef S As String(,), ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStages(ByRef S As String(,), ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             If DS.Supports(iH).IsHelical Then
                 GenerateSummaryTableAllStagesHEL(S, DS, iH)
             Else
@@ -440,7 +440,7 @@ Partial Module MOD_Helical
             End If
         End Sub
 
-        Public Sub GenerateSummaryTableAllStagesHEL(ByRef S As String(,), ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStagesHEL(ByRef S As String(,), ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             Dim I As Integer, J As Integer, jMax As Integer, II As Integer
             Dim AddUltimateGEO_Res As Boolean, NT As Integer, nT0 As Integer
 
@@ -507,7 +507,7 @@ Partial Module MOD_Helical
             Next I
         End Sub
 
-        Public Sub GenerateSummaryTableAllStagesUltimate(ByRef S As String(,), ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStagesUltimate(ByRef S As String(,), ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             If DS.Supports(iH).IsHelical Then
                 GenerateSummaryTableAllStagesHELUltimate(S, DS, iH)
             Else

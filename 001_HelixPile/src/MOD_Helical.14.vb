@@ -10,7 +10,7 @@ Partial Module MOD_Helical
         ''' results for compression and tension. Column layout matches
         ''' GenerateSummaryTableAllStagesNH.
         ''' </summary>
-        Public Sub GenerateSummaryTableAllStagesHELUltimate(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStagesHELUltimate(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             Dim i As Integer
             Dim iR As Integer
             Dim iC As Integer
@@ -131,7 +131,7 @@ Partial Module MOD_Helical
         ''' <summary>
         ''' Same layout as the helical ultimate table, but only the three capacity rows are shown.
         ''' </summary>
-        Public Sub GenerateSummaryTableAllStagesNHUltimate(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStagesNHUltimate(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             Dim i As Integer
             Dim iR As Integer
             Dim iC As Integer
@@ -223,7 +223,7 @@ Partial Module MOD_Helical
         ''' label columns, then stage i in column i + 3. Four settlement rows are added when any
         ''' stage's PYcriteria has PallGEO &gt; 0.
         ''' </summary>
-        Public Sub GenerateSummaryTableAllStagesNH(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryTableAllStagesNH(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             Dim i As Integer
             Dim iR As Integer
             Dim iC As Integer
@@ -346,7 +346,7 @@ Partial Module MOD_Helical
         ''' stages: compression rows from iSTmaxGEOcomp, tension rows from iSTmaxGEOtension,
         ''' structural rows from iSTmaxCHK.
         ''' </summary>
-        Public Sub GenerateSummaryCriticalStage(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef iH As Integer)
+        Public Sub GenerateSummaryCriticalStage(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
             Dim i As Integer
             Dim iR As Integer
             Dim iC As Integer
@@ -450,7 +450,7 @@ Partial Module MOD_Helical
         ''' One row per property and one column per plate. Columns 0 and 1 hold labels, plates fill
         ''' columns 2 to n + 2, and the tip, if included, takes column n + 3.
         ''' </summary>
-        Public Sub GenerateSummaryTable_IndividualPlates(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection, _
+        Public Sub GenerateSummaryTable_IndividualPlates(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection, _
 ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             Dim i As Integer
             Dim iR As Integer
@@ -578,7 +578,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         ''' Sets the sketch bounds around the pile. The margin w is 10 when UnitSystem is 1 or less,
         ''' and 3 otherwise. The same margin stands in for the plate diameter at the toe.
         ''' </summary>
-        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim w As Double
             w = 10
             If MOD_3D_Project.GeneralInfo().UnitSystem > 1 Then
@@ -606,7 +606,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         ''' Recomputes Lunbraced for every stage. It must run before PassBeamCheckOptions reads
         ''' Lunbraced(MyN).
         ''' </summary>
-        Public Sub CalculateUnbracedLengths(ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub CalculateUnbracedLengths(ByRef DS As SummaryTableBuilder.DesignSection)
             Dim i As Integer
             For i = 0 To Me.IsActive.GetUpperBound(0)
                 Me.DetermineIntersectionpointOfPileWithSurface(DS, i)
@@ -617,7 +617,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         ''' MyN, and stores the head-to-surface distance, plus LuV when UseCustomUnbraced, times
         ''' kUnbraced, in Lunbraced(MyN).
         ''' </summary>
-        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer)
+        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer)
             Dim L As Double
             Dim SurfX() As Double
             Dim SURFY() As Double
@@ -672,7 +672,7 @@ hell:
             L1.ShearY *= F
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             ' The 0.001 floor keeps the checked length positive when Lunbraced is 0, for example
             ' when no surface intersection was found and LuV is unused.
             BM_Check.Ltotal = Math.Max(Me.Lunbraced(MyN), 0.001)

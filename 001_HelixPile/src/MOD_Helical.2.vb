@@ -49,7 +49,7 @@ Partial Module MOD_Helical
     ''' S is always replaced by a new pile, so the caller's previous object is dropped. DS.Stages
     ''' and the stage 0 surface must hold at least one item.
     ''' </summary>
-    Public Sub CreateDefaultHelicalPile(ByRef S As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub CreateDefaultHelicalPile(ByRef S As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection)
         S = New Helical_Pile()
         ' The pile is centred in the project, e.g. Left 0 and Right 100 give X = 50.
         S.X = (DS.ProjectInfo.Right + DS.ProjectInfo.Left) / 2

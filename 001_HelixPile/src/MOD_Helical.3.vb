@@ -450,7 +450,7 @@ Partial Module MOD_Helical
         Import_Magnum(H, ut)
     End Sub
 
-    Public Sub CheckAllHelicalPileIndexes(ByRef DS() As MOD_DesignSection.DesignSection)
+    Public Sub CheckAllHelicalPileIndexes(ByRef DS() As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         Dim j As Integer
         Dim myH As Integer = ModMain.HelicalAnchors.GetUpperBound(0)

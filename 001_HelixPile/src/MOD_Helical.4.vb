@@ -513,7 +513,7 @@ L0:
         ''' Collects the pile indices of helical supports across all sections. Duplicates and -1
         ''' entries are removed only when at least one is found.
         ''' </summary>
-        Public Function UsedHelicals(ByRef DS() As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
+        Public Function UsedHelicals(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef Iused() As Integer) As Boolean
             Dim N As Integer = DS.GetUpperBound(0)
             Dim k As Integer
             Dim IsFound As Boolean
@@ -539,7 +539,7 @@ L0:
         ''' Appends to the existing Iused contents rather than replacing them. Only piles of Type 0
         ''' that report IsHelical are added.
         ''' </summary>
-        Public Function UsedHelicals(ByRef DS As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
+        Public Function UsedHelicals(ByRef DS As SummaryTableBuilder.DesignSection, ByRef Iused() As Integer) As Boolean
             Dim C1 As Integer
             Dim IsFound As Boolean
             ' Returning 0 yields False when the section has no supports.

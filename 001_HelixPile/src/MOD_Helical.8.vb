@@ -217,7 +217,7 @@ Partial Module MOD_Helical
         ''' Removal shifts every later pile down one place. This method does not renumber their
         ''' Index fields.
         ''' </summary>
-        Sub Erase_HelicalSupport(ByVal MyN As Integer, ByRef MySP As List(Of MOD_PileClass.Pile), ByRef DS As MOD_DesignSection.DesignSection, ByRef OptionEraseWaleBeams As Boolean)
+        Sub Erase_HelicalSupport(ByVal MyN As Integer, ByRef MySP As List(Of MOD_PileClass.Pile), ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptionEraseWaleBeams As Boolean)
             Try
                 MySP.RemoveAt(MyN)
             Catch ex As Exception

@@ -3,7 +3,7 @@ Partial Module MOD_Helical
 
     Partial Public Class Helical_Pile
 
-        Public Sub ModifyUnits(ByVal U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub ModifyUnits(ByVal U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
 
             ' Values are scaled in place, so each further call with the same factors multiplies
             ' them again.

@@ -9,7 +9,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' MyPil. It always rebuilds S from scratch. Rows are counted first, then written in order
         ''' through the running index L.
         ''' </summary>
-        Public Sub Generate_AssumptionsQuickTable(ByRef S As String(,), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyFont As System.Drawing.Font, ByRef MyPil As MOD_PileClass.Pile)
+        Public Sub Generate_AssumptionsQuickTable(ByRef S As String(,), ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyFont As System.Drawing.Font, ByRef MyPil As MOD_PileClass.Pile)
 
 
             Dim MyBrush As Drawing.SolidBrush = New Drawing.SolidBrush(Drawing.Color.Black)
@@ -111,7 +111,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 KUP += 1
                 ' Counted only as room for the "Torque method" row. Depending on the settings,
                 ' that slot may stay empty.
-                If DS.PerformTorqueAnalysis = True Then
+                If DS.UseCpt = True Then
                     If TorqueMethod > 0 Then KUP += 1
                 Else
                     If TorqueMethodKt_CapacityMode = 1 Then KUP += 1
@@ -379,8 +379,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Else
                     S(0, L) = S(0, L) & " a= " & Math.Round(DS.Stages(MyN).HelicalSettings.MyTB.AllSTR, 3)
                 End If
-                S(1, L) = TimberCodes(DS.TimberCodeIndex).Name
-                If TimberCodes(DS.TimberCodeIndex).IsService = False Then
+                S(1, L) = TimberCodes(DS.ConcCodeUlt).Name
+                If TimberCodes(DS.ConcCodeUlt).IsService = False Then
                     If DS.Stages(MyN).FS_STR_Wall > 1 And DS.Stages(MyN).UseWallFS = True Then
                         S(1, L) = S(1, L) & "/ FS= " & Math.Round(DS.Stages(MyN).FS_STR_Wall, 3)
                     End If
@@ -1027,7 +1027,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If MyPil.MyPile.IsHelical = True Then
 
 
-                If DS.PerformTorqueAnalysis = True Then
+                If DS.UseCpt = True Then
                     If TorqueMethod > 0 Then
                         L += 1
                         S(0, L) = "Torque method"

@@ -26,7 +26,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' is not a service case. Also true when the stage uses multiple codes and the temporary
         ''' user code, case 0, meets the same test.
         ''' </summary>
-        Public Function UsesEC7pileRfactors(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef PILE_TYPE As Integer,
+        Public Function UsesEC7pileRfactors(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef PILE_TYPE As Integer,
                                         ByRef HA As Helical_Analysis_Settings) As Boolean
 
             UsesEC7pileRfactors = False
@@ -54,7 +54,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
         End Function
 
-        Sub Set_FS_Shaft(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef PILE_TYPE As Integer,
+        Sub Set_FS_Shaft(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef PILE_TYPE As Integer,
                                        ByRef HA As Helical_Analysis_Settings, ByRef s(,) As String, ByRef i As Integer)
             Dim Rcomb As Integer
             Dim fsHV As Double

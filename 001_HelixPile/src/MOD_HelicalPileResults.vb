@@ -1373,7 +1373,7 @@ Module MOD_HelicalPileResults
 
         End Sub
 
-        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
+        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
 
             Dim MyGrdPrms As GraphDrawing2.GraphSettings
             Dim Xmin As Double
@@ -1654,7 +1654,7 @@ L0:
                 GetNHpileDmax = Math.Max(GetNHpileDmax, StressPoints(0).D_Shaft(i))
             Next
         End Function
-        Public Sub GenerateLateralPY_ResultTable(ByRef S(,) As String, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub GenerateLateralPY_ResultTable(ByRef S(,) As String, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim i As Integer
             Dim iUB As Integer = IsActive.GetUpperBound(0) + 2
             ReDim S(9, iUB)
@@ -1862,14 +1862,14 @@ L0:
 L0:
         End Function
 
-        Public Sub UpdateAlllateralReported(ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnorePushOver As Boolean)
+        Public Sub UpdateAlllateralReported(ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
             ' Order is x-x, then y-y, then the combined values, which read the same head results.
             UpdateLateralCriticalDX(DS, IgnorePushOver)
             UpdateLateralCriticalDY(DS, IgnorePushOver)
             UpdateLateralCriticalDcomb()
 
         End Sub
-        Public Sub UpdateLateralReportedDX(ByRef LA As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnorePushOver As Boolean)
+        Public Sub UpdateLateralReportedDX(ByRef LA As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
 
             ' Push-over analysis (type 1) reporting at a fixed displacement reads force and moment
             ' off each stage's curve at DXreport instead of using the solved head values.
@@ -1905,7 +1905,7 @@ L0:
 
         End Sub
 
-        Public Sub UpdateLateralCriticalDX(ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnorePushOver As Boolean)
+        Public Sub UpdateLateralCriticalDX(ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
             ' Stage 0 seeds the critical values. Point 0 of PYpileRES is the top point, the one
             ' FindPointIndexFromTop measures from.
             LateralCritical.DX = StressPoints(0).PYpileRES(0).DX
@@ -1954,7 +1954,7 @@ L0:
             Next
 
         End Sub
-        Public Sub UpdateLateralReportedDY(ByRef LA As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnorePushOver As Boolean)
+        Public Sub UpdateLateralReportedDY(ByRef LA As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
             If LA.AnalysisType = 1 And LA.ReportAtDXlevel Then
                 Dim M1(), F1(), DX1() As Double
                 PassPushOverResultsToArrays(LateralPY_YY(0), M1, F1, DX1, True)
@@ -1982,7 +1982,7 @@ L0:
                 UpdateLateralCriticalDY(DS, IgnorePushOver)
             End If
         End Sub
-        Public Sub UpdateLateralCriticalDY(ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnorePushOver As Boolean)
+        Public Sub UpdateLateralCriticalDY(ByRef DS As SummaryTableBuilder.DesignSection, ByRef IgnorePushOver As Boolean)
             LateralCritical_YY.DX = StressPoints(0).PYpileRES(0).DY
             LateralCritical_YY.Fx = Math.Abs(StressPoints(0).PYpileRES(0).VBOT_YY)
             LateralCritical_YY.M = ReturnMaxLatMomentComb(0)
@@ -2157,7 +2157,7 @@ L0:
 
             End If
         End Sub
-        Public Sub GenerateSummaryTablePYcriteria(ByRef S(,) As String, ByRef PS() As MOD_Pile_Settlement_Acceptance.PileSettlementAcceptance, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub GenerateSummaryTablePYcriteria(ByRef S(,) As String, ByRef PS() As MOD_Pile_Settlement_Acceptance.PileSettlementAcceptance, ByRef DS As SummaryTableBuilder.DesignSection)
             S = Nothing
 
             If PS IsNot Nothing Then

@@ -250,7 +250,7 @@ Partial Friend Module MOD_ImportDingo
 
                         ' Set soil layer visualization
                         .UseCustomLineMode = False
-                        .LayerLines = New List(Of SurfaceLine)
+                        .SurfaceLines = New List(Of SurfaceLine)
 
                         ' Apply geotechnical settings
                         .ApplyAxialGeoSuggestedSettings()
@@ -335,11 +335,11 @@ Partial Friend Module MOD_ImportDingo
                         End If
 
                         ' Set global bounds
-                        .GlobalXY.Xmin = .ProjectInfo.Left
-                        .GlobalXY.Xmax = .ProjectInfo.Right
-                        .GlobalXY.Ymax = .ProjectInfo.Top
-                        .GlobalXY.Ymin = .ProjectInfo.Bottom
-                        .MyInfo = .ProjectInfo ' Sync info
+                        .GroundProfile.Xmin = .ProjectInfo.Left
+                        .GroundProfile.Xmax = .ProjectInfo.Right
+                        .GroundProfile.Ymax = .ProjectInfo.Top
+                        .GroundProfile.Ymin = .ProjectInfo.Bottom
+                        .Geometry = .ProjectInfo ' Sync info
 
                         ' GEWI bar adhesion
                         If IsGEWI Then

@@ -44,7 +44,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' DSindex itself is left as it is. The stage loop includes GetNumberOfStages as its last
     ''' index.
     ''' </summary>
-    Private Sub ReassignLoadTestIndexes(ByRef DS() As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef ld As List(Of Integer), ByRef iNEW As Integer)
+    Private Sub ReassignLoadTestIndexes(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef ld As List(Of Integer), ByRef iNEW As Integer)
         For i As Integer = 0 To DS.GetUpperBound(0)
             If i <> DSindex Then
                 For j As Integer = 0 To DS(i).GetNumberOfStages
@@ -106,10 +106,10 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Negative indexes, and indexes with no mapping entry, are left untouched. A kept test also
     ''' has Settlement_Ymax recomputed from ReturnMaxY(5.0#), even when its index did not change.
     ''' </summary>
-    Private Sub UpdateLoadTestIndexesInDesignSections(designSections As MOD_DesignSection.DesignSection(), indexMapping As Dictionary(Of Integer, Integer))
+    Private Sub UpdateLoadTestIndexesInDesignSections(designSections As SummaryTableBuilder.DesignSection(), indexMapping As Dictionary(Of Integer, Integer))
         Try
             For dsIdx As Integer = 0 To designSections.GetUpperBound(0)
-                Dim ds As MOD_DesignSection.DesignSection = designSections(dsIdx)
+                Dim ds As SummaryTableBuilder.DesignSection = designSections(dsIdx)
                 Dim numStages As Integer = ds.GetNumberOfStages()
 
                 For stageIdx As Integer = 0 To numStages

@@ -283,7 +283,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                     'Copy basic project information
                     CopyProjectInfoLocationData(P3.GeneralInfo, CurrentSection.ProjectInfo)
-                    CopyProjectInfoLocationData(P3.GeneralInfo, CurrentSection.MyInfo)
+                    CopyProjectInfoLocationData(P3.GeneralInfo, CurrentSection.Geometry)
 
                     'Configure the design section With FHWA foundation data
                     ConfigureFHWADesignSectionFixed(CurrentSection, foundation, projectData, newPile, dOverHeadFs)
@@ -338,7 +338,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ' 30 give -34. All three bottom fields are kept equal.
                     dBottom = Math.Min(dBottom, CurrentSection.Supports(0).MyPile.Z - CurrentSection.Supports(0).MyPile.Lfix)
                     dBottom -= 4
-                    CurrentSection.ProjectInfo.Bottom = dBottom : CurrentSection.MyInfo.Bottom = dBottom : CurrentSection.GlobalXY.Ymin = dBottom
+                    CurrentSection.ProjectInfo.Bottom = dBottom : CurrentSection.Geometry.Bottom = dBottom : CurrentSection.GroundProfile.Ymin = dBottom
 
                     ' The SPT link and the three correlations are reset for every section and are
                     ' enabled only when an SPT record with the boring's name is found.

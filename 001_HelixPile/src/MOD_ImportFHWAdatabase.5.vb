@@ -130,7 +130,7 @@ Partial Module MOD_ImportFHWAdatabase
         Return -1
     End Function
 
-    Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation,
+    Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As SummaryTableBuilder.DesignSection, foundation As FHWAFoundation,
                                           projectData As FHWAProjectData, pile As MOD_PileClass.Pile, DLoffsetTOP As Double)
         ' Any failure is only logged, so ds may be left partly configured.
         Try
@@ -157,8 +157,8 @@ Partial Module MOD_ImportFHWAdatabase
             ds.ProjectInfo.Left = -15.0
             ds.ProjectInfo.UnitSystem = 2
             ResetProjectInfo(ds.ProjectInfo, 2)
-            ds.MyInfo.UnitSystem = 2
-            ResetProjectInfo(ds.MyInfo, 2)
+            ds.Geometry.UnitSystem = 2
+            ResetProjectInfo(ds.Geometry, 2)
             ' Configure surface line
             ds.Stages(0).SurfaceL = New GraphDrawing2.DataPoint(1) {}
             ds.Stages(0).SurfaceL(0).X = ds.ProjectInfo.Left
@@ -203,7 +203,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.MySupportConcCodeALL = ds.ConcCodeIndex
             ' Apply settings
             ds.UseCustomLineMode = False
-            ds.LayerLines = New List(Of SurfaceLineModule.SurfaceLine)
+            ds.SurfaceLines = New List(Of SurfaceLineModule.SurfaceLine)
             ds.ApplyAxialGeoSuggestedSettings()
 
 
@@ -213,14 +213,14 @@ Partial Module MOD_ImportFHWAdatabase
                 ' This runs only for non-empty remarks, and after the load reset above.
                 ApplyFHWAConstructionEffects(ds, foundation.Remarks)
             End If
-            ds.GlobalXY.Xmin = ds.ProjectInfo.Left
-            ds.GlobalXY.Xmax = ds.ProjectInfo.Right
-            ds.GlobalXY.Ymax = ds.ProjectInfo.Top
-            ds.GlobalXY.Ymin = ds.ProjectInfo.Bottom
+            ds.GroundProfile.Xmin = ds.ProjectInfo.Left
+            ds.GroundProfile.Xmax = ds.ProjectInfo.Right
+            ds.GroundProfile.Ymax = ds.ProjectInfo.Top
+            ds.GroundProfile.Ymin = ds.ProjectInfo.Bottom
 
             ' This is assigned last so MyInfo carries the final ProjectInfo values, replacing the
             ' reset done on MyInfo above.
-            ds.MyInfo = ds.ProjectInfo
+            ds.Geometry = ds.ProjectInfo
 
         Catch ex As Exception
             Console.WriteLine($"Error configuring design section: {ex.Message}")
@@ -234,7 +234,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="ds"></param>
     ''' <param name="foundation"></param>
     ''' <param name="loadTests"></param>
-    Private Sub LinkFHWALoadTestsToFoundationFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation, loadTests As List(Of FHWALoadTest))
+    Private Sub LinkFHWALoadTestsToFoundationFixed(ByRef ds As SummaryTableBuilder.DesignSection, foundation As FHWAFoundation, loadTests As List(Of FHWALoadTest))
         Try
             ' Early exit if no load tests
             Dim fndLoadTests As List(Of FHWALoadTest) = loadTests?.Where(Function(test) test.PileKey = foundation.PileDesignation OrElse

@@ -181,7 +181,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' This can remove an entry from the borings list, which shifts every later index. Any boring
     ''' index held elsewhere, such as by design sections already assigned, must allow for that.
     ''' </summary>
-    Private Function AssignExplorationToFoundation(ByVal connection As IDbConnection, ByRef ds As MOD_DesignSection.DesignSection,
+    Private Function AssignExplorationToFoundation(ByVal connection As IDbConnection, ByRef ds As SummaryTableBuilder.DesignSection,
                                               ByVal foundation As FHWAFoundation, ByVal borings As List(Of BoringHelpers.Boring),
                                               ByVal cptLogs As List(Of CptAnalysis.CptSounding), ByRef iDS As Integer, ByRef retriever As FHWADataRetriever) As Integer
 

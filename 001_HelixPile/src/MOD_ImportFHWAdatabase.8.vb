@@ -523,7 +523,7 @@ Partial Module MOD_ImportFHWAdatabase
         End Try
     End Function
 
-    Private Sub ApplyFHWAConstructionEffects(ByRef ds As MOD_DesignSection.DesignSection, ByVal remarks As String)
+    Private Sub ApplyFHWAConstructionEffects(ByRef ds As SummaryTableBuilder.DesignSection, ByVal remarks As String)
 
         ' remarks must not be Nothing; ToLower is called on it without a check.
         Dim lCmt As String = remarks.ToLower

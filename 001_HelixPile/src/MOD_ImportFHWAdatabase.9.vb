@@ -404,7 +404,7 @@ Partial Module MOD_ImportFHWAdatabase
         For i As Integer = P3.DesignSections.GetUpperBound(0) To 0 Step -1
             ' Each design section is handled on its own. Merged records stay in place as markers
             ' until CleanupMergedLoadTests runs after the loop.
-            Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(i)
+            Dim DS As SummaryTableBuilder.DesignSection = P3.DesignSections(i)
             Dim loadTestIndices As New List(Of Integer)
 
             ' Collect all unique load test indices used in this design section

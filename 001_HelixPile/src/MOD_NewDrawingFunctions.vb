@@ -7,7 +7,7 @@ Module MOD_NewDrawingFunctions
     ''' MyColor. Each category sits in its own Try, so a missing or broken collection skips only
     ''' that category.
     ''' </summary>
-    Public Function DrawSelectedPaths(ByRef g As Graphics, ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef iST As Integer, ByRef MyColor As System.Drawing.Color)
+    Public Function DrawSelectedPaths(ByRef g As Graphics, ByRef DS As SummaryTableBuilder.DesignSection, ByRef nDES As Integer, ByRef iST As Integer, ByRef MyColor As System.Drawing.Color)
         With DS
             Dim n As Integer
             Dim myP As New System.Drawing.Pen(MyColor)
@@ -24,19 +24,19 @@ Module MOD_NewDrawingFunctions
             End Try
             Try
                 If .UseCustomLineMode Then
-                    For n = 0 To .LayerLines.Count - 1
-                        If .LayerLines(n).DetectPath.IsSelected = True Then
-                            .LayerLines(n).DetectPath.Draw(g, MyColor)
+                    For n = 0 To .SurfaceLines.Count - 1
+                        If .SurfaceLines(n).DetectPath.IsSelected = True Then
+                            .SurfaceLines(n).DetectPath.Draw(g, MyColor)
                         End If
                     Next n
                 End If
             Catch ex As Exception
             End Try
             Try
-                If .PorePressureLines IsNot Nothing Then
-                    For n = 0 To .PorePressureLines.Count - 1
-                        If .PorePressureLines(n).DetectPath.IsSelected = True Then
-                            .PorePressureLines(n).DetectPath.Draw(g, MyColor)
+                If .AlternateSurfaceLines IsNot Nothing Then
+                    For n = 0 To .AlternateSurfaceLines.Count - 1
+                        If .AlternateSurfaceLines(n).DetectPath.IsSelected = True Then
+                            .AlternateSurfaceLines(n).DetectPath.Draw(g, MyColor)
                         End If
                     Next n
                 End If
@@ -143,7 +143,7 @@ Module MOD_NewDrawingFunctions
     ''' and the scales in MyG. It has to run after the view or data change and before any Detect
     ''' call, or clicks are tested against old outlines.
     ''' </summary>
-    Public Sub UpdateDetectionPaths(ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef P3 As Project3D_Deep)
+    Public Sub UpdateDetectionPaths(ByRef DS As SummaryTableBuilder.DesignSection, ByRef nDES As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef P3 As Project3D_Deep)
         Dim i As Integer
         Dim x1, y1 As Double
         Try
@@ -156,11 +156,11 @@ Module MOD_NewDrawingFunctions
                     ' once more. A second failure reaches the outer Catch, which ends the loop,
                     ' and the items after it keep their old paths.
                     Try
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
                     Catch ex As Exception
                         ' Fresh paths carry design section nDES, type 0, index 0 and stage 0.
                         DS.Stages(MyN).SurfaceL(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SurfaceSettings(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
+                        DS.Stages(MyN).SurfaceL(i).DetectPath.GenerateFromPoint(g, DS.SoilLayers(0), MyG, x1, y1, Xo, Yo, DS.Stages(MyN).SurfaceL(i).DetectPath)
                     End Try
                 Next
             End With
@@ -188,23 +188,23 @@ Module MOD_NewDrawingFunctions
         Next
         Try
             If DS.UseCustomLineMode Then
-                For i = 0 To DS.LayerLines.Count - 1
-                    If DS.LayerLines(i).DetectPath Is Nothing Then
+                For i = 0 To DS.SurfaceLines.Count - 1
+                    If DS.SurfaceLines(i).DetectPath Is Nothing Then
                         ' Layer lines and pore pressure lines store their list position as Index.
-                        DS.LayerLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, i, 0)
+                        DS.SurfaceLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, i, 0)
                     End If
-                    DS.LayerLines(i).GenerateDetectionPaths(Xo, Yo, MyG, DS.LayerLines(i).DetectPath, DS.LayerLineSettings(0), nDES, g)
+                    DS.SurfaceLines(i).GenerateDetectionPaths(Xo, Yo, MyG, DS.SurfaceLines(i).DetectPath, DS.Ties(0), nDES, g)
                 Next i
             End If
         Catch ex As Exception
         End Try
         Try
-            If DS.PorePressureLines IsNot Nothing Then
-                For i = 0 To DS.PorePressureLines.Count - 1
-                    If DS.PorePressureLines(i).DetectPath Is Nothing Then
-                        DS.PorePressureLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, i, 0)
+            If DS.AlternateSurfaceLines IsNot Nothing Then
+                For i = 0 To DS.AlternateSurfaceLines.Count - 1
+                    If DS.AlternateSurfaceLines(i).DetectPath Is Nothing Then
+                        DS.AlternateSurfaceLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, i, 0)
                     End If
-                    DS.PorePressureLines(i).GenerateDetectionPaths(Xo, Yo, MyG, DS.PorePressureLines(i).DetectPath, DS.LayerLineSettings(0), nDES, g)
+                    DS.AlternateSurfaceLines(i).GenerateDetectionPaths(Xo, Yo, MyG, DS.AlternateSurfaceLines(i).DetectPath, DS.Ties(0), nDES, g)
                 Next i
             End If
         Catch ex As Exception
@@ -276,11 +276,11 @@ Module MOD_NewDrawingFunctions
         ' time with SurfaceSettings(0).
         If DS.UseCustomLineMode Then
             Try
-                For i = 0 To DS.LayerLines.Count - 1
-                    If DS.LayerLines(i).DetectPath Is Nothing Then
-                        DS.LayerLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                For i = 0 To DS.SurfaceLines.Count - 1
+                    If DS.SurfaceLines(i).DetectPath Is Nothing Then
+                        DS.SurfaceLines(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                     End If
-                    DS.LayerLines(i).DetectPath.GenerateFromSurfaceLine(g, DS.LayerLines(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.LayerLines(i).DetectPath, nDES, DS.SurfaceSettings(0))
+                    DS.SurfaceLines(i).DetectPath.GenerateFromSurfaceLine(g, DS.SurfaceLines(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.SurfaceLines(i).DetectPath, nDES, DS.SoilLayers(0))
                 Next i
             Catch ex As Exception
             End Try
@@ -290,7 +290,7 @@ Module MOD_NewDrawingFunctions
                 If DS.Stages(MyN).CustomSlopeSurface(i).DetectPath Is Nothing Then
                     DS.Stages(MyN).CustomSlopeSurface(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
                 End If
-                DS.Stages(MyN).CustomSlopeSurface(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).CustomSlopeSurface(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).CustomSlopeSurface(i).DetectPath, nDES, DS.SurfaceSettings(0))
+                DS.Stages(MyN).CustomSlopeSurface(i).DetectPath.GenerateFromSurfaceLine(g, DS.Stages(MyN).CustomSlopeSurface(i), MyN, MyG, MyViewInfo, Xo, Yo, DS.Stages(MyN).CustomSlopeSurface(i).DetectPath, nDES, DS.SoilLayers(0))
             Next
         Catch ex As Exception
         End Try
@@ -640,7 +640,7 @@ Module MOD_NewDrawingFunctions
     ''' Both side paths are tested and both can end up selected; any hit returns 0. On an exception
     ''' both side paths are replaced with empty, unselected ones.
     ''' </summary>
-    Public Function DetectWaterPixel(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean, ByRef MyN As Integer) As Integer
+    Public Function DetectWaterPixel(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean, ByRef MyN As Integer) As Integer
         Dim SelPileIndex As Integer = -1
         Dim iCount As Integer = 0
         Dim CurentState(iCount + 1) As Boolean
@@ -814,7 +814,7 @@ Module MOD_NewDrawingFunctions
                                        ByRef Xo As Integer,
                                        ByRef Yo As Integer,
                                        ByVal SCLload As Double,
-                                       ByRef DS As MOD_DesignSection.DesignSection)
+                                       ByRef DS As SummaryTableBuilder.DesignSection)
             ' GeneralType 1 builds a helical pile from HelicalAnchors(MySP.Index), 0 builds the
             ' non-helical section outline and 2 builds the stone column. Any other value leaves
             ' GRP untouched.
@@ -1952,7 +1952,7 @@ Module MOD_NewDrawingFunctions
         ''' When on the side, it is a box as wide as the widest layer label plus 20, from the top
         ''' down to the graph bottom.
         ''' </summary>
-        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
+        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
             Dim x1, y1, y2, i, j As Integer
             Dim Ratio_X As Double = MyG.XScale
             Dim Ratio_Y As Double = MyG.YScale
@@ -2074,7 +2074,7 @@ Module MOD_NewDrawingFunctions
                                                 ByRef Xo As Integer,
                                                 ByRef Yo As Integer,
                                                 ByRef DP As DetectionPath,
-                                                ByRef DS As MOD_DesignSection.DesignSection)
+                                                ByRef DS As SummaryTableBuilder.DesignSection)
             Dim x1, y1, x2, y2 As Integer
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.LightBlue)
@@ -2165,7 +2165,7 @@ Module MOD_NewDrawingFunctions
         ''' existing design section.
         ''' </summary>
         Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer)
-            MyWT.CustomSurface.GenerateDetectionPaths(Xo, Yo, MyG, DP, MOD_3D_Project.Project3D.DesignSections(nDES).WaterSettings(0), nDES, g)
+            MyWT.CustomSurface.GenerateDetectionPaths(Xo, Yo, MyG, DP, MOD_3D_Project.Project3D.DesignSections(nDES).BearingLayers(0), nDES, g)
         End Sub
         Public Sub GenerateFromSurfaceLine(ByRef g As Graphics, ByVal MySL As SurfaceLine, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer, ByRef MyD As GraphDrawing2.SeriesStyle)
             MySL.GenerateDetectionPaths(Xo, Yo, MyG, DP, MyD, nDES, g)

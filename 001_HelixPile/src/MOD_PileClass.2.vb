@@ -6,7 +6,7 @@ Partial Module MOD_PileClass
         ''' Draws geotechnical capacity against depth for load case MyN. The graph is MyWidth pixels
         ''' wide and shares the vertical scale and range of the main drawing (MyGS, SCLy).
         ''' </summary>
-        Public Sub DrawDepthCapGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub DrawDepthCapGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection)
             ' Any error jumps to Err_. Normal flow also falls through to that label, so the
             ' overlay lines below are drawn in both cases.
             On Error GoTo Err_

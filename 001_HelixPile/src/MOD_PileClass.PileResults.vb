@@ -28,7 +28,7 @@ Partial Module MOD_PileClass
                                        ByRef TranLevel As Integer,
                                        ByRef ShowStressCheckB As Boolean,
                                        ByRef MyFont As Font,
-                                       ByRef SCLdraw As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
+                                       ByRef SCLdraw As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
             Dim ShowSideArrow As Boolean = True
             Dim ShowResultPlate As Boolean, ShowResultCylinder As Boolean
             Dim ResultTension As Boolean = Show_ResultTensionB
@@ -149,7 +149,7 @@ Partial Module MOD_PileClass
                                         ByRef TranLevel As Integer,
                                         ByRef ShowStressCheckB As Boolean,
                                         ByRef MyFont As Font,
-                                        ByRef SCLdraw As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean,
+                                        ByRef SCLdraw As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean,
                                         ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptShowAllFailureModesB As Boolean)
 
 

@@ -314,7 +314,7 @@ Partial Module MOD_PileClass
         ''' </summary>
         Public Sub ControlResultDrawingsCylinderNH(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
                                 ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
-                                ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As MOD_DesignSection.DesignSection,
+                                ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As SummaryTableBuilder.DesignSection,
                                 ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
 
             Dim OptShowCylinderB As Boolean
@@ -367,7 +367,7 @@ Partial Module MOD_PileClass
         Public Sub ControlResultDrawingsCylinder(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
                                 ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean,
-                                ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As MOD_DesignSection.DesignSection,
+                                ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As SummaryTableBuilder.DesignSection,
                                 ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
 
             Dim OptDrawGeneral As Boolean = True
@@ -483,7 +483,7 @@ Partial Module MOD_PileClass
         ''' </summary>
         Public Sub ControlResultDrawingsPlatesNH(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
                                 ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
-                                    ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
+                                    ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
 
             Dim OptShowInTension As Boolean = Show_ResultTensionB
             Dim OptFoundSideArrow As Boolean = True

@@ -25,7 +25,7 @@ Module MOD_PileResultsTracker
     ''' Runs only once the design section and stage MyN are both calculated and the first support is
     ''' active in that stage, so the result arrays read below exist for this stage.
     ''' </summary>
-    Public Sub PileResultTracks_DetectDraw(ByRef g As Graphics, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef MyX As Integer, ByRef MyY As Integer)
+    Public Sub PileResultTracks_DetectDraw(ByRef g As Graphics, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef MyX As Integer, ByRef MyY As Integer)
         If DS.IsCalculated AndAlso DS.Stages(MyN).IsCalculated Then
             If DS.Supports(0).IsActive(MyN) Then
                 ' The highlight is drawn before the value tracker so that the crosshair and the
@@ -248,7 +248,7 @@ Module MOD_PileResultsTracker
         ''' Highlights every enabled curve under the mouse. Several curves can light up at once when
         ''' they overlap.
         ''' </summary>
-        Public Sub DetectAndDrawPaths(ByRef g As Graphics, ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub DetectAndDrawPaths(ByRef g As Graphics, ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             ' the lateral soil reaction for the current pile
             If MyDrawResults(PileRes.PileLateralSoilReaction) Then
                 If SH.MyDetect.IsDetected(MyX, MyY) Then SH.MyDetect.Draw(g, Color.LightYellow)
@@ -297,7 +297,7 @@ Module MOD_PileResultsTracker
         ''' Draws a crosshair and a value label on every enabled curve under the mouse. MyS is the
         ''' crosshair size in pixels, and it also sets the text offset.
         ''' </summary>
-        Public Sub DetectDrawValueTracker(ByRef g As Graphics, ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub DetectDrawValueTracker(ByRef g As Graphics, ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim I As Integer
             Dim MyS As Integer = 10
             Dim MyPEN As Pen
@@ -429,7 +429,7 @@ Module MOD_PileResultsTracker
         ''' capacity, torque, side shear. The result stays False when nothing matches. Wave load and
         ''' ultimate capacity are never selected here.
         ''' </summary>
-        Public Function IsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+        Public Function IsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
             If MyDrawResults(PileRes.PileLateralSoilReaction) AndAlso SH.MyDetect.IsDetected(MyX, MyY) Then
                 SH.MyDetect.IsSelected = True
                 SH.IsActive = True

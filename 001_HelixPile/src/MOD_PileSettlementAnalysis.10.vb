@@ -30,7 +30,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' soil-record adjustments and design shear must be set in the order below before the
         ''' capacities read them.
         ''' </summary>
-        Public Sub SetAllStressPoints(ByRef P3 As Project3D_Deep, MyN As Integer, MyB As BoringHelpers.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
+        Public Sub SetAllStressPoints(ByRef P3 As Project3D_Deep, MyN As Integer, MyB As BoringHelpers.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
             Dim tempDshaft, tmpQpile, tmpQpileArea, MytmpFS, tmpQdirect, tmpFSDIRECT, Pall_min, PULT_min As Double
             Dim PallCYL_min, PallIND_min, PultCYL_min, PultIND_min, PD, PDult, RoundT, tmpFShelix As Double
             Dim hplate, HeliA As Double
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
                         ' SPT and CPT adjustments read SoilFrictionFromSPT from DS.Soil_Equation,
                         ' while the DCP path reads it from HA.
-                        AdjustStressPointsFromSPTrecord(MyN, DS, P3.SPT_Records(DS.SPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HA, HP, HRES)
+                        AdjustStressPointsFromSPTrecord(MyN, DS, P3.SPT_Records(DS.SPTindex), tempUserCode, STRP, DS.Options.SoilFrictionFromSPT, HA, HP, HRES)
                     End If
 
                     If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
             If DS.CPTindex >= 0 Then
                 If P3.CPTlogs IsNot Nothing Then
                     If DS.CPTindex <= P3.CPTlogs.Count - 1 Then
-                        AdjustStressPointsFromCPTlog(MyN, DS, P3.CPTlogs(DS.CPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HP, HA, P3)
+                        AdjustStressPointsFromCPTlog(MyN, DS, P3.CPTlogs(DS.CPTindex), tempUserCode, STRP, DS.Options.SoilFrictionFromSPT, HP, HA, P3)
                     End If
                 End If
             End If

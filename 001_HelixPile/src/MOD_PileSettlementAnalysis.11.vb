@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults,
@@ -109,7 +109,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If UseCustomLineMode = True Then
                         ' Called before the SVE, SoilAt_XYZ and LayerAt_XYZ calls below, which
                         ' take MyB for this same X.
-                        DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
+                        DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
                     End If
 
                     'PERFORMS MAIN TASKS HERE****************************
@@ -189,7 +189,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' KhLat, for example 70 × 0.8 = 56.
         ''' </summary>
         Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring,
-                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection,
                                     ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                     ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef SPTindex As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef DCPindex As Integer)
             '*ADJUST LATERAL EARTH PRESSURE AT EVERY POINT ALONG PILE BASED UPON HYPERBOLCI SHAPE FUNCTION
@@ -465,7 +465,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Finds the ground slope on each side of the pile and from it Coulomb Ka and Kp at every
         ''' point. LookLeft flips the side.
         ''' </summary>
-        Public Sub SetStressPointSurfaceAngles(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub SetStressPointSurfaceAngles(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                          ByRef OptLookLeft As Boolean, ByRef HP As MOD_Helical.Helical_Pile)
             'Calculate soil surface angle
 
@@ -536,7 +536,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Point holds Integer coordinates, so the intersection's X and Y are rounded to whole
         ''' numbers when assigned.
         ''' </summary>
-        Public Function PileSurfaceIntersect(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As MOD_Helical.Helical_Pile) As Point
+        Public Function PileSurfaceIntersect(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HP As MOD_Helical.Helical_Pile) As Point
             Dim A As System.Drawing.Point
             Dim Y As Double, M As Double
 

@@ -18,7 +18,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' cohesion, then Su and E, then RQD in rock, then OCR. The Su pass relies on FR values
         ''' written by the friction pass, so the passes must stay in this order.
         ''' </summary>
-        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySPT As SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
             ' When friction, E and Su estimation are all off, the RQD and OCR passes below are
             ' skipped as well, even if their own flags are set.
             If HA.SoilFrictionFromSPT < 1 And Not HA.Soil_EstimateE_FromSPT And Not HA.Soil_EstimateSu_FromSPT Then Exit Sub
@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Picks the CPT shaft method by MyMethodSide (1 to 7). Any other value leaves STRP
         ''' unchanged.
         ''' </summary>
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
             Select Case MyMethodSide
                 Case 1
                     Call AdjustStressDesignShearCPT_LPCmethod(MyN1, DS, MyCPT, tempUserCode, STRP) 'modify design Shear for soil E,c with CPT
@@ -143,7 +143,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' DCP version of the SPT update. Friction, Su and E are done in one pass per point, so Su
         ''' sees the FR just written for that same point.
         ''' </summary>
-        Public Sub AdjustStressPointsFromDCPrecord(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyDCP As DCP_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
+        Public Sub AdjustStressPointsFromDCPrecord(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyDCP As DCP_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
             If HA.SoilFrictionFromSPT < 1 And Not HA.Soil_EstimateE_FromSPT And Not HA.Soil_EstimateSu_FromSPT Then Exit Sub
 
             Dim j1 As Integer

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' the method description to MyXL. It overwrites c and fr at a point when rock is detected
         ''' or soil bonds are used.
         ''' </summary>
-        Public Sub SetStressPointDesignShearNH(ByRef MyN As Integer, ByRef STRP As HelixPile.MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As HelixPile.MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub SetStressPointDesignShearNH(ByRef MyN As Integer, ByRef STRP As HelixPile.MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As HelixPile.MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As MOD_Helical.Helical_Pile)
 
             Dim QLimitAdjust, FR As Double
 

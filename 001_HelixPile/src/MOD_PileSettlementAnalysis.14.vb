@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' each stress point of stage MyN. It also writes the equations used into MyXL and appends
         ''' to tempECHO. STRP is changed in place.
         ''' </summary>
-        Sub SetStressPointDesignShear(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile)
+        Sub SetStressPointDesignShear(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile)
 
             Dim a As Integer
             Dim UBstr As Integer

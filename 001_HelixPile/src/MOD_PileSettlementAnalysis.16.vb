@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             ans = H.DP * DS.ProjectInfo.ConvDX
@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             Dim ShaftDIAMETER As Double = H.DP * DS.ProjectInfo.ConvDX
@@ -515,7 +515,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <param name="OptIncludeExternalRC"></param>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
+        Public Sub Set_Dshaft_AtStressPoints(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
 
 
             Dim MyFIN As MOD_PileFins.PileFinConfiguration = Nothing
@@ -622,7 +622,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Integrates the equivalent cylinder perimeter around the helical plates along the pile
         ''' and also stores the cylinder diameter at every stress point.
         ''' </summary>
-        Public Function Return_CylinderGEO(ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile) As Double
+        Public Function Return_CylinderGEO(ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile) As Double
             Dim ShaftDIAMETER As Double = H.DP
             Dim MyI As ProjectInfoHelper.ProjectInfo2 = DS.ProjectInfo
 

@@ -20,7 +20,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Depth results are cleared before dispatch, so a GeneralType other than 0, 1 or 2 leaves
         ''' them Nothing rather than stale. Only HA(0) supplies the maximum depth and depth step.
         ''' </summary>
-        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile,
+        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile,
                                                    ByRef tempSoils As List(Of Soil),
                                                    ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                                    ByRef RES As HelicalPileResults, ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer,
@@ -52,7 +52,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Runs stages 0 to nST, so every per-stage array and any PRED list passed in must hold at
         ''' least nST + 1 entries.
         ''' </summary>
-        Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As SummaryTableBuilder.DesignSection,
                                        ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                        ByRef MySoils As List(Of Soil),
                                        ByRef MyXL() As FormulaFormatting.FractionBuilder,
@@ -131,7 +131,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Torque check: evaluates only stage 0, with setup off, and writes to a log that is
         ''' discarded.
         ''' </summary>
-        Public Sub CalculateCapacitiesForTorque(ByRef P3 As Project3D_Deep, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacitiesForTorque(ByRef P3 As Project3D_Deep, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                             ByRef HP() As Helical_Anchor,
                                             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
                                             ByRef SP As Helical_Pile,
@@ -161,7 +161,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateCapacities_Helical(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacities_Helical(ByRef P3 As Project3D_Deep, ByRef DS As SummaryTableBuilder.DesignSection,
                                                ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
                                                ByRef MyN As Integer, ByRef HP() As Helical_Anchor,
                                                ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),

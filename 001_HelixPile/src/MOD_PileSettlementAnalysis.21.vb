@@ -13,7 +13,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                      ByRef MyB As BoringHelpers.Boring,
                                                      ByRef MySoils As List(Of Soil),
                                                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-                                                     ByRef DS1 As MOD_DesignSection.DesignSection,
+                                                     ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                      ByRef UseCustomLineMode As Boolean,
                                                      ByRef SP As Helical_Pile,
                                                      ByRef CPTrec As CptAnalysis.CptSounding,

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Q1T. Both are unit pressures multiplied by the plate area Ah, and the compression value
         ''' is returned.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             Dim Out As Double
 
             ' Q1T is both an output by reference and the tension result, so it is cleared before
@@ -250,7 +250,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
         End Sub
-        Public Function Return_InstallationTorque(ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile) As Double
+        Public Function Return_InstallationTorque(ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile) As Double
 
             Dim D As Double = H.Dp
             Dim Conv As Double = DS.ProjectInfo.ConvDX
@@ -324,7 +324,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
         Public Function ConeWedgeWeightResistance(ByRef p As HelicPlateResults,
                                                   ByRef HP As Helical_Pile,
-                                                  ByRef DS As MOD_DesignSection.DesignSection,
+                                                  ByRef DS As SummaryTableBuilder.DesignSection,
                                                   ByRef MyN As Integer,
                                                   ByRef MySoils As List(Of Soil),
                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -420,7 +420,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub PerformSettlementAnalysis(ByRef tempSoils As List(Of Soil),
                            ByRef SP As Helical_Pile,
-                           ByRef DS As MOD_DesignSection.DesignSection,
+                           ByRef DS As SummaryTableBuilder.DesignSection,
                            ByRef HA As List(Of Helical_Analysis_Settings),
                            ByRef RES As HelicalPileResults,
                            ByVal OptIncludeExternalRC As Boolean)

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' and, if enabled, sets design loads from settlement. The capacity kept here feeds the
         ''' acceptance tests.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisHelical(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysisHelical(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByVal OptIncludeExternalRC As Boolean)
             'performs an analysis based on empirical relationships from Davisson 2012'
 
             'first checks to see which calculated capacity is smaller, cylinder method or the individual plates method'
@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' chosen here. The capacity is capped after trim 1 at 1.25 times the last P on the trimmed
         ''' curve, which means the trim must run first.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisNH(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub PerformSettlementAnalysisNH(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
             'performs an analysis based on empirical relationships from Davisson 2012'
 
             'first checks to see which calculated capacity is smaller, cylinder method or the individual plates method'
@@ -108,7 +108,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' segments are split at the uppermost plate into pile-perimeter friction and cylinder
         ''' friction, and everything is combined with the axial stiffness values.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal OptIncludeExternalRC As Boolean)
             'defines p-y behavior in helical piles in compression, based on cylinder method calculation'
 
             'set up terms for determing cylinders'
@@ -363,7 +363,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Tension cylinder mode. The base is the plate at index Ymax alone, with no tip plate
         ''' added. The lower plates take their displacement grid from it with zero load.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
             'defines p-y behavior in helical piles in tension, based on cylinder method calculation'
 
             'set up terms for determing cylinders'

@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' element, then iterates them into HRES.PYresponse(MyN).
         ''' </summary>
         Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef MyN As Integer,
-                                                      ByRef DS1 As MOD_DesignSection.DesignSection,
+                                                      ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                       ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As BoringHelpers.Boring,
                                                       ByRef MySoils As List(Of Soil),
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' StressPoints.PYpileSTR rather than an EA per element.
         ''' </summary>
         Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef MyN As Integer,
-                                                      ByRef DS1 As MOD_DesignSection.DesignSection,
+                                                      ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                       ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As BoringHelpers.Boring,
                                                       ByRef MySoils As List(Of Soil),

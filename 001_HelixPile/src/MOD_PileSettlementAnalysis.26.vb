@@ -383,7 +383,7 @@ Partial Module MOD_PileSettlementAnalysis
             ByRef MyN As Integer, _
             ByRef i1 As Integer, ByRef i2 As Integer, _
             ByRef H As MOD_Helical.Helical_Anchor, _
-            ByRef DS1 As MOD_DesignSection.DesignSection, _
+            ByRef DS1 As SummaryTableBuilder.DesignSection, _
             ByRef nDIV As Integer, _
             ByRef PYshaft As MOD_HelicalPileResults.PYresponse, _
             ByRef OptCreateReverse As Boolean, _
@@ -504,7 +504,7 @@ Partial Module MOD_PileSettlementAnalysis
         ByRef MyN As Integer, _
         ByRef i1 As Integer, ByRef i2 As Integer, _
         ByRef H As MOD_Helical.Helical_Anchor, _
-        ByRef DS1 As MOD_DesignSection.DesignSection, _
+        ByRef DS1 As SummaryTableBuilder.DesignSection, _
         ByRef nDIV As Integer, _
         ByRef PYshaft As MOD_HelicalPileResults.PYresponse, _
         ByRef OptCreateReverse As Boolean, _
@@ -632,7 +632,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub SetPYshaftSpringsNH(ByRef MyN As Integer, _
                               ByRef H As MOD_Helical.Helical_Anchor, _
-                              ByRef DS1 As MOD_DesignSection.DesignSection, _
+                              ByRef DS1 As SummaryTableBuilder.DesignSection, _
                               ByRef nDIV As Integer, _
                               ByRef OptConvertUnits As Boolean, _
                               ByRef OptCreateReverse As Boolean, _
@@ -685,7 +685,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub SetPYshaftSprings(ByRef MyN As Integer, _
                                      ByRef H As MOD_Helical.Helical_Anchor, _
-                                     ByRef DS1 As MOD_DesignSection.DesignSection, _
+                                     ByRef DS1 As SummaryTableBuilder.DesignSection, _
                                      ByRef nDIV As Integer, _
                                      ByRef OptConvertUnits As Boolean, _
                                      ByRef OptCreateReverse As Boolean, _

@@ -6,7 +6,7 @@ Imports HelixPile.MOD_PileFins
 Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
-        Public Sub SetPYshaftSpringsTension(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef nDIV As Integer, ByRef OptConvertUnits As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptExamineFins As Boolean)
+        Public Sub SetPYshaftSpringsTension(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef nDIV As Integer, ByRef OptConvertUnits As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptExamineFins As Boolean)
 
             Dim PreviousPlateTraverseDist As Double = -1
 
@@ -74,7 +74,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' This version has no shaft exception zone and no fin configuration. Every spring is built
         ''' with both flags set to False.
         ''' </summary>
-        Public Sub SetPYshaftSpringsTensionNH(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef nDIV As Integer, ByRef OptConvertUnits As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults)
+        Public Sub SetPYshaftSpringsTensionNH(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef nDIV As Integer, ByRef OptConvertUnits As Boolean, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults)
 
             Dim PreviousPlateTraverseDist As Double = -1
             For j As Integer = 1 To HRES.StressPoints(MyN).AxialSpringTension.GetUpperBound(0)
@@ -171,7 +171,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
         Public Sub SetPileAxialPYspringsForOpenSees(ByRef iST As Integer,
                                                ByRef MyLD As Loads.LoadGroup,
-                                               ByRef DS1 As MOD_DesignSection.DesignSection,
+                                               ByRef DS1 As SummaryTableBuilder.DesignSection,
                                                ByRef HP As Helical_Pile,
                                                ByRef HA As Helical_Analysis_Settings,
                                                ByRef HRES As HelicalPileResults,

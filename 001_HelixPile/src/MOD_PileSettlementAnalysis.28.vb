@@ -349,7 +349,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
+                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
             Dim i As Integer
             Dim nT As Integer
             Dim MyPall As Double
@@ -382,7 +382,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
+                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
             Dim i As Integer
             Dim nT As Integer
             Dim MyPall As Double
@@ -519,7 +519,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             Next
         End Sub
-        Public Sub SetStressRatios_PYresponseList(ByRef DS As MOD_DesignSection.DesignSection, ByRef HRES As HelicalPileResults, ByRef MyAxLoads As LoadGroup)
+        Public Sub SetStressRatios_PYresponseList(ByRef DS As SummaryTableBuilder.DesignSection, ByRef HRES As HelicalPileResults, ByRef MyAxLoads As LoadGroup)
             'given a list of PyResponse, determine the stress ratios using the loads in myaxloads, which are assumed to be axial
             If HRES.PYcriteria Is Nothing Then Exit Sub
             Dim nt As Integer = HRES.PYcriteria.GetUpperBound(0)
@@ -537,7 +537,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             Next
         End Sub
-        Public Function PYresponseList_CriticalPallGEO(ByRef DS As MOD_DesignSection.DesignSection, ByRef VAL_PallGEO As Double, ByRef HRES As HelicalPileResults, ByRef MyAxLoads As LoadGroup) As Boolean
+        Public Function PYresponseList_CriticalPallGEO(ByRef DS As SummaryTableBuilder.DesignSection, ByRef VAL_PallGEO As Double, ByRef HRES As HelicalPileResults, ByRef MyAxLoads As LoadGroup) As Boolean
 
             Dim MyRetVal As Boolean
             Dim pLimit As Double
@@ -560,7 +560,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyRetVal
         End Function
-        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
                                              optPerformTension As Boolean, ByRef HRES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             'perform a settlement analysis for a pile (DS 1) that belongs to a section in the DS.  in this case FXl and other previous calculations contain the resistance values leading to the calculation of  Pult
 

@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return PileWeigth
         End Function
 
-        Public Sub CalculateStructuralCapAllStages(ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef HA As List(Of Helical_Analysis_Settings))
+        Public Sub CalculateStructuralCapAllStages(ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef H() As Helical_Anchor, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef HA As List(Of Helical_Analysis_Settings))
 
             ' Stages are taken from the bounds of SP.IsActive, and RES.MyXML and HA are indexed by
             ' the same stage number.
@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub CalculateStructuralCapacityWithCodes(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyAxlLoads As LoadGroup, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings)
+        Public Sub CalculateStructuralCapacityWithCodes(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyAxlLoads As LoadGroup, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings)
 
             Dim MyBeamLoad As BeamLoad
             Dim beamCheck As SteelBeamXml.BeamCheckData
@@ -161,7 +161,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByVal OptRecalcNHenvelopes As Boolean, ByVal OptPassCriticalToRES As Boolean)
+        Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef H() As Helical_Anchor, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByVal OptRecalcNHenvelopes As Boolean, ByVal OptPassCriticalToRES As Boolean)
 
             Dim i As Integer
             Dim xtra() As FormulaFormatting.FractionBuilder

@@ -22,7 +22,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyB"></param>
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
-        Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
+        Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                 ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
@@ -176,10 +176,10 @@ Partial Module MOD_PileSettlementAnalysis
                         MyXL.Add_SimpleEqual("Safety factor for structural design FS", "STR", Math.Round(FS_STR, 3), " used with ultimate codes only")
                     End If
                     RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo,
-                                                                        MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
+                                                                        MOD_TimberDesign.TimberCodes(DS.ConcCodeUlt), True, FS_STR)
                     MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_ALPHA, "DES.STR", Math.Round(PHI_STR, 3), " design stress factor for structural section.")
                     RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo,
-                                                                        MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
+                                                                        MOD_TimberDesign.TimberCodes(DS.ConcCodeUlt), True, FS_STR)
                 End If
                 If HA.UseMobAxialForSTRcheckAxial Then
                     MyXL.Add_SimpleText("End of preliminary structural capacity calculations.")
@@ -208,7 +208,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyB"></param>
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
-        Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
+        Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                 ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,

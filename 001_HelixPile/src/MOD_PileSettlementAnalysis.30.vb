@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Sub CalculateStructuralCapacityWithCodesStressPointNH(ByRef MyN As Integer _
                                            , ByRef SP As Helical_Pile _
-                                           , ByRef DS As MOD_DesignSection.DesignSection _
+                                           , ByRef DS As SummaryTableBuilder.DesignSection _
                                            , ByRef H() As Helical_Anchor _
                                            , ByRef MyXL As FormulaFormatting.FractionBuilder _
                                            , ByRef STRP As MOD_HelicalPileResults.StressPoint _
@@ -169,7 +169,7 @@ Partial Module MOD_PileSettlementAnalysis
             ElseIf ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).SectionType = 4 Then
                 Dim FS As Double = 1
                 ' Factoring applies only when the timber code is not a service-load code.
-                If TimberCodes(DS.TimberCodeIndex).IsService = False And DS.Stages(MyN).UseWallFS Then
+                If TimberCodes(DS.ConcCodeUlt).IsService = False And DS.Stages(MyN).UseWallFS Then
                     'it is used the WallFactor as a LF
                     FS = DS.Stages(MyN).FS_STR_Wall
                     MultiplyBeamLoadsByFactor(BeamLoad, FS)
@@ -192,7 +192,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim TimberId As Integer = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).TimberId()
                 Dim Lunbraced As Single = RES.Lunbraced(MyN)
                 Dim TimberDesign As New TimberPileSTRdesign
-                TimberDesign.Analyze(D, Abearing, Lunbraced, BeamLoad, BeamCheck, DS.ProjectInfo, ModMain.Timber(TimberId), TimberCodes(DS.TimberCodeIndex), D, 0, Lunbraced, True, False, False, 0, 0)
+                TimberDesign.Analyze(D, Abearing, Lunbraced, BeamLoad, BeamCheck, DS.ProjectInfo, ModMain.Timber(TimberId), TimberCodes(DS.ConcCodeUlt), D, 0, Lunbraced, True, False, False, 0, 0)
                 STRP.PYpileRES(iSTRP).McapXX = Math.Abs(BeamCheck.MaX)
                 STRP.PYpileRES(iSTRP).McapYY = Math.Abs(BeamCheck.MaY)
                 STRP.PYpileRES(iSTRP).Pcap = BeamCheck.Pa

@@ -2,7 +2,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As SectionAnalysis.SectionState, ByRef DSECYY As SectionAnalysis.SectionState, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As SectionAnalysis.SectionState, ByRef DSECYY As SectionAnalysis.SectionState, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim LF As Double = 1
             Dim CC() As SlabDesign.ConcreteCheckResults
             Dim CCYY() As SlabDesign.ConcreteCheckResults
@@ -460,7 +460,7 @@ Partial Module MOD_PileSettlementAnalysis
             L1.ShearY *= F
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             BM_Check.Ltotal = RES.Lunbraced(MyN)
             ' The length is floored at 0.01 so a zero unbraced length never reaches the buckling
@@ -483,7 +483,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Public Sub CheckMechanicalStrength(ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_Helical.Helical_Anchor, ByRef MyN As Integer,
-                                           ByRef DS As MOD_DesignSection.DesignSection, ByRef SC As SteelCodes.SteelCode,
+                                           ByRef DS As SummaryTableBuilder.DesignSection, ByRef SC As SteelCodes.SteelCode,
                                            ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HAA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Calculae mechanical connection strength with safety factor 
             If Not (RES.Fx(MyN) >= 0) AndAlso HA.HasMechanicalConnection Then

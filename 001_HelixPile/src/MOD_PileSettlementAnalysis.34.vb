@@ -345,7 +345,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Function
-        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
 
 
             '*****************************************************

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 #Region "Adjust spt going by section and factors"
 
-        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             ' Each stress level is overwritten in place, and only when property estimation from
             ' SPT or CPT is on.
@@ -23,7 +23,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyDCP As MOD_DCP.DCP_Record, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyDCP As MOD_DCP.DCP_Record, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             If HA.LateralAssume.EstimatePropertiesFromSPTOrCPT = True Then
                 For i = 0 To STRP.SL.GetUpperBound(0)
@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As Project3D_Deep)
+        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As Project3D_Deep)
 
             Dim i1 As Integer = STRP.fr.GetUpperBound(0)
             Dim MyN As Integer = MyN1
@@ -107,7 +107,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef IsPlugged As Boolean, Optional ByVal IsInnerSkinFriction As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef IsPlugged As Boolean, Optional ByVal IsInnerSkinFriction As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
             ' A method number outside 1–7 leaves tf_shaft unchanged.
             Select Case MyMethodSide
                 Case 1  'LPC
@@ -134,7 +134,7 @@ Partial Module MOD_PileSettlementAnalysis
             End Select
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint)
+        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint)
             Dim MyLPC As New CPT_LPC_method
             For i = 0 To STRP.SL.GetUpperBound(0)
                 ' Points with negative qC are skipped and keep their previous shaft friction.
@@ -152,7 +152,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double)
+        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double)
             Dim MyFHW As New CPT_FHWA_GE8
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_EC7(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile)
+        Public Sub AdjustStressDesignShearCPT_EC7(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile)
             Dim MyEC7 As New CPT_EC7_Method
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
@@ -175,7 +175,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
+        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
             Dim MyLCC As New CPT_LCPC_Method_1982
             For i = 0 To STRP.SL.GetUpperBound(0)
 
@@ -195,7 +195,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyELF As New CPT_Elsami_Fellenious_Method
             ' The pile diameter is taken from the section of the first stress point only and is
             ' applied to all points.
@@ -222,7 +222,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyDRIV As New CPT_DIP_TRM_Piles
             Dim Dpile As Double = ModMain.NonHelicalSections(STRP.NHsectionID(0)).getD
             Dim topvert As Integer
@@ -247,7 +247,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyPileInstallMethod As Integer, ByRef IsPlugged As Boolean, Optional ByVal IsInnerPlug As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal MyN1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyPileInstallMethod As Integer, ByRef IsPlugged As Boolean, Optional ByVal IsInnerPlug As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
                     Dim MyCSect As concreteSection

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' per-pile analyses for all stages of footing F. It exits early when the footing has no
         ''' piles.
         ''' </summary>
-        Public Sub RunPrerequisitesForFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Sub RunPrerequisitesForFEM(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             'basic dimensions
             Dim nstages As Integer = DS.GetNumberOfStages()
@@ -234,7 +234,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' stage. The interaction factors and per-pile analyses are recomputed on every call, but
         ''' storage is allocated only when stg is 0.
         ''' </summary>
-        Public Sub CreateModelLORNETIA(ByRef filename As String, ByRef stg As Integer, ByRef bentid As NodeLORNETIA, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CreateModelLORNETIA(ByRef filename As String, ByRef stg As Integer, ByRef bentid As NodeLORNETIA, ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection,
                                  ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean,
                                  ByRef foundationid As Integer,
                                  ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep)
@@ -464,7 +464,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' The combined DX and moments are set before the cap checks. The critical summary reads
         ''' F.CapMeshResults, so it runs after the cap checks.
         ''' </summary>
-        Public Sub designFootingLORNETIA(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUsePileProfileSettings As Boolean)
+        Public Sub designFootingLORNETIA(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef OptUsePileProfileSettings As Boolean)
 
             SetPileCombinedDXallStages(F.Piles)
             SetCombinedMomentsAllStages(F.Piles)
@@ -480,7 +480,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' in F.Piles order. Because the loads are appended, calling this twice for the same stage
         ''' adds them twice.
         ''' </summary>
-        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup))
+        Public Sub SetTrapLoadsForPileWavesGroupAnalysis(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef stg As Integer, ByRef LoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup))
 
             If DS.Stages(stg).WaveSettings.DesignMethod > 0 Or DS.Stages(stg).FloodSettings.CalculationMode > 0 Then
 
@@ -503,7 +503,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Returns one settings object per stage, GetNumberOfStages() + 1 in all. Each object is a
         ''' fresh copy of that stage's settings, so changes to the list do not reach DS.Stages.
         ''' </summary>
-        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef F As MOD_Footings.FootingPile, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
+        Public Function SetPileGroupHelicalAssumptionsListForFTpile(ByRef F As MOD_Footings.FootingPile, ByRef FT As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
 
             Dim PA2 As New List(Of Helical_Analysis_Settings)
 

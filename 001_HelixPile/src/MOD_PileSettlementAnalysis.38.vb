@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Builds one settings object per pile, in the order of F.Piles, for stage MyN. Callers
         ''' index the result by the same pile position.
         ''' </summary>
-        Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
+        Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
 
             Dim hp_list As New List(Of Helical_Analysis_Settings)
 
@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' SP, HA, MyAxLoads and the PYred arrays must hold at least F.Piles.Count entries in
         ''' the same pile order as F.Piles. The PYred Pred lists are indexed by stage.
         ''' </summary>
-        Sub PerformPYAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
+        Sub PerformPYAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
 
             Dim Pile As New List(Of PyPile)
 

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' computes the geotechnical and structural ratios. It keeps the highest ratios with the
         ''' points where they occur and writes every step to that point's report.
         ''' </summary>
-        Public Sub CalculateRatiosAndPassLoads(ByRef MyL As LoadGroup, ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef DS As MOD_DesignSection.DesignSection, OptConsiderExistingSTRcheck As Boolean, ByRef SP As Helical_Pile, ByRef RES As HelicalPileResults, ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyTrapLoads As TrapLoadGroup)
+        Public Sub CalculateRatiosAndPassLoads(ByRef MyL As LoadGroup, ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef DS As SummaryTableBuilder.DesignSection, OptConsiderExistingSTRcheck As Boolean, ByRef SP As Helical_Pile, ByRef RES As HelicalPileResults, ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyTrapLoads As TrapLoadGroup)
 
             ' StressCheckMaxSTR is kept when OptConsiderExistingSTRcheck is set, because each
             ' point's STR ratio is then merged with the existing StressCheckSTR value, so the
@@ -294,7 +294,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Helical piles and non-helical piles take their structural capacity from separate
         ''' routines, chosen by IsHelical.
         ''' </summary>
-        Public Sub SetAxialStructuralCapacity(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As HelicalPileResults)
+        Public Sub SetAxialStructuralCapacity(ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As HelicalPileResults)
             If SP.IsHelical Then
                 SetAxialStructuralCapacity_Helical(DS, SP, HA, MyN, HP, MyXL, RES)
             Else

@@ -22,7 +22,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub PerformPYAnalysisPilegroupLORNETIA(ByRef F As MOD_Footings.Footing,
                                                  ByRef filename As String, ByRef iST As Integer,
                                                  ByRef bentid As NodeLORNETIA, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean,
-                                                 ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile),
+                                                 ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile),
                                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                                  ByRef MyAxLoads As List(Of Loads.LoadGroup),
                                                  ByRef MyLoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup),

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As LoadAnalysis.LoadSeries, ByRef PRED_YY() As LoadAnalysis.LoadSeries, ByRef PRED() As LoadAnalysis.LoadSeries, _
-                                                              ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As MOD_DesignSection.DesignSection)
+                                                              ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As SummaryTableBuilder.DesignSection)
             ' PRED is filled for every pile whatever the mode, since mode 0 needs it. The caller
             ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
             ' here.
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Case Else
             End Select
         End Sub
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
             ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
@@ -352,7 +352,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub CalculatePileCapsAndChecksAllStages(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean, OptPassCriticalToRES As Boolean)
+        Public Sub CalculatePileCapsAndChecksAllStages(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseProfiles As Boolean, OptPassCriticalToRES As Boolean)
             Dim PAC As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
             Dim N1 = DS.GetNumberOfStages
             ' Counts from 1 over a zero-based list. Section types 3 and 4 get their concrete

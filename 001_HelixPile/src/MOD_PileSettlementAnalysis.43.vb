@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection,
                                                      ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
@@ -132,7 +132,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Stages run from 0 to GetNumberOfStages inclusive, so FlowDirectionCalcRAD is sized to
         ''' that upper bound.
         ''' </summary>
-        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
+        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As SummaryTableBuilder.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
             RES.Groups.Clear()
             ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
@@ -199,7 +199,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Adds one entry per stage, 0 to GetNumberOfStages. Every entry copies the slab envelope
         ''' of pile group Indx, which does not depend on i.
         ''' </summary>
-        Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef Indx As Integer)
+        Public Shared Sub PassCapResultsFrom3DFEM(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Indx As Integer)
             F.CapMeshResults.Clear()
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
@@ -292,7 +292,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Sub
 
-        Public Sub CalculateStoneColumnStressChecks(ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef RES As HelicalPileResults)
+        Public Sub CalculateStoneColumnStressChecks(ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef RES As HelicalPileResults)
 
             For i As Integer = 0 To DS.GetNumberOfStages
                 ' Only active stages are checked. The stage index is passed as MyN.
@@ -300,7 +300,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Sub
-        Public Sub SetStressPointDesignShearTRM_DIP(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As Helical_Analysis_Settings,
+        Public Sub SetStressPointDesignShearTRM_DIP(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As SummaryTableBuilder.DesignSection, ByRef HA As Helical_Analysis_Settings,
                                                     ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                     ByRef HP As Helical_Pile, ByRef SPT As DCP_Record)
 

@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         ''' <param name="DepthMax">This is the depth at which the calculation will be stopped by the program.</param>
         Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), _
-   ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+   ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
 
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
@@ -443,7 +443,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' worst value over stages 0 to GetNumberOfStages inclusive; otherwise only that stage is
         ''' used. With no trapezoidal loads, the inputs are left unchanged.
         ''' </summary>
-        Public Sub AddTrapezoidalAxialLoadsToRequiredAxial(ByRef MyN1 As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, ByRef reqLOAD As Double, ByRef reqLoadTen As Double)
+        Public Sub AddTrapezoidalAxialLoadsToRequiredAxial(ByRef MyN1 As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, ByRef reqLOAD As Double, ByRef reqLoadTen As Double)
 
             ' Starting at 0 means trapezoidal loads can only raise compression demand or make
             ' tension more negative, never offset either one.
@@ -475,7 +475,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Fills RES.Lunbraced for stages 0 to nST inclusive, so it needs at least nST+1 entries.
         ''' </summary>
-        Public Sub CalculateUnbracedLengths(ByRef DS As MOD_DesignSection.DesignSection, ByRef nST As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateUnbracedLengths(ByRef DS As SummaryTableBuilder.DesignSection, ByRef nST As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim i As Integer
 
@@ -486,7 +486,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub DetermineIntersectionpointOfPileWithSurface(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim DistanceToSurface As Double
             Dim sLine As Double
@@ -537,7 +537,7 @@ L0:
         ''' same way and differ only in where the factor comes from. Any other TorqueMethod returns
         ''' 0.
         ''' </summary>
-        Public Function CalculateTorqueInstallation(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, _
+        Public Function CalculateTorqueInstallation(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, _
                                                 ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults) As Double
 
             'MyN is the stress point number.

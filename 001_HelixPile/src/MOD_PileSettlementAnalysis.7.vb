@@ -4,7 +4,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function CapacityForTorqueInstallation(ByRef MyN As Integer,
                                                       ByRef H As MOD_Helical.Helical_Anchor,
-                                                      ByRef DS As MOD_DesignSection.DesignSection,
+                                                      ByRef DS As SummaryTableBuilder.DesignSection,
                                                       ByRef SP As MOD_HelicalPileResults.StressPoint,
                                                       ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                                       ByRef HP As MOD_Helical.Helical_Pile,
@@ -61,7 +61,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
         Public Function Return_ShaftForTorqueGEO(ByRef H As MOD_Helical.Helical_Anchor,
-                                              ByRef DS As MOD_DesignSection.DesignSection,
+                                              ByRef DS As SummaryTableBuilder.DesignSection,
                                               ByRef SP As MOD_HelicalPileResults.StressPoint) As Double
             Dim RES As Double
             Dim DEL As Double
@@ -80,7 +80,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
         Public Function Return_ShaftForTorqueGEO(ByRef H As MOD_Helical.Helical_Anchor,
-                                              ByRef DS As MOD_DesignSection.DesignSection,
+                                              ByRef DS As SummaryTableBuilder.DesignSection,
                                               ByRef SP As MOD_HelicalPileResults.StressPoint,
                                               ByRef Llimit As Double, ByRef HP As MOD_Helical.Helical_Pile) As Double
             Dim RES As Double
@@ -123,7 +123,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Function
 
-        Public Function InstallationTorqueWithFrictionMethod(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Function InstallationTorqueWithFrictionMethod(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                                              ByRef SP As MOD_HelicalPileResults.StressPoint,
                                                              ByRef HA As MOD_Helical.Helical_Anchor,
                                                              ByRef HRES As MOD_HelicalPileResults.HelicalPileResults) As Double

@@ -14,7 +14,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateStressPointDesignShearNH _
         (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
          ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-         ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean,
+         ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
          ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder,
          ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults,
@@ -232,7 +232,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer,
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef LOADTYPE As Integer,
                                                 ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double,
                                                 ByRef HP As Helical_Pile) As Double
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
@@ -245,7 +245,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Function
 
-        Public Function Return_DesignPileWeightBase(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer,
+        Public Function Return_DesignPileWeightBase(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef LOADTYPE As Integer,
                                                     ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef HP As Helical_Pile) As Double
             Dim z As Double

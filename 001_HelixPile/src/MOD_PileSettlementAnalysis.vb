@@ -35,7 +35,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Shared IgnoreGlobalCapacityRecalc As Boolean = False
         Public Sub Analyze(ByRef P3 As MOD_3D_Project.Project3D_Deep,
                            ByRef MySoils As List(Of MODsoils.Soil),
-                           ByRef DS As MOD_DesignSection.DesignSection,
+                           ByRef DS As SummaryTableBuilder.DesignSection,
                            ByRef DSindex As Integer,
                            ByRef SP As MOD_Helical.Helical_Pile,
                            ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
@@ -210,7 +210,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' include their results.
             RES.DetermineCriticalLoadsAndStages()
         End Sub
-        Public Sub InitializeResultsetc(ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub InitializeResultsetc(ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef DS As SummaryTableBuilder.DesignSection)
             ' -1 marks a pile without plates. Otherwise this is the upper bound of the plate
             ' array, raised by one for an external pipe. For example, 3 plates give 2, or 3 with
             ' an external pipe.
@@ -250,7 +250,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' pressures and no lateral runs. The structural and lateral results are completed
         ''' afterwards by FEMpostanalysisDesignSingle.
         ''' </summary>
-        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                  ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -356,7 +356,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Combines the stress point results, rechecks structural capacity for every stage, then
         ''' repeats the final lateral ratio pass and critical load search from Analyze.
         ''' </summary>
-        Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+        Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                  ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -406,7 +406,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
         End Sub
-        Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
+        Public Sub CalculateSupportCapacities(ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
                                               ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                               ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                               ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,

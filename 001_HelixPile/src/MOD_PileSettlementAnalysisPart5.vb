@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub SetAxialStructuralCapacity_NH(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
+        Public Sub SetAxialStructuralCapacity_NH(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer,
                                                  ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                  ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
@@ -58,16 +58,16 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 Dim myVal As Double = HA.MyTB.AllSTR
 
-                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
+                RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, myT, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.ConcCodeUlt), True, myFS)
                 ' This reports myVal, which is HA.MyTB.AllSTR, even when myFS came from a stage
                 ' override.
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", CStr(Math.Round(myVal, 3)), " design stress factor for structural section.")
-                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.TimberCodeIndex), True, myFS)
+                RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), SteelCodes.CodeRecords(DS.SteelCodeIndex), DS.ProjectInfo, TimberCodes(DS.ConcCodeUlt), True, myFS)
             End If
 
         End Sub
 
-        Public Sub SetAxialStructuralCapacity_Helical(ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub SetAxialStructuralCapacity_Helical(ByRef DS As SummaryTableBuilder.DesignSection,
                                                       ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                       ByRef MyN As Integer, ByRef HP() As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                       ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateWaveAndFlowPressuresForAllStagesSinglePile(ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             For MyN = 0 To DS.GetNumberOfStages
                 If SP.IsActive(MyN) = True Then
@@ -168,7 +168,7 @@ Partial Module MOD_PileSettlementAnalysis
         '*************************************************************************************************************************
         '      PILE CAP FLOW CALCULATIONS
         Public Sub CalculateFlowPressuresPileCapAllPiles(ByRef MyN As Integer,
-                                                         ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef FlowAngleRAD As Double, ByRef IgnorePiles As Boolean)
+                                                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef F As MOD_Footings.Footing, ByRef FlowAngleRAD As Double, ByRef IgnorePiles As Boolean)
 
 
             ' Exiting here also skips the side-wall flow calculation below, not only the per-pile
@@ -191,7 +191,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Sub CalculateFlowPressuresPileCapSinglePile(ByRef MyN As Integer,
-                                                           ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile,
+                                                           ByRef DS As SummaryTableBuilder.DesignSection, ByRef SP As MOD_Helical.Helical_Pile,
                                                            ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef F As MOD_Footings.Footing,
                                                            ByRef FlowAngleRAD As Double, ByRef iSP As Integer)
 
@@ -367,7 +367,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         '*********************************************************************************************************
         Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef SP As MOD_Helical.Helical_Pile,
-                                                         ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer) As MOD_DesignSection.TrapLoadGroup
+                                                         ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer) As MOD_DesignSection.TrapLoadGroup
 
             Dim Ftrap As New MOD_DesignSection.TrapLoadGroup
             ' An inactive pile gets an empty load group.

@@ -29,7 +29,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
+        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                        ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef MyAxLoads As LoadGroup,
                                                        ByRef RES As HelicalPileResults)
             Dim MYL As BeamLoad
@@ -163,7 +163,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As FormulaFormatting.FractionBuilder,
+        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As SummaryTableBuilder.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As FormulaFormatting.FractionBuilder,
                                        ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal UseMobilizedAxialB As Boolean, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef HA As Helical_Analysis_Settings)
 
             ' MyXML1 needs an entry for every point in STRP.X. SetMPlsForNonHelicalSections must
@@ -177,7 +177,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-        Public Sub SetMPlsForNonHelicalSections(ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub SetMPlsForNonHelicalSections(ByRef DS As SummaryTableBuilder.DesignSection)
 
             ' Sections of type 3 or 4, and sections without steel beams, keep 0 in both arrays.
             Dim NN As Integer = ModMain.NonHelicalSections.Count - 1

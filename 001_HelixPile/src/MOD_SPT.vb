@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -722,7 +722,7 @@ Module MOD_SPT
             Return G
         End Function
 
-        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0 and leaves the graph unfinished without notice.
             On Error GoTo L0
 
@@ -821,7 +821,7 @@ Module MOD_SPT
 L0:
         End Sub
 
-        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As SummaryTableBuilder.DesignSection, ByRef AddYtittle As Integer)
             On Error GoTo L0
 
             Dim MaxSPTvalue As Integer = 100

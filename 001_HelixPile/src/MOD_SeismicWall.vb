@@ -9,7 +9,7 @@ Partial Module MOD_Seismic
         ''' to EQI/EQJ and the stage EQ_* fields, appended to tempECHO, and added to MyXML only when
         ''' OptRecordXML is set.
         ''' </summary>
-        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
 
             ' Set the boundary between pervious and impervious soils
             Dim MyIMPERVIOUS_Klimit As Double = 0.0005 ' [m/sec]
@@ -40,9 +40,9 @@ Partial Module MOD_Seismic
                 ' The equivalent boring is regenerated at the face being loaded, before SoilAt_XYZ
                 ' is queried in the node loops below.
                 If DR_SIDE <= 0 Then
-                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, P3.Soils, P3)
+                    DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, P3.Soils, P3)
                 Else
-                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x + MyW.RES.W, DS, MyB, P3.Soils, P3)
+                    DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x + MyW.RES.W, DS, MyB, P3.Soils, P3)
                 End If
             End If
 

@@ -344,7 +344,7 @@ Module MOD_StageClass
         ''' the selected code and case are checked, and only when SoilCode_Use is set. Any method
         ''' value above 0 counts as risk based.
         ''' </summary>
-        Function SoilCodesUseRisk(ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+        Function SoilCodesUseRisk(ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
             If UseMultipleCodes Then
                 Dim index As Integer = DS.Return_CurrentUserSoilCode()
                 If SoilCodeDefaults.ColumnList(index).Cases(0).RiskBasedMethodForPileCapacity > 0 Then Return True
@@ -359,7 +359,7 @@ Module MOD_StageClass
         ''' Uses the same code and case as SoilCodesUseRisk, so it returns a value above 0 exactly
         ''' when that function returns True. Returns 0 when no soil code is used.
         ''' </summary>
-        Function SoilCodesReturnRiskMethod(ByRef DS As MOD_DesignSection.DesignSection) As Integer
+        Function SoilCodesReturnRiskMethod(ByRef DS As SummaryTableBuilder.DesignSection) As Integer
             Dim k As Integer = 0
             If UseMultipleCodes Then
                 Dim index As Integer = DS.Return_CurrentUserSoilCode()

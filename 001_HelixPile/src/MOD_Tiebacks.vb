@@ -12,7 +12,7 @@ Module MOD_Tiebacks
     ''' duplicates and -1 entries. When no section has a tieback support, it returns False and Iused
     ''' is not cleaned.
     ''' </summary>
-    Public Function UsedTiebacksInAllDesignSections(ByRef DS() As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
+    Public Function UsedTiebacksInAllDesignSections(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef Iused() As Integer) As Boolean
 
         Dim i, j As Integer
         Dim uTieback As Boolean
@@ -56,7 +56,7 @@ Module MOD_Tiebacks
     ''' Appends the index of every Type 0 support of DS, growing Iused by one per match; duplicates
     ''' are kept. Iused = Nothing starts a new array. Returns True if anything was added.
     ''' </summary>
-    Public Function UsedTiebacks(ByRef DS As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
+    Public Function UsedTiebacks(ByRef DS As SummaryTableBuilder.DesignSection, ByRef Iused() As Integer) As Boolean
 
         Dim i, j As Integer
         Dim T As Boolean
@@ -893,7 +893,7 @@ Module MOD_Tiebacks
         ''' tiebacks whose AllSTR is above 1.0. An exception ends the pass: tiebacks already
         ''' refreshed keep their new values, and later ones keep their old values.
         ''' </summary>
-        Public Sub RecheckTiebackCapacity(ByRef DS() As MOD_DesignSection.DesignSection)
+        Public Sub RecheckTiebackCapacity(ByRef DS() As SummaryTableBuilder.DesignSection)
 
             Try
 
@@ -925,7 +925,7 @@ Module MOD_Tiebacks
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, _
+                                    ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, _
                                     ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
@@ -969,7 +969,7 @@ Module MOD_Tiebacks
                 DXel = MyTB.Lfix / nF
                 dhu(0) = Tiebacks(MyTB.Index).Dfix / Uts
 
-                If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
+                If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
                 MySL = ModMain.SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False, P3)
                 iLayer = ModMain.LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
 
@@ -1004,7 +1004,7 @@ Module MOD_Tiebacks
                     Y(i) = Y(0) - DXel * Math.Sin(THETArad) * i
                     dhu(i) = dhu(0)
 
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
                     MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                     iLayer = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
@@ -1259,7 +1259,7 @@ Module MOD_Tiebacks
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
+                                    ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
             'Ultimate shaft resistance at a point
@@ -1281,7 +1281,7 @@ Module MOD_Tiebacks
 
 
             ShortTermU = MODwater.Water_U(MyN, GWT, X, Y, MyU, DS.ProjectInfo, DS)
-            If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, MyB, MySoils, P3)
+            If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, MyB, MySoils, P3)
             sig1 = ModMain.SVE(MyN, X, Y, RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
 
             'Horizontal stress from KO of that soil (Approximate method)
@@ -1321,7 +1321,7 @@ Module MOD_Tiebacks
                                      ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
+                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                      ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
@@ -1392,7 +1392,7 @@ Module MOD_Tiebacks
 
                     RWT = MODwater.Water_EL(MyN, GWT, X(0))
                     ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(0), Y(0), 0.0#, MyU, DS.ProjectInfo, DS)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective
                     D1(0) = ModMain.SVE(MyN, X(0), Y(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
@@ -1436,7 +1436,7 @@ Module MOD_Tiebacks
                     i = 0
                     RWT = MODwater.Water_EL(MyN, GWT, X(i))
                     ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
                     D1(i) = ModMain.SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
                     B(i) = B(0)
 
@@ -1472,7 +1472,7 @@ Module MOD_Tiebacks
 
                         RWT = MODwater.Water_EL(MyN, GWT, X(i))
                         ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
-                        If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
+                        If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
 
                         D1(i) = ModMain.SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                         B(i) = B(0)
@@ -1523,7 +1523,7 @@ Module MOD_Tiebacks
 
                 '*********************************************************
 
-                If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
+                If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
                 MySL = ModMain.SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                 MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
 
@@ -1542,7 +1542,7 @@ Module MOD_Tiebacks
                 'first node
                 i = 0
                 B(i) = B(0)
-                If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
+                If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
                 MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                 MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
@@ -1557,7 +1557,7 @@ Module MOD_Tiebacks
                     X(i) = X(0) - DX1 * Math.Cos(THETArad) * i
                     Y(i) = Y(0) - DX1 * Math.Sin(THETArad) * i
                     B(i) = B(0)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
                     MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                     MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
@@ -1596,7 +1596,7 @@ Module MOD_Tiebacks
                                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
                                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, _
+                                                     ByRef DS As SummaryTableBuilder.DesignSection, ByRef UseSoilBonds As Boolean, _
                                             ByRef UseCustomLineMode As Boolean, _
                                             ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                                      ByRef STRP As MOD_HelicalPileResults.StressPoint, _
@@ -1705,7 +1705,7 @@ Module MOD_Tiebacks
 
                     RWT = MODwater.Water_EL(MyN, GWT, STRP.X(0))
                     ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(0), STRP.Z(0), 0.0#, MyU, DS.ProjectInfo, DS)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective and total
                     STRP.SVeff(0) = ModMain.SVE(MyN, STRP.X(0), STRP.Z(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
@@ -1751,7 +1751,7 @@ Module MOD_Tiebacks
                     i = 0
                     RWT = MODwater.Water_EL(MyN, GWT, STRP.X(i))
                     ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
                     STRP.SVeff(i) = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
                     STRP.SVtot(i) = STRP.SVeff(i) + ShortTermU
                     B(i) = B(0)
@@ -1788,7 +1788,7 @@ Module MOD_Tiebacks
 
                         RWT = MODwater.Water_EL(MyN, GWT, STRP.X(i))
                         ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
-                        If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
+                        If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
 
                         STRP.SVeff(i) = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                         STRP.SVtot(i) = STRP.SVeff(i) + ShortTermU
@@ -1836,7 +1836,7 @@ Module MOD_Tiebacks
 
                 DX1 = MyTB.Lfix / nF
 
-                If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
+                If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
                 MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                 MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, DS, False)
 
@@ -1856,7 +1856,7 @@ Module MOD_Tiebacks
                 i = 0
                 B(i) = B(0)
                 STRP.D_Shaft(i) = B(0)
-                If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
+                If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
                 MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                 MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 
@@ -1872,7 +1872,7 @@ Module MOD_Tiebacks
                     STRP.Z(i) = STRP.Z(0) - DX1 * Math.Sin(THETArad) * i
                     B(i) = B(0)
                     STRP.D_Shaft(i) = B(0)
-                    If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
+                    If UseCustomLineMode Then DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
                     MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                     MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 

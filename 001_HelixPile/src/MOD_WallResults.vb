@@ -590,7 +590,7 @@ Module MOD_WallResults
         ''' rises above 0. Example: with stage moments 50 and -30 and Fs = 1.5, Mpos = 45 and Mneg =
         ''' -75.
         ''' </summary>
-        Sub SetEnvelopeMoments(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Mneg() As Double, ByRef Mpos() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Sub SetEnvelopeMoments(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Mneg() As Double, ByRef Mpos() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Fs As Double
             Dim iStart As Integer = 0, iFinish As Integer = RES.M.GetUpperBound(1)
             If iST2 >= 0 Then iFinish = iST2
@@ -620,7 +620,7 @@ Module MOD_WallResults
         ''' Envelope of the largest shear magnitude at either end of each element. It is sized from
         ''' the bounds of RES.M, so VI and VJ must have the same shape.
         ''' </summary>
-        Sub SetEnvelopeShears(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Vshear() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Sub SetEnvelopeShears(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Vshear() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             Dim Fs As Double
             Dim iStart As Integer = 0, iFinish As Integer = RES.M.GetUpperBound(1)
             If iST2 >= 0 Then iFinish = iST2
@@ -648,7 +648,7 @@ Module MOD_WallResults
         ''' Row 0 holds the headers, and row k holds node k - 1. With no elevations, only the header
         ''' row is returned.
         ''' </summary>
-        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection) As String(,)
+        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As SummaryTableBuilder.DesignSection) As String(,)
             Dim Myelements As Integer = -1
             If RES.EL IsNot Nothing Then Myelements = RES.EL.GetUpperBound(0)
             Dim iTotRows As Integer = 1 + Myelements

@@ -16,7 +16,7 @@ Partial Module MOD_WavePressures
         ''' Each decision is written to MyXML, so MyXML must not be Nothing.
         ''' </summary>
         Public Function PROVERBS_METHOD(ByRef MyN As Integer,
-                                          ByRef DS As MOD_DesignSection.DesignSection,
+                                          ByRef DS As SummaryTableBuilder.DesignSection,
                                           ByRef Wres As WallResults,
                                           ByRef ELW As Double, ByRef EL_SUR As Double,
                                           ByRef MyXML As FormulaFormatting.FractionBuilder,

@@ -361,7 +361,7 @@ Partial Module MOD_WavePressures
         ''' <param name="AmplifyWavePressures">Whether the wave pressure should be amplified or not.</param>
         ''' <param name="StandardFactor">The factor by which the wave load factor is divided (standard specification method).</param>
         ''' <param name="UseStandardFactor">Whether the wave load factor should be divided by the standard factor.</param>
-        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
+        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
             If EnableQuayModule = False Then Exit Sub   ' skip when disabled
             Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim ang As Double = AngleWaveDEG

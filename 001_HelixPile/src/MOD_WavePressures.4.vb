@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
         ''' <param name="tempUserCode">Soil code used for the wave factor.</param>
         ''' <param name="UseStandardFactor">Indicates whether a standard factor is used.</param>
         ''' <param name="StandardFactor">Standard factor used for amplification.</param>
-        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As Helical_Pile, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
+        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P As Helical_Pile, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 
             ' With EnableQuayModule off the sub does nothing and leaves Wres and the report
             ' untouched.

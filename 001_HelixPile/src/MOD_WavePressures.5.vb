@@ -7,7 +7,7 @@ Partial Module MOD_WavePressures
         ''' ByRef arguments. Outputs a branch does not assign keep their incoming values. A branch
         ''' that exits early also skips the seaward uplift adjustments at the end.
         ''' </summary>
-        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                                   ByRef FT As MOD_Footings.Footing,
                                                   ByRef ELW As Double, ByRef EL_SUR As Double,
                                                ByRef MyXML As FormulaFormatting.FractionBuilder,

@@ -15,7 +15,7 @@ Partial Module MOD_WavePressures
         ''' pressures and base pressure stored in Wres. If requested, it then scales them by the
         ''' design wave factor.
         ''' </summary>
-        Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                                    ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep,
                                                    AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 

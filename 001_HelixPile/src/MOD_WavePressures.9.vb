@@ -7,7 +7,7 @@ Partial Module MOD_WavePressures
         ''' finds a slope steeper than tan 0.1. Otherwise it returns the rate from the equation
         ''' reported in EQ_USED.
         ''' </summary>
-        Public Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Wres As WallResults,
+        Public Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Wres As WallResults,
                                     ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                     ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef P3 As Project3D_Deep) As Double
             ' Set first so that the early returns report 0 as the equation used.
@@ -228,7 +228,7 @@ Partial Module MOD_WavePressures
         ' /// 8 = waves are classified as impact.
         ' /// DesignMethod_Blackmore = waves are classified as broken.
         ' /// -1 = PROVERBS does not have an applicable method.</returns>
-        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
+        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
             Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim Y_FT As Double = ModMain.Y_Surface(FT.x, ST)
             ' A footing surface above the water level has no wave case.

@@ -282,7 +282,7 @@ Partial Module MODsoils
         Return Esv
     End Function
 
-    Sub UsedSoilsInAllDesignSections(ByRef DS() As MOD_DesignSection.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
+    Sub UsedSoilsInAllDesignSections(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
         Dim i As Integer = 0
         Do Until i > DS.GetUpperBound(0)
             UsedSoils(DS(i), B, Iused)
@@ -299,7 +299,7 @@ Partial Module MODsoils
         Loop
 
     End Sub
-    Sub UsedSoils(ByRef DS As MOD_DesignSection.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
+    Sub UsedSoils(ByRef DS As SummaryTableBuilder.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
         Dim ub1 As Integer
         If Iused Is Nothing Then
             ub1 = -1
@@ -308,7 +308,7 @@ Partial Module MODsoils
         End If
         Dim nL As Integer
         ' Boring layers are used unless custom line mode is on and LayerLines exists.
-        If DS.UseCustomLineMode = False Or DS.LayerLines Is Nothing Then
+        If DS.UseCustomLineMode = False Or DS.SurfaceLines Is Nothing Then
             nL = B(DS.BoringIndex).Nlayers()
             ReDim Preserve Iused(ub1 + nL)
             ' Boring layer indices are 1-based, while LayerLines below is 0-based. Both branches
@@ -317,10 +317,10 @@ Partial Module MODsoils
                 Iused(ub1 + i) = B(DS.BoringIndex).MyLayerIndex(i)
             Next
         Else
-            nL = DS.LayerLines.Count - 1
+            nL = DS.SurfaceLines.Count - 1
             ReDim Preserve Iused(ub1 + nL + 1)
             For i As Integer = 0 To nL
-                Iused(ub1 + i + 1) = DS.LayerLines(i).Index
+                Iused(ub1 + i + 1) = DS.SurfaceLines(i).Index
             Next
         End If
     End Sub

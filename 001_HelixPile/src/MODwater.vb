@@ -129,7 +129,7 @@ Module MODwater
     ''' Restores the section's water defaults. Setting the structure to Nothing clears every field,
     ''' including the detection paths and both options, before g and the flags are set.
     ''' </summary>
-    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim N As Integer = DS.Nstages, S As Integer
         MyW = Nothing
         MyW.X = 0 : MyW.Y = 0
@@ -160,7 +160,7 @@ Module MODwater
     ''' Zexc are set before the flood adjustment, so a flood elevation replaces them when it
     ''' applies. Stages with a custom surface keep the given value.
     ''' </summary>
-    Sub Set_GroundWaterEL(ByRef val As Double, n1 As Integer, n2 As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+    Sub Set_GroundWaterEL(ByRef val As Double, n1 As Integer, n2 As Integer, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim Nmax As Integer = DS.GetNumberOfStages()
         For g = n1 To Math.Min(n2, Nmax)
             DS.Stages(g).Water.Z = val
@@ -190,7 +190,7 @@ Module MODwater
     ''' Target stage i takes source stage min(i, N1), so extra target stages repeat the last source
     ''' stage. Example: N1 3 and a DS2 with 5 stages give targets 4 and 5 a copy of stage 3.
     ''' </summary>
-    Sub CopyWaterStageStatus(ByRef DS1 As MOD_DesignSection.DesignSection, ByRef DS2 As MOD_DesignSection.DesignSection)
+    Sub CopyWaterStageStatus(ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef DS2 As SummaryTableBuilder.DesignSection)
         Dim N1 As Integer = DS1.GetNumberOfStages()
         Dim j As Integer
         For i = 0 To DS2.GetNumberOfStages()
@@ -198,7 +198,7 @@ Module MODwater
             DS1.Stages(j).Water.CopyTo(DS2.Stages(i).Water, True)
         Next
     End Sub
-    Sub CopyWaterCustomSurfacesFor2ndWall(ByVal DS As MOD_DesignSection.DesignSection)
+    Sub CopyWaterCustomSurfacesFor2ndWall(ByVal DS As SummaryTableBuilder.DesignSection)
         On Error Resume Next
         Dim W As Integer = DS.UseRightWall
     End Sub
@@ -267,7 +267,7 @@ Module MODwater
             ' The custom surface draws itself and the sub returns. If that drawing throws, the
             ' flat line is drawn instead.
             If MyWT.UseCustomSurface Then
-                MyWT.CustomSurface.Draw(g, Xo, Yo, MyI, MOD_3D_Project.DesignSections(0).WaterSettings(0), MyG, MyFontSmall)
+                MyWT.CustomSurface.Draw(g, Xo, Yo, MyI, MOD_3D_Project.DesignSections(0).BearingLayers(0), MyG, MyFontSmall)
                 Exit Sub
             End If
         Catch ex As Exception
@@ -907,7 +907,7 @@ Module MODwater
     ''' Reads the section values into W1 and appends one GroundWaterStageData to WL per WaterStage
     ''' element, in document order.
     ''' </summary>
-    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As GroundWater, ByRef DS As MOD_DesignSection.DesignSection, ByRef WL As List(Of GroundWaterStageData))
+    Sub WaterFromXML(ByRef XL As Xml.XmlNode, ByRef W1 As GroundWater, ByRef DS As SummaryTableBuilder.DesignSection, ByRef WL As List(Of GroundWaterStageData))
         Dim PRP, PRP2, Act As Xml.XmlNode
         Dim WG As GroundWaterStageData, WGsi As Integer
         For Each PRP In XL.ChildNodes
@@ -959,7 +959,7 @@ Module MODwater
     ''' <summary>
     ''' Level for stage MyN in DS. ReturnGWTindex is always set to 0.
     ''' </summary>
-    Function Water_EL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef ReturnGWTindex As Integer) As Double
+    Function Water_EL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef ReturnGWTindex As Integer) As Double
 
         ReturnGWTindex = 0
         Water_EL = DS.Stages(MyN).Water.Z
@@ -977,11 +977,11 @@ Module MODwater
     ''' line then replaces it when the stage is in user mode and that line has at least two points.
     ''' If the pore-pressure lookup throws, the hydrostatic value is used.
     ''' </summary>
-    Function Water_U(ByVal MyN As Integer, ByVal GWT As GroundWaterStageData, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection) As Double
+    Function Water_U(ByVal MyN As Integer, ByVal GWT As GroundWaterStageData, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
-                Return DS.PorePressureLines(0).ReturnWaterUAtXZ(MyN, X, Z, DS, DS.PorePressureLines, 0)
+                Return DS.AlternateSurfaceLines(0).ReturnWaterUAtXZ(MyN, X, Z, DS, DS.AlternateSurfaceLines, 0)
             End If
         Catch ex As Exception
         End Try
@@ -1020,7 +1020,7 @@ Module MODwater
     ''' Water_UatXYZ. The length is split into N2 = L / DX + 1 pieces, rounded. Example: L 2 and DX
     ''' 0.1 give N2 21 and a step of about 0.095. A zero-length segment or any exception returns 0.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1086,7 +1086,7 @@ Module MODwater
     ''' Vertical line at X1 from Y1 to Y2, using stage MyN's water data and the project unit system
     ''' in DS.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Return Water_LineF(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS)
     End Function
 
@@ -1094,11 +1094,11 @@ Module MODwater
     ''' Same precedence as Water_U, with Y as the elevation of the point; Z does not enter the
     ''' result. The user-mode test here uses GWT.Mode and MyST.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByRef MySTF As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByRef MySTF As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
-                Return DS.PorePressureLines(0).ReturnWaterUAtXZ(MyN, X, Y, DS, DS.PorePressureLines, 0)
+                Return DS.AlternateSurfaceLines(0).ReturnWaterUAtXZ(MyN, X, Y, DS, DS.AlternateSurfaceLines, 0)
             End If
         Catch ex As Exception
         End Try
@@ -1132,11 +1132,11 @@ Module MODwater
     ''' Parameter order is X, Z, Y. Z is the elevation used throughout and Y does not enter the
     ''' result. The unit factor follows DS.ProjectInfo.UnitSystem.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal X As Double, ByVal Z As Double, ByVal Y As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByVal X As Double, ByVal Z As Double, ByVal Y As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim U As Double
         Try
             If DS.Stages(MyN).Water.UsePorePressureLines Then
-                Return DS.PorePressureLines(0).ReturnWaterUAtXZ(MyN, X, Z, DS, DS.PorePressureLines, 0)
+                Return DS.AlternateSurfaceLines(0).ReturnWaterUAtXZ(MyN, X, Z, DS, DS.AlternateSurfaceLines, 0)
             End If
         Catch ex As Exception
         End Try
@@ -1170,7 +1170,7 @@ Module MODwater
     ''' F_Elev set to the elevation it acts at. The end points may come in either order; they are
     ''' swapped so yt is the upper one.
     ''' </summary>
-    Function Water_between_two_points(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef xs As Double, ByVal yb As Double, ByVal yt As Double, ByRef F_Elev As Double) As Double
+    Function Water_between_two_points(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef xs As Double, ByVal yb As Double, ByVal yt As Double, ByRef F_Elev As Double) As Double
 
         Dim ElevWS As Double, Ywater As Double, Fb As Double, Fs As Double, MyGamma As Double
         Dim DLBOT As Double, DLTOP As Double, F1 As Double, F2 As Double, WFArea1 As Double, WFArea2 As Double
@@ -1254,7 +1254,7 @@ Module MODwater
     ''' As Water_LineF, and also sets F_Elev from the pressures at the two ends only, so the
     ''' elevation treats the distribution between them as linear.
     ''' </summary>
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As MOD_StageClass.Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As SummaryTableBuilder.DesignSection, ByRef F_Elev As Double) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1326,7 +1326,7 @@ Module MODwater
         Water_LineF_and_F_Elevation = DList
     End Function
 
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F_Elev As Double) As Double
         Return Water_LineF_and_F_Elevation(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, F_Elev)
     End Function
 
@@ -1335,7 +1335,7 @@ Module MODwater
     ''' Only g is converted: it is multiplied by U.g and, when DoRound is set, rounded to U.rg
     ''' digits. Stage levels are not touched.
     ''' </summary>
-    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+    Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim N As Integer = DS.Stages.GetUpperBound(0)
 
 

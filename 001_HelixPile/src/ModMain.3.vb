@@ -12,7 +12,7 @@ Partial Module ModMain
 
 
 #Region "Unit Conversions"
-    Public Sub ModifyUnitsNew(ByVal MyU1 As Integer, ByVal MyU2 As Integer, ByRef UC() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As MOD_DesignSection.DesignSection, Optional AskWaterConvert As Boolean = True)
+    Public Sub ModifyUnitsNew(ByVal MyU1 As Integer, ByVal MyU2 As Integer, ByRef UC() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As SummaryTableBuilder.DesignSection, Optional AskWaterConvert As Boolean = True)
 
 
         Dim U As UnitConversion = DetermineUnitConvertor(UC(MyU1), UC(MyU2))
@@ -168,9 +168,9 @@ Partial Module ModMain
             Try
 
 
-                If DS(I).PorePressureLines IsNot Nothing Then
-                    For II = 0 To DS(I).PorePressureLines.Count - 1
-                        DS(I).PorePressureLines(II).ModifyUnits(U, DoRound)
+                If DS(I).AlternateSurfaceLines IsNot Nothing Then
+                    For II = 0 To DS(I).AlternateSurfaceLines.Count - 1
+                        DS(I).AlternateSurfaceLines(II).ModifyUnits(U, DoRound)
                     Next
                 End If
 
@@ -198,50 +198,50 @@ Partial Module ModMain
             Next
             ' The stored unit system is one-based (MyU2 + 1), while MyU1 and MyU2 index UC from
             ' zero.
-            DS(I).MyInfo.UnitSystem = MyU2 + 1
+            DS(I).Geometry.UnitSystem = MyU2 + 1
             DS(I).ProjectInfo.UnitSystem = MyU2 + 1
 
 
             ' Any target other than index 0 gets a 2/1 grid spacing. Index 0 gets 10/5.
-            If DS(I).MyInfo.UnitSystem >= 2 Then
-                DS(I).GlobalXY.Offset = 2
-                DS(I).GlobalXY.Spacing = 1
-                DS(I).GlobalXY.MinValue = 2
-                DS(I).GlobalXY.MaxValue = 1
+            If DS(I).Geometry.UnitSystem >= 2 Then
+                DS(I).GroundProfile.Offset = 2
+                DS(I).GroundProfile.Spacing = 1
+                DS(I).GroundProfile.MinValue = 2
+                DS(I).GroundProfile.MaxValue = 1
 
             Else
-                DS(I).GlobalXY.Offset = 10
-                DS(I).GlobalXY.Spacing = 5
-                DS(I).GlobalXY.MinValue = 10
-                DS(I).GlobalXY.MaxValue = 5
+                DS(I).GroundProfile.Offset = 10
+                DS(I).GroundProfile.Spacing = 5
+                DS(I).GroundProfile.MinValue = 10
+                DS(I).GroundProfile.MaxValue = 5
 
             End If
 
-            DS(I).MyInfo.UnitSystem = MyU2 + 1
-            ModifyUnits_ProjectInfo(DS(I).MyInfo, U, DoRound)
+            DS(I).Geometry.UnitSystem = MyU2 + 1
+            ModifyUnits_ProjectInfo(DS(I).Geometry, U, DoRound)
             ModifyUnits_ProjectInfo(DS(I).ProjectInfo, U, DoRound)
 
-            ResetProjectInfo(DS(I).MyInfo, DS(I).MyInfo.UnitSystem)
-            ResetProjectInfo(DS(I).ProjectInfo, DS(I).MyInfo.UnitSystem)
+            ResetProjectInfo(DS(I).Geometry, DS(I).Geometry.UnitSystem)
+            ResetProjectInfo(DS(I).ProjectInfo, DS(I).Geometry.UnitSystem)
 
-            DS(I).MyInfo = DS(I).ProjectInfo
+            DS(I).Geometry = DS(I).ProjectInfo
             ' The view extents are copied from ProjectInfo only after its bounds have been
             ' converted and reset above, so the grid frames the rescaled model.
-            DS(I).GlobalXY.Xmin = DS(I).ProjectInfo.Left
-            DS(I).GlobalXY.Xmax = DS(I).ProjectInfo.Right
-            DS(I).GlobalXY.Ymax = DS(I).ProjectInfo.Top
-            DS(I).GlobalXY.Ymin = DS(I).ProjectInfo.Bottom
-            DS(I).GlobalXY.XLabel = "X (" & DS(I).MyInfo.UnitL & ")"
-            DS(I).GlobalXY.YLabel = "Z (" & DS(I).MyInfo.UnitL & ")"
+            DS(I).GroundProfile.Xmin = DS(I).ProjectInfo.Left
+            DS(I).GroundProfile.Xmax = DS(I).ProjectInfo.Right
+            DS(I).GroundProfile.Ymax = DS(I).ProjectInfo.Top
+            DS(I).GroundProfile.Ymin = DS(I).ProjectInfo.Bottom
+            DS(I).GroundProfile.XLabel = "X (" & DS(I).Geometry.UnitL & ")"
+            DS(I).GroundProfile.YLabel = "Z (" & DS(I).Geometry.UnitL & ")"
             Recheck_Stages(DS(I).Stages, DS(I).ProjectInfo, DS(I))
-            SetDefaultGlobal(DS(I).GlobalXY, DS(0).MyInfo)
+            SetDefaultGlobal(DS(I).GroundProfile, DS(0).Geometry)
 
 
             Try
 
-                If DS(I).LayerLines IsNot Nothing Then
-                    For II = 0 To DS(I).LayerLines.Count - 1
-                        DS(I).LayerLines(II).ModifyUnits(U, DoRound)
+                If DS(I).SurfaceLines IsNot Nothing Then
+                    For II = 0 To DS(I).SurfaceLines.Count - 1
+                        DS(I).SurfaceLines(II).ModifyUnits(U, DoRound)
                     Next
                 End If
             Catch ex As Exception
@@ -484,7 +484,7 @@ Partial Module ModMain
     ''' Px, Pz and Z hold one entry per stage. Each array needs at least as many entries as DS has
     ''' stages, or indexing throws.
     ''' </summary>
-    Public Sub ModifyUnits_LineLoads(ByRef L As LineLoads.LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub ModifyUnits_LineLoads(ByRef L As LineLoads.LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim J As Integer
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         For J = 0 To UB
@@ -506,7 +506,7 @@ Partial Module ModMain
 
         End If
     End Sub
-    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         ' Only the unit weight is converted here. Stage water levels are scaled in
         ' ModifyUnits_Stage.

@@ -853,7 +853,7 @@ Partial Module ModMain
     ''' Gives a scale so that the largest horizontal load spans 5% of the graph width and the
     ''' largest vertical load 10% of its height. The smaller scale is returned so both fit.
     ''' </summary>
-    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
+    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
         'get maximum load
         Dim Pmax As Double = 0, Pmin As Double = 0, Qmax As Double = 0, Qmin As Double = 0
         Dim i As Integer

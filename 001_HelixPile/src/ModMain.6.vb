@@ -6,7 +6,7 @@ Partial Module ModMain
 
 #Region "Load/Result settings - scale and axes"
 
-    Public Function DetermineLoadDrawingScaleForQuickSketch(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Height As Double, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
+    Public Function DetermineLoadDrawingScaleForQuickSketch(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Height As Double, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
         Dim k As Integer
         ' The extremes start at zero, so the maximum is never below zero and the minimum never
         ' above it, even when every load has one sign.
@@ -60,7 +60,7 @@ Partial Module ModMain
         ' largest |Pz| of 50 give 4 drawing units per load unit.
         DetermineLoadDrawingScaleForQuickSketch = Height / Max(MaxPz, MaxPz)
     End Function
-    Public Function ResultAxesDisplayed(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef DrawRes() As Boolean) As Boolean
+    Public Function ResultAxesDisplayed(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef DrawRes() As Boolean) As Boolean
         Dim i As Integer
         ResultAxesDisplayed = False
         ' Results exist only when both the stage and the section are calculated.
@@ -90,7 +90,7 @@ Partial Module ModMain
         End If
     End Function
 
-    Public Function DeterminePlateLoadDrawingScale(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings) As Double
+    Public Function DeterminePlateLoadDrawingScale(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyG As GraphDrawing2.GraphSettings) As Double
         Dim i As Integer
         Dim MyL As Integer
         Dim GraphLinescale As Single = 1
@@ -140,7 +140,7 @@ Partial Module ModMain
         End Try
     End Function
 #End Region
-    Public Sub Recheck_Stages(ByRef S() As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_Stages(ByRef S() As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         ' Stage surfaces are trimmed first because the later load checks take their X bounds from
         ' stage 0's surface.
@@ -179,7 +179,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Recheck_StageCoord(ByRef S() As MOD_StageClass.Stage, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_StageCoord(ByRef S() As MOD_StageClass.Stage, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim k As Integer, j As Integer, MyU As Integer, i As Integer
         Dim leftlimit As Double = MyI.Left
 
@@ -241,7 +241,7 @@ Partial Module ModMain
             Next
         Next
     End Sub
-    Public Sub Recheck_SurchargeXY(ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_SurchargeXY(ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         ' The bounds come from the first and last surface points, so X is taken to be in ascending
         ' order.
@@ -274,7 +274,7 @@ Partial Module ModMain
             If S(i).X2 > xMaxS Then S(i).X2 = xMaxS
         Next
     End Sub
-    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoads.LineLoad), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoads.LineLoad), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         Dim MyU As Integer = ST.SurfaceL.GetUpperBound(0)
 
@@ -294,7 +294,7 @@ Partial Module ModMain
             End If
         Next
     End Sub
-    Public Sub Recheck_LoadsWaterAndOthers(ByRef DS As MOD_DesignSection.DesignSection, ByRef nW As Integer)
+    Public Sub Recheck_LoadsWaterAndOthers(ByRef DS As SummaryTableBuilder.DesignSection, ByRef nW As Integer)
         Dim i As Integer
         Try
             For i = 0 To DS.LineLoads.Count - 1
@@ -313,7 +313,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of MOD_Surcharges.Surcharge), ByRef MyST() As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS As List(Of MOD_Surcharges.Surcharge), ByRef MyST() As MOD_StageClass.Stage, ByRef DS As SummaryTableBuilder.DesignSection)
         Dim MyU As Integer = MyST.GetUpperBound(0)
         Dim index As Integer
         ' The flags all start False.
@@ -427,7 +427,7 @@ Partial Module ModMain
         SingleStageSurfaceAlpha = MyR
     End Function
 
-    Public Sub OpenDefaultCompany(ByRef DS() As MOD_DesignSection.DesignSection, ByRef UpdateUnitsB As Boolean)
+    Public Sub OpenDefaultCompany(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef UpdateUnitsB As Boolean)
         ReadSettingsFromFile(UpdateUnitsB)
     End Sub
 End Module

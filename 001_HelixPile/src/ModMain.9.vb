@@ -349,7 +349,7 @@ Partial Module ModMain
     ''' Only cohesive soils use profiles. Tags are tried in order, and the first profile that both
     ''' applies to this soil and has a value at Z wins.
     ''' </summary>
-    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
+    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
         If DS.SuProfileTags.Count = 0 Then Return Nothing
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return Nothing
         For Each t In DS.SuProfileTags
@@ -368,7 +368,7 @@ Partial Module ModMain
         Return Nothing
     End Function
 
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         AdjustForSoilSuProfiles(MySL, MySoilIndex, MyN, MyB, DS.SuProfileTags, Z, L)
 
     End Sub
@@ -392,7 +392,7 @@ Partial Module ModMain
         Next
 
     End Sub
-    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
+    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return InitVal
         For Each t In DS.SuProfileTags
@@ -413,7 +413,7 @@ Partial Module ModMain
         Return InitVal
     End Function
 
-    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
+    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Exit Sub
         For Each t In DS.SuProfileTags

@@ -27,7 +27,7 @@ Module MOD_3D_Project
     ''' IndexOutOfRangeException, and a DesignSections array that is Nothing throws
     ''' NullReferenceException.
     ''' </summary>
-    Function DesignSections(ByRef i As Integer) As MOD_DesignSection.DesignSection
+    Function DesignSections(ByRef i As Integer) As SummaryTableBuilder.DesignSection
 
 
         Return Project3D.DesignSections(i)
@@ -38,7 +38,7 @@ Module MOD_3D_Project
     ''' Returns the project's own array reference rather than a copy, so element changes made by the
     ''' caller go straight into the project.
     ''' </summary>
-    Function DesignSections() As MOD_DesignSection.DesignSection()
+    Function DesignSections() As SummaryTableBuilder.DesignSection()
 
         Return Project3D.DesignSections
 
@@ -102,7 +102,7 @@ Module MOD_3D_Project
         ''' HasCPTanalysis, HasSPTanalysis and the CPT import methods all index or loop over it, so
         ''' it must be set before they run.
         ''' </summary>
-        Public DesignSections As MOD_DesignSection.DesignSection()
+        Public DesignSections As SummaryTableBuilder.DesignSection()
 
 
         Public SuProfiles As New List(Of ProfileStore.Profile)

@@ -410,7 +410,7 @@ Friend Class Pier
 
     End Sub
 
-    Public Sub createFoundationFiles(ByRef foundationid As Integer, ByRef stg As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of MODsoils.Soil),
+    Public Sub createFoundationFiles(ByRef foundationid As Integer, ByRef stg As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of MODsoils.Soil),
                                      ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
 
         ' Only separate bent footings are written here; a common foundation produces no file in
@@ -601,7 +601,7 @@ Friend Class Pier
     ''' Runs the checks on every bent footing whatever hasCommonFoundation says; commonfoundation is
     ''' not designed here.
     ''' </summary>
-    Public Sub Design(ByRef DS As MOD_DesignSection.DesignSection, ByRef pileanalyzer As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef OptUsePileProfileSettings As Boolean)
+    Public Sub Design(ByRef DS As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef OptUsePileProfileSettings As Boolean)
         For index As Integer = 0 To Bentfoundations.Count - 1
             Dim footing As MOD_Footings.Footing = Bentfoundations(index)
             With footing
@@ -760,7 +760,7 @@ Friend Class Pier
         Dim nDS As Integer = ModMain.nDesignSection
         ' Stage and boring come from ModMain.nDesignSection, whatever design section the caller is
         ' drawing.
-        Dim stg As Integer = MOD_3D_Project.DesignSections(nDS).StageCur
+        Dim stg As Integer = MOD_3D_Project.DesignSections(nDS).CurrentStage
 
         For index As Integer = 0 To Bentfoundations.Count - 1
             With Bentfoundations(index)

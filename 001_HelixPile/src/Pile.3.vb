@@ -513,7 +513,7 @@ Partial Module MOD_PileClass
 
         End Sub
 
-        Public Sub ModifyUnits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub ModifyUnits(ByRef Utemp As UnitConversions.UnitConversion, ByRef DoRound As Boolean, ByRef DS As SummaryTableBuilder.DesignSection)
             MyPile.ModifyUnits(Utemp, DoRound, DS)
             MyLoads.ModifyUnits(Utemp, DoRound)
             myLoadsTrap.ModifyUnits(Utemp, DoRound)

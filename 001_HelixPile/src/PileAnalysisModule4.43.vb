@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CalculatePcapOnStressPoints(ByRef Pile As PileResultCopier.StressPoint, ByVal StressEvaluations As List(Of Double), ByRef PileIndex As Integer, ByRef PrjInfo As CodeSet, ByRef TopWtr As EarthPressure.ProjectInfo2, ByRef ClsStr As FractionBuilder, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPRefs As PileAnalysisSettings, ByRef NonHelicalPiles As ProjectModel)
+        Public Sub CalculatePcapOnStressPoints(ByRef Pile As PileResultCopier.StressPoint, ByVal StressEvaluations As List(Of Double), ByRef PileIndex As Integer, ByRef PrjInfo As CodeSet, ByRef TopWtr As ProjectInfoHelper.ProjectInfo2, ByRef ClsStr As FractionBuilder, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPRefs As PileAnalysisSettings, ByRef NonHelicalPiles As ProjectModel)
             For i = 1 To Pile.XCoord.GetUpperBound(0) - 1
 
                 Dim Nli As Integer = myHP.Sections.Count

@@ -390,7 +390,7 @@ Partial Module Reports
             Dim My_XtraReportBuilder As New XtraReportBuilder
             Try
                 'CALCULATION STAGES
-                Dim mydesignSection As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
+                Dim mydesignSection As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 ' Nstages is the upper bound, not the count, so 0 To Nstages covers every stage.
                 Dim Nstages As Integer = mydesignSection.Stages.GetUpperBound(0)
                 Dim fname As String = MyProjectFilename
@@ -473,7 +473,7 @@ Partial Module Reports
                         Const XRight = 775
                         ' Show_InfoOnSide has just been set to False, so the sketch is always
                         ' drawn without the side info.
-                        MOD_DesignSection.UpdateExcavationStages(mydesignSection, gTmp, xLeft, XRight, mydesignSection.Stages(Si), mydesignSection.MyInfo, mydesignSection.GlobalXY, Si,
+                        MOD_DesignSection.UpdateExcavationStages(mydesignSection, gTmp, xLeft, XRight, mydesignSection.Stages(Si), mydesignSection.Geometry, mydesignSection.GroundProfile, Si,
                                            XoGen - 30, ZoGen - 50, Show_InfoOnSide, False, True, DrawMyResults, dsIndex, False, False, 0, 0)
                         Show_XY = Show_XY_Old
                         Show_MinMax = Show_MinMax_Old

@@ -20,7 +20,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
+                Dim thisDs As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 ' Long project paths are shortened to the first 5 characters, "..", and the last
@@ -141,8 +141,8 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = True
                         MOD_Helical.Show_ResultPlates = False
 
-                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GlobalXY
-                        Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2 = thisDs.MyInfo
+                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GroundProfile
+                        Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2 = thisDs.Geometry
                         thisDs.Supports(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
                         ' Scaled with the bitmap. CInt rounds half to even, so 25 * 2.5 = 62.5
                         ' becomes 62.
@@ -180,8 +180,8 @@ Partial Module Reports
                             ' The project info and graph settings are taken again from thisDs
                             ' before the tension pass, so this image starts from the design
                             ' section's values just as the first one did.
-                            DsProjectInfo = thisDs.MyInfo
-                            MyXY = thisDs.GlobalXY
+                            DsProjectInfo = thisDs.Geometry
+                            MyXY = thisDs.GroundProfile
                             thisDs.Supports(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
                             MOD_DesignSection.UpdateExcavationStagesOnlyPile(thisDs, drawAreaS, xLeft, Hs, thisDs.Stages(i), DsProjectInfo, MyXY, i, MyXoGen, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, iH, True, "", False, True)
 
@@ -280,7 +280,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
+                Dim thisDs As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 If myFilename.Length > 60 Then
@@ -377,8 +377,8 @@ Partial Module Reports
                         MOD_Helical.Show_ResultPlates = False
 
                         Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2
-                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GlobalXY
-                        DsProjectInfo = thisDs.MyInfo
+                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GroundProfile
+                        DsProjectInfo = thisDs.Geometry
                         Dim thisPile As MOD_PileClass.Pile = thisDs.Supports(iH)
 
                         ' For deep foundations with footings, the results come from the critical
@@ -386,11 +386,11 @@ Partial Module Reports
                         ' be non-negative, otherwise the support is kept.
                         If thisDs.DeepFNDanalysisMode > 0 Then
                             If thisDs.Footings.Count > 0 Then
-                                If thisDs.iCritFoot >= 0 And thisDs.iCritFTpile >= 0 Then
-                                    thisPile = thisDs.Footings(thisDs.iCritFoot).Piles(thisDs.iCritFTpile).MyPile
+                                If thisDs.ActiveStage >= 0 And thisDs.ActiveStage2 >= 0 Then
+                                    thisPile = thisDs.Footings(thisDs.ActiveStage).Piles(thisDs.ActiveStage2).MyPile
                                     ' The caption is printed only when the critical pile replaces
                                     ' the support.
-                                    tmpRep.addText(0, "Results for pile " & thisPile.MyPile.Name & " at pile cap " & thisDs.Footings(thisDs.iCritFoot).Name, SECTION_TEXT_FONT)
+                                    tmpRep.addText(0, "Results for pile " & thisPile.MyPile.Name & " at pile cap " & thisDs.Footings(thisDs.ActiveStage).Name, SECTION_TEXT_FONT)
                                 End If
                             End If
                         End If

@@ -141,7 +141,7 @@ Partial Module Reports
         ''' <param name="DS">Design section</param>
         ''' <param name="dsIndex">Design section index</param>
         ''' <param name="iH">Support index</param>
-        Public Shared Function LoadGroupData(ByRef DS As MOD_DesignSection.DesignSection, ByVal dsIndex As Integer, ByRef iH As Integer) As XtraReport
+        Public Shared Function LoadGroupData(ByRef DS As SummaryTableBuilder.DesignSection, ByVal dsIndex As Integer, ByRef iH As Integer) As XtraReport
 
             Dim myRep As New XtraReportBuilder
 
@@ -213,7 +213,7 @@ Partial Module Reports
         Public Shared Function supportProperties(ByVal dsIndex As Integer) As XtraReport
 
             Try
-                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 ' Without a support list no section is built. An empty list still gives the title,
@@ -385,7 +385,7 @@ Partial Module Reports
 
             Try
 
-                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 If Not Supports Is Nothing Then
@@ -479,7 +479,7 @@ Partial Module Reports
             Dim myRep As New XtraReportBuilder
 
             Try
-                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 If Not Supports Is Nothing Then

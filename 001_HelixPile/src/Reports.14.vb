@@ -118,7 +118,7 @@ Partial Module Reports
         ''' Settlement results come from the first support only: one criteria summary, then one
         ''' subreport per stage.
         ''' </summary>
-        Public Shared Function InsertPYresponse(ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPYresponse(ByRef DS As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 If DS.Supports IsNot Nothing Then
@@ -139,7 +139,7 @@ Partial Module Reports
         End Function
 
 
-        Private Shared Function InsertPYcriteriaSummary(ByRef sp As MOD_PileClass.Pile, ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYcriteriaSummary(ByRef sp As MOD_PileClass.Pile, ByRef DS As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim flag As Boolean
 
@@ -174,7 +174,7 @@ Partial Module Reports
             End Try
         End Function
 
-        Private Shared Function InsertPYresponse(ByRef sp As MOD_PileClass.Pile, index As Integer, ByRef DS As MOD_DesignSection.DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYresponse(ByRef sp As MOD_PileClass.Pile, index As Integer, ByRef DS As SummaryTableBuilder.DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 ' A stage without settlement analysis throws here and yields Nothing for that
                 ' stage.
@@ -262,7 +262,7 @@ Partial Module Reports
         End Function
 
 
-        Public Shared Function InsertPileStageEquationsCritical(ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquationsCritical(ByRef DS As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb As New XtraReportBuilder
                 Dim sp As MOD_PileClass.Pile
@@ -271,7 +271,7 @@ Partial Module Reports
                 If DS.DeepFNDanalysisMode = 0 Then
                     sp = DS.Supports(0)
                 Else
-                    If DS.iCritFoot >= 0 And DS.iCritFTpile >= 0 Then sp = DS.Footings(DS.iCritFoot).Piles(DS.iCritFTpile).MyPile
+                    If DS.ActiveStage >= 0 And DS.ActiveStage2 >= 0 Then sp = DS.Footings(DS.ActiveStage).Piles(DS.ActiveStage2).MyPile
                 End If
                 ' If no pile was picked, sp stays Nothing and nothing is reported. An exception
                 ' lands in the empty Catch, and the function returns Nothing, its default value.
@@ -389,7 +389,7 @@ Partial Module Reports
             Try
                 Dim rb = New XtraReportBuilder
 
-                Dim Ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim Ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
 
                 Dim filename = MyProjectFilename
                 ' Long names keep the first 5 and the last 60 characters joined by "..", so a
@@ -444,7 +444,7 @@ Partial Module Reports
 
                         g.Clear(Drawing.Color.White)
 
-                        MOD_DesignSection.PrintStageSketch(printEventArgs, ii, Ds.Stages(ii), Ds.ProjectInfo, Ds.GlobalXY, 10, 50, 560, 275, Show_Envelopes, True, Ds, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, DrawMyResults, dsIndex, False)
+                        MOD_DesignSection.PrintStageSketch(printEventArgs, ii, Ds.Stages(ii), Ds.ProjectInfo, Ds.GroundProfile, 10, 50, 560, 275, Show_Envelopes, True, Ds, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, DrawMyResults, dsIndex, False)
                         If useInfoRectInSketches Then
                             rb.addImage(0, Utils.insertInfoRectangle(aBmp, "DS: " & dsIndex & ", Stage: " & ii, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, Utils.infoRectOwner(), Utils.infoRectVersion(), filename, Date.Now.ToShortDateString()))
                         Else

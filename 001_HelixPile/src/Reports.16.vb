@@ -160,7 +160,7 @@ Partial Module Reports
         End Function
 #End Region
 
-        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef SP As MOD_PileClass.Pile, ByVal index As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef SP As MOD_PileClass.Pile, ByVal index As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As XtraReport
             Try
                 If SP Is Nothing = False Then
                     Dim rb As New XtraReportBuilder
@@ -202,7 +202,7 @@ Partial Module Reports
             End Try
 
         End Function
-        Public Shared Function StressPointsAlongPileLateralTableR(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableR(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer, ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection) As XtraReport
             Try
                 Dim Rb As New XtraReportBuilder
                 Dim Res As String(,)

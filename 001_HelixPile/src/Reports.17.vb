@@ -22,7 +22,7 @@ Partial Public Class SubReport
     ''' </summary>
     Public Shared Function PileGroupPileCapMyycontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
         Try
-            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+            Dim ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()
@@ -54,7 +54,7 @@ Partial Public Class SubReport
             Return Nothing
         End Try
     End Function
-    Public Shared Function PileGroupPileIndividualStageSummary(ByRef ds As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+    Public Shared Function PileGroupPileIndividualStageSummary(ByRef ds As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
         Try
             Dim report As New XtraReportBuilder
             If ds.Footings.Count = 0 Then Return Nothing
@@ -104,7 +104,7 @@ Partial Public Class SubReport
     ''' One critical-results table per footing, not per stage. A footing whose table is Nothing gets
     ''' only its caption.
     ''' </summary>
-    Public Shared Function PileGroupPileCriticalSummary(ByRef ds As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+    Public Shared Function PileGroupPileCriticalSummary(ByRef ds As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
         Try
             Dim report As New XtraReportBuilder
             If ds.Footings.Count = 0 Then Return Nothing
@@ -132,7 +132,7 @@ Partial Public Class SubReport
     End Function
     Public Shared Function PileCapSlabStripsSummaryResults(ByRef dsIndex As Integer, ByVal OptShowGraphs As Boolean) As DevExpress.XtraReports.UI.XtraReport
         Try
-            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+            Dim ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()
@@ -227,7 +227,7 @@ Partial Public Class SubReport
         ' the exception path.
         MOD_Footings.Footing.ShowPunchingChecks = True
         Try
-            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+            Dim ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()

@@ -89,7 +89,7 @@ Partial Module Reports
             pagebreakArray.Add(0)
 
 
-            Dim vmoduDS As MOD_DesignSection.DesignSection
+            Dim vmoduDS As SummaryTableBuilder.DesignSection
 
             ''Global sections :2017.03.22
 

@@ -27,7 +27,7 @@ Partial Module Reports
         Try
             Dim i_i As Integer = 0
 
-            Dim ds As MOD_DesignSection.DesignSection
+            Dim ds As SummaryTableBuilder.DesignSection
             ds = MOD_3D_Project.DesignSections(dsIndex)
 
             ' An uncalculated section has no results to report. Callers treat Nothing as "skip

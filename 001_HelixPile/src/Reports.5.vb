@@ -38,8 +38,8 @@ Partial Module Reports
                 ' raised 50 above ZoGen.
                 Call MOD_DesignSection.UpdateExcavationStages(MOD_3D_Project.DesignSections(dsIndex), g, 570, 780,
                                             MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex),
-                                            MOD_3D_Project.DesignSections(dsIndex).MyInfo,
-                                            MOD_3D_Project.DesignSections(dsIndex).GlobalXY,
+                                            MOD_3D_Project.DesignSections(dsIndex).Geometry,
+                                            MOD_3D_Project.DesignSections(dsIndex).GroundProfile,
                                             stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
 
                 If Reports.useInfoRectInSketches Then
@@ -70,7 +70,7 @@ Partial Module Reports
             Dim builder As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim DS As MOD_DesignSection.DesignSection
+                Dim DS As SummaryTableBuilder.DesignSection
                 DS = MOD_3D_Project.DesignSections(dsIndex)
 
                 ' Defaults to the last stage. The sketch replaces this with the first support's
@@ -147,14 +147,14 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DWO(i) = DrawMyResults(i)
                     Next
-                    Dim b1 As Boolean = DS.GlobalXY.ShowGrid
-                    Dim b2 As Boolean = DS.GlobalXY.ShowLegend
-                    Dim b3 As Boolean = DS.GlobalXY.ShowTicks
+                    Dim b1 As Boolean = DS.GroundProfile.ShowGrid
+                    Dim b2 As Boolean = DS.GroundProfile.ShowLegend
+                    Dim b3 As Boolean = DS.GroundProfile.ShowTicks
                     ' Autoscale is forced for the report sketch only. The user's three flags are
                     ' put back from b1, b2 and b3 afterwards.
-                    DS.GlobalXY.ShowGrid = True
-                    DS.GlobalXY.ShowLegend = True
-                    DS.GlobalXY.ShowTicks = True
+                    DS.GroundProfile.ShowGrid = True
+                    DS.GroundProfile.ShowLegend = True
+                    DS.GroundProfile.ShowTicks = True
 
                     Dim SR_Ct As Boolean = Show_ResultControling
                     Dim SR_Cy As Boolean = Show_ResultCylinder
@@ -189,8 +189,8 @@ Partial Module Reports
 
                         Call MOD_DesignSection.UpdateExcavationStages(DS, g, gx, gy,
                                                     DS.Stages(stIndex),
-                                                    DS.MyInfo,
-                                                    DS.GlobalXY,
+                                                    DS.Geometry,
+                                                    DS.GroundProfile,
                                                     stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports,
                                                     True, DrawMyResults, dsIndex, False, False, 0, 0)
 
@@ -211,8 +211,8 @@ Partial Module Reports
                                 ' True after dsIndex. The caption ties it to y-y loading.
                                 Call MOD_DesignSection.UpdateExcavationStages(DS, g, gx, gy,
                                         DS.Stages(stIndex),
-                                        DS.MyInfo,
-                                        DS.GlobalXY,
+                                        DS.Geometry,
+                                        DS.GroundProfile,
                                         stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports,
                                         True, DrawMyResults, dsIndex, True, False, 0, 0)
 
@@ -238,9 +238,9 @@ Partial Module Reports
                         DrawMyResults(i) = DWO(i)
                     Next
 
-                    DS.GlobalXY.ShowGrid = b1
-                    DS.GlobalXY.ShowLegend = b2
-                    DS.GlobalXY.ShowTicks = b3
+                    DS.GroundProfile.ShowGrid = b1
+                    DS.GroundProfile.ShowLegend = b2
+                    DS.GroundProfile.ShowTicks = b3
 
                 End If
 
@@ -391,11 +391,11 @@ Partial Module Reports
 
                 Else
                     'foundation
-                    If DS.iCritFoot >= 0 And DS.iCritFTpile >= 0 Then
+                    If DS.ActiveStage >= 0 And DS.ActiveStage2 >= 0 Then
 
                         Dim S(,) As String
 
-                        S = DS.Footings(DS.iCritFoot).RES.GenerateStageOveralGroupCapacity(True, DS.ProjectInfo, DS)
+                        S = DS.Footings(DS.ActiveStage).RES.GenerateStageOveralGroupCapacity(True, DS.ProjectInfo, DS)
 
                         If S IsNot Nothing Then
 
@@ -407,7 +407,7 @@ Partial Module Reports
                                 HW(j) = 70
                             Next
                             builder.addSpace(10)
-                            builder.addLine(0, "Table: Pile group capacity summary, pile cap " & DS.Footings(DS.iCritFoot).Name, MyFontLarge)
+                            builder.addLine(0, "Table: Pile group capacity summary, pile cap " & DS.Footings(DS.ActiveStage).Name, MyFontLarge)
                             builder.addTable(0, HW, S, BorderSide.All, MyFontMedium, 2, True)
                         End If
 
@@ -416,12 +416,12 @@ Partial Module Reports
                         Dim imgMe = New Bitmap(622, 500)
                         Dim gi = Graphics.FromImage(imgMe)
                         gi.Clear(Color.White)
-                        DS.Footings(DS.iCritFoot).DrawReportPlan(0, gi, 622, 500, DS, False, 0, 0)
+                        DS.Footings(DS.ActiveStage).DrawReportPlan(0, gi, 622, 500, DS, False, 0, 0)
 
 
                         builder.addImage(0, imgMe)
 
-                        S = DS.Footings(DS.iCritFoot).GeneratePileCriticalSummary(DS.ProjectInfo)
+                        S = DS.Footings(DS.ActiveStage).GeneratePileCriticalSummary(DS.ProjectInfo)
 
                         If S IsNot Nothing Then
 
@@ -431,11 +431,11 @@ Partial Module Reports
                                 HW(j) = 70
                             Next
                             builder.addSpace(10)
-                            builder.addLine(0, "Table: Pile critical results summary, pile cap " & DS.Footings(DS.iCritFoot).Name, MyFontLarge)
+                            builder.addLine(0, "Table: Pile critical results summary, pile cap " & DS.Footings(DS.ActiveStage).Name, MyFontLarge)
                             builder.addTable(0, HW, S, BorderSide.All, MyFontMedium, 2, True)
                         End If
 
-                        S = DS.Footings(DS.iCritFoot).RES.GenerateStageSummaryOnlyCap(True, DS.ProjectInfo, False)
+                        S = DS.Footings(DS.ActiveStage).RES.GenerateStageSummaryOnlyCap(True, DS.ProjectInfo, False)
 
                         If S IsNot Nothing Then
 
@@ -445,7 +445,7 @@ Partial Module Reports
                                 HW(j) = 80
                             Next
                             builder.addSpace(10)
-                            builder.addLine(0, "Table: Pile cap results summary, pile cap " & DS.Footings(DS.iCritFoot).Name, MyFontLarge)
+                            builder.addLine(0, "Table: Pile cap results summary, pile cap " & DS.Footings(DS.ActiveStage).Name, MyFontLarge)
                             builder.addTable(0, HW, S, BorderSide.All, MyFontMedium, 2, True)
                         End If
                     End If

@@ -21,7 +21,7 @@ Partial Module Reports
             Try
 
 
-                Dim MyDesignSection As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
+                Dim MyDesignSection As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim NumStages = (MyDesignSection.Stages.GetUpperBound(0))
                 Dim DATA(,) As String
 
@@ -69,14 +69,14 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DrawMyResultsORIGINAL(i) = DrawMyResults(i)
                     Next
-                    Dim UseAutoScaleSAVE = MyDesignSection.GlobalXY.ShowGrid
-                    Dim UseAutoScaleX = MyDesignSection.GlobalXY.ShowLegend
-                    Dim UseAutoScaleY = MyDesignSection.GlobalXY.ShowTicks
+                    Dim UseAutoScaleSAVE = MyDesignSection.GroundProfile.ShowGrid
+                    Dim UseAutoScaleX = MyDesignSection.GroundProfile.ShowLegend
+                    Dim UseAutoScaleY = MyDesignSection.GroundProfile.ShowTicks
                     ' Auto scaling is forced so the sketch fits the bitmap whatever the user's
                     ' view settings are. The saved values are put back after drawing.
-                    MyDesignSection.GlobalXY.ShowGrid = True
-                    MyDesignSection.GlobalXY.ShowLegend = True
-                    MyDesignSection.GlobalXY.ShowTicks = True
+                    MyDesignSection.GroundProfile.ShowGrid = True
+                    MyDesignSection.GroundProfile.ShowLegend = True
+                    MyDesignSection.GroundProfile.ShowTicks = True
 
                     Dim Show_ResultControlingSave = Show_ResultControling
                     Dim Show_ResultCylinderSave = Show_ResultCylinder
@@ -95,7 +95,7 @@ Partial Module Reports
                         NumStages = MyDesignSection.Supports(0).MyRes.iSTmaxCHK
                         ShowInfoOnSideInReports = True
                         Show_Assumptions = False
-                        MOD_DesignSection.UpdateExcavationStages(MyDesignSection, myG, drawHeight, drawWidth, MyDesignSection.Stages(NumStages), MyDesignSection.ProjectInfo, MyDesignSection.GlobalXY, NumStages, 50, 100, ShowInfoOnSideInReports, False, False, DrawMyResults, dsIndex, False, False, 0, 0)
+                        MOD_DesignSection.UpdateExcavationStages(MyDesignSection, myG, drawHeight, drawWidth, MyDesignSection.Stages(NumStages), MyDesignSection.ProjectInfo, MyDesignSection.GroundProfile, NumStages, 50, 100, ShowInfoOnSideInReports, False, False, DrawMyResults, dsIndex, False, False, 0, 0)
                     Catch ex As Exception
 
                     End Try
@@ -111,9 +111,9 @@ Partial Module Reports
                     For i = 0 To DrawMyResults.GetUpperBound(0)
                         DrawMyResults(i) = DrawMyResultsORIGINAL(i)
                     Next
-                    MyDesignSection.GlobalXY.ShowGrid = UseAutoScaleSAVE
-                    MyDesignSection.GlobalXY.ShowLegend = UseAutoScaleX
-                    MyDesignSection.GlobalXY.ShowTicks = UseAutoScaleY
+                    MyDesignSection.GroundProfile.ShowGrid = UseAutoScaleSAVE
+                    MyDesignSection.GroundProfile.ShowLegend = UseAutoScaleX
+                    MyDesignSection.GroundProfile.ShowTicks = UseAutoScaleY
 
 
                     mybmp.RotateFlip(System.Drawing.RotateFlipType.Rotate270FlipNone)
@@ -138,7 +138,7 @@ Partial Module Reports
 
                 End If
 
-                If MyDesignSection.DeepFNDanalysisMode = MOD_DesignSection.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
+                If MyDesignSection.DeepFNDanalysisMode = SummaryTableBuilder.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
 
                     If MyDesignSection.Supports.Count > 0 Then
                         'create table with critical stages
@@ -301,7 +301,7 @@ Partial Module Reports
 
                 ' Lateral results are shown only in single pile mode and are read from the first
                 ' support.
-                If MyDesignSection.LateralAnalysisToBePerformed And MyDesignSection.DeepFNDanalysisMode = MOD_DesignSection.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
+                If MyDesignSection.LateralAnalysisToBePerformed And MyDesignSection.DeepFNDanalysisMode = SummaryTableBuilder.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
                     DATA = Nothing
                     MyDesignSection.Supports(0).MyRes.GenerateLateralPY_ResultTable(DATA, MyDesignSection)
 

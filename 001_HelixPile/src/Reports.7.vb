@@ -13,7 +13,7 @@ Partial Module Reports
         Public Shared Function designCodes(ByVal dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim BIL As New XtraReportBuilder
-                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
+                Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections(dsIndex)
                 Dim blockName As String = "DesignApproach"
                 ' The same title layout is used in all three sections: width 600 from the left
                 ' offset, underlined by a bottom border of width 2.
@@ -218,7 +218,7 @@ Partial Module Reports
                 End With
                 BIL.addSpace(4)
                 BIL.addLines(0, ReportContent.getBlock("SoilLayers", "text"), SECTION_TEXT_FONT)
-                Dim DS() As MOD_DesignSection.DesignSection = MOD_3D_Project.Project3D.DesignSections
+                Dim DS() As SummaryTableBuilder.DesignSection = MOD_3D_Project.Project3D.DesignSections
                 Dim usedLayers() As Integer
                 MODsoils.UsedSoilsInAllDesignSections(DS, MOD_3D_Project.Project3D.Borings, usedLayers)
                 ' If the call above leaves usedLayers as Nothing, GetUpperBound throws. The Catch

@@ -826,7 +826,7 @@ Module MOD_SlabStripGenerator
             Return ls
         End Function
 
-        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
+        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As SummaryTableBuilder.DesignSection, ByVal IndxFT As Integer)
             '*( Calculate obtains the maximum moments (factored) etc. from the results by considering the minimum and maximum design cases.*
             '(  Results are stored within each class                                                 *
             '*************************************************************************************************
@@ -1174,7 +1174,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As StripModel.StripSegment, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As StripModel.StripSegment, ByRef DS As SummaryTableBuilder.DesignSection)
             '*( Calculates the maximum and minimum factored slab strip segment analysis results,              *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1323,7 +1323,7 @@ Module MOD_SlabStripGenerator
             End If
 
         End Function
-        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection)
             'This strip should have been provided with the input reinforcement and with factored moments
             Dim H As Double
             ' H is the cap thickness in section units.
@@ -1816,7 +1816,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
 
-        Public Shared Function Redesign_FootingReinforcement(ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
+        Public Shared Function Redesign_FootingReinforcement(ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef DS As SummaryTableBuilder.DesignSection) As Boolean
             Dim pt As ConcreteCode = ConcreteCodes(DS.ConcCodeIndex)
             Dim ConcIndex As Integer = DS.ConcCodeIndex
 
@@ -1852,7 +1852,7 @@ Module MOD_SlabStripGenerator
 
         End Function
         Public Shared Function Redesign_SlabStripSet(ByRef vps As List(Of SlabStrip), ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
-                                                     ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal TreatAsSlab As Boolean, Optional ByVal addDescribe As String = "") As Boolean
+                                                     ByRef ConcreteCodeIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByVal TreatAsSlab As Boolean, Optional ByVal addDescribe As String = "") As Boolean
             'this method is called to design a slab strip element, it should be used with the input from a reinforced concrete SLAB in x or y directions
             Dim PassTopRebar As Boolean = False
             Dim PassBotRebar As Boolean = False
@@ -1919,7 +1919,7 @@ Module MOD_SlabStripGenerator
         End Function
         Public Shared Function Redesign_SlabStrip(ByRef MyS As SlabStrip,
                                     ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
-                                    ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+                                    ByRef ConcreteCodeIndex As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                             ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean, ByVal AddBaseDescribe As String, Optional ByVal TreatAsSlab As Boolean = False,
                             Optional MinSpacing As Double = -1.0, Optional ByVal MaxSpacing As Double = -1.0) As Boolean
             '*********************************************
@@ -2179,7 +2179,7 @@ Module MOD_SlabStripGenerator
             End If
             Return myi
         End Function
-        Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection)
             F.PunchingResults.TopResults.Clear()
             F.PunchingResults.BottomResults.Clear()
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
@@ -2954,7 +2954,7 @@ Module MOD_SlabStripGenerator
             End If
             Return Nothing
         End Function
-        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection)
             'Punching Is calculated
             'the capacities are calculated
             'the capacities are compared

@@ -19,7 +19,7 @@ Partial Friend Module SlopeStability
 
     End Sub
 
-    Public Function Find_AverageWedgeAngle(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef NodeIndex As Integer, ByRef Wall As RetainingWall, ByVal PassiveAngle As Double, ByRef Corrector As Double, ByRef ActiveGeometry As BoringHelpers.Boring, ByRef uMesh As EarthPressure.ProjectInfo2, ByRef Project As ProjectModel) As Double
+    Public Function Find_AverageWedgeAngle(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef NodeIndex As Integer, ByRef Wall As RetainingWall, ByVal PassiveAngle As Double, ByRef Corrector As Double, ByRef ActiveGeometry As BoringHelpers.Boring, ByRef uMesh As ProjectInfoHelper.ProjectInfo2, ByRef Project As ProjectModel) As Double
 
         Dim Xint, Yint, DistSpalla As Double
         Dim rev As Boolean
@@ -55,7 +55,7 @@ Partial Friend Module SlopeStability
 
     End Function
 
-    Public Sub Find_SurfacePointIntersect(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef Wall As RetainingWall, ByRef Angle As Double, ByRef reverse As Boolean, ByRef X0 As Double, ByRef GroundWaterTable As Double, ByRef uMesh As EarthPressure.ProjectInfo2, ByRef Xint As Double, ByRef Yint As Double, ByRef DistanzaSpalla As Double, ByRef AvergeAngle As Double, ByRef Project As ProjectModel)
+    Public Sub Find_SurfacePointIntersect(ByRef MaxIndex As Integer, ByRef Stage As StageSettings, ByRef Wall As RetainingWall, ByRef Angle As Double, ByRef reverse As Boolean, ByRef X0 As Double, ByRef GroundWaterTable As Double, ByRef uMesh As ProjectInfoHelper.ProjectInfo2, ByRef Xint As Double, ByRef Yint As Double, ByRef DistanzaSpalla As Double, ByRef AvergeAngle As Double, ByRef Project As ProjectModel)
 
         Dim DL, Lcum, AvTotale As Double
         Dim GeoX(), Geoy() As Double

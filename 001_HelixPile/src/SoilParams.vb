@@ -47,7 +47,7 @@ Module FhwaPileCapacity
         ''' FHWA (1997) AXIONAL ADHESION: Clay
         ''' </summary>
         ''' <param name="a">UNDRAINED SHEAR STRENGTH Su</param>
-        Function FHWA_adhesion_alpha(ByRef a As Double, ByRef b As EarthPressure.ProjectInfo2) As Double
+        Function FHWA_adhesion_alpha(ByRef a As Double, ByRef b As ProjectInfoHelper.ProjectInfo2) As Double
             Dim UnitFactor_ As Double = BinaryResources.GetDouble(19)
             If b.UnitSystem <> BinaryResources.GetInt(0) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
@@ -77,7 +77,7 @@ Module FhwaPileCapacity
         ''' <param name="b">Long-term Su</param>
         ''' <param name="c">Plasticity Index</param>
         ''' <param name="d">engine unit</param>
-        Public Function NcFactorByUnits(ByRef a As Double, ByRef b As Double, ByRef c As Double, ByRef d As EarthPressure.ProjectInfo2) As Double
+        Public Function NcFactorByUnits(ByRef a As Double, ByRef b As Double, ByRef c As Double, ByRef d As ProjectInfoHelper.ProjectInfo2) As Double
             Dim UnitFactor_ As Double = BinaryResources.GetDouble(861)
             If d.UnitSystem <> BinaryResources.GetInt(3) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(d.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
@@ -111,7 +111,7 @@ Module FhwaPileCapacity
         ''' FHWA (1997) Beta SANDS
         ''' </summary>
         ''' <param name="a">STANDARD PENETRATION TEST N</param>
-        Public Function FHWA_Bsands_Nspt(ByRef a As Double, ByRef b As Double, ByRef c As EarthPressure.ProjectInfo2) As Double
+        Public Function FHWA_Bsands_Nspt(ByRef a As Double, ByRef b As Double, ByRef c As ProjectInfoHelper.ProjectInfo2) As Double
             Dim r As Double
             Dim B1 As Double = b
             If c.UnitSystem > BinaryResources.GetInt(0) Then
@@ -133,7 +133,7 @@ Module FhwaPileCapacity
         ''' </summary>
         ''' <param name="a">STANDARD PENETRATION TEST N</param>
         ''' <param name="d">Frictional Angle (rad)</param>
-        Public Function FHWA_Ksands_Nspt(ByRef a As Double, ByRef b As Double, ByRef c As EarthPressure.ProjectInfo2, ByRef d As Double) As Double
+        Public Function FHWA_Ksands_Nspt(ByRef a As Double, ByRef b As Double, ByRef c As ProjectInfoHelper.ProjectInfo2, ByRef d As Double) As Double
             Return FHWA_Bsands_Nspt(a, b, c) / Math.Tan(d)
         End Function
 
@@ -143,7 +143,7 @@ Module FhwaPileCapacity
         ''' <param name="a">Soil parameters</param>
         ''' <param name="b">STANDARD PENETRATION TEST N (sands)</param>
         ''' <remarks>R5.5.11-38</remarks>
-        Public Function FHWA_KsandsSilts_Alt(ByRef a As EarthPressure.SoilLayer2, ByRef b As Double, ByRef c As EarthPressure.ProjectInfo2, ByRef d As Double, ByRef e As Boolean)
+        Public Function FHWA_KsandsSilts_Alt(ByRef a As EarthPressure.SoilLayer2, ByRef b As Double, ByRef c As ProjectInfoHelper.ProjectInfo2, ByRef d As Double, ByRef e As Boolean)
             Dim Bss As Double = FHWA_BsandsSilts_Alt(a, b, c, d)
             If e Then
                 Return Bss / Math.Tan(a.FrictionAngle)
@@ -160,7 +160,7 @@ Module FhwaPileCapacity
         ''' <param name="a">Soil parameters</param>
         ''' <param name="b">STANDARD PENETRATION TEST N (sands)</param>
         ''' <remarks>R5.5.11-38</remarks>
-        Public Function FHWA_BsandsSilts_Alt(ByRef a As EarthPressure.SoilLayer2, ByRef b As Double, ByRef c As EarthPressure.ProjectInfo2, ByRef d As Double)
+        Public Function FHWA_BsandsSilts_Alt(ByRef a As EarthPressure.SoilLayer2, ByRef b As Double, ByRef c As ProjectInfoHelper.ProjectInfo2, ByRef d As Double)
             Dim Bss1 As Double
             Dim B1 As Double = b
             Dim Bs_limit As Double = BinaryResources.GetDouble(137)
@@ -210,7 +210,7 @@ Module FhwaPileCapacity
         ''' <param name="d">Default coefficient</param>
         ''' <param name="e">Vertical effective stress</param>
         ''' <param name="f">Friction angle used as given</param>
-        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef a As Double, ByRef b As EarthPressure.SoilLayer2, ByRef c As EarthPressure.ProjectInfo2, ByRef d As Double, ByRef e As Double, ByRef f As Boolean) As Double
+        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef a As Double, ByRef b As EarthPressure.SoilLayer2, ByRef c As ProjectInfoHelper.ProjectInfo2, ByRef d As Double, ByRef e As Double, ByRef f As Boolean) As Double
             Dim Kss As Double = d
             If b.SoilType = BinaryResources.GetInt(1) Or b.SoilType = BinaryResources.GetInt(3) Then
                 Dim fs As Double = FHWA_DDpiles_fs_N60_SandsSilts(a, c, b.PercentFines, b.SoilType, b.WellGradedPercent)
@@ -235,7 +235,7 @@ Module FhwaPileCapacity
         ''' <param name="c">Percent finer than 0.075 mm sieve</param>
         ''' <param name="d">Soil Type</param>
         ''' <param name="e">Well graded sandy soil percent</param>
-        Public Function FHWA_DDpiles_fs_N60_SandsSilts(ByRef a As Double, ByRef b As EarthPressure.ProjectInfo2, ByRef c As Double, ByRef d As Integer, ByRef e As Double) As Double
+        Public Function FHWA_DDpiles_fs_N60_SandsSilts(ByRef a As Double, ByRef b As ProjectInfoHelper.ProjectInfo2, ByRef c As Double, ByRef d As Integer, ByRef e As Double) As Double
 
             Dim k1 As Double = BinaryResources.GetDouble(9)
             Dim k2 As Double = BinaryResources.GetDouble(16)
@@ -269,7 +269,7 @@ Module FhwaPileCapacity
         ''' <param name="a">ADJUSTED STANDARD PENETRATION N60</param>
         ''' <param name="b">Program unit system</param>
         ''' <param name="c">Soil parameters</param>
-        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef a As Double, ByRef b As EarthPressure.ProjectInfo2, ByRef c As EarthPressure.SoilLayer2) As Double
+        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef a As Double, ByRef b As ProjectInfoHelper.ProjectInfo2, ByRef c As EarthPressure.SoilLayer2) As Double
             Return FHWA_DDpiles_Qbearing_N60_SandsSilts(a, b, c.PercentFines, c.SoilType, c.WellGradedPercent)
         End Function
         ''' <summary>
@@ -280,7 +280,7 @@ Module FhwaPileCapacity
         ''' <param name="c">PercentFines</param>
         ''' <param name="d">Soil Type</param>
         ''' <param name="e">WellGradedPercent</param>
-        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef a As Double, ByRef b As EarthPressure.ProjectInfo2, ByRef c As Double, ByRef d As Integer, ByRef e As Double) As Double
+        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef a As Double, ByRef b As ProjectInfoHelper.ProjectInfo2, ByRef c As Double, ByRef d As Integer, ByRef e As Double) As Double
 
             Dim k1 As Double = BinaryResources.GetDouble(367)
             Dim k2 As Double = BinaryResources.GetDouble(968)

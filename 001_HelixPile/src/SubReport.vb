@@ -11,7 +11,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupStageSummaryResults(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 ' Each section begins with a page break, so it always starts on a new page even
@@ -87,7 +87,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupLateralPileResultGraphs(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 Dim y As Double
@@ -240,7 +240,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupPileCapDXcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -275,7 +275,7 @@ Partial Module Reports
 
         Public Shared Function PileGroupPileCapDYcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -310,7 +310,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupPileCapDZcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -340,7 +340,7 @@ Partial Module Reports
         End Function
         Public Shared Function PileGroupPileCapShearVxxcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -371,7 +371,7 @@ Partial Module Reports
 
         Public Shared Function PileGroupPileCapShearVyycontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -401,7 +401,7 @@ Partial Module Reports
         End Function
         Public Shared Function PileGroupPileCapMxxcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()

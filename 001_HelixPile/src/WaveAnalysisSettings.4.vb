@@ -8,7 +8,7 @@ Partial Module MOD_WavePressures
         ''' Goda and Allsop branches and the low-wave factor write to MyXML without a Nothing check,
         ''' so those paths need a report object.
         ''' </summary>
-        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As SummaryTableBuilder.DesignSection,
                                       ByRef HP As MOD_Helical.Helical_Pile,
                                       ByRef ELW As Double, ByRef EL_SUR As Double,
                                        ByRef MyXML As FormulaFormatting.FractionBuilder,

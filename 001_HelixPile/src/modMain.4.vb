@@ -148,7 +148,7 @@ Partial Module ModMain
     ''' </summary>
     Public Function Y_SurfaceGeneral(ByRef MyN As Integer,
                              ByRef X As Double,
-                             ByRef DS As MOD_DesignSection.DesignSection) As Double
+                             ByRef DS As SummaryTableBuilder.DesignSection) As Double
 
         Return Y_Surface(MyN, X, DS.Stages(MyN))
 
@@ -156,7 +156,7 @@ Partial Module ModMain
 
     Public Function Y_Surface(ByRef MyN As Integer,
                              ByRef X As Double,
-                             ByRef DS As MOD_DesignSection.DesignSection) As Double
+                             ByRef DS As SummaryTableBuilder.DesignSection) As Double
 
         Return Y_Surface(MyN, X, DS.Stages(MyN))
 
@@ -172,7 +172,7 @@ Partial Module ModMain
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
-                         ByRef DS As MOD_DesignSection.DesignSection,
+                         ByRef DS As SummaryTableBuilder.DesignSection,
                      ByRef IncludeFieldSurchargesB As Boolean,
                      ByRef UseCustomLines As Boolean,
                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -182,7 +182,7 @@ Partial Module ModMain
         ' Project3D, and MyB is not used.
         If UseCustomLines Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, CountryLookup.Project3D)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, CountryLookup.Project3D)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
         Else
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, MyB, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -204,7 +204,7 @@ Partial Module ModMain
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
-                         ByRef DS As MOD_DesignSection.DesignSection,
+                         ByRef DS As SummaryTableBuilder.DesignSection,
                      ByRef UseCustomLines As Boolean,
                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean,
@@ -212,7 +212,7 @@ Partial Module ModMain
 
         If UseCustomLines Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, False)
         Else
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, MyB, AddWaterAboveY, MyU, MySoils, DS, False)
@@ -233,7 +233,7 @@ Partial Module ModMain
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
-                         ByRef DS As MOD_DesignSection.DesignSection,
+                         ByRef DS As SummaryTableBuilder.DesignSection,
                          ByRef IncludeFieldSurchargesB As Boolean,
                          ByRef UseCustomLineMode As Boolean,
                          ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -242,7 +242,7 @@ Partial Module ModMain
 
         If UseCustomLineMode Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Try
                 Return SVE_BASE(MyN, X, Y, ELW, u, DS.Stages(MyN), My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
             Catch ex As Exception
@@ -266,7 +266,7 @@ Partial Module ModMain
                         ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
                         ByRef MySoils As List(Of MODsoils.Soil),
-                        ByRef DS As MOD_DesignSection.DesignSection,
+                        ByRef DS As SummaryTableBuilder.DesignSection,
                         ByRef IncludeFieldSurchargesB As Boolean) As Double
         'vertical effective stress in kPa at location X and Y
 
@@ -457,7 +457,7 @@ Partial Module ModMain
     Public Function SoilAt_XYZ(ByRef MyN As Integer,
                               ByRef X As Double,
                               ByRef Z As Double,
-                              ByRef DS As MOD_DesignSection.DesignSection,
+                              ByRef DS As SummaryTableBuilder.DesignSection,
                               ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -473,7 +473,7 @@ Partial Module ModMain
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         End If
 
@@ -509,7 +509,7 @@ Partial Module ModMain
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
-                              ByRef DS As MOD_DesignSection.DesignSection,
+                              ByRef DS As SummaryTableBuilder.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean,
@@ -521,7 +521,7 @@ Partial Module ModMain
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         End If
 
@@ -550,7 +550,7 @@ Partial Module ModMain
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
-                              ByRef DS As MOD_DesignSection.DesignSection,
+                              ByRef DS As SummaryTableBuilder.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean) As MODsoils.Soil
@@ -565,7 +565,7 @@ Partial Module ModMain
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
                               ByRef MyB As BoringHelpers.Boring,
-                              ByRef DS As MOD_DesignSection.DesignSection,
+                              ByRef DS As SummaryTableBuilder.DesignSection,
                               ByRef UseCustomLineMode As Boolean) As Integer
 
         Dim tempID As Integer = -1
@@ -573,7 +573,7 @@ Partial Module ModMain
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempID
@@ -584,7 +584,7 @@ Partial Module ModMain
                                        ByVal X As Double,
                                        ByVal Z As Double,
                                        ByRef MyB As BoringHelpers.Boring,
-                                       ByRef DS As MOD_DesignSection.DesignSection) As Integer
+                                       ByRef DS As SummaryTableBuilder.DesignSection) As Integer
 
         ' Custom-line mode is taken from DS.
         Return LayerAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, DS, DS.UseCustomLineMode)
@@ -596,7 +596,7 @@ Partial Module ModMain
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
                                   ByRef MyB As BoringHelpers.Boring,
-                                  ByRef DS As MOD_DesignSection.DesignSection,
+                                  ByRef DS As SummaryTableBuilder.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
         Dim tempLayerIndex As Integer = -1
@@ -604,7 +604,7 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempLayerIndex
@@ -616,7 +616,7 @@ Partial Module ModMain
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
                                   ByRef MyB As BoringHelpers.Boring,
-                                  ByRef DS As MOD_DesignSection.DesignSection,
+                                  ByRef DS As SummaryTableBuilder.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
         ' 1 is returned when no layer is found, that is, a negative index.
@@ -627,7 +627,7 @@ Partial Module ModMain
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
+            DS.SurfaceLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)
         End If
@@ -640,7 +640,7 @@ Partial Module ModMain
     Public Function SoilAt_XYZ_BASE(ByRef MyN As Integer,
                               ByRef X As Double,
                               ByRef Z As Double,
-                              ByRef DS As MOD_DesignSection.DesignSection,
+                              ByRef DS As SummaryTableBuilder.DesignSection,
                               ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,

@@ -14,7 +14,7 @@ Partial Module Reports
             Try
 
                 ' loop stages of current ds and add sketches and text
-                Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim ds As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim ub As Integer = ds.Stages.GetUpperBound(0)
                 Dim controllingFilename As String = MyProjectFilename
                 ' Keeps the first 5 characters, "..", and the last 60. A 70-character name becomes
@@ -118,7 +118,7 @@ Partial Module Reports
 
                     ' The origin is moved 30 left and 50 up from the general origin so the sketch
                     ' fits the bitmap.
-                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
+                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.Geometry, ds.GroundProfile, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
 
                     ModMain.Show_XY = Show_XY
                     ModMain.Show_MinMax = Show_MinMax
@@ -177,7 +177,7 @@ Partial Module Reports
         Public Shared Function stageSketchesWithSettlementAnalysis(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Dim rb As New XtraReportBuilder()
-            Dim ds As MOD_DesignSection.DesignSection
+            Dim ds As SummaryTableBuilder.DesignSection
             Dim ub As Integer
             Dim haveSettlementAnalysis As Boolean
 
@@ -285,7 +285,7 @@ Partial Module Reports
                     ModMain.ShowAxes = False
                     ModMain.ShowGrid = False
 
-                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
+                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.Geometry, ds.GroundProfile, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
 
                     ModMain.Show_XY = Show_XY
                     ModMain.Show_MinMax = Show_MinMax
@@ -337,7 +337,7 @@ Partial Module Reports
         Public Shared Function stageAssumptions(ByVal dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Dim rb As New XtraReportBuilder()
-            Dim s As MOD_DesignSection.DesignSection
+            Dim s As SummaryTableBuilder.DesignSection
             Dim data(,) As String = Nothing
 
             Try

@@ -33,7 +33,7 @@ Public Class systematicFEMmodel3D
         MomentY = 4
         MomentTorsion = 5
     End Enum
-    Friend DS As MOD_DesignSection.DesignSection
+    Friend DS As SummaryTableBuilder.DesignSection
     Public boxXi As Double
     Public boxYi As Double
     Public boxZi As Double
@@ -195,7 +195,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
+    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef POZ_DIRZ As Double)
         For j = 0 To F.MyAreaLoads.Count - 1
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
@@ -360,7 +360,7 @@ Public Class systematicFEMmodel3D
                 Next
         End Select
     End Sub
-    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
+    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
         Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
@@ -602,7 +602,7 @@ Public Class systematicFEMmodel3D
 
     Public Sub render3DFEM()
 
-        If DS.showSoilFEM Then
+        If DS.UseModelCheck Then
             If graphicObjects3dSoil.Count > 0 Then
                 For i = 0 To graphicObjects3dSoil.Count - 1
                     graphicObjects3dSoil(i).drawWire()

@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' For stage MyN, computes wave pressures at every wall result whose ray meets no other
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
-        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
+        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef P3 As Project3D_Deep,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
@@ -128,7 +128,7 @@ Partial Module MOD_DeepCalculator
         ''' Same exposure test as the wave case, but it feeds ASCE 7 flood pressures, using a shape
         ''' code and a width derived from the footing.
         ''' </summary>
-        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
+        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                            ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
@@ -242,7 +242,7 @@ Partial Module MOD_DeepCalculator
 #Region "SURCHARGE LOADS"
 
 
-        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
             Dim CL As New List(Of LinearLoad)
             Dim nST As Integer = DS.GetNumberOfStages()
 
@@ -456,7 +456,7 @@ Partial Module MOD_DeepCalculator
             Return CL
         End Function
 
-        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection) As List(Of LinearLoad)
+        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As MOD_Footings.Footing, ByRef DS As SummaryTableBuilder.DesignSection) As List(Of LinearLoad)
             Dim upliftLoads As List(Of LinearLoad) = New List(Of LinearLoad)
             Dim WWaveStability As Integer = 0
             Dim nST As Integer = DS.GetNumberOfStages

@@ -661,28 +661,6 @@ Partial Module MOD_DesignSection
         End Function
 
 
-        ''' <summary>
-        ''' Returns True when every point has exactly the same Y. There is no tolerance, so 1.0 and
-        ''' 1.0000001 count as different. An array with one point, or none, counts as level.
-        ''' </summary>
-        Function CheckSurfaceIsLevel(ByRef S() As GraphDrawing2.DataPoint) As Boolean
-
-            'Verify if the surface is level
-            CheckSurfaceIsLevel = False
-            ' If S is Nothing, the exception is caught here and the result stays False.
-            Try
-                For i = 1 To S.GetUpperBound(0)
-                    If S(i).Y <> S(i - 1).Y Then
-                        ' Stops at the first height change while the result is still False.
-                        Exit Function
-                    End If
-                Next i
-                CheckSurfaceIsLevel = True
-            Catch ex As Exception
-
-            End Try
-
-        End Function
 
     End Class
 End Module
