@@ -32,11 +32,11 @@ Partial Public Class FormMainNew
                     If si >= 0 Then
                         HasToolTip = 1
                         strToolTipAxialCapacity = "Boring no: " & si & ControlChars.NewLine & strToolTipAxialCapacity
-                        If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Supports(si).IsActive(myStage) Then
+                        If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Anchors3(si).IsActive(myStage) Then
                             Try
-                                strToolTipAxialCapacity &= "Axial Load: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Supports(si).MyRes.Fx(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
-                                strToolTipAxialCapacity &= "Axial Capacity: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Supports(si).MyRes.PallGEO(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & "   /   " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Supports(si).MyRes.PallSTR(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
-                                strToolTipAxialCapacity &= "Stress Ratio: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Supports(si).MyRes.StressCheck(myStage), 2)
+                                strToolTipAxialCapacity &= "Axial Load: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Anchors3(si).MyRes.Fx(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Axial Capacity: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Anchors3(si).MyRes.PallGEO(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & "   /   " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Anchors3(si).MyRes.PallSTR(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Stress Ratio: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Anchors3(si).MyRes.StressCheck(myStage), 2)
                             Catch ex As Exception
                             End Try
                         Else
@@ -98,7 +98,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupportItem.Click
         '---------------------------------------------cSupport, activate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -112,7 +112,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupportItem.Click
         '---------------------------------------------cSupport, deactivate for this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -123,7 +123,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStageItem.Click
         '---------------------------------------------cSupport, activate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -134,7 +134,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -146,7 +146,7 @@ Partial Public Class FormMainNew
     Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStageItem.Click
         '---------------------------------------------cSupport, activate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         UnitConversions.IsCalculated = False
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
@@ -157,7 +157,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
-        MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -169,7 +169,7 @@ Partial Public Class FormMainNew
         '---------------------------------------------cSupport, Activate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
-            MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+            MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
             MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
@@ -182,7 +182,7 @@ Partial Public Class FormMainNew
         '--------------------------------------------cSupport, Deactivate All Stages
         Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         If MOD_3D_Project.Project3D.DesignSections(nSectionCur).CurrentStage >= 0 Then
-            MOD_3D_Project.Project3D.DesignSections(oMySection).Supports(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+            MOD_3D_Project.Project3D.DesignSections(oMySection).Anchors3(SelectedSupportIndex).MyPile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             UnitConversions.IsCalculated = False
             MOD_DesignSection.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If

@@ -60,43 +60,43 @@ Partial Public Class FormMainNew
                             DZ = MouseY - StartY
                             Select Case SubItemIndex - BinaryResources.GetInt(176)
                                 Case 0
-                                    If MouseX <> MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X Then
-                                        If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
-                                        Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
-                                            dl = Math.Sqrt(Math.Pow((MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X), 2) + Math.Pow((MouseY - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Z), 2))
-                                            a = FindAnglefromX(MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X, MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Z) - BinaryResources.GetDouble(10)
+                                    If MouseX <> MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).X Then
+                                        If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
+                                        Or MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
+                                            dl = Math.Sqrt(Math.Pow((MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).X), 2) + Math.Pow((MouseY - MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Z), 2))
+                                            a = FindAnglefromX(MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).X, MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Z) - BinaryResources.GetDouble(10)
                                             a *= BinaryResources.GetDouble(194)
-                                            DZ = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree + MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfix
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree *= dl / DZ
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfix *= dl / DZ
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle = a
+                                            DZ = MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfree + MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfix
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Lfree *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Lfix *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Angle = a
                                             relink = True
                                         End If
                                     End If
                                 Case 1
-                                    If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
-                                    Or MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
-                                        dl = -MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree * Math.Cos(MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) ' projection of length free along global x
-                                        MM = MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).X ' length of projection along X
+                                    If Not (MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Type = BinaryResources.GetInt(15) _
+                                    Or MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Type = BinaryResources.GetInt(16)) Then
+                                        dl = -MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfree * Math.Cos(MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) ' projection of length free along global x
+                                        MM = MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).X ' length of projection along X
                                         If dl = 0 Then
                                         Else
-                                            MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
-                                            If MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree < 0 Then
-                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle = MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle + BinaryResources.GetDouble(90)
-                                                If MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Angle >= BinaryResources.GetDouble(719) Then
-                                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Angle += BinaryResources.GetDouble(720)
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Lfree = MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
+                                            If MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfree < 0 Then
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Angle = MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Angle + BinaryResources.GetDouble(90)
+                                                If MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Angle >= BinaryResources.GetDouble(719) Then
+                                                    MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Angle += BinaryResources.GetDouble(720)
                                                 End If
-                                                MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Lfree = Math.Abs(MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).Lfree)
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Lfree = Math.Abs(MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).Lfree)
                                             End If
                                         End If
 
                                         relink = True
                                     End If
                                 Case 2
-                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Z += DZ
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Z += DZ
                                     relink = True
                                 Case 3
-                                    MOD_3D_Project.Project3D.DesignSections(iDS).Supports(ItemIndex).MyPile.Z = MouseY
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Anchors3(ItemIndex).MyPile.Z = MouseY
                                     relink = True
 
                             End Select

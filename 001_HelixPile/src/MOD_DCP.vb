@@ -520,7 +520,7 @@ Module MOD_DCP
             ' MyWidth is ByRef. Here it is a quarter of the space left of the first support minus
             ' 100 px, at least 70. It is reset to 100 after the axis is drawn, so the caller
             ' always gets 100 back.
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X - DS.ProjectInfo.Left) * MyGS.XScale - 100))
+            MyWidth = Math.Max(70, 0.25 * ((DS.Anchors3(0).X - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim ZeroY As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             MYGRAPH.CustomPosition.X = ZeroX
             MYGRAPH.CustomPosition.Y = ZeroY

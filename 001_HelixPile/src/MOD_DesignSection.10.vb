@@ -283,7 +283,7 @@ Partial Module MOD_DesignSection
                     ' This is the pixel room left of the first pile, or left of the section
                     ' midline when there are no piles. Less than 140 px shifts the CPT graphs 60
                     ' px.
-                    Xmax_LeftSide = (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 100 - Xo
+                    Xmax_LeftSide = (DS.Anchors3(0).MyPile.X - MyG.Xmin) * MyG.XScale - 100 - Xo
                 Else
                     Xmax_LeftSide = (0.5 * (DS.ProjectInfo.Right + DS.ProjectInfo.Left) - MyG.Xmin) * MyG.XScale - 100 - Xo
                 End If
@@ -340,7 +340,7 @@ Partial Module MOD_DesignSection
                         If DS.Supports.Count > 0 Then
                             ' The graphs move 40 px right when the first pile is drawn fewer than
                             ' 550 px (350 + 200) past Xo.
-                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
+                            If (DS.Anchors3(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
                                 PlanGraph_Xcnt = 40
                             End If
 
@@ -388,7 +388,7 @@ Partial Module MOD_DesignSection
                         Dim PlanGraph_Xcnt = 0
 
                         If DS.Supports.Count > 0 Then
-                            If (DS.Supports(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
+                            If (DS.Anchors3(0).MyPile.X - MyG.Xmin) * MyG.XScale - 250 - 100 - Xo < 200 Then
                                 PlanGraph_Xcnt = 40
                             End If
 
@@ -474,7 +474,7 @@ Partial Module MOD_DesignSection
             End If
             ' Mode 0 draws single pile supports; any other mode draws pile caps.
             If DS.DeepFNDanalysisMode = 0 Then
-                DrawPileSupports(g, DS.Supports, MyG, DS.Geometry, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS)
+                DrawPileSupports(g, DS.Anchors3, MyG, DS.Geometry, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS)
             Else
                 DrawPileCaps(g, DS.Footings, MyG, DS.Geometry, Xo, Zo, PileOffsetLoadScale, MyN, ShowBoringTransparentB, ShowBoringIndex, ShowPressureLoad, PileLoadID, MediumFont, DS, ConsiderYlims, Y3Dmin_Local, Y3Dmax_Local)
             End If
@@ -486,7 +486,7 @@ Partial Module MOD_DesignSection
 
         Try
             If DS.DeepFNDanalysisMode = 0 Then
-                For Each S In DS.Supports
+                For Each S In DS.Anchors3
                     ' Each support's arrows may be reversed to follow its own controlling or
                     ' tension result.
                     Dim ReverseIt As Boolean = S.MyLoads.DetermineLoadDirection(MyN, DS, S.MyRes, Show_ResultControling, Show_ResultTension)
@@ -504,7 +504,7 @@ Partial Module MOD_DesignSection
             If DS.DeepFNDanalysisMode = 0 Then
                 ' The graphs below are placed using Temp and GraphSpacing, which stay 0 unless
                 ' this call sets them.
-                DS.Supports(0).SetGraphPositionsFromRight(DS, MyG, Temp, GraphSpacing, DrawMyResults)
+                DS.Anchors3(0).SetGraphPositionsFromRight(DS, MyG, Temp, GraphSpacing, DrawMyResults)
             End If
         Catch ex As Exception
 
@@ -521,7 +521,7 @@ Partial Module MOD_DesignSection
                         ' is drawn.
                         PlanGraph_Ycnt = 60
 
-                        DS.Supports(0).DrawDepthCapGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
+                        DS.Anchors3(0).DrawDepthCapGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS)
                     End If
                 End If
 
@@ -532,12 +532,12 @@ Partial Module MOD_DesignSection
 
             Try
                 If MyDrawMyResults(39) And DS.IsCalculated Then
-                    If DS.Supports(0).IsHelical Then
-                        If DS.Supports(0).MyRes.TorqueIsCalculated Then
+                    If DS.Anchors3(0).IsHelical Then
+                        If DS.Anchors3(0).MyRes.TorqueIsCalculated Then
 
                             ' The torque graph sits GraphSpacing to the right of the depth graph
                             ' position.
-                            DS.Supports(0).MyRes.DrawTorqueGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Supports(0))
+                            DS.Anchors3(0).MyRes.DrawTorqueGraph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, GraphSpacing, MyG, DS, MyDrawMyResults(40), 0, Temp + GraphSpacing, DS.Anchors3(0))
 
                         End If
                     End If
@@ -553,7 +553,7 @@ Partial Module MOD_DesignSection
                 If MyDrawMyResults(24) And DS.IsCalculated Then
                     If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis Then
 
-                        DS.Supports(0).DrawSettlementPY_Graph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
+                        DS.Anchors3(0).DrawSettlementPY_Graph(MyN, g, DS.Geometry, MyG.YScale, Project.Borings(DS.BoringIndex).Z, Xo, Zo, MediumFont, SmallFont, Temp, MyG, DS, 200, PlanGraph_Ycnt)
 
                     End If
                 End If

@@ -176,19 +176,19 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                 End If
             End If
             'Draw Pile
-            Call DrawPile(g, DS.Supports(iPile), MyG, MyI, Xo, Zo, PileExtend, MyN, ShowTransparentResults, zz, AllIsCalculated, Show_EnvelopeValues, MyFontMedium, DS, OptShowCapOnlyFailureModeB, Show_ResultAllGEOvalues)
+            Call DrawPile(g, DS.Anchors3(iPile), MyG, MyI, Xo, Zo, PileExtend, MyN, ShowTransparentResults, zz, AllIsCalculated, Show_EnvelopeValues, MyFontMedium, DS, OptShowCapOnlyFailureModeB, Show_ResultAllGEOvalues)
         Catch ex As Exception
 
         End Try
 
         Try
-            If DS.Supports(iPile).MyLoads IsNot Nothing Then
+            If DS.Anchors3(iPile).MyLoads IsNot Nothing Then
                 ' The direction is found once and passed to both load drawings, so they point the
                 ' same way.
-                Dim Direction0 As Boolean = DS.Supports(iPile).MyLoads.DetermineLoadDirection(MyN, DS, DS.Supports(iPile).MyRes, Show_ResultControling, Show_ResultTension)
-                Call DS.Supports(iPile).MyLoads.Draw(g, MyN, Xo, Zo, MyG, MyI, DrawScalePlateLoad, False, xx, MyFontMedium, DS.Supports(0).MyPile, Direction0, False, OptShowY)
-                Call DS.Supports(iPile).myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, DrawScalePlateLoad,
-                                                 False, xx, MyFontMedium, DS.Supports(0).MyPile, Direction0, False)
+                Dim Direction0 As Boolean = DS.Anchors3(iPile).MyLoads.DetermineLoadDirection(MyN, DS, DS.Anchors3(iPile).MyRes, Show_ResultControling, Show_ResultTension)
+                Call DS.Anchors3(iPile).MyLoads.Draw(g, MyN, Xo, Zo, MyG, MyI, DrawScalePlateLoad, False, xx, MyFontMedium, DS.Anchors3(0).MyPile, Direction0, False, OptShowY)
+                Call DS.Anchors3(iPile).myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, DrawScalePlateLoad,
+                                                 False, xx, MyFontMedium, DS.Anchors3(0).MyPile, Direction0, False)
             End If
         Catch ex As Exception
 

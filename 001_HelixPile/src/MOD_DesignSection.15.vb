@@ -258,8 +258,8 @@ Partial Module MOD_DesignSection
             If Not MyPile.MyLoads Is Nothing Then
                 Dim LoadIsCompressionB = MyPile.MyLoads.DetermineLoadDirection(MyN, DS, MyPile.MyRes, Show_ResultControling, Show_ResultTension)
 
-                MyPile.MyLoads.Draw(g, MyN, Xo, Zo, MyG, MyI, GraphScaleGeneralM, False, ShowTransparentLevel2, MyFontMedium, DS.Supports(0).MyPile, LoadIsCompressionB, False, OptAxisType)
-                MyPile.myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, GraphScaleGeneralM, False, ShowTransparentLevel2, MyFontMedium, DS.Supports(0).MyPile, LoadIsCompressionB, False)
+                MyPile.MyLoads.Draw(g, MyN, Xo, Zo, MyG, MyI, GraphScaleGeneralM, False, ShowTransparentLevel2, MyFontMedium, DS.Anchors3(0).MyPile, LoadIsCompressionB, False, OptAxisType)
+                MyPile.myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, GraphScaleGeneralM, False, ShowTransparentLevel2, MyFontMedium, DS.Anchors3(0).MyPile, LoadIsCompressionB, False)
             End If
         Catch ex As Exception
 
@@ -523,7 +523,7 @@ Partial Module MOD_DesignSection
 
         If MoveSupportsB Then
             Try
-                For Each S In DS.Supports
+                For Each S In DS.Anchors3
                     S.MyPile.Move(DX, DZ)
                 Next
 

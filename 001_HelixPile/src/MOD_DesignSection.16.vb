@@ -102,7 +102,7 @@ Partial Module MOD_DesignSection
                         For s = 0 To DS(i2).Supports.Count - 1
                             b = ""
                             DesignSectionStageBlockICO = TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(1).ImageIndex
-                            a = CStr(s) + ": Z= " + CStr(Math.Round(DS(i2).Supports(s).MyPile.Z, 2)) + b
+                            a = CStr(s) + ": Z= " + CStr(Math.Round(DS(i2).Anchors3(s).MyPile.Z, 2)) + b
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(1).Nodes.Add(a)
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(1).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(1).Nodes.Item(s).SelectedImageIndex = DesignSectionStageBlockICO
@@ -128,7 +128,7 @@ Partial Module MOD_DesignSection
                             ' and tension is shown as the magnitude of its negative part. A
                             ' TotalLoadZtension(0) of -12.5 shows 12.5, and a positive value shows
                             ' 0.
-                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Supports(s).MyLoads.AxialPrimary(0), 0), 2)) + MOD_3D_Project.GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Supports(s).MyLoads.AxialSecondary(0), 0)), 2)) + MOD_3D_Project.GeneralInfo.UnitF
+                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Anchors3(s).MyLoads.AxialPrimary(0), 0), 2)) + MOD_3D_Project.GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Anchors3(s).MyLoads.AxialSecondary(0), 0)), 2)) + MOD_3D_Project.GeneralInfo.UnitF
                             DesignSectionStageBlockICO = 22
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Add(a)
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO
@@ -360,8 +360,8 @@ Partial Module MOD_DesignSection
                     DesignSectionStageBlockICO = 0
                     ' An inactive pile here means a removal event and takes icon 0. An active pile
                     ' takes 51 plus its Type.
-                    If DS(i).Supports(i6).MyPile.IsActive(i1) = True Then
-                        DesignSectionStageBlockICO = 51 + DS(i).Supports(i6).MyPile.Type
+                    If DS(i).Anchors3(i6).MyPile.IsActive(i1) = True Then
+                        DesignSectionStageBlockICO = 51 + DS(i).Anchors3(i6).MyPile.Type
                     End If
 
                     ' The node just added is always the last child, so Count - 1 reaches it
@@ -449,16 +449,16 @@ Partial Module MOD_DesignSection
 
         Try
             If i1 = 0 Then
-                If DS(i).Supports(i6).MyPile.IsActive(i1) Then
-                    b = "Add pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Supports(i6).MyPile.Z, 3))
+                If DS(i).Anchors3(i6).MyPile.IsActive(i1) Then
+                    b = "Add pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Anchors3(i6).MyPile.Z, 3))
                 End If
             Else
                 b = ""
-                If DS(i).Supports(i6).MyPile.IsActive(i1) <> DS(i).Supports(i6).MyPile.IsActive(i1 - 1) Then
-                    If DS(i).Supports(i6).MyPile.IsActive(i1) = True Then
-                        b = "Add pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Supports(i6).MyPile.Z, 3))
+                If DS(i).Anchors3(i6).MyPile.IsActive(i1) <> DS(i).Anchors3(i6).MyPile.IsActive(i1 - 1) Then
+                    If DS(i).Anchors3(i6).MyPile.IsActive(i1) = True Then
+                        b = "Add pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Anchors3(i6).MyPile.Z, 3))
                     Else
-                        b = "Remove pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Supports(i6).MyPile.Z, 3))
+                        b = "Remove pile: " + CStr(i6) + ", EL= " + CStr(Math.Round(DS(i).Anchors3(i6).MyPile.Z, 3))
                     End If
                 End If
             End If

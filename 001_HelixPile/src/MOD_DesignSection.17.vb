@@ -294,7 +294,7 @@ line22:
         End If
 
         For Each ps In MOD_3D_Project.DesignSections
-            For Each PS_Support In ps.Supports
+            For Each PS_Support In ps.Anchors3
                 If PS_Support.IsHelical = True Then
                     ' This runs once for each helical support, so a section with two helical
                     ' supports is updated twice.

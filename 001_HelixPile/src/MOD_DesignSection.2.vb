@@ -184,8 +184,8 @@ Partial Module MOD_DesignSection
                 DS2.Supports.Clear()
                 NStages = DS1.Supports.Count - 1
                 For i = 0 To NStages
-                    DS2.Supports.Add(New MOD_PileClass.Pile)
-                    DS1.Supports(i).Copy(DS2.Supports(i), False, True)
+                    DS2.Anchors3.Add(New MOD_PileClass.Pile)
+                    DS1.Anchors3(i).Copy(DS2.Anchors3(i), False, True)
                 Next
             Catch ex As Exception
                 ' On failure the list is cleared rather than left half filled.

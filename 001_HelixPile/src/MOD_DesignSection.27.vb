@@ -50,10 +50,10 @@ Partial Module MOD_DesignSection
 
         Public Sub calculateLoadFactors(ByVal nstage As Integer, ByRef S As SoilCodeCase, ByRef DS As SummaryTableBuilder.DesignSection, ByRef iPile As Integer)
             'Returns the total force to consider for bearing capacity calculation
-            Dim TotalXmax As Single = DS.Supports(iPile).MyLoads.HorizontalXPrimary(nstage)
-            Dim TotalXmin As Single = DS.Supports(iPile).MyLoads.HorizontalXSecondary(nstage)
-            Dim TotalZcomp As Single = DS.Supports(iPile).MyLoads.AxialPrimary(nstage)
-            Dim TotalZTension As Single = DS.Supports(iPile).MyLoads.AxialSecondary(nstage)
+            Dim TotalXmax As Single = DS.Anchors3(iPile).MyLoads.HorizontalXPrimary(nstage)
+            Dim TotalXmin As Single = DS.Anchors3(iPile).MyLoads.HorizontalXSecondary(nstage)
+            Dim TotalZcomp As Single = DS.Anchors3(iPile).MyLoads.AxialPrimary(nstage)
+            Dim TotalZTension As Single = DS.Anchors3(iPile).MyLoads.AxialSecondary(nstage)
 
             ' Totals start from the support's own loads for this stage and then add each
             ' trapezoidal load's factored horizontal and vertical force under both factor senses

@@ -616,10 +616,10 @@ Partial Module MOD_DesignSection
                 GenerateSoilCodeCaseTableVertical(tmpS, SC.Cases(CaseIndex), True, SC.Name, HideAASHTO, UseAASHTOdefs, HideEurocode, False, False, False, False, CF)
             Else
                 ' Pile type and loads always come from the first support.
-                pileType_In_GTswo = DS.Supports(0).MyPile.ReturnAASHTOpileType()
+                pileType_In_GTswo = DS.Anchors3(0).MyPile.ReturnAASHTOpileType()
                 Select Case DS.DeepFNDanalysisMode
                     Case 0
-                        RedundencyCases = DS.Supports(0).MyPile.IsNotRedundant
+                        RedundencyCases = DS.Anchors3(0).MyPile.IsNotRedundant
                     Case 1
                         ' Mode 1 sets redundancy cases only when the first footing holds exactly
                         ' one pile, and mode 2 or any other value leaves the flag False.
@@ -629,7 +629,7 @@ Partial Module MOD_DesignSection
                     Case 2
                 End Select
 
-                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.Cases(CaseIndex), True, SC.Name, ShowAllFactors, DS.Supports(0).MyLoads, MyN, SC.Reinforcements(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).HelicalSettings.Shaft_Friction_Method, RedundencyCases)
+                GenerateSoilCodeCaseTableVerticalAASHTO_DeepFND(tmpS, SC.Cases(CaseIndex), True, SC.Name, ShowAllFactors, DS.Anchors3(0).MyLoads, MyN, SC.Reinforcements(pileType_In_GTswo), pileType_In_GTswo, DS.Stages(MyN).HelicalSettings.Shaft_Friction_Method, RedundencyCases)
             End If
 
 

@@ -142,7 +142,7 @@ Partial Module MOD_DesignSection
             ' critical footing, falling back to the first pile of the first footing when no
             ' critical pair is set.
             If DS(i).DeepFNDanalysisMode = 0 Then
-                MyPile = DS(i).Supports(0)
+                MyPile = DS(i).Anchors3(0)
             Else
                 If (DS(i).ActiveStage >= 0 And DS(i).ActiveStage2 >= 0) Then
                     MyPile = DS(i).Footings(DS(i).ActiveStage).Piles(DS(i).ActiveStage2).MyPile
@@ -154,7 +154,7 @@ Partial Module MOD_DesignSection
 
             ' The helical test always reads Supports(0), even when the reported pile comes from a
             ' footing.
-            If DS(i).Supports(0).IsHelical Then
+            If DS(i).Anchors3(0).IsHelical Then
                 MatStr = "Helical"
             Else
                 Select Case MyPile.MyPile.PileInstallMethod
@@ -193,7 +193,7 @@ Partial Module MOD_DesignSection
                 End If
                 s(8, ii) = Math.Round(MyPile.Lfix + MyPile.Lfree, 3)
                 If MyPile Is Nothing = False Then
-                    If DS(i).Supports(0).IsHelical Then
+                    If DS(i).Anchors3(0).IsHelical Then
                         s(9, ii) = Math.Round(ModMain.HelicalAnchors(MyPile.MyPile.Index).Dp, DS(i).ProjectInfo.RoundDX)
                         s(10, ii) = ModMain.HelicalAnchors(MyPile.MyPile.Index).Return_HelixStringSummary()
                     Else

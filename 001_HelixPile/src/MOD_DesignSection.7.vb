@@ -483,20 +483,20 @@ Partial Module MOD_DesignSection
         nStages1 = DS.Stages.GetUpperBound(0)
         Dim ik As Integer
         For ik = 0 To 0
-            DS.Supports.Add(New MOD_PileClass.Pile)
-            DS.Supports(ik).MyPile.Type = 0
-            DS.Supports(ik).MyPile.Index = 0
-            DS.Supports(ik).MyPile.X = 0
-            DS.Supports(ik).MyPile.Z = 92 - 10 * ik
-            DS.Supports(ik).MyPile.S = 10
-            DS.Supports(ik).MyPile.Angle = 30
-            ReDim DS.Supports(ik).MyPile.IsActive(nStages1)
-            ReDim DS.Supports(ik).MyPile.IsPrestressed(nStages1)
-            ReDim DS.Supports(ik).MyPile.Prestress(nStages1)
-            DS.Supports(ik).MyPile.EI = 100000
-            DS.Supports(ik).MyPile.EA = 100000
-            DS.Supports(ik).MyPile.Lfree = 40 - ik * 5
-            DS.Supports(ik).MyPile.Lfix = 30
+            DS.Anchors3.Add(New MOD_PileClass.Pile)
+            DS.Anchors3(ik).MyPile.Type = 0
+            DS.Anchors3(ik).MyPile.Index = 0
+            DS.Anchors3(ik).MyPile.X = 0
+            DS.Anchors3(ik).MyPile.Z = 92 - 10 * ik
+            DS.Anchors3(ik).MyPile.S = 10
+            DS.Anchors3(ik).MyPile.Angle = 30
+            ReDim DS.Anchors3(ik).MyPile.IsActive(nStages1)
+            ReDim DS.Anchors3(ik).MyPile.IsPrestressed(nStages1)
+            ReDim DS.Anchors3(ik).MyPile.Prestress(nStages1)
+            DS.Anchors3(ik).MyPile.EI = 100000
+            DS.Anchors3(ik).MyPile.EA = 100000
+            DS.Anchors3(ik).MyPile.Lfree = 40 - ik * 5
+            DS.Anchors3(ik).MyPile.Lfix = 30
         Next ik
 
     End Sub

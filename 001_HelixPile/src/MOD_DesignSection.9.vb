@@ -293,7 +293,7 @@ Partial Module MOD_DesignSection
             End If
             If DRB(37) = True Then DRB2(37) = True : DrawALegend = True  'ULT Cumulative axial geo tech capacity
             If DRB(38) = True Then DRB2(38) = True : DrawALegend = True  'Design Cumulative axial geo tech capacity
-            If DS.Supports(0).IsHelical = True Then
+            If DS.Anchors3(0).IsHelical = True Then
                 ' The helical torque series needs the helical capacity series as well, and both
                 ' need the first support to be helical.
                 If DRB(39) = True Then

@@ -407,7 +407,7 @@ Partial Module MOD_DesignSection
         Try
             If DS.Supports IsNot Nothing Then
                 For j1 As Integer = 0 To DS.Supports.Count - 1
-                    ReDim DS.Supports(j1).MyRes.ResultsExist(nst)
+                    ReDim DS.Anchors3(j1).MyRes.ResultsExist(nst)
                 Next
             End If
         Catch ex As Exception

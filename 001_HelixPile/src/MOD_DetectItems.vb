@@ -28,16 +28,16 @@ Module MOD_DetectItems
         For i = 0 To nMax
             ' Angle is in degrees. (X, Z) is the head, and the other end lies Lp back along the
             ' angle. For Angle 30 and Lp 10, Xo = X - 8.66 and Zo = Z - 5.
-            alpha = (DS.Supports(i).Angle) * Math.PI / 180.0
-            Lp = DS.Supports(i).Lfix + DS.Supports(i).Lfree
-            Xe = DS.Supports(i).X
-            Ze = DS.Supports(i).Z
+            alpha = (DS.Anchors3(i).Angle) * Math.PI / 180.0
+            Lp = DS.Anchors3(i).Lfix + DS.Anchors3(i).Lfree
+            Xe = DS.Anchors3(i).X
+            Ze = DS.Anchors3(i).Z
             Xo = Xe - Lp * Math.Cos(alpha)
             Zo = Ze - Lp * Math.Sin(alpha)
             ' Reset for every support so a pile-type tolerance does not carry over to the next
             ' support.
             tol = 0.5
-            Select Case DS.Supports(i).MyPile.Type
+            Select Case DS.Anchors3(i).MyPile.Type
                 Case PileShapeEnum.Diaphragm
                     ' Dividing by the scale turns a fixed on-screen size into drawing units. At
                     ' ScaleY = 15, 7.5 / sy = 0.5.

@@ -492,7 +492,7 @@ Module MOD_ExternalLoadImporter
                             DS.DeepFNDanalysisMode = 0
                             ' Support 0's load list is emptied before the loads are pushed, so the
                             ' tag lookup finds nothing there and the load is added fresh.
-                            DS.Supports(0).MyLoads.MyLoads.Clear()
+                            DS.Anchors3(0).MyLoads.MyLoads.Clear()
                         Case 1
                             DS.DeepFNDanalysisMode = 1
                             If OptAskFooting = True Then
@@ -620,7 +620,7 @@ Module MOD_ExternalLoadImporter
             Select Case o.DeepFNDTYPE
                 Case 0
                     ' For case 0, ItemIndex must be a valid index into DS.Supports.
-                    Dim ps As MOD_PileClass.Pile = DS.Supports(o.ItemIndex)
+                    Dim ps As MOD_PileClass.Pile = DS.Anchors3(o.ItemIndex)
                     ' Loads are matched by connection tag, not by joint name, so pushing the same
                     ' connection again overwrites its earlier load instead of adding a second one.
                     Dim indexMyLoadExisting As List(Of Integer) = BasicLoad.ReturnListMatchingExternalConnectionTagIndex(o.TAG, ps.MyLoads.MyLoads)

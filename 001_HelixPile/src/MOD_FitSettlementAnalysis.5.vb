@@ -234,7 +234,7 @@ Partial Module MOD_FitSettlementAnalysis
             Console.WriteLine("Using SPT data from record index: " & DS.SPTindex)
 
             'CALCULATE DEPTH OF PILE TIP
-            Dim D As Double = DS.Supports(0).Z - DS.Supports(0).Lfree - DS.Supports(0).Lfix
+            Dim D As Double = DS.Anchors3(0).Z - DS.Anchors3(0).Lfree - DS.Anchors3(0).Lfix
 
             'GET TARGET SETTLEMENT CURVE
             Dim PYsettlement As New PYresponse
@@ -281,7 +281,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Console.WriteLine("Starting SPT parameter optimization...")
 
                 Dim bestSPTParams As List(Of Soil) = FitSPTParametersCascaded(D, PYsettlement, myCalc, P3,
-                                                               boringClass, DS, DS.Supports(0).MyPile, MyST, originalSoils, RES, MyN, g)
+                                                               boringClass, DS, DS.Anchors3(0).MyPile, MyST, originalSoils, RES, MyN, g)
 
                 Return bestSPTParams
 
@@ -306,7 +306,7 @@ Partial Module MOD_FitSettlementAnalysis
             If DS.Stages(MyN).LoadTestIndex < 0 Then Return Nothing
             If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
 
-            Dim D As Double = DS.Supports(0).Z - DS.Supports(0).Lfree - DS.Supports(0).Lfix
+            Dim D As Double = DS.Anchors3(0).Z - DS.Anchors3(0).Lfree - DS.Anchors3(0).Lfix
 
             Dim PYsettlement As New PYresponse
             Dim i As Integer = DS.Stages(MyN).LoadTestIndex
@@ -349,7 +349,7 @@ Partial Module MOD_FitSettlementAnalysis
             'GET MATCH BETWEEN LOAD TEST AND CALC
             Try
 
-                Return FitSoilsToSettlementCurve(D, PYsettlement, MyCalc, P3, boringClass, DS, DS.Supports(0).MyPile,
+                Return FitSoilsToSettlementCurve(D, PYsettlement, MyCalc, P3, boringClass, DS, DS.Anchors3(0).MyPile,
                         MyST, originalSoils, RES, MyN, g.EnableResidualStrengths, False, g)
 
             Catch ex As Exception

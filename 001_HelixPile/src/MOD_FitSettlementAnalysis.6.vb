@@ -487,7 +487,7 @@ Partial Module MOD_FitSettlementAnalysis
             Dim layerIndicies As New Dictionary(Of Integer, Integer)
             ' The fixed 0.5 step starts 0.01 below the top support. A layer thinner than 0.5 can
             ' fall between two samples and be left unvaried.
-            For ElevW As Double = DS.Supports(0).Z() - 0.01 To scanBottomElevation Step -scanStep
+            For ElevW As Double = DS.Anchors3(0).Z() - 0.01 To scanBottomElevation Step -scanStep
                 Dim lyr As Integer = ModMain.LayerAt_XYZ_Simple(stageNum, 0, ElevW, MyB, DS)
                 If lyr > 0 Then
                     ' Get the soil index for this specific layer

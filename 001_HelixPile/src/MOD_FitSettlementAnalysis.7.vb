@@ -1133,7 +1133,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' The ratio uses Supports(0) only. An uncalculated section returns -1, which callers
             ' treat as having no ratio.
             If Not DS.IsCalculated Then Return -1
-            Return ReturnInitialRatio(DS.Supports(0).MyRes.PYresponse(StageNum), PYsettlement)
+            Return ReturnInitialRatio(DS.Anchors3(0).MyRes.PYresponse(StageNum), PYsettlement)
         End Function
 
         ''' <summary>

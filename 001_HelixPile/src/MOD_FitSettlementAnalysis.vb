@@ -140,7 +140,7 @@ Partial Module MOD_FitSettlementAnalysis
             If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
 
             ' Get pile base elevation for this stage
-            Dim pileTypeBaseElevation As Double = DS.Supports(0).Z() - DS.Supports(0).Lfree() - DS.Supports(0).Lfix()
+            Dim pileTypeBaseElevation As Double = DS.Anchors3(0).Z() - DS.Anchors3(0).Lfree() - DS.Anchors3(0).Lfix()
 
             Dim PYsettlement As New PYresponse
 
@@ -184,7 +184,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' Perform cascaded CPT parameter optimization
             Try
                 OutSoils = FitCPTParametersCascaded(
-                pileTypeBaseElevation, PYsettlement, Mycalc, P3, TempBoring, DS, DS.Supports(0).MyPile,
+                pileTypeBaseElevation, PYsettlement, Mycalc, P3, TempBoring, DS, DS.Anchors3(0).MyPile,
                 myST, myExpandedSoils, Myres, MyN, g)
 
             Catch ex As Exception

@@ -143,7 +143,7 @@ Partial Module MOD_Footings
                 tempFP.MyPile.MyPile.Name = "P" & i + 2
             Else
                 ' Copy properties from the design section to the new instance
-                DS.Supports(0).Copy(tempFP.MyPile, False, True)
+                DS.Anchors3(0).Copy(tempFP.MyPile, False, True)
                 tempFP.MyPile.MyPile.Name = "P" & i + 2
             End If
             ' Reset the detailed section

@@ -491,7 +491,7 @@ L0:
         ''' </summary>
         Public Sub SetGraphPositionsFromRight(ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef Width1 As Integer, ByRef Width2 As Integer, ByRef MyDR() As Boolean)
 
-            Dim SplitWidth As Integer = (DS.ProjectInfo.Right - DS.Supports(0).MyPile.X) * MyGS.XScale
+            Dim SplitWidth As Integer = (DS.ProjectInfo.Right - DS.Anchors3(0).MyPile.X) * MyGS.XScale
             SplitWidth = SplitWidth - 120
 
             Width1 = SplitWidth - 40
@@ -499,8 +499,8 @@ L0:
             ' narrow or negative.
             Width1 = System.Math.Max(Width1, 70)
 
-            If MyDR(39) And DS.IsCalculated AndAlso DS.Supports(0).IsHelical Then
-                If DS.Supports(0).MyRes.TorqueIsCalculated Then
+            If MyDR(39) And DS.IsCalculated AndAlso DS.Anchors3(0).IsHelical Then
+                If DS.Anchors3(0).MyRes.TorqueIsCalculated Then
                     Width1 = 0.5 * SplitWidth - 25
                     Width2 = 0.3 * SplitWidth - 25
                     Width1 = System.Math.Max(Width1, 70)

@@ -433,7 +433,7 @@ Partial Module MOD_Helical
         End Function
 
         Public Sub GenerateSummaryTableAllStages(ByRef S As String(,), ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
-            If DS.Supports(iH).IsHelical Then
+            If DS.Anchors3(iH).IsHelical Then
                 GenerateSummaryTableAllStagesHEL(S, DS, iH)
             Else
                 GenerateSummaryTableAllStagesNH(S, DS, iH)
@@ -449,10 +449,10 @@ Partial Module MOD_Helical
             'Check for ultimate and designed cases
             'create a single ultimate soil type column for all stages
             Dim NST As Integer
-            If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing Then
-                NST = DS.Supports(iH).MyPile.IsActive.GetUpperBound(0)
+            If DS.Anchors3(iH).MyRes.PYcriteria IsNot Nothing Then
+                NST = DS.Anchors3(iH).MyPile.IsActive.GetUpperBound(0)
                 For I = 0 To NST
-                    If DS.Supports(iH).MyRes.PYcriteria(I).PallGEO > 0 Then
+                    If DS.Anchors3(iH).MyRes.PYcriteria(I).PallGEO > 0 Then
                         AddUltimateGEO_Res = True
                         nT0 = 4
                         Exit For
@@ -486,29 +486,29 @@ Partial Module MOD_Helical
                 S(0, II) = DS.Stages(I).Name
                 ' Compression is shown only when positive. Tension is shown as the size of the
                 ' negative part: for example, -25 shows as 25 and +5 shows as 0.
-                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(I), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(I), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 3 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEO(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 4 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 5 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallSTR(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 6 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 7 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 8 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                J = 9 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Anchors3(iH).MyLoads.AxialPrimary(I), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Anchors3(iH).MyLoads.AxialSecondary(I), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 3 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PallGEO(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 4 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PallGEOtension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 5 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PallSTR(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 6 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.FXcylinderMethod(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 7 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.FXindividualPlate(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 8 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.FXcylinderMethod_Tension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 9 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.FXindividualPlateTension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 ' Settlement cells are filled only for stages with a positive PultGEO; the others
                 ' stay Nothing.
-                If AddUltimateGEO_Res AndAlso DS.Supports(iH).MyRes.PYcriteria(I).PultGEO > 0 Then
-                    J = 10 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                    J = 11 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
-                    J = 12 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-                    J = 13 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                If AddUltimateGEO_Res AndAlso DS.Anchors3(iH).MyRes.PYcriteria(I).PultGEO > 0 Then
+                    J = 10 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(I).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    J = 11 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(I).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    J = 12 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(I).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    J = 13 : S(J, II) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(I).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 End If
             Next I
         End Sub
 
         Public Sub GenerateSummaryTableAllStagesUltimate(ByRef S As String(,), ByRef DS As SummaryTableBuilder.DesignSection, ByRef iH As Integer)
-            If DS.Supports(iH).IsHelical Then
+            If DS.Anchors3(iH).IsHelical Then
                 GenerateSummaryTableAllStagesHELUltimate(S, DS, iH)
             Else
                 GenerateSummaryTableAllStagesNHUltimate(S, DS, iH)

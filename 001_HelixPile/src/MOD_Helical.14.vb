@@ -92,36 +92,36 @@ Partial Module MOD_Helical
                 S(0, iC) = DS.Stages(i).Name
 
                 iR = 1
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 4
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.FXcylinderMethod_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 5
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.FXindividualPlate_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 6
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.FXcylinderMethod_Tension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 7
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.FXindividualPlateTension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
-                    If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
+                    If DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 8
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 9
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 10
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 11
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -190,27 +190,27 @@ Partial Module MOD_Helical
                 S(0, iC) = DS.Stages(i).Name
 
                 iR = 1
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
-                    If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
+                    If DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 4
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 5
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 6
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 7
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -231,11 +231,11 @@ Partial Module MOD_Helical
             Dim n As Integer = Me.IsActive.GetUpperBound(0)
             Dim prunP As Boolean
             ndistribution = 0
-            If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing Then
+            If DS.Anchors3(iH).MyRes.PYcriteria IsNot Nothing Then
                 ' The scan walks MyPile.IsActive of the support, while the column count comes from
                 ' Me.IsActive. The two are expected to span the same stages.
-                For i = 0 To DS.Supports(iH).MyPile.IsActive.GetUpperBound(0)
-                    If DS.Supports(iH).MyRes.PYcriteria(i).PallGEO > 0 Then
+                For i = 0 To DS.Anchors3(iH).MyPile.IsActive.GetUpperBound(0)
+                    If DS.Anchors3(iH).MyRes.PYcriteria(i).PallGEO > 0 Then
                         prunP = True
                         ndistribution = 4
                         Exit For
@@ -304,37 +304,37 @@ Partial Module MOD_Helical
                 iR = 1
                 ' Compression is clipped at zero. Tension is shown as a positive magnitude: a
                 ' total of -25 shows as 25, and +10 shows as 0.
-                S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(i), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Max(DS.Anchors3(iH).MyLoads.AxialPrimary(i), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(i), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Anchors3(iH).MyLoads.AxialSecondary(i), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
                 ' Assigning the rounded Double to a String cell is an implicit conversion under
                 ' Option Strict Off, so the text follows the current culture's number format.
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 4
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 5
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
                     ' Settlement cells are filled only where this stage's PultGEO > 0. Other
                     ' stages leave those cells as Nothing.
-                    If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
+                    If DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 6
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 7
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 8
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 9
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -359,27 +359,27 @@ Partial Module MOD_Helical
             iR = 1
             S(iR, 0) = "Factored load"
             S(iR, 1) = "Compress. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOcomp
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxGEOcomp
 
             iR = 2
             S(iR, 0) = "Factored load"
             S(iR, 1) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOtension
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxGEOtension
 
             iR = 3
             S(iR, 0) = "CAP. compression"
             S(iR, 1) = "GEO. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOcomp
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxGEOcomp
 
             iR = 4
             S(iR, 0) = "CAP. tension"
             S(iR, 1) = "GEO. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOtension
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxGEOtension
 
             iR = 5
             S(iR, 0) = "Structural cap."
             S(iR, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxCHK
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxCHK
 
 
             ' Rows 6 to 8 are numbered by incrementing from row 5, so inserting a row above shifts
@@ -387,61 +387,61 @@ Partial Module MOD_Helical
             iR = iR + 1
             S(iR, 0) = "LOAD/CAP"
             S(iR, 1) = "RATIO"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxCHK
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxCHK
 
             iR = iR + 1
             S(iR, 0) = "LOAD/CAP"
             S(iR, 1) = "STRUCTURAL"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxCHK
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxCHK
 
             iR = iR + 1
             S(iR, 0) = "LOAD/CAP"
             S(iR, 1) = "GEOTECH"
-            S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEO
+            S(iR, 2) = "Stage " & DS.Anchors3(iH).MyRes.iSTmaxGEO
 
-            i = DS.Supports(iH).MyRes.iSTmaxCHK
+            i = DS.Anchors3(iH).MyRes.iSTmaxCHK
             Dim i_C As Integer
             Dim it As Integer
-            i_C = DS.Supports(iH).MyRes.iSTmaxGEOcomp
-            it = DS.Supports(iH).MyRes.iSTmaxGEOtension
+            i_C = DS.Anchors3(iH).MyRes.iSTmaxGEOcomp
+            it = DS.Anchors3(iH).MyRes.iSTmaxGEOtension
             iC = 3
             ' The column header names the iSTmaxCHK stage, even though rows 1 and 3 use i_C and
             ' rows 2 and 4 use it.
             S(0, iC) = DS.Stages(i).Name
 
             iR = 1
-            S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.AxialPrimary(i_C), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Max(DS.Anchors3(iH).MyLoads.AxialPrimary(i_C), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 2
-            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.AxialSecondary(it), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Anchors3(iH).MyLoads.AxialSecondary(it), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 3
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i_C), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
-            If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing And DS.Stages(i_C).HelicalSettings.DefineCapFromSettlement Then
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallGEO(i_C), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            If DS.Anchors3(iH).MyRes.PYcriteria IsNot Nothing And DS.Stages(i_C).HelicalSettings.DefineCapFromSettlement Then
                 ' The settlement-based capacity replaces the geotechnical one only when it is
                 ' positive and smaller. The row label changes to match it.
-                If DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO > 0 And DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO < DS.Supports(iH).MyRes.PallGEO(i_C) Then
+                If DS.Anchors3(iH).MyRes.PYcriteria(i_C).PallGEO > 0 And DS.Anchors3(iH).MyRes.PYcriteria(i_C).PallGEO < DS.Anchors3(iH).MyRes.PallGEO(i_C) Then
                     S(3, 0) = "CAP. Comp. PY"
-                    S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PYcriteria(i_C).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 End If
             End If
 
 
             iR = 4
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(it), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallGEOtension(it), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 5
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = iR + 1
             ' The ratios are rounded to 3 decimals, not to RoundF.
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.StressCheckMax, 3)
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.StressCheckMax, 3)
 
             iR = iR + 1
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.StressCheckMaxSTR, 3)
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.StressCheckMaxSTR, 3)
 
             iR = iR + 1
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.StressCheckMaxGEO, 3)
+            S(iR, iC) = Math.Round(DS.Anchors3(iH).MyRes.StressCheckMaxGEO, 3)
 
         End Sub
 
@@ -470,7 +470,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             S(0, 1) = "Number"
 
             ' The end-bearing heading depends on the first support of the section, not on iH.
-            If DS.Supports(0).IsHelical = False Then
+            If DS.Anchors3(0).IsHelical = False Then
                 S(0, 0) = "End"
                 S(0, 1) = "Bearing"
             End If

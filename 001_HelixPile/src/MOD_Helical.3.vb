@@ -463,8 +463,8 @@ Partial Module MOD_Helical
                 ' Min runs first and Max second, so when HelicalAnchors has upper bound -1 the
                 ' index still ends at 0. Example: with upper bound 4, an index of 7 becomes 4 and
                 ' -3 becomes 0.
-                DS(i).Supports(j).MyPile.Index = Math.Min(myH, DS(i).Supports(j).MyPile.Index)
-                DS(i).Supports(j).MyPile.Index = Math.Max(DS(i).Supports(j).MyPile.Index, 0)
+                DS(i).Anchors3(j).MyPile.Index = Math.Min(myH, DS(i).Anchors3(j).MyPile.Index)
+                DS(i).Anchors3(j).MyPile.Index = Math.Max(DS(i).Anchors3(j).MyPile.Index, 0)
             Next
         Next
 

@@ -543,17 +543,17 @@ L0:
             Dim C1 As Integer
             Dim IsFound As Boolean
             ' Returning 0 yields False when the section has no supports.
-            If DS.Supports Is Nothing Then Return 0
+            If DS.Anchors3 Is Nothing Then Return 0
             If Iused Is Nothing Then
                 C1 = -1
             Else
                 C1 = Iused.GetUpperBound(0)
             End If
             For k As Integer = 0 To DS.Supports.Count - 1
-                If DS.Supports(k).MyPile.Type = 0 And DS.Supports(k).IsHelical() = True Then
+                If DS.Anchors3(k).MyPile.Type = 0 And DS.Anchors3(k).IsHelical() = True Then
                     C1 += 1
                     ReDim Preserve Iused(C1)
-                    Iused(C1) = DS.Supports(k).MyPile.Index
+                    Iused(C1) = DS.Anchors3(k).MyPile.Index
                     IsFound = True
 
                 End If

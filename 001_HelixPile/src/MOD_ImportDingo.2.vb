@@ -194,9 +194,9 @@ Partial Friend Module MOD_ImportDingo
                         End If
 
                         .ResetStages(0)
-                        .Supports = New List(Of MOD_PileClass.Pile)
+                        .Anchors3 = New List(Of MOD_PileClass.Pile)
                         .Water.g = 10.0 'in all cases, since kN/m3 it is always 10.0
-                        .Supports.Add(newPile)
+                        .Anchors3.Add(newPile)
 
                         ' Set project bounds
                         .ProjectInfo.Top = newPile.Z + 10
@@ -226,7 +226,7 @@ Partial Friend Module MOD_ImportDingo
                         .Stages(0).HelicalSettings.BearingCapEquation = 1 ' assume Terzaghi
                         .Stages(0).HelicalSettings.DFRC = 100 ' assume 100 kPa
                         'if driven, use a lower DFRC = 50 kPa ' 25/04/2023
-                        If .Supports(0).MyPile.PileInstallMethod = 2 Then
+                        If .Anchors3(0).MyPile.PileInstallMethod = 2 Then
                             .Stages(0).HelicalSettings.DFRC = 50 'kPa
                         End If
                         Dim sitepressIdx As Integer = -1
@@ -256,7 +256,7 @@ Partial Friend Module MOD_ImportDingo
                         .ApplyAxialGeoSuggestedSettings()
 
                         ' Reset loads
-                        .Supports(0).ResetLoad(0, 1.0, 0.0, 0.0)
+                        .Anchors3(0).ResetLoad(0, 1.0, 0.0, 0.0)
 
                         ' Link to load test if available
                         .Stages(0).LoadTestIndex = MOD_LoadTest.LoadTest.ReturnIndexFromPileID(MOD_LoadTest.LoadTestRecords, MyPile.Id)
@@ -358,16 +358,16 @@ Partial Friend Module MOD_ImportDingo
                         End If
                         ' Loads must differ per stage so that each test stage can carry its
                         ' own sign.
-                        .Supports(0).MyLoads.MyLoads(0).IsSameAllStages = False
+                        .Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
                         ' The loop bound is inclusive, so GetNumberOfStages is used as the
                         ' last stage index. Only the sign of FZ is set here: tension -1,
                         ' compression +1.
                         For js As Integer = 0 To .GetNumberOfStages
                             If .Stages(js).LoadTestIndex >= 0 Then
                                 If MOD_LoadTest.LoadTestRecords(.Stages(js).LoadTestIndex).IsTensionTest Then
-                                    .Supports(0).MyLoads.MyLoads(0).VAL(js).FZ = -1.0 'to be redefined
+                                    .Anchors3(0).MyLoads.MyLoads(0).VAL(js).FZ = -1.0 'to be redefined
                                 Else
-                                    .Supports(0).MyLoads.MyLoads(0).VAL(js).FZ = 1.0
+                                    .Anchors3(0).MyLoads.MyLoads(0).VAL(js).FZ = 1.0
                                 End If
                             End If
                         Next

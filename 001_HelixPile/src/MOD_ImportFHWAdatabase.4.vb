@@ -336,7 +336,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ' The model bottom is the lower of the boring bottom and the pile tip (Z -
                     ' Lfix), minus a 4 m margin. A boring bottom of -25 and a pile at 0 with Lfix
                     ' 30 give -34. All three bottom fields are kept equal.
-                    dBottom = Math.Min(dBottom, CurrentSection.Supports(0).MyPile.Z - CurrentSection.Supports(0).MyPile.Lfix)
+                    dBottom = Math.Min(dBottom, CurrentSection.Anchors3(0).MyPile.Z - CurrentSection.Anchors3(0).MyPile.Lfix)
                     dBottom -= 4
                     CurrentSection.ProjectInfo.Bottom = dBottom : CurrentSection.Geometry.Bottom = dBottom : CurrentSection.GroundProfile.Ymin = dBottom
 

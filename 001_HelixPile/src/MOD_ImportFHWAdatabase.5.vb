@@ -140,8 +140,8 @@ Partial Module MOD_ImportFHWAdatabase
             ds.ResetStages(0)
 
             ' Initialize supports list and add foundation
-            ds.Supports = New List(Of MOD_PileClass.Pile)
-            ds.Supports.Add(pile)
+            ds.Anchors3 = New List(Of MOD_PileClass.Pile)
+            ds.Anchors3.Add(pile)
             ds.Water.g = 10.0
 
             ' Set elevation properties
@@ -207,7 +207,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.ApplyAxialGeoSuggestedSettings()
 
 
-            ds.Supports(0).ResetLoad(0, 100, 0, 0)
+            ds.Anchors3(0).ResetLoad(0, 100, 0, 0)
             ' Add assembly offset from comments
             If Not String.IsNullOrEmpty(foundation.Remarks) Then
                 ' This runs only for non-empty remarks, and after the load reset above.
@@ -317,7 +317,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 If ds.Supports.Count > 0 Then
                     ' This is cleared so each stage keeps its own FZ.
-                    ds.Supports(0).MyLoads.MyLoads(0).IsSameAllStages = False
+                    ds.Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
 
                     ' GetNumberOfStages is used as the last stage index here, since the loop is
                     ' inclusive. Stages with index -1 or out of range keep their loads.
@@ -325,9 +325,9 @@ Partial Module MOD_ImportFHWAdatabase
                         If ds.Stages(i).LoadTestIndex >= 0 AndAlso ds.Stages(i).LoadTestIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
                             If MOD_LoadTest.LoadTestRecords(ds.Stages(i).LoadTestIndex).IsTensionTest Then
                                 ' Tension tests get FZ -1 and compression tests +1.
-                                ds.Supports(0).MyLoads.MyLoads(0).VAL(i).FZ = -1.0
+                                ds.Anchors3(0).MyLoads.MyLoads(0).VAL(i).FZ = -1.0
                             Else
-                                ds.Supports(0).MyLoads.MyLoads(0).VAL(i).FZ = 1.0
+                                ds.Anchors3(0).MyLoads.MyLoads(0).VAL(i).FZ = 1.0
                             End If
                         End If
                     Next

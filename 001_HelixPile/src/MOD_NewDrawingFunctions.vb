@@ -57,24 +57,24 @@ Module MOD_NewDrawingFunctions
             If .DeepFNDanalysisMode = 0 Then
                 Try
                     For n = 0 To .Supports.Count - 1
-                        If .Supports(n).MyPile.DetectPath.IsSelected = True Then
-                            g.DrawPath(myP, .Supports(n).MyPile.DetectPath.GRP)
+                        If .Anchors3(n).MyPile.DetectPath.IsSelected = True Then
+                            g.DrawPath(myP, .Anchors3(n).MyPile.DetectPath.GRP)
                         End If
                     Next n
                 Catch ex As Exception
                 End Try
                 Try
                     For n = 0 To .Supports.Count - 1
-                        If .Supports(n).MyLoads.DetectPath.IsSelected = True Then
-                            g.DrawPath(myP, .Supports(n).MyLoads.DetectPath.GRP)
+                        If .Anchors3(n).MyLoads.DetectPath.IsSelected = True Then
+                            g.DrawPath(myP, .Anchors3(n).MyLoads.DetectPath.GRP)
                         End If
                     Next
                 Catch ex As Exception
                 End Try
                 Try
-                    For n = 0 To .Supports(0).myLoadsTrap.myLoads.Count - 1
-                        If .Supports(0).myLoadsTrap.Combinations(n).DetectPath.IsSelected = True Then
-                            g.DrawPath(myP, .Supports(0).myLoadsTrap.Combinations(n).DetectPath.GRP)
+                    For n = 0 To .Anchors3(0).myLoadsTrap.myLoads.Count - 1
+                        If .Anchors3(0).myLoadsTrap.Combinations(n).DetectPath.IsSelected = True Then
+                            g.DrawPath(myP, .Anchors3(0).myLoadsTrap.Combinations(n).DetectPath.GRP)
                         End If
                     Next
                 Catch ex As Exception
@@ -169,10 +169,10 @@ Module MOD_NewDrawingFunctions
         Try
             For i = 0 To DS.Supports.Count - 1
                 Try
-                    DS.Supports(i).MyPile.DetectPath.GenerateFromSupport(DS.Supports(i).MyPile, MyN, MyG, MyViewInfo, DS.Supports(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
+                    DS.Anchors3(i).MyPile.DetectPath.GenerateFromSupport(DS.Anchors3(i).MyPile, MyN, MyG, MyViewInfo, DS.Anchors3(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
                 Catch ex As Exception
-                    DS.Supports(i).MyPile.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                    DS.Supports(i).MyPile.DetectPath.GenerateFromSupport(DS.Supports(i).MyPile, MyN, MyG, MyViewInfo, DS.Supports(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
+                    DS.Anchors3(i).MyPile.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    DS.Anchors3(i).MyPile.DetectPath.GenerateFromSupport(DS.Anchors3(i).MyPile, MyN, MyG, MyViewInfo, DS.Anchors3(i).MyPile.DetectPath, Xo, Yo, SCLload, DS)
                 End Try
             Next i
         Catch ex As Exception
@@ -234,21 +234,21 @@ Module MOD_NewDrawingFunctions
         Try
             For i = 0 To DS.Supports.Count - 1
                 Try
-                    DS.Supports(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Supports(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Supports(i).MyLoads.DetectPath, DS.Supports(0).MyPile)
+                    DS.Anchors3(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Anchors3(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(i).MyLoads.DetectPath, DS.Anchors3(0).MyPile)
                 Catch ex As Exception
-                    DS.Supports(i).MyLoads.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                    DS.Supports(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Supports(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Supports(i).MyLoads.DetectPath, DS.Supports(0).MyPile)
+                    DS.Anchors3(i).MyLoads.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    DS.Anchors3(i).MyLoads.DetectPath.GenerateFromLoadGroup(g, DS.Anchors3(i).MyLoads, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(i).MyLoads.DetectPath, DS.Anchors3(0).MyPile)
                 End Try
             Next
         Catch ex As Exception
         End Try
-        For i = 0 To DS.Supports(0).myLoadsTrap.Combinations.Count - 1
+        For i = 0 To DS.Anchors3(0).myLoadsTrap.Combinations.Count - 1
             Try
                 Try
-                    DS.Supports(0).myLoadsTrap.Combinations(i).DetectPath.GenerateFromLoadGroupTrap(g, i, DS.Supports(0).myLoadsTrap, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Supports(0).myLoadsTrap.Combinations(i).DetectPath, DS.Supports(0).MyPile)
+                    DS.Anchors3(0).myLoadsTrap.Combinations(i).DetectPath.GenerateFromLoadGroupTrap(g, i, DS.Anchors3(0).myLoadsTrap, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(0).myLoadsTrap.Combinations(i).DetectPath, DS.Anchors3(0).MyPile)
                 Catch ex As Exception
-                    DS.Supports(0).myLoadsTrap.Combinations(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                    DS.Supports(0).myLoadsTrap.Combinations(i).DetectPath.GenerateFromLoadGroupTrap(g, i, DS.Supports(0).myLoadsTrap, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Supports(0).myLoadsTrap.Combinations(i).DetectPath, DS.Supports(0).MyPile)
+                    DS.Anchors3(0).myLoadsTrap.Combinations(i).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
+                    DS.Anchors3(0).myLoadsTrap.Combinations(i).DetectPath.GenerateFromLoadGroupTrap(g, i, DS.Anchors3(0).myLoadsTrap, MyN, MyG, MyViewInfo, SCLlineLoad, Xo, Yo, DS.Anchors3(0).myLoadsTrap.Combinations(i).DetectPath, DS.Anchors3(0).MyPile)
                 End Try
 
             Catch ex As Exception

@@ -27,7 +27,7 @@ Module MOD_PileResultsTracker
     ''' </summary>
     Public Sub PileResultTracks_DetectDraw(ByRef g As Graphics, ByRef DS As SummaryTableBuilder.DesignSection, ByRef MyN As Integer, ByRef MyX As Integer, ByRef MyY As Integer)
         If DS.IsCalculated AndAlso DS.Stages(MyN).IsCalculated Then
-            If DS.Supports(0).IsActive(MyN) Then
+            If DS.Anchors3(0).IsActive(MyN) Then
                 ' The highlight is drawn before the value tracker so that the crosshair and the
                 ' value text are painted on top of the highlighted curve.
                 PileResultsTracking.DetectAndDrawPaths(g, DrawMyResults, MyX, MyY, DS)
@@ -284,7 +284,7 @@ Module MOD_PileResultsTracker
             ' the pile installation torque
             If MyDrawResults(PileRes.PileSerewTorque) Then
                 ' The torque curve is only highlighted for a helical first support.
-                If DS.Supports(0).IsHelical Then
+                If DS.Anchors3(0).IsHelical Then
                     If Torque.MyDetect.IsDetected(MyX, MyY) Then Torque.MyDetect.Draw(g, Color.LightCyan)
                 End If
             End If

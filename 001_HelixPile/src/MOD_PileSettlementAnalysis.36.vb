@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PerformLateralAnalysisOneStageBasic(ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef FS_RES As Double, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef P3 As Project3D_Deep, OptExamineFINS As Boolean)
 
-            PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.Supports(0).MyPile, DS.Stages(iST).HelicalSettings, DS.Supports(0).MyRes, DS.Supports(0).MyLoads, DS.Supports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
+            PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.Anchors3(0).MyPile, DS.Stages(iST).HelicalSettings, DS.Anchors3(0).MyRes, DS.Anchors3(0).MyLoads, DS.Anchors3(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
 
         End Sub
 
@@ -124,14 +124,14 @@ Partial Module MOD_PileSettlementAnalysis
 
                 RES.PYlateralSprings = PY.getLateralPYsprings(SP, FS_RES)
             ElseIf DS.ModelType = 1 Then
-                PY.Xinit = DS.Supports(0).MyPile.X
-                PY.Yinit = DS.Supports(0).MyPile.Y
-                PY.Zinit = DS.Supports(0).MyPile.Z
-                PY.Xf = DS.Supports(0).MyPile.X
-                PY.Yf = DS.Supports(0).MyPile.Y
+                PY.Xinit = DS.Anchors3(0).MyPile.X
+                PY.Yinit = DS.Anchors3(0).MyPile.Y
+                PY.Zinit = DS.Anchors3(0).MyPile.Z
+                PY.Xf = DS.Anchors3(0).MyPile.X
+                PY.Yf = DS.Anchors3(0).MyPile.Y
                 ' The pile is modelled as vertical: X and Y stay fixed, and the tip lies Lf of the
                 ' last segment below the head.
-                PY.Zf = DS.Supports(0).MyPile.Z - DS.Supports(0).MyPile.Li.Last.Lf
+                PY.Zf = DS.Anchors3(0).MyPile.Z - DS.Anchors3(0).MyPile.Li.Last.Lf
 
                 Dim P2 As New PileSlabAnalysis.SlabPileModel
                 Dim ModDIR3 As String = GMSHdirectory

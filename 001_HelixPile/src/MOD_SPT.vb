@@ -796,7 +796,7 @@ Module MOD_SPT
 
             Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
             ' The width is used only to set the axis scale; the caller receives 100 back.
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
+            MyWidth = Math.Max(70, 0.25 * ((DS.Anchors3(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             MyGSS.CustomPosition.X = Xtemp
             MyGSS.CustomPosition.Y = Yorigin
@@ -885,7 +885,7 @@ L0:
             MyGSS.HasCustomPosition = True
 
             Dim Xtemp As Integer = Xo + (DS.ProjectInfo.Left - MyGS.Xmin) * MyGS.XScale + 100
-            MyWidth = Math.Max(70, 0.25 * ((DS.Supports(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
+            MyWidth = Math.Max(70, 0.25 * ((DS.Anchors3(0).X() - DS.ProjectInfo.Left) * MyGS.XScale - 100))
             Dim Yorigin As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             MyGSS.CustomPosition.X = Xtemp
             MyGSS.CustomPosition.Y = Yorigin

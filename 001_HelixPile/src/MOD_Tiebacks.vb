@@ -67,11 +67,11 @@ Module MOD_Tiebacks
 
             For i = 0 To DS.Supports.Count - 1
 
-                If DS.Supports(i).MyPile.Type = 0 Then
+                If DS.Anchors3(i).MyPile.Type = 0 Then
 
                     j = j + 1
                     ReDim Preserve Iused(j)
-                    Iused(j) = DS.Supports(i).MyPile.Index
+                    Iused(j) = DS.Anchors3(i).MyPile.Index
                     T = True
 
                 End If

@@ -111,7 +111,7 @@ Partial Module ModMain
             Try
 
 
-                For Each pp In DS(I).Supports
+                For Each pp In DS(I).Anchors3
                     pp.ModifyUnits(U, DoRound, DS(I))
                 Next
             Catch ex As Exception
@@ -120,7 +120,7 @@ Partial Module ModMain
             ' Plate positions are regenerated only after every support in this section has been
             ' converted, so they come from the new-unit dimensions.
             Try
-                For Each pp In DS(I).Supports
+                For Each pp In DS(I).Anchors3
                     pp.MyPile.GeneratePlatePositions(True)
                     DS(I).UpdateAllPlatePositions(True)
                 Next

@@ -874,10 +874,10 @@ Partial Module ModMain
         If IncludeLineLoadsB Then
             Try
                 For i = 0 To DS.Supports.Count - 1
-                    Pmax = Math.Max(Pmax, DS.Supports.Item(i).MyLoads.HorizontalXPrimary(MyN))
-                    Qmax = Math.Max(Qmax, DS.Supports.Item(i).MyLoads.AxialPrimary(MyN))
-                    Pmin = Math.Min(Pmin, DS.Supports.Item(i).MyLoads.HorizontalXSecondary(MyN))
-                    Qmin = Math.Min(Qmin, DS.Supports.Item(i).MyLoads.AxialSecondary(MyN))
+                    Pmax = Math.Max(Pmax, DS.Anchors3.Item(i).MyLoads.HorizontalXPrimary(MyN))
+                    Qmax = Math.Max(Qmax, DS.Anchors3.Item(i).MyLoads.AxialPrimary(MyN))
+                    Pmin = Math.Min(Pmin, DS.Anchors3.Item(i).MyLoads.HorizontalXSecondary(MyN))
+                    Qmin = Math.Min(Qmin, DS.Anchors3.Item(i).MyLoads.AxialSecondary(MyN))
                 Next i
             Catch ex As Exception
 

@@ -27,10 +27,10 @@ Partial Module ModMain
         If IncludeLineLoadsB Then
             Try
                 For k = 0 To DS.Supports.Count - 1
-                    MaxPx = Max(MaxPx, DS.Supports(k).MyLoads.HorizontalXPrimary(MyN))
-                    MaxPz = Max(MaxPz, DS.Supports(k).MyLoads.AxialPrimary(MyN))
-                    MinPx = Min(MinPx, DS.Supports(k).MyLoads.HorizontalXSecondary(MyN))
-                    MinPz = Min(MinPz, DS.Supports(k).MyLoads.AxialSecondary(MyN))
+                    MaxPx = Max(MaxPx, DS.Anchors3(k).MyLoads.HorizontalXPrimary(MyN))
+                    MaxPz = Max(MaxPz, DS.Anchors3(k).MyLoads.AxialPrimary(MyN))
+                    MinPx = Min(MinPx, DS.Anchors3(k).MyLoads.HorizontalXSecondary(MyN))
+                    MinPz = Min(MinPz, DS.Anchors3(k).MyLoads.AxialSecondary(MyN))
                 Next
             Catch ex As Exception
             End Try
@@ -106,20 +106,20 @@ Partial Module ModMain
         ' An exception stops the scan and returns the smallest scale found so far.
         Try
             For i = 0 To DS.Supports.Count - 1
-                If DS.Supports(i).IsHelical Then
-                    MyL = DS.Supports(i).MyPile.MyPlates.GetUpperBound(0)
-                    For j As Integer = 0 To DS.Supports(i).MyPile.MyPlates.GetUpperBound(0)
+                If DS.Anchors3(i).IsHelical Then
+                    MyL = DS.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)
+                    For j As Integer = 0 To DS.Anchors3(i).MyPile.MyPlates.GetUpperBound(0)
                         ' This is pressure, capacity per plate area; for example, CAPGEO 200 over
                         ' Ah 0.5 gives 400.
-                        p = DS.Supports(i).MyRes.MyPlates(j).CAPGEO(MyN) / DS.Supports(i).MyRes.MyPlates(j).Ah
+                        p = DS.Anchors3(i).MyRes.MyPlates(j).CAPGEO(MyN) / DS.Anchors3(i).MyRes.MyPlates(j).Ah
 
                         ' Plates after the first take their spacing from the previous plate as the
                         ' width; the first plate uses its diameter converted to drawing units.
                         If MyL > 0 And j > 0 Then
-                            LineLength = Sqrt((DS.Supports(i).MyPile.MyPlates(j).X - DS.Supports(i).MyPile.MyPlates(j - 1).X) ^ 2 + (DS.Supports(i).MyPile.MyPlates(j).Z - DS.Supports(i).MyPile.MyPlates(j - 1).Z) ^ 2)
+                            LineLength = Sqrt((DS.Anchors3(i).MyPile.MyPlates(j).X - DS.Anchors3(i).MyPile.MyPlates(j - 1).X) ^ 2 + (DS.Anchors3(i).MyPile.MyPlates(j).Z - DS.Anchors3(i).MyPile.MyPlates(j - 1).Z) ^ 2)
                             LineWidth = MyG.YScale * Max(LineLength, GraphLinescale)
                         Else
-                            LineWidth = MyG.YScale * Max(DS.Supports(i).MyPile.MyPlates(j).D * MyG.XScale / MyG.YScale * MOD_3D_Project.GeneralInfo.ConvDX, GraphLinescale)
+                            LineWidth = MyG.YScale * Max(DS.Anchors3(i).MyPile.MyPlates(j).D * MyG.XScale / MyG.YScale * MOD_3D_Project.GeneralInfo.ConvDX, GraphLinescale)
                         End If
                         If p > 0 Then
                             ' The longest pressure arrow is 40% of the width; for example, a width
@@ -131,7 +131,7 @@ Partial Module ModMain
                     LineWidth = MyG.YScale * GraphLinescale * 1.5
                 End If
                 If DS.Stages(MyN).HelicalSettings.IncludeTipResistance = True Then
-                    p = DS.Supports(i).MyRes.MyTipPlate.CAPGEO(MyN) / DS.Supports(i).MyRes.MyTipPlate.Ah
+                    p = DS.Anchors3(i).MyRes.MyTipPlate.CAPGEO(MyN) / DS.Anchors3(i).MyRes.MyTipPlate.Ah
                     ' The tip uses whichever LineWidth was set last for this support.
                     DeterminePlateLoadDrawingScale = Min(DeterminePlateLoadDrawingScale, LineWidth * 0.4 / p)
                 End If

@@ -109,8 +109,8 @@ Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As SummaryTa
             For j = 0 To D(i).Supports.Count - 1
                 ' Otherwise every helical support is converted to a drilled pile, and non-helical
                 ' supports are left untouched.
-                If D(i).Supports(j).IsHelical Then
-                    D(i).Supports(j).MyPile.GeneralType = Pile_Types.Drilled_Pile
+                If D(i).Anchors3(j).IsHelical Then
+                    D(i).Anchors3(j).MyPile.GeneralType = Pile_Types.Drilled_Pile
                 End If
             Next
         Next
@@ -122,10 +122,10 @@ Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As SummaryTa
     ' positions are regenerated after the type change.
     For i = 0 To D.GetUpperBound(0)
         For j = 0 To D(i).Supports.Count - 1
-            If Not D(i).Supports(j).IsHelical Then
-                D(i).Supports(j).MyPile.GeneralType = Pile_Types.Reinforced_Concrete
-                D(i).Supports(j).MyPile.Index = 0
-                D(i).Supports(j).MyPile.GeneratePlatePositions(True)
+            If Not D(i).Anchors3(j).IsHelical Then
+                D(i).Anchors3(j).MyPile.GeneralType = Pile_Types.Reinforced_Concrete
+                D(i).Anchors3(j).MyPile.Index = 0
+                D(i).Anchors3(j).MyPile.GeneratePlatePositions(True)
             End If
         Next
     Next

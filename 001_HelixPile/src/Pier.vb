@@ -133,7 +133,7 @@ Friend Class Pier
             Dim copypile As New MOD_PileClass.Pile
             ' Needs design section 0 to hold at least one support, because its first support is
             ' the template for every default pile.
-            MOD_3D_Project.Project3D.DesignSections(0).Supports(0).copy(copypile, True, True)
+            MOD_3D_Project.Project3D.DesignSections(0).Anchors3(0).copy(copypile, True, True)
             copypile.MyPile.Index = 0
             copypile.MyPile.GeneralType = MOD_PileStructure.GeneralTypeEnum.FreeHead
             ' One pile segment runs from 0 to 10, and Lfix 9 plus Lfree 1 adds up to the same 10.
@@ -153,7 +153,7 @@ Friend Class Pier
         Next
 
         Dim copyCommonpile As New MOD_PileClass.Pile
-        MOD_3D_Project.DesignSections(0).Supports(0).copy(copyCommonpile, True, True)
+        MOD_3D_Project.DesignSections(0).Anchors3(0).copy(copyCommonpile, True, True)
         copyCommonpile.MyPile.Index = 0
         copyCommonpile.MyPile.GeneralType = MOD_PileStructure.GeneralTypeEnum.FreeHead
         copyCommonpile.MyPile.Li(0).Li = 0

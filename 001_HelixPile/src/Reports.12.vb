@@ -143,7 +143,7 @@ Partial Module Reports
 
                         Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GroundProfile
                         Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2 = thisDs.Geometry
-                        thisDs.Supports(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
+                        thisDs.Anchors3(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
                         ' Scaled with the bitmap. CInt rounds half to even, so 25 * 2.5 = 62.5
                         ' becomes 62.
                         Dim MyPileFoundationTopBelowPileYmax As Integer = CInt(25 * scale)
@@ -154,7 +154,7 @@ Partial Module Reports
                         ' Helical piles get two images. The first has the cylinder sketch on the
                         ' left and the plates sketch on the right, with tension off. The second
                         ' repeats both with tension on.
-                        If thisDs.Supports(iH).IsHelical Then
+                        If thisDs.Anchors3(iH).IsHelical Then
                             'Show cylinder + acting loads
                             MOD_DesignSection.UpdateExcavationStagesOnlyPile(thisDs, drawArea, xLeft, Hs, thisDs.Stages(i), DsProjectInfo, MyXY, i, MyXoGen, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, iH, True, "", False, True)
 
@@ -182,7 +182,7 @@ Partial Module Reports
                             ' section's values just as the first one did.
                             DsProjectInfo = thisDs.Geometry
                             MyXY = thisDs.GroundProfile
-                            thisDs.Supports(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
+                            thisDs.Anchors3(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
                             MOD_DesignSection.UpdateExcavationStagesOnlyPile(thisDs, drawAreaS, xLeft, Hs, thisDs.Stages(i), DsProjectInfo, MyXY, i, MyXoGen, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, iH, True, "", False, True)
 
                             MOD_Helical.Show_ResultControling = False
@@ -379,7 +379,7 @@ Partial Module Reports
                         Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2
                         Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GroundProfile
                         DsProjectInfo = thisDs.Geometry
-                        Dim thisPile As MOD_PileClass.Pile = thisDs.Supports(iH)
+                        Dim thisPile As MOD_PileClass.Pile = thisDs.Anchors3(iH)
 
                         ' For deep foundations with footings, the results come from the critical
                         ' pile of the critical footing instead of the support. Both indices must
@@ -461,7 +461,7 @@ Partial Module Reports
                             ' maximum or minimum y load for this stage. In shallow mode thisPile
                             ' is always this same support, because the critical-pile swap happens
                             ' only when the mode is above 0.
-                            If thisDs.Supports(iH).MyLoads.HorizontalYPrimary(i) <> 0 Or thisDs.Supports(iH).MyLoads.HorizontalYSecondary(i) <> 0 Then
+                            If thisDs.Anchors3(iH).MyLoads.HorizontalYPrimary(i) <> 0 Or thisDs.Anchors3(iH).MyLoads.HorizontalYSecondary(i) <> 0 Then
                                 MyMomX = 300
                                 ' The last argument is fixed to 1 (y-y), whatever ShowAxisType is.
                                 MOD_DesignSection.UpdateExcavationStagesOnlyPileLateral(thisDs, drawArea3, MyMomX, H, thisDs.Stages(i), DsProjectInfo, MyXY, i, ModMain.XoGen, MyPileFoundationTopBelowPileYmax, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, thisPile, True, 0, MyPileFoundationTopBelowPileYregularResults, "Displacement y-y: ", 1)

@@ -33,8 +33,8 @@ Partial Module Reports
                     Dim sName = "Helical plate results"
 
                     For stageIndex = 0 To myds.Stages.GetUpperBound(0)
-                        If myds.Supports(0).IsActive(stageIndex) Then
-                            If Not myds.Supports(0).IsHelical Then
+                        If myds.Anchors3(0).IsActive(stageIndex) Then
+                            If Not myds.Anchors3(0).IsHelical Then
                                 sName = "Pile end bearing results"
                             End If
 
@@ -42,7 +42,7 @@ Partial Module Reports
                             ' arrString is still Nothing here and this call has to fill it.
                             ' Otherwise GetUpperBound throws, and the Catch returns Nothing for
                             ' the entire section, not just this stage.
-                            myds.Supports(0).MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, myds.Supports(0).MyRes)
+                            myds.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, stageIndex, myds.Anchors3(0).MyRes)
                             ' The first dimension of the table array is the column, so there is
                             ' one width per column. The loop starts at 1 because column 0 is
                             ' widened to 80 afterwards.
@@ -118,7 +118,7 @@ Partial Module Reports
 
                 Dim myds = MOD_3D_Project.DesignSections(dsIndex)
                 Dim arrString(,) As String
-                myds.Supports(0).MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, MyN, myds.Supports(0).MyRes)
+                myds.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(arrString, myds, MyN, myds.Anchors3(0).MyRes)
                 Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                 For i = 1 To myWidth.GetUpperBound(0)
                     myWidth(i) = 60
@@ -154,18 +154,18 @@ Partial Module Reports
                     End With
                     myRep.addSpace(5)
                     myRep.addLine(16, lstr(378), TABLE_TITLE_FONT)
-                    For il = 0 To DS.Supports(iH).MyLoads.MyLoads.Count - 1
-                        myRep.addLine(0, "Load: " & DS.Supports(iH).MyLoads.MyLoads(il).Name & ", type: " & LoadType.LoadType_Describe(DS.Supports(iH).MyLoads.MyLoads(il).Type), SECTION_TEXT_FONT)
+                    For il = 0 To DS.Anchors3(iH).MyLoads.MyLoads.Count - 1
+                        myRep.addLine(0, "Load: " & DS.Anchors3(iH).MyLoads.MyLoads(il).Name & ", type: " & LoadType.LoadType_Describe(DS.Anchors3(iH).MyLoads.MyLoads(il).Type), SECTION_TEXT_FONT)
                         Dim arrString(,) As String
                         ' Head loads take the project info to build their table, while trapezoidal
                         ' loads at 174 are built without it.
-                        DS.Supports(iH).MyLoads.MyLoads(il).GenerateTable(arrString, DS.ProjectInfo)
+                        DS.Anchors3(iH).MyLoads.MyLoads(il).GenerateTable(arrString, DS.ProjectInfo)
                         Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                         For i = 1 To myWidth.GetUpperBound(0)
                             myWidth(i) = 100
                         Next
                         myWidth(0) = 100
-                        myRep.addTable(0, "Table: Load " & DS.Supports(iH).MyLoads.MyLoads(il).Name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                        myRep.addTable(0, "Table: Load " & DS.Anchors3(iH).MyLoads.MyLoads(il).Name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                         ' The sign convention note is repeated under every load table. Tension
                         ' values appear as negative numbers.
                         myRep.addLine(0, "Note: Positive loads = compression, Negative loads= Tension", SECTION_TEXT_FONT)
@@ -175,21 +175,21 @@ Partial Module Reports
                     Next
 
                     'Opterecenja  u stupovima - trapezasto rasporedjena opterecenja
-                    If DS.Supports(iH).myLoadsTrap.myLoads.Count > 0 Then
+                    If DS.Anchors3(iH).myLoadsTrap.myLoads.Count > 0 Then
                         With myRep.addLine(SECTION_TITLE_LEFT, 600, "Summary of trapezoidal loads along the Pile ", SECTION_TITLE_FONT)
                             .Borders = BorderSide.Bottom : .BorderWidth = 2
                         End With
 
-                        For il = 0 To DS.Supports(iH).myLoadsTrap.myLoads.Count - 1
-                            myRep.addLine(0, "Load: " & DS.Supports(iH).myLoadsTrap.myLoads(il).name & ", type: " & LoadType.LoadType_Describe(DS.Supports(iH).myLoadsTrap.myLoads(il).Type), SECTION_TEXT_FONT)
+                        For il = 0 To DS.Anchors3(iH).myLoadsTrap.myLoads.Count - 1
+                            myRep.addLine(0, "Load: " & DS.Anchors3(iH).myLoadsTrap.myLoads(il).name & ", type: " & LoadType.LoadType_Describe(DS.Anchors3(iH).myLoadsTrap.myLoads(il).Type), SECTION_TEXT_FONT)
                             Dim arrString(,) As String
-                            DS.Supports(iH).myLoadsTrap.myLoads(il).GenerateTable(arrString)
+                            DS.Anchors3(iH).myLoadsTrap.myLoads(il).GenerateTable(arrString)
                             Dim myWidth As Integer() = New Integer(arrString.GetUpperBound(0)) {}
                             For i = 1 To myWidth.GetUpperBound(0)
                                 myWidth(i) = 80
                             Next
                             myWidth(0) = 80
-                            myRep.addTable(0, "Table: Load " & DS.Supports(iH).myLoadsTrap.myLoads(il).name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
+                            myRep.addTable(0, "Table: Load " & DS.Anchors3(iH).myLoadsTrap.myLoads(il).name & " data", myWidth, arrString, BorderSide.All, SECTION_TEXT_FONT, 2, True)
                             myRep.addLine(0, "Note: Positive loads = compression, Negative loads= Tension", SECTION_TEXT_FONT)
                             myRep.addSpace(10)
 
@@ -214,7 +214,7 @@ Partial Module Reports
 
             Try
                 Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
-                Dim supports = MOD_3D_Project.DesignSections(dsIndex).Supports
+                Dim supports = MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                 ' Without a support list no section is built. An empty list still gives the title,
                 ' text and legend with no tables.
@@ -386,7 +386,7 @@ Partial Module Reports
             Try
 
                 Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
-                Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
+                Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                 If Not Supports Is Nothing Then
 
@@ -480,7 +480,7 @@ Partial Module Reports
 
             Try
                 Dim DS As SummaryTableBuilder.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
-                Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
+                Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                 If Not Supports Is Nothing Then
 

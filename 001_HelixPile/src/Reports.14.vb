@@ -83,7 +83,7 @@ Partial Module Reports
             Try
 
                 Dim ds = MOD_3D_Project.DesignSections(dsIndex)
-                Dim Piles As List(Of MOD_PileClass.Pile) = MOD_3D_Project.DesignSections(dsIndex).Supports
+                Dim Piles As List(Of MOD_PileClass.Pile) = MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                 If IsNothing(Piles) Then Return Nothing
 
@@ -124,9 +124,9 @@ Partial Module Reports
                 If DS.Supports IsNot Nothing Then
                     Dim rb = New XtraReportBuilder
                     rb.addPageBreak()
-                    rb.addSubreport(0, InsertPYcriteriaSummary(DS.Supports(0), DS))
+                    rb.addSubreport(0, InsertPYcriteriaSummary(DS.Anchors3(0), DS))
                     For nn = 0 To DS.Stages.GetUpperBound(0)
-                        rb.addSubreport(0, InsertPYresponse(DS.Supports(0), 0, DS, nn))
+                        rb.addSubreport(0, InsertPYresponse(DS.Anchors3(0), 0, DS, nn))
                     Next
 
                     InsertPYresponse = rb.getReport()
@@ -269,7 +269,7 @@ Partial Module Reports
                 ' Mode 0 reports the first support. Any other mode reports the critical pile of
                 ' the critical footing, and only when both indexes are set (0 or more).
                 If DS.DeepFNDanalysisMode = 0 Then
-                    sp = DS.Supports(0)
+                    sp = DS.Anchors3(0)
                 Else
                     If DS.ActiveStage >= 0 And DS.ActiveStage2 >= 0 Then sp = DS.Footings(DS.ActiveStage).Piles(DS.ActiveStage2).MyPile
                 End If

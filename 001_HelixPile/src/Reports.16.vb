@@ -225,17 +225,17 @@ Partial Module Reports
                 Dim uB2 = Res.GetUpperBound(1)
                 ' Shear is the larger magnitude of the max and min X loads, printed as an absolute
                 ' value so its sign is lost. For example, Xmax = 12 and Xmin = -30 print as 30.
-                Dim mS As Double = System.Math.Max(System.Math.Abs(DS.Supports(0).MyLoads.HorizontalXPrimary(MyN)), System.Math.Abs(DS.Supports(0).MyLoads.HorizontalXSecondary(MyN)))
+                Dim mS As Double = System.Math.Max(System.Math.Abs(DS.Anchors3(0).MyLoads.HorizontalXPrimary(MyN)), System.Math.Abs(DS.Anchors3(0).MyLoads.HorizontalXSecondary(MyN)))
                 ' Axial force keeps its sign. Tension replaces compression only when its magnitude
                 ' is strictly larger, so a tie keeps compression. For example, comp = 50 and
                 ' tension = -80 print as -80.
-                Dim Fz As Double = DS.Supports(0).MyLoads.AxialPrimary(MyN)
-                If System.Math.Abs(DS.Supports(0).MyLoads.AxialSecondary(MyN)) > System.Math.Abs(Fz) Then
-                    Fz = DS.Supports(0).MyLoads.AxialSecondary(MyN)
+                Dim Fz As Double = DS.Anchors3(0).MyLoads.AxialPrimary(MyN)
+                If System.Math.Abs(DS.Anchors3(0).MyLoads.AxialSecondary(MyN)) > System.Math.Abs(Fz) Then
+                    Fz = DS.Anchors3(0).MyLoads.AxialSecondary(MyN)
                 End If
                 ' Only signed Mx from the first support is printed. If Supports is empty, the
                 ' exception is caught and this stage table returns Nothing.
-                Dim mOM As Double = DS.Supports(0).MyLoads.MomentResults(MyN)
+                Dim mOM As Double = DS.Anchors3(0).MyLoads.MomentResults(MyN)
 
                 Rb.addLine(0, "Load conditions at pile top for Design section: " & index & ", stage " & MyN, SubReport.TABLE_TITLE_FONT)
                 Rb.addText(0, "Shear force at pile head : " & System.Math.Round(mS, DS.ProjectInfo.RoundF) & DS.ProjectInfo.UnitF, SubReport.SECTION_TEXT_FONT)

@@ -215,20 +215,20 @@ Partial Module Reports
                             ' Reactions, stress checks and capacities are skipped when the section
                             ' has no supports. No piece is added for them and the numbering stays
                             ' contiguous.
-                            If vmoduDS.Supports Is Nothing Then
+                            If vmoduDS.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.reactions(dsIndex) ' 23.4.2015 
                             End If
 
                         Case 38  ' MOD_Reports_Sections.StressChecks
-                            If vmoduDS.Supports Is Nothing Then
+                            If vmoduDS.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.stressChecks(dsIndex)
                             End If
 
 
                         Case 39  ' MOD_Reports_Sections.Capacities
-                            If vmoduDS.Supports Is Nothing Then
+                            If vmoduDS.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.capacities(dsIndex)
                             End If
@@ -269,7 +269,7 @@ Partial Module Reports
 
                         Case 82  ' MOD_Reports_Sections.InstallationTorqueTable
                             Dim pile1 As MOD_PileClass.Pile
-                            With MOD_3D_Project.DesignSections(dsIndex).Supports
+                            With MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                                 ' Requires at least one support. If Supports is Nothing or empty,
                                 ' this throws and the outer catch aborts the whole export with
@@ -282,7 +282,7 @@ Partial Module Reports
                             End With
                         Case 84  ' MOD_Reports_Sections.StressPointsAlongPile
                             Dim pile1 As MOD_PileClass.Pile
-                            With MOD_3D_Project.DesignSections(dsIndex).Supports
+                            With MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                                 pile1 = .Item(0)
                                 sectionReport = SubReport.StressPointsAlongPile(pile1, dsIndex)
@@ -291,7 +291,7 @@ Partial Module Reports
                             End With
                         Case 87  '   MOD_Reports_Sections.StressPointsAlongPileLateral
                             Dim pile1 As MOD_PileClass.Pile
-                            With MOD_3D_Project.DesignSections(dsIndex).Supports
+                            With MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                                 pile1 = .Item(0)
                                 sectionReport = SubReport.StressPointsAlongPileLateral(pile1, dsIndex)
@@ -300,7 +300,7 @@ Partial Module Reports
                             End With
                         Case 88  ' StressPointsAlongPileLateralSoilResults
                             Dim pile1 As MOD_PileClass.Pile
-                            With MOD_3D_Project.DesignSections(dsIndex).Supports
+                            With MOD_3D_Project.DesignSections(dsIndex).Anchors3
 
                                 pile1 = .Item(0)
                                 sectionReport = SubReport.StressPointsAlongPileLateral(pile1, dsIndex)

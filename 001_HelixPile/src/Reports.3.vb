@@ -272,7 +272,7 @@ Partial Module Reports
                             Case FRM_Reports.SECN_REACTIONS
                                 ' These three tables need support data. A section without supports
                                 ' simply omits them instead of failing.
-                                If (ds.Supports Is Nothing) Then
+                                If (ds.Anchors3 Is Nothing) Then
                                     Continue For
                                 End If
 
@@ -280,7 +280,7 @@ Partial Module Reports
                                 InsertReport(rep, reac, y, False, False)
                                 y += 32
                             Case FRM_Reports.SECN_STRESS_CHECKS
-                                If (ds.Supports Is Nothing) Then
+                                If (ds.Anchors3 Is Nothing) Then
                                     Continue For
                                 End If
 
@@ -288,7 +288,7 @@ Partial Module Reports
                                 InsertReport(rep, sc, y, False, False)
                                 y += 32
                             Case FRM_Reports.SECN_CAPACITIES
-                                If (ds.Supports Is Nothing) Then
+                                If (ds.Anchors3 Is Nothing) Then
                                     Continue For
                                 End If
 
@@ -344,7 +344,7 @@ Partial Module Reports
                                 y += 32
                             Case FRM_Reports.SECN_INSTALLATION_TORQUE
                                 'draw Pile Torque over Time
-                                Dim il As XtraReport = SubReport.InstallationTorqueTable(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.InstallationTorqueTable(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -353,7 +353,7 @@ Partial Module Reports
                             Case FRM_Reports.SECN_STRESS_POINTS
                             Case ReportSectionEnum.lateralResults
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPile(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPile(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -362,14 +362,14 @@ Partial Module Reports
 
                             Case FRM_Reports.SECN_STRESS_POINTS_LATERAL
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateral(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateral(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
                             Case FRM_Reports.SECN_STRESS_POINTS_LATERAL_TABLE
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateralTableResults(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex, ds)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateralTableResults(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0), dsIndex, ds)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32

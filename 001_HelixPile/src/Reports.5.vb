@@ -102,7 +102,7 @@ Partial Module Reports
                 If DS.DeepFNDanalysisMode = 0 Then
 
                     For i = 0 To DS.GetNumberOfStages()
-                        If (DS.Supports(0).MyLoads.HorizontalYPrimary(i) <> 0 Or DS.Supports(0).MyLoads.HorizontalYSecondary(i) <> 0) Then
+                        If (DS.Anchors3(0).MyLoads.HorizontalYPrimary(i) <> 0 Or DS.Anchors3(0).MyLoads.HorizontalYSecondary(i) <> 0) Then
                             Lx = True
                             Exit For
                         End If
@@ -183,7 +183,7 @@ Partial Module Reports
                         Show_ResultControling = True
                         ' The report sketch shows the critical check stage of the first support,
                         ' not the last stage.
-                        stIndex = DS.Supports(0).MyRes.iSTmaxCHK
+                        stIndex = DS.Anchors3(0).MyRes.iSTmaxCHK
 
                         ShowInfoOnSideInReports = True
 
@@ -256,7 +256,7 @@ Partial Module Reports
                             Dim HS(,) As String
                             ' HS is passed unset and read straight after, so this call must fill
                             ' it. HW holds one width of 80 for each index of HS's first dimension.
-                            DS.Supports(iPile).MyPile.GenerateSummaryCriticalStage(HS, DS, iPile)
+                            DS.Anchors3(iPile).MyPile.GenerateSummaryCriticalStage(HS, DS, iPile)
                             Dim HW() As Integer
                             ReDim HW(HS.GetUpperBound(0))
                             For j = 0 To HW.GetUpperBound(0)
@@ -264,14 +264,14 @@ Partial Module Reports
                             Next
                             builder.addSpace(10)
                             Dim L = "Table: Analysis summary for pile for critical stages"
-                            If Not DS.Supports(0).IsHelical Then L = "Table: Analysis summary for pile - critical stages"
+                            If Not DS.Anchors3(0).IsHelical Then L = "Table: Analysis summary for pile - critical stages"
                             builder.addLine(0, L, MyFontLarge)
                             builder.addTable(0, HW, HS, BorderSide.All, MyFontMedium, 2, True)
                             ' Cleared so the Nothing test below shows whether the settlement
                             ' summary produced anything.
                             HS = Nothing
 
-                            DS.Supports(iPile).MyRes.GenerateSummaryPYresponse(HS, DS.Supports, iPile, DS.GetNumberOfStages())
+                            DS.Anchors3(iPile).MyRes.GenerateSummaryPYresponse(HS, DS.Anchors3, iPile, DS.GetNumberOfStages())
 
 
                             If HS IsNot Nothing Then
@@ -286,8 +286,8 @@ Partial Module Reports
 
                             ' HS is filled again here without a reset. The depth table is only
                             ' tried when Zdepth exists.
-                            If DS.Supports(iPile).MyRes.Zdepth IsNot Nothing Then
-                                DS.Supports(iPile).MyRes.GenerateDepthCapacityTable(HS, DS.Supports(iPile).MyPile)
+                            If DS.Anchors3(iPile).MyRes.Zdepth IsNot Nothing Then
+                                DS.Anchors3(iPile).MyRes.GenerateDepthCapacityTable(HS, DS.Anchors3(iPile).MyPile)
                                 ReDim HW(HS.GetUpperBound(0))
                                 For j = 0 To HW.GetUpperBound(0)
                                     HW(j) = 80
@@ -304,7 +304,7 @@ Partial Module Reports
                                 ' data.
                                 HS = Nothing
 
-                                DS.Supports(iPile).MyRes.GenerateLateralPY_ResultTable(HS, DS)
+                                DS.Anchors3(iPile).MyRes.GenerateLateralPY_ResultTable(HS, DS)
 
                                 ReDim HW(HS.GetUpperBound(0))
                                 For j = 0 To HW.GetUpperBound(0)
@@ -331,7 +331,7 @@ Partial Module Reports
                                     CorVP.GraphControl.GraphPane.Border.IsVisible = False
                                     CorVP.GraphControl.GraphPane.Border.IsVisible = False
 
-                                    DS.Supports(iPile).MyRes.UpdateCorrelationControlPYlateralAllStages(CorVP, False)
+                                    DS.Anchors3(iPile).MyRes.UpdateCorrelationControlPYlateralAllStages(CorVP, False)
                                     Dim eimage = CorVP.GraphControl.GetImage
                                     gr5.Clear(Color.White)
                                     gr5.DrawImage(eimage, 50, 0)
@@ -346,7 +346,7 @@ Partial Module Reports
                                     CorVP2.GraphControl.GraphPane.Border.IsVisible = False
                                     CorVP2.GraphControl.GraphPane.Border.IsVisible = False
 
-                                    DS.Supports(iPile).MyRes.UpdateCorrelationControlPMlateralAllStages(CorVP2, False)
+                                    DS.Anchors3(iPile).MyRes.UpdateCorrelationControlPMlateralAllStages(CorVP2, False)
                                     eimage = CorVP2.GraphControl.GetImage
                                     gr5.Clear(Color.White)
                                     gr5.DrawImage(eimage, 50, 0)
@@ -359,7 +359,7 @@ Partial Module Reports
                                         CorVP.GraphControl.GraphPane.Border.IsVisible = False
                                         CorVP.GraphControl.GraphPane.Border.IsVisible = False
 
-                                        DS.Supports(iPile).MyRes.UpdateCorrelationControlPYlateralAllStages(CorVP, True)
+                                        DS.Anchors3(iPile).MyRes.UpdateCorrelationControlPYlateralAllStages(CorVP, True)
                                         eimage = CorVP.GraphControl.GetImage
                                         gr5.Clear(Color.White)
                                         gr5.DrawImage(eimage, 50, 0)
@@ -373,7 +373,7 @@ Partial Module Reports
                                         CorVP2.GraphControl.GraphPane.Border.IsVisible = False
                                         CorVP2.GraphControl.GraphPane.Border.IsVisible = False
 
-                                        DS.Supports(iPile).MyRes.UpdateCorrelationControlPMlateralAllStages(CorVP2, True)
+                                        DS.Anchors3(iPile).MyRes.UpdateCorrelationControlPMlateralAllStages(CorVP2, True)
                                         eimage = CorVP2.GraphControl.GetImage
                                         gr5.Clear(Color.White)
                                         gr5.DrawImage(eimage, 50, 0)

@@ -92,7 +92,7 @@ Partial Module Reports
                         ' From here NumStages is the critical stage iSTmaxCHK of the first
                         ' support, not the last stage. The assumptions table title and data use
                         ' this stage. Without a sketch, NumStages keeps the upper bound of Stages.
-                        NumStages = MyDesignSection.Supports(0).MyRes.iSTmaxCHK
+                        NumStages = MyDesignSection.Anchors3(0).MyRes.iSTmaxCHK
                         ShowInfoOnSideInReports = True
                         Show_Assumptions = False
                         MOD_DesignSection.UpdateExcavationStages(MyDesignSection, myG, drawHeight, drawWidth, MyDesignSection.Stages(NumStages), MyDesignSection.ProjectInfo, MyDesignSection.GroundProfile, NumStages, 50, 100, ShowInfoOnSideInReports, False, False, DrawMyResults, dsIndex, False, False, 0, 0)
@@ -144,11 +144,11 @@ Partial Module Reports
                         'create table with critical stages
 
                         For i = 0 To MyDesignSection.Supports.Count - 1
-                            MyDesignSection.Supports(i).MyPile.GenerateSummaryCriticalStage(DATA, MyDesignSection, i)
+                            MyDesignSection.Anchors3(i).MyPile.GenerateSummaryCriticalStage(DATA, MyDesignSection, i)
                             Dim clm2width(DATA.GetUpperBound(0)) As Integer
                             For j = 0 To clm2width.GetUpperBound(0) : clm2width(j) = 80 : Next
 
-                            If MyDesignSection.Supports(i).IsHelical Then
+                            If MyDesignSection.Anchors3(i).IsHelical Then
                                 myBuilder.addLine(0, "Table: Analysis summary for helical pile for critical stages", MyFontLarge)
                             Else
                                 myBuilder.addLine(0, "Table: Analysis summary for pile critical - critical stages", MyFontLarge)
@@ -161,7 +161,7 @@ Partial Module Reports
                             DATA = Nothing
 
 
-                            MyDesignSection.Supports(i).MyRes.GenerateSummaryPYresponse(DATA, MyDesignSection.Supports, i, MyDesignSection.GetNumberOfStages)
+                            MyDesignSection.Anchors3(i).MyRes.GenerateSummaryPYresponse(DATA, MyDesignSection.Anchors3, i, MyDesignSection.GetNumberOfStages)
 
                             If DATA IsNot Nothing Then
                                 Dim clm25width(DATA.GetUpperBound(0)) As Integer
@@ -175,8 +175,8 @@ Partial Module Reports
                             ' The depth analysis switch is read from stage 0 and applies to every
                             ' support.
                             If MyDesignSection.Stages(0).HelicalSettings.PerformDepthAnalysis Then
-                                If MyDesignSection.Supports(i).MyRes.Zdepth IsNot Nothing Then
-                                    MyDesignSection.Supports(i).MyRes.GenerateDepthCapacityTable(DATA, MyDesignSection.Supports(i).MyPile)
+                                If MyDesignSection.Anchors3(i).MyRes.Zdepth IsNot Nothing Then
+                                    MyDesignSection.Anchors3(i).MyRes.GenerateDepthCapacityTable(DATA, MyDesignSection.Anchors3(i).MyPile)
                                     Dim clm3width(DATA.GetUpperBound(0)) As Integer
                                     For j = 0 To clm3width.GetUpperBound(0) : clm3width(j) = 80 : Next
 
@@ -190,13 +190,13 @@ Partial Module Reports
                         Next
                         ' After the per-support loop, the section data and the all-stage, plate
                         ' and corrosion tables describe only the first support.
-                        Dim myReport = PileSectionData(MyDesignSection.Supports(0).MyPile, True)
+                        Dim myReport = PileSectionData(MyDesignSection.Anchors3(0).MyPile, True)
                         myBuilder.addSubreport(0, myReport)
 
                         Dim pileTypeStr As String = "Helical pile"
-                        If MyDesignSection.Supports(0).IsHelical = False Then pileTypeStr = "Pile"
+                        If MyDesignSection.Anchors3(0).IsHelical = False Then pileTypeStr = "Pile"
 
-                        MyDesignSection.Supports(0).MyPile.GenerateSummaryTableAllStages(DATA, MyDesignSection, 0)
+                        MyDesignSection.Anchors3(0).MyPile.GenerateSummaryTableAllStages(DATA, MyDesignSection, 0)
 
                         Dim clm28width(DATA.GetUpperBound(0)) As Integer
                         For j = 0 To clm28width.GetUpperBound(0) : clm28width(j) = 80 : Next
@@ -205,7 +205,7 @@ Partial Module Reports
                         myBuilder.addLine(0, "Table: " & pileTypeStr & " analysis summary for all stages (Design values)", MyFontLarge)
                         myBuilder.addTable(0, clm28width, DATA, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 3, True)
 
-                        MyDesignSection.Supports(0).MyPile.GenerateSummaryTableAllStagesUltimate(DATA, MyDesignSection, 0)
+                        MyDesignSection.Anchors3(0).MyPile.GenerateSummaryTableAllStagesUltimate(DATA, MyDesignSection, 0)
 
                         Dim clm29width(DATA.GetUpperBound(0)) As Integer
                         For j = 0 To clm29width.GetUpperBound(0) : clm29width(j) = 80 : Next
@@ -218,8 +218,8 @@ Partial Module Reports
 
                         ' The plate table and its title use the critical compression stage of the
                         ' first support.
-                        Dim iSTmaxGEOcomp = MyDesignSection.Supports(0).MyRes.iSTmaxGEOcomp
-                        MyDesignSection.Supports(0).MyPile.GenerateSummaryTable_IndividualPlates(DATA, MyDesignSection, iSTmaxGEOcomp, MyDesignSection.Supports(0).MyRes)
+                        Dim iSTmaxGEOcomp = MyDesignSection.Anchors3(0).MyRes.iSTmaxGEOcomp
+                        MyDesignSection.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(DATA, MyDesignSection, iSTmaxGEOcomp, MyDesignSection.Anchors3(0).MyRes)
                         If DATA IsNot Nothing Then
 
                             Dim clm16width(DATA.GetUpperBound(0)) As Integer
@@ -228,7 +228,7 @@ Partial Module Reports
                             myBuilder.addSpace(10)
 
                             pileTypeStr = "Table: Individual plate results stage for compression: "
-                            If MyDesignSection.Supports(0).IsHelical = False Then pileTypeStr = "Table: End bearing results: "
+                            If MyDesignSection.Anchors3(0).IsHelical = False Then pileTypeStr = "Table: End bearing results: "
 
                             myBuilder.addLine(0, pileTypeStr & MyDesignSection.Stages(iSTmaxGEOcomp).Name, MyFontLarge)
                             myBuilder.addTable(0, clm16width, DATA, DevExpress.XtraPrinting.BorderSide.All, MyFontMedium, 2, True)
@@ -239,13 +239,13 @@ Partial Module Reports
                         ' The tension plate table is added only when its stage differs from the
                         ' compression stage, and only for helical piles. When both stages are the
                         ' same, the table above already covers it.
-                        If MyDesignSection.Supports(0).MyRes.iSTmaxGEOtension <> iSTmaxGEOcomp Then
+                        If MyDesignSection.Anchors3(0).MyRes.iSTmaxGEOtension <> iSTmaxGEOcomp Then
                             DATA = Nothing
                             ' From here iSTmaxGEOcomp holds the tension stage index, which is used
                             ' for the data and the title.
-                            iSTmaxGEOcomp = MyDesignSection.Supports(0).MyRes.iSTmaxGEOtension
-                            If MyDesignSection.Supports(0).IsHelical Then
-                                MyDesignSection.Supports(0).MyPile.GenerateSummaryTable_IndividualPlates(DATA, MyDesignSection, iSTmaxGEOcomp, MyDesignSection.Supports(0).MyRes)
+                            iSTmaxGEOcomp = MyDesignSection.Anchors3(0).MyRes.iSTmaxGEOtension
+                            If MyDesignSection.Anchors3(0).IsHelical Then
+                                MyDesignSection.Anchors3(0).MyPile.GenerateSummaryTable_IndividualPlates(DATA, MyDesignSection, iSTmaxGEOcomp, MyDesignSection.Anchors3(0).MyRes)
                                 If DATA IsNot Nothing Then
 
                                     Dim clm16width(DATA.GetUpperBound(0)) As Integer
@@ -259,8 +259,8 @@ Partial Module Reports
                         End If
 
                         ' The corrosion table is produced for helical piles only.
-                        If MyDesignSection.Supports(0).IsHelical Then
-                            MyDesignSection.Supports(0).MyPile.GenerateSummaryCorrosionLosses(DATA, MyDesignSection, MyDesignSection.Supports(0).MyRes)
+                        If MyDesignSection.Anchors3(0).IsHelical Then
+                            MyDesignSection.Anchors3(0).MyPile.GenerateSummaryCorrosionLosses(DATA, MyDesignSection, MyDesignSection.Anchors3(0).MyRes)
                             Dim clm30width(DATA.GetUpperBound(0)) As Integer
                             For j = 0 To clm30width.GetUpperBound(0) : clm30width(j) = 100 : Next
                             ' Every column is 100 wide except the last, which is 200. For example,
@@ -303,7 +303,7 @@ Partial Module Reports
                 ' support.
                 If MyDesignSection.LateralAnalysisToBePerformed And MyDesignSection.DeepFNDanalysisMode = SummaryTableBuilder.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
                     DATA = Nothing
-                    MyDesignSection.Supports(0).MyRes.GenerateLateralPY_ResultTable(DATA, MyDesignSection)
+                    MyDesignSection.Anchors3(0).MyRes.GenerateLateralPY_ResultTable(DATA, MyDesignSection)
 
                     Dim clm36width(DATA.GetUpperBound(0)) As Integer
                     For j = 0 To clm36width.GetUpperBound(0) : clm36width(j) = 80 : Next
@@ -326,7 +326,7 @@ Partial Module Reports
                         lateralGraph.GraphTitle = "Lateral pile load vs. horizontal displacement x-x"
                         lateralGraph.GraphControl.GraphPane.Border.IsVisible = False
 
-                        MyDesignSection.Supports(0).MyRes.UpdateCorrelationControlPYlateralAllStages(lateralGraph, False)
+                        MyDesignSection.Anchors3(0).MyRes.UpdateCorrelationControlPYlateralAllStages(lateralGraph, False)
                         Dim lateralGraphIMAGE = lateralGraph.GraphControl.GetImage
 
                         myGraphics.Clear(Color.White)
@@ -343,7 +343,7 @@ Partial Module Reports
                         lateralGraphBM.GraphControl.GraphPane.Border.IsVisible = False
                         lateralGraphBM.GraphControl.GraphPane.Border.IsVisible = False
 
-                        MyDesignSection.Supports(0).MyRes.UpdateCorrelationControlPMlateralAllStages(lateralGraphBM, False)
+                        MyDesignSection.Anchors3(0).MyRes.UpdateCorrelationControlPMlateralAllStages(lateralGraphBM, False)
                         Dim lateralGraphBMImage = lateralGraphBM.GraphControl.GetImage
 
                         myGraphicsBM.Clear(Color.White)
@@ -356,7 +356,7 @@ Partial Module Reports
                         lateralGraph.GraphTitle = "Lateral pile load vs. horizontal displacement y-y"
                         lateralGraph.GraphControl.GraphPane.Border.IsVisible = False
 
-                        MyDesignSection.Supports(0).MyRes.UpdateCorrelationControlPYlateralAllStages(lateralGraph, True)
+                        MyDesignSection.Anchors3(0).MyRes.UpdateCorrelationControlPYlateralAllStages(lateralGraph, True)
                         lateralGraphIMAGE = lateralGraph.GraphControl.GetImage
 
                         myGraphics.Clear(Color.White)
@@ -369,7 +369,7 @@ Partial Module Reports
                         lateralGraphBM.GraphControl.GraphPane.Border.IsVisible = False
                         lateralGraphBM.GraphControl.GraphPane.Border.IsVisible = False
 
-                        MyDesignSection.Supports(0).MyRes.UpdateCorrelationControlPMlateralAllStages(lateralGraphBM, True)
+                        MyDesignSection.Anchors3(0).MyRes.UpdateCorrelationControlPMlateralAllStages(lateralGraphBM, True)
                         lateralGraphBMImage = lateralGraphBM.GraphControl.GetImage
 
                         myGraphicsBM.Clear(Color.White)

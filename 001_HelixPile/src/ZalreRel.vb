@@ -541,7 +541,7 @@ Partial Public Class DesignSection
 
                 If Me.ModelType = 1 Then
                     'FEM deep
-                    Dim g As Boolean = Me.Supports(0).IsHelical
+                    Dim g As Boolean = Me.Anchors3(0).IsHelical
                     If EnableFEM = False Then
                         MsgBox("FEM module not enabled. Please visit Contoso Geotech to purchase.", vbOKOnly + vbExclamation, MyProgName & ": Warning")
                         Exit Sub
@@ -550,14 +550,14 @@ Partial Public Class DesignSection
                         ' prerequisites are set, the output is imported, and only then does the
                         ' post-analysis read the imported results.
                         Me.runFEManalysisSinglePile(DSindex)
-                        For Each HP In Me.Supports
+                        For Each HP In Me.Anchors3
                             analysisCalculator.FEMprerequisitesSingle(P3, TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
                         Next
 
                         Me.ImportOutputFEM(DSindex)
 
                         'analyze post analysis
-                        For Each HP In Me.Supports
+                        For Each HP In Me.Anchors3
                             analysisCalculator.FEMpostanalysisDesignSingle(TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
                         Next
                         Me.DetermineCriticalLoadsAndStages()
@@ -566,7 +566,7 @@ Partial Public Class DesignSection
                 Else
 
                     'Analyzes pile for each stage and soil case
-                    For Each HP In Me.Supports
+                    For Each HP In Me.Anchors3
 
                         analysisCalculator.Analyze(P3, TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
 
@@ -588,7 +588,7 @@ Partial Public Class DesignSection
 
             'Check if lateral pile analysis module is enabled
             If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False Then
-                For Each HP In Me.Supports
+                For Each HP In Me.Anchors3
                     For i = 0 To Me.GetNumberOfStages()
                         If HP.MyLoads.HorizontalXPrimary(i) <> 0 Then
                             notEnabled = True
@@ -605,7 +605,7 @@ Partial Public Class DesignSection
             End If
 
             If Me.DeepFNDanalysisMode = 0 Then
-                For Each HP In Me.Supports
+                For Each HP In Me.Anchors3
                     HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
                     HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
                     HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).HelicalSettings.LateralAssume)
@@ -815,9 +815,9 @@ ERROR_eval:
                 systematicFEMmodel.soilLayers.Add(systematicFEMmodel.createSurfacePlainStrainConstant(bor.EL(k)))
             Next
 
-            For p = 0 To Supports.Count - 1
+            For p = 0 To Anchors3.Count - 1
                 ' Head rotation fixity comes from stage 0 only and is applied to every pile.
-                systematicFEMmodel.addPile(Supports(p), Stages(0).HelicalSettings.LateralAssume.HeadIsFixedForRotation)
+                systematicFEMmodel.addPile(Anchors3(p), Stages(0).HelicalSettings.LateralAssume.HeadIsFixedForRotation)
             Next
 
         End Sub

@@ -40,17 +40,17 @@ Partial Module Reports
                     ' The first index is the column (depth, compression, tension) and the second
                     ' is the row, with row 0 holding the headers. With 10 depths (upper bound 9)
                     ' the array is 3 x 11.
-                    ST_data = New String(2, MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0) + 1) {}
+                    ST_data = New String(2, MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.Zdepth.GetUpperBound(0) + 1) {}
                     ST_data(0, 0) = "Depth (" & MOD_3D_Project.GeneralInfo.UnitL & ")"
                     ST_data(1, 0) = "Compression capacity (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                     ST_data(2, 0) = "Tension capacity (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
 
-                    For i As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0)
-                        ST_data(0, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth(i), 3))
+                    For i As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.Zdepth.GetUpperBound(0)
+                        ST_data(0, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.Zdepth(i), 3))
                         ' Depth is rounded to 3 decimals, and forces to the project's RoundF
                         ' digits.
-                        ST_data(1, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
-                        ST_data(2, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.FdepthTEN(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                        ST_data(1, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                        ST_data(2, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.FdepthTEN(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                     Next
 
                     rb.addTable(0, "Table: Min. capacity vs. depth", ST_width, ST_data, BorderSide.All, SECTION_TEXT_FONT, 2, True)
@@ -213,14 +213,14 @@ Partial Module Reports
                     ' Two columns, load and settlement, with row 0 for headers. PYresponse is
                     ' indexed by stage number, so it needs an entry for every stage that reaches
                     ' this line.
-                    Dim ST_data(1, MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0) + 1) As String
+                    Dim ST_data(1, MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.PYresponse(i).y.GetUpperBound(0) + 1) As String
                     ST_data(0, 0) = "Axial load P (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                     ST_data(1, 0) = "Pile settlement y (" & MOD_3D_Project.GeneralInfo.UnitD & ")"
 
-                    For i2 As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0)
+                    For i2 As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.PYresponse(i).y.GetUpperBound(0)
                         ' Loads are rounded to RoundF digits and settlements to 3 decimals.
-                        ST_data(0, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).P(i2), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
-                        ST_data(1, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y(i2), 3))
+                        ST_data(0, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.PYresponse(i).P(i2), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                        ST_data(1, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Anchors3(0).MyRes.PYresponse(i).y(i2), 3))
                     Next
 
                     ' The stage number in the title is the zero-based index i, not the stage name.
