@@ -12,119 +12,6 @@ Imports MOD_HelicalPileResults = HelixPile.MOD_HelicalPileResults
 
 
 Module MOD_DownDrag
-    Class DownDragAnalysisSettings
-        ''' <summary>
-        ''' ANALYSIS_TYPE takes one of the three constants below, and GenerateDownDragLoads branches
-        ''' on it.
-        ''' </summary>
-        Public ANALYSIS_TYPE As Integer
-        Public Const ANALYSIS_INGORED As Integer = 0
-        Public Const ANALYSIS_ASSUMED_NEUTRAL_ZONE As Integer = 1
-        Public Const ANALYSIS_UNIFIED_METHOD_FELLENIUS As Integer = 2
-
-        Public NeutralZoneDefinition As Integer ' 0 for Elevation, 1=Depth
-        Public Const NeutralZone_Elevation As Integer = 0
-        Public Const NeutralZone_Depth As Integer = 1
-        Public EL As Double
-        Public Depth As Double
-
-        Public SettlementApproach As Integer
-        Public Const SettlementApproach_UserDefined As Integer = 0
-        Public Const SettlementApproach_DesignSectionCalculated As Integer = 1
-        Public DP As New List(Of GraphDrawing2.DataPoint)
-
-        Public InitialDepth As Double
-        Public TOL As Double = 5
-        ''' <summary>
-        ''' Makes a deep copy: DP points are re-created so that editing or unit-converting the clone
-        ''' leaves this instance's points unchanged.
-        ''' </summary>
-        Function Clone() As DownDragAnalysisSettings
-            Dim DD As New DownDragAnalysisSettings
-            DD.ANALYSIS_TYPE = Me.ANALYSIS_TYPE
-            DD.NeutralZoneDefinition = Me.NeutralZoneDefinition
-            DD.EL = Me.EL
-            DD.Depth = Me.Depth
-            DD.SettlementApproach = Me.SettlementApproach 
-            DD.InitialDepth = Me.InitialDepth
-            DD.TOL = Me.TOL 
-            For Each p1 In Me.DP
-                DD.DP.Add(New GraphDrawing2.DataPoint With {.X = p1.X, .Y = p1.Y})
-            Next
-
-            Return DD
-        End Function
-        Sub WriteToXML(ByRef w As XmlWriter, ByRef ID As String)
-            w.WriteStartElement("DownDragAnalysisSettings")
-            w.WriteAttributeString("ID", ID)
-            w.WriteElementString("ANALYSIS_TYPE", ANALYSIS_TYPE)
-            w.WriteElementString("NeutralZoneDefinition", NeutralZoneDefinition)
-            w.WriteElementString("EL", EL)
-            w.WriteElementString("Depth", Depth)
-            ' The "DP" tag written here must match the "DP" case in ReadFromXML.
-            MOD_HelicalPileAnalysisSettings.WriteDpointListToXML(w, DP,"DP","list")
-            w.WriteElementString("InitialDepth", InitialDepth)
-            w.WriteElementString("TOL", TOL)
-            w.WriteEndElement()
-        End Sub
-        Sub ReadFromXML(ByRef xl As XmlNodeList)
-
-            ' Values convert implicitly from InnerText, and unknown tags are skipped, so fields
-            ' missing from the file keep their current values.
-            For Each xn1 As XmlNode In xl
-                Dim ctag As String = xn1.LocalName
-                Select Case ctag
-                    Case "ANALYSIS_TYPE"
-                        ANALYSIS_TYPE = xn1.InnerText
-
-                    Case "NeutralZoneDefinition"
-                        NeutralZoneDefinition = xn1.InnerText
-
-                    Case "EL"
-                        EL = xn1.InnerText
-                    Case "Depth"
-                        Depth = xn1.InnerText
-                    Case "DP"
-                        MOD_HelicalPileAnalysisSettings.ReadDpointListFromXML(xn1, DP)
-                    Case "InitialDepth"
-                        InitialDepth = xn1.InnerText
-                    Case "TOL"
-                        TOL = xn1.InnerText
-
-                End Select
-
-            Next
-        End Sub
-
-        ''' <summary>
-        ''' DP.X is a length along the pile and scales by u.L, while DP.Y is a settlement and scales
-        ''' by u.D. Rounding runs after conversion.
-        ''' </summary>
-        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-            Depth *= u.L
-            EL *= u.L
-            InitialDepth *= u.L
-            If DoRound Then
-                Depth = Math.Round(Depth, u.h)
-                InitialDepth = Math.Round(InitialDepth, u.h)
-                EL = Math.Round(EL, u.h)
-            End If
-
-
-            For Each p1 As GraphDrawing2.DataPoint In DP
-                p1.X *= u.L
-                p1.Y *= u.D
-            Next
-            If DoRound Then
-                For Each p1 As GraphDrawing2.DataPoint In DP
-                    p1.X = Math.Round(p1.X, u.h)
-                    ' Settlements keep one more decimal than the unit's standard rounding.
-                    p1.Y = Math.Round(p1.Y, u.i + 1)
-                Next
-            End If
-
-        End Sub
-    End Class
 
     Class DownDragAnalysis
 
@@ -156,25 +43,25 @@ Module MOD_DownDrag
 
         ''' <summary>
         ''' Returns an empty group when downdrag is ignored, or when no point lies at or below
-        ''' DA.EL. In those cases iNeutralZone is left unchanged.
+        ''' DA.NeutralZoneElevation. In those cases iNeutralZone is left unchanged.
         ''' </summary>
         Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep) As TrapLoadGroup
             Dim TrapLoadsDD As New TrapLoadGroup
             Dim L_UseStartDownDrag As Double
             Dim iNeutral As Integer = -1
             Select Case DA.ANALYSIS_TYPE
-                Case DownDragAnalysisSettings.ANALYSIS_INGORED
+                Case DownDragAnalysisSettings.AnalysisNone
                     Return TrapLoadsDD
-                Case DownDragAnalysisSettings.ANALYSIS_ASSUMED_NEUTRAL_ZONE
+                Case DownDragAnalysisSettings.AnalysisNeutralZone
                     Select Case DA.NeutralZoneDefinition
 
-                        Case DownDragAnalysisSettings.NeutralZone_Elevation
+                        Case DownDragAnalysisSettings.NeutralZoneFromElevation
 
                             Dim iStart As Integer = -1
                             ' Takes the first point in index order, from 1, whose Z is at or below
-                            ' DA.EL. Point 0 is never chosen.
+                            ' DA.NeutralZoneElevation. Point 0 is never chosen.
                             For i As Integer = 1 To STRP.Z.GetUpperBound(0)
-                                If STRP.Z(i) <= DA.EL Then
+                                If STRP.Z(i) <= DA.NeutralZoneElevation Then
                                     iStart = i
                                     Exit For
                                 End If
@@ -184,12 +71,12 @@ Module MOD_DownDrag
                             End If
                             L_UseStartDownDrag = sqrt((STRP.X(iStart) - STRP.X(0)) ^ 2 + (STRP.Y(iStart) - STRP.Y(0)) ^ 2 + (STRP.Z(iStart) - STRP.Z(0)) ^ 2)
                             iNeutral = iStart
-                        Case DownDragAnalysisSettings.NeutralZone_Depth
+                        Case DownDragAnalysisSettings.NeutralZoneFixedDepth
                             ' With a depth definition iNeutral stays -1, so shaft springs are
                             ' never softened.
                             L_UseStartDownDrag = DA.Depth
                     End Select
-                Case DownDragAnalysisSettings.ANALYSIS_UNIFIED_METHOD_FELLENIUS
+                Case DownDragAnalysisSettings.AnalysisGlobalSettlement
                     SetGlobalSettlement(DA, STRP)
                     iNeutral = UnifiedMethod(HRES, MyN, DA.InitialDepth, PA, DS, SP, HA, MyAxLoads, MyTrapLoads, tempUserCode,P3)
 
@@ -312,7 +199,7 @@ Module MOD_DownDrag
             Dim TOL_abs As Double = 0.05  '5% of initial load on pile tip
 
             ' A TOL of 5 gives 0.05, so a tip force of 200 needs a match within 10.
-            If HA.DownDragSettings.TOL > 0 Then TOL_abs = HA.DownDragSettings.TOL / 100
+            If HA.DownDragSettings.Tolerance > 0 Then TOL_abs = HA.DownDragSettings.Tolerance / 100
 
             Dim dL_Iter As Double
             dL_Iter = 3 'in ft
@@ -417,17 +304,17 @@ Module MOD_DownDrag
 
             ' Only the user-defined approach changes dz_soil. The calculated approach leaves it as
             ' it is.
-            Select Case DA.SettlementApproach
-                Case DownDragAnalysisSettings.SettlementApproach_UserDefined
+            Select Case DA.SettlementMode
+                Case DownDragAnalysisSettings.SettlementUserDefined
                     SetGlobalSettlementUser(DA, STRP)
             End Select
 
         End Sub
         Public Shared Sub SetGlobalSettlementUser(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint)
-            If DA.DP IsNot Nothing Then
+            If DA.SettlementPoints IsNot Nothing Then
 
                 ' At least two points are needed to interpolate.
-                If DA.DP.Count > 1 Then
+                If DA.SettlementPoints.Count > 1 Then
 
 
                     Dim myN As Integer = STRP.Z.GetUpperBound(0)
@@ -436,14 +323,14 @@ Module MOD_DownDrag
                         Lz(i) = sqrt((STRP.X(i) - STRP.X(0)) ^ 2 + (STRP.Y(i) - STRP.Y(0)) ^ 2 + (STRP.Z(i) - STRP.Z(0)) ^ 2)
                     Next
 
-                    Dim Myn1 As Integer = DA.DP.Count - 1
+                    Dim Myn1 As Integer = DA.SettlementPoints.Count - 1
 
                     Dim SettX(Myn1) As Double
                     Dim SettY(Myn1) As Double
                     For i As Integer = 0 To Myn1
 
-                        SettY(i) = DA.DP(i).Y
-                        SettX(i) = DA.DP(i).X
+                        SettY(i) = DA.SettlementPoints(i).Y
+                        SettX(i) = DA.SettlementPoints(i).X
                     Next
                     Dim bb As Double
 

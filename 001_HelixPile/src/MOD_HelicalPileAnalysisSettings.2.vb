@@ -290,7 +290,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Public Const TorqueMethodKt_CapacityMode_MIN As Integer = 0
         Public Const TorqueMethodKt_CapacityMode_MAX As Integer = 1
 
-        Public DownDragSettings As MOD_DownDrag.DownDragAnalysisSettings 'update 12.12.2016
+        Public DownDragSettings As DownDragModule.DownDragAnalysisSettings 'update 12.12.2016
 
 
 
@@ -356,7 +356,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             PercentMaxUpliftSVE = 75.0
 
             TorqueMethodKt_CapacityMode = TorqueMethodKt_CapacityMode_MIN
-            DownDragSettings = New MOD_DownDrag.DownDragAnalysisSettings 'update 12.12.2016
+            DownDragSettings = New DownDragModule.DownDragAnalysisSettings 'update 12.12.2016
 
             UpliftConeMethod = 0
             UpliftDiameterMethod = 0   'used the traditional ''N' as diameter
@@ -503,7 +503,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             PercentMaxUpliftSVE = 75.0
 
             TorqueMethodKt_CapacityMode = TorqueMethodKt_CapacityMode_MIN
-            DownDragSettings = New MOD_DownDrag.DownDragAnalysisSettings 'update 12.12.2016
+            DownDragSettings = New DownDragModule.DownDragAnalysisSettings 'update 12.12.2016
 
             UpliftConeMethod = 0
             UpliftDiameterMethod = 0   'used the traditional ''N' as diameter
