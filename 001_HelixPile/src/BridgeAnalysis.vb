@@ -10,7 +10,7 @@ Class BridgeAnalysis
     Public GroundMotionSelection As New GMselection
 
 
-    Sub PerformStaticAnalysis(ByRef stg As Integer, ByRef ds As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of Soil), ByRef analysisPath As String)
+    Sub PerformStaticAnalysis(ByRef stg As Integer, ByRef ds As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of EarthPressure.SoilLayer2), ByRef analysisPath As String)
         Bridgemodel.TclModelCreationNEW(stg, ds, DSindex, tempSoils, analysisPath, False)
         TCLStaticAnalysis(analysisPath, 0)
         RunOpenSeesAnalysis(analysisPath, 0)

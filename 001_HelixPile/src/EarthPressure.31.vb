@@ -1,101 +1,52 @@
-Partial Friend Module EarthPressure
+' The nested code enums of the soil class, moved over from the older copy MODsoils.Soil (issue 7).
+Partial Module EarthPressure
 
-    ''' <summary>
-    ''' Objeto que contiene propiedades de anisotropia.
-    ''' </summary>
-    Partial Public Class AngleBand
-
-#Region "Propiedades"
-#End Region
-
-#Region "Metodos"
+    Partial Public Class SoilLayer2
 
         ''' <summary>
-        ''' Verifica si el angulo se incluye en las propiedades.
+        ''' SoilType codes named by USCS group, as MapUSCSToASTMCode sets them (SW 0, CL 1, ML 2,
+        ''' GW 3, rock 5). SP gets a code of its own so the callers' separate SW and SP cases stay.
         ''' </summary>
-        Public Function AppliesToAngle(ByVal angle As Double) As Boolean
-
-            Dim normalizedAngle As Double = angle Mod 359
-
-            'Para el caso del angulo de 0º se reporta 359
-            If normalizedAngle < 8 Then
-                normalizedAngle += 359
-            End If
-
-            If normalizedAngle >= Me.FirstValue AndAlso normalizedAngle <= Me.SecondValue Then
-                Return True
-            Else
-                If IsEnabled Then
-                    Dim oppositeAngle As Double = (normalizedAngle + 90) Mod 359
-                    If oppositeAngle >= Me.FirstValue AndAlso oppositeAngle <= Me.SecondValue Then
-                        Return True
-                    End If
-                End If
-            End If
-
-            Return False
-
-        End Function
-
+        Public Enum soilUSCS As Integer
+            soilSW = 0
+            soilCL = 1
+            soilML = 2
+            soilGW = 3
+            soilBR = 5
+            soilSP = 6
+        End Enum
         ''' <summary>
-        ''' Cambia las unidades del objeto.
-        ''' Tener en cuenta que en versiones posteriores no almacena los parámetros de la función de ruptura
+        ''' PYmodel codes as the lateral routines read them (MOD_PyPile: 0 sand API, 1 sand Reese,
+        ''' 2 silt Reese, 3 stiff clay without free water, 4 stiff clay with free water, 5 weak
+        ''' rock, 6 soft clay Matlock).
         ''' </summary>
-        ''' <param name="u">Sistema de unidades a trabajar</param>
-        ''' <param name="DoRound">Redondear valores</param>
-        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
-
-            'Factores de transformacion
-            AverageValue *= u.CohesionCoefficient
-            UndrainedStrength *= u.CohesionCoefficient
-
-            If DoRound Then
-                AverageValue = Math.Round(AverageValue, u.p)
-                UndrainedStrength = Math.Round(UndrainedStrength, u.p)
-            End If
-
-        End Sub
-
-        ''' <summary>
-        ''' Genera una tabla con las propiedades de anisotropia.
-        ''' </summary>
-        Public Shared Function GenerateAnisotropyTable(ByRef aniso As List(Of EarthPressure.AngleBand), ByRef tipoElemento As Integer, ByRef localization As ProjectInfoHelper.ProjectInfo2) As String(,)
-
-            Dim rows As Integer = 4
-
-            If tipoElemento = 1 Then
-                rows = 5
-            End If
-
-            Dim tableAniso(rows, aniso.Count + 1) As String
-
-            'Encabezados desde el angulo 0 hasta 180
-            Dim index As Integer = 0
-            tableAniso(0, index) = GeometryHelpers.ConfigTextSeven & "(" & qc.Angulo
-            tableAniso(1, index) = GeometryHelpers.ConfigTextSeven & "(" & qc.Angulo
-            tableAniso(2, index) = qc.pth
-            tableAniso(3, index) = qc.Despl & localization.Thickness & "(" & qc.pkN
-            tableAniso(4, index) = GeometryHelpers.ConfigTextTwo & " " & qc.FR
-            If tipoElemento = 1 Then
-                tableAniso(5, index) = qc.Su & localization.Thickness & "(" & qc.pkN
-            End If
-
-            For Each an In aniso
-                index += 1
-                tableAniso(0, index) = CStr(Math.Round(an.FirstValue, 3))
-                tableAniso(1, index) = CStr(Math.Round(an.SecondValue, 3))
-                tableAniso(3, index) = CStr(Math.Round(an.AverageValue, localization.Style))
-                tableAniso(4, index) = CStr(Math.Round(an.FrictionRatio, 3))
-                If tipoElemento = 1 Then
-                    tableAniso(5, index) = CStr(Math.Round(an.UndrainedStrength, localization.Style))
-                End If
-            Next
-
-            Return tableAniso
-
-        End Function
-
-#End Region
+        Public Enum soilPY As Integer
+            PyReese_Matlock1 = 1
+            PyReese_Matlock2 = 2
+            PyAbuHejleh = 5
+            PySimple1 = 6
+        End Enum
+        ''' <summary>The same PYmodel codes under the names the CPT profiler uses.</summary>
+        Public Enum PY_Model As Integer
+            PY_API_SAND = 0
+            PY_Welch_EPRI = 3
+            PY_Liq_Lime = 5
+            PY_API_SOFT_CLAY = 6
+        End Enum
+        ''' <summary>Model codes the FHWA import sets, numbered in the order it lists them.</summary>
+        Public Enum soilModel As Integer
+            Cohesionless = 0
+            Rock = 1
+        End Enum
+        ''' <summary>Model code the CPT profiler sets.</summary>
+        Public Enum PileModel As Integer
+            PYmodified_CSMM = 0
+        End Enum
+        ''' <summary>ASTMcode values as MapUSCSToASTMCode sets them (SW well-graded sand 61).</summary>
+        Public Enum ASTM As Integer
+            Sand = 61
+        End Enum
 
     End Class
+
 End Module

@@ -187,7 +187,7 @@ Partial Module MOD_Footings
         ''' within reach of the footing side nearest the wall line get an increment; farther
         ''' stations return with nothing added.
         ''' </summary>
-        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
+        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
             ' Stages past the last entry of P reuse the last load.
             Dim MyN As Integer = Math.Min(MyN1, P.GetUpperBound(0))
             Dim x6 As Integer = -1
@@ -222,18 +222,18 @@ Partial Module MOD_Footings
             '..................
             Dim RR As BoringHelpers.Boring
             RR = DS.BoringAtX(MyW.x, MyN, MySoils)
-            Dim sl1 As Soil
+            Dim sl1 As EarthPressure.SoilLayer2
             ' The soil is sampled 0.01 below z so the lookup falls inside the layer beneath z
             ' rather than on its boundary.
             sl1 = ModMain.SoilAt_XYZ(MyN, PG.x, z - 0.01, DS, RR, MySoils, tempUserCode, True, False, False, False, P3)
             Dim PL1 As Double
             ' The influence zone starts at depth x*tan(phi) and ends at (x + B)/tan(45 deg -
             ' phi/2). With phi = 30 deg, x = 2 and B = 1 it runs from 1.15 to 5.2 below z.
-            PL1 = CIRIA_METHOD_depthA(LfootPerpDistance, sl1.FR)
+            PL1 = CIRIA_METHOD_depthA(LfootPerpDistance, sl1.FrictionAngle)
             Dim PL2 As Double
-            PL2 = CIRIA_METHOD_depthCD(LfootPerpDistance, Beffect, sl1.FR)
+            PL2 = CIRIA_METHOD_depthCD(LfootPerpDistance, Beffect, sl1.FrictionAngle)
             Dim sv1 As Double
-            sv1 = CIRIA_Pn_Footing_Svo(Pi1, LfootPerpDistance, Beffect, PL1, PL2, sl1.FR)
+            sv1 = CIRIA_Pn_Footing_Svo(Pi1, LfootPerpDistance, Beffect, PL1, PL2, sl1.FrictionAngle)
 
             If LF <> 1.0 Then sv1 = sv1 * LF
             Call ModMain.Y_Surface(MyW.x, ST)

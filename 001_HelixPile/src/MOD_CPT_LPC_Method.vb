@@ -139,7 +139,7 @@ Module MOD_CPT_LPC_Method
         ''' The section type is first mapped to an LPC pile type. Soil type, fines and
         ''' plasticity index are read from SL.
         ''' </summary>
-        Public Function Return_fs(ByRef CONC_SECTION_TYPE As Integer, ByRef qC As Double, ByRef SL As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function Return_fs(ByRef CONC_SECTION_TYPE As Integer, ByRef qC As Double, ByRef SL As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim L1 As Integer = ReturnLPCL_PileType(CONC_SECTION_TYPE)
 

@@ -21,7 +21,7 @@ Module MOD_CPTprofiler
 
 
 
-        Public AverageSL As New Soil
+        Public AverageSL As New EarthPressure.SoilLayer2
         ''' <summary>
         ''' Used only by SetWithNormalStatRange, as a percent.
         ''' </summary>
@@ -39,7 +39,7 @@ Module MOD_CPTprofiler
         Public HsameLayer As Double
 
 #Region "set up cpt profile and change soil layering and soil properties based on analyzing cpt results"
-        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             '
             Dim u As Integer = c.Count - 1
             Dim C1(u) As CPTprofilerList
@@ -131,26 +131,26 @@ Module MOD_CPTprofiler
             End If
             ''
             ' now set up soil type, average properties with limit of +- 2std dev
-            Dim mySoils1 As New List(Of Soil)
+            Dim mySoils1 As New List(Of EarthPressure.SoilLayer2)
             ' nsl counts from the current end of SL. Each group's soilType is therefore the index
             ' its soil gets when mySoils1 is appended to SL below in the same order. Every group
             ' holds at least its starting profile, so none is skipped.
             Dim nsl As Integer = SL.Count - 1
             For Each N In myL
                 If N.v.Count > 0 Then
-                    Dim mySL11 As New Soil
+                    Dim mySL11 As New EarthPressure.SoilLayer2
 
                     nsl = nsl + 1
                     N.soilType = nsl
                     If N.v.Count > 1 Then
                         ' synthetize
 
-                        Dim Soil1 As Soil = New Soil()
+                        Dim Soil1 As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2()
                         ' The first profile's soil is the template for every field SynthesizeSoil
                         ' does not average, such as type, model and name.
                         Soil1 = C1(N.v(0).CPT_Index).c(N.v(0).ProfileIndex).AverageSL
 
-                        Dim SoilSum As New Soil
+                        Dim SoilSum As New EarthPressure.SoilLayer2
                         Dim thickTotal1 As Double = 0
                         Dim Deltha1 As Double = C1(N.v(0).CPT_Index).c(N.v(0).ProfileIndex).Thickness
                         IntegrateSoilxThickness(SoilSum, Soil1, Deltha1)
@@ -176,7 +176,7 @@ Module MOD_CPTprofiler
             If mySoils1.Count = 0 Then Return
             '
             For i1 As Integer = 0 To mySoils1.Count - 1
-                SL.Add(New Soil())
+                SL.Add(New EarthPressure.SoilLayer2())
                 Dim ns As Integer = SL.Count - 1
 
                 mySoils1(i1).Name = "S" & ns
@@ -199,7 +199,7 @@ Module MOD_CPTprofiler
                     Dim myLayerC As New SoilLayer
                     myLayerC.SoilTypeIndex = N.soilType
                     myLayerC.OCR = SL(N.soilType).OCR
-                    myLayerC.Ko = SL(N.soilType).KoNC * (myLayerC.OCR ^ SL(N.soilType).nOCR)
+                    myLayerC.Ko = SL(N.soilType).KoNormallyConsolidated * (myLayerC.OCR ^ SL(N.soilType).NormalisedOcr)
                     ' Layer elevation is the boring top minus the profile's start depth. For Z =
                     ' 10 and a start of 2.5 the layer begins at 7.5. Layers are added in group
                     ' order, so the boring is sorted afterwards.
@@ -270,7 +270,7 @@ Module MOD_CPTprofiler
             If C1.AverageSL.SoilType <> C2.AverageSL.SoilType Then Return False
             If MATCH_GAMMA_P > 0 Then
                 '
-                If VAL_IsWithinTolerance(C2.AverageSL.gt, C1.AverageSL.gt, C1.AverageSL.gt * MATCH_GAMMA_P) = False Then
+                If VAL_IsWithinTolerance(C2.AverageSL.UnitWeightTotal, C1.AverageSL.UnitWeightTotal, C1.AverageSL.UnitWeightTotal * MATCH_GAMMA_P) = False Then
                     Return False
                 End If
             End If
@@ -278,20 +278,20 @@ Module MOD_CPTprofiler
             If C1.AverageSL.SoilType = Soil_Type.Clay Then
                 ' compare su
                 If MATCH_SU_P > 0 Then
-                    If VAL_IsWithinTolerance(C2.AverageSL.Su, C1.AverageSL.Su, C1.AverageSL.Su * MATCH_SU_P) = False Then
+                    If VAL_IsWithinTolerance(C2.AverageSL.UndrainedShearStrength, C1.AverageSL.UndrainedShearStrength, C1.AverageSL.UndrainedShearStrength * MATCH_SU_P) = False Then
                         Return False
                     End If
                 End If
             Else
                 ' compare friciton angle
                 If MATCH_DEG > 0 Then
-                    If VAL_IsWithinTolerance(C2.AverageSL.FR, C1.AverageSL.FR, MATCH_DEG) = False Then
+                    If VAL_IsWithinTolerance(C2.AverageSL.FrictionAngle, C1.AverageSL.FrictionAngle, MATCH_DEG) = False Then
                         Return False
                     End If
                 End If
             End If
             If MATCH_E_P > 0 Then
-                If VAL_IsWithinTolerance(C2.AverageSL.E, C1.AverageSL.E, C1.AverageSL.E * MATCH_E_P) = False Then
+                If VAL_IsWithinTolerance(C2.AverageSL.ElasticModulus, C1.AverageSL.ElasticModulus, C1.AverageSL.ElasticModulus * MATCH_E_P) = False Then
                     Return False
                 End If
             End If
@@ -335,26 +335,26 @@ Module MOD_CPTprofiler
         ''' Thickness-weighted average of the sums built by IntegrateSoilxThickness. For FR 30 over
         ''' 2 and 36 over 1, (60 + 36) / 3 = 32. THICKTOTAL must be non-zero.
         ''' </summary>
-        Public Shared Function SynthesizeSoil(ByRef slInit As Soil, ByRef slSUM As Soil, ByRef THICKTOTAL As Double) As Soil
-            Dim s As New Soil
+        Public Shared Function SynthesizeSoil(ByRef slInit As EarthPressure.SoilLayer2, ByRef slSUM As EarthPressure.SoilLayer2, ByRef THICKTOTAL As Double) As EarthPressure.SoilLayer2
+            Dim s As New EarthPressure.SoilLayer2
             '
             slInit.CopyTo(s, False)
-            s.FR = slSUM.FR / THICKTOTAL
+            s.FrictionAngle = slSUM.FrictionAngle / THICKTOTAL
             s.FRpeak = slSUM.FRpeak / THICKTOTAL
-            s.FRcv = slSUM.FRcv / THICKTOTAL
+            s.ConstantVolumeFrictionAngle = slSUM.ConstantVolumeFrictionAngle / THICKTOTAL
             ' FRcv is replaced by atan(tan(FRpeak) / 1.5). For FRpeak 35 that gives about 25.0
             ' degrees.
-            s.FRcv = Math.Atan(Math.Tan(s.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
-            s.E = slSUM.E / THICKTOTAL
+            s.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(s.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
+            s.ElasticModulus = slSUM.ElasticModulus / THICKTOTAL
 
-            s.Su = slSUM.Su / THICKTOTAL
+            s.UndrainedShearStrength = slSUM.UndrainedShearStrength / THICKTOTAL
 
-            s.c = slSUM.c / THICKTOTAL
+            s.Cohesion = slSUM.Cohesion / THICKTOTAL
             s.OCR = slSUM.OCR / THICKTOTAL
-            s.KoNC = slSUM.KoNC / THICKTOTAL
-            s.gt = slSUM.gt / THICKTOTAL
-            s.gd = slSUM.gd / THICKTOTAL
-            s.v = slSUM.v / THICKTOTAL
+            s.KoNormallyConsolidated = slSUM.KoNormallyConsolidated / THICKTOTAL
+            s.UnitWeightTotal = slSUM.UnitWeightTotal / THICKTOTAL
+            s.UnitWeightDry = slSUM.UnitWeightDry / THICKTOTAL
+            s.PoissonRatio = slSUM.PoissonRatio / THICKTOTAL
             ' CBool collapses each sum to a true/false flag before dividing, so these carry no
             ' spread.
             s.VAR_C = CDbl(CBool(slSUM.VAR_C)) / THICKTOTAL
@@ -362,11 +362,11 @@ Module MOD_CPTprofiler
             s.VAR_FR = CDbl(CBool(slSUM.VAR_FR)) / THICKTOTAL
             s.VAR_E = CDbl(CBool(slSUM.VAR_E)) / THICKTOTAL
             '
-            s.nOCR = slSUM.nOCR / THICKTOTAL
-            s.KaCV = MODsoils.Rankine_Ka(s.FRcv, False)
-            s.KaP = MODsoils.Rankine_Ka(s.FRpeak, False)
-            s.KpCV = MODsoils.Rankine_Kp(s.FRcv, False)
-            s.KpP = MODsoils.Rankine_Kp(s.FRpeak, False)
+            s.NormalisedOcr = slSUM.NormalisedOcr / THICKTOTAL
+            s.ActiveCoefficientCv = MODsoils.Rankine_Ka(s.ConstantVolumeFrictionAngle, False)
+            s.RankineActiveCoefficient = MODsoils.Rankine_Ka(s.FRpeak, False)
+            s.PassiveCoefficientCv = MODsoils.Rankine_Kp(s.ConstantVolumeFrictionAngle, False)
+            s.RankinePassiveCoefficient = MODsoils.Rankine_Kp(s.FRpeak, False)
             '
             Return s
         End Function
@@ -375,39 +375,39 @@ Module MOD_CPTprofiler
         ''' MySL accumulates value × thickness and starts from a new Soil. Its Ka and Kp are
         ''' recomputed again after averaging.
         ''' </summary>
-        Public Shared Sub IntegrateSoilxThickness(ByRef MySL As Soil, ByRef sl As Soil, ByRef thick As Double)
+        Public Shared Sub IntegrateSoilxThickness(ByRef MySL As EarthPressure.SoilLayer2, ByRef sl As EarthPressure.SoilLayer2, ByRef thick As Double)
             '
-            MySL.FR += sl.FR * thick
+            MySL.FrictionAngle += sl.FrictionAngle * thick
             MySL.FRpeak += sl.FRpeak * thick
-            MySL.FRcv += sl.FRcv * thick ' stay away to avoid errrors
-            MySL.FRcv = Math.Atan(Math.Tan(MySL.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
-            MySL.E += sl.E * thick
-            MySL.Su += sl.Su * thick
-            MySL.c += sl.c * thick
+            MySL.ConstantVolumeFrictionAngle += sl.ConstantVolumeFrictionAngle * thick ' stay away to avoid errrors
+            MySL.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySL.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
+            MySL.ElasticModulus += sl.ElasticModulus * thick
+            MySL.UndrainedShearStrength += sl.UndrainedShearStrength * thick
+            MySL.Cohesion += sl.Cohesion * thick
             MySL.OCR += sl.OCR * thick
-            MySL.KoNC += sl.KoNC * thick
-            MySL.gt += sl.gt * thick
-            MySL.gd += sl.gd * thick
-            MySL.v += sl.v * thick
+            MySL.KoNormallyConsolidated += sl.KoNormallyConsolidated * thick
+            MySL.UnitWeightTotal += sl.UnitWeightTotal * thick
+            MySL.UnitWeightDry += sl.UnitWeightDry * thick
+            MySL.PoissonRatio += sl.PoissonRatio * thick
             MySL.VAR_C += CDbl(CBool(sl.VAR_C)) * thick
             MySL.VAR_Su += CDbl(CBool(sl.VAR_Su)) * thick
             MySL.VAR_FR += CDbl(CBool(sl.VAR_FR)) * thick
             MySL.VAR_E += CDbl(CBool(sl.VAR_E)) * thick
-            MySL.nOCR += sl.nOCR * thick
-            MySL.KaCV = MODsoils.Rankine_Ka(MySL.FRcv, False)
-            MySL.KaP = MODsoils.Rankine_Ka(MySL.FRpeak, False)
-            MySL.KpCV = MODsoils.Rankine_Kp(MySL.FRcv, False)
-            MySL.KpP = MODsoils.Rankine_Kp(MySL.FRpeak, False)
+            MySL.NormalisedOcr += sl.NormalisedOcr * thick
+            MySL.ActiveCoefficientCv = MODsoils.Rankine_Ka(MySL.ConstantVolumeFrictionAngle, False)
+            MySL.RankineActiveCoefficient = MODsoils.Rankine_Ka(MySL.FRpeak, False)
+            MySL.PassiveCoefficientCv = MODsoils.Rankine_Kp(MySL.ConstantVolumeFrictionAngle, False)
+            MySL.RankinePassiveCoefficient = MODsoils.Rankine_Kp(MySL.FRpeak, False)
             '
         End Sub
         ''' <summary>
         ''' SoilType 1 is treated as clay and gets a fixed 8. Otherwise the value is the Rankine Kp
         ''' of FR, which is 3 for FR 30.
         ''' </summary>
-        Public Shared Function LimitOCRvalue(ByRef SL As Soil) As Double
+        Public Shared Function LimitOCRvalue(ByRef SL As EarthPressure.SoilLayer2) As Double
             Dim OCR As Double = 8
             If SL.SoilType = 1 Then Return OCR ' clay
-            OCR = MODsoils.Rankine_Kp(SL.FR, False)
+            OCR = MODsoils.Rankine_Kp(SL.FrictionAngle, False)
             Return OCR
         End Function
 #End Region
@@ -420,7 +420,7 @@ Module MOD_CPTprofiler
         ''' Single-CPT path. The soils are appended to SL, and MyB is rebuilt with a default top
         ''' layer plus one layer per profile.
         ''' </summary>
-        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of Soil), ByRef C As CptAnalysis.CptSounding, ByRef MyB As BoringHelpers.Boring, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
+        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef C As CptAnalysis.CptSounding, ByRef MyB As BoringHelpers.Boring, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
             Dim s1 As New List(Of CPTprofiler)
             '
             SetFromCPTlog(C, MyI)
@@ -442,15 +442,15 @@ Module MOD_CPTprofiler
             ' 
             MyB.Layers.Clear()
             MyB.Layers.Add(New SoilLayer())
-            Dim myS As New List(Of Soil)
+            Dim myS As New List(Of EarthPressure.SoilLayer2)
             If ResetSoils Then
-                Soil.RedimPreserve(SL, 0)
+                EarthPressure.SoilLayer2.RedimPreserve(SL, 0)
             End If
             '
             For i As Integer = 0 To s1.Count - 1
                 Dim l As New SoilLayer
                 Dim ns As Integer = SL.Count - 1
-                SL.Add(New Soil())
+                SL.Add(New EarthPressure.SoilLayer2())
                 s1(i).AverageSL.CopyTo(SL(SL.Count - 1), False)
                 If SetFromNormalDist Then
                     SL(SL.Count - 1) = SetWithNormalStatRange(SL(SL.Count - 1), RANGE_PERCENT)
@@ -462,7 +462,7 @@ Module MOD_CPTprofiler
                 l.SoilTypeIndex = SL.Count - 1
                 ' OCR is floored at 1. For KoNC 0.5, OCR 4 and nOCR 0.5, Ko = 0.5 × 2 = 1.0.
                 l.OCR = Math.Max(s1(i).AverageSL.OCR, 1)
-                l.Ko = s1(i).AverageSL.KoNC * (l.OCR ^ s1(i).AverageSL.nOCR)
+                l.Ko = s1(i).AverageSL.KoNormallyConsolidated * (l.OCR ^ s1(i).AverageSL.NormalisedOcr)
                 MyB.Layers.Add(l)
             Next
             MyB.SortLayersBasedOnElevation()
@@ -490,25 +490,25 @@ Module MOD_CPTprofiler
                             CPt1.SL.IsDrained = False
                             CPt1.SL.Coefh = 0
                             CPt1.SL.Coefv = 1
-                            CPt1.SL.m = 1
-                            CPt1.SL.Eu = CPt1.SL.E
-                            CPt1.SL.c = 0
+                            CPt1.SL.ModulusExponent = 1
+                            CPt1.SL.Eu = CPt1.SL.ElasticModulus
+                            CPt1.SL.Cohesion = 0
                         Else
                             CPt1.SL.Coefh = 1
                             CPt1.SL.Coefv = 0
-                            CPt1.SL.m = 0.4
+                            CPt1.SL.ModulusExponent = 0.4
                         End If
                         '' C to Pa
                         ' set sp  MyI
-                        CPt1.SL.c *= 1 / MyI.ConvC
+                        CPt1.SL.Cohesion *= 1 / MyI.ConvC
                         ' Su and c are divided by MyI.ConvC after c was zeroed for clay.
-                        CPt1.SL.Su *= 1 / MyI.ConvC
+                        CPt1.SL.UndrainedShearStrength *= 1 / MyI.ConvC
                         ' IMPORTANT
                         ' FOR CPT SOILS 1=VS SOILS 2=LIMIT DIFFERENCE
 
-                        CPt1.SL.Model = Soil.PileModel.PYmodified_CSMM
+                        CPt1.SL.Model = EarthPressure.SoilLayer2.PileModel.PYmodified_CSMM
                         CPt1.SL.SpringType = CPt1.SL.SpringType
-                        CPt1.SL.rEur = 3
+                        CPt1.SL.EurRatio = 3
 
 
                         ' for Bond calcilation
@@ -669,14 +669,14 @@ Module MOD_CPTprofiler
                 If SL1.AverageSL.SoilType = Soil_Type.Clay Or SL2.AverageSL.SoilType = Soil_Type.Clay Then
                     ' clay
                     If SL1.AverageSL.SoilType = Soil_Type.Clay Then
-                        SLC.AverageSL.c = AverageSLclayC(SL1, SL2)
+                        SLC.AverageSL.Cohesion = AverageSLclayC(SL1, SL2)
                         SLC.AverageSL.SoilType = SL2.AverageSL.SoilType
-                        SLC.AverageSL.FR = AverageSLclayPHI(SL1, SL2)
+                        SLC.AverageSL.FrictionAngle = AverageSLclayPHI(SL1, SL2)
                     End If
                     If SL2.AverageSL.SoilType = Soil_Type.Clay Then
-                        SLC.AverageSL.c = AverageSLclayC(SL2, SL1)
+                        SLC.AverageSL.Cohesion = AverageSLclayC(SL2, SL1)
                         SLC.AverageSL.SoilType = SL1.AverageSL.SoilType
-                        SLC.AverageSL.FR = AverageSLclayPHI(SL2, SL1)
+                        SLC.AverageSL.FrictionAngle = AverageSLclayPHI(SL2, SL1)
                     End If
                 End If
             End If
@@ -689,7 +689,7 @@ Module MOD_CPTprofiler
         ''' c 0 over 3 gives 20 / 4 = 5. With both thicknesses zero the result is NaN.
         ''' </summary>
         Public Function AverageSLclayC(ByRef SLclay As CPTprofiler, ByRef SLnonclay As CPTprofiler) As Double
-            Return (0.5 * SLclay.AverageSL.Su * Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + SLnonclay.AverageSL.c * Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth)) / (Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth))
+            Return (0.5 * SLclay.AverageSL.UndrainedShearStrength * Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + SLnonclay.AverageSL.Cohesion * Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth)) / (Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth))
         End Function
 
         ''' <summary>
@@ -697,7 +697,7 @@ Module MOD_CPTprofiler
         ''' = 25.25.
         ''' </summary>
         Public Function AverageSLclayPHI(ByRef SLclay As CPTprofiler, ByRef SLnonclay As CPTprofiler) As Double
-            Return (0.25 * SLclay.AverageSL.FR * Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + SLnonclay.AverageSL.FR * Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth)) / (Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth))
+            Return (0.25 * SLclay.AverageSL.FrictionAngle * Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + SLnonclay.AverageSL.FrictionAngle * Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth)) / (Math.Abs(SLclay.EndDepth - SLclay.StartDepth) + Math.Abs(SLnonclay.EndDepth - SLnonclay.StartDepth))
         End Function
 
 
@@ -726,7 +726,7 @@ Module MOD_CPTprofiler
             nThick = Math.Max(nThick, 2)
             ''
             If nThick > 0 Then
-                Dim SuAve As Double = AverageSL.Su
+                Dim SuAve As Double = AverageSL.UndrainedShearStrength
                 Dim nMax As Integer = CP.Count - 1
                 ' set up list with average thickness Su 
                 Dim mySUave As New List(Of Double)
@@ -738,8 +738,8 @@ Module MOD_CPTprofiler
                 If MyI.UnitSystem > 1 Then SuMax = gwater * 1.5
 
                 For i As Integer = 0 To nMax
-                    If CP(i).SL.Su > 0 Then
-                        mySUs.Add(CP(i).SL.Su)
+                    If CP(i).SL.UndrainedShearStrength > 0 Then
+                        mySUs.Add(CP(i).SL.UndrainedShearStrength)
                     Else
                         mySUs.Add(SuMax)
                     End If
@@ -858,8 +858,8 @@ set_end:
         End Sub
 #End Region
 
-        Public Function SetAverageSoilProperties(ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional DoRound As Boolean = True) As Soil
-            Dim SL As New Soil
+        Public Function SetAverageSoilProperties(ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional DoRound As Boolean = True) As EarthPressure.SoilLayer2
+            Dim SL As New EarthPressure.SoilLayer2
 
             ' Integer division rounds to even: 4 samples pick index 2 and 6 samples pick index 2.
             ' An empty CP throws. The middle sample supplies SoilType and every field not averaged
@@ -868,41 +868,41 @@ set_end:
             ' same number as to middle of the profile
             nMax = nMax / 2
             CP(nMax).SL.CopyTo(SL, False)
-            SL.FR = ReturnAveragePHI()
+            SL.FrictionAngle = ReturnAveragePHI()
             SL.FRpeak = ReturnAveragePHIpeak()
-            SL.FRcv = ReturnAveragePHIcv()
-            SL.FRcv = Math.Atan(Math.Tan(SL.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
-            SL.E = ReturnAverageE()
-            SL.Su = ReturnAverageSu()
-            SL.c = ReturnAverageC()
+            SL.ConstantVolumeFrictionAngle = ReturnAveragePHIcv()
+            SL.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(SL.FRpeak * Math.PI / 180) / 1.5) * 180 / Math.PI
+            SL.ElasticModulus = ReturnAverageE()
+            SL.UndrainedShearStrength = ReturnAverageSu()
+            SL.Cohesion = ReturnAverageC()
             SL.OCR = ReturnAverageOCR()
-            SL.KoNC = ReturnAverageKoNC()
-            SL.gt = ReturnAverageGT()
-            SL.gd = ReturnAverageGD()
-            SL.v = ReturnAverageV()
+            SL.KoNormallyConsolidated = ReturnAverageKoNC()
+            SL.UnitWeightTotal = ReturnAverageGT()
+            SL.UnitWeightDry = ReturnAverageGD()
+            SL.PoissonRatio = ReturnAverageV()
             ' For non-clay soils FRcv equals the averaged FR.
             If SL.SoilType <> Soil_Type.Clay Then
                 ' gravel , sand or silt -- set Fcv equal to peak
-                SL.FRcv = SL.FR
+                SL.ConstantVolumeFrictionAngle = SL.FrictionAngle
                 SL.FRpeak = SL.FRpeak
             End If
             If DoRound Then
-                SL.FR = Math.Round(SL.FR, 1)
-                SL.FRcv = Math.Round(SL.FRcv, 1)
+                SL.FrictionAngle = Math.Round(SL.FrictionAngle, 1)
+                SL.ConstantVolumeFrictionAngle = Math.Round(SL.ConstantVolumeFrictionAngle, 1)
                 SL.FRpeak = Math.Round(SL.FRpeak, 1)
-                SL.gd = Math.Round(SL.gd, 1)
-                SL.gt = Math.Round(SL.gt, 1)
-                SL.Su = Math.Round(SL.Su, MyI.RoundF)
-                SL.c = Math.Round(SL.c, MyI.RoundF)
-                SL.E = Math.Round(SL.E, 0)
+                SL.UnitWeightDry = Math.Round(SL.UnitWeightDry, 1)
+                SL.UnitWeightTotal = Math.Round(SL.UnitWeightTotal, 1)
+                SL.UndrainedShearStrength = Math.Round(SL.UndrainedShearStrength, MyI.RoundF)
+                SL.Cohesion = Math.Round(SL.Cohesion, MyI.RoundF)
+                SL.ElasticModulus = Math.Round(SL.ElasticModulus, 0)
                 SL.OCR = Math.Round(SL.OCR, 2)
             End If
             '
-            SL.KaCV = MODsoils.Rankine_Ka(SL.FRcv, False)
+            SL.ActiveCoefficientCv = MODsoils.Rankine_Ka(SL.ConstantVolumeFrictionAngle, False)
             ' Ka and Kp use the rounded angles so they match the stored values.
-            SL.KaP = MODsoils.Rankine_Ka(SL.FRpeak, False)
-            SL.KpCV = MODsoils.Rankine_Kp(SL.FRcv, False)
-            SL.KpP = MODsoils.Rankine_Kp(SL.FRpeak, False)
+            SL.RankineActiveCoefficient = MODsoils.Rankine_Ka(SL.FRpeak, False)
+            SL.PassiveCoefficientCv = MODsoils.Rankine_Kp(SL.ConstantVolumeFrictionAngle, False)
+            SL.RankinePassiveCoefficient = MODsoils.Rankine_Kp(SL.FRpeak, False)
             ' standard deviation of the GOOD properties
             ' setting standard deviation
             SL.VAR_C = CBool(ReturnStandardDevC())
@@ -925,27 +925,27 @@ set_end:
                 Case Soil_Type.Sand
                     SType = "Sand"
                     Sname = "S"
-                    SL.PYmodel = Soil.PY_Model.PY_API_SAND
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_API_SAND
                 Case Soil_Type.Silt
                     SType = "Silt"
                     Sname = "ML"
-                    SL.PYmodel = Soil.PY_Model.PY_Welch_EPRI
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_Welch_EPRI
                 Case Soil_Type.IGM
                     SType = "IGM"
                     Sname = "IGM"
-                    SL.PYmodel = Soil.PY_Model.PY_API_SAND
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_API_SAND
                 Case Soil_Type.Gravel
                     SType = "Gravel"
                     Sname = "GR"
-                    SL.PYmodel = Soil.PY_Model.PY_API_SAND
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_API_SAND
                 Case Soil_Type.Rock
                     SType = "Rock"
                     Sname = "R"
-                    SL.PYmodel = Soil.PY_Model.PY_Liq_Lime
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_Liq_Lime
                 Case Soil_Type.Clay
                     SType = "Clay"
                     Sname = "CL"
-                    SL.PYmodel = Soil.PY_Model.PY_API_SOFT_CLAY
+                    SL.PYmodel = EarthPressure.SoilLayer2.PY_Model.PY_API_SOFT_CLAY
                     SL.e50 = 0.02
             End Select
             SL.Name = Sname
@@ -954,23 +954,23 @@ set_end:
             Return SL
         End Function
 
-        Public Function SetWithNormalStatRange(ByRef MySL As Soil, ByRef RANGE_PERCENT As Double) As Soil
-            Dim SL As Soil = MySL.Clone(False)
+        Public Function SetWithNormalStatRange(ByRef MySL As EarthPressure.SoilLayer2, ByRef RANGE_PERCENT As Double) As EarthPressure.SoilLayer2
+            Dim SL As EarthPressure.SoilLayer2 = MySL.Clone(False)
             '
             Dim FilterP As Double = RANGE_PERCENT / 100
 
             ' RANGE_PERCENT 20 becomes 0.2.
-            SL.FR = xAtCumulativeDensityFunction(MySL.FR, MySL.VAR_FR, FilterP)
-            SL.FR = Math.Max(SL.FR, 0)
-            SL.c = xAtCumulativeDensityFunction(SL.c, MySL.VAR_C, FilterP)
-            SL.c = Math.Max(SL.c, 0)
+            SL.FrictionAngle = xAtCumulativeDensityFunction(MySL.FrictionAngle, MySL.VAR_FR, FilterP)
+            SL.FrictionAngle = Math.Max(SL.FrictionAngle, 0)
+            SL.Cohesion = xAtCumulativeDensityFunction(SL.Cohesion, MySL.VAR_C, FilterP)
+            SL.Cohesion = Math.Max(SL.Cohesion, 0)
             If SL.SoilType = Soil_Type.Clay Then
-                SL.Su = xAtCumulativeDensityFunction(SL.Su, MySL.VAR_Su, FilterP)
-                SL.Su = Math.Max(SL.Su, SL.Su / 3)
+                SL.UndrainedShearStrength = xAtCumulativeDensityFunction(SL.UndrainedShearStrength, MySL.VAR_Su, FilterP)
+                SL.UndrainedShearStrength = Math.Max(SL.UndrainedShearStrength, SL.UndrainedShearStrength / 3)
             End If
             ' using cu /3 for upper values for err on the side of safety
-            SL.E = xAtCumulativeDensityFunction(SL.E, MySL.VAR_E, FilterP)
-            SL.E = Math.Max(SL.E, 0)
+            SL.ElasticModulus = xAtCumulativeDensityFunction(SL.ElasticModulus, MySL.VAR_E, FilterP)
+            SL.ElasticModulus = Math.Max(SL.ElasticModulus, 0)
 
             Return SL
         End Function
@@ -983,7 +983,7 @@ set_end:
         Public Function ReturnAveragePHI() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.FR)
+                my1.Add(CP(i).SL.FrictionAngle)
             Next
             Return List_FindAverage(my1)
         End Function
@@ -991,7 +991,7 @@ set_end:
         Public Function ReturnStandardDevPHI() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.FR)
+                my1.Add(CP(i).SL.FrictionAngle)
             Next
             Return GetStandardDeviation(my1)
         End Function
@@ -1000,7 +1000,7 @@ set_end:
         Public Function ReturnAveragePHIcv() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.FRcv)
+                my1.Add(CP(i).SL.ConstantVolumeFrictionAngle)
             Next
             Return List_FindAverage(my1)
         End Function
@@ -1016,21 +1016,21 @@ set_end:
         Public Function ReturnAverageGT() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.gt)
+                my1.Add(CP(i).SL.UnitWeightTotal)
             Next
             Return List_FindAverage(my1)
         End Function
         Public Function ReturnAverageGD() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.gd)
+                my1.Add(CP(i).SL.UnitWeightDry)
             Next
             Return List_FindAverage(my1)
         End Function
         Public Function ReturnAverageE() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.E)
+                my1.Add(CP(i).SL.ElasticModulus)
             Next
             Return List_FindAverage(my1)
         End Function
@@ -1044,28 +1044,28 @@ set_end:
         Public Function ReturnAverageKoNC() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.KoNC)
+                my1.Add(CP(i).SL.KoNormallyConsolidated)
             Next
             Return List_FindAverage(my1)
         End Function
         Public Function ReturnAverageSu() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.Su)
+                my1.Add(CP(i).SL.UndrainedShearStrength)
             Next
             Return List_FindAverage(my1)
         End Function
         Public Function ReturnAverageC() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.c)
+                my1.Add(CP(i).SL.Cohesion)
             Next
             Return List_FindAverage(my1)
         End Function
         Public Function ReturnAverageV() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.v)
+                my1.Add(CP(i).SL.PoissonRatio)
             Next
             Return List_FindAverage(my1)
         End Function
@@ -1075,21 +1075,21 @@ set_end:
         Public Function ReturnStandardDevC() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.c)
+                my1.Add(CP(i).SL.Cohesion)
             Next
             Return GetStandardDeviation(my1)
         End Function
         Public Function ReturnStandardDevSu() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.Su)
+                my1.Add(CP(i).SL.UndrainedShearStrength)
             Next
             Return GetStandardDeviation(my1)
         End Function
         Public Function ReturnStandardDevE() As Double
             Dim my1 As New List(Of Double)
             For i As Integer = 0 To CP.Count - 1
-                my1.Add(CP(i).SL.E)
+                my1.Add(CP(i).SL.ElasticModulus)
             Next
             Return GetStandardDeviation(my1)
         End Function
@@ -1113,7 +1113,7 @@ set_end:
         End Sub
     End Class
     Public Class CPTsoilProf
-        Public SL As New Soil
+        Public SL As New EarthPressure.SoilLayer2
         Public StartDepth As Double
         Public EndDepth As Double
         Public SBTNtype As Integer ' index of the SBT

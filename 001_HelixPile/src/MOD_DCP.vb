@@ -263,7 +263,7 @@ Module MOD_DCP
                                                ByRef DS1 As MOD_DesignSection.DesignSection,
                                                ByRef ST As MOD_StageClass.Stage,
                                                ByRef MyB As BoringHelpers.Boring,
-                                               ByRef MySoils As List(Of Soil),
+                                               ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
@@ -286,7 +286,7 @@ Module MOD_DCP
             ' Depth into the profile is measured from the boring's top elevation MyB.EL(1). The
             ' soil lookups below use elevation EL - i*dDEP, so both step downward together.
             Dim DeltaZfirst As Double = MyB.EL(1) - EL
-            Dim MySL As New Soil
+            Dim MySL As New EarthPressure.SoilLayer2
             Dim MyU As Integer
             Dim E, G, LA As Double
             Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
@@ -304,7 +304,7 @@ Module MOD_DCP
                 DEP(i) = DeltaZfirst + i * dDEP
                 N10(i) = GetN10atDepth(DEP(i))
                 MySL = ModMain.SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
-                rEURcum += MySL.rEur
+                rEURcum += MySL.EurRatio
                 If OptConsiderSressChanges = True And i > 0 Then
                     MYW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
@@ -322,7 +322,7 @@ Module MOD_DCP
 
                 ' Shear modulus from E and Poisson's ratio. Example: E 30000, v 0.3 gives G
                 ' 30000/2.6 ≈ 11538.
-                G = E / (2 * (1 + MySL.v))
+                G = E / (2 * (1 + MySL.PoissonRatio))
                 EcumV += E : GmodCum += G
                 LamN10(i) = SPA.Lamda_Ave(MySL.SoilType)
                 ' Unit bearing per sample = soil-type factor × N10 × SPA.Lamda.
@@ -364,7 +364,7 @@ Module MOD_DCP
                                                ByRef DS1 As MOD_DesignSection.DesignSection,
                                                ByRef ST As MOD_StageClass.Stage,
                                                ByRef MyB As BoringHelpers.Boring,
-                                               ByRef MySoils As List(Of Soil),
+                                               ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
@@ -385,7 +385,7 @@ Module MOD_DCP
             Dim NSPT(ND) As Double
             Dim dDEP As Double = Dplus / Steps
             Dim DeltaZfirst As Double = MyB.EL(1) - EL
-            Dim MySL As New Soil
+            Dim MySL As New EarthPressure.SoilLayer2
             Dim MyU As Integer
             Dim E, G, LA, ELLL As Double
             Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
@@ -411,7 +411,7 @@ Module MOD_DCP
                 MySL = ModMain.SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, True, False)
                 NSPT(i) = NSPT_FromDCP(MySL.SoilType, N10(i))
                 ' Sums rEur, not E, into EcumV; it becomes rEURave below.
-                EcumV += MySL.rEur
+                EcumV += MySL.EurRatio
                 If OptConsiderSressChanges = True And i > 0 Then
                     MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MyW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
@@ -427,7 +427,7 @@ Module MOD_DCP
                     E = SetElasticityAtElevation(ELLL, MySL, MySVE, tempUserCode)
                 End If
 
-                G = E / (2 * (1 + MySL.v))
+                G = E / (2 * (1 + MySL.PoissonRatio))
 
 
                 Ecum += E
@@ -601,7 +601,7 @@ L0:
         End Sub
 
         Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double,
-                                  ByRef MySL As Soil,
+                                  ByRef MySL As EarthPressure.SoilLayer2,
                                   ByRef MySVE As Double,
                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                   ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean,
@@ -614,7 +614,7 @@ L0:
 
             ' The soil's own FR is returned when DP is empty, for soil types 1 and 5, when MySVE ≤
             ' 0, or when no method Case matches.
-            SetFrictionAtElevation = MySL.FR
+            SetFrictionAtElevation = MySL.FrictionAngle
             Dim N101 As Double
             If DP.Count = 0 Then Exit Function
             N101 = GetN10atDepth(MyDepth1)
@@ -635,7 +635,7 @@ L0:
             ' For a type 4 soil with no cohesion, any positive method is switched to 7. No Case
             ' below handles 7, so FR is kept.
             If AnalysisMethodTYP = 7 Then 'IF Construction PROJECT
-                If MySL.SoilType = 4 And MySL.c = 0.0# Then
+                If MySL.SoilType = 4 And MySL.Cohesion = 0.0# Then
                     If MyEQ_TYPE > 0 Then
                         MyEQ_TYPE = 7
                     End If
@@ -728,7 +728,7 @@ L0:
             End If
         End Function
         Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double,
-                                          ByRef MySL As Soil, ByRef MySVE As Double,
+                                          ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double,
                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N10 As Double) As Double
             ' Returns 0 unless the soil is type 1 with a positive N10.
             Dim N101 As Double
@@ -756,11 +756,11 @@ L0:
         End Function
 
         Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double,
-                                          ByRef MySL As Soil, ByRef MySVE As Double,
+                                          ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double,
                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
 
             ' Soil types 5 and any unlisted type keep the soil's own E.
-            SetElasticityAtElevation = MySL.E
+            SetElasticityAtElevation = MySL.ElasticModulus
             Dim N101 As Double
             N101 = GetN10atDepth(MyDepth1)
             ' The profile count goes to the estimators as read.
@@ -839,19 +839,19 @@ L0:
         ''' Changes MySL in place. Granular types get kReese from FR, clay gets e50 from Su, and
         ''' type 5 is left unchanged.
         ''' </summary>
-        Public Sub SetLateralAnalysisParametersAtElevation(ByRef MySL As Soil, ByRef MyU As Integer)
+        Public Sub SetLateralAnalysisParametersAtElevation(ByRef MySL As EarthPressure.SoilLayer2, ByRef MyU As Integer)
 
             Select Case MySL.SoilType
                 Case 0 'gravel
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0.0#, MyU)
                 Case 3 'sand gravel
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0.0#, MyU)
                 Case 2 'silty sand
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0.0#, MyU)
                 Case 4 'sand
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0.0#, MyU)
                 Case 1 'clay
-                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.Su, MyU)
+                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.UndrainedShearStrength, MyU)
                 Case 5
             End Select
 
@@ -875,7 +875,7 @@ L0:
         End Sub
 
         Public Function SetOCRatElevation(ByRef MyDepth1 As Double,
-                   ByRef MySL As Soil,
+                   ByRef MySL As EarthPressure.SoilLayer2,
                    ByVal MySVEinitial As Double,
                    ByRef N60 As Double, ByRef MySVEcurrent As Double) As Double
             Dim N101 As Double
@@ -890,7 +890,7 @@ L0:
             ' Keeps the stress before the floor is applied, for the ratio below.
             MyEL = MySVEinitial
             ' The stress used is never less than unit weight × ConvG × that minimum depth.
-            MySVEinitial = Math.Max(MySVEinitial, (MySL.gd * MOD_3D_Project.GeneralInfo.ConvG) * MydNdz100)
+            MySVEinitial = Math.Max(MySVEinitial, (MySL.UnitWeightDry * MOD_3D_Project.GeneralInfo.ConvG) * MydNdz100)
             SetOCRatElevation = MODsoils.Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)
 
             ' The N60 output is replaced by the corrected N1,60 only after OCR has been estimated.

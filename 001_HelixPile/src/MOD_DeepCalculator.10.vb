@@ -14,11 +14,11 @@ Partial Module MOD_DeepCalculator
 
 
         Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData,
-                                                            ByRef MySoils As List(Of MODsoils.Soil),
+                                                            ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
                                                             ByRef DS As MOD_DesignSection.DesignSection,
                                                             ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance,
-                                                            ByRef Soils As List(Of MODsoils.Soil),
+                                                            ByRef Soils As List(Of EarthPressure.SoilLayer2),
                                                             ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim jj As Integer
             ' MyLayers is read from index 1.
@@ -62,7 +62,7 @@ Partial Module MOD_DeepCalculator
                             ' Dividing by ConvC multiplies by DS.ProjectInfo.ConvC, because ConvC
                             ' holds its reciprocal. With ProjectInfo.ConvC = 0.001, c = 25 becomes
                             ' 0.025.
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                             ' Code factors apply only to soils flagged UseInVariation. The stage's
                             ' single code is used when SoilCode_Use is on and UseMultipleCodes is
                             ' off. The ElseIf takes case 0 of UserSoilCode1 whenever
@@ -74,18 +74,18 @@ Partial Module MOD_DeepCalculator
                                 ' The factored friction angle is in radians, and F_Fr divides the
                                 ' tangent, not the angle. Example: 30° with F_Fr = 1.25 gives
                                 ' atan(0.5774 / 1.25) = atan(0.4619) ≈ 24.8°, or about 0.433 rad.
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                             ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                                 F_Su = UserSoilCode1.Cases(0).F_Su
                                 F_C = UserSoilCode1.Cases(0).F_C
                                 F_Fr = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                             Else
                                 ' Without a code, FR is only converted from degrees to radians,
                                 ' for example 30° to 0.5236.
-                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                             End If
                             ' InitialUndrained can be true only for SoilType 1. Every other type
                             ' is marked drained, whatever its IsUndrained flag says.
@@ -116,18 +116,18 @@ Partial Module MOD_DeepCalculator
 
                                     Case 1
                                         Fr = 0
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                     Case 2
                                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
 
-                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                             Fr = 0
                                         Else
                                         End If
                                     Case 3
                                         ' The undrained angle FRu is reduced with F_Su, not F_Fr.
                                         Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
 
                                 End Select
 
@@ -148,8 +148,8 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(jj).Fr(i) = Fr
                             MyW.SpLJ(jj).c(i) = c
 
-                            MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                            MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                            MyW.SpLI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.SpLI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                             ' e50 is stored divided by 100, so an input of 2 becomes 0.02.
                             MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
                             ' k = kReese × ProjectInfo.ConvC × ProjectInfo.ConvLD². With 0.001 and
@@ -169,14 +169,14 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpLJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
-                            MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                            MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
-                            MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                            MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                         Next
                     Catch ex As Exception
@@ -202,22 +202,22 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLJ(jj).InitialUndrained(MyN) = False
@@ -234,18 +234,18 @@ Partial Module MOD_DeepCalculator
 
                                 Case 1
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (F_Su * ConvC)
 
                                 Case 2
                                     If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
 
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (F_Su * ConvC)
                                         Fr = 0
                                     Else
                                     End If
                                 Case 3
                                     Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (F_Su * ConvC)
 
                             End Select
                         Else
@@ -256,19 +256,19 @@ Partial Module MOD_DeepCalculator
 
 
                         MyW.SpLJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpLJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                        MyW.SpLJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLJ(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
                         MyW.SpLJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpLJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpLJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                        MyW.SpLJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                        MyW.SpLJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
-                        MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                        MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
                     Next
                     LayerIndx = 1
                     For jj = 0 To MyW.Nd
@@ -286,22 +286,22 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpLI(jj).InitialUndrained(MyN) = False
@@ -320,17 +320,17 @@ Partial Module MOD_DeepCalculator
                                 Case 1
 
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                 Case 2
                                     If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
                                     Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -341,8 +341,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLI(jj).c(i) = c
 
                         MyW.SpLI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpLI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                        MyW.SpLI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
                         MyW.SpLI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
@@ -350,10 +350,10 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                        MyW.SpLI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
-                        MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                        MyW.SpLI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                        MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -373,21 +373,21 @@ Partial Module MOD_DeepCalculator
                             F_C = 1
                             F_Su = 1
                             F_Fr = 1
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                             If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                                 F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                                 F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                             ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                                 F_Su = UserSoilCode1.Cases(0).F_Su
                                 F_C = UserSoilCode1.Cases(0).F_C
                                 F_Fr = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                                Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                             Else
-                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                                Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                             End If
                             If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.SpRI(jj).InitialUndrained(MyN) = False
@@ -408,16 +408,16 @@ Partial Module MOD_DeepCalculator
 
                                     Case 1
                                         Fr = 0
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                     Case 2
                                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
-                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                             Fr = 0
                                         Else
                                         End If
                                     Case 3
                                         Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
 
                                 End Select
                             Else
@@ -434,8 +434,8 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(jj).c(i) = c
 
 
-                            MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                            MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                            MyW.SpRI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.SpRI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                             MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
                             MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                             MyW.SpRI(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
@@ -450,14 +450,14 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                             MyW.SpRJ(jj).Ko(MyN) = MyW.SpLI(jj).Ko(MyN)
 
-                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
-                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).v
+                            MyW.nPoissonI(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(jj) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
-                            MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
+                            MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                            MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
-                            MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                            MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
+                            MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                         Next
                     Catch ex As Exception
@@ -487,21 +487,21 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRJ(jj).InitialUndrained(MyN) = False
@@ -519,17 +519,17 @@ Partial Module MOD_DeepCalculator
 
                                 Case 1
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (F_Su * ConvC)
                                 Case 2
                                     If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (F_Su * ConvC)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (F_Su * ConvC)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
                                     Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -539,15 +539,15 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(jj).c(i) = c
 
                         MyW.SpRJ(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpRJ(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                        MyW.SpRJ(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpRJ(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpRJ(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpRJ(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
                         MyW.SpRJ(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
                         MyW.SpRJ(jj).OCR(0) = MyB.Layers(LayerIndx).OCR
                         MyW.SpRJ(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
-                        MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
-                        MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                        MyW.SpRJ(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRJ(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
                     Next
                     LayerIndx = 1
                     For jj = 0 To MyW.Nd
@@ -567,22 +567,22 @@ Partial Module MOD_DeepCalculator
                         F_C = 1
                         F_Su = 1
                         F_Fr = 1
-                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And (MyST.UseMultipleCodes = False) Then
                             F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UseInVariation And MyST.UseMultipleCodes Then
 
                             F_Su = UserSoilCode1.Cases(0).F_Su
                             F_C = UserSoilCode1.Cases(0).F_C
                             F_Fr = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180) / F_Fr)
+                            Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180) / F_Fr)
 
                         Else
-                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FR * Math.PI / 180
-                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).c / ConvC
+                            Fr = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).SoilType <> 1 Then
                             MyW.SpRI(jj).InitialUndrained(MyN) = False
@@ -602,17 +602,17 @@ Partial Module MOD_DeepCalculator
                                 Case 1
 
                                     Fr = 0
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                 Case 2
                                     If MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).IsUndrained Then
-                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                        c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
                                         Fr = 0
                                     Else
 
                                     End If
                                 Case 3
                                     Fr = Math.Atan(Tan(Soils(MyB.Layers(LayerIndx).SoilTypeIndex).FRu * Math.PI / 180) / F_Su)
-                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Su / (ConvC * F_Su)
+                                    c = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UndrainedShearStrength / (ConvC * F_Su)
 
                             End Select
                         Else
@@ -622,8 +622,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(jj).c(i) = c
 
                         MyW.SpRI(jj).SoilIndex(MyN) = MyB.Layers(LayerIndx).SoilTypeIndex
-                        MyW.SpRI(jj).gT(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gt / ConvC
-                        MyW.SpRI(jj).gD(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).gd / ConvC
+                        MyW.SpRI(jj).UnitWeightTotal(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpRI(jj).UnitWeightDry(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpRI(jj).e50(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).e50 / (100)
 
                         MyW.SpRI(jj).k(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).kReese / ConvC * ConvLD
@@ -631,8 +631,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(jj).Ko(MyN) = MyB.Layers(LayerIndx).Ko
 
 
-                        MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).f
-                        MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).Kx
+                        MyW.SpRI(jj).fDM7 = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRI(jj).Kx(MyN) = MySoils(MyB.Layers(LayerIndx).SoilTypeIndex).ShearStiffnessX
 
                     Next
 

@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' curve. Returns Nothing when elevations, base width or a usable pressure range are
         ''' lacking.
         ''' </summary>
-        Public Shared Function GenerateSoilSlabSpringForWallresult(ByRef MyN As Integer, ByRef w As WallResults, ByRef TYPE As Integer, ByRef SL As List(Of Soil), ByRef nST As Integer) As slabSpring
+        Public Shared Function GenerateSoilSlabSpringForWallresult(ByRef MyN As Integer, ByRef w As WallResults, ByRef TYPE As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer) As slabSpring
             Dim t As New slabSpring
             If w Is Nothing Then Return Nothing
             If w.RES Is Nothing Then Return Nothing
@@ -283,7 +283,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As MOD_DesignSection.DesignSection,
                                          ByRef F As MOD_Footings.Footing,
                                          ByRef P3 As Project3D_Deep,
-                                         ByRef MySL As List(Of Soil),
+                                         ByRef MySL As List(Of EarthPressure.SoilLayer2),
                                          ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
             Dim LcBoring As New BoringHelpers.Boring(False)
@@ -339,8 +339,8 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
-            Dim MyTempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            Dim MyTempSoils As New List(Of EarthPressure.SoilLayer2)
+            For Each s As EarthPressure.SoilLayer2 In P3.Soils
                 MyTempSoils.Add(s.Clone(False))
             Next
             For Each w In F.SideWalls
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -372,8 +372,8 @@ Partial Module MOD_DeepCalculator
             Next
             Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
-            Dim tempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            Dim tempSoils As New List(Of EarthPressure.SoilLayer2)
+            For Each s As EarthPressure.SoilLayer2 In P3.Soils
                 tempSoils.Add(s.Clone(False))
             Next
 
@@ -404,8 +404,8 @@ Partial Module MOD_DeepCalculator
             Dim EarthQuakeActive As Boolean = False
             Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
-            Dim tempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            Dim tempSoils As New List(Of EarthPressure.SoilLayer2)
+            For Each s As EarthPressure.SoilLayer2 In P3.Soils
                 tempSoils.Add(s.Clone(False))
             Next
             'Determine Surcharge over sidewall elements

@@ -192,7 +192,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing,
-                                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil),
+                                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                      ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                                                      ByRef UserSoilCase1 As Integer, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                      ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double)
@@ -277,7 +277,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef UseRigidityEquationsB As Boolean,
                                                     ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef OptUseDistributionApproach As Integer,
-                                                    ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil),
+                                                    ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                     ByRef MyScratch As FileUtilities.LogFile,
                                                     ByRef P3 As HelixPile.MOD_3D_Project.Project3D_Deep,
                                                     ByRef L As List(Of MOD_Surcharges.Surcharge))

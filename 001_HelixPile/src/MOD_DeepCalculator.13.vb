@@ -49,7 +49,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                    ByRef OptUseDistributionApproach As Integer,
                                                    ByRef MyB As BoringHelpers.Boring,
-                                                   ByRef MySoils As List(Of Soil),
+                                                   ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                    ByRef MyS As MOD_Surcharges.Surcharge,
                                                    ByRef iSur As Integer,
                                                    ByRef mElasticLoads As Double,

@@ -528,7 +528,7 @@ EndSub:
         Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-                                                                             ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of Soil), ByRef MyB As BoringHelpers.Boring,
+                                                                             ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyB As BoringHelpers.Boring,
                                                                              ByRef OptDistApproach As Integer, ByRef P3 As Project3D_Deep)
 
 

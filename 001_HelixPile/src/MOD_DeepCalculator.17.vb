@@ -578,7 +578,7 @@ Partial Module MOD_DeepCalculator
             ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
-            ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
+            ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptDistApproach As Integer,
             ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
 
             ' Strip width 0.5 by default, 0.2 in the other unit systems

@@ -25,12 +25,12 @@ Partial Module MOD_DeepCalculator
                 If tempMYSIDE <= 0 Then
                     ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(1), DS)
                     If S1.z(1, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(1), S1.z(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(1), S1.z(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
                     End If
                 Else
                     ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(0), DS)
                     If S1.z(0, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(0), S1.z(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(0), S1.z(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle / 2.0#
                     End If
                 End If
             End If
@@ -312,7 +312,7 @@ Partial Module MOD_DeepCalculator
 
             Dim M1, M2 As Double
             If OptConsiderSoilPHI <> 0.0# Then
-                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR
+                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FrictionAngle
             End If
             M1 = -System.Math.Tan(THETAdeg)
             ' The pressure band lies between two rays from the load: the upper at THETAdeg, the

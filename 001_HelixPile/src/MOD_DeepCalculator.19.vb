@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' vertical stress at each wall node, and adds the matching lateral load to the springs.
         ''' </summary>
         Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
-                                   ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+                                   ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
 
             If LF = 0 Then Exit Sub
@@ -29,7 +29,7 @@ Partial Module MOD_DeepCalculator
             Dim SVRI(MyL) As Double
             Dim y As Integer, iST As Integer, N As Integer
             Dim L1 As Double, R1 As Double, L2 As Double, R2 As Double, hL As Double
-            Dim sL As Soil, sR As Soil
+            Dim sL As EarthPressure.SoilLayer2, sR As EarthPressure.SoilLayer2
             Dim isRect As Boolean
             Dim d As New GraphDrawing2.DataPoint
 
@@ -51,14 +51,14 @@ Partial Module MOD_DeepCalculator
             If S1.x(1) <= MyW.RES.x Then     '''rectangle on left side
 
                 R2 = S1.z(1, MyN)
-                h = Math.Tan(Math.PI / 4 + sR.FR / 2)
+                h = Math.Tan(Math.PI / 4 + sR.FrictionAngle / 2)
                 hh = MyW.RES.x
                 y2 = R2 - h * (hh - S1.x(1))
 
                 xR = MyW.RES.x
                 ' The far edge is projected down to the same level y2 with its own soil's angle,
                 ' so the spread strip is level from xl to the wall.
-                xl = S1.x(0) - ((S1.z(0, MyN) - y2) / Math.Tan(Math.PI / 4 + sL.FR / 2))
+                xl = S1.x(0) - ((S1.z(0, MyN) - y2) / Math.Tan(Math.PI / 4 + sL.FrictionAngle / 2))
 
                 y1 = y2
 
@@ -69,12 +69,12 @@ Partial Module MOD_DeepCalculator
             Else     '''triangle due to soil
 
                 R1 = S1.z(0, MyN)
-                h = Math.Tan(Math.PI / 4 + sL.FR / 2)
+                h = Math.Tan(Math.PI / 4 + sL.FrictionAngle / 2)
                 hh = MyW.RES.x
                 y1 = R1 - h * (S1.x(0) - hh)
 
                 xl = MyW.RES.x
-                xR = S1.x(1) + ((S1.z(1, MyN) - y1) / Math.Tan(Math.PI / 4 + sR.FR / 2))
+                xR = S1.x(1) + ((S1.z(1, MyN) - y1) / Math.Tan(Math.PI / 4 + sR.FrictionAngle / 2))
 
                 y2 = y1
 
@@ -175,7 +175,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef LF As Double, ByRef P3 As Project3D_Deep)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S
@@ -215,23 +215,23 @@ Partial Module MOD_DeepCalculator
 
                 ' The soil is sampled 0.01 below the strip level so that it is the soil under the
                 ' load.
-                Dim S1 As Soil = ModMain.SoilAt_XYZ(MyN, xSL, ySL - 0.01, ST, B, MySoils, tempUserCode, True, DS, DS.UseCustomLineMode, False, False, P3) '''the Soil on the Wall End
+                Dim S1 As EarthPressure.SoilLayer2 = ModMain.SoilAt_XYZ(MyN, xSL, ySL - 0.01, ST, B, MySoils, tempUserCode, True, DS, DS.UseCustomLineMode, False, False, P3) '''the Soil on the Wall End
 
                 Dim F1 As New MOD_Footings.Footing(False)
 
-                Dim D1 As Double = F1.CIRIA_METHOD_depthA(DxSR, S1.FR)
+                Dim D1 As Double = F1.CIRIA_METHOD_depthA(DxSR, S1.FrictionAngle)
 
                 ' For a sloping strip the width is cut by the rise times cos(45° + phi/2), with
                 ' 0.1 as the floor. For example, phi = 30° and a rise of 2 gives a cut of 1.
                 If ySR <> ySL Then
                     Dim SUP1 As Double = ySR - ySL
-                    DxSL -= SUP1 * Math.Cos(Math.PI / 4 + S1.FR / 2)
+                    DxSL -= SUP1 * Math.Cos(Math.PI / 4 + S1.FrictionAngle / 2)
                     DxSL = Math.Max(DxSL, 0.1)
                 End If
 
-                Dim DS1 As Double = CDbl(F1.CIRIA_METHOD_depthCD(DxSR, DxSL, S1.FR))
+                Dim DS1 As Double = CDbl(F1.CIRIA_METHOD_depthCD(DxSR, DxSL, S1.FrictionAngle))
 
-                Dim qL As Double = F1.CIRIA_Pn_Footing_Svo(qStripL, DxSR, DxSL, D1, DS1, S1.FR)
+                Dim qL As Double = F1.CIRIA_Pn_Footing_Svo(qStripL, DxSR, DxSL, D1, DS1, S1.FrictionAngle)
 
 
                 ' Only qL carries the load factor; QVl and QVr are passed as given.

@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As FileUtilities.LogFile, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall
@@ -428,10 +428,10 @@ Partial Module MOD_DeepCalculator
                     ' This sums the series resistance of the whole path. Example: a left length of
                     ' 4 with Kz 2 and a right length of 6 with Kz 3 give SUM1 = 2 + 2 = 4; with
                     ' dhw = 2 the flow rate is 0.5.
-                    SUM1 += dhl(i) / MySoils(MyBL.Layers(i).SoilTypeIndex).Kz
+                    SUM1 += dhl(i) / MySoils(MyBL.Layers(i).SoilTypeIndex).ShearStiffnessZ
                 Next
                 For i = 1 To L2
-                    SUM1 += dhr(i) / MySoils(MyBR.Layers(i).SoilTypeIndex).Kz
+                    SUM1 += dhr(i) / MySoils(MyBR.Layers(i).SoilTypeIndex).ShearStiffnessZ
                 Next
 
                 yll = 0.0
@@ -539,7 +539,7 @@ Partial Module MOD_DeepCalculator
                                     ' counts. Example: with yl = 10, nodes at 10 and 9, FlowRate
                                     ' 0.5, Kz 2 and S1 = -1, yll becomes 10 - 0.25 = 9.75, so the
                                     ' pressure head at 9 is 0.75 instead of 1.
-                                    yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.Layers(k).SoilTypeIndex).Kz
+                                    yll += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yl) - MyW.RES.EL(i)) / MySoils(MyBL.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yll - MyW.RES.EL(i)
                                     MyW.WpresL(i, MyN) = (hp * GW.g) / convert
                                 End If
@@ -594,7 +594,7 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) >= yw Then
                             If MyW.RES.EL(i) < Ysr Then
                                 If yr > MyW.RES.EL(i) Then 'regular water
-                                    yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.Layers(k).SoilTypeIndex).Kz
+                                    yrr += S1 * FlowRate * (Math.Min(MyW.RES.EL(i - 1), yr) - MyW.RES.EL(i)) / MySoils(MyBR.Layers(k).SoilTypeIndex).ShearStiffnessZ
                                     hp = yrr - MyW.RES.EL(i)
                                     MyW.WpresR(i, MyN) = (hp * GW.g) / convert
 

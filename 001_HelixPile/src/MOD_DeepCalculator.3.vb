@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep, ByRef SidesToInclude As Integer)
+        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep, ByRef SidesToInclude As Integer)
             If True Then
                 Dim xL As Double = MyW.RES.x
                 Dim xR As Double = MyW.RES.x + MyW.RES.W
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As MOD_StageClass.Stage, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As MOD_StageClass.Stage, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL, iSoilR As Integer
@@ -201,9 +201,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.SvTL.GetUpperBound(0)
                     MyW.SvTL(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -217,9 +217,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -258,9 +258,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.Nd
                     MyW.SvTR(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterR Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
                         MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
@@ -273,9 +273,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterR Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceR Then
                         MyW.SvTR(i, MyN) = MyW.SvTR(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceR) - MyW.RES.EL(i))
@@ -377,7 +377,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL As Integer
@@ -409,9 +409,9 @@ Partial Module MOD_DeepCalculator
                 For i = 1 To MyW.SvTL.GetUpperBound(0)
                     MyW.SvTL(i, MyN) = 0
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))
@@ -423,9 +423,9 @@ Partial Module MOD_DeepCalculator
                     If m + 1 <= MyB.Nlayers AndAlso MyW.RES.EL(i) < MyB.Layers(m + 1).EL Then m += 1
                     m = Math.Min(m, MyB.Nlayers)
                     If MyW.RES.EL(i) <= yWaterL Then
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gt / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightTotal / ConversionFactor
                     Else
-                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).gd / ConversionFactor
+                        WP = MySoils(MyB.Layers(m).SoilTypeIndex).UnitWeightDry / ConversionFactor
                     End If
                     If MyW.RES.EL(i) < ySurfaceL Then
                         MyW.SvTL(i, MyN) = MyW.SvTL(i - 1, MyN) + WP * (Math.Min(MyW.RES.EL(i - 1), ySurfaceL) - MyW.RES.EL(i))

@@ -9,11 +9,11 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
        ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-       ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
+       ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
       ByRef DS As MOD_DesignSection.DesignSection,
       ByRef CheckActivationsB As Boolean,
        ByRef Windex As Integer,
-        ByRef Soils As List(Of Soil),
+        ByRef Soils As List(Of EarthPressure.SoilLayer2),
         ByRef P3 As Project3D_Deep)
 
             'we have now the information about layerlines but not about soilzones
@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean
@@ -191,7 +191,7 @@ Partial Module MOD_DeepCalculator
                             Fc = 1
                             FSu = 1
                             Fkp = 1
-                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                             ' Factors come from the stage soil code when one code is used, or from
                             ' case 0 of UserSoilCode1 when multiple codes are used. Otherwise all
                             ' factors stay 1 and Phi is unfactored. The factored branches read the
@@ -204,15 +204,15 @@ Partial Module MOD_DeepCalculator
                                 ' Phi is in radians and is factored on its tangent. For example,
                                 ' 30° with Fkp = 1.25 gives tan = 0.577 / 1.25 = 0.462, so Phi =
                                 ' 24.8°.
-                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                             ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                                 FSu = UserSoilCode1.Cases(0).F_Su
                                 Fc = UserSoilCode1.Cases(0).F_C
                                 Fkp = UserSoilCode1.Cases(0).F_Fr
-                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                                Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                             Else
-                                Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
-                                CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                                Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                             End If
 
                             If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
@@ -227,17 +227,17 @@ Partial Module MOD_DeepCalculator
                                         CC = CC / Fc
                                     Case 1
                                         Phi = 0
-                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (ConvC * FSu)
                                         UndrainedAnalysisOn = True
                                     Case 2
                                         If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
-                                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
+                                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (ConvC * FSu)
                                             Phi = 0
                                             UndrainedAnalysisOn = True
                                         End If
                                     Case 3
                                         Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
-                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (FSu * ConvC)
                                 End Select
                             Else
                                 CC = CC / Fc
@@ -262,8 +262,8 @@ Partial Module MOD_DeepCalculator
 
                             MyW.SpLJ(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
                             MyW.SpLI(II).Bond(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
-                            MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
+                            MyW.SpLI(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.SpLI(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
                             MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
                             ' For example, with ConvC = 10 and ConvkH = 4, kReese = 50 becomes 50
@@ -292,14 +292,14 @@ Partial Module MOD_DeepCalculator
 
                             ' The Poisson ratio is stored per node, not per stage, so the last
                             ' stage processed sets it.
-                            MyW.nPoissonI(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
-                            MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
+                            MyW.nPoissonI(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
-                            MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
+                            MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                            MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
-                            MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
+                            MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                            MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
                         Next II
 
                     Catch ex As Exception
@@ -333,20 +333,20 @@ Partial Module MOD_DeepCalculator
                         Fc = 1
                         FSu = 1
                         Fkp = 1
-                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.Cases(0).F_Su
                             Fc = UserSoilCode1.Cases(0).F_C
                             Fkp = UserSoilCode1.Cases(0).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                         Else
-                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
-                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpLJ(II).SoilType(MyN) = 1
@@ -355,19 +355,19 @@ Partial Module MOD_DeepCalculator
                                     CC = CC / Fc
                                 Case 1
                                     Phi = 0
-                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (FSu * ConvC)
                                     ' UsingSuProfile marks that Su was used on the J side. It
                                     ' gates the Su profile adjustment further down in this loop.
                                     UsingSuProfile = True
                                 Case 2
                                     If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
-                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (FSu * ConvC)
                                         Phi = 0
                                         UsingSuProfile = True
                                     End If
                                 Case 3
                                     Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
-                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (FSu * ConvC)
 
                                 Case Else
 
@@ -390,16 +390,16 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpLJ(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLJ(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
-                        MyW.SpLJ(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLJ(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLJ(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
                         MyW.SpLJ(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                         MyW.SpLJ(II).OCR(0) = MyB.Layers(i).OCR
                         MyW.SpLJ(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
-                        MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
-                        MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).v
+                        MyW.SpLJ(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                        MyW.SpLJ(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
+                        MyW.nPoissonJ(II) = MySoils(MyB.Layers(i).SoilTypeIndex).PoissonRatio
 
                         If HasSuProfiles Then
                             If UsingSuProfile = True Then
@@ -428,20 +428,20 @@ Partial Module MOD_DeepCalculator
                         Fc = 1
                         FSu = 1
                         Fkp = 1
-                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.Layers(i).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.Cases(0).F_Su
                             Fc = UserSoilCode1.Cases(0).F_C
                             Fkp = UserSoilCode1.Cases(0).F_Fr
-                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180) / Fkp)
+                            Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Fkp)
                         Else
-                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FR * Math.PI / 180
-                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).c / ConvC
+                            Phi = MySoils(MyB.Layers(i).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            CC = MySoils(MyB.Layers(i).SoilTypeIndex).Cohesion / ConvC
                         End If
                         If MySoils(MyB.Layers(i).SoilTypeIndex).SoilType = 1 Then
                             MyW.SpLI(II).SoilType(MyN) = 1
@@ -450,17 +450,17 @@ Partial Module MOD_DeepCalculator
                                     CC = CC / Fc
                                 Case 1
                                     Phi = 0
-                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (ConvC * FSu)
                                     DeactivatedLayerLines = True
                                 Case 2
                                     If MySoils(MyB.Layers(i).SoilTypeIndex).IsUndrained Then
-                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (ConvC * FSu)
+                                        CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (ConvC * FSu)
                                         Phi = 0
                                         DeactivatedLayerLines = True
                                     End If
                                 Case 3
                                     Phi = Math.Atan(Math.Tan(Soils(MyB.Layers(i).SoilTypeIndex).FRu * Math.PI / 180) / FSu)
-                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).Su / (FSu * ConvC)
+                                    CC = MySoils(MyB.Layers(i).SoilTypeIndex).UndrainedShearStrength / (FSu * ConvC)
 
                                 Case Else
 
@@ -483,15 +483,15 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpLI(II).SoilIndex(MyN) = MyB.Layers(i).SoilTypeIndex
 
-                        MyW.SpLI(II).gT(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gt / ConvC
-                        MyW.SpLI(II).gD(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(II).UnitWeightTotal(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLI(II).UnitWeightDry(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLI(II).e50(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).e50 / 100
                         MyW.SpLI(II).k(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).kReese / ConvC * ConvkH
                         MyW.SpLI(II).OCR(0) = MyB.Layers(i).OCR
                         MyW.SpLI(II).Ko(MyN) = MyB.Layers(i).Ko
 
-                        MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).f
-                        MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).Kz
+                        MyW.SpLI(II).fDM7 = MySoils(MyB.Layers(i).SoilTypeIndex).InterfaceFriction
+                        MyW.SpLI(II).Kx(MyN) = MySoils(MyB.Layers(i).SoilTypeIndex).ShearStiffnessZ
 
                         If HasSuProfiles Then
                             If DeactivatedLayerLines = True Then

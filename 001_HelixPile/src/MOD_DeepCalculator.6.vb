@@ -5,7 +5,7 @@ Imports TriaxialDll.Soils_Engineering
 Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+        Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nLayers As Integer
             Dim KayRI As Integer
             Dim nn As Integer
@@ -48,7 +48,7 @@ Partial Module MOD_DeepCalculator
                             n1 = 1.0#
                             n2 = 1.0#
                             Fac3 = 1.0#
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                             ' Stage codes apply only when the stage uses a code, the soil takes
                             ' part in variation, and multiple codes are off. With multiple codes
                             ' on, the user code's first case is used whether or not SoilCode_Use
@@ -60,15 +60,15 @@ Partial Module MOD_DeepCalculator
                                 ' Factored friction angle in radians, atan(tan(FR)/F_Fr). For
                                 ' example, FR = 30 and F_Fr = 1.25 give tan 30 = 0.577, then
                                 ' 0.462, then about 24.8 degrees.
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                             ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                                 n2 = UserSoilCode1.Cases(0).F_Su
                                 n1 = UserSoilCode1.Cases(0).F_C
                                 Fac3 = UserSoilCode1.Cases(0).F_Fr
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                             Else
-                                strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
-                                strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                                strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                             End If
                             ' Only type 1 soils get this spring type and the undrained mode
                             ' choice. Every other type has its cohesion divided by n1 and keeps
@@ -85,14 +85,14 @@ Partial Module MOD_DeepCalculator
                                         ' factor. For example, Su = 50, ConvC = 1 and n2 = 1.4
                                         ' give 35.7. The friction angle is zeroed so only this
                                         ' strength acts.
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                         IsUndrained = True
                                     Case Is = 2
                                         ' Mode 2 makes undrained only those type 1 soils flagged
                                         ' IsUndrained. Other type 1 soils keep the drained angle
                                         ' and cohesion computed above.
                                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
+                                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                             strAngle = 0.0#
                                             IsUndrained = True
                                         End If
@@ -101,7 +101,7 @@ Partial Module MOD_DeepCalculator
                                         ' Su factor n2 rather than F_Fr, alongside the factored
                                         ' Su.
                                         strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                 End Select
                             Else
                                 strLength /= n1
@@ -123,8 +123,8 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(ii).c(MyN) = strLength
                             MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
                             MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                            MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
-                            MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
+                            MyW.SpRI(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                            MyW.SpRI(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
                             MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
                             ' The subgrade modulus takes the strength conversion and the square of
@@ -151,13 +151,13 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(ii).k(MyN) = MyW.SpRI(ii).k(MyN)
                             MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
                             MyW.SpRJ(ii).Ko(MyN) = MyW.SpRI(ii).Ko(MyN)
-                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
-                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
+                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
                             MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
-                            MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
-                            MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
-                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
+                            MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                            MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
                         Next
                     Catch ex As Exception
                         MsgBox(ex.ToString, , lstr(5281))
@@ -191,20 +191,20 @@ Partial Module MOD_DeepCalculator
                         ' yet applied. It is divided out once, further down, according to soil
                         ' type. When no code applies, n1 stays 1 and that division changes
                         ' nothing.
-                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
@@ -214,18 +214,18 @@ Partial Module MOD_DeepCalculator
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                     IsUndrained = True
                                 Case Is = 2
                                     If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
                                     strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
 
                             End Select
                         Else
@@ -240,15 +240,15 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(ii).c(MyN) = strLength
                         MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
                         MyW.SpRJ(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRJ(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
-                        MyW.SpRJ(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
+                        MyW.SpRJ(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.SpRJ(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
                         MyW.SpRJ(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
                         MyW.SpRJ(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                         MyW.SpRJ(ii).OCR(0) = MyB.Layers(KayRI).OCR
                         MyW.SpRJ(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
-                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
-                        MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
+                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                        MyW.nPoissonJ(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
                                 ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
@@ -275,20 +275,20 @@ Partial Module MOD_DeepCalculator
                         n1 = 1.0#
                         n2 = 1.0#
                         Fac3 = 1.0#
-                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FR * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).c / Fac2
+                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
                         End If
 
                         If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
@@ -298,18 +298,18 @@ Partial Module MOD_DeepCalculator
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                     IsUndrained = True
                                 Case Is = 2
                                     If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (Fac2 * n2)
+                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
                                     strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Su / (n2 * Fac2)
+                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
 
                             End Select
                         Else
@@ -325,15 +325,15 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(ii).c(MyN) = strLength
                         MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
                         MyW.SpRI(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.SpRI(ii).gT(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gt / Fac2
-                        MyW.SpRI(ii).gD(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).gd / Fac2
+                        MyW.SpRI(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.SpRI(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
                         MyW.SpRI(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
                         MyW.SpRI(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
                         MyW.SpRI(ii).OCR(0) = MyB.Layers(KayRI).OCR
                         MyW.SpRI(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).f
-                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Kz
-                        MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).v
+                        MyW.SpRI(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
+                        MyW.nPoissonI(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
                                 ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
@@ -390,7 +390,7 @@ Partial Module MOD_DeepCalculator
         ''' soil equations, or CPT_AnalysisMode is 0. The index is clamped and stored back on DS,
         ''' and the whole log list is passed on.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
 
             If MyCPT Is Nothing Then Exit Sub
             If DS.CPTindex < 0 Then Exit Sub
@@ -406,7 +406,7 @@ Partial Module MOD_DeepCalculator
         ''' picks between the shared user code and a per-stage temporary code in a single reused
         ''' object. Each stage also passes its own Stage object.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of BoringHelpers.Boring))
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Borings As List(Of BoringHelpers.Boring))
             Dim Ncodes As Integer
             Dim Nstages As Integer
             Dim MyN1 As Integer

@@ -23,15 +23,15 @@ Partial Module MOD_DeepCalculator
             Dim TempC0 As Double
             Dim TempSUBz As Double
             If SL_EQ.SoilFrictionSPT_Equation > 0 Then
-                Dim tempS0 As New Soil
+                Dim tempS0 As New EarthPressure.SoilLayer2
                 tempS0.SoilType = MySP.SoilType(MyN)
-                tempS0.FR = MySP.Fr(MyN)
+                tempS0.FrictionAngle = MySP.FrictionAngle(MyN)
                 Dim R0 As New FormulaFormatting.FractionBuilder
 
                 MySP.Fr(MyN) = MySPT.SetFrictionAtElevation(Elevation, tempS0, MySVE, tempUserCode, SL_EQ.SoilFrictionSPT_Equation, IsRAD, MyI, R0,
                                                             TempC0, TempSUBz, TempFriction, AnalysisMethodTyp)
 
-                Dim TempCohesion As Double = tempS0.c
+                Dim TempCohesion As Double = tempS0.Cohesion
                 Dim tempVal As Integer
                 ' The cohesion routine takes friction as an Integer. CInt rounds to the nearest
                 ' whole number, so 31.6 becomes 32.
@@ -45,10 +45,10 @@ Partial Module MOD_DeepCalculator
                     ' This check must therefore come after the friction step above, which may have
                     ' set it.
                     If MySP.Fr(MyN) = 0 Then
-                        Dim TempSoil As New Soil
+                        Dim TempSoil As New EarthPressure.SoilLayer2
                         TempSoil.SoilType = MySP.SoilType(MyN)
-                        TempSoil.FR = MySP.Fr(MyN)
-                        TempSoil.c = MySP.c(MyN)
+                        TempSoil.FrictionAngle = MySP.FrictionAngle(MyN)
+                        TempSoil.Cohesion = MySP.Cohesion(MyN)
                         Dim R0 As New FormulaFormatting.FractionBuilder
                         MySP.c(MyN) = MySPT.SetUndrainedStrengthAtElevation(Elevation, TempSoil, MySVE, tempUserCode, R0)
                     End If
@@ -56,24 +56,24 @@ Partial Module MOD_DeepCalculator
             End If
             If SL_EQ.EstimateKoOCR_FromSPT Then
                 If MySP.SoilType(MyN) = 0 Or MySP.SoilType(MyN) = 3 Or MySP.SoilType(MyN) = 2 Then
-                    Dim TempSoil As New Soil
+                    Dim TempSoil As New EarthPressure.SoilLayer2
                     TempSoil.SoilType = MySP.SoilType(MyN)
-                    TempSoil.FR = MySP.Fr(MyN)
-                    TempSoil.c = MySP.c(MyN)
+                    TempSoil.FrictionAngle = MySP.FrictionAngle(MyN)
+                    TempSoil.Cohesion = MySP.Cohesion(MyN)
                     TempSoil.OCR = MySP.OCR(MyN)
                     Dim TempSigV0 As Double
                     Dim R0 As New FormulaFormatting.FractionBuilder
                     ' OCR is written first because the Ko line below reads it back from the
                     ' spring.
                     MySP.OCR(MyN) = MySPT.SetOCRatElevation(Elevation, TempSoil, MySVE, TempSigV0, MySVEcurrent)
-                    MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), TempSoil.FR, True)
+                    MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), TempSoil.FrictionAngle, True)
                 End If
             End If
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
         Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection,
-                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
+                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
                                                        ByRef Borings As List(Of BoringHelpers.Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
             ' stage.
@@ -89,7 +89,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage)
+                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
             ' stage. Only active springs are adjusted.
@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
         End Sub
         Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MyCPT As CptAnalysis.CptSounding, ByRef MyN As Integer,
                                                       ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
-                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage)
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
             ' give 7. The CPT is indexed by this depth, not by elevation.
             Dim Elevation As Double = YgroundInit - MyEL
@@ -120,21 +120,21 @@ Partial Module MOD_DeepCalculator
             ' with SBTn below 1, leave the spring unchanged.
             If Index >= 0 Then
                 If MyCPT.LogPoints(Index).SBTn >= 1 Then
-                    Dim S As New Soil
+                    Dim S As New EarthPressure.SoilLayer2
                     ' This works on a copy of the soil assigned to this spring for this stage.
                     ' Only friction and c are written back to the spring.
                     MySoils(MySP.SoilIndex(MyN)).CopyTo(S, False)
-                    S.FR = MySP.Fr(MyN)
+                    S.FrictionAngle = MySP.FrictionAngle(MyN)
                     ' The spring holds friction in radians. When IsRAD is False, the soil copy
                     ' gets degrees for AdjustSoilAtDepth, and the result is turned back into
                     ' radians below.
-                    If Not IsRAD Then S.FR *= 180 / Math.PI
-                    S.c = MySP.c(MyN) 'factor is accounted for in AdjustSoilAtDepth
-                    S.Su = MySP.c(MyN) 'factor is accounted for in AdjustSoilAtDepth
+                    If Not IsRAD Then S.FrictionAngle *= 180 / Math.PI
+                    S.Cohesion = MySP.Cohesion(MyN) 'factor is accounted for in AdjustSoilAtDepth
+                    S.UndrainedShearStrength = MySP.c(MyN) 'factor is accounted for in AdjustSoilAtDepth
 
                     'adjust soilproperties
                     MyCPT.AdjustSoilAtDepth(S, Elevation, MyI, IsRAD, SL_EQ.EstimateE_FromSPT, SL_EQ.EstimateKoOCR_FromSPT)
-                    MySP.Fr(MyN) = S.FR
+                    MySP.FrictionAngle(MyN) = S.FrictionAngle
                     If Not IsRAD Then MySP.Fr(MyN) *= Math.PI / 180
 
                     ' 26.x.2019 apply friction reduction factor
@@ -150,7 +150,7 @@ Partial Module MOD_DeepCalculator
                         ' CPT adjustment as their cohesion.
                         If MyST.UndrainedAnalysis > 0 Then
                             MySP.Fr(MyN) = 0
-                            MySP.c(MyN) = S.Su
+                            MySP.c(MyN) = S.UndrainedShearStrength
                         End If
                         ' Clay strength is divided by F_Su. For example, Su 60 with F_Su 1.5 gives
                         ' 40.
@@ -163,7 +163,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 #End Region
-        Public Shared Sub SetUp_SoilSpringSoilTypes(ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef nST As Integer)
+        Public Shared Sub SetUp_SoilSpringSoilTypes(ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef nST As Integer)
             ' nST is the last stage index, not the count, because the loop includes it.
             For k As Integer = 0 To nST
                 For i As Integer = 0 To MyW.SpLI.GetUpperBound(0)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
             Next
         End Sub
 
-        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage),
+        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of MOD_StageClass.Stage),
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Without OptUpdateSu, every stage takes its clay strength from the stresses in column
             ' MyNo. With it, each stage uses its own stress column. Stages with UndrainedAnalysis
@@ -230,7 +230,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
                                                     ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim F_Su As Double
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
             End If
             SetUp_SuSVE_ClayStrengths(MyN, MyNo, MyW, MySoils, MyST, F_Su, MyI)
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As MOD_StageClass.Stage,
                                                     ByRef LF_Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim ClaySoilsUsingClaySVE As Integer
@@ -280,7 +280,7 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of Soil),
+        Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                         ByRef MyST As MOD_StageClass.Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Inactive springs keep their strength for this stage.
             If S.IsActive(MyN) = False Then Exit Sub
@@ -298,7 +298,7 @@ Partial Module MOD_DeepCalculator
                         LF_SuN = LF_Su
                     End If
                     Dim SuStart0 As Double = MySoils(S.SoilIndex(MyN)).SuStart / LF_Su 'we don not use Lf_SuN, beacuse is will result in an adjustt cyrve for SuStart in a variation calculation. We want the original curve.
-                    Dim SuFinal0 As Double = MySoils(S.SoilIndex(MyN)).Su / LF_Su
+                    Dim SuFinal0 As Double = MySoils(S.SoilIndex(MyN)).UndrainedShearStrength / LF_Su
 
                     ' Clay strength grows with depth as SuStart times ConvC plus fClaySVEslope
                     ' times the vertical effective stress, divided by LF_SuN. For example, SuStart
@@ -317,7 +317,7 @@ Partial Module MOD_DeepCalculator
 
 
         Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                             ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+                                                             ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
 
@@ -345,8 +345,8 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean,
-                                                            ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
+                                                            ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean,
+                                                            ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
             Dim ns As Integer = MyST.Count - 1
 
@@ -363,7 +363,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                                      ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
+                                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
             Dim T1 As Double
@@ -453,7 +453,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
         Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
-                                                                       ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+                                                                       ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As Project3D_Deep)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
 

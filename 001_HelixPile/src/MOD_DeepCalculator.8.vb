@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
         ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
         ''' every per-stage array on the springs must hold that many entries.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim Myi, Myj As Integer
 
@@ -131,7 +131,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets left-side soil properties for stage MyN from boring MyB. Layers are indexed from 1,
         ''' and nodes run from 0 to MyW.Nd.
         ''' </summary>
-        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
             Dim Myi As Integer
             Dim MyLayers As Integer = MyB.Nlayers
             Dim CLayer As Integer = 1
@@ -158,8 +158,8 @@ Partial Module MOD_DeepCalculator
 
                             MyW.SpLI(Myi).LayerIndex(MyN) = 1
                             MyW.SpLJ(Myi).LayerIndex(MyN) = 1
-                            MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
-                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).c * ConvC
+                            MyW.SpLJ(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
+                            MyW.SpLJ(Myi).Cohesion(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Cohesion * ConvC
 
                             ' Only SoilType 1 can start undrained, and it takes IsUndrained from
                             ' the soil. Every other type is always stored as drained.
@@ -175,8 +175,8 @@ Partial Module MOD_DeepCalculator
 
                             ' Unit weights are divided by ConvC, while cohesion and Su are
                             ' multiplied by it.
-                            MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                            MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                            MyW.SpLI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.SpLI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                             ' Divided by 100, so an entered e50 of 0.5 is stored as 0.005.
                             MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                             ' k = kReese / ConvC * ConvKR. For example, kReese = 100 with ConvC =
@@ -199,16 +199,16 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(Myi).Fr(MyN) = MyW.SpLI(Myi).Fr(MyN)
 
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
 
-                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
-                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
 
-                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
-                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                             ' For SoilType 1, an Undrained stage sets Fr to 0 and c to Su on every
                             ' node. Auto does this only on nodes flagged InitialUndrained. Drained
@@ -221,12 +221,12 @@ Partial Module MOD_DeepCalculator
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
                                         MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
+                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
                                         If MyW.SpLI(Myi).InitialUndrained(MyN) Then
                                             MyW.SpLI(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
+                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
                                         End If
 
                                 End Select
@@ -241,12 +241,12 @@ Partial Module MOD_DeepCalculator
                                         'Do Nothing for now
                                     Case enumUndrainedAnalysis.Undrained
                                         MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
+                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
 
                                     Case enumUndrainedAnalysis.Auto
                                         If MyW.SpLJ(Myi).InitialUndrained(MyN) Then
                                             MyW.SpLJ(Myi).Fr(MyN) = 0.0
-                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Su * ConvC
+                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UndrainedShearStrength * ConvC
                                         End If
 
                                 End Select
@@ -295,23 +295,23 @@ Partial Module MOD_DeepCalculator
                         End If
                         MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpLJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
+                        MyW.SpLJ(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
 
                         MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                        MyW.SpLJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpLJ(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLJ(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                         MyW.SpLJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpLJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpLJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -334,7 +334,7 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpLI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpLI(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLI(Myi).Fr(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FR)
+                        MyW.SpLI(Myi).FrictionAngle(MyN) = ToRadians(MySoils(MyB.Layers(CLayer).SoilTypeIndex).FrictionAngle)
 
 
                         If MySoils(MyB.Layers(CLayer).SoilTypeIndex).SoilType <> 1 Then
@@ -348,15 +348,15 @@ Partial Module MOD_DeepCalculator
 
                         'Soil Parameters and strengths
 
-                        MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                        MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpLI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpLI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                         MyW.SpLI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpLI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpLI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                     Next
 
@@ -368,7 +368,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets right-side soil properties for stage MyN. The layer walks and the boundary rules
         ''' match the left side.
         ''' </summary>
-        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
             Dim Myi As Integer
 
             Dim MyLayers As Integer = MyB.Nlayers
@@ -406,8 +406,8 @@ Partial Module MOD_DeepCalculator
 
                             End If
 
-                            MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                            MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                            MyW.SpRI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                            MyW.SpRI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                             MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                             MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                             MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
@@ -424,16 +424,16 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(Myi).Ko(MyN) = MyW.SpLI(Myi).Ko(MyN)
 
 
-                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
-                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
+                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                             MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                             'Poisson's Ratio
-                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
-                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                            MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
-                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
+                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
                         Next
 
@@ -469,17 +469,17 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
                         MyW.SpRJ(Myi).LayerIndex(MyN) = CLayer
                         MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRJ(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                        MyW.SpRJ(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpRJ(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpRJ(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpRJ(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                         MyW.SpRJ(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpRJ(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpRJ(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
-                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
 
                     Next
@@ -512,20 +512,20 @@ Partial Module MOD_DeepCalculator
 
 
                         MyW.SpRI(Myi).SoilIndex(MyN) = MyB.Layers(CLayer).SoilTypeIndex
-                        MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gt / ConvC
-                        MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).gd / ConvC
+                        MyW.SpRI(Myi).UnitWeightTotal(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightTotal / ConvC
+                        MyW.SpRI(Myi).UnitWeightDry(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).UnitWeightDry / ConvC
                         MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).e50 / 100.0
                         MyW.SpRI(Myi).k(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).kReese / ConvC * ConvKR
                         MyW.SpRI(Myi).OCR(0) = MyB.Layers(CLayer).OCR
                         MyW.SpRI(Myi).Ko(MyN) = MyB.Layers(CLayer).Ko
-                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).f
+                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.Layers(CLayer).SoilTypeIndex).InterfaceFriction
 
-                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).Kz
+                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).ShearStiffnessZ
 
                         ' nPoissonI and nPoissonJ are shared by both sides. Whichever side runs
                         ' last for a stage sets the stored value, and the right side runs after
                         ' the left.
-                        MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).v
+                        MyW.nPoissonI(Myi) = MySoils(MyB.Layers(CLayer).SoilTypeIndex).PoissonRatio
 
                     Next
 
@@ -536,7 +536,7 @@ Partial Module MOD_DeepCalculator
         ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
         ''' standard mode does not use it.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then

@@ -14,8 +14,8 @@ Partial Module MOD_DeepCalculator
                                             ByRef MyW As MOD_WallResults.WallResults,
                                             ByRef MyST As MOD_StageClass.Stage,
                                             ByRef MyGWT As MODwater.GroundWaterStageData,
-                                            ByRef MySoils As List(Of MODsoils.Soil),
-                                            ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
+                                            ByRef MySoils As List(Of EarthPressure.SoilLayer2),
+                                            ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of EarthPressure.SoilLayer2))
 
             Dim n, nsoils, J As Integer
             nsoils = MyB.Nlayers
@@ -57,7 +57,7 @@ Partial Module MOD_DeepCalculator
                             Scode = 1
                             SUcode = 1
                             FRcode = 1
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                             If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                                 SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                                 Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
@@ -66,7 +66,7 @@ Partial Module MOD_DeepCalculator
                                 ' 1.25) = 24.8 deg, stored in radians.
                                 FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                                 'do not want to muliply undrained phi or undrained su!!
-                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                             ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                                 'a batch, soil by soil code!
                                 SUcode = UserSoilCode1.Cases(0).F_Su
@@ -74,12 +74,12 @@ Partial Module MOD_DeepCalculator
                                 ' require SoilCode_Use.
                                 Scode = UserSoilCode1.Cases(0).F_C
                                 FRcode = UserSoilCode1.Cases(0).F_Fr
-                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                                Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                             Else
                                 ' With no code applied, all factors stay 1, so the later divisions
                                 ' by Scode leave c unchanged. Fr is in radians on every branch.
-                                Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                                c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                                Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180
+                                c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                             End If
 
                             If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -109,15 +109,15 @@ Partial Module MOD_DeepCalculator
                                         Fr = 0.0#
                                         ' Su is factored and converted in one step. For example,
                                         ' Su = 50000 with cF = 1000 and SUcode = 1.5 gives 33.3.
-                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (cF * SUcode))
                                     Case 2 'mixed
                                         If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
-                                            c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
+                                            c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (cF * SUcode))
                                             Fr = 0.0#
                                         End If
                                     Case 3 '3=undrained assuming internal phi
                                         Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
-                                        c = MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF)
+                                        c = MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (SUcode * cF)
                                 End Select
                             Else
                                 ' Non-clay soil always keeps its factored friction angle and has c
@@ -141,8 +141,8 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).Fr(n) = Fr
                             MyW.SpRI(iD).c(n) = c
                             'densities
-                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
-                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
+                            MyW.SpLI(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                            MyW.SpLI(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
                             'other stuff
                             MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
@@ -178,16 +178,16 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
                             MyW.SpRI(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
 
-                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
-                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
+                            MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                            MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
 
-                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
+                            MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
 
-                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
-                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
+                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                         Next iD
                     Catch ex As Exception
                         Dim mystr1 As String
@@ -218,23 +218,23 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
 
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                         ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
                             SUcode = UserSoilCode1.Cases(0).F_Su
                             Scode = UserSoilCode1.Cases(0).F_C
                             FRcode = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -254,15 +254,15 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (SUcode * cF))
                                 Case 2 'mixed
                                     If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
-                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (SUcode * cF))
                                         Fr = 0.0#
                                     End If
                                 Case 3 '3=undrained assuming internal phi
                                     Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
-                                    c = MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF)
+                                    c = MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (SUcode * cF)
                             End Select
                         Else
                             c = c / Scode
@@ -276,8 +276,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).c(n) = c
 
                         MyW.SpLJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
-                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
+                        MyW.SpLJ(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                        MyW.SpLJ(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
                         ' e50 is stored divided by 100, so 0.7 becomes 0.007.
                         MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
@@ -286,8 +286,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLJ(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpLJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
 
                         MyW.SpRJ(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                         MyW.SpRJ(iD).gT(MyN) = MyW.SpLJ(iD).gT(MyN)
@@ -297,9 +297,9 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRJ(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpRJ(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
-                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                        MyW.nPoissonJ(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
+                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                     Next iD
                     '=======================
                     J = 1
@@ -320,22 +320,22 @@ Partial Module MOD_DeepCalculator
                         Scode = 1
                         SUcode = 1
                         FRcode = 1
-                        c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                        c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
                             SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Su
                             Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_C
                             FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).Cases(MyST.SoilCode_Case).F_Fr
                             'do not want to muliply undrained phi or undrained su!!
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                         ElseIf MySoils(MyB.Layers(J).SoilTypeIndex).UseInVariation = True And MyST.UseMultipleCodes = True Then
                             'a batch, soil by soil code!
                             SUcode = UserSoilCode1.Cases(0).F_Su
                             Scode = UserSoilCode1.Cases(0).F_C
                             FRcode = UserSoilCode1.Cases(0).F_Fr
-                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180) / FRcode)
+                            Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180) / FRcode)
                         Else
-                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FR * PI / 180
-                            c = MySoils(MyB.Layers(J).SoilTypeIndex).c / cF
+                            Fr = MySoils(MyB.Layers(J).SoilTypeIndex).FrictionAngle * PI / 180
+                            c = MySoils(MyB.Layers(J).SoilTypeIndex).Cohesion / cF
                         End If
 
                         If MySoils(MyB.Layers(J).SoilTypeIndex).SoilType <> MODsoils.SoilType.CLAY Then
@@ -354,14 +354,14 @@ Partial Module MOD_DeepCalculator
                                     c = c / Scode
                                 Case 1 'undrained
                                     Fr = 0.0#
-                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (cF * SUcode))
                                 Case 2 'mixed
                                     If MySoils(MyB.Layers(J).SoilTypeIndex).IsUndrained = True Then
-                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (cF * SUcode))
+                                        c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (cF * SUcode))
                                         Fr = 0.0#
                                     End If
                                 Case 3 'undrained with internal phi
-                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).Su / (SUcode * cF))
+                                    c = (MySoils(MyB.Layers(J).SoilTypeIndex).UndrainedShearStrength / (SUcode * cF))
                                     Fr = Atan(Tan(Soils(MyB.Layers(J).SoilTypeIndex).FRu * PI / 180) / SUcode)
                             End Select
                         Else
@@ -376,8 +376,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(iD).c(n) = c
 
                         MyW.SpLI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
-                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gt / cF
-                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).gd / cF
+                        MyW.SpLI(iD).UnitWeightTotal(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightTotal / cF
+                        MyW.SpLI(iD).UnitWeightDry(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).UnitWeightDry / cF
 
                         MyW.SpLI(iD).e50(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).e50 / 100.0#
                         MyW.SpLI(iD).k(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).kReese / cF * kF
@@ -385,8 +385,8 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLI(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpLI(iD).Ko(MyN) = MyB.Layers(J).Ko
 
-                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                        MyW.SpLI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
 
                         MyW.SpRI(iD).SoilIndex(MyN) = MyB.Layers(J).SoilTypeIndex
                         MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
@@ -395,10 +395,10 @@ Partial Module MOD_DeepCalculator
                         MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
                         MyW.SpRI(iD).OCR(0) = MyB.Layers(J).OCR
                         MyW.SpRI(iD).Ko(MyN) = MyB.Layers(J).Ko
-                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).v
+                        MyW.nPoissonI(iD) = MySoils(MyB.Layers(J).SoilTypeIndex).PoissonRatio
 
-                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).f
-                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).Kx
+                        MyW.SpRI(iD).fDM7 = MySoils(MyB.Layers(J).SoilTypeIndex).InterfaceFriction
+                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.Layers(J).SoilTypeIndex).ShearStiffnessX
                     Next iD
 
             End Select

@@ -319,7 +319,7 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef MyST As MOD_StageClass.Stage,
                                                                             ByRef MyGWT As MODwater.GroundWater,
                                                                             ByRef MyB As BoringHelpers.Boring,
-                                                                            ByRef MySoils As List(Of MODsoils.Soil),
+                                                                            ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                                             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                             ByRef UseCustomLineMode As Boolean,
                                                                             ByRef Windex As Integer,
@@ -340,7 +340,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, _
                                                    ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
-                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of EarthPressure.SoilLayer2), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
                                                     ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)

@@ -23,7 +23,7 @@ Partial Module MOD_DesignSection
     ''' root node 1 (soils) and 3 rebuilds root node 3 (anchors). The root nodes must already exist,
     ''' or that group's block fails silently.
     ''' </summary>
-    Public Sub Update_GenTree(ByRef TR As TreeView, ByRef DS() As DesignSection, ByRef SL As List(Of MODsoils.Soil), ByRef MyB As List(Of BoringHelpers.Boring), ByVal UpdateALL As Boolean, ByVal UpdateItem1 As Integer, ByVal ExpandItem1 As Boolean)
+    Public Sub Update_GenTree(ByRef TR As TreeView, ByRef DS() As DesignSection, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef MyB As List(Of BoringHelpers.Boring), ByVal UpdateALL As Boolean, ByVal UpdateItem1 As Integer, ByVal ExpandItem1 As Boolean)
         Dim i2 As Integer
         Dim DesignSectionStageBlockICO As Integer
         Dim a1, ax As Integer

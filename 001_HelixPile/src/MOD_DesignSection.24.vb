@@ -102,7 +102,7 @@ Partial Module MOD_DesignSection
         ''' once and skips the rest. An exception inside the Try leaves FS at whatever was assigned
         ''' last.
         ''' </summary>
-        Public Function Return_FS_Bearing(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer, ByRef SL As Soil, ByRef HA As Helical_Analysis_Settings) As Double
+        Public Function Return_FS_Bearing(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer, ByRef SL As EarthPressure.SoilLayer2, ByRef HA As Helical_Analysis_Settings) As Double
             Dim FS As Double
             FS = Math.Max(1, HA.FS_HelicalBearing)
             If DS.Stages(MyN).UseCustomFSpiles Then FS = DS.Stages(MyN).FS_PILE_BEARING

@@ -276,7 +276,7 @@ Partial Module MOD_DesignSection
         ''' custom line mode the profile comes from the first layer line instead, so LayerLines must
         ''' not be empty.
         ''' </summary>
-        Public Function BoringAtX(ByRef X As Double, ByRef MyN As Integer, ByRef MySoils As List(Of Soil)) As BoringHelpers.Boring
+        Public Function BoringAtX(ByRef X As Double, ByRef MyN As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2)) As BoringHelpers.Boring
 
 
             Dim Baux As BoringHelpers.Boring = New BoringHelpers.Boring(False)
@@ -495,12 +495,12 @@ L0:
         ''' Gives the undrained strength at (X, Z) for stage MyN, starting from MySoil.c. With
         ''' UseTopOFlayerSu, that value is returned unchanged and no strength factor is applied.
         ''' </summary>
-        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
-                                     ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil, ByRef DS As DesignSection) As Double
+        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
+                                     ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As EarthPressure.SoilLayer2, ByRef DS As DesignSection) As Double
 
             Dim MyLayerIndex As Integer
 
-            Dim Su As Double = MySoil.c
+            Dim Su As Double = MySoil.Cohesion
 
             If MyST.UndrainedAnalysis <> UstrengthOption.UseTopOFlayerSu Then
                 Dim T As Double
@@ -523,7 +523,7 @@ L0:
                     If MySoil.SoilType = MODsoils.SoilType.CLAY Then
                         Select Case MyST.UndrainedAnalysis
                             Case UstrengthOption.UseTopOFlayerSu
-                                Su = MySoil.c
+                                Su = MySoil.Cohesion
 
                             Case UstrengthOption.UseFixedFraction
                                 T = SU1
@@ -532,14 +532,14 @@ L0:
                                 ' effective stress of 2000 and ConvC 1 give 1000, which is cut to
                                 ' 800 when MySoil.Su is 800.
                                 Su = MySoil.SuStart + MySoil.fClaySVEslope * T / DS.ProjectInfo.ConvC
-                                Su = Math.Min(Su, MySoil.Su)
+                                Su = Math.Min(Su, MySoil.UndrainedShearStrength)
                                 Su = Math.Max(Su, 0)
 
                             Case UstrengthOption.InterpolateSUbetweenTopOfLayers
                                 If MySoil.IsUndrained Then
                                     T = SU1
                                     Su = MySoil.SuStart + MySoil.fClaySVEslope * T / DS.ProjectInfo.ConvC
-                                    Su = Math.Min(Su, MySoil.Su)
+                                    Su = Math.Min(Su, MySoil.UndrainedShearStrength)
                                     Su = Math.Max(Su, 0)
                                 End If
                         End Select

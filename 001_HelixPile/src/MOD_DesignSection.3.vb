@@ -344,7 +344,7 @@ Partial Module MOD_DesignSection
     MyB As List(Of BoringHelpers.Boring),
     ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2,
     MyXo As Integer,
-    MyYo As Integer, MyNst As Integer, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of MODsoils.Soil))
+    MyYo As Integer, MyNst As Integer, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of EarthPressure.SoilLayer2))
         Dim NB As Integer = MyB.Count - 1
         Dim xo As Integer
         Dim BoringIsDrawnOnRight As Boolean = False

@@ -26,10 +26,10 @@ Partial Module MOD_FitSettlementAnalysis
         DS As MOD_DesignSection.DesignSection,
         SP As MOD_Helical.Helical_Pile,
         MyST As Helical_Analysis_Settings,
-        MySoilsInit As List(Of Soil),
+        MySoilsInit As List(Of EarthPressure.SoilLayer2),
         RES As HelicalPileResults,
         stageNum As Integer,
-          geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+          geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
 
             ' ===== GENETIC ALGORITHM SETTINGS =====
@@ -497,7 +497,7 @@ Partial Module MOD_FitSettlementAnalysis
         End Function
 
 
-        Private Function GetInitialCPTRatio(DS As MOD_DesignSection.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As MOD_3D_Project.Project3D_Deep, MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of Soil)) As Double
+        Private Function GetInitialCPTRatio(DS As MOD_DesignSection.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As MOD_3D_Project.Project3D_Deep, MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of EarthPressure.SoilLayer2)) As Double
             Try
                 Dim testParams = New CPTOptimizationParameters(DS.GetNumberOfStages())
                 ' === RESET TO NEUTRAL DEFAULTS ===

@@ -12,8 +12,8 @@ Partial Module MOD_FitSettlementAnalysis
         ''' </summary>
         Private Function FitCPTParametersToSettlementCurve_OLD(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                 ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As Project3D_Deep, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection,
-            SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of Soil), RES As HelicalPileResults,
-            stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+            SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of EarthPressure.SoilLayer2), RES As HelicalPileResults,
+            stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
             ' Get GA parameters if provided
             Dim PopulationSize As Integer = If(geneticParams IsNot Nothing, geneticParams.PopulationSize, 30)
@@ -177,7 +177,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Evaluate CPT fitness - designed to be called from main genetic function
         ''' </summary>
-        Private Function EvaluateCPTFitness(ByRef P3 As Project3D_Deep, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisCalculator, originalSoils As List(Of Soil), ByRef currentRatio As Double) As Double
+        Private Function EvaluateCPTFitness(ByRef P3 As Project3D_Deep, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisCalculator, originalSoils As List(Of EarthPressure.SoilLayer2), ByRef currentRatio As Double) As Double
             ' Side effects: writes the candidate CPT values into DS.Stages(stageNum) and
             ' overwrites RES. A failure returns Double.MaxValue with currentRatio = -1 instead of
             ' throwing.
@@ -199,7 +199,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Next
 
                 ' **MAJOR BOTTLENECK**: Create new soil array (expensive copy operation)
-                Dim MySoils As New List(Of Soil) : Soil.CopyArray(originalSoils, MySoils)
+                Dim MySoils As New List(Of EarthPressure.SoilLayer2) : EarthPressure.SoilLayer2.CopyArray(originalSoils, MySoils)
 
                 ' **MAJOR BOTTLENECK**: Override CPT analysis settings (create new settings object per evaluation)
                 Dim NSTAGES As Integer = DS.GetNumberOfStages()
@@ -299,14 +299,14 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Apply the best CPT parameters to soil layers
         ''' </summary>
-        Private Function ApplyCPTParameters(bestParams As CPTOptimizationParameters, originalSoils As List(Of Soil), DS As MOD_DesignSection.DesignSection, stageNum As Integer) As List(Of Soil)
+        Private Function ApplyCPTParameters(bestParams As CPTOptimizationParameters, originalSoils As List(Of EarthPressure.SoilLayer2), DS As MOD_DesignSection.DesignSection, stageNum As Integer) As List(Of EarthPressure.SoilLayer2)
             ' Update design section instance for future use
             DS.Stages(stageNum).HelicalSettings.CPT_fs_PercentToUpper = bestParams.CPT_fs_PercentToUpper
             DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
 
             ' Create output soils instance and copy original
-            Dim MySoilsOutput As New List(Of Soil)
-            Soil.CopyArray(originalSoils, MySoilsOutput)
+            Dim MySoilsOutput As New List(Of EarthPressure.SoilLayer2)
+            EarthPressure.SoilLayer2.CopyArray(originalSoils, MySoilsOutput)
 
             Return MySoilsOutput
         End Function
@@ -317,7 +317,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' 2. mTipBaseResistance (25% of impact, requires re-meshing, no re-integration)
         ''' 3. mTipElasticResponse (15% of impact, requires re-meshing + re-integration)
         ''' </summary>
-        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As Project3D_Deep, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of Soil), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As Project3D_Deep, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of EarthPressure.SoilLayer2), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
             ' The stages run in a fixed order. A later stage runs only when the earlier one missed
             ' the tolerance, and the method returns after the first stage that lands inside it.
             Console.WriteLine("Cascaded SPT Parameter Optimization: Direct Search Method")
@@ -466,7 +466,7 @@ Partial Module MOD_FitSettlementAnalysis
                                            ByRef P3 As Project3D_Deep, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings,
                                            RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
-                                           MySoils As List(Of Soil), ByRef evalCount As Integer) As SPTOptimizationResults
+                                           MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As SPTOptimizationResults
 
             ' evalCount is ByRef and holds the running total across stages. The result records the
             ' same total in EvaluationCount.
@@ -565,7 +565,7 @@ Partial Module MOD_FitSettlementAnalysis
                                            ByRef P3 As Project3D_Deep, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings,
                                            RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
-                                           MySoils As List(Of Soil), ByRef evalCount As Integer) As SPTOptimizationResults
+                                           MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As SPTOptimizationResults
 
             ' Same search pattern as the PHI_SIDE stage, with mTipBaseResistance as the only value
             ' that changes.

@@ -36,7 +36,7 @@ Partial Module MOD_FitSettlementAnalysis
                                           RES As HelicalPileResults,
                                           stageNum As Integer,
                                           ByRef MyCalc As PileAnalysisCalculator,
-                                          MySoils As List(Of Soil),
+                                          MySoils As List(Of EarthPressure.SoilLayer2),
                                           ByRef evalCount As Integer) As SPTOptimizationResults
 
             Dim result As New SPTOptimizationResults()
@@ -163,10 +163,10 @@ Partial Module MOD_FitSettlementAnalysis
                                                           ByVal DS As MOD_DesignSection.DesignSection,
                                                           ByVal SP As Helical_Pile,
                                                           ByVal MyST As Helical_Analysis_Settings,
-                                                          ByVal MySoilsInit As List(Of Soil),
+                                                          ByVal MySoilsInit As List(Of EarthPressure.SoilLayer2),
                                                           ByVal RES As HelicalPileResults,
                                                           ByVal stageNum As Integer,
-                                                          ByVal geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+                                                          ByVal geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
             ' CONSERVATIVE GA: Increased parameters for stability
             Dim populationSize As Integer = 40
@@ -811,7 +811,7 @@ Partial Module MOD_FitSettlementAnalysis
                                        SP As Helical_Pile,
                                        MyST As Helical_Analysis_Settings,
                                        RES As HelicalPileResults,
-                                       MySoils As List(Of Soil)) As Double
+                                       MySoils As List(Of EarthPressure.SoilLayer2)) As Double
 
             Try
                 Dim baseParams As New SPTOptimizationParameters(DS.GetNumberOfStages())

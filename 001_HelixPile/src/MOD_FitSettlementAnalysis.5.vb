@@ -124,7 +124,7 @@ Partial Module MOD_FitSettlementAnalysis
                       RES As HelicalPileResults,
                       stageNum As Integer,
                       ByRef myCalc As PileAnalysisCalculator,
-                      originalSoils As List(Of Soil),
+                      originalSoils As List(Of EarthPressure.SoilLayer2),
                                          ByRef currentRatio As Double) As Double
 
             ' DS is changed in place for every candidate, so the last candidate's phi remains
@@ -135,10 +135,10 @@ Partial Module MOD_FitSettlementAnalysis
                 DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = sptParams.PHI_SIDE(stageNum)  'Initialize
 
                 'COPY SOILS
-                Dim modifiedSoils As New List(Of Soil)
+                Dim modifiedSoils As New List(Of EarthPressure.SoilLayer2)
                 ' Each evaluation works on a fresh copy, so candidates never see soils changed by
                 ' an earlier run.
-                Soil.CopyArray(originalSoils, modifiedSoils)
+                EarthPressure.SoilLayer2.CopyArray(originalSoils, modifiedSoils)
 
                 Dim n As Integer = DS.GetNumberOfStages()
 
@@ -193,11 +193,11 @@ Partial Module MOD_FitSettlementAnalysis
         ''' of the originals.
         ''' </summary>
         Private Function ApplySPTParameters(bestParams As SPTOptimizationParameters,
-                      originalSoils As List(Of Soil),
+                      originalSoils As List(Of EarthPressure.SoilLayer2),
                       DS As MOD_DesignSection.DesignSection,
                       stageNum As Integer,
                       SP As Helical_Pile,
-                      MyST As Helical_Analysis_Settings) As List(Of Soil)
+                      MyST As Helical_Analysis_Settings) As List(Of EarthPressure.SoilLayer2)
 
             'APPLY OPTIMAL PARAMETERS BACK TO ACTUAL DATA STRUCTURES
             DS.Stages(stageNum).HelicalSettings.PHI_SIDE_LOADTESTFIT = bestParams.PHI_SIDE(stageNum)
@@ -207,8 +207,8 @@ Partial Module MOD_FitSettlementAnalysis
             MyST.mTipElasticResponse = bestParams.mTipElasticResponse
 
             'RETURN COPY OF ORIGINAL SOILS
-            Dim modifiedSoils As New List(Of Soil)
-            Soil.CopyArray(originalSoils, modifiedSoils)
+            Dim modifiedSoils As New List(Of EarthPressure.SoilLayer2)
+            EarthPressure.SoilLayer2.CopyArray(originalSoils, modifiedSoils)
 
             Return modifiedSoils
 
@@ -217,7 +217,7 @@ Partial Module MOD_FitSettlementAnalysis
         Private Function PerformSPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection,
                                                ByRef MyN As Integer,
                                                ByRef P3 As Project3D_Deep,
-                                               ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
+                                               ByRef g As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
             'VALIDATE INPUTS
             If Not MOD_LoadTest.LoadTestRecords Is Nothing Then Else Return Nothing
@@ -269,9 +269,9 @@ Partial Module MOD_FitSettlementAnalysis
             Dim RES As New HelicalPileResults
 
 
-            Dim originalSoils As New List(Of Soil)
+            Dim originalSoils As New List(Of EarthPressure.SoilLayer2)
             ' The project's soils are copied and never edited directly here.
-            Soil.CopyArray(P3.Soils, originalSoils)
+            EarthPressure.SoilLayer2.CopyArray(P3.Soils, originalSoils)
 
             Dim boringClass As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(boringClass, False, False)
@@ -280,7 +280,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 Console.WriteLine("Starting SPT parameter optimization...")
 
-                Dim bestSPTParams As List(Of Soil) = FitSPTParametersCascaded(D, PYsettlement, myCalc, P3,
+                Dim bestSPTParams As List(Of EarthPressure.SoilLayer2) = FitSPTParametersCascaded(D, PYsettlement, myCalc, P3,
                                                                boringClass, DS, DS.Supports(0).MyPile, MyST, originalSoils, RES, MyN, g)
 
                 Return bestSPTParams
@@ -299,7 +299,7 @@ Partial Module MOD_FitSettlementAnalysis
         Public Function PerformFitForStage(ByRef DS As MOD_DesignSection.DesignSection,
                                      ByRef MyN As Integer,
                                      ByRef P3 As Project3D_Deep,
-                                     ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
+                                     ByRef g As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
             If Not MOD_LoadTest.LoadTestRecords Is Nothing Then Else Return Nothing
 
@@ -338,8 +338,8 @@ Partial Module MOD_FitSettlementAnalysis
             Dim RES As New HelicalPileResults
 
 
-            Dim originalSoils As New List(Of Soil)
-            Soil.CopyArray(P3.Soils, originalSoils)
+            Dim originalSoils As New List(Of EarthPressure.SoilLayer2)
+            EarthPressure.SoilLayer2.CopyArray(P3.Soils, originalSoils)
 
             Dim j As Integer = 0
             Dim boringClass As New BoringHelpers.Boring(False)

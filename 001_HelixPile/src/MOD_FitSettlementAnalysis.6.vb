@@ -6,9 +6,9 @@ Partial Module MOD_FitSettlementAnalysis
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, ByRef P3 As MOD_3D_Project.Project3D_Deep,
         ByVal MyB As BoringHelpers.Boring, ByVal DS As MOD_DesignSection.DesignSection,
         ByVal SP As MOD_Helical.Helical_Pile, ByVal MyST As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-        ByVal MySoilsInit As List(Of MODsoils.Soil), ByVal RES As MOD_HelicalPileResults.HelicalPileResults,
+        ByVal MySoilsInit As List(Of EarthPressure.SoilLayer2), ByVal RES As MOD_HelicalPileResults.HelicalPileResults,
         Optional ByVal stageNum As Integer = 0, Optional ByVal enableResidualStrength As Boolean = False, Optional ByVal OptIncludeExternalRC As Boolean = True,
-        Optional ByVal geneticParams As GeneticParametersSettlementAnalysis = Nothing) As List(Of MODsoils.Soil)
+        Optional ByVal geneticParams As GeneticParametersSettlementAnalysis = Nothing) As List(Of EarthPressure.SoilLayer2)
 
             ' Set default parameters if none provided
             Dim populationSize As Integer = 30
@@ -32,8 +32,8 @@ Partial Module MOD_FitSettlementAnalysis
                   ", Mutation Rate=" & mutationRate.ToString("0.0") & ", Elite Count=" & eliteCount & ", Crossover Rate=" & CrossoverRate.ToString("0.0"))
 
             ' Initialize soil list
-            Dim MySoils As New List(Of MODsoils.Soil)
-            MODsoils.Soil.CopyArray(MySoilsInit, MySoils)
+            Dim MySoils As New List(Of EarthPressure.SoilLayer2)
+            EarthPressure.SoilLayer2.CopyArray(MySoilsInit, MySoils)
             ' BestFitness, BestRatio and BestGASolutionOverall live outside the Do loop, so a
             ' restart only replaces them with something better. Range, counters and population
             ' reset with each pass.
@@ -41,7 +41,7 @@ Partial Module MOD_FitSettlementAnalysis
             Dim BestRatio As Double = -1
             Dim random As New Random()
 
-            Dim BestGASolutionOverall As List(Of MODsoils.Soil) = Nothing
+            Dim BestGASolutionOverall As List(Of EarthPressure.SoilLayer2) = Nothing
             Dim Iter As Integer = 0  ' Track number of iterations 
             ' Iter runs from 0 to 4, so there are up to five passes in all.
             Dim MaxIter As Integer = 4  ' Maximum number of iterations
@@ -50,7 +50,7 @@ Partial Module MOD_FitSettlementAnalysis
             Do
 
                 ' Initialize population with different soil properties
-                Dim population As New List(Of List(Of MODsoils.Soil))
+                Dim population As New List(Of List(Of EarthPressure.SoilLayer2))
 
                 Dim ControlMutation As New MutationController()
 
@@ -76,7 +76,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 ' Create random individuals
                 For i As Integer = 1 To populationSize
-                    Dim individual As List(Of MODsoils.Soil) = CreateIndividual(MySoils, MyB, DS, stageNum, pileBaseElevation, random, enableResidualStrength, initRAT)
+                    Dim individual As List(Of EarthPressure.SoilLayer2) = CreateIndividual(MySoils, MyB, DS, stageNum, pileBaseElevation, random, enableResidualStrength, initRAT)
                     population.Add(individual)
                 Next
 
@@ -284,7 +284,7 @@ Partial Module MOD_FitSettlementAnalysis
                         End If
 
                         ' Create new population for next generation
-                        Dim newPopulation As New List(Of List(Of MODsoils.Soil))
+                        Dim newPopulation As New List(Of List(Of EarthPressure.SoilLayer2))
 
                         ' Add elite soils first
                         If acceptableIndices.Count > 0 Then
@@ -335,7 +335,7 @@ Partial Module MOD_FitSettlementAnalysis
                             Dim parent2Index As Integer = PriorityTournamentSelection(fitness, acceptableIndices, 3, random)
 
                             ' Crossover
-                            Dim offspring As List(Of MODsoils.Soil)
+                            Dim offspring As List(Of EarthPressure.SoilLayer2)
                             ' With CrossoverRate 0.9, about one offspring in ten starts as a clone
                             ' of parent1 before mutation.
                             If random.NextDouble() < CrossoverRate Then ' Crossover probability
@@ -399,7 +399,7 @@ Partial Module MOD_FitSettlementAnalysis
                     If AllowMultipleIterations AndAlso Iter < MaxIter Then
                         Iter += 1
                         ' Copy the base soil configuration for the next iteration
-                        MODsoils.Soil.CopyArray(BestGASolutionOverall, MySoils)
+                        EarthPressure.SoilLayer2.CopyArray(BestGASolutionOverall, MySoils)
                     Else
                         Exit Do
                     End If
@@ -462,12 +462,12 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Returns clones of baseSoils, so the base list is never modified. ratINIT of zero or less
         ''' leaves the multiplier at 1.0 and the pitch at 0.15.
         ''' </summary>
-        Private Function CreateIndividual(ByVal baseSoils As List(Of MODsoils.Soil), ByVal MyB As BoringHelpers.Boring,
+        Private Function CreateIndividual(ByVal baseSoils As List(Of EarthPressure.SoilLayer2), ByVal MyB As BoringHelpers.Boring,
                                ByVal DS As MOD_DesignSection.DesignSection, ByVal stageNum As Integer,
-                               ByVal pileBaseElevation As Double, ByVal random As Random, ByVal enableResidualStrength As Boolean, Optional ByVal ratINIT As Double = -1) As List(Of MODsoils.Soil)
+                               ByVal pileBaseElevation As Double, ByVal random As Random, ByVal enableResidualStrength As Boolean, Optional ByVal ratINIT As Double = -1) As List(Of EarthPressure.SoilLayer2)
 
             ' Create a new individual with varied soil properties based on layers
-            Dim individual As New List(Of MODsoils.Soil)
+            Dim individual As New List(Of EarthPressure.SoilLayer2)
 
             ' Start with a clone of the base soils
             For Each soil In baseSoils
@@ -531,7 +531,7 @@ Partial Module MOD_FitSettlementAnalysis
             For Each layerkvp In layerIndicies
                 Dim soilIndex As Integer = layerkvp.Key
                 Dim layerNum As Integer = layerkvp.Value
-                Dim CurSoil As MODsoils.Soil = individual(soilIndex)
+                Dim CurSoil As EarthPressure.SoilLayer2 = individual(soilIndex)
 
                 ' set OCR
                 CurSoil.OCR = MyB.Layers(layerNum).OCR
@@ -592,22 +592,22 @@ Partial Module MOD_FitSettlementAnalysis
                         ' E's floor here is Cohesion_MIN, so a non-positive E ends up at
                         ' Cohesion_MIN rather than Cohesive_E_MIN.
                         If CurSoil.IsUndrainedState(undrainedAnalysis) Then
-                            CurSoil.Su = Math.Max(SU_MIN, If(CurSoil.Su > 0, CurSoil.Su * pressureMultiplier * GetMutationFactor(random, mutationPitch), 50))
-                            CurSoil.E = Math.Max(Cohesion_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
+                            CurSoil.UndrainedShearStrength = Math.Max(SU_MIN, If(CurSoil.UndrainedShearStrength > 0, CurSoil.UndrainedShearStrength * pressureMultiplier * GetMutationFactor(random, mutationPitch), 50))
+                            CurSoil.ElasticModulus = Math.Max(Cohesion_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
                         Else
                             ' c uses >= 0, so a zero c stays zero and is then floored at
                             ' Cohres_MIN. The fallback 5 applies only to negative c. Cases 0, 2, 3
                             ' and the Else case behave the same way.
-                            CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c >= 0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 5))
+                            CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion >= 0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 5))
 
                             ' Mutate angle of friction in degrees
-                            CurSoil.FR = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 28)))
+                            CurSoil.FrictionAngle = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 28)))
 
-                            CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
+                            CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
                         End If
 
                         ' m is clamped to 0.2 to 0.8 whether or not the soil is undrained.
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.5)))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.5)))
 
                     Case 5 ' Rock
                         CurSoil.Bond = Math.Max(BondDefaultMultiMin, If(CurSoil.Bond > 0, CurSoil.Bond * pressureMultiplier * GetMutationFactor(random, mutationPitch), 30))
@@ -616,47 +616,47 @@ Partial Module MOD_FitSettlementAnalysis
                         CurSoil.BondNails = CurSoil.Bond
 
                         ' Vary modulus of elasticity
-                        CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
+                        CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), Cohesive_E_MIN))
 
                         ' Mutate angle of friction in degrees
-                        CurSoil.FR = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 35)))
+                        CurSoil.FrictionAngle = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 35)))
 
                         ' Uses > 0, so a zero c takes the fallback 100 before the floor is
                         ' applied.
-                        CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c > 0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 100))
+                        CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion > 0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 100))
 
                         ' Vary rock Qu
                         CurSoil.RockQu = Math.Max(rockQuMin, If(CurSoil.RockQu > 0, CurSoil.RockQu * pressureMultiplier * GetMutationFactor(random, mutationPitch), rockQuMin))
 
                     Case 0
-                        CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c >= 0.0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 0))
+                        CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion >= 0.0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 0))
 
                         ' Keep friction angle at or above 28 degrees
-                        CurSoil.FR = Math.Max(28, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 34)))
+                        CurSoil.FrictionAngle = Math.Max(28, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 34)))
 
-                        CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), 1.5 * Cohesive_E_MIN))
+                        CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), 1.5 * Cohesive_E_MIN))
 
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.4)))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.4)))
 
                     Case 2
-                        CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c >= 0.0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 3))
-                        CurSoil.FR = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 30)))
-                        CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), 8000))
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.5)))
+                        CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion >= 0.0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 3))
+                        CurSoil.FrictionAngle = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 30)))
+                        CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), 8000))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.5)))
 
                     Case 3
-                        CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c >= 0.0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 0))
-                        CurSoil.FR = Math.Max(30, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 38)))
-                        CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), 20000))
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.35)))
+                        CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion >= 0.0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 0))
+                        CurSoil.FrictionAngle = Math.Max(30, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 38)))
+                        CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), 20000))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.35)))
 
                     Case 4
                         ' The floors 5 for c and 1000 for E are fixed values that are not
                         ' unit-converted.
-                        CurSoil.c = Math.Max(5, If(CurSoil.c > 0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 50))
-                        CurSoil.FR = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 32)))
-                        CurSoil.E = Math.Max(1000, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), 15000))
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.45)))
+                        CurSoil.Cohesion = Math.Max(5, If(CurSoil.Cohesion > 0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 50))
+                        CurSoil.FrictionAngle = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 32)))
+                        CurSoil.ElasticModulus = Math.Max(1000, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), 15000))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.45)))
                         CurSoil.Bond = Math.Max(BondDefaultMultiMin, If(CurSoil.Bond > 0, CurSoil.Bond * pressureMultiplier * GetMutationFactor(random, mutationPitch), 30))
                         CurSoil.BondConcreteWalls = CurSoil.Bond
                         CurSoil.BondNails = CurSoil.Bond
@@ -664,10 +664,10 @@ Partial Module MOD_FitSettlementAnalysis
 
                     Case Else
                         ' Parameters for other types
-                        CurSoil.c = Math.Max(Cohres_MIN, If(CurSoil.c >= 0.0, CurSoil.c * pressureMultiplier * GetMutationFactor(random, mutationPitch), 3))
-                        CurSoil.FR = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FR > 0, CurSoil.FR * GetMutationFactor(random, (mutationPitch / 2)), 32)))
-                        CurSoil.E = Math.Max(Saturated_E_MIN, If(CurSoil.E > 0, CurSoil.E * pressureMultiplier * GetMutationFactor(random, mutationPitch), 12000))
-                        CurSoil.m = Math.Max(mMin, Math.Min(mMax, If(CurSoil.m > 0, CurSoil.m * GetMutationFactor(random, (mutationPitch / 2)), 0.4)))
+                        CurSoil.Cohesion = Math.Max(Cohres_MIN, If(CurSoil.Cohesion >= 0.0, CurSoil.Cohesion * pressureMultiplier * GetMutationFactor(random, mutationPitch), 3))
+                        CurSoil.FrictionAngle = Math.Max(Gravel_FR_MIN, Math.Min(Gravel_FR_MAX, If(CurSoil.FrictionAngle > 0, CurSoil.FrictionAngle * GetMutationFactor(random, (mutationPitch / 2)), 32)))
+                        CurSoil.ElasticModulus = Math.Max(Saturated_E_MIN, If(CurSoil.ElasticModulus > 0, CurSoil.ElasticModulus * pressureMultiplier * GetMutationFactor(random, mutationPitch), 12000))
+                        CurSoil.ModulusExponent = Math.Max(mMin, Math.Min(mMax, If(CurSoil.ModulusExponent > 0, CurSoil.ModulusExponent * GetMutationFactor(random, (mutationPitch / 2)), 0.4)))
                 End Select
 
 

@@ -7,7 +7,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Evaluates the fitness of a parameter set - thread safe version using deep copies
         ''' Modified to pass current ratio to fitness evaluation
         ''' </summary>
-        Private Function EvaluateFitness(ByRef P3 As Project3D_Deep, ByVal soils As List(Of Soil), ByVal PYsettlement As PYresponse,
+        Private Function EvaluateFitness(ByRef P3 As Project3D_Deep, ByVal soils As List(Of EarthPressure.SoilLayer2), ByVal PYsettlement As PYresponse,
                                        ByVal SP As Helical_Pile, ByVal DS As MOD_DesignSection.DesignSection,
                                        MyST As Helical_Analysis_Settings, RES As HelicalPileResults,
                                        ByVal stageNum As Integer, ByVal OptIncludeExternalRC As Boolean,
@@ -16,7 +16,7 @@ Partial Module MOD_FitSettlementAnalysis
                                        Optional ByVal finalCapacityImportance As Double = 0.95) As Double
 
             ' Create thread-safe deep copies
-            Dim threadSafeSoils As New List(Of Soil)
+            Dim threadSafeSoils As New List(Of EarthPressure.SoilLayer2)
             ' The analysis below receives only these Clone(False) results and never the caller's
             ' list.
             For Each sourceSoil In soils
@@ -457,15 +457,15 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Perform crossover between two parents to create a child
         ''' </summary>
-        Private Function Crossover(ByVal parent1 As List(Of Soil), ByVal parent2 As List(Of Soil), ByVal rnd As Random) As List(Of Soil)
+        Private Function Crossover(ByVal parent1 As List(Of EarthPressure.SoilLayer2), ByVal parent2 As List(Of EarthPressure.SoilLayer2), ByVal rnd As Random) As List(Of EarthPressure.SoilLayer2)
             ' parent2 must hold at least parent1.Count soils, because layers are paired by index.
             ' Each parameter is copied whole from one parent or the other and never averaged.
-            Dim child As New List(Of Soil)()
+            Dim child As New List(Of EarthPressure.SoilLayer2)()
 
             ' For each soil in the parent
             For i As Integer = 0 To parent1.Count - 1
                 ' Randomly choose between the two parents as the base
-                Dim baseSoil As Soil
+                Dim baseSoil As EarthPressure.SoilLayer2
                 If rnd.NextDouble() < 0.5 Then
                     baseSoil = parent1(i)
                 Else
@@ -481,41 +481,41 @@ Partial Module MOD_FitSettlementAnalysis
                         Case 1 ' Clay
                             If baseSoil.IsUndrained Then
                                 If rnd.NextDouble() < 0.5 Then
-                                    newSoil.Su = parent1(i).Su
+                                    newSoil.UndrainedShearStrength = parent1(i).UndrainedShearStrength
                                 Else
-                                    newSoil.Su = parent2(i).Su
+                                    newSoil.UndrainedShearStrength = parent2(i).UndrainedShearStrength
                                 End If
 
                                 If rnd.NextDouble() < 0.5 Then
-                                    newSoil.E = parent1(i).E
+                                    newSoil.ElasticModulus = parent1(i).ElasticModulus
                                 Else
-                                    newSoil.E = parent2(i).E
+                                    newSoil.ElasticModulus = parent2(i).ElasticModulus
                                 End If
                             Else
                                 If rnd.NextDouble() < 0.5 Then
-                                    newSoil.c = parent1(i).c
+                                    newSoil.Cohesion = parent1(i).Cohesion
                                 Else
-                                    newSoil.c = parent2(i).c
+                                    newSoil.Cohesion = parent2(i).Cohesion
                                 End If
 
                                 If rnd.NextDouble() < 0.5 Then
-                                    newSoil.FR = parent1(i).FR
+                                    newSoil.FrictionAngle = parent1(i).FrictionAngle
                                 Else
-                                    newSoil.FR = parent2(i).FR
+                                    newSoil.FrictionAngle = parent2(i).FrictionAngle
                                 End If
 
                                 If rnd.NextDouble() < 0.5 Then
-                                    newSoil.E = parent1(i).E
+                                    newSoil.ElasticModulus = parent1(i).ElasticModulus
                                 Else
-                                    newSoil.E = parent2(i).E
+                                    newSoil.ElasticModulus = parent2(i).ElasticModulus
                                 End If
                             End If
 
                             ' Pick either from parent 1 or parent 2 for m
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.m = parent1(i).m
+                                newSoil.ModulusExponent = parent1(i).ModulusExponent
                             Else
-                                newSoil.m = parent2(i).m
+                                newSoil.ModulusExponent = parent2(i).ModulusExponent
                             End If
 
                         Case 5 ' Rock
@@ -526,50 +526,50 @@ Partial Module MOD_FitSettlementAnalysis
                             End If
 
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.E = parent1(i).E
+                                newSoil.ElasticModulus = parent1(i).ElasticModulus
                             Else
-                                newSoil.E = parent2(i).E
+                                newSoil.ElasticModulus = parent2(i).ElasticModulus
                             End If
 
                             ' Also blend c and phi for Hoek parameters
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.c = parent1(i).c
+                                newSoil.Cohesion = parent1(i).Cohesion
                             Else
-                                newSoil.c = parent2(i).c
+                                newSoil.Cohesion = parent2(i).Cohesion
                             End If
 
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.FR = parent1(i).FR
+                                newSoil.FrictionAngle = parent1(i).FrictionAngle
                             Else
-                                newSoil.FR = parent2(i).FR
+                                newSoil.FrictionAngle = parent2(i).FrictionAngle
                             End If
 
                         ' Types 0, 2, 3, 4 and any other non-clay, non-rock type all take this
                         ' branch.
                         Case Else ' Sand, Silt, etc.
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.c = parent1(i).c
+                                newSoil.Cohesion = parent1(i).Cohesion
                             Else
-                                newSoil.c = parent2(i).c
+                                newSoil.Cohesion = parent2(i).Cohesion
                             End If
 
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.FR = parent1(i).FR
+                                newSoil.FrictionAngle = parent1(i).FrictionAngle
                             Else
-                                newSoil.FR = parent2(i).FR
+                                newSoil.FrictionAngle = parent2(i).FrictionAngle
                             End If
 
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.E = parent1(i).E
+                                newSoil.ElasticModulus = parent1(i).ElasticModulus
                             Else
-                                newSoil.E = parent2(i).E
+                                newSoil.ElasticModulus = parent2(i).ElasticModulus
                             End If
 
                             ' Pick either from parent 1 or parent 2 for m
                             If rnd.NextDouble() < 0.5 Then
-                                newSoil.m = parent1(i).m
+                                newSoil.ModulusExponent = parent1(i).ModulusExponent
                             Else
-                                newSoil.m = parent2(i).m
+                                newSoil.ModulusExponent = parent2(i).ModulusExponent
                             End If
 
                     End Select
@@ -607,7 +607,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Enhanced mutation method. Mutates different types of soil based on the adjustment factor (currentRatio)
         ''' which is the ratio of measured to model displacement.
         ''' </summary>
-        Private Sub Mutate(ByVal soils As List(Of Soil), ByVal MyB As BoringHelpers.Boring, ByVal DS As MOD_DesignSection.DesignSection, ByVal stageNum As Integer,
+        Private Sub Mutate(ByVal soils As List(Of EarthPressure.SoilLayer2), ByVal MyB As BoringHelpers.Boring, ByVal DS As MOD_DesignSection.DesignSection, ByVal stageNum As Integer,
                                    ByVal pileBaseElevation As Double, ByVal rnd As Random, ByVal mutationRate As Double,
                                    ByVal adaptiveStep As Double, Optional ByVal currentRatio As Double = -1,
                                    Optional ByVal acceptableRange As Double = 0.01)
@@ -659,7 +659,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 Dim soilIndex As Integer = Lyr.Key
                 Dim layerIndex As Integer = Lyr.Value
-                Dim mySoil As Soil = soils(soilIndex)
+                Dim mySoil As EarthPressure.SoilLayer2 = soils(soilIndex)
                 Dim LoadStage As Integer = DS.Stages(stageNum).UndrainedAnalysis
 
                 ' Define parameter limits for different soil types
@@ -705,25 +705,25 @@ Partial Module MOD_FitSettlementAnalysis
                             If rnd.NextDouble() < mutationRate Then
                                 ' For example, Su 40 times a factor in [0.85, 1.15) gives 34 to
                                 ' just under 46, and the result never falls below su_min.
-                                mySoil.Su = Math.Max(su_min, mySoil.Su * adaptiveMutationFactor(rnd, 0.15, True))
+                                mySoil.UndrainedShearStrength = Math.Max(su_min, mySoil.UndrainedShearStrength * adaptiveMutationFactor(rnd, 0.15, True))
                             End If
                             If rnd.NextDouble() < mutationRate Then
-                                mySoil.E = Math.Max(e_min_c, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                                mySoil.ElasticModulus = Math.Max(e_min_c, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                             End If
 
                             ' For drained clay
                         Else
                             If rnd.NextDouble() < mutationRate Then
-                                If mySoil.c = 0 Then
+                                If mySoil.Cohesion = 0 Then
                                     ' Small chance to add cohesion to previously cohesionless soil
                                     ' Only add cohesion if we need to scale up
                                     If rnd.NextDouble() < 0.1 AndAlso scaleUp Then
-                                        mySoil.c = c_min * 10.0
+                                        mySoil.Cohesion = c_min * 10.0
                                     Else
-                                        mySoil.c = 0 ' Keep at zero
+                                        mySoil.Cohesion = 0 ' Keep at zero
                                     End If
                                 Else
-                                    mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.2, True))
+                                    mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.2, True))
                                 End If
                             End If
 
@@ -734,24 +734,24 @@ Partial Module MOD_FitSettlementAnalysis
                                 ' Mostly adjust based on ratio
                                 If scaleDown Then
                                     ' Decrease phi (angle of internal friction)
-                                    mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                    mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                                 ElseIf scaleUp Then
                                     ' Increase phi
-                                    mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                    mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                                 Else
                                     ' Small random changes in both directions when no adjustment needed
-                                    mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                    mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                                 End If
                             End If
 
                             If rnd.NextDouble() < mutationRate Then
-                                mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                                mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                             End If
                         End If
 
                         If rnd.NextDouble() < mutationRate Then
                             ' m changes by at most 10 percent and is held between 0.2 and 1.0.
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         Else
                             ' Keep the current m value
                         End If
@@ -766,12 +766,12 @@ Partial Module MOD_FitSettlementAnalysis
                         If rnd.NextDouble() < mutationRate Then
                             ' For rock, e_min_nc has already been raised to 500 (before unit
                             ' conversion).
-                            mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' Hoek cohesion
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' Friction angle
@@ -779,13 +779,13 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease friction angle
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR - (2.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle - (2.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase friction angle
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (2.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (2.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes when no adjustment needed
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 4.0))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 4.0))
                             End If
                         End If
 
@@ -800,16 +800,16 @@ Partial Module MOD_FitSettlementAnalysis
                     Case 0 ' default sand
                         ' Cohesion
                         If rnd.NextDouble() < mutationRate Then
-                            If mySoil.c = 0 Then
+                            If mySoil.Cohesion = 0 Then
                                 ' Small chance to add cohesion to previously cohesionless soil
                                 ' Only add cohesion if we need to scale up
                                 If rnd.NextDouble() < 0.1 AndAlso scaleUp Then
-                                    mySoil.c = c_min * 5.0
+                                    mySoil.Cohesion = c_min * 5.0
                                 Else
-                                    mySoil.c = 0 ' Keep at zero
+                                    mySoil.Cohesion = 0 ' Keep at zero
                                 End If
                             Else
-                                mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.2, True))
+                                mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.2, True))
                             End If
                         End If
 
@@ -818,24 +818,24 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease phi (angle of internal friction)
-                                mySoil.FR = Math.Max(28, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(28, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase phi
-                                mySoil.FR = Math.Max(28, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(28, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes in both directions when no adjustment needed
-                                mySoil.FR = Math.Max(28, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                mySoil.FrictionAngle = Math.Max(28, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                             End If
                         End If
 
                         ' Modulus
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' m exponent
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         Else
                             ' Keep the current m value
                         End If
@@ -843,7 +843,7 @@ Partial Module MOD_FitSettlementAnalysis
                     Case 2 ' Silt
                         ' Cohesion
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' Phi
@@ -851,24 +851,24 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease phi (angle of internal friction)
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase phi
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes in both directions when no adjustment needed
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                             End If
                         End If
 
                         ' Modulus
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' m exponent
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         Else
                             ' Keep the current m value
                         End If
@@ -877,16 +877,16 @@ Partial Module MOD_FitSettlementAnalysis
                     Case 3 'gravel
                         ' Cohesion
                         If rnd.NextDouble() < mutationRate Then
-                            If mySoil.c = 0 Then
+                            If mySoil.Cohesion = 0 Then
                                 ' Small chance to add cohesion to previously cohesionless soil
                                 ' Only add cohesion if we need to scale up
                                 If rnd.NextDouble() < 0.1 AndAlso scaleUp Then
-                                    mySoil.c = c_min * 5.0
+                                    mySoil.Cohesion = c_min * 5.0
                                 Else
-                                    mySoil.c = 0 ' Keep at zero
+                                    mySoil.Cohesion = 0 ' Keep at zero
                                 End If
                             Else
-                                mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.2, True))
+                                mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.2, True))
                             End If
                         End If
 
@@ -895,24 +895,24 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease phi (angle of internal friction)
-                                mySoil.FR = Math.Max(30, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(30, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase phi
-                                mySoil.FR = Math.Max(30, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(30, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes in both directions when no adjustment needed
-                                mySoil.FR = Math.Max(30, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                mySoil.FrictionAngle = Math.Max(30, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                             End If
                         End If
 
                         ' Modulus
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' m exponent
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         Else
                             ' Keep the current m value
                         End If
@@ -922,7 +922,7 @@ Partial Module MOD_FitSettlementAnalysis
                     Case 4 'Coh Frict
                         ' Cohesion (keep at least 5)
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.c = Math.Max(5.0, mySoil.c * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.Cohesion = Math.Max(5.0, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' Phi
@@ -930,24 +930,24 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease phi (angle of internal friction)
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase phi
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes in both directions when no adjustment needed
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                             End If
                         End If
 
                         ' Modulus
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.E = Math.Max(1000.0, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(1000.0, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' m exponent
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         End If
 
                         ' Modify UCS for Coh Frict
@@ -962,16 +962,16 @@ Partial Module MOD_FitSettlementAnalysis
                         ' Cohesion
                         If rnd.NextDouble() < mutationRate Then
                             ' Special handling for cohesion - may need to add cohesion in some cases
-                            If mySoil.c = 0 Then
+                            If mySoil.Cohesion = 0 Then
                                 ' Small chance to add cohesion to previously cohesionless soil
                                 ' Only add cohesion if we need to scale up
                                 If rnd.NextDouble() < 0.1 AndAlso scaleUp Then
-                                    mySoil.c = c_min * 5.0
+                                    mySoil.Cohesion = c_min * 5.0
                                 Else
-                                    mySoil.c = 0 ' Keep at zero
+                                    mySoil.Cohesion = 0 ' Keep at zero
                                 End If
                             Else
-                                mySoil.c = Math.Max(c_min, mySoil.c * adaptiveMutationFactor(rnd, 0.2, True))
+                                mySoil.Cohesion = Math.Max(c_min, mySoil.Cohesion * adaptiveMutationFactor(rnd, 0.2, True))
                             End If
                         End If
 
@@ -980,24 +980,24 @@ Partial Module MOD_FitSettlementAnalysis
                             ' Mostly adjust based on ratio
                             If scaleDown Then
                                 ' Decrease phi (angle of internal friction)
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR - (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle - (3.0 * rnd.NextDouble())))
                             ElseIf scaleUp Then
                                 ' Increase phi
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (3.0 * rnd.NextDouble())))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (3.0 * rnd.NextDouble())))
                             Else
                                 ' Small random changes in both directions when no adjustment needed
-                                mySoil.FR = Math.Max(phi_min, Math.Min(phi_max, mySoil.FR + (rnd.NextDouble() - 0.5) * 6.0))
+                                mySoil.FrictionAngle = Math.Max(phi_min, Math.Min(phi_max, mySoil.FrictionAngle + (rnd.NextDouble() - 0.5) * 6.0))
                             End If
                         End If
 
                         ' Modulus
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.E = Math.Max(e_min_nc, mySoil.E * adaptiveMutationFactor(rnd, 0.15, True))
+                            mySoil.ElasticModulus = Math.Max(e_min_nc, mySoil.ElasticModulus * adaptiveMutationFactor(rnd, 0.15, True))
                         End If
 
                         ' m exponent
                         If rnd.NextDouble() < mutationRate Then
-                            mySoil.m = Math.Max(m_min, Math.Min(m_max, mySoil.m * GetMutationFactor(rnd, 0.1)))
+                            mySoil.ModulusExponent = Math.Max(m_min, Math.Min(m_max, mySoil.ModulusExponent * GetMutationFactor(rnd, 0.1)))
                         End If
                 End Select
 

@@ -30,7 +30,7 @@ Partial Module MOD_FitSettlementAnalysis
             ''' List of soils that have been adjusted by the optimization
             ''' These are stored to update all UIs to the optimized values
             ''' </summary>
-            Public Property SoilAdjustments As List(Of MODsoils.Soil)
+            Public Property SoilAdjustments As List(Of EarthPressure.SoilLayer2)
 
             Public Sub New(numStages As Integer)
                 ' The upper bound is inclusive. For example, numStages = 3 gives indices 0 to 3,
@@ -48,7 +48,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 ' Clone goes through this constructor, so a copy starts with this empty
                 ' SoilAdjustments list and does not share the original's soils.
-                SoilAdjustments = New List(Of MODsoils.Soil)()
+                SoilAdjustments = New List(Of EarthPressure.SoilLayer2)()
             End Sub
 
             Public Function Clone() As CPTOptimizationParameters
@@ -85,7 +85,7 @@ Partial Module MOD_FitSettlementAnalysis
             ''' List of soils that have been adjusted by the optimization
             ''' These are stored to update all UIs to the optimized values
             ''' </summary>
-            Public Property SoilAdjustments As List(Of MODsoils.Soil)
+            Public Property SoilAdjustments As List(Of EarthPressure.SoilLayer2)
 
             Public Sub New(numStages As Integer)
                 ReDim PHI_SIDE(numStages)
@@ -99,7 +99,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 ' Clone builds its copy through this constructor, so copies always start with an
                 ' empty SoilAdjustments list.
-                SoilAdjustments = New List(Of MODsoils.Soil)()
+                SoilAdjustments = New List(Of EarthPressure.SoilLayer2)()
             End Sub
 
             Public Function Clone() As SPTOptimizationParameters

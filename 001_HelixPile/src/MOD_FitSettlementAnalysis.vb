@@ -101,7 +101,7 @@ Partial Module MOD_FitSettlementAnalysis
             ByRef MyN As Integer,
             ByRef P3 As Project3D_Deep,
             ByRef g As GeneticParametersSettlementAnalysis
-) As List(Of Soil)
+) As List(Of EarthPressure.SoilLayer2)
             Dim PerformCPTfitting As Boolean = False
             Dim PerformSPTfitting As Boolean = False
 
@@ -130,7 +130,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' CPT-based parameter fitting using direct search optimization
         ''' </summary>
-        Private Function PerformCPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef P3 As Project3D_Deep, ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        Private Function PerformCPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef P3 As Project3D_Deep, ByRef g As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
 
             ' Missing records and a load-test index outside the array both return Nothing, the
@@ -170,8 +170,8 @@ Partial Module MOD_FitSettlementAnalysis
 
             ' Initialize output and soil data
             Dim Myres As New HelicalPileResults
-            Dim myExpandedSoils As New List(Of Soil)
-            Soil.CopyArray(P3.Soils, myExpandedSoils)
+            Dim myExpandedSoils As New List(Of EarthPressure.SoilLayer2)
+            EarthPressure.SoilLayer2.CopyArray(P3.Soils, myExpandedSoils)
 
             ' Copy the boring used by this section
             Dim TempBoring As New BoringHelpers.Boring(False)
@@ -179,7 +179,7 @@ Partial Module MOD_FitSettlementAnalysis
                 .CopyTo(TempBoring, False, False)
             End With
 
-            Dim OutSoils As List(Of Soil) = Nothing
+            Dim OutSoils As List(Of EarthPressure.SoilLayer2) = Nothing
 
             ' Perform cascaded CPT parameter optimization
             Try
@@ -205,8 +205,8 @@ Partial Module MOD_FitSettlementAnalysis
         ByVal DS As MOD_DesignSection.DesignSection,
         ByVal SP As Helical_Pile,
         ByVal MyST As Helical_Analysis_Settings,
-        ByVal MySoilsInit As List(Of Soil),
-        ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByVal geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        ByVal MySoilsInit As List(Of EarthPressure.SoilLayer2),
+        ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByVal geneticParams As GeneticParametersSettlementAnalysis) As List(Of EarthPressure.SoilLayer2)
 
             ' ========================================================================================
             ' CASCADED CPT PARAMETER OPTIMIZATION WITH INDEPENDENT STAGES
@@ -346,7 +346,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
         ByVal SP As Helical_Pile,
         ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
             ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
-            ByVal MySoils As List(Of Soil), ByRef evalCount As Integer) As CPTOptimizationResults
+            ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As CPTOptimizationResults
 
             Dim result As New CPTOptimizationResults()
             result.BestCPT = baseParams.CPT_fs_PercentToUpper
@@ -456,7 +456,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
         ByVal RES As HelicalPileResults,
         ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
-        ByVal MySoils As List(Of Soil), ByRef evalCount As Integer) As CPTOptimizationResults
+        ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer) As CPTOptimizationResults
 
 
             Dim result As New CPTOptimizationResults()
@@ -556,7 +556,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByVal SP As Helical_Pile,
     ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
         ByVal RES As HelicalPileResults, ByVal stageNum As Integer, ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
-            ByVal MySoils As List(Of Soil), ByRef evalCount As Integer, ByVal maxEvals As Integer) As CPTOptimizationResults
+            ByVal MySoils As List(Of EarthPressure.SoilLayer2), ByRef evalCount As Integer, ByVal maxEvals As Integer) As CPTOptimizationResults
 
             Dim result As CPTOptimizationResults = currentBest
             Dim currentCPT As Double = currentBest.BestCPT

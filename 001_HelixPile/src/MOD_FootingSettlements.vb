@@ -7,10 +7,10 @@ Module MOD_FootingSettlements
     ''' compression. The order matters: p and q need all six increments, FindFailurePt needs p and
     ''' q, and ElementSettlement needs ptf.
     ''' </summary>
-    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                     ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                     ByRef OptUseBearingLimit As Boolean, ByRef OptConsiderOnlyPositiveIncrement As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, qRatio As Double,
-                                    ByRef Soils As List(Of MODsoils.Soil))
+                                    ByRef Soils As List(Of EarthPressure.SoilLayer2))
         ' MySoils is used for the stiffness; Soils is passed on only for the cohesive-soil check
         ' in the exponential correction.
         c.dSv = FC.StressSzIncreaseAtPoint(x, y, c.z, B, zSurface, MySoils, P, BottomEL, DS, OptConsiderOnlyPositiveIncrement, LoadMethod)
@@ -41,7 +41,7 @@ Module MOD_FootingSettlements
     ''' Stores the vertical stress increase under the ultimate loads. ElementSettlement uses it as
     ''' the bearing limit of the element.
     ''' </summary>
-    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef Pult As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                                ByRef OptConsiderPosStress As Boolean, ByRef LoadMethod As Integer, OptConsiderDepthLim As Double, ByRef Zlim As Double, ByRef qADD As Double, ByRef qSlope As Double)
         c.dsv_qBearingCap = FC.StressSzIncreaseAtPoint(x, y, c.z, B, zSurface, MySoils, Pult, BottomEL, DS, OptConsiderPosStress, LoadMethod)
@@ -71,7 +71,7 @@ Module MOD_FootingSettlements
                                       ByRef MyN As Integer,
                                       ByRef x As Double,
                                       ByRef y As Double,
-                                      ByRef MySoils As List(Of MODsoils.Soil),
+                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                       ByRef Qfinal As Double,
                                       ByRef DQ As Double,
                                       ByRef DS As MOD_DesignSection.DesignSection,
@@ -150,7 +150,7 @@ Module MOD_FootingSettlements
             MyQ.P(nQ) = Qfinal
             Return MyQ
         End Function
-        Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection) As Double
+        Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection) As Double
             'set soil transition condition
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
@@ -159,9 +159,9 @@ Module MOD_FootingSettlements
             Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
-            Dim MySL As MODsoils.Soil = ModMain.SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
+            Dim MySL As EarthPressure.SoilLayer2 = ModMain.SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
             'now compute the modulus of sibgrade reaction from this layer
-            Return 32 * (1 - MySL.v) * MySL.E / 2 / (1 + MySL.v) / (7 - 8 * MySL.v)
+            Return 32 * (1 - MySL.PoissonRatio) * MySL.ElasticModulus / 2 / (1 + MySL.PoissonRatio) / (7 - 8 * MySL.PoissonRatio)
 
         End Function
         ''' <summary>
@@ -242,7 +242,7 @@ Module MOD_FootingSettlements
         ''' Returns the footing settlement at one load step for the column at x, y. P is the current
         ''' load set and Pult the ultimate one.
         ''' </summary>
-        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
+        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
@@ -278,7 +278,7 @@ Module MOD_FootingSettlements
             ' Example: qRatio 0 gives 0.85, and qRatio 1 gives about 0.069.
             Return (0.85 * E ^ (-2.508 * qRatio))
         End Function
-        Public Function ExpSoilModelCorrectionFE(ByRef qRatio As Double, ByRef cL As SimpleSoilCol, ByRef Soils As List(Of MODsoils.Soil)) As Double
+        Public Function ExpSoilModelCorrectionFE(ByRef qRatio As Double, ByRef cL As SimpleSoilCol, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim expCorrect As Double = 1
             Dim rur As Double
             ' When E > 0 this equals the soil's rEur, since Eur = E * rEur.
@@ -339,7 +339,7 @@ Module MOD_FootingSettlements
         ''' stress routines give zero vertical increase to elements at or above the loads.
         ''' </summary>
         Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef bottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
+                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
             'Start from the footing bottom and write all the soil column elements
             Dim val As New List(Of SimpleSoilCol)
             Dim Zmax As Double
@@ -357,7 +357,7 @@ Module MOD_FootingSettlements
             AddSoilColElementsToList(MyN, x, y, MySoils, val, B.EL(nL), Ymin, nL, B, DS, tempUserCode)
             Return val
         End Function
-        Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
+        Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
                                              ByRef B As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim H As Double = EL1 - EL2
             If H > 0 Then
@@ -393,15 +393,15 @@ Module MOD_FootingSettlements
                     ' OCR is measured against the current stress and stays 1 when sv <= 0.
                     If Col.sv > 0 Then Col.OCR = Col.svMax / Col.sv
                     'now set the soil parameters from the boring a point that matters maybe...
-                    Dim MySL As MODsoils.Soil = ModMain.SoilAt_Stage(DS.Stages(MyN), B, tempUserCode, True, False, MySoils(Col.SoilIndx))
-                    Col.PHIrad = MySL.FR
-                    Col.c = MySL.c * DS.ProjectInfo.ConvC
-                    Col.v = MySL.v
+                    Dim MySL As EarthPressure.SoilLayer2 = ModMain.SoilAt_Stage(DS.Stages(MyN), B, tempUserCode, True, False, MySoils(Col.SoilIndx))
+                    Col.PHIrad = MySL.FrictionAngle
+                    Col.c = MySL.Cohesion * DS.ProjectInfo.ConvC
+                    Col.v = MySL.PoissonRatio
                     val.Add(Col)
                 Next
             End If
         End Sub
-        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                 ByRef DS As MOD_DesignSection.DesignSection, ConsiderOnlyPositiveIncrement As Boolean, LoadMethod As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -419,7 +419,7 @@ Module MOD_FootingSettlements
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
                                 Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                Dim nu As Double = MySoils(SolIndx).v
+                                Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                 Dim ApAtPt, SigDef As Double
                                 ' The rectangle solution takes the cell pressure, force divided by
                                 ' area.
@@ -435,7 +435,7 @@ Module MOD_FootingSettlements
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
                                 Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                Dim nu As Double = MySoils(SolIndx).v
+                                Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                 Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sz_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
                                 ' Clipping is applied per load and only for the point-load method.
                                 If ConsiderOnlyPositiveIncrement Then SigDef = Max(SigDef, 0)
@@ -448,7 +448,7 @@ Module MOD_FootingSettlements
             Return TotalSigmaDef
         End Function
 
-        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -463,7 +463,7 @@ Module MOD_FootingSettlements
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
                                 Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                Dim nu As Double = MySoils(SolIndx).v
+                                Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                 Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                 TotalSigmaDef += SigDef
                             End If
@@ -477,7 +477,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
                                 End If
@@ -490,7 +490,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sx3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
                                 End If
@@ -504,7 +504,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
                                     TotalSigmaDef += SigDef
@@ -520,7 +520,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
                                     TotalSigmaDef += SigDef
@@ -534,7 +534,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, 0)
                                     TotalSigmaDef += SigDef
@@ -545,7 +545,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -561,7 +561,7 @@ Module MOD_FootingSettlements
                             Dim L As Integer = B.LayerIndexAtEL(z)
                             If L >= 1 Then
                                 Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                Dim nu As Double = MySoils(SolIndx).v
+                                Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                 Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                 TotalSigmaDef += SigDef
                             End If
@@ -572,7 +572,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
                                 End If
@@ -584,7 +584,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                     Dim SigDef As Double = ElasticityEquations.Rect_Load_Sy3D(aP.P, aP.z - z, aP.DX, aP.DY, aP.x, aP.y, x, y, True)
                                     TotalSigmaDef += SigDef
                                 End If
@@ -598,7 +598,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
 
                                     ' The x solution is reused for y by swapping x with y and
                                     ' rotating by PI/2.
@@ -614,7 +614,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
 
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.y, aP.x, aP.z, y, x, z, nu, PI / 2)
                                     TotalSigmaDef += SigDef
@@ -628,7 +628,7 @@ Module MOD_FootingSettlements
                                 Dim L As Integer = B.LayerIndexAtEL(z)
                                 If L >= 1 Then
                                     Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                                    Dim nu As Double = MySoils(SolIndx).v
+                                    Dim nu As Double = MySoils(SolIndx).PoissonRatio
                                     Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Sx_3D(aP.P, Zsur, aP.y, aP.x, aP.z, y, x, z, nu, PI / 2)
                                     TotalSigmaDef += SigDef
                                 End If
@@ -638,7 +638,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                      ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -651,7 +651,7 @@ Module MOD_FootingSettlements
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
                         Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                        Dim nu As Double = MySoils(SolIndx).v
+                        Dim nu As Double = MySoils(SolIndx).PoissonRatio
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Txy_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef
                     End If
@@ -660,7 +660,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -673,7 +673,7 @@ Module MOD_FootingSettlements
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
                         Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                        Dim nu As Double = MySoils(SolIndx).v
+                        Dim nu As Double = MySoils(SolIndx).PoissonRatio
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Tyz_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef
                     End If
@@ -682,7 +682,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -695,7 +695,7 @@ Module MOD_FootingSettlements
                     Dim L As Integer = B.LayerIndexAtEL(z)
                     If L >= 1 Then
                         Dim SolIndx As Integer = B.Layers(L).SoilTypeIndex
-                        Dim nu As Double = MySoils(SolIndx).v
+                        Dim nu As Double = MySoils(SolIndx).PoissonRatio
                         Dim SigDef As Double = ElasticityEquations.Point_Load_Mindlin_Tzx_3D(aP.P, Zsur, aP.x, aP.y, aP.z, x, y, z, nu, PI / 2)
                         TotalSigmaDef += SigDef
                     End If
@@ -708,8 +708,8 @@ Module MOD_FootingSettlements
         ''' Compression of one element under the vertical increment DQZ. Tension returns 0; stresses
         ''' within the past maximum use Eur; stresses beyond it use E or the hyperbolic model.
         ''' </summary>
-        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As MODsoils.Soil,
-                                          ByRef OptUseBearingLim As Boolean, ByRef OptExpAdjustMethod As Integer, ByRef qRatio As Double, ByRef Soils As List(Of MODsoils.Soil)) As Double
+        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As EarthPressure.SoilLayer2,
+                                          ByRef OptUseBearingLim As Boolean, ByRef OptExpAdjustMethod As Integer, ByRef qRatio As Double, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim SigSum As Double = c.sv + DQZ
             If SigSum < 0 Then
                 Return 0
@@ -799,18 +799,18 @@ Module MOD_FootingSettlements
             'adjust the elastic modulus of the mohr coulomb model tro be Eur(2original from formulations (based on Cheng 2008
             Return -74.691 * v ^ 4 + 99.759 * v ^ 3 - 49.744 * v ^ 2 + +9.0537 * v + 0.5954
         End Function
-        Public Sub SetSoilColE(ByRef c As SimpleSoilCol, ByRef MySoil As MODsoils.Soil, ByRef sv As Double)
+        Public Sub SetSoilColE(ByRef c As SimpleSoilCol, ByRef MySoil As EarthPressure.SoilLayer2, ByRef sv As Double)
             'compute and set the Youngs modulus E based on the constitutive model
             Select Case MySoil.Model
                 Case MODsoils.SoilModels.Elastic
-                    c.E = MySoil.E
+                    c.E = MySoil.ElasticModulus
                 Case Is >= 1
                     ' Example: E 10000, sv 200, Pref 100, m 0.5 gives 14142.
-                    c.E = MySoil.E * (Abs(sv) / MySoil.Pref) ^ MySoil.m
+                    c.E = MySoil.ElasticModulus * (Abs(sv) / MySoil.Pref) ^ MySoil.ModulusExponent
             End Select
             ' Models matched by neither case leave c.E unchanged, which is 0 for a new element, so
             ' Eur is 0 too.
-            c.Eur = c.E * MySoil.rEur
+            c.Eur = c.E * MySoil.EurRatio
         End Sub
         Public Sub AdjustPointLoads(ByRef P As List(Of SimplePointLoad), ByRef Pinit() As Double, ByRef q As Double)
             For i As Integer = 0 To P.Count - 1

@@ -528,9 +528,9 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                     S(4, iR) = "N/A"
                 End If
                 '5
-                S(5, iR) = Math.Round(RES.MyPlates(i).MySL(MyN).FR, 2)
+                S(5, iR) = Math.Round(RES.MyPlates(i).MySL(MyN).FrictionAngle, 2)
                 '6
-                S(6, iR) = Math.Round(RES.MyPlates(i).MySL(MyN).c, 3)
+                S(6, iR) = Math.Round(RES.MyPlates(i).MySL(MyN).Cohesion, 3)
                 '7
                 S(7, iR) = Math.Round(RES.MyPlates(i).nQ(MyN), 3)
                 '8
@@ -558,9 +558,9 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                     S(4, iR) = "N/A"
                 End If
                 '5
-                S(5, iR) = Math.Round(RES.MyTipPlate.MySL(MyN).FR, 2)
+                S(5, iR) = Math.Round(RES.MyTipPlate.MySL(MyN).FrictionAngle, 2)
                 '6
-                S(6, iR) = Math.Round(RES.MyTipPlate.MySL(MyN).c, 3)
+                S(6, iR) = Math.Round(RES.MyTipPlate.MySL(MyN).Cohesion, 3)
                 '7
                 S(7, iR) = Math.Round(RES.MyTipPlate.nQ(MyN), 3)
                 '8

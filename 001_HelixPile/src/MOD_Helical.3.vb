@@ -355,7 +355,7 @@ Partial Module MOD_Helical
         Public nQ() As Double
         Public PHI() As Double
 
-        Public MySL() As Soil
+        Public MySL() As EarthPressure.SoilLayer2
 
         Public Esoil() As Double
         Public Gsoil() As Double
@@ -403,7 +403,7 @@ Partial Module MOD_Helical
 
 
             For i As Integer = 0 To n
-                Me.MySL(i) = New Soil
+                Me.MySL(i) = New EarthPressure.SoilLayer2
                 ' SPT counts start at -1 rather than 0.
                 Me.MyNSPT(i) = -1
                 Me.MyNSPT_TENS(i) = -1

@@ -26,7 +26,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         End Sub
 #End Region
 #Region "other stuff"
-        Public Sub IntegrityTestSoilForPY(ByRef SL As List(Of Soil))
+        Public Sub IntegrityTestSoilForPY(ByRef SL As List(Of EarthPressure.SoilLayer2))
             Dim InconsistentLateralSoilModelTypes As Boolean
             Dim j As Integer
             If PerformSettlementAnalysis Then

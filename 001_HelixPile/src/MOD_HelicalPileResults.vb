@@ -160,7 +160,7 @@ Module MOD_HelicalPileResults
         Dim xWidth() As Double 'piecewise width the cylinder is responsible for
         Dim yWidth() As Double
 
-        Dim SL() As MODsoils.Soil
+        Dim SL() As EarthPressure.SoilLayer2
         Dim OCR() As Double
 
         Dim PYpileRES() As PYpileResult

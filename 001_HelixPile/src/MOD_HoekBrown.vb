@@ -2,11 +2,11 @@ Imports System.Math
 Module MOD_HoekBrown
 Public Class HoekBrownConverter
 
-    Public Shared Function ReturnShearStrength(ByRef MySL As Soil, ByRef sigmaNeff As Double) As Double
+    Public Shared Function ReturnShearStrength(ByRef MySL As EarthPressure.SoilLayer2, ByRef sigmaNeff As Double) As Double
         'from tHE RocK soil, calculates return mapping on the
         'rock strength model reurns with hoek brown
         'calculates tan phi and cohesion of the sl class
-        Return ReturnShearStrengthBase(MySL.RockQu, MySL.m_HB, MySL.s_HB, sigmaNeff, MySL.GSI, MySL.RockStrengthModel, MySL.mi, MySL.Dhb)
+        Return ReturnShearStrengthBase(MySL.RockQu, MySL.DilationAngle, MySL.FactorJ, sigmaNeff, MySL.GeologicalStrengthIndex, MySL.RockStrengthModel, MySL.HoekBrownMi, MySL.HoekBrownDisturbance)
     End Function
     Public Shared Function ReturnShearStrengthBase _
         (ByRef qu As Double, ByRef m As Double, ByRef s As Double, _
@@ -123,7 +123,7 @@ Public Class HoekBrownConverter
     ''' svEFF, floored at 0. Strength 100 at svEFF 100 with 30 degrees gives 100 - 57.7 = 42.3.
     ''' </summary>
     Public Shared Sub SetFrictionAndCohesion _
-                    (ByRef sl As Soil, _
+                    (ByRef sl As EarthPressure.SoilLayer2, _
                      ByRef svEFF As Double, ByRef LF_SU As Double, _
                      ByRef tempFR As Double, ByRef tempC As Double)
 
@@ -137,43 +137,43 @@ Public Class HoekBrownConverter
             Case 1
                 ' The strength is divided by LF_SU, so LF_SU must not be 0.
                 tempSU = sl.RockQu / LF_SU
-                tempFR = ReturnInstantFriction(tempSU, sl.m_HB, sl.s_HB, svEFF)
+                tempFR = ReturnInstantFriction(tempSU, sl.DilationAngle, sl.FactorJ, svEFF)
                 tempC = HoekBrownConverter.ReturnShearStrengthBase _
-                                         (tempSU, sl.m_HB, sl.s_HB, svEFF, sl.GSI, _
-                                          sl.RockStrengthModel, sl.mi, sl.Dhb)
+                                         (tempSU, sl.DilationAngle, sl.FactorJ, svEFF, sl.GeologicalStrengthIndex, _
+                                          sl.RockStrengthModel, sl.HoekBrownMi, sl.HoekBrownDisturbance)
                 'push back down to the original shear strength
                 tempC = Max(tempC - Tan(tempFR) * svEFF, 0)
             Case 2
                 tempSU = sl.RockQu / LF_SU
                 'get the friction
-                If sl.GSI > 25 Then
-                    temps_hb = Exp((sl.GSI - 100.0) / 9.0)
-                    tempm_hb = sl.mi * Exp((sl.GSI - 100.0) / 28.0)
+                If sl.GeologicalStrengthIndex > 25 Then
+                    temps_hb = Exp((sl.GeologicalStrengthIndex - 100.0) / 9.0)
+                    tempm_hb = sl.HoekBrownMi * Exp((sl.GeologicalStrengthIndex - 100.0) / 28.0)
                 Else
                     temps_hb = 0.0
-                    tempm_hb = sl.mi * Exp((sl.GSI - 100.0) / 28.0)
-                    tempa = (0.65 - sl.GSI / 200.0)
+                    tempm_hb = sl.HoekBrownMi * Exp((sl.GeologicalStrengthIndex - 100.0) / 28.0)
+                    tempa = (0.65 - sl.GeologicalStrengthIndex / 200.0)
                 End If
                 tempFR = ReturnInstantFriction(tempSU, tempm_hb, temps_hb, svEFF)
                 ' For models 2 and 3 the base routine rebuilds mb and s from GSI, mi and Dhb, so
                 ' the m_HB and s_HB passed here are not used.
                 tempC = HoekBrownConverter.ReturnShearStrengthBase _
-                                         (tempSU, sl.m_HB, sl.s_HB, svEFF, sl.GSI, _
-                                          sl.RockStrengthModel, sl.mi, sl.Dhb)
+                                         (tempSU, sl.DilationAngle, sl.FactorJ, svEFF, sl.GeologicalStrengthIndex, _
+                                          sl.RockStrengthModel, sl.HoekBrownMi, sl.HoekBrownDisturbance)
                 'push back down to the original shear strength
                 tempC = Max(tempC - Tan(tempFR) * svEFF, 0)
 
             Case 3
                 tempSU = sl.RockQu / LF_SU
                 'get the friction
-                tempm_hb = mb_HB_2002(sl.GSI, sl.Dhb, sl.mi)
-                temps_hb = s_HB_2002(sl.GSI, sl.Dhb)
-                tempa = a_HB_2002(sl.GSI)
+                tempm_hb = mb_HB_2002(sl.GeologicalStrengthIndex, sl.HoekBrownDisturbance, sl.HoekBrownMi)
+                temps_hb = s_HB_2002(sl.GeologicalStrengthIndex, sl.HoekBrownDisturbance)
+                tempa = a_HB_2002(sl.GeologicalStrengthIndex)
                 ' Friction comes from the a = 0.5 closed form with the 2002 mb and s.
                 tempFR = ReturnInstantFriction(tempSU, tempm_hb, temps_hb, svEFF)
                 tempC = HoekBrownConverter.ReturnShearStrengthBase _
-                                            (tempSU, sl.m_HB, sl.s_HB, svEFF, sl.GSI, _
-                                             sl.RockStrengthModel, sl.mi, sl.Dhb)
+                                            (tempSU, sl.DilationAngle, sl.FactorJ, svEFF, sl.GeologicalStrengthIndex, _
+                                             sl.RockStrengthModel, sl.HoekBrownMi, sl.HoekBrownDisturbance)
                 'push back down to the original shear strength
                 tempC = Max(tempC - Tan(tempFR) * svEFF, 0)
             Case Else
@@ -240,36 +240,36 @@ Public Class HoekBrownConverter
 
     Public Shared Sub SetMohrCoulombFromS3 _
                     (ByRef FR As Double, ByRef c As Double, _
-                     ByRef sn As Double, ByRef MySL As Soil)
+                     ByRef sn As Double, ByRef MySL As EarthPressure.SoilLayer2)
         'after shear strenth
         Dim a As Double = 0.5
         Dim mb, s, sci As Double
         Dim mi As Double
 
-        mi = MySL.mi
+        mi = MySL.HoekBrownMi
         'sets the mohr coulomb eq given 's3/sci'
-        s = MySL.s_HB
-        mb = MySL.m_HB
+        s = MySL.FactorJ
+        mb = MySL.DilationAngle
         Select Case MySL.RockStrengthModel
             Case 2  'HB 2000
-                If MySL.GSI > 25 Then
-                    s = Exp((MySL.GSI - 100.0) / 9.0)
-                    mb = MySL.mi * Exp((MySL.GSI - 100.0) / 28.0)
+                If MySL.GeologicalStrengthIndex > 25 Then
+                    s = Exp((MySL.GeologicalStrengthIndex - 100.0) / 9.0)
+                    mb = MySL.HoekBrownMi * Exp((MySL.GeologicalStrengthIndex - 100.0) / 28.0)
                 Else
                     s = 0.0
-                    mb = mi * Exp((MySL.GSI - 100.0) / 28.0)
+                    mb = mi * Exp((MySL.GeologicalStrengthIndex - 100.0) / 28.0)
                     'overwrite a
-                    a = (0.65 - MySL.GSI / 200.0)
+                    a = (0.65 - MySL.GeologicalStrengthIndex / 200.0)
                 End If
 
             Case 3
-                mb = mb_HB_2002(MySL.GSI, MySL.Dhb, mi)
-                s = s_HB_2002(MySL.GSI, MySL.Dhb)
-                a = a_HB_2002(MySL.GSI)
+                mb = mb_HB_2002(MySL.GeologicalStrengthIndex, MySL.HoekBrownDisturbance, mi)
+                s = s_HB_2002(MySL.GeologicalStrengthIndex, MySL.HoekBrownDisturbance)
+                a = a_HB_2002(MySL.GeologicalStrengthIndex)
         End Select
 
         ' Normalisation uses MySL.sci, not RockQu.
-        SetMohrCoulombFromS3(FR, c, a, mb, s, MySL.sci, sn, MySL.mi)
+        SetMohrCoulombFromS3(FR, c, a, mb, s, MySL.IntactStrength, sn, MySL.HoekBrownMi)
     End Sub
     Public Shared Sub SetMohrCoulombFromS3 _
                      (ByRef FR As Double, ByRef c As Double, _

@@ -24,12 +24,12 @@ Partial Module MOD_ImportDingo
             End If
 
             ' --- 1. Knjiga soil layer-ja
-            Soil.ResizeList(P3.Soils, 0)
+            EarthPressure.SoilLayer2.ResizeList(P3.Soils, 0)
             For Each gl In d.GeologyLayers
                 If gl.GeologyCode <> "" Then
                     ' The lookup runs before adding, so repeated code and description pairs create
                     ' only one soil.
-                    Dim ix = Soil.returnIndexFromName(P3.Soils, gl.GeologyCode, gl.Description)
+                    Dim ix = EarthPressure.SoilLayer2.returnIndexFromName(P3.Soils, gl.GeologyCode, gl.Description)
                     If ix < 0 Then
                         Dim m = CreateSoilFromCode(d, gl.GeologyCode, gl, defaultGWL, gl.Description, gl.LocationId)
                         m.Description = gl.Description
@@ -73,7 +73,7 @@ Partial Module MOD_ImportDingo
                     ' Sorting by top depth keeps elevations descending, so MyLayers(1) ends up as
                     ' the uppermost soil layer.
                     For Each layer In grupa.OrderBy(Function(l) l.TopDepth).ToList()
-                        Dim ix = Soil.returnIndexFromName(P3.Soils, layer.GeologyCode, layer.Description)
+                        Dim ix = EarthPressure.SoilLayer2.returnIndexFromName(P3.Soils, layer.GeologyCode, layer.Description)
                         If ix >= 0 Then
                             Dim sl As New SoilLayer
                             ' Elevation is the reference level minus the top depth, so reference
@@ -122,7 +122,7 @@ Partial Module MOD_ImportDingo
                 dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .SoilTypeIndex = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string
-            MODsoils.Soil.SimplifyLongSoilNames(P3.Soils)
+            EarthPressure.SoilLayer2.SimplifyLongSoilNames(P3.Soils)
 
         End Sub
 #End Region

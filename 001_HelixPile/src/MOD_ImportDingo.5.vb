@@ -6,10 +6,10 @@ Partial Module MOD_ImportDingo
         ''' <summary>
         ''' Create soil from geology code based on formation_parameters.csv
         ''' </summary>
-        Public Shared Function CreateSoilFromCode(ByRef d As DingoFile, ByVal mainCode As String, ByRef geo As GeologyLayer, ByVal gwtDepth As Double, Optional ByVal secondaryCode As String = "", Optional ByVal locationId As String = "") As Soil
+        Public Shared Function CreateSoilFromCode(ByRef d As DingoFile, ByVal mainCode As String, ByRef geo As GeologyLayer, ByVal gwtDepth As Double, Optional ByVal secondaryCode As String = "", Optional ByVal locationId As String = "") As EarthPressure.SoilLayer2
             Dim nm As String = mainCode
 
-            Dim newSoil As New Soil()
+            Dim newSoil As New EarthPressure.SoilLayer2()
             ' An empty secondary code adds no suffix. Otherwise the name is the code, an
             ' underscore and the secondary code.
             newSoil.Name = nm & If(String.IsNullOrEmpty(secondaryCode), "", $"_{secondaryCode}")
@@ -18,10 +18,10 @@ Partial Module MOD_ImportDingo
             newSoil.Pref = 100
             ' These defaults are set before the formation case, so cases need only set what
             ' differs.
-            newSoil.rEur = 3 ' Default eref/pref ratio
-            newSoil.v = 0.3 ' Default Poisson's ratio
+            newSoil.EurRatio = 3 ' Default eref/pref ratio
+            newSoil.PoissonRatio = 0.3 ' Default Poisson's ratio
             newSoil.PYmodel = 1 ' Default PY model
-            newSoil.m = 0.5 ' Default power for modulus
+            newSoil.ModulusExponent = 0.5 ' Default power for modulus
             newSoil.nHammer = 70 ' Default SPT hammer type
             newSoil.OCR = 1.0
 
@@ -72,40 +72,40 @@ Partial Module MOD_ImportDingo
                 Case "TOP" ' Topsoil, Typically 0.3 m thick loose brown silty SAND and gravel
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 28
-                    newSoil.c = 0
-                    newSoil.gt = 16
-                    newSoil.E = 10000
+                    newSoil.FrictionAngle = 28
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 16
+                    newSoil.ElasticModulus = 10000
 
                 Case "MGR" ' Made ground
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 30
-                    newSoil.c = 1
-                    newSoil.gt = 18
-                    newSoil.E = 20000
-                    newSoil.m = 0.5
+                    newSoil.FrictionAngle = 30
+                    newSoil.Cohesion = 1
+                    newSoil.UnitWeightTotal = 18
+                    newSoil.ElasticModulus = 20000
+                    newSoil.ModulusExponent = 0.5
                     ' secondaryCode must not be Nothing here. ToLower on Nothing throws, and the
                     ' optional default of "" avoids that.
-                    If secondaryCode.ToLower.Contains("clay") Or secondaryCode.ToLower.Contains("cohesive") Then newSoil.c = 5
+                    If secondaryCode.ToLower.Contains("clay") Or secondaryCode.ToLower.Contains("cohesive") Then newSoil.Cohesion = 5
                     If nmSoil.Contains("soft") And nmSoil.Contains("clay") Then
-                        newSoil.Su = 20
-                        newSoil.FR = 20
+                        newSoil.UndrainedShearStrength = 20
+                        newSoil.FrictionAngle = 20
                         newSoil.SoilType = 1
-                        newSoil.c = 0
-                        newSoil.gt = 16
-                        newSoil.E = 10000
-                        newSoil.m = 6
+                        newSoil.Cohesion = 0
+                        newSoil.UnitWeightTotal = 16
+                        newSoil.ElasticModulus = 10000
+                        newSoil.ModulusExponent = 6
                     End If
 
                 Case "HEAD" ' Head Deposits or ALV
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 32
-                    newSoil.c = 1
-                    newSoil.gt = 18
-                    newSoil.E = 15000
-                    newSoil.m = 0.6
+                    newSoil.FrictionAngle = 32
+                    newSoil.Cohesion = 1
+                    newSoil.UnitWeightTotal = 18
+                    newSoil.ElasticModulus = 15000
+                    newSoil.ModulusExponent = 0.6
                     newSoil.kReese = 15000
                     ' Checks later in a case read SoilType after this call, so they must stay
                     ' below it.
@@ -113,35 +113,35 @@ Partial Module MOD_ImportDingo
                 Case "TRD", "ITDU", "SUPD" ' triassic sand
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 32
-                    newSoil.c = 0
-                    newSoil.gt = 19
-                    newSoil.E = 30000
+                    newSoil.FrictionAngle = 32
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 19
+                    newSoil.ElasticModulus = 30000
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 32, 26, 22, 40, 40, 35, 30000, 20000, 60000)
-                    If newSoil.ToString.Contains("loam") Then newSoil.FR = 28 : newSoil.gt = 16
+                    If newSoil.ToString.Contains("loam") Then newSoil.FrictionAngle = 28 : newSoil.UnitWeightTotal = 16
 
                 Case "ALV" ' ALV - Alluvial (sand, gravel, clay, silt)
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 32
-                    newSoil.c = 0
-                    newSoil.gt = 19
-                    newSoil.E = 30000
+                    newSoil.FrictionAngle = 32
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 19
+                    newSoil.ElasticModulus = 30000
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 32, 26, 22, 40, 40, 25, 30000, 20000, 50000)
-                    If nmSoil.Contains("loam") Then newSoil.FR = 28 : newSoil.gt = 16
+                    If nmSoil.Contains("loam") Then newSoil.FrictionAngle = 28 : newSoil.UnitWeightTotal = 16
 
 
                     ' "fine" is tested before "loose", so a loose fine sand gets only the fine
                     ' reduction.
                     If newSoil.SoilType = 3 Then ' for sand.  adjust a bit for fines and loose
-                        newSoil.gt = 18
+                        newSoil.UnitWeightTotal = 18
                         If secondaryCode.ToLower.Contains("fine") Then
-                            newSoil.FR -= 2
-                            newSoil.E -= 10000
+                            newSoil.FrictionAngle -= 2
+                            newSoil.ElasticModulus -= 10000
                         ElseIf secondaryCode.ToLower.Contains("loose") Then
-                            newSoil.FR -= 2
-                            newSoil.gt = 17
-                            newSoil.E -= 15000
+                            newSoil.FrictionAngle -= 2
+                            newSoil.UnitWeightTotal = 17
+                            newSoil.ElasticModulus -= 15000
                         End If
                     ElseIf newSoil.SoilType = 0 Then
                     End If
@@ -149,31 +149,31 @@ Partial Module MOD_ImportDingo
                 Case "RTD" ' Bunter sand and gravel (Triassic)
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 32
-                    newSoil.c = 0
-                    newSoil.gt = 19
-                    newSoil.E = 30000
+                    newSoil.FrictionAngle = 32
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 19
+                    newSoil.ElasticModulus = 30000
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 30, 26, 22, 38, 40, 35, 30000, 20000, 45000)
                     ' This matches the whole lower-cased secondary code against three exact
                     ' phrases, so any other wording keeps the adjusted values. Example: the third
                     ' phrase gives FR 39 + 3 = 42, gt raised by 2 and E 80000.
                     Select Case secondaryCode.ToLower
                         Case "sand and gravel", "gravel and sand", "very dense brown fine to coarse gravel with medium to coarse sand"
-                            newSoil.FR = 39
+                            newSoil.FrictionAngle = 39
                             newSoil.eRF = 6
                             newSoil.rF = 0.4
                             newSoil.SoilType = 3
                             newSoil.Model = 2
-                            newSoil.E = 60000
+                            newSoil.ElasticModulus = 60000
                             newSoil.PYmodel = 1
                             If secondaryCode.ToLower.Contains("very dense") Then
-                                newSoil.FR += 3
-                                newSoil.gt += 2
-                                newSoil.E = 80000
+                                newSoil.FrictionAngle += 3
+                                newSoil.UnitWeightTotal += 2
+                                newSoil.ElasticModulus = 80000
                             ElseIf secondaryCode.ToLower.Contains("dense") Then
-                                newSoil.FR += 3
-                                newSoil.gt += 2
-                                newSoil.E = 70000
+                                newSoil.FrictionAngle += 3
+                                newSoil.UnitWeightTotal += 2
+                                newSoil.ElasticModulus = 70000
                             End If
                     End Select
 
@@ -181,57 +181,57 @@ Partial Module MOD_ImportDingo
                     newSoil.SoilType = 1
 
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 32
-                    newSoil.c = 5
-                    newSoil.Su = 50
-                    newSoil.gt = 21
-                    newSoil.E = 25000
-                    newSoil.m = 0.8
+                    newSoil.FrictionAngle = 32
+                    newSoil.Cohesion = 5
+                    newSoil.UndrainedShearStrength = 50
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 25000
+                    newSoil.ModulusExponent = 0.8
 
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 30, 26, 22, 38, 40, 35, 30000, 20000, 45000)
                     If newSoil.SoilType = 1 Then
-                        If newSoil.Su = 150 Then newSoil.Su = 120 ' we dont have 150 in bore logs.  There are two 120's and 170's so change
+                        If newSoil.UndrainedShearStrength = 150 Then newSoil.UndrainedShearStrength = 120 ' we dont have 150 in bore logs.  There are two 120's and 170's so change
 
-                        If nmSoil.Contains("firm to very stiff") Then newSoil.Su = 140 : newSoil.E = 30000
+                        If nmSoil.Contains("firm to very stiff") Then newSoil.UndrainedShearStrength = 140 : newSoil.ElasticModulus = 30000
 
                     End If
 
                 Case "LTILL", "TILL" ' Glacial till
                     newSoil.SoilType = 0 ' Sand
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 35
-                    newSoil.c = 15
-                    newSoil.gt = 21
-                    newSoil.E = 40000
+                    newSoil.FrictionAngle = 35
+                    newSoil.Cohesion = 15
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 40000
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 38, 28, 24, 40, 120, 80, 45000, 30000, 60000)
 
                 Case "GLT" ' Gault Clay
                     newSoil.SoilType = 4
                     newSoil.Model = 0
-                    newSoil.FR = 25
-                    newSoil.Su = 50
-                    newSoil.gt = 19.5
-                    newSoil.gd = 16
-                    newSoil.E = 250000
+                    newSoil.FrictionAngle = 25
+                    newSoil.UndrainedShearStrength = 50
+                    newSoil.UnitWeightTotal = 19.5
+                    newSoil.UnitWeightDry = 16
+                    newSoil.ElasticModulus = 250000
                     newSoil.MC = 28
                     newSoil.PIindex = 45 ' High plasticity
-                    newSoil.e0 = 0.8
+                    newSoil.InitialVoidRatio = 0.8
                     newSoil.Cc = 0.15
                     newSoil.OCR = 1.6
 
-                    newSoil.c = 20
-                    newSoil.FR = 25
-                    newSoil.Su = 100
+                    newSoil.Cohesion = 20
+                    newSoil.FrictionAngle = 25
+                    newSoil.UndrainedShearStrength = 100
                     ' "intact" and "weathered" are independent tests. When both appear, the
                     ' weathered values for c and FR win. Intact gives FR 25 / 1.3 ≈ 19.2 and Su
                     ' 250 / 1.36 ≈ 183.8.
-                    If nmSoilLower.Contains("intact") Then newSoil.c = 75 : newSoil.FR = 25 / 1.3 : newSoil.Su = 250 / 1.36
-                    If nmSoilLower.Contains("weathered") Then newSoil.c = 10 : newSoil.FR = 30 / 1.3 : newSoil.Model = 1 : newSoil.E = 50000 : newSoil.m = 0.8
+                    If nmSoilLower.Contains("intact") Then newSoil.Cohesion = 75 : newSoil.FrictionAngle = 25 / 1.3 : newSoil.UndrainedShearStrength = 250 / 1.36
+                    If nmSoilLower.Contains("weathered") Then newSoil.Cohesion = 10 : newSoil.FrictionAngle = 30 / 1.3 : newSoil.Model = 1 : newSoil.ElasticModulus = 50000 : newSoil.ModulusExponent = 0.8
 
 
                     ' The peak angle is taken after the intact and weathered changes, so it
                     ' matches the final FR.
-                    newSoil.FRpeak = newSoil.FR
+                    newSoil.FRpeak = newSoil.FrictionAngle
 
 
                 Case "WHCK" ' White hassock (Weald Clay)
@@ -239,11 +239,11 @@ Partial Module MOD_ImportDingo
                     newSoil.KnownSoilType = 22
                     newSoil.SoilType = 4
                     newSoil.Model = 2
-                    newSoil.FR = 40
-                    newSoil.c = 300
-                    newSoil.gt = 20
-                    newSoil.E = 60000
-                    newSoil.m = 0.9 'changed from 0.5 0ct 2022
+                    newSoil.FrictionAngle = 40
+                    newSoil.Cohesion = 300
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 60000
+                    newSoil.ModulusExponent = 0.9 'changed from 0.5 0ct 2022
                     newSoil.RatioErock_Side = 0.1
                     newSoil.rF = 0.25
                     newSoil.eRF = 3
@@ -252,77 +252,77 @@ Partial Module MOD_ImportDingo
                     ' they must be tested before the plain "weathered" branch or they would fall
                     ' into it.
                     If nmSoilLower.Contains("slightly weathered") Then
-                        newSoil.c = 100
-                        newSoil.FR = 40
-                        newSoil.E = 50000
+                        newSoil.Cohesion = 100
+                        newSoil.FrictionAngle = 40
+                        newSoil.ElasticModulus = 50000
                         newSoil.rF = 0.8
                         newSoil.eRF = 6
-                        newSoil.m = 0.7 ' changed from 0.5 0ct 2022
+                        newSoil.ModulusExponent = 0.7 ' changed from 0.5 0ct 2022
                     ElseIf nmSoilLower.Contains("moderately weathered") Then
-                        newSoil.c = 70
-                        newSoil.FR = 40
-                        newSoil.E = 40000
+                        newSoil.Cohesion = 70
+                        newSoil.FrictionAngle = 40
+                        newSoil.ElasticModulus = 40000
                         newSoil.rF = 0.8
                         newSoil.eRF = 6
-                        newSoil.m = 0.66 ' changed from 0.5 0ct 2022
+                        newSoil.ModulusExponent = 0.66 ' changed from 0.5 0ct 2022
                     ElseIf nmSoilLower.Contains("weathered") Then
-                        newSoil.c = 50
-                        newSoil.FR = 40
-                        newSoil.E = 30000
+                        newSoil.Cohesion = 50
+                        newSoil.FrictionAngle = 40
+                        newSoil.ElasticModulus = 30000
                         newSoil.rF = 0.8
                         newSoil.eRF = 6
-                        newSoil.m = 0.5
+                        newSoil.ModulusExponent = 0.5
                     End If
                     ' The lower-case name is raised to upper case, so the test is
                     ' case-insensitive. It runs after the weathering branches, so a solifluction
                     ' description overrides their c, FR and E.
                     If nmSoilLower.ToUpper.Contains("SOLIFLUCTED") Then
-                        newSoil.c = 10
-                        newSoil.FR = 23
-                        newSoil.E = 20000
+                        newSoil.Cohesion = 10
+                        newSoil.FrictionAngle = 23
+                        newSoil.ElasticModulus = 20000
                         newSoil.Model = 1
                     End If
 
                 Case "CRAG" ' Crag - weak rock type
                     newSoil.SoilType = 0
                     newSoil.Model = 1
-                    newSoil.FR = 36
-                    newSoil.c = 5
-                    newSoil.gt = 19
-                    newSoil.E = 35000
+                    newSoil.FrictionAngle = 36
+                    newSoil.Cohesion = 5
+                    newSoil.UnitWeightTotal = 19
+                    newSoil.ElasticModulus = 35000
                     newSoil.KnownSoilType = 23
 
                 Case "HOM" ' HOMEGROUND - rock
                     newSoil.SoilType = 5
                     newSoil.Model = 0
-                    newSoil.FR = 26
-                    newSoil.gt = 20
-                    newSoil.E = 120000
-                    newSoil.FR = 26
-                    newSoil.c = 45
-                    newSoil.m = 0.8
+                    newSoil.FrictionAngle = 26
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 120000
+                    newSoil.FrictionAngle = 26
+                    newSoil.Cohesion = 45
+                    newSoil.ModulusExponent = 0.8
 
 
                 Case "MMG", "BAN" ' Mercia mudstone group, Branscombe mudstone and Sandstone
                     newSoil.SoilType = 4
                     newSoil.Model = 2
-                    newSoil.FR = 40
-                    newSoil.gt = 20
-                    newSoil.E = 30000
-                    newSoil.c = 200
-                    newSoil.m = 0.5
+                    newSoil.FrictionAngle = 40
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 30000
+                    newSoil.Cohesion = 200
+                    newSoil.ModulusExponent = 0.5
                     newSoil.eRF = 6
                     newSoil.rF = 0.7
 
                     ' "mudstone" is tested first. A description naming both mudstone and siltstone
                     ' takes the mudstone values.
                     If nmSoilLower.Contains("mudstone") Then
-                        newSoil.c = 2500
-                        newSoil.gt = 22
-                        newSoil.E = 500000
-                        newSoil.m = 0.8
+                        newSoil.Cohesion = 2500
+                        newSoil.UnitWeightTotal = 22
+                        newSoil.ElasticModulus = 500000
+                        newSoil.ModulusExponent = 0.8
                         newSoil.SoilType = 5
-                        newSoil.FR = 25
+                        newSoil.FrictionAngle = 25
                         newSoil.RockQu = 3000
                         newSoil.Bond = 500
                         newSoil.BondNails = 500
@@ -335,16 +335,16 @@ Partial Module MOD_ImportDingo
                             newSoil.Bond = 300
                             newSoil.BondNails = 300
                             newSoil.BondConcreteWalls = 300
-                            newSoil.c = 500
+                            newSoil.Cohesion = 500
                         End If
                     ElseIf nmSoilLower.Contains("siltstone") Then
-                        newSoil.c = 2500
-                        newSoil.gt = 22
-                        newSoil.E = 500000
-                        newSoil.m = 0.8
+                        newSoil.Cohesion = 2500
+                        newSoil.UnitWeightTotal = 22
+                        newSoil.ElasticModulus = 500000
+                        newSoil.ModulusExponent = 0.8
                         newSoil.SoilType = 5
 
-                        newSoil.FR = 35
+                        newSoil.FrictionAngle = 35
                         newSoil.RockQu = 3000
                         newSoil.Bond = 500
                         newSoil.BondNails = 500
@@ -358,13 +358,13 @@ Partial Module MOD_ImportDingo
                         ' test below.
                         If newSoil.Name.Contains("CLAY") Then
                             newSoil.SoilType = 1
-                            newSoil.Su = 80
-                            newSoil.m = 0.8
+                            newSoil.UndrainedShearStrength = 80
+                            newSoil.ModulusExponent = 0.8
 
-                            newSoil.c = 20
-                            newSoil.FR = 20
-                            newSoil.E = 50000
-                            newSoil.m = 0.8
+                            newSoil.Cohesion = 20
+                            newSoil.FrictionAngle = 20
+                            newSoil.ElasticModulus = 50000
+                            newSoil.ModulusExponent = 0.8
                             newSoil.Bond = 80
 
                         ElseIf nmSoilLower.Contains("clay") Then
@@ -377,13 +377,13 @@ Partial Module MOD_ImportDingo
                             ' rock values stand.
                             If posClay < possiltstone Then
                                 newSoil.SoilType = 1
-                                newSoil.Su = 80
-                                newSoil.m = 0.8
+                                newSoil.UndrainedShearStrength = 80
+                                newSoil.ModulusExponent = 0.8
 
-                                newSoil.c = 20
-                                newSoil.FR = 20
-                                newSoil.E = 50000
-                                newSoil.m = 0.8
+                                newSoil.Cohesion = 20
+                                newSoil.FrictionAngle = 20
+                                newSoil.ElasticModulus = 50000
+                                newSoil.ModulusExponent = 0.8
                                 newSoil.Bond = 80
                             End If
 
@@ -391,14 +391,14 @@ Partial Module MOD_ImportDingo
 
                     ElseIf nmSoilLower.Contains("gypsum") Then
                         newSoil.KnownSoilType = 28
-                        newSoil.c = 1000
-                        newSoil.gt = 23
-                        newSoil.FR = 25
-                        newSoil.c = 2500
+                        newSoil.Cohesion = 1000
+                        newSoil.UnitWeightTotal = 23
+                        newSoil.FrictionAngle = 25
+                        newSoil.Cohesion = 2500
                         newSoil.RockQu = 3000
                         newSoil.Bond = 600
                         newSoil.BondNails = 600
-                        newSoil.E = 600000 ' according to the report on the cliftonville collapse
+                        newSoil.ElasticModulus = 600000 ' according to the report on the cliftonville collapse
                         newSoil.BondConcreteWalls = 600
                         newSoil.RockExactType = 36
                         newSoil.RQD = 75
@@ -408,9 +408,9 @@ Partial Module MOD_ImportDingo
                     ' mudstone c 2500 becomes 250, then 62.5 in the type 3 case below. FR 25
                     ' becomes 17.5.
                     If nmSoilLower.Contains("very weak") Then
-                        newSoil.c *= 0.1
-                        newSoil.FR *= 0.7
-                        newSoil.E *= 0.1
+                        newSoil.Cohesion *= 0.1
+                        newSoil.FrictionAngle *= 0.7
+                        newSoil.ElasticModulus *= 0.1
                         newSoil.RockQu *= 0.1
 
                         newSoil.RQD = 20
@@ -421,95 +421,95 @@ Partial Module MOD_ImportDingo
 
 
                             Case 3 ' "brkn dark reddish brown very weak mudstone BGS MMG"
-                                newSoil.c *= 0.25
+                                newSoil.Cohesion *= 0.25
                                 If nmSoilLower.Contains("completely weathered") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = 50
-                                    newSoil.FR = 30 / 1.7
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5
+                                    newSoil.Cohesion = 50
+                                    newSoil.FrictionAngle = 30 / 1.7
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5
                                     newSoil.Bond = 80
                                 ElseIf nmSoilLower.Contains("highly weathered") Or nmSoilLower.Contains("extremely weathered") Then
                                     newSoil.SoilType = 4
                                     ' The Min calls cap the already scaled values and never raise
                                     ' them. Example: c 62.5 stays below 150, and FR 17.5 stays
                                     ' below 20.
-                                    newSoil.c = Math.Min(150, newSoil.c)
-                                    newSoil.FR = Math.Min(30 / 1.5, newSoil.FR)
+                                    newSoil.Cohesion = Math.Min(150, newSoil.Cohesion)
+                                    newSoil.FrictionAngle = Math.Min(30 / 1.5, newSoil.FrictionAngle)
                                     newSoil.Bond = 100
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5
                                     newSoil.Model = 1 'ADDED OCT 20202
                                 ElseIf nmSoilLower.Contains("highly to moderately weathered") Then
-                                    newSoil.c = 375
-                                    newSoil.FR = 30
-                                    newSoil.E = 80000
-                                    newSoil.m = 0.5
+                                    newSoil.Cohesion = 375
+                                    newSoil.FrictionAngle = 30
+                                    newSoil.ElasticModulus = 80000
+                                    newSoil.ModulusExponent = 0.5
                                     newSoil.Model = 1 'ADDED OCT 20202
 
                                     newSoil.Bond = 120
                                 ElseIf nmSoilLower.Contains("moderately weathered") Then
-                                    newSoil.E = 50000
+                                    newSoil.ElasticModulus = 50000
                                     newSoil.SoilType = 4
-                                    newSoil.m = 0.5
+                                    newSoil.ModulusExponent = 0.5
                                 End If
 
                                 ' The brecciation test is a separate If, so it overrides c, FR and
                                 ' Bond after any weathering branch.
                                 If nmSoilLower.Contains("highly brecciated") Then
-                                    newSoil.c = 60
-                                    newSoil.FR = 30
+                                    newSoil.Cohesion = 60
+                                    newSoil.FrictionAngle = 30
                                     newSoil.SoilType = 4
                                     newSoil.Bond = 100
 
                                 ElseIf nmSoilLower.Contains("brecciated") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = 80
-                                    newSoil.FR = 30
+                                    newSoil.Cohesion = 80
+                                    newSoil.FrictionAngle = 30
                                     newSoil.Bond = 120
                                 End If
 
                             Case 36 'SiltstoneAndMudstone VERY WEAK (the only papers that say this only gives curretn csg with err 2/3 pref 1/2 short london clay. just make it 50% more than could find locally in maj curt.
                                 If nmSoilLower.Contains("completely weathered") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = 20
-                                    newSoil.FR = 20
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5
+                                    newSoil.Cohesion = 20
+                                    newSoil.FrictionAngle = 20
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5
                                     newSoil.Bond = 80
 
                                 ElseIf nmSoilLower.Contains("highly weathered") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = Math.Min(120, newSoil.c) '120 'quite il;; defined referring to the below...see GSL-GRE-0000-1004690
-                                    newSoil.FR = Math.Min(30 / 1.3, newSoil.FR)
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5
+                                    newSoil.Cohesion = Math.Min(120, newSoil.Cohesion) '120 'quite il;; defined referring to the below...see GSL-GRE-0000-1004690
+                                    newSoil.FrictionAngle = Math.Min(30 / 1.3, newSoil.FrictionAngle)
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5
                                     newSoil.Model = 1
 
                                 ElseIf nmSoilLower.Contains("highly to moderately weathered") Then
-                                    newSoil.c = 30 * 12.5
-                                    newSoil.FR = 30
-                                    newSoil.E = 80000
-                                    newSoil.m = 0.5
+                                    newSoil.Cohesion = 30 * 12.5
+                                    newSoil.FrictionAngle = 30
+                                    newSoil.ElasticModulus = 80000
+                                    newSoil.ModulusExponent = 0.5
                                     newSoil.Model = 1 'ADDED OCT 20202
 
                                     newSoil.Bond = 120
                                 ElseIf nmSoilLower.Contains("slightly to moderately weathered") Then
-                                    newSoil.E = 50000
-                                    newSoil.c = 600
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.Cohesion = 600
                                     newSoil.Bond = 400
                                     newSoil.RockQu = 3000
                                     newSoil.SoilType = 5
-                                    newSoil.m = 0.5 'ADDED OCT 20202
+                                    newSoil.ModulusExponent = 0.5 'ADDED OCT 20202
                                     newSoil.RQD = 70
 
                                 ElseIf nmSoilLower.Contains("moderately weathered") Then
-                                    newSoil.E = 50000
-                                    newSoil.c = 400
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.Cohesion = 400
                                     newSoil.Bond = 300
                                     newSoil.RockQu = 2000
                                     newSoil.SoilType = 5
-                                    newSoil.m = 0.5 'ADDED OCT 20202
+                                    newSoil.ModulusExponent = 0.5 'ADDED OCT 20202
 
                                 End If
 
@@ -518,9 +518,9 @@ Partial Module MOD_ImportDingo
 
                     ElseIf nmSoilLower.Contains("weak") Then
 
-                        newSoil.c *= 0.2
-                        newSoil.FR *= 0.8
-                        newSoil.E *= 0.2 ' apr 21 05
+                        newSoil.Cohesion *= 0.2
+                        newSoil.FrictionAngle *= 0.8
+                        newSoil.ElasticModulus *= 0.2 ' apr 21 05
                         newSoil.RockQu *= 0.2
 
                         newSoil.RQD = 30
@@ -538,117 +538,117 @@ Partial Module MOD_ImportDingo
                                     If nmSoilLower.Contains("highly to moderately weathered") Then
                                         newSoil.SoilType = 4
                                         ' 30 × 12.5 = 375.
-                                        newSoil.c = 30 * 12.5
-                                        newSoil.FR = 30
-                                        newSoil.E = 80000
-                                        newSoil.m = 0.5
+                                        newSoil.Cohesion = 30 * 12.5
+                                        newSoil.FrictionAngle = 30
+                                        newSoil.ElasticModulus = 80000
+                                        newSoil.ModulusExponent = 0.5
                                         newSoil.Model = 1 'ADDED OCT 20202
 
                                         newSoil.Bond = 120
 
                                     ElseIf nmSoilLower.Contains("highly weathered") Then
                                         newSoil.SoilType = 4
-                                        newSoil.c = Math.Min(180, newSoil.c)
-                                        newSoil.FR = Math.Min(30 / 1.2, newSoil.FR)
-                                        newSoil.E = 50000
+                                        newSoil.Cohesion = Math.Min(180, newSoil.Cohesion)
+                                        newSoil.FrictionAngle = Math.Min(30 / 1.2, newSoil.FrictionAngle)
+                                        newSoil.ElasticModulus = 50000
                                         newSoil.Model = 1
-                                        newSoil.m = 0.5 'changed 0ct 20202 from 0.5
+                                        newSoil.ModulusExponent = 0.5 'changed 0ct 20202 from 0.5
                                         newSoil.Bond = 100
 
                                     Else
                                         newSoil.SoilType = 4
-                                        newSoil.c = 50
-                                        newSoil.FR = 30 / 1.7
-                                        newSoil.E = 50000
-                                        newSoil.m = 0.5 'changed 0ct 20202 from 0.5
+                                        newSoil.Cohesion = 50
+                                        newSoil.FrictionAngle = 30 / 1.7
+                                        newSoil.ElasticModulus = 50000
+                                        newSoil.ModulusExponent = 0.5 'changed 0ct 20202 from 0.5
                                         newSoil.Bond = 80
                                     End If
 
 
                                 ElseIf nmSoilLower.Contains("highly weathered") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = Math.Min(180, newSoil.c)
-                                    newSoil.FR = Math.Min(30 / 1.2, newSoil.FR)
-                                    newSoil.E = 50000
+                                    newSoil.Cohesion = Math.Min(180, newSoil.Cohesion)
+                                    newSoil.FrictionAngle = Math.Min(30 / 1.2, newSoil.FrictionAngle)
+                                    newSoil.ElasticModulus = 50000
                                     newSoil.Model = 1
-                                    newSoil.m = 0.5 'changed 0ct 20202 from 0.5
+                                    newSoil.ModulusExponent = 0.5 'changed 0ct 20202 from 0.5
                                     newSoil.Bond = 100
 
 
                                 ElseIf nmSoilLower.Contains("highly to moderately weathered") Then
                                     newSoil.SoilType = 4 'brown or grey or brn/grey lower lias clay
-                                    newSoil.c = 30 * 12.5
-                                    newSoil.FR = 30
-                                    newSoil.E = 80000
-                                    newSoil.m = 0.5
+                                    newSoil.Cohesion = 30 * 12.5
+                                    newSoil.FrictionAngle = 30
+                                    newSoil.ElasticModulus = 80000
+                                    newSoil.ModulusExponent = 0.5
                                     newSoil.Model = 1 'ADDED OCT 20202
                                     newSoil.Bond = 120
                                 End If
 
                                 If nmSoilLower.Contains("highly brecciated") Then
-                                    newSoil.c = 65
+                                    newSoil.Cohesion = 65
                                     newSoil.SoilType = 4
                                     newSoil.Bond = 100
-                                    newSoil.FR = 30 / 1.5
+                                    newSoil.FrictionAngle = 30 / 1.5
                                 ElseIf nmSoilLower.Contains("brecciated") Then
                                     newSoil.SoilType = 4
                                     ' 30 / 9 × 12 = 40.
-                                    newSoil.c = 30 / 9 * 12
-                                    newSoil.FR = 30 / 1.5
+                                    newSoil.Cohesion = 30 / 9 * 12
+                                    newSoil.FrictionAngle = 30 / 1.5
                                     newSoil.Bond = 120
                                 End If
 
                             Case 36 'SiltstoneAndMudstone WEAK  (the only papers that say this only gives curretn csg with err 2/3 pref 1/2 short london clay. just make it 50% more than could find locally in maj curt.
                                 If nmSoilLower.Contains("completely weathered") Then
                                     newSoil.SoilType = 4 'sandy silty clay superficial deposit
-                                    newSoil.c = 20
-                                    newSoil.FR = 200
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8
+                                    newSoil.Cohesion = 20
+                                    newSoil.FrictionAngle = 200
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8
                                     newSoil.Bond = 80
 
                                 ElseIf nmSoilLower.Contains("highly weathered") Then
                                     newSoil.SoilType = 4
-                                    newSoil.c = Math.Min(120, newSoil.c) '120 'quite il;; defined referring to the below...see GSL-GRE-0000-1004690
-                                    newSoil.FR = Math.Min(30 / 1.3, newSoil.FR)
-                                    newSoil.E = 50000
-                                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5
+                                    newSoil.Cohesion = Math.Min(120, newSoil.Cohesion) '120 'quite il;; defined referring to the below...see GSL-GRE-0000-1004690
+                                    newSoil.FrictionAngle = Math.Min(30 / 1.3, newSoil.FrictionAngle)
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5
                                     newSoil.Model = 1
 
                                 ElseIf nmSoilLower.Contains("highly to moderately weathered") Then
-                                    newSoil.c = 30 * 12.5
-                                    newSoil.FR = 30
-                                    newSoil.E = 80000
-                                    newSoil.m = 0.5
+                                    newSoil.Cohesion = 30 * 12.5
+                                    newSoil.FrictionAngle = 30
+                                    newSoil.ElasticModulus = 80000
+                                    newSoil.ModulusExponent = 0.5
                                     newSoil.Model = 1 'ADDED OCT 20202
 
                                     newSoil.Bond = 200
                                 ElseIf nmSoilLower.Contains("slightly to moderately weathered") Then
-                                    newSoil.E = 50000
-                                    newSoil.c = 600
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.Cohesion = 600
                                     newSoil.Bond = 400
                                     newSoil.RockQu = 3000
                                     newSoil.SoilType = 5
-                                    newSoil.m = 0.5 'ADDED OCT 20202
+                                    newSoil.ModulusExponent = 0.5 'ADDED OCT 20202
                                     newSoil.RQD = 70
 
                                 ElseIf nmSoilLower.Contains("slightly weathered moderately weak") Then
-                                    newSoil.E = 45000
-                                    newSoil.c = 400
+                                    newSoil.ElasticModulus = 45000
+                                    newSoil.Cohesion = 400
                                     newSoil.Bond = 300
                                     newSoil.RockQu = 600
                                     newSoil.SoilType = 5
-                                    newSoil.m = 0.7 'ADDED OCT 20202
+                                    newSoil.ModulusExponent = 0.7 'ADDED OCT 20202
                                     newSoil.Model = 1
                                     newSoil.RQD = 50
 
                                 ElseIf nmSoilLower.Contains("moderately weathered") Then
-                                    newSoil.E = 50000
-                                    newSoil.c = 400
+                                    newSoil.ElasticModulus = 50000
+                                    newSoil.Cohesion = 400
                                     newSoil.Bond = 300
                                     newSoil.RockQu = 2000
                                     newSoil.SoilType = 5
-                                    newSoil.m = 0.5 'ADDED OCT 20202
+                                    newSoil.ModulusExponent = 0.5 'ADDED OCT 20202
                                     newSoil.RQD = 50
                                 End If
 
@@ -659,18 +659,18 @@ Partial Module MOD_ImportDingo
                         Select Case newSoil.RockExactType
                             Case 3
                                 newSoil.SoilType = 4
-                                newSoil.c = 50
-                                newSoil.FR = 30 / 1.7
-                                newSoil.E = 50000
-                                newSoil.m = 0.5
+                                newSoil.Cohesion = 50
+                                newSoil.FrictionAngle = 30 / 1.7
+                                newSoil.ElasticModulus = 50000
+                                newSoil.ModulusExponent = 0.5
                                 newSoil.Bond = 80
 
                             Case 36
                                 newSoil.SoilType = 4
-                                newSoil.c = 20
-                                newSoil.FR = 30 / 1.2
-                                newSoil.E = 50000
-                                newSoil.m = 0.5
+                                newSoil.Cohesion = 20
+                                newSoil.FrictionAngle = 30 / 1.2
+                                newSoil.ElasticModulus = 50000
+                                newSoil.ModulusExponent = 0.5
                                 newSoil.Bond = 20
                         End Select
 
@@ -678,10 +678,10 @@ Partial Module MOD_ImportDingo
                         Select Case newSoil.RockExactType
                             Case 3 'brkn grey or dark red weak mudstone BGS MMG
                                 newSoil.SoilType = 4
-                                newSoil.c = 250
-                                newSoil.FR = 30 / 1.4
-                                newSoil.m = 0.5
-                                newSoil.E = 60000
+                                newSoil.Cohesion = 250
+                                newSoil.FrictionAngle = 30 / 1.4
+                                newSoil.ModulusExponent = 0.5
+                                newSoil.ElasticModulus = 60000
                                 newSoil.Bond = 330
                                 newSoil.RockQu = 700
                         End Select
@@ -689,31 +689,31 @@ Partial Module MOD_ImportDingo
                         Select Case newSoil.RockExactType
                             Case 3 ' (widely accepted value - brown or grrey or brn or grey lower lias clay highly to moderately weathered
                                 newSoil.SoilType = 4
-                                newSoil.c = 350
-                                newSoil.FR = 30
-                                newSoil.E = 80000
-                                newSoil.m = 0.5
+                                newSoil.Cohesion = 350
+                                newSoil.FrictionAngle = 30
+                                newSoil.ElasticModulus = 80000
+                                newSoil.ModulusExponent = 0.5
                                 newSoil.Bond = 150
                         End Select
                     ElseIf nmSoilLower.Contains("slightly to moderately weathered") Or nmSoilLower.Contains("fragmented") Then
-                        newSoil.c *= 0.5
-                        newSoil.FR *= 0.9
-                        newSoil.E *= 0.5
+                        newSoil.Cohesion *= 0.5
+                        newSoil.FrictionAngle *= 0.9
+                        newSoil.ElasticModulus *= 0.5
                         newSoil.RockQu *= 0.5
                         newSoil.Bond *= 0.5
                         newSoil.RQD = 50
                     ElseIf nmSoilLower.Contains("slightly weathered") Then
-                        newSoil.c *= 0.7
-                        newSoil.FR *= 0.9
-                        newSoil.E *= 0.7
+                        newSoil.Cohesion *= 0.7
+                        newSoil.FrictionAngle *= 0.9
+                        newSoil.ElasticModulus *= 0.7
                         newSoil.RockQu *= 0.7
                         newSoil.Bond *= 0.7
                         newSoil.RQD = 75
 
                     ElseIf nmSoilLower.Contains("weathered") Then
-                        newSoil.c *= 0.1
-                        newSoil.FR *= 0.5
-                        newSoil.E *= 0.3
+                        newSoil.Cohesion *= 0.1
+                        newSoil.FrictionAngle *= 0.5
+                        newSoil.ElasticModulus *= 0.3
                         newSoil.RockQu *= 0.3
                         newSoil.RQD = 20
 
@@ -722,17 +722,17 @@ Partial Module MOD_ImportDingo
                         ' "very hard" must come before "hard", which it contains. Without either
                         ' word, the unscaled rock values stand.
                         If nmSoilLower.Contains("very hard") Then
-                            newSoil.c *= 0.9
-                            newSoil.FR *= 1
-                            newSoil.E *= 0.9
+                            newSoil.Cohesion *= 0.9
+                            newSoil.FrictionAngle *= 1
+                            newSoil.ElasticModulus *= 0.9
                             newSoil.RockQu *= 0.9
                             newSoil.RQD = 90
 
                         Else
                             If nmSoilLower.Contains("hard") Then
-                                newSoil.c *= 0.8
-                                newSoil.FR *= 0.9
-                                newSoil.E *= 0.8
+                                newSoil.Cohesion *= 0.8
+                                newSoil.FrictionAngle *= 0.9
+                                newSoil.ElasticModulus *= 0.8
                                 newSoil.RockQu *= 0.8
                                 newSoil.RQD = 80
 
@@ -745,41 +745,41 @@ Partial Module MOD_ImportDingo
                 Case "BA" ' Brick Earth
                     newSoil.SoilType = 1
                     newSoil.Model = 1
-                    newSoil.FR = 20
-                    newSoil.Su = 40
-                    newSoil.gt = 18
-                    newSoil.E = 18000
-                    newSoil.FR = 28
-                    newSoil.c = 1
+                    newSoil.FrictionAngle = 20
+                    newSoil.UndrainedShearStrength = 40
+                    newSoil.UnitWeightTotal = 18
+                    newSoil.ElasticModulus = 18000
+                    newSoil.FrictionAngle = 28
+                    newSoil.Cohesion = 1
                     newSoil.PYmodel = 6
-                    newSoil.m = 0.8
+                    newSoil.ModulusExponent = 0.8
 
                 Case "KC" ' Kimmeridge Clay
                     newSoil.SoilType = 1
                     newSoil.Model = 1
-                    newSoil.FR = 30
-                    newSoil.Su = 200
-                    newSoil.gt = 19.5
-                    newSoil.E = 60000
+                    newSoil.FrictionAngle = 30
+                    newSoil.UndrainedShearStrength = 200
+                    newSoil.UnitWeightTotal = 19.5
+                    newSoil.ElasticModulus = 60000
 
-                    newSoil.c = 1
+                    newSoil.Cohesion = 1
                     newSoil.PYmodel = 4
                     newSoil.e50 = 0.01
-                    newSoil.m = 0.8
-                    newSoil.e0 = 0.46
+                    newSoil.ModulusExponent = 0.8
+                    newSoil.InitialVoidRatio = 0.46
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 30, 28, 26, 40, 180, 60, 35000, 35000, 60000)
                     If nmSoilLower.Contains("slightly weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 5
-                        newSoil.Su = 100
-                        newSoil.E = 45000
+                        newSoil.Cohesion = 5
+                        newSoil.UndrainedShearStrength = 100
+                        newSoil.ElasticModulus = 45000
                     ElseIf nmSoilLower.Contains("moderately weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 4
-                        newSoil.Su = 80
-                        newSoil.E = 35000
+                        newSoil.Cohesion = 4
+                        newSoil.UndrainedShearStrength = 80
+                        newSoil.ElasticModulus = 35000
                     ElseIf nmSoilLower.Contains("weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 3
-                        newSoil.Su = 70
-                        newSoil.E = 20000
+                        newSoil.Cohesion = 3
+                        newSoil.UndrainedShearStrength = 70
+                        newSoil.ElasticModulus = 20000
 
                     End If
 
@@ -787,17 +787,17 @@ Partial Module MOD_ImportDingo
                 Case "OXC" ' Oxford Clay - typically stiff with some sand layers
                     newSoil.SoilType = 1
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 27.5 ' BGS Min.  See TB05 for details
-                    newSoil.FRcv = 33
+                    newSoil.FrictionAngle = 27.5 ' BGS Min.  See TB05 for details
+                    newSoil.ConstantVolumeFrictionAngle = 33
                     newSoil.FRpeak = 27.5
-                    newSoil.Su = 250
-                    newSoil.gt = 19.9
-                    newSoil.E = 65000
-                    newSoil.c = 15
+                    newSoil.UndrainedShearStrength = 250
+                    newSoil.UnitWeightTotal = 19.9
+                    newSoil.ElasticModulus = 65000
+                    newSoil.Cohesion = 15
                     newSoil.PYmodel = 4
                     newSoil.e50 = 0.01
-                    newSoil.m = 0.8
-                    newSoil.e0 = 0.6
+                    newSoil.ModulusExponent = 0.8
+                    newSoil.InitialVoidRatio = 0.6
                     newSoil.OCR = 2
 
                     newSoil.LLlimit = 57
@@ -811,70 +811,70 @@ Partial Module MOD_ImportDingo
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 30, 28, 26, 40, 220, 60, 35000, 40000, 60000)
                     If nmSoilLower.Contains("slightly weathered") Then 'Bunter (Det 1.8.2).
                         ' 5 × 2 = 10, 100 × 1.5 = 150 and 15000 × 2 = 30000.
-                        newSoil.c = 5 * 2
-                        newSoil.Su = 100 * 1.5
-                        newSoil.E = 15000 * 2
+                        newSoil.Cohesion = 5 * 2
+                        newSoil.UndrainedShearStrength = 100 * 1.5
+                        newSoil.ElasticModulus = 15000 * 2
                     ElseIf nmSoilLower.Contains("moderately weathered") Then 'Bunter (Det 1.8.2).
                         ' 3.75 × 2 = 7.5 and 12500 × 2 = 25000.
-                        newSoil.c = 3.75 * 2
-                        newSoil.Su = 80
-                        newSoil.E = 12500 * 2
+                        newSoil.Cohesion = 3.75 * 2
+                        newSoil.UndrainedShearStrength = 80
+                        newSoil.ElasticModulus = 12500 * 2
                     ElseIf nmSoilLower.Contains("weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 2.5 * 2
-                        newSoil.Su = 100
-                        newSoil.E = 15000 * 2
+                        newSoil.Cohesion = 2.5 * 2
+                        newSoil.UndrainedShearStrength = 100
+                        newSoil.ElasticModulus = 15000 * 2
 
                     End If
                     If newSoil.SoilType = 1 Then
                         ' The +200 is applied after the weathering values. Example: a slightly
                         ' weathered "lower" description ends at 150 + 200 = 350.
-                        If nmSoilLower.Contains("lower") Or nmSoilLower.Contains("very stiff") Or nmSoilLower.Contains("hard") Then newSoil.Su += 200
+                        If nmSoilLower.Contains("lower") Or nmSoilLower.Contains("very stiff") Or nmSoilLower.Contains("hard") Then newSoil.UndrainedShearStrength += 200
 
                     End If
 
                 Case "AMC" ' Amble clay has an undrained strength during SPT close to bedding plane of 220-280 kPa.
                     newSoil.SoilType = 1
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 30
-                    newSoil.Su = 220
-                    newSoil.gt = 19.5
-                    newSoil.E = 45000
-                    newSoil.c = 15
+                    newSoil.FrictionAngle = 30
+                    newSoil.UndrainedShearStrength = 220
+                    newSoil.UnitWeightTotal = 19.5
+                    newSoil.ElasticModulus = 45000
+                    newSoil.Cohesion = 15
                     newSoil.PYmodel = 4
                     newSoil.e50 = 0.01
-                    newSoil.m = 0.8 'changed 0ct 20202 from 0.5 0.9
-                    newSoil.e0 = 0.6
+                    newSoil.ModulusExponent = 0.8 'changed 0ct 20202 from 0.5 0.9
+                    newSoil.InitialVoidRatio = 0.6
                     newSoil.OCR = 2
 
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 30, 28, 26, 40, 220, 60, 35000, 40000, 60000)
                     If nmSoilLower.Contains("slightly weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 5 * 2
-                        newSoil.Su = 100 * 1.5
-                        newSoil.E = 15000 * 2
+                        newSoil.Cohesion = 5 * 2
+                        newSoil.UndrainedShearStrength = 100 * 1.5
+                        newSoil.ElasticModulus = 15000 * 2
                     ElseIf nmSoilLower.Contains("moderately weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 3.75 * 2
-                        newSoil.Su = 80
-                        newSoil.E = 12500 * 2
+                        newSoil.Cohesion = 3.75 * 2
+                        newSoil.UndrainedShearStrength = 80
+                        newSoil.ElasticModulus = 12500 * 2
                     ElseIf nmSoilLower.Contains("weathered") Then 'Bunter (Det 1.8.2).
-                        newSoil.c = 2.5 * 2
-                        newSoil.Su = 100
-                        newSoil.E = 15000 * 2
+                        newSoil.Cohesion = 2.5 * 2
+                        newSoil.UndrainedShearStrength = 100
+                        newSoil.ElasticModulus = 15000 * 2
 
                     End If
 
                 Case "LC" ' London Clay
                     newSoil.SoilType = 1
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 22 ' or  933 / 2000 less from 0-5 m; higher at gfreater depth(baMpton)
-                    newSoil.Su = 150 'or 0.8sigmav - -dresdner- index properties- vertical firm
-                    newSoil.gt = 20
-                    newSoil.E = 45000 'or higher with depth
+                    newSoil.FrictionAngle = 22 ' or  933 / 2000 less from 0-5 m; higher at gfreater depth(baMpton)
+                    newSoil.UndrainedShearStrength = 150 'or 0.8sigmav - -dresdner- index properties- vertical firm
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 45000 'or higher with depth
 
 
-                    newSoil.FR = 20
+                    newSoil.FrictionAngle = 20
                     newSoil.FRpeak = 20
-                    newSoil.FRcv = 22.5 'ORIG 27*1.2=32 then 22 = 27 *2.5/3 = 22.5   27(2 finger)
-                    newSoil.c = 10
+                    newSoil.ConstantVolumeFrictionAngle = 22.5 'ORIG 27*1.2=32 then 22 = 27 *2.5/3 = 22.5   27(2 finger)
+                    newSoil.Cohesion = 10
                     newSoil.PYmodel = 3
                     newSoil.e50 = 0.01
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 28, 30, 26, 40, 150, 60, 45000, 45000, 60000)
@@ -885,137 +885,137 @@ Partial Module MOD_ImportDingo
                         ' This test is case-sensitive on the original secondary code. The brown
                         ' block below runs after it, so a brown weathered clay ends at Su 160, not
                         ' at the cap of 70.
-                        If secondaryCode.Contains("Weathered") Then newSoil.Su = Math.Min(newSoil.Su, 70)
+                        If secondaryCode.Contains("Weathered") Then newSoil.UndrainedShearStrength = Math.Min(newSoil.UndrainedShearStrength, 70)
 
                         If nmSoilLower.Contains("brown") Then 'stiff desicc can be bimodal or unimodal
-                            newSoil.gt = 18.8
+                            newSoil.UnitWeightTotal = 18.8
                             'NOTE apr20  BH M WBT-BH03 "chocolate brown plastic silty clay (stiff) Sand seemed sandy london clay - can hte waer used to find gt and hence 6em / su from other physprop> - guages the sv correctly
                             newSoil.MC = 31
                             newSoil.LLlimit = 91
                             newSoil.PLlimit = 30
                             newSoil.PIindex = 55
-                            newSoil.Su = 160
+                            newSoil.UndrainedShearStrength = 160
                             newSoil.UseClaySVEslope = True
                             newSoil.SuStart = 50
                             newSoil.fClaySVEslope = 0.5
                             newSoil.FRpeak = 20
-                            newSoil.c = 5
+                            newSoil.Cohesion = 5
                         End If
                     End If
                 Case "UEXG"
                     newSoil.SoilType = 5
                     newSoil.Model = 0
                     ' 30 / 0.7 ≈ 42.9.
-                    newSoil.FR = 30 / 0.7
-                    newSoil.c = 300
-                    newSoil.gt = 24
-                    newSoil.E = 250000
+                    newSoil.FrictionAngle = 30 / 0.7
+                    newSoil.Cohesion = 300
+                    newSoil.UnitWeightTotal = 24
+                    newSoil.ElasticModulus = 250000
                 Case "TAB" ' Thanet Sand or granular limestone (Tab.-> Wick. WORM)
                     'A.K.A TANET SAND - MEDIUM DENSE LIGHT BROWN SAND
                     newSoil.SoilType = 0
                     newSoil.Model = 1
 
-                    newSoil.FR = 35
-                    newSoil.c = 2
-                    newSoil.gt = 21
-                    newSoil.E = 45000
-                    newSoil.m = 0.5
+                    newSoil.FrictionAngle = 35
+                    newSoil.Cohesion = 2
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 45000
+                    newSoil.ModulusExponent = 0.5
                     newSoil.KnownSoilType = 19
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 250, 120, 45000, 45000, 60000)
 
                     ' This tests SoilType as left by the adjustment. The c cap and rock stiffness
                     ' set here stay even when the SAND test below turns the layer back to sand.
-                    If newSoil.SoilType = 5 Then newSoil.c = Math.Min(newSoil.c, 250) : newSoil.Model = 0 : newSoil.E = 250000 'Danian
+                    If newSoil.SoilType = 5 Then newSoil.Cohesion = Math.Min(newSoil.Cohesion, 250) : newSoil.Model = 0 : newSoil.ElasticModulus = 250000 'Danian
                     ' This is a case-sensitive match on the original name, so only an upper-case
                     ' "SAND" forces sand.
                     If newSoil.Name.Contains("SAND") Then newSoil.SoilType = 0
                     If newSoil.SoilType = 0 Then
                         If secondaryCode.ToLower.Contains("very dense") Then
-                            newSoil.c = 0
+                            newSoil.Cohesion = 0
                             ' 31 / 0.8 = 38.75.
-                            newSoil.FR = 31 / 0.8
-                            newSoil.E = 30000
-                            newSoil.m = 0.5
-                            newSoil.rEur = 4
+                            newSoil.FrictionAngle = 31 / 0.8
+                            newSoil.ElasticModulus = 30000
+                            newSoil.ModulusExponent = 0.5
+                            newSoil.EurRatio = 4
                             newSoil.OCR = 1.8
-                            If secondaryCode.ToLower.Contains("silty") Then newSoil.c = 1
+                            If secondaryCode.ToLower.Contains("silty") Then newSoil.Cohesion = 1
 
                         ElseIf secondaryCode.ToLower.Contains("thanet sand") Then
-                            newSoil.FR = 36
-                            newSoil.E = 45000
-                            newSoil.m = 0.5
-                            newSoil.c = 0
-                            newSoil.rEur = 4
+                            newSoil.FrictionAngle = 36
+                            newSoil.ElasticModulus = 45000
+                            newSoil.ModulusExponent = 0.5
+                            newSoil.Cohesion = 0
+                            newSoil.EurRatio = 4
                             newSoil.OCR = 1.8
 
                             If secondaryCode.ToLower.Contains("very dense") Then
-                                newSoil.FR = 42
-                                newSoil.E = 95000
+                                newSoil.FrictionAngle = 42
+                                newSoil.ElasticModulus = 95000
 
                             ElseIf secondaryCode.ToLower.Contains("dense") Then
                                 ' 33 / 0.8 = 41.25.
-                                newSoil.FR = 33 / 0.8
-                                newSoil.E = 65000
+                                newSoil.FrictionAngle = 33 / 0.8
+                                newSoil.ElasticModulus = 65000
 
                             End If
 
                         End If
                         ' This is a case-sensitive match on the full name. 34 / 0.8 = 42.5.
-                        If newSoil.Name.Contains("cemented") Then newSoil.c = 30 : newSoil.FR = 34 / 0.8
+                        If newSoil.Name.Contains("cemented") Then newSoil.Cohesion = 30 : newSoil.FrictionAngle = 34 / 0.8
                     End If
 
                 Case "ULGS" 'ulgs
                     newSoil.SoilType = 5
                     newSoil.Model = 0
-                    newSoil.FR = 38
-                    newSoil.c = 250
+                    newSoil.FrictionAngle = 38
+                    newSoil.Cohesion = 250
 
-                    newSoil.gt = 21
-                    newSoil.E = 500000
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 500000
                     If nmSoil.Contains("sandstone") Then
-                        newSoil.c = 1050
+                        newSoil.Cohesion = 1050
                         newSoil.Bond = 250
                         newSoil.RockQu = 2100
-                        newSoil.E = 580000
-                        newSoil.FR = 30
+                        newSoil.ElasticModulus = 580000
+                        newSoil.FrictionAngle = 30
                     End If
                     If nmSoil.Contains("mudstone") Then
-                        newSoil.c = 100
+                        newSoil.Cohesion = 100
                         newSoil.Bond = 250
                         newSoil.RockQu = 500
-                        newSoil.E = 120000
-                        newSoil.FR = 26
+                        newSoil.ElasticModulus = 120000
+                        newSoil.FrictionAngle = 26
                     End If
 
 
                     ' FR is set to 28, not scaled, while c, E, RockQu and Bond are scaled. Bond
                     ' stays at the Soil's own value unless a sandstone or mudstone branch set it.
                     If nmSoilLower.Contains("very weak") Then
-                        newSoil.c *= 0.1
+                        newSoil.Cohesion *= 0.1
                         newSoil.Bond *= 0.1
-                        newSoil.FR = 28
-                        newSoil.E *= 0.1
+                        newSoil.FrictionAngle = 28
+                        newSoil.ElasticModulus *= 0.1
                         newSoil.RockQu *= 0.2
                     ElseIf nmSoilLower.Contains("weak") Then
-                        newSoil.c *= 0.2
+                        newSoil.Cohesion *= 0.2
                         newSoil.RockQu *= 0.3
-                        newSoil.FR = 28
+                        newSoil.FrictionAngle = 28
 
                         newSoil.Bond *= 0.2
-                        newSoil.E *= 0.2 ' apr 21 05
+                        newSoil.ElasticModulus *= 0.2 ' apr 21 05
                     ElseIf nmSoilLower.Contains("slightly weathered") Then
-                        newSoil.c *= 0.7
-                        newSoil.FR *= 0.8
+                        newSoil.Cohesion *= 0.7
+                        newSoil.FrictionAngle *= 0.8
                         newSoil.Bond *= 0.2 ' apr 21 05
                         newSoil.RockQu *= 0.7
-                        newSoil.E *= 0.7 ' apr 21 05
+                        newSoil.ElasticModulus *= 0.7 ' apr 21 05
 
                     ElseIf nmSoilLower.Contains("weathered") Then
 
-                        newSoil.c *= 0.3
+                        newSoil.Cohesion *= 0.3
                         newSoil.RockQu *= 0.3
-                        newSoil.FR *= 0.7
-                        newSoil.E *= 0.3
+                        newSoil.FrictionAngle *= 0.7
+                        newSoil.ElasticModulus *= 0.3
                         newSoil.Bond *= 0.35
                     End If
                     ' Wall and nail bond follow the scaled Bond, so they must be copied after the
@@ -1027,11 +1027,11 @@ Partial Module MOD_ImportDingo
                     newSoil.Model = 0
                     newSoil.SoilType = 5
 
-                    newSoil.FR = 38
-                    newSoil.c = 300
+                    newSoil.FrictionAngle = 38
+                    newSoil.Cohesion = 300
 
-                    newSoil.gt = 21
-                    newSoil.E = 500000 ' if go down t oo low  cracks everywhere, deep roots found
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 500000 ' if go down t oo low  cracks everywhere, deep roots found
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 33, 28, 42, 400, 120, 45000, 45000, 60000) 'very stiff clay paper suggests lower figures
                     ' Either the secondary code or the full code naming clay turns the rock into
                     ' clay.
@@ -1040,13 +1040,13 @@ Partial Module MOD_ImportDingo
                         newSoil.Model = 1
                         ' Su is filled only if the adjustment left it at zero, giving 400 / 3 ≈
                         ' 133.3.
-                        If newSoil.Su = 0.0 Then newSoil.Su = 400 / 3
+                        If newSoil.UndrainedShearStrength = 0.0 Then newSoil.UndrainedShearStrength = 400 / 3
                         ' E changes only if it still holds the 500000 rock value, giving 250000 /
                         ' 11.4 ≈ 21930.
-                        If newSoil.E = 500000 Then newSoil.E = 250000 / 11.4
+                        If newSoil.ElasticModulus = 500000 Then newSoil.ElasticModulus = 250000 / 11.4
                         newSoil.Model = 1
-                        newSoil.m = 1.0
-                        newSoil.FR = 100 / 3
+                        newSoil.ModulusExponent = 1.0
+                        newSoil.FrictionAngle = 100 / 3
                         newSoil.KnownSoilType = 49
                     End If
 
@@ -1056,18 +1056,18 @@ Partial Module MOD_ImportDingo
                         newSoil.SoilType = 5
                         newSoil.Model = 0
 
-                        newSoil.c = 350
-                        newSoil.FR = 40
+                        newSoil.Cohesion = 350
+                        newSoil.FrictionAngle = 40
                         newSoil.KnownSoilType = 52
                     End If
                     ' HEHI_OSB is always clay, whatever the secondary code said.
                     If nm = "HEHI_OSB" Then
                         newSoil.SoilType = 1
-                        newSoil.Su = 100
-                        newSoil.E = 35000 ' if go down t oo low  cracks everywhere, deep roots found
+                        newSoil.UndrainedShearStrength = 100
+                        newSoil.ElasticModulus = 35000 ' if go down t oo low  cracks everywhere, deep roots found
 
                         newSoil.Model = 1
-                        newSoil.m = 0.8
+                        newSoil.ModulusExponent = 0.8
                         newSoil.KnownSoilType = 53
                     End If
 
@@ -1078,17 +1078,17 @@ Partial Module MOD_ImportDingo
                         Case "LMBE_WRB" 'From the cliftonville collapse.
                             newSoil.SoilType = 1
                             newSoil.Model = 1
-                            newSoil.c = 10 'left as 10 mar 2021 after colapse
-                            newSoil.Su = 200
+                            newSoil.Cohesion = 10 'left as 10 mar 2021 after colapse
+                            newSoil.UndrainedShearStrength = 200
                             ' 30 / 1.15 ≈ 26.1.
-                            newSoil.FR = 30 / 1.15
+                            newSoil.FrictionAngle = 30 / 1.15
                             'Peak: c!=12 kpa, phi = 35deg, su=370 kpa,  residual: c'=7 kpa, phi=31deg, su=230 kpa'
-                            newSoil.FRcv = 34
+                            newSoil.ConstantVolumeFrictionAngle = 34
                             newSoil.FRpeak = 30
-                            newSoil.gt = 21
+                            newSoil.UnitWeightTotal = 21
                             ' 65000 / 1.5 ≈ 43333.
-                            newSoil.E = 65000 / 1.5
-                            newSoil.m = 0.8
+                            newSoil.ElasticModulus = 65000 / 1.5
+                            newSoil.ModulusExponent = 0.8
                             AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 230, 170, 45000, 45000, 60000) 'from above desc
                             newSoil.KnownSoilType = 29
                         Case "LMBE_UPR"
@@ -1097,13 +1097,13 @@ Partial Module MOD_ImportDingo
 
                             newSoil.Model = 1
 
-                            newSoil.c = 10
-                            newSoil.Su = 250
-                            newSoil.FR = 30
+                            newSoil.Cohesion = 10
+                            newSoil.UndrainedShearStrength = 250
+                            newSoil.FrictionAngle = 30
                             newSoil.FRpeak = 30
-                            newSoil.gt = 21
-                            newSoil.E = 65000 / 1.5
-                            newSoil.m = 0.8
+                            newSoil.UnitWeightTotal = 21
+                            newSoil.ElasticModulus = 65000 / 1.5
+                            newSoil.ModulusExponent = 0.8
                             AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 330, 280, 45000, 45000, 60000)
                         Case "LMBE_C"
                             newSoil.SoilType = 1
@@ -1111,20 +1111,20 @@ Partial Module MOD_ImportDingo
 
                             newSoil.Model = 1
 
-                            newSoil.c = 20
-                            newSoil.Su = 300
-                            newSoil.FR = 24 ' higher than Gt by table 7.2 then I have adjusted the fr just slightly downwards maybe only due to seasonal moisture content fluctuations  which would change slightly.
+                            newSoil.Cohesion = 20
+                            newSoil.UndrainedShearStrength = 300
+                            newSoil.FrictionAngle = 24 ' higher than Gt by table 7.2 then I have adjusted the fr just slightly downwards maybe only due to seasonal moisture content fluctuations  which would change slightly.
                             newSoil.FRpeak = 24
-                            newSoil.FRcv = 32
-                            newSoil.gt = 21
-                            newSoil.E = 65000 / 1.5
-                            newSoil.m = 0.8
+                            newSoil.ConstantVolumeFrictionAngle = 32
+                            newSoil.UnitWeightTotal = 21
+                            newSoil.ElasticModulus = 65000 / 1.5
+                            newSoil.ModulusExponent = 0.8
                             AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 250, 120, 45000, 45000, 60000)
                             If newSoil.SoilType = 1 Then
                                 If secondaryCode.ToLower.Contains("very stiff") Then
-                                    newSoil.Su = 400 '(see laguna test site for streathamlogod and su 40 0 from Gsl-gre-0000-1004114
-                                    newSoil.E = 55000
-                                    newSoil.m = 0.8
+                                    newSoil.UndrainedShearStrength = 400 '(see laguna test site for streathamlogod and su 40 0 from Gsl-gre-0000-1004114
+                                    newSoil.ElasticModulus = 55000
+                                    newSoil.ModulusExponent = 0.8
                                     newSoil.OCR = 1.8
 
                                 End If
@@ -1134,15 +1134,15 @@ Partial Module MOD_ImportDingo
                         Case Else
                             newSoil.SoilType = 5
                             newSoil.Model = 0
-                            newSoil.FR = 38
-                            newSoil.c = 250
+                            newSoil.FrictionAngle = 38
+                            newSoil.Cohesion = 250
 
-                            newSoil.gt = 21
-                            newSoil.E = 500000 ' if go down t oo low  cracks everywhere, deep roots found
+                            newSoil.UnitWeightTotal = 21
+                            newSoil.ElasticModulus = 500000 ' if go down t oo low  cracks everywhere, deep roots found
 
                             ' This is a case-sensitive "SAND" test, and it runs before the
                             ' adjustment, so the adjustment can still change the result.
-                            If secondaryCode.Contains("SAND") Then newSoil.KnownSoilType = 32 : newSoil.SoilType = 0 : newSoil.Model = 1 : newSoil.FR = 38 : newSoil.c = 20 : newSoil.gt = 20 : newSoil.E = 55000 : newSoil.m = 0.5
+                            If secondaryCode.Contains("SAND") Then newSoil.KnownSoilType = 32 : newSoil.SoilType = 0 : newSoil.Model = 1 : newSoil.FrictionAngle = 38 : newSoil.Cohesion = 20 : newSoil.UnitWeightTotal = 20 : newSoil.ElasticModulus = 55000 : newSoil.ModulusExponent = 0.5
 
 
                             AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 250, 120, 45000, 45000, 60000)
@@ -1150,19 +1150,19 @@ Partial Module MOD_ImportDingo
                             ' overwrite Model and OCR set by earlier ones.
                             If newSoil.SoilType = 3 Then
                                 newSoil.Model = 2
-                                newSoil.c = 1
+                                newSoil.Cohesion = 1
                                 ' in gsl-gre-0000-1004077 dense to very dense fine sand from 74.5m to 86m..  froim th ebore logs :-48-57 degree internal frn ang
-                                newSoil.FR = 40 '48 for loose to 55 for vry dense - foundations and earth struct part 1.m 67.  I also saw that 34-41 degs from  bre serviceable hs piled foundations.
-                                newSoil.m = 0.6
+                                newSoil.FrictionAngle = 40 '48 for loose to 55 for vry dense - foundations and earth struct part 1.m 67.  I also saw that 34-41 degs from  bre serviceable hs piled foundations.
+                                newSoil.ModulusExponent = 0.6
                                 newSoil.eRF = 6
-                                newSoil.E = 40000
-                                newSoil.m = 0.9
+                                newSoil.ElasticModulus = 40000
+                                newSoil.ModulusExponent = 0.9
                                 newSoil.rF = 0.9 ' VERY DENSE SAND TO LOOSE (which I have given quite a good FR and E for sand)
                             End If
                             If newSoil.SoilType = 0 Then
                                 ' could be loose with sands and clays in cyclic rythms
                                 ' or could be 2/3 clay and less than 1/3 sand as in GSL-GRE-0000-1004114 which didnt desiccate the clay though (concluded as stiffening of the clay)
-                                newSoil.c = 1
+                                newSoil.Cohesion = 1
                                 newSoil.Model = 1
                                 newSoil.OCR = 1.8
                             End If
@@ -1175,9 +1175,9 @@ Partial Module MOD_ImportDingo
                             End If
                             If newSoil.SoilType = 1 Then
                                 If secondaryCode.ToLower.Contains("very stiff") Then
-                                    newSoil.Su = 400 '(see laguna test site for streathamlogod and su 40 0 from Gsl-gre-0000-1004114
-                                    newSoil.E = 55000
-                                    newSoil.m = 0.8
+                                    newSoil.UndrainedShearStrength = 400 '(see laguna test site for streathamlogod and su 40 0 from Gsl-gre-0000-1004114
+                                    newSoil.ElasticModulus = 55000
+                                    newSoil.ModulusExponent = 0.8
                                     newSoil.OCR = 1.8
 
                                 End If
@@ -1189,13 +1189,13 @@ Partial Module MOD_ImportDingo
                     newSoil.SoilType = 1
                     newSoil.Model = 1
 
-                    newSoil.c = 20
-                    newSoil.Su = 300
-                    newSoil.FR = 30
+                    newSoil.Cohesion = 20
+                    newSoil.UndrainedShearStrength = 300
+                    newSoil.FrictionAngle = 30
                     newSoil.FRpeak = 30
-                    newSoil.gt = 21
-                    newSoil.E = 65000 / 1.5
-                    newSoil.m = 0.8
+                    newSoil.UnitWeightTotal = 21
+                    newSoil.ElasticModulus = 65000 / 1.5
+                    newSoil.ModulusExponent = 0.8
                     newSoil.KnownSoilType = 31
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 35, 30, 28, 42, 250, 120, 45000, 45000, 60000)
 
@@ -1203,55 +1203,55 @@ Partial Module MOD_ImportDingo
                     newSoil.KnownSoilType = 32
                     newSoil.SoilType = 3
                     newSoil.Model = 1
-                    newSoil.FR = 42
-                    newSoil.c = 5
-                    newSoil.Su = 150
-                    newSoil.gt = 19.5
-                    newSoil.E = 65000 / 1.5
-                    newSoil.m = 0.8
+                    newSoil.FrictionAngle = 42
+                    newSoil.Cohesion = 5
+                    newSoil.UndrainedShearStrength = 150
+                    newSoil.UnitWeightTotal = 19.5
+                    newSoil.ElasticModulus = 65000 / 1.5
+                    newSoil.ModulusExponent = 0.8
 
                 Case "COLV", "COD"
                     newSoil.SoilType = 0
                     newSoil.Model = 1
-                    newSoil.FR = 30
-                    newSoil.c = 1
-                    newSoil.gt = 18
-                    newSoil.E = 15000
-                    newSoil.m = 0.5
+                    newSoil.FrictionAngle = 30
+                    newSoil.Cohesion = 1
+                    newSoil.UnitWeightTotal = 18
+                    newSoil.ElasticModulus = 15000
+                    newSoil.ModulusExponent = 0.5
 
                 Case "COM"
                     newSoil.SoilType = 0
                     newSoil.Model = 1
 
                     ' FR is set again below, so it ends at 28.
-                    newSoil.FR = 28 / 1.15
-                    newSoil.c = 0
-                    newSoil.gt = 18
-                    newSoil.FR = 28
-                    newSoil.E = 20000
+                    newSoil.FrictionAngle = 28 / 1.15
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 18
+                    newSoil.FrictionAngle = 28
+                    newSoil.ElasticModulus = 20000
                     newSoil.Model = 1
-                    newSoil.m = 0.5
+                    newSoil.ModulusExponent = 0.5
 
                 Case "TPGR", "TFD" ' This is a dense triassic sand with shells and fossils. from hamm
                     newSoil.SoilType = 3
                     newSoil.Model = 1
-                    newSoil.FR = 38
-                    newSoil.c = 0
-                    newSoil.gt = 20
-                    newSoil.E = 40000
-                    newSoil.m = 0.5
+                    newSoil.FrictionAngle = 38
+                    newSoil.Cohesion = 0
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 40000
+                    newSoil.ModulusExponent = 0.5
                     AdjustSoilForSecondaryCode(newSoil, secondaryCode, 32, 26, 22, 40, 40, 35, 30000, 20000, 60000)
 
 
                 Case "PUCM"
                     newSoil.SoilType = 4
                     newSoil.Model = 2
-                    newSoil.FR = 40
+                    newSoil.FrictionAngle = 40
 
-                    newSoil.gt = 20
-                    newSoil.E = 30000
-                    newSoil.c = 200
-                    newSoil.m = 0.5
+                    newSoil.UnitWeightTotal = 20
+                    newSoil.ElasticModulus = 30000
+                    newSoil.Cohesion = 200
+                    newSoil.ModulusExponent = 0.5
                     newSoil.eRF = 6
                     newSoil.rF = 0.7
 
@@ -1261,13 +1261,13 @@ Partial Module MOD_ImportDingo
                         ' Shorter ones keep the base values above. A Nothing secondary code throws
                         ' here.
                         If secondaryCode.Length > 12 Then
-                            newSoil.c = 2000
-                            newSoil.gt = 20
-                            newSoil.E = 400000
-                            newSoil.m = 0.8
+                            newSoil.Cohesion = 2000
+                            newSoil.UnitWeightTotal = 20
+                            newSoil.ElasticModulus = 400000
+                            newSoil.ModulusExponent = 0.8
 
                             newSoil.SoilType = 5
-                            newSoil.FR = 25
+                            newSoil.FrictionAngle = 25
                             newSoil.RockQu = 3000
                             newSoil.Bond = 500
                             newSoil.BondNails = 500
@@ -1279,17 +1279,17 @@ Partial Module MOD_ImportDingo
                                 newSoil.Bond = 300
                                 newSoil.BondNails = 300
                                 newSoil.BondConcreteWalls = 300
-                                newSoil.c = 500
+                                newSoil.Cohesion = 500
                             End If
                         End If
                     ElseIf nmSoilLower.Contains("siltstone") Then
 
 
                         newSoil.KnownSoilType = 48
-                        newSoil.c = 2500
-                        newSoil.gt = 22
-                        newSoil.E = 500000
-                        newSoil.m = 0.8
+                        newSoil.Cohesion = 2500
+                        newSoil.UnitWeightTotal = 22
+                        newSoil.ElasticModulus = 500000
+                        newSoil.ModulusExponent = 0.8
 
                         newSoil.SoilType = 5
                         newSoil.RockQu = 3000
@@ -1301,51 +1301,51 @@ Partial Module MOD_ImportDingo
                     End If
 
                     If nmSoilLower.Contains("very weak") Then
-                        newSoil.c *= 0.1
+                        newSoil.Cohesion *= 0.1
                         ' FR is fixed, not scaled: 30 / 1.2 = 25 for weak and very weak rock.
-                        newSoil.FR = 30 / 1.2
-                        newSoil.E *= 0.1
+                        newSoil.FrictionAngle = 30 / 1.2
+                        newSoil.ElasticModulus *= 0.1
 
                     ElseIf nmSoilLower.Contains("weak") Then
 
-                        newSoil.c *= 0.2
-                        newSoil.FR = 30 / 1.2
-                        newSoil.E *= 0.2
+                        newSoil.Cohesion *= 0.2
+                        newSoil.FrictionAngle = 30 / 1.2
+                        newSoil.ElasticModulus *= 0.2
                     ElseIf nmSoilLower.Contains("slightly weathered") Then
-                        newSoil.c *= 0.7
+                        newSoil.Cohesion *= 0.7
                         ' 30 / 0.75 = 40.
-                        newSoil.FR = 30 / 0.75
-                        newSoil.E *= 0.7
+                        newSoil.FrictionAngle = 30 / 0.75
+                        newSoil.ElasticModulus *= 0.7
                     ElseIf nmSoilLower.Contains("weathered") Then
-                        newSoil.c *= 0.3
-                        newSoil.FR = 30 / 0.75
-                        newSoil.E *= 0.3
+                        newSoil.Cohesion *= 0.3
+                        newSoil.FrictionAngle = 30 / 0.75
+                        newSoil.ElasticModulus *= 0.3
                     End If
                 Case "WWYM" 'THIS IS APPROXIMATELY WILDTROUlGH CAUSEWAY Dry limestone and modern scree gully
                     newSoil.SoilType = 4
                     newSoil.Model = 1
 
-                    newSoil.FR = 26
-                    newSoil.gt = 22
-                    newSoil.E = 110000
-                    newSoil.c = 625
-                    newSoil.m = 0.8
+                    newSoil.FrictionAngle = 26
+                    newSoil.UnitWeightTotal = 22
+                    newSoil.ElasticModulus = 110000
+                    newSoil.Cohesion = 625
+                    newSoil.ModulusExponent = 0.8
                     newSoil.eRF = 3
                     newSoil.rF = 0.9
                     ' lowest 4.5 Recent gully/scree deposits - Moderately to Very strong (SEV 2)
                     If secondaryCode.ToLower.Contains("very weak") Then
-                        newSoil.c = 100
-                        newSoil.E *= 0.35
+                        newSoil.Cohesion = 100
+                        newSoil.ElasticModulus *= 0.35
 
                     ElseIf secondaryCode.ToLower.Contains("weak") Then
-                        newSoil.c = 150
-                        newSoil.E *= 0.5
+                        newSoil.Cohesion = 150
+                        newSoil.ElasticModulus *= 0.5
                     ElseIf secondaryCode.ToLower.Contains("completely weathered") Then
-                        newSoil.c = 50
-                        newSoil.E *= 0.25
+                        newSoil.Cohesion = 50
+                        newSoil.ElasticModulus *= 0.25
                     ElseIf secondaryCode.ToLower.Contains("slightly weathered") Then
-                        newSoil.c *= 0.75
-                        newSoil.E *= 0.75
+                        newSoil.Cohesion *= 0.75
+                        newSoil.ElasticModulus *= 0.75
                     End If
 
 
@@ -1353,15 +1353,15 @@ Partial Module MOD_ImportDingo
                 Case Else ' defaults to a london alluvium soil
                     newSoil.SoilType = 1 ' Clay
                     newSoil.Model = 1 ' HSS (Generic drained)
-                    newSoil.FR = 30
-                    newSoil.c = 1
-                    newSoil.Su = 100
-                    newSoil.gt = 19
-                    newSoil.E = 25000
+                    newSoil.FrictionAngle = 30
+                    newSoil.Cohesion = 1
+                    newSoil.UndrainedShearStrength = 100
+                    newSoil.UnitWeightTotal = 19
+                    newSoil.ElasticModulus = 25000
                     newSoil.Pref = 100
-                    newSoil.m = 0.8
-                    If nmSoilLower.ToLower.Contains("bitumen") Or nmSoilLower.ToLower.Contains("bitumin") Then newSoil.Su = 40
-                    If nmSoilLower.ToLower.Contains("sleeved") Or nmSoilLower.ToLower.Contains("sleeve") Then newSoil.Su = 10
+                    newSoil.ModulusExponent = 0.8
+                    If nmSoilLower.ToLower.Contains("bitumen") Or nmSoilLower.ToLower.Contains("bitumin") Then newSoil.UndrainedShearStrength = 40
+                    If nmSoilLower.ToLower.Contains("sleeved") Or nmSoilLower.ToLower.Contains("sleeve") Then newSoil.UndrainedShearStrength = 10
             End Select
             ' See GSL-GRE-0000-1004674
             If Not String.IsNullOrEmpty(secondaryCode) Then
@@ -1374,36 +1374,36 @@ Partial Module MOD_ImportDingo
 
                     ' Weathered
                     Case "_W"
-                        newSoil.FR -= 3
-                        newSoil.c *= 0.6
-                        newSoil.E *= 0.5
-                        newSoil.gt -= 1
+                        newSoil.FrictionAngle -= 3
+                        newSoil.Cohesion *= 0.6
+                        newSoil.ElasticModulus *= 0.5
+                        newSoil.UnitWeightTotal -= 1
 
                     ' Cohesive soils (we have the Brecks which are generally lower strength)
                     Case "_C"
-                        newSoil.FR = Math.Min(newSoil.FR, 30)
-                        newSoil.c = Math.Min(newSoil.c, 20)
+                        newSoil.FrictionAngle = Math.Min(newSoil.FrictionAngle, 30)
+                        newSoil.Cohesion = Math.Min(newSoil.Cohesion, 20)
 
                     ' Gault clay or Weald clay
                     Case "_G"
-                        newSoil.c = 0 ' there is no reason to infer whether slickensided or not, as there is considerable scatter in limited data
+                        newSoil.Cohesion = 0 ' there is no reason to infer whether slickensided or not, as there is considerable scatter in limited data
 
                     Case "_P"
-                        newSoil.FR = 20 ' these values from the site geotechnic report.
-                        newSoil.c = 0
-                        newSoil.gt = 15
-                        newSoil.E = 5000
+                        newSoil.FrictionAngle = 20 ' these values from the site geotechnic report.
+                        newSoil.Cohesion = 0
+                        newSoil.UnitWeightTotal = 15
+                        newSoil.ElasticModulus = 5000
                 End Select
             End If
 
             ' Default values for other parameters
-            newSoil.KoNC = 1 - Math.Sin(ToRadians(newSoil.FR))
-            newSoil.nOCR = 0.8
+            newSoil.KoNormallyConsolidated = 1 - Math.Sin(ToRadians(newSoil.FrictionAngle))
+            newSoil.NormalisedOcr = 0.8
             ' Any gd set in a case is replaced here, so Gault's 16 ends as its gt of 19.5.
-            newSoil.gd = newSoil.gt
+            newSoil.UnitWeightDry = newSoil.UnitWeightTotal
             ' FRcv always ends equal to FR, so the FRcv values set in the Oxford and London clay
             ' cases do not survive.
-            newSoil.FRcv = newSoil.FR
+            newSoil.ConstantVolumeFrictionAngle = newSoil.FrictionAngle
             newSoil.Krm = 0.00005
 
             ' Add derived parameters based on soil type
@@ -1411,7 +1411,7 @@ Partial Module MOD_ImportDingo
                 ' A peak angle is derived only when no case set one, so the OXC 27.5 and LC 20 are
                 ' kept. With RAD and DEG converting degrees and radians, FRcv 30 gives atan(0.5236
                 ' / 1.5) ≈ 19.2.
-                If newSoil.FRpeak = 0 Then newSoil.FRpeak = Math.Round(DEG(Math.Atan(ToRadians(newSoil.FRcv) / 1.5)), 1)
+                If newSoil.FRpeak = 0 Then newSoil.FRpeak = Math.Round(DEG(Math.Atan(ToRadians(newSoil.ConstantVolumeFrictionAngle) / 1.5)), 1)
                 newSoil.IsUndrained = True
                 newSoil.IsDrained = False
 
@@ -1424,29 +1424,29 @@ Partial Module MOD_ImportDingo
                 ' This is set whenever the final type is 0, so HEAD's 15000 becomes 10000 if the
                 ' adjustment left it as sand.
                 newSoil.kReese = 10000
-                If newSoil.m = 0 Then newSoil.m = 0.5
+                If newSoil.ModulusExponent = 0 Then newSoil.ModulusExponent = 0.5
             End If
 
             If newSoil.SoilType = 4 Then ' Cohesionless
                 newSoil.kReese = 15000 ' Default for stiff clay below water table (kN/m3)
-                If newSoil.m = 0 Then newSoil.m = 0.5
+                If newSoil.ModulusExponent = 0 Then newSoil.ModulusExponent = 0.5
             End If
 
             If newSoil.SoilType = 3 Then ' Dense Sand
                 newSoil.kReese = 25000
-                If newSoil.m = 0 Then newSoil.m = 0.5
+                If newSoil.ModulusExponent = 0 Then newSoil.ModulusExponent = 0.5
             End If
 
             If newSoil.SoilType = 2 Then ' Soft Clay
                 newSoil.kReese = 8000
                 ' Types 2 and 5 always get a fixed PY model, replacing any model chosen in a case.
                 newSoil.PYmodel = 2
-                If newSoil.m = 0 Then newSoil.m = 0.7
+                If newSoil.ModulusExponent = 0 Then newSoil.ModulusExponent = 0.7
             End If
 
             If newSoil.SoilType = 5 Then ' Rock
                 ' Unset rock strength defaults to twice c. Example: c 300 gives RockQu 600.
-                If newSoil.RockQu = 0 Then newSoil.RockQu = 2 * newSoil.c
+                If newSoil.RockQu = 0 Then newSoil.RockQu = 2 * newSoil.Cohesion
                 newSoil.PYmodel = 5
             End If
 
@@ -1455,8 +1455,8 @@ Partial Module MOD_ImportDingo
             If nm = "MMG" Then newSoil.Model = Math.Max(1, newSoil.Model) 'so it changes once the name has the sec code in rather than conflict as it goes 1 2 1 2 etc
 
             ' Type 1 gets the lower permeability. Kz is always 0.3 × Kx, so 1e-5 gives 3e-6.
-            newSoil.Kx = If(newSoil.SoilType = 1, 0.00000001, 0.00001)
-            newSoil.Kz = newSoil.Kx * 0.3
+            newSoil.ShearStiffnessX = If(newSoil.SoilType = 1, 0.00000001, 0.00001)
+            newSoil.ShearStiffnessZ = newSoil.ShearStiffnessX * 0.3
             ' Colour is looked up by the full code, suffix included.
             newSoil.Color = BoreholeImport.BoreholeRowExtractor.GetGeologyColor(nm)
             ' Handle parameter basedd formation

@@ -130,7 +130,7 @@ Partial Public Class DingoImporter
     ''' example, "firm to stiff clay" first gets Su 150 from the stiff block, then ends with Su 100
     ''' from the firm-to-stiff block. Add new rules with their position in mind.
     ''' </summary>
-    Public Shared Sub AdjustSoilForSecondaryCode(ByRef s As MODsoils.Soil, ByRef secondaryCode As String, Optional FRsand As Double = 32, Optional FRclay As Double = 26, Optional FRsiltyClay As Double = 22, Optional FRgravel As Double = 40, Optional Su As Double = 40, Optional SuSiltyClay As Double = 35, Optional Esand As Double = 30000, Optional Eclay As Double = 20000, Optional Egravel As Double = 60000)
+    Public Shared Sub AdjustSoilForSecondaryCode(ByRef s As EarthPressure.SoilLayer2, ByRef secondaryCode As String, Optional FRsand As Double = 32, Optional FRclay As Double = 26, Optional FRsiltyClay As Double = 22, Optional FRgravel As Double = 40, Optional Su As Double = 40, Optional SuSiltyClay As Double = 35, Optional Esand As Double = 30000, Optional Eclay As Double = 20000, Optional Egravel As Double = 60000)
 
         If secondaryCode Is Nothing Then Exit Sub
 
@@ -147,11 +147,11 @@ Partial Public Class DingoImporter
             secondaryCode.ToLower.Contains("stiff clay") Or secondaryCode.ToLower.Contains("firm clay") Then
             'Cohesive soil undrained with Pa and Y and FR...
             s.SoilType = 1
-            s.Su = Su
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
-            s.m = 0.8
+            s.UndrainedShearStrength = Su
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
+            s.ModulusExponent = 0.8
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.02
@@ -161,13 +161,13 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.StartsWith("sandy clay") Then
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = Su
+            s.UndrainedShearStrength = Su
             ' The second "sandy clay" block below does not reset c, so c stays Su / 10. With the
             ' default Su of 40 that is 4.
-            s.c = Su / 10
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.Cohesion = Su / 10
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.02
@@ -179,10 +179,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.StartsWith("organic clay") Then
             'Cohesive soil undrained with Pa and Y and FR...
             s.SoilType = 1
-            s.Su = 15
-            s.E = 5000
-            s.m = 1.0
-            s.FR = 20
+            s.UndrainedShearStrength = 15
+            s.ElasticModulus = 5000
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = 20
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.06
@@ -194,16 +194,16 @@ Partial Public Class DingoImporter
             s.SoilType = 2
             ' "peaty clay" starts with "peat", so it lands here. Later clay blocks may still
             ' overwrite Su and E, while gt, gd, kReese and Model keep the peat values.
-            s.Su = 15
-            s.E = 2500
-            s.m = 0.8
-            s.FR = 10
+            s.UndrainedShearStrength = 15
+            s.ElasticModulus = 2500
+            s.ModulusExponent = 0.8
+            s.FrictionAngle = 10
             s.IsUndrained = True
             s.PYmodel = PYmodels.PeatMatlock1970
             s.kReese = 2000
             s.e50 = 0.06
-            s.gt = 14
-            s.gd = 14
+            s.UnitWeightTotal = 14
+            s.UnitWeightDry = 14
             s.Model = 1
 
         End If
@@ -212,10 +212,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.StartsWith("sandy clay") Then
             'Cohesive soil undrained with Pa and Y and FR...
             s.SoilType = 1
-            s.Su = Su
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = Su
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.02
@@ -225,10 +225,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.StartsWith("soft clay") Or secondaryCode.ToLower.StartsWith("soft silty clay") Then 'Soft...
             'Cohesive soil undrained with Pa and Y and FR...
             s.SoilType = 1
-            s.Su = 22
-            s.E = 8000
-            s.m = 1.0
-            s.FR = 20
+            s.UndrainedShearStrength = 22
+            s.ElasticModulus = 8000
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = 20
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.04
@@ -240,10 +240,10 @@ Partial Public Class DingoImporter
             s.SoilType = 1
             ' This also catches everything the "soft clay" StartsWith test matched, with the same
             ' values.
-            s.Su = 22
-            s.E = 8000
-            s.m = 1.0
-            s.FR = 20
+            s.UndrainedShearStrength = 22
+            s.ElasticModulus = 8000
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = 20
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.04
@@ -255,10 +255,10 @@ Partial Public Class DingoImporter
             s.SoilType = 1
             ' Runs after the soft checks, so "soft to firm clay" ends at Su 45 unless a stiff or
             ' firm-to-stiff block matches later.
-            s.Su = 45
-            s.E = 12000
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 45
+            s.ElasticModulus = 12000
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.PYmodel = PYmodels.Matlock1970SoftClay
             s.e50 = 0.02
@@ -268,10 +268,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.Contains("stiff clay") Then 'Clay with Nc , Pa , y and FR , overwrites earlier cases too !!!
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = 150
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 150
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 1.5
             s.PYmodel = PYmodels.FieldStiffClay
@@ -282,10 +282,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.Contains("stiff") And secondaryCode.ToLower.Contains("clay") Then 'Clay with Nc , Pa , y and FR , overwrites earlier cases too !!!
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = 150
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 150
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 1.5
             s.PYmodel = PYmodels.FieldStiffClay
@@ -297,10 +297,10 @@ Partial Public Class DingoImporter
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
             ' "firm to stiff gault clay" is overwritten to Su 100 by the next block.
-            s.Su = 60
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 60
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 1.4
             s.PYmodel = PYmodels.Matlock1970SoftClay
@@ -311,10 +311,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.Contains("firm to stiff") And secondaryCode.ToLower.Contains("clay") Then 'Clay with Nc , Pa , y and FR , overwrites earlier cases too !!!
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = 100
-            s.E = Eclay
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 100
+            s.ElasticModulus = Eclay
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 1.5
             s.PYmodel = PYmodels.FieldStiffClay
@@ -325,11 +325,11 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.Contains("hard clay") Then 'Clay with Nc , Pa , y and FR , overwrites earlier cases too !!!
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = 250
+            s.UndrainedShearStrength = 250
             ' With the default Eclay of 20000 this gives E = 30000.
-            s.E = Eclay * 1.5
-            s.m = 1.0
-            s.FR = FRclay
+            s.ElasticModulus = Eclay * 1.5
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 2
             s.PYmodel = PYmodels.FieldStiffClay
@@ -340,10 +340,10 @@ Partial Public Class DingoImporter
         If secondaryCode.ToLower.Contains("hard") And secondaryCode.ToLower.Contains("clay") Then 'Clay with Nc , Pa , y and FR , overwrites earlier cases too !!!
             'Cohesive soil undrained with Pa and Y
             s.SoilType = 1
-            s.Su = 250
-            s.E = Eclay * 1.5
-            s.m = 1.0
-            s.FR = FRclay
+            s.UndrainedShearStrength = 250
+            s.ElasticModulus = Eclay * 1.5
+            s.ModulusExponent = 1.0
+            s.FrictionAngle = FRclay
             s.IsUndrained = True
             s.OCR = 2
             s.PYmodel = PYmodels.FieldStiffClay
@@ -355,22 +355,22 @@ Partial Public Class DingoImporter
             ' Only SoilType, E, FR, c and m change here. IsUndrained, Su and PYmodel from an
             ' earlier clay match stay, for example for "sandy clay with gravel".
             s.SoilType = 3 '<= 2mm to 50mm 
-            s.E = Egravel
-            s.FR = FRgravel
+            s.ElasticModulus = Egravel
+            s.FrictionAngle = FRgravel
             ' Caps cohesion at 5 without raising a lower value already set.
-            s.c = Math.Min(s.c, 5) 'a value within range
-            s.m = 0.5
+            s.Cohesion = Math.Min(s.Cohesion, 5) 'a value within range
+            s.ModulusExponent = 0.5
 
         End If
 
         If secondaryCode.ToLower.Contains("clayey gravel") Then
             s.SoilType = 3 '<= 2mm to 50mm 
-            s.E = Egravel
-            s.FR = FRgravel
+            s.ElasticModulus = Egravel
+            s.FrictionAngle = FRgravel
             ' Sets c to 3 outright, replacing the cap applied by the gravel block.
-            s.c = 3
-            s.gt = 19
-            s.m = 0.4
+            s.Cohesion = 3
+            s.UnitWeightTotal = 19
+            s.ModulusExponent = 0.4
 
         End If
 
@@ -380,9 +380,9 @@ Partial Public Class DingoImporter
             ' Words starting with "sandy" are excluded so "sandy clay" stays cohesive. Undrained
             ' settings from clay blocks are not reset.
             s.SoilType = 0 '<= 2mm to 50mm sand assumed
-            s.FR = FRsand
-            s.E = Esand
-            s.m = 0.5
+            s.FrictionAngle = FRsand
+            s.ElasticModulus = Esand
+            s.ModulusExponent = 0.5
         End If
 
         s.Name = s.Name

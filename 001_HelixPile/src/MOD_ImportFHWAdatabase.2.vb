@@ -91,7 +91,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ' A soil is matched by name and description, so layers with the same key share
                     ' one soil across borings. Its strength and stress values come from the layer
                     ' that created it.
-                    Dim currentSoilIndx = MODsoils.Soil.returnIndexFromName(P3.Soils, soilName, fhwaLayer.LayerDescription)
+                    Dim currentSoilIndx = EarthPressure.SoilLayer2.returnIndexFromName(P3.Soils, soilName, fhwaLayer.LayerDescription)
 
                     If currentSoilIndx < 0 Then
                         ' Create new soil from exploration layer data
@@ -143,11 +143,11 @@ Partial Module MOD_ImportFHWAdatabase
                                 ' KoNC = 1 - sin(FR), with FR in degrees. Example: FR = 30 gives
                                 ' 0.5. It is written to the shared soil, so every layer using that
                                 ' soil recomputes the same value.
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                                P3.Soils(currentSoilIndx).KoNormallyConsolidated = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FrictionAngle))
                             End If
                         Else
                             layer.OCR = Math.Max(1, P3.Soils(currentSoilIndx).OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                            P3.Soils(currentSoilIndx).KoNormallyConsolidated = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FrictionAngle))
                         End If
 
                         ' layer.OCR must be set first, because Ko_nOCR reads it. A missing or
@@ -157,11 +157,11 @@ Partial Module MOD_ImportFHWAdatabase
                                 layer.Ko = fhwaLayer.KoInterpreted
                             Else
                                 layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                                P3.Soils(currentSoilIndx).KoNormallyConsolidated = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FrictionAngle))
                             End If
                         Else
                             layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                            P3.Soils(currentSoilIndx).KoNormallyConsolidated = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FrictionAngle))
                         End If
 
                         ' Elevations are rounded to centimetres before the shift below, so the
@@ -228,9 +228,9 @@ Partial Module MOD_ImportFHWAdatabase
         Return soilCode
     End Function
 
-    Private Function CreateSoilFromExplorationLayerFixed(explorationLayer As FHWAExplorationSoilLayer, projectData As FHWAProjectData, gwtDepth As Double, ByRef P3 As Project3D_Deep) As MODsoils.Soil
+    Private Function CreateSoilFromExplorationLayerFixed(explorationLayer As FHWAExplorationSoilLayer, projectData As FHWAProjectData, gwtDepth As Double, ByRef P3 As Project3D_Deep) As EarthPressure.SoilLayer2
 
-        Dim newSoil As New MODsoils.Soil()
+        Dim newSoil As New EarthPressure.SoilLayer2()
 
         Try
 
@@ -241,7 +241,7 @@ Partial Module MOD_ImportFHWAdatabase
                 Dim temp As String = newSoil.Name
             End If
             ' Determine soil type using description classifier if available
-            Dim soilDescription As MODsoils.Soil = Nothing
+            Dim soilDescription As EarthPressure.SoilLayer2 = Nothing
             Dim soilTypeDetermined As Boolean = False
 
             If Not String.IsNullOrEmpty(explorationLayer.LayerDescription) Then
@@ -262,8 +262,8 @@ Partial Module MOD_ImportFHWAdatabase
                     ' Extract primary soil type code from exploration layer if available
                     Dim iPrimaryInput As Integer = -1
                     If explorationLayer.PrimarySoilDescriptionCode IsNot Nothing AndAlso explorationLayer.PrimarySoilDescriptionCode <> "" Then
-                        iPrimaryInput = Soil.ConvertPrimaryDescriptionToSoilType(
-                            Soil.GetSoilDescriptionPrimaryFromCode(explorationLayer.PrimarySoilDescriptionCode))
+                        iPrimaryInput = EarthPressure.SoilLayer2.ConvertPrimaryDescriptionToSoilType(
+                            EarthPressure.SoilLayer2.GetSoilDescriptionPrimaryFromCode(explorationLayer.PrimarySoilDescriptionCode))
                     End If
 
                     soilDescription = MOD_SoilsFromDescriptionDetailed.SoilDescriptionClassifier.CreateSoilFromDatasetDescription(
@@ -272,26 +272,26 @@ Partial Module MOD_ImportFHWAdatabase
                     If soilDescription IsNot Nothing Then
                         ' Copy the soil type determination result
                         newSoil.SoilType = soilDescription.SoilType
-                        newSoil.ASTMcode = soilDescription.ASTMcode
-                        newSoil.FR = soilDescription.FR
-                        newSoil.c = soilDescription.c
-                        newSoil.Su = soilDescription.Su
-                        newSoil.gt = soilDescription.gt
-                        newSoil.gd = soilDescription.gd
-                        newSoil.E = soilDescription.E
+                        newSoil.ColorCode = soilDescription.ColorCode
+                        newSoil.FrictionAngle = soilDescription.FrictionAngle
+                        newSoil.Cohesion = soilDescription.Cohesion
+                        newSoil.UndrainedShearStrength = soilDescription.UndrainedShearStrength
+                        newSoil.UnitWeightTotal = soilDescription.UnitWeightTotal
+                        newSoil.UnitWeightDry = soilDescription.UnitWeightDry
+                        newSoil.ElasticModulus = soilDescription.ElasticModulus
                         newSoil.PYmodel = soilDescription.PYmodel
                         newSoil.IsUndrained = soilDescription.IsUndrained
                         newSoil.IsDrained = soilDescription.IsDrained
-                        newSoil.m = soilDescription.m
+                        newSoil.ModulusExponent = soilDescription.ModulusExponent
                         ' Pref is fixed here and not copied from the classifier.
                         newSoil.Pref = 100.0
                         newSoil.FRpeak = soilDescription.FRpeak
-                        newSoil.FRcv = soilDescription.FRcv
-                        newSoil.nOCR = soilDescription.nOCR
+                        newSoil.ConstantVolumeFrictionAngle = soilDescription.ConstantVolumeFrictionAngle
+                        newSoil.NormalisedOcr = soilDescription.NormalisedOcr
                         newSoil.kReese = soilDescription.kReese
                         newSoil.e50 = soilDescription.e50
                         newSoil.OCR = soilDescription.OCR
-                        newSoil.KoNC = newSoil.KoNC
+                        newSoil.KoNormallyConsolidated = newSoil.KoNormallyConsolidated
                         soilTypeDetermined = True
                         Console.WriteLine($"Used description classifier for exploration soil: {newSoil.Name} -> Type: {newSoil.SoilType}")
                     End If
@@ -314,8 +314,8 @@ Partial Module MOD_ImportFHWAdatabase
             ' classifier's Su wins when it is more than twice the measured one. Example:
             ' classifier 60 and measured 25 give 60; measured 35 stays.
             If soilDescription IsNot Nothing AndAlso soilDescription.SoilType = 1 Then
-                If soilDescription.Su > 2 * newSoil.Su Then
-                    newSoil.Su = soilDescription.Su
+                If soilDescription.UndrainedShearStrength > 2 * newSoil.UndrainedShearStrength Then
+                    newSoil.UndrainedShearStrength = soilDescription.UndrainedShearStrength
                 End If
             End If
 
@@ -325,7 +325,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Set analysis parameters
             SetAnalysisParameters(newSoil)
 
-            ' Apply SPT/CPT correlations to MODsoils.Soil (not SoilProperties)
+            ' Apply SPT/CPT correlations to EarthPressure.SoilLayer2 (not SoilProperties)
             ApplySPTCPTCorrelations(newSoil, projectData)
 
             ' Ensure valid unit weight
@@ -376,7 +376,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Example: gt = 18, z = 4 m, water table at 1 m gives SVtot = 72, pore pressure 30 and SVeff =
     ''' 42.
     ''' </summary>
-    Public Sub CalculateStressDependentPropertiesFromExplorationFixed(ByRef soil As MODsoils.Soil, explorationLayer As FHWAExplorationSoilLayer, gwtDepth As Double)
+    Public Sub CalculateStressDependentPropertiesFromExplorationFixed(ByRef soil As EarthPressure.SoilLayer2, explorationLayer As FHWAExplorationSoilLayer, gwtDepth As Double)
         ' Use useful depth from exploration layer data (not layer thickness)
         Dim explorationDepth As Double = 5.0  ' Default depth 5m if no layered data
         ' With DepthToBottom <= 0 the 5 m default is kept.
@@ -395,7 +395,7 @@ Partial Module MOD_ImportFHWAdatabase
         End If
 
         ' Calculate stress-dependent properties using mid-depth of exploration layer
-        Dim sigmaV As Double = soil.gt * explorationDepth
+        Dim sigmaV As Double = soil.UnitWeightTotal * explorationDepth
         ' A water table below the evaluation depth gives zero pore pressure, not a negative one.
         Dim avGw As Double = 10 * Math.Max(0, explorationDepth - gwtDepth)
         Dim avV As Double = sigmaV - avGw
@@ -409,10 +409,10 @@ Partial Module MOD_ImportFHWAdatabase
     ''' The primary description code is tried first. It is used only when it converts to a type
     ''' &gt;= 0; otherwise the USCS code decides.
     ''' </summary>
-    Private Sub MapUSCSCodeToSoilType(ByRef targetSoil As Soil, uscsCode As String, Optional primaryDescCode As String = "")
+    Private Sub MapUSCSCodeToSoilType(ByRef targetSoil As EarthPressure.SoilLayer2, uscsCode As String, Optional primaryDescCode As String = "")
         ' First try FHWA primary description code if available and non-empty
         If Not String.IsNullOrEmpty(primaryDescCode) Then
-            Dim convertedType As Integer = Soil.ConvertPrimaryDescriptionToSoilType(Soil.GetSoilDescriptionPrimaryFromCode(primaryDescCode.Trim()))
+            Dim convertedType As Integer = EarthPressure.SoilLayer2.ConvertPrimaryDescriptionToSoilType(EarthPressure.SoilLayer2.GetSoilDescriptionPrimaryFromCode(primaryDescCode.Trim()))
             If convertedType >= 0 Then
                 targetSoil.SoilType = convertedType
 
@@ -429,7 +429,7 @@ Partial Module MOD_ImportFHWAdatabase
         If String.IsNullOrEmpty(uscsCode) Then
             ' With no usable code, soil type 1 and ASTM code 0 are set.
             targetSoil.SoilType = 1 ' Default
-            targetSoil.ASTMcode = 0
+            targetSoil.ColorCode = 0
             Exit Sub
         End If
 
@@ -443,50 +443,50 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Each recognised code sets both ASTMcode and SoilType, except "ROCK", which leaves ASTMcode
     ''' unchanged.
     ''' </summary>
-    Private Sub MapUSCSToASTMCode(ByRef targetSoil As Soil, code As String)
+    Private Sub MapUSCSToASTMCode(ByRef targetSoil As EarthPressure.SoilLayer2, code As String)
         ' Map USCS codes to DeepFND soil types and ASTM codes
         Select Case code
             Case "CH" ' Fat clay
-                targetSoil.ASTMcode = 1
+                targetSoil.ColorCode = 1
                 targetSoil.SoilType = 1
             Case "CL" ' Lean clay
-                targetSoil.ASTMcode = 8
+                targetSoil.ColorCode = 8
                 targetSoil.SoilType = 1
             Case "MH" ' Elastic silt
-                targetSoil.ASTMcode = 31
+                targetSoil.ColorCode = 31
                 targetSoil.SoilType = 2
             Case "ML" ' Silt
-                targetSoil.ASTMcode = 38
+                targetSoil.ColorCode = 38
                 targetSoil.SoilType = 2
             Case "SW" ' Well-graded sand
-                targetSoil.ASTMcode = 61
+                targetSoil.ColorCode = 61
                 targetSoil.SoilType = 0
             Case "SP" ' Poorly graded sand
-                targetSoil.ASTMcode = 55 ' SP code
+                targetSoil.ColorCode = 55 ' SP code
                 targetSoil.SoilType = 0
             Case "SM" ' Silty sand
-                targetSoil.ASTMcode = 53 ' SM code
+                targetSoil.ColorCode = 53 ' SM code
                 targetSoil.SoilType = 0
             Case "SC" ' Clayey sand
-                targetSoil.ASTMcode = 51 ' SC code
+                targetSoil.ColorCode = 51 ' SC code
                 targetSoil.SoilType = 0
             Case "GW" ' Well-graded gravel
-                targetSoil.ASTMcode = 25 ' GW code
+                targetSoil.ColorCode = 25 ' GW code
                 targetSoil.SoilType = 3
             Case "GP" ' Poorly graded gravel
-                targetSoil.ASTMcode = 19 ' GP code
+                targetSoil.ColorCode = 19 ' GP code
                 targetSoil.SoilType = 3
             Case "GM" ' Silty gravel
-                targetSoil.ASTMcode = 17 ' GM code
+                targetSoil.ColorCode = 17 ' GM code
                 targetSoil.SoilType = 3
             Case "GC" ' Clayey gravel
-                targetSoil.ASTMcode = 15 ' GC code
+                targetSoil.ColorCode = 15 ' GC code
                 targetSoil.SoilType = 3
             Case "OL", "OH", "OL/OH" ' Organic soils
-                targetSoil.ASTMcode = 45
+                targetSoil.ColorCode = 45
                 targetSoil.SoilType = 2
             Case "PT" ' Peat
-                targetSoil.ASTMcode = 45 ' Organic silt/clay
+                targetSoil.ColorCode = 45 ' Organic silt/clay
                 targetSoil.SoilType = 2
             Case "ROCK"
                 targetSoil.SoilType = 5
@@ -500,7 +500,7 @@ Partial Module MOD_ImportFHWAdatabase
                     MapUSCSToASTMCode(targetSoil, primaryCode)
                 Else
                     targetSoil.SoilType = 1 ' Default
-                    targetSoil.ASTMcode = 0
+                    targetSoil.ColorCode = 0
                 End If
         End Select
 
@@ -509,41 +509,41 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Default unit weights are set only when gt &lt;= 0, so a positive value from the data or
     ''' classifier is kept.
     ''' </summary>
-    Private Sub EnsureValidUnitWeight(ByRef targetSoil As Soil)
+    Private Sub EnsureValidUnitWeight(ByRef targetSoil As EarthPressure.SoilLayer2)
         ' Ensure we have valid unit weights
-        If targetSoil.gt <= 0 Then
+        If targetSoil.UnitWeightTotal <= 0 Then
             ' Set default values based on soil type
             Select Case targetSoil.SoilType
                 Case 1
-                    targetSoil.gt = 19.0
-                    targetSoil.gd = 17.0
+                    targetSoil.UnitWeightTotal = 19.0
+                    targetSoil.UnitWeightDry = 17.0
                 Case 0
-                    targetSoil.gt = 18.0
-                    targetSoil.gd = 16.0
+                    targetSoil.UnitWeightTotal = 18.0
+                    targetSoil.UnitWeightDry = 16.0
                 Case 2
-                    targetSoil.gt = 17.0
-                    targetSoil.gd = 15.0
+                    targetSoil.UnitWeightTotal = 17.0
+                    targetSoil.UnitWeightDry = 15.0
                 Case 3
-                    targetSoil.gt = 20.0
-                    targetSoil.gd = 18.0
+                    targetSoil.UnitWeightTotal = 20.0
+                    targetSoil.UnitWeightDry = 18.0
                 Case 5
-                    targetSoil.gt = 24.0
-                    targetSoil.gd = 24.0
+                    targetSoil.UnitWeightTotal = 24.0
+                    targetSoil.UnitWeightDry = 24.0
                 Case 4
-                    targetSoil.gt = 16.0
-                    targetSoil.gd = 14.0
+                    targetSoil.UnitWeightTotal = 16.0
+                    targetSoil.UnitWeightDry = 14.0
                 Case Else
-                    targetSoil.gt = 18.0
-                    targetSoil.gd = 16.0
+                    targetSoil.UnitWeightTotal = 18.0
+                    targetSoil.UnitWeightDry = 16.0
             End Select
 
-            Console.WriteLine($"Set default unit weights for soil {targetSoil.Name}: gt={targetSoil.gt} kN/m³, gd={targetSoil.gd} kN/m³")
+            Console.WriteLine($"Set default unit weights for soil {targetSoil.Name}: gt={targetSoil.UnitWeightTotal} kN/m³, gd={targetSoil.UnitWeightDry} kN/m³")
         End If
 
         ' Ensure dry weight is set if not already
-        If targetSoil.gd <= 0 AndAlso targetSoil.gt > 0 Then
+        If targetSoil.UnitWeightDry <= 0 AndAlso targetSoil.UnitWeightTotal > 0 Then
             ' The dry weight is taken as 2 below the total. Example: gt = 19 gives gd = 17.
-            targetSoil.gd = targetSoil.gt - 2.0  ' Conservative estimate
+            targetSoil.UnitWeightDry = targetSoil.UnitWeightTotal - 2.0  ' Conservative estimate
         End If
     End Sub
 
@@ -551,23 +551,23 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Values are set only when present and, for unit weight and cohesion, positive after
     ''' conversion. Any other field keeps its earlier value.
     ''' </summary>
-    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef s As Soil, fhwaSoil As FHWASoilLayer, ByRef P3 As Project3D_Deep)
+    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef s As EarthPressure.SoilLayer2, fhwaSoil As FHWASoilLayer, ByRef P3 As Project3D_Deep)
         ' Unit weight with proper conversion
         If fhwaSoil.UnitWeight IsNot Nothing Then
             Dim convertedUnitWeight = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(
             fhwaSoil.UnitWeight, "tbl_DeepFoundationSoilLayer", "dbl_UnitWeightInterpreted")
             If convertedUnitWeight.HasValue AndAlso convertedUnitWeight.Value > 0 Then
-                s.gt = convertedUnitWeight.Value
-                s.gd = convertedUnitWeight.Value - 2 ' Conservative dry weight estimate
+                s.UnitWeightTotal = convertedUnitWeight.Value
+                s.UnitWeightDry = convertedUnitWeight.Value - 2 ' Conservative dry weight estimate
                 Console.WriteLine($"Converted unit weight: {fhwaSoil.UnitWeight} -> {convertedUnitWeight.Value} kN/m³")
             End If
         End If
 
         ' Friction angle (already in degrees)
         If fhwaSoil.FrictionAngle IsNot Nothing Then
-            s.FR = fhwaSoil.FrictionAngle.Value
-            s.FRpeak = s.FR ' Most FHWA data is peak values
-            s.FRcv = s.FR  ' NC soils, peak friction angle is approximata
+            s.FrictionAngle = fhwaSoil.FrictionAngle.Value
+            s.FRpeak = s.FrictionAngle ' Most FHWA data is peak values
+            s.ConstantVolumeFrictionAngle = s.FrictionAngle  ' NC soils, peak friction angle is approximata
         End If
 
         ' Cohesion with proper conversion
@@ -578,60 +578,60 @@ Partial Module MOD_ImportFHWAdatabase
                 If s.SoilType = 1 OrElse s.SoilType = 2 Then
                     ' Apply Pa to kPa conversion for undrained shear strength
                     If convertedCohesion.Value > 1000 Then  ' Likely in Pa
-                        s.Su = convertedCohesion.Value / 1000.0
-                        Console.WriteLine($"Converted undrained shear strength (Su): {fhwaSoil.Cohesion} Pa -> {s.Su} kPa (Pa to kPa conversion)")
+                        s.UndrainedShearStrength = convertedCohesion.Value / 1000.0
+                        Console.WriteLine($"Converted undrained shear strength (Su): {fhwaSoil.Cohesion} Pa -> {s.UndrainedShearStrength} kPa (Pa to kPa conversion)")
                     Else  ' Already in kPa
-                        s.Su = convertedCohesion.Value
-                        Console.WriteLine($"Used undrained shear strength (Su): {fhwaSoil.Cohesion} -> {s.Su} kPa (already in kPa)")
+                        s.UndrainedShearStrength = convertedCohesion.Value
+                        Console.WriteLine($"Used undrained shear strength (Su): {fhwaSoil.Cohesion} -> {s.UndrainedShearStrength} kPa (already in kPa)")
                     End If
                     ' With a positive friction angle as well, c is set equal to Su and both
                     ' IsDrained and IsUndrained end up True.
                     s.IsUndrained = True
                     s.IsDrained = False
-                    s.c = 0
+                    s.Cohesion = 0
                     If Not fhwaSoil.FrictionAngle Is Nothing Then
                         If fhwaSoil.FrictionAngle > 0 Then
-                            s.c = s.Su
+                            s.Cohesion = s.UndrainedShearStrength
                             s.IsDrained = True
-                            Console.WriteLine($"Using total stress parameters: c = {s.c} kPa, φ = {s.FR}°")
+                            Console.WriteLine($"Using total stress parameters: c = {s.Cohesion} kPa, φ = {s.FrictionAngle}°")
                         End If
                     End If
 
                 Else
                     ' Drained: treat as effective cohesion (c')
-                    s.c = convertedCohesion.Value
+                    s.Cohesion = convertedCohesion.Value
                     s.IsDrained = True
                     s.IsUndrained = False
-                    s.Su = 0
+                    s.UndrainedShearStrength = 0
                     Console.WriteLine($"Converted effective cohesion (c'): {fhwaSoil.Cohesion} Pa -> {convertedCohesion.Value} kPa")
                 End If
             End If
         End If
 
         ' Set defaults if nothing worked
-        If s.gt <= 0 Then SetDefaultSoilProperties(s, P3)
+        If s.UnitWeightTotal <= 0 Then SetDefaultSoilProperties(s, P3)
     End Sub
     ''' <summary>
     ''' Interpreted exploration values override what classification set, but only when present and,
     ''' after conversion, positive. Correlations then run on the result.
     ''' </summary>
-    Private Sub ApplyExplorationPropertiesToSoilFixed(ByRef s As Soil, explorationLayer As FHWAExplorationSoilLayer, ByRef P3 As Project3D_Deep)
+    Private Sub ApplyExplorationPropertiesToSoilFixed(ByRef s As EarthPressure.SoilLayer2, explorationLayer As FHWAExplorationSoilLayer, ByRef P3 As Project3D_Deep)
         ' Priority 1: Use interpreted values from exploration layers
         If explorationLayer.UnitWeightInterpreted IsNot Nothing Then
             Dim convertedUnitWeight = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(
             explorationLayer.UnitWeightInterpreted, "tbl_ExplorationSoilLayerBoring", "dbl_UnitWeightInterpreted")
             If convertedUnitWeight.HasValue AndAlso convertedUnitWeight.Value > 0 Then
-                s.gt = convertedUnitWeight.Value
-                s.gd = convertedUnitWeight.Value - 2 ' Conservative dry weight estimate
+                s.UnitWeightTotal = convertedUnitWeight.Value
+                s.UnitWeightDry = convertedUnitWeight.Value - 2 ' Conservative dry weight estimate
                 Console.WriteLine($"Converted exploration unit weight: {explorationLayer.UnitWeightInterpreted} -> {convertedUnitWeight.Value} kN/m³")
             End If
         End If
 
         ' Shear strength parameters from exploration interpretation
         If explorationLayer.FrictionAngleInterpreted IsNot Nothing Then
-            s.FR = explorationLayer.FrictionAngleInterpreted.Value
-            s.FRpeak = s.FR ' Most FHWA data is peak values
-            s.FRcv = s.FR
+            s.FrictionAngle = explorationLayer.FrictionAngleInterpreted.Value
+            s.FRpeak = s.FrictionAngle ' Most FHWA data is peak values
+            s.ConstantVolumeFrictionAngle = s.FrictionAngle
         End If
 
         If explorationLayer.CohesionInterpreted IsNot Nothing Then
@@ -643,28 +643,28 @@ Partial Module MOD_ImportFHWAdatabase
                 If DetermineIfClayeyMaterial(s, explorationLayer) Then
                     ' Apply Pa to kPa conversion for undrained shear strength
                     If convertedCohesion.Value > 1000 Then  ' Likely in Pa
-                        s.Su = convertedCohesion.Value / 1000.0
-                        Console.WriteLine($"Converted exploration undrained shear strength (Su): {explorationLayer.CohesionInterpreted} Pa -> {s.Su} kPa (Pa to kPa conversion)")
+                        s.UndrainedShearStrength = convertedCohesion.Value / 1000.0
+                        Console.WriteLine($"Converted exploration undrained shear strength (Su): {explorationLayer.CohesionInterpreted} Pa -> {s.UndrainedShearStrength} kPa (Pa to kPa conversion)")
                     Else  ' Already in kPa
-                        s.Su = convertedCohesion.Value
-                        Console.WriteLine($"Used exploration undrained shear strength (Su): {explorationLayer.CohesionInterpreted} -> {s.Su} kPa (already in kPa)")
+                        s.UndrainedShearStrength = convertedCohesion.Value
+                        Console.WriteLine($"Used exploration undrained shear strength (Su): {explorationLayer.CohesionInterpreted} -> {s.UndrainedShearStrength} kPa (already in kPa)")
                     End If
                     s.IsUndrained = True
                     s.IsDrained = False
-                    s.c = 0
+                    s.Cohesion = 0
                     If Not explorationLayer.FrictionAngleInterpreted Is Nothing Then
                         If explorationLayer.FrictionAngleInterpreted > 0 Then
-                            s.c = s.Su
+                            s.Cohesion = s.UndrainedShearStrength
                             s.IsDrained = True
-                            Console.WriteLine($"Using total stress parameters: c = {s.c} kPa, φ = {s.FR}°")
+                            Console.WriteLine($"Using total stress parameters: c = {s.Cohesion} kPa, φ = {s.FrictionAngle}°")
                         End If
                     End If
                 Else
                     ' Drained: treat as effective cohesion (c')
-                    s.c = convertedCohesion.Value
+                    s.Cohesion = convertedCohesion.Value
                     s.IsDrained = True
                     s.IsUndrained = False
-                    s.Su = 0
+                    s.UndrainedShearStrength = 0
                     Console.WriteLine($"Converted exploration effective cohesion (c'): {explorationLayer.CohesionInterpreted} Pa -> {convertedCohesion.Value} kPa")
                 End If
             End If
@@ -676,7 +676,7 @@ Partial Module MOD_ImportFHWAdatabase
             explorationLayer.YoungsModulusInterpreted, "tbl_ExplorationSoilLayerBoring", "dbl_YoungsModulusInterpreted")
             If convertedModulus.HasValue AndAlso convertedModulus.Value > 0 Then
                 ' The converted modulus is taken as MPa. Example: 30 becomes E = 30000 kPa.
-                s.E = convertedModulus.Value * 1000 ' Convert to kPa
+                s.ElasticModulus = convertedModulus.Value * 1000 ' Convert to kPa
                 Console.WriteLine($"Converted Young's modulus: {explorationLayer.YoungsModulusInterpreted} -> {convertedModulus.Value} MPa")
             End If
         End If
@@ -692,7 +692,7 @@ Partial Module MOD_ImportFHWAdatabase
         ApplyGeotechnicalCorrelations(s, explorationLayer)
 
         ' Set defaults if nothing worked
-        If s.gt <= 0 Then SetDefaultSoilProperties(s, P3)
+        If s.UnitWeightTotal <= 0 Then SetDefaultSoilProperties(s, P3)
     End Sub
 
 End Module

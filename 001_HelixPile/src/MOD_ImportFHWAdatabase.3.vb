@@ -12,7 +12,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="s">Soil object to evaluate</param>
     ''' <param name="explorationLayer">FHWA soil layer data</param>
     ''' <returns>True if material is classified as clay/clayey silt</returns>
-    Private Function DetermineIfClayeyMaterial(ByVal s As Soil,
+    Private Function DetermineIfClayeyMaterial(ByVal s As EarthPressure.SoilLayer2,
                                                explorationLayer As FHWAExplorationSoilLayer) As Boolean
 
         ' Method 1: Check USCS code (highest priority)
@@ -31,7 +31,7 @@ Partial Module MOD_ImportFHWAdatabase
         End If
 
         ' Method 2: Check soil type if already determined
-        If s.SoilType = Soil.soilUSCS.soilCL Or s.SoilType = Soil.soilUSCS.soilML Then
+        If s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilCL Or s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilML Then
             ' This is reached only when the USCS code is empty or matched neither list.
             Return True
         End If
@@ -65,7 +65,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="s">Soil object to update</param>
     ''' <param name="explorationLayer">FHWA layer data with test results</param>
-    Private Sub ApplyGeotechnicalCorrelations(ByRef s As Soil,
+    Private Sub ApplyGeotechnicalCorrelations(ByRef s As EarthPressure.SoilLayer2,
                                               explorationLayer As FHWAExplorationSoilLayer)
 
         ' Any exception is logged and swallowed, leaving s with whatever was set before the
@@ -82,29 +82,29 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Clays are analysed as undrained
-            If s.SoilType = Soil.soilUSCS.soilCL Then
+            If s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilCL Then
                 s.IsDrained = False
                 s.IsUndrained = True
             End If
 
             ' Estimate undrained shear strength from blow count if available
-            If s.IsUndrained AndAlso s.Su <= 0 AndAlso explorationLayer.BlowCountInterpreted IsNot Nothing Then
+            If s.IsUndrained AndAlso s.UndrainedShearStrength <= 0 AndAlso explorationLayer.BlowCountInterpreted IsNot Nothing Then
                 ' Rough correlation: Su (kPa) ≈ N * 6 to 10 for clays
-                s.Su = Math.Max(10, explorationLayer.BlowCountInterpreted.Value * 6)
-                Console.WriteLine($"Estimated Su from SPT: {s.Su} kPa (N = {explorationLayer.BlowCountInterpreted.Value})")
+                s.UndrainedShearStrength = Math.Max(10, explorationLayer.BlowCountInterpreted.Value * 6)
+                Console.WriteLine($"Estimated Su from SPT: {s.UndrainedShearStrength} kPa (N = {explorationLayer.BlowCountInterpreted.Value})")
             End If
 
             ' For SW and GW with a positive N, FR was already set above. So this branch fills FR
             ' only when N is zero or less, and Max(1, N) then gives 28 degrees.
-            If s.IsDrained AndAlso s.FR <= 0 AndAlso explorationLayer.BlowCountInterpreted IsNot Nothing Then
+            If s.IsDrained AndAlso s.FrictionAngle <= 0 AndAlso explorationLayer.BlowCountInterpreted IsNot Nothing Then
 
                 ' Use SPT correlation for friction angle
-                If s.SoilType = Soil.soilUSCS.soilSW OrElse s.SoilType = Soil.soilUSCS.soilGW Then
+                If s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilSW OrElse s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilGW Then
                     ' Rough correlation: φ (degrees) ≈ 28 + 15*log10(N) for sands
-                    s.FR = Math.Max(28, Math.Min(45, 28 + 15 * Math.Log10(Math.Max(1, explorationLayer.BlowCountInterpreted.Value))))
-                    s.FRpeak = s.FR
-                    s.FRcv = s.FR
-                    Console.WriteLine($"Estimated friction angle from SPT: {s.FR}° (N = {explorationLayer.BlowCountInterpreted.Value})")
+                    s.FrictionAngle = Math.Max(28, Math.Min(45, 28 + 15 * Math.Log10(Math.Max(1, explorationLayer.BlowCountInterpreted.Value))))
+                    s.FRpeak = s.FrictionAngle
+                    s.ConstantVolumeFrictionAngle = s.FrictionAngle
+                    Console.WriteLine($"Estimated friction angle from SPT: {s.FrictionAngle}° (N = {explorationLayer.BlowCountInterpreted.Value})")
                 End If
 
             End If
@@ -120,18 +120,18 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="s">Soil object to update</param>
     ''' <param name="sptValue">SPT blow count value</param>
-    Private Sub ApplySPTCorrelationsToSoil(ByRef s As Soil, sptValue As Integer)
+    Private Sub ApplySPTCorrelationsToSoil(ByRef s As EarthPressure.SoilLayer2, sptValue As Integer)
 
         Try
             Select Case s.SoilType
-                Case Soil.soilUSCS.soilSW, Soil.soilUSCS.soilGW
+                Case EarthPressure.SoilLayer2.soilUSCS.soilSW, EarthPressure.SoilLayer2.soilUSCS.soilGW
                     ' Sands and gravels: friction angle from SPT
-                    If s.FR <= 0 Then
+                    If s.FrictionAngle <= 0 Then
                         ' For example, N 10 gives 43 degrees. N of 1 or less gives 28, and N of 14
                         ' or more reaches the 45 cap.
-                        s.FR = Math.Max(28, Math.Min(45, 28 + 15 * Math.Log10(Math.Max(1, sptValue))))
-                        s.FRpeak = s.FR
-                        s.FRcv = s.FR
+                        s.FrictionAngle = Math.Max(28, Math.Min(45, 28 + 15 * Math.Log10(Math.Max(1, sptValue))))
+                        s.FRpeak = s.FrictionAngle
+                        s.ConstantVolumeFrictionAngle = s.FrictionAngle
                     End If
 
                     ' Relative density is sqrt(N/20)*100. For example, N 5 gives 50. Density is
@@ -143,38 +143,38 @@ Partial Module MOD_ImportFHWAdatabase
                     If dr < 35 Then ' Loose sand
                         ' When FR was computed above, a loose N gives at most 32.5, so the result
                         ' floors at 28.
-                        s.FR = Math.Max(s.FR - 5, 28)
+                        s.FrictionAngle = Math.Max(s.FrictionAngle - 5, 28)
                     ElseIf dr > 85 Then ' Dense sand
                         ' When FR was computed just above, a dense N already gives 45, so this
                         ' only changes an FR set before this call.
-                        s.FR = Math.Min(s.FR + 5, 45)
+                        s.FrictionAngle = Math.Min(s.FrictionAngle + 5, 45)
                     End If
 
-                Case Soil.soilUSCS.soilCL
+                Case EarthPressure.SoilLayer2.soilUSCS.soilCL
                     ' Clays: SPT to undrained shear strength
-                    If s.Su <= 0 Then
+                    If s.UndrainedShearStrength <= 0 Then
                         ' For example, N 1 gives the 10 floor and N 5 gives 30.
-                        s.Su = Math.Max(10, sptValue * 6) ' Conservative correlation
+                        s.UndrainedShearStrength = Math.Max(10, sptValue * 6) ' Conservative correlation
                     End If
 
                     ' Adjust consistency based on blow count
-                    If s.Su < 25 Then ' Soft clay
+                    If s.UndrainedShearStrength < 25 Then ' Soft clay
                         s.IsUndrained = True
-                    ElseIf s.Su > 200 AndAlso s.FR > 0 Then ' Stiff/hard clay might be drained
+                    ElseIf s.UndrainedShearStrength > 200 AndAlso s.FrictionAngle > 0 Then ' Stiff/hard clay might be drained
                         s.IsDrained = True
                     End If
 
-                Case Soil.soilUSCS.soilML
+                Case EarthPressure.SoilLayer2.soilUSCS.soilML
                     ' Silty soils: Mixed correlations
-                    If s.Su <= 0 AndAlso s.C <= 0 Then
+                    If s.UndrainedShearStrength <= 0 AndAlso s.Cohesion <= 0 Then
                         ' Assume some cohesion from silt
-                        s.C = Math.Max(5, sptValue * 2)
+                        s.Cohesion = Math.Max(5, sptValue * 2)
                     End If
 
                     ' Friction angle for silty soils
-                    If s.FR <= 0 Then
+                    If s.FrictionAngle <= 0 Then
                         ' For example, N 10 gives 33 degrees; N of 18 or more reaches the 35 cap.
-                        s.FR = Math.Max(25, Math.Min(35, 25 + 8 * Math.Log10(Math.Max(1, sptValue))))
+                        s.FrictionAngle = Math.Max(25, Math.Min(35, 25 + 8 * Math.Log10(Math.Max(1, sptValue))))
                     End If
             End Select
 
@@ -223,74 +223,74 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="s">Soil object to update</param>
     ''' <param name="P3">Project data for unit system reference</param>
-    Private Sub SetDefaultSoilProperties(ByRef s As Soil, ByRef P3 As Project3D_Deep)
+    Private Sub SetDefaultSoilProperties(ByRef s As EarthPressure.SoilLayer2, ByRef P3 As Project3D_Deep)
 
         ' Strength and modulus are filled only when exactly 0, so negative values are kept.
         ' PYmodel, m and the drainage flags are always overwritten for the listed types.
         Select Case s.SoilType
-            Case Soil.soilUSCS.soilCL  ' Clay
-                If s.FR = 0 Then s.FR = 25.0  ' Default friction angle for clay
+            Case EarthPressure.SoilLayer2.soilUSCS.soilCL  ' Clay
+                If s.FrictionAngle = 0 Then s.FrictionAngle = 25.0  ' Default friction angle for clay
                 ' 2 is used only when gt exceeds 160, otherwise 0.
-                If s.C = 0 Then s.C = If((s.gt * 0.1) > 16, 2, 0)  ' Some cohesion for clay
+                If s.Cohesion = 0 Then s.Cohesion = If((s.UnitWeightTotal * 0.1) > 16, 2, 0)  ' Some cohesion for clay
                 ' 100 is used when gt exceeds 20, otherwise 50.
-                If s.Su = 0 Then s.Su = If((s.gt * 0.8) > 16, 100.0, 50.0)  ' Default undrained strength
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 25000, 170000) ' Default modulus
-                s.PYmodel = Soil.soilPY.PySimple1
+                If s.UndrainedShearStrength = 0 Then s.UndrainedShearStrength = If((s.UnitWeightTotal * 0.8) > 16, 100.0, 50.0)  ' Default undrained strength
+                If s.ElasticModulus = 0 Then s.ElasticModulus = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 25000, 170000) ' Default modulus
+                s.PYmodel = EarthPressure.SoilLayer2.soilPY.PySimple1
                 s.IsUndrained = True
                 s.e50 = 0.02
-                s.m = 0.8  ' cohesive soil
+                s.ModulusExponent = 0.8  ' cohesive soil
 
-            Case Soil.soilUSCS.soilSW  ' Sand
-                If s.FR = 0 Then s.FR = 32.0  ' Default friction angle for sand
-                If s.C = 0 Then s.C = 0.0  ' No cohesion for sand
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 30000, 200000) ' Default modulus
-                s.PYmodel = Soil.soilPY.PyReese_Matlock1  ' Sand methods
+            Case EarthPressure.SoilLayer2.soilUSCS.soilSW  ' Sand
+                If s.FrictionAngle = 0 Then s.FrictionAngle = 32.0  ' Default friction angle for sand
+                If s.Cohesion = 0 Then s.Cohesion = 0.0  ' No cohesion for sand
+                If s.ElasticModulus = 0 Then s.ElasticModulus = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 30000, 200000) ' Default modulus
+                s.PYmodel = EarthPressure.SoilLayer2.soilPY.PyReese_Matlock1  ' Sand methods
                 s.IsDrained = True
-                s.m = 0.5 ' cohesionless soil
+                s.ModulusExponent = 0.5 ' cohesionless soil
                 s.kReese = 1e4 ' kN/m3
 
-            Case Soil.soilUSCS.soilML  ' Silt
-                If s.FR = 0 Then s.FR = 26.0  ' Default friction angle for silt
+            Case EarthPressure.SoilLayer2.soilUSCS.soilML  ' Silt
+                If s.FrictionAngle = 0 Then s.FrictionAngle = 26.0  ' Default friction angle for silt
                 ' Silt cohesion is always zeroed, even when it was already set.
-                s.C = 0.0  ' No cohesion for silt
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 20000, 140000) ' Default modulus
-                s.PYmodel = Soil.soilPY.PyReese_Matlock2
-                s.m = 0.7
+                s.Cohesion = 0.0  ' No cohesion for silt
+                If s.ElasticModulus = 0 Then s.ElasticModulus = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 20000, 140000) ' Default modulus
+                s.PYmodel = EarthPressure.SoilLayer2.soilPY.PyReese_Matlock2
+                s.ModulusExponent = 0.7
                 s.kReese = 8000
 
-            Case Soil.soilUSCS.soilGW  ' Gravel
-                If s.FR = 0 Then s.FR = 38.0  ' Default friction angle for gravel
-                If s.C = 0 Then s.C = 0.0  ' No cohesion for gravel
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 40000, 275000)
-                s.PYmodel = Soil.soilPY.PyReese_Matlock1  ' Sand methods
+            Case EarthPressure.SoilLayer2.soilUSCS.soilGW  ' Gravel
+                If s.FrictionAngle = 0 Then s.FrictionAngle = 38.0  ' Default friction angle for gravel
+                If s.Cohesion = 0 Then s.Cohesion = 0.0  ' No cohesion for gravel
+                If s.ElasticModulus = 0 Then s.ElasticModulus = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 40000, 275000)
+                s.PYmodel = EarthPressure.SoilLayer2.soilPY.PyReese_Matlock1  ' Sand methods
                 s.IsDrained = True
-                s.m = 0.5 ' cohesionless soil
+                s.ModulusExponent = 0.5 ' cohesionless soil
                 s.kReese = 2.5e4 ' kN/m3
 
-            Case Soil.soilUSCS.soilBR  ' Rock
-                If s.FR = 0 Then s.FR = 45.0  ' Default friction angle for rock
-                If s.C = 0 Then s.C = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500, 3500)
-                If s.E = 0 Then s.E = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500000, 3500000)
-                s.PYmodel = Soil.soilPY.PyAbuHejleh  ' Soft or highly weathered rock
+            Case EarthPressure.SoilLayer2.soilUSCS.soilBR  ' Rock
+                If s.FrictionAngle = 0 Then s.FrictionAngle = 45.0  ' Default friction angle for rock
+                If s.Cohesion = 0 Then s.Cohesion = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500, 3500)
+                If s.ElasticModulus = 0 Then s.ElasticModulus = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 500000, 3500000)
+                s.PYmodel = EarthPressure.SoilLayer2.soilPY.PyAbuHejleh  ' Soft or highly weathered rock
                 ' This runs after the C default. For example, a US rock with C 0 gets C 500 and
                 ' RockQu 1000.
-                If s.RockQu = 0 Then s.RockQu = s.C * 2.0
+                If s.RockQu = 0 Then s.RockQu = s.Cohesion * 2.0
         End Select
 
         ' Set defaults for stress-dependent properties
-        If s.v = 0 Then s.v = 0.3
+        If s.PoissonRatio = 0 Then s.PoissonRatio = 0.3
         ' 2116 and 100 both correspond to one atmosphere, in psf and kPa. KoNC below uses FR after
         ' the type defaults. For example, FR 32 gives 1 - sin 32° = 0.470, and an unlisted type
         ' with FR 0 gives 1.0.
         If s.Pref = 0 Then s.Pref = If(P3.GeneralInfo.UnitSystem = eUnitSystem.eUS, 2116.0, 100.0)  ' Default reference pressure
 
         ' Calculate earth pressure coefficient
-        s.KoNC = 1.0 - Math.Sin(s.FR * Math.PI / 180.0)  ' Simplified Ko calculation
-        s.nOCR = 0.8
+        s.KoNormallyConsolidated = 1.0 - Math.Sin(s.FrictionAngle * Math.PI / 180.0)  ' Simplified Ko calculation
+        s.NormalisedOcr = 0.8
         ' OCR is always reset to 1, overwriting any earlier value.
         s.OCR = 1.0   ' Start with no OCR
 
-        s.rEur = 3.0
+        s.EurRatio = 3.0
         s.nHammer = 70
 
     End Sub
@@ -302,7 +302,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="fhwaSoil">FHWA soil data</param>
     ''' <param name="gwtDepth">Groundwater table depth in meters</param>
     ''' <remarks>Uses the depth conversion rules from FHWAUnitConverter</remarks>
-    Private Sub CalculateStressDependentPropertiesFixed(ByRef targetSoil As Soil,
+    Private Sub CalculateStressDependentPropertiesFixed(ByRef targetSoil As EarthPressure.SoilLayer2,
                                        fhwaSoil As FHWASoilLayer, gwtDepth As Double)
 
         ' The 5 m default is used as is, without halving, when DepthToBottom is 0 or less.
@@ -329,7 +329,7 @@ Partial Module MOD_ImportFHWAdatabase
 
         ' For example, gt 18 at 4 m gives 72. With the water table at 2 m, the effective stress
         ' below is 72 - 10*2 = 52. Above the water table there is no reduction.
-        Dim sigma_v_total As Double = targetSoil.gt * soilDepth
+        Dim sigma_v_total As Double = targetSoil.UnitWeightTotal * soilDepth
         Dim sigma_v_effective As Double = sigma_v_total - 10.0 * Math.Max(0, soilDepth - gwtDepth)
 
         ' Store for reference
@@ -343,7 +343,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Sets soil analysis parameters including model types and consolidation properties
     ''' </summary>
     ''' <param name="s">Soil object to update with analysis parameters</param>
-    Private Sub SetAnalysisParameters(ByRef s As Soil)
+    Private Sub SetAnalysisParameters(ByRef s As EarthPressure.SoilLayer2)
 
         ' Basic analysis parameters
         s.IsDrained = True  ' Assume able to drain - safe assumption 
@@ -355,50 +355,50 @@ Partial Module MOD_ImportFHWAdatabase
         ' Assign typical parameters based on soil type
         ' Note: Cc, Cr, e0 would be added here if they existed in the Soil class
         Select Case s.SoilType
-            Case Soil.soilUSCS.soilCL
-                s.Model = Soil.soilModel.Cohesionless
+            Case EarthPressure.SoilLayer2.soilUSCS.soilCL
+                s.Model = EarthPressure.SoilLayer2.soilModel.Cohesionless
                 s.SpringType = DeepFoundations.LateralSpringType.eTZsmithPYsand
                 s.UnDrainedType = 0
                 'Typical values if they existed in the model:
                 'Cc = 0.3, Cr = 0.08, e0 = 0.8 for medium clay
                 s.IsUndrained = True
-                s.v = 0.4 ' Poisson's ratio for clay
+                s.PoissonRatio = 0.4 ' Poisson's ratio for clay
 
             ' SP is handled here but has no case in SetDefaultSoilProperties.
-            Case Soil.soilUSCS.soilGW, Soil.soilUSCS.soilSP
+            Case EarthPressure.SoilLayer2.soilUSCS.soilGW, EarthPressure.SoilLayer2.soilUSCS.soilSP
                 ' Gravel and poorly graded sand
                 If s.kReese <= 0 Then s.kReese = 12000
-                s.Model = Soil.soilModel.Cohesionless
+                s.Model = EarthPressure.SoilLayer2.soilModel.Cohesionless
                 s.SpringType = DeepFoundations.LateralSpringType.eTZmodCohesionless
                 s.IsDrained = True
-                s.v = 0.3 ' Poisson's ratio for dense sand and gravel
-            Case Soil.soilUSCS.soilSW
+                s.PoissonRatio = 0.3 ' Poisson's ratio for dense sand and gravel
+            Case EarthPressure.SoilLayer2.soilUSCS.soilSW
                 ' Medium sand
-                s.Model = Soil.soilModel.Cohesionless ' Cohesionless soil
+                s.Model = EarthPressure.SoilLayer2.soilModel.Cohesionless ' Cohesionless soil
                 s.SpringType = DeepFoundations.LateralSpringType.eTZmodCohesionless
                 s.IsDrained = True
                 If s.kReese <= 0 Then s.kReese = 9000
-                s.v = 0.35 ' Poisson's ratio for medium sand
-            Case Soil.soilUSCS.soilML
+                s.PoissonRatio = 0.35 ' Poisson's ratio for medium sand
+            Case EarthPressure.SoilLayer2.soilUSCS.soilML
                 ' Silt
-                s.Model = Soil.soilModel.Cohesionless
+                s.Model = EarthPressure.SoilLayer2.soilModel.Cohesionless
                 s.SpringType = DeepFoundations.LateralSpringType.eBilinearSand
                 If s.kReese <= 0 Then s.kReese = 4000
-                s.v = 0.35 ' Poisson's ratio for silt
+                s.PoissonRatio = 0.35 ' Poisson's ratio for silt
 
-            Case Soil.soilUSCS.soilBR ' Rock
-                s.Model = Soil.soilModel.Rock
+            Case EarthPressure.SoilLayer2.soilUSCS.soilBR ' Rock
+                s.Model = EarthPressure.SoilLayer2.soilModel.Rock
                 s.SpringType = DeepFoundations.LateralSpringType.eTZmodCohesionless
                 If s.kReese <= 0 Then s.kReese = 62000  ' stiff rock like decomposed rock
-                s.v = 0.15 ' Poisson's ratio for rock
+                s.PoissonRatio = 0.15 ' Poisson's ratio for rock
 
         End Select
 
         ' Hydraulic conductivity estimates based on soil type
         ' These are rough estimates; better data would come from lab tests
-        s.Kx = If(s.SoilType = Soil.soilUSCS.soilCL, 0.00000001, 0.00001)  ' Clay vs Sand
+        s.ShearStiffnessX = If(s.SoilType = EarthPressure.SoilLayer2.soilUSCS.soilCL, 0.00000001, 0.00001)  ' Clay vs Sand
         ' For example, the clay Kx of 1e-8 gives a Kz of 3e-9.
-        s.Kz = s.Kx * 0.3  ' Vertical much lower than horizontal
+        s.ShearStiffnessZ = s.ShearStiffnessX * 0.3  ' Vertical much lower than horizontal
 
     End Sub
 
@@ -411,7 +411,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="targetSoil">Soil object to update</param>
     ''' <param name="projectData">Project data containing test results</param>
-    Private Sub ApplySPTCPTCorrelations(ByRef targetSoil As Soil, projectData As FHWAProjectData)
+    Private Sub ApplySPTCPTCorrelations(ByRef targetSoil As EarthPressure.SoilLayer2, projectData As FHWAProjectData)
 
         ' Find matching SPT data point for this soil layer
         For Each sptPoint In projectData.SPTData
@@ -419,7 +419,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' CalculateStressDependentPropertiesFixed having run and on gt being nonzero. For
             ' example, SVtot 72 with gt 18 gives 4 m. The first point in list order within 5 m is
             ' used, not the nearest one.
-            If Math.Abs(sptPoint.Depth - targetSoil.SVtot / targetSoil.gt) < 5.0 Then ' Within 5 m
+            If Math.Abs(sptPoint.Depth - targetSoil.SVtot / targetSoil.UnitWeightTotal) < 5.0 Then ' Within 5 m
                 targetSoil.nSPT = sptPoint.SPTValue
                 targetSoil.N60 = sptPoint.SPTValue ' Assume measured SPT is corrected
                 targetSoil.RQD = sptPoint.RQD
@@ -430,7 +430,7 @@ Partial Module MOD_ImportFHWAdatabase
 
         ' Apply CPT correlations if data exists
         For Each cptPoint In projectData.CPTData
-            If Math.Abs(cptPoint.Depth - targetSoil.SVtot / targetSoil.gt) < 5.0 Then ' Within 5 m
+            If Math.Abs(cptPoint.Depth - targetSoil.SVtot / targetSoil.UnitWeightTotal) < 5.0 Then ' Within 5 m
                 If cptPoint.SleeveFriction IsNot Nothing Then
                     targetSoil.qS = cptPoint.SleeveFriction.Value  ' kPa
                 End If
@@ -448,13 +448,13 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Applies SPT-based correlations to adjust soil friction angle and strength
     ''' </summary>
     ''' <param name="targetSoil">Soil object to update with SPT correlations</param>
-    Private Sub ApplySPTCorrelations(ByRef targetSoil As Soil)
+    Private Sub ApplySPTCorrelations(ByRef targetSoil As EarthPressure.SoilLayer2)
 
         ' The gate reads nSPT but the formulas read N60; both are set to the same value before
         ' this call.
         If targetSoil.nSPT > 0 Then
             Select Case targetSoil.SoilType
-                Case Soil.soilUSCS.soilSW  ' Clean sand
+                Case EarthPressure.SoilLayer2.soilUSCS.soilSW  ' Clean sand
                     ' Correlate friction angle with N60
                     If targetSoil.SVeff > 0 Then
                         ' The blow count is normalised to 100 kPa effective stress. For example,
@@ -462,21 +462,21 @@ Partial Module MOD_ImportFHWAdatabase
                         ' FR 52 is capped at 45. A zero N60 gives Log10 of negative infinity,
                         ' which the Max clamps to 28.
                         Dim N1_60 As Double = targetSoil.N60 * Math.Sqrt(100.0 / targetSoil.SVeff)  ' Normalized
-                        targetSoil.FR = 28.0 + 15.0 * Math.Log10(N1_60)  ' Peck et al. (1974)
-                        targetSoil.FR = Math.Max(28, Math.Min(45, targetSoil.FR))
+                        targetSoil.FrictionAngle = 28.0 + 15.0 * Math.Log10(N1_60)  ' Peck et al. (1974)
+                        targetSoil.FrictionAngle = Math.Max(28, Math.Min(45, targetSoil.FrictionAngle))
                     End If
 
-                Case Soil.soilUSCS.soilCL  ' Clay
+                Case EarthPressure.SoilLayer2.soilUSCS.soilCL  ' Clay
                     ' Undrained shear strength from N60
-                    targetSoil.Su = targetSoil.N60 * 6.0  ' Simplified correlation (kPa)
+                    targetSoil.UndrainedShearStrength = targetSoil.N60 * 6.0  ' Simplified correlation (kPa)
                     ' Su is 6*N60 clamped to 10..500. For example, N60 100 gives 600, which is
                     ' capped at 500.
-                    targetSoil.Su = Math.Max(10, Math.Min(500, targetSoil.Su))
+                    targetSoil.UndrainedShearStrength = Math.Max(10, Math.Min(500, targetSoil.UndrainedShearStrength))
 
-                Case Soil.soilUSCS.soilML  ' Silt
+                Case EarthPressure.SoilLayer2.soilUSCS.soilML  ' Silt
                     ' Intermediate correlations
-                    targetSoil.FR = 25.0 + 10.0 * Math.Log10(Math.Max(1, targetSoil.N60))
-                    targetSoil.Su = targetSoil.N60 * 4.0  ' Between clay and sand values
+                    targetSoil.FrictionAngle = 25.0 + 10.0 * Math.Log10(Math.Max(1, targetSoil.N60))
+                    targetSoil.UndrainedShearStrength = targetSoil.N60 * 4.0  ' Between clay and sand values
             End Select
         End If
 
@@ -486,25 +486,25 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Applies CPT-based correlations to refine soil parameters
     ''' </summary>
     ''' <param name="targetSoil">Soil object to update with CPT correlations</param>
-    Private Sub ApplyCPTCorrelations(ByRef targetSoil As Soil)
+    Private Sub ApplyCPTCorrelations(ByRef targetSoil As EarthPressure.SoilLayer2)
 
         If targetSoil.qC > 0 Then
             Select Case targetSoil.SoilType
-                Case Soil.soilUSCS.soilSW  ' Sand
+                Case EarthPressure.SoilLayer2.soilUSCS.soilSW  ' Sand
                     ' Robertson & Campanella correlation for friction angle
                     If targetSoil.SVeff > 0 Then
                         ' Tip resistance is normalised by stress. For example, qC 2000 at SVeff
                         ' 100 gives qc1 20 and FR 40.0. qC 5000 at SVeff 50 gives 141.4, so FR
                         ' 53.1 is capped at 45.
                         Dim qc1 As Double = targetSoil.qC / targetSoil.SVeff * Math.Sqrt(100.0 / targetSoil.SVeff)  ' Normalized tip resistance
-                        targetSoil.FR = 15.4 * Math.Log10(qc1) + 20.0
-                        targetSoil.FR = Math.Max(28, Math.Min(45, targetSoil.FR))
+                        targetSoil.FrictionAngle = 15.4 * Math.Log10(qc1) + 20.0
+                        targetSoil.FrictionAngle = Math.Max(28, Math.Min(45, targetSoil.FrictionAngle))
                     End If
 
-                Case Soil.soilUSCS.soilCL  ' Clay
+                Case EarthPressure.SoilLayer2.soilUSCS.soilCL  ' Clay
                     ' Undrained shear strength
-                    targetSoil.Su = targetSoil.qC / 15.0  ' Note: This would need Nk factor
-                    targetSoil.Su = Math.Max(10, Math.Min(500, targetSoil.Su))
+                    targetSoil.UndrainedShearStrength = targetSoil.qC / 15.0  ' Note: This would need Nk factor
+                    targetSoil.UndrainedShearStrength = Math.Max(10, Math.Min(500, targetSoil.UndrainedShearStrength))
             End Select
         End If
 
@@ -552,19 +552,19 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="P3">Project data for unit system reference</param>
     ''' <returns>Configured default soil object</returns>
-    Private Function CreateDefaultSoil(ByRef P3 As Project3D_Deep) As Soil
+    Private Function CreateDefaultSoil(ByRef P3 As Project3D_Deep) As EarthPressure.SoilLayer2
 
-        Dim s As New Soil With {
+        Dim s As New EarthPressure.SoilLayer2 With {
         .Name = "Default Sand",
         .Description = "Default sand soil",
-        .SoilType = Soil.soilUSCS.soilSW,
-        .ASTMcode = Soil.ASTM.Sand,
-        .gt = 17.0,
-        .gd = 16.5,
-        .E = 15000,
-        .FR = 28.0,
-        .m = 0.5,
-        .Model = Soil.soilModel.Cohesionless,
+        .SoilType = EarthPressure.SoilLayer2.soilUSCS.soilSW,
+        .ColorCode = EarthPressure.SoilLayer2.ASTM.Sand,
+        .UnitWeightTotal = 17.0,
+        .UnitWeightDry = 16.5,
+        .ElasticModulus = 15000,
+        .FrictionAngle = 28.0,
+        .ModulusExponent = 0.5,
+        .Model = EarthPressure.SoilLayer2.soilModel.Cohesionless,
         .Pref = 100.0
         }
 
@@ -586,17 +586,17 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <returns>Color representing the soil type</returns>
     Private Function GetSoilTypeColor(soilType As Integer) As Color
         Select Case soilType
-            Case Soil.soilUSCS.soilCL             ' Clay - Peru
+            Case EarthPressure.SoilLayer2.soilUSCS.soilCL             ' Clay - Peru
                 Return Color.FromArgb(205, 133, 63)
-            Case Soil.soilUSCS.soilSW             ' Sand - light peach
+            Case EarthPressure.SoilLayer2.soilUSCS.soilSW             ' Sand - light peach
                 Return Color.FromArgb(238, 203, 173)
-            Case Soil.soilUSCS.soilML             ' Silt - Rosy Brown
+            Case EarthPressure.SoilLayer2.soilUSCS.soilML             ' Silt - Rosy Brown
                 Return Color.FromArgb(188, 143, 143)
-            Case Soil.soilUSCS.soilGW             ' Gravel - Dark Gray
+            Case EarthPressure.SoilLayer2.soilUSCS.soilGW             ' Gravel - Dark Gray
                 Return Color.FromArgb(169, 169, 169)
-            Case Soil.soilUSCS.soilBR             ' Rock - Dim Gray
+            Case EarthPressure.SoilLayer2.soilUSCS.soilBR             ' Rock - Dim Gray
                 Return Color.FromArgb(105, 105, 105)
-            Case Soil.soilUSCS.soilSP             ' Poorly graded sand - Sienna
+            Case EarthPressure.SoilLayer2.soilUSCS.soilSP             ' Poorly graded sand - Sienna
                 Return Color.FromArgb(160, 82, 45)
             Case Else
                 ' Any type not listed above, for example rock codes other than soilBR, is drawn
@@ -612,10 +612,10 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="soilItem">Soil providing the friction angle</param>
     ''' <param name="ocr">Overconsolidation ratio</param>
-    Private Function Ko_nOCR(ByVal soilItem As Soil, ByVal ocr As Double) As Double
+    Private Function Ko_nOCR(ByVal soilItem As EarthPressure.SoilLayer2, ByVal ocr As Double) As Double
         ' The exponent is fixed at 0.5 here and does not read the soil's nOCR. For example, FR 30
         ' with OCR 4 gives 0.5*2 = 1.0.
-        Return (1.0 - Math.Sin(soilItem.FR * Math.PI / 180.0)) * Math.Pow(ocr, 0.5)
+        Return (1.0 - Math.Sin(soilItem.FrictionAngle * Math.PI / 180.0)) * Math.Pow(ocr, 0.5)
     End Function
 
 #Region "CPT Data Import"
@@ -851,8 +851,8 @@ Partial Module MOD_ImportFHWAdatabase
 
                             ' Average unit weights from actual soil layers
                             For Each soilEntry In P3.Soils.Skip(1)  ' Skip default sand
-                                If soilEntry.gt > 0 Then
-                                    avgGammaSat += soilEntry.gt
+                                If soilEntry.UnitWeightTotal > 0 Then
+                                    avgGammaSat += soilEntry.UnitWeightTotal
                                     soilCount += 1
                                 End If
                             Next

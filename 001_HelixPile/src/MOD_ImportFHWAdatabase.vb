@@ -57,7 +57,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' A count of 1 means only entry 0 exists, so no soil was imported.
         If P3.Soils.Count <= 1 Then
             ' Create a default soil if none was created from FHWA data
-            Dim defaultSoil As Soil = CreateDefaultSoil(P3)
+            Dim defaultSoil As EarthPressure.SoilLayer2 = CreateDefaultSoil(P3)
             P3.Soils.Add(defaultSoil)
         End If
 
@@ -318,14 +318,14 @@ Partial Module MOD_ImportFHWAdatabase
 
     Private Sub CleanUpSoils(ByRef P3 As Project3D_Deep)
         For i = 1 To P3.Soils.Count - 1
-            Dim s As Soil = P3.Soils(i)
+            Dim s As EarthPressure.SoilLayer2 = P3.Soils(i)
             ' Set default values for critical properties if they're zero
-            If s.gt = 0.0 Then
-                s.gt = 17.0
-                s.gd = 16.5
+            If s.UnitWeightTotal = 0.0 Then
+                s.UnitWeightTotal = 17.0
+                s.UnitWeightDry = 16.5
             End If
-            If s.FR = 0.0 Then s.FR = 25.0
-            If s.E = 0.0 Then s.E = 15000.0 ' kPa
+            If s.FrictionAngle = 0.0 Then s.FrictionAngle = 25.0
+            If s.ElasticModulus = 0.0 Then s.ElasticModulus = 15000.0 ' kPa
             If s.Krm = 0.0 Then s.Krm = 0.0005
             If s.kReese = 0.0 Then s.kReese = 5000.0
 
@@ -408,24 +408,24 @@ Partial Module MOD_ImportFHWAdatabase
         For i = 1 To P3.Soils.Count - 1
             Select Case P3.Soils(i).SoilType
                 Case ClassificationType.Clay
-                    If P3.Soils(i).Su <= 0 Then P3.Soils(i).Su = 60.0
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 26.0
-                    If P3.Soils(i).m <= 0 Then P3.Soils(i).m = 1.0
+                    If P3.Soils(i).UndrainedShearStrength <= 0 Then P3.Soils(i).UndrainedShearStrength = 60.0
+                    If P3.Soils(i).FrictionAngle <= 0 Then P3.Soils(i).FrictionAngle = 26.0
+                    If P3.Soils(i).ModulusExponent <= 0 Then P3.Soils(i).ModulusExponent = 1.0
                 Case ClassificationType.Sand
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 23.0
+                    If P3.Soils(i).FrictionAngle <= 0 Then P3.Soils(i).FrictionAngle = 23.0
                 Case ClassificationType.Rock
                     ' Handle rock-specific properties if needed
                 Case Else
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 30.0
+                    If P3.Soils(i).FrictionAngle <= 0 Then P3.Soils(i).FrictionAngle = 30.0
             End Select
 
-            If P3.Soils(i).KoNC <= 0 Then
+            If P3.Soils(i).KoNormallyConsolidated <= 0 Then
                 ' Runs after the FR defaults, so FR is positive except for rock, which keeps its
                 ' own FR. Example: FR 30 gives 1 - sin(30°) = 0.5.
-                P3.Soils(i).KoNC = 1.0 - Math.Sin(P3.Soils(i).FR * Math.PI / 180.0)
+                P3.Soils(i).KoNormallyConsolidated = 1.0 - Math.Sin(P3.Soils(i).FrictionAngle * Math.PI / 180.0)
             End If
 
-            If P3.Soils(i).m <= 0 Then P3.Soils(i).m = 0.5
+            If P3.Soils(i).ModulusExponent <= 0 Then P3.Soils(i).ModulusExponent = 0.5
         Next
 
         For i = 1 To P3.Borings.Count - 1
@@ -438,13 +438,13 @@ Partial Module MOD_ImportFHWAdatabase
                 boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
-                boring.Layers(1).Ko = P3.Soils(1).KoNC
+                boring.Layers(1).Ko = P3.Soils(1).KoNormallyConsolidated
             ElseIf boring.Layers.Count = 1 Then
                 boring.Layers.Add(New SoilLayer)
                 boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
-                boring.Layers(1).Ko = P3.Soils(1).KoNC
+                boring.Layers(1).Ko = P3.Soils(1).KoNormallyConsolidated
             End If
 
             For j = 1 To boring.Layers.Count - 1
@@ -453,14 +453,14 @@ Partial Module MOD_ImportFHWAdatabase
                 If boring.Layers(j).SoilTypeIndex <= 0 Then
                     boring.Layers(j).SoilTypeIndex = 1
                     boring.Layers(j).OCR = 1.0
-                    boring.Layers(j).Ko = P3.Soils(1).KoNC
+                    boring.Layers(j).Ko = P3.Soils(1).KoNormallyConsolidated
                 End If
 
                 ' A missing Ko is taken from the KoNC of the layer's own soil, which the loop
                 ' above has already filled.
                 If boring.Layers(j).Ko <= 0 Then
                     boring.Layers(j).OCR = 1.0
-                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).SoilTypeIndex).KoNC
+                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).SoilTypeIndex).KoNormallyConsolidated
                 End If
             Next
         Next
@@ -484,7 +484,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' This loop starts at 0, so entry 0 is included.
             For i = 0 To P3.Soils.Count - 1
-                Dim s As Soil = P3.Soils(i)
+                Dim s As EarthPressure.SoilLayer2 = P3.Soils(i)
                 Dim originalColor As Color = s.Color
 
                 ' Get the color brightness using standard luminance formula
@@ -660,7 +660,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' 3. Create boring log layers with correct relationships
             CreateBoringsFromFHWADataFixed(projectData, P3, gwtDepth)
-            Soil.SimplifyLongSoilNames(P3.Soils)
+            EarthPressure.SoilLayer2.SimplifyLongSoilNames(P3.Soils)
         Catch ex As Exception
             ' Errors are rethrown with context, which stops ImportFHWAProjectData at this point.
             Throw New Exception($"Error importing FHWA boring data: {ex.Message}", ex)
@@ -669,7 +669,7 @@ Partial Module MOD_ImportFHWAdatabase
 
 
     Private Sub CreateSoilsFromFHWADataFixed(ByVal projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, ByVal gwtDepth As Double)
-        Soil.ResizeList(P3.Soils, 0)
+        EarthPressure.SoilLayer2.ResizeList(P3.Soils, 0)
         ' Dictionary to track unique soil types
         Dim processedSoilKeys As New Dictionary(Of String, FHWASoilLayer)
 
@@ -692,7 +692,7 @@ Partial Module MOD_ImportFHWAdatabase
         For Each kvp In processedSoilKeys
             Try
                 ' Process using enhanced method
-                Dim s As Soil = CreateSoilFromFHWALayerFixed(kvp.Value, projectData, gwtDepth, P3)
+                Dim s As EarthPressure.SoilLayer2 = CreateSoilFromFHWALayerFixed(kvp.Value, projectData, gwtDepth, P3)
 
                 ' Add to project
                 If s IsNot Nothing Then
@@ -714,9 +714,9 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     Private Function CreateSoilFromFHWALayerFixed(ByVal fhwaSoil As FHWASoilLayer,
         ByVal projectData As FHWAProjectData,
-        ByVal gwtDepth As Double, ByRef P3 As Project3D_Deep) As Soil
+        ByVal gwtDepth As Double, ByRef P3 As Project3D_Deep) As EarthPressure.SoilLayer2
         ' Create new soil
-        Dim s As New Soil()
+        Dim s As New EarthPressure.SoilLayer2()
         Try
             ' Set basic properties
             s.Name = CreateSoilKey(fhwaSoil.USCSCode, fhwaSoil.SoilDescription)
@@ -726,7 +726,7 @@ Partial Module MOD_ImportFHWAdatabase
                 s.Name = s.Name
             End If
             ' Try to use SoilDescriptionClassifier first
-            Dim soilProperties As Soil = Nothing
+            Dim soilProperties As EarthPressure.SoilLayer2 = Nothing
             Dim classifierSucceeded As Boolean = False
 
             ' If we have a description, try to use classifier
@@ -750,7 +750,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ' code is present.
                     Dim UseForcedSoilType As Integer = -1
                     If fhwaSoil.PrimarySoilDescriptionCode IsNot Nothing AndAlso Not fhwaSoil.PrimarySoilDescriptionCode = "" Then
-                        UseForcedSoilType = Soil.ConvertPrimaryDescriptionToSoilType(Soil.GetSoilDescriptionPrimaryFromCode(fhwaSoil.PrimarySoilDescriptionCode))
+                        UseForcedSoilType = EarthPressure.SoilLayer2.ConvertPrimaryDescriptionToSoilType(EarthPressure.SoilLayer2.GetSoilDescriptionPrimaryFromCode(fhwaSoil.PrimarySoilDescriptionCode))
                     End If
                     ' Call SoilDescriptionClassifier method
                     soilProperties = SoilDescriptionClassifier.CreateSoilFromDatasetDescription(
@@ -759,24 +759,24 @@ Partial Module MOD_ImportFHWAdatabase
                     ' If classifier created valid properties, copy those
                     If soilProperties IsNot Nothing Then
                         s.SoilType = soilProperties.SoilType
-                        s.ASTMcode = soilProperties.ASTMcode
-                        s.FR = soilProperties.FR
-                        s.c = soilProperties.c
-                        s.Su = soilProperties.Su
-                        s.gt = soilProperties.gt
-                        s.gd = soilProperties.gd
-                        s.E = soilProperties.E
+                        s.ColorCode = soilProperties.ColorCode
+                        s.FrictionAngle = soilProperties.FrictionAngle
+                        s.Cohesion = soilProperties.Cohesion
+                        s.UndrainedShearStrength = soilProperties.UndrainedShearStrength
+                        s.UnitWeightTotal = soilProperties.UnitWeightTotal
+                        s.UnitWeightDry = soilProperties.UnitWeightDry
+                        s.ElasticModulus = soilProperties.ElasticModulus
                         s.PYmodel = soilProperties.PYmodel
                         s.IsUndrained = soilProperties.IsUndrained
                         s.IsDrained = soilProperties.IsDrained
-                        s.m = soilProperties.m
+                        s.ModulusExponent = soilProperties.ModulusExponent
                         s.FRpeak = soilProperties.FRpeak
-                        s.FRcv = soilProperties.FRcv
-                        s.nOCR = soilProperties.nOCR
+                        s.ConstantVolumeFrictionAngle = soilProperties.ConstantVolumeFrictionAngle
+                        s.NormalisedOcr = soilProperties.NormalisedOcr
                         s.kReese = soilProperties.kReese
                         s.e50 = soilProperties.e50
                         s.OCR = soilProperties.OCR
-                        s.KoNC = s.KoNC
+                        s.KoNormallyConsolidated = s.KoNormallyConsolidated
                         classifierSucceeded = True
                         Console.WriteLine($"Used description classifier for soil: {s.Name} -> Type: {s.SoilType}")
                     End If
@@ -800,8 +800,8 @@ Partial Module MOD_ImportFHWAdatabase
             If soilProperties IsNot Nothing Then
                 ' Example: a lab Su of 20 against a classifier clay Su of 50 gives 50 > 40, so 50
                 ' is used.
-                If soilProperties.SoilType = ClassificationType.Clay AndAlso soilProperties.Su > 2 * s.Su Then
-                    s.Su = soilProperties.Su  ' Prefer classifier's cohesion value for clay
+                If soilProperties.SoilType = ClassificationType.Clay AndAlso soilProperties.UndrainedShearStrength > 2 * s.UndrainedShearStrength Then
+                    s.UndrainedShearStrength = soilProperties.UndrainedShearStrength  ' Prefer classifier's cohesion value for clay
                 End If
             End If
 

@@ -1952,7 +1952,7 @@ Module MOD_NewDrawingFunctions
         ''' When on the side, it is a box as wide as the widest layer label plus 20, from the top
         ''' down to the graph bottom.
         ''' </summary>
-        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
+        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             Dim x1, y1, y2, i, j As Integer
             Dim Ratio_X As Double = MyG.XScale
             Dim Ratio_Y As Double = MyG.YScale
@@ -2006,8 +2006,8 @@ Module MOD_NewDrawingFunctions
                 ' Layers are 1-based. The text is only measured to size the box, and c and Fr
                 ' count toward the width only when above 0.
                 For i = 1 To Nlayers
-                    MyValueC = Math.Round(Soils(MyB.MyLayerIndex(i)).c, 0)
-                    MyValueFr = Math.Round(Soils(MyB.MyLayerIndex(i)).FR, 2)
+                    MyValueC = Math.Round(Soils(MyB.MyLayerIndex(i)).Cohesion, 0)
+                    MyValueFr = Math.Round(Soils(MyB.MyLayerIndex(i)).FrictionAngle, 2)
                     MyStringC = "c= "
                     If Soils(MyB.MyLayerIndex(i)).SoilType = 1 Then
                         ' UndrainedAnalysis 0 uses c' with friction, 1 uses Su with no friction,
@@ -2015,22 +2015,22 @@ Module MOD_NewDrawingFunctions
                         Select Case DS.Stages(MyN).UndrainedAnalysis
                             Case 0
                                 MyStringC = "c'= "
-                                MyValueC = Soils(MyB.MyLayerIndex(i)).c
-                                MyValueFr = Soils(MyB.MyLayerIndex(i)).FR
+                                MyValueC = Soils(MyB.MyLayerIndex(i)).Cohesion
+                                MyValueFr = Soils(MyB.MyLayerIndex(i)).FrictionAngle
                             Case 1
                                 MyStringC = "Su="
-                                MyValueC = Soils(MyB.MyLayerIndex(i)).Su
+                                MyValueC = Soils(MyB.MyLayerIndex(i)).UndrainedShearStrength
                                 MyValueFr = 0
                             Case 2
                                 MyStringC = "Su"
-                                MyValueC = Soils(MyB.MyLayerIndex(i)).Su
+                                MyValueC = Soils(MyB.MyLayerIndex(i)).UndrainedShearStrength
                                 If Soils(MyB.MyLayerIndex(i)).IsUndrained = True Then
                                     MyValueFr = 0
                                 End If
                         End Select
                     End If
                     Dim MyStringGT, MyStringC1 As String
-                    MyStringGT = "gt= " & (Math.Round(Soils(MyB.MyLayerIndex(i)).gt, 3)) & " " & DS.ProjectInfo.UnitDS
+                    MyStringGT = "gt= " & (Math.Round(Soils(MyB.MyLayerIndex(i)).UnitWeightTotal, 3)) & " " & DS.ProjectInfo.UnitDS
                     myTextC(i) = MyStringGT
                     If MyValueC > 0 Then MyStringC1 = MyStringC & Math.Round(MyValueC, 1) & " " & DS.ProjectInfo.UnitC
                     myText(i) = "Fr= " & Math.Round(MyValueFr, 3) & " deg"

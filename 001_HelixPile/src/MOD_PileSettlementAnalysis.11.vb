@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults,
@@ -129,10 +129,10 @@ Partial Module MOD_PileSettlementAnalysis
                         STRP.OCR(i) = 1
                     End If
 
-                    STRP.fr(i) = STRP.SL(i).FR
+                    STRP.fr(i) = STRP.SL(i).FrictionAngle
                     ' Dividing by tempDi is the same as multiplying by ConvC. For example, ConvC =
                     ' 2 turns 10 into 20.
-                    STRP.c(i) = STRP.SL(i).c / tempDi
+                    STRP.c(i) = STRP.SL(i).Cohesion / tempDi
                     '##4-27-05
                     STRP.q(i) = Math.Max(STRP.SL(i).Bond, 0)
                 Next
@@ -189,7 +189,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' KhLat, for example 70 × 0.8 = 56.
         ''' </summary>
         Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring,
-                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
+                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                     ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef SPTindex As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef DCPindex As Integer)
             '*ADJUST LATERAL EARTH PRESSURE AT EVERY POINT ALONG PILE BASED UPON HYPERBOLCI SHAPE FUNCTION
@@ -452,7 +452,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'All available methods are used in formulation below
                 'soil lateral stress
 
-                'Rev 15.21.1 Set_StressPointLateralStress_K(ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyB As MOD_BoringClass.Boring, ByRef Soil_Layer_ID As Integer, ByRef SMYsoil As MODsoils.Soil, ByRef Soil_N60 As Double, ByRef Ltotal As Double, ByRef SHL As Double, ByRef Vpile As Double, ByRef Omega As Double, ByRef Fstatic_Geometry As Integer, ByRef SPTindex As Integer, ByRef OCR As Double, ByRef SVE As Double, ByRef N60_RawSPT As Double, ByRef HP As MOD_Helical.Helical_Pile) As Double
+                'Rev 15.21.1 Set_StressPointLateralStress_K(ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyB As MOD_BoringClass.Boring, ByRef Soil_Layer_ID As Integer, ByRef SMYsoil As EarthPressure.SoilLayer2, ByRef Soil_N60 As Double, ByRef Ltotal As Double, ByRef SHL As Double, ByRef Vpile As Double, ByRef Omega As Double, ByRef Fstatic_Geometry As Integer, ByRef SPTindex As Integer, ByRef OCR As Double, ByRef SVE As Double, ByRef N60_RawSPT As Double, ByRef HP As MOD_Helical.Helical_Pile) As Double
                 STRP.KhLat(i) = Set_StressPointLateralStress_K(HA, MyB, tlayer, STRP.SL(i), STRP.N60(i), DepthLayerFromPoint, STRP.Vpile(i), STRP.Omega(i), Fstatic_Geometry, SPTindex,
                                                                STRP.OCR(i), STRP.SVeff(i), STRP.N60_NotDepthCorrected(i), HP, STRP.HasExternalCasing(i), DCPindex)
 

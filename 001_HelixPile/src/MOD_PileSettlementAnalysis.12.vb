@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' FR to zero for every point.
                 If EQ_TYPE > 0 Then fr_soil(j1) = MySPT.SetFrictionAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, EQ_TYPE, False, DS.ProjectInfo, STRP.MyXML(j1), STRP.N60(j1), STRP.Nspt(j1), STRP.N60_NotDepthCorrected(j1), HA.Shaft_Friction_Method)
                 STRP.fr(j1) = fr_soil(j1)
-                STRP.SL(j1).FR = fr_soil(j1)
+                STRP.SL(j1).FrictionAngle = fr_soil(j1)
                 Call SPT_Record.SetEffectiveCohesionMudstonesEtc(STRP.SL(j1), STRP.N60_NotDepthCorrected(j1), DS.ProjectInfo, tempUserCode, STRP.c(j1))
 
             Next j1
@@ -64,12 +64,12 @@ Partial Module MOD_PileSettlementAnalysis
             ' clay point for Su estimation.
             For j1 = 0 To j2
                 ZZSoil = ZZpile - STRP.Z(j1)
-                If STRP.SL(j1).SoilType = SoilType.CLAY And HA.Soil_EstimateSu_FromSPT AndAlso STRP.SL(j1).FR = 0 Then
-                    STRP.SL(j1).c = MySPT.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1))
-                    STRP.c(j1) = STRP.SL(j1).c
+                If STRP.SL(j1).SoilType = SoilType.CLAY And HA.Soil_EstimateSu_FromSPT AndAlso STRP.SL(j1).FrictionAngle = 0 Then
+                    STRP.SL(j1).Cohesion = MySPT.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1))
+                    STRP.c(j1) = STRP.SL(j1).Cohesion
                 End If
                 If Not STRP.SL(j1).SoilType = SoilType.VOID And HA.Soil_EstimateE_FromSPT Then
-                    STRP.SL(j1).E = MySPT.SetElasticityAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode)
+                    STRP.SL(j1).ElasticModulus = MySPT.SetElasticityAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode)
                 End If
             Next j1
 
@@ -176,15 +176,15 @@ Partial Module MOD_PileSettlementAnalysis
                     ' DS.ProjectInfo.
                     fr_soil(j1) = MyDCP.SetFrictionAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, EQ_TYPE, False, MOD_3D_Project.GeneralInfo(), STRP.MyXML(j1), STRP.N60(j1), STRP.Nspt(j1), STRP.N60_NotDepthCorrected(j1), HA.Shaft_Friction_Method, STRP.N10(j1))
                     STRP.fr(j1) = fr_soil(j1)
-                    STRP.SL(j1).FR = fr_soil(j1)
+                    STRP.SL(j1).FrictionAngle = fr_soil(j1)
                 End If
 
-                If STRP.SL(j1).SoilType = SoilType.CLAY And HA.Soil_EstimateSu_FromSPT AndAlso STRP.SL(j1).FR = 0 Then
-                    STRP.SL(j1).c = MyDCP.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1), STRP.N10(j1))
-                    STRP.c(j1) = STRP.SL(j1).c
+                If STRP.SL(j1).SoilType = SoilType.CLAY And HA.Soil_EstimateSu_FromSPT AndAlso STRP.SL(j1).FrictionAngle = 0 Then
+                    STRP.SL(j1).Cohesion = MyDCP.SetUndrainedStrengthAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode, STRP.MyXML(j1), STRP.N10(j1))
+                    STRP.c(j1) = STRP.SL(j1).Cohesion
                 End If
                 If Not STRP.SL(j1).SoilType = SoilType.VOID And HA.Soil_EstimateE_FromSPT Then
-                    STRP.SL(j1).E = MyDCP.SetElasticityAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode)
+                    STRP.SL(j1).ElasticModulus = MyDCP.SetElasticityAtElevation(ZZSoil, STRP.SL(j1), HRES.StressPoints(jL1).SVeff(j1), tempUserCode)
                 End If
             Next j1
 
@@ -328,7 +328,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' boring Ko for layer MyL1, when MyL1 &gt;= 0, and replace it only when their own
         ''' conditions hold.
         ''' </summary>
-        Public Function Set_StressPointLateralStress_K(ByVal H As Helical_Analysis_Settings, ByRef MyB As BoringHelpers.Boring, ByRef MyL1 As Integer, ByRef SL1 As Soil, ByRef N60 As Double, ByRef Zdepth As Double, ByRef Vpile As Double, ByRef omega As Double, ByRef NorlundPileType As Integer, ByRef SPTindex As Integer, ByRef MyOCR As Double, ByRef MySVE As Double, ByRef N60_NoDepthCor As Double, ByRef HP As Helical_Pile, ByRef HAS_EXTERNAL_CASING As Boolean, ByRef DCPindex As Integer) As Double
+        Public Function Set_StressPointLateralStress_K(ByVal H As Helical_Analysis_Settings, ByRef MyB As BoringHelpers.Boring, ByRef MyL1 As Integer, ByRef SL1 As EarthPressure.SoilLayer2, ByRef N60 As Double, ByRef Zdepth As Double, ByRef Vpile As Double, ByRef omega As Double, ByRef NorlundPileType As Integer, ByRef SPTindex As Integer, ByRef MyOCR As Double, ByRef MySVE As Double, ByRef N60_NoDepthCor As Double, ByRef HP As Helical_Pile, ByRef HAS_EXTERNAL_CASING As Boolean, ByRef DCPindex As Integer) As Double
 
             Dim Ko As Double
 
@@ -338,46 +338,46 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, IsRAD:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FrictionAngle, IsRAD:=False)
                         End If
                     End If
                 Case 1
                     ' Uses only the friction angle in degrees. For example, FR = 30 gives 0.09 *
                     ' e^2.4, about 0.99.
-                    Ko = 0.09 * Math.Exp(0.08 * SL1.FR)
+                    Ko = 0.09 * Math.Exp(0.08 * SL1.FrictionAngle)
                 Case 2
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
-                    If SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 Then
+                    If SL1.FrictionAngle > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 Then
                         Dim MySettlement As New FHWA_CFA_Methods
                         ' FR is in degrees, so it is converted to radians for this call.
-                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
+                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FrictionAngle * Math.PI / 180)
                     End If
                 Case 5
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If (SL1.SoilType = SoilType.SANDSILT Or SL1.SoilType = SoilType.UNDEFINED) Then
                         Dim MySettlement As New FHWA_CFA_Methods
                         Ko = MySettlement.FHWA_KsandsSilts_Alt(SL1, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, MySVE, IsRAD:=False)
-                    ElseIf SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 AndAlso SL1.SoilType = SoilType.SAND Then
+                    ElseIf SL1.FrictionAngle > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 AndAlso SL1.SoilType = SoilType.SAND Then
                         Dim MySettlement As New FHWA_CFA_Methods
-                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
+                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FrictionAngle * Math.PI / 180)
                     End If
                 Case 6
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
-                    If SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 Then
+                    If SL1.FrictionAngle > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 Then
                         Dim MySettlement As New FHWA_CFA_Methods
                         ' The current Ko is passed in and replaced. SL1 is ByRef, so setting c to
                         ' zero below changes the caller's soil.
                         Ko = MySettlement.FHWA_DDpiles_KsandsSilts_n60(N60_NoDepthCor, SL1, MOD_3D_Project.[Project3D].GeneralInfo, Ko, MySVE, IsRAD:=False)
 
                         If SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            SL1.c = 0
+                            SL1.Cohesion = 0
                         End If
                     End If
                 Case 3
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, IsRAD:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FrictionAngle, IsRAD:=False)
                         End If
                     End If
 
@@ -395,9 +395,9 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     If SPTindex >= 0 Then
-                        If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
+                        If SL1.SoilType = SoilType.ROCK1 And SL1.Cohesion = 0 And H.Soil_EstimateOCR_FromSPT Then
                             'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
+                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FrictionAngle, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
                         End If
 
                     End If
@@ -408,7 +408,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     ' Applies only when FR > 0 and the soil is neither VOID nor ROCK1; otherwise
                     ' the boring Ko is kept.
-                    If SL1.FR > 0 And Not SL1.SoilType = SoilType.VOID And Not SL1.SoilType = SoilType.ROCK1 And Not SL1.SoilType = SoilType.VOID Then
+                    If SL1.FrictionAngle > 0 And Not SL1.SoilType = SoilType.VOID And Not SL1.SoilType = SoilType.ROCK1 And Not SL1.SoilType = SoilType.VOID Then
                         Dim Norlund As New NorlundMethod
                         Dim K_delta As Double
                         Dim KDKD As Double
@@ -416,20 +416,20 @@ Partial Module MOD_PileSettlementAnalysis
 
                         K_delta = Norlund.Norlund_DeltaByFriction_for_PileType(Vpile, NorlundPileType, MOD_3D_Project.[Project3D].GeneralInfo)
 
-                        Kd = Norlund.getKdvalues(HP, SL1.FR, NorlundPileType, Vpile, omega, MOD_3D_Project.[Project3D].GeneralInfo)
+                        Kd = Norlund.getKdvalues(HP, SL1.FrictionAngle, NorlundPileType, Vpile, omega, MOD_3D_Project.[Project3D].GeneralInfo)
 
 
                         ' A K_delta of exactly 1 takes a correction factor of 1 without looking it
                         ' up.
                         If K_delta <> 1 Then
-                            KDKD = Norlund.getCdValues(SL1.FR, K_delta, MOD_3D_Project.[Project3D].GeneralInfo)
+                            KDKD = Norlund.getCdValues(SL1.FrictionAngle, K_delta, MOD_3D_Project.[Project3D].GeneralInfo)
                         Else
                             KDKD = 1
                         End If
 
                         ' FR * K_delta and omega are angles in degrees. For example, FR = 30,
                         ' K_delta = 1 and omega = 0 give Ko = Kd * sin(30°) = 0.5 * Kd.
-                        Ko = KDKD * Kd * Math.Sin(SL1.FR * Math.PI / 180 * K_delta + omega * Math.PI / 180) / Math.Cos(omega * Math.PI / 180)
+                        Ko = KDKD * Kd * Math.Sin(SL1.FrictionAngle * Math.PI / 180 * K_delta + omega * Math.PI / 180) / Math.Cos(omega * Math.PI / 180)
 
                     End If
 
@@ -450,9 +450,9 @@ Partial Module MOD_PileSettlementAnalysis
                                     Ko = funz.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, MOD_3D_Project.[Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
                                 End If
 
-                                If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
+                                If SL1.SoilType = SoilType.ROCK1 And SL1.Cohesion = 0 And H.Soil_EstimateOCR_FromSPT Then
                                     'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
+                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FrictionAngle, MOD_3D_Project.[Project3D].GeneralInfo, IsDEg:=False)
                                 End If
                             End If
                         End If

@@ -280,7 +280,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Case 4 ' fhwa micropiles
                             ' Setting the tangent to 1 makes the frictional term equal to the
                             ' normal stress itself. Rock and soil type 4 are excluded.
-                            If .SL(A2).FR > 0 And .SL(A2).SoilType <> 5 And .SL(A2).SoilType <> 4 And .SL(A2).SoilType <> 5 Then
+                            If .SL(A2).FrictionAngle > 0 And .SL(A2).SoilType <> 5 And .SL(A2).SoilType <> 4 And .SL(A2).SoilType <> 5 Then
                                 TanPhiHelical = 1
                                 SoilFriction1 = 1
                             Else
@@ -290,7 +290,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' Only applies when an SPT index is available. With a negative index,
                             ' the tangent values are left unchanged.
                             If DS.SPTindex >= 0 Then
-                                If .SL(A2).FR > 0 AndAlso (.SL(A2).SoilType = 0 Or .SL(A2).SoilType = 2 Or .SL(A2).SoilType = 3) Then
+                                If .SL(A2).FrictionAngle > 0 AndAlso (.SL(A2).SoilType = 0 Or .SL(A2).SoilType = 2 Or .SL(A2).SoilType = 3) Then
                                     TanPhiHelical = 1
                                     SoilFriction1 = 1
                                 End If

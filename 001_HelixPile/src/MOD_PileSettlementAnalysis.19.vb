@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     'Calculations for a pile
     Partial Public Class PileAnalysisCalculator
 
-        Public Function SetTipPlate_StrengthsStoneC(ByRef P3 As MOD_3D_Project.Project3D_Deep, MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef TB As MOD_Tiebacks.Tieback, ByRef SP As MOD_Helical.Helical_Pile, ByRef MyB As BoringHelpers.Boring, ByRef GWT As MODwater.GroundWaterStageData, MyU As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef GammaBearing As Double, ByRef GammaShaft As Double, ByRef QDES As Double, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, Optional PREDUCTION As Double = 1) As Double
+        Public Function SetTipPlate_StrengthsStoneC(ByRef P3 As MOD_3D_Project.Project3D_Deep, MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef TB As MOD_Tiebacks.Tieback, ByRef SP As MOD_Helical.Helical_Pile, ByRef MyB As BoringHelpers.Boring, ByRef GWT As MODwater.GroundWaterStageData, MyU As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef GammaBearing As Double, ByRef GammaShaft As Double, ByRef QDES As Double, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, Optional PREDUCTION As Double = 1) As Double
             'This code calculates the pile tip capacity or down force on plate at the tip..
             'updated june 14/2016
 
@@ -79,7 +79,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim CHECK As Double
             Dim ANGUSE As Double
             Dim INC As Double
-            Dim TipSoil As MODsoils.Soil
+            Dim TipSoil As EarthPressure.SoilLayer2
             Dim CBPILE As Double
             Dim VQCD As Double
             Dim ULT As Boolean
@@ -223,7 +223,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-        Public Function CalculatePlateCapGEO_ULT(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByRef IncludeSuInstallEffects As Boolean, OptSetPlateCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByRef IncludeSuInstallEffects As Boolean, OptSetPlateCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
             MyXL.Add_SimpleText("Plate bearing capacity calculations plate at El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo().UnitL & " , and x= " & Math.Round(P.X, 3) & MOD_3D_Project.GeneralInfo().UnitL & ", stage: " & ST.Name)
 
             Dim Q As Double

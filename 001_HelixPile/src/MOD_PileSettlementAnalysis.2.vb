@@ -21,7 +21,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' them Nothing rather than stale. Only HA(0) supplies the maximum depth and depth step.
         ''' </summary>
         Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile,
-                                                   ByRef tempSoils As List(Of Soil),
+                                                   ByRef tempSoils As List(Of EarthPressure.SoilLayer2),
                                                    ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                                    ByRef RES As HelicalPileResults, ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer,
                                                    ByRef HA As List(Of Helical_Analysis_Settings),
@@ -54,7 +54,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
                                        ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
-                                       ByRef MySoils As List(Of Soil),
+                                       ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                        ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                        ByRef SP As Helical_Pile,
                                        ByRef RES As HelicalPileResults, ByRef nST As Integer,
@@ -133,7 +133,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub CalculateCapacitiesForTorque(ByRef P3 As Project3D_Deep, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                             ByRef HP() As Helical_Anchor,
-                                            ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+                                            ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                             ByRef SP As Helical_Pile,
                                             ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByVal OptionLimitSVEtoTopOfPile As Boolean)
 
@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateCapacities_Helical(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
                                                ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
                                                ByRef MyN As Integer, ByRef HP() As Helical_Anchor,
-                                               ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+                                               ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef RES As HelicalPileResults, ByVal OptionLimitSVEtoTopOfPile As Boolean,
                                               Optional ByVal IsExaminingTorque As Boolean = False,

@@ -8,11 +8,11 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' GEOTECHNICAL capacity ULTIMATE (line to line mode not implemented yet)
         ''' </summary>
-        Function CalculatePlateCapGEO_ULT_SPT(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SPT_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Function CalculatePlateCapGEO_ULT_SPT(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SPT_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             ' Q1T is cleared first so that the tension result never carries over a value from an
             ' earlier plate.
             Q1T = 0.0#
-            Dim MySl As New Soil
+            Dim MySl As New EarthPressure.SoilLayer2
             Dim c As Double
             Dim fr As Double
             ' Cohesion is divided by conv. In English units, 2000 psf / 1000 = 2 ksf.
@@ -24,10 +24,10 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             MySl = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
-            c = MySl.c / conv
+            c = MySl.Cohesion / conv
             ' The friction angle is held in radians here and converted back to degrees, rounded to
             ' 3 places, when it is saved.
-            fr = MySl.FR * Math.PI / 180
+            fr = MySl.FrictionAngle * Math.PI / 180
             Try
                 ' Any exception while storing the soil is swallowed, and the calculation goes on
                 ' with the local MySl.
@@ -108,7 +108,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' DEsoil is shared by both bearing calls, so the value saved here comes from the
             ' tension call. Esoil and UnitWT_PCF come from the compression call, and the tension
             ' outputs are not saved.
-            P.MySL(MyN).rEur = DEsoil
+            P.MySL(MyN).EurRatio = DEsoil
             P.PHI(MyN) = Math.Round(fr * 180 / Math.PI, 3)
             P.c(MyN) = c
             P.nQ(MyN) = nQ
@@ -122,9 +122,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' GEOTECHNICAL capacity ULTIMATE (line to line mode not implemented yet)
         ''' </summary>
-        Function CalculatePlateCapGEO_ULT_TexasCone(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SPT_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Function CalculatePlateCapGEO_ULT_TexasCone(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As SPT_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             Q1T = 0.0#
-            Dim MySl As New Soil
+            Dim MySl As New EarthPressure.SoilLayer2
             Dim c As Double
             Dim fr As Double
             Dim conv As Double = 1000 'initialize as English units
@@ -135,8 +135,8 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             MySl = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
-            c = MySl.c / conv
-            fr = MySl.FR * Math.PI / 180
+            c = MySl.Cohesion / conv
+            fr = MySl.FrictionAngle * Math.PI / 180
             Try
                 P.MySL(MyN) = MySl  'save soil layer data
             Catch ex As Exception
@@ -238,7 +238,7 @@ Partial Module MOD_PileSettlementAnalysis
             P.Esoil(MyN) = Esoil
             P.Gsoil(MyN) = UnitWT_PCF
             ' DEsoil is overwritten by the tension call, so the saved rEur is the tension value.
-            P.MySL(MyN).rEur = DEsoil
+            P.MySL(MyN).EurRatio = DEsoil
             P.PHI(MyN) = Math.Round(fr * 180 / Math.PI, 3)
             P.c(MyN) = c
             P.nQ(MyN) = nQ

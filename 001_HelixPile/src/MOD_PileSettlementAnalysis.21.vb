@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                      ByRef ST As MOD_StageClass.Stage,
                                                      ByRef GWT As GroundWaterStageData,
                                                      ByRef MyB As BoringHelpers.Boring,
-                                                     ByRef MySoils As List(Of Soil),
+                                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                      ByRef DS1 As MOD_DesignSection.DesignSection,
                                                      ByRef UseCustomLineMode As Boolean,
@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
             'find starting index
             'find ending index
             'then run search for each of the available data.
-            Dim tempSoil As New Soil
+            Dim tempSoil As New EarthPressure.SoilLayer2
             Dim tempConvF As Double = 1000
             If DS1.ProjectInfo.UnitSystem >= 2 Then
                 tempConvF = MOD_3D_Project.GeneralInfo.ConvC 'convert from kPa
@@ -41,8 +41,8 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             tempSoil = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
-            Dim Cu As Double = tempSoil.c / tempConvF
-            Dim FrictionAngleRad As Double = tempSoil.FR * Math.PI / 180
+            Dim Cu As Double = tempSoil.Cohesion / tempConvF
+            Dim FrictionAngleRad As Double = tempSoil.FrictionAngle * Math.PI / 180
             Try
                 ' The lookup fails if P.MySL has no slot for MyN. The failure is swallowed so
                 ' the capacity still gets computed. The EC7, ductile iron and Bustamante
@@ -233,7 +233,7 @@ Partial Module MOD_PileSettlementAnalysis
                                         ' trial depth.
                                         ReDim Preserve EC7_tipqc(Q1LowandAverage)
                                         ' The friction angle is passed in radians.
-                                        EC7_tipqc(Q1LowandAverage) = EC7.Return_qUlt(HP.PileInstallMethod, P.MySL(MyN).SoilType, QbelowLow, QmaAverage, QaboveAverage, DS1.ProjectInfo, P.MySL(MyN).FR * Math.PI / 180, Lsocket, Pile_B, EC7_H_Below, ShaftD_Above_Tip_M)
+                                        EC7_tipqc(Q1LowandAverage) = EC7.Return_qUlt(HP.PileInstallMethod, P.MySL(MyN).SoilType, QbelowLow, QmaAverage, QaboveAverage, DS1.ProjectInfo, P.MySL(MyN).FrictionAngle * Math.PI / 180, Lsocket, Pile_B, EC7_H_Below, ShaftD_Above_Tip_M)
 
                                     End If
                                 End If
@@ -430,7 +430,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 qos_su = CPTrec.LogPoints(Tip_CPT_Index).MeanSu
                                 If qos_su > 0 Then UndrainedSoil = True
                             ElseIf P.MySL(MyN).SoilType = 1 Then    'is undrained
-                                qos_su = P.MySL(MyN).Su
+                                qos_su = P.MySL(MyN).UndrainedShearStrength
                                 UndrainedSoil = True
                             End If
                             ' Same 0.7 to 4 diameter trial scheme as EC7. Each trial depth
@@ -443,7 +443,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                                         QcIndex = QcIndex + 1
                                         ReDim Preserve QcadvanceationArray(QcIndex)
-                                        QcadvanceationArray(QcIndex) = CPT_GermanCode.Return_qUlt(HP.PileInstallMethod, UndrainedSoil, Qmin, QcadvanceationAverage, QaboveAverage, DS1.ProjectInfo, P.MySL(MyN).FR * Math.PI / 180, Lsocket, Bsocket, Dbelow, Pile_D_m, DrainedMethod, OverconsiladedSoil, HA.CPT_fs_PercentToUpper, fsSelect, SP.UseBelledCaisson, qos_su, False)
+                                        QcadvanceationArray(QcIndex) = CPT_GermanCode.Return_qUlt(HP.PileInstallMethod, UndrainedSoil, Qmin, QcadvanceationAverage, QaboveAverage, DS1.ProjectInfo, P.MySL(MyN).FrictionAngle * Math.PI / 180, Lsocket, Bsocket, Dbelow, Pile_D_m, DrainedMethod, OverconsiladedSoil, HA.CPT_fs_PercentToUpper, fsSelect, SP.UseBelledCaisson, qos_su, False)
                                     End If
                                 End If
                             Next
@@ -553,7 +553,7 @@ Partial Module MOD_PileSettlementAnalysis
                 P.Esoil(MyN) = EsoilNewC1
                 ' Without a positive initial modulus, the shear modulus comes from E/(2(1+ν)).
                 ' For example, E = 30000 and ν = 0.3 give about 11538.
-                If EsoilCinitial > 0 Then P.Gsoil(MyN) = CuNew * EsoilNewC1 / EsoilCinitial Else P.Gsoil(MyN) = EsoilNewC1 / (2 * (1 + tempSoil.v))
+                If EsoilCinitial > 0 Then P.Gsoil(MyN) = CuNew * EsoilNewC1 / EsoilCinitial Else P.Gsoil(MyN) = EsoilNewC1 / (2 * (1 + tempSoil.PoissonRatio))
             End If
             ' Stored for slice MyN. The value returned always equals the stored compression
             ' capacity.

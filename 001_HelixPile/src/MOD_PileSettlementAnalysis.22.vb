@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Q1T. Both are unit pressures multiplied by the plate area Ah, and the compression value
         ''' is returned.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As MOD_SPT.SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             Dim Out As Double
 
             ' Q1T is both an output by reference and the tension result, so it is cleared before
@@ -15,15 +15,15 @@ Partial Module MOD_PileSettlementAnalysis
             Q1T = 0  'this has to be on top
 
             '///GET Layer data/////////////////////////////
-            Dim tMySoil As New Soil
+            Dim tMySoil As New EarthPressure.SoilLayer2
             tMySoil = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
 
             '******SOIL and WATER LAYER properties*****
             Dim c1 As Double = If(DS1.ProjectInfo.UnitSystem >= 2, MOD_3D_Project.GeneralInfo.ConvC, 1000)
-            Dim c As Double = tMySoil.c / c1
+            Dim c As Double = tMySoil.Cohesion / c1
             Dim FR As Double
-            FR = tMySoil.FR * (Math.PI / 180)
+            FR = tMySoil.FrictionAngle * (Math.PI / 180)
 
             Try
                 P.MySL(MyN) = tMySoil
@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             P.Esoil(MyN) = MyTempE
             P.Gsoil(MyN) = MyTempG
-            P.MySL(MyN).rEur = MyTempEur
+            P.MySL(MyN).EurRatio = MyTempEur
             P.PHI(MyN) = Math.Round(FR * 180 / Math.PI, 3)
             P.c(MyN) = c
             P.nQ(MyN) = FoS1
@@ -326,7 +326,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                   ByRef HP As Helical_Pile,
                                                   ByRef DS As MOD_DesignSection.DesignSection,
                                                   ByRef MyN As Integer,
-                                                  ByRef MySoils As List(Of Soil),
+                                                  ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                   ByRef HA As Helical_Analysis_Settings,
                                                   ByRef P3 As Project3D_Deep) As Double
@@ -377,15 +377,15 @@ Partial Module MOD_PileSettlementAnalysis
             ' continues only while the unit weight found at the new point is positive; nothing
             ' else ends the loop.
             Do While sa > 0
-                Dim MySoil As New Soil
+                Dim MySoil As New EarthPressure.SoilLayer2
                 'SIMPLY TREATS AS HELICAL PLATE
                 X = X + dZ * Math.Cos(ToRadians(HP.Angle))
                 Y = Y + dZ * Math.Sin(ToRadians(HP.Angle))
                 MySoil = ModMain.SoilAt_XYZ(MyN, X, Y, DS, P3.Borings(DS.BoringIndex), MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
 
 
-                RAD_UNIT = MySoil.FR * Math.PI / 180
-                If MySoil.FR = 0 And MySoil.SoilType = 1 Then
+                RAD_UNIT = MySoil.FrictionAngle * Math.PI / 180
+                If MySoil.FrictionAngle = 0 And MySoil.SoilType = 1 Then
                     RAD_UNIT = 45 * Math.PI / 180
                 End If
 
@@ -396,13 +396,13 @@ Partial Module MOD_PileSettlementAnalysis
                 dZ0 = 2 * dZ * Math.Tan(RAD_UNIT)
                 ' Below the water level the buoyant weight is used, floored at 0. Above it, gd
                 ' replaces it.
-                sa = Math.Max(MySoil.gt - DS.Water.g, 0)
+                sa = Math.Max(MySoil.UnitWeightTotal - DS.Water.g, 0)
 
                 W = W + dZ0
                 W = Math.Min(W, MaxWidth)
 
                 Uat = MODwater.Y_water(MyN, DS.Stages(MyN).Water, X, Y)
-                If Y > Uat Then sa = MySoil.gd
+                If Y > Uat Then sa = MySoil.UnitWeightDry
 
                 ' 45° in radians is π/4, so this is the mean of the circle areas for width W and
                 ' plate diameter D, times slice thickness and unit weight. Example: W = 1, D =
@@ -418,7 +418,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Function
 
-        Public Sub PerformSettlementAnalysis(ByRef tempSoils As List(Of Soil),
+        Public Sub PerformSettlementAnalysis(ByRef tempSoils As List(Of EarthPressure.SoilLayer2),
                            ByRef SP As Helical_Pile,
                            ByRef DS As MOD_DesignSection.DesignSection,
                            ByRef HA As List(Of Helical_Analysis_Settings),

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' and, if enabled, sets design loads from settlement. The capacity kept here feeds the
         ''' acceptance tests.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisHelical(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysisHelical(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef H As MOD_Helical.Helical_Anchor, ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByVal OptIncludeExternalRC As Boolean)
             'performs an analysis based on empirical relationships from Davisson 2012'
 
             'first checks to see which calculated capacity is smaller, cylinder method or the individual plates method'
@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' chosen here. The capacity is capped after trim 1 at 1.25 times the last P on the trimmed
         ''' curve, which means the trim must run first.
         ''' </summary>
-        Public Sub PerformSettlementAnalysisNH(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub PerformSettlementAnalysisNH(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByVal optPerformTension As Boolean, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
             'performs an analysis based on empirical relationships from Davisson 2012'
 
             'first checks to see which calculated capacity is smaller, cylinder method or the individual plates method'
@@ -108,7 +108,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' segments are split at the uppermost plate into pile-perimeter friction and cylinder
         ''' friction, and everything is combined with the axial stiffness values.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal OptIncludeExternalRC As Boolean)
             'defines p-y behavior in helical piles in compression, based on cylinder method calculation'
 
             'set up terms for determing cylinders'
@@ -286,7 +286,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' This evaluates as (E / 2) * (1 + v). For E = 20000 and v = 0.3 it gives
                     ' 13000. The layer is taken from SL(j), but the stress is taken from point j -
                     ' 1.
-                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
+                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).PoissonRatio)
 
                     'calculated Kz' based on masters thesis (1993) of michael Day and 1991 paper by same author
                     ' Day, M. M. (1992). Pile Foundation Research and Development Project: Kz Curves from Pile Load Tests Simulated with the Finite Element Method (No. R&D PROJECT 124926).
@@ -363,7 +363,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Tension cylinder mode. The base is the plate at index Ymax alone, with no tip plate
         ''' added. The lower plates take their displacement grid from it with zero load.
         ''' </summary>
-        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef H As MOD_Helical.Helical_Anchor, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
             'defines p-y behavior in helical piles in tension, based on cylinder method calculation'
 
             'set up terms for determing cylinders'
@@ -516,7 +516,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If SegmentShaft_ULT > 0 Then
 
 
-                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
+                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).PoissonRatio)
 
                     'calculated Kz' based on masters thesis (1993) of michael Day and 1991 paper by same author
                     ' Day, M. M. (1992). Pile Foundation Research and Development Project: Kz Curves from Pile Load Tests Simulated with the Finite Element Method (No. R&D PROJECT 124926).

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                       ByRef DS1 As MOD_DesignSection.DesignSection,
                                                       ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As BoringHelpers.Boring,
-                                                      ByRef MySoils As List(Of Soil),
+                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                       ByRef OptPerformTension As Boolean,
                                                       ByRef HP As Helical_Pile,
                                                       ByRef HA As Helical_Analysis_Settings,
@@ -137,7 +137,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Add to the ShaftResponse(j) the Bearing object with the parameters of calculatrion.
 
                 'Shaft Modulus of Elasticity
-                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
+                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).PoissonRatio)
 
                 ' Both branches pass the same arguments to SetPYresponse_ShaftFriction; only the
                 ' elevation reference noted in each differs. Elements with no positive friction
@@ -255,7 +255,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                       ByRef DS1 As MOD_DesignSection.DesignSection,
                                                       ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As BoringHelpers.Boring,
-                                                      ByRef MySoils As List(Of Soil),
+                                                      ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                       ByRef OptPerformTension As Boolean,
                                                       ByRef HP As Helical_Pile,
                                                       ByRef HA As Helical_Analysis_Settings,
@@ -360,7 +360,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Add to the ShaftResponse(j) the Bearing object with the parameters of calculatrion.
 
                 'Shaft Modulus of Elasticity
-                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
+                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).PoissonRatio)
 
 
                 If pShaftFriction > 0.0 Then

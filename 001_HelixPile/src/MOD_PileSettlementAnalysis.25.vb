@@ -5,7 +5,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
         ''' <param name="HRES">Carries Capacity Information</param>
-        Public Sub PerformSettlementAnalysis_PlateMode(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef H As MOD_Helical.Helical_Anchor, ByRef OptPerformTension As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
+        Public Sub PerformSettlementAnalysis_PlateMode(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef H As MOD_Helical.Helical_Anchor, ByRef OptPerformTension As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByVal OptIncludeExternalRC As Boolean)
 
             ' The reference point lies Lfree+Lfix back along the pile inclination from the head
             ' coordinates, and every POS is a straight distance from it. The POS formulas pair X
@@ -169,7 +169,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Now get PY info     '  <---November 2023 Find Perimeter for Friction, not Py
                 Call PassPtoPYresponse(PYshaftOUT(j), TotalFS, NpointsInPY, 0.99, False, 0.0#)
                 'Get Average soil effecgive Stress for layer "i"
-                SpointSVeff = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / 2.0# * (1.0# + HRES.StressPoints(MyN).SL(i).v)
+                SpointSVeff = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / 2.0# * (1.0# + HRES.StressPoints(MyN).SL(i).PoissonRatio)
 
                 If TotalFS > 0.0# Then
 

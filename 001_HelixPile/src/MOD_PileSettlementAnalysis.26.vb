@@ -89,7 +89,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ReDim G_i(iMax)
                 For i = 0 To iMax
                     E_i(i) = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i), IsForSideB)
-                    G_i(i) = E_i(i) / (2 * (1 + HRES.StressPoints(MyN).SL(i).v))
+                    G_i(i) = E_i(i) / (2 * (1 + HRES.StressPoints(MyN).SL(i).PoissonRatio))
                     Etot = Etot + E_i(i)
                     Gtot = Gtot + G_i(i)
                 Next i
@@ -441,7 +441,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If myPShaft <> 0 Then
                     Call PassPtoPYresponse(PYshaft, myPShaft, nDIV, 0.99, False, 0.0)
 
-                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).PoissonRatio)
                     G1 = PerA / DS1.ProjectInfo.ConvDX
 
                     Call SetPYresponse_ShaftFriction(PYshaft, E1, PerAvg, G1, beta, myPShaft, DlAvg2, _
@@ -465,7 +465,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim myPShaft2 As MOD_HelicalPileResults.PYresponse
                 If myPShaft <> 0 Then
                     Call PassPtoPYresponse(myPShaft2, myPShaft, nDIV, 0.99, False, 0.0)
-                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).PoissonRatio)
                     G1 = PerA / DS1.ProjectInfo.ConvDX
                     Call SetPYresponse_ShaftFriction(myPShaft2, E1, PerAvg, G1, beta, myPShaft, DlAvg2, _
                                                       DS1.ProjectInfo, HP.MyPlates(0).D, Efactor, Rshear_skin, _
@@ -552,7 +552,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If myPShaft <> 0 Then
                     Call PassPtoPYresponse(PYshaft, myPShaft, nDIV, 0.99, False, 0.0)
 
-                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).PoissonRatio)
                     G1 = PerA / DS1.ProjectInfo.ConvDX
 
                     Call SetPYresponse_ShaftFriction(PYshaft, E1, PerAvg, G1, beta, myPShaft, dlAvg, _
@@ -577,7 +577,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If myPShaft <> 0 Then
                     Call PassPtoPYresponse(myPShaft2, myPShaft, nDIV, 0.99, False, 0.0)
 
-                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                    E1 = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).PoissonRatio)
                     G1 = PerA / DS1.ProjectInfo.ConvDX
 
                     Call SetPYresponse_ShaftFriction(myPShaft2, E1, PerAvg, G1, beta, myPShaft, dlAvg, _

@@ -124,7 +124,7 @@ Partial Module MOD_PileSettlementAnalysis
             PY.P(PYnumber) = MyPult
 
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer, ByRef UseSoftening As Boolean, ByRef SL As Soil, ByRef DpileDX As Double, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
+        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer, ByRef UseSoftening As Boolean, ByRef SL As EarthPressure.SoilLayer2, ByRef DpileDX As Double, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             Dim SpringApproach As Integer = 0
             Select Case HA.SettlementAnalysisCurves
                 Case MODsettlementAnalysis.SettlementShapeCurveMethods.PySpringApproach
@@ -479,11 +479,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' example, Eur = 30000 with a factor of 0.8 gives 24000, and rEur = 0.5 then gives an
             ' E50 of 12000.
             Eur *= mInstEL
-            Dim E50 As Double = Eur * MyPR.MySL(MyN).rEur
+            Dim E50 As Double = Eur * MyPR.MySL(MyN).EurRatio
 
             Dim PresponseModel As Integer = MyPR.MySL(MyN).Model
 
-            Dim mycv As Double = MyPR.MySL(MyN).v
+            Dim mycv As Double = MyPR.MySL(MyN).PoissonRatio
             ' Atip is 0 at both call sites here, so the bearing area is Ah alone.
             Dim myApl As Double = MyPR.Ah + Atip
             Dim mylength As Double = MyPR.D

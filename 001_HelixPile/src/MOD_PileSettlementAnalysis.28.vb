@@ -560,7 +560,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyRetVal
         End Function
-        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                              optPerformTension As Boolean, ByRef HRES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             'perform a settlement analysis for a pile (DS 1) that belongs to a section in the DS.  in this case FXl and other previous calculations contain the resistance values leading to the calculation of  Pult
 

@@ -23,7 +23,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,
@@ -37,7 +37,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0
             Dim iCode As Integer
-            Dim Soils_N As Soil
+            Dim Soils_N As EarthPressure.SoilLayer2
             Dim XN As Double
             Dim YN As Double
             Dim GroundUplift As Boolean
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
             If DS.Stages(MyN).UseMultipleCodes Or DS.Stages(MyN).SoilCode_Use Then
                 If PHI_DES <= 0 Then PHI_DES = 1.0
             End If
-            Soils_N = New Soil
+            Soils_N = New EarthPressure.SoilLayer2
             ' The tip lies back along the pile axis from the head (X, Z) by the full length Lfree
             ' + Lfix, with Angle in degrees from horizontal. For example, Angle 90 and length 10
             ' give XN = X and YN = Z - 10.
@@ -209,7 +209,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,
@@ -224,7 +224,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0
             Dim iCode As Integer
-            Dim Soils_N As Soil
+            Dim Soils_N As EarthPressure.SoilLayer2
             Dim XN As Double
             Dim YN As Double
             Dim GroundUplift As Boolean
@@ -241,7 +241,7 @@ Partial Module MOD_PileSettlementAnalysis
             If DS.Stages(MyN).UseMultipleCodes Or DS.Stages(MyN).SoilCode_Use Then
                 If PHI_DES <= 0 Then PHI_DES = 1.0
             End If
-            Soils_N = New Soil
+            Soils_N = New EarthPressure.SoilLayer2
             XN = SP.X - (SP.Lfree + SP.Lfix) * Math.Cos((SP.Angle) * Math.PI / 180)
             YN = SP.Z - (SP.Lfree + SP.Lfix) * Math.Sin((SP.Angle) * Math.PI / 180)
             Soils_N = ModMain.SoilAt_XYZ(MyN, XN, YN, DS, MyB, MySoils, SoilsToUseNeg, True, DS.UseCustomLineMode, False, False, P3)

@@ -383,7 +383,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If EQ_TYPE > 0 Then
                         t_fr(i) = MySPT.SetFrictionAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, EQ_TYPE, False, MOD_3D_Project.GeneralInfo, STRP.MyXML(i), STRP.N60(i), STRP.Nspt(i), STRP.N60_NotDepthCorrected(i), HA.Shaft_Friction_Method)
                         STRP.fr(i) = t_fr(i)
-                        STRP.SL(i).FR = t_fr(i)
+                        STRP.SL(i).FrictionAngle = t_fr(i)
                         SPT_Record.SetEffectiveCohesionMudstonesEtc(STRP.SL(i), STRP.N60_NotDepthCorrected(i), DS.ProjectInfo, tempUserCode, STRP.c(i))
                     End If
 
@@ -393,11 +393,11 @@ Partial Module MOD_PileSettlementAnalysis
                             ' above, so friction must be set from SPT before this check. Moving
                             ' that step would change which clay points get an SPT undrained
                             ' strength.
-                            If STRP.SL(i).FR = 0 Then
+                            If STRP.SL(i).FrictionAngle = 0 Then
 
                                 ' This section can be repeated with Appropriate EQtype
-                                STRP.SL(i).c = MySPT.SetUndrainedStrengthAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, STRP.MyXML(i))
-                                STRP.c(i) = STRP.SL(i).c
+                                STRP.SL(i).Cohesion = MySPT.SetUndrainedStrengthAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode, STRP.MyXML(i))
+                                STRP.c(i) = STRP.SL(i).Cohesion
 
                             End If
                         End If
@@ -406,7 +406,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Points of soil type 5 keep their existing E.
                     If STRP.SL(i).SoilType <> 5 Then
                         If HA.Soil_EstimateE_FromSPT Then
-                            STRP.SL(i).E = MySPT.SetElasticityAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode)
+                            STRP.SL(i).ElasticModulus = MySPT.SetElasticityAtElevation(NORMAL_EFF, STRP.SL(i), HRES.StressPoints(Ymy).SVeff(i), tempUserCode)
 
                         End If
                     End If

@@ -61,15 +61,15 @@ Partial Module MOD_PileSettlementAnalysis
 
                     ' Only samples with a soil behaviour type of at least 1 adjust the soil.
                     If MyCPT.LogPoints(j).SBTn >= 1 Then
-                        STRP.SL(i).c = 0.0#
+                        STRP.SL(i).Cohesion = 0.0#
                         ' The existing cohesion seeds both c and Su before the CPT adjustment.
-                        STRP.SL(i).c = STRP.c(i)  'save this for later if we have
-                        STRP.SL(i).Su = STRP.SL(i).c
+                        STRP.SL(i).Cohesion = STRP.c(i)  'save this for later if we have
+                        STRP.SL(i).UndrainedShearStrength = STRP.SL(i).Cohesion
                         MyCPT.AdjustSoilAtDepth(STRP.SL(i), DepthSample, DS.ProjectInfo, False, HA.Soil_EstimateE_FromSPT, HA.Soil_EstimateOCR_FromSPT)
-                        STRP.fr(i) = STRP.SL(i).FR
+                        STRP.fr(i) = STRP.SL(i).FrictionAngle
                         ' Clay cohesion is replaced by the CPT-derived Su before any factors are
                         ' applied.
-                        If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then STRP.c(i) = STRP.SL(i).Su
+                        If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then STRP.c(i) = STRP.SL(i).UndrainedShearStrength
                         ' The factor divides tan(phi), not phi. 30° with F_Fr 1.25 gives
                         ' atan(0.577 / 1.25) ≈ 24.8°. A factor of 1 or a non-positive factor is
                         ' skipped.
@@ -79,7 +79,7 @@ Partial Module MOD_PileSettlementAnalysis
                             PHI = STRP.fr(i) * PI / 180.0#
                             FACTOR = 180.0# / PI
                             STRP.fr(i) = Atan(Tan(PHI) / tempUserCode.Cases(0).F_Fr) * FACTOR
-                            STRP.SL(i).FR = STRP.fr(i)
+                            STRP.SL(i).FrictionAngle = STRP.fr(i)
                         End If
 
                         If STRP.SL(i).SoilType = MODsoils.SoilType.CLAY Then
@@ -87,7 +87,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' Su factor is applied.
                             If DS.Stages(MyN).UndrainedAnalysis > 0 Then
                                 STRP.fr(i) = 0.0#
-                                STRP.c(i) = STRP.SL(i).Su
+                                STRP.c(i) = STRP.SL(i).UndrainedShearStrength
                             End If
 
                             If tempUserCode.Cases(0).F_Su <> 1.0# Then
@@ -253,7 +253,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim MyCSect As concreteSection
                     MyCSect = ModMain.NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
                     Dim Ptype As Integer = MyCSect.Type
-                    Dim MySu As Double = STRP.SL(i).Su
+                    Dim MySu As Double = STRP.SL(i).UndrainedShearStrength
                     Dim DEpthc As Double = ModMain.Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
                     Dim indxI As Integer = MyCPT.FindIndexAtDepth(DEpthc)
                     Dim IsClay As Boolean = False

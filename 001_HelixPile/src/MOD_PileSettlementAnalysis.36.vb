@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AnalyzePileCapComplete(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As Project3D_Deep)
+        Public Sub AnalyzePileCapComplete(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As Project3D_Deep)
 
             Dim nStages = DS.GetNumberOfStages
             Dim nStagesIn = DS.GetNumberOfStages

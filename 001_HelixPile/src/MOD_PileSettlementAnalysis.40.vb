@@ -29,7 +29,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries,
                                                  ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries,
                                                  ByRef PYraftC As MOD_HelicalPileResults.PYresponse,
-                                                 ByRef MySoils As List(Of MODsoils.Soil),
+                                                 ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                  ByRef tempFTC As MOD_FootingSettlements.FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef foundationid As Integer,
                                                  ByRef NodeIndex As Integer,
                                                  ByRef ElementIndex As Integer,

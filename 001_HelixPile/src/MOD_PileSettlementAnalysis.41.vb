@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Case Else
             End Select
         End Sub
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
@@ -229,7 +229,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             P.slab.slabpointloadS.AddRange(PLIST)
         End Sub
-        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef IST1 As Integer, ByRef SL As List(Of MODsoils.Soil), ByRef P As Object, ByRef nST As Integer)
+        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef IST1 As Integer, ByRef SL As List(Of EarthPressure.SoilLayer2), ByRef P As Object, ByRef nST As Integer)
 
             Dim IST = Math.Min(IST1, F.IsActive.GetUpperBound(0))
 

@@ -122,7 +122,7 @@ myerror:
                 MyP.MyPile.MyRes.SetCombinedStressPointResults()
             Next
         End Sub
-        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -165,7 +165,7 @@ myerror:
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI, DS, Soils)
@@ -192,7 +192,7 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             Dim PD As New poulosDavis
@@ -240,11 +240,11 @@ myerror:
                             Linlayer = ((P2.Z - ELbottom)) / Lind
                         End If
 
-                        VsAvegare = VsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).v
-                        EsAvegare = EsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).E
+                        VsAvegare = VsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).PoissonRatio
+                        EsAvegare = EsAvegare + Linlayer * Soils(myB.Layers(jLayer).SoilTypeIndex).ElasticModulus
                         ' Esbearing takes E of the layer that holds the tip. Max(1, EsAvegare)
                         ' keeps that ratio finite when the weighted E is zero.
-                        If ELtop >= P2.Z - Lind And ELbottom < P2.Z - Lind Then Esbearing = Soils(myB.Layers(jLayer).SoilTypeIndex).E
+                        If ELtop >= P2.Z - Lind And ELbottom < P2.Z - Lind Then Esbearing = Soils(myB.Layers(jLayer).SoilTypeIndex).ElasticModulus
                     Next
                     Dim ConvEPositive As Double
                     If (MOD_3D_Project.GeneralInfo.UnitSystem = Units.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SItm Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SIcm) Then
@@ -334,7 +334,7 @@ myerror:
             Return (dx)
         End Function
 
-        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
-                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
+                                                     ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
             ' FT.Piles. True selects the branch that computes the free length.
@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
             For k = 0 To isOutside.Count - 1
 
                 If isOutside(k) Then
-                    Dim sp As New Soil
+                    Dim sp As New EarthPressure.SoilLayer2
                     Dim ft1 As MOD_Footings.FootingPile = FT.Piles(k)
                     Dim elev As Double = ft1.GetPileTipElevation
 
@@ -42,7 +42,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The fixed length is half the spacing divided by Tan(45 degrees minus FR/2),
                     ' with FR in radians. For example, an offset of 2.0 and FR of 30 degrees give
                     ' 1.0 / Tan(30 degrees) = 1.73.
-                    Dim Lfree1 As Double = pileOffset(k) * 0.5 / Tan(PI / 4 - sp.FR / 2)
+                    Dim Lfree1 As Double = pileOffset(k) * 0.5 / Tan(PI / 4 - sp.FrictionAngle / 2)
                     If ft1.MyPile.MyPile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.MyPile.MyPile.Index).Return_MinFixedLength)
                     Dim pileLength As Double = ft1.MyPile.MyPile.GetLength
                     ' The cap to the pile length is applied after the helical minimum, so it wins
@@ -70,12 +70,12 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Entry 0 of MySoils is never checked. An empty list returned means every checked soil
         ''' passed.
         ''' </summary>
-        Public Shared Function ConsistencyChecks(ByRef MySoils As List(Of Soil)) As List(Of String)
+        Public Shared Function ConsistencyChecks(ByRef MySoils As List(Of EarthPressure.SoilLayer2)) As List(Of String)
             Dim myErrors As New List(Of String)
             For k As Integer = 1 To MySoils.Count - 1
                 Select Case MySoils(k).SoilType
                     Case 1
-                        If MySoils(k).Su = 0 Then myErrors.Add("Soil type: " & MySoils(k).Name & ", has undrained shear strength zero. Value must be greater than zero.")
+                        If MySoils(k).UndrainedShearStrength = 0 Then myErrors.Add("Soil type: " & MySoils(k).Name & ", has undrained shear strength zero. Value must be greater than zero.")
                         If MySoils(k).e50 <= 0 Then myErrors.Add("Soil type: " & MySoils(k).Name & ", has e50 strain= zero. Value must be greater than zero, typical values 0.02 to 0.005.")
                     Case 5
                         If MySoils(k).Krm <= 0 Then myErrors.Add("Rock type: " & MySoils(k).Name & ", has kRm= zero. Value must be greater than zero, typical value 0.0005.")

@@ -142,8 +142,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Pile_Torque_Shaft_Total += FI
             Next
 
-            Dim ALPHA As Double = ToRadians(HRES.MyTipPlate.MySL(MyN).FR)
-            Dim C0 As Double = HRES.MyTipPlate.MySL(MyN).c * DS.ProjectInfo.ConvC
+            Dim ALPHA As Double = ToRadians(HRES.MyTipPlate.MySL(MyN).FrictionAngle)
+            Dim C0 As Double = HRES.MyTipPlate.MySL(MyN).Cohesion * DS.ProjectInfo.ConvC
 
             Dim D0 As Double = HA.Dp * i
             ' This is half the area of a circle of diameter D0.
@@ -178,9 +178,9 @@ Partial Module MOD_PileSettlementAnalysis
             For I0 = 0 To HRES.MyPlates.GetUpperBound(0)
                 ' Only the ring of the plate outside the shaft counts, because the shaft diameter
                 ' cubed is subtracted.
-                CR0 = DS.ProjectInfo.ConvC * HRES.MyPlates(I0).MySL(MyN).c * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3) / 6
+                CR0 = DS.ProjectInfo.ConvC * HRES.MyPlates(I0).MySL(MyN).Cohesion * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3) / 6
 
-                TC0 = HRES.MyPlates(I0).V_SVE(MyN) * ALPHAb * (Math.Tan(ToRadians(HRES.MyPlates(I0).MySL(MyN).FR) * 2 / 3) * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3)) / 6
+                TC0 = HRES.MyPlates(I0).V_SVE(MyN) * ALPHAb * (Math.Tan(ToRadians(HRES.MyPlates(I0).MySL(MyN).FrictionAngle) * 2 / 3) * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3)) / 6
                 TA0 += TC0
                 CA0 += CR0
             Next
@@ -200,21 +200,21 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim QB1 As Double
             ' QB1 and QB2 use only the first plate and stay 0 when c or FR is not positive.
-            If HRES.MyPlates(0).MySL(MyN).c > 0 Then
-                Dim uTzkF As Double = Math.Min(0.21 + 0.26 * (GT / HRES.MyPlates(0).MySL(MyN).c), 1)
+            If HRES.MyPlates(0).MySL(MyN).Cohesion > 0 Then
+                Dim uTzkF As Double = Math.Min(0.21 + 0.26 * (GT / HRES.MyPlates(0).MySL(MyN).Cohesion), 1)
                 ' With c = 50 kPa this factor is 1 + 50 / 100 = 1.5.
-                Dim KSC As Double = (1 + (HRES.MyPlates(0).MySL(MyN).c * DS.ProjectInfo.ConvC) / GT)
-                QB1 = 1 / 12 * (KSC) * n0 * Alpc0 * DS.ProjectInfo.ConvC * HRES.MyPlates(0).MySL(MyN).c * (D8 - D0) * (2 * D8 - D0) * HRES.MyPlates(0).T * i
+                Dim KSC As Double = (1 + (HRES.MyPlates(0).MySL(MyN).Cohesion * DS.ProjectInfo.ConvC) / GT)
+                QB1 = 1 / 12 * (KSC) * n0 * Alpc0 * DS.ProjectInfo.ConvC * HRES.MyPlates(0).MySL(MyN).Cohesion * (D8 - D0) * (2 * D8 - D0) * HRES.MyPlates(0).T * i
             End If
 
 
 
             'QB2
             Dim QB2 As Double
-            If HRES.MyPlates(0).MySL(MyN).FR > 0 Then
+            If HRES.MyPlates(0).MySL(MyN).FrictionAngle > 0 Then
                 ' For example, 30 degrees gives 1.8.
-                Dim PG As Double = 0.06 * HRES.MyPlates(0).MySL(MyN).FR 'DEGREES
-                Dim NQ As Double = MOD_BearingCapacityFactors.BearingCapacityFactors.Vesic_Nq(ToRadians(HRES.MyPlates(0).MySL(MyN).FR))
+                Dim PG As Double = 0.06 * HRES.MyPlates(0).MySL(MyN).FrictionAngle 'DEGREES
+                Dim NQ As Double = MOD_BearingCapacityFactors.BearingCapacityFactors.Vesic_Nq(ToRadians(HRES.MyPlates(0).MySL(MyN).FrictionAngle))
                 QB2 = 1 / 12 * PG * n0 * NQ * HRES.MyPlates(0).V_SVE(MyN) * (D8 - D0) * (2 * D8 - D0) * HRES.MyPlates(0).T * i
             End If
 

@@ -13,7 +13,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub CalculateStressPointDesignShearNH _
         (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
-         ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
+         ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
          ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
          ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder,

@@ -34,7 +34,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Const Type_Steel_ZincCoated As Integer = 0, Type_Steel_Bare As Integer = 1, Type_Steel_PowderCoated As Integer = 2
         Public Shared IgnoreGlobalCapacityRecalc As Boolean = False
         Public Sub Analyze(ByRef P3 As MOD_3D_Project.Project3D_Deep,
-                           ByRef MySoils As List(Of MODsoils.Soil),
+                           ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                            ByRef DS As MOD_DesignSection.DesignSection,
                            ByRef DSindex As Integer,
                            ByRef SP As MOD_Helical.Helical_Pile,
@@ -51,9 +51,9 @@ Partial Module MOD_PileSettlementAnalysis
                            Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
             ' Every step below works on tempSoils, one new Soil object per entry of MySoils, and
             ' never on MySoils itself.
-            Dim tempSoils As New List(Of MODsoils.Soil)
+            Dim tempSoils As New List(Of EarthPressure.SoilLayer2)
             For i = 0 To MySoils.Count - 1
-                tempSoils.Add(New MODsoils.Soil)
+                tempSoils.Add(New EarthPressure.SoilLayer2)
                 MySoils(i).CopyTo(tempSoils(i), False)
             Next
             Dim nStages As Integer = DS.GetNumberOfStages()
@@ -250,16 +250,16 @@ Partial Module MOD_PileSettlementAnalysis
         ''' pressures and no lateral runs. The structural and lateral results are completed
         ''' afterwards by FEMpostanalysisDesignSingle.
         ''' </summary>
-        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                  ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
-            Dim tempSoils As New List(Of MODsoils.Soil)
+            Dim tempSoils As New List(Of EarthPressure.SoilLayer2)
             Dim flag_PositiveOnly As Boolean = True
             Dim i As Integer
             For i = 0 To MySoils.Count - 1
-                tempSoils.Add(New MODsoils.Soil)
+                tempSoils.Add(New EarthPressure.SoilLayer2)
                 MySoils(i).CopyTo(tempSoils(i), False)
             Next
 
@@ -356,7 +356,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Combines the stress point results, rechecks structural capacity for every stage, then
         ''' repeats the final lateral ratio pass and critical load search from Analyze.
         ''' </summary>
-        Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+        Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                  ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -406,7 +406,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
         End Sub
-        Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
+        Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of EarthPressure.SoilLayer2),
                                               ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                               ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                               ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,

@@ -75,16 +75,16 @@ Module MOD_Pile_CFA
         End Function
 
 
-        Public Function FHWA_KsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double, ByRef IsRad As Boolean)
+        Public Function FHWA_KsandsSilts_Alt(ByRef MySL As EarthPressure.SoilLayer2, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double, ByRef IsRad As Boolean)
             Dim mBetaZ As Double = FHWA_BsandsSilts_Alt(MySL, MyDepth, MyI, MySVE)
             If IsRad Then
-                FHWA_KsandsSilts_Alt = mBetaZ / Math.Tan(MySL.FR)
+                FHWA_KsandsSilts_Alt = mBetaZ / Math.Tan(MySL.FrictionAngle)
             Else
-                FHWA_KsandsSilts_Alt = mBetaZ / Math.Tan(MySL.FR * Math.PI / 180.0#)
+                FHWA_KsandsSilts_Alt = mBetaZ / Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#)
             End If
         End Function
 
-        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double)
+        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As EarthPressure.SoilLayer2, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double)
             Dim mZ As Double = MyDepth
             Dim Bmax As Double = 200.0#
             ' Only system 1 depths are converted, feet to metres; other systems are taken as
@@ -99,7 +99,7 @@ Module MOD_Pile_CFA
             ' zero never trips the cap.
             If FHWA_BsandsSilts_Alt * MySVE > Bmax Then FHWA_BsandsSilts_Alt = Bmax / MySVE
         End Function
-        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepthMeters As Double) As Double
+        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As EarthPressure.SoilLayer2, ByRef MyDepthMeters As Double) As Double
             ' Depth 5 m gives 1.32, or 0.77 for type 2. Depth 0 gives infinity, which the 2.5 cap
             ' turns into 2.5.
             FHWA_BsandsSilts_Alt = 10.72 * MyDepthMeters ^ -1.3
@@ -108,14 +108,14 @@ Module MOD_Pile_CFA
             FHWA_BsandsSilts_Alt = Math.Min(2.5, FHWA_BsandsSilts_Alt)
         End Function
 
-        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef N60 As Double, ByRef MySL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Ko_Initial As Double, ByRef MySVE As Double, ByRef IsRAD As Boolean) As Double
+        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef N60 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Ko_Initial As Double, ByRef MySVE As Double, ByRef IsRAD As Boolean) As Double
             Dim mKso As Double = Ko_Initial
             ' Only types 0 and 2 are back-calculated. Other types, or MySVE of zero or less,
             ' return Ko_Initial unchanged.
             If (MySL.SoilType = 0 Or MySL.SoilType = 2) Then
                 Dim fs_kpa As Double = FHWA_DDpiles_fs_N60_SandsSilts(N60, MyI, MySL.PercentFines, MySL.SoilType, MySL.WellGradedPercent)
                 If MySVE > 0 Then
-                    Dim DELTA As Double = MySL.FR : If IsRAD = False Then DELTA = DELTA * Math.PI / 180.0#
+                    Dim DELTA As Double = MySL.FrictionAngle : If IsRAD = False Then DELTA = DELTA * Math.PI / 180.0#
                     mKso = fs_kpa / (Math.Tan(DELTA) * MySVE)
                     mKso = Math.Min(mKso, MODsoils.Rankine_Kp(DELTA, True))
                 End If
@@ -147,7 +147,7 @@ Module MOD_Pile_CFA
         End Function
 
 
-        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As MODsoils.Soil) As Double
+        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As EarthPressure.SoilLayer2) As Double
             Return FHWA_DDpiles_Qbearing_N60_SandsSilts(N60, MyI, MySL.PercentFines, MySL.SoilType, MySL.WellGradedPercent)
         End Function
         Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentFines As Double, ByRef SOIL_TYPE As Integer, ByRef WellGradedPercent As Double) As Double

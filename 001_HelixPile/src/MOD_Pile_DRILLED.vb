@@ -315,7 +315,7 @@ Module MOD_Pile_DRILLED
         End Function
         Public Function FHWA_1999_TipResistanceSPT(ByRef n60 As Double,
                                     ByRef sigma_v As Double,
-                                    ByRef SL As Soil,
+                                    ByRef SL As EarthPressure.SoilLayer2,
                                     ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'pag 4-142
             'Empirical method Meyerhoff 1959
@@ -338,7 +338,7 @@ Module MOD_Pile_DRILLED
                     Ok_LegalCalc = True
 
                 Case ESoilType.soilDefinedCLAY
-                    If SL.FR > 0.0 Then Ok_LegalCalc = True
+                    If SL.FrictionAngle > 0.0 Then Ok_LegalCalc = True
 
             End Select
 
@@ -550,7 +550,7 @@ Module MOD_Pile_DRILLED
                                          ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByRef RockType As Integer,
                                          ByRef RockQuality As Integer,
-                                         ByRef sl As Soil,
+                                         ByRef sl As EarthPressure.SoilLayer2,
                                             ByRef PileDiamInchCM As Double,
                                             ByRef DepthSocketL As Double) As Double
 
@@ -778,7 +778,7 @@ Module MOD_Pile_DRILLED
         Public Shared Sub OneilReeseSetPYsideCurve(ByRef PY As MOD_HelicalPileResults.PYresponse,
                                                    ByRef tSIDE As Double,
                                                    ByRef Dinch As Double,
-                                                   ByRef sl As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+                                                   ByRef sl As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' AlgoType starts at 0, the sand trend. Every case that sets nothing falls to it: sand
             ' with gravel of 15 percent or less or exactly 50, clays with a friction angle or no
             ' cohesion, and bedrock with a friction angle and c below Lim1.
@@ -794,15 +794,15 @@ Module MOD_Pile_DRILLED
                     End If
                 Case ESoilType.soilSILT
                     AlgoType = 1
-                    If sl.FR > 0.0 Then AlgoType = 0 'sand soils
+                    If sl.FrictionAngle > 0.0 Then AlgoType = 0 'sand soils
                 Case ESoilType.soilGRAVEL
                     AlgoType = 2
                 Case ESoilType.soilDefinedCLAY
-                    If sl.c > 0 And sl.FR = 0 Then
+                    If sl.Cohesion > 0 And sl.FrictionAngle = 0 Then
                         AlgoType = 1
                     End If
                 Case ESoilType.soilBedrock
-                    If sl.FR = 0 Then
+                    If sl.FrictionAngle = 0 Then
                         AlgoType = 1 'use clay trend to be conservative
                     Else
                         Dim Lim1 As Double = 2.0
@@ -812,7 +812,7 @@ Module MOD_Pile_DRILLED
                             Lim1 *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
                         End If
 
-                        If sl.c >= Lim1 Then
+                        If sl.Cohesion >= Lim1 Then
                             AlgoType = 1
                         End If
                     End If
@@ -1025,21 +1025,21 @@ Module MOD_Pile_DRILLED
         Public Shared Sub Oneil_Reese_SetTipCurve(ByRef PY As MOD_HelicalPileResults.PYresponse,
                                                   ByRef Qbase As Double,
                                                   ByRef Dtip As Double,
-                                                  ByRef sl As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+                                                  ByRef sl As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim AlgoType As Integer
             Select Case sl.SoilType
                 Case ESoilType.soilSILT
                     ' Silt with no friction angle takes the sand tip curve; silt with a friction
                     ' angle takes the cohesive curve. Sand and unmatched cases keep the default 0,
                     ' the sand curve.
-                    If sl.FR = 0 Then AlgoType = 0 Else AlgoType = 1
+                    If sl.FrictionAngle = 0 Then AlgoType = 0 Else AlgoType = 1
                 Case ESoilType.soilDefinedCLAY
-                    If sl.c > 0 And sl.FR = 0 Then
+                    If sl.Cohesion > 0 And sl.FrictionAngle = 0 Then
                         AlgoType = 1
                     End If
 
                 Case ESoilType.soilBedrock
-                    If sl.FR = 0 Then
+                    If sl.FrictionAngle = 0 Then
                         AlgoType = 1
                     Else
                         Dim Lim1 As Double = 2.0
@@ -1047,7 +1047,7 @@ Module MOD_Pile_DRILLED
                             Lim1 *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
                         End If
 
-                        If sl.c >= Lim1 Then
+                        If sl.Cohesion >= Lim1 Then
                             AlgoType = 1
                         End If
                     End If

@@ -87,7 +87,7 @@ Partial Module MOD_PyPile
             Waterlevel = h
             gw = MOD_3D_Project.GeneralInfo.ConvG * gwater
         End Sub
-        Public Sub addSoilLayer(ByRef soil1 As MODsoils.Soil, zinit As Single, zend As Single)
+        Public Sub addSoilLayer(ByRef soil1 As EarthPressure.SoilLayer2, zinit As Single, zend As Single)
 
             Dim sigo As Single
             ' The first layer starts at zero vertical stress and fixes Depth0 as the ground
@@ -134,7 +134,7 @@ Partial Module MOD_PyPile
         Public Sub clearSoilLayers()
             SoilLayers.Clear()
         End Sub
-        Public Sub addselectedsoil(ByRef soil As MODsoils.Soil, zinit As Single, zend As Single, stressV As Single, isUnderwater As Boolean)
+        Public Sub addselectedsoil(ByRef soil As EarthPressure.SoilLayer2, zinit As Single, zend As Single, stressV As Single, isUnderwater As Boolean)
             Dim conc As Double = MOD_3D_Project.GeneralInfo.ConvC
             Dim convg = MOD_3D_Project.GeneralInfo.ConvG
             Dim convFSub = MOD_3D_Project.GeneralInfo.ConvFSub
@@ -145,31 +145,31 @@ Partial Module MOD_PyPile
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
                     ' Unit weights are scaled by ConvG, matching gw in addWaterTable, and
                     ' kReese is scaled by ConvFSub.
-                    SoilLayers(SoilLayers.Count - 1).inputSandAPI(gw, zinit, zend, soil.FR, stressV, soil.gt * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
+                    SoilLayers(SoilLayers.Count - 1).inputSandAPI(gw, zinit, zend, soil.FrictionAngle, stressV, soil.UnitWeightTotal * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
                 Case 6
                     SoilLayers.Add(New ClayMatlock())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputClayMatlock(gw, zinit, zend, soil.Su * conc, stressV, soil.gt * convg, 0.5, soil.e50, lateralinfo.IsCyclicLoading)
+                    SoilLayers(SoilLayers.Count - 1).inputClayMatlock(gw, zinit, zend, soil.UndrainedShearStrength * conc, stressV, soil.UnitWeightTotal * convg, 0.5, soil.e50, lateralinfo.IsCyclicLoading)
                 Case 1
                     SoilLayers.Add(New SandReese())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputSandReese(gw, zinit, zend, soil.FR, stressV, soil.gt * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
+                    SoilLayers(SoilLayers.Count - 1).inputSandReese(gw, zinit, zend, soil.FrictionAngle, stressV, soil.UnitWeightTotal * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
                 Case 2
                     SoilLayers.Add(New siltReese())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputSiltReese(gw, zinit, zend, soil.FR, soil.c * conc, stressV, soil.gt * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
+                    SoilLayers(SoilLayers.Count - 1).inputSiltReese(gw, zinit, zend, soil.FrictionAngle, soil.Cohesion * conc, stressV, soil.UnitWeightTotal * convg, lateralinfo.IsCyclicLoading, soil.kReese * convFSub)
                 Case 5
                     SoilLayers.Add(New weakRockReese())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputweakRockReese(gw, zinit, zend, soil.RockQu, stressV, soil.gt * convg, soil.E, 0, 0.0005)
+                    SoilLayers(SoilLayers.Count - 1).inputweakRockReese(gw, zinit, zend, soil.RockQu, stressV, soil.UnitWeightTotal * convg, soil.ElasticModulus, 0, 0.0005)
                 Case 4
                     SoilLayers.Add(New StiffClayReeseW())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputStiffClayW(gw, zinit, zend, soil.Su * conc, stressV, soil.gt * convg, soil.e50, lateralinfo.IsCyclicLoading)
+                    SoilLayers(SoilLayers.Count - 1).inputStiffClayW(gw, zinit, zend, soil.UndrainedShearStrength * conc, stressV, soil.UnitWeightTotal * convg, soil.e50, lateralinfo.IsCyclicLoading)
                 Case 3
                     SoilLayers.Add(New StiffClayReeseNW())
                     SoilLayers(SoilLayers.Count - 1).UnderWater = isUnderwater
-                    SoilLayers(SoilLayers.Count - 1).inputStiffClayNW(gw, zinit, zend, soil.Su * conc, stressV, soil.gt * convg, 0.5, soil.e50, lateralinfo.IsCyclicLoading, lateralinfo.NoCycles)
+                    SoilLayers(SoilLayers.Count - 1).inputStiffClayNW(gw, zinit, zend, soil.UndrainedShearStrength * conc, stressV, soil.UnitWeightTotal * convg, 0.5, soil.e50, lateralinfo.IsCyclicLoading, lateralinfo.NoCycles)
                 Case Else
                     Exit Sub
             End Select

@@ -720,7 +720,7 @@ Module MOD_PyPileGroup
             slab.addraftproperties(pyraftC, F, Klat)
 
         End Sub
-        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of Soil), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
 
             slab.addraftpropertiesFullPYanalysis(tempFTC, F, MySoils, Qfinal, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, MyN)
         End Sub

@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -598,7 +598,7 @@ Module MOD_SPT
             Dim dZ As Double
             Dim i As Integer
             Dim DepthTemp As Double
-            Dim MyTempSoil As New Soil
+            Dim MyTempSoil As New EarthPressure.SoilLayer2
             Dim nn1 As Integer
 
             nn1 = Steps 'define number of sublayers first
@@ -638,7 +638,7 @@ Module MOD_SPT
                 Fast(i) = GetSPTatDepth(Depth(i))
 
                 MyTempSoil = ModMain.SoilAt_XYZ(MyN, X, EL - i * dZ, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
-                sumQtipBounds += MyTempSoil.rEur
+                sumQtipBounds += MyTempSoil.EurRatio
                 ' Sample 0 uses the stress computed before the loop. Later samples recompute pore
                 ' pressure and stress only when the option is on; otherwise every sample uses the
                 ' stress at EL. WaterElevation stays fixed throughout.
@@ -658,7 +658,7 @@ Module MOD_SPT
                 End If
 
                 'calculate Gsoil and Esoil as averages
-                Dim Gsoil As Double = soilE / (2 * (1 + MyTempSoil.v))
+                Dim Gsoil As Double = soilE / (2 * (1 + MyTempSoil.PoissonRatio))
                 SumEsoil += soilE
                 SumGsoil += Gsoil
 
@@ -1006,8 +1006,8 @@ L0:
         End Sub
 
 
-        Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef NsptUsed As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer) As Double
-            Dim FR As Double = MySL.FR
+        Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef NsptUsed As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer) As Double
+            Dim FR As Double = MySL.FrictionAngle
             ' An empty point array returns the soil's own friction angle.
             If DP.Count = 0 Then Return FR
             Dim nn1 As Double = GetSPTatDepth(MyDepth1)
@@ -1020,8 +1020,8 @@ L0:
             Return FR
         End Function
 
-        Public Shared Function SetFrictionAtElevationSPT(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef nn1 As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer, Optional ByRef nEfficiency As Double = 70) As Double
-            Dim FR As Double = MySL.FR
+        Public Shared Function SetFrictionAtElevationSPT(ByRef MyDepth1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef nn1 As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer, Optional ByRef nEfficiency As Double = 70) As Double
+            Dim FR As Double = MySL.FrictionAngle
             N60 = nn1
 
             Dim EQ_TYPE As Integer = EQ_TYPE1
@@ -1029,7 +1029,7 @@ L0:
             ' chosen. No case handles 7, so the soil's own FR stays, subject only to the mudstone
             ' and user-factor steps below.
             If AnalysisMethodTYP = 7 Then
-                If MySL.SoilType = 4 AndAlso MySL.c = 0 Then
+                If MySL.SoilType = 4 AndAlso MySL.Cohesion = 0 Then
                     If EQ_TYPE > 0 Then
                         EQ_TYPE = 7
                     End If
@@ -1163,7 +1163,7 @@ L0:
             Return FR
         End Function
 
-        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef MySL As Soil, ByRef nn1 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempuserCode As SoilCodeDefaults.SoilCodeSet, ByRef c1 As Double)
+        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef MySL As EarthPressure.SoilLayer2, ByRef nn1 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempuserCode As SoilCodeDefaults.SoilCodeSet, ByRef c1 As Double)
             Dim SV As Double = c1
             If (MySL.SoilType = 4 Or MySL.SoilType = 5) AndAlso (MySL.Name.ToLower.Contains("mudstone") Or MySL.Description.ToLower.Contains("mudstone")) Then
                 ' Cohesion is 2N in unit system 2 units, then converted to the project system and
@@ -1180,7 +1180,7 @@ L0:
                 End If
 
 
-                MySL.c = SV
+                MySL.Cohesion = SV
                 ' Rock strength is set to twice the cohesion and bond to the cohesion. Unit system
                 ' 1 additionally scales bond by 1/0.144.
                 MySL.RockQu = SV * 2
@@ -1189,13 +1189,13 @@ L0:
                     MySL.Bond *= (1 / 0.144)
 
                 End If
-                c1 = MySL.c
+                c1 = MySL.Cohesion
             End If
 
 
         End Sub
 
-        Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
+        Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
             Dim N60 As Double = GetSPTatDepth(MyDepth1)
             ' Only type 1 soils get a value; any other type returns 0.
             If MySL.SoilType <> 1 Then Exit Function
@@ -1216,7 +1216,7 @@ L0:
             Return Sout
         End Function
 
-        Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
+        Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim nn1 As Double = GetSPTatDepth(MyDepth1)
             Return SetElasticityAtElevationSPTvalue(nn1, MySL, MySVE, tempUserCode)
 
@@ -1226,8 +1226,8 @@ L0:
         ''' Starts from the soil's own E, which is returned unchanged for types not handled below
         ''' and for a non-mudstone type 5.
         ''' </summary>
-        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef nn1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
-            Dim S As Double = MySL.E
+        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef nn1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
+            Dim S As Double = MySL.ElasticModulus
             Dim E1 As Double
             Dim Evariance As Double = 0.35
 
@@ -1309,26 +1309,26 @@ L0:
         ''' Changes MySL in place. The granular cases read MySL.FR and the cohesive case reads
         ''' MySL.Su, so those must be set first.
         ''' </summary>
-        Public Sub SetLateralAnalysisParametersAtElevation(ByRef MySL As Soil, ByRef MyU As Integer)
+        Public Sub SetLateralAnalysisParametersAtElevation(ByRef MySL As EarthPressure.SoilLayer2, ByRef MyU As Integer)
             Select Case MySL.SoilType
 
                 Case 0 '1-sided friction
 
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0, MyU)
 
                 Case 3 'Gravel 
 
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0, MyU)
 
                 Case 2 'Sandy Silt
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0, MyU)
 
                 Case 4
-                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FrictionAngle, 0, MyU)
 
                 Case 1 '2-sided friction
                     'in cohesive soils Reese eqn. has no effect (top 3 diameters)-so no need to estimate - all we need is e50
-                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.Su, MyU)
+                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.UndrainedShearStrength, MyU)
 
                 Case 5
             End Select
@@ -1359,7 +1359,7 @@ L0:
         ''' MySVEinitial is ByVal, so the floor below does not reach the caller. On return N60 holds
         ''' the N1_60 value, not the raw N.
         ''' </summary>
-        Public Function SetOCRatElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByVal MySVEinitial As Double, ByRef N60 As Double, ByRef MySVEcurrent As Double) As Double
+        Public Function SetOCRatElevation(ByRef MyDepth1 As Double, ByRef MySL As EarthPressure.SoilLayer2, ByVal MySVEinitial As Double, ByRef N60 As Double, ByRef MySVEcurrent As Double) As Double
             Dim OCR As Double
             Dim Temp As Double = GetSPTatDepth(MyDepth1)
             N60 = Temp
@@ -1372,7 +1372,7 @@ L0:
 
             ' Stress is floored at unit weight times the depth 7.5, which is converted by 0.3048
             ' outside unit system 1.
-            MySVEinitial = Math.Max(MySVEinitial, MySL.gd * MOD_3D_Project.GeneralInfo.ConvG * MyMaxSVE)
+            MySVEinitial = Math.Max(MySVEinitial, MySL.UnitWeightDry * MOD_3D_Project.GeneralInfo.ConvG * MyMaxSVE)
 
             'here we use initial effective overburden stress for estimating OCR
             OCR = MODsoils.Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)

@@ -8,7 +8,7 @@ Partial Module MOD_Seismic
         ''' anything else the right. tempECHO collects the report text, and XML records are written
         ''' only when OptRecordXML is True.
         ''' </summary>
-        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of Soil))
+        Public Shared Sub CALC_EQ_R_MononobeEC8(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPermeabilityCheck As Integer, ByRef AlphaSurface As Double, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Soils As List(Of EarthPressure.SoilLayer2))
             Dim Find_iL As Integer
             Dim answer As String
             Dim NumId As Integer

@@ -250,19 +250,19 @@ Partial Module MOD_Seismic
             Return Math.Sqrt(E * (1 - v) / (gamma * (1 + v) * (1 - (2 * v))))
 
         End Function
-        Public Shared Function Cp_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
+        Public Shared Function Cp_apparentVelocity(ByRef SL As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
                                                    ByRef MyOCR As Double) As Double
             'Returns the apparent Vp, EC 8-2: Annex B ,section 3
             Dim Vel, E, GammaBulk As Double
-            E = SL.E
+            E = SL.ElasticModulus
             If CalculateAtSVE = True Then
                 ' Stiffness at the given effective stress replaces the layer's nominal E.
                 E = SL.GetEatSVE(MyOCR, sve)
             End If
-            GammaBulk = SL.gt
+            GammaBulk = SL.UnitWeightTotal
             ' Above the water table the dry unit weight is used, below it the total unit weight.
             If IsAboveGWT = True Then
-                GammaBulk = SL.gd
+                GammaBulk = SL.UnitWeightDry
             End If
             'first convert to metric
             With ModMain.DetermineUnitConvertor(MyI.UnitSystem, 2)
@@ -271,7 +271,7 @@ Partial Module MOD_Seismic
             End With
             E = E * 1000.0   'to kPa from MPa
             GammaBulk = GammaBulk * 101.4
-            Vel = SeismicCalculator.Cp_apparentVelocity(E, GammaBulk, SL.v)
+            Vel = SeismicCalculator.Cp_apparentVelocity(E, GammaBulk, SL.PoissonRatio)
             If MyI.UnitSystem = 1 Then
                 ' 1/0.3048 converts m/s to ft/s.
                 Vel = Vel * 3.280839895013123 'to ft/sec
@@ -283,18 +283,18 @@ Partial Module MOD_Seismic
             'units are input as METRIC: E= kPa, gamma= kN/m3
             Return Math.Sqrt(E / (2 * gamma * (1 + v)))
         End Function
-        Public Shared Function Cs_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
+        Public Shared Function Cs_apparentVelocity(ByRef SL As EarthPressure.SoilLayer2, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
                                                    ByRef MyOCR As Double) As Double
             'Returns the apparent Vs EC 8-2: Annex B ,section 3
 
             Dim Vel, E, GammaBulk As Double
-            E = SL.E
+            E = SL.ElasticModulus
             If CalculateAtSVE = True Then
                 E = SL.GetEatSVE(MyOCR, sve)
             End If
-            GammaBulk = SL.gt
+            GammaBulk = SL.UnitWeightTotal
             If IsAboveGWT = True Then
-                GammaBulk = SL.gd
+                GammaBulk = SL.UnitWeightDry
             End If
             'first convert to metric
             With ModMain.DetermineUnitConvertor(MyI.UnitSystem, 2)
@@ -303,7 +303,7 @@ Partial Module MOD_Seismic
             End With
             E = E * 1000.0   'to kPa from MPa
             GammaBulk = GammaBulk * 101.4
-            Vel = SeismicCalculator.Cs_apparentVelocity(E, GammaBulk, SL.v)
+            Vel = SeismicCalculator.Cs_apparentVelocity(E, GammaBulk, SL.PoissonRatio)
             If MyI.UnitSystem = 1 Then
                 Vel = Vel * 3.280839895013123 'to ft/sec
             End If

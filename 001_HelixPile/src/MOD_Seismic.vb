@@ -19,7 +19,7 @@ Partial Module MOD_Seismic
                                                   ByVal IncludeOnlyHydrodynamicB As Boolean,
                                                   ByRef tempECHO As String,
                                                   ByRef DS As MOD_DesignSection.DesignSection,
-                                                  ByRef MySoils As List(Of Soil),
+                                                  ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                   ByRef OptRecordXML As Boolean,
                                                   ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                   ByRef MyScratch As FileUtilities.LogFile,
@@ -75,7 +75,7 @@ Partial Module MOD_Seismic
         Public Shared Sub Calculate_Seismic_PresBase(
                                                   ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
-                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
+                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                 ByRef MySpaceS As String,
                                             ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep)
             '=================================================

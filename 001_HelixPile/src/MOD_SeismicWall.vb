@@ -183,7 +183,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     ' Nodes above the ground surface on this face carry no seismic pressure.
                     If MyW.RES.EL(j) <= Ztop_Free Then
-                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).ShearStiffnessX
 
                         ' Kx is compared in project units after the conversion above. A value
                         ' exactly at the limit counts as pervious.
@@ -227,7 +227,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     If MyW.RES.EL(j) <= Ztop_Free Then
                         ' Soil is sampled on the right face at the node elevation.
-                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).ShearStiffnessX
 
                         If MYK < MyIMPERVIOUS_Klimit Then
                             PosiveAUeq = DEQ_S1

@@ -9,7 +9,7 @@ Module MOD_SoilChanges
     ''' active at stage MyN. It returns Nothing for an empty list, and "" when nothing matches or
     ''' any step throws. The units are US customary unless MyU &gt;= 2.
     ''' </summary>
-    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef iLayer As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
+    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef iLayer As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
 
         If SL.Count = 0 Then Return vbNullString
 
@@ -153,7 +153,7 @@ Module MOD_SoilChanges
     ''' unit (per day instead of per second) and in its layer bound. The wall tag is added after the
     ''' text, not before the value.
     ''' </summary>
-    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef iLayer As Integer, ByRef MyB As List(Of SurfaceLine), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
+    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef iLayer As Integer, ByRef MyB As List(Of SurfaceLine), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
 
         If SL.Count = 0 Then Return vbNullString
 
@@ -283,7 +283,7 @@ Module MOD_SoilChanges
     ''' This formats a single change. It matches Soil_Index only, with no layer handling, and leaves
     ''' out the soil name. It returns "" when the change is not active for nSoil at stage MyN.
     ''' </summary>
-    Public Function RETURN_SoilChangeString(ByRef SL As SOIL_CHANGE, ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
+    Public Function RETURN_SoilChangeString(ByRef SL As SOIL_CHANGE, ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
 
         Dim S As String = ""
 

@@ -7,12 +7,12 @@ Module MOD_SoilsFromDescriptionDetailed
 
         ' ENHANCED SOIL-FROM-DESCRIPTION CREATION - Now split by soil type so each can be updated independently as we get more details
 
-        Public Shared Function CreateSoilFromDatasetDescription(ByVal description As String, ByVal Optional depth As Double = 5.0, ByVal Optional gwtDepth As Double = 3.0, ByVal Optional ForceSoilType As Integer = -1) As Soil
+        Public Shared Function CreateSoilFromDatasetDescription(ByVal description As String, ByVal Optional depth As Double = 5.0, ByVal Optional gwtDepth As Double = 3.0, ByVal Optional ForceSoilType As Integer = -1) As EarthPressure.SoilLayer2
             ' All matching below is a case-sensitive Contains on this lowercased copy, so every
             ' pattern must be lowercase. An empty description matches nothing and becomes default
             ' sand.
             Dim desc As String = description.ToLower().Trim()
-            Dim s As New Soil() With {.Name = TruncateDescription(description, 50), .Description = description}
+            Dim s As New EarthPressure.SoilLayer2() With {.Name = TruncateDescription(description, 50), .Description = description}
 
             InitializeDefaultProperties(s, depth, gwtDepth)
             ClassifyFromDatasetDescriptions(s, desc, ForceSoilType)
@@ -22,10 +22,10 @@ Module MOD_SoilsFromDescriptionDetailed
             Return s
         End Function
 
-        Private Shared Sub InitializeDefaultProperties(ByRef s As Soil, ByVal depth As Double, ByVal gwtDepth As Double)
-            s.Pref = 100 : s.rEur = 3 : s.v = 0.3 : s.m = 0.5 : s.nHammer = 70 : s.OCR = 1.0
-            s.Model = 1 : s.FR = 28 : s.KoNC = 1 - Math.Sin(RAD(s.FR))
-            s.nOCR = 0.5 : s.RQD = 50 : s.kReese = 7.0 * 1000.0 : s.e50 = 0.02
+        Private Shared Sub InitializeDefaultProperties(ByRef s As EarthPressure.SoilLayer2, ByVal depth As Double, ByVal gwtDepth As Double)
+            s.Pref = 100 : s.EurRatio = 3 : s.PoissonRatio = 0.3 : s.ModulusExponent = 0.5 : s.nHammer = 70 : s.OCR = 1.0
+            s.Model = 1 : s.FrictionAngle = 28 : s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle))
+            s.NormalisedOcr = 0.5 : s.RQD = 50 : s.kReese = 7.0 * 1000.0 : s.e50 = 0.02
             ' In VB, "/" always divides as Double, so 1 / 2 is 0.5 and Krm is 0.00005.
             s.Krm = 1 / 2 * 0.0001 : s.UseInVariation = True
             ' The stress point is taken 2.5 below depth, with unit weights 19 and 10. For example,
@@ -35,7 +35,7 @@ Module MOD_SoilsFromDescriptionDetailed
             s.SVeff = SVeff : s.SVtot = SVtot
         End Sub
 
-        Private Shared Sub ClassifyFromDatasetDescriptions(ByRef s As Soil, ByVal desc As String, Optional ForceSoilType As Integer = -1)
+        Private Shared Sub ClassifyFromDatasetDescriptions(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String, Optional ForceSoilType As Integer = -1)
 
             ' A forced type of 0 skips all detection. Forced types 1, 2 and 3 only apply if the
             ' earlier checks fail, so a description with "shale" stays rock even with
@@ -106,111 +106,111 @@ Module MOD_SoilsFromDescriptionDetailed
             Return False
         End Function
 
-        Private Shared Sub SetRockPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)
-            s.SoilType = 5 : s.Model = 0 : s.PYmodel = 5 : s.FR = 35 : s.c = 500
-            s.gt = 22 : s.E = 300000 : s.RockQu = 1000 : s.Bond = 200 : s.BondNails = 200 : s.BondConcreteWalls = 200
+        Private Shared Sub SetRockPropertiesFromDataset(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
+            s.SoilType = 5 : s.Model = 0 : s.PYmodel = 5 : s.FrictionAngle = 35 : s.Cohesion = 500
+            s.UnitWeightTotal = 22 : s.ElasticModulus = 300000 : s.RockQu = 1000 : s.Bond = 200 : s.BondNails = 200 : s.BondConcreteWalls = 200
             s.RQD = 60
 
             ' Only the first rock name found applies, so "limestone and shale" takes the limestone
             ' values.
             If desc.Contains("limestone") Then
-                s.RockExactType = 1 : s.c = 800 : s.RockQu = 1600 : s.Bond = 300 : s.E = 400000
+                s.RockExactType = 1 : s.Cohesion = 800 : s.RockQu = 1600 : s.Bond = 300 : s.ElasticModulus = 400000
             ElseIf desc.Contains("sandstone") Then
-                s.RockExactType = 7 : s.c = 600 : s.RockQu = 1200 : s.Bond = 250 : s.E = 350000
+                s.RockExactType = 7 : s.Cohesion = 600 : s.RockQu = 1200 : s.Bond = 250 : s.ElasticModulus = 350000
             ElseIf desc.Contains("mudstone") Then
-                s.RockExactType = 3 : s.c = 400 : s.RockQu = 800 : s.Bond = 150 : s.FR = 28 : s.E = 250000
+                s.RockExactType = 3 : s.Cohesion = 400 : s.RockQu = 800 : s.Bond = 150 : s.FrictionAngle = 28 : s.ElasticModulus = 250000
             ElseIf desc.Contains("shale") Then
-                s.RockExactType = 5 : s.c = 350 : s.RockQu = 700 : s.Bond = 120 : s.FR = 26 : s.E = 200000
+                s.RockExactType = 5 : s.Cohesion = 350 : s.RockQu = 700 : s.Bond = 120 : s.FrictionAngle = 26 : s.ElasticModulus = 200000
             ElseIf desc.Contains("granite") Then
-                s.RockExactType = 16 : s.c = 2000 : s.RockQu = 4000 : s.Bond = 500 : s.E = 600000 : s.FR = 40
+                s.RockExactType = 16 : s.Cohesion = 2000 : s.RockQu = 4000 : s.Bond = 500 : s.ElasticModulus = 600000 : s.FrictionAngle = 40
             ElseIf desc.Contains("basalt") Then
-                s.RockExactType = 27 : s.c = 1500 : s.RockQu = 3000 : s.Bond = 400 : s.E = 500000 : s.FR = 38
+                s.RockExactType = 27 : s.Cohesion = 1500 : s.RockQu = 3000 : s.Bond = 400 : s.ElasticModulus = 500000 : s.FrictionAngle = 38
             ElseIf desc.Contains("serpentine") Or desc.Contains("serpentinite") Then
-                s.RockExactType = 13 : s.c = 1200 : s.RockQu = 2400 : s.Bond = 350 : s.E = 450000
+                s.RockExactType = 13 : s.Cohesion = 1200 : s.RockQu = 2400 : s.Bond = 350 : s.ElasticModulus = 450000
             End If
 
             ' KoNC is recomputed because the rock type may have changed FR. For example, FR 35
             ' gives about 0.426.
-            s.nOCR = 1 : s.KoNC = 1 - Math.Sin(RAD(s.FR)) : s.FRpeak = s.FR : s.FRcv = s.FR
+            s.NormalisedOcr = 1 : s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle)) : s.FRpeak = s.FrictionAngle : s.ConstantVolumeFrictionAngle = s.FrictionAngle
         End Sub
 
-        Private Shared Sub SetClayPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub SetClayPropertiesFromDataset(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             s.SoilType = 1 : s.Model = 1 : s.IsUndrained = True : s.IsDrained = False : s.PYmodel = 6
-            s.FR = 25 : s.c = 0 : s.Su = 80 : s.gt = 18 : s.E = 20000 : s.e50 = 0.02 : s.m = 0.8 : s.OCR = 1
+            s.FrictionAngle = 25 : s.Cohesion = 0 : s.UndrainedShearStrength = 80 : s.UnitWeightTotal = 18 : s.ElasticModulus = 20000 : s.e50 = 0.02 : s.ModulusExponent = 0.8 : s.OCR = 1
 
             ' Only one branch runs, so fat and lean clay factors act on the base values: fat clay
             ' gives Su 96 and E 22000.
             If desc.Contains("organic clay") Or desc.Contains("peat") Then
-                s.Su = 15 : s.E = 5000 : s.gt = 14 : s.e50 = 0.06 : s.FR = 20
+                s.UndrainedShearStrength = 15 : s.ElasticModulus = 5000 : s.UnitWeightTotal = 14 : s.e50 = 0.06 : s.FrictionAngle = 20
             ElseIf desc.Contains("marine clay") Or desc.Contains("bay mud") Then
-                s.Su = 25 : s.E = 8000 : s.gt = 16 : s.e50 = 0.04 : s.FR = 22
+                s.UndrainedShearStrength = 25 : s.ElasticModulus = 8000 : s.UnitWeightTotal = 16 : s.e50 = 0.04 : s.FrictionAngle = 22
             ElseIf desc.Contains("glacial") Or desc.Contains("till") Then
-                s.Su = 120 : s.E = 40000 : s.c = 15 : s.FR = 35 : s.gt = 21 : s.OCR = 2.5
+                s.UndrainedShearStrength = 120 : s.ElasticModulus = 40000 : s.Cohesion = 15 : s.FrictionAngle = 35 : s.UnitWeightTotal = 21 : s.OCR = 2.5
             ElseIf desc.Contains("fat clay") Then
-                s.Su *= 1.2 : s.E *= 1.1 : s.PIindex = 50 : s.e50 = 0.02 : s.FR = 22
+                s.UndrainedShearStrength *= 1.2 : s.ElasticModulus *= 1.1 : s.PIindex = 50 : s.e50 = 0.02 : s.FrictionAngle = 22
             ElseIf desc.Contains("lean clay") Then
-                s.Su *= 0.9 : s.PIindex = 25 : s.e50 = 0.02
+                s.UndrainedShearStrength *= 0.9 : s.PIindex = 25 : s.e50 = 0.02
             End If
 
-            s.FRcv = s.FR : s.FRpeak = s.FR : s.KoNC = MODsoils.Ko_nOCR(s, s.OCR)
+            s.ConstantVolumeFrictionAngle = s.FrictionAngle : s.FRpeak = s.FrictionAngle : s.KoNormallyConsolidated = MODsoils.Ko_nOCR(s, s.OCR)
         End Sub
 
-        Private Shared Sub SetGravelPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)
-            s.SoilType = 3 : s.Model = 1 : s.PYmodel = 1 : s.FR = 38 : s.c = 0 : s.gt = 20
-            s.E = 50000 : s.kReese = 25000 : s.m = 0.5
+        Private Shared Sub SetGravelPropertiesFromDataset(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
+            s.SoilType = 3 : s.Model = 1 : s.PYmodel = 1 : s.FrictionAngle = 38 : s.Cohesion = 0 : s.UnitWeightTotal = 20
+            s.ElasticModulus = 50000 : s.kReese = 25000 : s.ModulusExponent = 0.5
 
             If desc.Contains("clayey gravel") Then
-                s.c = 10 : s.FR = 36 : s.E = 45000
+                s.Cohesion = 10 : s.FrictionAngle = 36 : s.ElasticModulus = 45000
             ElseIf desc.Contains("silty gravel") Then
-                s.c = 5 : s.FR = 37 : s.E = 48000
+                s.Cohesion = 5 : s.FrictionAngle = 37 : s.ElasticModulus = 48000
             ElseIf desc.Contains("sandy gravel") Or desc.Contains("gravelly sand") Then
-                s.c = 0 : s.FR = 39 : s.E = 52000
+                s.Cohesion = 0 : s.FrictionAngle = 39 : s.ElasticModulus = 52000
             End If
 
-            s.nOCR = 0.5 : s.KoNC = 1 - Math.Sin(RAD(s.FR)) : s.FRpeak = s.FR : s.FRcv = s.FR
+            s.NormalisedOcr = 0.5 : s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle)) : s.FRpeak = s.FrictionAngle : s.ConstantVolumeFrictionAngle = s.FrictionAngle
         End Sub
 
-        Private Shared Sub SetSiltPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)
-            s.SoilType = 2 : s.Model = 1 : s.PYmodel = 2 : s.FR = 28 : s.c = 5 : s.gt = 17
-            s.E = 15000 : s.kReese = 8000 : s.m = 0.7
+        Private Shared Sub SetSiltPropertiesFromDataset(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
+            s.SoilType = 2 : s.Model = 1 : s.PYmodel = 2 : s.FrictionAngle = 28 : s.Cohesion = 5 : s.UnitWeightTotal = 17
+            s.ElasticModulus = 15000 : s.kReese = 8000 : s.ModulusExponent = 0.7
 
             If desc.Contains("organic silt") Then
-                s.c = 2 : s.FR = 24 : s.gt = 15 : s.E = 8000
+                s.Cohesion = 2 : s.FrictionAngle = 24 : s.UnitWeightTotal = 15 : s.ElasticModulus = 8000
             ElseIf desc.Contains("micaceous") Then
-                s.FR = 26 : s.E = 12000
+                s.FrictionAngle = 26 : s.ElasticModulus = 12000
             ElseIf desc.Contains("plastic silt") Then
-                s.c = 8 : s.FR = 26 : s.E = 18000
+                s.Cohesion = 8 : s.FrictionAngle = 26 : s.ElasticModulus = 18000
             End If
 
-            s.nOCR = 0.5 : s.KoNC = 1 - Math.Sin(RAD(s.FR)) : s.FRpeak = s.FR : s.FRcv = s.FR
+            s.NormalisedOcr = 0.5 : s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle)) : s.FRpeak = s.FrictionAngle : s.ConstantVolumeFrictionAngle = s.FrictionAngle
         End Sub
 
-        Private Shared Sub SetSandPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)
-            s.SoilType = 0 : s.Model = 1 : s.PYmodel = 1 : s.FR = 32 : s.c = 0 : s.gt = 19
-            s.E = 30000 : s.kReese = 10000 : s.m = 0.5
+        Private Shared Sub SetSandPropertiesFromDataset(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
+            s.SoilType = 0 : s.Model = 1 : s.PYmodel = 1 : s.FrictionAngle = 32 : s.Cohesion = 0 : s.UnitWeightTotal = 19
+            s.ElasticModulus = 30000 : s.kReese = 10000 : s.ModulusExponent = 0.5
 
             ' Size-based properties
             If desc.Contains("fine sand") Then
-                s.FR = 30 : s.E = 25000 : s.SandCharacter = 0
+                s.FrictionAngle = 30 : s.ElasticModulus = 25000 : s.SandCharacter = 0
             ElseIf desc.Contains("medium sand") Then
-                s.FR = 32 : s.E = 30000 : s.SandCharacter = 1
+                s.FrictionAngle = 32 : s.ElasticModulus = 30000 : s.SandCharacter = 1
             ElseIf desc.Contains("coarse sand") Then
-                s.FR = 34 : s.E = 35000 : s.SandCharacter = 2
+                s.FrictionAngle = 34 : s.ElasticModulus = 35000 : s.SandCharacter = 2
             End If
 
             ' Composition-based adjustments
             If desc.Contains("silty sand") Then
-                s.c = 2 : s.FR = 30 : s.E = 25000
+                s.Cohesion = 2 : s.FrictionAngle = 30 : s.ElasticModulus = 25000
             ElseIf desc.Contains("clayey sand") Then
-                s.c = 5 : s.FR = 28 : s.E = 22000
+                s.Cohesion = 5 : s.FrictionAngle = 28 : s.ElasticModulus = 22000
             ElseIf desc.Contains("clean sand") Then
-                s.c = 0 : s.FR = 34 : s.E = 32000
+                s.Cohesion = 0 : s.FrictionAngle = 34 : s.ElasticModulus = 32000
             End If
 
-            s.nOCR = 0.5 : s.KoNC = 1 - Math.Sin(RAD(s.FR)) : s.FRpeak = s.FR : s.FRcv = s.FR
+            s.NormalisedOcr = 0.5 : s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle)) : s.FRpeak = s.FrictionAngle : s.ConstantVolumeFrictionAngle = s.FrictionAngle
         End Sub
 
-        Private Shared Sub ApplyDatasetModifiers(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub ApplyDatasetModifiers(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             ' The order matters. Consistency runs first and branches on the type set during
             ' classification. Weathering runs next and may change rock (5) to type 4. Rock
             ' strength factors stack: "very weak completely weathered limestone" gives c = 800 ×
@@ -221,40 +221,40 @@ Module MOD_SoilsFromDescriptionDetailed
             ApplyEnvironmentalConditions(s, desc)
         End Sub
 
-        Private Shared Sub ApplyConsistencyModifiers(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub ApplyConsistencyModifiers(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             ' "very soft" must be tested before "soft", and "firm" before "stiff", because
             ' Contains matches substrings. "firm to stiff" takes the firm branch. For example,
             ' very soft base clay has Su = max(80 × 0.15, 8) = 12.
             If s.SoilType = 1 Then ' Clay
                 If desc.Contains("very soft") Then
-                    s.Su = Math.Max(s.Su * 0.15, 8)
-                    s.E = Math.Max(s.E * 0.25, 2000)
+                    s.UndrainedShearStrength = Math.Max(s.UndrainedShearStrength * 0.15, 8)
+                    s.ElasticModulus = Math.Max(s.ElasticModulus * 0.25, 2000)
                     s.e50 = 0.08
-                    s.gt = Math.Max(s.gt - 2, 14)
+                    s.UnitWeightTotal = Math.Max(s.UnitWeightTotal - 2, 14)
                 ElseIf desc.Contains("soft") And Not desc.Contains("very soft") Then
-                    s.Su = Math.Max(s.Su * 0.3, 15)
-                    s.E = Math.Max(s.E * 0.4, 4000)
+                    s.UndrainedShearStrength = Math.Max(s.UndrainedShearStrength * 0.3, 15)
+                    s.ElasticModulus = Math.Max(s.ElasticModulus * 0.4, 4000)
                     s.e50 = 0.06
-                    s.gt = Math.Max(s.gt - 1, 15)
+                    s.UnitWeightTotal = Math.Max(s.UnitWeightTotal - 1, 15)
                 ElseIf desc.Contains("firm") Then
-                    s.Su = s.Su * 0.7
-                    s.E = s.E * 0.7
+                    s.UndrainedShearStrength = s.UndrainedShearStrength * 0.7
+                    s.ElasticModulus = s.ElasticModulus * 0.7
                     s.e50 = 0.03
                 ElseIf desc.Contains("stiff") And Not desc.Contains("very stiff") Then
-                    s.Su = s.Su * 1.8
-                    s.E = s.E * 1.5
+                    s.UndrainedShearStrength = s.UndrainedShearStrength * 1.8
+                    s.ElasticModulus = s.ElasticModulus * 1.5
                     s.PYmodel = 4
                     s.e50 = 0.015
                     s.OCR = Math.Max(s.OCR, 1.5)
                 ElseIf desc.Contains("very stiff") Then
-                    s.Su = s.Su * 2.5
-                    s.E = s.E * 2
+                    s.UndrainedShearStrength = s.UndrainedShearStrength * 2.5
+                    s.ElasticModulus = s.ElasticModulus * 2
                     s.PYmodel = 4
                     s.e50 = 0.008
                     s.OCR = Math.Max(s.OCR, 2.0)
                 ElseIf desc.Contains("hard") Then
-                    s.Su = s.Su * 3.5
-                    s.E = s.E * 2.5
+                    s.UndrainedShearStrength = s.UndrainedShearStrength * 3.5
+                    s.ElasticModulus = s.ElasticModulus * 2.5
                     s.PYmodel = 4
                     s.e50 = 0.005
                     s.OCR = Math.Max(s.OCR, 3.0)
@@ -265,100 +265,100 @@ Module MOD_SoilsFromDescriptionDetailed
                 ' dense" is tested before "dense" so it keeps the defaults. For example, dense
                 ' sand goes from FR 32 to 36, E 48000, gt 19.95.
                 If desc.Contains("very loose") Then
-                    s.FR = Math.Max(s.FR - 8, 24) : s.E = s.E * 0.25 : s.gt = s.gt * 0.85
+                    s.FrictionAngle = Math.Max(s.FrictionAngle - 8, 24) : s.ElasticModulus = s.ElasticModulus * 0.25 : s.UnitWeightTotal = s.UnitWeightTotal * 0.85
                 ElseIf desc.Contains("loose") And Not desc.Contains("very loose") Then
-                    s.FR = Math.Max(s.FR - 4, 27) : s.E = s.E * 0.5 : s.gt = s.gt * 0.9
+                    s.FrictionAngle = Math.Max(s.FrictionAngle - 4, 27) : s.ElasticModulus = s.ElasticModulus * 0.5 : s.UnitWeightTotal = s.UnitWeightTotal * 0.9
                 ElseIf desc.Contains("medium dense") Or desc.Contains("compact") Then
                     ' Use defaults
                 ElseIf desc.Contains("dense") And Not desc.Contains("very dense") Then
-                    s.FR = s.FR + 4 : s.E = s.E * 1.6 : s.gt = s.gt * 1.05
+                    s.FrictionAngle = s.FrictionAngle + 4 : s.ElasticModulus = s.ElasticModulus * 1.6 : s.UnitWeightTotal = s.UnitWeightTotal * 1.05
                 ElseIf desc.Contains("very dense") Then
-                    s.FR = s.FR + 8 : s.E = s.E * 2.2 : s.gt = s.gt * 1.12
+                    s.FrictionAngle = s.FrictionAngle + 8 : s.ElasticModulus = s.ElasticModulus * 2.2 : s.UnitWeightTotal = s.UnitWeightTotal * 1.12
                 End If
 
             ElseIf s.SoilType = 5 Then ' Rock
                 ' "very weak" is tested before "weak" because "weak" also matches it. The RQD
                 ' limits only tighten the value toward the stated bound.
                 If desc.Contains("very weak") Then
-                    s.c = s.c * 0.1 : s.RockQu = s.RockQu * 0.2 : s.E = s.E * 0.1 : s.Bond = s.Bond * 0.1
+                    s.Cohesion = s.Cohesion * 0.1 : s.RockQu = s.RockQu * 0.2 : s.ElasticModulus = s.ElasticModulus * 0.1 : s.Bond = s.Bond * 0.1
                     s.RQD = Math.Min(s.RQD, 20)
                 ElseIf desc.Contains("weak") Then
-                    s.c = s.c * 0.3 : s.RockQu = s.RockQu * 0.4 : s.E = s.E * 0.3 : s.Bond = s.Bond * 0.3
+                    s.Cohesion = s.Cohesion * 0.3 : s.RockQu = s.RockQu * 0.4 : s.ElasticModulus = s.ElasticModulus * 0.3 : s.Bond = s.Bond * 0.3
                     s.RQD = Math.Min(s.RQD, 40)
                 ElseIf desc.Contains("strong") And Not desc.Contains("very strong") Then
-                    s.c = s.c * 1.5 : s.RockQu = s.RockQu * 1.5 : s.E = s.E * 1.5 : s.Bond = s.Bond * 1.5
+                    s.Cohesion = s.Cohesion * 1.5 : s.RockQu = s.RockQu * 1.5 : s.ElasticModulus = s.ElasticModulus * 1.5 : s.Bond = s.Bond * 1.5
                     s.RQD = Math.Max(s.RQD, 80)
                 ElseIf desc.Contains("very strong") Then
-                    s.c = s.c * 2.0 : s.RockQu = s.RockQu * 2.0 : s.E = s.E * 2.0 : s.Bond = s.Bond * 2.0
+                    s.Cohesion = s.Cohesion * 2.0 : s.RockQu = s.RockQu * 2.0 : s.ElasticModulus = s.ElasticModulus * 2.0 : s.Bond = s.Bond * 2.0
                     s.RQD = Math.Max(s.RQD, 95)
                 End If
             End If
         End Sub
 
-        Private Shared Sub ApplySpecialConditions(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub ApplySpecialConditions(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             ' Organic content
             If desc.Contains("organic") Or desc.Contains("peat") Then
                 If desc.Contains("with organic") Then ' Organic inclusions vs organic soil
-                    s.gt = Math.Min(s.gt, 18) : s.E *= 0.8
+                    s.UnitWeightTotal = Math.Min(s.UnitWeightTotal, 18) : s.ElasticModulus *= 0.8
                     If s.SoilType = 1 Then
-                        s.Su *= 0.8 : s.e50 = Math.Max(s.e50, 0.02)
+                        s.UndrainedShearStrength *= 0.8 : s.e50 = Math.Max(s.e50, 0.02)
                     Else
-                        s.FR = Math.Min(s.FR, 25) : s.c = Math.Min(s.c, 10)
+                        s.FrictionAngle = Math.Min(s.FrictionAngle, 25) : s.Cohesion = Math.Min(s.Cohesion, 10)
                     End If
                 Else ' Organic soils
-                    s.gt = Math.Min(s.gt, 16) : s.E = Math.Min(s.E, 8000)
+                    s.UnitWeightTotal = Math.Min(s.UnitWeightTotal, 16) : s.ElasticModulus = Math.Min(s.ElasticModulus, 8000)
                     If s.SoilType = 1 Then
-                        s.Su = Math.Min(s.Su, 30) : s.e50 = Math.Max(s.e50, 0.04)
+                        s.UndrainedShearStrength = Math.Min(s.UndrainedShearStrength, 30) : s.e50 = Math.Max(s.e50, 0.04)
                     Else
-                        s.FR = Math.Min(s.FR, 25) : s.c = Math.Min(s.c, 10)
+                        s.FrictionAngle = Math.Min(s.FrictionAngle, 25) : s.Cohesion = Math.Min(s.Cohesion, 10)
                     End If
                 End If
             End If
 
             ' Fill material
             If desc.Contains("fill") Or desc.Contains("made ground") Or desc.Contains("artificial") Then
-                s.E = s.E * 0.7 : s.OCR = 1.0
-                If s.SoilType = 0 Then s.c = Math.Max(s.c, 5)
+                s.ElasticModulus = s.ElasticModulus * 0.7 : s.OCR = 1.0
+                If s.SoilType = 0 Then s.Cohesion = Math.Max(s.Cohesion, 5)
             End If
 
             ' Cemented soils
             If desc.Contains("cemented") Or desc.Contains("indurated") Then
                 ' Cemented sand is set to exactly c = 100, over the 50 floor. For clay, the
                 ' factors multiply, so "moderately lime cemented" gives Su × 1.5 × 1.4 = 2.1 × Su.
-                s.c = Math.Max(s.c, 50) : s.E = s.E * 1.5
-                If s.SoilType = 0 Then s.c = 100
+                s.Cohesion = Math.Max(s.Cohesion, 50) : s.ElasticModulus = s.ElasticModulus * 1.5
+                If s.SoilType = 0 Then s.Cohesion = 100
                 If s.SoilType = 1 Then
-                    If desc.Contains("moderately cemented") Then s.Su *= 1.5
+                    If desc.Contains("moderately cemented") Then s.UndrainedShearStrength *= 1.5
                     If desc.Contains("strongly lime cemented") Then
-                        s.Su *= 2.25
+                        s.UndrainedShearStrength *= 2.25
                     ElseIf desc.Contains("lime cemented") Then
-                        s.Su *= 1.4
+                        s.UndrainedShearStrength *= 1.4
                     End If
                 End If
             End If
 
             ' Additional terms that can affect properties
-            If desc.Contains("shell") Or desc.Contains("shells") Then s.FR = s.FR + 2 : s.E = s.E * 1.2
-            If desc.Contains("mica") Or desc.Contains("micaceous") Then s.FR = s.FR - 2 : s.E = s.E * 0.9
+            If desc.Contains("shell") Or desc.Contains("shells") Then s.FrictionAngle = s.FrictionAngle + 2 : s.ElasticModulus = s.ElasticModulus * 1.2
+            If desc.Contains("mica") Or desc.Contains("micaceous") Then s.FrictionAngle = s.FrictionAngle - 2 : s.ElasticModulus = s.ElasticModulus * 0.9
         End Sub
 
-        Private Shared Sub ApplyWeatheringConditions(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub ApplyWeatheringConditions(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             If s.SoilType = 5 Then ' Rock weathering
                 ' After conversion to type 4, the type-5 steps in FinalizeProperties (PYmodel 5,
                 ' RockQu fallback) no longer apply. For example, limestone c goes from 800 to 40.
                 If desc.Contains("completely weathered") Or desc.Contains("extremely weathered") Then
                     s.SoilType = 4 ' Convert to weak rock
                     s.Model = 1
-                    s.c = s.c * 0.05 : s.E = s.E * 0.1 : s.RockQu = s.RockQu * 0.1 : s.Bond = s.Bond * 0.05
+                    s.Cohesion = s.Cohesion * 0.05 : s.ElasticModulus = s.ElasticModulus * 0.1 : s.RockQu = s.RockQu * 0.1 : s.Bond = s.Bond * 0.05
                     s.RQD = 0
                 ElseIf desc.Contains("highly weathered") Then
-                    s.c = s.c * 0.1 : s.E = s.E * 0.2 : s.RockQu = s.RockQu * 0.15 : s.Bond = s.Bond * 0.1
+                    s.Cohesion = s.Cohesion * 0.1 : s.ElasticModulus = s.ElasticModulus * 0.2 : s.RockQu = s.RockQu * 0.15 : s.Bond = s.Bond * 0.1
                     s.RQD = 15
                 ElseIf desc.Contains("moderately weathered") Then
-                    s.c = s.c * 0.4 : s.E = s.E * 0.5 : s.RockQu = s.RockQu * 0.5 : s.Bond = s.Bond * 0.4
+                    s.Cohesion = s.Cohesion * 0.4 : s.ElasticModulus = s.ElasticModulus * 0.5 : s.RockQu = s.RockQu * 0.5 : s.Bond = s.Bond * 0.4
                     s.RQD = 40
                 ElseIf desc.Contains("slightly weathered") Then
-                    s.c = s.c * 0.8 : s.E = s.E * 0.8 : s.RockQu = s.RockQu * 0.8 : s.Bond = s.Bond * 0.8
+                    s.Cohesion = s.Cohesion * 0.8 : s.ElasticModulus = s.ElasticModulus * 0.8 : s.RockQu = s.RockQu * 0.8 : s.Bond = s.Bond * 0.8
                     s.RQD = 70
                 ElseIf desc.Contains("fresh") Or desc.Contains("sound") Then
                     s.RQD = 90
@@ -366,55 +366,55 @@ Module MOD_SoilsFromDescriptionDetailed
             End If
         End Sub
 
-        Private Shared Sub ApplyEnvironmentalConditions(ByRef s As Soil, ByVal desc As String)
+        Private Shared Sub ApplyEnvironmentalConditions(ByRef s As EarthPressure.SoilLayer2, ByVal desc As String)
             ' Water content effects (subtle adjustments)
             If desc.Contains("saturated") Or desc.Contains("wet") Then
-                If s.SoilType = 0 Or s.SoilType = 3 Then s.gt = s.gt + 1.0 ' Granular soils
+                If s.SoilType = 0 Or s.SoilType = 3 Then s.UnitWeightTotal = s.UnitWeightTotal + 1.0 ' Granular soils
             ElseIf desc.Contains("dry") Then
-                s.gt = s.gt - 1.0
+                s.UnitWeightTotal = s.UnitWeightTotal - 1.0
             End If
 
             ' Marine/estuarine origin
             If desc.Contains("marine") Or desc.Contains("bay mud") Or desc.Contains("estuarine") Then
                 ' The cap runs after the consistency factors, so "stiff marine clay" reaches 25 ×
                 ' 1.8 = 45 and is then held to 40.
-                If s.SoilType = 1 Then s.Su = Math.Min(s.Su, 40) : s.E = Math.Min(s.E, 10000) : s.gt = Math.Min(s.gt, 16)
+                If s.SoilType = 1 Then s.UndrainedShearStrength = Math.Min(s.UndrainedShearStrength, 40) : s.ElasticModulus = Math.Min(s.ElasticModulus, 10000) : s.UnitWeightTotal = Math.Min(s.UnitWeightTotal, 16)
             End If
 
             ' Glacial origin
             If desc.Contains("glacial") Or desc.Contains("till") Then
                 ' This applies to every soil type, including rock. For glacial clay, c goes from
                 ' 15 to 20.
-                s.c = Math.Max(s.c, 20) : s.E = s.E * 1.3 : s.OCR = Math.Max(s.OCR, 2.0)
+                s.Cohesion = Math.Max(s.Cohesion, 20) : s.ElasticModulus = s.ElasticModulus * 1.3 : s.OCR = Math.Max(s.OCR, 2.0)
             End If
         End Sub
 
-        Private Shared Sub FinalizeProperties(ByRef s As Soil)
+        Private Shared Sub FinalizeProperties(ByRef s As EarthPressure.SoilLayer2)
             ' Calculate derived properties
-            s.KoNC = 1 - Math.Sin(RAD(s.FR)) : s.gd = s.gt - 1.0 : s.nOCR = 0.8
-            If s.SoilType = 1 AndAlso s.FR = 0 Then s.FR = 24
+            s.KoNormallyConsolidated = 1 - Math.Sin(RAD(s.FrictionAngle)) : s.UnitWeightDry = s.UnitWeightTotal - 1.0 : s.NormalisedOcr = 0.8
+            If s.SoilType = 1 AndAlso s.FrictionAngle = 0 Then s.FrictionAngle = 24
             ' Calculate critical state friction angle
-            If s.FRcv = 0 Then s.FRcv = s.FR
-            If s.SoilType = 1 And s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(Math.Tan(RAD(s.FRcv)) / 1.5)), 1)
+            If s.ConstantVolumeFrictionAngle = 0 Then s.ConstantVolumeFrictionAngle = s.FrictionAngle
+            If s.SoilType = 1 And s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(Math.Tan(RAD(s.ConstantVolumeFrictionAngle)) / 1.5)), 1)
 
             ' Set hydraulic conductivity based on soil type
             s.Krm = 1 / 2 * 0.0001
             Select Case s.SoilType
                 ' Kz is always 0.3 × Kx, so for sand it is 0.00003.
-                Case 1 : s.Kx = 0.00000001 ' Clay
-                Case 2 : s.Kx = 0.000001 ' Silt
-                Case 0 : s.Kx = 0.0001 ' Sand
-                Case 3 : s.Kx = 0.001 ' Gravel
-                Case 4, 5 : s.Kx = 0.000000001 ' Rock
-                Case Else : s.Kx = 0.00001
+                Case 1 : s.ShearStiffnessX = 0.00000001 ' Clay
+                Case 2 : s.ShearStiffnessX = 0.000001 ' Silt
+                Case 0 : s.ShearStiffnessX = 0.0001 ' Sand
+                Case 3 : s.ShearStiffnessX = 0.001 ' Gravel
+                Case 4, 5 : s.ShearStiffnessX = 0.000000001 ' Rock
+                Case Else : s.ShearStiffnessX = 0.00001
             End Select
-            s.Kz = s.Kx * 0.3
+            s.ShearStiffnessZ = s.ShearStiffnessX * 0.3
 
             ' Ensure reasonable bounds
-            s.E = Math.Max(s.E, 1000) : s.gt = Math.Max(s.gt, 12) : s.FR = Math.Max(s.FR, 15)
+            s.ElasticModulus = Math.Max(s.ElasticModulus, 1000) : s.UnitWeightTotal = Math.Max(s.UnitWeightTotal, 12) : s.FrictionAngle = Math.Max(s.FrictionAngle, 15)
 
             ' Clay-specific: undrained shear strength
-            If s.SoilType = 1 Then s.Su = Math.Max(s.Su, 5)
+            If s.SoilType = 1 Then s.UndrainedShearStrength = Math.Max(s.UndrainedShearStrength, 5)
 
             If s.SoilType = 0 Then s.Color = Color.FromArgb(255, 229, 204)
             If s.SoilType = 1 Then s.Color = Color.FromArgb(243, 223, 241)
@@ -423,41 +423,41 @@ Module MOD_SoilsFromDescriptionDetailed
             If s.SoilType = 4 Then s.Color = Color.FromArgb(251, 214, 211)
             If s.SoilType = 5 Then s.Color = Color.FromArgb(204, 229, 255)
             ' FRcv is reset to the bounded FR, so it reflects every modifier.
-            s.gd = s.gt : s.FRcv = s.FR
+            s.UnitWeightDry = s.UnitWeightTotal : s.ConstantVolumeFrictionAngle = s.FrictionAngle
 
             s.Krm = (1 / 2) * 0.0001
 
             If s.SoilType = 1 Then
-                If s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(RAD(s.FRcv) / 1.5)), 1)
+                If s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(RAD(s.ConstantVolumeFrictionAngle) / 1.5)), 1)
                 s.IsUndrained = True : s.IsDrained = False
                 If s.e50 = 0 Then s.e50 = 0.02
             End If
 
             If s.SoilType = 0 Then
                 If s.kReese = 0 Then s.kReese = 10000
-                If s.m = 0 Then s.m = 0.5
+                If s.ModulusExponent = 0 Then s.ModulusExponent = 0.5
             End If
 
             If s.SoilType = 4 Then
                 If s.kReese = 0 Then s.kReese = 15000
-                If s.m = 0 Then s.m = 0.5
+                If s.ModulusExponent = 0 Then s.ModulusExponent = 0.5
             End If
 
             If s.SoilType = 3 Then
                 If s.kReese = 0 Then s.kReese = 25000
-                If s.m = 0 Then s.m = 0.5
+                If s.ModulusExponent = 0 Then s.ModulusExponent = 0.5
             End If
 
             If s.SoilType = 2 Then
                 If s.kReese = 0 Then s.kReese = 8000
                 ' Silt and rock always end with these PYmodel values, whatever earlier steps set.
                 s.PYmodel = 2
-                If s.m = 0 Then s.m = 0.7
+                If s.ModulusExponent = 0 Then s.ModulusExponent = 0.7
             End If
 
             If s.SoilType = 5 Then
                 ' RockQu falls back to twice the cohesion only when it is zero.
-                If s.RockQu = 0 Then s.RockQu = 2 * s.c
+                If s.RockQu = 0 Then s.RockQu = 2 * s.Cohesion
                 s.PYmodel = 5
             End If
 
@@ -493,15 +493,15 @@ Module MOD_SoilsFromDescriptionDetailed
         Public Shared Function ProcessSoilDescriptions(ByVal descriptions As String(),
                                                ByVal Optional startDepth As Double = 0.0,
                                                ByVal Optional layerThickness As Double = 2.0,
-                                               ByVal Optional gwtDepth As Double = 3.0) As List(Of Soil)
-            Dim soils As New List(Of Soil)
+                                               ByVal Optional gwtDepth As Double = 3.0) As List(Of EarthPressure.SoilLayer2)
+            Dim soils As New List(Of EarthPressure.SoilLayer2)
 
             For i As Integer = 0 To descriptions.Length - 1
                 ' Each layer's depth is the middle of its slice. With start 0 and thickness 2, the
                 ' layers sit at 1, 3, 5 and so on. Each layer's stress is computed on its own,
                 ' with no sum over the layers above.
                 Dim depth As Double = startDepth + (i * layerThickness) + (layerThickness / 2.0)
-                Dim layerSoil As Soil = CreateSoilFromDatasetDescription(descriptions(i), depth, gwtDepth)
+                Dim layerSoil As EarthPressure.SoilLayer2 = CreateSoilFromDatasetDescription(descriptions(i), depth, gwtDepth)
                 ' The "L" prefix is added after truncation, so names can exceed 50 characters.
                 layerSoil.Name = "L" & (i + 1).ToString & "_" & layerSoil.Name ' Enhance soil name with layer info
                 soils.Add(layerSoil)
@@ -512,7 +512,7 @@ Module MOD_SoilsFromDescriptionDetailed
 
         Public Shared Function ProcessSingleDescription(ByVal description As String,
                                                 ByVal Optional depth As Double = 5.0,
-                                                ByVal Optional gwtDepth As Double = 3.0) As Soil
+                                                ByVal Optional gwtDepth As Double = 3.0) As EarthPressure.SoilLayer2
             ' No forced type is passed here, so the soil type always comes from the text.
             Return CreateSoilFromDatasetDescription(description, depth, gwtDepth)
         End Function

@@ -1,6 +1,6 @@
 Module MOD_StoneColumnAnalyzer
     Public Class StoneColumnAnalyzer
-        Function ColumnSegmentElasticCurve(ByRef so As MODsoils.Soil, ByRef sc As MODsoils.Soil, ByRef SigmaInit As Double, ByRef LoadInc As Double, ByRef MyC As StoneColumnCalculator.StoneColumn, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef dyMAX As Double) As Double
+        Function ColumnSegmentElasticCurve(ByRef so As EarthPressure.SoilLayer2, ByRef sc As EarthPressure.SoilLayer2, ByRef SigmaInit As Double, ByRef LoadInc As Double, ByRef MyC As StoneColumnCalculator.StoneColumn, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef dyMAX As Double) As Double
             Dim deltaY As Double
             Dim myRF As Double = 2.0
             Dim Dc As Double = MyC.Diameter / 2
@@ -84,7 +84,7 @@ Module MOD_StoneColumnAnalyzer
 
 
         Sub ColumnSettlementForStressPoints(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef alphaE As Double,
-                                            ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil))
+                                            ByRef MaxStress As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
             ' Replaces any earlier results for this stress point.
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
@@ -101,7 +101,7 @@ Module MOD_StoneColumnAnalyzer
 
         End Sub
         Sub ColumnSettlementForStressPoints_DK(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef alphaE As Double,
-                                            ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil))
+                                            ByRef MaxStress As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
             Dim CC As New StoneColumnCalculator.StoneColumn
@@ -117,17 +117,17 @@ Module MOD_StoneColumnAnalyzer
 
         End Sub
         Function ColumnSettlementForStressPoint(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As StoneColumnCalculator.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil)) As MOD_HelicalPileResults.PYresponse
+                                                ByRef MaxStress As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2)) As MOD_HelicalPileResults.PYresponse
             Dim py As New MOD_HelicalPileResults.PYresponse
             Dim ColumnSegmentNumberOfIncrements As Double = 20
-            Dim MySL As MODsoils.Soil = STRP.SL(iP)
+            Dim MySL As EarthPressure.SoilLayer2 = STRP.SL(iP)
             ' The encasement radius is 0.1 % of D larger than the column radius, so J·(rGEO −
             ' rC)/rGEO² starts positive. For example D = 0.8 gives rC = 0.4 and rGEO = 0.4008.
             Dim rGEO As Double = c.Diameter / 2 + 0.001 * c.Diameter
             Dim DrC As Double = c.Diameter / 2
             Dim MySoil As Double = 1
-            Dim MySand As MODsoils.Soil = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
-            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
+            Dim MySand As EarthPressure.SoilLayer2 = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
+            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FrictionAngle)
             Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
             Dim KoSTAR As Double = Ko
             Dim latStress As Double = 0
@@ -220,13 +220,13 @@ Module MOD_StoneColumnAnalyzer
                 ' the previous iteration's value is reused.
                 If Eoed_s1 <= 0 Then Eoed_s1 = Eoed_s0
                 If Estar1 <= 0 Then Estar1 = Estar0
-                Dim Ssettlement As Double = Settlement_S(dyPat, Estar1, MySL.v, dsh_diff, dH, Eoed_s1)
+                Dim Ssettlement As Double = Settlement_S(dyPat, Estar1, MySL.PoissonRatio, dsh_diff, dH, Eoed_s1)
 
 
                 ' Radial expansion turned into a length: π((rC + Δr)² − rC²) / dH.
                 Dim f_Radial As Double = Math.PI * ((DrC + Delta_rc) ^ 2 - DrC ^ 2) / (dH)
                 Dim E1 As Double = ReturnERef(MySand, STRP.SVeff(iP) + 0.5 * dsHc, (0.5 * dsHc + STRP.SVeff(iP)) * Ko, MyI)
-                Dim Eoed1 As Double = EoedFromEref(E1, MySand.v)
+                Dim Eoed1 As Double = EoedFromEref(E1, MySand.PoissonRatio)
                 Dim cce As Double = CceFromEoed(STRP.SVeff(iP), Eoed1, 0.5 * dsHc)
                 ' Adds log-law compression of the column. Cce is back-calculated so it matches
                 ' Eoed over half the increment.
@@ -252,46 +252,46 @@ Module MOD_StoneColumnAnalyzer
             Next
             Return py
         End Function
-        Function ReturnShDIFF(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MySL As MODsoils.Soil, ByRef q As Double, ByRef Kac As Double, ByRef Kos As Double,
+        Function ReturnShDIFF(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MySL As EarthPressure.SoilLayer2, ByRef q As Double, ByRef Kac As Double, ByRef Kos As Double,
                               ByRef KoSTAR As Double, ByRef delta_sVS As Double, ByRef alphaE As Double, ByRef DeltaSvOC As Double, ByRef DeltaSVoS As Double, ByRef SvOS As Double, ByRef J As Double, ByRef rGEO As Double, ByRef rC As Double, ByRef Estar1 As Double, ByRef Eoeds As Double, ByRef DeltaRC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' The modulus is evaluated at the mid-increment stress SVeff + Δσ/2.
             Dim latStress As Double = STRP.SVeff(iP) + delta_sVS / 2
-            If MySL.FR > 0 Then
+            If MySL.FrictionAngle > 0 Then
                 ' Power law Eoed·((σ + c·cotφ)/pref)^m. The cohesion term is used only when FR >
                 ' 0, because cot(0) is undefined.
-                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
+                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.Cohesion * cot(ToRadians(MySL.FrictionAngle))) / MySL.Pref) ^ MySL.ModulusExponent
             Else
-                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
+                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.Cohesion * 0) / MySL.Pref) ^ MySL.ModulusExponent
             End If
-            Estar1 = Estar(MySL.v, alphaE, Eoeds)
+            Estar1 = Estar(MySL.PoissonRatio, alphaE, Eoeds)
             DeltaRC = Delta_rc_Complete(Kac, q, delta_sVS, alphaE, DeltaSvOC, DeltaSVoS, Kos, KoSTAR, J, rGEO, rC, Estar1)
 
             ' Returns the residual of the balance. Zero means column, soil and encasement
             ' deformations are compatible.
-            ReturnShDIFF = SigmaH_balanceDifference(DeltaRC, MySL.v, Kac, SvOS, q, delta_sVS, alphaE, DeltaSvOC, DeltaSVoS, Kos, KoSTAR, J, rGEO, rC, Estar1, Eoeds)
+            ReturnShDIFF = SigmaH_balanceDifference(DeltaRC, MySL.PoissonRatio, Kac, SvOS, q, delta_sVS, alphaE, DeltaSvOC, DeltaSVoS, Kos, KoSTAR, J, rGEO, rC, Estar1, Eoeds)
 
         End Function
 
-        Function ReturnEoedsRef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Function ReturnEoedsRef(ByRef MySL As EarthPressure.SoilLayer2, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim _LatStress = (svEFF + LatStress) / 2
-            If MySL.FR > 0 Then
-                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
+            If MySL.FrictionAngle > 0 Then
+                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.Cohesion * cot(ToRadians(MySL.FrictionAngle))) / MySL.Pref) ^ MySL.ModulusExponent
             Else
-                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
+                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.Cohesion * 0) / MySL.Pref) ^ MySL.ModulusExponent
             End If
         End Function
-        Function ReturnERef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Function ReturnERef(ByRef MySL As EarthPressure.SoilLayer2, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim _LatStress = (svEFF + LatStress) / 2
             Dim ErefReturn As Double
-            If MySL.FR > 0 Then
-                ErefReturn = MySL.E * ((_LatStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
+            If MySL.FrictionAngle > 0 Then
+                ErefReturn = MySL.ElasticModulus * ((_LatStress + MyI.ConvC * MySL.Cohesion * cot(ToRadians(MySL.FrictionAngle))) / MySL.Pref) ^ MySL.ModulusExponent
             Else
-                ErefReturn = MySL.E * ((_LatStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
+                ErefReturn = MySL.ElasticModulus * ((_LatStress + MyI.ConvC * MySL.Cohesion * 0) / MySL.Pref) ^ MySL.ModulusExponent
 
             End If
             ' Keeps the modulus at low stress from dropping below half the reference E.
-            ErefReturn = Math.Max(ErefReturn, 0.5 * MySL.E)
+            ErefReturn = Math.Max(ErefReturn, 0.5 * MySL.ElasticModulus)
             Return ErefReturn
         End Function
         Function ReturnSettlementFromCcLog(ByRef svo As Double, ByRef q As Double, ByRef svp As Double, ByRef Ho As Double, ByRef Cce As Double) As Double
@@ -308,15 +308,15 @@ Module MOD_StoneColumnAnalyzer
         End Function
 
         Function ColumnSettlementForStressPointRadialIncrease(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As StoneColumnCalculator.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double,
-                                                              ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil)) As MOD_HelicalPileResults.PYresponse
+                                                              ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxStress As Double, ByRef MySoils As List(Of EarthPressure.SoilLayer2)) As MOD_HelicalPileResults.PYresponse
             Dim py As New MOD_HelicalPileResults.PYresponse
             Dim ColumnSegmentNumberOfIncrements As Double = 20
-            Dim MySL As MODsoils.Soil = STRP.SL(iP)
+            Dim MySL As EarthPressure.SoilLayer2 = STRP.SL(iP)
             Dim rGEO As Double = c.Diameter / 2 + 0.001 * c.Diameter
             Dim DrC As Double = c.Diameter / 2
             Dim MySoil As Double = 1
-            Dim MySand As MODsoils.Soil = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
-            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
+            Dim MySand As EarthPressure.SoilLayer2 = MySoils(c.Zone.GetSoilIndexAtStage(MyN, MySoil))
+            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FrictionAngle)
             Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
 
             Dim dH As Double = 0
@@ -356,10 +356,10 @@ Module MOD_StoneColumnAnalyzer
                     Exit For
                 End If
             Next
-            Dim Kp As Double = MODsoils.Rankine_Kp(MySL.FR)
+            Dim Kp As Double = MODsoils.Rankine_Kp(MySL.FrictionAngle)
             ' Passive resistance net of the at-rest stress, plus the cohesion term 2c√Kp.
             Dim PBULT As Double = SoS * (Kp - Ko) + 2 * STRP.c(iP) * Math.Sqrt(Kp)
-            Dim ERef As Double = ReturnERef(MySL, STRP.SVeff(iP), Ko * STRP.SVeff(iP), MyI) * MySL.rEur
+            Dim ERef As Double = ReturnERef(MySL, STRP.SVeff(iP), Ko * STRP.SVeff(iP), MyI) * MySL.EurRatio
             ' Strain at half the ultimate resistance, using the unload-reload modulus.
             Dim eCrit As Double = 0.5 * PBULT / ERef
 
@@ -408,7 +408,7 @@ Module MOD_StoneColumnAnalyzer
                 ' 0.04, DeltaOCR ≈ 0.174·dH.
                 Dim DeltaOCR As Double = dH - dH * (DrC ^ 2 / (DrC + Y) ^ 2)
                 Dim E1 As Double = ReturnERef(MySand, STRP.SVeff(iP) + 0.5 * deltas_SVC, (0.5 * deltas_SVC + STRP.SVeff(iP)) * Ko, MyI)
-                Dim Eoed1 As Double = EoedFromEref(E1, MySand.v)
+                Dim Eoed1 As Double = EoedFromEref(E1, MySand.PoissonRatio)
                 Dim cce As Double = CceFromEoed(STRP.SVeff(iP), Eoed1, 0.5 * deltas_SVC)
                 Dim deltaDrCce As Double = ReturnSettlementFromCcLog(STRP.SVeff(iP), deltas_SVC, STRP.SVeff(iP), dH - DeltaOCR, cce)
                 DeltaOCR += deltaDrCce

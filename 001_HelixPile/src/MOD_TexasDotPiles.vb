@@ -8,7 +8,7 @@ Module MOD_TexasDotPiles
         '-----------------------------
         'Determine ultimate side resistance
         '-----------------------------
-        Public Shared Function SideShearULT(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
+        Public Shared Function SideShearULT(ByRef S As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double,
                                 IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             ' Helpers receive 2 x Conv as their conv and multiply their chart values by it.
@@ -31,7 +31,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function SideShearNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function SideShearNsmaller100(ByRef S As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim a As Double = 80
             Select Case S.SoilType
                 Case 1
@@ -93,7 +93,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearing(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function PointBearing(ByRef s As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             ' Exactly 100 bpf takes the penetration branch here (1200 / 100 = 12 inches), while
@@ -107,7 +107,7 @@ Module MOD_TexasDotPiles
             End If
         End Function
 
-        Public Shared Function PointBearingNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function PointBearingNsmaller100(ByRef S As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim a As Double = 18.6
             Select Case S.SoilType
                 Case 1
@@ -169,7 +169,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function SideShearULT_Salman(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
+        Public Shared Function SideShearULT_Salman(ByRef S As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double,
                                IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             Dim ReturnVal As Double
             Dim MaxSkin As Double = 2 * Conv
@@ -435,7 +435,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingSalman(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
+        Public Shared Function PointBearingSalman(ByRef s As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                             ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
@@ -455,7 +455,7 @@ Module MOD_TexasDotPiles
         '-- Salman Chapter 9 2024 updates
         ''' <summary>Determine ultimate side resistance from SalmanChapter 9 2024 Updates</summary>
         ''' <param name="DontLimitTCP">true if you do not want to limit TCP to a minimum of 2 inches</param>
-        Public Shared Function SideShearULT_Salman2024(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
+        Public Shared Function SideShearULT_Salman2024(ByRef S As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double,
                                IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQU As Boolean,
                                                        ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DontLimitTCP As Boolean) As Double
             Dim ReturnVal As Double
@@ -482,7 +482,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingSalman2024(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
+        Public Shared Function PointBearingSalman2024(ByRef s As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal DontLimitTCP As Boolean) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
@@ -502,13 +502,13 @@ Module MOD_TexasDotPiles
         End Function
 
 
-        Public Shared Function Fs_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fs_RockSalman2024FromQu(ByRef s As EarthPressure.SoilLayer2, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             ' Nval of -1 gives TCP = 12 / -1 * 100 = -1200; a negative TCP is what fs_Salman2024
             ' tests to choose its Qu-based equations.
             Return Fs_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, MyXML, True, DontLimitTCP)
         End Function
 
-        Public Shared Function Fs_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal ForceQUfromSoils As Boolean, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fs_RockSalman2024FromTexasCone(ByRef s As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal ForceQUfromSoils As Boolean, ByVal DontLimitTCP As Boolean) As Double
             'note the equations here calculate violate units.  QU is input in KSF (US) and output in ksf (US or metric).  TCP uses inches
             'units (US)
 
@@ -553,7 +553,7 @@ Module MOD_TexasDotPiles
             End If
 
             'determine qun from TCP if not input directly; first in units in (US)
-            Dim dt As Double = s.gd 'The Salman equation uses weight not density;  
+            Dim dt As Double = s.UnitWeightDry 'The Salman equation uses weight not density;  
             Dim ConvRealToMetric As Double = 1
             Dim QuResult As Double = s.RockQu
             ' Unit systems above 1 are brought to US units for the regressions: unit weight by
@@ -581,13 +581,13 @@ Module MOD_TexasDotPiles
             Return returnVal
         End Function
 
-        Public Shared Function Fb_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fb_RockSalman2024FromQu(ByRef s As EarthPressure.SoilLayer2, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             ' Nval of -1 gives TCP = -1200; a negative TCP is what fb_Salman2024 tests to choose
             ' its Qu-based equations.
             Return Fb_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, True, MyXML, DontLimitTCP)
         End Function
 
-        Public Shared Function Fb_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal ForceQUfromSoils As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fb_RockSalman2024FromTexasCone(ByRef s As EarthPressure.SoilLayer2, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal ForceQUfromSoils As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             'note the equations here calculate violate units.  QU is input in KSF (US) and output in ksf (US or metric).  TCP uses inches
             'units (US)
 
@@ -614,7 +614,7 @@ Module MOD_TexasDotPiles
             REC_1 = Math.Max(REC_1, RQD_1)
 
             'determine qun from TCP (if not entered) 
-            Dim dt As Double = s.gd 'The Salman equation uses weight not density;  
+            Dim dt As Double = s.UnitWeightDry 'The Salman equation uses weight not density;  
             Dim ConvRealToMetric As Double = 1
             Dim QuResult As Double = s.RockQu
             ' Unit systems above 1 are brought to US units: unit weight by MyC.g, the soil's rock

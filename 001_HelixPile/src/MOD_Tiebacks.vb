@@ -471,7 +471,7 @@ Module MOD_Tiebacks
         ''' itself and passes every other mode to the shared overload. IGM_MET_WITH_QU_BASED is an
         ''' output, reset to False on entry.
         ''' </summary>
-        Public Shared Function TB_AdhesionTB(ByRef TB As Tieback, ByVal c As Double, ByRef PILE_MAT As Integer, ByRef LbyD As Double, ByRef MySL As Soil, ByRef MyDepth As Double, ByRef sv As Double, ByRef PILEINSTALLMETHOD As Integer, ByRef IGM_MET_WITH_QU_BASED As Boolean) As Double
+        Public Shared Function TB_AdhesionTB(ByRef TB As Tieback, ByVal c As Double, ByRef PILE_MAT As Integer, ByRef LbyD As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MyDepth As Double, ByRef sv As Double, ByRef PILEINSTALLMETHOD As Integer, ByRef IGM_MET_WITH_QU_BASED As Boolean) As Double
 
             '****************************************************************************************
             'Friction Pile ONLY
@@ -495,9 +495,9 @@ Module MOD_Tiebacks
                 Case Tieback.Adhesion_Mode_FHWA_GEC10_DRILLED
                     ' The rock route needs soil type 4, positive c, FR and RockQu, and RQD ≥ 20;
                     ' otherwise the soil formula applies.
-                    If MySL.SoilType = 4 And c > 0.0# And MySL.FR > 0.0# And MySL.RockQu > 0.0# And MySL.RQD >= 20.0# Then
+                    If MySL.SoilType = 4 And c > 0.0# And MySL.FrictionAngle > 0.0# And MySL.RockQu > 0.0# And MySL.RQD >= 20.0# Then
                         Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                        Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
+                        Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FrictionAngle, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
 
                         Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
 
@@ -517,10 +517,10 @@ Module MOD_Tiebacks
                     ' The same rock route without the RQD limit. Here the flag is raised when the
                     ' rock data are incomplete and the soil formula is used.
                     If MySL.SoilType = 4 Then
-                        If c > 0.0# And MySL.FR > 0.0# And MySL.RockQu > 0.0# Then
+                        If c > 0.0# And MySL.FrictionAngle > 0.0# And MySL.RockQu > 0.0# Then
 
                             Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                            Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
+                            Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FrictionAngle, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
 
                             Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
 
@@ -924,7 +924,7 @@ Module MOD_Tiebacks
                                     ByRef MyST As MOD_StageClass.Stage, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
+                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, _
                                     ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
@@ -936,7 +936,7 @@ Module MOD_Tiebacks
             Dim X(nF), Y(nF), dhu(nF), TFu(nF) As Double
             Dim DX1(nF), dR1(nF), Mi(nF), Eem(nF), DRU(nF), HU(nF), mq(nF) As Double
 
-            Dim MySL As Soil = New Soil
+            Dim MySL As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
             Dim R, DXel, dI, NdT, MLfree As Double
 
             Dim THETArad As Double
@@ -980,8 +980,8 @@ Module MOD_Tiebacks
                     TFu(0) = tf_R(MyN, X(0), Y(0), THETArad, dhu(0), MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, P3)
                     ' dR1 is the shear modulus G = E / (2(1 + v)), which sets the initial slope of
                     ' the shear-displacement curve; E = 2000 and v = 0.3 give 769.2.
-                    dR1(0) = MySoils(MyB.MyLayerIndex(iLayer)).E / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(iLayer)).v))
-                    Eem(0) = MySoils(MyB.MyLayerIndex(iLayer)).m
+                    dR1(0) = MySoils(MyB.MyLayerIndex(iLayer)).ElasticModulus / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(iLayer)).PoissonRatio))
+                    Eem(0) = MySoils(MyB.MyLayerIndex(iLayer)).ModulusExponent
                     ' Mi = 1/2^m. With m = 1 the HU expression reduces to DX1 × G, so mobilized
                     ' shear grows linearly with normalized displacement until it is capped at TFu.
                     Mi(0) = 1.0# / (2.0# ^ Eem(0))
@@ -1013,8 +1013,8 @@ Module MOD_Tiebacks
 
                         TFu(i) = tf_R(MyN, X(i), Y(i), THETArad, Tiebacks(MyTB.Index).Dfix, MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, MOD_3D_Project.Project3D)
 
-                        dR1(i) = MySoils(MyB.MyLayerIndex(iLayer)).E / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(iLayer)).v))
-                        Eem(i) = MySoils(MyB.MyLayerIndex(iLayer)).m
+                        dR1(i) = MySoils(MyB.MyLayerIndex(iLayer)).ElasticModulus / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(iLayer)).PoissonRatio))
+                        Eem(i) = MySoils(MyB.MyLayerIndex(iLayer)).ModulusExponent
                         Mi(i) = 1.0# / (2.0# ^ Eem(0))
 
                         'IF DRY
@@ -1258,20 +1258,20 @@ Module MOD_Tiebacks
                                     ByRef MyST As MOD_StageClass.Stage, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
+                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
             'Ultimate shaft resistance at a point
 
             Dim Rtot, theta As Double
-            Dim MySL As Soil
+            Dim MySL As EarthPressure.SoilLayer2
             Dim RWT, ShortTermU, sig1, shminint As Double
             Dim MyLayerIndex As Integer
             Dim UsedKO, dfsh As Double
 
             theta = A * Math.PI / 180.0#
-            MySL = New Soil
+            MySL = New EarthPressure.SoilLayer2
 
 
             dfsh = 1000.0#
@@ -1303,7 +1303,7 @@ Module MOD_Tiebacks
             shminint = (Math.Abs(sig1 * Math.Cos(theta)) + Math.Abs(UsedKO * Math.Sin(theta)) + Math.Abs(UsedKO * Math.Sin(theta))) / 2.0#
 
             ' c/dfsh equals c·ConvC, since dfsh was set to 1/ConvC.
-            Rtot = shminint * Math.Tan(MySL.FR * Math.PI / 180.0#) + MySL.c / dfsh
+            Rtot = shminint * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#) + MySL.Cohesion / dfsh
 
 
             Return Rtot
@@ -1320,7 +1320,7 @@ Module MOD_Tiebacks
                                      ByRef MyST As MOD_StageClass.Stage, _
                                      ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
+                                    ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                      ByRef P3 As Project3D_Deep) As Double
 
@@ -1332,7 +1332,7 @@ Module MOD_Tiebacks
             Dim Cadh(nF) As Double
 
             Dim DX1 As Double
-            Dim MySL As Soil = New Soil
+            Dim MySL As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
             Dim MyLayerIndex As Integer
             Dim Uts, dfsh As Double
 
@@ -1418,7 +1418,7 @@ Module MOD_Tiebacks
                     Fi(0) = (Math.Abs(D1(0) * Math.Cos(THETArad)) + Math.Abs(UsedKO(0) * Math.Sin(THETArad)) + Math.Abs(UsedKO(0) * Math.Sin(THETArad))) / 2.0#
                     ' Node 0 is evaluated again below with friction and adhesion split; this
                     ' Gmax(0) and UsedKO(0) are replaced there.
-                    Gmax(0) = Fi(0) * Math.Tan(MySL.FR * Math.PI / 180.0#) + MySL.c / dfsh
+                    Gmax(0) = Fi(0) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#) + MySL.Cohesion / dfsh
 
                     tempECHO = tempECHO & " Integral sv.eff at each node" & CStr(Pressure)
 
@@ -1451,15 +1451,15 @@ Module MOD_Tiebacks
 
                     CADHi = 1.0#
 
-                    If MySL.c > 0.0# Then
-                        CADHi = TB_Adhesion(Me, MySL.c / dfsh)
+                    If MySL.Cohesion > 0.0# Then
+                        CADHi = TB_Adhesion(Me, MySL.Cohesion / dfsh)
                     End If
 
                     Fi(i) = (Math.Abs(D1(i) * Math.Cos(THETArad)) + Math.Abs(UsedKO(i) * Math.Sin(THETArad)) + Math.Abs(UsedKO(i) * Math.Sin(THETArad))) / 2.0#
-                    Gmax(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FR * Math.PI / 180.0#)
+                    Gmax(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#)
                     ' Adhesion = factor × Cmult × c·ConvC. Cmult applies in every adhesion mode,
                     ' not only the single-factor one.
-                    Cadh(i) = CADHi * Cmult * MySL.c / dfsh
+                    Cadh(i) = CADHi * Cmult * MySL.Cohesion / dfsh
 
                     ' Each element adds π·DX1 times the mean of (friction + adhesion)·B at its two
                     ' end nodes; end values of 50 with B = 0.5 and DX1 = 2 add 157.1.
@@ -1492,13 +1492,13 @@ Module MOD_Tiebacks
 
                         CADHi = 1.0#
 
-                        If MySL.c > 0.0# Then
-                            CADHi = TB_Adhesion(Me, MySL.c / dfsh)
+                        If MySL.Cohesion > 0.0# Then
+                            CADHi = TB_Adhesion(Me, MySL.Cohesion / dfsh)
                         End If
 
                         Fi(i) = (Math.Abs(D1(i) * Math.Cos(THETArad)) + Math.Abs(UsedKO(i) * Math.Sin(THETArad)) + Math.Abs(UsedKO(i) * Math.Sin(THETArad))) / 2.0#
-                        Gmax(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FR * Math.PI / 180.0#)
-                        Cadh(i) = CADHi * Cmult * MySL.c / dfsh
+                        Gmax(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#)
+                        Cadh(i) = CADHi * Cmult * MySL.Cohesion / dfsh
 
                         'integrate friction plus adhesion over the element
                         Tieback_CAPG = Tieback_CAPG + Math.PI * DX1 * ((Gmax(i - 1) + Cadh(i - 1)) * B(i - 1) + (Gmax(i) + Cadh(i)) * B(i)) / 2.0#
@@ -1595,7 +1595,7 @@ Module MOD_Tiebacks
                                                     ByRef MyST As MOD_StageClass.Stage, _
                                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
-                                                   ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
+                                                   ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, _
                                             ByRef UseCustomLineMode As Boolean, _
                                             ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
@@ -1649,7 +1649,7 @@ Module MOD_Tiebacks
             Dim B(nF), Fi(nF), Cadh(nF) As Double
 
             Dim DX1 As Double
-            Dim MySL As Soil = New Soil
+            Dim MySL As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
             Dim MyLayerIndex As Integer
             Dim Uts, dfsh As Double
 
@@ -1734,7 +1734,7 @@ Module MOD_Tiebacks
                     'normal stress on the anchor surface
                     Fi(0) = (Math.Abs(STRP.SVeff(0) * Math.Cos(THETArad)) + Math.Abs(STRP.SHeff(0) * Math.Sin(THETArad)) + Math.Abs(STRP.SHeff(0) * Math.Sin(THETArad))) / 2.0#
 
-                    STRP.tf_shaft(0) = Fi(0) * Math.Tan(MySL.FR * Math.PI / 180.0#) + MySL.c / dfsh
+                    STRP.tf_shaft(0) = Fi(0) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#) + MySL.Cohesion / dfsh
 
                     tempECHO = tempECHO & " Integral sv.eff at each node" & CStr(Pressure)
 
@@ -1767,15 +1767,15 @@ Module MOD_Tiebacks
 
                     CADHi = 1.0#
 
-                    If MySL.c > 0.0# Then
-                        CADHi = TB_Adhesion(Me, MySL.c / dfsh)
+                    If MySL.Cohesion > 0.0# Then
+                        CADHi = TB_Adhesion(Me, MySL.Cohesion / dfsh)
                     End If
 
                     Fi(i) = (Math.Abs(STRP.SVeff(i) * Math.Cos(THETArad)) + Math.Abs(STRP.SHeff(i) * Math.Sin(THETArad)) + Math.Abs(STRP.SHeff(i) * Math.Sin(THETArad))) / 2.0#
                     ' In this route tf_shaft holds friction only; adhesion stays in the local Cadh
                     ' array and is added during integration.
-                    STRP.tf_shaft(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FR * Math.PI / 180.0#)
-                    Cadh(i) = CADHi * Cmult * MySL.c / dfsh
+                    STRP.tf_shaft(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#)
+                    Cadh(i) = CADHi * Cmult * MySL.Cohesion / dfsh
                     STRP.D_Shaft(0) = B(0)
 
                     For i = 1 To nF
@@ -1809,13 +1809,13 @@ Module MOD_Tiebacks
 
                         CADHi = 1.0#
 
-                        If MySL.c > 0.0# Then
-                            CADHi = TB_Adhesion(Me, MySL.c / dfsh)
+                        If MySL.Cohesion > 0.0# Then
+                            CADHi = TB_Adhesion(Me, MySL.Cohesion / dfsh)
                         End If
 
                         Fi(i) = (Math.Abs(STRP.SVeff(i) * Math.Cos(THETArad)) + Math.Abs(STRP.SHeff(i) * Math.Sin(THETArad)) + Math.Abs(STRP.SHeff(i) * Math.Sin(THETArad))) / 2.0#
-                        STRP.tf_shaft(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FR * Math.PI / 180.0#)
-                        Cadh(i) = CADHi * Cmult * MySL.c / dfsh
+                        STRP.tf_shaft(i) = DFRmulti * Fi(i) * Math.Tan(MySL.FrictionAngle * Math.PI / 180.0#)
+                        Cadh(i) = CADHi * Cmult * MySL.Cohesion / dfsh
 
                         'integrate friction plus adhesion over the element
                         Tieback_CAPG = Tieback_CAPG + Math.PI * DX1 * ((STRP.tf_shaft(i - 1) + Cadh(i - 1)) * B(i - 1) + (STRP.tf_shaft(i) + Cadh(i)) * B(i)) / 2.0#

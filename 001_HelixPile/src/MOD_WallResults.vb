@@ -1016,19 +1016,19 @@ Module MOD_WallResults
         ''' 2 m at E = 10000 and 1 m at E = 40000 give 20000. ExposedH receives the active height.
         ''' With no active element, both results are 0.
         ''' </summary>
-        Function AverageEval(ByRef MyN As Integer, ByRef i1 As Integer, ByRef i2 As Integer, ByRef MySide As Integer, ByRef MySL As List(Of Soil), ByRef ExposedH As Double) As Double
+        Function AverageEval(ByRef MyN As Integer, ByRef i1 As Integer, ByRef i2 As Integer, ByRef MySide As Integer, ByRef MySL As List(Of EarthPressure.SoilLayer2), ByRef ExposedH As Double) As Double
             Dim SumVal As Double = 0.0#, DY As Double = 0.0#
             If MySide <= 0 Then
                 For i As Integer = i1 To i2 - 1
                     If SpLJ(i).IsActive(MyN) Then
-                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpLJ(i).SoilIndex(MyN)).E
+                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpLJ(i).SoilIndex(MyN)).ElasticModulus
                         DY += RES.EL(i) - RES.EL(i + 1)
                     End If
                 Next
             Else
                 For i As Integer = i1 To i2 - 1
                     If SpLJ(i).IsActive(MyN) Then
-                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpRJ(i).SoilIndex(MyN)).E
+                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpRJ(i).SoilIndex(MyN)).ElasticModulus
                         DY += RES.EL(i) - RES.EL(i + 1)
                     End If
                 Next
@@ -1042,19 +1042,19 @@ Module MOD_WallResults
         ''' Same weighting as AverageEval, multiplied by rEur. The loop also includes element i2,
         ''' which reads EL(i2 + 1).
         ''' </summary>
-        Function AverageEur(ByRef MyN As Integer, ByRef i1 As Integer, ByRef i2 As Integer, ByRef MySide As Integer, ByRef MySL As List(Of Soil)) As Double
+        Function AverageEur(ByRef MyN As Integer, ByRef i1 As Integer, ByRef i2 As Integer, ByRef MySide As Integer, ByRef MySL As List(Of EarthPressure.SoilLayer2)) As Double
             Dim SumVal As Double = 0.0#, DY As Double = 0.0#
             If MySide <= 0 Then
                 For i As Integer = i1 To i2
                     If SpLJ(i).IsActive(MyN) Then
-                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpLJ(i).SoilIndex(MyN)).E * MySL(SpLJ(i).SoilIndex(MyN)).rEur
+                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpLJ(i).SoilIndex(MyN)).ElasticModulus * MySL(SpLJ(i).SoilIndex(MyN)).EurRatio
                         DY += RES.EL(i) - RES.EL(i + 1)
                     End If
                 Next
             Else
                 For i As Integer = i1 To i2
                     If SpLJ(i).IsActive(MyN) Then
-                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpRJ(i).SoilIndex(MyN)).E * MySL(SpRJ(i).SoilIndex(MyN)).rEur
+                        SumVal += (RES.EL(i) - RES.EL(i + 1)) * MySL(SpRJ(i).SoilIndex(MyN)).ElasticModulus * MySL(SpRJ(i).SoilIndex(MyN)).EurRatio
                         DY += RES.EL(i) - RES.EL(i + 1)
                     End If
                 Next

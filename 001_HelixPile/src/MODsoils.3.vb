@@ -5,7 +5,7 @@ Partial Module MODsoils
     ''' next record begins. MyVER decides which blocks are present. They must be read in this
     ''' ascending version order, because each block follows the previous one in the text.
     ''' </summary>
-    Public Function StringToSoil(ByRef e As String, ByVal nST As Integer, ByRef S As Soil, ByRef DIVS As String, ByRef MyVER As Double) As Integer
+    Public Function StringToSoil(ByRef e As String, ByVal nST As Integer, ByRef S As EarthPressure.SoilLayer2, ByRef DIVS As String, ByRef MyVER As Double) As Integer
 
         Dim Length As Integer = e.Length - 1
         Dim n As Integer = nST
@@ -61,28 +61,28 @@ Partial Module MODsoils
         strVal = S.Model.ToString
         n += strVal.Length + 2
 
-        S.c = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.c.ToString
+        S.Cohesion = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.Cohesion.ToString
         n += strVal.Length + 1
 
-        S.FR = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.FR.ToString
+        S.FrictionAngle = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.FrictionAngle.ToString
         n += strVal.Length + 1
 
-        S.gd = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.gd.ToString
+        S.UnitWeightDry = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.UnitWeightDry.ToString
         n += strVal.Length + 1
 
-        S.gt = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.gt.ToString
+        S.UnitWeightTotal = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.UnitWeightTotal.ToString
         n += strVal.Length + 1
 
-        S.Kx = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.Kx.ToString
+        S.ShearStiffnessX = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.ShearStiffnessX.ToString
         n += strVal.Length + 1
 
-        S.Kz = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
-        strVal = S.Kz.ToString
+        S.ShearStiffnessZ = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
+        strVal = S.ShearStiffnessZ.ToString
         n += strVal.Length + 2
 
         S.Cc = GetTextToChar(e, n, Length, DIVS, True)
@@ -101,38 +101,38 @@ Partial Module MODsoils
         strVal = S.Cv.ToString
         n += strVal.Length + 1
 
-        S.e0 = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
-        strVal = S.e0.ToString
+        S.InitialVoidRatio = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
+        strVal = S.InitialVoidRatio.ToString
         n += strVal.Length + 2
 
-        S.E = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.E.ToString
+        S.ElasticModulus = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.ElasticModulus.ToString
         n += strVal.Length + 1
 
         S.Eoed = GetTextToChar(e, n, Length, DIVS, True)
         strVal = S.Eoed.ToString
         n += strVal.Length + 1
 
-        S.rEur = GetTextToChar(e, n, Length, DIVS, True)
+        S.EurRatio = GetTextToChar(e, n, Length, DIVS, True)
         ' A ratio above 100 is taken as an older absolute modulus and turned into a ratio of E.
         ' For example, 30000 / 10000 gives 3.
-        If S.rEur > 100.0 Then
+        If S.EurRatio > 100.0 Then
             'Versione vecchia Erk/E
-            S.rEur = S.rEur / S.E
+            S.EurRatio = S.EurRatio / S.ElasticModulus
         End If
-        strVal = S.rEur.ToString
+        strVal = S.EurRatio.ToString
         n += strVal.Length + 1
 
-        S.m = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.m.ToString
+        S.ModulusExponent = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.ModulusExponent.ToString
         n += strVal.Length + 1
 
-        S.v = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.v.ToString
+        S.PoissonRatio = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.PoissonRatio.ToString
         n += strVal.Length + 1
 
-        S.vur = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.vur.ToString
+        S.PoissonRatioUnload = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.PoissonRatioUnload.ToString
         n += strVal.Length + 1
         'A & Eps50
         S.yAngle = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
@@ -143,8 +143,8 @@ Partial Module MODsoils
         strVal = S.e50.ToString
         n += strVal.Length + 1
 
-        S.f = GetTextToChar(e, n, Length, DIVS, True)
-        strVal = S.f.ToString
+        S.InterfaceFriction = GetTextToChar(e, n, Length, DIVS, True)
+        strVal = S.InterfaceFriction.ToString
         n += strVal.Length + 1
 
         S.kReese = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
@@ -175,19 +175,19 @@ Partial Module MODsoils
             n += strVal.Length + 2
 
             strVal = GetTextToChar(e, n, Length, DIVS, True)
-            S.KaCV = strVal
+            S.ActiveCoefficientCv = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, DIVS, True)
-            S.KaP = strVal
+            S.RankineActiveCoefficient = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, DIVS, True)
-            S.KoNC = strVal
+            S.KoNormallyConsolidated = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, DIVS, True)
-            S.KpCV = strVal
+            S.PassiveCoefficientCv = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
-            S.KpP = strVal
+            S.RankinePassiveCoefficient = strVal
             n += strVal.Length + 2
 
             ' This field is read and thrown away only to keep the cursor aligned.
@@ -207,17 +207,17 @@ Partial Module MODsoils
 
         If MyVER >= 6.1 Then
             strVal = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
-            S.Su = strVal
+            S.UndrainedShearStrength = strVal
             n += strVal.Length + 2
         Else
             ' Without a stored Su, a layer with SoilType 1 keeps its cohesion as Su and has c
             ' cleared. SoilType is not read here, so it is whatever S already held before the
             ' call.
             If S.SoilType = 1 Then 'argilla
-                S.Su = S.c
-                S.c = 0.0
+                S.UndrainedShearStrength = S.Cohesion
+                S.Cohesion = 0.0
             Else
-                S.Su = 0.0
+                S.UndrainedShearStrength = 0.0
             End If
         End If
 
@@ -346,7 +346,7 @@ Partial Module MODsoils
             S.Eu = strVal
             n += strVal.Length + 2
         Else
-            S.Eu = S.E
+            S.Eu = S.ElasticModulus
 
         End If
         If MyVER >= 8.082 Then
@@ -393,7 +393,7 @@ Partial Module MODsoils
             S.D50 = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, DIVS, True)
-            S.FRcv = strVal
+            S.ConstantVolumeFrictionAngle = strVal
             n += strVal.Length + 1
             strVal = GetTextToChar(e, n, Length, DIVS, True)
             S.FRpeak = strVal
@@ -415,8 +415,8 @@ Partial Module MODsoils
             S.D50 = -1.0
             ' The constant-volume angle is estimated from the peak angle and the stored angle. For
             ' example, 32 - 2 gives 30.
-            S.FRcv = S.FR - S.yAngle
-            S.FRpeak = S.FR
+            S.ConstantVolumeFrictionAngle = S.FrictionAngle - S.yAngle
+            S.FRpeak = S.FrictionAngle
             S.N60 = -1.0
             S.SVeff = -1.0
             S.SVtot = -1.0
@@ -436,10 +436,10 @@ Partial Module MODsoils
         End If
         If MyVER >= 8.153 Then
             strVal = GetTextToChar(e, n, Length, ControlChars.CrLf, True)
-            S.nOCR = strVal
+            S.NormalisedOcr = strVal
             n += strVal.Length + 2
         Else
-            S.nOCR = 0.5
+            S.NormalisedOcr = 0.5
         End If
 
         If MyVER >= 8.158 Then
@@ -448,7 +448,7 @@ Partial Module MODsoils
             n += strVal.Length + 2
         Else
             ' Older files have no nail coefficient, so f is used instead.
-            S.Ks_Nails = S.f
+            S.Ks_Nails = S.InterfaceFriction
         End If
 
         If MyVER >= 8.169 Then
@@ -488,7 +488,7 @@ Partial Module MODsoils
     ''' Resets all variation settings of S to the standard set. Spreads are percentages, because
     ''' Use_Percentages is True.
     ''' </summary>
-    Public Sub Statistical_SetStandardSoilParam(ByRef S As Soil)
+    Public Sub Statistical_SetStandardSoilParam(ByRef S As EarthPressure.SoilLayer2)
 
         'UTILIZZARE I V.C
         S.Use_Percentages = True

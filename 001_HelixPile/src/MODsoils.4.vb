@@ -371,7 +371,7 @@ jump2:
         Return str1
     End Function
 
-    Public Sub ResetSoilsToRankine(ByRef SL As List(Of Soil))
+    Public Sub ResetSoilsToRankine(ByRef SL As List(Of EarthPressure.SoilLayer2))
         Try
             ' A Nothing list throws at Count and is ignored. Each soil catches its own errors, so
             ' one bad soil does not stop the rest.
@@ -384,26 +384,26 @@ jump2:
 
 
     End Sub
-    Public Sub ResetSoilsToRankine(ByRef SL As Soil)
+    Public Sub ResetSoilsToRankine(ByRef SL As EarthPressure.SoilLayer2)
         Try
             ' REDUCED_PEAK soils get separate peak and constant-volume coefficients. Other soils
             ' use FR for both.
             If SL.SoilType <> enumSoilType.REDUCED_PEAK Then
-                SL.KaP = Rankine_Ka(SL.FR, False)
-                SL.KaCV = SL.KaP
+                SL.RankineActiveCoefficient = Rankine_Ka(SL.FrictionAngle, False)
+                SL.ActiveCoefficientCv = SL.RankineActiveCoefficient
 
             Else
-                SL.KaP = Rankine_Ka(SL.FRpeak, False)
-                SL.KaCV = Rankine_Ka(SL.FRcv, False)
+                SL.RankineActiveCoefficient = Rankine_Ka(SL.FRpeak, False)
+                SL.ActiveCoefficientCv = Rankine_Ka(SL.ConstantVolumeFrictionAngle, False)
             End If
 
             If SL.SoilType <> enumSoilType.REDUCED_PEAK Then
-                SL.KpP = Rankine_Kp(SL.FR, False)
-                SL.KpCV = SL.KpP
+                SL.RankinePassiveCoefficient = Rankine_Kp(SL.FrictionAngle, False)
+                SL.PassiveCoefficientCv = SL.RankinePassiveCoefficient
 
             Else
-                SL.KpP = Rankine_Kp(SL.FRpeak, False)
-                SL.KpCV = Rankine_Kp(SL.FRcv, False)
+                SL.RankinePassiveCoefficient = Rankine_Kp(SL.FRpeak, False)
+                SL.PassiveCoefficientCv = Rankine_Kp(SL.ConstantVolumeFrictionAngle, False)
             End If
 
         Catch ex As Exception

@@ -594,7 +594,7 @@ Partial Module MODsoils
         Soil_EST_BondPL_Xp_P_94_240 = Math.Round(MyVal, UnitConvert(MyU - 1).o)
     End Function
     '23.1.17  Print_SoilUsedTable
-    Sub Print_SoilStatTable(ByRef SL() As Soil, ByRef g As System.Drawing.Graphics, _
+    Sub Print_SoilStatTable(ByRef SL() As EarthPressure.SoilLayer2, ByRef g As System.Drawing.Graphics, _
                                         ByRef MyXo As Integer, ByRef MyYo As Integer, _
                                         ByVal MyFontTitle As Font, ByVal MyFontCells As Font)
         ' STAMPA Tabella END 12.1.x
@@ -684,20 +684,20 @@ Partial Module MODsoils
     ''' Every field is multiplied in place, so each call compounds. Apply U once per change of unit
     ''' system.
     ''' </summary>
-    Sub ModifyUnits_Soil(ByRef S As Soil, U As UnitConversions.UnitConversion, DoRound As Boolean)
-        S.c *= U.CohesionCoefficient
-        S.Su *= U.CohesionCoefficient
-        S.gd *= U.Gravity
-        S.gt *= U.Gravity
-        S.Kx *= U.L
-        S.Kz *= U.L
+    Sub ModifyUnits_Soil(ByRef S As EarthPressure.SoilLayer2, U As UnitConversions.UnitConversion, DoRound As Boolean)
+        S.Cohesion *= U.CohesionCoefficient
+        S.UndrainedShearStrength *= U.CohesionCoefficient
+        S.UnitWeightDry *= U.Gravity
+        S.UnitWeightTotal *= U.Gravity
+        S.ShearStiffnessX *= U.L
+        S.ShearStiffnessZ *= U.L
         S.Pa *= U.SectionModulus
-        S.E *= U.SectionModulus
+        S.ElasticModulus *= U.SectionModulus
         S.Eu *= U.SectionModulus
         S.Pref *= U.SectionModulus
         S.RockQu *= U.SectionModulus
         S.qBearingULT *= U.SectionModulus
-        S.f *= U.SectionModulus / U.L
+        S.InterfaceFriction *= U.SectionModulus / U.L
         S.kReese *= U.FrictionFactor
         S.Kwu *= U.SectionModulus / U.L
         S.Ks_Nails *= U.SectionModulus / U.L
@@ -714,17 +714,17 @@ Partial Module MODsoils
         ' RockQu, qC, qS, SVeff, SVtot, f, kReese and the joint sizes are scaled but never
         ' rounded.
         If DoRound Then
-            S.c = Math.Round(S.c, U.p)
-            S.Su = Math.Round(S.Su, U.p)
-            S.gd = Math.Round(S.gd, U.k)
-            S.gt = Math.Round(S.gt, U.k)
+            S.Cohesion = Math.Round(S.Cohesion, U.p)
+            S.UndrainedShearStrength = Math.Round(S.UndrainedShearStrength, U.p)
+            S.UnitWeightDry = Math.Round(S.UnitWeightDry, U.k)
+            S.UnitWeightTotal = Math.Round(S.UnitWeightTotal, U.k)
             ' Permeabilities of 0.1 or less are left unrounded so that small values are not
             ' rounded to zero.
-            If S.Kx > 0.1 Then S.Kx = Math.Round(S.Kx, U.i)
-            If S.Kz > 0.1 Then S.Kz = Math.Round(S.Kz, U.i)
+            If S.ShearStiffnessX > 0.1 Then S.ShearStiffnessX = Math.Round(S.ShearStiffnessX, U.i)
+            If S.ShearStiffnessZ > 0.1 Then S.ShearStiffnessZ = Math.Round(S.ShearStiffnessZ, U.i)
             S.Pa = Math.Round(S.Pa, U.o)
             S.Pref = Math.Round(S.Pref, U.o)
-            S.E = Math.Round(S.E, U.o)
+            S.ElasticModulus = Math.Round(S.ElasticModulus, U.o)
             S.Eu = Math.Round(S.Eu, U.o)
             S.qBearingULT = Math.Round(S.qBearingULT, U.o)
             S.Ks_Nails = Math.Round(S.Ks_Nails, 2)

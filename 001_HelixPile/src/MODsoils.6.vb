@@ -170,13 +170,13 @@ Partial Module MODsoils
         Return y2
     End Function
 
-    Function Estimate_KoOCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef FR As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+    Function Estimate_KoOCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef FR As Double, ByRef SL As EarthPressure.SoilLayer2, ByRef SVeff1 As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim OCR As Double = Estimate_OCR_FrictionalSoils_Mayne_SPT(N160, SL, SVeff1, MyI)
         Dim Ko As Double = Ko_MayneKullhawy_1982_Sands(OCR, FR, IsRAD)
         Return Ko
     End Function
 
-    Function Estimate_OCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+    Function Estimate_OCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef SL As EarthPressure.SoilLayer2, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim OCR As Double = 1
         Dim sigmaP As Double = Estimate_SigmaPast_FromSPT(N160, SL)
         ' A zero or negative SVeff1 leaves OCR at 1. Otherwise OCR is never below 1.
@@ -195,7 +195,7 @@ Partial Module MODsoils
         End If
         Return OCR
     End Function
-    Function Estimate_SigmaPast_FromSPT(ByRef N160 As Double, ByRef SL As Soil) As Double
+    Function Estimate_SigmaPast_FromSPT(ByRef N160 As Double, ByRef SL As EarthPressure.SoilLayer2) As Double
         Return Estimate_SigmaPast_FromSPT(N160, SL.SoilType)
     End Function
     Function Estimate_SigmaPast_FromSPT(ByRef N160 As Double, ByRef SOILTYPE As Integer) As Double
@@ -227,7 +227,7 @@ Partial Module MODsoils
         Return 0.15 * Patm * N160
     End Function
 
-    Function SPT_N1_60(ByRef SL As Soil, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+    Function SPT_N1_60(ByRef SL As EarthPressure.SoilLayer2, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Pa As Double = 2.1162 '1 atm = 2.1162 ksf = 101 kPa
         Dim Eta As Double = 0.5
         ' Eta 1 gives a square-root correction for type 1. Other types get a fourth root.
@@ -235,7 +235,7 @@ Partial Module MODsoils
             Eta = 1
         End If
         ' The floor stress is the dry weight over a depth of 7.5, in unit system 1 before scaling.
-        Dim SVE100 As Double = SL.gd * MyI.ConvG * 7.5
+        Dim SVE100 As Double = SL.UnitWeightDry * MyI.ConvG * 7.5
         If MyI.UnitSystem <> 1 Then
             Pa *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
             SVE100 *= ModMain.UnitConvert(0).SectionModulus / ModMain.UnitConvert(MyI.UnitSystem - 1).SectionModulus
@@ -260,19 +260,19 @@ Partial Module MODsoils
         SVE100 = Math.Max(SVE100, SVeff1)
         Return N60 * (Math.Sqrt(Pa / SVE100)) ^ Eta
     End Function
-    Function SoilModel_ReturnE(ByRef s As Soil, ByRef sv As Double, OptConsiderSide As Boolean) As Double
+    Function SoilModel_ReturnE(ByRef s As EarthPressure.SoilLayer2, ByRef sv As Double, OptConsiderSide As Boolean) As Double
         Dim Esv As Double
         ' Rock (type 5) always keeps a constant E, whatever its Model.
         If s.SoilType = 5 Then
-            Esv = s.E
+            Esv = s.ElasticModulus
         Else
             Select Case s.Model
                 Case 0
-                    Esv = s.E
+                    Esv = s.ElasticModulus
                 Case 1, 2
                     ' Example: E = 300, sv = 8, Pref = 2, m = 0.5 give 600. Model values other
                     ' than 0, 1 and 2 leave Esv at 0.
-                    Esv = s.E * (sv / s.Pref) ^ s.m
+                    Esv = s.ElasticModulus * (sv / s.Pref) ^ s.ModulusExponent
             End Select
         End If
         ' The side ratio applies only to rock, and only when it is positive.
@@ -325,14 +325,14 @@ Partial Module MODsoils
         End If
     End Sub
 
-    Sub ResetSoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Soils As List(Of Soil))
+    Sub ResetSoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Soils As List(Of EarthPressure.SoilLayer2))
         ' Nsoils is the highest index filled below, 7.
         Nsoils = 7
         ' This counter is reset before SetNextDBIDNegative so that the default soils' IDs restart.
-        Soil.NextSoilCounter = -1
-        Call Soil.RedimPreserve(Soils, 7)
+        EarthPressure.SoilLayer2.InstanceCount = -1
+        Call EarthPressure.SoilLayer2.RedimPreserve(Soils, 7)
         For d As Integer = 0 To 7
-            Soils(d) = New Soil
+            Soils(d) = New EarthPressure.SoilLayer2
             Soils(d).SetNextDBIDNegative()
         Next
 
@@ -340,194 +340,194 @@ Partial Module MODsoils
         Soils(1).SoilType = 0
         Soils(1).Name = "F"
         Soils(1).Description = "Miscellaneous fill"
-        Soils(1).c = 0
-        Soils(1).FR = 30
+        Soils(1).Cohesion = 0
+        Soils(1).FrictionAngle = 30
         Soils(1).yAngle = 0
-        Soils(1).gt = 120
-        Soils(1).gd = 120
+        Soils(1).UnitWeightTotal = 120
+        Soils(1).UnitWeightDry = 120
         Soils(1).UseInVariation = False
         Soils(1).Color = System.Drawing.Color.Khaki
-        Soils(1).Kx = 0.1
-        Soils(1).Kz = 0.1
+        Soils(1).ShearStiffnessX = 0.1
+        Soils(1).ShearStiffnessZ = 0.1
 
         Soils(1).Model = DistributionShape.ConstantK
         Soils(1).IsDrained = True
         Soils(1).IsUndrained = False
-        Soils(1).E = 300
-        Soils(1).m = 0.5
-        Soils(1).v = 0.35
-        Soils(1).vur = 0.2
+        Soils(1).ElasticModulus = 300
+        Soils(1).ModulusExponent = 0.5
+        Soils(1).PoissonRatio = 0.35
+        Soils(1).PoissonRatioUnload = 0.2
         Soils(1).Pref = 2
         Soils(1).Eoed = 300
         Soils(1).Cv = 100
         Soils(1).Ch = 300
         Soils(1).Cc = 0.5
         Soils(1).Cr = 0.05
-        Soils(1).e0 = 0.5
+        Soils(1).InitialVoidRatio = 0.5
         Soils(1).kReese = 30
         Soils(1).e50 = 0
-        Soils(1).f = 20
+        Soils(1).InterfaceFriction = 20
         Soils(1).Bond = 20
 
         ' Layer 2 fill
         Soils(0).SoilType = 1
         Soils(0).Name = "F"
         Soils(0).Description = "Miscellaneous fill"
-        Soils(0).c = 0
-        Soils(0).FR = 30
+        Soils(0).Cohesion = 0
+        Soils(0).FrictionAngle = 30
         Soils(0).yAngle = 0
-        Soils(0).gt = 120
-        Soils(0).gd = 120
+        Soils(0).UnitWeightTotal = 120
+        Soils(0).UnitWeightDry = 120
         Soils(0).UseInVariation = False
         Soils(0).Color = System.Drawing.Color.Coral
-        Soils(0).Kx = 0.01
-        Soils(0).Kz = 0.01 'cm/s
+        Soils(0).ShearStiffnessX = 0.01
+        Soils(0).ShearStiffnessZ = 0.01 'cm/s
         Soils(0).Bond = 20
         Soils(0).Model = DistributionShape.ConstantK
         Soils(0).IsDrained = True
         Soils(0).IsUndrained = False
-        Soils(0).E = 200
-        Soils(0).m = 0.5
-        Soils(0).v = 0.35
-        Soils(0).vur = 0.2
+        Soils(0).ElasticModulus = 200
+        Soils(0).ModulusExponent = 0.5
+        Soils(0).PoissonRatio = 0.35
+        Soils(0).PoissonRatioUnload = 0.2
         Soils(0).Pref = 2
         Soils(0).Eoed = 300
         Soils(0).Cv = 100
         Soils(0).Ch = 300
         Soils(0).Cc = 0.5
         Soils(0).Cr = 0.05
-        Soils(0).e0 = 0.5
+        Soils(0).InitialVoidRatio = 0.5
         Soils(0).kReese = 30
         Soils(0).e50 = 0.01
-        Soils(0).f = 20
+        Soils(0).InterfaceFriction = 20
 
         ' Layer 3 organic clay
         Soils(2).SoilType = 1
         Soils(2).Name = "O1"
         Soils(2).Description = "Soft organic clay/peat"
-        Soils(2).c = 400
-        Soils(2).FR = 0
+        Soils(2).Cohesion = 400
+        Soils(2).FrictionAngle = 0
         Soils(2).yAngle = 0
-        Soils(2).gt = 105
-        Soils(2).gd = 90
+        Soils(2).UnitWeightTotal = 105
+        Soils(2).UnitWeightDry = 90
         Soils(2).UseInVariation = False
         Soils(2).Color = System.Drawing.Color.LightGreen
-        Soils(2).Kx = 0.01
-        Soils(2).Kz = 0.01
+        Soils(2).ShearStiffnessX = 0.01
+        Soils(2).ShearStiffnessZ = 0.01
         Soils(2).Model = DistributionShape.ConstantK
         Soils(2).IsDrained = True
         Soils(2).IsUndrained = True
-        Soils(2).E = 60
-        Soils(2).m = 0.5
-        Soils(2).v = 0.45
-        Soils(2).vur = 0.2
+        Soils(2).ElasticModulus = 60
+        Soils(2).ModulusExponent = 0.5
+        Soils(2).PoissonRatio = 0.45
+        Soils(2).PoissonRatioUnload = 0.2
         Soils(2).Pref = 2
         Soils(2).Eoed = 60
         Soils(2).Cv = 100
         Soils(2).Ch = 300
         Soils(2).Cc = 0.5
         Soils(2).Cr = 0.05
-        Soils(2).e0 = 1.5
+        Soils(2).InitialVoidRatio = 1.5
         Soils(2).kReese = 0
         Soils(2).e50 = 0.02
-        Soils(2).f = 20
+        Soils(2).InterfaceFriction = 20
         Soils(2).Bond = 5
 
         ' Layer 4 (organic) silt
         Soils(3).SoilType = 2
         Soils(3).Name = "O2"
         Soils(3).Description = "Organic Silt"
-        Soils(3).c = 0
-        Soils(3).FR = 28
+        Soils(3).Cohesion = 0
+        Soils(3).FrictionAngle = 28
         Soils(3).yAngle = 0
-        Soils(3).gt = 110
-        Soils(3).gd = 100
+        Soils(3).UnitWeightTotal = 110
+        Soils(3).UnitWeightDry = 100
         Soils(3).UseInVariation = False
         Soils(3).Color = System.Drawing.Color.Yellow
-        Soils(3).Kx = 0.05
-        Soils(3).Kz = 0.05
+        Soils(3).ShearStiffnessX = 0.05
+        Soils(3).ShearStiffnessZ = 0.05
         Soils(3).Model = DistributionShape.ConstantK
         Soils(3).IsDrained = False
         Soils(3).IsUndrained = True
-        Soils(3).E = 150
-        Soils(3).m = 0.5
-        Soils(3).v = 0.35
-        Soils(3).vur = 0.2
+        Soils(3).ElasticModulus = 150
+        Soils(3).ModulusExponent = 0.5
+        Soils(3).PoissonRatio = 0.35
+        Soils(3).PoissonRatioUnload = 0.2
         Soils(3).Pref = 2
         Soils(3).Eoed = 150
         Soils(3).Cv = 100
         Soils(3).Ch = 300
         Soils(3).Cc = 0.5
         Soils(3).Cr = 0.05
-        Soils(3).e0 = 1
+        Soils(3).InitialVoidRatio = 1
         Soils(3).kReese = 30
         Soils(3).e50 = 0
-        Soils(3).f = 20
+        Soils(3).InterfaceFriction = 20
         Soils(3).Bond = 20
 
         ' Layer 5 sand
         Soils(4).SoilType = 2
         Soils(4).Name = "S1"
         Soils(4).Description = "Medium dense sand"
-        Soils(4).c = 0
-        Soils(4).FR = 34
+        Soils(4).Cohesion = 0
+        Soils(4).FrictionAngle = 34
         Soils(4).yAngle = 0
-        Soils(4).gt = 125
-        Soils(4).gd = 105
+        Soils(4).UnitWeightTotal = 125
+        Soils(4).UnitWeightDry = 105
         Soils(4).UseInVariation = False
         Soils(4).Color = System.Drawing.Color.SandyBrown
-        Soils(4).Kx = 0.01
-        Soils(4).Kz = 0.01 'cm/s
+        Soils(4).ShearStiffnessX = 0.01
+        Soils(4).ShearStiffnessZ = 0.01 'cm/s
         Soils(4).Model = DistributionShape.ConstantK
         Soils(4).IsDrained = True
         Soils(4).IsUndrained = False
-        Soils(4).E = 400
-        Soils(4).m = 0.5
-        Soils(4).v = 0.35
-        Soils(4).vur = 0.2
+        Soils(4).ElasticModulus = 400
+        Soils(4).ModulusExponent = 0.5
+        Soils(4).PoissonRatio = 0.35
+        Soils(4).PoissonRatioUnload = 0.2
         Soils(4).Pref = 2
         Soils(4).Eoed = 400
         Soils(4).Cv = 100
         Soils(4).Ch = 300
         Soils(4).Cc = 0.5
         Soils(4).Cr = 0.05
-        Soils(4).e0 = 0.6
+        Soils(4).InitialVoidRatio = 0.6
         Soils(4).kReese = 50
         Soils(4).e50 = 0
-        Soils(4).f = 30
+        Soils(4).InterfaceFriction = 30
         Soils(4).Bond = 30
 
         ' Layer 6 clay
         Soils(5).SoilType = 1
         Soils(5).Name = "V"
         Soils(5).Description = "Varved clay (glacial)"
-        Soils(5).c = 300
-        Soils(5).Su = 1500
-        Soils(5).FR = 28
+        Soils(5).Cohesion = 300
+        Soils(5).UndrainedShearStrength = 1500
+        Soils(5).FrictionAngle = 28
         Soils(5).yAngle = 0
-        Soils(5).gt = 125
-        Soils(5).gd = 105
+        Soils(5).UnitWeightTotal = 125
+        Soils(5).UnitWeightDry = 105
         Soils(5).UseInVariation = False
         Soils(5).Color = System.Drawing.Color.Tan
-        Soils(5).Kx = 0.001
-        Soils(5).Kz = 0.001 'cm/s
+        Soils(5).ShearStiffnessX = 0.001
+        Soils(5).ShearStiffnessZ = 0.001 'cm/s
         Soils(5).Model = DistributionShape.ConstantK
         Soils(5).IsDrained = False
         Soils(5).IsUndrained = True
-        Soils(5).E = 300
-        Soils(5).m = 0.5
-        Soils(5).v = 0.45
-        Soils(5).vur = 0.2
+        Soils(5).ElasticModulus = 300
+        Soils(5).ModulusExponent = 0.5
+        Soils(5).PoissonRatio = 0.45
+        Soils(5).PoissonRatioUnload = 0.2
         Soils(5).Pref = 2
         Soils(5).Eoed = 300
         Soils(5).Cv = 100
         Soils(5).Ch = 300
         Soils(5).Cc = 0.5
         Soils(5).Cr = 0.05
-        Soils(5).e0 = 0.6
+        Soils(5).InitialVoidRatio = 0.6
         Soils(5).kReese = 0
         Soils(5).e50 = 0.005
-        Soils(5).f = 30
+        Soils(5).InterfaceFriction = 30
         Soils(5).Bond = 30
 
 
@@ -535,32 +535,32 @@ Partial Module MODsoils
         Soils(6).SoilType = 0
         Soils(6).Name = "GT"
         Soils(6).Description = "Dense glacial till"
-        Soils(6).c = 200
-        Soils(6).FR = 36
+        Soils(6).Cohesion = 200
+        Soils(6).FrictionAngle = 36
         Soils(6).yAngle = 0
-        Soils(6).gt = 130
-        Soils(6).gd = 110
+        Soils(6).UnitWeightTotal = 130
+        Soils(6).UnitWeightDry = 110
         Soils(6).UseInVariation = False
         Soils(6).Color = System.Drawing.Color.Teal
-        Soils(6).Kx = 0.01
-        Soils(6).Kz = 0.01 'cm/s
+        Soils(6).ShearStiffnessX = 0.01
+        Soils(6).ShearStiffnessZ = 0.01 'cm/s
         Soils(6).Model = DistributionShape.ConstantK
         Soils(6).IsDrained = True
         Soils(6).IsUndrained = False
-        Soils(6).E = 300
-        Soils(6).m = 0.5
-        Soils(6).v = 0.45
-        Soils(6).vur = 0.2
+        Soils(6).ElasticModulus = 300
+        Soils(6).ModulusExponent = 0.5
+        Soils(6).PoissonRatio = 0.45
+        Soils(6).PoissonRatioUnload = 0.2
         Soils(6).Pref = 2
         Soils(6).Eoed = 300
         Soils(6).Cv = 100
         Soils(6).Ch = 300
         Soils(6).Cc = 0.5
         Soils(6).Cr = 0.05
-        Soils(6).e0 = 0.6
+        Soils(6).InitialVoidRatio = 0.6
         Soils(6).kReese = 100
         Soils(6).e50 = 0.005
-        Soils(6).f = 70
+        Soils(6).InterfaceFriction = 70
         Soils(6).Bond = 40
 
         ' Layer 8 rock
@@ -568,51 +568,51 @@ Partial Module MODsoils
 
         Soils(7).Name = "R"
         Soils(7).Description = "Bedrock (good condition)"
-        Soils(7).c = 2000
-        Soils(7).FR = 30
+        Soils(7).Cohesion = 2000
+        Soils(7).FrictionAngle = 30
         Soils(7).yAngle = 0
-        Soils(7).gt = 170
-        Soils(7).gd = 160
+        Soils(7).UnitWeightTotal = 170
+        Soils(7).UnitWeightDry = 160
         Soils(7).UseInVariation = False
         Soils(7).Color = System.Drawing.Color.LightGray
-        Soils(7).Kx = 0.01
-        Soils(7).Kz = 0.01
+        Soils(7).ShearStiffnessX = 0.01
+        Soils(7).ShearStiffnessZ = 0.01
         Soils(7).Model = DistributionShape.ConstantK
         Soils(7).IsDrained = True
         Soils(7).IsUndrained = False
-        Soils(7).E = 10000
-        Soils(7).m = 0.5
-        Soils(7).v = 0.45
-        Soils(7).vur = 0.2
+        Soils(7).ElasticModulus = 10000
+        Soils(7).ModulusExponent = 0.5
+        Soils(7).PoissonRatio = 0.45
+        Soils(7).PoissonRatioUnload = 0.2
         Soils(7).Pref = 2
         Soils(7).Eoed = 10000
         Soils(7).Cv = 100
         Soils(7).Ch = 300
         Soils(7).Cc = 0.5
         Soils(7).Cr = 0.05
-        Soils(7).e0 = 0.2
+        Soils(7).InitialVoidRatio = 0.2
         Soils(7).kReese = 300
         Soils(7).e50 = 0.001
-        Soils(7).f = 200
+        Soils(7).InterfaceFriction = 200
         Soils(7).Bond = 100
 
         ' Derived values read FR, E, v, f and Bond set above, so this loop must follow those
         ' settings and come before the unit conversion.
         For i As Integer = 0 To 7
             Soils(i).OCR = 1
-            Soils(i).KaP = Rankine_Ka(Soils(i).FR)
-            Soils(i).KpP = Rankine_Kp(Soils(i).FR)
+            Soils(i).RankineActiveCoefficient = Rankine_Ka(Soils(i).FrictionAngle)
+            Soils(i).RankinePassiveCoefficient = Rankine_Kp(Soils(i).FrictionAngle)
             ' yAngle is 0 for every default soil, so these constant-volume values equal the peak
             ' ones.
-            Soils(i).KaCV = Rankine_Ka(Soils(i).FR - Soils(i).yAngle)
-            Soils(i).KpCV = Rankine_Kp(Soils(i).FR - Soils(i).yAngle)
+            Soils(i).ActiveCoefficientCv = Rankine_Ka(Soils(i).FrictionAngle - Soils(i).yAngle)
+            Soils(i).PassiveCoefficientCv = Rankine_Kp(Soils(i).FrictionAngle - Soils(i).yAngle)
             Soils(i).Coefh = 0.5
             Soils(i).Coefv = 0.5
 
-            Soils(i).Kwu = Soils(i).f
-            Soils(i).nOCR = 0.5
+            Soils(i).Kwu = Soils(i).InterfaceFriction
+            Soils(i).NormalisedOcr = 0.5
             ' Example: FR = 30 gives KoNC = 0.5.
-            Soils(i).KoNC = (1 - System.Math.Sin(Soils(i).FR * Math.PI / 180))
+            Soils(i).KoNormallyConsolidated = (1 - System.Math.Sin(Soils(i).FrictionAngle * Math.PI / 180))
             ' This overrides the False set above for every soil.
             Soils(i).UseInVariation = True
             Soils(i).qNK = 15
@@ -622,8 +622,8 @@ Partial Module MODsoils
             Soils(i).MinK = 0
             Soils(i).MinSh = 0
             Soils(i).UseParatieResistance = False
-            Soils(i).FRcv = Soils(i).FR
-            Soils(i).FRpeak = Soils(i).FR
+            Soils(i).ConstantVolumeFrictionAngle = Soils(i).FrictionAngle
+            Soils(i).FRpeak = Soils(i).FrictionAngle
             ' Stress inputs set to -1 mark a value as not given.
             Soils(i).SVeff = -1
             Soils(i).SVtot = -1
@@ -631,7 +631,7 @@ Partial Module MODsoils
             Soils(i).N60 = -1
             Soils(i).nHammer = 65
             Soils(i).PL = -1
-            Soils(i).Ks_Nails = Soils(i).f
+            Soils(i).Ks_Nails = Soils(i).InterfaceFriction
             Soils(i).SimpleClayType = 0
             ' Example: Bond = 30 gives BondNails = 20.
             Soils(i).BondNails = Soils(i).Bond / 1.5
@@ -646,14 +646,14 @@ Partial Module MODsoils
             Soils(i).PLlimit = -1
             Soils(i).pPRES_DRY = 0.026
             Soils(i).pPRES_WET = 0.014
-            Soils(i).rEur = 3
+            Soils(i).EurRatio = 3
             Soils(i).rkur = 3
             Soils(i).UseClaySVEslope = False
             Soils(i).fClaySVEslope = 0
             Soils(i).SuStart = 0
             ' Example: E = 300 and v = 0.35 give 4 * 300 / 2.7 = 444.4.
-            Soils(i).Go = (4 * Soils(i).E) / (2 * (1 + Soils(i).v))
-            Soils(i).g70 = 0.0005
+            Soils(i).ShearModulusG0 = (4 * Soils(i).ElasticModulus) / (2 * (1 + Soils(i).PoissonRatio))
+            Soils(i).Gamma70 = 0.0005
         Next
         ' The converter maps unit system 1, in which the defaults were entered, to the project's
         ' unit system.

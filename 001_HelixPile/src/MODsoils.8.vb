@@ -9,7 +9,7 @@ Partial Module MODsoils
     ''' throw on text they cannot convert, and an exception leaves s only partly filled. CDbl and
     ''' CInt follow the current culture, so the decimal separator in the file must match it.
     ''' </summary>
-    Public Sub ReadSoilFromXML(ByRef xL As XML.XmlNode, ByRef s As Soil)
+    Public Sub ReadSoilFromXML(ByRef xL As XML.XmlNode, ByRef s As EarthPressure.SoilLayer2)
 
         ' These defaults survive only when the file has no matching element, because a stored
         ' value always replaces them.
@@ -32,7 +32,7 @@ Partial Module MODsoils
         s.PercentFines = -1
         s.WellGradedPercent = -1
 
-        s.rEur = -1  ' Eur = E50 * rEur
+        s.EurRatio = -1  ' Eur = E50 * rEur
 
         s.RatioErock_Side = 0.25 ' коэффициент снижения E в основании 25% от Emod по умолчанию в database
 
@@ -63,12 +63,12 @@ Partial Module MODsoils
                 Case "IsRock" : IsRock = CBool(nd.InnerText)
 
 
-                Case "FR" : s.FR = CDbl(nd.InnerText)
+                Case "FR" : s.FrictionAngle = CDbl(nd.InnerText)
                 Case "yAngle" : s.yAngle = CDbl(nd.InnerText)
-                Case "c" : s.c = CDbl(nd.InnerText)
-                Case "Su" : s.Su = CDbl(nd.InnerText)
-                Case "gt" : s.gt = CDbl(nd.InnerText)
-                Case "gd" : s.gd = CDbl(nd.InnerText)
+                Case "c" : s.Cohesion = CDbl(nd.InnerText)
+                Case "Su" : s.UndrainedShearStrength = CDbl(nd.InnerText)
+                Case "gt" : s.UnitWeightTotal = CDbl(nd.InnerText)
+                Case "gd" : s.UnitWeightDry = CDbl(nd.InnerText)
                 Case "RockQu" : s.RockQu = CDbl(nd.InnerText)
                 Case "RockDoNotUseQu" : s.RockDoNotUseQu = CBool(nd.InnerText)
                 Case "RQD" : s.RQD = CDbl(nd.InnerText)
@@ -81,17 +81,17 @@ Partial Module MODsoils
                     ' value whose alpha byte is zero gives a fully transparent color.
                     Dim CC As Integer = CInt(nd.InnerText)
                     s.Color = Color.FromArgb(CC)
-                Case "Kx" : s.Kx = CDbl(nd.InnerText)
-                Case "Kz" : s.Kz = CDbl(nd.InnerText)
+                Case "Kx" : s.ShearStiffnessX = CDbl(nd.InnerText)
+                Case "Kz" : s.ShearStiffnessZ = CDbl(nd.InnerText)
                 Case "Model" : s.Model = CInt(nd.InnerText)
                 Case "IsDrained" : s.IsDrained = CBool(nd.InnerText)
                 Case "IsUndrained" : s.IsUndrained = CBool(nd.InnerText)
 
-                Case "E" : s.E = CDbl(nd.InnerText)
+                Case "E" : s.ElasticModulus = CDbl(nd.InnerText)
                 Case "Eu" : s.Eu = CDbl(nd.InnerText)
-                Case "m" : s.m = CDbl(nd.InnerText)
-                Case "v" : s.v = CDbl(nd.InnerText)
-                Case "vur" : s.vur = CDbl(nd.InnerText)
+                Case "m" : s.ModulusExponent = CDbl(nd.InnerText)
+                Case "v" : s.PoissonRatio = CDbl(nd.InnerText)
+                Case "vur" : s.PoissonRatioUnload = CDbl(nd.InnerText)
 
                 Case "Pref" : s.Pref = CDbl(nd.InnerText)
                 Case "Eoed" : s.Eoed = CDbl(nd.InnerText)
@@ -101,19 +101,19 @@ Partial Module MODsoils
 
                 Case "Cc" : s.Cc = CDbl(nd.InnerText)
                 Case "Cr" : s.Cr = CDbl(nd.InnerText)
-                Case "e0" : s.e0 = CDbl(nd.InnerText)
+                Case "e0" : s.InitialVoidRatio = CDbl(nd.InnerText)
 
                 Case "kReese" : s.kReese = CDbl(nd.InnerText)
                 Case "e50" : s.e50 = CDbl(nd.InnerText)
-                Case "f" : s.f = CDbl(nd.InnerText)
+                Case "f" : s.InterfaceFriction = CDbl(nd.InnerText)
 
                 Case "SpringType" : s.SpringType = CInt(nd.InnerText)
-                Case "nOCR" : s.nOCR = CDbl(nd.InnerText)
-                Case "KoNC" : s.KoNC = CDbl(nd.InnerText)
-                Case "KaCV" : s.KaCV = CDbl(nd.InnerText)
-                Case "KpCV" : s.KpCV = CDbl(nd.InnerText)
-                Case "KaP" : s.KaP = CDbl(nd.InnerText)
-                Case "KpP" : s.KpP = CDbl(nd.InnerText)
+                Case "nOCR" : s.NormalisedOcr = CDbl(nd.InnerText)
+                Case "KoNC" : s.KoNormallyConsolidated = CDbl(nd.InnerText)
+                Case "KaCV" : s.ActiveCoefficientCv = CDbl(nd.InnerText)
+                Case "KpCV" : s.PassiveCoefficientCv = CDbl(nd.InnerText)
+                Case "KaP" : s.RankineActiveCoefficient = CDbl(nd.InnerText)
+                Case "KpP" : s.RankinePassiveCoefficient = CDbl(nd.InnerText)
                 Case "Kwu" : s.Kwu = CDbl(nd.InnerText)
 
                 Case "SimpleClayType" : s.SimpleClayType = CInt(nd.InnerText)
@@ -180,7 +180,7 @@ Partial Module MODsoils
                     ' PLAXIS SOILS ALL FOR SOILS
                 Case "PIindex" : s.PIindex = CDbl(nd.InnerText)
 
-                Case "FRcv" : s.FRcv = CDbl(nd.InnerText)
+                Case "FRcv" : s.ConstantVolumeFrictionAngle = CDbl(nd.InnerText)
                 Case "FRpeak" : s.FRpeak = CDbl(nd.InnerText)
 
                 Case "OCR" : s.OCR = CDbl(nd.InnerText)
@@ -252,8 +252,8 @@ Partial Module MODsoils
 
         ' rEur is preset to -1, so a missing element or any stored value at or below zero ends up
         ' as 3. With E50 = 10000 that gives Eur = 30000.
-        If s.rEur <= 0 Then ' if не определенно - то нет рефлекшн обновления материала (ОСТОРОЖНО)
-            s.rEur = 3 ' если не определено Eur отношенеи к E50 - то ставим дефолт в 3, чтобы были круче разгрузки (в лесах OK)
+        If s.EurRatio <= 0 Then ' if не определенно - то нет рефлекшн обновления материала (ОСТОРОЖНО)
+            s.EurRatio = 3 ' если не определено Eur отношенеи к E50 - то ставим дефолт в 3, чтобы были круче разгрузки (в лесах OK)
         End If
 
         ' The flags are applied in this order, so the last true one wins: sand over silt, silt

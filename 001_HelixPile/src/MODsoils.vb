@@ -89,7 +89,7 @@ Partial Module MODsoils
     ''' Replaces the whole list with eight default layers at indices 0 to 7, then converts them into
     ''' the project's unit system.
     ''' </summary>
-    Public Sub ResetMySoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of Soil))
+    Public Sub ResetMySoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of EarthPressure.SoilLayer2))
         ' Nsoils is set to the highest index (7), while the list holds eight entries.
         Nsoils = 7
         ' Clear comes first so that repeated resets always leave exactly eight entries, whatever
@@ -98,113 +98,113 @@ Partial Module MODsoils
         Dim K As Integer
         Dim I As Integer
         For I = 0 To 7
-            MySoils.Add(New Soil)
+            MySoils.Add(New EarthPressure.SoilLayer2)
         Next
 
         '-----------------------------1st Default Sand----------------------
         MySoils(1).SoilType = 0
         MySoils(1).Name = "F"
         MySoils(1).Description = "Miscellaneous fill"
-        MySoils(1).c = 0
-        MySoils(1).FR = 30
+        MySoils(1).Cohesion = 0
+        MySoils(1).FrictionAngle = 30
         MySoils(1).yAngle = 0
-        MySoils(1).gt = 120
-        MySoils(1).gd = 120
+        MySoils(1).UnitWeightTotal = 120
+        MySoils(1).UnitWeightDry = 120
         MySoils(1).UseInVariation = False
 
         MySoils(1).Color = Color.Khaki
-        MySoils(1).Kx = 0.1
-        MySoils(1).Kz = 0.1
+        MySoils(1).ShearStiffnessX = 0.1
+        MySoils(1).ShearStiffnessZ = 0.1
 
         MySoils(1).Model = 0
         MySoils(1).IsDrained = True
         MySoils(1).IsUndrained = False
-        MySoils(1).E = 300
-        MySoils(1).rEur = 3
-        MySoils(1).m = 0.5
-        MySoils(1).v = 0.35
-        MySoils(1).vur = 0.2
+        MySoils(1).ElasticModulus = 300
+        MySoils(1).EurRatio = 3
+        MySoils(1).ModulusExponent = 0.5
+        MySoils(1).PoissonRatio = 0.35
+        MySoils(1).PoissonRatioUnload = 0.2
         MySoils(1).Pref = 2.0F
         MySoils(1).Eoed = 300.0F
         MySoils(1).Cv = 100.0F
         MySoils(1).Ch = 300.0F
         MySoils(1).Cc = 0.5F
         MySoils(1).Cr = 0.05
-        MySoils(1).e0 = 0.5
+        MySoils(1).InitialVoidRatio = 0.5
         MySoils(1).kReese = 30
         MySoils(1).e50 = 0  '@@-This was 0.005
-        MySoils(1).f = 20
+        MySoils(1).InterfaceFriction = 20
         MySoils(1).Bond = 20
 
         '----------------------------2nd Default Sand----------------------
         MySoils(0).SoilType = 1
         MySoils(0).Name = "F"
         MySoils(0).Description = "Miscellaneous fill"
-        MySoils(0).c = 0
-        MySoils(0).FR = 30
+        MySoils(0).Cohesion = 0
+        MySoils(0).FrictionAngle = 30
         MySoils(0).yAngle = 0
-        MySoils(0).gt = 120
-        MySoils(0).gd = 120
+        MySoils(0).UnitWeightTotal = 120
+        MySoils(0).UnitWeightDry = 120
         MySoils(0).UseInVariation = False
 
         MySoils(0).Color = Color.Coral
-        MySoils(0).Kx = 0.01
-        MySoils(0).Kz = 0.01
+        MySoils(0).ShearStiffnessX = 0.01
+        MySoils(0).ShearStiffnessZ = 0.01
         MySoils(0).Bond = 20
 
         MySoils(0).Model = 0
         MySoils(0).IsDrained = True
         MySoils(0).IsUndrained = False
-        MySoils(0).E = 200
-        MySoils(0).rEur = 3
-        MySoils(0).m = 0.5
-        MySoils(0).v = 0.35
-        MySoils(0).vur = 0.2
+        MySoils(0).ElasticModulus = 200
+        MySoils(0).EurRatio = 3
+        MySoils(0).ModulusExponent = 0.5
+        MySoils(0).PoissonRatio = 0.35
+        MySoils(0).PoissonRatioUnload = 0.2
         MySoils(0).Pref = 2.0F
         MySoils(0).Eoed = 300.0F
         MySoils(0).Cv = 100.0F
         MySoils(0).Ch = 300.0F
         MySoils(0).Cc = 0.5F
         MySoils(0).Cr = 0.05
-        MySoils(0).e0 = 0.5
+        MySoils(0).InitialVoidRatio = 0.5
         MySoils(0).kReese = 30
         MySoils(0).e50 = 0.01  '@@-This was 0.005
-        MySoils(0).f = 20
+        MySoils(0).InterfaceFriction = 20
 
 
         '----------------------------3rd Default Organic clay----------------------
         MySoils(2).SoilType = 1
         MySoils(2).Name = "O1"
         MySoils(2).Description = "Soft organic clay/peat"
-        MySoils(2).c = 400
-        MySoils(2).FR = 0
+        MySoils(2).Cohesion = 400
+        MySoils(2).FrictionAngle = 0
         MySoils(2).yAngle = 0
-        MySoils(2).gt = 105
-        MySoils(2).gd = 90
+        MySoils(2).UnitWeightTotal = 105
+        MySoils(2).UnitWeightDry = 90
         MySoils(2).UseInVariation = False
 
         MySoils(2).Color = Color.LightGreen
-        MySoils(2).Kx = 0.01
-        MySoils(2).Kz = 0.01
+        MySoils(2).ShearStiffnessX = 0.01
+        MySoils(2).ShearStiffnessZ = 0.01
 
         MySoils(2).Model = 0
         MySoils(2).IsDrained = True
         MySoils(2).IsUndrained = True
-        MySoils(2).E = 60
-        MySoils(2).rEur = 3
-        MySoils(2).m = 0.5
-        MySoils(2).v = 0.45
-        MySoils(2).vur = 0.2
+        MySoils(2).ElasticModulus = 60
+        MySoils(2).EurRatio = 3
+        MySoils(2).ModulusExponent = 0.5
+        MySoils(2).PoissonRatio = 0.45
+        MySoils(2).PoissonRatioUnload = 0.2
         MySoils(2).Pref = 2.0F
         MySoils(2).Eoed = 60.0F
         MySoils(2).Cv = 100.0F
         MySoils(2).Ch = 300.0F
         MySoils(2).Cc = 0.5F
         MySoils(2).Cr = 0.05
-        MySoils(2).e0 = 1.5
+        MySoils(2).InitialVoidRatio = 1.5
         MySoils(2).kReese = 0
         MySoils(2).e50 = 0.02  '@@-This was 0.005
-        MySoils(2).f = 20
+        MySoils(2).InterfaceFriction = 20
         MySoils(2).Bond = 5
 
         '-------------4th Default silt------------------------------------
@@ -212,35 +212,35 @@ Partial Module MODsoils
         MySoils(K).SoilType = 2
         MySoils(K).Name = "O2"
         MySoils(K).Description = "Organic Silt"
-        MySoils(K).c = 0
-        MySoils(K).FR = 28
+        MySoils(K).Cohesion = 0
+        MySoils(K).FrictionAngle = 28
         MySoils(K).yAngle = 0
-        MySoils(K).gt = 110
-        MySoils(K).gd = 100
+        MySoils(K).UnitWeightTotal = 110
+        MySoils(K).UnitWeightDry = 100
         MySoils(K).UseInVariation = False
 
         MySoils(K).Color = Color.Yellow
-        MySoils(K).Kx = 0.05
-        MySoils(K).Kz = 0.05
+        MySoils(K).ShearStiffnessX = 0.05
+        MySoils(K).ShearStiffnessZ = 0.05
 
         MySoils(K).Model = 0
         MySoils(K).IsDrained = False
         MySoils(K).IsUndrained = True
-        MySoils(K).E = 150
-        MySoils(K).rEur = 3
-        MySoils(K).m = 0.5
-        MySoils(K).v = 0.35
-        MySoils(K).vur = 0.2
+        MySoils(K).ElasticModulus = 150
+        MySoils(K).EurRatio = 3
+        MySoils(K).ModulusExponent = 0.5
+        MySoils(K).PoissonRatio = 0.35
+        MySoils(K).PoissonRatioUnload = 0.2
         MySoils(K).Pref = 2.0F
         MySoils(K).Eoed = 150.0F
         MySoils(K).Cv = 100.0F
         MySoils(K).Ch = 300.0F
         MySoils(K).Cc = 0.5F
         MySoils(K).Cr = 0.05
-        MySoils(K).e0 = 1.0
+        MySoils(K).InitialVoidRatio = 1.0
         MySoils(K).kReese = 30
         MySoils(K).e50 = 0  '@@-this was 0.005
-        MySoils(K).f = 20
+        MySoils(K).InterfaceFriction = 20
         MySoils(K).Bond = 20
 
         '-------------5th Default Medium dense sand------------------------------------
@@ -248,35 +248,35 @@ Partial Module MODsoils
         MySoils(K).SoilType = 2
         MySoils(K).Name = "S1"
         MySoils(K).Description = "Medium dense sand"
-        MySoils(K).c = 0
-        MySoils(K).FR = 34
+        MySoils(K).Cohesion = 0
+        MySoils(K).FrictionAngle = 34
         MySoils(K).yAngle = 0
-        MySoils(K).gt = 125
-        MySoils(K).gd = 105
+        MySoils(K).UnitWeightTotal = 125
+        MySoils(K).UnitWeightDry = 105
         MySoils(K).UseInVariation = False
 
         MySoils(K).Color = Color.SandyBrown
-        MySoils(K).Kx = 0.01
-        MySoils(K).Kz = 0.01
+        MySoils(K).ShearStiffnessX = 0.01
+        MySoils(K).ShearStiffnessZ = 0.01
 
         MySoils(K).Model = 0
         MySoils(K).IsDrained = True
         MySoils(K).IsUndrained = False
-        MySoils(K).E = 400
-        MySoils(K).rEur = 3
-        MySoils(K).m = 0.5
-        MySoils(K).v = 0.35
-        MySoils(K).vur = 0.2
+        MySoils(K).ElasticModulus = 400
+        MySoils(K).EurRatio = 3
+        MySoils(K).ModulusExponent = 0.5
+        MySoils(K).PoissonRatio = 0.35
+        MySoils(K).PoissonRatioUnload = 0.2
         MySoils(K).Pref = 2.0F
         MySoils(K).Eoed = 400.0F
         MySoils(K).Cv = 100.0F
         MySoils(K).Ch = 300.0F
         MySoils(K).Cc = 0.5F
         MySoils(K).Cr = 0.05
-        MySoils(K).e0 = 0.6
+        MySoils(K).InitialVoidRatio = 0.6
         MySoils(K).kReese = 50
         MySoils(K).e50 = 0  '@@-This was - 0.005
-        MySoils(K).f = 30
+        MySoils(K).InterfaceFriction = 30
         MySoils(K).Bond = 30
 
         '-------------6th Default varved clay----------------------------------
@@ -284,36 +284,36 @@ Partial Module MODsoils
         MySoils(K).SoilType = 1
         MySoils(K).Name = "V"
         MySoils(K).Description = "Varved clay (glacial)"
-        MySoils(K).c = 300 '---used---
-        MySoils(K).Su = 1500
-        MySoils(K).FR = 28
+        MySoils(K).Cohesion = 300 '---used---
+        MySoils(K).UndrainedShearStrength = 1500
+        MySoils(K).FrictionAngle = 28
         MySoils(K).yAngle = 0
-        MySoils(K).gt = 125
-        MySoils(K).gd = 105
+        MySoils(K).UnitWeightTotal = 125
+        MySoils(K).UnitWeightDry = 105
         MySoils(K).UseInVariation = False
 
         MySoils(K).Color = Color.Tan
-        MySoils(K).Kx = 0.001
-        MySoils(K).Kz = 0.001
+        MySoils(K).ShearStiffnessX = 0.001
+        MySoils(K).ShearStiffnessZ = 0.001
 
         MySoils(K).Model = 0
         MySoils(K).IsDrained = False
         MySoils(K).IsUndrained = True
-        MySoils(K).E = 300
-        MySoils(K).rEur = 3
-        MySoils(K).m = 0.5
-        MySoils(K).v = 0.45
-        MySoils(K).vur = 0.2
+        MySoils(K).ElasticModulus = 300
+        MySoils(K).EurRatio = 3
+        MySoils(K).ModulusExponent = 0.5
+        MySoils(K).PoissonRatio = 0.45
+        MySoils(K).PoissonRatioUnload = 0.2
         MySoils(K).Pref = 2.0F
         MySoils(K).Eoed = 300.0F
         MySoils(K).Cv = 100.0F
         MySoils(K).Ch = 300.0F
         MySoils(K).Cc = 0.5F
         MySoils(K).Cr = 0.05
-        MySoils(K).e0 = 0.6
+        MySoils(K).InitialVoidRatio = 0.6
         MySoils(K).kReese = 0
         MySoils(K).e50 = 0.005
-        MySoils(K).f = 30
+        MySoils(K).InterfaceFriction = 30
         MySoils(K).Bond = 30
 
         '-------------7th Default Glacial till----------------------------------
@@ -321,35 +321,35 @@ Partial Module MODsoils
         MySoils(K).SoilType = 4
         MySoils(K).Name = "GT" 'IGM
         MySoils(K).Description = "Dense glacial till" 'IGM
-        MySoils(K).c = 200
-        MySoils(K).FR = 36
+        MySoils(K).Cohesion = 200
+        MySoils(K).FrictionAngle = 36
         MySoils(K).yAngle = 0
-        MySoils(K).gt = 130
-        MySoils(K).gd = 110
+        MySoils(K).UnitWeightTotal = 130
+        MySoils(K).UnitWeightDry = 110
         MySoils(K).UseInVariation = False
 
         MySoils(K).Color = Color.Teal
-        MySoils(K).Kx = 0.01
-        MySoils(K).Kz = 0.01
+        MySoils(K).ShearStiffnessX = 0.01
+        MySoils(K).ShearStiffnessZ = 0.01
 
         MySoils(K).Model = 0
         MySoils(K).IsDrained = True
         MySoils(K).IsUndrained = False
-        MySoils(K).E = 300
-        MySoils(K).rEur = 3
-        MySoils(K).m = 0.5
-        MySoils(K).v = 0.45
-        MySoils(K).vur = 0.2
+        MySoils(K).ElasticModulus = 300
+        MySoils(K).EurRatio = 3
+        MySoils(K).ModulusExponent = 0.5
+        MySoils(K).PoissonRatio = 0.45
+        MySoils(K).PoissonRatioUnload = 0.2
         MySoils(K).Pref = 2.0F
         MySoils(K).Eoed = 300.0F
         MySoils(K).Cv = 100.0F
         MySoils(K).Ch = 300.0F
         MySoils(K).Cc = 0.5F
         MySoils(K).Cr = 0.05
-        MySoils(K).e0 = 0.6
+        MySoils(K).InitialVoidRatio = 0.6
         MySoils(K).kReese = 100
         MySoils(K).e50 = 0.005  '@@-This was 0.005
-        MySoils(K).f = 70
+        MySoils(K).InterfaceFriction = 70
         MySoils(K).Bond = 40
 
         '-------------8th bedrock----------------------------------
@@ -357,55 +357,55 @@ Partial Module MODsoils
         MySoils(K).SoilType = 5
         MySoils(K).Name = "R"
         MySoils(K).Description = "Bedrock (good condition)"
-        MySoils(K).c = 2000
-        MySoils(K).FR = 30
+        MySoils(K).Cohesion = 2000
+        MySoils(K).FrictionAngle = 30
         MySoils(K).yAngle = 0
-        MySoils(K).gt = 170
-        MySoils(K).gd = 160
+        MySoils(K).UnitWeightTotal = 170
+        MySoils(K).UnitWeightDry = 160
         MySoils(K).UseInVariation = False
 
         MySoils(K).Color = Color.LightGray
-        MySoils(K).Kx = 0.01
-        MySoils(K).Kz = 0.01
+        MySoils(K).ShearStiffnessX = 0.01
+        MySoils(K).ShearStiffnessZ = 0.01
 
         MySoils(K).Model = 0
         MySoils(K).IsDrained = True
         MySoils(K).IsUndrained = False
-        MySoils(K).E = 10000
-        MySoils(K).rEur = 3
-        MySoils(K).m = 0.5
-        MySoils(K).v = 0.45
-        MySoils(K).vur = 0.2
+        MySoils(K).ElasticModulus = 10000
+        MySoils(K).EurRatio = 3
+        MySoils(K).ModulusExponent = 0.5
+        MySoils(K).PoissonRatio = 0.45
+        MySoils(K).PoissonRatioUnload = 0.2
         MySoils(K).Pref = 2.0F
         MySoils(K).Eoed = 10000.0F
         MySoils(K).Cv = 100.0F
         MySoils(K).Ch = 300.0F
         MySoils(K).Cc = 0.5F
         MySoils(K).Cr = 0.05
-        MySoils(K).e0 = 0.2
+        MySoils(K).InitialVoidRatio = 0.2
         MySoils(K).kReese = 300
         MySoils(K).e50 = 0.001  '@@-This was 0.005
-        MySoils(K).f = 200
+        MySoils(K).InterfaceFriction = 200
         MySoils(K).Bond = 100
 
         ' This must run after every layer's FR, yAngle, f and Bond are set, because the earth
         ' pressure coefficients and several nail and spring values are derived from them here.
         For I = 0 To 7
             MySoils(I).OCR = 1.0
-            MySoils(I).KaP = Rankine_Ka(MySoils(I).FR)
-            MySoils(I).KpP = Rankine_Kp(MySoils(I).FR)
+            MySoils(I).RankineActiveCoefficient = Rankine_Ka(MySoils(I).FrictionAngle)
+            MySoils(I).RankinePassiveCoefficient = Rankine_Kp(MySoils(I).FrictionAngle)
             ' Every default has yAngle 0, so the cv coefficients come out equal to the peak ones
             ' until a layer gets a nonzero yAngle.
-            MySoils(I).KaCV = Rankine_Ka(MySoils(I).FR - MySoils(I).yAngle)
-            MySoils(I).KpCV = Rankine_Kp(MySoils(I).FR - MySoils(I).yAngle)
+            MySoils(I).ActiveCoefficientCv = Rankine_Ka(MySoils(I).FrictionAngle - MySoils(I).yAngle)
+            MySoils(I).PassiveCoefficientCv = Rankine_Kp(MySoils(I).FrictionAngle - MySoils(I).yAngle)
             MySoils(I).Coefh = 0.5
             MySoils(I).Coefv = 0.5
             ' Kwu starts as a copy of f, for example 200 for bedrock and 20 for fill.
-            MySoils(I).Kwu = MySoils(I).f
-            MySoils(I).nOCR = 0.5
+            MySoils(I).Kwu = MySoils(I).InterfaceFriction
+            MySoils(I).NormalisedOcr = 0.5
             ' For FR = 30 this gives 1 - 0.5 = 0.5. For FR = 34 it gives about 0.44, and for the
             ' organic clay with FR = 0 it gives 1.0.
-            MySoils(I).KoNC = 1 - System.Math.Sin(MySoils(I).FR * Math.PI / 180)
+            MySoils(I).KoNormallyConsolidated = 1 - System.Math.Sin(MySoils(I).FrictionAngle * Math.PI / 180)
             ' This overrides the False set in each block above, so every default layer ends up
             ' included in variation.
             MySoils(I).UseInVariation = True
@@ -418,8 +418,8 @@ Partial Module MODsoils
             MySoils(i).UseParatieResistance = False
             ' Critical-state and peak friction both start at FR, so later edits to FR do not
             ' update them.
-            MySoils(i).FRcv = MySoils(i).FR
-            MySoils(i).FRpeak = MySoils(i).FR
+            MySoils(i).ConstantVolumeFrictionAngle = MySoils(i).FrictionAngle
+            MySoils(i).FRpeak = MySoils(i).FrictionAngle
             MySoils(i).SVeff = -1
             MySoils(i).SVtot = -1
             MySoils(i).PIindex = -1
@@ -427,7 +427,7 @@ Partial Module MODsoils
             MySoils(i).nHammer = 65
             MySoils(i).PL = -1.0R
             ' The nail stiffness starts as a copy of f, taken before any unit conversion.
-            MySoils(i).Ks_Nails = MySoils(i).f
+            MySoils(i).Ks_Nails = MySoils(i).InterfaceFriction
             MySoils(i).SimpleClayType = 0
             ' The nail bond is two thirds of the layer bond. For example, Bond 30 gives 20, and
             ' bedrock's 100 gives about 66.7.
@@ -466,7 +466,7 @@ Partial Module MODsoils
     ''' <summary>
     ''' Returns exactly MyS1.Equals(MyS2). MyS1 must not be Nothing, because the call is made on it.
     ''' </summary>
-    Public Function CompareSoils(MyS1 As Soil, MyS2 As Soil) As Boolean
+    Public Function CompareSoils(MyS1 As EarthPressure.SoilLayer2, MyS2 As EarthPressure.SoilLayer2) As Boolean
         '----------checks if two soils ore equal-----------------
 
         If MyS1.Equals(MyS2) Then
@@ -479,7 +479,7 @@ Partial Module MODsoils
     ''' Draws a 16-column soil table with a header row and a units row, followed by a notes block,
     ''' and returns the table height.
     ''' </summary>
-    Public Function PrintSoils(MySL As Soil(), MyXo As Integer, MyYo As Integer, ByRef ev As System.Drawing.Printing.PrintPageEventArgs) As Integer
+    Public Function PrintSoils(MySL As EarthPressure.SoilLayer2(), MyXo As Integer, MyYo As Integer, ByRef ev As System.Drawing.Printing.PrintPageEventArgs) As Integer
         ' mL is the number of soils. Row 0 of MyStr holds headers, row 1 holds units, and rows 2
         ' to mL hold data.
         Dim mL As Integer = MySL.GetUpperBound(0) + 1
@@ -563,24 +563,24 @@ Partial Module MODsoils
 
         For I = 2 To mL
             MyStr(1, I) = MySL(I - 1).Name
-            MyStr(2, I) = Math.Round(MySL(I - 1).gt, 2)
-            MyStr(3, I) = Math.Round(MySL(I - 1).gd, 2)
-            MyStr(4, I) = Math.Round(MySL(I - 1).FR, 2)
-            MyStr(5, I) = Math.Round(MySL(I - 1).c, 2)
+            MyStr(2, I) = Math.Round(MySL(I - 1).UnitWeightTotal, 2)
+            MyStr(3, I) = Math.Round(MySL(I - 1).UnitWeightDry, 2)
+            MyStr(4, I) = Math.Round(MySL(I - 1).FrictionAngle, 2)
+            MyStr(5, I) = Math.Round(MySL(I - 1).Cohesion, 2)
             ' Su is printed only for SOIL_TYPE_CLAY. Every other type shows "N/A".
             If MySL(I - 1).SoilType = SOIL_TYPE_CLAY Then
-                MyStr(6, I) = Math.Round(MySL(I - 1).Su, 2)
+                MyStr(6, I) = Math.Round(MySL(I - 1).UndrainedShearStrength, 2)
             Else
                 MyStr(6, I) = "N/A"
             End If
 
             MyStr(7, I) = Math.Round(MySL(I - 1).yAngle, 2)
-            MyStr(8, I) = Math.Round(MySL(I - 1).E, 2)
-            MyStr(9, I) = Math.Round(MySL(I - 1).rEur, 2)
-            MyStr(10, I) = Math.Round(MySL(I - 1).KaP, 2)
-            MyStr(11, I) = Math.Round(MySL(I - 1).KpP, 2)
-            MyStr(12, I) = Math.Round(MySL(I - 1).KaCV, 2)
-            MyStr(13, I) = Math.Round(MySL(I - 1).KpCV, 2)
+            MyStr(8, I) = Math.Round(MySL(I - 1).ElasticModulus, 2)
+            MyStr(9, I) = Math.Round(MySL(I - 1).EurRatio, 2)
+            MyStr(10, I) = Math.Round(MySL(I - 1).RankineActiveCoefficient, 2)
+            MyStr(11, I) = Math.Round(MySL(I - 1).RankinePassiveCoefficient, 2)
+            MyStr(12, I) = Math.Round(MySL(I - 1).ActiveCoefficientCv, 2)
+            MyStr(13, I) = Math.Round(MySL(I - 1).PassiveCoefficientCv, 2)
             MyStr(14, I) = MySL(I - 1).UseInVariation
             MyM = "N/A"
             ' Only model codes 0 to 3 get a label. Any other code prints "N/A".
@@ -660,7 +660,7 @@ Partial Module MODsoils
     ''' Resets the in-situ test inputs to the same values ResetMySoils uses. It also resets DR, D50
     ''' and OCR.
     ''' </summary>
-    Public Sub ResetSoilTestParameters(ByRef S As Soil)
+    Public Sub ResetSoilTestParameters(ByRef S As EarthPressure.SoilLayer2)
         S.qNK = 15
         S.nSPT = 0
         S.qS = -1
@@ -679,7 +679,7 @@ Partial Module MODsoils
     ''' Pairs SL1(I) with SL2(I) from iStart up to SL1's upper bound, so SL2 must have at least that
     ''' many entries. If iStart is past the end, nothing happens.
     ''' </summary>
-    Public Sub SOIL_AllSoilsStatistical(ByRef SL1() As Soil, ByRef SL2() As Soil, ByVal iStart As Integer)
+    Public Sub SOIL_AllSoilsStatistical(ByRef SL1() As EarthPressure.SoilLayer2, ByRef SL2() As EarthPressure.SoilLayer2, ByVal iStart As Integer)
         For I As Integer = iStart To SL1.GetUpperBound(0)
             SOIL_Statistical(SL1(I), SL2(I))
         Next

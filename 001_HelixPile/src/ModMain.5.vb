@@ -31,14 +31,14 @@ Partial Module ModMain
     ''' reduction factors applied. At points above the ground surface the strength fields stay at
     ''' the zeros set below. FR, FRcv and FRpeak are in degrees unless UseRadians is set.
     ''' </summary>
-    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As Soil
+    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As EarthPressure.SoilLayer2
         Dim TopSubLayer As Integer
         Dim L As Integer
-        Dim MySoil As New Soil
-        MySoil.c = 0
-        MySoil.FR = 0
-        MySoil.gd = 0
-        MySoil.gt = 0
+        Dim MySoil As New EarthPressure.SoilLayer2
+        MySoil.Cohesion = 0
+        MySoil.FrictionAngle = 0
+        MySoil.UnitWeightDry = 0
+        MySoil.UnitWeightTotal = 0
         Dim TopElev As Double
         TopElev = Y_Surface(MyN, X, MyST)
         If Z <= TopElev Then
@@ -61,16 +61,16 @@ Partial Module ModMain
                 ' values.
                 Select Case MyST.UndrainedAnalysis
                     Case 0            'Drained
-                        MySoil.c = MySoils(MyB.MyLayerIndex(L)).c
-                        MySoil.FR = MySoils(MyB.MyLayerIndex(L)).FR
+                        MySoil.Cohesion = MySoils(MyB.MyLayerIndex(L)).Cohesion
+                        MySoil.FrictionAngle = MySoils(MyB.MyLayerIndex(L)).FrictionAngle
                     Case 1            'Undrained - healthy
-                        MySoil.FR = 0
-                        MySoil.c = MySoils(MyB.MyLayerIndex(L)).Su
+                        MySoil.FrictionAngle = 0
+                        MySoil.Cohesion = MySoils(MyB.MyLayerIndex(L)).UndrainedShearStrength
                         IS_Undrained_HERE = True
                     Case 2            'Undrained - must check drained condition
                         If MySoils(MyB.MyLayerIndex(L)).IsUndrained Then
-                            MySoil.FR = 0
-                            MySoil.c = MySoils(MyB.MyLayerIndex(L)).Su
+                            MySoil.FrictionAngle = 0
+                            MySoil.Cohesion = MySoils(MyB.MyLayerIndex(L)).UndrainedShearStrength
                             IS_Undrained_HERE = True
                         End If
                 End Select
@@ -108,20 +108,20 @@ Partial Module ModMain
                 ' Design friction is atan(tan(phi) / RFr), not phi / RFr. For example, phi = 30
                 ' deg and RFr = 1.25 give tan 0.577 / 1.25 = 0.462, so about 24.8 deg. Cohesive
                 ' soils reduce their own FRcv and FRpeak.
-                MySoil.FRcv = Math.Atan(Math.Tan(MySoil.FRcv * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil.ConstantVolumeFrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
                 MySoil.FRpeak = Math.Atan(Math.Tan(MySoil.FRpeak * Math.PI / 180) / RFr) * 180 / Math.PI
             Else
                 RSLIP = RC
                 ' These two lines must run before FR is reduced below, because they copy the
                 ' unreduced FR; moving them after would reduce FRcv and FRpeak twice. For
                 ' non-cohesive soil, any input FRcv or FRpeak is replaced by the reduced FR.
-                MySoil.FRcv = Math.Atan(Math.Tan(MySoil.FR * Math.PI / 180) / RFr) * 180 / Math.PI
-                MySoil.FRpeak = Math.Atan(Math.Tan(MySoil.FR * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil.FRpeak = Math.Atan(Math.Tan(MySoil.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
             End If
-            MySoil.FR = Math.Atan(Math.Tan(MySoil.FR * Math.PI / 180) / RFr) * 180 / Math.PI
+            MySoil.FrictionAngle = Math.Atan(Math.Tan(MySoil.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
             ' RSLIP is RC for drained strength and RSu where c was replaced by Su. For example, Su
             ' = 50 and RSu = 1.4 give c = 35.7.
-            MySoil.c = MySoil.c / RSLIP
+            MySoil.Cohesion = MySoil.Cohesion / RSLIP
         Else
             ' With multiple codes, the factors always come from the first case of tempUserCode,
             ' never from the stage's code index. In this branch FRcv and FRpeak of non-cohesive
@@ -147,19 +147,19 @@ Partial Module ModMain
                                 RSLIP = RSu
                             End If
                     End Select
-                    MySoil.FRcv = Math.Atan(Math.Tan(MySoil.FRcv * Math.PI / 180) / RFr) * 180 / Math.PI
+                    MySoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil.ConstantVolumeFrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
                     MySoil.FRpeak = Math.Atan(Math.Tan(MySoil.FRpeak * Math.PI / 180) / RFr) * 180 / Math.PI
                 Else
                     RSLIP = RC
                 End If
-                MySoil.FR = Math.Atan(Math.Tan(MySoil.FR * Math.PI / 180) / RFr) * 180 / Math.PI
-                MySoil.c = MySoil.c / RSLIP
+                MySoil.FrictionAngle = Math.Atan(Math.Tan(MySoil.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil.Cohesion = MySoil.Cohesion / RSLIP
             End If
         End If
         ' Conversion comes last because all factoring above works in degrees.
         If UseRadians Then
-            MySoil.FR *= Math.PI / 180
-            MySoil.FRcv *= Math.PI / 180
+            MySoil.FrictionAngle *= Math.PI / 180
+            MySoil.ConstantVolumeFrictionAngle *= Math.PI / 180
             MySoil.FRpeak *= Math.PI / 180
         End If
         Return MySoil
@@ -168,25 +168,25 @@ Partial Module ModMain
     ''' Same strength rules as SoilAt_XYZ_BASE, but for a soil passed in rather than one found by
     ''' location. Su profiles are not applied here.
     ''' </summary>
-    Public Function SoilAt_Stage(ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil) As Soil
-        Dim MySoil_OUT As New Soil
-        MySoil_OUT.c = 0
-        MySoil_OUT.FR = 0
-        MySoil_OUT.gd = 0
-        MySoil_OUT.gt = 0
+    Public Function SoilAt_Stage(ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As EarthPressure.SoilLayer2) As EarthPressure.SoilLayer2
+        Dim MySoil_OUT As New EarthPressure.SoilLayer2
+        MySoil_OUT.Cohesion = 0
+        MySoil_OUT.FrictionAngle = 0
+        MySoil_OUT.UnitWeightDry = 0
+        MySoil_OUT.UnitWeightTotal = 0
         MySoil_OUT = MySoil.Clone(False)
         If MySoil.SoilType = MODsoils.SoilType.CLAY Then
             Select Case MyST.UndrainedAnalysis
                 Case 0            'Drained
-                    MySoil_OUT.c = MySoil.c
-                    MySoil_OUT.FR = MySoil.FR
+                    MySoil_OUT.Cohesion = MySoil.Cohesion
+                    MySoil_OUT.FrictionAngle = MySoil.FrictionAngle
                 Case 1            'Undrained - healthy
-                    MySoil_OUT.FR = 0
-                    MySoil_OUT.c = MySoil.Su
+                    MySoil_OUT.FrictionAngle = 0
+                    MySoil_OUT.Cohesion = MySoil.UndrainedShearStrength
                 Case 2            'Undrained - must check drained condition
                     If MySoil.IsUndrained Then
-                        MySoil_OUT.FR = 0
-                        MySoil_OUT.c = MySoil.Su
+                        MySoil_OUT.FrictionAngle = 0
+                        MySoil_OUT.Cohesion = MySoil.UndrainedShearStrength
                     End If
             End Select
         End If
@@ -210,15 +210,15 @@ Partial Module ModMain
                             RSLIP = RSu
                         End If
                 End Select
-                MySoil_OUT.FRcv = Math.Atan(Math.Tan(MySoil_OUT.FRcv * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil_OUT.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil_OUT.ConstantVolumeFrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
                 MySoil_OUT.FRpeak = Math.Atan(Math.Tan(MySoil_OUT.FRpeak * Math.PI / 180) / RFr) * 180 / Math.PI
             Else
                 RSLIP = RC
-                MySoil_OUT.FRcv = Math.Atan(Math.Tan(MySoil_OUT.FR * Math.PI / 180) / RFr) * 180 / Math.PI
-                MySoil_OUT.FRpeak = Math.Atan(Math.Tan(MySoil_OUT.FR * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil_OUT.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil_OUT.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil_OUT.FRpeak = Math.Atan(Math.Tan(MySoil_OUT.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
             End If
-            MySoil_OUT.FR = Math.Atan(Math.Tan(MySoil_OUT.FR * Math.PI / 180) / RFr) * 180 / Math.PI
-            MySoil_OUT.c = MySoil_OUT.c / RSLIP
+            MySoil_OUT.FrictionAngle = Math.Atan(Math.Tan(MySoil_OUT.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
+            MySoil_OUT.Cohesion = MySoil_OUT.Cohesion / RSLIP
         Else
             If MySoil_OUT.UseInVariation And MyST.UseMultipleCodes Then
                 Dim RSLIP As Double = 1
@@ -241,18 +241,18 @@ Partial Module ModMain
                                 RSLIP = RSu
                             End If
                     End Select
-                    MySoil_OUT.FRcv = Math.Atan(Math.Tan(MySoil_OUT.FRcv * Math.PI / 180) / RFr) * 180 / Math.PI
+                    MySoil_OUT.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(MySoil_OUT.ConstantVolumeFrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
                     MySoil_OUT.FRpeak = Math.Atan(Math.Tan(MySoil_OUT.FRpeak * Math.PI / 180) / RFr) * 180 / Math.PI
                 Else
                     RSLIP = RC
                 End If
-                MySoil_OUT.FR = Math.Atan(Math.Tan(MySoil_OUT.FR * Math.PI / 180) / RFr) * 180 / Math.PI
-                MySoil_OUT.c = MySoil_OUT.c / RSLIP
+                MySoil_OUT.FrictionAngle = Math.Atan(Math.Tan(MySoil_OUT.FrictionAngle * Math.PI / 180) / RFr) * 180 / Math.PI
+                MySoil_OUT.Cohesion = MySoil_OUT.Cohesion / RSLIP
             End If
         End If
         If UseRadians Then
-            MySoil_OUT.FR *= Math.PI / 180
-            MySoil_OUT.FRcv *= Math.PI / 180
+            MySoil_OUT.FrictionAngle *= Math.PI / 180
+            MySoil_OUT.ConstantVolumeFrictionAngle *= Math.PI / 180
             MySoil_OUT.FRpeak *= Math.PI / 180
         End If
         Return MySoil_OUT

@@ -349,7 +349,7 @@ Partial Module ModMain
     ''' Only cohesive soils use profiles. Tags are tried in order, and the first profile that both
     ''' applies to this soil and has a value at Z wins.
     ''' </summary>
-    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
+    Public Function ReturnSuProfilePointAtEL(ByRef MySL As EarthPressure.SoilLayer2, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
         If DS.SuProfileTags.Count = 0 Then Return Nothing
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return Nothing
         For Each t In DS.SuProfileTags
@@ -368,11 +368,11 @@ Partial Module ModMain
         Return Nothing
     End Function
 
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As EarthPressure.SoilLayer2, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         AdjustForSoilSuProfiles(MySL, MySoilIndex, MyN, MyB, DS.SuProfileTags, Z, L)
 
     End Sub
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As EarthPressure.SoilLayer2, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         If SuTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Exit Sub
         For Each t In SuTags
@@ -386,13 +386,13 @@ Partial Module ModMain
             Dim pt = uprof.ReturnValueAtElevation(Z)
             If pt Is Nothing Then Continue For
             ' Overwrites the strength and OCR of MySL with the profile values.
-            MySL.c = pt.SuValue
+            MySL.Cohesion = pt.SuValue
             MySL.OCR = pt.OCR
             Exit Sub
         Next
 
     End Sub
-    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
+    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Return InitVal
         For Each t In DS.SuProfileTags
@@ -413,7 +413,7 @@ Partial Module ModMain
         Return InitVal
     End Function
 
-    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
+    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As EarthPressure.SoilLayer2, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.SoilType.CLAY Then Exit Sub
         For Each t In DS.SuProfileTags

@@ -107,7 +107,7 @@ Module MOD_3D_Project
 
         Public SuProfiles As New List(Of ProfileStore.Profile)
 
-        Public Soils As New List(Of MODsoils.Soil)
+        Public Soils As New List(Of EarthPressure.SoilLayer2)
         Public Borings As New List(Of BoringHelpers.Boring)
         Public WallSections As New List(Of Object)
         Public CPTlogs As New List(Of CptAnalysis.CptSounding)

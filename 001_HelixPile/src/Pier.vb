@@ -410,7 +410,7 @@ Friend Class Pier
 
     End Sub
 
-    Public Sub createFoundationFiles(ByRef foundationid As Integer, ByRef stg As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of MODsoils.Soil),
+    Public Sub createFoundationFiles(ByRef foundationid As Integer, ByRef stg As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of EarthPressure.SoilLayer2),
                                      ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
 
         ' Only separate bent footings are written here; a common foundation produces no file in

@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' writes it to QT. Along the way it fills the per-stage arrays of P, so they must be sized
         ''' past MyN. Report lines are appended to MyXL in calculation order.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
 
             'bearing capacity of the plate from the bearing capacity equations at the plate elevation
 
@@ -19,7 +19,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim vv, FRspt, ss, PHIcpt, SUcpt As Double
             Dim AdhesionFlag As Boolean
             Dim Eav As Double
-            Dim s As New MODsoils.Soil
+            Dim s As New EarthPressure.SoilLayer2
             Dim c, FR As Double
             Dim qFactor As Double
             Dim convF As Double = 1000, convL As Double = 12, convS As Double
@@ -51,7 +51,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Half the plate diameter, converted by ConvDX into the units of P.Z.
                     Dim D_P = P.D * DS1.ProjectInfo.ConvDX / 2
                     Dim SL As New List(Of Double)
-                    SL.Add(s.c)
+                    SL.Add(s.Cohesion)
                     ' Each pass samples at P.Z - D_P, and a sample is added only if it is also
                     ' undrained fine-grained. So SL holds the plate value plus up to two more.
                     For I1 = 1 To 2
@@ -59,7 +59,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim s1 = ModMain.SoilAt_XYZ(MyN, P.X, P_El, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
                         If s1.SoilType = MODsoils.SoilType.CLAY Then
-                            SL.Add(s1.c)
+                            SL.Add(s1.Cohesion)
                         End If
                     Next
                     Dim Avg_SU = List_FindAverage(SL)
@@ -67,7 +67,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The result is the lower of the average and the plate value, so averaging can
                     ' only reduce Su. Example: plate 50 with samples 40 and 40 gives an average of
                     ' 43.3, and s.c becomes 43.3.
-                    s.c = Math.Min(Avg_SU, s.c) 'use minimum of both
+                    s.Cohesion = Math.Min(Avg_SU, s.Cohesion) 'use minimum of both
                 End If
             End If
             ' Pore pressure and water-table elevation are found first because SVE needs both to
@@ -129,8 +129,8 @@ Partial Module MOD_PileSettlementAnalysis
 
                     If is_Clay_drained = True Then
                         Dim el_at = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
-                        s.c = P3.SPT_Records(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
-                        s.c *= convF
+                        s.Cohesion = P3.SPT_Records(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
+                        s.Cohesion *= convF
                         ' Tells the report section below to skip printing c, since the SPT routine
                         ' has already reported it.
                         is_SPT_Used_4_Su = True
@@ -143,9 +143,9 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in = el_at_in - P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' Besides the angle, this call fills vv, ss and FRspt. FRspt is then passed on for
                 ' effective cohesion.
-                s.FR = P3.SPT_Records(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
+                s.FrictionAngle = P3.SPT_Records(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
 
-                SPT_Record.SetEffectiveCohesionMudstonesEtc(s, FRspt, DS1.ProjectInfo, tempUserCode, Math.Abs(s.c))
+                SPT_Record.SetEffectiveCohesionMudstonesEtc(s, FRspt, DS1.ProjectInfo, tempUserCode, Math.Abs(s.Cohesion))
                 is_SPT_Used_4_Phi = True
             End If
             'estimate friction angle and Su from CPT
@@ -155,10 +155,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' converted by ConvDX.
                 Dim el_at_Out As Double = el_at_in + P.D * DS1.ProjectInfo.ConvDX * 2
                 If HA.SoilFrictionFromSPT > 0 Then
-                    If P3.CPTlogs(DS1.CPTindex).FindAveragePHI(el_at_in, el_at_Out, PHIcpt, False, tempUserCode, ST.UndrainedAnalysis) Then s.FR = PHIcpt
+                    If P3.CPTlogs(DS1.CPTindex).FindAveragePHI(el_at_in, el_at_Out, PHIcpt, False, tempUserCode, ST.UndrainedAnalysis) Then s.FrictionAngle = PHIcpt
                 End If
                 If HA.Soil_EstimateSu_FromSPT Then
-                    If P3.CPTlogs(DS1.CPTindex).FindAverageSU(el_at_in, el_at_Out, SUcpt, tempUserCode, ST.UndrainedAnalysis) Then s.c = SUcpt
+                    If P3.CPTlogs(DS1.CPTindex).FindAverageSU(el_at_in, el_at_Out, SUcpt, tempUserCode, ST.UndrainedAnalysis) Then s.Cohesion = SUcpt
                 End If
             End If
 
@@ -173,7 +173,7 @@ Partial Module MOD_PileSettlementAnalysis
             If P.D > 0 Then L_over_d = distance / P.D
 
             ' From here, c is in calculation units, while s.c keeps the stored units.
-            c = s.c / convF
+            c = s.Cohesion / convF
 
             'installation effects on Su or c
             If IncludeSuInstallEffects And s.SoilType = MODsoils.SoilType.CLAY Then
@@ -186,12 +186,12 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "Su or c", Math.Round(adhesion_fractionBEARING, 3), " adjustment on Su or c")
                 MyXL.Add_SimpleEqual("Su or c", "initial", Math.Round(c, DS1.ProjectInfo.RoundF + 1), DS1.ProjectInfo.UnitS & " initial Su or c")
                 c *= adhesion_fractionBEARING
-                s.c *= adhesion_fractionBEARING
-                s.Su *= adhesion_fractionBEARING
+                s.Cohesion *= adhesion_fractionBEARING
+                s.UndrainedShearStrength *= adhesion_fractionBEARING
             End If
 
             'convert to radians
-            FR = s.FR * Math.PI / 180
+            FR = s.FrictionAngle * Math.PI / 180
 
 
             MyXL.Add_SimpleText("Soil type: " & s.Name)
@@ -202,7 +202,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Else
                     ' A fine-grained soil with a friction angle above zero is reported as drained
                     ' clay with effective cohesion.
-                    If s.FR > 0 Then 'drained in plate analysis
+                    If s.FrictionAngle > 0 Then 'drained in plate analysis
                         MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (drained clay)")
                     Else
                         MyXL.Add_SimpleEqual("Undrained shear strength S", "u", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (undrained clay)")
@@ -210,7 +210,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             End If
             If is_SPT_Used_4_Phi = False Then
-                MyXL.Add_SimpleEqual(GREEK_PHI, "", (Math.Round(s.FR, 3)), " degrees")
+                MyXL.Add_SimpleEqual(GREEK_PHI, "", (Math.Round(s.FrictionAngle, 3)), " degrees")
             End If
 
             'add to pile array
@@ -223,7 +223,7 @@ Partial Module MOD_PileSettlementAnalysis
             End Try
 
             P.Esoil(MyN) = MODsoils.SoilModel_ReturnE(s, ERplate, False)
-            P.Gsoil(MyN) = P.Esoil(MyN) / (2 * (1 + s.v))
+            P.Gsoil(MyN) = P.Esoil(MyN) / (2 * (1 + s.PoissonRatio))
 
             ' Formulation 6 takes the user bearing value from the soil directly. Nq is never set
             ' on this path, so 0 is stored in P.nQ, and no stress limit or cap is applied.
@@ -236,7 +236,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'compute Nq
                 Select Case HA.BearingCapEquation
                     Case 0, 3, 8
-                        Nq = 0.5 * Math.Pow(s.FR * 12, s.FR / 54) 'Vesic 1974
+                        Nq = 0.5 * Math.Pow(s.FrictionAngle * 12, s.FrictionAngle / 54) 'Vesic 1974
                         MyXL.Add_TwoParameterMultiplyLastParenthesesPower("N", "q", "0.5", "", "(", "", GREEK_PHI, "", "12)", "", "(" & GREEK_PHI & "/54)", Math.Round(Nq, 3), " (Vesic 1974)")
                     ' Example at phi = 30 deg: e^(pi tan 30) = 6.13 and tan(60)^2 = 3, so Nq =
                     ' 18.4.
@@ -273,7 +273,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 End If
 
-                P.Gsoil(MyN) = P.Esoil(MyN) / (2 * (1 + s.v))
+                P.Gsoil(MyN) = P.Esoil(MyN) / (2 * (1 + s.PoissonRatio))
 
                 ' The cap changes ERplate for every term below and for the value stored in
                 ' P.V_SVE.
@@ -316,11 +316,11 @@ Partial Module MOD_PileSettlementAnalysis
 
                 End If
 
-                gamma_cap = s.gd
+                gamma_cap = s.UnitWeightDry
                 ' A plate exactly at water-table elevation counts as submerged and uses buoyant
                 ' weight (total minus water).
                 If P.Z <= ERplateWTEL Then 'plate below water table
-                    gamma_cap = (s.gt - DS1.Water.g)
+                    gamma_cap = (s.UnitWeightTotal - DS1.Water.g)
                     MyXL.Add_TwoParameterSubtract(GREEK_GAMMA, "soil", GREEK_GAMMA, "total", GREEK_GAMMA, "water", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS)
                 Else
                     MyXL.Add_SimpleEqual(GREEK_GAMMA, "soil", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS & " (moist above water table)")
@@ -456,7 +456,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' Order matters here: the SPT tip value is tried first, a clay value
                             ' can then replace it, and the Nc form runs only if neither gave a
                             ' positive result.
-                            If DS1.SPTindex >= 0 AndAlso P.MySL(MyN).FR > 0 Then
+                            If DS1.SPTindex >= 0 AndAlso P.MySL(MyN).FrictionAngle > 0 Then
                                 ' Averages SPT from the plate elevation down to two plate
                                 ' diameters below.
                                 P.MyNSPT(MyN) = P3.SPT_Records(DS1.SPTindex).GetAverageSPTfrom_EL1_To_EL2(MyB, P.Z, P.Z - P.D * 2 * MOD_3D_Project.GeneralInfo.ConvDX)
@@ -476,9 +476,9 @@ Partial Module MOD_PileSettlementAnalysis
                             End If
                             ' Type 2 appears in both checks, but friction above zero versus
                             ' exactly zero keeps the SPT and clay paths exclusive.
-                            If (P.MySL(MyN).SoilType = 1 Or P.MySL(MyN).SoilType = 2) AndAlso P.MySL(MyN).FR = 0 Then
+                            If (P.MySL(MyN).SoilType = 1 Or P.MySL(MyN).SoilType = 2) AndAlso P.MySL(MyN).FrictionAngle = 0 Then
                                 Dim LDclay As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                                Dim qTipClay As Double = Drilled.FHWA_1999_qtipClays(LDclay, P.MySL(MyN).c, MOD_3D_Project.Project3D.GeneralInfo)
+                                Dim qTipClay As Double = Drilled.FHWA_1999_qtipClays(LDclay, P.MySL(MyN).Cohesion, MOD_3D_Project.Project3D.GeneralInfo)
                                 If qTipClay > 0 Then
                                     a = qTipClay
                                     UseNc = False
@@ -506,14 +506,14 @@ Partial Module MOD_PileSettlementAnalysis
                             Dim PhiMin As Double = 20
                             ' The Norlund values are reported only for friction angles of at least
                             ' 20 deg.
-                            If P.MySL(MyN).FR < PhiMin Then
+                            If P.MySL(MyN).FrictionAngle < PhiMin Then
                                 MyXL.Add_SimpleText("Norlund method cannot be used because friction angle is smaller than 20 deg.")
                             Else
                                 Dim LB As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
                                 MyXL.Add_TwoParameterFraction("Depth to size ratio", "", "L", "", "B", "", Math.Round(LB, 3), " ")
                                 Dim Norlund As New MOD_Norlund_Method.NorlundMethod
-                                Dim NqStar As Double = CDbl(Norlund.getNc(s.FR))
-                                alphaT = CDbl(Norlund.getAcoefficient(s.FR, SP))
+                                Dim NqStar As Double = CDbl(Norlund.getNc(s.FrictionAngle))
+                                alphaT = CDbl(Norlund.getAcoefficient(s.FrictionAngle, SP))
                                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "T", Math.Round(alphaT, 3), " from AASHTO LRFD 12: Fig. 10.7.3.8.6f-7")
                                 MyXL.Add_SimpleEqual("N", "q*", Math.Round(NqStar, 3), " from AASHTO LRFD 12: Fig. 10.7.3.8.6f-8 (after Hannigan 2006, Bowles 1977)")
                             End If

@@ -217,7 +217,7 @@ Friend Class PilegroupSlab
     ''' <summary>
     ''' includeraftLatRes is left as it was here, and material ids follow the one-per-node scheme.
     ''' </summary>
-    Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of MODsoils.Soil), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+    Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
         treatasraft = True
         ''correct slab if to form raft properties
         raftfixedNodes.Clear()

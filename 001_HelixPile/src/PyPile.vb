@@ -103,7 +103,7 @@ Partial Module MOD_PyPile
         ''' other code returns Nothing. Depths are shifted by Depth0. The third depth is z - 0.5|z|
         ''' + Depth0, so z = 4 with Depth0 = 1 passes 5 and 3.
         ''' </summary>
-        Public Function getSPTlayer(ByRef StressVtotal As Single, soil As MODsoils.Soil, z As Single)
+        Public Function getSPTlayer(ByRef StressVtotal As Single, soil As EarthPressure.SoilLayer2, z As Single)
             Dim convC As Double = MOD_3D_Project.GeneralInfo().ConvC
             Dim convG As Double = MOD_3D_Project.GeneralInfo().ConvG
             Dim convFsub As Double = MOD_3D_Project.GeneralInfo().ConvFSUB
@@ -111,27 +111,27 @@ Partial Module MOD_PyPile
                 Case 0
                     Dim p As New SandAPI
                     p.UnderWater = False
-                    p.inputSandAPI(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
+                    p.inputSandAPI(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FrictionAngle, StressVtotal, soil.UnitWeightTotal * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
                     p.SurfaceDepth = Depth0
                     Return p
                 Case 6
                     Dim p As New ClayMatlock
                     p.UnderWater = False
-                    p.inputClayMatlock(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading)
+                    p.inputClayMatlock(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.UndrainedShearStrength * convC, StressVtotal, soil.UnitWeightTotal * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading)
                     p.SurfaceDepth = Depth0
 
                     Return p
                 Case 1
                     Dim p As New SandReese
                     p.UnderWater = False
-                    p.inputSandReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
+                    p.inputSandReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FrictionAngle, StressVtotal, soil.UnitWeightTotal * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
                     p.SurfaceDepth = Depth0
 
                     Return p
                 Case 2
                     Dim p As New siltReese
                     p.UnderWater = False
-                    p.inputSiltReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FR, soil.c * convC, StressVtotal, soil.gt * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
+                    p.inputSiltReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.FrictionAngle, soil.Cohesion * convC, StressVtotal, soil.UnitWeightTotal * convG, lateralinfo.IsCyclicLoading, soil.kReese * convFsub)
                     p.SurfaceDepth = Depth0
 
                     Return p
@@ -139,7 +139,7 @@ Partial Module MOD_PyPile
                 Case 5
                     Dim p As New weakRockReese
                     p.UnderWater = False
-                    p.inputweakRockReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.RockQu, StressVtotal, soil.gt * convG, soil.E, 0, 0.0005)
+                    p.inputweakRockReese(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.RockQu, StressVtotal, soil.UnitWeightTotal * convG, soil.ElasticModulus, 0, 0.0005)
                     p.SurfaceDepth = Depth0
 
                     Return p
@@ -147,14 +147,14 @@ Partial Module MOD_PyPile
                 Case 4
                     Dim p As New StiffClayReeseW
                     p.UnderWater = False
-                    p.inputStiffClayW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, soil.e50, lateralinfo.IsCyclicLoading)
+                    p.inputStiffClayW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.UndrainedShearStrength * convC, StressVtotal, soil.UnitWeightTotal * convG, soil.e50, lateralinfo.IsCyclicLoading)
                     p.SurfaceDepth = Depth0
 
                     Return p
                 Case 3
                     Dim p As New StiffClayReeseNW
                     p.UnderWater = False
-                    p.inputStiffClayNW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.Su * convC, StressVtotal, soil.gt * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading, lateralinfo.NoCycles)
+                    p.inputStiffClayNW(gw, z + Depth0, z - 0.5 * Math.Abs(z) + Depth0, soil.UndrainedShearStrength * convC, StressVtotal, soil.UnitWeightTotal * convG, 0.5, soil.e50, lateralinfo.IsCyclicLoading, lateralinfo.NoCycles)
                     p.SurfaceDepth = Depth0
 
                     Return p

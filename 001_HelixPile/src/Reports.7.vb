@@ -288,31 +288,31 @@ Partial Module Reports
                 For Is0 As Integer = 0 To BBt
                     s = usedLayers(Is0)
                     TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Soils(s).Name
-                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).gt, 2).ToString
-                    TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).gd, 2).ToString
-                    TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FR, 2).ToString
-                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).c, 2).ToString
+                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).UnitWeightTotal, 2).ToString
+                    TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).UnitWeightDry, 2).ToString
+                    TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FrictionAngle, 2).ToString
+                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Cohesion, 2).ToString
                     ' Undrained strength and the peak and constant-volume friction angles are
                     ' shown only for clay. Other soil types print N/A.
                     If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
-                        TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Su, 2).ToString
+                        TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).UndrainedShearStrength, 2).ToString
                         TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRpeak, 2).ToString
-                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRcv, 2).ToString
+                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).ConstantVolumeFrictionAngle, 2).ToString
                     Else
                         TXTTT(5, Is0 + 2) = "N/A"
                         TXTTT(6, Is0 + 2) = "N/A"
                         TXTTT(7, Is0 + 2) = "N/A"
                     End If
 
-                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).E, 2).ToString
-                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).rEur, 2).ToString
-                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KaP, 2).ToString
-                    TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpP, 2).ToString
+                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).ElasticModulus, 2).ToString
+                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).EurRatio, 2).ToString
+                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).RankineActiveCoefficient, 2).ToString
+                    TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).RankinePassiveCoefficient, 2).ToString
                     ' The constant-volume earth-pressure coefficients are likewise shown for clay
                     ' only.
                     If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
-                        TXTTT(12, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KaCV, 2).ToString
-                        TXTTT(13, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpCV, 2).ToString
+                        TXTTT(12, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).ActiveCoefficientCv, 2).ToString
+                        TXTTT(13, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).PassiveCoefficientCv, 2).ToString
                     Else
                         TXTTT(12, Is0 + 2) = "N/A"
                         TXTTT(13, Is0 + 2) = "N/A"
@@ -388,7 +388,7 @@ Partial Module Reports
                 For Is0 As Integer = 0 To BBt
                     s = usedLayers(Is0)
                     TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Soils(s).Name
-                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).v, 2).ToString
+                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).PoissonRatio, 2).ToString
                     ' Minimum Ka and minimum sh apply to clays only, as their headers state. Other
                     ' soils print "-".
                     If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
@@ -399,8 +399,8 @@ Partial Module Reports
                         TXTTT(3, Is0 + 2) = "-"
                     End If
 
-                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KoNC, 3).ToString
-                    TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).nOCR, 2).ToString
+                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KoNormallyConsolidated, 3).ToString
+                    TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).NormalisedOcr, 2).ToString
                     ' The horizontal and vertical coefficients are shown only for the EXP model.
                     If MOD_3D_Project.Project3D.Soils(s).Model = models.EXP Then
                         TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Coefh, 3).ToString

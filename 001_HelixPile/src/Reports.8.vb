@@ -85,13 +85,13 @@ Partial Module Reports
                     Dim ii As Integer
                     ii = UsedSoils(SL)
                     TS(0, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Name
-                    TS(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gt, 2).ToString
-                    TS(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gd, 2).ToString
-                    TS(3, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).FR, 2).ToString
-                    TS(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).c, 2).ToString     'cohesion
+                    TS(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).UnitWeightTotal, 2).ToString
+                    TS(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).UnitWeightDry, 2).ToString
+                    TS(3, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).FrictionAngle, 2).ToString
+                    TS(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Cohesion, 2).ToString     'cohesion
                     ' Su is shown only for SoilType 1. Every other type shows N/A.
                     If MOD_3D_Project.Project3D.Soils(ii).SoilType = 1 Then      'cohesive
-                        TS(5, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Su, 2).ToString
+                        TS(5, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).UndrainedShearStrength, 2).ToString
                     Else
                         TS(5, SL + 2) = "N/A"     'Su
                     End If
@@ -109,13 +109,13 @@ Partial Module Reports
                             TS(7, SL + 2) = "EXP"
                             ' The Double is converted implicitly to the String cell. The exponent
                             ' keeps 3 decimals, the other values keep 2.
-                            TS(9, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).m, 3)
+                            TS(9, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).ModulusExponent, 3)
                         Case 2      'subgrade
                             TS(7, SL + 2) = "SUB"
                         Case 3
                             TS(7, SL + 2) = "SIMC"
                     End Select
-                    TS(8, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).E, 2)
+                    TS(8, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).ElasticModulus, 2)
                 Next SL
                 XRB.addSpace(4)
                 Dim TB As DevExpress.XtraReports.UI.XRTable

@@ -2657,7 +2657,7 @@ Partial Class SoilData
         Me.NewSoilButton.Location = New System.Drawing.Point(8, 8)
         Me.NewSoilButton.Name = "NewSoilButton"
         Me.NewSoilButton.Size = New System.Drawing.Size(140, 24)
-        Me.NewSoilButton.Text = "New Soil"
+        Me.NewSoilButton.Text = "New EarthPressure.SoilLayer2"
         '
         'CopyButton
         '

@@ -171,7 +171,7 @@ Partial Module ModMain
                          ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
-                         ByRef MySoils As List(Of MODsoils.Soil),
+                         ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef IncludeFieldSurchargesB As Boolean,
                      ByRef UseCustomLines As Boolean,
@@ -203,7 +203,7 @@ Partial Module ModMain
                          ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
-                         ByRef MySoils As List(Of MODsoils.Soil),
+                         ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef UseCustomLines As Boolean,
                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
@@ -232,7 +232,7 @@ Partial Module ModMain
                          ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
-                         ByRef MySoils As List(Of MODsoils.Soil),
+                         ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                          ByRef DS As MOD_DesignSection.DesignSection,
                          ByRef IncludeFieldSurchargesB As Boolean,
                          ByRef UseCustomLineMode As Boolean,
@@ -265,7 +265,7 @@ Partial Module ModMain
                         ByRef MyST As MOD_StageClass.Stage,
                         ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
-                        ByRef MySoils As List(Of MODsoils.Soil),
+                        ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                         ByRef DS As MOD_DesignSection.DesignSection,
                         ByRef IncludeFieldSurchargesB As Boolean) As Double
         'vertical effective stress in kPa at location X and Y
@@ -290,15 +290,15 @@ Partial Module ModMain
 
         ElseIf BoringIndex = 1 Then 'there is only one layer overlying actual point Y
             ' Single layer: the thickness from the surface to Y times that layer's gt.
-            TotalWeight = (Column_B - Y) * MySoils(MyB.Layers(1).SoilTypeIndex).gt * F
+            TotalWeight = (Column_B - Y) * MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightTotal * F
 
             If ELW < Column_B And Y < ELW Then
-                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - ELW) * (MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightTotal - MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightDry) * F)
             End If
 
             If ELW < Y Then
                 ' With ELW below Y, the whole column down to Y counts at gd.
-                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd) * F)
+                TotalWeight = TotalWeight - ((Column_B - Y) * (MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightTotal - MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightDry) * F)
             End If
 
             TotalWeight = TotalWeight - u
@@ -327,18 +327,18 @@ Partial Module ModMain
             'total weight for column below Column_B
             If LayerYabove > 1 Then
                 For layer2 = 1 To LayerYabove - 1
-                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).gt)
+                    TotalWeight = TotalWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).UnitWeightTotal)
                 Next
 
                 ''then layer containing Y
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).UnitWeightTotal)
             Else
-                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).gt)
+                TotalWeight = TotalWeight + ((MyB.EL(LayerYabove) - Y) * MySoils(MyB.Layers(LayerYabove).SoilTypeIndex).UnitWeightTotal)
             End If
 
 
             If Column_B > MyB.EL(1) Then 'ground surface above the top layer
-                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.Layers(1).SoilTypeIndex).gt)
+                TotalWeight = TotalWeight + ((Column_B - MyB.EL(1)) * MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightTotal)
             End If
 
             'total weight for column above Column_B
@@ -349,11 +349,11 @@ Partial Module ModMain
                 'first layer containing Column_B
                 If Layer1Above > 1 Then
                     For layer2 = 1 To Layer1Above - 1
-                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).gt)
+                        ColumnWeight = ColumnWeight + ((MyB.EL(layer2) - MyB.EL(layer2 + 1)) * MySoils(MyB.Layers(layer2).SoilTypeIndex).UnitWeightTotal)
                     Next layer2
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).UnitWeightTotal)
                 Else
-                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).gt)
+                    ColumnWeight = ColumnWeight + ((MyB.EL(Layer1Above) - Column_B) * MySoils(MyB.Layers(Layer1Above).SoilTypeIndex).UnitWeightTotal)
                 End If
                 TotalWeight = TotalWeight - ColumnWeight
             End If
@@ -380,12 +380,12 @@ Partial Module ModMain
                     cellwidth = Math.Max(cellwidth, 0.0#)
                     ' Taking gt - gd off per unit of cell height leaves submerged soil counted at
                     ' gd instead of gt.
-                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.Layers(layer2).SoilTypeIndex).gt - MySoils(MyB.Layers(layer2).SoilTypeIndex).gd))
+                    ColumnWeight = ColumnWeight + (cellwidth * (MySoils(MyB.Layers(layer2).SoilTypeIndex).UnitWeightTotal - MySoils(MyB.Layers(layer2).SoilTypeIndex).UnitWeightDry))
                 Next
 
                 'ground surface above the top layer
                 If Column_B > MyB.EL(1) Then
-                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.Layers(1).SoilTypeIndex).gt - MySoils(MyB.Layers(1).SoilTypeIndex).gd))
+                    ColumnWeight = ColumnWeight + ((Column_B - MyB.EL(1)) * (MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightTotal - MySoils(MyB.Layers(1).SoilTypeIndex).UnitWeightDry))
                 End If
 
             End If
@@ -459,15 +459,15 @@ Partial Module ModMain
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef MyB As BoringHelpers.Boring,
-                              ByRef MySoils As List(Of MODsoils.Soil),
+                              ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean,
-                              ByRef P3 As Project3D_Deep) As MODsoils.Soil
+                              ByRef P3 As Project3D_Deep) As EarthPressure.SoilLayer2
 
-        Dim MySoil As MODsoils.Soil = New MODsoils.Soil
+        Dim MySoil As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
 
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
@@ -481,7 +481,7 @@ Partial Module ModMain
         ' unless the stage mode is 3. Any code reduction already applied to c is replaced with it.
         If MySoil.SoilType = 1 And MySoil.UseClaySVEslope Then
             If Not DS.Stages(MyN).UndrainedAnalysis = 3 Then 'not effective stress
-                MySoil.c = DS.SoilSuAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, True, UseSlopeCodeB, MySoil, DS)
+                MySoil.Cohesion = DS.SoilSuAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, True, UseSlopeCodeB, MySoil, DS)
                 'possibly need to adjust with depth if there are Su profiles defined
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
@@ -506,16 +506,16 @@ Partial Module ModMain
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
                               ByRef MyB As BoringHelpers.Boring,
-                              ByRef MySoils As List(Of MODsoils.Soil),
+                              ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean,
-                              ByRef P3 As Project3D_Deep) As MODsoils.Soil
+                              ByRef P3 As Project3D_Deep) As EarthPressure.SoilLayer2
 
-        Dim MySoil As MODsoils.Soil = New MODsoils.Soil
+        Dim MySoil As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
 
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
@@ -527,7 +527,7 @@ Partial Module ModMain
 
         If MySoil.SoilType = 1 And MySoil.UseClaySVEslope Then
             If Not DS.Stages(MyN).UndrainedAnalysis = 3 Then 'not effective stress
-                MySoil.c = DS.SoilSuAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, True, UseSlopeCodeB, MySoil, DS)
+                MySoil.Cohesion = DS.SoilSuAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, True, UseSlopeCodeB, MySoil, DS)
                 'possibly need to adjust with depth if there are Su profiles defined
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
@@ -547,13 +547,13 @@ Partial Module ModMain
                               ByRef Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
                               ByRef MyB As BoringHelpers.Boring,
-                              ByRef MySoils As List(Of MODsoils.Soil),
+                              ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
-                              ByRef ForceNailMassParametersB As Boolean) As MODsoils.Soil
+                              ByRef ForceNailMassParametersB As Boolean) As EarthPressure.SoilLayer2
 
         ' Uses stage MyN and the global Project3D.
         Return SoilAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, UseRadians, DS, UseCustomLineMode, UseSlopeCodeB, ForceNailMassParametersB, MOD_3D_Project.Project3D)
@@ -642,22 +642,22 @@ Partial Module ModMain
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef MyB As BoringHelpers.Boring,
-                              ByRef MySoils As List(Of MODsoils.Soil),
+                              ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                                 ByRef UseSlopeSearchCode As Boolean,
-                                 ByRef UseSoilNailMassB As Boolean) As MODsoils.Soil
+                                 ByRef UseSoilNailMassB As Boolean) As EarthPressure.SoilLayer2
         'note that in this routine I use local MyN, as FORMATION.N changes when the slips are reversed
 
-        Dim tempSoil As MODsoils.Soil = New MODsoils.Soil
-        tempSoil.c = 0.0#
-        tempSoil.FR = 0.0#
-        tempSoil.gd = 0.0#
-        tempSoil.gt = 0.0#
+        Dim tempSoil As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2
+        tempSoil.Cohesion = 0.0#
+        tempSoil.FrictionAngle = 0.0#
+        tempSoil.UnitWeightDry = 0.0#
+        tempSoil.UnitWeightTotal = 0.0#
 
         Dim BoringIndex, ff, Layer1 As Integer
         Dim MyY_Surf As Double
-        tempSoil.c = 0.0
+        tempSoil.Cohesion = 0.0
 
         Dim tempCu As Double
 
@@ -684,24 +684,24 @@ Partial Module ModMain
                 ' Modes: 0 keeps c and FR. 1 makes every clay φ = 0 with c = Su. 2 does that only
                 ' for clays flagged IsUndrained. 3 uses FRu with Su.
                 Case 0
-                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).c
-                    tempSoil.FR = MySoils(MyB.Layers(ff).SoilTypeIndex).FR
+                    tempSoil.Cohesion = MySoils(MyB.Layers(ff).SoilTypeIndex).Cohesion
+                    tempSoil.FrictionAngle = MySoils(MyB.Layers(ff).SoilTypeIndex).FrictionAngle
                 Case 1
-                    tempSoil.FR = 0.0
-                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
+                    tempSoil.FrictionAngle = 0.0
+                    tempSoil.Cohesion = MySoils(MyB.Layers(ff).SoilTypeIndex).UndrainedShearStrength
                     UndrainedSoil = True
                 Case 2
                     If MySoils(MyB.Layers(ff).SoilTypeIndex).IsUndrained Then
                         'setting su to zero and phi to 0.0 should cause mixed cells to have only phi properties
-                        tempSoil.FR = 0.0
-                        tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
+                        tempSoil.FrictionAngle = 0.0
+                        tempSoil.Cohesion = MySoils(MyB.Layers(ff).SoilTypeIndex).UndrainedShearStrength
                         UndrainedSoil = True
                     Else
                         ' tempfr & tempc remain as they are
                     End If
                 Case 3
-                    tempSoil.FR = MySoils(MyB.Layers(ff).SoilTypeIndex).FRu
-                    tempSoil.c = MySoils(MyB.Layers(ff).SoilTypeIndex).Su
+                    tempSoil.FrictionAngle = MySoils(MyB.Layers(ff).SoilTypeIndex).FRu
+                    tempSoil.Cohesion = MySoils(MyB.Layers(ff).SoilTypeIndex).UndrainedShearStrength
             End Select
 
             ' Su profiles adjust only soils made undrained by modes 1 or 2. Mode 3 values are left
@@ -758,19 +758,19 @@ Partial Module ModMain
                 End Select
                 ' The design friction angle comes from tan φd = tan φ / F_Fr, in degrees. Example:
                 ' 30° with F_Fr 1.25 gives 0.577 / 1.25 = 0.462, about 24.8°.
-                tempSoil.FRcv = Math.Atan(Math.Tan(tempSoil.FRcv * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                tempSoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(tempSoil.ConstantVolumeFrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
                 tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FRpeak * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
             Else
                 'is a rock or structural
                 tempCu = F_c
                 ' For rock and structural materials, FRcv and FRpeak are overwritten by the
                 ' reduced FR, not reduced from their own values.
-                tempSoil.FRcv = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
-                tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                tempSoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
             End If
 
-            tempSoil.FR = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
-            tempSoil.c = tempSoil.c / tempCu
+            tempSoil.FrictionAngle = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+            tempSoil.Cohesion = tempSoil.Cohesion / tempCu
 
             'adhesion can be reduced in the same manner as friction
             tempSoil.PL = tempSoil.PL / F_PL
@@ -808,25 +808,25 @@ Partial Module ModMain
                                 tempCu = F_Su
                             End If
                     End Select
-                    tempSoil.FRcv = Math.Atan(Math.Tan(tempSoil.FRcv * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                    tempSoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(tempSoil.ConstantVolumeFrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
                     tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FRpeak * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
                 Else
                     'is a rock or structural
                     tempCu = F_c
-                    tempSoil.FRcv = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
-                    tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                    tempSoil.ConstantVolumeFrictionAngle = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                    tempSoil.FRpeak = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
                 End If
 
-                tempSoil.FR = Math.Atan(Math.Tan(tempSoil.FR * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
-                tempSoil.c = tempSoil.c / tempCu
+                tempSoil.FrictionAngle = Math.Atan(Math.Tan(tempSoil.FrictionAngle * Math.PI / 180.0#) / F_Fr) * 180.0# / Math.PI
+                tempSoil.Cohesion = tempSoil.Cohesion / tempCu
 
             End If
         End If
 
         ' Conversion to radians comes last, so all the reductions above work in degrees.
         If UseRadians Then
-            tempSoil.FR = tempSoil.FR * (Math.PI / 180.0#)
-            tempSoil.FRcv = tempSoil.FRcv * (Math.PI / 180.0#)
+            tempSoil.FrictionAngle = tempSoil.FrictionAngle * (Math.PI / 180.0#)
+            tempSoil.ConstantVolumeFrictionAngle = tempSoil.ConstantVolumeFrictionAngle * (Math.PI / 180.0#)
             tempSoil.FRpeak = tempSoil.FRpeak * (Math.PI / 180.0#)
         End If
 

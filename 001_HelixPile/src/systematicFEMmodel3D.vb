@@ -549,16 +549,16 @@ Public Class systematicFEMmodel3D
                     If matId > 0 Then Exit For
                 Next
 
-                Dim prop As Soil = MOD_3D_Project.Project3D.Soils(matId)
+                Dim prop As EarthPressure.SoilLayer2 = MOD_3D_Project.Project3D.Soils(matId)
 
                 soilElements.Last.MaterialId = matId
                 ' The body force per unit volume points down the z axis, hence the minus sign.
-                soilElements.Last.WeightZ = -prop.gt * MOD_3D_Project.GeneralInfo.ConvG
+                soilElements.Last.WeightZ = -prop.UnitWeightTotal * MOD_3D_Project.GeneralInfo.ConvG
                 ' Permeabilities are multiplied by 86400 (3600 × 24), turning a per-second value
                 ' into a per-day one. Ky takes Kx, so both horizontal directions share one value.
-                soilElements.Last.StiffnessX = prop.Kx * 3600 * 24
-                soilElements.Last.StiffnessY = prop.Kx * 3600 * 24
-                soilElements.Last.StiffnessZ = prop.Kz * 3600 * 24
+                soilElements.Last.StiffnessX = prop.ShearStiffnessX * 3600 * 24
+                soilElements.Last.StiffnessY = prop.ShearStiffnessX * 3600 * 24
+                soilElements.Last.StiffnessZ = prop.ShearStiffnessZ * 3600 * 24
                 ' eleId equals the list count, which gives consecutive 1-based ids. The stress
                 ' recorder loop walks them from first to last.
                 soilElements.Last.ElementId = soilElements.Count
@@ -1040,20 +1040,20 @@ Public Class systematicFEMmodel3D
         For istd = 1 To iend - 1
             If MOD_3D_Project.Project3D.Soils(istd).Model = 0 Then ' Drucker Prager
                 Dim alpha As Double = 1.0
-                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E
-                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).ElasticModulus
+                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).PoissonRatio
                 ' Bulk and shear moduli come from E and v: K = E/(3(1-2v)) and G = E/(2(1+v)).
                 ' With E = 30000 and v = 0.3, K = 25000 and G ≈ 11538. v must stay below 0.5, or K
                 ' divides by zero.
                 Dim K As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
+                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).Cohesion
                 ' The friction angle is stored in degrees; dividing by 360 and multiplying by 2π
                 ' gives radians (30° → 0.5236).
-                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
+                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FrictionAngle) / 360 * 2 * Math.PI
                 ' This angle, in degrees, is the larger of min(10, FR) and FRpeak − FRcv. With FR
                 ' 30, FRpeak 38 and FRcv 33, it is max(10, 5) = 10°.
-                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, MOD_3D_Project.Project3D.Soils(istd).FR), MOD_3D_Project.Project3D.Soils(istd).FRpeak - MOD_3D_Project.Project3D.Soils(istd).FRcv) / 360 * 2 * Math.PI
+                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, MOD_3D_Project.Project3D.Soils(istd).FrictionAngle), MOD_3D_Project.Project3D.Soils(istd).FRpeak - MOD_3D_Project.Project3D.Soils(istd).ConstantVolumeFrictionAngle) / 360 * 2 * Math.PI
                 Dim DP1 As Double
                 Dim DP2 As Double
                 Dim DP3 As Double
@@ -1073,33 +1073,33 @@ Public Class systematicFEMmodel3D
                 PrintLine(1, "nDMaterial DruckerPrager " & istd & " " & K & " " & G & " " & DP1 & " " & DP2 & " " & DP3 & " 0 0 0 0 0 0 0")
             ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
                 ' The HSS branches double E before deriving K and G.
-                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E * 2.0
-                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).ElasticModulus * 2.0
+                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).PoissonRatio
                 Dim KK As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
-                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
+                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).Cohesion
+                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FrictionAngle) / 360 * 2 * Math.PI
                 Dim Pref As Double = MOD_3D_Project.Project3D.Soils(istd).Pref
-                Dim m As Double = MOD_3D_Project.Project3D.Soils(istd).m
+                Dim m As Double = MOD_3D_Project.Project3D.Soils(istd).ModulusExponent
                 If FR = 0 Then
                     ' With no friction, or for undrained soil of type 1 below, the
                     ' pressure-independent model is used, with c or Su as the strength.
                     PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & c & " " & 0.1 & " ")
                 Else
                     If MOD_3D_Project.Project3D.Soils(istd).SoilType = 1 And MOD_3D_Project.Project3D.Soils(istd).IsUndrained = True Then
-                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).Su & " " & 0.1 & " ")
+                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).UndrainedShearStrength & " " & 0.1 & " ")
                     Else ' For  sandy material: input parameters (1)-(11)
                         Dim peakShearStrain As Double = 0.07
                         Dim refPress As Double = 0.4
                         Dim pressDependCoe As Double = 2.0
 
-                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).FR & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
+                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).FrictionAngle & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
                     End If
 
                 End If
             ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 3 Then ' elastic isotropic
                 ' The trailing 0 is the mass density.
-                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & MOD_3D_Project.Project3D.Soils(istd).E & " " & MOD_3D_Project.Project3D.Soils(istd).v & " " & 0)
+                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & MOD_3D_Project.Project3D.Soils(istd).ElasticModulus & " " & MOD_3D_Project.Project3D.Soils(istd).PoissonRatio & " " & 0)
             End If
 
         Next

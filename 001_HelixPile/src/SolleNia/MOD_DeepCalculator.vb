@@ -641,7 +641,7 @@ Partial Module MOD_DeepCalculator
         ''' SideIndex and WresIndex count every wall and result, including those that yield no
         ''' spring, so they stay positional.
         ''' </summary>
-        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef SL As List(Of Soil), ByVal nST As Integer) As List(Of slabSpring)
+        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef SL As List(Of EarthPressure.SoilLayer2), ByVal nST As Integer) As List(Of slabSpring)
             Dim listSprings As New List(Of slabSpring)
             Dim x As Integer = -1
             Dim jW As Integer
