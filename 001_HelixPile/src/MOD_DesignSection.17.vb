@@ -51,7 +51,7 @@ Partial Module MOD_DesignSection
 
         MOD_3D_Project.DesignSections(0).WriteAllDCPrecordsToXML(x)
         SPT_Analysis_Settings.WriteToXML(x, "All")
-        Dim ps As New PileSettlementAcceptance
+        Dim ps As New FailureCriteria.CriterionSettings
         ps.WritePileSettlementAcceptanceToXML(x, PileSettlementCriteria, "PileSettlementCriteria")
 
         ' The report template is written only when one exists, so a file may lack a ReportTemplate
@@ -104,7 +104,7 @@ Partial Module MOD_DesignSection
         Dim tfs As MOD_Helical.TorqueFactorProfile
         SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
         CodeTables.PileHandler = New CodeTables.FactorTable
-        Dim pilesettlementcrit As New PileSettlementAcceptance
+        Dim pilesettlementcrit As New FailureCriteria.CriterionSettings
         Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         tfs = New MOD_Helical.TorqueFactorProfile
         tfs.SetDefault(TorqueInstallationProfiles, MOD_3D_Project.Project3D.GeneralInfo)
@@ -224,7 +224,7 @@ line22:
                     Case "PileSettlementCriteria"
 
                         xL = xe.ChildNodes(i)
-                        Dim ps As New PileSettlementAcceptance
+                        Dim ps As New FailureCriteria.CriterionSettings
                         ps.ReadPileSettlementAcceptanceFromXML(xL, PileSettlementCriteria)
 
                     Case "ReportTemplate"

@@ -2157,7 +2157,7 @@ L0:
 
             End If
         End Sub
-        Public Sub GenerateSummaryTablePYcriteria(ByRef S(,) As String, ByRef PS() As MOD_Pile_Settlement_Acceptance.PileSettlementAcceptance, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub GenerateSummaryTablePYcriteria(ByRef S(,) As String, ByRef PS() As FailureCriteria.CriterionSettings, ByRef DS As MOD_DesignSection.DesignSection)
             S = Nothing
 
             If PS IsNot Nothing Then

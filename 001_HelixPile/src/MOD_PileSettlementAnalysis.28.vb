@@ -349,7 +349,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
+                                           ByRef PA() As FailureCriteria.CriterionSettings, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
             Dim i As Integer
             Dim nT As Integer
             Dim MyPall As Double
@@ -382,7 +382,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                           ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
+                                           ByRef PA() As FailureCriteria.CriterionSettings, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
             Dim i As Integer
             Dim nT As Integer
             Dim MyPall As Double
@@ -432,7 +432,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Sub
-        Private Function UltimateLoadFromAcceptanceCriteria(ByRef PYpile As PYresponse, ByRef PC As PileSettlementAcceptance, ByRef PYcriteria As PYresponse, ByRef yVAL As Double, ByRef Pval As Double) As Boolean
+        Private Function UltimateLoadFromAcceptanceCriteria(ByRef PYpile As PYresponse, ByRef PC As FailureCriteria.CriterionSettings, ByRef PYcriteria As PYresponse, ByRef yVAL As Double, ByRef Pval As Double) As Boolean
             'input is the Acceptance Criteria and the Stress Point response, and the pile load
             'output is the ultimate load at the location
             'find the intersection of the acceptance criteria from the stress point'
@@ -481,7 +481,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Return hasValue
         End Function
-        Private Sub SetDesignLoads_PYresponseList(ByRef MyN As Integer, ByRef PA() As PileSettlementAcceptance, ByRef HRES As HelicalPileResults)
+        Private Sub SetDesignLoads_PYresponseList(ByRef MyN As Integer, ByRef PA() As FailureCriteria.CriterionSettings, ByRef HRES As HelicalPileResults)
             'given a list of PyResponse, get the design criteria
             Dim i As Integer
             Dim nT As Integer
