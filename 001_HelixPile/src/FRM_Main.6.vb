@@ -278,13 +278,13 @@ Partial Public Class FRM_Main
     ''' redrawn with the results.
     ''' </summary>
     Private Sub PerformAllCalcs(ByVal Silent As Boolean)
-        Dim P3 As MOD_3D_Project.Project3D_Deep = MOD_3D_Project.Project3D
+        Dim P3 As CountryLookup.ProjectModel = MOD_3D_Project.Project3D
         If P3.DesignSections Is Nothing Then Exit Sub
         Dim oldCursor As Cursor = Me.Cursor
         Me.Cursor = Cursors.WaitCursor
         Try
             For i As Integer = 0 To P3.DesignSections.GetUpperBound(0)
-                P3.DesignSections(i).CalculateDesignSection(P3.Soils, i, P3)
+                P3.DesignSections(i).CalculateDesignSection(P3.Sleeves, i, P3)
             Next
         Finally
             Me.Cursor = oldCursor

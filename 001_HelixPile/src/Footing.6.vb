@@ -187,7 +187,7 @@ Partial Module MOD_Footings
         ''' within reach of the footing side nearest the wall line get an increment; farther
         ''' stations return with nothing added.
         ''' </summary>
-        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
+        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
             ' Stages past the last entry of P reuse the last load.
             Dim MyN As Integer = Math.Min(MyN1, P.GetUpperBound(0))
             Dim x6 As Integer = -1

@@ -33,7 +33,7 @@ Public Class GeotextileStoneCol
 
     Public Overrides Function getE()
         Dim soilindex As Integer = MOD_3D_Project.Project3D.StoneColumnSections(SectionId).Zone.StageProperties(NumericConstants.GetInt(1)).SoilIndex
-        Return MOD_3D_Project.Project3D.Soils(soilindex).E
+        Return MOD_3D_Project.Project3D.Sleeves(soilindex).E
     End Function
     Public Overrides Function getI(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
         Ieq = NumericConstants.GetDouble(10) * Diameter ^ NumericConstants.GetDouble(15) / NumericConstants.GetDouble(244)
@@ -82,7 +82,7 @@ Public Class GeotextileStoneCol
 
     End Function
     Function getMass()
-        Dim v = NumericConstants.GetDouble(10) * ((Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)) * MOD_3D_Project.Project3D.Soils(MOD_3D_Project.Project3D.StoneColumnSections(SectionId).Zone.StageProperties(NumericConstants.GetInt(1)).SoilIndex).gt
+        Dim v = NumericConstants.GetDouble(10) * ((Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)) * MOD_3D_Project.Project3D.Sleeves(MOD_3D_Project.Project3D.StoneColumnSections(SectionId).Zone.StageProperties(NumericConstants.GetInt(1)).SoilIndex).gt
         Return v / MOD_3D_Project.DesignSections(NumericConstants.GetInt(1)).Water.g
     End Function
     Public Overrides Function getExternalMaterial()

@@ -39,7 +39,7 @@ Module MOD_CPTprofiler
         Public HsameLayer As Double
 
 #Region "set up cpt profile and change soil layering and soil properties based on analyzing cpt results"
-        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of BoringHelpers.Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
             '
             Dim u As Integer = c.Count - 1
             Dim C1(u) As CPTprofilerList

@@ -275,7 +275,7 @@ Module MOD_DCP
                                                ByRef MyNSPT As Double,
                                                ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef PILETYPE As Integer,
-                                               ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+                                               ByRef rEURave As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
             ' Steps arrives as Double and is rounded into ND, so the loop runs ND+1 samples.
             Dim ND As Integer = Steps
             Dim N10(ND) As Double
@@ -317,7 +317,7 @@ Module MOD_DCP
                     Dim ELLL As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                     ELLL = ELLL - EL
                     ELLL = Math.Max(ELLL, 0)
-                    E = P3.SPT_Records(DS1.SPTindex).SetElasticityAtElevation(ELLL, MySL, MySVE, tempUserCode)
+                    E = P3.SptRecords(DS1.SPTindex).SetElasticityAtElevation(ELLL, MySL, MySVE, tempUserCode)
                 End If
 
                 ' Shear modulus from E and Poisson's ratio. Example: E 30000, v 0.3 gives G
@@ -376,7 +376,7 @@ Module MOD_DCP
                                                ByRef MyNSPT As Double,
                                                ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef PILETYPE As Integer,
-                                               ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+                                               ByRef rEURave As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim ND As Integer = Steps
             Dim N10(ND) As Double
             Dim DEP(ND) As Double

@@ -19,7 +19,7 @@ Partial Module MOD_DeepCalculator
                                                             ByRef DS As MOD_DesignSection.DesignSection,
                                                             ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance,
                                                             ByRef Soils As List(Of MODsoils.Soil),
-                                                            ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                            ByRef P3 As CountryLookup.ProjectModel)
             Dim jj As Integer
             ' MyLayers is read from index 1.
             Dim LayerIndx As Integer = 1

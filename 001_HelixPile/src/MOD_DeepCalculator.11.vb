@@ -282,7 +282,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As MOD_DesignSection.DesignSection,
                                          ByRef F As MOD_Footings.Footing,
-                                         ByRef P3 As Project3D_Deep,
+                                         ByRef P3 As CountryLookup.ProjectModel,
                                          ByRef MySL As List(Of Soil),
                                          ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
@@ -298,7 +298,7 @@ Partial Module MOD_DeepCalculator
             For Each w In F.SideWalls
                 For Each u In w.RES
                     SetUp_SoilSpringStrengths(LcBoring, u, myList, DS.Water, MySL, UserSoilCodeIndex1,
-                                              DS, False, 0, DS.UseCustomLineMode, False, ScratchWriter, P3.Borings, MySL, P3.SPT_Records, P3.CPTlogs, P3)
+                                              DS, False, 0, DS.UseCustomLineMode, False, ScratchWriter, P3.Borings, MySL, P3.SptRecords, P3.CptRecords, P3)
                 Next
             Next
 
@@ -336,11 +336,11 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            For Each s As Soil In P3.Sleeves
                 MyTempSoils.Add(s.Clone(False))
             Next
             For Each w In F.SideWalls
@@ -353,9 +353,9 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
 
-            Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
+            Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Sleeves)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
 
 
@@ -364,7 +364,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets standard spring properties once with the code from Return_TempUserCode(0), then
         ''' recomputes pressures for each stage.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
             Dim tempStages As New List(Of MOD_StageClass.Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -373,7 +373,7 @@ Partial Module MOD_DeepCalculator
             Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            For Each s As Soil In P3.Sleeves
                 tempSoils.Add(s.Clone(False))
             Next
 
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
         ''' active, at-rest and passive stresses that read Sv, then seismic pressures. Soil-code
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel, ByRef MyN As Integer)
             Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
@@ -405,7 +405,7 @@ Partial Module MOD_DeepCalculator
             Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
-            For Each s As Soil In P3.Soils
+            For Each s As Soil In P3.Sleeves
                 tempSoils.Add(s.Clone(False))
             Next
             'Determine Surcharge over sidewall elements

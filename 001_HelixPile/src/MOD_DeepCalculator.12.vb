@@ -193,7 +193,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub CalculateStripSurchargesOnFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing,
                                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil),
-                                                                     ByRef P3 As MOD_3D_Project.Project3D_Deep,
+                                                                     ByRef P3 As CountryLookup.ProjectModel,
                                                                      ByRef UserSoilCase1 As Integer, ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                      ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double)
 
@@ -279,7 +279,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef OptUseDistributionApproach As Integer,
                                                     ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil),
                                                     ByRef MyScratch As FileUtilities.LogFile,
-                                                    ByRef P3 As HelixPile.MOD_3D_Project.Project3D_Deep,
+                                                    ByRef P3 As CountryLookup.ProjectModel,
                                                     ByRef L As List(Of MOD_Surcharges.Surcharge))
 
             ' An empty list leaves the wall unchanged.

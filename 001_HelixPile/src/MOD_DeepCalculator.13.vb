@@ -54,7 +54,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef iSur As Integer,
                                                    ByRef mElasticLoads As Double,
                                                    ByRef MyScratch As FileUtilities.LogFile,
-                                                   ByRef P3 As Project3D_Deep)
+                                                   ByRef P3 As CountryLookup.ProjectModel)
 
 
             '--------------------------------------------

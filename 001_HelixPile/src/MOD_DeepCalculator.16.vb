@@ -413,7 +413,7 @@ EndSub:
         Public Shared Function Calculate_SH_LineLoads_AtPoint(ByRef MyN As Integer, ByRef L As List(Of LineLoads.LineLoad), ByRef x As Double,
                         ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults,
                         ByRef DS As MOD_DesignSection.DesignSection, ByRef IgnoreSide As Integer, ByRef S As SoilCodeCase, ByRef mElastic As Double,
-                        ByRef P3 As Project3D_Deep) As Double
+                        ByRef P3 As CountryLookup.ProjectModel) As Double
 
             If L.Count = 0 Then Exit Function
 
@@ -529,7 +529,7 @@ EndSub:
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
                                                                              ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of Soil), ByRef MyB As BoringHelpers.Boring,
-                                                                             ByRef OptDistApproach As Integer, ByRef P3 As Project3D_Deep)
+                                                                             ByRef OptDistApproach As Integer, ByRef P3 As CountryLookup.ProjectModel)
 
 
             ' Approach 5 takes precedence over every other option, including IsTwoWay and the

@@ -25,7 +25,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
                                     ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
-                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
+                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim nelmX As Integer = MyW.RES.EL.GetUpperBound(0)
             Dim NoSp As Integer = nelmX
@@ -579,7 +579,7 @@ Partial Module MOD_DeepCalculator
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
-            ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
+            ByRef MyWi As WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
             ' Strip width 0.5 by default, 0.2 in the other unit systems
 

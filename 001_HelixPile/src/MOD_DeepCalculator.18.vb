@@ -2,7 +2,7 @@ Partial Module MOD_DeepCalculator
 
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim i1, i2 As Integer
             Dim TTT As Double = THETAxRad1
@@ -25,12 +25,12 @@ Partial Module MOD_DeepCalculator
                 If tempMYSIDE <= 0 Then
                     ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(1), DS)
                     If S1.z(1, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(1), S1.z(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(1), S1.z(1, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
                     End If
                 Else
                     ElY = ModMain.Y_SurfaceGeneral(MyN, S1.x(0), DS)
                     If S1.z(0, MyN) - 0.1 < ElY Then
-                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(0), S1.z(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
+                        TTT = 45.0# * Math.PI / 180.0# + ModMain.SoilAt_XYZ(MyN, S1.x(0), S1.z(0, MyN) - 0.1, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR / 2.0#
                     End If
                 End If
             End If
@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As CountryLookup.ProjectModel)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.
@@ -312,7 +312,7 @@ Partial Module MOD_DeepCalculator
 
             Dim M1, M2 As Double
             If OptConsiderSoilPHI <> 0.0# Then
-                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Soils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR
+                THETAdeg = ModMain.SoilAt_XYZ(MyN, L.XPosition, L.ZPositions(MyN) - 0.01, DS, P3.Borings(DS.BoringIndex), P3.Sleeves, tempUserCode, True, DS.UseCustomLineMode, False, False, P3).FR
             End If
             M1 = -System.Math.Tan(THETAdeg)
             ' The pressure band lies between two rays from the load: the upper at THETAdeg, the

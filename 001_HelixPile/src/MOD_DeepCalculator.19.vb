@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
                                    ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
-                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
+                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As CountryLookup.ProjectModel)
 
             If LF = 0 Then Exit Sub
             If S1.IsActive(MyN) = False Then Exit Sub
@@ -175,7 +175,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As CountryLookup.ProjectModel)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S

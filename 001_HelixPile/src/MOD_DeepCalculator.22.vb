@@ -14,7 +14,7 @@ Partial Module MOD_DeepCalculator
                                                           ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
                                                           ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
-                                                          ByRef StandardFactor As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep)
+                                                          ByRef StandardFactor As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel)
             Dim TempFactor, TempSXfooting, tempSX As Double
 
             Dim i As Integer
@@ -44,7 +44,7 @@ Partial Module MOD_DeepCalculator
         ''' returns footing stress at X Y Z
         ''' </summary>
         Public Shared Sub Footing_Sx(ByRef F As MOD_Footings.Footing, ByVal MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef qX As Double, ByVal xDIR As Integer,
-                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
+                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByVal MyLF As Double, ByRef tempWarningMindlin As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel)
             Dim tempQ As Double = 0
             Dim L As Double
             Dim tempMyN As Integer
@@ -228,7 +228,7 @@ ffffffffff:
         ''' Vertical stress at point X, Y, Z for footing
         ''' </summary>
         Public Shared Sub Footing_Sz(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef qZ As Double,
-                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As Project3D_Deep)
+                                     ByRef MyW As WallResults, ByRef v As Double, ByRef THETArad As Double, ByRef P3 As CountryLookup.ProjectModel)
             Dim tempQz As Double = 0
 
             Dim CoorX(3), CoorY(3), L As Double
@@ -570,7 +570,7 @@ ffffffffff:
         ''' USED FOR CALCULATION OF 
         ''' OF FOOTING IT CALCULATES LOAD OF FOOTINGS AT POINT
         ''' </summary>
-        Public Shared Function IntegrateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function IntegrateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef v As Double, ByRef THETArad As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
             Dim i, j, NX, NY As Integer
             Dim dZ, L As Double
             Dim zSurface As Double

@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep, ByRef SidesToInclude As Integer)
+        Public Shared Sub Calculate_VerticalStresses_Soil(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel, ByRef SidesToInclude As Integer)
             If True Then
                 Dim xL As Double = MyW.RES.x
                 Dim xR As Double = MyW.RES.x + MyW.RES.W
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As MOD_StageClass.Stage, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_Soil_BASE(ByVal MyN As Integer, ByRef MyW As WallResults, ByVal MyB As BoringHelpers.Boring, ByVal MyST As MOD_StageClass.Stage, ByVal MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL, iSoilR As Integer
@@ -377,7 +377,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DS">DesignSection Class</param>
         ''' <param name="MyXML">Class that prepares calculation notes for HTML output</param>
         ''' <remarks></remarks>
-        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilLeftSide(ByVal MyN As Integer, ByRef MyW As WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As GroundWater, ByRef MySoils As List(Of Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             Dim i, k As Integer
             Dim m As Integer = 1
             Dim iSoilL As Integer

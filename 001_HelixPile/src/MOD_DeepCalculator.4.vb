@@ -16,7 +16,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills SvTR and SvR for stage MyN on the right wall side only, using the ground and
         ''' water elevations at XRight. Earlier values for this stage are overwritten.
         ''' </summary>
-        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub Calculate_VerticalStresses_SoilRightSide(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyB As BoringHelpers.Boring, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IncludeSlabsB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             'this sbr should ONLY be used for right side sressures... water from right side
             'this initializes SvTR and SvR
             Dim Indx As Integer
@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As CountryLookup.ProjectModel)
 
 
             If UseCustomLineMode = False Then
@@ -420,7 +420,7 @@ Partial Module MOD_DeepCalculator
         ''' Works on a copy so the caller's boring keeps its layers. The equivalent boring is
         ''' built once from the first layer line at the wall x and used for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As CountryLookup.ProjectModel)
 
             'We are using dynamic layer creation here
             Dim myN As Integer

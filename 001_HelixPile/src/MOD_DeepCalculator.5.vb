@@ -14,7 +14,7 @@ Partial Module MOD_DeepCalculator
       ByRef CheckActivationsB As Boolean,
        ByRef Windex As Integer,
         ByRef Soils As List(Of Soil),
-        ByRef P3 As Project3D_Deep)
+        ByRef P3 As CountryLookup.ProjectModel)
 
             'we have now the information about layerlines but not about soilzones
             'we need to break the boring into layers which have a single sequence of lines on the left and a single sequence on the right

@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
                                                              ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
-                                                             ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep,
+                                                             ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
 
             ' Springs come from the boring unless custom layer lines are used. Each path has its
@@ -328,7 +328,7 @@ Partial Module MOD_DeepCalculator
                     MyScratch.WriteMSG("10.0.A: Soil spring standard properties for wall " & Windex & " defined from borehole " & MyB.Name)
                 End If
                 If DS.SoilZones.Count = 0 Then
-                    SetUp_SoilSpringStandardProp_BASE(MyB, MyW, MyST, MyGWT, MySoils, UserSoilCode1, DS, CheckActivationsB, P3.Soils, P3.SuProfiles)
+                    SetUp_SoilSpringStandardProp_BASE(MyB, MyW, MyST, MyGWT, MySoils, UserSoilCode1, DS, CheckActivationsB, P3.Sleeves, P3.SuProfiles)
                 Else
                     SetUp_SoilSpringStandardProp_BASE_WithZones(MyB, MyW, MyST, MyGWT, MySoils, DS, CheckActivationsB, Windex)
                 End If
@@ -454,7 +454,7 @@ Partial Module MOD_DeepCalculator
         End Sub
         Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
                                                                        ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
-                                                                       ByRef Winst As WallInstance, ByRef P3 As Project3D_Deep)
+                                                                       ByRef Winst As WallInstance, ByRef P3 As CountryLookup.ProjectModel)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
 
             Dim T1 As Double

@@ -48,7 +48,7 @@ Partial Module MOD_DeepCalculator
     End Sub
     Partial Public Class DeepCalculatorSimple
         Public Shared OptionIgnoreParatieCommentsB As Boolean = True
-        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetSideWallResultsForFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef P3 As CountryLookup.ProjectModel)
             Dim myStages As Integer = DS.GetNumberOfStages()
             ' Side walls are generated and given elevations only when UseSideWalls is set.
             ' Otherwise F is left as is.
@@ -325,7 +325,7 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef Windex As Integer,
                                                                             ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                                             ByRef MyScratch As FileUtilities.LogFile,
-                                                                            ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                                            ByRef P3 As CountryLookup.ProjectModel)
 
             ' Order is kept: water pressures, then vertical stresses, then spring activation, then
             ' SV_Springs. Water pressures take the stage's own MyST.Water, while MyGWT goes only
@@ -343,7 +343,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
-                                                    ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                    ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel)
 
 
             Dim MyMsg As String

@@ -231,12 +231,12 @@ Partial Module MOD_DesignSection
 
                         SS = DS.LayerLines(0)
 
-                        SS.DrawSoilPropertyTable(g, DS, MyN, Xo + 40, Zo + 30, DS.ProjectInfo, MyG, SmallFont, Color.White, Project.Soils)
+                        SS.DrawSoilPropertyTable(g, DS, MyN, Xo + 40, Zo + 30, DS.ProjectInfo, MyG, SmallFont, Color.White, Project.Sleeves)
                     End If
                 End If
 
             Else
-                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
+                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Sleeves)
 
             End If
         Catch ex As Exception
@@ -268,7 +268,7 @@ Partial Module MOD_DesignSection
             ' Borings are drawn again after layers and pore pressure lines so they end up on top
             ' of them.
             If Not (ShowBoringOnSide And DS.UseCustomLineMode) Then
-                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Soils)
+                DrawMyBorings(g, MyWidth, MyHeight, Project.Borings, MyG, DS.MyInfo, Xo, Zo, MyN, DS, ShowBoringTransparentB, ShowBoringIndex, MediumFont, SmallFont, ShowBoringOnSide, MakeExcavateTable, Project.Sleeves)
             End If
 
         Catch ex As Exception
@@ -291,18 +291,18 @@ Partial Module MOD_DesignSection
                 ' The CPT graphs step 65 px apart. With the 60 px shift, SBTN sits at 60, then qt
                 ' at 125, fs at 190 and u2 at 255. Every CPT graph reads EL(1) of boring
                 ' DS.BoringIndex.
-                If Show_CPT_SBTN Then Project.CPTlogs(DS.CPTindex).DrawSBTNgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                If Show_CPT_SBTN Then Project.CptRecords(DS.CPTindex).DrawSBTNgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 If DrawMyResults(45) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_qtgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CptRecords(DS.CPTindex).Draw_qtgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(46) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_fsgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CptRecords(DS.CPTindex).Draw_fsgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
                 If DrawMyResults(47) Then
                     CPTcnt += 65
-                    Project.CPTlogs(DS.CPTindex).Draw_u2graph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
+                    Project.CptRecords(DS.CPTindex).Draw_u2graph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 150, MyG, DS, CPTcnt)
                 End If
 
             End If
@@ -325,7 +325,7 @@ Partial Module MOD_DesignSection
                 If DS.Stages(MyN).HelicalSettings.SoilFrictionFromSPT > 0 Then ShowSPT = True
                 If DS.Stages(MyN).HelicalSettings.BearingCapEquation = 2 Then ShowSPT = True
                 If DS.Stages(MyN).HelicalSettings.BearingCapEquation = 7 Then
-                    If Project.SPT_Records(DS.SPTindex).IsTexasCone Then
+                    If Project.SptRecords(DS.SPTindex).IsTexasCone Then
                         ShowSPT = True
                     End If
                 End If
@@ -347,12 +347,12 @@ Partial Module MOD_DesignSection
                         End If
 
 
-                        Project.SPT_Records(DS.SPTindex).DrawSPTgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
+                        Project.SptRecords(DS.SPTindex).DrawSPTgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt)
 
-                        If Project.SPT_Records(DS.SPTindex).MaxRQD > 0 Then
+                        If Project.SptRecords(DS.SPTindex).MaxRQD > 0 Then
                             ' The RQD graph appears only when the record holds RQD and sits 50 px
                             ' right of the SPT graph.
-                            Project.SPT_Records(DS.SPTindex).DrawRQDgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
+                            Project.SptRecords(DS.SPTindex).DrawRQDgraph(g, DS.MyInfo, MyG.YScale, Project.Borings(DS.BoringIndex).EL(1), Xo, Zo, MediumFont, SmallFont, 75, MyG, DS, PlanGraph_Xcnt + 50)
                         End If
 
                     End If
@@ -738,7 +738,7 @@ Partial Module MOD_DesignSection
                                 Case Is = 3
                                     Zo_Local = CInt(Zo + (DS.MyInfo.Top - DS.MyInfo.Bottom) * MyG.YScale - 10)
                             End Select
-                            SurfaceLineModule.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Soils)
+                            SurfaceLineModule.DrawSoilPropertyTableBoring(g, DS, MyN, Xo_Local, Zo_Local, DS.ProjectInfo, MyG, SmallFont, Color.Yellow, Project.Borings, Project.Sleeves)
                         End If
                     End If
 

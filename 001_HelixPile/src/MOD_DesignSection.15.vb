@@ -730,7 +730,7 @@ Partial Module MOD_DesignSection
         Try
 
 
-            Update_GenTree(TR, MOD_3D_Project.Project3D.DesignSections, MOD_3D_Project.Project3D.Soils, MOD_3D_Project.Project3D.Borings, UpdateALL, updateItem1, ExpandItem1)
+            Update_GenTree(TR, MOD_3D_Project.Project3D.DesignSections, MOD_3D_Project.Project3D.Sleeves, MOD_3D_Project.Project3D.Borings, UpdateALL, updateItem1, ExpandItem1)
 
         Catch ex As Exception
 

@@ -30,7 +30,7 @@ Partial Module MOD_DesignSection
         BoringHelpers.Boring.WriteBoringsToXML(x, MOD_3D_Project.Project3D.Borings, "ALL")
         WriteHelicalsectionsToXML(x, ModMain.HelicalAnchors, "HelicalSections")
         WritenNonHelicalsectionsToXML(x, ModMain.NonHelicalSections, "NonHelicalSections")
-        MODsoils.WriteSoilsToXML(x, MOD_3D_Project.Project3D.Soils, "SoilProperties")
+        MODsoils.WriteSoilsToXML(x, MOD_3D_Project.Project3D.Sleeves, "SoilProperties")
         MODsoils.WriteTimeHistoriesToXML(x, "TimeHistories")
         writeDeckSectionsToXml(x, DeckSections.sections, "DeckSections")
 
@@ -98,7 +98,7 @@ Partial Module MOD_DesignSection
 
         ' These defaults are set before the loop, so any element missing from the file keeps its
         ' default and any element present overwrites it.
-        MOD_3D_Project.Project3D.SPT_Records.Clear()
+        MOD_3D_Project.Project3D.SptRecords.Clear()
         MOD_LoadTest.LoadTestRecords = Nothing
         CountryLookup.Project3D.GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
@@ -139,7 +139,7 @@ Partial Module MOD_DesignSection
                     Case "SoilProperties"
 
                         xL = xe.ChildNodes(i)
-                        MODsoils.ReadSoilsFromXML(xL, MOD_3D_Project.Project3D.Soils)
+                        MODsoils.ReadSoilsFromXML(xL, MOD_3D_Project.Project3D.Sleeves)
 
                     Case "TimeHistories"
 

@@ -169,7 +169,7 @@ Module MOD_DesignSection
         End Sub
 
 
-        Public Sub CalculateDesignSection(ByRef MySoils As List(Of MODsoils.Soil), ByRef DSindex As Integer, ByRef P3 As Project3D_Deep)
+        Public Sub CalculateDesignSection(ByRef MySoils As List(Of MODsoils.Soil), ByRef DSindex As Integer, ByRef P3 As CountryLookup.ProjectModel)
             ' Any runtime error jumps to the end and returns without a message. IsCalculated keeps
             ' its last value, which is True once the simple or FEM pile analysis has finished.
             On Error GoTo ERROR_eval
@@ -177,9 +177,9 @@ Module MOD_DesignSection
             Me.PassFromLinkedDesignSection(DSindex)
 
             ' -1 marks that no SPT records exist; otherwise the stored index is kept.
-            If P3.SPT_Records Is Nothing Then
+            If P3.SptRecords Is Nothing Then
                 Me.SPTindex = -1
-            ElseIf P3.SPT_Records.Count <= 0 Then
+            ElseIf P3.SptRecords.Count <= 0 Then
                 Me.SPTindex = -1
             End If
 
@@ -479,7 +479,7 @@ ERROR_eval:
             Return L
         End Function
 
-        Public Sub SetFootingStripGlobal(ByRef DSindex As Integer, ByRef P3 As Project3D_Deep)
+        Public Sub SetFootingStripGlobal(ByRef DSindex As Integer, ByRef P3 As CountryLookup.ProjectModel)
             Dim L As List(Of Integer) = Me.GetListOfLinkedDesignSections(DSindex, P3.DesignSections)
 
             If L.Count > 0 Then

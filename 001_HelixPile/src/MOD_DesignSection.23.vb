@@ -353,16 +353,16 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
             x.WriteStartElement("SPTrecords")
-            If MOD_3D_Project.Project3D.SPT_Records Is Nothing Then
+            If MOD_3D_Project.Project3D.SptRecords Is Nothing Then
             Else
-                UB = MOD_3D_Project.Project3D.SPT_Records.Count - 1
+                UB = MOD_3D_Project.Project3D.SptRecords.Count - 1
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_3D_Project.Project3D.SPT_Records(i1).WriteToXML(x, i1)
+                    MOD_3D_Project.Project3D.SptRecords(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -380,16 +380,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("CPTrecords")
 
-            If MOD_3D_Project.Project3D.CPTlogs Is Nothing Then
+            If MOD_3D_Project.Project3D.CptRecords Is Nothing Then
             Else
-                UB = MOD_3D_Project.Project3D.CPTlogs.Count - 1
+                UB = MOD_3D_Project.Project3D.CptRecords.Count - 1
             End If
             x.WriteElementString("Number", UB)
 
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_3D_Project.Project3D.CPTlogs(i1).WriteToXML(x, i1)
+                    MOD_3D_Project.Project3D.CptRecords(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -427,15 +427,15 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
 
-            MOD_3D_Project.Project3D.SPT_Records.Clear()
+            MOD_3D_Project.Project3D.SptRecords.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer = XN.InnerText
                     Case "SPT_Record"
                         i1 = XN.Attributes("ID").InnerText
-                        MOD_3D_Project.Project3D.SPT_Records.Add(New SPT_Record)
-                        MOD_3D_Project.Project3D.SPT_Records(i1).ReadFromXML(XN)
+                        MOD_3D_Project.Project3D.SptRecords.Add(New SPT_Record)
+                        MOD_3D_Project.Project3D.SptRecords(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -446,13 +446,13 @@ Partial Module MOD_DesignSection
         Sub ReadAllCPTrecords(ByRef XL As System.Xml.XmlNode)
 
 
-            MOD_3D_Project.Project3D.CPTlogs.Clear()
+            MOD_3D_Project.Project3D.CptRecords.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "CPTlog"
-                        MOD_3D_Project.Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
-                        Dim UB As Integer = MOD_3D_Project.Project3D.CPTlogs.Count - 1
-                        MOD_3D_Project.Project3D.CPTlogs(UB).ReadFromXML(XN)
+                        MOD_3D_Project.Project3D.CptRecords.Add(New CptAnalysis.CptSounding(0))
+                        Dim UB As Integer = MOD_3D_Project.Project3D.CptRecords.Count - 1
+                        MOD_3D_Project.Project3D.CptRecords(UB).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub

@@ -409,7 +409,7 @@ Partial Module MOD_DesignSection
     ''' Fills the soil layers of one boring under each surface segment of the stage, down to BotEL,
     ''' in the soils' colours.
     ''' </summary>
-    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As CountryLookup.ProjectModel)
 
         Dim i As Integer, ii As Integer
         Dim Ltot As Integer
@@ -487,7 +487,7 @@ Partial Module MOD_DesignSection
                     MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
 
-                    MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(Ltot).SoilTypeIndex).Color
+                    MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(Ltot).SoilTypeIndex).Color
 
                     If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                     g.FillPath(MySB, MyGpath)
@@ -567,7 +567,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                        MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         ' Layers are filled in order 1 to Ltot. Without transparency, a later fill
                         ' paints over any overlap.
@@ -597,7 +597,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -620,7 +620,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Xb0, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -637,7 +637,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa1, Ya1, Xa1, Xb1)
                             MyGpath.AddLine(Xa1, Xb1, Xbottom, Xb1)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -658,7 +658,7 @@ Partial Module MOD_DesignSection
                                 MyGpath.AddLine(Xa1, Xb0, XP0, Xb0)
 
 
-                                MySB.Color = P3.Soils(0).Color
+                                MySB.Color = P3.Sleeves(0).Color
                                 If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                                 g.FillPath(MySB, MyGpath)
 
@@ -681,7 +681,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb1, Xa0, Xb1)
                         MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                        MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                        MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         g.FillPath(MySB, MyGpath)
 
@@ -703,7 +703,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -723,7 +723,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Xb0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -739,7 +739,7 @@ Partial Module MOD_DesignSection
                             MyGpath.AddLine(Xbottom, Xb1, Xa0, Xb1)
                             MyGpath.AddLine(Xa0, Xb1, Xa0, Ya0)
 
-                            MySB.Color = P3.Soils(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
+                            MySB.Color = P3.Sleeves(P3.Borings(MyBoringIndex).Layers(ii).SoilTypeIndex).Color
                             If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                             g.FillPath(MySB, MyGpath)
 
@@ -757,7 +757,7 @@ Partial Module MOD_DesignSection
                                 MyGpath.AddLine(XP0, Xb0, Xa0, Xb0)
                                 MyGpath.AddLine(Xa0, Xb0, Xa0, Ya0)
 
-                                MySB.Color = P3.Soils(0).Color
+                                MySB.Color = P3.Sleeves(0).Color
                                 If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                                 g.FillPath(MySB, MyGpath)
 
@@ -775,7 +775,7 @@ Partial Module MOD_DesignSection
                         MyGpath.AddLine(Xa1, Xb0, Xa0, Xb0)
                         MyGpath.AddLine(Xa0, Xb0, Xa0, Ya0)
 
-                        MySB.Color = P3.Soils(0).Color
+                        MySB.Color = P3.Sleeves(0).Color
                         If ShowTransparentB = True Then MySB.Color = Color.FromArgb(TranLevel, MySB.Color.R, MySB.Color.G, MySB.Color.B)
                         g.FillPath(MySB, MyGpath)
 

@@ -56,7 +56,7 @@ Partial Module MOD_DesignSection
                 MyY(ix + 1 + k) = CDbl(MyS(i + 1).ValuesZ(ix2 - k))
             Next
 
-            FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
+            FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Sleeves(MyB.MyLayerIndex(i)).Color)
             GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
         Next
 

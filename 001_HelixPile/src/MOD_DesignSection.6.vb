@@ -590,7 +590,7 @@ ContSTEPS:
     Public Sub GenerateSurfaceLines(ByRef DS As DesignSection, ByRef Angle As Double)
         On Error Resume Next
         Dim MySLU As New SurfaceLine
-        MySLU.GenerateFromDSAndBorings(MOD_3D_Project.Project3D.Borings(DS.BoringIndex), DS, 0, Angle, True, MOD_3D_Project.Project3D.Soils)
+        MySLU.GenerateFromDSAndBorings(MOD_3D_Project.Project3D.Borings(DS.BoringIndex), DS, 0, Angle, True, MOD_3D_Project.Project3D.Sleeves)
 
     End Sub
 
@@ -628,7 +628,7 @@ ContSTEPS:
         Try
 
             With MySLU
-                .DrawRegionsFromLayers(g, MyN, MyG, Xo, Zo, DS, MOD_3D_Project.Project3D.Soils, ShowTranLevelB, TranLevel)
+                .DrawRegionsFromLayers(g, MyN, MyG, Xo, Zo, DS, MOD_3D_Project.Project3D.Sleeves, ShowTranLevelB, TranLevel)
             End With
         Catch ex As Exception
 

@@ -377,7 +377,7 @@ Module MOD_ExternalLoadImporter
         ''' file is missing or the form is cancelled. An unknown TYPE imports nothing but still goes
         ''' on.
         ''' </summary>
-        Public Shared Function ImportLoads(ByRef P3 As Project3D_Deep, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean, ByVal OptLaunchForm As Boolean, ByVal OptImportToDesignSections As Boolean) As Boolean
+        Public Shared Function ImportLoads(ByRef P3 As CountryLookup.ProjectModel, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean, ByVal OptLaunchForm As Boolean, ByVal OptImportToDesignSections As Boolean) As Boolean
             If Not My.Computer.FileSystem.FileExists(o.FileName) Then Return False
             Dim RetVal As Boolean = True
             Select Case o.TYPE
@@ -407,7 +407,7 @@ Module MOD_ExternalLoadImporter
         ''' get a section (reused or appended), foundation settings and, for type 1, a pile cap.
         ''' Items already assigned go straight to the load push.
         ''' </summary>
-        Public Shared Sub ImportLoadsToDesignSections(ByRef P3 As Project3D_Deep, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean)
+        Public Shared Sub ImportLoadsToDesignSections(ByRef P3 As CountryLookup.ProjectModel, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean)
             Dim cnt As Integer = -1
             Dim DSindex As Integer
             Dim MinXY As SlabReinforcement.SlabPoint = Nothing
@@ -711,7 +711,7 @@ Module MOD_ExternalLoadImporter
             DS.CalculateLoadsAllStages()
         End Sub
         'SAP
-        Public Shared Sub ImportFromSAP2000(ByRef P3 As Project3D_Deep, ByRef fname As String, ByRef o As ExternalLoadImporter)
+        Public Shared Sub ImportFromSAP2000(ByRef P3 As CountryLookup.ProjectModel, ByRef fname As String, ByRef o As ExternalLoadImporter)
             ' Builds one connection per joint with reactions and one stage load per load case,
             ' with CaseType "-". Joints already in o.Items are matched by name and overwritten.
             ' Joints absent from this import stay in the list.
@@ -1028,7 +1028,7 @@ Module MOD_ExternalLoadImporter
         End Sub
 
         'ETABS
-        Public Shared Sub ImportFromETABS(ByRef P3 As Project3D_Deep, ByRef fname As String, ByRef o As ExternalLoadImporter)
+        Public Shared Sub ImportFromETABS(ByRef P3 As CountryLookup.ProjectModel, ByRef fname As String, ByRef o As ExternalLoadImporter)
             ' Merges into o.Items the same way as the SAP2000 import.
             Dim JRD As List(Of JointReactionDataETABS) = ETABSGetBaseReactionsNew(fname)
             Dim myexistingConnection As Integer
@@ -1611,7 +1611,7 @@ Module MOD_ExternalLoadImporter
         End Function
 
         'Robot
-        Public Shared Sub ImportFromRobot(ByRef P3 As Project3D_Deep, ByRef fname As String, ByRef o As ExternalLoadImporter)
+        Public Shared Sub ImportFromRobot(ByRef P3 As CountryLookup.ProjectModel, ByRef fname As String, ByRef o As ExternalLoadImporter)
             ' Merges like the SAP2000 import but flips the sign of FX, FY, MX and MY and keeps FZ
             ' and MZ. Changing this changes the direction of every imported Robot load.
             Dim JRD As List(Of JointReactionDataSAP) = RobotGetBaseReactionsNew(fname)

@@ -21,7 +21,7 @@ Partial Module MOD_FitSettlementAnalysis
         pileBaseElevation As Double,
         PYsettlement As PYresponse,
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
-        ByRef P3 As MOD_3D_Project.Project3D_Deep,
+        ByRef P3 As CountryLookup.ProjectModel,
         MyB As BoringHelpers.Boring,
         DS As MOD_DesignSection.DesignSection,
         SP As MOD_Helical.Helical_Pile,
@@ -497,7 +497,7 @@ Partial Module MOD_FitSettlementAnalysis
         End Function
 
 
-        Private Function GetInitialCPTRatio(DS As MOD_DesignSection.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As MOD_3D_Project.Project3D_Deep, MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of Soil)) As Double
+        Private Function GetInitialCPTRatio(DS As MOD_DesignSection.DesignSection, PYsettlement As PYresponse, stageNum As Integer, P3 As CountryLookup.ProjectModel, MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator, SP As MOD_Helical.Helical_Pile, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, MySoils As List(Of Soil)) As Double
             Try
                 Dim testParams = New CPTOptimizationParameters(DS.GetNumberOfStages())
                 ' === RESET TO NEUTRAL DEFAULTS ===

@@ -11,7 +11,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Enhanced CPT parameter fitting focusing primarily on CPT_fs_PercentToUpper and secondarily on PHI_SIDE
         ''' </summary>
         Private Function FitCPTParametersToSettlementCurve_OLD(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse,
-                                ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As Project3D_Deep, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection,
+                                ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection,
             SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of Soil), RES As HelicalPileResults,
             stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
@@ -177,7 +177,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' Evaluate CPT fitness - designed to be called from main genetic function
         ''' </summary>
-        Private Function EvaluateCPTFitness(ByRef P3 As Project3D_Deep, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisCalculator, originalSoils As List(Of Soil), ByRef currentRatio As Double) As Double
+        Private Function EvaluateCPTFitness(ByRef P3 As CountryLookup.ProjectModel, cptParams As CPTOptimizationParameters, PYsettlement As MOD_HelicalPileResults.PYresponse, SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings, RES As HelicalPileResults, stageNum As Integer, ByRef myCalc As PileAnalysisCalculator, originalSoils As List(Of Soil), ByRef currentRatio As Double) As Double
             ' Side effects: writes the candidate CPT values into DS.Stages(stageNum) and
             ' overwrites RES. A failure returns Double.MaxValue with currentRatio = -1 instead of
             ' throwing.
@@ -317,7 +317,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' 2. mTipBaseResistance (25% of impact, requires re-meshing, no re-integration)
         ''' 3. mTipElasticResponse (15% of impact, requires re-meshing + re-integration)
         ''' </summary>
-        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As Project3D_Deep, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of Soil), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        Private Function FitSPTParametersCascaded(pileBaseElevation As Double, PYsettlement As MOD_HelicalPileResults.PYresponse, ByRef MyCalc As PileAnalysisCalculator, ByRef P3 As CountryLookup.ProjectModel, MyB As BoringHelpers.Boring, DS As MOD_DesignSection.DesignSection, SP As Helical_Pile, MyST As Helical_Analysis_Settings, MySoilsInit As List(Of Soil), RES As HelicalPileResults, stageNum As Integer, geneticParams As GeneticParametersSettlementAnalysis) As List(Of Soil)
             ' The stages run in a fixed order. A later stage runs only when the earlier one missed
             ' the tolerance, and the method returns after the first stage that lands inside it.
             Console.WriteLine("Cascaded SPT Parameter Optimization: Direct Search Method")
@@ -463,7 +463,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' PHI_SIDE affects all soil layers, so no re-meshing required
         ''' </summary>
         Private Function OptimizeSPTPHISide(ByRef baseParams As SPTOptimizationParameters, targetRatio As Double, tolerance As Double, maxEvals As Integer,
-                                           ByRef P3 As Project3D_Deep, PYsettlement As MOD_HelicalPileResults.PYresponse,
+                                           ByRef P3 As CountryLookup.ProjectModel, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings,
                                            RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
                                            MySoils As List(Of Soil), ByRef evalCount As Integer) As SPTOptimizationResults
@@ -562,7 +562,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' mTipBaseResistance requires re-meshing but no re-integration
         ''' </summary>
         Private Function OptimizeSPTTipBase(ByRef baseParams As SPTOptimizationParameters, targetRatio As Double, tolerance As Double, maxEvals As Integer,
-                                           ByRef P3 As Project3D_Deep, PYsettlement As MOD_HelicalPileResults.PYresponse,
+                                           ByRef P3 As CountryLookup.ProjectModel, PYsettlement As MOD_HelicalPileResults.PYresponse,
                                            SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, MyST As Helical_Analysis_Settings,
                                            RES As HelicalPileResults, stageNum As Integer, ByRef MyCalc As PileAnalysisCalculator,
                                            MySoils As List(Of Soil), ByRef evalCount As Integer) As SPTOptimizationResults

@@ -115,7 +115,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Lower return values mean a closer fit. On any exception it returns Double.MaxValue and
         ''' sets currentRatio to -1, which the elite and tournament steps treat as failed.
         ''' </summary>
-        Private Function EvaluateSPTFitness(ByRef P3 As Project3D_Deep,
+        Private Function EvaluateSPTFitness(ByRef P3 As CountryLookup.ProjectModel,
                       sptParams As SPTOptimizationParameters,
                       PYsettlement As PYresponse,
                       SP As Helical_Pile,
@@ -216,7 +216,7 @@ Partial Module MOD_FitSettlementAnalysis
 
         Private Function PerformSPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection,
                                                ByRef MyN As Integer,
-                                               ByRef P3 As Project3D_Deep,
+                                               ByRef P3 As CountryLookup.ProjectModel,
                                                ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
             'VALIDATE INPUTS
@@ -225,7 +225,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' or a failed search falls back.
             If DS.Stages(MyN).LoadTestIndex < 0 Then Return Nothing
             If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
-            If DS.SPTindex < 0 OrElse DS.SPTindex >= P3.SPT_Records.Count Then
+            If DS.SPTindex < 0 OrElse DS.SPTindex >= P3.SptRecords.Count Then
                 Console.WriteLine("No SPT data available for SPT-based fitting")
                 'FALL BACK TO REGULAR SOIL FITTING
                 Return PerformFitForStage(DS, MyN, P3, g)
@@ -271,7 +271,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             Dim originalSoils As New List(Of Soil)
             ' The project's soils are copied and never edited directly here.
-            Soil.CopyArray(P3.Soils, originalSoils)
+            Soil.CopyArray(P3.Sleeves, originalSoils)
 
             Dim boringClass As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(boringClass, False, False)
@@ -298,7 +298,7 @@ Partial Module MOD_FitSettlementAnalysis
         'PERFORMS SOIL FITTING FOR SINGLE PILE NOT INCLUDING SPT-BASED
         Public Function PerformFitForStage(ByRef DS As MOD_DesignSection.DesignSection,
                                      ByRef MyN As Integer,
-                                     ByRef P3 As Project3D_Deep,
+                                     ByRef P3 As CountryLookup.ProjectModel,
                                      ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
             If Not MOD_LoadTest.LoadTestRecords Is Nothing Then Else Return Nothing
@@ -339,7 +339,7 @@ Partial Module MOD_FitSettlementAnalysis
 
 
             Dim originalSoils As New List(Of Soil)
-            Soil.CopyArray(P3.Soils, originalSoils)
+            Soil.CopyArray(P3.Sleeves, originalSoils)
 
             Dim j As Integer = 0
             Dim boringClass As New BoringHelpers.Boring(False)

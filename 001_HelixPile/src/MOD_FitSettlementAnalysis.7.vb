@@ -7,7 +7,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' Evaluates the fitness of a parameter set - thread safe version using deep copies
         ''' Modified to pass current ratio to fitness evaluation
         ''' </summary>
-        Private Function EvaluateFitness(ByRef P3 As Project3D_Deep, ByVal soils As List(Of Soil), ByVal PYsettlement As PYresponse,
+        Private Function EvaluateFitness(ByRef P3 As CountryLookup.ProjectModel, ByVal soils As List(Of Soil), ByVal PYsettlement As PYresponse,
                                        ByVal SP As Helical_Pile, ByVal DS As MOD_DesignSection.DesignSection,
                                        MyST As Helical_Analysis_Settings, RES As HelicalPileResults,
                                        ByVal stageNum As Integer, ByVal OptIncludeExternalRC As Boolean,

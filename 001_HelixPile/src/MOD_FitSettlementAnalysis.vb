@@ -99,7 +99,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' </summary>
         Public Function PerformFitForStageWithInSituTestlogic(ByRef DS As MOD_DesignSection.DesignSection,
             ByRef MyN As Integer,
-            ByRef P3 As Project3D_Deep,
+            ByRef P3 As CountryLookup.ProjectModel,
             ByRef g As GeneticParametersSettlementAnalysis
 ) As List(Of Soil)
             Dim PerformCPTfitting As Boolean = False
@@ -130,7 +130,7 @@ Partial Module MOD_FitSettlementAnalysis
         ''' <summary>
         ''' CPT-based parameter fitting using direct search optimization
         ''' </summary>
-        Private Function PerformCPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef P3 As Project3D_Deep, ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
+        Private Function PerformCPTBasedFitting(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef P3 As CountryLookup.ProjectModel, ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
 
             ' Missing records and a load-test index outside the array both return Nothing, the
@@ -171,7 +171,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' Initialize output and soil data
             Dim Myres As New HelicalPileResults
             Dim myExpandedSoils As New List(Of Soil)
-            Soil.CopyArray(P3.Soils, myExpandedSoils)
+            Soil.CopyArray(P3.Sleeves, myExpandedSoils)
 
             ' Copy the boring used by this section
             Dim TempBoring As New BoringHelpers.Boring(False)
@@ -200,7 +200,7 @@ Partial Module MOD_FitSettlementAnalysis
         ByVal pileBaseElevation As Double,
         ByVal PYsettlement As PYresponse,
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
-        ByRef P3 As Project3D_Deep,
+        ByRef P3 As CountryLookup.ProjectModel,
         ByVal MyB As BoringHelpers.Boring,
         ByVal DS As MOD_DesignSection.DesignSection,
         ByVal SP As Helical_Pile,
@@ -341,7 +341,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
         ByVal targetRatio As Double,
         ByVal tolerance As Double,
         ByVal maxEvals As Integer,
-            ByRef P3 As Project3D_Deep,
+            ByRef P3 As CountryLookup.ProjectModel,
         ByVal PYsettlement As PYresponse,
         ByVal SP As Helical_Pile,
         ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
@@ -450,7 +450,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByVal targetRatio As Double,
     ByVal tolerance As Double,
     ByVal maxEvals As Integer,
-        ByRef P3 As Project3D_Deep,
+        ByRef P3 As CountryLookup.ProjectModel,
     ByVal PYsettlement As PYresponse,
     ByVal SP As Helical_Pile,
     ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,
@@ -551,7 +551,7 @@ SP, DS, MyST, RES, stageNum, MyCalc, MySoilsInit, evaluationCount)
     ByRef baseParams As CPTOptimizationParameters,
     ByVal targetRatio As Double,
     ByVal tolerance As Double,
-        ByRef P3 As Project3D_Deep,
+        ByRef P3 As CountryLookup.ProjectModel,
     ByVal PYsettlement As PYresponse,
     ByVal SP As Helical_Pile,
     ByRef DS As MOD_DesignSection.DesignSection, ByVal MyST As Helical_Analysis_Settings,

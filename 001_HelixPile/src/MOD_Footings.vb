@@ -182,7 +182,7 @@ Partial Module MOD_Footings
     ''' Returns the vertical force a footing puts on the slice spanning x1..x2 and y1..y2. It
     ''' returns 0 when the footing is inactive in stage MyN or when any step throws.
     ''' </summary>
-    Function P_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef zB1 As Double, ByRef zB2 As Double, ByRef P3 As Project3D_Deep) As Double
+    Function P_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef zB1 As Double, ByRef zB2 As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
         Dim FX As Double = 0
         Dim L1, X5, Y5 As Double
         If F1.IsActive(MyN) = True Then
@@ -246,7 +246,7 @@ Partial Module MOD_Footings
         End If
         Return FX
     End Function
-    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
+    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As CountryLookup.ProjectModel)
         If F1.Count = 0 Then Exit Sub
         Dim i, J As Integer
         Dim UB As Integer = S.Abscissas.GetUpperBound(0)
@@ -279,7 +279,7 @@ Partial Module MOD_Footings
         Next
     End Sub
 
-    Public Function MP_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef ST As MOD_StageClass.Stage, ByRef myW As WallInstance, ByRef zB1 As Double, ByRef zB2 As Double, ByRef xC As Double, ByRef zC As Double, ByRef P3 As Project3D_Deep) As Double
+    Public Function MP_FootingWithinSlice(ByRef F1 As Footing, ByRef MyN As Integer, ByRef y1 As Double, ByRef y2 As Double, ByRef x1 As Double, ByRef x2 As Double, ByRef ST As MOD_StageClass.Stage, ByRef myW As WallInstance, ByRef zB1 As Double, ByRef zB2 As Double, ByRef xC As Double, ByRef zC As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
         Dim Mp As Double = 0
         Dim L1, Xf1, Xf2 As Double
         Dim X5, Y5 As Double

@@ -163,7 +163,7 @@ Partial Module MOD_Helical
                     ' NonHelicalIndex as the NonHelicalSections argument, so both lists must share
                     ' indexing.
                     Dim myNonHelical1 As StoneColumnCalculator.StoneColumn = MOD_3D_Project.Project3D.StoneColumnSections(Li(myIndex).NonHelicalIndex)
-                    Dim MySoil1 As MODsoils.Soil = MOD_3D_Project.Project3D.Soils(myNonHelical1.Zone.GetSoilIndexAtStage(0, 1))
+                    Dim MySoil1 As MODsoils.Soil = MOD_3D_Project.Project3D.Sleeves(myNonHelical1.Zone.GetSoilIndexAtStage(0, 1))
                     MY_HATCH = New HatchBrush(HatchStyle.DottedDiamond, MySoil1.Color)
                     g.FillPath(MY_HATCH, MyPath)
                     g.DrawPath(Pens.DarkGray, MyPath)

@@ -56,7 +56,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' This mirrors the "CPT side" row, which needs both a CPT index and a loaded CPT log
             ' list.
             If DS.CPTindex >= 0 Then
-                If MOD_3D_Project.Project3D.CPTlogs Is Nothing = False Then KUP += 1
+                If MOD_3D_Project.Project3D.CptRecords Is Nothing = False Then KUP += 1
 
             End If
 
@@ -179,7 +179,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If UseTexasDOTcone = True Then
                 If DS.SPTindex >= 0 Then
                     Try
-                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then KUP += 1
+                        If MOD_3D_Project.Project3D.SptRecords(DS.SPTindex).IsTexasCone = True Then KUP += 1
                     Catch ex As Exception
 
                     End Try
@@ -507,7 +507,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Case = 2
                     S(1, L) = "SPT: "
                     Try
-                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).Name
+                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SptRecords(DS.SPTindex).Name
                     Catch ex As Exception
                         S(1, L) = S(1, L) & " NO RECORD"
 
@@ -519,8 +519,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Case Is = 7
                     S(1, L) = "Texas Cone "
                     Try
-                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
-                            S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).Name
+                        If MOD_3D_Project.Project3D.SptRecords(DS.SPTindex).IsTexasCone = True Then
+                            S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SptRecords(DS.SPTindex).Name
                             Select Case TXdotMethod
                                 Case = 0
                                     S(1, L) = S(1, L) & " (TXDOT)"
@@ -554,7 +554,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     ' factors CPT".
                     S(0, L) = S(0, L) & " CPT"
                     Try
-                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.CPTlogs(DS.CPTindex).Name
+                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.CptRecords(DS.CPTindex).Name
                     Catch ex As Exception
                         S(1, L) = S(1, L) & " NO RECORD"
                     End Try
@@ -746,7 +746,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If UseTexasDOTcone = True Then
                 If DS.SPTindex >= 0 Then
                     Try
-                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
+                        If MOD_3D_Project.Project3D.SptRecords(DS.SPTindex).IsTexasCone = True Then
                             L += 1
                             S(0, L) = "Texas Cone skin friction"
                             Select Case TXdotMethod
@@ -930,9 +930,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             End If
             If DS.CPTindex >= 0 Then
-                If MOD_3D_Project.Project3D.CPTlogs Is Nothing = False Then
+                If MOD_3D_Project.Project3D.CptRecords Is Nothing = False Then
                     L += 1
-                    S(0, L) = "CPT side: " & MOD_3D_Project.Project3D.CPTlogs(DS.CPTindex).Name
+                    S(0, L) = "CPT side: " & MOD_3D_Project.Project3D.CptRecords(DS.CPTindex).Name
 
                     MyPT = " "
 

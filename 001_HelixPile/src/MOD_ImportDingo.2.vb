@@ -9,7 +9,7 @@ Partial Friend Module MOD_ImportDingo
         ' IMPORT PILES - Can be called for Piles-only or Combined import
         ' ============================================================================
 
-        Public Sub ImportPilesToDeepFND(ByRef d As DingoFile, ByRef P3 As Project3D_Deep, ByRef iDS As Integer)
+        Public Sub ImportPilesToDeepFND(ByRef d As DingoFile, ByRef P3 As CountryLookup.ProjectModel, ByRef iDS As Integer)
 
             ' ===== IMPORT PILES =====
             Dim pileIndex As Integer = -1
@@ -389,8 +389,8 @@ Partial Friend Module MOD_ImportDingo
                         End If
 
                         ' Try to link SPT if available
-                        If P3.SPT_Records.Count > 0 Then
-                            .SPTindex = SPT_Record.ReturnIndexFromName(P3.SPT_Records, newPile.MyPile.Name, True)
+                        If P3.SptRecords.Count > 0 Then
+                            .SPTindex = SPT_Record.ReturnIndexFromName(P3.SptRecords, newPile.MyPile.Name, True)
                         End If
 
                     End With

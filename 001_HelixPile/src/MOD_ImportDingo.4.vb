@@ -14,7 +14,7 @@ Partial Module MOD_ImportDingo
 #Region "geology"
 
 
-        Public Sub ImportBoringsFromDingo(ByRef d As DingoFile, ByRef P3 As Project3D_Deep)
+        Public Sub ImportBoringsFromDingo(ByRef d As DingoFile, ByRef P3 As CountryLookup.ProjectModel)
             If d.GeologyLayers Is Nothing Then Return
 
             Dim defaultGWL As Double = 3
@@ -24,16 +24,16 @@ Partial Module MOD_ImportDingo
             End If
 
             ' --- 1. Knjiga soil layer-ja
-            Soil.ResizeList(P3.Soils, 0)
+            Soil.ResizeList(P3.Sleeves, 0)
             For Each gl In d.GeologyLayers
                 If gl.GeologyCode <> "" Then
                     ' The lookup runs before adding, so repeated code and description pairs create
                     ' only one soil.
-                    Dim ix = Soil.returnIndexFromName(P3.Soils, gl.GeologyCode, gl.Description)
+                    Dim ix = Soil.returnIndexFromName(P3.Sleeves, gl.GeologyCode, gl.Description)
                     If ix < 0 Then
                         Dim m = CreateSoilFromCode(d, gl.GeologyCode, gl, defaultGWL, gl.Description, gl.LocationId)
                         m.Description = gl.Description
-                        P3.Soils.Add(m)
+                        P3.Sleeves.Add(m)
                     End If
                 End If
             Next
@@ -73,7 +73,7 @@ Partial Module MOD_ImportDingo
                     ' Sorting by top depth keeps elevations descending, so MyLayers(1) ends up as
                     ' the uppermost soil layer.
                     For Each layer In grupa.OrderBy(Function(l) l.TopDepth).ToList()
-                        Dim ix = Soil.returnIndexFromName(P3.Soils, layer.GeologyCode, layer.Description)
+                        Dim ix = Soil.returnIndexFromName(P3.Sleeves, layer.GeologyCode, layer.Description)
                         If ix >= 0 Then
                             Dim sl As New SoilLayer
                             ' Elevation is the reference level minus the top depth, so reference
@@ -81,8 +81,8 @@ Partial Module MOD_ImportDingo
                             ' reference.
                             sl.EL = referentElevation - layer.TopDepth.GetValueOrDefault(0)
                             sl.SoilTypeIndex = ix
-                            sl.OCR = Math.Max(1, P3.Soils(ix).OCR)
-                            sl.Ko = MODsoils.Ko_nOCR(P3.Soils(ix), sl.OCR)
+                            sl.OCR = Math.Max(1, P3.Sleeves(ix).OCR)
+                            sl.Ko = MODsoils.Ko_nOCR(P3.Sleeves(ix), sl.OCR)
                             bor.Layers.Add(sl)
                         End If
                     Next
@@ -122,7 +122,7 @@ Partial Module MOD_ImportDingo
                 dummyBor.Layers.Add(New SoilLayer With {.EL = 0, .SoilTypeIndex = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string
-            MODsoils.Soil.SimplifyLongSoilNames(P3.Soils)
+            MODsoils.Soil.SimplifyLongSoilNames(P3.Sleeves)
 
         End Sub
 #End Region

@@ -433,14 +433,14 @@ Partial Public Class DingoImporter
     End Function
 
 
-    Public Sub ImporSPTrecordsToDeepFND(ByRef d As DingoFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+    Public Sub ImporSPTrecordsToDeepFND(ByRef d As DingoFile, ByRef P3 As CountryLookup.ProjectModel)
 
 
         ' Any existing records are always discarded. With Nothing or an empty source the project
         ' keeps an empty list.
-        P3.SPT_Records = New List(Of MOD_SPT.SPT_Record)
+        P3.SptRecords = New List(Of MOD_SPT.SPT_Record)
         If d.SPTResults IsNot Nothing AndAlso d.SPTResults.Count <> 0 Then
-            P3.SPT_Records = ParseSPTDataFromDingo(d.SPTResults)
+            P3.SptRecords = ParseSPTDataFromDingo(d.SPTResults)
         End If
 
     End Sub

@@ -165,13 +165,13 @@ Partial Module MOD_ImportDingo
 
 
         Public Sub ImportCPTrecordsToDeepFND(ByRef d As DingoFile,
-                                             ByRef P3 As Project3D_Deep)
+                                             ByRef P3 As CountryLookup.ProjectModel)
             ' Existing logs are dropped before the input is checked, so a file without CPT points
             ' leaves the project with none.
-            If P3.CPTlogs Is Nothing Then
-                P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
+            If P3.CptRecords Is Nothing Then
+                P3.CptRecords = New List(Of CptAnalysis.CptSounding)
             Else
-                P3.CPTlogs.Clear()
+                P3.CptRecords.Clear()
             End If
             ' Process CPT points
             If d.CPTPoints Is Nothing OrElse d.CPTPoints.Count = 0 Then Exit Sub
@@ -334,15 +334,15 @@ Partial Module MOD_ImportDingo
 
                 ' Add to project if we have samples
                 If myCPT.LogPoints.Length > 0 Then
-                    P3.CPTlogs.Add(myCPT)
+                    P3.CptRecords.Add(myCPT)
                 End If
             Next
 
 
         End Sub
 
-        Private Sub HandleCPTlogSoilCreation(ByRef d As DingoFile, ByRef P3 As Project3D_Deep, Optional AutomaticGeneration As Boolean = True)
-            If P3.CPTlogs Is Nothing OrElse P3.CPTlogs.Count = 0 Then Exit Sub
+        Private Sub HandleCPTlogSoilCreation(ByRef d As DingoFile, ByRef P3 As CountryLookup.ProjectModel, Optional AutomaticGeneration As Boolean = True)
+            If P3.CptRecords Is Nothing OrElse P3.CptRecords.Count = 0 Then Exit Sub
 
             Dim ShouldAutoGenerate As Boolean = AutomaticGeneration
             If ShouldAutoGenerate Then
@@ -364,11 +364,11 @@ Partial Module MOD_ImportDingo
             End If
 
             ' Assign CPT index to design sections
-            If P3.CPTlogs.Count > 0 And DoneCPTprocessing Then
-                ' The index is the log's position in P3.CPTlogs, so reordering or removing logs
+            If P3.CptRecords.Count > 0 And DoneCPTprocessing Then
+                ' The index is the log's position in P3.CptRecords, so reordering or removing logs
                 ' afterwards leaves section indices pointing at a different log.
                 Dim AddedCPTindex As Integer = -1
-                For Each myCPT In P3.CPTlogs
+                For Each myCPT In P3.CptRecords
                     AddedCPTindex += 1
                     For Each section In P3.DesignSections
                         ' Case-insensitive substring match, and a later log overwrites an earlier
@@ -388,15 +388,15 @@ Partial Module MOD_ImportDingo
         ''' Appends three stages per call, so calling it again on the same sections adds another
         ''' three.
         ''' </summary>
-        Public Shared Sub AddDesignSectionStagesForCPTmethods(ByRef P3 As Project3D_Deep)
+        Public Shared Sub AddDesignSectionStagesForCPTmethods(ByRef P3 As CountryLookup.ProjectModel)
             For Each section In P3.DesignSections
                 If section.CPTindex >= 0 Then
                     ' An index past the end of CPTlogs is reset to -1, and that section gets no
                     ' stages.
-                    If section.CPTindex > P3.CPTlogs.Count - 1 Then
+                    If section.CPTindex > P3.CptRecords.Count - 1 Then
                         section.CPTindex = -1 ' Invalid CPT index, reset it
                     Else
-                        Dim CPT = P3.CPTlogs(section.CPTindex)
+                        Dim CPT = P3.CptRecords(section.CPTindex)
                         ' GetUpperBound(0) >= 0 only means the array has an element; its entries
                         ' may still be Nothing.
                         If CPT.LogPoints IsNot Nothing AndAlso CPT.LogPoints.GetUpperBound(0) >= 0 Then
@@ -434,7 +434,7 @@ Partial Module MOD_ImportDingo
         End Sub
 
         Public Sub ImportTriaxialTests(ByRef d As DingoFile,
-                                       ByRef P3 As Project3D_Deep)
+                                       ByRef P3 As CountryLookup.ProjectModel)
             ' The profiles are replaced even when there are no tests, and any exception during
             ' parsing leaves this empty list in place.
             P3.SuProfiles = New List(Of ProfileStore.Profile)

@@ -107,7 +107,7 @@ Partial Module MOD_ImportDingo
         End Function
 
 
-        Public Sub ImportDingoFileToDeepFND(filePath As String, ByRef P3 As Project3D_Deep)
+        Public Sub ImportDingoFileToDeepFND(filePath As String, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim DingoF As DingoFile = ImportDingoFile(filePath)
 
@@ -147,7 +147,7 @@ Partial Module MOD_ImportDingo
 
         End Sub
 
-        Public Sub ImportDingoFileExcelToDeepFND(filePath As String, ByRef P3 As Project3D_Deep)
+        Public Sub ImportDingoFileExcelToDeepFND(filePath As String, ByRef P3 As CountryLookup.ProjectModel)
             Dim dingoImport = New DingoExcelImporter
             Dim DingoF As DingoFile = dingoImport.ImportDingoFileExcel(filePath)
             If DingoF IsNot Nothing Then
@@ -160,8 +160,8 @@ Partial Module MOD_ImportDingo
                 MOD_LoadTest.LoadTestRecordsLat = Nothing
                 ' Unlike the text import, the Excel import also clears any existing CPT logs and
                 ' SPT records before adding the imported ones.
-                P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
-                P3.SPT_Records = New List(Of SPT_Record)
+                P3.CptRecords = New List(Of CptAnalysis.CptSounding)
+                P3.SptRecords = New List(Of SPT_Record)
                 ModMain.NonHelicalSections.Clear()
 
                 Call SetProjectInfoFromInfo(DingoF, P3.GeneralInfo)

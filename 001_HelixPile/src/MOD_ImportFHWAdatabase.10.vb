@@ -60,7 +60,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' case. Kept records stay in their original order. For example, records A, B (marked) and C
     ''' give the mapping 0→0, 1→-1, 2→1.
     ''' </summary>
-    Private Sub CleanupMergedLoadTests(ByRef P3 As Project3D_Deep)
+    Private Sub CleanupMergedLoadTests(ByRef P3 As CountryLookup.ProjectModel)
         Try
             If MOD_LoadTest.LoadTestRecords Is Nothing OrElse MOD_LoadTest.LoadTestRecords.Length = 0 Then Return
             Dim originalToNewMapping As New Dictionary(Of Integer, Integer)

@@ -2,10 +2,10 @@ Partial Module MOD_ImportFHWAdatabase
 
     ''' <summary>
     ''' Replaces every boring in P3 with one per exploration name that has at least one imported
-    ''' layer. New soils are appended to P3.Soils. gwtDepth is used only for the stresses of newly
+    ''' layer. New soils are appended to P3.Sleeves. gwtDepth is used only for the stresses of newly
     ''' created soils.
     ''' </summary>
-    Public Sub CreateBoringsFromFHWADataFixed(ByVal projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, ByVal gwtDepth As Double)
+    Public Sub CreateBoringsFromFHWADataFixed(ByVal projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel, ByVal gwtDepth As Double)
 
         ' Clear existing borings
         P3.Borings.Clear()
@@ -91,15 +91,15 @@ Partial Module MOD_ImportFHWAdatabase
                     ' A soil is matched by name and description, so layers with the same key share
                     ' one soil across borings. Its strength and stress values come from the layer
                     ' that created it.
-                    Dim currentSoilIndx = MODsoils.Soil.returnIndexFromName(P3.Soils, soilName, fhwaLayer.LayerDescription)
+                    Dim currentSoilIndx = MODsoils.Soil.returnIndexFromName(P3.Sleeves, soilName, fhwaLayer.LayerDescription)
 
                     If currentSoilIndx < 0 Then
                         ' Create new soil from exploration layer data
                         Dim newSoil = CreateSoilFromExplorationLayerFixed(fhwaLayer, projectData, gwtDepth, P3)
                         If newSoil IsNot Nothing Then
-                            P3.Soils.Add(newSoil)
+                            P3.Sleeves.Add(newSoil)
                             ' The new soil is the last entry, so its index is Count - 1.
-                            currentSoilIndx = P3.Soils.Count - 1
+                            currentSoilIndx = P3.Sleeves.Count - 1
                         End If
                     End If
 
@@ -139,15 +139,15 @@ Partial Module MOD_ImportFHWAdatabase
                             If fhwaLayer.OCRInterpreted > 0 Then
                                 layer.OCR = Math.Max(1, fhwaLayer.OCRInterpreted)
                             Else
-                                layer.OCR = Math.Max(1, P3.Soils(currentSoilIndx).OCR)
+                                layer.OCR = Math.Max(1, P3.Sleeves(currentSoilIndx).OCR)
                                 ' KoNC = 1 - sin(FR), with FR in degrees. Example: FR = 30 gives
                                 ' 0.5. It is written to the shared soil, so every layer using that
                                 ' soil recomputes the same value.
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                                P3.Sleeves(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Sleeves(currentSoilIndx).FR))
                             End If
                         Else
-                            layer.OCR = Math.Max(1, P3.Soils(currentSoilIndx).OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                            layer.OCR = Math.Max(1, P3.Sleeves(currentSoilIndx).OCR)
+                            P3.Sleeves(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Sleeves(currentSoilIndx).FR))
                         End If
 
                         ' layer.OCR must be set first, because Ko_nOCR reads it. A missing or
@@ -156,12 +156,12 @@ Partial Module MOD_ImportFHWAdatabase
                             If fhwaLayer.KoInterpreted > 0 Then
                                 layer.Ko = fhwaLayer.KoInterpreted
                             Else
-                                layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                                layer.Ko = Ko_nOCR(P3.Sleeves(currentSoilIndx), layer.OCR)
+                                P3.Sleeves(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Sleeves(currentSoilIndx).FR))
                             End If
                         Else
-                            layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
+                            layer.Ko = Ko_nOCR(P3.Sleeves(currentSoilIndx), layer.OCR)
+                            P3.Sleeves(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Sleeves(currentSoilIndx).FR))
                         End If
 
                         ' Elevations are rounded to centimetres before the shift below, so the
@@ -228,7 +228,7 @@ Partial Module MOD_ImportFHWAdatabase
         Return soilCode
     End Function
 
-    Private Function CreateSoilFromExplorationLayerFixed(explorationLayer As FHWAExplorationSoilLayer, projectData As FHWAProjectData, gwtDepth As Double, ByRef P3 As Project3D_Deep) As MODsoils.Soil
+    Private Function CreateSoilFromExplorationLayerFixed(explorationLayer As FHWAExplorationSoilLayer, projectData As FHWAProjectData, gwtDepth As Double, ByRef P3 As CountryLookup.ProjectModel) As MODsoils.Soil
 
         Dim newSoil As New MODsoils.Soil()
 
@@ -551,7 +551,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Values are set only when present and, for unit weight and cohesion, positive after
     ''' conversion. Any other field keeps its earlier value.
     ''' </summary>
-    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef s As Soil, fhwaSoil As FHWASoilLayer, ByRef P3 As Project3D_Deep)
+    Private Sub ApplyFHWAPropertiesToSoilFixed(ByRef s As Soil, fhwaSoil As FHWASoilLayer, ByRef P3 As CountryLookup.ProjectModel)
         ' Unit weight with proper conversion
         If fhwaSoil.UnitWeight IsNot Nothing Then
             Dim convertedUnitWeight = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(
@@ -615,7 +615,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Interpreted exploration values override what classification set, but only when present and,
     ''' after conversion, positive. Correlations then run on the result.
     ''' </summary>
-    Private Sub ApplyExplorationPropertiesToSoilFixed(ByRef s As Soil, explorationLayer As FHWAExplorationSoilLayer, ByRef P3 As Project3D_Deep)
+    Private Sub ApplyExplorationPropertiesToSoilFixed(ByRef s As Soil, explorationLayer As FHWAExplorationSoilLayer, ByRef P3 As CountryLookup.ProjectModel)
         ' Priority 1: Use interpreted values from exploration layers
         If explorationLayer.UnitWeightInterpreted IsNot Nothing Then
             Dim convertedUnitWeight = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(

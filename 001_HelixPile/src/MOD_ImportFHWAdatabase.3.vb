@@ -223,7 +223,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="s">Soil object to update</param>
     ''' <param name="P3">Project data for unit system reference</param>
-    Private Sub SetDefaultSoilProperties(ByRef s As Soil, ByRef P3 As Project3D_Deep)
+    Private Sub SetDefaultSoilProperties(ByRef s As Soil, ByRef P3 As CountryLookup.ProjectModel)
 
         ' Strength and modulus are filled only when exactly 0, so negative values are kept.
         ' PYmodel, m and the drainage flags are always overwritten for the listed types.
@@ -519,7 +519,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="P3">Project data object to add boring to</param>
     ''' <param name="groundElevation">Ground surface elevation</param>
-    Private Sub CreateDefaultBoring(ByRef P3 As Project3D_Deep, groundElevation As Double)
+    Private Sub CreateDefaultBoring(ByRef P3 As CountryLookup.ProjectModel, groundElevation As Double)
 
         ' Create a default boring when none exists in FHWA data
         Dim defaultBoring As New BoringHelpers.Boring(False)  ' False = don't show add layer form
@@ -529,7 +529,7 @@ Partial Module MOD_ImportFHWAdatabase
         defaultBoring.Z = groundElevation
 
         ' Add a single layer spanning the soil profile
-        If P3.Soils.Count <= 1 AndAlso P3.Soils.Count > 0 Then
+        If P3.Sleeves.Count <= 1 AndAlso P3.Sleeves.Count > 0 Then
             Dim defaultLayer As New SoilLayer()
             defaultLayer.EL = groundElevation - 10.0  ' 10m thick layer
             defaultLayer.SoilTypeIndex = 1  ' Use first soil type (index 1 after default sand at 0)
@@ -552,7 +552,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="P3">Project data for unit system reference</param>
     ''' <returns>Configured default soil object</returns>
-    Private Function CreateDefaultSoil(ByRef P3 As Project3D_Deep) As Soil
+    Private Function CreateDefaultSoil(ByRef P3 As CountryLookup.ProjectModel) As Soil
 
         Dim s As New Soil With {
         .Name = "Default Sand",
@@ -625,7 +625,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="P3">Project data</param>
     ''' <param name="projectData">FHWA project data</param>
-    Private Sub ImportCPTDataFromFHWA(projectData As FHWAProjectData, ByRef P3 As Project3D_Deep)
+    Private Sub ImportCPTDataFromFHWA(projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel)
 
         ' Need to import the entire CPT profile at this stage before analysis
 
@@ -633,7 +633,7 @@ Partial Module MOD_ImportFHWAdatabase
         Dim cptgrouped = projectData.CPTData.GroupBy(Function(c) c.ExplorationName)
 
         ' Initialize cptlog structure
-        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
+        P3.CptRecords = New List(Of CptAnalysis.CptSounding)
 
         ' =====  Extract Groundwater Table as Single Double Value =====
         Dim groundwaterDepth As Double = 3.0  ' Default groundwater depth in meters
@@ -842,7 +842,7 @@ Partial Module MOD_ImportFHWAdatabase
                         Dim gammaSub As Double = 10.0      ' Default submerged unit weight (kN/m³)
 
                         ' Try to get unit weights from soils data for better accuracy
-                        If P3.Soils IsNot Nothing AndAlso P3.Soils.Count > 1 Then
+                        If P3.Sleeves IsNot Nothing AndAlso P3.Sleeves.Count > 1 Then
                             ' This block needs more than one soil because entry 0 is skipped. The
                             ' average is recomputed and logged for every point, and it gives the
                             ' same result each time.
@@ -850,7 +850,7 @@ Partial Module MOD_ImportFHWAdatabase
                             Dim soilCount As Integer = 0
 
                             ' Average unit weights from actual soil layers
-                            For Each soilEntry In P3.Soils.Skip(1)  ' Skip default sand
+                            For Each soilEntry In P3.Sleeves.Skip(1)  ' Skip default sand
                                 If soilEntry.gt > 0 Then
                                     avgGammaSat += soilEntry.gt
                                     soilCount += 1
@@ -911,7 +911,7 @@ Partial Module MOD_ImportFHWAdatabase
                 Next
 
                 ' Add to project
-                P3.CPTlogs.Add(logEntry)
+                P3.CptRecords.Add(logEntry)
 
                 ' =====  Log Import Results =====
                 Console.WriteLine($"Imported CPT log '{logEntry.Name}' with {logEntry.LogPoints.Length} points using GWT = {groundwaterDepth:F1}m")
@@ -920,7 +920,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Continue with other CPT explorations
             End Try
         Next
-        Console.WriteLine($"Total CPT logs imported: {P3.CPTlogs.Count}")
+        Console.WriteLine($"Total CPT logs imported: {P3.CptRecords.Count}")
 
 
     End Sub

@@ -5,7 +5,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     ''' <param name="projectData">FHWA project data containing SPT measurements</param>
     ''' <param name="P3">Current project to receive SPT data</param>
-    Private Sub ImportSPTDataFromFHWA(projectData As FHWAProjectData, ByRef P3 As Project3D_Deep)
+    Private Sub ImportSPTDataFromFHWA(projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel)
 
         'Group SPT data By exploration
         Dim groupedSPT = projectData.SPTData.GroupBy(Function(s) s.ExplorationName)
@@ -54,7 +54,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Records are appended to the existing list, so running the import again adds records
             ' with the same names.
-            P3.SPT_Records.Add(sptRecord)
+            P3.SptRecords.Add(sptRecord)
         Next
 
     End Sub
@@ -67,7 +67,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="projectData">FHWA project data containing foundation information</param>
     ''' <param name="P3">Current project to be corrected with pile data</param>
     ''' <param name="retriever">FHWA data retriever for database access</param>
-    Private Sub ImportPilesFromFHWARevised(projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, retriever As FHWADataRetriever)
+    Private Sub ImportPilesFromFHWARevised(projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel, retriever As FHWADataRetriever)
 
         ' Leaves P3 unchanged when there are no foundations.
         If projectData Is Nothing OrElse projectData.DeepFoundations Is Nothing OrElse projectData.DeepFoundations.Count = 0 Then Exit Sub
@@ -297,7 +297,7 @@ Partial Module MOD_ImportFHWAdatabase
                             db.Open()
                             ' A connection is opened per foundation and disposed by Using even
                             ' when assignment throws.
-                            CurrentSection.BoringIndex = AssignExplorationToFoundation(db, CurrentSection, foundation, P3.Borings, P3.CPTlogs, iStageDim, retriever)
+                            CurrentSection.BoringIndex = AssignExplorationToFoundation(db, CurrentSection, foundation, P3.Borings, P3.CptRecords, iStageDim, retriever)
                         End Using
                     Catch ex As Exception
                         Console.WriteLine($"Error assigning exploration to foundation {foundation.PileDesignation}: {ex.Message}")
@@ -309,7 +309,7 @@ Partial Module MOD_ImportFHWAdatabase
                     'Assign CPT index
                     If P3.Borings(CurrentSection.BoringIndex).Name.StartsWith("CPT") Then
                         If CurrentSection.CPTindex < 0 Then
-                            Dim iCPTindex As Integer = CptAnalysis.CptSounding.ReturnIndexFromName(P3.CPTlogs, P3.Borings(CurrentSection.BoringIndex).Name, True)
+                            Dim iCPTindex As Integer = CptAnalysis.CptSounding.ReturnIndexFromName(P3.CptRecords, P3.Borings(CurrentSection.BoringIndex).Name, True)
                             CurrentSection.CPTindex = iCPTindex
                         End If
                     End If
@@ -348,9 +348,9 @@ Partial Module MOD_ImportFHWAdatabase
                     CurrentSection.Stages(0).HelicalSettings.SoilFrictionFromSPT = SoilInputType.None
                     CurrentSection.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = False
 
-                    If P3.SPT_Records.Count > 0 Then
+                    If P3.SptRecords.Count > 0 Then
 
-                        Dim iSPTIndex = SPT_Record.ReturnIndexFromName(P3.SPT_Records, P3.Borings(CurrentSection.BoringIndex).Name, True)
+                        Dim iSPTIndex = SPT_Record.ReturnIndexFromName(P3.SptRecords, P3.Borings(CurrentSection.BoringIndex).Name, True)
                         ' A result of zero or less leaves SPTindex at -1 and the three
                         ' correlations off.
                         If iSPTIndex > 0 Then

@@ -234,8 +234,8 @@ Partial Module MOD_ImportFHWAdatabase
         End If
     End Function
 
-    Private Sub HandleCPTlogSoilCreation(ByRef d As FHWADataRetriever, ByRef P3 As Project3D_Deep, Optional ByVal AutomaticGeneration As Boolean = True)
-        If P3.CPTlogs Is Nothing OrElse P3.CPTlogs.Count = 0 Then
+    Private Sub HandleCPTlogSoilCreation(ByRef d As FHWADataRetriever, ByRef P3 As CountryLookup.ProjectModel, Optional ByVal AutomaticGeneration As Boolean = True)
+        If P3.CptRecords Is Nothing OrElse P3.CptRecords.Count = 0 Then
             Exit Sub
         End If
 
@@ -253,7 +253,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' 3.1.Adjust borings at ELev=0 coming from DS(0)
     ''' </summary>
     ''' <param name="P3"></param>
-    Private Sub AdjustBoringsAtZeroFromDS0(ByRef P3 As Project3D_Deep)
+    Private Sub AdjustBoringsAtZeroFromDS0(ByRef P3 As CountryLookup.ProjectModel)
         ' Ground level is the first surface point of the first stage of design section 0.
         Dim zedElev As Double = P3.DesignSections(0).Stages(0).SurfaceL(0).Y
 

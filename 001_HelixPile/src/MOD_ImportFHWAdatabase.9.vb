@@ -146,7 +146,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Import load tests from FHWA data with improved characteristic handling
     ''' </summary>
-    Private Sub ImportLoadTestsFromFHWA(projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, retriever As FHWADataRetriever)
+    Private Sub ImportLoadTestsFromFHWA(projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel, retriever As FHWADataRetriever)
         Dim loadTests As New List(Of MOD_LoadTest.LoadTest)
 
         ' Import individual load tests
@@ -399,7 +399,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' automatically identifies where displacement control becomes significant
     ''' and extracts only those relevant points from the continuation test
     ''' </summary>
-    Private Sub MergeLoadTests(ByRef P3 As Project3D_Deep)
+    Private Sub MergeLoadTests(ByRef P3 As CountryLookup.ProjectModel)
         ' Process each design section to find and merge load tests
         For i As Integer = P3.DesignSections.GetUpperBound(0) To 0 Step -1
             ' Each design section is handled on its own. Merged records stay in place as markers

@@ -7,7 +7,7 @@ Partial Module MOD_ImportFHWAdatabase
     ' This module imports comprehensive project data from FHWA deep foundation database
     ' including foundation types, CPT, SPT, soil layers, and static load test data
     ' All units are converted to metric (meters) for internal DeepFND processing.
-    Public Sub ImportFHWAProjectData(ByVal projectKey As Integer, ByVal connectionString As String, ByRef P3 As Project3D_Deep, Optional askForOptimization As Boolean = True _
+    Public Sub ImportFHWAProjectData(ByVal projectKey As Integer, ByVal connectionString As String, ByRef P3 As CountryLookup.ProjectModel, Optional askForOptimization As Boolean = True _
                                      , Optional SkipOptimization As Boolean = False)
         Dim retriever As New FHWADataRetriever(connectionString)
         Dim projectData As FHWAProjectData = retriever.RetrieveProjectData(projectKey)
@@ -37,8 +37,8 @@ Partial Module MOD_ImportFHWAdatabase
         ' The soil and boring loops below start at index 1. Entry 0 is never treated as an
         ' imported soil or boring.
         P3.Borings.Clear()
-        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
-        P3.SPT_Records = New List(Of SPT_Record)
+        P3.CptRecords = New List(Of CptAnalysis.CptSounding)
+        P3.SptRecords = New List(Of SPT_Record)
 
         ImportBoringDataFromFHWAEnhanced(projectData, P3)
         ' Runs after the boring import because SPT records are stored on the borings.
@@ -55,10 +55,10 @@ Partial Module MOD_ImportFHWAdatabase
         ' CPT logs may add soils, so the empty-soil check must come after this call.
         HandleCPTlogSoilCreation(retriever, P3, True)
         ' A count of 1 means only entry 0 exists, so no soil was imported.
-        If P3.Soils.Count <= 1 Then
+        If P3.Sleeves.Count <= 1 Then
             ' Create a default soil if none was created from FHWA data
             Dim defaultSoil As Soil = CreateDefaultSoil(P3)
-            P3.Soils.Add(defaultSoil)
+            P3.Sleeves.Add(defaultSoil)
         End If
 
         ' Create a default boring if none exists
@@ -248,7 +248,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Cleans up boring names in P3.Borings by finding unique names or generating new ones
     ''' </summary>
     ''' <param name="P3">The project to clean up boring names for</param>
-    Private Sub CleanUpBoringNames(ByRef P3 As Project3D_Deep)
+    Private Sub CleanUpBoringNames(ByRef P3 As CountryLookup.ProjectModel)
         If P3 Is Nothing OrElse P3.Borings Is Nothing OrElse P3.Borings.Count = 0 Then
             Exit Sub
         End If
@@ -316,9 +316,9 @@ Partial Module MOD_ImportFHWAdatabase
         End Try
     End Sub
 
-    Private Sub CleanUpSoils(ByRef P3 As Project3D_Deep)
-        For i = 1 To P3.Soils.Count - 1
-            Dim s As Soil = P3.Soils(i)
+    Private Sub CleanUpSoils(ByRef P3 As CountryLookup.ProjectModel)
+        For i = 1 To P3.Sleeves.Count - 1
+            Dim s As Soil = P3.Sleeves(i)
             ' Set default values for critical properties if they're zero
             If s.gt = 0.0 Then
                 s.gt = 17.0
@@ -402,30 +402,30 @@ Partial Module MOD_ImportFHWAdatabase
                           "Cleanup Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-    Public Sub FixFHWAsoilsBorings(ByRef P3 As Project3D_Deep)
+    Public Sub FixFHWAsoilsBorings(ByRef P3 As CountryLookup.ProjectModel)
         ' Here the rule is "<= 0", so negative values are replaced as well. The m default is 1.0
         ' for clay and 0.5 for all other types.
-        For i = 1 To P3.Soils.Count - 1
-            Select Case P3.Soils(i).SoilType
+        For i = 1 To P3.Sleeves.Count - 1
+            Select Case P3.Sleeves(i).SoilType
                 Case ClassificationType.Clay
-                    If P3.Soils(i).Su <= 0 Then P3.Soils(i).Su = 60.0
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 26.0
-                    If P3.Soils(i).m <= 0 Then P3.Soils(i).m = 1.0
+                    If P3.Sleeves(i).Su <= 0 Then P3.Sleeves(i).Su = 60.0
+                    If P3.Sleeves(i).FR <= 0 Then P3.Sleeves(i).FR = 26.0
+                    If P3.Sleeves(i).m <= 0 Then P3.Sleeves(i).m = 1.0
                 Case ClassificationType.Sand
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 23.0
+                    If P3.Sleeves(i).FR <= 0 Then P3.Sleeves(i).FR = 23.0
                 Case ClassificationType.Rock
                     ' Handle rock-specific properties if needed
                 Case Else
-                    If P3.Soils(i).FR <= 0 Then P3.Soils(i).FR = 30.0
+                    If P3.Sleeves(i).FR <= 0 Then P3.Sleeves(i).FR = 30.0
             End Select
 
-            If P3.Soils(i).KoNC <= 0 Then
+            If P3.Sleeves(i).KoNC <= 0 Then
                 ' Runs after the FR defaults, so FR is positive except for rock, which keeps its
                 ' own FR. Example: FR 30 gives 1 - sin(30°) = 0.5.
-                P3.Soils(i).KoNC = 1.0 - Math.Sin(P3.Soils(i).FR * Math.PI / 180.0)
+                P3.Sleeves(i).KoNC = 1.0 - Math.Sin(P3.Sleeves(i).FR * Math.PI / 180.0)
             End If
 
-            If P3.Soils(i).m <= 0 Then P3.Soils(i).m = 0.5
+            If P3.Sleeves(i).m <= 0 Then P3.Sleeves(i).m = 0.5
         Next
 
         For i = 1 To P3.Borings.Count - 1
@@ -438,13 +438,13 @@ Partial Module MOD_ImportFHWAdatabase
                 boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
-                boring.Layers(1).Ko = P3.Soils(1).KoNC
+                boring.Layers(1).Ko = P3.Sleeves(1).KoNC
             ElseIf boring.Layers.Count = 1 Then
                 boring.Layers.Add(New SoilLayer)
                 boring.Layers(1).SoilTypeIndex = 1
                 boring.Layers(1).EL = boring.Z
                 boring.Layers(1).OCR = 1.0
-                boring.Layers(1).Ko = P3.Soils(1).KoNC
+                boring.Layers(1).Ko = P3.Sleeves(1).KoNC
             End If
 
             For j = 1 To boring.Layers.Count - 1
@@ -453,14 +453,14 @@ Partial Module MOD_ImportFHWAdatabase
                 If boring.Layers(j).SoilTypeIndex <= 0 Then
                     boring.Layers(j).SoilTypeIndex = 1
                     boring.Layers(j).OCR = 1.0
-                    boring.Layers(j).Ko = P3.Soils(1).KoNC
+                    boring.Layers(j).Ko = P3.Sleeves(1).KoNC
                 End If
 
                 ' A missing Ko is taken from the KoNC of the layer's own soil, which the loop
                 ' above has already filled.
                 If boring.Layers(j).Ko <= 0 Then
                     boring.Layers(j).OCR = 1.0
-                    boring.Layers(j).Ko = P3.Soils(boring.Layers(j).SoilTypeIndex).KoNC
+                    boring.Layers(j).Ko = P3.Sleeves(boring.Layers(j).SoilTypeIndex).KoNC
                 End If
             Next
         Next
@@ -471,8 +471,8 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Used after importing FHWA data to adjust imported soil colors
     ''' </summary>
     ''' <param name="P3">The project containing soils to adjust</param>
-    Private Sub LightenDarkSoilColors(ByRef P3 As Project3D_Deep)
-        If P3 Is Nothing OrElse P3.Soils Is Nothing OrElse P3.Soils.Count = 0 Then
+    Private Sub LightenDarkSoilColors(ByRef P3 As CountryLookup.ProjectModel)
+        If P3 Is Nothing OrElse P3.Sleeves Is Nothing OrElse P3.Sleeves.Count = 0 Then
             Exit Sub
         End If
 
@@ -483,8 +483,8 @@ Partial Module MOD_ImportFHWAdatabase
             Dim adjustedCount As Integer = 0
 
             ' This loop starts at 0, so entry 0 is included.
-            For i = 0 To P3.Soils.Count - 1
-                Dim s As Soil = P3.Soils(i)
+            For i = 0 To P3.Sleeves.Count - 1
+                Dim s As Soil = P3.Sleeves(i)
                 Dim originalColor As Color = s.Color
 
                 ' Get the color brightness using standard luminance formula
@@ -635,7 +635,7 @@ Partial Module MOD_ImportFHWAdatabase
         Return Color.FromArgb(255, red, green, blue)
     End Function
 
-    Public Sub ImportBoringDataFromFHWAEnhanced(ByVal projectData As FHWAProjectData, ByRef P3 As Project3D_Deep)
+    Public Sub ImportBoringDataFromFHWAEnhanced(ByVal projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel)
         ' A Nothing project adds no soils or borings and raises no error.
         If projectData Is Nothing Then
             Exit Sub
@@ -660,7 +660,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' 3. Create boring log layers with correct relationships
             CreateBoringsFromFHWADataFixed(projectData, P3, gwtDepth)
-            Soil.SimplifyLongSoilNames(P3.Soils)
+            Soil.SimplifyLongSoilNames(P3.Sleeves)
         Catch ex As Exception
             ' Errors are rethrown with context, which stops ImportFHWAProjectData at this point.
             Throw New Exception($"Error importing FHWA boring data: {ex.Message}", ex)
@@ -668,8 +668,8 @@ Partial Module MOD_ImportFHWAdatabase
     End Sub
 
 
-    Private Sub CreateSoilsFromFHWADataFixed(ByVal projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, ByVal gwtDepth As Double)
-        Soil.ResizeList(P3.Soils, 0)
+    Private Sub CreateSoilsFromFHWADataFixed(ByVal projectData As FHWAProjectData, ByRef P3 As CountryLookup.ProjectModel, ByVal gwtDepth As Double)
+        Soil.ResizeList(P3.Sleeves, 0)
         ' Dictionary to track unique soil types
         Dim processedSoilKeys As New Dictionary(Of String, FHWASoilLayer)
 
@@ -698,7 +698,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If s IsNot Nothing Then
                     s.Pref = 100.0
                     s.UseInVariation = True
-                    P3.Soils.Add(s)
+                    P3.Sleeves.Add(s)
                 End If
             Catch ex As Exception
                 Console.WriteLine($"Error creating soil from FHWA layer: {ex.Message}")
@@ -714,7 +714,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     Private Function CreateSoilFromFHWALayerFixed(ByVal fhwaSoil As FHWASoilLayer,
         ByVal projectData As FHWAProjectData,
-        ByVal gwtDepth As Double, ByRef P3 As Project3D_Deep) As Soil
+        ByVal gwtDepth As Double, ByRef P3 As CountryLookup.ProjectModel) As Soil
         ' Create new soil
         Dim s As New Soil()
         Try

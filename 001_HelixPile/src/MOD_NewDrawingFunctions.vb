@@ -143,7 +143,7 @@ Module MOD_NewDrawingFunctions
     ''' and the scales in MyG. It has to run after the view or data change and before any Detect
     ''' call, or clicks are tested against old outlines.
     ''' </summary>
-    Public Sub UpdateDetectionPaths(ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef P3 As Project3D_Deep)
+    Public Sub UpdateDetectionPaths(ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef P3 As CountryLookup.ProjectModel)
         Dim i As Integer
         Dim x1, y1 As Double
         Try
@@ -303,13 +303,13 @@ Module MOD_NewDrawingFunctions
             Else
                 ' ChangeHasOccured is still False here and is passed as PlaceAtRightIfApplicableB,
                 ' so a side box is not moved left.
-                P3.Borings(DS.BoringIndex).DetectPath.GenerateFromBoringSection(g, P3.Borings(DS.BoringIndex), MyG, MyN, DS, myBX, Yo, P3.Borings(DS.BoringIndex).DetectPath, MyFont, MyFontC, ShowBoringOnSide, ChangeHasOccured, P3.Soils)
+                P3.Borings(DS.BoringIndex).DetectPath.GenerateFromBoringSection(g, P3.Borings(DS.BoringIndex), MyG, MyN, DS, myBX, Yo, P3.Borings(DS.BoringIndex).DetectPath, MyFont, MyFontC, ShowBoringOnSide, ChangeHasOccured, P3.Sleeves)
             End If
         Catch ex As Exception
             If ShowBoringOnSide = True And DS.UseCustomLineMode = True Then
             Else
                 P3.Borings(DS.BoringIndex).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)
-                P3.Borings(DS.BoringIndex).DetectPath.GenerateFromBoringSection(g, P3.Borings(DS.BoringIndex), MyG, MyN, DS, myBX, Yo, P3.Borings(DS.BoringIndex).DetectPath, MyFont, MyFontC, ShowBoringOnSide, ChangeHasOccured, P3.Soils)
+                P3.Borings(DS.BoringIndex).DetectPath.GenerateFromBoringSection(g, P3.Borings(DS.BoringIndex), MyG, MyN, DS, myBX, Yo, P3.Borings(DS.BoringIndex).DetectPath, MyFont, MyFontC, ShowBoringOnSide, ChangeHasOccured, P3.Sleeves)
             End If
         End Try
     End Sub

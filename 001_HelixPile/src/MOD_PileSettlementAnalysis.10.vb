@@ -30,7 +30,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' soil-record adjustments and design shear must be set in the order below before the
         ''' capacities read them.
         ''' </summary>
-        Public Sub SetAllStressPoints(ByRef P3 As Project3D_Deep, MyN As Integer, MyB As BoringHelpers.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
+        Public Sub SetAllStressPoints(ByRef P3 As CountryLookup.ProjectModel, MyN As Integer, MyB As BoringHelpers.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
             Dim tempDshaft, tmpQpile, tmpQpileArea, MytmpFS, tmpQdirect, tmpFSDIRECT, Pall_min, PULT_min As Double
             Dim PallCYL_min, PallIND_min, PultCYL_min, PultIND_min, PD, PDult, RoundT, tmpFShelix As Double
             Dim hplate, HeliA As Double
@@ -50,17 +50,17 @@ Partial Module MOD_PileSettlementAnalysis
             ' -1 means no record applies. The flags are passed to SetStressPointSHeffect.
             SPTflag = -1
             DCPflag = -1
-            If P3.SPT_Records IsNot Nothing Then
+            If P3.SptRecords IsNot Nothing Then
                 If DS.SPTindex >= 0 Then
                     SPTflag = DS.SPTindex
-                    If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
+                    If DS.SPTindex <= P3.SptRecords.Count - 1 Then
                         ' SPT and CPT adjustments read SoilFrictionFromSPT from DS.Soil_Equation,
                         ' while the DCP path reads it from HA.
-                        AdjustStressPointsFromSPTrecord(MyN, DS, P3.SPT_Records(DS.SPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HA, HP, HRES)
+                        AdjustStressPointsFromSPTrecord(MyN, DS, P3.SptRecords(DS.SPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HA, HP, HRES)
                     End If
 
-                    If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
-                        AdjustStressPointsLateralAnalysisParameters(MyN, DS, P3.SPT_Records(DS.SPTindex), STRP, HA)
+                    If DS.SPTindex <= P3.SptRecords.Count - 1 Then
+                        AdjustStressPointsLateralAnalysisParameters(MyN, DS, P3.SptRecords(DS.SPTindex), STRP, HA)
                     End If
 
                 End If
@@ -81,9 +81,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             'ADDRESS ANY CPT RESISTANCES
             If DS.CPTindex >= 0 Then
-                If P3.CPTlogs IsNot Nothing Then
-                    If DS.CPTindex <= P3.CPTlogs.Count - 1 Then
-                        AdjustStressPointsFromCPTlog(MyN, DS, P3.CPTlogs(DS.CPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HP, HA, P3)
+                If P3.CptRecords IsNot Nothing Then
+                    If DS.CPTindex <= P3.CptRecords.Count - 1 Then
+                        AdjustStressPointsFromCPTlog(MyN, DS, P3.CptRecords(DS.CPTindex), tempUserCode, STRP, DS.Soil_Equation.SoilFrictionFromSPT, HP, HA, P3)
                     End If
                 End If
             End If
@@ -105,14 +105,14 @@ Partial Module MOD_PileSettlementAnalysis
                     ' 0, 1 or 2 selects the method, and any other value leaves the design shear
                     ' from SetStressPointDesignShear as it was. An SPTindex past the end of
                     ' SPT_Records throws here and is swallowed by the Catch.
-                    If HA.UseTexasDOTcone AndAlso P3.SPT_Records(DS.SPTindex).IsTexasCone Then
+                    If HA.UseTexasDOTcone AndAlso P3.SptRecords(DS.SPTindex).IsTexasCone Then
                         Select Case HA.TXdotMethod
                             Case 0
-                                SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SptRecords(DS.SPTindex))
                             Case 1
-                                SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SptRecords(DS.SPTindex))
                             Case 2
-                                SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SptRecords(DS.SPTindex))
                         End Select
                     End If
                 Catch ex As Exception

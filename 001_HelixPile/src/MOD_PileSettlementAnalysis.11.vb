@@ -13,7 +13,7 @@ Partial Module MOD_PileSettlementAnalysis
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults,
-                                           ByVal OptionLimitSVEtoTopOfPile As Boolean, ByVal TopPileAngle As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                           ByVal OptionLimitSVEtoTopOfPile As Boolean, ByVal TopPileAngle As Double, ByRef P3 As CountryLookup.ProjectModel)
 
             ' ReDim without Preserve clears these arrays, so every value from an earlier run is
             ' discarded here.

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     'Calculations for a pile
     Partial Public Class PileAnalysisCalculator
 
-        Public Function SetTipPlate_StrengthsStoneC(ByRef P3 As MOD_3D_Project.Project3D_Deep, MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef TB As MOD_Tiebacks.Tieback, ByRef SP As MOD_Helical.Helical_Pile, ByRef MyB As BoringHelpers.Boring, ByRef GWT As MODwater.GroundWaterStageData, MyU As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef GammaBearing As Double, ByRef GammaShaft As Double, ByRef QDES As Double, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, Optional PREDUCTION As Double = 1) As Double
+        Public Function SetTipPlate_StrengthsStoneC(ByRef P3 As CountryLookup.ProjectModel, MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef TB As MOD_Tiebacks.Tieback, ByRef SP As MOD_Helical.Helical_Pile, ByRef MyB As BoringHelpers.Boring, ByRef GWT As MODwater.GroundWaterStageData, MyU As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef GammaBearing As Double, ByRef GammaShaft As Double, ByRef QDES As Double, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, Optional PREDUCTION As Double = 1) As Double
             'This code calculates the pile tip capacity or down force on plate at the tip..
             'updated june 14/2016
 
@@ -223,7 +223,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-        Public Function CalculatePlateCapGEO_ULT(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByRef IncludeSuInstallEffects As Boolean, OptSetPlateCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByRef IncludeSuInstallEffects As Boolean, OptSetPlateCap As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
             MyXL.Add_SimpleText("Plate bearing capacity calculations plate at El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo().UnitL & " , and x= " & Math.Round(P.X, 3) & MOD_3D_Project.GeneralInfo().UnitL & ", stage: " & ST.Name)
 
             Dim Q As Double
@@ -245,12 +245,12 @@ Partial Module MOD_PileSettlementAnalysis
                     MyXL.Add_SimpleText("Calculate plate bearing capacity with simplified SPT method")
                     ' DS1.SPTindex must point into SPT_Records. The Texas cone branch uses the
                     ' same record.
-                    Q = CalculatePlateCapGEO_ULT_SPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SPT_Records(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
+                    Q = CalculatePlateCapGEO_ULT_SPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
 
 'Texas Cone
                 ElseIf HA.BearingCapEquation = 7 Then
                     MyXL.Add_SimpleText("Calculate plate bearing capacity with Texas DOT Cone method")
-                    Q = CalculatePlateCapGEO_ULT_TexasCone(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SPT_Records(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
+                    Q = CalculatePlateCapGEO_ULT_TexasCone(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.SptRecords(DS1.SPTindex), MOD_SPT.SPT_Analysis_Settings, QT, MyXL, MyDES, HA, P3)
                 End If
 
             End If
@@ -266,7 +266,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'New CPT Method (work in ULS, if reduce this by 0.75 no need to go to 0.5 ......work in SLS)
             If HA.BearingCapEquation = 3 Then
-                Q = CalculatePlateCapGEO_ULT_CPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.CPTlogs(DS1.CPTIndex), QT, MyXL, MyDES, Q, QT, P.Esoil(MyN), HP, HA, P3)
+                Q = CalculatePlateCapGEO_ULT_CPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.CptRecords(DS1.CPTIndex), QT, MyXL, MyDES, Q, QT, P.Esoil(MyN), HP, HA, P3)
             End If
 
             ' The tension limit is applied last, on the plate results, and does not change the

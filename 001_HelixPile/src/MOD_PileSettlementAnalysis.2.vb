@@ -26,7 +26,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                    ByRef RES As HelicalPileResults, ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer,
                                                    ByRef HA As List(Of Helical_Analysis_Settings),
                                                    ByRef MyAxLoads As LoadGroup,
-                                                   ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As Project3D_Deep, ByRef MyTrapLoads As TrapLoadGroup, OptIncludeExternalRC As Boolean)
+                                                   ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As CountryLookup.ProjectModel, ByRef MyTrapLoads As TrapLoadGroup, OptIncludeExternalRC As Boolean)
 
             RES.FdepthCOMP = Nothing
             RES.FdepthCOMP_ULT = Nothing
@@ -52,7 +52,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Runs stages 0 to nST, so every per-stage array and any PRED list passed in must hold at
         ''' least nST + 1 entries.
         ''' </summary>
-        Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacitiesBase(ByRef P3 As CountryLookup.ProjectModel, ByRef DS As MOD_DesignSection.DesignSection,
                                        ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                        ByRef MySoils As List(Of Soil),
                                        ByRef MyXL() As FormulaFormatting.FractionBuilder,
@@ -131,7 +131,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Torque check: evaluates only stage 0, with setup off, and writes to a log that is
         ''' discarded.
         ''' </summary>
-        Public Sub CalculateCapacitiesForTorque(ByRef P3 As Project3D_Deep, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacitiesForTorque(ByRef P3 As CountryLookup.ProjectModel, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                             ByRef HP() As Helical_Anchor,
                                             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
                                             ByRef SP As Helical_Pile,
@@ -161,7 +161,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateCapacities_Helical(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub CalculateCapacities_Helical(ByRef P3 As CountryLookup.ProjectModel, ByRef DS As MOD_DesignSection.DesignSection,
                                                ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
                                                ByRef MyN As Integer, ByRef HP() As Helical_Anchor,
                                                ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
@@ -224,7 +224,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 If HA.BearingCapEquation = 3 Then
                     ' Also rejects an index past the end, and an empty CPT list.
-                    If DS.CPTindex < 0 Or DS.CPTindex > MOD_3D_Project.Project3D.CPTlogs.Count - 1 Or MOD_3D_Project.Project3D.CPTlogs.Count = 0 Then
+                    If DS.CPTindex < 0 Or DS.CPTindex > MOD_3D_Project.Project3D.CptRecords.Count - 1 Or MOD_3D_Project.Project3D.CptRecords.Count = 0 Then
                         MsgBox("CPT Record not defined for design section: " & DS.Name &
                         ", analysis method switched to Meyerhoff/Hansen", vbOKOnly, "DeepEX: Warning")
                         MyXL.Add_SimpleText("CPT Record not defined for design section: " & DS.Name &

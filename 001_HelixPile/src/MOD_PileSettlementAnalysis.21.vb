@@ -25,7 +25,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                      ByRef EsoilCinitial As Double,
                                                      ByRef HP As Helical_Pile,
                                                      ByRef HA As Helical_Analysis_Settings,
-                                                     ByRef P3 As Project3D_Deep) As Double
+                                                     ByRef P3 As CountryLookup.ProjectModel) As Double
             Q1T = 0
 
             'note this is calculated at Bottom Tip Elevation

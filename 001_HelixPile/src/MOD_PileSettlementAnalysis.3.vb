@@ -22,7 +22,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyB"></param>
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
-        Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
+        Public Sub CalculateCapacities_NH(ByRef P3 As CountryLookup.ProjectModel, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                 ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
@@ -101,7 +101,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 If HA.BearingCapEquation = 3 Then
                     ' The index must fall inside CPTlogs before the CPT method can be kept.
-                    If DS.CPTindex < 0 Or DS.CPTindex > P3.CPTlogs.Count - 1 Or P3.CPTlogs.Count = 0 Then
+                    If DS.CPTindex < 0 Or DS.CPTindex > P3.CptRecords.Count - 1 Or P3.CptRecords.Count = 0 Then
                         MsgBox("CPT Record not defined for design section: " & DS.Name & ", analysis method switched to Meyerhoff/Hansen", vbOKOnly, "DeepEX: Warning")
                         MyXL.Add_SimpleText("CPT Record not defined for design section: " & DS.Name & ", analysis method switched to Meyerhoff/Hansen")
                         HA.BearingCapEquation = 1
@@ -208,7 +208,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyB"></param>
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
-        Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
+        Public Sub CalculateCapacities_StoneColumn(ByRef P3 As CountryLookup.ProjectModel, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                 ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
@@ -276,7 +276,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 End If
                 If HA.BearingCapEquation = 3 Then
-                    If DS.CPTindex < 0 Or DS.CPTindex > P3.CPTlogs.Count - 1 Or P3.CPTlogs.Count = 0 Then
+                    If DS.CPTindex < 0 Or DS.CPTindex > P3.CptRecords.Count - 1 Or P3.CptRecords.Count = 0 Then
                         MsgBox("CPT Record not defined for design section: " & DS.Name & ", analysis method switched to Meyerhoff/Hansen", vbOKOnly, "DeepEX: Warning")
                         MyXL.Add_SimpleText("CPT Record not defined for design section: " & DS.Name & ", analysis method switched to Meyerhoff/Hansen")
                         HA.BearingCapEquation = 1

@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As Project3D_Deep)
+        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim i1 As Integer = STRP.fr.GetUpperBound(0)
             Dim MyN As Integer = MyN1

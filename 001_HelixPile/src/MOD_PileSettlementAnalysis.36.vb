@@ -6,19 +6,19 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Wrapper for a section whose first support is the pile. It passes no downdrag or wave
         ''' loads and always recalculates structural capacity.
         ''' </summary>
-        Public Sub PerformLateralAnalysisOneStageBasic(ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FS_RES As Double, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef P3 As Project3D_Deep, OptExamineFINS As Boolean)
+        Public Sub PerformLateralAnalysisOneStageBasic(ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FS_RES As Double, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef P3 As CountryLookup.ProjectModel, OptExamineFINS As Boolean)
 
             PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.Supports(0).MyPile, DS.Stages(iST).HelicalSettings, DS.Supports(0).MyRes, DS.Supports(0).MyLoads, DS.Supports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
 
         End Sub
 
-        Public Sub PerformLateralAnalysisOneStage(ByRef iST As Integer, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef MyLoadsTrap As TrapLoadGroup, ByRef FS_RES As Double, ByRef MyDownDragLoads As TrapLoadGroup, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef MyWaveTrapLoads As TrapLoadGroup, ByRef P3 As Project3D_Deep, OptExamineFINS As Boolean)
+        Public Sub PerformLateralAnalysisOneStage(ByRef iST As Integer, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef MyLoadsTrap As TrapLoadGroup, ByRef FS_RES As Double, ByRef MyDownDragLoads As TrapLoadGroup, ByRef iNeutralZone As Integer, OptPassCriticalToRES As Boolean, ByRef MyWaveTrapLoads As TrapLoadGroup, ByRef P3 As CountryLookup.ProjectModel, OptExamineFINS As Boolean)
 
             Dim X As Double = SP.X
             ' The boring is picked where the pile meets the ground surface in this stage, not at
             ' the pile's stored X.
             X = SP.PileSurfaceIntersect(iST, DS).X
-            Dim B As BoringHelpers.Boring = DS.BoringAtX(X, iST, P3.Soils)
+            Dim B As BoringHelpers.Boring = DS.BoringAtX(X, iST, P3.Sleeves)
 
             Dim i As Integer = SP.Index
             ' Non-helical piles always read their anchor data from HelicalAnchors(0).
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Layers are 1-based. The last layer has no lower boundary, so it is given a
                 ' bottom at -100000 to reach any pile tip.
                 If ii = B.Nlayers Then Elf = -100000 Else Elf = B.EL(ii + 1)
-                PY.addSoilLayer(P3.Soils(B.Layers(ii).SoilTypeIndex), ELi, Elf)
+                PY.addSoilLayer(P3.Sleeves(B.Layers(ii).SoilTypeIndex), ELi, Elf)
             Next
 
             With HA.LateralAssume
@@ -136,7 +136,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim P2 As New PileSlabAnalysis.SlabPileModel
                 Dim ModDIR3 As String = GMSHdirectory
                 P2.DefineSinglePile(PY)
-                P2.defineSoilMediumSinglePile(DS.BoringAtX(PY.Xinit, iST, P3.Soils), DS.ProjectInfo, P3.Soils)
+                P2.defineSoilMediumSinglePile(DS.BoringAtX(PY.Xinit, iST, P3.Sleeves), DS.ProjectInfo, P3.Sleeves)
                 P2.GenerateMeshSingle(ModDIR3)
                 P2.AddSoilPostProcessing(RES.soilMeshResults, iST)
 
@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AnalyzePileCapComplete(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As Project3D_Deep)
+        Public Sub AnalyzePileCapComplete(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of Helical_Analysis_Settings), ByRef P3 As CountryLookup.ProjectModel)
 
             Dim nStages = DS.GetNumberOfStages
             Dim nStagesIn = DS.GetNumberOfStages

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' per-pile analyses for all stages of footing F. It exits early when the footing has no
         ''' piles.
         ''' </summary>
-        Public Sub RunPrerequisitesForFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Sub RunPrerequisitesForFEM(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean, ByRef HAsingle As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef P3 As CountryLookup.ProjectModel)
 
             'basic dimensions
             Dim nstages As Integer = DS.GetNumberOfStages()
@@ -237,7 +237,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CreateModelLORNETIA(ByRef filename As String, ByRef stg As Integer, ByRef bentid As NodeLORNETIA, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
                                  ByRef DSindex As Integer, ByRef MySoils As List(Of MODsoils.Soil), ByRef OptUsePileProfileSettings As Boolean,
                                  ByRef foundationid As Integer,
-                                 ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                 ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer, ByRef P3 As CountryLookup.ProjectModel)
 
 
             'basic dimensions

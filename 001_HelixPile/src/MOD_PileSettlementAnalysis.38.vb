@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' SP, HA, MyAxLoads and the PYred arrays must hold at least F.Piles.Count entries in
         ''' the same pile order as F.Piles. The PYred Pred lists are indexed by stage.
         ''' </summary>
-        Sub PerformPYAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
+        Sub PerformPYAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries, ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As CountryLookup.ProjectModel)
 
             Dim Pile As New List(Of PyPile)
 
@@ -342,7 +342,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim SKIP_UPLIFT_FOR_SIDEWALL As Boolean = DS.Stages(iST).WaveSettings.FootingIncludeUplift
             If F.UseSideWalls = True Then Call PassSideWallLoadsToPileCapGroup(F, iST, DS, pg, SKIP_UPLIFT_FOR_SIDEWALL)
             If F.UseSideWalls = True Then Call PassSideWallSoilPointLoadsPileCapGroup(F, iST, pg)
-            If F.UseSideWalls = True Then Call PassSideWallSoilspringsPileCapGroup(F, iST, P3.Soils, pg, DS.GetNumberOfStages())
+            If F.UseSideWalls = True Then Call PassSideWallSoilspringsPileCapGroup(F, iST, P3.Sleeves, pg, DS.GetNumberOfStages())
             ' Earthquake loads are added only when at least one component is nonzero.
             If Eqx_temp <> 0 Or Eqy_temp <> 0 Or EQZ_temp <> 0 Then Call PassearthquakeLoadsToPileCapGroup(F, pg, Eqx_temp, Eqy_temp, EQZ_temp)
 

@@ -35,7 +35,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef ElementIndex As Integer,
                                                  ByRef sectionIndex As Integer,
                                                  ByRef materialIndex As Integer,
-                                                 ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                 ByRef P3 As CountryLookup.ProjectModel)
 
             Dim Mypiles As New List(Of MOD_PyPile.PyPile)
 

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
-                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
+                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As CountryLookup.ProjectModel)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
             ' FT.Piles. True selects the branch that computes the free length.
@@ -132,7 +132,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Stages run from 0 to GetNumberOfStages inclusive, so FlowDirectionCalcRAD is sized to
         ''' that upper bound.
         ''' </summary>
-        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As Project3D_Deep, IgnorePiles As Boolean)
+        Public Sub CalculateWaveAndFlowPressuresForAllStagesSingleFooting(ByRef DS As MOD_DesignSection.DesignSection, ByRef F As MOD_Footings.Footing, ByRef RES As PileCapResults, ByRef P3 As CountryLookup.ProjectModel, IgnorePiles As Boolean)
             RES.Groups.Clear()
             ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
@@ -235,7 +235,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' PallSTR and PultSTR start at 1e8 so that Min picks the first real value. RES is written
         ''' only if at least one point had a matching geotextile.
         ''' </summary>
-        Public Sub SetStoneColumnChecks(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef P3 As Project3D_Deep, ByRef ST As MOD_StageClass.Stage, ByRef MyN As Integer, ByRef RES As HelicalPileResults)
+        Public Sub SetStoneColumnChecks(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef P3 As CountryLookup.ProjectModel, ByRef ST As MOD_StageClass.Stage, ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             Dim MyCheckOption As Integer = 0
             Dim PallSTR As Double = 100000000
             Dim PultSTR As Double = 100000000

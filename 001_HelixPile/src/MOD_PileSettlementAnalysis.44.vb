@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
 #Region "DrivenOpenPile nodeFlag==1   automatic|user input"
 
     Partial Public Class PileAnalysisCalculator
-        Public Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
+        Public Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef P3 As CountryLookup.ProjectModel, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
             ' The last Li entry gives the tip section.
             Dim [iN] As Integer = HP.Li(HP.Li.Count - 1).NonHelicalIndex
             Dim dAreaTipFullLoop As Double = ModMain.NonHelicalSections([iN]).getAbearing(HP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
@@ -152,7 +152,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyN"></param>
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
-        Function CalculatePlugInnerResistance(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
+        Function CalculatePlugInnerResistance(ByRef P3 As CountryLookup.ProjectModel, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
 
             Dim iPLUG As Integer = 0
             Dim SCr As MOD_HelicalPileResults.StressPoint = SetInnerPlugStressPoints(MyN, DS.Stages(MyN), STRP, HP, iPLUG)

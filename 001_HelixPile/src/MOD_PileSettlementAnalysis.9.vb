@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub CalculateStressPointDesignShearNH _
-        (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
+        (ByRef P3 As CountryLookup.ProjectModel, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
          ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
          ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
@@ -28,21 +28,21 @@ Partial Module MOD_PileSettlementAnalysis
             ' as the DCP index.
             Dim myDCPindex As Integer = -1
 
-            If P3.SPT_Records IsNot Nothing Then
+            If P3.SptRecords IsNot Nothing Then
                 If DS.SPTindex >= 0 Then
-                    If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
-                        mySptIndex = Min(DS.SPTindex, P3.SPT_Records.Count - 1)
+                    If DS.SPTindex <= P3.SptRecords.Count - 1 Then
+                        mySptIndex = Min(DS.SPTindex, P3.SptRecords.Count - 1)
                         AdjustStressPointsFromSPTrecord(
-                            MyN, DS, P3.SPT_Records(DS.SPTindex), tempUserCode, STRP,
+                            MyN, DS, P3.SptRecords(DS.SPTindex), tempUserCode, STRP,
                             HA.SoilFrictionFromSPT, HA, HP, HRES)
                     End If
 
                     ' Lateral parameters use the same SPT record, but only when properties are to
                     ' be estimated from SPT or CPT.
-                    If DS.SPTindex <= P3.SPT_Records.Count - 1 Then
+                    If DS.SPTindex <= P3.SptRecords.Count - 1 Then
                         If HA.LateralAssume.EstimatePropertiesFromSPTOrCPT Then
                             AdjustStressPointsLateralAnalysisParameters(
-                                MyN, DS, P3.SPT_Records(DS.SPTindex), STRP, HA)
+                                MyN, DS, P3.SptRecords(DS.SPTindex), STRP, HA)
                         End If
                     End If
                 End If
@@ -64,10 +64,10 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If DS.CPTindex >= 0 Then
-                If P3.CPTlogs IsNot Nothing Then
-                    If DS.CPTindex <= P3.CPTlogs.Count - 1 Then
+                If P3.CptRecords IsNot Nothing Then
+                    If DS.CPTindex <= P3.CptRecords.Count - 1 Then
                         AdjustStressPointsFromCPTlog(
-                            MyN, DS, P3.CPTlogs(DS.CPTindex), tempUserCode, STRP,
+                            MyN, DS, P3.CptRecords(DS.CPTindex), tempUserCode, STRP,
                             HA.SoilFrictionFromSPT, HP, HA, P3)
                     End If
                 End If
@@ -101,22 +101,22 @@ Partial Module MOD_PileSettlementAnalysis
             ' is flagged as a Texas cone.
             If DS.SPTindex >= 0 Then
                 Try
-                    If HA.UseTexasDOTcone AndAlso P3.SPT_Records(DS.SPTindex).IsTexasCone Then
+                    If HA.UseTexasDOTcone AndAlso P3.SptRecords(DS.SPTindex).IsTexasCone Then
                         Select Case HA.TXdotMethod
                             Case 0
                                 SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO,
                                                                    ModMain.HelicalAnchors(HP.Index), MyXL, HP,
-                                                                   P3.SPT_Records(DS.SPTindex))
+                                                                   P3.SptRecords(DS.SPTindex))
                             Case 1
                                 SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS,
                                                                          HA, tempECHO,
                                                                          ModMain.HelicalAnchors(HP.Index), MyXL, HP,
-                                                                         P3.SPT_Records(DS.SPTindex))
+                                                                         P3.SptRecords(DS.SPTindex))
                             Case 2
                                 SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS,
                                                                          HA, tempECHO,
                                                                          ModMain.HelicalAnchors(HP.Index), MyXL, HP,
-                                                                         P3.SPT_Records(DS.SPTindex))
+                                                                         P3.SptRecords(DS.SPTindex))
                         End Select
                     End If
                 Catch ex As Exception
@@ -140,10 +140,10 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If DS.CPTindex >= 0 Then
-                If P3.CPTlogs IsNot Nothing AndAlso DS.CPTindex <= P3.CPTlogs.Count - 1 Then
+                If P3.CptRecords IsNot Nothing AndAlso DS.CPTindex <= P3.CptRecords.Count - 1 Then
                     ' A side method of 0 leaves the design shear from the earlier steps unchanged.
                     If HA.CPT_fsSideMethod > 0 Then
-                        AdjustStressPointDesignShearFromCPTlog(HA.CPT_fsSideMethod, MyN, DS, P3.CPTlogs(DS.CPTindex),
+                        AdjustStressPointDesignShearFromCPTlog(HA.CPT_fsSideMethod, MyN, DS, P3.CptRecords(DS.CPTindex),
                                                                tempUserCode, STRP, HA.CPT_fs_PercentToUpper, HP, HA,
                                                                IsPlugged, IsInnerSkinFriction, False)
 

@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public MPLwithoutConcreteHELICAL() As Double
         Public Const Type_Steel_ZincCoated As Integer = 0, Type_Steel_Bare As Integer = 1, Type_Steel_PowderCoated As Integer = 2
         Public Shared IgnoreGlobalCapacityRecalc As Boolean = False
-        Public Sub Analyze(ByRef P3 As MOD_3D_Project.Project3D_Deep,
+        Public Sub Analyze(ByRef P3 As CountryLookup.ProjectModel,
                            ByRef MySoils As List(Of MODsoils.Soil),
                            ByRef DS As MOD_DesignSection.DesignSection,
                            ByRef DSindex As Integer,
@@ -250,7 +250,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' pressures and no lateral runs. The structural and lateral results are completed
         ''' afterwards by FEMpostanalysisDesignSingle.
         ''' </summary>
-        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+        Public Sub FEMprerequisitesSingle(ByRef P3 As CountryLookup.ProjectModel, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                  ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -409,7 +409,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
                                               ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                               ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
-                                              ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,
+                                              ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As CountryLookup.ProjectModel,
                                               ByVal OptIncludeExternalRC As Boolean)
             'reset fdepth values
             RES.FdepthCOMP = Nothing

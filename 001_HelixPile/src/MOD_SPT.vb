@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As CountryLookup.ProjectModel) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -654,7 +654,7 @@ Module MOD_SPT
                     Dim Zbelow As Double = Math.Max(elevSoil - EL, 0)
                     ' The stiffness estimate uses the section's selected record, not Me. Its depth
                     ' is taken below the ground surface at X, floored at 0.
-                    soilE = P3.SPT_Records(DS1.SPTindex).SetElasticityAtElevation(Zbelow, MyTempSoil, MySelectedSVE, tempUserCode)
+                    soilE = P3.SptRecords(DS1.SPTindex).SetElasticityAtElevation(Zbelow, MyTempSoil, MySelectedSVE, tempUserCode)
                 End If
 
                 'calculate Gsoil and Esoil as averages

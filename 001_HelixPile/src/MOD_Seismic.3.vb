@@ -211,7 +211,7 @@ Partial Module MOD_Seismic
                                 ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                 ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection,
-                                ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+                                ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
             ' KH = Ainertial / (1-Vinertial)

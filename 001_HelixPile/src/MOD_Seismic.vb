@@ -23,7 +23,7 @@ Partial Module MOD_Seismic
                                                   ByRef OptRecordXML As Boolean,
                                                   ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                   ByRef MyScratch As FileUtilities.LogFile,
-                                                  ByRef P3 As Project3D_Deep)
+                                                  ByRef P3 As CountryLookup.ProjectModel)
             '=================================================
             '   beta version!!!  for ver 5.1
             'This sub calculates seismic pressures for a WDD wall without analysis 
@@ -77,7 +77,7 @@ Partial Module MOD_Seismic
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
                                                 ByRef MySpaceS As String,
-                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep)
+                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As CountryLookup.ProjectModel)
             '=================================================
             '   beta version!!!  for ver 5.1
             ' *** Python Version Ready
@@ -197,9 +197,9 @@ Partial Module MOD_Seismic
                                 ' A formulation other than 0 or 1 adds no soil pressure.
                                 Select Case ST.MononobeFormulation
                                     Case 0
-                                        CALC_EQ_R_MononobeEC8(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, Kae, tempECHO, MySpaceS, OptRecordXML, MyXML, P3.Soils)
+                                        CALC_EQ_R_MononobeEC8(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, Kae, tempECHO, MySpaceS, OptRecordXML, MyXML, P3.Sleeves)
                                     Case 1
-                                        CALC_EQ_R_MononobeKraemer(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, Kae, tempECHO, MySpaceS, OptRecordXML, MyXML, P3.Soils)
+                                        CALC_EQ_R_MononobeKraemer(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, Kae, tempECHO, MySpaceS, OptRecordXML, MyXML, P3.Sleeves)
                                 End Select
                             Case 6
                                 tempECHO &= MySpaceS & "* SEISMIC PRESSURES ADDED AS EXTERNAL LOADS WITH USER DEFINED PRESSURES." & vbCrLf

@@ -9,7 +9,7 @@ Partial Module MOD_Seismic
         ''' to EQI/EQJ and the stage EQ_* fields, appended to tempECHO, and added to MyXML only when
         ''' OptRecordXML is set.
         ''' </summary>
-        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CALC_EQ_Wood_Automatic(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As CountryLookup.ProjectModel)
 
             ' Set the boundary between pervious and impervious soils
             Dim MyIMPERVIOUS_Klimit As Double = 0.0005 ' [m/sec]
@@ -40,9 +40,9 @@ Partial Module MOD_Seismic
                 ' The equivalent boring is regenerated at the face being loaded, before SoilAt_XYZ
                 ' is queried in the node loops below.
                 If DR_SIDE <= 0 Then
-                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, P3.Soils, P3)
+                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, MyB, P3.Sleeves, P3)
                 Else
-                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x + MyW.RES.W, DS, MyB, P3.Soils, P3)
+                    DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyW.RES.x + MyW.RES.W, DS, MyB, P3.Sleeves, P3)
                 End If
             End If
 
@@ -183,7 +183,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     ' Nodes above the ground surface on this face carry no seismic pressure.
                     If MyW.RES.EL(j) <= Ztop_Free Then
-                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).Kx
 
                         ' Kx is compared in project units after the conversion above. A value
                         ' exactly at the limit counts as pervious.
@@ -198,7 +198,7 @@ Partial Module MOD_Seismic
                         ' every node.
                         If MyW.SpLI(j).SoilIndex(MyN) <> LastSoil Then
                             LastSoil = MyW.SpLI(j).SoilIndex(MyN)
-                            tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Soils(LastSoil).Name & vbNewLine
+                            tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Sleeves(LastSoil).Name & vbNewLine
                             If MYK < MyIMPERVIOUS_Klimit Then
                                 tempECHO = tempECHO & MySpaceS & "* Permeability check Kx < Klimit (" & MYK & " " & DS.ProjectInfo.UnitL & "/sec" & " <" & MyIMPERVIOUS_Klimit & " " & DS.ProjectInfo.UnitL & "/sec" & ") . Soil is treated as impervious use DEQ2 = " & Math.Round(DEQ_S1, 3) & MyI.UnitS & vbNewLine
 
@@ -207,7 +207,7 @@ Partial Module MOD_Seismic
                             End If
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Seismic pressures for soil type " & P3.Soils(LastSoil).Name & " at El. " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL)
+                                MyXML.Add_SimpleText("Seismic pressures for soil type " & P3.Sleeves(LastSoil).Name & " at El. " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL)
                                 MyXML.Add_SimpleEqual("K", "x", Math.Round(MYK, 10), (MyI.UnitL & " per sec"))
                                 If MYK < MyIMPERVIOUS_Klimit Then
                                     MyXML.Add_SimpleEqual("Permeability check Kx smaller than Klimit. Soil is treated as impervious use " & GREEK_DELTA_CAP & "EQ", "2", Math.Round(DEQ_S1, 3), MyI.UnitS)
@@ -227,7 +227,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     If MyW.RES.EL(j) <= Ztop_Free Then
                         ' Soil is sampled on the right face at the node elevation.
-                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).Kx
 
                         If MYK < MyIMPERVIOUS_Klimit Then
                             PosiveAUeq = DEQ_S1
@@ -237,7 +237,7 @@ Partial Module MOD_Seismic
 
                         If MyW.SpRI(j).SoilIndex(MyN) <> LastSoil Then
                             LastSoil = MyW.SpRI(j).SoilIndex(MyN)
-                            tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Soils(LastSoil).Name & vbNewLine
+                            tempECHO = tempECHO & vbNewLine & MySpaceS & "* Soils type " & LastSoil & " at EL= " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL & ", name: " & P3.Sleeves(LastSoil).Name & vbNewLine
                             If MYK < MyIMPERVIOUS_Klimit Then
                                 tempECHO = tempECHO & MySpaceS & "* Permeability check Kx < Klimit (" & MYK & " " & DS.ProjectInfo.UnitL & "/sec" & " <" & MyIMPERVIOUS_Klimit & " " & DS.ProjectInfo.UnitL & "/sec" & ") . Soil is treated as impervious use DEQ2 = " & Math.Round(DEQ_S1, 3) & MyI.UnitS & vbNewLine
                             Else
@@ -245,7 +245,7 @@ Partial Module MOD_Seismic
                             End If
 
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Seismic pressures for soil type " & P3.Soils(LastSoil).Name & " at El. " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL)
+                                MyXML.Add_SimpleText("Seismic pressures for soil type " & P3.Sleeves(LastSoil).Name & " at El. " & Math.Round(MyW.RES.EL(j), 3) & MyI.UnitL)
                                 MyXML.Add_SimpleEqual("K", "x", Math.Round(MYK, 10), (MyI.UnitL & " per sec"))
                                 If MYK < MyIMPERVIOUS_Klimit Then
                                     MyXML.Add_SimpleEqual("Permeability check Kx smaller than Klimit. Soil is treated as impervious use " & GREEK_DELTA_CAP & "EQ", "2", Math.Round(DEQ_S1, 3), MyI.UnitS)

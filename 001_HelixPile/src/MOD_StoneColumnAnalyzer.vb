@@ -503,7 +503,7 @@ Module MOD_StoneColumnAnalyzer
             b1 = SumY(1) / Sumxy(1, 1)
             c1 = SumY(2) / Sumxy(2, 2)
         End Sub
-        Function ReturnStoneColumnJ(ByRef c As StoneColumnCalculator.StoneColumn, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Function ReturnStoneColumnJ(ByRef c As StoneColumnCalculator.StoneColumn, ByRef P3 As CountryLookup.ProjectModel) As Double
             ' Mode 0 takes J from the column. Mode 1 takes it from the geotextile with the
             ' matching tag, or falls back to the column's J, or to 1 when that is zero. Any other
             ' mode returns 0.

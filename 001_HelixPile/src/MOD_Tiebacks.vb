@@ -926,7 +926,7 @@ Module MOD_Tiebacks
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, _
-                                    ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
+                                    ByRef UseSlopeCodeB As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
 
             '*****************************************************************
             'USES INTEGRAL EQUATION METHOD
@@ -1259,7 +1259,7 @@ Module MOD_Tiebacks
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
-                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
+                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As CountryLookup.ProjectModel) As Double
 
             '*****************************************************************
             'Ultimate shaft resistance at a point
@@ -1322,7 +1322,7 @@ Module MOD_Tiebacks
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
-                                     ByRef P3 As Project3D_Deep) As Double
+                                     ByRef P3 As CountryLookup.ProjectModel) As Double
 
             '*****************************************************************
             'Tieback_CAP
@@ -1600,7 +1600,7 @@ Module MOD_Tiebacks
                                             ByRef UseCustomLineMode As Boolean, _
                                             ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                                      ByRef STRP As MOD_HelicalPileResults.StressPoint, _
-                                                    ByRef P3 As Project3D_Deep) As Double
+                                                    ByRef P3 As CountryLookup.ProjectModel) As Double
 
             '*****************************************************************
             'Tieback_CAP

@@ -52,7 +52,7 @@ Module MOD_WallResults
         ''' </summary>
         Function W() As Double
             Try
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).W
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).W
             Catch ex As Exception
                 Return 0.5
             End Try
@@ -62,7 +62,7 @@ Module MOD_WallResults
         ''' </summary>
         Function S() As Double
             Try
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).S
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).S
             Catch ex As Exception
                 Return 1
             End Try
@@ -77,7 +77,7 @@ Module MOD_WallResults
         ''' </summary>
         Function WallType() As Integer
             If UseRT_Wall = False Then
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).WallType
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).WallType
             Else
                 Return 7
             End If

@@ -20,7 +20,7 @@ Partial Module MOD_WavePressures
                                           ByRef Wres As WallResults,
                                           ByRef ELW As Double, ByRef EL_SUR As Double,
                                           ByRef MyXML As FormulaFormatting.FractionBuilder,
-                                          ByRef MySIDE As Integer, ByRef P3 As Project3D_Deep) As Integer
+                                          ByRef MySIDE As Integer, ByRef P3 As CountryLookup.ProjectModel) As Integer
 
             Dim MyST As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim EL_layer_head As Double = ModMain.Y_Surface(Wres.RES.x, MyST)

@@ -16,7 +16,7 @@ Partial Module MOD_WavePressures
         ''' design wave factor.
         ''' </summary>
         Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
-                                                   ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep,
+                                                   ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallResults, ByRef P3 As CountryLookup.ProjectModel,
                                                    AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 
             If Not EnableQuayModule Then Exit Sub

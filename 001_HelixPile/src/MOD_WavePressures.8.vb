@@ -29,7 +29,7 @@ Partial Module MOD_WavePressures
                                               ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double,
                                               ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double,
                                               ByRef EL_3 As Double, MyDesignMethod As Integer, ByRef p2_seaward As Double,
-                                              ByRef pu_base As Double, ByRef pu_base_seaward As Double, ByRef P3 As Project3D_Deep, ByRef BETA_WALLrad As Double)
+                                              ByRef pu_base As Double, ByRef pu_base_seaward As Double, ByRef P3 As CountryLookup.ProjectModel, ByRef BETA_WALLrad As Double)
 
             ' Returns before any ByRef output is assigned, so the caller's EL and pressure values
             ' pass through unchanged for this method.

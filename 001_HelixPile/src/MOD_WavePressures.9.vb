@@ -9,7 +9,7 @@ Partial Module MOD_WavePressures
         ''' </summary>
         Public Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Wres As WallResults,
                                     ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
-                                    ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef P3 As Project3D_Deep) As Double
+                                    ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
             ' Set first so that the early returns report 0 as the equation used.
             EQ_USED = 0
             ' -1 means overtopping is not requested, and nothing is written to the report.

@@ -1177,7 +1177,7 @@ Partial Module MODsoils
             ' Soil is a class, so MySoil shares the object at index 1 of the project list, and
             ' edits through it change that project soil. The project list needs at least two
             ' entries or this throws.
-            MySoil = MOD_3D_Project.Project3D.Soils.Item(1)
+            MySoil = MOD_3D_Project.Project3D.Sleeves.Item(1)
         End Sub
 
         ''This subroutine or function converts the contents of a class into

@@ -635,11 +635,11 @@ Partial Module MODsoils
                 ev.Graphics.DrawRectangle(blackPen, tx1, h1, w, 20)
                 MyX = tx1 + w / 2 - (MyStr(I, K).Length * 3)
                 ev.Graphics.DrawString(MyStr(I, K), f, aBrush, MyX, h1 + 5)
-                ' The colour swatch is taken from MOD_3D_Project.Project3D.Soils(K - 1), not from
+                ' The colour swatch is taken from MOD_3D_Project.Project3D.Sleeves(K - 1), not from
                 ' MySL. The two lists must therefore line up index for index and hold at least mL
                 ' entries.
                 If I = ROCK_TYPE_granite Then
-                    aBrush.Color = MOD_3D_Project.Project3D.Soils(K - 1).Color
+                    aBrush.Color = MOD_3D_Project.Project3D.Sleeves(K - 1).Color
                     ev.Graphics.FillRectangle(aBrush, tx1 + 2, h1 + 5, w - 5, 15)
                 End If
             Next

@@ -27,9 +27,9 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
         Try
-            Dim UB As Integer = MOD_3D_Project.Project3D.Soils.Count - 1
+            Dim UB As Integer = MOD_3D_Project.Project3D.Sleeves.Count - 1
             For I = 0 To UB
-                MODsoils.ModifyUnits_Soil(MOD_3D_Project.Project3D.Soils(I), U, DoRound)
+                MODsoils.ModifyUnits_Soil(MOD_3D_Project.Project3D.Sleeves(I), U, DoRound)
             Next
         Catch ex As Exception
         End Try
@@ -266,9 +266,9 @@ Partial Module ModMain
         End Try
         Try
 
-            If MOD_3D_Project.Project3D.SPT_Records IsNot Nothing Then
-                For I = 0 To MOD_3D_Project.Project3D.SPT_Records.Count - 1
-                    MOD_3D_Project.Project3D.SPT_Records(I).ConvertUnits(U, DoRound)
+            If MOD_3D_Project.Project3D.SptRecords IsNot Nothing Then
+                For I = 0 To MOD_3D_Project.Project3D.SptRecords.Count - 1
+                    MOD_3D_Project.Project3D.SptRecords(I).ConvertUnits(U, DoRound)
                 Next
             End If
         Catch ex As Exception

@@ -9,7 +9,7 @@ Partial Public Class SeismicWallResultCalculator
 
     Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As FormulaFormatting.FractionBuilder,
-                                                    ByRef P3 As Project3D_Deep)
+                                                    ByRef P3 As CountryLookup.ProjectModel)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
         Dim LeftActiveL As Double, RightActiveL As Double, preZWL As Double, preZWR As Double
         Dim iLtopEL As Integer, ZSL As Double, ZSR As Double, firstOne As Boolean
@@ -165,7 +165,7 @@ Partial Public Class SeismicWallResultCalculator
                 Select Case kFlag
                     Case Is = -1
                         If MyW.RES.EL(i) <= ZSL Then 'this check should be unecessary, but we may want to skip projecting lines in unexcavated soils
-                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).Kx
                             If tempKx < limK Then
                                 'consider this impervious context
                                 Wtype = 0.0
@@ -245,7 +245,7 @@ Continuation:
                 Select Case kFlag
                     Case Is = -1
                         If MyW.RES.EL(i) <= ZSR Then 'this check should be unecessary, but we may want to skip projecting lines in unexcavated soils
-                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Sleeves, tempUserCode, False, DS, False, False, False, P3).Kx
                             If tempKx < limK Then
                                 'consider this impervious context
                                 Wtype = 0.0

@@ -795,7 +795,7 @@ Friend Class Pier
                 Dim RotationB As Double = 0 * Math.Sqrt(camera.x ^ 2 + camera.y ^ 2 + camera.z ^ 2)
 
                 ' One boring, taken at x = 0, serves every footing of the pier.
-                Dim Boring As BoringHelpers.Boring = MOD_3D_Project.DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Soils)
+                Dim Boring As BoringHelpers.Boring = MOD_3D_Project.DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Sleeves)
 
                 ' Boring layers are 1-based, from 1 to Nlayers.
                 For index1 As Integer = 1 To Boring.Nlayers
@@ -811,7 +811,7 @@ Friend Class Pier
                     End If
                     ' Layer elevations are shifted by the footing's zg, and box height is top
                     ' minus bottom elevation.
-                    GraphicsSubroutines.renderBox(xB + .xg, yB + .yg, height_i + .zg, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Soils(Boring.Layers(index1).SoilTypeIndex).Color)
+                    GraphicsSubroutines.renderBox(xB + .xg, yB + .yg, height_i + .zg, lengthB, widthB, height_i - height_iplus1, 0.13, RotationB, MOD_3D_Project.Project3D.Sleeves(Boring.Layers(index1).SoilTypeIndex).Color)
                 Next
             End With
         Next

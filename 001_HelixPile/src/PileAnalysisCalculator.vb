@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' writes it to QT. Along the way it fills the per-stage arrays of P, so they must be sized
         ''' past MyN. Report lines are appended to MyXL in calculation order.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_BearingEquations(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef IncludeSuInstallEffects As Boolean, ByVal OptSetCap As Integer, ByRef P3 As CountryLookup.ProjectModel) As Double
 
             'bearing capacity of the plate from the bearing capacity equations at the plate elevation
 
@@ -97,14 +97,14 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Averages three SPT readings: at the plate, half a diameter below, and one
                 ' diameter below. Example: 10, 14 and 18 give 14. With no SPT record the value
                 ' stays 0.
-                SPTavgPlateTip = P3.SPT_Records(DS1.SPTindex).GetSPTatDepth(y) + P3.SPT_Records(DS1.SPTindex).GetSPTatDepth(y + Di) + P3.SPT_Records(DS1.SPTindex).GetSPTatDepth(y + 2 * Di)
+                SPTavgPlateTip = P3.SptRecords(DS1.SPTindex).GetSPTatDepth(y) + P3.SptRecords(DS1.SPTindex).GetSPTatDepth(y + Di) + P3.SptRecords(DS1.SPTindex).GetSPTatDepth(y + 2 * Di)
                 SPTavgPlateTip *= 1 / 3
             End If
             'estimate OCR from SPT
             If (HA.Soil_EstimateOCR_FromSPT And DS1.SPTindex >= 0) AndAlso (s.SoilType = 0 Or s.SoilType = 2 Or s.SoilType = 3) Then
-                If P3.SPT_Records(DS1.SPTindex).DP IsNot Nothing Then
+                If P3.SptRecords(DS1.SPTindex).DP IsNot Nothing Then
                     Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
-                    s.OCR = P3.SPT_Records(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate) 'passing average n-spt at plate.
+                    s.OCR = P3.SptRecords(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate) 'passing average n-spt at plate.
                 End If
 
             End If
@@ -129,7 +129,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     If is_Clay_drained = True Then
                         Dim el_at = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
-                        s.c = P3.SPT_Records(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
+                        s.c = P3.SptRecords(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
                         s.c *= convF
                         ' Tells the report section below to skip printing c, since the SPT routine
                         ' has already reported it.
@@ -143,22 +143,22 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in = el_at_in - P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' Besides the angle, this call fills vv, ss and FRspt. FRspt is then passed on for
                 ' effective cohesion.
-                s.FR = P3.SPT_Records(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
+                s.FR = P3.SptRecords(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
 
                 SPT_Record.SetEffectiveCohesionMudstonesEtc(s, FRspt, DS1.ProjectInfo, tempUserCode, Math.Abs(s.c))
                 is_SPT_Used_4_Phi = True
             End If
             'estimate friction angle and Su from CPT
-            If P3.CPTlogs.Count > 0 And DS1.CPTindex >= 0 And HA.CPT_EstTipProperties Then
+            If P3.CptRecords.Count > 0 And DS1.CPTindex >= 0 And HA.CPT_EstTipProperties Then
                 Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' The CPT averaging window runs from the plate down to two plate diameters,
                 ' converted by ConvDX.
                 Dim el_at_Out As Double = el_at_in + P.D * DS1.ProjectInfo.ConvDX * 2
                 If HA.SoilFrictionFromSPT > 0 Then
-                    If P3.CPTlogs(DS1.CPTindex).FindAveragePHI(el_at_in, el_at_Out, PHIcpt, False, tempUserCode, ST.UndrainedAnalysis) Then s.FR = PHIcpt
+                    If P3.CptRecords(DS1.CPTindex).FindAveragePHI(el_at_in, el_at_Out, PHIcpt, False, tempUserCode, ST.UndrainedAnalysis) Then s.FR = PHIcpt
                 End If
                 If HA.Soil_EstimateSu_FromSPT Then
-                    If P3.CPTlogs(DS1.CPTindex).FindAverageSU(el_at_in, el_at_Out, SUcpt, tempUserCode, ST.UndrainedAnalysis) Then s.c = SUcpt
+                    If P3.CptRecords(DS1.CPTindex).FindAverageSU(el_at_in, el_at_Out, SUcpt, tempUserCode, ST.UndrainedAnalysis) Then s.c = SUcpt
                 End If
             End If
 
@@ -256,18 +256,18 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Soil type 5 is handled as rock below, so its E is left at the soil-model
                     ' value.
                     If s.SoilType <> 5 Then 'don't alter for rock cases
-                        P.Esoil(MyN) = P3.SPT_Records(DS1.SPTindex).SetElasticityAtElevation(el_at, s, ERplate, tempUserCode)
+                        P.Esoil(MyN) = P3.SptRecords(DS1.SPTindex).SetElasticityAtElevation(el_at, s, ERplate, tempUserCode)
                     End If
                 End If
                 'override E with CPT data
-                If P3.CPTlogs.Count > 0 And DS1.CPTindex >= 0 And HA.CPT_EstTipProperties = True Then
+                If P3.CptRecords.Count > 0 And DS1.CPTindex >= 0 And HA.CPT_EstTipProperties = True Then
                     ' CPT E is used only when the SPT-for-E option is on. Because it runs after
                     ' the SPT step, CPT wins when both exist.
                     If HA.Soil_EstimateE_FromSPT = True Then  'only if the user selects the SPT for e
                         Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                         Dim el_at_Out As Double = el_at_in + P.D * DS1.ProjectInfo.ConvDX * 2
 
-                        If P3.CPTlogs(DS1.CPTindex).FindAverageE(el_at_in, el_at_Out, Eav) Then
+                        If P3.CptRecords(DS1.CPTindex).FindAverageE(el_at_in, el_at_Out, Eav) Then
                             P.Esoil(MyN) = Eav
                         End If
                     End If
@@ -459,13 +459,13 @@ Partial Module MOD_PileSettlementAnalysis
                             If DS1.SPTindex >= 0 AndAlso P.MySL(MyN).FR > 0 Then
                                 ' Averages SPT from the plate elevation down to two plate
                                 ' diameters below.
-                                P.MyNSPT(MyN) = P3.SPT_Records(DS1.SPTindex).GetAverageSPTfrom_EL1_To_EL2(MyB, P.Z, P.Z - P.D * 2 * MOD_3D_Project.GeneralInfo.ConvDX)
+                                P.MyNSPT(MyN) = P3.SptRecords(DS1.SPTindex).GetAverageSPTfrom_EL1_To_EL2(MyB, P.Z, P.Z - P.D * 2 * MOD_3D_Project.GeneralInfo.ConvDX)
                                 Select Case P.MySL(MyN).SoilType
                                     Case 0, 2, 3, 4
                                         If P.MyNSPT(MyN) > 0 Then
                                             ' Blow count corrected to 60% energy. Example: N = 20
                                             ' at 75 efficiency gives N60 = 25.
-                                            Dim N60 As Double = P.MyNSPT(MyN) * P3.SPT_Records(DS1.SPTindex).nEfficiency / 60
+                                            Dim N60 As Double = P.MyNSPT(MyN) * P3.SptRecords(DS1.SPTindex).nEfficiency / 60
                                             Dim qTip As Double = Drilled.FHWA_1999_TipResistanceSPT(N60, ERplate, P.MySL(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                                             If qTip > 0 Then
                                                 a = qTip

@@ -186,7 +186,7 @@ Partial Module Reports
                     ' header row in this table.
                     For j As Integer = 1 To NL
                         TXTTT(0, j) = Math.Round(SBC(b).EL(j), 2).ToString
-                        TXTTT(1, j) = MOD_3D_Project.Project3D.Soils(SBC(b).MyLayerIndex(j)).Name
+                        TXTTT(1, j) = MOD_3D_Project.Project3D.Sleeves(SBC(b).MyLayerIndex(j)).Name
                         TXTTT(2, j) = Math.Round(SBC(b).OCR(j), 2).ToString
                         TXTTT(3, j) = Math.Round(SBC(b).Ko(j), 2).ToString
                     Next
@@ -211,7 +211,7 @@ Partial Module Reports
         Public Shared Function soilLayers() As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim BIL As New XtraReportBuilder
-                Dim BBt As Integer = MOD_3D_Project.Project3D.Soils.Count - 1
+                Dim BBt As Integer = MOD_3D_Project.Project3D.Sleeves.Count - 1
                 With BIL.addLine(SECTION_TITLE_LEFT, 600, ReportContent.getBlock("SoilLayers", "title"), SECTION_TITLE_FONT)
                     .Borders = BorderSide.Bottom
                     .BorderWidth = 2
@@ -287,39 +287,39 @@ Partial Module Reports
                 Dim s As Integer
                 For Is0 As Integer = 0 To BBt
                     s = usedLayers(Is0)
-                    TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Soils(s).Name
-                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).gt, 2).ToString
-                    TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).gd, 2).ToString
-                    TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FR, 2).ToString
-                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).c, 2).ToString
+                    TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Sleeves(s).Name
+                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).gt, 2).ToString
+                    TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).gd, 2).ToString
+                    TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).FR, 2).ToString
+                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).c, 2).ToString
                     ' Undrained strength and the peak and constant-volume friction angles are
                     ' shown only for clay. Other soil types print N/A.
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
-                        TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Su, 2).ToString
-                        TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRpeak, 2).ToString
-                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).FRcv, 2).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(s).SoilType = MODsoils.SoilType.CLAY Then
+                        TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).Su, 2).ToString
+                        TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).FRpeak, 2).ToString
+                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).FRcv, 2).ToString
                     Else
                         TXTTT(5, Is0 + 2) = "N/A"
                         TXTTT(6, Is0 + 2) = "N/A"
                         TXTTT(7, Is0 + 2) = "N/A"
                     End If
 
-                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).E, 2).ToString
-                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).rEur, 2).ToString
-                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KaP, 2).ToString
-                    TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpP, 2).ToString
+                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).E, 2).ToString
+                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).rEur, 2).ToString
+                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).KaP, 2).ToString
+                    TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).KpP, 2).ToString
                     ' The constant-volume earth-pressure coefficients are likewise shown for clay
                     ' only.
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
-                        TXTTT(12, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KaCV, 2).ToString
-                        TXTTT(13, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KpCV, 2).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(s).SoilType = MODsoils.SoilType.CLAY Then
+                        TXTTT(12, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).KaCV, 2).ToString
+                        TXTTT(13, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).KpCV, 2).ToString
                     Else
                         TXTTT(12, Is0 + 2) = "N/A"
                         TXTTT(13, Is0 + 2) = "N/A"
                     End If
-                    TXTTT(14, Is0 + 2) = MOD_3D_Project.Project3D.Soils(s).UseInVariation.ToString
+                    TXTTT(14, Is0 + 2) = MOD_3D_Project.Project3D.Sleeves(s).UseInVariation.ToString
                     ' A model not listed here leaves the cell as Nothing.
-                    Select Case MOD_3D_Project.Project3D.Soils(s).Model
+                    Select Case MOD_3D_Project.Project3D.Sleeves(s).Model
                         Case models.Linear : TXTTT(15, Is0 + 2) = "Linear"
                         Case models.EXP : TXTTT(15, Is0 + 2) = "EXP"
                         Case models.SUB : TXTTT(15, Is0 + 2) = "SUB"
@@ -335,7 +335,7 @@ Partial Module Reports
                 For row As Integer = 2 To BBt + 2
                     ' Table rows 0 and 1 are the header, so table row r belongs to soil
                     ' usedLayers(r - 2). This offset must match the + 2 used when filling TXTTT.
-                    TableName.Rows(row).Cells(16).BackColor = MOD_3D_Project.Project3D.Soils(usedLayers(row - 2)).Color
+                    TableName.Rows(row).Cells(16).BackColor = MOD_3D_Project.Project3D.Sleeves(usedLayers(row - 2)).Color
                 Next
                 BIL.addSpace(2)
                 ' Keeps 12 entries for the second table, and all of them are rewritten below: 65 +
@@ -387,34 +387,34 @@ Partial Module Reports
 
                 For Is0 As Integer = 0 To BBt
                     s = usedLayers(Is0)
-                    TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Soils(s).Name
-                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).v, 2).ToString
+                    TXTTT(0, Is0 + 2) = MOD_3D_Project.Project3D.Sleeves(s).Name
+                    TXTTT(1, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).v, 2).ToString
                     ' Minimum Ka and minimum sh apply to clays only, as their headers state. Other
                     ' soils print "-".
-                    If MOD_3D_Project.Project3D.Soils(s).SoilType = MODsoils.SoilType.CLAY Then
-                        TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).MinK, 3).ToString
-                        TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).MinSh, 3).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(s).SoilType = MODsoils.SoilType.CLAY Then
+                        TXTTT(2, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).MinK, 3).ToString
+                        TXTTT(3, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).MinSh, 3).ToString
                     Else
                         TXTTT(2, Is0 + 2) = "-"
                         TXTTT(3, Is0 + 2) = "-"
                     End If
 
-                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).KoNC, 3).ToString
-                    TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).nOCR, 2).ToString
+                    TXTTT(4, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).KoNC, 3).ToString
+                    TXTTT(5, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).nOCR, 2).ToString
                     ' The horizontal and vertical coefficients are shown only for the EXP model.
-                    If MOD_3D_Project.Project3D.Soils(s).Model = models.EXP Then
-                        TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Coefh, 3).ToString
-                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Coefv, 3).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(s).Model = models.EXP Then
+                        TXTTT(6, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).Coefh, 3).ToString
+                        TXTTT(7, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).Coefv, 3).ToString
                     Else
                         TXTTT(6, Is0 + 2) = "-"
                         TXTTT(7, Is0 + 2) = "-"
                     End If
-                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Bond, 3).ToString
-                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).BondNails, 3).ToString
-                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).Ks_Nails, 2).ToString
+                    TXTTT(8, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).Bond, 3).ToString
+                    TXTTT(9, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).BondNails, 3).ToString
+                    TXTTT(10, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).Ks_Nails, 2).ToString
                     ' A PL of zero or less is printed as "-" rather than as a number.
-                    If MOD_3D_Project.Project3D.Soils(s).PL > 0 Then
-                        TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(s).PL, 2).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(s).PL > 0 Then
+                        TXTTT(11, Is0 + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(s).PL, 2).ToString
                     Else
                         TXTTT(11, Is0 + 2) = "-"
                     End If

@@ -25,7 +25,7 @@ Partial Module Reports
 
                 'Find the last soil number used
                 Dim i As Integer
-                i = MOD_3D_Project.Project3D.Soils.Count - 1              '0 based
+                i = MOD_3D_Project.Project3D.Sleeves.Count - 1              '0 based
 
                 'SOILLAYER TABLE
                 XRB.addSpace(4)
@@ -84,38 +84,38 @@ Partial Module Reports
                 For SL = 0 To i
                     Dim ii As Integer
                     ii = UsedSoils(SL)
-                    TS(0, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Name
-                    TS(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gt, 2).ToString
-                    TS(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gd, 2).ToString
-                    TS(3, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).FR, 2).ToString
-                    TS(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).c, 2).ToString     'cohesion
+                    TS(0, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).Name
+                    TS(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).gt, 2).ToString
+                    TS(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).gd, 2).ToString
+                    TS(3, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).FR, 2).ToString
+                    TS(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).c, 2).ToString     'cohesion
                     ' Su is shown only for SoilType 1. Every other type shows N/A.
-                    If MOD_3D_Project.Project3D.Soils(ii).SoilType = 1 Then      'cohesive
-                        TS(5, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Su, 2).ToString
+                    If MOD_3D_Project.Project3D.Sleeves(ii).SoilType = 1 Then      'cohesive
+                        TS(5, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).Su, 2).ToString
                     Else
                         TS(5, SL + 2) = "N/A"     'Su
                     End If
-                    TS(6, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Bond, 2).ToString    'bond stress
+                    TS(6, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).Bond, 2).ToString    'bond stress
                     ' The Color cell gets a blank text. Its swatch comes from the BackColor set
                     ' after the table is built.
                     TS(10, SL + 2) = " "
                     ' The exponent defaults to "-". Only the exponential model overwrites it.
                     TS(9, SL + 2) = "-"
                     'Elastic
-                    Select Case MOD_3D_Project.Project3D.Soils(ii).Model
+                    Select Case MOD_3D_Project.Project3D.Sleeves(ii).Model
                         Case 0      'linear
                             TS(7, SL + 2) = "Linear"
                         Case 1      'exponential
                             TS(7, SL + 2) = "EXP"
                             ' The Double is converted implicitly to the String cell. The exponent
                             ' keeps 3 decimals, the other values keep 2.
-                            TS(9, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).m, 3)
+                            TS(9, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).m, 3)
                         Case 2      'subgrade
                             TS(7, SL + 2) = "SUB"
                         Case 3
                             TS(7, SL + 2) = "SIMC"
                     End Select
-                    TS(8, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).E, 2)
+                    TS(8, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).E, 2)
                 Next SL
                 XRB.addSpace(4)
                 Dim TB As DevExpress.XtraReports.UI.XRTable
@@ -125,7 +125,7 @@ Partial Module Reports
                     ' The table built here has one more row ahead of the data than TS does, so TS
                     ' row SL is coloured at table row SL + 1. With three used soils (i = 2), the
                     ' loop colours table rows 3 to 5.
-                    TB.Rows(SL + 1).Cells(10).BackColor = MOD_3D_Project.Project3D.Soils(UsedSoils(SL - 2)).Color
+                    TB.Rows(SL + 1).Cells(10).BackColor = MOD_3D_Project.Project3D.Sleeves(UsedSoils(SL - 2)).Color
                 Next SL
                 XRB.addLine(0, " ", SECTION_TEXT_FONT)
 
@@ -144,10 +144,10 @@ Partial Module Reports
                     For SL = 0 To i
                         Dim iii As Integer
                         iii = UsedSoils(SL)
-                        TS2(0, SL + 2) = MOD_3D_Project.Project3D.Soils(iii).Name
+                        TS2(0, SL + 2) = MOD_3D_Project.Project3D.Sleeves(iii).Name
                         ' This table uses one more decimal than the project setting. For example,
                         ' RoundF = 2 gives 3 decimals.
-                        TS2(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(iii).qBearingULT, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                        TS2(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(iii).qBearingULT, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                     Next SL
                     XRB.addTable(0, "Soil type user defined Ultimate bearing values", ColWs2, TS2, BorderSide.All, TABLE_FONT, 2, True)
                 End If
@@ -183,7 +183,7 @@ Partial Module Reports
                     For SL = 0 To i
                         Dim ii As Integer
                         ii = UsedSoils(SL)
-                        TS3(0, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Name
+                        TS3(0, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).Name
                         ' Every lateral column starts as "-", so the columns that don't belong to
                         ' the soil's p-y model stay marked as not applicable.
                         TS3(1, SL + 2) = "-"
@@ -197,30 +197,30 @@ Partial Module Reports
                         modelS = " "
                         ' Cases are matched by value, so the order of Case 6 before Case 3 has no
                         ' effect.
-                        Select Case MOD_3D_Project.Project3D.Soils(ii).PYmodel
+                        Select Case MOD_3D_Project.Project3D.Sleeves(ii).PYmodel
                             Case 0      'sand API
                                 modelS = "Sand API"
-                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                             Case 1      'sand Reese
-                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                                 modelS = "Sand Reese"
                             Case 2      'silt
-                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                                 modelS = "Silt Reese"
                             Case 6      'soft clay
-                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).e50
                                 modelS = "Soft clay"
                             Case 3      'clay / no water
-                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).e50
                                 modelS = "Stiff clay no free water"
                             Case 4      'clay - with water
-                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).e50
                                 modelS = "Stiff clay free water"
                             Case 5      'soft rock
                                 modelS = "Soft rock"
-                                TS3(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).RockQu, 3)
-                                TS3(5, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).RQD
-                                TS3(6, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Krm
+                                TS3(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Sleeves(ii).RockQu, 3)
+                                TS3(5, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).RQD
+                                TS3(6, SL + 2) = MOD_3D_Project.Project3D.Sleeves(ii).Krm
                             Case Else           '(no action)
                         End Select
                         TS3(1, SL + 2) = modelS
@@ -231,7 +231,7 @@ Partial Module Reports
                         ' This uses the same one-row offset as the first table, but here the
                         ' colour goes on the Name column (cell 0) instead of the blank Color
                         ' column.
-                        TB3.Rows(SL + 1).Cells(0).BackColor = MOD_3D_Project.Project3D.Soils(UsedSoils(SL - 2)).Color
+                        TB3.Rows(SL + 1).Cells(0).BackColor = MOD_3D_Project.Project3D.Sleeves(UsedSoils(SL - 2)).Color
                     Next SL
                     XRB.addLine(0, " ", SECTION_TEXT_FONT)
                 End If

@@ -17,8 +17,8 @@ Public Class SoilStratigraphy3DFEM
 
     Public Sub load()
         If Me.StratigraphyType = StratigraphyType_MultiBorings Then
-            GEOmodel = New geologicalModel3D(MOD_3D_Project.Project3D, MOD_3D_Project.Project3D.Borings, MOD_3D_Project.Project3D.Stratigraphy.ExtrapolationType, MOD_3D_Project.Project3D.Stratigraphy.RestructureType)
-            MOD_3D_Project.Project3D.Stratigraphy.GEOmodel.CreateVolumes()
+            GEOmodel = New geologicalModel3D(MOD_3D_Project.Project3D, MOD_3D_Project.Project3D.Borings, MOD_3D_Project.Project3D.SoilStratigraphy.ExtrapolationType, MOD_3D_Project.Project3D.SoilStratigraphy.RestructureType)
+            MOD_3D_Project.Project3D.SoilStratigraphy.GEOmodel.CreateVolumes()
         End If
     End Sub
 

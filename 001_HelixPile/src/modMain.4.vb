@@ -208,7 +208,7 @@ Partial Module ModMain
                      ByRef UseCustomLines As Boolean,
                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean,
-                        ByRef P3 As Project3D_Deep) As Double
+                        ByRef P3 As CountryLookup.ProjectModel) As Double
 
         If UseCustomLines Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
@@ -238,7 +238,7 @@ Partial Module ModMain
                          ByRef UseCustomLineMode As Boolean,
                          ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                          ByRef IncludeSlabsB As Boolean,
-                         ByRef P3 As Project3D_Deep) As Double
+                         ByRef P3 As CountryLookup.ProjectModel) As Double
 
         If UseCustomLineMode Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
@@ -465,7 +465,7 @@ Partial Module ModMain
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean,
-                              ByRef P3 As Project3D_Deep) As MODsoils.Soil
+                              ByRef P3 As CountryLookup.ProjectModel) As MODsoils.Soil
 
         Dim MySoil As MODsoils.Soil = New MODsoils.Soil
 
@@ -513,7 +513,7 @@ Partial Module ModMain
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
                               ByRef ForceNailMassParametersB As Boolean,
-                              ByRef P3 As Project3D_Deep) As MODsoils.Soil
+                              ByRef P3 As CountryLookup.ProjectModel) As MODsoils.Soil
 
         Dim MySoil As MODsoils.Soil = New MODsoils.Soil
 

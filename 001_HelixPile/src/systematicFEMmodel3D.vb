@@ -541,7 +541,7 @@ Public Class systematicFEMmodel3D
                 ' starts at 1.
                 For std = 0 To DS.Nstages
                     Dim TheBoring As BoringHelpers.Boring
-                    TheBoring = DS.BoringAtX(soilElements.Last.CentroidX, std, MOD_3D_Project.Project3D.Soils)
+                    TheBoring = DS.BoringAtX(soilElements.Last.CentroidX, std, MOD_3D_Project.Project3D.Sleeves)
 
 
 
@@ -549,7 +549,7 @@ Public Class systematicFEMmodel3D
                     If matId > 0 Then Exit For
                 Next
 
-                Dim prop As Soil = MOD_3D_Project.Project3D.Soils(matId)
+                Dim prop As Soil = MOD_3D_Project.Project3D.Sleeves(matId)
 
                 soilElements.Last.MaterialId = matId
                 ' The body force per unit volume points down the z axis, hence the minus sign.
@@ -786,15 +786,15 @@ Public Class systematicFEMmodel3D
                 Dim TheBoring As BoringHelpers.Boring
                 ' For result ids outside 0..8, the node is coloured by the soil found at it. When
                 ' no soil is found, the colour of soil 1 is used.
-                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Soils)
+                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Sleeves)
                 ' based on the x coordinate of node find where it intersects with the soil medium center line and then find the soil it has crossed
 
 
                 iiSoil = ModMain.soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
                 If iiSoil > 0 Then
-                    coloUR = MOD_3D_Project.Project3D.Soils(iiSoil).Color
+                    coloUR = MOD_3D_Project.Project3D.Sleeves(iiSoil).Color
                 Else
-                    coloUR = MOD_3D_Project.Project3D.Soils(1).Color
+                    coloUR = MOD_3D_Project.Project3D.Sleeves(1).Color
 
                 End If
             End If
@@ -934,14 +934,14 @@ Public Class systematicFEMmodel3D
             Else
                 ' first thing first. each boring will be different depending on the soil profile. 
                 Dim TheBoring As BoringHelpers.Boring
-                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Soils)
+                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Sleeves)
                 ' based on the x coordinate of node find where it intersects with the soil medium center line and then find the soil it has crossed
 
                 iiSoil = ModMain.soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
                 If iiSoil > 0 Then
-                    coloUR = MOD_3D_Project.Project3D.Soils(iiSoil).Color
+                    coloUR = MOD_3D_Project.Project3D.Sleeves(iiSoil).Color
                 Else
-                    coloUR = MOD_3D_Project.Project3D.Soils(1).Color
+                    coloUR = MOD_3D_Project.Project3D.Sleeves(1).Color
 
                 End If
             End If
@@ -1034,26 +1034,26 @@ Public Class systematicFEMmodel3D
         PrintLine(1, "")
         PrintLine(1, "#ND materials")
 
-        Dim iend As Integer = MOD_3D_Project.Project3D.Soils.Count
+        Dim iend As Integer = MOD_3D_Project.Project3D.Sleeves.Count
 
         ' lading those spesific sections
         For istd = 1 To iend - 1
-            If MOD_3D_Project.Project3D.Soils(istd).Model = 0 Then ' Drucker Prager
+            If MOD_3D_Project.Project3D.Sleeves(istd).Model = 0 Then ' Drucker Prager
                 Dim alpha As Double = 1.0
-                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E
-                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Sleeves(istd).E
+                Dim v As Double = MOD_3D_Project.Project3D.Sleeves(istd).v
                 ' Bulk and shear moduli come from E and v: K = E/(3(1-2v)) and G = E/(2(1+v)).
                 ' With E = 30000 and v = 0.3, K = 25000 and G ≈ 11538. v must stay below 0.5, or K
                 ' divides by zero.
                 Dim K As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
+                Dim c As Double = MOD_3D_Project.Project3D.Sleeves(istd).c
                 ' The friction angle is stored in degrees; dividing by 360 and multiplying by 2π
                 ' gives radians (30° → 0.5236).
-                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
+                Dim FR As Double = (MOD_3D_Project.Project3D.Sleeves(istd).FR) / 360 * 2 * Math.PI
                 ' This angle, in degrees, is the larger of min(10, FR) and FRpeak − FRcv. With FR
                 ' 30, FRpeak 38 and FRcv 33, it is max(10, 5) = 10°.
-                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, MOD_3D_Project.Project3D.Soils(istd).FR), MOD_3D_Project.Project3D.Soils(istd).FRpeak - MOD_3D_Project.Project3D.Soils(istd).FRcv) / 360 * 2 * Math.PI
+                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, MOD_3D_Project.Project3D.Sleeves(istd).FR), MOD_3D_Project.Project3D.Sleeves(istd).FRpeak - MOD_3D_Project.Project3D.Sleeves(istd).FRcv) / 360 * 2 * Math.PI
                 Dim DP1 As Double
                 Dim DP2 As Double
                 Dim DP3 As Double
@@ -1071,35 +1071,35 @@ Public Class systematicFEMmodel3D
                 ' The material tag is the soil index istd, which is the matId stored on the soil
                 ' elements.
                 PrintLine(1, "nDMaterial DruckerPrager " & istd & " " & K & " " & G & " " & DP1 & " " & DP2 & " " & DP3 & " 0 0 0 0 0 0 0")
-            ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
+            ElseIf MOD_3D_Project.Project3D.Sleeves(istd).Model = 1 Or MOD_3D_Project.Project3D.Sleeves(istd).Model = 2 Then 'HSS
                 ' The HSS branches double E before deriving K and G.
-                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E * 2.0
-                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Sleeves(istd).E * 2.0
+                Dim v As Double = MOD_3D_Project.Project3D.Sleeves(istd).v
                 Dim KK As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
-                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
-                Dim Pref As Double = MOD_3D_Project.Project3D.Soils(istd).Pref
-                Dim m As Double = MOD_3D_Project.Project3D.Soils(istd).m
+                Dim c As Double = MOD_3D_Project.Project3D.Sleeves(istd).c
+                Dim FR As Double = (MOD_3D_Project.Project3D.Sleeves(istd).FR) / 360 * 2 * Math.PI
+                Dim Pref As Double = MOD_3D_Project.Project3D.Sleeves(istd).Pref
+                Dim m As Double = MOD_3D_Project.Project3D.Sleeves(istd).m
                 If FR = 0 Then
                     ' With no friction, or for undrained soil of type 1 below, the
                     ' pressure-independent model is used, with c or Su as the strength.
                     PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & c & " " & 0.1 & " ")
                 Else
-                    If MOD_3D_Project.Project3D.Soils(istd).SoilType = 1 And MOD_3D_Project.Project3D.Soils(istd).IsUndrained = True Then
-                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).Su & " " & 0.1 & " ")
+                    If MOD_3D_Project.Project3D.Sleeves(istd).SoilType = 1 And MOD_3D_Project.Project3D.Sleeves(istd).IsUndrained = True Then
+                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Sleeves(istd).Su & " " & 0.1 & " ")
                     Else ' For  sandy material: input parameters (1)-(11)
                         Dim peakShearStrain As Double = 0.07
                         Dim refPress As Double = 0.4
                         Dim pressDependCoe As Double = 2.0
 
-                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).FR & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
+                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Sleeves(istd).FR & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
                     End If
 
                 End If
-            ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 3 Then ' elastic isotropic
+            ElseIf MOD_3D_Project.Project3D.Sleeves(istd).Model = 3 Then ' elastic isotropic
                 ' The trailing 0 is the mass density.
-                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & MOD_3D_Project.Project3D.Soils(istd).E & " " & MOD_3D_Project.Project3D.Soils(istd).v & " " & 0)
+                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & MOD_3D_Project.Project3D.Sleeves(istd).E & " " & MOD_3D_Project.Project3D.Sleeves(istd).v & " " & 0)
             End If
 
         Next
@@ -1278,13 +1278,13 @@ Public Class systematicFEMmodel3D
         recordConstraintsOPENSEES()
 
         ' activate the plasticity conditions
-        Dim iend As Integer = MOD_3D_Project.Project3D.Soils.Count
+        Dim iend As Integer = MOD_3D_Project.Project3D.Sleeves.Count
 
         For istd = 1 To iend - 1
             ' In OpenSees, updateMaterialStage 0 runs the multi-yield materials elastically.
             ' Gravity is solved in that state; stage 1 below then switches them to plastic, and
             ' the model is analysed again under the same loads.
-            If MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
+            If MOD_3D_Project.Project3D.Sleeves(istd).Model = 1 Or MOD_3D_Project.Project3D.Sleeves(istd).Model = 2 Then 'HSS
                 PrintLine(1, "updateMaterialStage -material " & istd & " -stage 0")
             End If
         Next
@@ -1301,7 +1301,7 @@ Public Class systematicFEMmodel3D
 
         ' Manage the HSS stresses
         For istd = 1 To iend - 1
-            If MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
+            If MOD_3D_Project.Project3D.Sleeves(istd).Model = 1 Or MOD_3D_Project.Project3D.Sleeves(istd).Model = 2 Then 'HSS
                 PrintLine(1, "updateMaterialStage -material " & istd & " -stage 1")
             End If
         Next

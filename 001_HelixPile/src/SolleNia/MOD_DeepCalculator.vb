@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' For stage MyN, computes wave pressures at every wall result whose ray meets no other
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
-        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
+        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As CountryLookup.ProjectModel,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
