@@ -50,7 +50,7 @@ Module BoringHelpers
 
     Public Class Boring
         Public DataBaseID As Integer = -1
-        Public DetectPath As DetectionPath 'selection outline, built by the drawing routines
+        Public DetectPath As PathDetection.PathShape 'selection outline, built by the drawing routines
         Public ProjectID As Integer
         Public Name As String
         Public TAG As String = ""

@@ -477,7 +477,7 @@ Partial Module GraphDrawing2
         Public X As Double
         Public Y As Double
         Public Anchor As PathDetection.PathShape
-        Public DetectPath As DetectionPath 'selection outline, built by the drawing routines
+        Public DetectPath As PathDetection.PathShape 'selection outline, built by the drawing routines
     End Structure
 
 End Module

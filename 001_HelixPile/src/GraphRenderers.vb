@@ -4,7 +4,7 @@ Friend Module GraphRenderers
     Public Class GraphSeries
         Public Name As String
         Public Geometry As PathShape
-        Public MyDetect As MOD_NewDrawingFunctions.DetectionPath 'click outline of the curve as the MOD_ drawing routines build it
+        Public MyDetect As PathDetection.PathShape 'click outline of the curve as the MOD_ drawing routines build it
         Public IsActive As Boolean
         Public IsVisible As Boolean
 

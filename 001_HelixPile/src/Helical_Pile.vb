@@ -77,8 +77,8 @@ Partial Module MOD_Helical
         Public kUnbraced As Double 'coeff length for unbraced segmnet for airy columns
         Public UnbracedMainShaftDoNotUse As Boolean
 
-        Public DetectPath As DetectionPath
-        Public DetectPathPlan As DetectionPath
+        Public DetectPath As PathDetection.PathShape
+        Public DetectPathPlan As PathDetection.PathShape
 
         Public MyPlates() As HelicPlatePositioned
 

@@ -34,7 +34,7 @@ Friend Module LineLoads
         Public Type As Integer = 1
         Public ElasticityEquation As Integer
         Public Model As New PathDetection.PathShape
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPath As PathDetection.PathShape
         Public CutOffAboveElevation As Boolean
         Public Sub Copy(ByRef L2 As LineLoad, CheckMinN As Boolean)
             If IsNothing(L2) Then L2 = New LineLoad

@@ -1,6 +1,6 @@
 Module Loads
     Public Class LoadGroup
-        Public DetectPath As DetectionPath 'selection outline, built by the drawing routines
+        Public DetectPath As PathDetection.PathShape 'selection outline, built by the drawing routines
         Sub New()
 
         End Sub
@@ -1385,7 +1385,7 @@ HereFS:
         End Function
     End Class
     Partial Public Class StagedLoad
-        Public DetectPath As DetectionPath 'selection outline, built by the drawing routines
+        Public DetectPath As PathDetection.PathShape 'selection outline, built by the drawing routines
 
         Sub New(ByVal Stages As Object)
             IsSameAllStages = False

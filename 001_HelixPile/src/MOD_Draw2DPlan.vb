@@ -390,8 +390,8 @@ Module MOD_Draw2DPlan
         If N >= 0 Then
             'First select the ones that are already selected
             For J = 0 To N
-                SELARR_Bool(J) = STR(J).DetectPath.IsSelected
-                STR(J).DetectPath.IsSelected = False
+                SELARR_Bool(J) = STR(J).DetectPath.IsEnabled
+                STR(J).DetectPath.IsEnabled = False
             Next
             'Check for detected nodes
             For J = 0 To N
@@ -400,7 +400,7 @@ Module MOD_Draw2DPlan
                         Nsel += 1
                         ReDim Preserve SELARR(Nsel)
                         SELARR(Nsel) = J
-                        STR(J).DetectPath.IsSelected = True
+                        STR(J).DetectPath.IsEnabled = True
                     End If
                 Catch ex As Exception
 
@@ -408,7 +408,7 @@ Module MOD_Draw2DPlan
             Next
 
             For J = 0 To N
-                If SELARR_Bool(J) <> STR(J).DetectPath.IsSelected Then ChangeHasOccured = True : Exit For
+                If SELARR_Bool(J) <> STR(J).DetectPath.IsEnabled Then ChangeHasOccured = True : Exit For
             Next
         End If
 
@@ -615,8 +615,8 @@ Module MOD_Draw2DPlan
         ' Each draw creates a fresh detection path from the current screen position. DetectNodes3D
         ' tests against whatever the last draw produced, so nodes must be drawn before they can be
         ' picked.
-        N.DetectPath = New DetectionPath(0, 0, 0, 0)
-        DrawSimpleMark(g, XPc, YPc, 4, True, 10, Pens.Green, Brushes.Yellow, N.DetectPath.GRP)
+        N.DetectPath = New PathDetection.PathShape(0, 0, 0, 0)
+        DrawSimpleMark(g, XPc, YPc, 4, True, 10, Pens.Green, Brushes.Yellow, N.DetectPath.Path)
         MyText = N.Name
         ' The optional coordinates are rounded to three decimals and placed 5 px right of the
         ' mark.

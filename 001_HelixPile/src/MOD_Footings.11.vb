@@ -109,9 +109,9 @@ Partial Module MOD_Footings
             'Helix/Pile/Anchor detectin path side view
 
             If Me.DetectPath Is Nothing Then
-                Me.DetectPath = New DetectionPath(DSindex, 0, 0, 0) 'Type 0->pile cap, 1-> pile
+                Me.DetectPath = New PathDetection.PathShape(DSindex, 0, 0, 0) 'Type 0->pile cap, 1-> pile
             End If
-            Me.DetectPath.GRP.Reset()
+            Me.DetectPath.Path.Reset()
 
             'Generate pile cap detection path
             Dim ListX As New List(Of Double)
@@ -143,7 +143,7 @@ Partial Module MOD_Footings
                 gp.CloseFigure()
                 PTH.AddPath(gp, False)
             Next
-            Me.DetectPath.GRP.AddPath(PTH, False)
+            Me.DetectPath.Path.AddPath(PTH, False)
 
             'Define the segments of the Pile body
             Dim n_pile As Integer ' counter
@@ -153,7 +153,7 @@ Partial Module MOD_Footings
             For Each item In Piles
                 n_pile = n_pile + 1
                 If item.MyPile.MyPile.DetectPath Is Nothing Then
-                    item.MyPile.MyPile.DetectPath = New DetectionPath(nDesignSection, 1, n_pile, 0)   ' type=1 - pile
+                    item.MyPile.MyPile.DetectPath = New PathDetection.PathShape(nDesignSection, 1, n_pile, 0)   ' type=1 - pile
                 End If
 
                 ' Only piles whose Y lies within half the view width of the cut line get a
@@ -162,7 +162,7 @@ Partial Module MOD_Footings
                 If item.MyPile.MyPile.Y >= yView - DS.ViewWidth / 2 And item.MyPile.MyPile.Y <= yView + DS.ViewWidth / 2 Then
                     item.MyPile.MyPile.DetectPath.GenerateFromSupport(item.MyPile.MyPile, MyN, MyG, MyViewInfo, item.MyPile.MyPile.DetectPath, Xo, Yo, SCLLoad, DS)
                 Else
-                    item.MyPile.MyPile.DetectPath.GRP.Reset()
+                    item.MyPile.MyPile.DetectPath.Path.Reset()
                 End If
             Next
 
@@ -174,9 +174,9 @@ Partial Module MOD_Footings
             'Helix/Pile/Anchor detectin path plan view
 
             If Me.DetectPathPlan Is Nothing Then
-                Me.DetectPathPlan = New DetectionPath(DSindex, 0, 0, 0) 'Type 0->pile cap, 1-> pile
+                Me.DetectPathPlan = New PathDetection.PathShape(DSindex, 0, 0, 0) 'Type 0->pile cap, 1-> pile
             End If
-            Me.DetectPathPlan.GRP.Reset()
+            Me.DetectPathPlan.Path.Reset()
 
 
             'Generate pile cap detection path
@@ -203,7 +203,7 @@ Partial Module MOD_Footings
                 y1 = y2
             Next
             gp.CloseFigure()
-            Me.DetectPathPlan.GRP.AddPath(gp, False)
+            Me.DetectPathPlan.Path.AddPath(gp, False)
 
             'Define the segments of the Pile body
             Dim npile As Integer ' counter
@@ -211,15 +211,15 @@ Partial Module MOD_Footings
             For Each item In Piles
                 npile = npile + 1
                 If item.MyPile.MyPile.DetectPathPlan Is Nothing Then
-                    item.MyPile.MyPile.DetectPathPlan = New DetectionPath(nDesignSection, 2, npile, 0)   ' type=2 - pile plan drawing
+                    item.MyPile.MyPile.DetectPathPlan = New PathDetection.PathShape(nDesignSection, 2, npile, 0)   ' type=2 - pile plan drawing
                 End If
 
                 ' Non-helical piles get a fresh copy of item.DET.GRP each time. Helical piles are
                 ' left with the plan path they already had.
                 If item.MyPile.MyPile.IsHelical = False Then
-                    item.MyPile.MyPile.DetectPathPlan.GRP.Reset()
+                    item.MyPile.MyPile.DetectPathPlan.Path.Reset()
                     If Not item.DET.Outline Is Nothing Then
-                        item.MyPile.MyPile.DetectPathPlan.GRP.AddPath(item.DET.Outline, False)
+                        item.MyPile.MyPile.DetectPathPlan.Path.AddPath(item.DET.Outline, False)
                     End If
                 Else
                     If Not item.DET.Outline Is Nothing Then

@@ -49,8 +49,8 @@ Partial Module MOD_Footings
 
         ' SLOPESTABM6 OPTIONS -------------------------------
         Public ElasticityEquation As Integer 'Choose elasicity equation. Not applicable when using matrix solution
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
-        Public DetectPathPlan As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPath As PathDetection.PathShape
+        Public DetectPathPlan As PathDetection.PathShape
         '-----------------------------------------------------
         Public Piles As New List(Of FootingPile)
         Public RES As New DeformationPlotHelpers.PileCapResults

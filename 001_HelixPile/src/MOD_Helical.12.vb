@@ -334,7 +334,7 @@ Partial Module MOD_Helical
 
 
         Public Sub DrawPlanHelicalPile(ByRef g As Graphics, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef HA As Helical_Anchor, ByRef MyXpile As Double, ByRef MyYpile As Double, ByRef THETA As Double, _
-                                     Optional PlanDetect As DetectionPath = Nothing)
+                                     Optional PlanDetect As PathDetection.PathShape = Nothing)
 
             Dim BrushWF As Brush
 
@@ -344,13 +344,13 @@ Partial Module MOD_Helical
             ' ScaleX serves for Y too, as for every size in this plan, so circles stay round.
             Dim Y2 As Integer = Yo + (MyG.Ymax - MyYpile) * MyG.XScale
 
-            ' Passing Nothing gives a local path the caller never sees; GRP is replaced on every
+            ' Passing Nothing gives a local path the caller never sees; Path is replaced on every
             ' call.
-            If PlanDetect Is Nothing Then PlanDetect = New DetectionPath
+            If PlanDetect Is Nothing Then PlanDetect = New PathDetection.PathShape
 
             'Generates main region for detection
             If PlanDetect IsNot Nothing Then
-                PlanDetect.GRP = New Drawing2D.GraphicsPath
+                PlanDetect.Path = New Drawing2D.GraphicsPath
             End If
 
             If GeneralType = 1 Then 'Helical
@@ -490,7 +490,7 @@ Partial Module MOD_Helical
                 End If
 
                 Dim SCL As Double = MyG.XScale * MyI.ConvDX
-                Dim ShaftDetect As DetectionPath = Nothing
+                Dim ShaftDetect As PathDetection.PathShape = Nothing
 
                 'External Pipe
                 If HA.HasExternalPipe Then
@@ -499,7 +499,7 @@ Partial Module MOD_Helical
                     SBX.tP = HA.ExternalPipe.Tp
                     SBX.Type = 1 'Tubolare
 
-                    Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, PlanDetect)
+                    Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, PlanDetect.Path)
                 Else
                     ShaftDetect = PlanDetect
                 End If
@@ -540,7 +540,7 @@ Partial Module MOD_Helical
                         SBX.tP = HA.Tp
                         SBX.Type = 1 'Tubolare
 
-                        Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, ShaftDetect)
+                        Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, If(ShaftDetect IsNot Nothing, ShaftDetect.Path, Nothing))
 
                     Case 2 'Hea
                         Dim SBX As SteelBeamXml.SteelBeamSection
@@ -548,7 +548,7 @@ Partial Module MOD_Helical
                         SBX.tP = HA.Tp
                         SBX.Type = 6
 
-                        Draw_SteelBeamSection(SBX, 0.0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, ShaftDetect)
+                        Draw_SteelBeamSection(SBX, 0.0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, If(ShaftDetect IsNot Nothing, ShaftDetect.Path, Nothing))
 
                     ' Type 2 with flange width equal to the depth and every thickness set to Tp.
                     Case 1
@@ -560,7 +560,7 @@ Partial Module MOD_Helical
                         SBX.tP = HA.Tp
                         SBX.Type = 2
 
-                        Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, ShaftDetect)
+                        Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, If(ShaftDetect IsNot Nothing, ShaftDetect.Path, Nothing))
 
                 End Select
 

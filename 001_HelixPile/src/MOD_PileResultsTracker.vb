@@ -71,13 +71,13 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Lateral soil reaction")
-            If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If SH.MyDetect Is Nothing Then SH.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
             For I As Integer = 0 To UB
                 tempV(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).HReaction_XX
             Next
-            SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV)
+            SH.SetFromRotatedGraph(SH.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV)
         End Sub
 
         ''' <summary>
@@ -86,7 +86,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If M Is Nothing Then M = New GraphRenderers.GraphSeries("Moment")
-            If M.MyDetect Is Nothing Then M.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If M.MyDetect Is Nothing Then M.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
             Dim tempV2(UB) As Double
@@ -94,7 +94,7 @@ Module MOD_PileResultsTracker
                 tempV1(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).MTOP_XX
                 tempV2(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).MBOT_XX
             Next
-            M.SetFromRotatedGraph(M.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
+            M.SetFromRotatedGraph(M.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
         ''' <summary>
@@ -103,7 +103,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If V Is Nothing Then V = New GraphRenderers.GraphSeries("Shear")
-            If V.MyDetect Is Nothing Then V.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If V.MyDetect Is Nothing Then V.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
             Dim tempV2(UB) As Double
@@ -111,18 +111,18 @@ Module MOD_PileResultsTracker
                 tempV1(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).VTOP_XX
                 tempV2(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).VBOT_XX
             Next
-            V.SetFromRotatedGraph(V.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
+            V.SetFromRotatedGraph(V.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
         Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If DX Is Nothing Then DX = New GraphRenderers.GraphSeries("Shear")
-            If DX.MyDetect Is Nothing Then DX.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If DX.MyDetect Is Nothing Then DX.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
             For I As Integer = 0 To UB
                 tempV(I) = MyP.MyRes.StressPoints(MyN).PYpileRES(I).DX
             Next
-            DX.SetFromRotatedGraph(DX.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV)
+            DX.SetFromRotatedGraph(DX.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV)
         End Sub
 
         ''' <summary>
@@ -132,7 +132,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
             If GEOALL Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Allowable geotechnical capacity")
-            If GEOALL.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If GEOALL.MyDetect Is Nothing Then GEOALL.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
             If IsTension Then
@@ -155,7 +155,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
             If GEOULT Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Ultimate geotechnical capacity")
-            If GEOULT.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If GEOULT.MyDetect Is Nothing Then GEOALL.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
             If IsTension Then
@@ -178,7 +178,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
             If Torque Is Nothing Then Torque = New GraphRenderers.GraphSeries("Installation torque")
-            If Torque.MyDetect Is Nothing Then Torque.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If Torque.MyDetect Is Nothing Then Torque.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Ztorque.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
             For I As Integer = 0 To N
@@ -195,7 +195,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
             If DY Is Nothing Then Torque = New GraphRenderers.GraphSeries("Settlement")
-            If DY.MyDetect Is Nothing Then DY.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If DY.MyDetect Is Nothing Then DY.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.PYresponse(MyN).P.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
             For I As Integer = 0 To N
@@ -211,7 +211,7 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If tF_shaft Is Nothing Then tF_shaft = New GraphRenderers.GraphSeries("Side shear")
-            If tF_shaft.MyDetect Is Nothing Then tF_shaft.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If tF_shaft.MyDetect Is Nothing Then tF_shaft.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
             Dim tempV2(UB) As Double
@@ -219,29 +219,29 @@ Module MOD_PileResultsTracker
                 tempV1(I) = MyP.MyRes.StressPoints(MyN).tf_shaft(I)
                 tempV2(I) = MyP.MyRes.StressPoints(MyN).tf_shaft(I)
             Next
-            tF_shaft.SetFromRotatedGraph(tF_shaft.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
+            tF_shaft.SetFromRotatedGraph(tF_shaft.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
         Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Wave load")
-            If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If SH.MyDetect Is Nothing Then SH.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
             For I As Integer = 0 To UB
                 tempV1(I) = MyP.MyRes.StressPoints(MyN).uWaveX(I)
             Next
-            SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
+            SH.SetFromRotatedGraph(SH.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
         End Sub
 
         Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Flow load")
-            If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If SH.MyDetect Is Nothing Then SH.MyDetect = New PathDetection.PathShape(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
             For I As Integer = 0 To UB
                 tempV1(I) = MyP.MyRes.StressPoints(MyN).uFlowX(I)
             Next
-            SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
+            SH.SetFromRotatedGraph(SH.MyDetect.Path, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
         End Sub
 
         ''' <summary>
@@ -431,39 +431,39 @@ Module MOD_PileResultsTracker
         ''' </summary>
         Public Function IsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
             If MyDrawResults(PileRes.PileLateralSoilReaction) AndAlso SH.MyDetect.IsDetected(MyX, MyY) Then
-                SH.MyDetect.IsSelected = True
+                SH.MyDetect.IsEnabled = True
                 SH.IsActive = True
                 IsDetected = True
             Else
                 ' Only the moment flag is reset here. The other curves keep whatever IsSelected
                 ' value they had before.
-                M.MyDetect.IsSelected = False            ' The moment graphic
+                M.MyDetect.IsEnabled = False            ' The moment graphic
                 If MyDrawResults(PileRes.PileM) AndAlso M.MyDetect.IsDetected(MyX, MyY) Then
-                    M.MyDetect.IsSelected = True
+                    M.MyDetect.IsEnabled = True
                     M.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileV) AndAlso V.MyDetect.IsDetected(MyX, MyY) Then
-                    V.MyDetect.IsSelected = True
+                    V.MyDetect.IsEnabled = True
                     V.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileDX) AndAlso DX.MyDetect.IsDetected(MyX, MyY) Then
-                    DX.MyDetect.IsSelected = True
+                    DX.MyDetect.IsEnabled = True
                     DX.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PiletSettle) AndAlso DY.MyDetect.IsDetected(MyX, MyY) Then
-                    DY.MyDetect.IsSelected = True
+                    DY.MyDetect.IsEnabled = True
                     DY.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileTension) AndAlso GEOALL.MyDetect.IsDetected(MyX, MyY) Then
-                    GEOALL.MyDetect.IsSelected = True
+                    GEOALL.MyDetect.IsEnabled = True
                     GEOALL.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PileSerewTorque) AndAlso Torque.MyDetect.IsDetected(MyX, MyY) Then
-                    Torque.MyDetect.IsSelected = True
+                    Torque.MyDetect.IsEnabled = True
                     Torque.IsActive = True
                     IsDetected = True
                 ElseIf MyDrawResults(PileRes.PilesidefrictionF) AndAlso tF_shaft.MyDetect.IsDetected(MyX, MyY) Then
-                    tF_shaft.MyDetect.IsSelected = True
+                    tF_shaft.MyDetect.IsEnabled = True
                     tF_shaft.IsActive = True
                     IsDetected = True
                 End If
@@ -475,21 +475,21 @@ Module MOD_PileResultsTracker
         ''' When none differ, the function ends without a Return and so yields False.
         ''' </summary>
         Public Function ChangeIsDetected(ByRef MyDrawResults() As Boolean, ByRef MyX As Integer, ByRef MyY As Integer) As Boolean
-            If M.MyDetect.IsSelected <> M.IsActive Then
+            If M.MyDetect.IsEnabled <> M.IsActive Then
                 Return True
-            ElseIf DX.MyDetect.IsSelected <> DX.IsActive Then
+            ElseIf DX.MyDetect.IsEnabled <> DX.IsActive Then
                 Return True
-            ElseIf DY.MyDetect.IsSelected <> DX.IsActive Then
+            ElseIf DY.MyDetect.IsEnabled <> DX.IsActive Then
                 Return True
-            ElseIf V.MyDetect.IsSelected <> V.IsActive Then
+            ElseIf V.MyDetect.IsEnabled <> V.IsActive Then
                 Return True
-            ElseIf P.MyDetect.IsSelected <> P.IsActive Then
+            ElseIf P.MyDetect.IsEnabled <> P.IsActive Then
                 Return True
-            ElseIf GEOALL.MyDetect.IsSelected <> GEOALL.IsActive Then
+            ElseIf GEOALL.MyDetect.IsEnabled <> GEOALL.IsActive Then
                 Return True
-            ElseIf Torque.MyDetect.IsSelected <> Torque.IsActive Then
+            ElseIf Torque.MyDetect.IsEnabled <> Torque.IsActive Then
                 Return True
-            ElseIf tF_shaft.MyDetect.IsSelected <> tF_shaft.IsActive Then
+            ElseIf tF_shaft.MyDetect.IsEnabled <> tF_shaft.IsActive Then
                 Return True
             End If
         End Function

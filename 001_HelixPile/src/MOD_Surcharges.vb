@@ -17,7 +17,7 @@ Module MOD_Surcharges
         Public Z2 As Double
         Public L1 As Double
         Public L2 As Double
-        Public DetectPath As New MOD_NewDrawingFunctions.DetectionPath(0, 0, 0, 0)
+        Public DetectPath As New PathDetection.PathShape(0, 0, 0, 0)
         Public IsPermanent As Boolean
         Public Type As Integer
         Public LoadIsULT As Boolean

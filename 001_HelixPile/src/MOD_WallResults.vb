@@ -22,7 +22,7 @@ Module MOD_WallResults
         ''' <summary> This is to indicate that force distribution from excavation elevation to this var and ignore distribution of pressure below </summary>
         Public UseElPass As Boolean
         Public ELpass As Double
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPath As PathDetection.PathShape
         Public GlobalXY As New List(Of NodeTools.NODE)
         Public DFrictionType As Integer
         Public DFR As Double

@@ -1386,8 +1386,8 @@ Module MODwater
         Public Y As Double
         Public g As Double
         Public Vary As Boolean
-        Public DetectPathL As MOD_NewDrawingFunctions.DetectionPath
-        Public DetectPathR As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPathL As PathDetection.PathShape
+        Public DetectPathR As PathDetection.PathShape
         Public OptionDewaterOnBothSides As Boolean
         Public AllowFlowThroughWall As Boolean
     End Structure

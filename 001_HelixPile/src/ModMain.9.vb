@@ -103,7 +103,7 @@ Partial Module ModMain
         Public VultL() As Double
         Public VultR() As Double
         Public MomentEffective As Double
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPath As PathDetection.PathShape
         Public IsHelicalAnchor As Boolean
         Public IsSlave As Boolean
         Public TreatSlabAsPlug() As Boolean

@@ -22,7 +22,7 @@ Module NodeTools
 
         'Optional Properties
         Public Plan As PathDetection.PathShape
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath 'selection outline of the 2D plan drawing
+        Public DetectPath As PathDetection.PathShape 'selection outline of the 2D plan drawing
 
         Public Shared TagCounter As Integer = -1
 

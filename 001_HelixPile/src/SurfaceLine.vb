@@ -18,7 +18,7 @@ Partial Module SurfaceLineModule
         Public Boundary As PathDetection.PathShape
         Public StageIndexes() As Integer
         Public OCR As Double
-        Public DetectPath As DetectionPath
+        Public DetectPath As PathDetection.PathShape
 
         Public Sub DrawSoilPropertyTable(ByRef g As Drawing.Graphics, ByRef prj As SummaryTableBuilder.DesignSection, ByRef Stageindex As Integer, x As Integer, y As Integer, ByRef NP As ProjectInfoHelper.ProjectInfo2, ByRef TP As GraphDrawing2.GraphSettings, ByRef Fnt As System.Drawing.Font, ByRef cl As Drawing.Color, ByRef SoilCollection As List(Of EarthPressure.SoilLayer2))
             Dim c As String
