@@ -26,7 +26,7 @@ Partial Module StationPlanning
             If TCL Is Nothing Then Exit Sub
 
 
-            ReturnWeightedCost(store.StationOptimization, TCL, store)
+            ReturnWeightedCost(store.StationSettings, TCL, store)
 
             Dim TCLClone1 As AlignmentModule.Alignment = TCL.Clone(True)
 
@@ -42,7 +42,7 @@ Partial Module StationPlanning
             ReturnWeightedCost = 0
             Select Case settings.OptimizationType
                 Case StationSettings.CostBased
-                    If store.FloodAnalysis.AnalysisType = 0 Then store.FloodAnalysis.AnalysisType = 1
+                    If store.TunnelCostSettings.AnalysisType = 0 Then store.TunnelCostSettings.AnalysisType = 1
 
                     CCR = 8
                     ReturnWeightedCost = -CCR
@@ -59,7 +59,7 @@ Partial Module StationPlanning
                         If mTunnelAlignment.IsExisting Then aTunnelAlignment.Add(mTunnelAlignment)
                     Next
 
-                    If store.FloodAnalysis.AnalysisType = 0 Then store.FloodAnalysis.AnalysisType = 1
+                    If store.TunnelCostSettings.AnalysisType = 0 Then store.TunnelCostSettings.AnalysisType = 1
 
                     ReturnWeightedCost = CCT
             End Select

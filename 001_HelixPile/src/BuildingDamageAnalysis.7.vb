@@ -29,14 +29,14 @@ Partial Module BuildingDamageAnalysis
 
             If Not (BuildingsList.Count = 0 And Project.DamageProfiles.Count = 0) Then
 
-                If Project.FloodAnimation.AnalysisMode <> 0 Then
+                If Project.DamageAnalysisSettings.AnalysisMode <> 0 Then
                     Dim unitID As Double = 92
                     If Project.GeneralInfo.UnitSystem = 1 Then
                         unitID = 85
                     End If
 
                     Dim CostStage = BuildingDamageCosts.CostProfile.GetByTag(
-                        Project.FloodAnimation.ReportName,
+                        Project.DamageAnalysisSettings.ReportName,
                         Project.BuildingDamageProfiles)
                     If CostStage IsNot Nothing Then
                         If unitID * DrawingArea.XScale >= 75 + 120 Then
@@ -45,11 +45,11 @@ Partial Module BuildingDamageAnalysis
                                                          CostStage.Description, DrawArea_x, DrawArea_y, CostStage.Reference)
                             Next
                         End If
-                        If Project.BuildingCosts.TotalCostAverageMax > small_tol Then
+                        If Project.DamageResult.TotalCostAverageMax > small_tol Then
                             Dim MessageDraw As String = CostStage.Description & " = " &
-                                          CStr(Math.Round(Project.BuildingCosts.TotalCostAverageMax, 2)) & " (95% = "
+                                          CStr(Math.Round(Project.DamageResult.TotalCostAverageMax, 2)) & " (95% = "
                             MessageDraw = MessageDraw & CostStage.Description & " = " &
-                                          CStr(Math.Round(Project.BuildingCosts.TotalCost95percentMax, 2)) & " )"
+                                          CStr(Math.Round(Project.DamageResult.TotalCost95percentMax, 2)) & " )"
                             Dim MessagePosX As Single = DrawArea_x + (DrawingArea.XScale * (DrawingArea.Xmax - DrawingArea.Xmin) / 11)
                             Dim BackgroundBrush As SolidBrush = New SolidBrush(Color.FromArgb(30, Color.LightGray))
                             GraphDrawing2.DrawCenterTextAt(g, MessageDraw, UnitConversions.ValueFont, Brushes.Black,

@@ -352,8 +352,8 @@ Partial Module CostReports
             gz.DrawString(T_Str, T_Font, T_Brush, g.Width / 3 - T_Str.Length * 17, 14)
 
             T_Str = "Figura 1. Progreso del proyecto" & MainFrmMain1.GeneralInfo.Name
-            T_Str &= " en " & MainFrmMain1.Sites(0).CityCST.City
-            T_Str &= " and " & MainFrmMain1.Sites(0).StateDes
+            T_Str &= " en " & MainFrmMain1.CostInputs(0).CityCST.City
+            T_Str &= " and " & MainFrmMain1.CostInputs(0).StateDes
 
             gz.DrawString(T_Str, T_Font2, T_Brush, g.Width / 3 - T_Str.Length * 27, 19)
 

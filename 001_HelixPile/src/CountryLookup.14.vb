@@ -6,6 +6,8 @@ Partial Friend Module CountryLookup
 
         ' Indexes of the borings inside the plan view's zoomed limits (GenerateBoringsVisible), drawn by DrawPlanBorings.
         Public VisibleBorings As New List(Of Integer)
+        ' Indexes of the 3D anchors inside the plan view's limits (GenerateListOfAnchors3DwithinViewLimits), drawn by DrawPlan_3DAnchors.
+        Public VisibleAnchors As New List(Of Integer)
 
         Public Shared Sub SetTopoElevationsOnAlignmentNodeList(ByRef nodeItems As List(Of AlignmentModule.AlignmentPoint), ByRef X As ProjectModel)
             If X.TopoSurfaces IsNot Nothing Then

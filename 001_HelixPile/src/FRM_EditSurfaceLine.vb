@@ -47,8 +47,8 @@ Public Class FRM_EditSurfaceLine
             OcrGroup.Dock = DockStyle.Fill
 
             Dim i As Integer
-            For i = 0 To CountryLookup.Project3D.Anchorages.Count - 1
-                ItemComboBox.Items.Add(CountryLookup.Project3D.Anchorages(i).Name)
+            For i = 0 To CountryLookup.Project3D.Sleeves.Count - 1
+                ItemComboBox.Items.Add(CountryLookup.Project3D.Sleeves(i).Name)
             Next i
 
 

@@ -97,7 +97,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         ' Tieback extraction  
         Call GetTiebackParam(_analysisSettings.Adhesion)
 
-        _analysisSettings.IntegrityTestSoilForPY(CountryLookup.Project3D.Helix)
+        _analysisSettings.IntegrityTestSoilForPY(CountryLookup.Project3D.Sleeves)
 
 
         _analysisSettings.CopyTo(gen, CountryLookup.Project3D.GeneralInfo)

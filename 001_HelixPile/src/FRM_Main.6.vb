@@ -261,7 +261,7 @@ Partial Public Class FRM_Main
 
     Public Function SkipAnalysisDueToConsistencyChecks() As Boolean
         Dim conStr As New List(Of String)
-        conStr = PileAnalysisModule4.PileAnalyzer.ConsistencyChecks(MOD_3D_Project.Project3D.GROUPS)
+        conStr = PileAnalysisModule4.PileAnalyzer.ConsistencyChecks(MOD_3D_Project.Project3D.Sleeves)
 
         If conStr.Count > 0 Then
             Dim Button As Integer = 0

@@ -127,7 +127,7 @@ Partial Public Class FRM_ModSupport
                 Else
                     For mySSI As Integer = 0 To CountryLookup.Project3D.DesignSections(_sectionIndex).Beams.Count - 1
                         If CountryLookup.Project3D.DesignSections(_sectionIndex).Beams(mySSI).Supportindex = MyCurrentSP Then
-                            CountryLookup.Project3D.DesignSections(_sectionIndex).Beams(mySSI).PassSupportCoordinates(CountryLookup.Project3D.DesignSections(_sectionIndex), MyStage, CountryLookup.Project3D.Center3DX, mySSI, CountryLookup.Project3D.Mintiken, CountryLookup.Project3D.Maxtiken, CountryLookup.Project3D)
+                            CountryLookup.Project3D.DesignSections(_sectionIndex).Beams(mySSI).PassSupportCoordinates(CountryLookup.Project3D.DesignSections(_sectionIndex), MyStage, CountryLookup.Project3D.DesignLoads, mySSI, CountryLookup.Project3D.Connectors2, CountryLookup.Project3D.Bearings, CountryLookup.Project3D)
                         End If
                     Next
                 End If

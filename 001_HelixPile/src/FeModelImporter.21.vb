@@ -218,10 +218,10 @@ Partial Friend Class FeModelImporter
             c.WriteLine("0")
             Exit Sub
         End If
-        If Project.EventSequence(b).WaterAnalysis = 0 Then
+        If Project.StageProperties(b).WaterAnalysis = 0 Then
             recordflowstageHydrostatic(a, b, c)
 
-        ElseIf Project.EventSequence(b).WaterAnalysis = 1 Then
+        ElseIf Project.StageProperties(b).WaterAnalysis = 1 Then
             Call recordflowstageSteadyConfined(a, b, c)
         Else
             c.WriteLine("0")

@@ -231,7 +231,7 @@ Partial Public Class FormMainNew
             If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
 
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
 
             End If
         Catch ex As Exception
@@ -263,7 +263,7 @@ Partial Public Class FormMainNew
         Try
             If Not (UnitConversions.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, UnitConversions.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Sleeves)
 
             End If
         Catch ex As Exception
@@ -629,7 +629,7 @@ Partial Public Class FormMainNew
                         Case 3
                             CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
-                    CountryLookup.Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Legend)
+                    CountryLookup.Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Sleeves)
 
                 End If
             Else
@@ -648,7 +648,7 @@ Partial Public Class FormMainNew
                         Case 3
                             CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
-                    SurfaceLineModule.DrawSoilPropertyTableBoring(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Borings, CountryLookup.Project3D.Legend)
+                    SurfaceLineModule.DrawSoilPropertyTableBoring(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Borings, CountryLookup.Project3D.Sleeves)
                 End If
 
             End If

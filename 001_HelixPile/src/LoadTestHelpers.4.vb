@@ -103,7 +103,7 @@ Partial Module LoadTestHelpers
         If p.GeneralInfo.UnitSystem <> 1 Then UnitConversions.ModifyUnitsNew(p.GeneralInfo.UnitSystem, 1, UnitConversions.MaterialTable, True, p.DesignSections, False)
 
         p.LoadTestRecords = Nothing
-        p.LoadTestData = Nothing
+        p.SecondaryLoadTests = Nothing
         CountryLookup.NonHelicalSections().Clear()
         p.GeneralInfo.Name = "Imported from PILOT"
         p.GeneralInfo.Description = "Generated using DeepEx for PILOT"

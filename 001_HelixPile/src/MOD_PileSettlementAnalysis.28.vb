@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim Tmult As Integer = 1
                 ' A negative axial force marks tension and is passed on as -1.
                 If HRES.Fx(MyN) < 0 Then Tmult = -1
-                PA(i).SetPYgraphPYresponseNH(HRES.PYcriteria(MyN).PY(i), Pult, MyI, HP, HS, MyN, Tmult, HRES)
+                PA(i).SetPYgraphPYresponseNH(HRES.PYcriteria(MyN).PY(i), Pult, MyI, HP, HS, MyN, Tmult, HRES, MOD_3D_Project.Project3D)
                 If PerformTension Then  'for tension the py is a positive displacement demand on the graph
                     ' For tension, criterion displacements are flipped to a positive demand.
                     Array_Multiply(HRES.PYcriteria(MyN).PY(i).y, -1)

@@ -52,7 +52,7 @@ Module MOD_WallResults
         ''' </summary>
         Function W() As Double
             Try
-                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).W
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).Width
             Catch ex As Exception
                 Return 0.5
             End Try

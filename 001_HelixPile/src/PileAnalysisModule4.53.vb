@@ -195,7 +195,7 @@ Partial Module PileAnalysisModule4
 
             Dim L = c.i(0) * INC_2_MM * f.Span
 
-            If B.GeneralInfo.PlugDepthMode = CountryLookup.ProjectModel.PlugDepthModes.UserSpecified Then
+            If B.GeneralInfo.PlugDepthMode = PileAnalysisModule3.PileAnalysisSettings.PlugDepthOption1 Then
                 L = B.GeneralInfo.PlugDepthUser
             End If
 

@@ -475,7 +475,7 @@ Partial Module PlanDrawing
                     ElseIf ShowExtrudedStructures Then
                         ' This mode reads Tempmyprojectdata.Ledgers through
                         ' ActiveExcavationConnections and does not use lExcavationConnections.
-                        For Each ActiveExcavationConnectionIndex As Integer In Tempmyprojectdata.ActiveExcavationConnections
+                        For Each ActiveExcavationConnectionIndex As Integer In Tempmyprojectdata.IndexListD
                             Dim ExcavationConnection As ConnectionLayout.SteelConnection = Tempmyprojectdata.Ledgers(ActiveExcavationConnectionIndex)
                             If ExcavationConnection.STRUT_TAG_TYPE = BinaryResources.GetInt(0) Then
                                 Dim showText As Boolean = BinaryResources.GetInt(0) <> 0
@@ -556,7 +556,7 @@ Partial Module PlanDrawing
             ' This mode draws only the struts listed in ActiveStrutIndex and does not check their
             ' activity here.
             If ShowAnchorsAndStrutsOnThisView Then
-                For Each ActiveStrutIndex As Integer In Tempmyprojectdata.ActiveStrutIndex
+                For Each ActiveStrutIndex As Integer In Tempmyprojectdata.IndexListA
                     mystruts(ActiveStrutIndex).DrawPlan_Reactions(Mystageintvar, MyGraphics, PLan_REf_pa, Tempmyprojectdata.Nodes,
                                                                   WallerPlanes, LoadFactor_Used, plotxlocation, plotylocation,
                                                                   Tempmyprojectdata.WallPerimeters, Tempmyprojectdata)

@@ -37,7 +37,7 @@ Partial Module PlanDrawing
             If activeClient Then
                 ' In this mode every index listed in Actual_Stages is drawn without checking
                 ' IsActive. Each index must be valid for MyAnchors.
-                For Each item As Integer In DeepExcavation.Actual_Stages
+                For Each item As Integer In DeepExcavation.VisibleAnchors
                     Dim myAnchor = MyAnchors(item)
                     myAnchor.Draw_Reaction(myView, DeepExcavation.DesignSections, DeepExcavation.Nodes,
                                            0, myLoadcases, PhaseIndex, UsNo, ScNo, MyScreen, MyCds, my_FixedSupportWidth, MyWallPerimeter, DeepExcavation)

@@ -281,7 +281,7 @@ Partial Module PlanDrawing
 
                     If vFlagCheckView = True Then
 
-                        For Each tmpIDX In vpaMainView.SelectedConnectionIndices
+                        For Each tmpIDX In vpaMainView.IndexListD
 
 
                             tmpConn = vpaMainView.Ledgers(tmpIDX)
@@ -352,9 +352,9 @@ Partial Module PlanDrawing
 
                 If vFlagCheckView = True Then
 
-                    For idxItem = BinaryResources.GetInt(1) To vpaMainView.SelectedTripodStruts.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    For idxItem = BinaryResources.GetInt(1) To vpaMainView.IndexListA.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                        Dim ItemID As Integer = vpaMainView.SelectedTripodStruts(idxItem)
+                        Dim ItemID As Integer = vpaMainView.IndexListA(idxItem)
 
 
                         Dim idxLayer As Integer

@@ -44,7 +44,7 @@ Partial Module PlanDrawing
 
                 If DRAW_3D_Support_Anchors Then
 
-                    For Each anchorIndex As Integer In ProjInfo.SelectedAnchorIndices
+                    For Each anchorIndex As Integer In ProjInfo.VisibleAnchors
                         Dim anchor As AnchorModule2.Anchor = ProjInfo.Anchors(anchorIndex)
                         SimpleTester = Math.Min(DrawIndex, anchor.IsActive.GetUpperBound(0))
                         If anchor.IsActive(SimpleTester) Then

@@ -36,7 +36,7 @@ Partial Module SectionPropertyQueries
 
         'start with a clean slate
         adcDNFP.LoadTestRecords = Nothing
-        adcDNFP.CapacityCorrelations = Nothing
+        adcDNFP.SecondaryLoadTests = Nothing
         CountryLookup.NonHelicalSections().Clear()
         'set the project parameters
         SetProjectInfoFromFHWA(TestProjObj.ProjectInfo, adcDNFP.GeneralInfo)

@@ -511,8 +511,8 @@ FEM_GroundFLow:
                                 Surcharge_WallIndexes(section.Surcharges, section, section.UseRightWall)
 
                                 Try
-                                    If project.LinkedElements IsNot Nothing Then
-                                        project.LinkedElements(GetInt(1)).PlaceWallIndexes(project.LinkedElements, section)
+                                    If project.UniformSurcharges IsNot Nothing Then
+                                        project.UniformSurcharges(GetInt(1)).PlaceWallIndexes(project.UniformSurcharges, section)
                                     End If
                                 Catch ex As Exception
 
