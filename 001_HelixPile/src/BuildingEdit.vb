@@ -15,16 +15,16 @@ Public Class BuildingEdit
     End Sub
     Public Sub loadColums()
         Me.ColumnComboBox.Items.Clear()
-        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns.Count - NumericConstants.GetInt(0)
-            Me.ColumnComboBox.Items.Add(CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns(i).tag)
+        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns.Count - NumericConstants.GetInt(0)
+            Me.ColumnComboBox.Items.Add(CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns(i).tag)
         Next
     End Sub
     Private Sub CBX_columns_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ColumnComboBox.SelectedIndexChanged
         If Me.ColumnComboBox.SelectedIndex > -1 Then
-            CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).GraphicsSection.colorS = Color.Red
-            CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).updateGraphics_Pre()
-            For j = NumericConstants.GetInt(1) To CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).beamToBeamConnections.Count - NumericConstants.GetInt(0)
-                Dim bradd = CountryLookup.Project3D.Instance.getComponent(CountryLookup.Project3D.Instance.Deeparea(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).beamToBeamConnections(j).Beam2Tag)
+            CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).GraphicsSection.colorS = Color.Red
+            CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).updateGraphics_Pre()
+            For j = NumericConstants.GetInt(1) To CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).beamToBeamConnections.Count - NumericConstants.GetInt(0)
+                Dim bradd = CountryLookup.Project3D.FeModel.getComponent(CountryLookup.Project3D.FeModel.Buildings(NumericConstants.GetInt(1)).columns(Me.ColumnComboBox.SelectedIndex).beamToBeamConnections(j).Beam2Tag)
                 bradd.GraphicsSection.colorS = Color.Yellow
                 bradd.updateGraphics_Pre()
             Next

@@ -229,7 +229,7 @@ Partial Module PlanDrawing
 
             Dim myPen As New Pen(Color.Blue)
             Dim pt1, pt2, pt3, pt4 As Integer
-            For Each item In vpaMainView.GWS_DivideLine_Nodes
+            For Each item In vpaMainView.LineSegments
                 pt1 = CInt(vpaX + (item.StartNode.X - vpaConstructor.Xmin) * vpaConstructor.XScale)
                 pt2 = CInt(vpaX + (item.EndNode.X - vpaConstructor.Xmin) * vpaConstructor.XScale)
                 pt3 = CInt(vpaY + (vpaConstructor.Ymax - item.StartNode.Y) * vpaConstructor.YScale)

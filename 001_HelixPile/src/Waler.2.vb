@@ -419,7 +419,7 @@ Partial Module WalerAnalysis
         Public Sub AmplifyResultsForShearDiffFEM3D(ByRef SoilModel As CountryLookup.ProjectModel, ByRef i As Integer, ByVal GenerateLoadsForBasicStage As Boolean)
             If Me.Results.RES Is Nothing Then Exit Sub
             For iStage = 0 To SoilModel.MaxNumberOfStages
-                If SoilModel.Solution.IsCalculated(iStage) = True Then
+                If SoilModel.FeModel.IsCalculated(iStage) = True Then
                     If Me.IsActive(iStage) = True Then
                         Me.AmplifyResultsForShearDiffFEM3D(SoilModel, iStage, i, GenerateLoadsForBasicStage)
                     End If
