@@ -30,7 +30,7 @@ Partial Module MOD_DesignSection
         BoringHelpers.Boring.WriteBoringsToXML(x, MOD_3D_Project.Project3D.Borings, "ALL")
         WriteHelicalsectionsToXML(x, ModMain.HelicalAnchors, "HelicalSections")
         WritenNonHelicalsectionsToXML(x, ModMain.NonHelicalSections, "NonHelicalSections")
-        MODsoils.WriteSoilsToXML(x, MOD_3D_Project.Project3D.Soils, "SoilProperties")
+        MODsoils.WriteSoilsToXML(x, MOD_3D_Project.Project3D.Sleeves, "SoilProperties")
         MODsoils.WriteTimeHistoriesToXML(x, "TimeHistories")
         writeDeckSectionsToXml(x, DeckSections.sections, "DeckSections")
 
@@ -51,7 +51,7 @@ Partial Module MOD_DesignSection
 
         MOD_3D_Project.DesignSections(0).WriteAllDCPrecordsToXML(x)
         SPT_Analysis_Settings.WriteToXML(x, "All")
-        Dim ps As New PileSettlementAcceptance
+        Dim ps As New FailureCriteria.CriterionSettings
         ps.WritePileSettlementAcceptanceToXML(x, PileSettlementCriteria, "PileSettlementCriteria")
 
         ' The report template is written only when one exists, so a file may lack a ReportTemplate
@@ -98,13 +98,13 @@ Partial Module MOD_DesignSection
 
         ' These defaults are set before the loop, so any element missing from the file keeps its
         ' default and any element present overwrites it.
-        MOD_3D_Project.Project3D.SPT_Records.Clear()
+        MOD_3D_Project.Project3D.SptRecords.Clear()
         MOD_LoadTest.LoadTestRecords = Nothing
         CountryLookup.Project3D.GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
         SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
         CodeTables.PileHandler = New CodeTables.FactorTable
-        Dim pilesettlementcrit As New PileSettlementAcceptance
+        Dim pilesettlementcrit As New FailureCriteria.CriterionSettings
         Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         tfs = New MOD_Helical.TorqueFactorProfile
         tfs.SetDefault(TorqueInstallationProfiles, MOD_3D_Project.Project3D.GeneralInfo)
@@ -139,7 +139,7 @@ Partial Module MOD_DesignSection
                     Case "SoilProperties"
 
                         xL = xe.ChildNodes(i)
-                        MODsoils.ReadSoilsFromXML(xL, MOD_3D_Project.Project3D.Soils)
+                        MODsoils.ReadSoilsFromXML(xL, MOD_3D_Project.Project3D.Sleeves)
 
                     Case "TimeHistories"
 
@@ -224,7 +224,7 @@ line22:
                     Case "PileSettlementCriteria"
 
                         xL = xe.ChildNodes(i)
-                        Dim ps As New PileSettlementAcceptance
+                        Dim ps As New FailureCriteria.CriterionSettings
                         ps.ReadPileSettlementAcceptanceFromXML(xL, PileSettlementCriteria)
 
                     Case "ReportTemplate"

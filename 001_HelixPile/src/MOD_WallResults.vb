@@ -22,7 +22,7 @@ Module MOD_WallResults
         ''' <summary> This is to indicate that force distribution from excavation elevation to this var and ignore distribution of pressure below </summary>
         Public UseElPass As Boolean
         Public ELpass As Double
-        Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
+        Public DetectPath As PathDetection.PathShape
         Public GlobalXY As New List(Of NodeTools.NODE)
         Public DFrictionType As Integer
         Public DFR As Double
@@ -52,7 +52,7 @@ Module MOD_WallResults
         ''' </summary>
         Function W() As Double
             Try
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).W
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).Width
             Catch ex As Exception
                 Return 0.5
             End Try
@@ -62,7 +62,7 @@ Module MOD_WallResults
         ''' </summary>
         Function S() As Double
             Try
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).S
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).S
             Catch ex As Exception
                 Return 1
             End Try
@@ -77,7 +77,7 @@ Module MOD_WallResults
         ''' </summary>
         Function WallType() As Integer
             If UseRT_Wall = False Then
-                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).WallType
+                Return MOD_3D_Project.Project3D.Walls(MyWallIndex).WallType
             Else
                 Return 7
             End If

@@ -229,7 +229,7 @@ Partial Module PlanDrawing
 
             Dim myPen As New Pen(Color.Blue)
             Dim pt1, pt2, pt3, pt4 As Integer
-            For Each item In vpaMainView.GWS_DivideLine_Nodes
+            For Each item In vpaMainView.LineSegments
                 pt1 = CInt(vpaX + (item.StartNode.X - vpaConstructor.Xmin) * vpaConstructor.XScale)
                 pt2 = CInt(vpaX + (item.EndNode.X - vpaConstructor.Xmin) * vpaConstructor.XScale)
                 pt3 = CInt(vpaY + (vpaConstructor.Ymax - item.StartNode.Y) * vpaConstructor.YScale)
@@ -281,7 +281,7 @@ Partial Module PlanDrawing
 
                     If vFlagCheckView = True Then
 
-                        For Each tmpIDX In vpaMainView.SelectedConnectionIndices
+                        For Each tmpIDX In vpaMainView.IndexListD
 
 
                             tmpConn = vpaMainView.Ledgers(tmpIDX)
@@ -352,9 +352,9 @@ Partial Module PlanDrawing
 
                 If vFlagCheckView = True Then
 
-                    For idxItem = BinaryResources.GetInt(1) To vpaMainView.SelectedTripodStruts.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    For idxItem = BinaryResources.GetInt(1) To vpaMainView.IndexListA.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                        Dim ItemID As Integer = vpaMainView.SelectedTripodStruts(idxItem)
+                        Dim ItemID As Integer = vpaMainView.IndexListA(idxItem)
 
 
                         Dim idxLayer As Integer
